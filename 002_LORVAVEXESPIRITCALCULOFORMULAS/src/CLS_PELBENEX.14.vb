@@ -1,0 +1,496 @@
+Partial Public Class CLS_PELBENEX
+    Implements I_FORMULARIO
+
+#Region " PritaZo/Pelbenex "
+
+    Public Function c_PVAC_PROVISION_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+        Try
+            With mCONCEPTOS
+                ' DateDiff with DateInterval.Year counts calendar-year boundaries crossed, not
+                ' completed years. Hired in December with a period ending the next January gives
+                ' 1, plus 1 = 2, which is the antiguedad row looked up.
+                Dim ffANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                '
+                Dim dv() As DataRow
+                ' If no row matches this worker type and seniority, PVAC stays 0 and the concept
+                ' is still overwritten with 0.
+                dv = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & ffANTIGUEDAD & "'")
+                Dim ffDIAS_DE_VACACIONES As Integer
+                Dim PVAC As Double
+                If dv.Length > 0 Then
+                    ffDIAS_DE_VACACIONES = dv(0)("dias_vacaciones")
+                    ' The day count times SueldoDiario gives pay for the period, prorated by
+                    ' vacation days per year. Example: 12 / 365 * 14 days * 500 = 230.14.
+                    PVAC = ffDIAS_DE_VACACIONES / 365 * (.Concepto("DNOM").Total + .Concepto("DPEND").Total + .Concepto("SEPD").Total) * mTRABAJADOR.SueldoDiario
+                End If
+                '
+                .Concepto("PVAC").Total = PVAC
+            End With
+        Catch ex As Exception
+            ' Errors are shown and swallowed, so calculation of the other concepts goes on with
+            ' PVAC as last assigned.
+            MessageBox.Show("c_PVAC_PROVISION_VACACIONES_() : " & ex.Message)
+        End Try
+    End Function
+
+    Public Function c_PROPV_PROVISION_PRIMA_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+        Try
+            With mCONCEPTOS
+                Dim ffANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                '
+                Dim dv() As DataRow
+                dv = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & ffANTIGUEDAD & "'")
+                Dim ffDIAS_DE_VACACIONES As Integer
+                Dim PROPV As Double
+                If dv.Length > 0 Then
+                    ffDIAS_DE_VACACIONES = dv(0)("dias_vacaciones")
+                    Dim ffPORCENTAJE_DE_PRIMA As Double = dv(0)("porcentaje_prima")
+                    ' porcentaje_prima is stored as a percent. With 25 and the PVAC example,
+                    ' 230.14 * 0.25 = 57.53.
+                    PROPV = ffDIAS_DE_VACACIONES / 365 * (.Concepto("DNOM").Total + .Concepto("DPEND").Total + .Concepto("SEPD").Total) * mTRABAJADOR.SueldoDiario * (ffPORCENTAJE_DE_PRIMA / 100)
+                End If
+
+                .Concepto("PROPV").Total = PROPV
+            End With
+        Catch ex As Exception
+            MessageBox.Show("c_PROPV_PROVISION_PRIMA_VACACIONES_ : " & ex.Message)
+        End Try
+    End Function
+
+    Public Function c_SAR_PROVISION_SAR_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+        Try
+            With mCONCEPTOS
+                Dim SAR As Double
+                ' Assigning the Double total to Integer rounds to the nearest whole day, with
+                ' halves going to even: 2.5 becomes 2.
+                Dim ffDIAS_AUSENTISMO As Integer = .Concepto("DAUS").Total
+                Dim ffDIAS_NOMINA As Double = .Concepto("DNOM").Total + .Concepto("SEPD").Total + .Concepto("DVAC").Total + .Concepto("DPEND").Total + .Concepto("DIASC").Total + .Concepto("DIASZ").Total
+                ' Two percent of integrated salary over paid days less absences. Example: 600 *
+                ' (15 - 1) * 0.02 = 168.
+                SAR = mTRABAJADOR.SueldoIntegrado * (ffDIAS_NOMINA - ffDIAS_AUSENTISMO) * 0.02
+                '
+                .Concepto("SAR").Total = SAR
+            End With
+        Catch ex As Exception
+            MessageBox.Show("c_SAR_PROVISION_SAR_ : " & ex.Message)
+        End Try
+    End Function
+
+    Public Function c_PERC_PERCEPCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+        Try
+            ' Both totals are reset first because the loop accumulates with +=, so a second run
+            ' would otherwise double them.
+            mCONCEPTOS.Concepto("PERC").Total = 0
+            mCONCEPTOS.Concepto("NOGR").Total = 0
+            For Each oCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
+                If oCONCEPTO.TipoConcepto.Trim = "P" And oCONCEPTO.Totaliza Then
+                    mCONCEPTOS.Concepto("PERC").Total += oCONCEPTO.Total
+                End If
+
+                ' Adjustments go to NOGR whether or not they have Totaliza. And does not
+                ' short-circuit, so ClaseCon is read for every concept.
+                If oCONCEPTO.TipoConcepto.Trim = "P" And oCONCEPTO.ClaseCon.Trim = "AJUSTE" Then
+                    mCONCEPTOS.Concepto("NOGR").Total += oCONCEPTO.Total
+                End If
+
+            Next
+        Catch ex As Exception
+            MessageBox.Show("c_PERC_PERCEPCIONES_ : " & ex.Message)
+        End Try
+    End Function
+    Public Function c_DEDU_DEDUCCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+        Try
+            mCONCEPTOS.Concepto("DEDU").Total = 0
+
+            For Each oCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
+                If oCONCEPTO.TipoConcepto.Trim = "D" And oCONCEPTO.Totaliza Then mCONCEPTOS.Concepto("DEDU").Total += oCONCEPTO.Total
+
+            Next
+        Catch ex As Exception
+            MessageBox.Show("d_DEDU_DEDUCCIONES_ : " & ex.Message)
+        End Try
+    End Function
+
+    Public Function c_CHEQ_NOMINA_ELECTRONICA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+        Try
+            With mCONCEPTOS
+                Dim ffTotal As Double
+                ' PERC and DEDU must already be totalled for this period, so this runs after
+                ' c_PERC_PERCEPCIONES_ and c_DEDU_DEDUCCIONES_.
+                ffTotal = .Concepto("PERC").Total - .Concepto("DEDU").Total
+
+
+                ' All three are cleared so only the matching payment method carries the net. A
+                ' TipoPago other than the three values leaves all of them 0.
+                .Concepto("CHEQ").Total = 0
+                .Concepto("TOTA").Total = 0
+                .Concepto("TARJ").Total = 0
+
+                If UCase(mTRABAJADOR.TipoPago.Trim) = "TARJETA" Then
+                    .Concepto("TARJ").Total = ffTotal
+
+                ElseIf UCase(mTRABAJADOR.TipoPago.Trim) = "CHEQUE" Then
+                    .Concepto("CHEQ").Total = ffTotal
+
+                ElseIf UCase(mTRABAJADOR.TipoPago.Trim) = "EFECTIVO" Then
+                    .Concepto("TOTA").Total = ffTotal
+
+                End If
+
+            End With
+        Catch ex As Exception
+            MessageBox.Show("c_CHEQ_NOMINA_ELECTRONICA_ : " & ex.Message)
+
+        End Try
+    End Function
+
+    Public Function c_CHEQ_NOMINA_ELECTRONICA2_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+        Try
+            With mCONCEPTOS
+                Dim Total As Double = .Concepto("PERC").Total - .Concepto("DEDU").Total
+
+                ' Overdraft handling runs only when there are deductions. Otherwise SGIRO keeps
+                ' whatever value it already had.
+                If .Concepto("DEDU").Total <> 0 Then
+
+                    '---------------CONFIGURAR SOBRE GIROS---------------
+                    Dim Res As Integer = CLS_CONCEPTO.CreaSobreGiro(mTRABAJADOR.Clave.Trim, mPERIODO.SecuenciaActual, Total, mPERIODO.Clave.Trim)
+                    '--------------------------------------------
+
+                    If Total < 0 Then
+                        ' SGIRO stores the shortfall as a positive amount: net -350 gives 350. The
+                        ' payment concept below still receives the negative net.
+                        Dim SGIRO As Double = Total * -1
+                        .Concepto("SGIRO").Total = SGIRO
+                    Else
+                        .Concepto("SGIRO").Total = 0
+                    End If
+                End If
+
+                '----
+                .Concepto("CHEQ").Total = 0
+                .Concepto("TOTA").Total = 0
+                .Concepto("TARJ").Total = 0
+
+                If UCase(mTRABAJADOR.TipoPago.Trim) = "TARJETA" Then
+                    .Concepto("TARJ").Total = Total
+
+                ElseIf UCase(mTRABAJADOR.TipoPago.Trim) = "CHEQUE" Then
+                    .Concepto("CHEQ").Total = Total
+
+                ElseIf UCase(mTRABAJADOR.TipoPago.Trim) = "EFECTIVO" Then
+                    .Concepto("TOTA").Total = Total
+
+                End If
+
+            End With
+        Catch ex As Exception
+            MessageBox.Show("c_CHEQ_NOMINA_ELECTRONICA2_ : " & ex.Message)
+
+        End Try
+    End Function
+
+    Public Function c_CHEQ1_MONEDA_EXTRANJERA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+        Try
+            If UCase(mTRABAJADOR.TipoPago.Trim) = "TARJETA" Or UCase(mTRABAJADOR.TipoPago.Trim) = "CHEQUE" Then
+                With mCONCEPTOS
+                    ' This subtracts concepts 51, 59, 65 and REDO, not DEDU. For other payment
+                    ' types CHEQ1 keeps its previous value.
+                    .Concepto("CHEQ1").Total = .Concepto("PERC").Total - (.Concepto("51").Total + .Concepto("59").Total + .Concepto("65").Total + .Concepto("REDO").Total)
+                End With
+            End If
+        Catch ex As Exception
+            MessageBox.Show("c_CHEQ1_ : " & ex.Message)
+        End Try
+    End Function
+
+    Public Function c_TOTA_NOMINA_EN_EFECTIVO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+        Try
+            If UCase(mTRABAJADOR.TipoPago.Trim) = "EFECTIVO" Then
+                With mCONCEPTOS
+                    ' Only cash workers get TOTA set here. Other payment types leave it as it was.
+                    .Concepto("TOTA").Total = .Concepto("PERC").Total - .Concepto("DEDU").Total
+                End With
+            End If
+        Catch ex As Exception
+            MessageBox.Show("c_TOTA_NOMINA_EN_EFECTIVO_ : " & ex.Message)
+        End Try
+    End Function
+
+    Public Function c_EXEN_EXENTOS_NOMINA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+        Try
+            Dim ffEXEN As Double = 0
+            For Each oCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
+                ' Only percepciones with a nonzero total contribute their exempt part. EXEN is
+                ' replaced, not added to.
+                If oCONCEPTO.TipoConcepto.Trim = "P" And (oCONCEPTO.Total <> 0) Then
+                    ffEXEN += oCONCEPTO.Exento
+                End If
+            Next
+            mCONCEPTOS.Concepto("EXEN").Total = ffEXEN
+        Catch ex As Exception
+            MessageBox.Show("c_EXEN_EXENTOS_NOMINA_ : " & ex.Message)
+        End Try
+    End Function
+
+    Public Function c_EXEN_DEDUCIBLE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+        Try
+            With mCONCEPTOS
+
+                ' FactorSubcidio is a percent. With EXEN 1000 and factor 30, EXDED = 300 and EXNDE
+                ' = 700. With factor 0, both keep their previous values.
+                If gPARAMS02.FactorSubcidio <> 0 Then
+                    Dim Porcentaje As Double = gPARAMS02.FactorSubcidio / 100
+                    Dim EXDED As Double = .Concepto("EXEN").Total * Porcentaje
+                    Dim EXNDE As Double = .Concepto("EXEN").Total - EXDED
+
+                    .Concepto("EXDED").Total = EXDED
+                    .Concepto("EXNDE").Total = EXNDE
+                End If
+
+
+            End With
+        Catch ex As Exception
+            MessageBox.Show("c_EXEN_DEDUCIBLE_ : " & ex.Message)
+        End Try
+    End Function
+
+    Public Function c_PGR1_PERCEPCION_GRAVADA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+        Try
+            GENERA_PERCEPCION_GRAVADA_(mTRABAJADOR, mPERIODO, mCONCEPTOS)
+        Catch ex As Exception
+            MessageBox.Show("c_PGR1_PERCEPCION_GRAVADA_ : " & ex.Message)
+        End Try
+    End Function
+
+    Public Function c_DOS_POR_CIENTO_SN_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+        Try
+            mCONCEPTOS.Concepto("2%SN").Total = 0
+            mCONCEPTOS.Concepto("B2%N").Total = 0
+            mCONCEPTOS.Concepto("BIETU").Total = 0
+            For Each oCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
+                Dim Cve As String = oCONCEPTO.Clave.Trim & ","
+
+                ' InStr returns a position, not a Boolean. Bitwise And with True (-1) keeps a
+                ' nonzero position nonzero, so the test holds only while the other operands are
+                ' real Booleans. The key gets a trailing comma, so list entries are expected
+                ' comma-terminated.
+                If InStr(gPARAMS02.Conceptos2pSn, Cve) And oCONCEPTO.TipoConcepto.Trim = "P" And oCONCEPTO.Total <> 0 And oCONCEPTO.Totaliza Then
+                    mCONCEPTOS.Concepto("2%SN").Total += oCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
+                    mCONCEPTOS.Concepto("B2%N").Total += oCONCEPTO.Total
+                End If
+
+                ' The IETU list is searched for the bare key with no type, total or Totaliza
+                ' filter, so any concept whose key occurs in the list text adds to BIETU.
+                If InStr(gPARAMS02.ConceptosIETU, oCONCEPTO.Clave.Trim) Then
+                    mCONCEPTOS.Concepto("BIETU").Total += oCONCEPTO.Total
+                End If
+
+
+
+            Next
+        Catch ex As Exception
+            MessageBox.Show("c_DOS_POR_CIENTO_SN_ : " & ex.Message)
+        End Try
+    End Function
+
+    Public Function c_NO_CALCULADO_INCAPACITADO(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+        Try
+            ' Day counts come straight from the worker record, replacing any computed values.
+            mCONCEPTOS.Concepto("DINCAP").Total = mTRABAJADOR.DiasIncapacidad
+            mCONCEPTOS.Concepto("DVAC").Total = mTRABAJADOR.DiasVacaciones
+            mCONCEPTOS.Concepto("DAUS").Total = mTRABAJADOR.DiasAusentismo
+
+            ' Only the concept for the worker's payment type is cleared. Any TipoPago other than
+            ' card or cheque clears TOTA.
+            If UCase(mTRABAJADOR.TipoPago.Trim) = "TARJETA" Or UCase(mTRABAJADOR.TipoPago.Trim) = "CHEQUE" Then
+                mCONCEPTOS.Concepto("CHEQ").Total = 0
+
+            Else
+                mCONCEPTOS.Concepto("TOTA").Total = 0
+            End If
+        Catch ex As Exception
+            MessageBox.Show("c_NO_CALCULADO_INCAPACITADO : " & ex.Message)
+        End Try
+    End Function
+
+    Public Function c_01A_DIVISAS_EXTRANJERAS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+        Try
+            With mTRABAJADOR
+                With mPERIODO
+                    With mCONCEPTOS
+                        Dim ffDIAS_MES As Integer = Date.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
+                        Dim DIVI As Double = .Concepto("50").Total
+
+                        Dim TOT As Double
+
+                        ' Nothing in 01A, 61 or 50 changes unless one of the 01A captures is
+                        ' nonzero.
+                        If .Concepto("01A").Cap1 <> 0 Or .Concepto("01A").Cap2 <> 0 Or .Concepto("01A").Cap3 <> 0 Then
+
+                            If .Concepto("01A").Cap1 <> 0 Then
+                                ' Cap1 is converted with TipoCambio, while Cap3 is taken as
+                                ' already converted. Example: 100 * 20 = 2000, so TOT = 1000. With
+                                ' only Cap2 set, 01A is untouched and TOT stays 0.
+                                .Concepto("01A").Total = CDbl(.Concepto("01A").Cap1 * gPARAMS02.TipoCambio)
+                                TOT = CDbl(.Concepto("01A").Total / 2)
+                            ElseIf .Concepto("01A").Cap3 <> 0 Then
+                                .Concepto("01A").Total = .Concepto("01A").Cap3
+                                TOT = CDbl(.Concepto("01A").Total / 2)
+                            End If
+
+                            If .Concepto("61").Cap1 <> 0 Then
+                                .Concepto("61").Total = .Concepto("61").Cap1
+
+                            ElseIf .Concepto("61").Cap2 <> 0 Then
+                                .Concepto("61").Total = .Concepto("61").Cap2
+
+                            ElseIf .Concepto("61").Cap3 <> 0 Then
+                                .Concepto("61").Total = .Concepto("61").Cap3
+
+                            Else
+                                ' When 61 has no capture it is derived from TOT, then saved back
+                                ' as Cap1 and marked captured. Later runs take the Cap1 branch and
+                                ' keep this value instead of recomputing it.
+                                .Concepto("61").Total = CDbl(TOT - .Concepto("65A").Total)
+                                .Concepto("61").Cap1 = .Concepto("61").Total
+                                .Concepto("61").Capturado = True
+                                .Concepto("61").InsertIncidencia(mTRABAJADOR.Clave)
+                            End If
+
+
+                            If .Concepto("50").Cap1 <> 0 Then
+                                .Concepto("50").Cap1 = .Concepto("50").Cap1 - .Concepto("CHEQ").Total
+                                .Concepto("50").Total = .Concepto("50").Cap1
+                                .Concepto("50").Capturado = True
+                                .Concepto("50").InsertIncidencia(mTRABAJADOR.Clave)
+
+                            ElseIf .Concepto("50").Cap2 <> 0 Then
+                                .Concepto("50").Total = .Concepto("50").Cap2
+
+                            ElseIf .Concepto("50").Cap3 <> 0 Then
+                                .Concepto("50").Total = .Concepto("50").Cap3
+
+                            Else
+                                ' Net 50 is 61 minus CHEQ, so CHEQ must already hold its value for
+                                ' this period. Example: 800 - 300 = 500.
+                                .Concepto("50").Cap1 = .Concepto("61").Total - .Concepto("CHEQ").Total
+                                .Concepto("50").Total = .Concepto("50").Cap1
+                                .Concepto("50").Capturado = True
+                                .Concepto("50").InsertIncidencia(mTRABAJADOR.Clave)
+                            End If
+
+                        End If
+                    End With
+                End With
+            End With
+
+        Catch ex As Exception
+            MessageBox.Show("c_01A_DIVISAS_EXTRANJERAS_() : " & ex.Message)
+        End Try
+    End Function
+
+    Public Function c_IETU(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+        Try
+            For Each oCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
+                If InStr(gPARAMS02.ConceptosIETU, oCONCEPTO.Clave.Trim) Then
+
+
+                End If
+            Next
+        Catch ex As Exception
+            MessageBox.Show("c_IETU() : " & ex.Message)
+        End Try
+    End Function
+
+    Protected Sub fnAplicaPercepciones(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION, ByVal Operacion As String)
+        Try
+            For Each Concepto As CLS_CONCEPTO In mCONCEPTOS
+                ' Percepciones that already have a computed total are left alone. Only zero totals
+                ' take a captured amount, using the first nonzero of Cap1, Cap2, Cap3.
+                If Concepto.TipoConcepto.Trim.ToUpper = "P" And Concepto.Total = 0 Then
+                    '-----------------------------------------------------------------------------------
+                    '------------------------Aplica Cantidad Capturada----------------------------------
+                    '-----------------------------------------------------------------------------------
+
+                    If Concepto.Capturado Then
+                        If Concepto.Cap1 <> 0 Then
+                            Concepto.Total = Concepto.Cap1
+                        ElseIf Concepto.Cap2 <> 0 Then
+                            Concepto.Total = Concepto.Cap2
+                        ElseIf Concepto.Cap3 <> 0 Then
+                            Concepto.Total = Concepto.Cap3
+                        Else
+                            Concepto.Total = 0
+                        End If
+
+                    End If
+                    Concepto.Exento = 0
+                    ' ClaseCon is compared untrimmed and case-sensitively here. Any other class
+                    ' makes the concept fully non-taxable, and Exento is reset in both cases.
+                    Concepto.Gravado = IIf(Concepto.ClaseCon = "NORMAL", Concepto.Total, 0)
+                End If
+            Next
+        Catch ex As Exception
+            MessageBox.Show("fnAplicaPercepciones : " & ex.Message)
+        End Try
+    End Sub
+
+    Protected Sub fnREGLAMENTO_IMPUESTOS(ByVal mCONCEPTO As CLS_CONCEPTO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+        'REGLAMENTO_IMPUESTOS        NCHAR(1)    (11)	(3)	1	(0)	(116)
+        'VALOR	6	ART. 80 Fracción I. Contraprestaciones percibidas de instituciones de seguridad social.
+        'Valor	7	ART. 86 Fracción I. Pagos provenientes de jubilación, retiro, cesantía y vejez.
+        'Valor	8	ART. 79 Fracción XVI. Pagos por devengada de salario, remuneraciones u otros conceptos.
+        Try
+            Select Case mCONCEPTO.Reglamento
+                ' Only the taxable part (Total - Exento) is added. Example: 1000 - 400 = 600. The
+                ' += means the caller must clear PGR1 to PGR3 first. Other Reglamento values add
+                ' nothing.
+                Case 80 : mCONCEPTOS.Concepto("PGR1").Total += (mCONCEPTO.Total - mCONCEPTO.Exento)
+                Case 86 : mCONCEPTOS.Concepto("PGR2").Total += (mCONCEPTO.Total - mCONCEPTO.Exento)
+                Case 79 : mCONCEPTOS.Concepto("PGR3").Total += (mCONCEPTO.Total - mCONCEPTO.Exento)
+            End Select
+        Catch ex As Exception
+            MessageBox.Show("f_REGLAMENTO_IMPUESTOS : " & ex.Message)
+        End Try
+    End Sub
+
+    Protected Sub fnAplicaSaldoSyDeducciones(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION, ByVal AplicaSaldos As Boolean, ByVal Operacion As String)
+        Try
+            For Each Concepto As CLS_CONCEPTO In mCONCEPTOS
+                If Concepto.TipoConcepto.Trim.ToUpper = "D" Then
+                    '-----------------------------------------------------------------------------------
+                    '------------------------Aplica Cantidad Capturada----------------------------------
+                    '-----------------------------------------------------------------------------------
+                    If Concepto.Capturado Then
+                        If Concepto.Cap1 <> 0 Then
+                            Concepto.Total = Concepto.Cap1
+                        ElseIf Concepto.Cap2 <> 0 Then
+                            Concepto.Total = Concepto.Cap2
+                        ElseIf Concepto.Cap3 <> 0 Then
+                            Concepto.Total = Concepto.Cap3
+                        Else
+                            Concepto.Total = 0
+                        End If
+
+                    Else
+                        If AplicaSaldos Then
+                            If Concepto.IsManejaSaldo Then
+                                fnCALCULaSALDoCONCEPTo(Concepto, mSALDOS, Operacion)
+                            End If
+
+                        End If
+                    End If
+                    ' Deductions never carry exempt or taxable amounts.
+                    Concepto.Exento = 0
+                    Concepto.Gravado = 0
+                End If
+            Next
+
+        Catch ex As Exception
+            MessageBox.Show("fnAplicaSaldoSyDeducciones : " & ex.Message)
+        End Try
+    End Sub
+#End Region
+
+End Class

@@ -1,0 +1,74 @@
+Namespace ESPIRIT.CAPTURAS
+Partial Class NC100010
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents mskFechaAlta As MaskedTextBox
+    Friend WithEvents mskFechaIngreso As MaskedTextBox
+    Friend WithEvents mskFechaInicioCredito As MaskedTextBox
+    Friend WithEvents mskFechaOtorgaCredito As MaskedTextBox
+    Friend WithEvents mskTarjetaSalud As MaskedTextBox
+    Friend WithEvents mskFM3 As MaskedTextBox
+    Friend WithEvents tpAfiliatorios As TabPage
+    Friend WithEvents tpAusentismos As TabPage
+    Friend WithEvents lblFechaIngreso As Label
+    Friend WithEvents lblFechaAlta As Label
+    Friend WithEvents pnlContrato As Panel
+    Friend WithEvents pnlLine8 As Panel
+    Friend WithEvents Label5 As Label
+    Friend WithEvents Label6 As Label
+    Friend WithEvents Label68 As Label
+    Friend WithEvents Label69 As Label
+    Friend WithEvents Label70 As Label
+    Friend WithEvents lblContratoInicio As Label
+    Friend WithEvents lblContratoFin As Label
+    Friend WithEvents lblConratoDuracion As Label
+    Friend WithEvents pnlLine9 As Panel
+    Friend WithEvents lblContratoDias As Label
+    Friend WithEvents pnlLine10 As Panel
+    Friend WithEvents picContrato As PictureBox
+    Friend WithEvents mskFechaModificacion As MaskedTextBox
+    Friend WithEvents lblModificacion As Label
+    Friend WithEvents tpPension As TabPage
+    Friend WithEvents Label71 As Label
+    Friend WithEvents Label72 As Label
+    Friend WithEvents Label73 As Label
+    Friend WithEvents Label74 As Label
+    Friend WithEvents Label75 As Label
+    Friend WithEvents Label76 As Label
+    Friend WithEvents txtOficioPension As TextBox
+    Friend WithEvents mskInicioPension As MaskedTextBox
+    Friend WithEvents mskOtorgaPension As MaskedTextBox
+    Friend WithEvents txtValorPension As TextBox
+    Friend WithEvents cmbTipoPension As ComboBox
+    Friend WithEvents cmbTratamientoPension As ComboBox
+    Friend WithEvents lblCambioPuesto As Label
+    Friend WithEvents cmbCambioPuesto As ComboBox
+    Friend WithEvents picEstatusInactivo As PictureBox
+    Friend WithEvents picEstatusActivo As PictureBox
+    Friend WithEvents pnlAnexos As Panel
+    Friend WithEvents btnHistorial As Button
+    Friend WithEvents Label77 As Label
+    Friend WithEvents cmbCarrera As ComboBox
+    Friend WithEvents Label78 As Label
+    Friend WithEvents txtCelular As TextBox
+    Friend WithEvents Label79 As Label
+    Friend WithEvents txtOtroTel As TextBox
+    Friend WithEvents Label80 As Label
+    Friend WithEvents cmbtiposan As ComboBox
+    Friend WithEvents tpRequisitos As TabPage
+    Friend WithEvents cbActa As CheckBox
+    Friend WithEvents cbComprobante As CheckBox
+    Friend WithEvents cbConstancia As CheckBox
+    Friend WithEvents cbImss As CheckBox
+    Friend WithEvents cbCurp As CheckBox
+    Friend WithEvents cbRfc As CheckBox
+    Friend WithEvents cbFotos As CheckBox
+    Friend WithEvents cbTarjeta As CheckBox
+    Friend WithEvents cbCroc As CheckBox
+    Friend WithEvents cbAntecedentes As CheckBox
+    Friend WithEvents cbCartilla As CheckBox
+    Friend WithEvents cbLicencia As CheckBox
+    Friend WithEvents cbCredencial As CheckBox
+    Friend WithEvents Label81 As Label
+End Class
+End Namespace

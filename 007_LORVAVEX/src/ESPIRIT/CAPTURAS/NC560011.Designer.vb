@@ -1,0 +1,86 @@
+Namespace ESPIRIT.CAPTURAS
+Partial Class NC560011
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents TabPage3 As System.Windows.Forms.TabPage
+    Friend WithEvents Panel5 As System.Windows.Forms.Panel
+    Friend WithEvents cmbBanco As System.Windows.Forms.ComboBox
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents txtNumContrato As System.Windows.Forms.TextBox
+    Friend WithEvents txtClaveBanco As System.Windows.Forms.TextBox
+    Friend WithEvents Label23 As System.Windows.Forms.Label
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents txtNumCliente As System.Windows.Forms.TextBox
+    Friend WithEvents txtClaveSucursal As System.Windows.Forms.TextBox
+    Friend WithEvents Label25 As System.Windows.Forms.Label
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents txtOficinaGestora As System.Windows.Forms.TextBox
+    Friend WithEvents Label27 As System.Windows.Forms.Label
+    Friend WithEvents txtCuentaCargo As System.Windows.Forms.TextBox
+    Friend WithEvents Label28 As System.Windows.Forms.Label
+    Friend WithEvents txtSucursalKit As System.Windows.Forms.TextBox
+    Friend WithEvents Label29 As System.Windows.Forms.Label
+    Friend WithEvents txtProdNomina As System.Windows.Forms.TextBox
+    Friend WithEvents txtProdVales As System.Windows.Forms.TextBox
+    Friend WithEvents Label30 As System.Windows.Forms.Label
+    Friend WithEvents Label31 As System.Windows.Forms.Label
+    Friend WithEvents chkPreferencia As System.Windows.Forms.CheckBox
+    Friend WithEvents TabPage4 As System.Windows.Forms.TabPage
+    Friend WithEvents Panel6 As System.Windows.Forms.Panel
+    Friend WithEvents txtCtaIva As System.Windows.Forms.TextBox
+    Friend WithEvents Label33 As System.Windows.Forms.Label
+    Friend WithEvents txtCtaConcentradora As System.Windows.Forms.TextBox
+    Friend WithEvents Label32 As System.Windows.Forms.Label
+    Friend WithEvents txtiva As System.Windows.Forms.TextBox
+    Friend WithEvents Label34 As System.Windows.Forms.Label
+    Friend WithEvents TabPage5 As System.Windows.Forms.TabPage
+    Friend WithEvents Panel7 As System.Windows.Forms.Panel
+    Friend WithEvents txtsubcontratoFA As System.Windows.Forms.TextBox
+    Friend WithEvents Label36 As System.Windows.Forms.Label
+    Friend WithEvents txtContratoFA As System.Windows.Forms.TextBox
+    Friend WithEvents Label37 As System.Windows.Forms.Label
+    Friend WithEvents cmbBancoFA As System.Windows.Forms.ComboBox
+    Friend WithEvents Label35 As System.Windows.Forms.Label
+    Friend WithEvents txtPrefijo As System.Windows.Forms.TextBox
+    Friend WithEvents txtNombreCorto As System.Windows.Forms.TextBox
+    Friend WithEvents Label39 As System.Windows.Forms.Label
+    Friend WithEvents Label38 As System.Windows.Forms.Label
+    Friend WithEvents Label40 As System.Windows.Forms.Label
+    Friend WithEvents cmbReplica As System.Windows.Forms.ComboBox
+    Friend WithEvents TabPage6 As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents chkVieCC As System.Windows.Forms.CheckBox
+    Friend WithEvents chkJueCC As System.Windows.Forms.CheckBox
+    Friend WithEvents chkMieCC As System.Windows.Forms.CheckBox
+    Friend WithEvents chkMarCC As System.Windows.Forms.CheckBox
+    Friend WithEvents chkLunCC As System.Windows.Forms.CheckBox
+    Friend WithEvents Label43 As System.Windows.Forms.Label
+    Friend WithEvents chkAplicaFinSem As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAplicaDiaSig As System.Windows.Forms.CheckBox
+    Friend WithEvents Label42 As System.Windows.Forms.Label
+    Friend WithEvents Label41 As System.Windows.Forms.Label
+    Friend WithEvents chkAplicarCC As System.Windows.Forms.CheckBox
+    Friend WithEvents dtpHoraFinal As System.Windows.Forms.DateTimePicker
+    Friend WithEvents dtpHoraInicio As System.Windows.Forms.DateTimePicker
+    Friend WithEvents chkDomCC As System.Windows.Forms.CheckBox
+    Friend WithEvents chkSabCC As System.Windows.Forms.CheckBox
+    Friend WithEvents chkClaveAuto As System.Windows.Forms.CheckBox
+    Friend WithEvents Label44 As System.Windows.Forms.Label
+    Friend WithEvents txtActividad As System.Windows.Forms.TextBox
+    Friend WithEvents Label45 As System.Windows.Forms.Label
+    Friend WithEvents cmbOrigenRecursos As System.Windows.Forms.ComboBox
+    Friend WithEvents Label46 As System.Windows.Forms.Label
+    Friend WithEvents cmbRegimenFiscal As System.Windows.Forms.ComboBox
+    Friend WithEvents chkAplicaCRP As System.Windows.Forms.CheckBox
+    Friend WithEvents chkPrevisionFiscal As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAplicaUma As System.Windows.Forms.CheckBox
+    Friend WithEvents chkSegmento As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAplicaEmpleados As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAplicaDevISR As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label47 As System.Windows.Forms.Label
+    Friend WithEvents NumDigitos As System.Windows.Forms.NumericUpDown
+    Friend WithEvents chkRespetarCve As System.Windows.Forms.CheckBox
+
+End Class
+End Namespace

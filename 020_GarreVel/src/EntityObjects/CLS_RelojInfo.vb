@@ -1,0 +1,30 @@
+Namespace EntityObjects
+''' <summary>
+''' Time-clock rules for one employee. The yes/no style rules are Strings, matching their cve
+''' columns, not Booleans.
+''' </summary>
+Public Class CLS_RelojInfo
+
+  Public Property Id() As Integer
+  Public Property JefeDelTrabajador() As String
+  Public Property PermitirChecar() As String
+  Public Property RequiereChecar() As String
+  Public Property PagoHorasExtras() As String
+  Public Property HorarioFlexible() As String
+  Public Property PrimaDominical() As String
+  Public Property FestivosTrabajados() As String
+  Public Class FieldNames
+    Public Const Id As String = "Num_Doc"
+    ''' <summary>
+    ''' Only this rule is free text (txt161); the rest are cve keys.
+    ''' </summary>
+    Public Const JefeDelTrabajador As String = "txt161"
+    Public Const PermitirChecar As String = "cve122"
+    Public Const RequiereChecar As String = "cve123"
+    Public Const PagoHorasExtras As String = "cve124"
+    Public Const HorarioFlexible As String = "cve125"
+    Public Const PrimaDominical As String = "cve126"
+    Public Const FestivosTrabajados As String = "cve127"
+  End Class
+End Class
+End Namespace

@@ -1,0 +1,72 @@
+Namespace ESPIRIT.CAPACITACION
+Partial Class NC130010
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents txtRecursoCantidad As System.Windows.Forms.TextBox
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents txtNombreRecurso As System.Windows.Forms.TextBox
+    Friend WithEvents Label23 As System.Windows.Forms.Label
+    Friend WithEvents lblClaveCurso As System.Windows.Forms.Label
+    Friend WithEvents lblDescripcionCurso As System.Windows.Forms.Label
+    Friend WithEvents cmbInstructor As System.Windows.Forms.ComboBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents txtLugar As System.Windows.Forms.TextBox
+    Friend WithEvents tcProgramacion As System.Windows.Forms.TabControl
+    Friend WithEvents nudDias As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents nudHoras As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents dtpFechaInicial As System.Windows.Forms.DateTimePicker
+    Friend WithEvents dtpFechaFinal As System.Windows.Forms.DateTimePicker
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents cmbEstado As System.Windows.Forms.ComboBox
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents tpDatos As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label33 As System.Windows.Forms.Label
+    Friend WithEvents lbPuestos As System.Windows.Forms.ListBox
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents lbDeptos As System.Windows.Forms.ListBox
+    Friend WithEvents tsRecursos As System.Windows.Forms.DataGridTableStyle
+    Friend WithEvents tpTrabajadores As System.Windows.Forms.TabPage
+    Friend WithEvents pnlTrabajadores As System.Windows.Forms.Panel
+    Friend WithEvents btnBorrarTrabajador As System.Windows.Forms.Button
+    Friend WithEvents btnNuevoTrabajador As System.Windows.Forms.Button
+    Friend WithEvents dgTrabajadores As System.Windows.Forms.DataGrid
+    Friend WithEvents tsTrabajadores As System.Windows.Forms.DataGridTableStyle
+    Friend WithEvents btnBorrarTodos As System.Windows.Forms.Button
+    Friend WithEvents pnlCapturaTrabajadores As System.Windows.Forms.Panel
+    Friend WithEvents Panel11 As System.Windows.Forms.Panel
+    Friend WithEvents Panel12 As System.Windows.Forms.Panel
+    Friend WithEvents btnCancelarTrabajador As System.Windows.Forms.Button
+    Friend WithEvents btnGuardarTrabajador As System.Windows.Forms.Button
+    Friend WithEvents btnSeleccionar As System.Windows.Forms.Button
+    Friend WithEvents dgVigentes As System.Windows.Forms.DataGrid
+    Friend WithEvents tsVigentes As System.Windows.Forms.DataGridTableStyle
+    Friend WithEvents tpSesiones As System.Windows.Forms.TabPage
+    Friend WithEvents pnlSesiones As System.Windows.Forms.Panel
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents btnBorrarSesion As System.Windows.Forms.Button
+    Friend WithEvents btnNuevoSesion As System.Windows.Forms.Button
+    Friend WithEvents dgSesiones As System.Windows.Forms.DataGrid
+    Friend WithEvents pnlCapturaSesiones As System.Windows.Forms.Panel
+    Friend WithEvents Panel5 As System.Windows.Forms.Panel
+    Friend WithEvents Panel7 As System.Windows.Forms.Panel
+    Friend WithEvents btnCancelarSesion As System.Windows.Forms.Button
+    Friend WithEvents btnGuardarSesion As System.Windows.Forms.Button
+    Friend WithEvents tsSesiones As System.Windows.Forms.DataGridTableStyle
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents Label35 As System.Windows.Forms.Label
+    Friend WithEvents txtSesionLugar As System.Windows.Forms.TextBox
+    Friend WithEvents txtSesionTema As System.Windows.Forms.TextBox
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents dtpSesionHoraFinal As System.Windows.Forms.DateTimePicker
+    Friend WithEvents dtpSesionHoraInicial As System.Windows.Forms.DateTimePicker
+    Friend WithEvents dtpSesionFecha As System.Windows.Forms.DateTimePicker
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+End Class
+End Namespace

@@ -1,0 +1,357 @@
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+
+    'Form reemplaza a Dispose para limpiar la lista de componentes.
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Requerido por el Diseñador de Windows Forms
+    Private components As System.ComponentModel.IContainer
+
+    'NOTA: el Diseñador de Windows Forms requiere el siguiente procedimiento
+    'Se puede modificar utilizando el Diseñador de Windows Forms.  
+    'No lo modifique con el editor de código.
+    Friend WithEvents btnAceptar As System.Windows.Forms.Button
+    Friend WithEvents DataGrid1 As System.Windows.Forms.DataGrid
+    Friend WithEvents btnbuscar As System.Windows.Forms.Button
+    Friend WithEvents txtarchivo As System.Windows.Forms.TextBox
+    Friend WithEvents oFile As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents btnSalir As System.Windows.Forms.Button
+    Friend WithEvents lblperiodo As System.Windows.Forms.Label
+    Friend WithEvents lblperiodo_ As System.Windows.Forms.Label
+    Friend WithEvents btnexportar As System.Windows.Forms.Button
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents lblTitulo As System.Windows.Forms.Label
+    Friend WithEvents lblcargando As System.Windows.Forms.Label
+    Friend WithEvents pbar As System.Windows.Forms.ProgressBar
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents cmbNomina As System.Windows.Forms.ComboBox
+    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Button3 As System.Windows.Forms.Button
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents cmbEmpresa As System.Windows.Forms.ComboBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents lblEjercicio As System.Windows.Forms.Label
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Form1))
+        Me.btnAceptar = New System.Windows.Forms.Button()
+        Me.DataGrid1 = New System.Windows.Forms.DataGrid()
+        Me.btnbuscar = New System.Windows.Forms.Button()
+        Me.txtarchivo = New System.Windows.Forms.TextBox()
+        Me.oFile = New System.Windows.Forms.OpenFileDialog()
+        Me.btnSalir = New System.Windows.Forms.Button()
+        Me.lblperiodo = New System.Windows.Forms.Label()
+        Me.lblperiodo_ = New System.Windows.Forms.Label()
+        Me.btnexportar = New System.Windows.Forms.Button()
+        Me.Label2 = New System.Windows.Forms.Label()
+        Me.Panel2 = New System.Windows.Forms.Panel()
+        Me.lblTitulo = New System.Windows.Forms.Label()
+        Me.lblcargando = New System.Windows.Forms.Label()
+        Me.pbar = New System.Windows.Forms.ProgressBar()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.cmbNomina = New System.Windows.Forms.ComboBox()
+        Me.Button1 = New System.Windows.Forms.Button()
+        Me.Button2 = New System.Windows.Forms.Button()
+        Me.Label4 = New System.Windows.Forms.Label()
+        Me.Button3 = New System.Windows.Forms.Button()
+        Me.Label5 = New System.Windows.Forms.Label()
+        Me.cmbEmpresa = New System.Windows.Forms.ComboBox()
+        Me.Label3 = New System.Windows.Forms.Label()
+        Me.lblEjercicio = New System.Windows.Forms.Label()
+        CType(Me.DataGrid1, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.Panel2.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'btnAceptar
+        '
+        Me.btnAceptar.Font = New System.Drawing.Font("Verdana", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btnAceptar.Location = New System.Drawing.Point(8, 152)
+        Me.btnAceptar.Name = "btnAceptar"
+        Me.btnAceptar.Size = New System.Drawing.Size(64, 24)
+        Me.btnAceptar.TabIndex = 16
+        Me.btnAceptar.Text = "Abrir"
+        '
+        'DataGrid1
+        '
+        Me.DataGrid1.AlternatingBackColor = System.Drawing.Color.Lavender
+        Me.DataGrid1.BackColor = System.Drawing.Color.WhiteSmoke
+        Me.DataGrid1.BackgroundColor = System.Drawing.Color.LightGray
+        Me.DataGrid1.BorderStyle = System.Windows.Forms.BorderStyle.None
+        Me.DataGrid1.CaptionBackColor = System.Drawing.Color.LightSteelBlue
+        Me.DataGrid1.CaptionFont = New System.Drawing.Font("Verdana", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid1.CaptionForeColor = System.Drawing.Color.MidnightBlue
+        Me.DataGrid1.CaptionText = "Horas Extras"
+        Me.DataGrid1.DataMember = ""
+        Me.DataGrid1.FlatMode = True
+        Me.DataGrid1.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid1.ForeColor = System.Drawing.Color.MidnightBlue
+        Me.DataGrid1.GridLineColor = System.Drawing.Color.Gainsboro
+        Me.DataGrid1.GridLineStyle = System.Windows.Forms.DataGridLineStyle.None
+        Me.DataGrid1.HeaderBackColor = System.Drawing.Color.MidnightBlue
+        Me.DataGrid1.HeaderFont = New System.Drawing.Font("Tahoma", 8.0!, System.Drawing.FontStyle.Bold)
+        Me.DataGrid1.HeaderForeColor = System.Drawing.Color.WhiteSmoke
+        Me.DataGrid1.LinkColor = System.Drawing.Color.Teal
+        Me.DataGrid1.Location = New System.Drawing.Point(8, 183)
+        Me.DataGrid1.Name = "DataGrid1"
+        Me.DataGrid1.ParentRowsBackColor = System.Drawing.Color.Gainsboro
+        Me.DataGrid1.ParentRowsForeColor = System.Drawing.Color.MidnightBlue
+        Me.DataGrid1.ReadOnly = True
+        Me.DataGrid1.RowHeadersVisible = False
+        Me.DataGrid1.SelectionBackColor = System.Drawing.Color.CadetBlue
+        Me.DataGrid1.SelectionForeColor = System.Drawing.Color.WhiteSmoke
+        Me.DataGrid1.Size = New System.Drawing.Size(560, 228)
+        Me.DataGrid1.TabIndex = 15
+        '
+        'btnbuscar
+        '
+        Me.btnbuscar.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btnbuscar.Location = New System.Drawing.Point(496, 112)
+        Me.btnbuscar.Name = "btnbuscar"
+        Me.btnbuscar.Size = New System.Drawing.Size(72, 24)
+        Me.btnbuscar.TabIndex = 14
+        Me.btnbuscar.Text = "Buscar"
+        '
+        'txtarchivo
+        '
+        Me.txtarchivo.BackColor = System.Drawing.Color.White
+        Me.txtarchivo.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.txtarchivo.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.txtarchivo.Location = New System.Drawing.Point(87, 115)
+        Me.txtarchivo.Name = "txtarchivo"
+        Me.txtarchivo.ReadOnly = True
+        Me.txtarchivo.Size = New System.Drawing.Size(394, 20)
+        Me.txtarchivo.TabIndex = 13
+        '
+        'oFile
+        '
+        Me.oFile.DefaultExt = "*.xls"
+        '
+        'btnSalir
+        '
+        Me.btnSalir.Font = New System.Drawing.Font("Verdana", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btnSalir.Location = New System.Drawing.Point(160, 152)
+        Me.btnSalir.Name = "btnSalir"
+        Me.btnSalir.Size = New System.Drawing.Size(64, 24)
+        Me.btnSalir.TabIndex = 21
+        Me.btnSalir.Text = "Salir"
+        '
+        'lblperiodo
+        '
+        Me.lblperiodo.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblperiodo.ForeColor = System.Drawing.Color.Blue
+        Me.lblperiodo.Location = New System.Drawing.Point(310, 84)
+        Me.lblperiodo.Name = "lblperiodo"
+        Me.lblperiodo.Size = New System.Drawing.Size(58, 16)
+        Me.lblperiodo.TabIndex = 20
+        Me.lblperiodo.Text = "lblperiodo"
+        Me.lblperiodo.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        '
+        'lblperiodo_
+        '
+        Me.lblperiodo_.AutoSize = True
+        Me.lblperiodo_.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblperiodo_.Location = New System.Drawing.Point(248, 85)
+        Me.lblperiodo_.Name = "lblperiodo_"
+        Me.lblperiodo_.Size = New System.Drawing.Size(53, 14)
+        Me.lblperiodo_.TabIndex = 19
+        Me.lblperiodo_.Text = "Periodo:"
+        '
+        'btnexportar
+        '
+        Me.btnexportar.Font = New System.Drawing.Font("Verdana", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btnexportar.Location = New System.Drawing.Point(80, 152)
+        Me.btnexportar.Name = "btnexportar"
+        Me.btnexportar.Size = New System.Drawing.Size(72, 24)
+        Me.btnexportar.TabIndex = 18
+        Me.btnexportar.Text = "Importar"
+        '
+        'Label2
+        '
+        Me.Label2.AutoSize = True
+        Me.Label2.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label2.Location = New System.Drawing.Point(9, 117)
+        Me.Label2.Name = "Label2"
+        Me.Label2.Size = New System.Drawing.Size(49, 14)
+        Me.Label2.TabIndex = 12
+        Me.Label2.Text = "Archivo"
+        '
+        'Panel2
+        '
+        Me.Panel2.BackColor = System.Drawing.Color.RoyalBlue
+        Me.Panel2.BackgroundImage = CType(resources.GetObject("Panel2.BackgroundImage"), System.Drawing.Image)
+        Me.Panel2.Controls.Add(Me.lblTitulo)
+        Me.Panel2.Location = New System.Drawing.Point(8, 8)
+        Me.Panel2.Name = "Panel2"
+        Me.Panel2.Size = New System.Drawing.Size(560, 32)
+        Me.Panel2.TabIndex = 26
+        '
+        'lblTitulo
+        '
+        Me.lblTitulo.AutoSize = True
+        Me.lblTitulo.BackColor = System.Drawing.Color.Transparent
+        Me.lblTitulo.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblTitulo.ForeColor = System.Drawing.Color.White
+        Me.lblTitulo.Location = New System.Drawing.Point(186, 6)
+        Me.lblTitulo.Name = "lblTitulo"
+        Me.lblTitulo.Size = New System.Drawing.Size(205, 18)
+        Me.lblTitulo.TabIndex = 0
+        Me.lblTitulo.Text = "Exportar Horas Extras"
+        '
+        'lblcargando
+        '
+        Me.lblcargando.Font = New System.Drawing.Font("Arial", 6.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblcargando.Location = New System.Drawing.Point(235, 144)
+        Me.lblcargando.Name = "lblcargando"
+        Me.lblcargando.Size = New System.Drawing.Size(72, 13)
+        Me.lblcargando.TabIndex = 28
+        Me.lblcargando.Text = "Cargando ..."
+        Me.lblcargando.Visible = False
+        '
+        'pbar
+        '
+        Me.pbar.Location = New System.Drawing.Point(235, 160)
+        Me.pbar.Name = "pbar"
+        Me.pbar.Size = New System.Drawing.Size(128, 16)
+        Me.pbar.Step = 1
+        Me.pbar.TabIndex = 27
+        Me.pbar.Visible = False
+        '
+        'Label1
+        '
+        Me.Label1.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label1.Location = New System.Drawing.Point(8, 85)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(78, 16)
+        Me.Label1.TabIndex = 29
+        Me.Label1.Text = "Tipo Nomina"
+        '
+        'cmbNomina
+        '
+        Me.cmbNomina.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cmbNomina.Location = New System.Drawing.Point(87, 82)
+        Me.cmbNomina.Name = "cmbNomina"
+        Me.cmbNomina.Size = New System.Drawing.Size(142, 22)
+        Me.cmbNomina.TabIndex = 30
+        '
+        'Button1
+        '
+        Me.Button1.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Button1.Location = New System.Drawing.Point(160, 152)
+        Me.Button1.Name = "Button1"
+        Me.Button1.Size = New System.Drawing.Size(64, 24)
+        Me.Button1.TabIndex = 21
+        Me.Button1.Text = "Salir"
+        '
+        'Button2
+        '
+        Me.Button2.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Button2.Location = New System.Drawing.Point(80, 152)
+        Me.Button2.Name = "Button2"
+        Me.Button2.Size = New System.Drawing.Size(72, 24)
+        Me.Button2.TabIndex = 18
+        Me.Button2.Text = "Importar"
+        '
+        'Label4
+        '
+        Me.Label4.AutoSize = True
+        Me.Label4.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label4.Location = New System.Drawing.Point(8, 115)
+        Me.Label4.Name = "Label4"
+        Me.Label4.Size = New System.Drawing.Size(49, 14)
+        Me.Label4.TabIndex = 12
+        Me.Label4.Text = "Archivo"
+        '
+        'Button3
+        '
+        Me.Button3.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Button3.Location = New System.Drawing.Point(8, 152)
+        Me.Button3.Name = "Button3"
+        Me.Button3.Size = New System.Drawing.Size(64, 24)
+        Me.Button3.TabIndex = 16
+        Me.Button3.Text = "Abrir"
+        '
+        'Label5
+        '
+        Me.Label5.Location = New System.Drawing.Point(11, 49)
+        Me.Label5.Name = "Label5"
+        Me.Label5.Size = New System.Drawing.Size(58, 16)
+        Me.Label5.TabIndex = 31
+        Me.Label5.Text = "Empresa"
+        '
+        'cmbEmpresa
+        '
+        Me.cmbEmpresa.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cmbEmpresa.Location = New System.Drawing.Point(87, 46)
+        Me.cmbEmpresa.Name = "cmbEmpresa"
+        Me.cmbEmpresa.Size = New System.Drawing.Size(481, 22)
+        Me.cmbEmpresa.TabIndex = 32
+        '
+        'Label3
+        '
+        Me.Label3.Location = New System.Drawing.Point(394, 85)
+        Me.Label3.Name = "Label3"
+        Me.Label3.Size = New System.Drawing.Size(57, 16)
+        Me.Label3.TabIndex = 33
+        Me.Label3.Text = "Ejercicio: "
+        '
+        'lblEjercicio
+        '
+        Me.lblEjercicio.ForeColor = System.Drawing.Color.Blue
+        Me.lblEjercicio.Location = New System.Drawing.Point(457, 85)
+        Me.lblEjercicio.Name = "lblEjercicio"
+        Me.lblEjercicio.Size = New System.Drawing.Size(48, 16)
+        Me.lblEjercicio.TabIndex = 34
+        Me.lblEjercicio.Text = "lblEjercicio"
+        Me.lblEjercicio.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        '
+        'Form1
+        '
+        Me.AutoScaleBaseSize = New System.Drawing.Size(6, 13)
+        Me.ClientSize = New System.Drawing.Size(577, 421)
+        Me.Controls.Add(Me.lblEjercicio)
+        Me.Controls.Add(Me.Label3)
+        Me.Controls.Add(Me.cmbEmpresa)
+        Me.Controls.Add(Me.Label5)
+        Me.Controls.Add(Me.cmbNomina)
+        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.lblcargando)
+        Me.Controls.Add(Me.pbar)
+        Me.Controls.Add(Me.Panel2)
+        Me.Controls.Add(Me.btnAceptar)
+        Me.Controls.Add(Me.DataGrid1)
+        Me.Controls.Add(Me.btnbuscar)
+        Me.Controls.Add(Me.txtarchivo)
+        Me.Controls.Add(Me.btnSalir)
+        Me.Controls.Add(Me.lblperiodo)
+        Me.Controls.Add(Me.lblperiodo_)
+        Me.Controls.Add(Me.btnexportar)
+        Me.Controls.Add(Me.Label2)
+        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.Button2)
+        Me.Controls.Add(Me.Label4)
+        Me.Controls.Add(Me.Button3)
+        Me.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "Form1"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "Exportar Horas Extras"
+        CType(Me.DataGrid1, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.Panel2.ResumeLayout(False)
+        Me.Panel2.PerformLayout()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+
+End Class

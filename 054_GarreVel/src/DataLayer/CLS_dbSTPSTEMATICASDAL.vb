@@ -1,0 +1,23 @@
+Imports LORVAVEX.PROCNASA.DataAccess
+Imports LORVAVEX.PROCNASA.GLOBAL
+
+Namespace DataLayer
+Public Class CLS_dbSTPSTEMATICASDAL
+    Public Const BookName As String = ""
+    Public Const SubSetName As String = ""
+    Public Const HeaderTableName As String = "dbSTPSTEMATICAS"
+    Public Const DetailTableName As String = ""
+
+    Public Function CreaEstructura() As Boolean
+        Try
+            ' Script resource dbSTPSTematicas is chosen here, not from HeaderTableName; changing
+            ' the constant does not change the script that runs.
+            SqlHelper.ExecuteNonQuery(My.Resources.dbSTPSTematicas, CONFIG.SystemConnectionString)
+            Return True
+        Catch ex As Exception
+            Throw New Exception($"CLS_dbSTPSTEMATICASDAL.CreaEstructura: {ex.Message}", ex)
+        End Try
+    End Function
+
+End Class
+End Namespace
