@@ -5,9 +5,10 @@ set -euo pipefail
 cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
 dotnet build LORVAVEX.sln -c Release -nologo -v q
-bash db/setup.sh
+bash db/setup.sh --fresh
+if [ -f stubs/SqlServer/bin/SqlServer.pid ]; then kill "$(cat stubs/SqlServer/bin/SqlServer.pid)" 2>/dev/null || true; sleep 1; fi
 bash stubs/SqlServer/start.sh
-trap 'bash stubs/SqlServer/stop.sh || true' EXIT
+trap 'kill "$(cat stubs/SqlServer/bin/SqlServer.pid)" 2>/dev/null || true' EXIT
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
 set +e
 xvfb-run -a mono "$runner" bin/LORVAVEX.Tests.dll -noshadow -parallel none -xml /tmp/lorvavex-tests.xml
