@@ -1,14 +1,14 @@
-Imports LORVAVEX.EVRERA
+Imports LORVAVEX.PROCNASA
 Imports LORVAVEX.MINETRA.WinForms.Common.Classes
 Imports DevExpress.XtraBars
-Imports LORVAVEX.EVRERA.BackgroundTask
+Imports LORVAVEX.PROCNASA.BackgroundTask
 
 Public Class xINC120010
     'Std.core
     Private gMaestraBAL As GarreVel.BusinessLayer.CLS_gMaestra_BAL
     Private CallBack As CLS_BackgroundCallBack
-    Private Splash As LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash
-    Private SplashI As LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash
+    Private Splash As LORVAVEX.PROCNASA.Controls.CTRL_LoadingSplash
+    Private SplashI As LORVAVEX.PROCNASA.Controls.CTRL_LoadingSplash
     Dim ConfigNorberiaInfo As GarreVel.EntityObjects.CLS_NorberiaConfig_INFO
     Dim ConfigNorberiaBLL As GarreVel.BusinessLayer.CLS_NorberiaConfig_BAL
     Private CountRows As Integer = 0
@@ -38,8 +38,8 @@ Public Class xINC120010
             BitacoraBLL = New GarreVel.BusinessLayer.CLS_BitacoraImportacion_BAL
             CallBack = New BackgroundTask.CLS_BackgroundCallBack
             AddHandler CallBack.GralCallBack, AddressOf CallBack_GralCallBack
-            Splash = New LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash(Me, 1, DevExpress.Utils.HorzAlignment.Default)
-            SplashI = New LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash(Me, 0, DevExpress.Utils.HorzAlignment.Default)
+            Splash = New LORVAVEX.PROCNASA.Controls.CTRL_LoadingSplash(Me, 1, DevExpress.Utils.HorzAlignment.Default)
+            SplashI = New LORVAVEX.PROCNASA.Controls.CTRL_LoadingSplash(Me, 0, DevExpress.Utils.HorzAlignment.Default)
 
             ConfigNorberiaBLL = New GarreVel.BusinessLayer.CLS_NorberiaConfig_BAL
             ConfigNorberiaInfo = ConfigNorberiaBLL.GetConfig
@@ -318,7 +318,7 @@ Public Class xINC120010
             End If
         Catch ex As Exception
             MessageBox.Show(String.Format("Import:{0}", ex.Message))
-            LORVAVEX.EVRERA.BusinessLayer.CLS_EventLog.AppendToLogFile($"Error Función Import: {ex.Message}", IO.Path.Combine(Environment.CurrentDirectory, "logs"))
+            LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.AppendToLogFile($"Error Función Import: {ex.Message}", IO.Path.Combine(Environment.CurrentDirectory, "logs"))
         End Try
     End Sub
 

@@ -8,15 +8,15 @@ Public Class xINC210010
     Private VisorNominaBLL As CLS_VISORSATNOMINA_BAL
     Private DataTa As DataTable
 
-    Private CallBack As LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundCallBack
-    Private Splash As LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash
+    Private CallBack As LORVAVEX.PROCNASA.BackgroundTask.CLS_BackgroundCallBack
+    Private Splash As LORVAVEX.PROCNASA.Controls.CTRL_LoadingSplash
 
 
     Private Sub LoadEmpresas()
 
         Try
             Dim DtEmpresas As DataTable
-            DtEmpresas = ProfileUserBAL.GetBusiness(LORVAVEX.EVRERA.[GLOBAL].gUsuario.Login)
+            DtEmpresas = ProfileUserBAL.GetBusiness(LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Login)
 
             ' SelectedIndex is set only when at least one company was added.
             If DtEmpresas.Rows.Count > 0 Then
@@ -42,7 +42,7 @@ Public Class xINC210010
         Try
 
             ' INIT is sent before the queries so the overlay shows while they run.
-            CallBack.FireEvent(New LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = "INIT", .MssgGral = "Verificando", .MssgDet = "Consultando Datos"})
+            CallBack.FireEvent(New LORVAVEX.PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = "INIT", .MssgGral = "Verificando", .MssgDet = "Consultando Datos"})
 
             'Num de trabajadores
             Dim NumTrab As Integer = VisorNominaBLL.GetNumTrab(RFC, Periodo)
@@ -60,7 +60,7 @@ Public Class xINC210010
 
             ' The keys ISR, NOMINA and NUMTRAB must match the strings checked in
             ' CallBack_GralCallBack.
-            CallBack.FireEvent(New LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = "LOADDATA", .DictionaryList = datos})
+            CallBack.FireEvent(New LORVAVEX.PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = "LOADDATA", .DictionaryList = datos})
 
         Catch ex As Exception
             MessageBox.Show(String.Format("{0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -76,10 +76,10 @@ Public Class xINC210010
             EmpresaBall = New CLS_DatosEmpresasBAL
             VisorNominaBLL = New CLS_VISORSATNOMINA_BAL
 
-            CallBack = New LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundCallBack
+            CallBack = New LORVAVEX.PROCNASA.BackgroundTask.CLS_BackgroundCallBack
             AddHandler CallBack.GralCallBack, AddressOf CallBack_GralCallBack
 
-            Splash = New LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash(Me, LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash.eLoadingType.Normal, DevExpress.Utils.HorzAlignment.Default)
+            Splash = New LORVAVEX.PROCNASA.Controls.CTRL_LoadingSplash(Me, LORVAVEX.PROCNASA.Controls.CTRL_LoadingSplash.eLoadingType.Normal, DevExpress.Utils.HorzAlignment.Default)
 
             LoadEmpresas()
 
@@ -115,7 +115,7 @@ Public Class xINC210010
 
     End Sub
 
-    Private Sub CallBack_GralCallBack(sender As Object, e As LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundResponse)
+    Private Sub CallBack_GralCallBack(sender As Object, e As LORVAVEX.PROCNASA.BackgroundTask.CLS_BackgroundResponse)
         Try
             Select Case e.Response.StepCustom
                 Case "ERROR"

@@ -3,8 +3,8 @@ Public Class xINC230010
     Dim ProfileUserBAL As GarreVel.BusinessLayer.CLS_ProfileUser_BAL
     Dim EmpresaBall As GarreVel.BusinessLayer.CLS_DatosEmpresasBAL
     Dim VisorNominaBLL As GarreVel.BusinessLayer.CLS_VISORSATNOMINA_BAL
-    Dim CallBack As LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundCallBack
-    Dim Splash As LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash
+    Dim CallBack As LORVAVEX.PROCNASA.BackgroundTask.CLS_BackgroundCallBack
+    Dim Splash As LORVAVEX.PROCNASA.Controls.CTRL_LoadingSplash
     Dim DataTa As DataTable
     Private TempGridCheckMarksSelection As LORVAVEX.MINETRA.WinForms.Common.GridCheckBoxRowSelector
 
@@ -13,7 +13,7 @@ Public Class xINC230010
     ''' </summary>
     Private Sub LoadEmpresas()
         Try
-            Dim dtEmpresa As DataTable = ProfileUserBAL.GetBusiness(LORVAVEX.EVRERA.GLOBAL.gUsuario.Login)
+            Dim dtEmpresa As DataTable = ProfileUserBAL.GetBusiness(LORVAVEX.PROCNASA.GLOBAL.gUsuario.Login)
             If dtEmpresa.Rows.Count > 0 Then
                 For Each Row As DataRow In dtEmpresa.Rows
                     ComboBoxEditBusiness.Properties.Items.Add(
@@ -62,11 +62,11 @@ Public Class xINC230010
             EmpresaBall = New GarreVel.BusinessLayer.CLS_DatosEmpresasBAL
             VisorNominaBLL = New GarreVel.BusinessLayer.CLS_VISORSATNOMINA_BAL
             ReciboBAL = New GarreVel.BusinessLayer.CLS_ReciboNomina_BAL
-            CallBack = New LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundCallBack
+            CallBack = New LORVAVEX.PROCNASA.BackgroundTask.CLS_BackgroundCallBack
             ' This handler must be attached before GetData runs, since the background check
             ' delivers its steps only through this event.
             AddHandler CallBack.GralCallBack, AddressOf CallBack_GralCallBack
-            Splash = New LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash(Me, LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash.eLoadingType.Type_G, DevExpress.Utils.HorzAlignment.Default)
+            Splash = New LORVAVEX.PROCNASA.Controls.CTRL_LoadingSplash(Me, LORVAVEX.PROCNASA.Controls.CTRL_LoadingSplash.eLoadingType.Type_G, DevExpress.Utils.HorzAlignment.Default)
             ' Tracks the checked rows of GridView1; the view button reads the checked count and
             ' the first checked row from it.
             TempGridCheckMarksSelection = New LORVAVEX.MINETRA.WinForms.Common.GridCheckBoxRowSelector(GridView1)
@@ -87,7 +87,7 @@ Public Class xINC230010
     ''' Handles the steps reported by the background check: INIT clears the grid and shows the
     ''' splash, LOADDATA binds the result table, and FINISHED turns events back on.
     ''' </summary>
-    Private Sub CallBack_GralCallBack(sender As Object, e As LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundResponse)
+    Private Sub CallBack_GralCallBack(sender As Object, e As LORVAVEX.PROCNASA.BackgroundTask.CLS_BackgroundResponse)
         Try
             Select Case e.Response.StepCustom
                 Case "ERROR"

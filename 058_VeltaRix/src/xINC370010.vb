@@ -126,7 +126,7 @@ Public Class xINC370010
             If (Not ReportInfo Is Nothing) AndAlso ReportInfo.Id > 0 Then
                 Try
                     Dim oCLS_report = New CLS_Report()
-                    oCLS_report.connectionString = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString
+                    oCLS_report.connectionString = LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString
                     oCLS_report.PerformReport(ReportInfo.Id, MyParameters, 0)
                 Catch ex As Exception
                 End Try

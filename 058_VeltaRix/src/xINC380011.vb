@@ -1,9 +1,9 @@
 Imports GarreVel.BusinessLayer
 Imports LORVAVEX.MINETRA.WinForms.Common
 Imports LORVAVEX.MINETRA.WinForms.Common.Classes
-Imports LORVAVEX.EVRERA.[GLOBAL]
-Imports LORVAVEX.EVRERA.BackgroundTask
-Imports LORVAVEX.EVRERA.Controls
+Imports LORVAVEX.PROCNASA.[GLOBAL]
+Imports LORVAVEX.PROCNASA.BackgroundTask
+Imports LORVAVEX.PROCNASA.Controls
 Imports System.Threading
 
 Public Class xINC380011

@@ -12,9 +12,9 @@ Imports DevExpress.XtraGrid.Views.Grid
 Imports DevExpress.XtraGrid.Views.Grid.ViewInfo
 
 Imports LORVAVEX.MINETRA.WinForms.Common.Classes
-Imports LORVAVEX.EVRERA.BackgroundTask
-Imports LORVAVEX.EVRERA.Controls
-Imports LORVAVEX.EVRERA.ExceptionMessages
+Imports LORVAVEX.PROCNASA.BackgroundTask
+Imports LORVAVEX.PROCNASA.Controls
+Imports LORVAVEX.PROCNASA.ExceptionMessages
 
 
 Public Class xINC400010

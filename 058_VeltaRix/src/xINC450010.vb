@@ -6,9 +6,9 @@ Imports DevExpress.XtraGrid
 Imports DevExpress.XtraGrid.Views.Grid
 Imports DevExpress.XtraGrid.Views.Grid.ViewInfo
 Imports GarreVel.BusinessLayer
-Imports LORVAVEX.EVRERA.BackgroundTask
-Imports LORVAVEX.EVRERA.Controls
-Imports LORVAVEX.EVRERA.ExceptionHandler
+Imports LORVAVEX.PROCNASA.BackgroundTask
+Imports LORVAVEX.PROCNASA.Controls
+Imports LORVAVEX.PROCNASA.ExceptionHandler
 
 Public Class xINC450010
         Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm

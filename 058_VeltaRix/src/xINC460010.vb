@@ -1,6 +1,6 @@
 Imports GarreVel.BusinessLayer
-Imports LORVAVEX.EVRERA.BackgroundTask
-Imports LORVAVEX.EVRERA.Controls
+Imports LORVAVEX.PROCNASA.BackgroundTask
+Imports LORVAVEX.PROCNASA.Controls
 Imports LORVAVEX.MINETRA.WinForms
 
 ''' <summary>

@@ -20,8 +20,8 @@ Public Class CLS_MenuOption
     Public Overrides Sub PerformOption()
         Try
 
-            Dim Login = LORVAVEX.EVRERA.GLOBAL.gUsuario.Login
-            Dim Password = LORVAVEX.EVRERA.GLOBAL.gUsuario.Password
+            Dim Login = LORVAVEX.PROCNASA.GLOBAL.gUsuario.Login
+            Dim Password = LORVAVEX.PROCNASA.GLOBAL.gUsuario.Password
 
             Select Case Me.OptionKeys.Trim.ToUpper
                 Case "CHK_NORBERIA" '##IMPLEMENTADO

@@ -1,6 +1,6 @@
 Imports GarreVel.DataLayer
 Imports GarreVel.BusinessLayer
-Imports LORVAVEX.EVRERA.Funciones
+Imports LORVAVEX.PROCNASA.Funciones
 
 Namespace Forms
 Partial Public Class NC620010

@@ -1,7 +1,7 @@
 Imports GarreVel.BusinessLayer
 Imports GarreVel.EntityObjects
-Imports LORVAVEX.EVRERA.BackgroundTask
-Imports LORVAVEX.EVRERA.Controls
+Imports LORVAVEX.PROCNASA.BackgroundTask
+Imports LORVAVEX.PROCNASA.Controls
 Imports LORVAVEX.MINETRA.WinForms.Common.Classes
 Imports DevExpress.Data
 
@@ -270,7 +270,7 @@ Public Class xINC120010back
 
             Bitacora.Fecha = Date.Now
             Bitacora.Origen = ConfigNorberiaInfo.Origin
-            Bitacora.UsuarioLogin = LORVAVEX.EVRERA.GLOBAL.gUsuario.Login
+            Bitacora.UsuarioLogin = LORVAVEX.PROCNASA.GLOBAL.gUsuario.Login
             Bitacora.Proceso = If(Not _Process, "Manual", "Automatico")
 
             If Not ConfigNorberiaInfo.Origin.Equals("XML") Then

@@ -1,5 +1,5 @@
-Imports LORVAVEX.EVRERA.BackgroundTask
-Imports LORVAVEX.EVRERA.Controls
+Imports LORVAVEX.PROCNASA.BackgroundTask
+Imports LORVAVEX.PROCNASA.Controls
 Imports DevExpress.XtraEditors.Controls
 Imports GarreVel.BusinessLayer
 Imports LORVAVEX.MINETRA.WinForms.Common.Classes

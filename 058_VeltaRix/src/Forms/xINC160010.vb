@@ -2,7 +2,7 @@ Imports DevExpress.XtraBars
 Imports DevExpress.XtraEditors
 Imports DevExpress.XtraEditors.Repository
 Imports LORVAVEX.MINETRA.WinForms.Common.Classes
-Imports LORVAVEX.EVRERA
+Imports LORVAVEX.PROCNASA
 
 Imports GarreVel.BusinessLayer
 

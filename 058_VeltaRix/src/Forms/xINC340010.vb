@@ -3,11 +3,11 @@ Imports System.Threading
 Imports GarreVel.BusinessLayer
 Imports GarreVel.EntityObjects
 Imports LORVAVEX.MINETRA.WinForms
-Imports LORVAVEX.EVRERA
-Imports LORVAVEX.EVRERA.[GLOBAL]
-Imports LORVAVEX.EVRERA.BackgroundTask
-Imports LORVAVEX.EVRERA.Controls
-Imports LORVAVEX.EVRERA.Enterprise
+Imports LORVAVEX.PROCNASA
+Imports LORVAVEX.PROCNASA.[GLOBAL]
+Imports LORVAVEX.PROCNASA.BackgroundTask
+Imports LORVAVEX.PROCNASA.Controls
+Imports LORVAVEX.PROCNASA.Enterprise
 
 Namespace Forms
 ''' <summary>

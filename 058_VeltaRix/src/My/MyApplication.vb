@@ -7,9 +7,9 @@ Namespace My
             Try
                 ' Settings are reloaded only when none exist or the system connection string is
                 ' blank, so values set earlier are kept.
-                If LORVAVEX.EVRERA.[GLOBAL].CONFIG Is Nothing OrElse LORVAVEX.EVRERA.[GLOBAL].CONFIG.SystemConnectionString.Trim = "" Then
-                    LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.EVRERA.BusinessLayer.CLS_Config99("Lorvavex", System.Environment.CurrentDirectory)
-                    With LORVAVEX.EVRERA.[GLOBAL].CONFIG
+                If LORVAVEX.PROCNASA.[GLOBAL].CONFIG Is Nothing OrElse LORVAVEX.PROCNASA.[GLOBAL].CONFIG.SystemConnectionString.Trim = "" Then
+                    LORVAVEX.PROCNASA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99("Lorvavex", System.Environment.CurrentDirectory)
+                    With LORVAVEX.PROCNASA.[GLOBAL].CONFIG
                         ' Read must run before the copies below, which take the connection strings
                         ' it loads.
                         .Read()
@@ -20,12 +20,12 @@ Namespace My
                     End With
                 End If
 
-                If LORVAVEX.EVRERA.DataAccess.SqlHelper.VerifyDatabaseConnection(LORVAVEX.EVRERA.[GLOBAL].CONFIG.SystemConnectionString) Then
+                If LORVAVEX.PROCNASA.DataAccess.SqlHelper.VerifyDatabaseConnection(LORVAVEX.PROCNASA.[GLOBAL].CONFIG.SystemConnectionString) Then
                     ' Command-line sign-in expects the login then the password as the first two
                     ' arguments.
-                    If (LORVAVEX.EVRERA.[GLOBAL].gUsuario Is Nothing OrElse LORVAVEX.EVRERA.[GLOBAL].gUsuario.Login.Trim = "") AndAlso e.CommandLine.Count > 0 Then
-                        If LORVAVEX.EVRERA.Classes.CLS_USUARIO.ExistUsuario_(e.CommandLine(0), e.CommandLine(1)) Then
-                            LORVAVEX.EVRERA.[GLOBAL].gUsuario = LORVAVEX.EVRERA.Classes.CLS_USUARIO.GetUsuaurioByLogin_(e.CommandLine(0))
+                    If (LORVAVEX.PROCNASA.[GLOBAL].gUsuario Is Nothing OrElse LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Login.Trim = "") AndAlso e.CommandLine.Count > 0 Then
+                        If LORVAVEX.PROCNASA.Classes.CLS_USUARIO.ExistUsuario_(e.CommandLine(0), e.CommandLine(1)) Then
+                            LORVAVEX.PROCNASA.[GLOBAL].gUsuario = LORVAVEX.PROCNASA.Classes.CLS_USUARIO.GetUsuaurioByLogin_(e.CommandLine(0))
                         Else
                             MessageBox.Show("No existe el usuario", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                             End

@@ -2,9 +2,9 @@ Imports CrystalDecisions.CrystalReports.Engine
 Imports CrystalDecisions.Shared
 Imports CrystalDecisions.ReportSource
 Imports System.Data.SqlClient
-Imports LORVAVEX.EVRERA.DataAccess
-Imports LORVAVEX.EVRERA.Enumeraciones
-Imports LORVAVEX.EVRERA.ExceptionHandler
+Imports LORVAVEX.PROCNASA.DataAccess
+Imports LORVAVEX.PROCNASA.Enumeraciones
+Imports LORVAVEX.PROCNASA.ExceptionHandler
 Imports LORVAVEX.ESPIRIT
 Imports LORVAVEX.ESPIRIT.TABLAS
 Imports LORVAVEX.ESPIRIT.CLS_PARAMETROS

@@ -1,4 +1,4 @@
-Imports LORVAVEX.EVRERA.DataAccess
+Imports LORVAVEX.PROCNASA.DataAccess
 Imports MinetraLogic.v5.BusinessLogic
 Imports LORVAVEX.ZALBENO.CLS_CATALOGOS
 Imports System.Data.SqlClient
