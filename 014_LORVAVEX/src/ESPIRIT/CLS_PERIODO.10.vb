@@ -6,35 +6,7 @@ Partial Public Class CLS_PERIODO
 
 #Region "Properties"
 
-    Public Property Tabla_Ispt As String
-    Public Property Dias_Bim As Integer
-    Public Property IsBisiesto As Boolean
 
-    Public Property Clave As String
-    Public Property Categoria As String
-    Public Property FechaInicial As Date
-    Public Property FechaFinal As Date
-    Public Property FechaCorteInicial As Date
-    Public Property FechaCorteFinal As Date
-    Public Property Dias As Integer
-    Public Property IsAnioInicio As Boolean
-    Public Property IsAnioFin As Boolean
-    Public Property IsMesInicio As Boolean
-    Public Property IsMesFin As Boolean
-    Public Property IsBimestreInicio As Boolean
-    Public Property IsBimestreFin As Boolean
-    Public Property MesAcumula As Integer
-    Public Property TipoNomina As Integer
-    Public Property IsEspecial As Boolean
-    Public Property IsEspecial2 As Boolean
-    Public Property IsAguinaldo As Boolean
-    Public Property IsFondoAhorro As Boolean
-    Public Property IsPtu As Boolean
-    Public Property SecuenciaActual As Integer
-    Public Property SecuenciasMes As Integer
-    Public Property Ejercicio As Integer
-    Public Property Bimestre As Integer
-    Public Property PeriodosBimestre As Integer
 
 #End Region
 

@@ -16,8 +16,6 @@ Partial Public Class CLS_TRABAJADOR
     ''' ValidaTiempoExtra, and Nota in InsertNota. Those methods send the argument, never these
     ''' properties.
     ''' </summary>
-    Public Property Periodo As Integer
-    Public Property Nota As String
 #End Region
 
 #Region "METODOS"

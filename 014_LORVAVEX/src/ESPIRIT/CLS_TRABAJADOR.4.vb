@@ -3,7 +3,6 @@ Imports System.Data.SqlClient
 Namespace ESPIRIT
     Partial Public Class CLS_TRABAJADOR
 
-        Public Property Clave As String
 
         ''' <summary>
         ''' Reads the first row of the HR procedure into the address and personal properties. There

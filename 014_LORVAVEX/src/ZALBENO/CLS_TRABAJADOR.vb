@@ -1,4 +1,4 @@
-Namespace ZALBENO
+Namespace ESPIRIT
 Partial Public Class CLS_TRABAJADOR
 
 #Region "UPDATES: FACTORY"

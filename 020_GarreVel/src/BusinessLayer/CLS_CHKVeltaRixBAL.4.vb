@@ -121,7 +121,7 @@ Namespace BusinessLayer
                 ' "NO" still reloads when the table has no rows; any value other than "SI" or "NO"
                 ' skips the reload.
                 If Actualizar = "NO" Then
-                    Dim odt As DataTable = SqlHelper.ExecuteDatatable(tabla, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+                    Dim odt As DataTable = SqlHelper.ExecuteDatatable(tabla, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                     Actualizar = IIf(Not odt Is Nothing AndAlso odt.Rows.Count > 0, "NO", "SI")
                 End If
 
@@ -129,7 +129,7 @@ Namespace BusinessLayer
                     ' The truncate runs first on its own connection, so if the bulk copy fails the
                     ' table is left empty.
                     TruncateLista(TABLA_SQL)
-                    Dim da As Data.SqlClient.SqlDataAdapter = New Data.SqlClient.SqlDataAdapter(tabla, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+                    Dim da As Data.SqlClient.SqlDataAdapter = New Data.SqlClient.SqlDataAdapter(tabla, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
 
                     Using builder As Data.SqlClient.SqlCommandBuilder = New Data.SqlClient.SqlCommandBuilder(da)
                         da.InsertCommand = builder.GetInsertCommand(True).Clone
@@ -174,7 +174,7 @@ Namespace BusinessLayer
             Try
 
                 Dim TABLA_SQL As String = BookName
-                Using bc As Data.SqlClient.SqlBulkCopy = New Data.SqlClient.SqlBulkCopy(LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+                Using bc As Data.SqlClient.SqlBulkCopy = New Data.SqlClient.SqlBulkCopy(LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                     bc.DestinationTableName = TABLA_SQL
                     bc.WriteToServer(dt)
                     bc.Close()
@@ -193,7 +193,7 @@ Namespace BusinessLayer
                 Dim TABLA_SQL As String = BookName
                 Dim conn As New SqlClient.SqlConnection
 
-                conn.ConnectionString = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString
+                conn.ConnectionString = LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString
                 conn.Open()
                 ' SQL Server refuses TRUNCATE on a table referenced by a foreign key.
                 Dim cmd As New SqlClient.SqlCommand("Truncate table " + TABLA_SQL, conn)

@@ -21,8 +21,8 @@ Partial Public Class CLS_CHKVeltaRixBAL
 			' An existing file is kept as is, so a changed NORBERIA resource reaches disk only after
 			' the old file is deleted.
 			If Not File.Exists(pathFile) Then
-				Dim data = LORVAVEX.EVRERA.BusinessLayer.CLS_Image.ConvertImageToByteArray(My.Resources.NORBERIA, ImageFormat.Jpeg)
-				LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(pathFile, data)
+				Dim data = LORVAVEX.PROCNASA.BusinessLayer.CLS_Image.ConvertImageToByteArray(My.Resources.NORBERIA, ImageFormat.Jpeg)
+				LORVAVEX.PROCNASA.BusinessLayer.CLS_FileAccess.WriteFile(pathFile, data)
 			End If
 			config = New CLS_ClientConfiguration
 			config.InstallBackgroundImage(pathFile)

@@ -166,7 +166,7 @@ Namespace BusinessLayer
                 ' books. Any other value goes on to add the catalogue, history and accumulation
                 ' books below.
                 If Me.TypeCHK = 1 Then Return lstBooks
-                Dim sCon As String = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString
+                Dim sCon As String = LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString
 
 
                 Dim TipoCalculo As New CLS_TipoCalculoBAL

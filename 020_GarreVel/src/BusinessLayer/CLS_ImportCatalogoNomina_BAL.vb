@@ -462,13 +462,13 @@ Namespace BusinessLayer
                 ' CancelAcum selects the cancel procedure and ignores ByRFC.
                 If CancelAcum = False Then
                     If ByRFC Then
-                        dt = SqlHelper.GetTableFromStoredProcedure("usp_RPT_IMPORTACUMULADOSNOMINA", Nothing, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString, 9999)
+                        dt = SqlHelper.GetTableFromStoredProcedure("usp_RPT_IMPORTACUMULADOSNOMINA", Nothing, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 9999)
                     Else
-                        dt = SqlHelper.GetTableFromStoredProcedure("usp_RPT_IMPORTACUMULADOSNOMINASINRFC", Nothing, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString, 9999)
+                        dt = SqlHelper.GetTableFromStoredProcedure("usp_RPT_IMPORTACUMULADOSNOMINASINRFC", Nothing, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 9999)
                     End If
 
                 Else
-                    dt = SqlHelper.GetTableFromStoredProcedure("usp_RPT_CANCELTRABACUM", Nothing, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString, 9999)
+                    dt = SqlHelper.GetTableFromStoredProcedure("usp_RPT_CANCELTRABACUM", Nothing, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 9999)
                 End If
                 Dim NAmeTable As String
                 ' The procedure must return at least one row with a "Res" column. "1" means

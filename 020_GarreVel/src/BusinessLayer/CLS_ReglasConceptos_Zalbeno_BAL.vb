@@ -297,7 +297,7 @@ Namespace BusinessLayer
             End Try
 
             If Not success Then
-                LORVAVEX.PROCNASA.BusinessLayer.CLS_FileAccess.WriteFile(PathFile, My.Resources.ReglasConceptosZalbeno)
+                LORVAVEX.PROCNASA.BusinessLayer.CLS_FileAccess.WriteFile(PathFile, My.Resources.ReglasConceptosEspirit)
             End If
             Dim dt = LORVAVEX.PROCNASA.BusinessLayer.CLS_Excel.GetExcelData(PathFile)
             ' Reached only if reading succeeded. The file is removed whichever source it came

@@ -22,6 +22,7 @@ Namespace DataLayer
         ''' </summary>
         Public Const HeaderTableNameNorberia As String = "dbNorberiaAcum_B"
         Public Const HeaderTableNameTrab As String = "dbTrabAcum_B"
+        Public Const HeaderTableName As String = "dbENC163"
         ''' <summary>
         ''' GetEntityObject declares a local with the same name, so this field is not used there.
         ''' </summary>

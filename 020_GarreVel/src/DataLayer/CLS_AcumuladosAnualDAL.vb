@@ -28,6 +28,8 @@ Public Class CLS_AcumuladosAnualDAL
     ''' </summary>
     Public Const HeaderTableNameNorberia As String = "dbNorberiaAcum_A"
     Public Const HeaderTableNameTrab As String = "dbTrabAcum_A"
+    Public Const HeaderTableName As String = "dbENC164"
+    Public Const DetailTableName As String = "dbDET164"
 
 #End Region
 

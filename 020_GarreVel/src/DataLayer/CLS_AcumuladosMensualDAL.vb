@@ -46,7 +46,7 @@ Namespace DataLayer
         ''' </summary>
         Sub New()
             If String.IsNullOrWhiteSpace(ConnectionString) Then
-                ConnectionString = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString
+                ConnectionString = LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString
             End If
         End Sub
         Sub New(ByVal Connection As String)
@@ -163,10 +163,10 @@ Namespace DataLayer
             Try
                 ' Table names come from the book definition, not from the constants above, and
                 ' both reads use the system connection string.
-                Dim HeaderTableName As String = Functions.GetHeaderTableName(BookName, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
-                Dim DetailTableName As String = Functions.GetDetailTableName(BookName, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+                Dim HeaderTableName As String = Functions.GetHeaderTableName(BookName, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+                Dim DetailTableName As String = Functions.GetDetailTableName(BookName, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                 Dim Query As String = String.Format("Select * from {0} where num_doc = {1}", HeaderTableName, Id)
-                Dim MyDT As DataTable = LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(Query, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+                Dim MyDT As DataTable = LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(Query, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                 Dim entity As New CLS_AcumuladosMensualInfo
                 ' When no header row exists, the entity keeps its default values and the detail
                 ' query still runs.
@@ -177,7 +177,7 @@ Namespace DataLayer
                 End If
                 ' The num_doc > 0 condition means an Id of zero or below returns no detail rows.
                 Query = String.Format("select * from {0} where (num_doc>0)and(num_doc={1})", DetailTableName, Id)
-                MyDT = LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(Query, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+                MyDT = LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(Query, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                 Dim Det As New List(Of CLS_AcumuladosMensualDETInfo)
                 Dim detEnt As CLS_AcumuladosMensualDETInfo
                 If Not MyDT Is Nothing AndAlso MyDT.Rows.Count > 0 Then
@@ -254,7 +254,7 @@ Namespace DataLayer
                         LstDet.Add(LstparametrosDet)
                     Next
 
-                    Return Functions.InsertinBook(BookName, Lstparametros, LstDet, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+                    Return Functions.InsertinBook(BookName, Lstparametros, LstDet, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                 Else
                     ' This is thrown inside the Try, so the caller sees it prefixed with the
                     ' method name.
@@ -307,7 +307,7 @@ Namespace DataLayer
 
                     ' Entity.Id selects the record to overwrite. The header and detail lists are
                     ' the same ones Insert sends.
-                    Return Functions.UpdateinBook(BookName, Lstparametros, LstDet, Entity.Id, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+                    Return Functions.UpdateinBook(BookName, Lstparametros, LstDet, Entity.Id, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                 Else
                     Throw New Exception("No recibí un parámetro valido para Acumulados Mensual.")
                 End If
@@ -340,7 +340,7 @@ Namespace DataLayer
                 sql.AppendFormat("WHERE {0}.{1} = '{2}' ", HeaderTableNameNomina, "clave_empresa", SqlText(Business))
                 sql.AppendFormat("GROUP BY {0} ", "anio")
                 sql.AppendFormat("ORDER BY {0} DESC ", "anio")
-                Return LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(sql.ToString, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+                Return LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(sql.ToString, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
 
             Catch ex As Exception
                 Throw New Exception(String.Format("GetAniosProcesos:{0} ", ex.Message))
@@ -547,7 +547,7 @@ Namespace DataLayer
                     Sql.AppendLine("DROP TABLE #NOMINAEXENTO ")
                 End If
                 Dim cadena As String = Sql.ToString
-                Return LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(Sql.ToString, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+                Return LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(Sql.ToString, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
             Catch ex As Exception
                 Throw New Exception(String.Format("ConfrontaInvertvsNomina:{0}", ex.Message))
             End Try
@@ -748,7 +748,7 @@ Namespace DataLayer
                     Sql.AppendLine("DROP TABLE #NOMINAEXENTO ")
                 End If
                 Dim cadena As String = Sql.ToString
-                Return LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(Sql.ToString, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+                Return LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(Sql.ToString, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
             Catch ex As Exception
                 Throw New Exception(String.Format("ConfrontaInvertvsNomina:{0}", ex.Message))
             End Try
@@ -1035,7 +1035,7 @@ Namespace DataLayer
                     Sql.AppendLine("DROP TABLE #NOMINAEXENTO ")
                 End If
                 Dim cadena As String = Sql.ToString
-                Return LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(Sql.ToString, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+                Return LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(Sql.ToString, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
             Catch ex As Exception
                 ' Only the message survives, with the method name in front. The caught exception's
                 ' type and stack trace are not attached to the new exception.
@@ -1083,7 +1083,7 @@ Namespace DataLayer
                 sql.AppendFormat("{0}.{1} > 0 AND ", IIf(Tipo.ToUpper.Equals("NORBERIA"), HeaderTableNameNorberia, HeaderTableNameNomina), "Num_Doc", 0)
                 sql.AppendFormat("{0}.{1} = '{2}' ", IIf(Tipo.ToUpper.Equals("NORBERIA"), HeaderTableNameNorberia, HeaderTableNameNomina), "CLAVE_TRABAJADOR", SqlText(NumEmpleado))
                 sql.AppendFormat("AND {0}.{1} = '{2}' ", IIf(Tipo.ToUpper.Equals("NORBERIA"), HeaderTableNameNorberia, HeaderTableNameNomina), "anio", Anio)
-                Return LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(sql.ToString, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+                Return LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(sql.ToString, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -1134,8 +1134,8 @@ Namespace DataLayer
                 Sql.AppendLine("DROP TABLE #TMPTRAB1 ")
 
                 Sql.AppendLine("DROP TABLE  #ACUM_MONTOS ")
-                LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteTextFile("rror.txt", Sql.ToString)
-                Return LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(Sql.ToString, ConnectionString)
+                LORVAVEX.PROCNASA.BusinessLayer.CLS_FileAccess.WriteTextFile("rror.txt", Sql.ToString)
+                Return LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(Sql.ToString, ConnectionString)
             Catch ex As Exception
                 Throw New Exception(ex.Message)
 
@@ -1607,8 +1607,8 @@ Namespace DataLayer
                 Sql.AppendLine("DROP TABLE #TMPTRAB ")
                 Sql.AppendLine("DROP TABLE #TMPTRAB1 ")
 
-                LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteTextFile("rror.txt", Sql.ToString)
-                Return LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(Sql.ToString, ConnectionString)
+                LORVAVEX.PROCNASA.BusinessLayer.CLS_FileAccess.WriteTextFile("rror.txt", Sql.ToString)
+                Return LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(Sql.ToString, ConnectionString)
             Catch ex As Exception
                 Throw New Exception(ex.Message)
 
@@ -1633,7 +1633,7 @@ Namespace DataLayer
                 sql.AppendFormat("AND {0} = {1} ", "anio", SqlInteger(Anio))
                 sql.AppendFormat("group by {0} ", "CLAVE_TRABAJADOR")
                 sql.AppendFormat("Order by {0}", "CLAVE_TRABAJADOR")
-                Return LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(sql.ToString, ConnectionString)
+                Return LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(sql.ToString, ConnectionString)
             Catch ex As Exception
                 Throw New Exception(ex.Message)
             End Try
@@ -1647,7 +1647,7 @@ Namespace DataLayer
                 Sql.AppendFormat("WHERE {0}.{1}='{2}' ", HeaderTableNameNomina, "clave_empresa", SqlText(ClaveEmpresa))
                 Sql.AppendFormat("GROUP BY {0}.{1} ", HeaderTableNameNomina, "anio")
                 Sql.AppendFormat("ORDER BY {0}.{1} DESC ", HeaderTableNameNomina, "anio")
-                Return LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(Sql.ToString, ConnectionString)
+                Return LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(Sql.ToString, ConnectionString)
             Catch ex As Exception
                 Throw New Exception(ex.Message)
             End Try
@@ -1689,7 +1689,7 @@ Namespace DataLayer
                     SQL = SQL.Replace("@CONDICION@", String.Format("", OPERACION, VAL))
                 End If
 
-                Return LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(SQL, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString, 9999)
+                Return LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(SQL, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 9999)
             Catch ex As Exception
                 Throw New Exception("aGRUP_SAT : " & ex.Message)
             End Try
@@ -1734,7 +1734,7 @@ Namespace DataLayer
                     SQL = SQL.Replace("@NCONDICION", "")
                 End If
 
-                Return LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(SQL, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString, 9999)
+                Return LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(SQL, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 9999)
             Catch ex As Exception
                 Throw New Exception("aGRUP_SAT : " & ex.Message)
             End Try

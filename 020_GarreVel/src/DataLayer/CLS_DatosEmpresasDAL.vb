@@ -48,7 +48,7 @@ Public Class CLS_DatosEmpresasDAL
     Public Sub New(ConnectionString As String)
         If String.IsNullOrWhiteSpace(ConnectionString) Then
             'Tomar string de Conexcion por default
-            Me.ConnectionString = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString
+            Me.ConnectionString = LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString
         Else
             m_ConnectionString = ConnectionString
         End If
@@ -59,7 +59,7 @@ Public Class CLS_DatosEmpresasDAL
     ''' </summary>
     Public Sub New()
         If String.IsNullOrWhiteSpace(Me.ConnectionString) Then
-            Me.ConnectionString = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString
+            Me.ConnectionString = LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString
         End If
     End Sub
 
@@ -334,7 +334,7 @@ Public Class CLS_DatosEmpresasDAL
 
                     ' This call uses the system connection string, not Me.ConnectionString, so an
                     ' instance built with another connection still saves to the system database.
-                    Return eBook.DataLayer.Functions.InsertinBook(CLS_DatosEmpresasDAL.BookName, FieldsValuesEnc, Nothing, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+                    Return eBook.DataLayer.Functions.InsertinBook(CLS_DatosEmpresasDAL.BookName, FieldsValuesEnc, Nothing, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                 End With
             Else
                 ' This message is wrapped again by the Catch, so callers see it with the
@@ -427,7 +427,7 @@ Public Class CLS_DatosEmpresasDAL
                         FieldsValuesEnc.Add(New CLS_FieldValues("APLICA_UMA", .AplicaUMA))
                     End With
 
-                    Return eBook.DataLayer.Functions.InsertinBook(CLS_DatosEmpresasDAL.BookName, FieldsValuesEnc, Nothing, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+                    Return eBook.DataLayer.Functions.InsertinBook(CLS_DatosEmpresasDAL.BookName, FieldsValuesEnc, Nothing, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                 End With
             Else
                 Throw New Exception("No recibí el parámetro de DatosEmpresas.")

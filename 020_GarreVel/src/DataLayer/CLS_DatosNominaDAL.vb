@@ -39,7 +39,7 @@ Namespace DataLayer
 
                 ' Recupera los datos generales del documento
                 '
-                Dim DTable As DataTable = LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(Querystring, Config.SystemConnectionString)
+                Dim DTable As DataTable = LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(Querystring, Config.SystemConnectionString)
 
                 ' Crea el CLS_DatosNominaInfo al que se le asignarán los valores devueltos en el DTable
                 '

@@ -12,7 +12,7 @@ Public Class CLS_dbCAT_BANCOSDAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbCAT_BANCOS, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbCAT_BANCOS, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

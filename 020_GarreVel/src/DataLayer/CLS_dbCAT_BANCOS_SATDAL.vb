@@ -14,7 +14,7 @@ Public Class CLS_dbCAT_BANCOS_SATDAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbCAT_BANCOS_SAT, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbCAT_BANCOS_SAT, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

@@ -14,7 +14,7 @@ Public Class CLS_dbCODIGOSPOSTALESDAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbCODIGOSPOSTALES, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbCODIGOSPOSTALES, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

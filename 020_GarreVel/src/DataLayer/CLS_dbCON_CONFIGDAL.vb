@@ -13,7 +13,7 @@ Public Class CLS_dbCON_CONFIGDAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbCON_CONFIG, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbCON_CONFIG, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

@@ -13,7 +13,7 @@ Public Class CLS_dbDEMCONFIGDAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbDEMCONFIG, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbDEMCONFIG, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

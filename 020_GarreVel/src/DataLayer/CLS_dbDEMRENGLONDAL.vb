@@ -13,7 +13,7 @@ Public Class CLS_dbDEMRENGLONDAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbDEMRENGLON, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbDEMRENGLON, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

@@ -13,7 +13,7 @@ Public Class CLS_dbFESTIVOSDAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbFESTIVOS, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbFESTIVOS, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

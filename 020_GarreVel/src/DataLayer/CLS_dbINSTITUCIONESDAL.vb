@@ -13,7 +13,7 @@ Public Class CLS_dbINSTITUCIONESDAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbINSTITUCIONES, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbINSTITUCIONES, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

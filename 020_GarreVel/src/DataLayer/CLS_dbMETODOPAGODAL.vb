@@ -13,7 +13,7 @@ Public Class CLS_dbMETODOPAGODAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbMetodoPago, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbMetodoPago, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

@@ -14,7 +14,7 @@ Public Class CLS_dbMODOOPERACIONDAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbMODOOPERACION, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbMODOOPERACION, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

@@ -13,7 +13,7 @@ Public Class CLS_dbORIGENRECURSOSDAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbORIGENRECURSOS, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbORIGENRECURSOS, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

@@ -14,7 +14,7 @@ Public Class CLS_dbPERCDEDUSATDAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbPERCDEDUSAT, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbPERCDEDUSAT, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '
@@ -48,7 +48,7 @@ Public Class CLS_dbPERCDEDUSATDAL
             ' SQL literal.
             If Not String.IsNullOrWhiteSpace(Type) Then sd.AppendFormat("WHERE {0}.{1} = '{2}' ", HeaderTableName, "Tipo", Type.Replace("'", "''"))
             sd.AppendFormat("ORDER BY {0} ASC", "Clave")
-            Return DataAccess.SqlHelper.ExecuteDatatable(sd.ToString, GLOBAL.CONFIG.SystemConnectionString)
+            Return DataAccess.SqlHelper.ExecuteDatatable(sd.ToString, [GLOBAL].CONFIG.SystemConnectionString)
         Catch ex As Exception
 
         End Try

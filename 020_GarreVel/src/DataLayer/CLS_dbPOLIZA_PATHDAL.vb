@@ -14,7 +14,7 @@ Public Class CLS_dbPOLIZA_PATHDAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbPOLIZA_Path, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbPOLIZA_Path, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

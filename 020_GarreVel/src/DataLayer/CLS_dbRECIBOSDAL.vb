@@ -14,7 +14,7 @@ Public Class CLS_dbRECIBOSDAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbRECIBOS, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbRECIBOS, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

@@ -13,7 +13,7 @@ Public Class CLS_dbREFUNICADAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbREFUNICA, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbREFUNICA, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

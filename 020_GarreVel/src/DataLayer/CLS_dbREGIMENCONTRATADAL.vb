@@ -14,7 +14,7 @@ Public Class CLS_dbREGIMENCONTRATADAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbREGIMENCONTRATA, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbREGIMENCONTRATA, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

@@ -14,7 +14,7 @@ Public Class CLS_dbREGIMENFISCALSATDAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbREGIMENFISCALSAT, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbREGIMENFISCALSAT, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

@@ -14,7 +14,7 @@ Public Class CLS_dbRESPALDOSDAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbRESPALDOS, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbRESPALDOS, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

@@ -14,7 +14,7 @@ Public Class CLS_dbSTPSOCUPACIONESDAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbSTPSOcupaciones, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbSTPSOcupaciones, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

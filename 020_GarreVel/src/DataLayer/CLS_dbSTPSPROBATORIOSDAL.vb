@@ -13,7 +13,7 @@ Public Class CLS_dbSTPSPROBATORIOSDAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbSTPSProbatorios, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbSTPSProbatorios, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

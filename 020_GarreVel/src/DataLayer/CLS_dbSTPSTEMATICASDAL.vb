@@ -13,7 +13,7 @@ Public Class CLS_dbSTPSTEMATICASDAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbSTPSTematicas, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbSTPSTematicas, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

@@ -14,7 +14,7 @@ Public Class CLS_dbTABLASISRDAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbTABLASISR, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbTABLASISR, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

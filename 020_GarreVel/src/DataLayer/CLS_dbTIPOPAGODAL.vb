@@ -13,7 +13,7 @@ Public Class CLS_dbTIPOPAGODAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbTIPOSPAGO, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbTIPOSPAGO, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

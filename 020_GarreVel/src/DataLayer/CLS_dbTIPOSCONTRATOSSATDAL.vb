@@ -14,7 +14,7 @@ Public Class CLS_dbTIPOSCONTRATOSSATDAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbTIPOSCONTRATOSSAT, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbTIPOSCONTRATOSSAT, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

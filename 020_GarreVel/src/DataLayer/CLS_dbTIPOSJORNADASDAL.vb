@@ -14,7 +14,7 @@ Public Class CLS_dbTIPOSJORNADASDAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbTIPOSJORNADAS, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbTIPOSJORNADAS, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

@@ -13,7 +13,7 @@ Public Class CLS_dbTITULOSREDAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbTITULOSRE, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbTITULOSRE, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

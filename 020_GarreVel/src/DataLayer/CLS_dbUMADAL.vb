@@ -14,7 +14,7 @@ Public Class CLS_dbUMADAL
     Public Function CreaEstructura() As Boolean
         Try
             '
-            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbUMA, GLOBAL.CONFIG.SystemConnectionString)
+            DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.dbUMA, [GLOBAL].CONFIG.SystemConnectionString)
             '
             Return True
             '

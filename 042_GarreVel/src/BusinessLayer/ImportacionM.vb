@@ -44,7 +44,7 @@ Public Class ImportacionM
                     ' No log row for this origin and project starts a fresh XML log.
                     If RowResult Is Nothing AndAlso ConfigNorberiaInfo.Origin.Equals("XML") Then
                         BitacoraINFO.Id = 0
-                        BitacoraINFO.UsuarioLogin = GLOBAL.gUsuario.Login
+                        BitacoraINFO.UsuarioLogin = [GLOBAL].gUsuario.Login
                         BitacoraINFO.Origen = ConfigNorberiaInfo.Origin
                         BitacoraINFO.Fecha = DateTime.Now
                         BitacoraINFO.Proceso = "Automatico"
@@ -60,7 +60,7 @@ Public Class ImportacionM
                         BitacoraINFO.Estatus = IIf(IsDBNull(RowResult("Estatus")), "", RowResult("Estatus"))
                         BitacoraINFO.Origen = IIf(IsDBNull(RowResult("OrigenDato")), "", RowResult("OrigenDato"))
                         BitacoraINFO.DiaImportMesActual = IIf(IsDBNull(RowResult("DiasImportacion")), 0, RowResult("DiasImportacion"))
-                        BitacoraINFO.UsuarioLogin = GLOBAL.gUsuario.Login
+                        BitacoraINFO.UsuarioLogin = [GLOBAL].gUsuario.Login
                         BitacoraINFO.Proceso = "Automatico"
                         BitacoraINFO.Fecha = Now
 
@@ -109,7 +109,7 @@ Public Class ImportacionM
                     ' With no log rows at all, a non-XML import starts from the configured year
                     ' and month, falling back to the current year and month 1.
                     BitacoraINFO.Id = 0
-                    BitacoraINFO.UsuarioLogin = GLOBAL.gUsuario.Login
+                    BitacoraINFO.UsuarioLogin = [GLOBAL].gUsuario.Login
                     BitacoraINFO.Origen = ConfigNorberiaInfo.Origin
 
                     BitacoraINFO.Fecha = DateTime.Now
@@ -233,7 +233,7 @@ Public Class ImportacionM
                 ' Rows(0) throws when the procedure returns no rows; the outer catch then reports
                 ' it as an ERROR event. A "Res" value of "1" means success; anything else is
                 ' logged as "ERROR".
-                RESULT = SqlHelper.GetTableFromStoredProcedure("usp_RPT_IMPORTNOMINAMAX", Nothing, GLOBAL.CONFIG.SystemConnectionString, 9999).Rows(0).Item("Res")
+                RESULT = SqlHelper.GetTableFromStoredProcedure("usp_RPT_IMPORTNOMINAMAX", Nothing, [GLOBAL].CONFIG.SystemConnectionString, 9999).Rows(0).Item("Res")
                 If RESULT.Equals("1") Then
                     ' DateSerial with day 0 gives the last day of the previous month. For February
                     ' 2024, DateSerial(2024, 3, 0) is 29 February, so the day is 29. In December,

@@ -59,7 +59,7 @@ Public Class CLS_TABLAS_IMPUESTOS
         Try
             Dim ht As New Hashtable
             ht.Add("@base_gravable", BaseGravable)
-            li_dt = SqlHelper.GetTableFromStoredProcedure("sp_CLS_IMPUESTOS_GetTablaImpuestos113_", ht, GLOBAL.CONFIG.SystemConnectionString, 9999)
+            li_dt = SqlHelper.GetTableFromStoredProcedure("sp_CLS_IMPUESTOS_GetTablaImpuestos113_", ht, [GLOBAL].CONFIG.SystemConnectionString, 9999)
             If li_dt.Rows.Count > 0 Then
                 ' Only the first row is read. Any further rows the procedure returns are ignored,
                 ' so the procedure must put the matching bracket first.
@@ -94,7 +94,7 @@ Public Class CLS_TABLAS_IMPUESTOS
         Try
             Dim ht As New Hashtable
             ht.Add("@base_gravable", BaseGravable)
-            li_dt = SqlHelper.GetTableFromStoredProcedure("sp_CLS_IMPUESTOS_GetTablaImpuestos113Q_", ht, GLOBAL.CONFIG.SystemConnectionString, 9999)
+            li_dt = SqlHelper.GetTableFromStoredProcedure("sp_CLS_IMPUESTOS_GetTablaImpuestos113Q_", ht, [GLOBAL].CONFIG.SystemConnectionString, 9999)
             If li_dt.Rows.Count > 0 Then
                 li_dr = li_dt.Rows(0)
                 li_table.LimiteInferior = IIf(Not IsDBNull(li_dr("limite_inferior")), li_dr("limite_inferior"), 0)
@@ -119,7 +119,7 @@ Public Class CLS_TABLAS_IMPUESTOS
         Try
             Dim ht As New Hashtable
             ht.Add("@base_gravable", BaseGravable)
-            li_dt = SqlHelper.GetTableFromStoredProcedure("sp_CLS_IMPUESTOS_GetTablaImpuestos114_", ht, GLOBAL.CONFIG.SystemConnectionString, 9999)
+            li_dt = SqlHelper.GetTableFromStoredProcedure("sp_CLS_IMPUESTOS_GetTablaImpuestos114_", ht, [GLOBAL].CONFIG.SystemConnectionString, 9999)
             If li_dt.Rows.Count > 0 Then
                 li_dr = li_dt.Rows(0)
                 li_table.LimiteInferior = IIf(Not IsDBNull(li_dr("limite_inferior")), li_dr("limite_inferior"), 0)
@@ -144,7 +144,7 @@ Public Class CLS_TABLAS_IMPUESTOS
         Try
             Dim ht As New Hashtable
             ht.Add("@base_gravable", BaseGravable)
-            li_dt = SqlHelper.GetTableFromStoredProcedure("sp_CLS_IMPUESTOS_GetTablaImpuestos114Q_", ht, GLOBAL.CONFIG.SystemConnectionString, 9999)
+            li_dt = SqlHelper.GetTableFromStoredProcedure("sp_CLS_IMPUESTOS_GetTablaImpuestos114Q_", ht, [GLOBAL].CONFIG.SystemConnectionString, 9999)
             If li_dt.Rows.Count > 0 Then
                 li_dr = li_dt.Rows(0)
                 li_table.LimiteInferior = IIf(Not IsDBNull(li_dr("limite_inferior")), li_dr("limite_inferior"), 0)
@@ -169,7 +169,7 @@ Public Class CLS_TABLAS_IMPUESTOS
         Try
             Dim ht As New Hashtable
             ht.Add("@base_gravable", BaseGravable)
-            li_dt = SqlHelper.GetTableFromStoredProcedure("sp_CLS_IMPUESTOS_GetTablaImpuestos115_", ht, GLOBAL.CONFIG.SystemConnectionString, 9999)
+            li_dt = SqlHelper.GetTableFromStoredProcedure("sp_CLS_IMPUESTOS_GetTablaImpuestos115_", ht, [GLOBAL].CONFIG.SystemConnectionString, 9999)
             If li_dt.Rows.Count > 0 Then
                 li_dr = li_dt.Rows(0)
                 li_table.LimiteInferior = IIf(Not IsDBNull(li_dr("limite_inferior")), li_dr("limite_inferior"), 0)
@@ -194,7 +194,7 @@ Public Class CLS_TABLAS_IMPUESTOS
         Dim li_dr As DataRow
 
         Try
-            li_dt = SqlHelper.GetTableFromStoredProcedure("sp_CLS_IMPUESTOS_GetTopeCRED_", Nothing, GLOBAL.CONFIG.SystemConnectionString, 9999)
+            li_dt = SqlHelper.GetTableFromStoredProcedure("sp_CLS_IMPUESTOS_GetTopeCRED_", Nothing, [GLOBAL].CONFIG.SystemConnectionString, 9999)
             If li_dt.Rows.Count > 0 Then
                 li_dr = li_dt.Rows(0)
                 ' A DBNull TOPE also gives 0, the same result as an empty or failed read.
@@ -216,7 +216,7 @@ Public Class CLS_TABLAS_IMPUESTOS
         Try
             Dim ht As New Hashtable
             ht.Add("@base_gravable", BaseGravable)
-            li_dt = SqlHelper.GetTableFromStoredProcedure("sp_CLS_IMPUESTOS_GetTablaImpuestos115Q_", ht, GLOBAL.CONFIG.SystemConnectionString, 9999)
+            li_dt = SqlHelper.GetTableFromStoredProcedure("sp_CLS_IMPUESTOS_GetTablaImpuestos115Q_", ht, [GLOBAL].CONFIG.SystemConnectionString, 9999)
             If li_dt.Rows.Count > 0 Then
                 li_dr = li_dt.Rows(0)
                 li_table.LimiteInferior = IIf(Not IsDBNull(li_dr("limite_inferior")), li_dr("limite_inferior"), 0)
@@ -243,7 +243,7 @@ Public Class CLS_TABLAS_IMPUESTOS
             Dim ht As New Hashtable
             ht.Add("@CLAVE_TABLA", ClaveTabla)
             ht.Add("@base_gravable", BaseGravable)
-            li_dt = SqlHelper.GetTableFromStoredProcedure("sp_CLS_IMPUESTOS_GetTablaImpuestos_", ht, GLOBAL.CONFIG.SystemConnectionString, 9999)
+            li_dt = SqlHelper.GetTableFromStoredProcedure("sp_CLS_IMPUESTOS_GetTablaImpuestos_", ht, [GLOBAL].CONFIG.SystemConnectionString, 9999)
             If li_dt.Rows.Count > 0 Then
                 li_dr = li_dt.Rows(0)
                 li_table.LimiteInferior = IIf(Not IsDBNull(li_dr("limite_inferior")), li_dr("limite_inferior"), 0)
@@ -269,7 +269,7 @@ Public Class CLS_TABLAS_IMPUESTOS
         Try
             Dim ht As New Hashtable
             ht.Add("@base_gravable", BaseGravable)
-            li_dt = SqlHelper.GetTableFromStoredProcedure("sp_CLS_IMPUESTOS_GetTablaImpuestos113_", ht, GLOBAL.CONFIG.SystemConnectionString, 9999)
+            li_dt = SqlHelper.GetTableFromStoredProcedure("sp_CLS_IMPUESTOS_GetTablaImpuestos113_", ht, [GLOBAL].CONFIG.SystemConnectionString, 9999)
             If li_dt.Rows.Count > 0 Then
                 li_dr = li_dt.Rows(0)
                 li_table.LimiteInferior = IIf(Not IsDBNull(li_dr("limite_inferior")), li_dr("limite_inferior"), 0)
@@ -295,7 +295,7 @@ Public Class CLS_TABLAS_IMPUESTOS
         Try
             Dim ht As New Hashtable
             ht.Add("@base_gravable", BaseGravable)
-            li_dt = SqlHelper.GetTableFromStoredProcedure("sp_CLS_IMPUESTOS_GetTablaImpuestos115_", ht, GLOBAL.CONFIG.SystemConnectionString, 9999)
+            li_dt = SqlHelper.GetTableFromStoredProcedure("sp_CLS_IMPUESTOS_GetTablaImpuestos115_", ht, [GLOBAL].CONFIG.SystemConnectionString, 9999)
             If li_dt.Rows.Count > 0 Then
                 li_dr = li_dt.Rows(0)
                 li_table.LimiteInferior = IIf(Not IsDBNull(li_dr("limite_inferior")), li_dr("limite_inferior"), 0)

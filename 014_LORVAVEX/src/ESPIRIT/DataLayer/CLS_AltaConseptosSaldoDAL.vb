@@ -14,7 +14,7 @@ Namespace ESPIRIT.DataLayer
         Public Const HeaderTableName As String = "dbENC198"
         Public Const DetailTableName As String = "dbDET198"
 
-        Public Function GetEntityObject(Id As Integer) As LORVAVEX.ESPIRIT.EntityObjects.CLS_AltaConseptosSaldoInfo
+        Public Function GetEntityObject(Id As Integer) As CLS_AltaConseptosSaldoInfo
             Dim Query As String
             Dim eRecord As CLS_AltaConseptosSaldoInfo
             Try

@@ -32,7 +32,7 @@ Partial Public Class CLS_CHKEspiritBAL
             ' msg is set before each step so that the rethrown error names the step that failed.
             ' Set it for any step you add.
             msg = "CreaFoto"
-            Dim abcTrabajadoresBAL As New LORVAVEX.Zalbeno.BusinessLayer.CLS_ABCTrabajadoresBAL
+            Dim abcTrabajadoresBAL As New GarreVel.BusinessLayer.CLS_ABCTrabajadoresBAL
             abcTrabajadoresBAL.CreaFoto()
 
             msg = "dbCATRESPALDOS"
@@ -446,12 +446,12 @@ Partial Public Class CLS_CHKEspiritBAL
     Private Sub InsertaSubSetDefault()
 
         ' Crear SubSet Default para Tipos de Calculo
-        Dim bal_Tipo As New LORVAVEX.Zalbeno.BusinessLayer.CLS_TipoCalculoBAL
+        Dim bal_Tipo As New GarreVel.BusinessLayer.CLS_TipoCalculoBAL
         ' Runs for calculation types first, then for calculation concepts.
         bal_Tipo.GetOrCreateDefaultSubset()
 
         ' Crear SubSet Default para Conceptos de Calculo
-        Dim bal_Concepto As New LORVAVEX.Zalbeno.BusinessLayer.CLS_ConceptosCalculoBAL
+        Dim bal_Concepto As New GarreVel.BusinessLayer.CLS_ConceptosCalculoBAL
         bal_Concepto.GetOrCreateDefaultSubset()
 
     End Sub
@@ -464,7 +464,7 @@ Partial Public Class CLS_CHKEspiritBAL
     ''' </remarks>
     Private Sub InsertaRegistrosDefault()
 
-        Dim bal_Tipo As New LORVAVEX.Zalbeno.BusinessLayer.CLS_TipoCalculoBAL
+        Dim bal_Tipo As New GarreVel.BusinessLayer.CLS_TipoCalculoBAL
         bal_Tipo.InsertaRegistrosDefault()
 
     End Sub

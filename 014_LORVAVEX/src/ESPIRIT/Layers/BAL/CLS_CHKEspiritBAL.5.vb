@@ -328,7 +328,7 @@ Partial Public Class CLS_CHKEspiritBAL
 
     Public Sub Actualiza_FOL_ACT(ByVal BookNumber As String)
         Try
-            Dim DAL As New DataLayer.CLS_CHKEspiritDAL
+            Dim DAL As New GarreVel.DataLayer.CLS_CHKEspiritDAL
             DAL.Actualiza_FOL_ACT(BookNumber)
         Catch ex As Exception
             Dim Mensaje As String = $"CLS_CHKEspiritBAL.Actualiza_FOL_ACT: {ex.Message}"

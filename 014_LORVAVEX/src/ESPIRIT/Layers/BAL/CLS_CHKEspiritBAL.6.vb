@@ -166,7 +166,7 @@ Partial Public Class CLS_CHKEspiritBAL
     ''' skips the second.
     ''' </summary>
     Private Sub VerifyEspiritPermissions()
-        Dim permissionBal As New Espirit.BusinessLayer.CLS_PermissionBAL()
+        Dim permissionBal As New GarreVel.BusinessLayer.CLS_PermissionBAL()
         permissionBal.VerifyEspiritPermissions()
         permissionBal.VerifyEstuderPermissions()
     End Sub

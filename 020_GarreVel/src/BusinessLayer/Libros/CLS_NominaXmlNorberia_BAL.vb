@@ -1,0 +1,27 @@
+Imports LORVAVEX.MINETRA
+
+Namespace BusinessLayer
+''' <summary>
+''' Libro "NominaXml" para los instaladores (GetDefaultBookStruct de CLS_CHKVeltaRixBAL y CLS_CHKEspiritBAL):
+''' sus campos son los de CLS_NominaXmlNorberia_INFO.FieldNames.</summary>
+Public Class CLS_NominaXmlNorberia_BAL
+    Public Const TemplateVersion As String = "1.0.0.1"
+    Public Const BookName As String = "NominaXml"
+
+    Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
+        Return ModLibros.Estructura(AssemblyName, BookName, BookName, BookName & "Det", TemplateVersion, Campos)
+    End Function
+
+    Public Function GetBookStructureINV(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
+        Return ModLibros.Estructura(AssemblyName, BookName & "_INV", BookName & "_INV", BookName & "_INV_Det", TemplateVersion, Campos)
+    End Function
+
+    Private Shared ReadOnly Campos(,) As String = {
+        {"IdReciboNomina", "TEXTO", "E"},
+        {"EmisorRFC", "TEXTO", "E"},
+        {"UUID", "TEXTO", "E"},
+        {"XmlSat", "TEXTO", "E"},
+        {"Cancelado", "TEXTO", "E"},
+        {"FechaCancelacion", "TEXTO", "E"}}
+End Class
+End Namespace

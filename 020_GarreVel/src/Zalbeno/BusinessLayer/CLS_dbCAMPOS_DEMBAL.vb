@@ -1,0 +1,27 @@
+Imports GarreVel.DataLayer
+
+Namespace Global.LORVAVEX.Zalbeno.BusinessLayer
+
+    ''' <summary>
+    ''' Crea la tabla fija con CLS_dbCAMPOS_DEMDAL (los instaladores CLS_CHKEspiritBAL y CLS_CHKVeltaRixBAL la llaman),
+    ''' como los demás CLS_db*BAL.
+    ''' </summary>
+    Public Class CLS_dbCAMPOS_DEMBAL
+        Private m_EntityObjectDAL As CLS_dbCAMPOS_DEMDAL
+
+        Public Sub New()
+            m_EntityObjectDAL = New CLS_dbCAMPOS_DEMDAL()
+        End Sub
+
+        Public Function CreaEstructura() As Boolean
+            Try
+                Return m_EntityObjectDAL.CreaEstructura()
+            Catch __exception As Exception
+                Dim RaiseMessage As String = String.Format("CLS_dbCAMPOS_DEMBAL.CreaEstructura: {0}", __exception.Message)
+                Throw New Exception(RaiseMessage, __exception)
+            End Try
+        End Function
+
+    End Class
+
+End Namespace
