@@ -562,9 +562,9 @@ Partial Public Class CLS_ALDEVIA
                     ' A TipoTrabajador starting with "S" uses the FondoAhorroSp rate; any other
                     ' value, including one starting with a lowercase "s", uses FondoAhorroCp.
                     If Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "S" Then
-                        CONCEPTO_FONDO = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.FondoAhorroSp
+                        CONCEPTO_FONDO = gPARAMS02.FondoAhorroSp
                     Else
-                        CONCEPTO_FONDO = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.FondoAhorroCp
+                        CONCEPTO_FONDO = gPARAMS02.FondoAhorroCp
                     End If
 
                     FONDO_AHORRO = TRAB.SueldoDiario * DIAS_PERIODO * CONCEPTO_FONDO

@@ -225,7 +225,7 @@ Partial Public Class CLS_ALMEVEL
                 End If
 
                 '-- 30 Dias ---
-                Dim lExentoSM As Double = LORVAVEX.ESPIRIT.MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR, mPERIODO) * 30
+                Dim lExentoSM As Double = MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR, mPERIODO) * 30
 
                 ' The exempt limit is 30 minimum-wage days less the exemption already used this
                 ' year in EX30, floored at 0. Example: a minimum wage of 100 gives 3000. With 1200
@@ -285,7 +285,7 @@ Partial Public Class CLS_ALMEVEL
                 End If
 
                 '15 Dias
-                Dim lExentoSM As Double = LORVAVEX.ESPIRIT.MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR, mPERIODO) * 15
+                Dim lExentoSM As Double = MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR, mPERIODO) * 15
 
                 ' The 15-day limit is applied per call, with no yearly accumulation subtracted.
                 ' Example: a minimum wage of 100 gives a limit of 1500, so a payment of 2000 is

@@ -7,9 +7,9 @@ Partial Public Class CLS_ALMEVEL
     ''' concept takes its first nonzero capture, or 0 when all are zero. Both the worker and
     ''' company variants use the same formula.
     ''' </summary>
-    Function p_43_LiquidacionFondoAhorroTrabajador(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLASES.CLS_PERIODO, ByVal mCONCEPTOS As CLASES.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLASES.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLASES.CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLASES.CLS_TIEMPoEXTRA_COLLECTION)
+    Function p_43_LiquidacionFondoAhorroTrabajador(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Try
-            Dim oConcepto As CLASES.CLS_CONCEPTO = mCONCEPTOS.Item("43")
+            Dim oConcepto As CLS_CONCEPTO = mCONCEPTOS.Item("43")
 
             'Si ya esta capturada no se calcula 
             If oConcepto.Capturado Then
@@ -36,9 +36,9 @@ Partial Public Class CLS_ALMEVEL
     ''' <summary>
     ''' Same rule as 43: the annual accumulation of 54 minus half of 71, unless captured.
     ''' </summary>
-    Function p_43A_LiquidacionFondoAhorroEmpresa(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLASES.CLS_PERIODO, ByVal mCONCEPTOS As CLASES.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLASES.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLASES.CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLASES.CLS_TIEMPoEXTRA_COLLECTION)
+    Function p_43A_LiquidacionFondoAhorroEmpresa(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Try
-            Dim oConcepto As CLASES.CLS_CONCEPTO = mCONCEPTOS.Item("43A")
+            Dim oConcepto As CLS_CONCEPTO = mCONCEPTOS.Item("43A")
 
             'Si ya esta capturada no se calcula 
             If oConcepto.Capturado Then
@@ -69,7 +69,7 @@ Partial Public Class CLS_ALMEVEL
     ''' carries the amount. A captured 44Z with all captures at zero keeps its previous Total,
     ''' and the sources are still zeroed.
     ''' </summary>
-    Function p_44Z_LIQFAEMPTRAB_(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLASES.CLS_PERIODO, ByVal mCONCEPTOS As CLASES.CLS_COLLECTION_CONCEPTOS)
+    Function p_44Z_LIQFAEMPTRAB_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
 
@@ -106,7 +106,7 @@ Partial Public Class CLS_ALMEVEL
     ''' exempt share is the lesser of the amount and minimum wage times days; the rest is added
     ''' to PGR1 as taxable.
     ''' </summary>
-    Function p_45_ValesDespensa(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLASES.CLS_PERIODO, ByVal mCONCEPTOS As CLASES.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLASES.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLASES.CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLASES.CLS_TIEMPoEXTRA_COLLECTION)
+    Function p_45_ValesDespensa(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
         Dim DiasTrabajador As Integer
         Dim mSalarioMinimo As Double
@@ -188,7 +188,7 @@ Partial Public Class CLS_ALMEVEL
     ''' Only a captured Cap1 produces a value. Otherwise the total is reset to 0. The whole
     ''' amount is taxable and added to PGR1.
     ''' </summary>
-    Function p_45A_ComplementoVales(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLASES.CLS_PERIODO, ByVal mCONCEPTOS As CLASES.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLASES.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLASES.CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLASES.CLS_TIEMPoEXTRA_COLLECTION)
+    Function p_45A_ComplementoVales(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
         Try
 
@@ -212,7 +212,7 @@ Partial Public Class CLS_ALMEVEL
     ''' a fixed amount. For example, a daily salary of 500 with Cap1 = 3 gives 600. With all
     ''' captures at zero, Total keeps its previous value and is still added to PGR1.
     ''' </summary>
-    Function p_46_SUBSIDIO_POR_INCAP_(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLASES.CLS_PERIODO, ByVal mCONCEPTOS As CLASES.CLS_COLLECTION_CONCEPTOS)
+    Function p_46_SUBSIDIO_POR_INCAP_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim oTrabajador As CLS_TRABAJADORc
         Try
 
@@ -239,7 +239,7 @@ Partial Public Class CLS_ALMEVEL
     ''' First nonzero capture wins. With none, the previous Total is kept and still added to
     ''' PGR1. The whole amount is taxable.
     ''' </summary>
-    Function p_50_AJUSTE_SUELDOS_NETOS_(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLASES.CLS_PERIODO, ByVal mCONCEPTOS As CLASES.CLS_COLLECTION_CONCEPTOS)
+    Function p_50_AJUSTE_SUELDOS_NETOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Try
 
@@ -266,7 +266,7 @@ Partial Public Class CLS_ALMEVEL
     ''' Same capture rule as 50: first nonzero capture, otherwise the previous Total, with the
     ''' whole amount added to PGR1 as taxable.
     ''' </summary>
-    Function p_56B_RembolsoInfonavit(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLASES.CLS_PERIODO, ByVal mCONCEPTOS As CLASES.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLASES.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLASES.CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLASES.CLS_TIEMPoEXTRA_COLLECTION)
+    Function p_56B_RembolsoInfonavit(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
         Try
             With mCONCEPTOS
@@ -289,7 +289,7 @@ Partial Public Class CLS_ALMEVEL
     End Function
 
     'REGLAMENTO 86 PTU
-    Function d_51x_REGLAMENTO_86_PTU_(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLASES.CLS_PERIODO, ByVal mCONCEPTOS As CLASES.CLS_COLLECTION_CONCEPTOS)
+    Function d_51x_REGLAMENTO_86_PTU_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         ' Tax on profit sharing by the marginal-rate method. The monthly salary base is daily
         ' salary * 30. The profit-sharing amount is converted to a monthly equivalent, the
@@ -384,7 +384,7 @@ Partial Public Class CLS_ALMEVEL
     ''' PGR1, with no projection or proration. PGR1 must already hold every taxable contribution
     ''' when this runs.
     ''' </summary>
-    Overridable Function d_51_ISPT_SegunTabla(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLASES.CLS_PERIODO, ByVal mCONCEPTOS As CLASES.CLS_COLLECTION_CONCEPTOS)
+    Overridable Function d_51_ISPT_SegunTabla(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Dim mGravado As Double
         Dim mISPT As Double
@@ -458,8 +458,8 @@ Partial Public Class CLS_ALMEVEL
 
     ' *********************************************************************************
     ' CALCULO 
-    Overridable Function d_51_ISPT_(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLASES.CLS_PERIODO, ByVal mCONCEPTOS As CLASES.CLS_COLLECTION_CONCEPTOS, _
-                           ByVal mANUALES As CLASES.CLS_COLLECTION_CONCEPTOS)
+    Overridable Function d_51_ISPT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
+                           ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
 
         ' Computes the withheld tax (IMP1) and employment subsidy (CRED) for the period and
         ' nets them into 51 (tax to withhold) or 51A (negative, subsidy to pay). Outside month
@@ -483,10 +483,10 @@ Partial Public Class CLS_ALMEVEL
         Dim m_ImpuestosSinSubsidio_Proyectado As Double
         Dim m_80porciento As Double
 
-        Dim mTABLA_IMPUESTOS2 As CLASES.CLS_TABLAS_IMPUESTOS
-        Dim mTABLA_IMPUESTOS3 As CLASES.CLS_TABLAS_IMPUESTOS
+        Dim mTABLA_IMPUESTOS2 As CLS_TABLAS_IMPUESTOS
+        Dim mTABLA_IMPUESTOS3 As CLS_TABLAS_IMPUESTOS
 
-        Dim mTABLA_IMPUESTOS5 As CLASES.CLS_TABLAS_IMPUESTOS
+        Dim mTABLA_IMPUESTOS5 As CLS_TABLAS_IMPUESTOS
 
         Dim mPeriodo_ As CLS_PERIODO
 
@@ -667,17 +667,17 @@ Partial Public Class CLS_ALMEVEL
     ''' amount repeated for every remaining sequence plus what was already accumulated. Tax and
     ''' subsidy still owed for the month are spread evenly over the remaining sequences.
     ''' </summary>
-    Overridable Function d_51_ISPT_Proyecta(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLASES.CLS_PERIODO, ByVal mCONCEPTOS As CLASES.CLS_COLLECTION_CONCEPTOS, _
-                           ByVal mANUALES As CLASES.CLS_COLLECTION_CONCEPTOS)
+    Overridable Function d_51_ISPT_Proyecta(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
+                           ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
 
         Dim m_BaseImpuestos As Double
         Dim m_ImpuestosSinSubsidio As Double
         Dim m_ImpuestosSinSubsidio_Cuota_fija As Double
         Dim mSUBSIDIO_Cuota_fija As Double
         Dim m_80porciento As Double
-        Dim mTABLA_IMPUESTOS2 As CLASES.CLS_TABLAS_IMPUESTOS
-        Dim mTABLA_IMPUESTOS3 As CLASES.CLS_TABLAS_IMPUESTOS
-        Dim mTABLA_IMPUESTOS5 As CLASES.CLS_TABLAS_IMPUESTOS
+        Dim mTABLA_IMPUESTOS2 As CLS_TABLAS_IMPUESTOS
+        Dim mTABLA_IMPUESTOS3 As CLS_TABLAS_IMPUESTOS
+        Dim mTABLA_IMPUESTOS5 As CLS_TABLAS_IMPUESTOS
         Dim mPeriodo_ As CLS_PERIODO
         Dim mSecuenciasRestantes As Integer
         Dim PorcentajeSubsidio As Double

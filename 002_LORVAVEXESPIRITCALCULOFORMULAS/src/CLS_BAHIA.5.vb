@@ -273,8 +273,8 @@ Partial Public Class CLS_BAHIA
         Try
             Dim lMes As Integer
 
-            lValor_UMA = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario
-            lValor_UMA_PORIVA = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario
+            lValor_UMA = gPARAMS02.UMA_Diario
+            lValor_UMA_PORIVA = gPARAMS02.UMA_Diario
             lDiasDelMes = DateTime.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
 
             With mANUALES
@@ -301,7 +301,7 @@ Partial Public Class CLS_BAHIA
                 ' One extra day applies only in a 31-day month for an SemanaInglesa month-end
                 ' period, with a worker type starting with "C" and PagoConfianza set.
                 If lDiasDelMes = 31 And mPERIODO.TipoNomina = eTipoNomina.SemanaInglesa And mPERIODO.IsMesFin _
-                And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoConfianza Then
+                And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                     lBonoFaltas = 1
                 End If
 
@@ -336,7 +336,7 @@ Partial Public Class CLS_BAHIA
                     If mPERIODO.Categoria.Trim <> "SEMANAL" Then    'Solo Hh. Ignora toda la formula si es semanal
                         ' Below minimum wage times 1.0452, no dues are computed and 52A is left
                         ' untouched. Example: a minimum of 100 gives a threshold of 104.52.
-                        If mTRABAJADOR.SueldoIntegrado < LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 1.0452 Then
+                        If mTRABAJADOR.SueldoIntegrado < gPARAMS02.SalarioMinimoDf * 1.0452 Then
                             .Item("52").Total = 0
                             GoTo lOTROS_SEGUROS
                         End If
@@ -563,7 +563,7 @@ lOTROS_SEGUROS:
                             ElseIf mTRABAJADOR.TipoCredito = 3 Then     'O Vsm
                                 ' The unit value is the UMA when Aplica_Uma is "SI", otherwise the
                                 ' minimum wage. ValorCredito counts units per month.
-                                Dim lValor As Double = IIf(lmTRABAJADOR.Aplica_Uma = "SI", LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                                Dim lValor As Double = IIf(lmTRABAJADOR.Aplica_Uma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                                 .Total = lValor * mTRABAJADOR.ValorCredito / 30 * ldbDiasTrabajados
 
                                 ldbDiasFactor = lValor * mTRABAJADOR.ValorCredito

@@ -585,10 +585,10 @@ Public Class CLS_BAHIA_fin : Inherits CLS_BAHIA
                         ' Only the first character of the worker type selects the rate: "S" uses
                         ' ValesDespensaSp, anything else ValesDespensaCp.
                         If (Mid(cTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "S") Then
-                            PorcDesp = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.ValesDespensaSp
+                            PorcDesp = gPARAMS02.ValesDespensaSp
                             ValDesp = cTRABAJADOR.SueldoDiario * DiasTrabajados * PorcDesp
                         Else
-                            PorcDesp = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.ValesDespensaCp
+                            PorcDesp = gPARAMS02.ValesDespensaCp
                             ValDesp = cTRABAJADOR.SueldoDiario * DiasTrabajados * PorcDesp
                         End If
                         ValDespParcial = ValDesp
@@ -866,7 +866,7 @@ Public Class CLS_BAHIA_fin : Inherits CLS_BAHIA
                 If (.Item("DVIG").Cap1 <> 0) Or (.Item("DVIG").Capturado) Then
                     .Item("DVIG").Total = .Item("DVIG").Cap1
                 Else
-                    If (LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoConfianza) Then
+                    If (gPARAMS02.PagoConfianza) Then
                         ' For workers not typed "SA" in a month-end period, days are capped at 15
                         ' when both the period and the days worked exceed the limits below. 16
                         ' days worked with 2 vacation days gives 13.
@@ -982,7 +982,7 @@ Public Class CLS_BAHIA_fin : Inherits CLS_BAHIA
             Dim ConceptoIND33 As Double
             '//-----------------------------
             antig = Math.Round(CType(mTRABAJADOR.Antiguedad, Double), 0)
-            SalRecIND = (LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+            SalRecIND = (gPARAMS02.SalarioMinimoDf)
             ' The ceiling is 90 minimum wages per year of seniority, rounded to whole years with
             ' Math.Round, which sends a .5 to the even number. A minimum of 100 and 4.6 years
             ' gives 100 * 90 * 5 = 45,000. Zero seniority gives a zero ceiling, so everything is
@@ -1141,7 +1141,7 @@ Public Class CLS_BAHIA_fin : Inherits CLS_BAHIA
 
 
                 ' '' ''Procesos de ISPT 
-                Select Case LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                Select Case gPARAMS02.ISPTProyectaPeriodo
                     Case 1
                         .d_51_ISPT_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                     Case 2

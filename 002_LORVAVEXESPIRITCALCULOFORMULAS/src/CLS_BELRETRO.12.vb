@@ -37,12 +37,12 @@ Partial Public Class CLS_BELRETRO
                     POrcentajePrima = CDbl(rows(0)("porcentaje_prima"))
                     ' Example: 12 vacation days, 15 paid days in total, SueldoDiario 300 and a
                     ' premium of 25 give 12/365 * 15 * 300 * 0.25 = 36.99.
-                    nPrima = (nDias / 365) * (.Concepto("DNOM").Total + .Concepto("SEPD").Total + _
-                                              .Concepto("DPEND").Total) * mTRABAJADOR.SueldoDiario _
+                    nPrima = (nDias / 365) * (.Item("DNOM").Total + .Item("SEPD").Total + _
+                                              .Item("DPEND").Total) * mTRABAJADOR.SueldoDiario _
                              * (POrcentajePrima / 100)
                 End If
                 ' PROPV is always overwritten, and is 0 when the lookup finds no row.
-                .Concepto("PROPV").Total = nPrima
+                .Item("PROPV").Total = nPrima
             End With
         Catch ex As Exception
             ' Errors only show a message. Any totals assigned before the failure stay as they
@@ -67,16 +67,16 @@ Partial Public Class CLS_BELRETRO
                         ' "C" and PagoConfianza.
                         If tFactor = 31 And Mid(mPERIODO.Categoria, 1, 1) = "Q" And mPERIODO.IsMesFin And _
                             Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And _
-                            MOD_GLOBAL.gPARAMS02.PagoConfianza Then
+                            gPARAMS02.PagoConfianza Then
                             nMeasDias = 1
                         End If
                         ' DAUS must already be loaded, as c_NO_CALCULADO_INCAPACITADO does.
                         ' Storing it in an Integer rounds any fractional days.
-                        Dim nAusentismos As Integer = mCONCEPTOS.Concepto("DAUS").Total
+                        Dim nAusentismos As Integer = mCONCEPTOS.Item("DAUS").Total
                         ' Example: SueldoIntegrado 400, 15 period days, +1 for an "S" category and
                         ' 2 absences give 400 * 14 * 0.02 = 112.
                         nImporte = (mTRABAJADOR.SueldoIntegrado * ((mPERIODO.Dias + MeasAntigueda + nMeasDias) - nAusentismos)) * 0.02
-                        mCONCEPTOS.Concepto("SAR").Total = nImporte
+                        mCONCEPTOS.Item("SAR").Total = nImporte
                     End With
                 End With
             End With
@@ -99,7 +99,7 @@ Partial Public Class CLS_BELRETRO
                                 ' The fixed amount applies only to active "SAB" workers of that
                                 ' company and branch. For anyone else AYDE keeps whatever it
                                 ' already held.
-                                mCONCEPTOS.Concepto("AYDE").Total = 210
+                                mCONCEPTOS.Item("AYDE").Total = 210
                             End If
                         End If
                     End If
@@ -118,14 +118,14 @@ Partial Public Class CLS_BELRETRO
         Dim Concepto As CLS_CONCEPTO
         Try
             'Se inicializan los totalizadores.
-            mCONCEPTOS.Concepto("PERC").Total = 0
+            mCONCEPTOS.Item("PERC").Total = 0
             ' NOGR must be reset together with PERC, because both accumulate in the same loop.
-            mCONCEPTOS.Concepto("NOGR").Total = 0
+            mCONCEPTOS.Item("NOGR").Total = 0
             For Each Concepto In mCONCEPTOS
-                If Concepto.TipoConcepto.Trim = "P" And Concepto.Totaliza Then mCONCEPTOS.Concepto("PERC").Total += Concepto.Total
+                If Concepto.TipoConcepto.Trim = "P" And Concepto.Totaliza Then mCONCEPTOS.Item("PERC").Total += Concepto.Total
                 ' AJUSTE perceptions go to NOGR whether or not they totalize, so one concept can
                 ' count in both PERC and NOGR.
-                If Concepto.TipoConcepto.Trim = "P" And Concepto.ClaseCon.Trim = "AJUSTE" Then mCONCEPTOS.Concepto("NOGR").Total += Concepto.Total
+                If Concepto.TipoConcepto.Trim = "P" And Concepto.ClaseCon.Trim = "AJUSTE" Then mCONCEPTOS.Item("NOGR").Total += Concepto.Total
             Next
         Catch ex As Exception
             MessageBox.Show("c_PERC_PERCEPCIONES_ : " & ex.Message)
@@ -135,9 +135,9 @@ Partial Public Class CLS_BELRETRO
         Dim Concepto As CLS_CONCEPTO
         Try
             'Se inicializan los totalizadores.
-            mCONCEPTOS.Concepto("DEDU").Total = 0
+            mCONCEPTOS.Item("DEDU").Total = 0
             For Each Concepto In mCONCEPTOS
-                If Concepto.TipoConcepto.Trim = "D" And Concepto.Totaliza Then mCONCEPTOS.Concepto("DEDU").Total += Concepto.Total
+                If Concepto.TipoConcepto.Trim = "D" And Concepto.Totaliza Then mCONCEPTOS.Item("DEDU").Total += Concepto.Total
             Next
         Catch ex As Exception
             MessageBox.Show("d_DEDU_DEDUCCIONES_ : " & ex.Message)
@@ -151,16 +151,16 @@ Partial Public Class CLS_BELRETRO
         Try
             With mCONCEPTOS
                 'agregado 29/01/2004
-                Dim Neto As Double = .Concepto("PERC").Total - .Concepto("DEDU").Total
-                .Concepto("CHEQ").Total = 0
-                .Concepto("TOTA").Total = 0
-                .Concepto("TARJ").Total = 0
+                Dim Neto As Double = .Item("PERC").Total - .Item("DEDU").Total
+                .Item("CHEQ").Total = 0
+                .Item("TOTA").Total = 0
+                .Item("TARJ").Total = 0
                 If UCase(mTRABAJADOR.TipoPago.Trim) = "TARJETA" Then
-                    .Concepto("TARJ").Total = Neto
+                    .Item("TARJ").Total = Neto
                 ElseIf UCase(mTRABAJADOR.TipoPago.Trim) = "CHEQUE" Then
-                    .Concepto("CHEQ").Total = Neto
+                    .Item("CHEQ").Total = Neto
                 ElseIf UCase(mTRABAJADOR.TipoPago.Trim) = "EFECTIVO" Then
-                    .Concepto("TOTA").Total = Neto
+                    .Item("TOTA").Total = Neto
                 End If
             End With
         Catch ex As Exception
@@ -174,33 +174,33 @@ Partial Public Class CLS_BELRETRO
                     With mPERIODO
                         Dim cNet As Double
                         Dim iHand As Integer
-                        cNet = mCONCEPTOS.Concepto("PERC").Total - mCONCEPTOS.Concepto("DEDU").Total
+                        cNet = mCONCEPTOS.Item("PERC").Total - mCONCEPTOS.Item("DEDU").Total
                         '***********************************************************************
                         ' INCORPORA SOBREGIROS
                         ' NUEVA VERSION DEL 16 DE AGOSTO DE 2005
                         '***********************************************************************
                         Dim SalNetEnec As Double
                         'Se genera sobregiro si aplica.
-                        If mCONCEPTOS.Concepto("DEDU").Total <> 0 Then
+                        If mCONCEPTOS.Item("DEDU").Total <> 0 Then
                             iHand = CLS_CONCEPTO.CreaSobreGiro(mTRABAJADOR.Clave.Trim, .SecuenciaActual, cNet, .Clave.Trim)
                             If cNet < 0 Then
                                 ' SGIRO holds the shortfall as a positive amount, while the
                                 ' payment concept below still receives the negative net.
                                 SalNetEnec = cNet * -1
-                                mCONCEPTOS.Concepto("SGIRO").Total = SalNetEnec
+                                mCONCEPTOS.Item("SGIRO").Total = SalNetEnec
                             Else
-                                mCONCEPTOS.Concepto("SGIRO").Total = 0
+                                mCONCEPTOS.Item("SGIRO").Total = 0
                             End If
                         End If
-                        mCONCEPTOS.Concepto("CHEQ").Total = 0
-                        mCONCEPTOS.Concepto("TOTA").Total = 0
-                        mCONCEPTOS.Concepto("TARJ").Total = 0
+                        mCONCEPTOS.Item("CHEQ").Total = 0
+                        mCONCEPTOS.Item("TOTA").Total = 0
+                        mCONCEPTOS.Item("TARJ").Total = 0
                         If UCase(mTRABAJADOR.TipoPago.Trim) = "TARJETA" Then
-                            mCONCEPTOS.Concepto("TARJ").Total = cNet
+                            mCONCEPTOS.Item("TARJ").Total = cNet
                         ElseIf UCase(mTRABAJADOR.TipoPago.Trim) = "CHEQUE" Then
-                            mCONCEPTOS.Concepto("CHEQ").Total = cNet
+                            mCONCEPTOS.Item("CHEQ").Total = cNet
                         ElseIf UCase(mTRABAJADOR.TipoPago.Trim) = "EFECTIVO" Then
-                            mCONCEPTOS.Concepto("TOTA").Total = cNet
+                            mCONCEPTOS.Item("TOTA").Total = cNet
                         End If
                     End With
                 End With
@@ -216,7 +216,7 @@ Partial Public Class CLS_BELRETRO
                 With mCONCEPTOS
                     ' Only concepts 51, 59, 65 and REDO are subtracted, not the whole of DEDU. For
                     ' cash workers CHEQ1 is left untouched.
-                    .Concepto("CHEQ1").Total = .Concepto("PERC").Total - (.Concepto("51").Total + .Concepto("59").Total + .Concepto("65").Total + .Concepto("REDO").Total)
+                    .Item("CHEQ1").Total = .Item("PERC").Total - (.Item("51").Total + .Item("59").Total + .Item("65").Total + .Item("REDO").Total)
                 End With
             End If
         Catch ex As Exception
@@ -228,7 +228,7 @@ Partial Public Class CLS_BELRETRO
             ' TOTA is written only for cash workers. Other pay types keep their previous TOTA.
             If UCase(mTRABAJADOR.TipoPago.Trim) = "EFECTIVO" Then
                 With mCONCEPTOS
-                    .Concepto("TOTA").Total = .Concepto("PERC").Total - .Concepto("DEDU").Total
+                    .Item("TOTA").Total = .Item("PERC").Total - .Item("DEDU").Total
                 End With
             End If
         Catch ex As Exception
@@ -256,7 +256,7 @@ Partial Public Class CLS_BELRETRO
                     nExentos += Concepto.Exento
                 End If
             Next
-            mCONCEPTOS.Concepto("EXEN").Total = nExentos
+            mCONCEPTOS.Item("EXEN").Total = nExentos
 
         Catch ex As Exception
             MessageBox.Show("c_EXEN_EXENTOS_NOMINA_ : " & ex.Message)
@@ -267,12 +267,12 @@ Partial Public Class CLS_BELRETRO
             With mCONCEPTOS
                 ' FactorSubcidio is a percentage. Example: EXEN 1000 and a factor of 30 give EXDED
                 ' 300 and EXNDE 700. When the factor is 0, both keep their previous values.
-                If MOD_GLOBAL.gPARAMS02.FactorSubcidio <> 0 Then
-                    Dim nPorDed As Double = MOD_GLOBAL.gPARAMS02.FactorSubcidio / 100
-                    Dim nExenDed As Double = .Concepto("EXEN").Total * nPorDed
-                    Dim nExentos As Double = .Concepto("EXEN").Total - nExenDed
-                    .Concepto("EXDED").Total = nExenDed
-                    .Concepto("EXNDE").Total = nExentos
+                If gPARAMS02.FactorSubcidio <> 0 Then
+                    Dim nPorDed As Double = gPARAMS02.FactorSubcidio / 100
+                    Dim nExenDed As Double = .Item("EXEN").Total * nPorDed
+                    Dim nExentos As Double = .Item("EXEN").Total - nExenDed
+                    .Item("EXDED").Total = nExenDed
+                    .Item("EXNDE").Total = nExentos
                 End If
             End With
         Catch ex As Exception
@@ -303,9 +303,9 @@ Partial Public Class CLS_BELRETRO
                 End Select
             Next
 
-            mCONCEPTOS.Concepto("PGR1").Total = nGravado
-            mCONCEPTOS.Concepto("PGR2").Total = nTolerancia
-            mCONCEPTOS.Concepto("PGR3").Total = nVacaciones
+            mCONCEPTOS.Item("PGR1").Total = nGravado
+            mCONCEPTOS.Item("PGR2").Total = nTolerancia
+            mCONCEPTOS.Item("PGR3").Total = nVacaciones
 
         Catch ex As Exception
             MessageBox.Show("c_PGR1_PERCEPCION_GRAVADA_ : " & ex.Message)
@@ -316,23 +316,23 @@ Partial Public Class CLS_BELRETRO
             Dim Concepto As CLS_CONCEPTO
             Dim sConcepto As String
             'Se inicializan los totalizadores.
-            mCONCEPTOS.Concepto("2%SN").Total = 0
-            mCONCEPTOS.Concepto("B2%N").Total = 0
-            mCONCEPTOS.Concepto("BIETU").Total = 0
+            mCONCEPTOS.Item("2%SN").Total = 0
+            mCONCEPTOS.Item("B2%N").Total = 0
+            mCONCEPTOS.Item("BIETU").Total = 0
             For Each Concepto In mCONCEPTOS
                 sConcepto = Concepto.Clave.Trim & ","
                 ' The key is searched with a trailing comma, so entries in Conceptos2pSn must each
                 ' end in a comma. A nonzero InStr position counts as a match.
-                If (InStr(MOD_GLOBAL.gPARAMS02.Conceptos2pSn, sConcepto) And Concepto.TipoConcepto.Trim = "P" _
+                If (InStr(gPARAMS02.Conceptos2pSn, sConcepto) And Concepto.TipoConcepto.Trim = "P" _
                     And Concepto.Total <> 0 And Concepto.Totaliza = True) Then
                     ' The rate is used as a plain multiplier, with no division by 100, unlike
                     ' FactorSubcidio.
-                    mCONCEPTOS.Concepto("2%SN").Total += Concepto.Total * MOD_GLOBAL.gPARAMS02._2PorcientoSobreNomina
-                    mCONCEPTOS.Concepto("B2%N").Total += Concepto.Total
+                    mCONCEPTOS.Item("2%SN").Total += Concepto.Total * gPARAMS02._2PorcientoSobreNomina
+                    mCONCEPTOS.Item("B2%N").Total += Concepto.Total
                 End If
                 ' NO CONSIDERA SOBRE SALARIO
-                If InStr(MOD_GLOBAL.gPARAMS02.ConceptosIETU, Concepto.Clave.Trim) Then
-                    mCONCEPTOS.Concepto("BIETU").Total += Concepto.Total
+                If InStr(gPARAMS02.ConceptosIETU, Concepto.Clave.Trim) Then
+                    mCONCEPTOS.Item("BIETU").Total += Concepto.Total
                 End If
             Next
 
@@ -342,14 +342,14 @@ Partial Public Class CLS_BELRETRO
     End Function
     Function c_NO_CALCULADO_INCAPACITADO(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
-            mCONCEPTOS.Concepto("DINCAP").Total = mTRABAJADOR.DiasIncapacidad
-            mCONCEPTOS.Concepto("DAUS").Total = mTRABAJADOR.DiasAusentismo
+            mCONCEPTOS.Item("DINCAP").Total = mTRABAJADOR.DiasIncapacidad
+            mCONCEPTOS.Item("DAUS").Total = mTRABAJADOR.DiasAusentismo
             ' For card and cheque workers only CHEQ is cleared. Every other pay type clears TOTA
             ' instead.
             If UCase(mTRABAJADOR.TipoPago.Trim) = "TARJETA" Or UCase(mTRABAJADOR.TipoPago.Trim) = "CHEQUE" Then
-                mCONCEPTOS.Concepto("CHEQ").Total = 0
+                mCONCEPTOS.Item("CHEQ").Total = 0
             Else
-                mCONCEPTOS.Concepto("TOTA").Total = 0
+                mCONCEPTOS.Item("TOTA").Total = 0
             End If
         Catch ex As Exception
             MessageBox.Show("c_NO_CALCULADO_INCAPACITADO : " & ex.Message)
@@ -366,63 +366,63 @@ Partial Public Class CLS_BELRETRO
                 With mPERIODO
                     With mCONCEPTOS
                         Dim tFactor As Integer = DateTime.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
-                        Dim MeasAusentismos As Double = .Concepto("50").Total
+                        Dim MeasAusentismos As Double = .Item("50").Total
                         Dim fCambio As Double
                         Dim nCapitl As Double
                         Dim nCapitl2 As Double
                         ' Nothing is recalculated unless at least one capture of 01A is nonzero.
-                        If .Concepto("01A").Cap1 <> 0 Or .Concepto("01A").Cap2 <> 0 Or .Concepto("01A").Cap3 <> 0 Then
+                        If .Item("01A").Cap1 <> 0 Or .Item("01A").Cap2 <> 0 Or .Item("01A").Cap3 <> 0 Then
                             ' Cap1 is converted with TipoCambio and Cap3 is taken as it is. With
                             ' only Cap2 set, the Total is not changed here and fCambio stays 0.
-                            If .Concepto("01A").Cap1 <> 0 Then
-                                .Concepto("01A").Total = ((.Concepto("01A").Cap1 * MOD_GLOBAL.gPARAMS02.TipoCambio))
+                            If .Item("01A").Cap1 <> 0 Then
+                                .Item("01A").Total = ((.Item("01A").Cap1 * gPARAMS02.TipoCambio))
                                 ' Example: Cap1 100 at TipoCambio 20 gives a Total of 2000 and
                                 ' fCambio 1000.
-                                fCambio = (.Concepto("01A").Total / CDbl(2))
+                                fCambio = (.Item("01A").Total / CDbl(2))
                             Else
-                                If .Concepto("01A").Cap3 <> 0 Then
-                                    .Concepto("01A").Total = ((.Concepto("01A").Cap3))
-                                    fCambio = (.Concepto("01A").Total / CDbl(2))
+                                If .Item("01A").Cap3 <> 0 Then
+                                    .Item("01A").Total = ((.Item("01A").Cap3))
+                                    fCambio = (.Item("01A").Total / CDbl(2))
                                 End If
                             End If
 
                             ' A captured value for 61 wins, taken in the order Cap1, Cap2, Cap3.
-                            If .Concepto("61").Cap1 <> 0 Then
-                                .Concepto("61").Total = (.Concepto("61").Cap1)
-                            ElseIf .Concepto("61").Cap2 <> 0 Then
-                                .Concepto("61").Total = (.Concepto("61").Cap2)
-                            ElseIf .Concepto("61").Cap3 <> 0 Then
-                                .Concepto("61").Total = (.Concepto("61").Cap3)
+                            If .Item("61").Cap1 <> 0 Then
+                                .Item("61").Total = (.Item("61").Cap1)
+                            ElseIf .Item("61").Cap2 <> 0 Then
+                                .Item("61").Total = (.Item("61").Cap2)
+                            ElseIf .Item("61").Cap3 <> 0 Then
+                                .Item("61").Total = (.Item("61").Cap3)
                             Else
                                 ' The derived value is saved back as Cap1 and marked captured, so
                                 ' the next run takes the Cap1 branch instead of deriving it again.
-                                .Concepto("61").Total = (fCambio - .Concepto("65A").Total)
-                                .Concepto("61").Cap1 = .Concepto("61").Total
-                                .Concepto("61").Capturado = True
-                                .Concepto("61").InsertIncidencia(mTRABAJADOR.Clave)
+                                .Item("61").Total = (fCambio - .Item("65A").Total)
+                                .Item("61").Cap1 = .Item("61").Total
+                                .Item("61").Capturado = True
+                                .Item("61").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
 
-                            If .Concepto("50").Cap1 <> 0 Then
+                            If .Item("50").Cap1 <> 0 Then
                                 ' Cap1 is overwritten with itself less CHEQ and saved as an
                                 ' incidence, so every run reaching this branch subtracts CHEQ
                                 ' again.
-                                .Concepto("50").Cap1 = (.Concepto("50").Cap1 - .Concepto("CHEQ").Total)
-                                .Concepto("50").Total = (.Concepto("50").Cap1)
-                                .Concepto("50").Capturado = True
-                                .Concepto("50").InsertIncidencia(mTRABAJADOR.Clave)
+                                .Item("50").Cap1 = (.Item("50").Cap1 - .Item("CHEQ").Total)
+                                .Item("50").Total = (.Item("50").Cap1)
+                                .Item("50").Capturado = True
+                                .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             Else
-                                If .Concepto("50").Cap2 <> 0 Then
-                                    .Concepto("50").Total = (.Concepto("50").Cap2)
+                                If .Item("50").Cap2 <> 0 Then
+                                    .Item("50").Total = (.Item("50").Cap2)
                                 Else
-                                    If .Concepto("50").Cap3 <> 0 Then
-                                        .Concepto("50").Total = (.Concepto("50").Cap3)
+                                    If .Item("50").Cap3 <> 0 Then
+                                        .Item("50").Total = (.Item("50").Cap3)
                                     Else
                                         ' CHEQ must already hold this run's value when concept 50
                                         ' is derived.
-                                        .Concepto("50").Cap1 = (.Concepto("61").Total - .Concepto("CHEQ").Total)
-                                        .Concepto("50").Total = (.Concepto("50").Cap1)
-                                        .Concepto("50").Capturado = True
-                                        .Concepto("50").InsertIncidencia(mTRABAJADOR.Clave)
+                                        .Item("50").Cap1 = (.Item("61").Total - .Item("CHEQ").Total)
+                                        .Item("50").Total = (.Item("50").Cap1)
+                                        .Item("50").Capturado = True
+                                        .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                                     End If
                                 End If
                             End If
@@ -438,7 +438,7 @@ Partial Public Class CLS_BELRETRO
         Try
             Dim Concepto As CLS_CONCEPTO
             For Each Concepto In mCONCEPTOS
-                If InStr(MOD_GLOBAL.gPARAMS02.ConceptosIETU, Concepto.Clave.Trim) Then
+                If InStr(gPARAMS02.ConceptosIETU, Concepto.Clave.Trim) Then
                     ' DO NOTHING FOR THE MOMENT
                 End If
             Next
@@ -466,11 +466,11 @@ Partial Public Class CLS_BELRETRO
                                 ' With no table or no rows, SOBRE is left untouched.
                                 pRemanente = tbRem.Rows(0).Item("REMANENTE")
                             End If
-                            venc = .Concepto("DVIG").Total + .Concepto("SEPD").Total - .Concepto("DAUS").Total
+                            venc = .Item("DVIG").Total + .Item("SEPD").Total - .Item("DAUS").Total
                             ' Example: a remainder of 700 with 6 + 1 - 0 days gives (700 / 7) * 7
                             ' = 700.
-                            .Concepto("SOBRE").Cap1 = (pRemanente / 7) * venc
-                            .Concepto("SOBRE").Total = .Concepto("SOBRE").Cap1
+                            .Item("SOBRE").Cap1 = (pRemanente / 7) * venc
+                            .Item("SOBRE").Total = .Item("SOBRE").Cap1
                         End If
                     End If
                 End With

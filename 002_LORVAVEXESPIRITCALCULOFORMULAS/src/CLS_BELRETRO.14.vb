@@ -53,7 +53,7 @@ Partial Public Class CLS_BELRETRO
                 ' of Modo_Operacion is an uppercase "A". For example "AB" runs them, while "a",
                 ' "B" or an empty string skip them. When skipped, only the PERC, DEDU and net
                 ' totals at the end are worked out, from whatever the concepts already hold.
-                If Mid(MOD_GLOBAL.gPARAMS02.Modo_Operacion, 1, 1) = "A" Then
+                If Mid(gPARAMS02.Modo_Operacion, 1, 1) = "A" Then
 
                     p_01_Sueldo(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS, "N")
                     p_01A_Honorarios(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS)
@@ -172,7 +172,7 @@ Partial Public Class CLS_BELRETRO
                         fnAplicaSaldoSyDeducciones(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS, True, "N")
 
                         If mPERIODO.Tabla_Ispt.Trim = "99" Then 'CONDICION PARA Y DECISION ENTRE TABLA TRADICIONAL Y TABLA ANUAL 2016. EN CASO DE 99 TABLA ANUAL, OTRO CASO TRADICIONAL
-                            Select Case MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                            Select Case gPARAMS02.ISPTProyectaPeriodo
 
                                 ' There is no Case Else. Any ISPTProyectaPeriodo value other than
                                 ' 1, 2 or 3 computes no base ISR on the "99" table path.
@@ -334,7 +334,7 @@ Partial Public Class CLS_BELRETRO
                 ' worker is left uncomputed.
                 If mCONCEPTOS("30").Reglamento = 80 Then
                     ' As in the payroll run, values outside 1 to 3 compute no ISR.
-                    Select Case MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                    Select Case gPARAMS02.ISPTProyectaPeriodo
                         Case 1
                             d_51_ISPT_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                         Case 2

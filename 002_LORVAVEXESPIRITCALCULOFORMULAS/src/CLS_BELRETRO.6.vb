@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 Partial Public Class CLS_BELRETRO
 
-    Implements LORVAVEX.ESPIRIT.CALCULO.I_FORMULARIO
+    Implements I_FORMULARIO
 
 #Region "CONCEPTOS PERCEPCIONES"
 

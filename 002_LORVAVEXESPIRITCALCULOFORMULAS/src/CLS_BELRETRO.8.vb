@@ -15,7 +15,7 @@ Partial Public Class CLS_BELRETRO
                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.d_51E_ComplementoSubsidioEmpleo
+                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.d_51E_ComplementoSubsidioEmpleo
 
         Dim mCTO As CLS_COLLECTION_CONCEPTOS
 
@@ -53,7 +53,7 @@ Partial Public Class CLS_BELRETRO
                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.d_51B_ISR_RLISR_ART_148142_
+                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.d_51B_ISR_RLISR_ART_148142_
 
         Dim mCTO As CLS_COLLECTION_CONCEPTOS
 
@@ -82,7 +82,7 @@ Partial Public Class CLS_BELRETRO
                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.d_51C_ISR_INDEM_
+                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.d_51C_ISR_INDEM_
 
         Dim mCTO As CLS_COLLECTION_CONCEPTOS
 
@@ -107,7 +107,7 @@ Partial Public Class CLS_BELRETRO
                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.d_51D_ISR_AJUSTE_ANUAL_
+                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.d_51D_ISR_AJUSTE_ANUAL_
 
         Dim mCTO As CLS_COLLECTION_CONCEPTOS
 
@@ -136,7 +136,7 @@ Partial Public Class CLS_BELRETRO
                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.d_51E_AJUSTE_MES_ANT_SUBS_EMPLEO_
+                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.d_51E_AJUSTE_MES_ANT_SUBS_EMPLEO_
 
         Dim mCTO As CLS_COLLECTION_CONCEPTOS
 
@@ -163,7 +163,7 @@ Partial Public Class CLS_BELRETRO
                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.d_51G_ISR_HONORARIOS_
+                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.d_51G_ISR_HONORARIOS_
 
 
         Try
@@ -204,7 +204,7 @@ Partial Public Class CLS_BELRETRO
                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.d_51H_ISR_RET_HON_ASIMILABL_
+                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.d_51H_ISR_RET_HON_ASIMILABL_
 
         Dim mCTO As CLS_COLLECTION_CONCEPTOS
 
@@ -229,7 +229,7 @@ Partial Public Class CLS_BELRETRO
                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.d_51I_AJUSTE_MENSUAL_SUBSIDIO_E_
+                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.d_51I_AJUSTE_MENSUAL_SUBSIDIO_E_
 
         Dim mCTO As CLS_COLLECTION_CONCEPTOS
 
@@ -254,7 +254,7 @@ Partial Public Class CLS_BELRETRO
                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.d_51J_IVA_CAUSADO_HONORARIOS_
+                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.d_51J_IVA_CAUSADO_HONORARIOS_
 
         Dim mCTO As CLS_COLLECTION_CONCEPTOS
 
@@ -285,7 +285,7 @@ Partial Public Class CLS_BELRETRO
                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.d_51F_IVA_RETENIDO_
+                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.d_51F_IVA_RETENIDO_
 
         Dim mCTO As CLS_COLLECTION_CONCEPTOS
 
@@ -323,7 +323,7 @@ Partial Public Class CLS_BELRETRO
                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                        ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                        ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                       ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.d_52_Imss
+                       ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.d_52_Imss
 
         Try
 
@@ -551,7 +551,7 @@ Partial Public Class CLS_BELRETRO
                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.d_52A_IMSS_CESENTIA_VEJEZ_
+                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.d_52A_IMSS_CESENTIA_VEJEZ_
 
         Dim mCTO As CLS_COLLECTION_CONCEPTOS
 
@@ -576,7 +576,7 @@ Partial Public Class CLS_BELRETRO
                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.d_52D_DEVOLUCION_IMSS_
+                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.d_52D_DEVOLUCION_IMSS_
 
         Dim mCTO As CLS_COLLECTION_CONCEPTOS
 
@@ -600,7 +600,7 @@ Partial Public Class CLS_BELRETRO
     Function d_53_VALES_DESPENSA_( _
                     ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                     ByVal mPERIODO As CLS_PERIODO, _
-                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.d_53_VALES_DESPENSA_
+                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.d_53_VALES_DESPENSA_
 
         Try
 
@@ -628,7 +628,7 @@ Partial Public Class CLS_BELRETRO
                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.d_53A_CUOTA_SIND_EXTRAORD_
+                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.d_53A_CUOTA_SIND_EXTRAORD_
 
         Dim mCTO As CLS_COLLECTION_CONCEPTOS
 
@@ -650,7 +650,7 @@ Partial Public Class CLS_BELRETRO
     Function d_53B_CUOTA_SINDICAL_DEFUNCION_( _
                     ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                     ByVal mPERIODO As CLS_PERIODO, _
-                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.d_53B_CUOTA_SINDICAL_DEFUNCION_
+                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.d_53B_CUOTA_SINDICAL_DEFUNCION_
 
         Dim mCTO As CLS_COLLECTION_CONCEPTOS
 
@@ -673,7 +673,7 @@ Partial Public Class CLS_BELRETRO
     Function d_53C_SEGURO_DEFUNCION_( _
                     ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                     ByVal mPERIODO As CLS_PERIODO, _
-                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.d_53C_SEGURO_DEFUNCION_
+                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.d_53C_SEGURO_DEFUNCION_
 
         Dim mCTO As CLS_COLLECTION_CONCEPTOS
 
@@ -694,7 +694,7 @@ Partial Public Class CLS_BELRETRO
     Function d_53D_VALES_DESPENSA_( _
                     ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                     ByVal mPERIODO As CLS_PERIODO, _
-                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.d_53D_VALES_DESPENSA_
+                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.d_53D_VALES_DESPENSA_
 
         Dim mCTO As CLS_COLLECTION_CONCEPTOS
 
@@ -716,7 +716,7 @@ Partial Public Class CLS_BELRETRO
                      ByVal mPERIODO As CLS_PERIODO, _
                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                      ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.d_54_FONDO_AHORRO_
+                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.d_54_FONDO_AHORRO_
 
         Try
 

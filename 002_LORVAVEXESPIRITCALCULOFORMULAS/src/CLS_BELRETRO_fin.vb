@@ -61,7 +61,7 @@ Public Class CLS_BELRETRO_fin
                     ' gives 400 / 8 × 2 × 3 = 300.
                     If .Item("10").Cap1 <> 0.0 And .Item("10").Cap2 = 0.0 Then .Item("10").Total = MyTrabajador.SueldoDiario / 8 * 2 * .Item("10").Cap1
                     If .Item("10").Cap1 = 0.0 And .Item("10").Cap2 <> 0.0 Then .Item("10").Total = .Item("10").Cap2
-                    Dim Cant As Double = IIf(.Item("10").Exento_UMA = True, MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                    Dim Cant As Double = IIf(.Item("10").Exento_UMA = True, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
                     MontoDobles = Cant * 5 * Dobles
 
@@ -98,7 +98,7 @@ Public Class CLS_BELRETRO_fin
                     ' 400 gives 1600.
                     If .Item("17").Cap1 <> 0.0 And .Item("17").Cap2 = 0.0 Then .Item("17").Total = MyTrabajador.SueldoDiario * 2 * .Item("17").Cap1
                     If .Item("17").Cap1 = 0.0 And .Item("17").Cap2 <> 0.0 Then .Item("17").Total = .Item("17").Cap2
-                    Dim Cant As Double = IIf(.Item("17").Exento_UMA = True, MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                    Dim Cant As Double = IIf(.Item("17").Exento_UMA = True, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
                     MontoDobles = Cant * 5 * Dobles
 
@@ -128,7 +128,7 @@ Public Class CLS_BELRETRO_fin
                 If (.Item("18").Capturado) Then
                     If .Item("18").Cap1 <> 0.0 And .Item("18").Cap2 = 0.0 Then .Item("18").Total = MyTrabajador.SueldoDiario * 2 * .Item("18").Cap1
                     If .Item("18").Cap1 = 0.0 And .Item("18").Cap2 <> 0.0 Then .Item("18").Total = .Item("18").Cap2
-                    Dim Cant As Double = IIf(.Item("18").Exento_UMA = True, MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                    Dim Cant As Double = IIf(.Item("18").Exento_UMA = True, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
                     MontoDobles = Cant * 5 * Dobles
 
@@ -183,9 +183,9 @@ Public Class CLS_BELRETRO_fin
                         ' Example: 2 days at a wage of 400 with PrimaDominical 0.25 gives 200. The
                         ' exempt limit is one reference wage per day, so with a reference of 100
                         ' the limit is 200 and all of the 200 is exempt.
-                        .Item("19").Total = .Item("19").Cap2 * MyTrabajador.SueldoDiario * MOD_GLOBAL.gPARAMS02.PrimaDominical
+                        .Item("19").Total = .Item("19").Cap2 * MyTrabajador.SueldoDiario * gPARAMS02.PrimaDominical
 
-                        Dim Cant As Double = IIf(.Item("19").Exento_UMA = True, MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                        Dim Cant As Double = IIf(.Item("19").Exento_UMA = True, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
                         If .Item("19").Total > Cant * .Item("19").Cap2 Then
                             .Item("EX19").Total = Cant * .Item("19").Cap2
@@ -203,18 +203,18 @@ Public Class CLS_BELRETRO_fin
                     ' skips 19 without touching its Total.
                     ElseIf .Item("19").Cap1 <> 0.0 Then
                         'Validando si Es permitido el Calculo de la Prima Dominical para el Tipo de trabajador
-                        If InStr(MOD_GLOBAL.gPARAMS02.NoPagaPrimaDominicalTT, MyTrabajador.TipoTrabajador.Trim) <> 0 Then .Item("19").Capturado = False : GoTo SiguienteConcepto
+                        If InStr(gPARAMS02.NoPagaPrimaDominicalTT, MyTrabajador.TipoTrabajador.Trim) <> 0 Then .Item("19").Capturado = False : GoTo SiguienteConcepto
                         'Validando si Es permitido el Calculo de la Prima Dominical para el Departamento
-                        If InStr(MOD_GLOBAL.gPARAMS02.NoPagaPrimaDominicalDepto, MyTrabajador.ClaveDepartamento.Trim) <> 0 Then .Item("19").Capturado = False : GoTo SiguienteConcepto
+                        If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, MyTrabajador.ClaveDepartamento.Trim) <> 0 Then .Item("19").Capturado = False : GoTo SiguienteConcepto
                         'Validando si Es permitido el Calculo de la Prima Dominical para el Puesto 
-                        If InStr(MOD_GLOBAL.gPARAMS02.NoPagaPrimaDominicalPuesto, MyTrabajador.ClavePuesto.Trim) <> 0 Then .Item("19").Capturado = False : GoTo SiguienteConcepto
+                        If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, MyTrabajador.ClavePuesto.Trim) <> 0 Then .Item("19").Capturado = False : GoTo SiguienteConcepto
 
                         'Validando con los descanso del Trabajador
                         If MyTrabajador.Descanso1.Trim = "DOMINGO" Or MyTrabajador.Descanso2.Trim = "DOMINGO" Then .Item("19").Capturado = False : GoTo SiguienteConcepto
 
-                        .Item("19").Total = .Item("19").Cap1 * MyTrabajador.SueldoDiario * MOD_GLOBAL.gPARAMS02.PrimaDominical
+                        .Item("19").Total = .Item("19").Cap1 * MyTrabajador.SueldoDiario * gPARAMS02.PrimaDominical
 
-                        Dim Cant As Double = IIf(.Item("19").Exento_UMA = True, MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                        Dim Cant As Double = IIf(.Item("19").Exento_UMA = True, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
                         ' Above the limit, the exempt part is reference × days and the rest goes
                         ' to PGR1. Example: 600 × 0.25 × 2 = 300 against a limit of 200 gives 200
@@ -503,7 +503,7 @@ SiguienteConcepto:
                 ' EX30 already exempted in the year, floored at 0. Example: a UMA of 100 gives
                 ' 3000. With 1000 already exempt, 2000 remains, so an aguinaldo of 2500 splits
                 ' into 2000 exempt and 500 taxable. The ceiling applies to captured amounts too.
-                Dim Uma As Double = IIf(.Item("30").Exento_UMA = True, MOD_GLOBAL.gPARAMS02.UMA_Diario * 30, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 30)
+                Dim Uma As Double = IIf(.Item("30").Exento_UMA = True, gPARAMS02.UMA_Diario * 30, gPARAMS02.SalarioMinimoDf * 30)
                 Uma -= mANUALES.Item("EX30").AcumuladoAnual
 
                 Uma = IIf(Uma < 0.0, 0, Uma)
@@ -596,7 +596,7 @@ SiguienteConcepto:
     Function p_32A_INDEMNIZACION_20_DIAS_AÑO_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mFINIQUITO As CLS_FINIQUITO)
         Try
 
-            Dim Cant As Double = IIf(mCONCEPTOS.Item("32A").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+            Dim Cant As Double = IIf(mCONCEPTOS.Item("32A").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
             If mCONCEPTOS.Item("32A").Capturado Then
                 'Opcion Variable Manual
@@ -680,7 +680,7 @@ SiguienteConcepto:
 #Region "33 PRIMA DE ANTIGUEDAD"
     Function p_33_PRIMA_ANTIGUEDAD_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mFINIQUITO As CLS_FINIQUITO)
         Try
-            Dim Cant As Double = IIf(mCONCEPTOS.Item("33").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+            Dim Cant As Double = IIf(mCONCEPTOS.Item("33").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
             'Prima de Antiguedad Inicio
 
@@ -967,7 +967,7 @@ SiguienteConcepto:
             WDias += mCONCEPTOS.Item("SEPD").Total + mCONCEPTOS.Item("DPEND").Total
 
             'tradiciones se aplican el acumulado
-            Dim WUma As Double = IIf(mCONCEPTOS.Item("45").Exento_UMA = True, MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+            Dim WUma As Double = IIf(mCONCEPTOS.Item("45").Exento_UMA = True, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
             Dim WExento As Double = WUma * 30
 
             ' This reduces to the daily reference times the days. Example: UMA 100 and 15 days
@@ -988,8 +988,8 @@ SiguienteConcepto:
             Else
                 'calculo Descuento
                 If (Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "S") Then
-                    WPorcentaje = MOD_GLOBAL.gPARAMS02.ValesDespensaSp
-                Else : WPorcentaje = MOD_GLOBAL.gPARAMS02.ValesDespensaCp
+                    WPorcentaje = gPARAMS02.ValesDespensaSp
+                Else : WPorcentaje = gPARAMS02.ValesDespensaCp
                 End If
                 ' Example: 400 a day × 15 days × 0.10 = 600. The percentage depends on whether
                 ' TipoTrabajador starts with S.
@@ -1101,7 +1101,7 @@ SiguienteConcepto:
                 'Paso 3
                 'Obtenener el valor uma para Calcular el Exento del mes
                 '***************************************
-                WMontoUma = IIf(.Item("45A").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                WMontoUma = IIf(.Item("45A").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                 WMontoExento = WMontoUma * 30
                 ' The ceiling is 30 days of the reference rounded to a whole unit. Example: 103.74
                 ' × 30 = 3112.2 becomes 3112.
@@ -1472,7 +1472,7 @@ SiguienteConcepto:
                                 'Modificacion Descuento Infonavit 21/10/2016
                                 If (mTRABAJADOR.FechaOtorgamiento <= "30/1/1998") Then
                                     'Buscando los % de tipo de descuento Infonavit
-                                    Dim sm_1 As Double = IIf(mCONCEPTOS.Item("56").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                                    Dim sm_1 As Double = IIf(mCONCEPTOS.Item("56").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                                     '----Aqui era el error, dividia el salario mínimo entre 2 causando que siempre saliera la fila de 0 VSM a 3 VSM 21/10/2016
                                     PorcenInf = (mTRABAJADOR.SueldoIntegrado) / sm_1
 
@@ -1517,7 +1517,7 @@ SiguienteConcepto:
                                 WSalarioIMSS = (WSalarioIMSS / 30) * WDias
                             ElseIf (mTRABAJADOR.TipoCredito = 3) Then
                                 'Descuento Infonavit por porcentaje
-                                Dim Cant As Double = IIf(mCONCEPTOS.Item("56").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                                Dim Cant As Double = IIf(mCONCEPTOS.Item("56").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
                                 'Como el infonavit Se descuenta en una Quincena Aqui lo dividimos entre 2, por que se toma sobre el sueldo base para contraer Infonavit
                                 .Total = Cant * mTRABAJADOR.ValorCredito * 2 / mPERIODO.Dias_Bim * (WDiasContraer + mCONCEPTOS.Item("DAUS").Total)
@@ -1556,7 +1556,7 @@ SiguienteConcepto:
             With mCONCEPTOS
 
 
-                Dim cant As Double = IIf(.Item("58").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                Dim cant As Double = IIf(.Item("58").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                 ' Total is reset first, so a worker who matches no rule, or has no DVIG, ends with
                 ' 0.
                 .Item("58").Total = 0.0
@@ -1574,7 +1574,7 @@ SiguienteConcepto:
 
                     'Validando el Departamento del trabajador
                     '-----------------------------------------
-                    If (MyTrabajador.CategoriaFactor.Trim = "S" And (MOD_GLOBAL.gPARAMS02.CuotaSindicalMonto <> 0.0) And (MyTrabajador.ClaveCompania.Trim <> "001" And MyTrabajador.ClaveCompania.Trim <> "002" And
+                    If (MyTrabajador.CategoriaFactor.Trim = "S" And (gPARAMS02.CuotaSindicalMonto <> 0.0) And (MyTrabajador.ClaveCompania.Trim <> "001" And MyTrabajador.ClaveCompania.Trim <> "002" And
                                                                               MyTrabajador.ClaveCompania.Trim <> "003" And MyTrabajador.ClaveCompania.Trim <> "004" And
                                                                               MyTrabajador.ClaveCompania.Trim <> "006" And MyTrabajador.ClaveCompania.Trim <> "012" And
                                                                               MyTrabajador.ClaveCompania.Trim <> "009")) Or
@@ -1584,7 +1584,7 @@ SiguienteConcepto:
                         ' cases: a category S worker with a configured amount whose company is not
                         ' among the listed keys, or any worker of company 005 outside branch 005,
                         ' whatever its category.
-                        .Item("58").Total = MOD_GLOBAL.gPARAMS02.CuotaSindicalMonto
+                        .Item("58").Total = gPARAMS02.CuotaSindicalMonto
 
                     ElseIf (MyTrabajador.CategoriaFactor.Trim = "S") Then
 
@@ -1703,10 +1703,10 @@ SiguienteConcepto:
                         .Item("66").Total = .Item("66").Cap1 : Exit Function
                     Else
                         'No capturado por que propio trabajador 
-                        If concANUALES.Item("66").AcumuladoBimestral < MOD_GLOBAL.gPARAMS02.PolizaSeguroInfonavit Then
+                        If concANUALES.Item("66").AcumuladoBimestral < gPARAMS02.PolizaSeguroInfonavit Then
                             ' This tops the bimester accumulation up to the policy amount.
                             ' Example: a policy of 150 with 100 already taken gives 50.
-                            .Item("66").Total = MOD_GLOBAL.gPARAMS02.PolizaSeguroInfonavit - concANUALES.Item("66").AcumuladoBimestral
+                            .Item("66").Total = gPARAMS02.PolizaSeguroInfonavit - concANUALES.Item("66").AcumuladoBimestral
                         Else
                             .Item("66").Total = 0.0
                         End If
@@ -1767,7 +1767,7 @@ SiguienteConcepto:
                     If (.Item("DVIG").Capturado) Then
                         .Item("DNOM").Total = .Item("DVIG").Total
 
-                    ElseIf (MOD_GLOBAL.gPARAMS02.PagoVigencia = "SI") Then
+                    ElseIf (gPARAMS02.PagoVigencia = "SI") Then
                         'Obtener los dias trabajados por la condicion
                         '--------------------------------------------
                         .Item("DNOM").Total = MyTrabajdor.DiasTrabajados - .Item("DVAC").Total
@@ -1837,7 +1837,7 @@ SiguienteConcepto:
                     WAusen = .Item("DIASF").Total + .Item("DIASO").Total + .Item("DIASP").Total + .Item("DIASR").Total + .Item("DIASS").Total
                     .Item("DVIG").Total = MyTrabajador.DiasTrabajados - DiasVaca1
                     'Si no se Paga la Vigencia del Trabajador y No es Quincena
-                    If (MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO") Then
+                    If (gPARAMS02.PagoVigencia = "NO") Then
                         ' When PagoVigencia is NO, a period whose Categoria starts with Q and has
                         ' 15 or more absence days gets a DVIG of 15.
                         If (Mid(MyPeriodo.Categoria, 1, 1) = "Q" And WAusen >= 15) Then
@@ -1876,7 +1876,7 @@ SiguienteConcepto:
 
                     ' Cut type A uses the period's cut dates; any other value uses the calendar
                     ' dates.
-                    If (MOD_GLOBAL.gPARAMS02.TipoCorteIncapacidades = "A") Then
+                    If (gPARAMS02.TipoCorteIncapacidades = "A") Then
                         WFechaCorteInicial = MyPeriodo.FechaCorteInicial
                         WFechaCorteFinal = MyPeriodo.FechaCorteFinal
                     Else
@@ -1929,7 +1929,7 @@ SiguienteConcepto:
                 Else
                     'Obteniendo los Dias de Incapacidad del Periodo
                     '**********************************************
-                    If (MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO") Then
+                    If (gPARAMS02.PagoVigencia = "NO") Then
                         ' These are only counted when PagoVigencia is NO; otherwise Total is left
                         ' as it was.
                         Dim Expresion As String
@@ -1937,7 +1937,7 @@ SiguienteConcepto:
                         Dim WFechaCorteInicial As DateTime
                         Dim WFechaCorteFinal As DateTime
 
-                        If (MOD_GLOBAL.gPARAMS02.TipoCorteIncapacidades = "A") Then
+                        If (gPARAMS02.TipoCorteIncapacidades = "A") Then
                             WFechaCorteInicial = MyPeriodo.FechaCorteInicial
                             WFechaCorteFinal = MyPeriodo.FechaCorteFinal
                         Else
@@ -1982,13 +1982,13 @@ SiguienteConcepto:
                 Else
                     'Obteniendo los Dias de Incapacidad del Periodo
                     '**********************************************
-                    If (MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO") Then
+                    If (gPARAMS02.PagoVigencia = "NO") Then
                         Dim Expresion As String
                         Dim dtDatosT() As DataRow
                         Dim WFechaCorteInicial As DateTime
                         Dim WFechaCorteFinal As DateTime
 
-                        If (MOD_GLOBAL.gPARAMS02.TipoCorteIncapacidades = "A") Then
+                        If (gPARAMS02.TipoCorteIncapacidades = "A") Then
                             WFechaCorteInicial = MyPeriodo.FechaCorteInicial
                             WFechaCorteFinal = MyPeriodo.FechaCorteFinal
                         Else
@@ -2034,11 +2034,11 @@ SiguienteConcepto:
                 Else
                     'Obteniendo los Dias de Faltas Inj del Periodo
                     '********************************************
-                    If (MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO") Then
+                    If (gPARAMS02.PagoVigencia = "NO") Then
                         Dim WFechaCorteInicial As DateTime
                         Dim WFechaCorteFinal As DateTime
 
-                        If (MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A") Then
+                        If (gPARAMS02.TipoCorteAusentismo = "A") Then
                             WFechaCorteInicial = MyPeriodo.FechaCorteInicial
                             WFechaCorteFinal = MyPeriodo.FechaCorteFinal
                         Else
@@ -2089,7 +2089,7 @@ SiguienteConcepto:
                     .Item("DVIG").Total = .Item("DVIG").Cap1
                 Else
                     'Si no se Paga la Vigencia del Trabajador y No es Quincena
-                    If (MOD_GLOBAL.gPARAMS02.PagoConfianza = True) Then
+                    If (gPARAMS02.PagoConfianza = True) Then
                         'Si el Trabajador es un trabajador eventual (SA) se le paga durante todo el mes
                         '-----------------------------------------------------------------------------
                         If (MyTrabajador.TipoTrabajador.Trim <> "SA" And MyPeriodo.IsMesFin = True) Then
@@ -2389,7 +2389,7 @@ SiguienteConcepto:
             fnAplicaSaldoSyDeducciones(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS, LiqPrestamos, "F")
 
             ' Values 1 and 3 run the same projection; any other value runs none.
-            Select Case MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+            Select Case gPARAMS02.ISPTProyectaPeriodo
                 Case 1
                     'Proyectar el Subsidio Creditado Mensual
                     'ordinario nov13

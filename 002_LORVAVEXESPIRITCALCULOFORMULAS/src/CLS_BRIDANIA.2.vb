@@ -665,11 +665,11 @@ Partial Public Class CLS_BRIDANIA
                         ' must begin and end with a comma for its first and last keys to
                         ' match. InStr returns 0 when there is no match, which counts as
                         ' False.
-                        If InStr(LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.NoPagaPrimaDominicalTT, "," & mTRABAJADORc.TipoTrabajador.Trim & ",") Then
+                        If InStr(gPARAMS02.NoPagaPrimaDominicalTT, "," & mTRABAJADORc.TipoTrabajador.Trim & ",") Then
 
-                        ElseIf InStr(LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.NoPagaPrimaDominicalDepto, "," & mTRABAJADORc.ClaveDepartamento.Trim & ",") Then
+                        ElseIf InStr(gPARAMS02.NoPagaPrimaDominicalDepto, "," & mTRABAJADORc.ClaveDepartamento.Trim & ",") Then
 
-                        ElseIf InStr(LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.NoPagaPrimaDominicalPuesto, "," & mTRABAJADORc.ClavePuesto.Trim & ",") Then
+                        ElseIf InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, "," & mTRABAJADORc.ClavePuesto.Trim & ",") Then
 
                         ElseIf mTRABAJADORc.Descanso1.Trim = "DOMINGO" Or mTRABAJADORc.Descanso2.Trim = "DOMINGO" Then
 

@@ -506,7 +506,7 @@ Partial Public Class CLS_BRIDANIA
             Dim Rem_Seg_Inv As Integer
             Dim Rietro As Integer
 
-            Dim DF_mFALTASC As Double = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+            Dim DF_mFALTASC As Double = gPARAMS02.SalarioMinimoDf
 
             Dim Sueldo_Min As Double
             Sueldo_Min = MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR, mPERIODO)
@@ -538,7 +538,7 @@ Partial Public Class CLS_BRIDANIA
 
             ' Adds the 31st day for "C" workers on month-end Q or M periods of 31-day months, only
             ' when PagoConfianza is set.
-            If DiasMesReal = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And mTRABAJADOR.CategoriaFactor = "C" And LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoConfianza Then
+            If DiasMesReal = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And mTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
                 ConfianzaPerido = 1
             End If
 

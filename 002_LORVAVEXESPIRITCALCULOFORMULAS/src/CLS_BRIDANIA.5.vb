@@ -193,7 +193,7 @@ Partial Public Class CLS_BRIDANIA
 
                                 'aqui multiplico por 2 los salarios minimos ya que x sabe cuantas ocasiones 
                                 'llegamos a pagar los infonavit al doble
-                                salarioMinDF = MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+                                salarioMinDF = gPARAMS02.SalarioMinimoDf
 
                                 ' For type 3, ValorCredito is counted in minimum wages and
                                 ' spread over the bimester's days. For example, 100 * 10 * 2 /

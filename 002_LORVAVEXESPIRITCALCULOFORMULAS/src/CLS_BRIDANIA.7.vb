@@ -460,7 +460,7 @@ Partial Public Class CLS_BRIDANIA
             mCREG = mCONCEPTOS
 
             mCTRA = mTRABAJADOR
-            cSM = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+            cSM = gPARAMS02.SalarioMinimoDf
             ' 25 times the minimum wage sets the upper band and 3 times sets the threshold for the
             ' excess contribution.
             mASM = cSM * 25

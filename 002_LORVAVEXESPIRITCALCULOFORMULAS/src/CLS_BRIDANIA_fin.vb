@@ -19,7 +19,7 @@ Public Class CLS_BRIDANIA_fin
     Public Function p_10_HORAS_EXTRAS_FIN(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                           ByVal mPERIODO As Espirit.CLS_PERIODO, _
                                           ByVal mCONCEPTOS As Espirit.CLS_Collection_Conceptos, _
-                                          ByVal mCONCEPTOSHrs As Espirit.CLS_TiempoExtra_Collection) As Object
+                                          ByVal mCONCEPTOSHrs As CLS_TiempoExtra_Collection) As Object
         Try
             With mCONCEPTOS
 
@@ -797,7 +797,7 @@ Public Class CLS_BRIDANIA_fin
                                     ByVal mPERIODO As Espirit.CLS_PERIODO, _
                                     ByVal mCONCEPTOS As Espirit.CLS_Collection_Conceptos, _
                                     ByVal mANUALES As Espirit.CLS_Collection_Conceptos, _
-                                    ByVal mSALDOS As Espirit.CLS_Saldos_Collection, _
+                                    ByVal mSALDOS As CLS_Saldos_Collection, _
                                     ByVal mTIEMPoEXTRA As CLS_TiempoExtra_Collection) As Object
         Try
             Dim WC As CLS_Collection_Conceptos = mCONCEPTOS
@@ -821,7 +821,7 @@ Public Class CLS_BRIDANIA_fin
                                     ByVal mPERIODO As Espirit.CLS_PERIODO, _
                                     ByVal mCONCEPTOS As Espirit.CLS_Collection_Conceptos, _
                                     ByVal mANUALES As Espirit.CLS_Collection_Conceptos, _
-                                    ByVal mSALDOS As Espirit.CLS_Saldos_Collection, _
+                                    ByVal mSALDOS As CLS_Saldos_Collection, _
                                     ByVal mTIEMPoEXTRA As CLS_TiempoExtra_Collection) As Object
         Try
             Dim WC As CLS_Collection_Conceptos = mCONCEPTOS
@@ -850,7 +850,7 @@ Public Class CLS_BRIDANIA_fin
                                        ByVal mPERIODO As Espirit.CLS_PERIODO, _
                                        ByVal mCONCEPTOS As Espirit.CLS_Collection_Conceptos, _
                                        ByVal mANUALES As Espirit.CLS_Collection_Conceptos, _
-                                       ByVal mSALDOS As Espirit.CLS_Saldos_Collection, _
+                                       ByVal mSALDOS As CLS_Saldos_Collection, _
                                        ByVal mTIEMPoEXTRA As CLS_TiempoExtra_Collection) As Object
         Try
             Dim WC As CLS_Collection_Conceptos = mCONCEPTOS
@@ -876,7 +876,7 @@ Public Class CLS_BRIDANIA_fin
     Public Function p_44_LiquidacionFondoAhorroTrabajador(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As Espirit.CLS_PERIODO, _
                                         ByVal mCONCEPTOS As Espirit.CLS_Collection_Conceptos, _
-                                        ByVal mSALDOS As Espirit.CLS_Saldos_Collection) As Object
+                                        ByVal mSALDOS As CLS_Saldos_Collection) As Object
         Try
             With mCONCEPTOS.Item("44")
 
@@ -917,7 +917,7 @@ Public Class CLS_BRIDANIA_fin
     Public Function p_44A_LiquidacionFondoAhorroEmpresa(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                     ByVal mPERIODO As Espirit.CLS_PERIODO, _
                                     ByVal mCONCEPTOS As Espirit.CLS_Collection_Conceptos, _
-                                    ByVal mSALDOS As Espirit.CLS_Saldos_Collection) As Object
+                                    ByVal mSALDOS As CLS_Saldos_Collection) As Object
         Try
             With mCONCEPTOS.Item("44A")
 
@@ -957,7 +957,7 @@ Public Class CLS_BRIDANIA_fin
                                                 ByVal mPERIODO As Espirit.CLS_PERIODO, _
                                                 ByVal mCONCEPTOS As Espirit.CLS_Collection_Conceptos, _
                                                 ByVal mANUALES As Espirit.CLS_Collection_Conceptos, _
-                                                ByVal mSALDOS As Espirit.CLS_Saldos_Collection, _
+                                                ByVal mSALDOS As CLS_Saldos_Collection, _
                                                 ByVal mTIEMPoEXTRA As CLS_TiempoExtra_Collection) As Object
         Try
             Dim WC As CLS_Collection_Conceptos
@@ -1078,7 +1078,7 @@ Public Class CLS_BRIDANIA_fin
                                        ByVal mPERIODO As Espirit.CLS_PERIODO, _
                                        ByVal mCONCEPTOS As Espirit.CLS_Collection_Conceptos, _
                                        ByVal mANUALES As Espirit.CLS_Collection_Conceptos, _
-                                       ByVal mSALDOS As Espirit.CLS_Saldos_Collection, _
+                                       ByVal mSALDOS As CLS_Saldos_Collection, _
                                        ByVal mTIEMPoEXTRA As CLS_TiempoExtra_Collection) As Object
         Try
             Dim WC As CLS_Collection_Conceptos = mCONCEPTOS
@@ -1149,7 +1149,7 @@ Public Class CLS_BRIDANIA_fin
                                                 ByVal mPERIODO As Espirit.CLS_PERIODO, _
                                                 ByVal mCONCEPTOS As Espirit.CLS_Collection_Conceptos, _
                                                 ByVal mANUALES As Espirit.CLS_Collection_Conceptos, _
-                                                ByVal mSALDOS As Espirit.CLS_Saldos_Collection) As Object
+                                                ByVal mSALDOS As CLS_Saldos_Collection) As Object
         Try
             Dim WC As CLS_CONCEPTO = mCONCEPTOS.Item("49Y") 'Tipo 49
 
@@ -1180,7 +1180,7 @@ Public Class CLS_BRIDANIA_fin
                                                    ByVal mPERIODO As Espirit.CLS_PERIODO, _
                                                    ByVal mCONCEPTOS As Espirit.CLS_Collection_Conceptos, _
                                                    ByVal mANUALES As Espirit.CLS_Collection_Conceptos, _
-                                                   ByVal mSALDOS As Espirit.CLS_Saldos_Collection) As Object
+                                                   ByVal mSALDOS As CLS_Saldos_Collection) As Object
         Try
             Dim WC As CLS_CONCEPTO = mCONCEPTOS.Item("49Z") 'Tipo 49
             Dim WCS As CLS_Collection_Conceptos = mCONCEPTOS
@@ -1335,7 +1335,7 @@ Public Class CLS_BRIDANIA_fin
                                         ByVal mPERIODO As Espirit.CLS_PERIODO, _
                                         ByVal mCONCEPTOS As Espirit.CLS_Collection_Conceptos, _
                                         ByVal mANUALES As Espirit.CLS_Collection_Conceptos, _
-                                        ByVal mSALDOS As Espirit.CLS_Saldos_Collection) As Object
+                                        ByVal mSALDOS As CLS_Saldos_Collection) As Object
         Try
             Dim AA As Double = mANUALES.Item("54B").AcumuladoAnual
             Dim WC As CLS_CONCEPTO = mCONCEPTOS.Item("54B") 'Tipo 48
@@ -1665,7 +1665,7 @@ Public Class CLS_BRIDANIA_fin
                                              ByVal mPERIODO As Espirit.CLS_PERIODO, _
                                              ByVal mCONCEPTOS As Espirit.CLS_Collection_Conceptos, _
                                              ByVal mANUALES As Espirit.CLS_Collection_Conceptos, _
-                                             ByVal mSALDOS As Espirit.CLS_Saldos_Collection, _
+                                             ByVal mSALDOS As CLS_Saldos_Collection, _
                                              ByVal mTIEMPoEXTRA As CLS_TiempoExtra_Collection) As Object
         Dim pMesesAntiguedad As Integer = 0
         Try
@@ -1707,7 +1707,7 @@ Public Class CLS_BRIDANIA_fin
                                               ByVal mPERIODO As Espirit.CLS_PERIODO, _
                                               ByVal mCONCEPTOS As Espirit.CLS_Collection_Conceptos, _
                                               ByVal mANUALES As Espirit.CLS_Collection_Conceptos, _
-                                              ByVal mSALDOS As Espirit.CLS_Saldos_Collection, _
+                                              ByVal mSALDOS As CLS_Saldos_Collection, _
                                               ByVal mTIEMPoEXTRA As CLS_TiempoExtra_Collection) As Object
         Try
             'METODO PARA DIAS AUSENTISMOS DEL PERIODO DE CORTE
@@ -1884,7 +1884,7 @@ Public Class CLS_BRIDANIA_fin
     Public Sub ProcesarCalculoFiniquito(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                           ByVal mPERIODO As Espirit.CLS_PERIODO, _
                           ByVal mCONCEPTOS As Espirit.CLS_Collection_Conceptos, _
-                          ByVal mSALDOS As Espirit.CLS_Saldos_Collection, _
+                          ByVal mSALDOS As CLS_Saldos_Collection, _
                           ByVal mHORAsEXTRAS As CLS_TiempoExtra_Collection, _
                           ByVal mANUALES As Espirit.CLS_Collection_Conceptos, _
                           ByVal mFINIQUITO As CLS_FINIQUITO, _

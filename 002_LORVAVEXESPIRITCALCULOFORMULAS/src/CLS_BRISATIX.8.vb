@@ -169,7 +169,7 @@ Partial Public Class CLS_BRISATIX
         Try
             ' The whole calculation is delegated to the module routine, and the method is
             ' Overridable so a subclass can replace it.
-            CALCULO.MOD_FUNCIONES.CalculaISRNominaSegunTabla(mTRABAJADOR, mPERIODO, mCONCEPTOS)
+            MOD_FUNCIONES.CalculaISRNominaSegunTabla(mTRABAJADOR, mPERIODO, mCONCEPTOS)
         Catch ex As Exception
             MessageBox.Show("d_51_ISPT_SegunTabla : " + ex.Message)
         End Try
@@ -595,7 +595,7 @@ Partial Public Class CLS_BRISATIX
     Public Overridable Function d_51_ISPT_ProyectaSUBSMen(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal Operacion As String)
         Try
             ' Operacion is passed through unchanged to the module routine.
-            CALCULO.MOD_FUNCIONES.CalculaISRNominaIncisoCMixto(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, Operacion)
+            MOD_FUNCIONES.CalculaISRNominaIncisoCMixto(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, Operacion)
 
         Catch ex As Exception
             MessageBox.Show("d_51_ISPT_ProyectaSUBSMen: " & ex.Message)

@@ -270,7 +270,7 @@ Partial Public Class CLS_BRISATIX
             Dim ISPTnopcm As Double
             Dim ISPTNOMINA As Double
 
-            Dim DiasProyecta As Double = Espirit.gPARAMS02.DiasProyecta
+            Dim DiasProyecta As Double = gPARAMS02.DiasProyecta
             DiasProyecta = 30.4166
 
             Dim DiasNomina As Double
@@ -322,7 +322,7 @@ Partial Public Class CLS_BRISATIX
             ' Subsidy uses the table-113 percentage times the table-114 one, then FactorSubcidio.
             ' SUBN keeps the part the factor takes off. Example: 100 before the factor, with
             ' factor 0.8, gives SUBS 80 and SUBN 20 before scaling by days.
-            ImpPgrProyecta2 = (((PgrProyecta - LimiteInferior2) * Porcentaje * Porcentaje2) + ISPT) * Espirit.gPARAMS02.FactorSubcidio
+            ImpPgrProyecta2 = (((PgrProyecta - LimiteInferior2) * Porcentaje * Porcentaje2) + ISPT) * gPARAMS02.FactorSubcidio
             Conc("SUBS").Total = ImpPgrProyecta2 / DiasProyecta * DiasNomina
             Conc("SUBN").Total = (((PgrProyecta - LimiteInferior2) * Porcentaje * Porcentaje2) + ISPT - ImpPgrProyecta2) / DiasProyecta * DiasNomina
 
@@ -403,7 +403,7 @@ Partial Public Class CLS_BRISATIX
             Dim GravableCiiT2 As Double
             Dim ImpuestoV86_2 As Double
 
-            Dim DiasProyecta As Double = Espirit.gPARAMS02.DiasProyecta
+            Dim DiasProyecta As Double = gPARAMS02.DiasProyecta
 
             PgrProyectaSinV86 = mTRABAJADOR.SueldoDiario * DiasProyecta
 
@@ -689,8 +689,8 @@ Partial Public Class CLS_BRISATIX
             Dim DiasCotizadosUV As Double
             Dim FaltasPeriodo As Double
 
-            SalarioMinimo = IIf(Conc("52").AplicaUma = "SI", Espirit.gPARAMS02.UMA_Diario, Espirit.gPARAMS02.SalarioMinimoDf)
-            SalarioMinimoUV = IIf(Conc("52").AplicaUma = "SI", Espirit.gPARAMS02.UMA_Diario, Espirit.gPARAMS02.SalarioMinimoDf)
+            SalarioMinimo = IIf(Conc("52").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+            SalarioMinimoUV = IIf(Conc("52").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
             Dim DiasDescontarDAUS As Double
 
@@ -719,7 +719,7 @@ Partial Public Class CLS_BRISATIX
 
             Dim PgoConfianza As Double = 0
 
-            If DiasMes = 31 And Mid(mPERIODO.Categoria, 1, 1) = "Q" And mPERIODO.IsMesFin And Mid(Trabajador.TipoTrabajador.Trim, 1, 1) = "C" And Espirit.gPARAMS02.PagoConfianza Then
+            If DiasMes = 31 And Mid(mPERIODO.Categoria, 1, 1) = "Q" And mPERIODO.IsMesFin And Mid(Trabajador.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                 PgoConfianza = 1
             End If
 
@@ -815,7 +815,7 @@ Partial Public Class CLS_BRISATIX
                     ' Compares the daily wage with the minimum wage even when UMA applies. At or
                     ' below it nothing is deducted from the worker, and the amount goes to PCOSM
                     ' instead.
-                    If Trabajador.SueldoDiario <= Espirit.gPARAMS02.SalarioMinimoDf Then
+                    If Trabajador.SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
 
                         mCONCEPTOS.Item("52").Total = 0
                         mCONCEPTOS.Item("PCOSM").Total = EnfPadronUV + PrestDinUV + Pensionados + IvsCesVejUV + IvsInvVida

@@ -65,7 +65,7 @@ Partial Public Class CLS_BRISATIX
                              ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                              ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                              ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
-                             ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
+                             ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoNomina
 
         Try
 
@@ -309,7 +309,7 @@ Partial Public Class CLS_BRISATIX
                                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                       ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                       ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
-                                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
+                                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoAguinaldo
 
         Try
 

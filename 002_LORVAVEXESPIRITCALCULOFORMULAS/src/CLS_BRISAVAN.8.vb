@@ -80,7 +80,7 @@ Partial Public Class CLS_BRISAVAN
         Dim dt_no_prima As New DataTable
         Try
 
-            Dim Conn As SqlConnection = New SqlConnection(LORVAVEX.ESPIRIT.MOD_GLOBAL.gCONFIG.CONN_STRING_SIST)
+            Dim Conn As SqlConnection = New SqlConnection(gCONFIG.CONN_STRING_SIST)
 
             Conn.Open()
             Dim Cmd_SP As SqlCommand = New SqlCommand()

@@ -525,7 +525,7 @@ Partial Public Class CLS_BRISAVAN
                 If .Item("12").Capturado Then
                     'solo sumamos los cuartos extras
                     If Not .Item("12").Cap1 = 0 Then
-                        .Item("12").Total = .Item("12").Cap1 * MOD_GLOBAL.gPARAMS02.CuartosExtras
+                        .Item("12").Total = .Item("12").Cap1 * gPARAMS02.CuartosExtras
                     End If
                 End If
                 .Item("PGR1").Total += .Item("12").Total

@@ -25,30 +25,30 @@ Public Class CLS_BRISAVAN_fin
             Dim mCONCEPTOSx As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim SueldoPagadoD As Double
 
-            If mCONCEPTOSx.Concepto("01").Capturado Then
-                If mCONCEPTOSx.Concepto("01").Cap1 <> 0 Then
-                    mCONCEPTOSx.Concepto("DVIG").Total = mCONCEPTOSx.Concepto("01").Cap1
-                    mCONCEPTOSx.Concepto("01").Total = mTRABAJADORx.SueldoDiario * mCONCEPTOSx.Concepto("01").Cap1
-                ElseIf mCONCEPTOSx.Concepto("01").Cap2 <> 0 Then
-                    mCONCEPTOSx.Concepto("01").Total = mCONCEPTOSx.Concepto("01").Cap2
+            If mCONCEPTOSx.Item("01").Capturado Then
+                If mCONCEPTOSx.Item("01").Cap1 <> 0 Then
+                    mCONCEPTOSx.Item("DVIG").Total = mCONCEPTOSx.Item("01").Cap1
+                    mCONCEPTOSx.Item("01").Total = mTRABAJADORx.SueldoDiario * mCONCEPTOSx.Item("01").Cap1
+                ElseIf mCONCEPTOSx.Item("01").Cap2 <> 0 Then
+                    mCONCEPTOSx.Item("01").Total = mCONCEPTOSx.Item("01").Cap2
                 Else
-                    mCONCEPTOSx.Concepto("01").Total = 0
+                    mCONCEPTOSx.Item("01").Total = 0
                 End If
             Else
-                mCONCEPTOSx.Concepto("01").Cap1 = mCONCEPTOSx.Concepto("DVIG").Total
-                mCONCEPTOSx.Concepto("01").Total = mTRABAJADORx.SueldoDiario * mCONCEPTOSx.Concepto("DVIG").Total
+                mCONCEPTOSx.Item("01").Cap1 = mCONCEPTOSx.Item("DVIG").Total
+                mCONCEPTOSx.Item("01").Total = mTRABAJADORx.SueldoDiario * mCONCEPTOSx.Item("DVIG").Total
             End If
             ' Salary has no exempt part; all of it is taxable and added to PGR1.
-            mCONCEPTOSx.Concepto("01").Exento = 0
-            mCONCEPTOSx.Concepto("01").Gravado = mCONCEPTOSx.Concepto("01").Total - mCONCEPTOSx.Concepto("01").Exento
+            mCONCEPTOSx.Item("01").Exento = 0
+            mCONCEPTOSx.Item("01").Gravado = mCONCEPTOSx.Item("01").Total - mCONCEPTOSx.Item("01").Exento
             '' ----------------
-            mCONCEPTOSx.Concepto("PGR1").Total += mCONCEPTOSx.Concepto("01").Total
+            mCONCEPTOSx.Item("PGR1").Total += mCONCEPTOSx.Item("01").Total
         Catch ex As Exception
             MessageBox.Show("p_01_SUELDO_ : " & ex.Message)
         End Try
     End Function
 
-    Public Overrides Function p_10_HORAS_EXTRAS_(ByVal mTRABAJADOR As FORMULAS.CLS_TRABAJADORc, ByVal mPERIODO As FORMULAS.CLS_PERIODO, ByVal mCONCEPTOS As FORMULAS.CLS_COLLECTION_CONCEPTOS, ByVal mCONCEPTOSHrs As FORMULAS.CLS_TIEMPoEXTRA_COLLECTION)
+    Public Overrides Function p_10_HORAS_EXTRAS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mCONCEPTOSHrs As CLS_TIEMPoEXTRA_COLLECTION)
         Try
             Dim mCONCEPTOSx As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim mTRABAJADORx As CLS_TRABAJADOR = mTRABAJADOR
@@ -62,17 +62,17 @@ Public Class CLS_BRISAVAN_fin
             ' div is taken from concept 10's hours only, yet it also sizes the exempt cap for
             ' concepts 17 and 18 below. Under 9 hours the cap is 5 minimum wages; from 9 hours on
             ' it is 10. With a minimum wage of 200 that is 1000 or 2000.
-            Dim div As Integer = IIf(mCONCEPTOSx.Concepto("10").Cap1 < 9, 1, 2)
-            If mCONCEPTOSx.Concepto("10").Capturado Then
+            Dim div As Integer = IIf(mCONCEPTOSx.Item("10").Cap1 < 9, 1, 2)
+            If mCONCEPTOSx.Item("10").Capturado Then
                 Dim SalarioMinimo As Double = GetSalarioMinimo_(mTRABAJADORx, mPERIODOx)
                 Dim TopeExento As Double = SalarioMinimo * 5 * div
                 ' Double-time hours: daily salary over an 8-hour day, times 2, times the hours in
                 ' Cap1. Example: 400 / 8 × 2 × 6 = 600.
-                mCONCEPTOSx.Concepto("10").Total = mTRABAJADORx.SueldoDiario / 8 * 2 * mCONCEPTOSx.Concepto("10").Cap1
+                mCONCEPTOSx.Item("10").Total = mTRABAJADORx.SueldoDiario / 8 * 2 * mCONCEPTOSx.Item("10").Cap1
                 ' At or below the minimum wage the whole amount is exempt and nothing is added to
                 ' PGR1.
                 If mTRABAJADORx.SueldoDiario <= SalarioMinimo Then
-                    mCONCEPTOSx("EX10").Total = mCONCEPTOSx.Concepto("10").Total
+                    mCONCEPTOSx("EX10").Total = mCONCEPTOSx.Item("10").Total
                     mCONCEPTOSx("10").Exento = mCONCEPTOSx("10").Total
                     mCONCEPTOSx("10").Gravado = mCONCEPTOSx("10").Total - mCONCEPTOSx("10").Exento
                 Else
@@ -92,11 +92,11 @@ Public Class CLS_BRISAVAN_fin
                     End If
                 End If
             End If
-            If mCONCEPTOSx.Concepto("11").Capturado Then
+            If mCONCEPTOSx.Item("11").Capturado Then
                 ' Triple-time hours have no exempt part. Example: 400 / 8 × 3 × 2 = 300, all
                 ' taxable.
-                mCONCEPTOSx.Concepto("11").Total = mTRABAJADORx.SueldoDiario / 8 * 3 * mCONCEPTOSx.Concepto("11").Cap1
-                mCONCEPTOSx("PGR1").Total += mCONCEPTOSx.Concepto("11").Total
+                mCONCEPTOSx.Item("11").Total = mTRABAJADORx.SueldoDiario / 8 * 3 * mCONCEPTOSx.Item("11").Cap1
+                mCONCEPTOSx("PGR1").Total += mCONCEPTOSx.Item("11").Total
                 mCONCEPTOSx("11").Exento = 0
                 mCONCEPTOSx("11").Gravado = mCONCEPTOSx("11").Total - mCONCEPTOSx("11").Exento
             End If
@@ -326,7 +326,7 @@ Public Class CLS_BRISAVAN_fin
     End Function
 
     ''CALCULO GENERAL DE AGUINALDO
-    Public Overrides Function p_30_AGUINALDO_(ByVal mTRABAJADOR As FORMULAS.CLS_TRABAJADORc, ByVal mPERIODO As FORMULAS.CLS_PERIODO, ByVal mCONCEPTOS As FORMULAS.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
+    Public Overrides Function p_30_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
         Try
             ''RECIBE LOS PARAMETROS TRABAJADOR,PERIODO y CONCEPTOS
             Dim mCONCEPTOSx As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -390,7 +390,7 @@ Public Class CLS_BRISAVAN_fin
             ' year, and never below 0. mANUALES is used without a Nothing check, so it must be
             ' supplied. Example: 200 × 30 = 6000; with 4500 used, 1500 is left.
             Dim Tope As Double = GetSalarioMinimo_(mTRABAJADOR, mPERIODO) * 30
-            Tope = Tope - mANUALES.Concepto("EX30").AcumuladoAnual
+            Tope = Tope - mANUALES.Item("EX30").AcumuladoAnual
             Tope = IIf(Tope < 0, 0, Tope)
 
             ' The taxable part goes to PGR2, not PGR1, so d_51_ISPT_ does not tax it.
@@ -497,9 +497,9 @@ Public Class CLS_BRISAVAN_fin
         ' This is computed before the Try, so an error here is not caught by this method.
         Dim TopeExento As Double = GetSalarioMinimo_(mTRABAJADORx, mPERIODO) * 90 * Math.Round(mTRABAJADORx.Antiguedad, 0)
         Try
-            Dim TotalGravadoFiniquito As Double = mCONCEPTOSx.Concepto("32").Total + _
-                                                  mCONCEPTOSx.Concepto("32A").Total + _
-                                                  mCONCEPTOSx.Concepto("33").Total
+            Dim TotalGravadoFiniquito As Double = mCONCEPTOSx.Item("32").Total + _
+                                                  mCONCEPTOSx.Item("32A").Total + _
+                                                  mCONCEPTOSx.Item("33").Total
             ' The whole taxable excess is booked on 32's Gravado; 32A and 33 Gravado are not set
             ' here. Example: 110000 against 90000 leaves 20000 taxable.
             If TotalGravadoFiniquito > TopeExento Then
@@ -608,13 +608,13 @@ Public Class CLS_BRISAVAN_fin
 
             'Obtengo los valores de salario minimo de los parametros generales
             Dim SalarioMinimoParamCp As Double = gPARAMS02.SalarioMinimoDf
-            If mCONCEPTOSx.Concepto("40").Capturado Then
-                mCONCEPTOSx.Concepto("40").Total = mCONCEPTOSx.Concepto("40").Cap1
+            If mCONCEPTOSx.Item("40").Capturado Then
+                mCONCEPTOSx.Item("40").Total = mCONCEPTOSx.Item("40").Cap1
 
                 mCONCEPTOSx("PGR1").Total += mCONCEPTOSx("40").Total
                 mCONCEPTOSx("PERC").Total += mCONCEPTOSx("40").Total
-                mCONCEPTOSx.Concepto("40").Exento = 0
-                mCONCEPTOSx.Concepto("40").Gravado = mCONCEPTOSx.Concepto("40").Total - mCONCEPTOSx.Concepto("40").Exento
+                mCONCEPTOSx.Item("40").Exento = 0
+                mCONCEPTOSx.Item("40").Gravado = mCONCEPTOSx.Item("40").Total - mCONCEPTOSx.Item("40").Exento
             Else
                 ' Types not listed keep a factor of 0.
                 Dim CpxPor As Double = 0
@@ -661,16 +661,16 @@ Public Class CLS_BRISAVAN_fin
                     Case "CA", "CB", "CC"
                         ' C types get SalarioMinimoDf × PremioPuntualidadCp for half of a 30-day
                         ' month, that is × 15.
-                        mCONCEPTOSx.Concepto("40").Total = SalarioMinimoParamCp * gPARAMS02.PremioPuntualidadCp * 30 / 2
+                        mCONCEPTOSx.Item("40").Total = SalarioMinimoParamCp * gPARAMS02.PremioPuntualidadCp * 30 / 2
 
                     Case "CD"
-                        mCONCEPTOSx.Concepto("40").Total = 0
+                        mCONCEPTOSx.Item("40").Total = 0
 
                     Case "CE"
-                        mCONCEPTOSx.Concepto("40").Total = SalarioMinimoParamCp * gPARAMS02.PremioPuntualidadCp * 30 / 2
+                        mCONCEPTOSx.Item("40").Total = SalarioMinimoParamCp * gPARAMS02.PremioPuntualidadCp * 30 / 2
 
                     Case "SA", "SAA", "SAB", "SB", "SBB", "SBF"
-                        mCONCEPTOSx.Concepto("40").Total = SalarioMinimoParamCp * CpxPor * 30 / 2
+                        mCONCEPTOSx.Item("40").Total = SalarioMinimoParamCp * CpxPor * 30 / 2
 
                     Case "SBA", "SBD", "SBE", "SBG"
                         ' Any F or S absence removes the bonus. P or incapacity days are taken off
@@ -678,17 +678,17 @@ Public Class CLS_BRISAVAN_fin
                         ' over the period's days. Example: 200 × 15 / 2 = 1500; 15 days with 2
                         ' missed gives 1500 / 15 × 13 = 1300.
                         If DiasFA > 0 Then
-                            mCONCEPTOSx.Concepto("40").Total = 0
+                            mCONCEPTOSx.Item("40").Total = 0
                         ElseIf DiasFNJ > 0 Or DiasInc > 0 Then
                             If DiasSuspension = 0 Then
                                 DiasSuspension = 15
                             End If
-                            mCONCEPTOSx.Concepto("40").Total = SalarioMinimo * CpxPor / 2 / mPERIODOx.Dias * (DiasSuspension - (DiasFNJ + DiasInc))
+                            mCONCEPTOSx.Item("40").Total = SalarioMinimo * CpxPor / 2 / mPERIODOx.Dias * (DiasSuspension - (DiasFNJ + DiasInc))
                         Else
                             If DiasSuspension = 0 Then
-                                mCONCEPTOSx.Concepto("40").Total = SalarioMinimo * CpxPor / 2
+                                mCONCEPTOSx.Item("40").Total = SalarioMinimo * CpxPor / 2
                             Else
-                                mCONCEPTOSx.Concepto("40").Total = SalarioMinimo * CpxPor / 2 / mPERIODOx.Dias * DiasSuspension
+                                mCONCEPTOSx.Item("40").Total = SalarioMinimo * CpxPor / 2 / mPERIODOx.Dias * DiasSuspension
                             End If
                         End If
 
@@ -697,25 +697,25 @@ Public Class CLS_BRISAVAN_fin
                 ' C types and the SA/SB group are then prorated by paid days (DVIG + DIAS + DPEND)
                 ' over the period's days. Example: 1500 / 15 × 10 = 1000.
                 If Mid(mTRABAJADORx.TipoTrabajador, 1, 1) = "C" Then
-                    mCONCEPTOSx.Concepto("40").Total = (mCONCEPTOSx.Concepto("40").Total / mPERIODOx.Dias) * _
-                                                    (mCONCEPTOSx.Concepto("DVIG").Total + _
-                                                     mCONCEPTOSx.Concepto("DIAS").Total + _
-                                                     mCONCEPTOSx.Concepto("DPEND").Total)
+                    mCONCEPTOSx.Item("40").Total = (mCONCEPTOSx.Item("40").Total / mPERIODOx.Dias) * _
+                                                    (mCONCEPTOSx.Item("DVIG").Total + _
+                                                     mCONCEPTOSx.Item("DIAS").Total + _
+                                                     mCONCEPTOSx.Item("DPEND").Total)
                 Else
 
                     Select Case mTRABAJADORx.TipoTrabajador.Trim
 
                         Case "SA", "SAA", "SAB", "SB", "SBB", "SBF"
-                            mCONCEPTOSx.Concepto("40").Total = (mCONCEPTOSx.Concepto("40").Total / mPERIODOx.Dias) * _
-                                                       (mCONCEPTOSx.Concepto("DVIG").Total + _
-                                                        mCONCEPTOSx.Concepto("DIAS").Total + _
-                                                        mCONCEPTOSx.Concepto("DPEND").Total)
+                            mCONCEPTOSx.Item("40").Total = (mCONCEPTOSx.Item("40").Total / mPERIODOx.Dias) * _
+                                                       (mCONCEPTOSx.Item("DVIG").Total + _
+                                                        mCONCEPTOSx.Item("DIAS").Total + _
+                                                        mCONCEPTOSx.Item("DPEND").Total)
                         Case "SBA", "SBD", "SBE", "SBG"
                             If DiasFA = 0 And DiasFNJ = 0 And DiasInc = 0 And DiasSuspension = 0 Then
-                                mCONCEPTOSx.Concepto("40").Total = (mCONCEPTOSx.Concepto("40").Total / mPERIODOx.Dias) * _
-                                                         (mCONCEPTOSx.Concepto("DVIG").Total + _
-                                                          mCONCEPTOSx.Concepto("DIAS").Total + _
-                                                          mCONCEPTOSx.Concepto("DPEND").Total)
+                                mCONCEPTOSx.Item("40").Total = (mCONCEPTOSx.Item("40").Total / mPERIODOx.Dias) * _
+                                                         (mCONCEPTOSx.Item("DVIG").Total + _
+                                                          mCONCEPTOSx.Item("DIAS").Total + _
+                                                          mCONCEPTOSx.Item("DPEND").Total)
                             End If
                     End Select
 
@@ -723,13 +723,13 @@ Public Class CLS_BRISAVAN_fin
 
                 ' With no days worked the bonus is 0, whatever the branch above produced.
                 If mTRABAJADORx.DiasTrabajados <= 0 Then
-                    mCONCEPTOSx.Concepto("40").Total = 0
+                    mCONCEPTOSx.Item("40").Total = 0
                 End If
                 ' The bonus has no exempt part and is added to both PGR1 and PERC.
                 mCONCEPTOSx("PGR1").Total += mCONCEPTOSx("40").Total
                 mCONCEPTOSx("PERC").Total += mCONCEPTOSx("40").Total
-                mCONCEPTOSx.Concepto("40").Exento = 0
-                mCONCEPTOSx.Concepto("40").Gravado = mCONCEPTOSx.Concepto("40").Total - mCONCEPTOSx.Concepto("40").Exento
+                mCONCEPTOSx.Item("40").Exento = 0
+                mCONCEPTOSx.Item("40").Gravado = mCONCEPTOSx.Item("40").Total - mCONCEPTOSx.Item("40").Exento
             End If
 
         Catch ex As Exception
@@ -759,27 +759,27 @@ Public Class CLS_BRISAVAN_fin
 
             'Obtengo los valores de salario minimo de los parametros generales
             Dim SalarioMinimoParamCp As Double = gPARAMS02.SalarioMinimoDf
-            If mCONCEPTOSx.Concepto("41").Cap1 <> 0 Or mCONCEPTOSx.Concepto("41").Capturado Then
-                mCONCEPTOSx.Concepto("41").Total = mCONCEPTOSx.Concepto("41").Cap1
+            If mCONCEPTOSx.Item("41").Cap1 <> 0 Or mCONCEPTOSx.Item("41").Capturado Then
+                mCONCEPTOSx.Item("41").Total = mCONCEPTOSx.Item("41").Cap1
 
                 mCONCEPTOSx("PGR1").Total += mCONCEPTOSx("41").Total
                 mCONCEPTOSx("PERC").Total += mCONCEPTOSx("41").Total
-                mCONCEPTOSx.Concepto("41").Exento = 0
-                mCONCEPTOSx.Concepto("41").Gravado = mCONCEPTOSx.Concepto("41").Total - mCONCEPTOSx.Concepto("41").Exento
-            ElseIf mCONCEPTOSx.Concepto("41").Cap2 <> 0 Then
-                mCONCEPTOSx.Concepto("41").Total = mCONCEPTOSx.Concepto("41").Cap2
+                mCONCEPTOSx.Item("41").Exento = 0
+                mCONCEPTOSx.Item("41").Gravado = mCONCEPTOSx.Item("41").Total - mCONCEPTOSx.Item("41").Exento
+            ElseIf mCONCEPTOSx.Item("41").Cap2 <> 0 Then
+                mCONCEPTOSx.Item("41").Total = mCONCEPTOSx.Item("41").Cap2
 
                 mCONCEPTOSx("PGR1").Total += mCONCEPTOSx("41").Total
                 mCONCEPTOSx("PERC").Total += mCONCEPTOSx("41").Total
-                mCONCEPTOSx.Concepto("41").Exento = 0
-                mCONCEPTOSx.Concepto("41").Gravado = mCONCEPTOSx.Concepto("41").Total - mCONCEPTOSx.Concepto("41").Exento
-            ElseIf mCONCEPTOSx.Concepto("41").Cap3 <> 0 Then
-                mCONCEPTOSx.Concepto("41").Total = mCONCEPTOSx.Concepto("41").Cap3
+                mCONCEPTOSx.Item("41").Exento = 0
+                mCONCEPTOSx.Item("41").Gravado = mCONCEPTOSx.Item("41").Total - mCONCEPTOSx.Item("41").Exento
+            ElseIf mCONCEPTOSx.Item("41").Cap3 <> 0 Then
+                mCONCEPTOSx.Item("41").Total = mCONCEPTOSx.Item("41").Cap3
 
                 mCONCEPTOSx("PGR1").Total += mCONCEPTOSx("41").Total
                 mCONCEPTOSx("PERC").Total += mCONCEPTOSx("41").Total
-                mCONCEPTOSx.Concepto("41").Exento = 0
-                mCONCEPTOSx.Concepto("41").Gravado = mCONCEPTOSx.Concepto("41").Total - mCONCEPTOSx.Concepto("41").Exento
+                mCONCEPTOSx.Item("41").Exento = 0
+                mCONCEPTOSx.Item("41").Gravado = mCONCEPTOSx.Item("41").Total - mCONCEPTOSx.Item("41").Exento
             Else
                 Dim CpxPor As Double = 0
                 Select Case mTRABAJADORx.TipoTrabajador.Trim
@@ -818,54 +818,54 @@ Public Class CLS_BRISAVAN_fin
                 Select Case mTRABAJADORx.TipoTrabajador.Trim
 
                     Case "CA", "CB", "CC"
-                        mCONCEPTOSx.Concepto("41").Total = SalarioMinimoParamCp * gPARAMS02.PremioAsistenciaCp * 30 / 2
+                        mCONCEPTOSx.Item("41").Total = SalarioMinimoParamCp * gPARAMS02.PremioAsistenciaCp * 30 / 2
 
                     Case "CD"
-                        mCONCEPTOSx.Concepto("41").Total = 0
+                        mCONCEPTOSx.Item("41").Total = 0
 
                     Case "CE"
-                        mCONCEPTOSx.Concepto("41").Total = SalarioMinimoParamCp * gPARAMS02.PremioAsistenciaCp * 30 / 2
+                        mCONCEPTOSx.Item("41").Total = SalarioMinimoParamCp * gPARAMS02.PremioAsistenciaCp * 30 / 2
 
                     Case "SA", "SAA", "SAB", "SB", "SBB", "SBF"
-                        mCONCEPTOSx.Concepto("41").Total = SalarioMinimoParamCp * CpxPor * 30 / 2
+                        mCONCEPTOSx.Item("41").Total = SalarioMinimoParamCp * CpxPor * 30 / 2
                     Case "SBA", "SBD", "SBE", "SBG"
                         If DiasFA > 0 Then
-                            mCONCEPTOSx.Concepto("41").Total = 0
+                            mCONCEPTOSx.Item("41").Total = 0
                         ElseIf DiasFNJ > 0 Or DiasInc > 0 Then
                             If DiasSuspension = 0 Then
                                 DiasSuspension = 15
                             End If
-                            mCONCEPTOSx.Concepto("41").Total = SalarioMinimo * CpxPor / 2 / mPERIODOx.Dias * (DiasSuspension - (DiasFNJ + DiasInc))
+                            mCONCEPTOSx.Item("41").Total = SalarioMinimo * CpxPor / 2 / mPERIODOx.Dias * (DiasSuspension - (DiasFNJ + DiasInc))
                         Else
                             If DiasSuspension = 0 Then
-                                mCONCEPTOSx.Concepto("41").Total = SalarioMinimo * CpxPor / 2
+                                mCONCEPTOSx.Item("41").Total = SalarioMinimo * CpxPor / 2
                             Else
-                                mCONCEPTOSx.Concepto("41").Total = SalarioMinimo * CpxPor / 2 / mPERIODOx.Dias * DiasSuspension
+                                mCONCEPTOSx.Item("41").Total = SalarioMinimo * CpxPor / 2 / mPERIODOx.Dias * DiasSuspension
                             End If
                         End If
 
                 End Select
 
                 If Mid(mTRABAJADORx.TipoTrabajador, 1, 1) = "C" Then
-                    mCONCEPTOSx.Concepto("41").Total = (mCONCEPTOSx.Concepto("41").Total / mPERIODOx.Dias) * _
-                                                    (mCONCEPTOSx.Concepto("DVIG").Total + _
-                                                     mCONCEPTOSx.Concepto("DIAS").Total + _
-                                                     mCONCEPTOSx.Concepto("DPEND").Total)
+                    mCONCEPTOSx.Item("41").Total = (mCONCEPTOSx.Item("41").Total / mPERIODOx.Dias) * _
+                                                    (mCONCEPTOSx.Item("DVIG").Total + _
+                                                     mCONCEPTOSx.Item("DIAS").Total + _
+                                                     mCONCEPTOSx.Item("DPEND").Total)
                 Else
 
                     Select Case mTRABAJADORx.TipoTrabajador.Trim
 
                         Case "SA", "SAA", "SAB", "SB", "SBB", "SBF"
-                            mCONCEPTOSx.Concepto("41").Total = (mCONCEPTOSx.Concepto("41").Total / mPERIODOx.Dias) * _
-                                                       (mCONCEPTOSx.Concepto("DVIG").Total + _
-                                                        mCONCEPTOSx.Concepto("DIAS").Total + _
-                                                        mCONCEPTOSx.Concepto("DPEND").Total)
+                            mCONCEPTOSx.Item("41").Total = (mCONCEPTOSx.Item("41").Total / mPERIODOx.Dias) * _
+                                                       (mCONCEPTOSx.Item("DVIG").Total + _
+                                                        mCONCEPTOSx.Item("DIAS").Total + _
+                                                        mCONCEPTOSx.Item("DPEND").Total)
                         Case "SBA", "SBD", "SBE", "SBG"
                             If DiasFA = 0 And DiasFNJ = 0 And DiasInc = 0 And DiasSuspension = 0 Then
-                                mCONCEPTOSx.Concepto("41").Total = (mCONCEPTOSx.Concepto("41").Total / mPERIODOx.Dias) * _
-                                                         (mCONCEPTOSx.Concepto("DVIG").Total + _
-                                                          mCONCEPTOSx.Concepto("DIAS").Total + _
-                                                          mCONCEPTOSx.Concepto("DPEND").Total)
+                                mCONCEPTOSx.Item("41").Total = (mCONCEPTOSx.Item("41").Total / mPERIODOx.Dias) * _
+                                                         (mCONCEPTOSx.Item("DVIG").Total + _
+                                                          mCONCEPTOSx.Item("DIAS").Total + _
+                                                          mCONCEPTOSx.Item("DPEND").Total)
                             End If
 
                     End Select
@@ -873,13 +873,13 @@ Public Class CLS_BRISAVAN_fin
                 End If
 
                 If mTRABAJADORx.DiasTrabajados <= 0 Then
-                    mCONCEPTOSx.Concepto("41").Total = 0
+                    mCONCEPTOSx.Item("41").Total = 0
                 End If
 
                 mCONCEPTOSx("PGR1").Total += mCONCEPTOSx("41").Total
                 mCONCEPTOSx("PERC").Total += mCONCEPTOSx("41").Total
-                mCONCEPTOSx.Concepto("41").Exento = 0
-                mCONCEPTOSx.Concepto("41").Gravado = mCONCEPTOSx.Concepto("41").Total - mCONCEPTOSx.Concepto("41").Exento
+                mCONCEPTOSx.Item("41").Exento = 0
+                mCONCEPTOSx.Item("41").Gravado = mCONCEPTOSx.Item("41").Total - mCONCEPTOSx.Item("41").Exento
             End If
 
 
@@ -905,7 +905,7 @@ Public Class CLS_BRISAVAN_fin
             Dim TopeExento As Double = SalarioMinimo * 30.4166 * 10 * 0.13
             TopeExento = TopeExento / 2
             Dim DiasQuincena As Integer = mPERIODOx.Dias
-            Dim DiasTrab As Integer = mCONCEPTOSx.Concepto("DVIG").Total
+            Dim DiasTrab As Integer = mCONCEPTOSx.Item("DVIG").Total
 
             Dim PorTrab As Double
             If mTRABAJADORx.TipoTrabajador.Trim = "SA" Or _
@@ -959,17 +959,17 @@ Public Class CLS_BRISAVAN_fin
 
             ' CE gets no savings fund, and 67 and 67A are written only for other types.
             If mTRABAJADORx.TipoTrabajador.Trim = "CE" Then
-                mCONCEPTOSx.Concepto("42").Total = 0
-                mCONCEPTOSx.Concepto("EX42").Total = 0
+                mCONCEPTOSx.Item("42").Total = 0
+                mCONCEPTOSx.Item("EX42").Total = 0
             Else
                 ' The same amount goes to 42, 67A and 67; d_71 later reads 67.
-                mCONCEPTOSx.Concepto("42").Total = FondoAhorroTrabCal
-                mCONCEPTOSx.Concepto("67A").Total = FondoAhorroTrabCal
-                mCONCEPTOSx.Concepto("67").Total = FondoAhorroTrabCal
-                mCONCEPTOSx.Concepto("EX42").Total = FondoAhorroTrabCal
+                mCONCEPTOSx.Item("42").Total = FondoAhorroTrabCal
+                mCONCEPTOSx.Item("67A").Total = FondoAhorroTrabCal
+                mCONCEPTOSx.Item("67").Total = FondoAhorroTrabCal
+                mCONCEPTOSx.Item("EX42").Total = FondoAhorroTrabCal
                 mCONCEPTOSx("EXEN").Total += mCONCEPTOSx("EX42").Total
-                mCONCEPTOSx.Concepto("42").Exento = FondoAhorroTrabCal
-                mCONCEPTOSx.Concepto("42").Gravado = mCONCEPTOSx.Concepto("42").Total - mCONCEPTOSx.Concepto("42").Exento
+                mCONCEPTOSx.Item("42").Exento = FondoAhorroTrabCal
+                mCONCEPTOSx.Item("42").Gravado = mCONCEPTOSx.Item("42").Total - mCONCEPTOSx.Item("42").Exento
             End If
 
 
@@ -1000,7 +1000,7 @@ Public Class CLS_BRISAVAN_fin
             Dim mTRABAJADORx As CLS_TRABAJADORc = mTRABAJADOR
             Dim mCONCEPTOSx As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
-            Dim DiasTrabajados As Integer = mCONCEPTOSx.Concepto("DVIG").Total
+            Dim DiasTrabajados As Integer = mCONCEPTOSx.Item("DVIG").Total
 
             Dim SalarioMinimo As Double = GetSalarioMinimo_(mTRABAJADOR, mPERIODO)
             ' Ceiling for the computed voucher: 15.2 minimum wages, rounded to a whole amount.
@@ -1016,9 +1016,9 @@ Public Class CLS_BRISAVAN_fin
 
             ' A captured Cap1 is the amount and skips the type rules and proration, but not the
             ' rounding or the exempt split.
-            If mCONCEPTOSx.Concepto("45").Capturado Then
-                If mCONCEPTOSx.Concepto("45").Cap1 <> 0 Then
-                    TotalCalculoVD = mCONCEPTOSx.Concepto("45").Cap1
+            If mCONCEPTOSx.Item("45").Capturado Then
+                If mCONCEPTOSx.Item("45").Cap1 <> 0 Then
+                    TotalCalculoVD = mCONCEPTOSx.Item("45").Cap1
                 Else
                     TotalCalculoVD = 0
                 End If
@@ -1069,7 +1069,7 @@ Public Class CLS_BRISAVAN_fin
                    mTRABAJADOR.TipoTrabajador.Trim <> "SBG" And _
                    mTRABAJADOR.TipoTrabajador.Trim <> "CB" Then
                     ValesDespensaPorcentaje = gPARAMS02.ValesDespensaCp
-                    TotalCalculoVD = mCONCEPTOSx.Concepto("01").Total * ValesDespensaPorcentaje
+                    TotalCalculoVD = mCONCEPTOSx.Item("01").Total * ValesDespensaPorcentaje
                 ElseIf mTRABAJADOR.TipoTrabajador.Trim = "CB" Then
                     TotalCalculoVD = TopeExento / 15 * DiasTrabajados
                 End If
@@ -1112,22 +1112,22 @@ Public Class CLS_BRISAVAN_fin
                 TotalCalculoVD = Decimal.Truncate(New Decimal(TotalCalculoVD))
             End If
             ''HASTA AQUI TERMINA EL CALCULO DE LA PERCEPCION
-            mCONCEPTOSx.Concepto("45").Total = TotalCalculoVD
-            mCONCEPTOSx.Concepto("68").Total = TotalCalculoVD
+            mCONCEPTOSx.Item("45").Total = TotalCalculoVD
+            mCONCEPTOSx.Item("68").Total = TotalCalculoVD
 
             ''ASIENTO MANUAL EXENTO DESPENSA        
             TopeExento = SalarioMinimo * 30.4 / 2
             ' The exempt part uses a second ceiling of half a 30.4-day month. Example: 200 × 30.4
             ' / 2 = 3040. Any excess goes to PGR1.
             Dim ExentoValesDespensa As Double
-            ExentoValesDespensa = IIf(mCONCEPTOSx.Concepto("45").Total <= TopeExento, mCONCEPTOSx.Concepto("45").Total, TopeExento)
+            ExentoValesDespensa = IIf(mCONCEPTOSx.Item("45").Total <= TopeExento, mCONCEPTOSx.Item("45").Total, TopeExento)
 
             mCONCEPTOSx("EX49").Total = ExentoValesDespensa
             mCONCEPTOSx("EXEN").Total += mCONCEPTOSx("EX49").Total
             mCONCEPTOSx("PGR1").Total += (mCONCEPTOSx("45").Total - mCONCEPTOSx("EX49").Total)
 
-            mCONCEPTOSx.Concepto("49").Exento = ExentoValesDespensa
-            mCONCEPTOSx.Concepto("49").Gravado = mCONCEPTOSx.Concepto("49").Total - mCONCEPTOSx.Concepto("49").Exento
+            mCONCEPTOSx.Item("49").Exento = ExentoValesDespensa
+            mCONCEPTOSx.Item("49").Gravado = mCONCEPTOSx.Item("49").Total - mCONCEPTOSx.Item("49").Exento
 
 
         Catch ex As Exception
@@ -1250,8 +1250,8 @@ Public Class CLS_BRISAVAN_fin
             calculoReglamento86PTU.CalculoReglamento113_(RegPtuBase)
 
             'aguinaldo***************************************************
-            If mCONCEPTOSx.Concepto("30").Reglamento = 86 Then 'APLICA REGLAMENTO 86
-                PgrAg = (mCONCEPTOSx.Concepto("30").Total - mCONCEPTOSx.Concepto("EX30").Total)
+            If mCONCEPTOSx.Item("30").Reglamento = 86 Then 'APLICA REGLAMENTO 86
+                PgrAg = (mCONCEPTOSx.Item("30").Total - mCONCEPTOSx.Item("EX30").Total)
 
                 ' The taxable bonus is turned into a monthly share (/ 365 × 30.4), added to the
                 ' reference income and taxed. The extra tax divided by the share gives a rate,
@@ -1274,9 +1274,9 @@ Public Class CLS_BRISAVAN_fin
             End If
             '******************************************************
             'inicamos prima vacacional
-            If mCONCEPTOSx.Concepto("21").Reglamento = 86 Then 'APLICA REGLAMENTO 86
+            If mCONCEPTOSx.Item("21").Reglamento = 86 Then 'APLICA REGLAMENTO 86
                 ' The same method is applied to the vacation premium (21 minus EX21).
-                PpvG = (mCONCEPTOSx.Concepto("21").Total - mCONCEPTOSx.Concepto("EX21").Total)
+                PpvG = (mCONCEPTOSx.Item("21").Total - mCONCEPTOSx.Item("EX21").Total)
 
                 DiasGrav2 = PpvG / 365 * 30.4
                 PpvExento = RegPtuBase + DiasGrav2
@@ -1294,7 +1294,7 @@ Public Class CLS_BRISAVAN_fin
             End If
 
 
-            mCONCEPTOSx.Concepto("51B").Total = (AguinaldoGravadoImp + AguinaldoGravadoPPV)
+            mCONCEPTOSx.Item("51B").Total = (AguinaldoGravadoImp + AguinaldoGravadoPPV)
         Catch ex As Exception
             MessageBox.Show("CLS_FLAMENCO.d__REGLAMENTO_86_ : " & ex.Message)
         End Try
@@ -1329,11 +1329,11 @@ Public Class CLS_BRISAVAN_fin
 
             Porcentaje = calculoRegalmento79Vaca.ISPT / RegPtuBase
 
-            PgrAg = mCONCEPTOSx.Concepto("PGR3").Total
+            PgrAg = mCONCEPTOSx.Item("PGR3").Total
             impuestoR79 = PgrAg * Porcentaje
 
 
-            mCONCEPTOSx.Concepto("51C").Total = impuestoR79
+            mCONCEPTOSx.Item("51C").Total = impuestoR79
         Catch ex As Exception
             MessageBox.Show("CLS_FLAMENCO.d_51xx_REGLAMENTO_79_ : " & ex.Message)
         End Try
@@ -1356,14 +1356,14 @@ Public Class CLS_BRISAVAN_fin
 
             ' Concept 68 mirrors the vouchers in 45. A captured nonzero Cap1 sets both 68 and 45;
             ' captured with Cap1 at 0, both stay as they are.
-            If mCONCEPTOSx.Concepto("68").Capturado Then
-                If mCONCEPTOSx.Concepto("68").Cap1 <> 0 Then
-                    mCONCEPTOSx.Concepto("68").Total = mCONCEPTOSx.Concepto("68").Cap1
-                    mCONCEPTOSx.Concepto("45").Total = mCONCEPTOSx.Concepto("68").Cap1
+            If mCONCEPTOSx.Item("68").Capturado Then
+                If mCONCEPTOSx.Item("68").Cap1 <> 0 Then
+                    mCONCEPTOSx.Item("68").Total = mCONCEPTOSx.Item("68").Cap1
+                    mCONCEPTOSx.Item("45").Total = mCONCEPTOSx.Item("68").Cap1
                 End If
 
             Else
-                mCONCEPTOSx.Concepto("68").Total = mCONCEPTOSx.Concepto("45").Total
+                mCONCEPTOSx.Item("68").Total = mCONCEPTOSx.Item("45").Total
             End If
         Catch ex As Exception
             MessageBox.Show("d_68_VALES_DESPENSA_ : " & ex.Message)
@@ -1388,23 +1388,23 @@ Public Class CLS_BRISAVAN_fin
             ' Counts as captured when Cap1 is nonzero or Capturado is set; after that, Cap2 or
             ' Cap3 is used. Otherwise the yearly 67 is doubled, the yearly 71 added and this
             ' period's 67 doubled. Example: 5000 × 2 + 0 + 780 × 2 = 11560.
-            If mCONCEPTOSx.Concepto("71").Cap1 <> 0 Or mCONCEPTOSx.Concepto("71").Capturado Then
-                mCONCEPTOSx.Concepto("71").Total = mCONCEPTOSx.Concepto("71").Cap1
-            ElseIf mCONCEPTOSx.Concepto("71").Cap2 <> 0 Then
-                mCONCEPTOSx.Concepto("71").Total = mCONCEPTOSx.Concepto("71").Cap2
-            ElseIf mCONCEPTOSx.Concepto("71").Cap3 <> 0 Then
-                mCONCEPTOSx.Concepto("71").Total = mCONCEPTOSx.Concepto("71").Cap3
+            If mCONCEPTOSx.Item("71").Cap1 <> 0 Or mCONCEPTOSx.Item("71").Capturado Then
+                mCONCEPTOSx.Item("71").Total = mCONCEPTOSx.Item("71").Cap1
+            ElseIf mCONCEPTOSx.Item("71").Cap2 <> 0 Then
+                mCONCEPTOSx.Item("71").Total = mCONCEPTOSx.Item("71").Cap2
+            ElseIf mCONCEPTOSx.Item("71").Cap3 <> 0 Then
+                mCONCEPTOSx.Item("71").Total = mCONCEPTOSx.Item("71").Cap3
             Else
                 '(67 x 2) + el acumulado del 71
-                mCONCEPTOSx.Concepto("71").Total = (mACUMULADOSx.Concepto("67").AcumuladoAnual * 2) + mACUMULADOSx.Concepto("71").AcumuladoAnual
+                mCONCEPTOSx.Item("71").Total = (mACUMULADOSx.Item("67").AcumuladoAnual * 2) + mACUMULADOSx.Item("71").AcumuladoAnual
                 'Agregar el de este mes
-                mCONCEPTOSx.Concepto("71").Total += (mCONCEPTOSx.Concepto("67").Total * 2)
+                mCONCEPTOSx.Item("71").Total += (mCONCEPTOSx.Item("67").Total * 2)
             End If
 
             ' A positive total is turned negative so it works as a deduction; a value that is
             ' already negative is kept.
-            If mCONCEPTOSx.Concepto("71").Total > 0 Then
-                mCONCEPTOSx.Concepto("71").Total *= -1
+            If mCONCEPTOSx.Item("71").Total > 0 Then
+                mCONCEPTOSx.Item("71").Total *= -1
             End If
 
         Catch ex As Exception
@@ -1430,7 +1430,7 @@ Public Class CLS_BRISAVAN_fin
             mPERIODOx = mPERIODO
 
             mCONCEPTOSx = mCONCEPTOS
-            mCONCEPTOx = mCONCEPTOSx.Concepto("DVIG")
+            mCONCEPTOx = mCONCEPTOSx.Item("DVIG")
 
             If mCONCEPTOx.Capturado Then
                 If mCONCEPTOx.Cap1 <> 0 Then
@@ -1454,25 +1454,25 @@ Public Class CLS_BRISAVAN_fin
                     mPERIODOx.IsMesFin Then
                         If (mPERIODOx.Dias = 13 And mTRABAJADORx.DiasTrabajados = 13) Or _
                            (mPERIODOx.Dias = 14 And mTRABAJADORx.DiasTrabajados = 14) Then
-                            mCONCEPTOSx.Concepto("DVIG").Total = 15 - mCONCEPTOSx.Concepto("DIAS").Total
+                            mCONCEPTOSx.Item("DVIG").Total = 15 - mCONCEPTOSx.Item("DIAS").Total
                         ElseIf mPERIODOx.Dias >= 15 And mTRABAJADORx.DiasTrabajados > 15 Then
-                            mCONCEPTOSx.Concepto("DVIG").Total = 15 - mCONCEPTOSx.Concepto("DIAS").Total
+                            mCONCEPTOSx.Item("DVIG").Total = 15 - mCONCEPTOSx.Item("DIAS").Total
                         Else
                             ' A short period that is partly worked gets the missing days added.
                             ' Example: a 13-day period with 10 days worked gives 10 + 2 − DIAS.
                             If mPERIODOx.Dias <> 15 And _
                                 mTRABAJADORx.DiasTrabajados > 0 Then
                                 DiasPA = 15 - mPERIODOx.Dias
-                                mCONCEPTOSx.Concepto("DVIG").Total = (mTRABAJADORx.DiasTrabajados + DiasPA) - mCONCEPTOSx.Concepto("DIAS").Total
+                                mCONCEPTOSx.Item("DVIG").Total = (mTRABAJADORx.DiasTrabajados + DiasPA) - mCONCEPTOSx.Item("DIAS").Total
                             Else
-                                mCONCEPTOSx.Concepto("DVIG").Total = mTRABAJADORx.DiasTrabajados - mCONCEPTOSx.Concepto("DIAS").Total
+                                mCONCEPTOSx.Item("DVIG").Total = mTRABAJADORx.DiasTrabajados - mCONCEPTOSx.Item("DIAS").Total
                             End If
                         End If
                     Else
-                        mCONCEPTOSx.Concepto("DVIG").Total = mTRABAJADORx.DiasTrabajados - mCONCEPTOSx.Concepto("DIAS").Total
+                        mCONCEPTOSx.Item("DVIG").Total = mTRABAJADORx.DiasTrabajados - mCONCEPTOSx.Item("DIAS").Total
                     End If
                 Else
-                    mCONCEPTOSx.Concepto("DVIG").Total = mTRABAJADORx.DiasTrabajados - mCONCEPTOSx.Concepto("DIAS").Total
+                    mCONCEPTOSx.Item("DVIG").Total = mTRABAJADORx.DiasTrabajados - mCONCEPTOSx.Item("DIAS").Total
                 End If
             End If
         Catch ex As Exception
@@ -1504,14 +1504,14 @@ Public Class CLS_BRISAVAN_fin
             Antiguedad = Math.Round(mTRABAJADORx.Antiguedad, 0)
             SalMin = GetSalarioMinimo_(mTRABAJADORx, mPERIODO)
             TopeExento = SalMin * 90 * Antiguedad
-            TotalGravadoFiniquito = mCONCEPTOSx.Concepto("32").Total + _
-                                    mCONCEPTOSx.Concepto("32A").Total + _
-                                     mCONCEPTOSx.Concepto("33").Total
+            TotalGravadoFiniquito = mCONCEPTOSx.Item("32").Total + _
+                                    mCONCEPTOSx.Item("32A").Total + _
+                                     mCONCEPTOSx.Item("33").Total
             ' 32B counts toward whether the ceiling is exceeded, but it gets no exempt share.
-            TotalGravadoFiniquito += mCONCEPTOSx.Concepto("32B").Total
-            Ind90D = mCONCEPTOSx.Concepto("32").Total
-            Ind90DAtg = mCONCEPTOSx.Concepto("32A").Total
-            PrimaAntig = mCONCEPTOSx.Concepto("33").Total
+            TotalGravadoFiniquito += mCONCEPTOSx.Item("32B").Total
+            Ind90D = mCONCEPTOSx.Item("32").Total
+            Ind90DAtg = mCONCEPTOSx.Item("32A").Total
+            PrimaAntig = mCONCEPTOSx.Item("33").Total
             Exento90D = 0
             Exento90DAtg = 0
             ExentoPrimaAntig = 0
@@ -1543,15 +1543,15 @@ Public Class CLS_BRISAVAN_fin
                     End If
                 End If
             End If
-            mCONCEPTOSx.Concepto("EX32").Total = Exento90D
+            mCONCEPTOSx.Item("EX32").Total = Exento90D
             mCONCEPTOSx("EX32").Total += Exento90DAtg
             mCONCEPTOSx("EX32").Total += ExentoPrimaAntig
-            mCONCEPTOSx.Concepto("32").Exento = Exento90D
-            mCONCEPTOSx.Concepto("32A").Exento = Exento90DAtg
-            mCONCEPTOSx.Concepto("33").Exento = ExentoPrimaAntig
-            mCONCEPTOSx.Concepto("32").Gravado = mCONCEPTOSx.Concepto("32").Total - mCONCEPTOSx.Concepto("32").Exento
-            mCONCEPTOSx.Concepto("32A").Gravado = mCONCEPTOSx.Concepto("32A").Total - mCONCEPTOSx.Concepto("32A").Exento
-            mCONCEPTOSx.Concepto("33").Gravado = mCONCEPTOSx.Concepto("33").Total - mCONCEPTOSx.Concepto("33").Exento
+            mCONCEPTOSx.Item("32").Exento = Exento90D
+            mCONCEPTOSx.Item("32A").Exento = Exento90DAtg
+            mCONCEPTOSx.Item("33").Exento = ExentoPrimaAntig
+            mCONCEPTOSx.Item("32").Gravado = mCONCEPTOSx.Item("32").Total - mCONCEPTOSx.Item("32").Exento
+            mCONCEPTOSx.Item("32A").Gravado = mCONCEPTOSx.Item("32A").Total - mCONCEPTOSx.Item("32A").Exento
+            mCONCEPTOSx.Item("33").Gravado = mCONCEPTOSx.Item("33").Total - mCONCEPTOSx.Item("33").Exento
         Catch ex As Exception
             MessageBox.Show("c_EXENTOS_INDEMNIZACION_ : " & ex.Message)
         End Try

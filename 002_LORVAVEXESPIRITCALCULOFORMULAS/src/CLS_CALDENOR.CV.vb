@@ -120,7 +120,7 @@ Partial Public Class CLS_CALDENOR_CV
                         If .Activo And .CategoriaFactor = "S" Then
                             ' 16 days of the daily base, UMA when AplicaUma is "SI" and minimum
                             ' wage otherwise. With a base of 100 that is 1600.
-                            mtobillete = IIf(mCONCEPTOS.Item("08A").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                            mtobillete = IIf(mCONCEPTOS.Item("08A").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                             Dim mmonto = mtobillete * 16
 
                             ' Concept 31 must already be calculated, since the amount paid here is
@@ -215,7 +215,7 @@ Partial Public Class CLS_CALDENOR_CV
                             _SEMANAANT = _HE_.Semana
                         Next
                         _SEMANAANT = 0
-                        mEXENTADOS = IIf(.Item("10").Exento_UMA, MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                        mEXENTADOS = IIf(.Item("10").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                         '==============================================================
 
 
@@ -435,7 +435,7 @@ Partial Public Class CLS_CALDENOR_CV
                 With mTRABAJADOR
                     If Horas > 0 Then
                         '-> Obtenemos el monto maximo a exentar por los dias sin cobrar.
-                        mTOPE = IIf(ExentoUMA, MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                        mTOPE = IIf(ExentoUMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                         Dim mHORASMAXIMAS As Double = IIf(Mid(mPERIODO.Categoria, 1, 1) = "Q", 10, 5)
                         ' The exempt limit is 5 times the daily base, or 10 times for "Q" periods.
                         ' With a base of 100 that is 500, or 1000 for "Q".
@@ -445,7 +445,7 @@ Partial Public Class CLS_CALDENOR_CV
                         mPAGO(0) = (.SueldoDiario / 8) * 2 * Horas
                         ' At or below the minimum wage, the whole payment is exempt. Above it,
                         ' half is exempt, up to the limit.
-                        If .SueldoDiario <= MOD_GLOBAL.gPARAMS02.SalarioMinimoDf Then
+                        If .SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                             mPAGO(1) = mPAGO(0) 'No tiene grabado 
                             mPAGO(3) = mPAGO(0) 'Actualizacion de los exentos
                         Else '================ PERCEPCION MAYOR AL SALARIO MINIMO =========================================
@@ -492,13 +492,13 @@ Partial Public Class CLS_CALDENOR_CV
                 With mTRABAJADOR
                     If Horas > 0 Then
                         '-> Obtenemos el monto maximo a exentar por los dias sin cobrar.
-                        mTOPE = IIf(ExentoUMA, MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                        mTOPE = IIf(ExentoUMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                         Dim mHORASMAXIMAS As Double = 5
                         mTOPE = mTOPE * mHORASMAXIMAS
                         ' Fixed hours use daily / 7 and a limit of 5 times the base, even for "Q"
                         ' periods. A daily salary of 350 and 3 hours gives 50 * 2 * 3 = 300.
                         mPAGO(0) = (.SueldoDiario / 7) * 2 * Horas
-                        If .SueldoDiario <= MOD_GLOBAL.gPARAMS02.SalarioMinimoDf Then
+                        If .SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                             mPAGO(1) = mPAGO(0) 'No tiene grabado 
                             mPAGO(3) = mPAGO(0) 'Actualizacion de los exentos
                         Else '================ PERCEPCION MAYOR AL SALARIO MINIMO =========================================

@@ -68,7 +68,7 @@ Partial Public Class CLS_CALDENOR2
                 ' The Reglamento of concept 29 picks how income tax is withheld: 80 uses the ISPT
                 ' table or a projection, and 86 uses d_51x_REGLAMENTO_86_. Any other value
                 ' withholds no tax, yet alimony, deductions and net pay still run.
-                If mCONCEPTOS.Coleccion("29").Reglamento = 80 Then
+                If mCONCEPTOS.Item("29").Reglamento = 80 Then
 
                     ' Table code "99", after trimming, selects projected tax, with the method
                     ' taken from gPARAMS02.ISPTProyectaPeriodo. A setting other than 1, 2 or 3
@@ -87,7 +87,7 @@ Partial Public Class CLS_CALDENOR2
                         Call d_51_ISPT_SegunTabla(mTRABAJADOR, mPERIODO, mCONCEPTOS) 'ISPT X TABLA
                     End If
 
-                ElseIf mCONCEPTOS.Coleccion("29").Reglamento = 86 Then
+                ElseIf mCONCEPTOS.Item("29").Reglamento = 86 Then
 
                     Call d_51x_REGLAMENTO_86_(mTRABAJADOR, mPERIODO, mCONCEPTOS)
                 End If
@@ -102,7 +102,7 @@ Partial Public Class CLS_CALDENOR2
             MessageBox.Show("ProcesarCalculoPeriodoEspecial : " & ex.Message)
         End Try
     End Sub
-    Public Sub ProcesarCalculoContingencia(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION, mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoContingencia
+    Public Sub ProcesarCalculoContingencia(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION, mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, mANUALES As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.ProcesarCalculoContingencia
         Try
             If mTRABAJADOR.CalcularNomina = True Then
             End If
@@ -112,7 +112,7 @@ Partial Public Class CLS_CALDENOR2
         End Try
     End Sub
 
-    Public Sub ProcesarCalculoEspecial2(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION, mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoEspecial2
+    Public Sub ProcesarCalculoEspecial2(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION, mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, mANUALES As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.ProcesarCalculoEspecial2
         Try
             If mTRABAJADOR.CalcularNomina = True Then
             End If

@@ -19,8 +19,8 @@ Partial Public Class CLS_CALDENOR2
                 Dim cTrabajador As CLS_TRABAJADORc = mTRABAJADOR
                 Dim cConceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
                 Dim cAcumulados As CLS_COLLECTION_CONCEPTOS = mANUALES
-                Dim mUMA As Double = IIf(cConceptos("45").AplicaUma = "SI", LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
-                Dim mUMAExento As Double = IIf(mCONCEPTOS("45").Exento_UMA, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                Dim mUMA As Double = IIf(cConceptos("45").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                Dim mUMAExento As Double = IIf(mCONCEPTOS("45").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                 ' The period cap is the daily rate times period days plus DPEND, e.g. 100 × (15 +
                 ' 1) = 1600.
                 Dim mTopeVales As Double = (mUMA * (cPeriodo.Dias + cConceptos("DPEND").Total))
@@ -72,10 +72,10 @@ Partial Public Class CLS_CALDENOR2
                         ' Category "S" uses the ValesDespensaSc amount over calendar days; any
                         ' other category uses ValesDespensaCc over 30.
                         If cTrabajador.CategoriaFactor.Trim = "S" Then
-                            mValor = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.ValesDespensaSc
+                            mValor = gPARAMS02.ValesDespensaSc
                             mDiasMes = System.DateTime.DaysInMonth(Year(cPeriodo.FechaInicial), Month(cPeriodo.FechaInicial))
                         Else
-                            mValor = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.ValesDespensaCc
+                            mValor = gPARAMS02.ValesDespensaCc
                             mDiasMes = 30
                         End If
                         Vales = (mValor / mDiasMes) * mDias
@@ -140,7 +140,7 @@ Partial Public Class CLS_CALDENOR2
                 mTotal = mActual + mAcumulado
 
 
-                Dim mUMA As Double = IIf(cConceptos("45A").AplicaUma = "SI", LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                Dim mUMA As Double = IIf(cConceptos("45A").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                 Dim mTopeVales As Double = (mUMA * mActual)
 
                 If cConceptos("45A").Capturado = True Then 'Se Valida si se Captura
@@ -157,7 +157,7 @@ Partial Public Class CLS_CALDENOR2
                     'Clave Compania 
                     If cTrabajador.ClaveCompania.Trim = "006" Then
                         If cTrabajador.CategoriaFactor.Trim = "C" Then
-                            mUMA = IIf(cConceptos("45A").AplicaUma = "SI", LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                            mUMA = IIf(cConceptos("45A").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
                             mTopeVales = (mUMA * mActual)
                             ' The amount is 10% of daily salary per day, capped at the daily rate
@@ -192,7 +192,7 @@ Partial Public Class CLS_CALDENOR2
                 ' Subsidio_Incap at zero skips the concept entirely. A value of 1 makes it fully
                 ' taxable, 2 fully exempt, and any other nonzero value leaves Exento and Gravado
                 ' as they were.
-                If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.Subsidio_Incap <> 0 Then
+                If gPARAMS02.Subsidio_Incap <> 0 Then
 
                     If cConceptos("46").Cap1 <> 0 Then
 
@@ -208,12 +208,12 @@ Partial Public Class CLS_CALDENOR2
                         cConceptos("46").Total = cConceptos("46").Cap3
                     End If
 
-                    If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.Subsidio_Incap = 1 Then
+                    If gPARAMS02.Subsidio_Incap = 1 Then
                         cConceptos("46").Exento = 0
                         cConceptos("46").Gravado = cConceptos("46").Total
                     End If
 
-                    If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.Subsidio_Incap = 2 Then
+                    If gPARAMS02.Subsidio_Incap = 2 Then
                         cConceptos("46").Exento = cConceptos("46").Total
                         cConceptos("46").Gravado = 0
                     End If
@@ -461,7 +461,7 @@ Partial Public Class CLS_CALDENOR2
             Dim ISRCreditoQ As Double
             Dim diferenciaQ As Double
 
-            tISRUnDia = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.DiasProyecta
+            tISRUnDia = gPARAMS02.DiasProyecta
 
             diasTotales = cConceptos("DVIG").Total + cConceptos("SEPD").Total + cConceptos("DPEND").Total + cConceptos("DVAC").Total + cConceptos("DIASC").Total
             diasTotales = diasTotales - cConceptos("DAUS").Total

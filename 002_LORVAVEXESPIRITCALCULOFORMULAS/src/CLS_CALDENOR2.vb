@@ -20,7 +20,7 @@ Partial Public Class CLS_CALDENOR2
                                              ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                              ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                              ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION, _
-                                              ByVal Operacion As String) Implements I_FORMULARIO.p_05_DiasPendientes
+                                              ByVal Operacion As String) 'Implements I_FORMULARIO.p_05_DiasPendientes
         Try
             With mCONCEPTOS
                 .Item("DPEND").Total = 0
@@ -82,7 +82,7 @@ Partial Public Class CLS_CALDENOR2
                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                             ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                             ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_06_RembolsoInfonavit
+                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_06_RembolsoInfonavit
         Try
             With mCONCEPTOS
                 If .Item("06").Capturado Then .Item("06").Total = .Item("06").Cap1
@@ -104,7 +104,7 @@ Partial Public Class CLS_CALDENOR2
                              ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                              ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                              ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                             ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_07_CompensacionRET
+                             ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_07_CompensacionRET
         Try
             With mCONCEPTOS
                 If .Item("07").Capturado Then .Item("07").Total = .Item("07").Cap1
@@ -122,7 +122,7 @@ Partial Public Class CLS_CALDENOR2
                              ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                              ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                              ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                             ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_08_CompensacionEXT
+                             ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_08_CompensacionEXT
         Try
             With mCONCEPTOS
                 If .Item("08").Capturado Then .Item("08").Total = .Item("08").Cap1
@@ -144,7 +144,7 @@ Partial Public Class CLS_CALDENOR2
                              ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                              ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                              ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                             ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_08A_CompensacionCCT
+                             ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_08A_CompensacionCCT
         Try
             With mCONCEPTOS
                 Dim mTRAB As CLS_TRABAJADORc = mTRABAJADOR
@@ -186,7 +186,7 @@ Partial Public Class CLS_CALDENOR2
     Public Overridable Function p_10_HORAS_EXTRAS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                        ByVal mPERIODO As CLS_PERIODO, _
                                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
-                                       ByVal mCONCEPTOSHrs As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_10_HORAS_EXTRAS_
+                                       ByVal mCONCEPTOSHrs As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_10_HORAS_EXTRAS_
 
         Dim HorasDbls As CLS_TIEMPoEXTRA
         Dim wHrs As CLS_TIEMPoEXTRA_COLLECTION

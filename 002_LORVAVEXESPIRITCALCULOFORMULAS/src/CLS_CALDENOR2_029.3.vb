@@ -24,26 +24,26 @@ Partial Public Class CLS_CALDENOR2_029
 
             ' Cap1 (days) takes precedence, and Cap2 is used as a flat amount only when Cap1 is
             ' zero. Captured days are also copied to DVAC.Cap1.
-            If C.ItemByKey("20").Capturado Then
-                If C.ItemByKey("20").Cap1 <> 0 Then
-                    C.ItemByKey("20").Total = C.ItemByKey("20").Cap1 * T.SueldoDiario
-                    C.ItemByKey("DVAC").Cap1 = C.ItemByKey("20").Cap1
+            If C.Item("20").Capturado Then
+                If C.Item("20").Cap1 <> 0 Then
+                    C.Item("20").Total = C.Item("20").Cap1 * T.SueldoDiario
+                    C.Item("DVAC").Cap1 = C.Item("20").Cap1
                 Else
-                    C.ItemByKey("20").Total = C.ItemByKey("20").Cap2
+                    C.Item("20").Total = C.Item("20").Cap2
                 End If
             Else
                 ' When not captured and DVAC is zero or negative, Total keeps whatever value it
                 ' already held, and that value is still added to PGR1 below.
-                If C.ItemByKey("DVAC").Total > 0 Then
-                    C.ItemByKey("20").Total = T.SueldoDiario * C.ItemByKey("DVAC").Total
-                    C.ItemByKey("20").Cap1 = C.ItemByKey("DVAC").Total
+                If C.Item("DVAC").Total > 0 Then
+                    C.Item("20").Total = T.SueldoDiario * C.Item("DVAC").Total
+                    C.Item("20").Cap1 = C.Item("DVAC").Total
                 End If
             End If
-            C.ItemByKey("PGR1").Total += C.ItemByKey("20").Total
+            C.Item("PGR1").Total += C.Item("20").Total
 
-            C.ItemByKey("20").Exento = 0
-            C.ItemByKey("20").Gravado = C.ItemByKey("20").Total - _
-                                        C.ItemByKey("20").Exento
+            C.Item("20").Exento = 0
+            C.Item("20").Gravado = C.Item("20").Total - _
+                                        C.Item("20").Exento
         Catch ex As Exception
             ' Errors are shown in a message box and swallowed. Concept values already written
             ' before the failure are kept. This applies to every method here.
@@ -92,12 +92,12 @@ Partial Public Class CLS_CALDENOR2_029
 
             ' Marking 21 as captured means that if p_21_PRIMA_VACACIONAL_ runs afterwards it takes
             ' its captured branch and multiplies this factor by SueldoDiario and f_pvaca/100.
-            C.ItemByKey("21").Cap1 = FactorAnual
-            C.ItemByKey("21").Capturado = True
-            C.ItemByKey("20A").Cap1 = FactorAnual
-            C.ItemByKey("20A").Total = FactorAnual * (C.ItemByKey("DNOM").Total + C.ItemByKey("DPEND").Total + MesTrab) * T.SueldoDiario
-            C.ItemByKey("20A").Exento = 0
-            C.ItemByKey("20A").Gravado = C.ItemByKey("20A").Total
+            C.Item("21").Cap1 = FactorAnual
+            C.Item("21").Capturado = True
+            C.Item("20A").Cap1 = FactorAnual
+            C.Item("20A").Total = FactorAnual * (C.Item("DNOM").Total + C.Item("DPEND").Total + MesTrab) * T.SueldoDiario
+            C.Item("20A").Exento = 0
+            C.Item("20A").Gravado = C.Item("20A").Total
 
         Catch ex As Exception
             MessageBox.Show("p_20A_VacacionesProporcionNom : " + ex.Message)
@@ -119,32 +119,32 @@ Partial Public Class CLS_CALDENOR2_029
 
             ' The exempt cap is 15 daily UMA or 15 daily minimum wages. With a daily UMA of 100
             ' the cap is 1500.
-            Dim TopeExentoUMA As Double = IIf(C.ItemByKey("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
+            Dim TopeExentoUMA As Double = IIf(C.Item("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
 
-            If C.ItemByKey("21").Capturado Then
+            If C.Item("21").Capturado Then
                 ' Verificar si el sueldo esta capturado diario o proporcional
-                If C.ItemByKey("21").Cap1 <> 0 Then
-                    C.ItemByKey("21").Total = C.ItemByKey("21").Cap1 * T.SueldoDiario * (T.f_pvaca / 100)
-                ElseIf C.ItemByKey("21").Cap2 <> 0 Then
-                    C.ItemByKey("21").Total = C.ItemByKey("21").Cap2
+                If C.Item("21").Cap1 <> 0 Then
+                    C.Item("21").Total = C.Item("21").Cap1 * T.SueldoDiario * (T.f_pvaca / 100)
+                ElseIf C.Item("21").Cap2 <> 0 Then
+                    C.Item("21").Total = C.Item("21").Cap2
                 Else
-                    C.ItemByKey("21").Total = 0
+                    C.Item("21").Total = 0
                 End If
 
-                C.ItemByKey("EX21").Total = 0
+                C.Item("EX21").Total = 0
 
-                If C.ItemByKey("21").Total <> 0 Then
+                If C.Item("21").Total <> 0 Then
                     ' A total exactly equal to the cap falls to the Else branch, where exempt
                     ' equals the cap and taxable is 0, the same result.
-                    If TopeExentoUMA > C.ItemByKey("21").Total Then
-                        C.ItemByKey("EX21").Total = C.ItemByKey("21").Total
-                        C.ItemByKey("PGR1").Total += C.ItemByKey("21").Total - TopeExentoUMA
-                        C.ItemByKey("21").Exento = C.ItemByKey("21").Total
-                        C.ItemByKey("21").Gravado = C.ItemByKey("21").Total - C.ItemByKey("21").Exento
+                    If TopeExentoUMA > C.Item("21").Total Then
+                        C.Item("EX21").Total = C.Item("21").Total
+                        C.Item("PGR1").Total += C.Item("21").Total - TopeExentoUMA
+                        C.Item("21").Exento = C.Item("21").Total
+                        C.Item("21").Gravado = C.Item("21").Total - C.Item("21").Exento
                     Else
-                        C.ItemByKey("EX21").Total = TopeExentoUMA
-                        C.ItemByKey("21").Exento = TopeExentoUMA
-                        C.ItemByKey("21").Gravado = C.ItemByKey("21").Total - C.ItemByKey("21").Exento
+                        C.Item("EX21").Total = TopeExentoUMA
+                        C.Item("21").Exento = TopeExentoUMA
+                        C.Item("21").Gravado = C.Item("21").Total - C.Item("21").Exento
                     End If
                 End If
             Else
@@ -188,30 +188,30 @@ Partial Public Class CLS_CALDENOR2_029
             Dim CONC As CLS_CONCEPTO
             Dim DiasVac As Double
 
-            Dim TopeExentoUMA As Double = IIf(C.ItemByKey("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
+            Dim TopeExentoUMA As Double = IIf(C.Item("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
 
-            If C.ItemByKey("21").Capturado Then
+            If C.Item("21").Capturado Then
                 ' Verificar si el sueldo esta capturado diario o proporcional
-                If C.ItemByKey("21").Cap1 <> 0 Then
-                    C.ItemByKey("21").Total = C.ItemByKey("21").Cap1 * T.SueldoDiario * (T.f_pvaca / 100)
-                ElseIf C.ItemByKey("21").Cap2 <> 0 Then
-                    C.ItemByKey("21").Total = C.ItemByKey("21").Cap2
-                ElseIf C.ItemByKey("21").Cap3 <> 0 Then
+                If C.Item("21").Cap1 <> 0 Then
+                    C.Item("21").Total = C.Item("21").Cap1 * T.SueldoDiario * (T.f_pvaca / 100)
+                ElseIf C.Item("21").Cap2 <> 0 Then
+                    C.Item("21").Total = C.Item("21").Cap2
+                ElseIf C.Item("21").Cap3 <> 0 Then
                     ' Cap3 is a percentage applied to 20 + 20A, not an amount.
-                    C.ItemByKey("21").Total = (C.ItemByKey("20").Total + C.ItemByKey("20A").Total) * (C.ItemByKey("21").Cap3 / 100)
+                    C.Item("21").Total = (C.Item("20").Total + C.Item("20A").Total) * (C.Item("21").Cap3 / 100)
                 Else
-                    C.ItemByKey("21").Total = 0
+                    C.Item("21").Total = 0
                 End If
             Else
-                C.ItemByKey("21").Total = (C.ItemByKey("20").Total + C.ItemByKey("20A").Total) * (T.f_pvaca / 100)
-                C.ItemByKey("21").Cap1 = C.ItemByKey("20").Cap1 + C.ItemByKey("20A").Cap1
+                C.Item("21").Total = (C.Item("20").Total + C.Item("20A").Total) * (T.f_pvaca / 100)
+                C.Item("21").Cap1 = C.Item("20").Cap1 + C.Item("20A").Cap1
             End If
             ' Annual carry-over. In the first period of the year the full cap is available.
             ' Otherwise the cap minus the EX21 accumulated this year is available, floored at 0.
             ' With a cap of 1500, 1200 already accumulated and a premium of 811.65, the exempt
             ' part is 300 and the taxable part is 511.65.
             If Not (CA Is Nothing) Then
-                CONC = CA.ItemByKey("EX21")
+                CONC = CA.Item("EX21")
                 Dim Regreso As Boolean = P.IsAnioInicio ' Regrezar es Verdadero si es Enero
 
                 If Regreso Then
@@ -226,40 +226,40 @@ Partial Public Class CLS_CALDENOR2_029
 
                 If DiasVac < 0 Then DiasVac = 0
 
-                If DiasVac > C.ItemByKey("21").Total Then
-                    C.ItemByKey("EX21").Total = C.ItemByKey("21").Total
-                    C.ItemByKey("21").Exento = C.ItemByKey("21").Total
-                    C.ItemByKey("21").Gravado = C.ItemByKey("21").Total - C.ItemByKey("21").Exento
+                If DiasVac > C.Item("21").Total Then
+                    C.Item("EX21").Total = C.Item("21").Total
+                    C.Item("21").Exento = C.Item("21").Total
+                    C.Item("21").Gravado = C.Item("21").Total - C.Item("21").Exento
                 Else
                     If DiasVac > 0 Then
-                        C.ItemByKey("EX21").Total = DiasVac
-                        C.ItemByKey("21").Exento = DiasVac
-                        C.ItemByKey("21").Gravado = C.ItemByKey("21").Total - C.ItemByKey("21").Exento
+                        C.Item("EX21").Total = DiasVac
+                        C.Item("21").Exento = DiasVac
+                        C.Item("21").Gravado = C.Item("21").Total - C.Item("21").Exento
                     Else
-                        C.ItemByKey("EX21").Total = 0
-                        C.ItemByKey("21").Exento = 0
-                        C.ItemByKey("21").Gravado = C.ItemByKey("21").Total - C.ItemByKey("21").Exento
+                        C.Item("EX21").Total = 0
+                        C.Item("21").Exento = 0
+                        C.Item("21").Gravado = C.Item("21").Total - C.Item("21").Exento
                     End If
                 End If
 
             Else ' Se calcula el proporcional
                 ' Without annual accumulations the full cap applies to this period alone, with no
                 ' carry-over.
-                If TopeExentoUMA > C.ItemByKey("21").Total And C.ItemByKey("21").Total > 0 Then
-                    C.ItemByKey("EX21").Total = C.ItemByKey("21").Total
-                    C.ItemByKey("PGR1").Total += C.ItemByKey("21").Total - TopeExentoUMA
-                    C.ItemByKey("21").Exento = C.ItemByKey("21").Total
-                    C.ItemByKey("21").Gravado = C.ItemByKey("21").Total - C.ItemByKey("21").Exento
+                If TopeExentoUMA > C.Item("21").Total And C.Item("21").Total > 0 Then
+                    C.Item("EX21").Total = C.Item("21").Total
+                    C.Item("PGR1").Total += C.Item("21").Total - TopeExentoUMA
+                    C.Item("21").Exento = C.Item("21").Total
+                    C.Item("21").Gravado = C.Item("21").Total - C.Item("21").Exento
                 Else
-                    C.ItemByKey("EX21").Total = TopeExentoUMA
-                    C.ItemByKey("21").Exento = TopeExentoUMA
-                    C.ItemByKey("21").Gravado = C.ItemByKey("21").Total - C.ItemByKey("21").Exento
+                    C.Item("EX21").Total = TopeExentoUMA
+                    C.Item("21").Exento = TopeExentoUMA
+                    C.Item("21").Gravado = C.Item("21").Total - C.Item("21").Exento
                 End If
             End If
 
             ' EXEN is accumulated, not assigned, so running this more than once for the same
             ' period adds EX21 again.
-            C.ItemByKey("EXEN").Total += C.ItemByKey("EX21").Total
+            C.Item("EXEN").Total += C.Item("EX21").Total
 
         Catch ex As Exception
             MessageBox.Show("p_21_PRIMA_VACACIONAL_PROPORCIONAL_: " + ex.Message)
@@ -295,7 +295,7 @@ Partial Public Class CLS_CALDENOR2_029
                 Call p_21_PRIMA_VACACIONAL_PROPORCIONAL_(T, P, C, CA)
             Else
                 ' Verificar si el sueldo esta capturado diario o proporcional
-                DiasExentoVac = IIf(C.ItemByKey("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
+                DiasExentoVac = IIf(C.Item("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
                 ' Falls back to FechaAlta when FechaIngreso is unset.
                 Dim FechaIng As Date = IIf(T.FechaIngreso = Nothing, T.FechaAlta, T.FechaIngreso)
 
@@ -347,20 +347,20 @@ Partial Public Class CLS_CALDENOR2_029
                     DiasVac = Decimal.Truncate(DiasVac)
                     DiasVac = DiasVac + 1
 
-                    C.ItemByKey("21").Total = M * T.SueldoDiario * (MPV / 100)
-                    C.ItemByKey("21").Cap1 = M
+                    C.Item("21").Total = M * T.SueldoDiario * (MPV / 100)
+                    C.Item("21").Cap1 = M
 
                     ' For company 009, Cap3 keeps the daily share of the yearly premium, for
                     ' example 1500 / 365 = 4.11.
                     If T.ClaveCompania.Trim = "009" Then
-                        C.ItemByKey("21").Cap3 = C.ItemByKey("21").Total / 365
+                        C.Item("21").Cap3 = C.Item("21").Total / 365
                         AntigVac = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(FechaIng.Day.ToString & "/" & FechaIng.Month.ToString & "/" & Date.Now.Year)) And CInt(P.FechaFinal >= CDate(FechaIng.Day.ToString & "/" & FechaIng.Month.ToString & "/" & Date.Now.Year))
-                        C.ItemByKey("21").Total = C.ItemByKey("21").Cap3 * AntigVac
+                        C.Item("21").Total = C.Item("21").Cap3 * AntigVac
                     End If
 
                     ' Same annual carry-over of the exempt cap as in the proportional rule.
                     If Not CA Is Nothing Then
-                        CONC = CA.ItemByKey("EX21")
+                        CONC = CA.Item("EX21")
                         Dim Regreso As Boolean = P.IsAnioInicio ' Regrezar es Verdadero si es Enero
 
                         If Regreso Then
@@ -375,39 +375,39 @@ Partial Public Class CLS_CALDENOR2_029
 
                         If DiasExentoVac < 0 Then DiasExentoVac = 0
 
-                        If DiasExentoVac > C.ItemByKey("21").Total Then
-                            C.ItemByKey("EX21").Total = C.ItemByKey("21").Total
-                            C.ItemByKey("21").Exento = C.ItemByKey("21").Total
-                            C.ItemByKey("21").Gravado = C.ItemByKey("21").Total - C.ItemByKey("21").Exento
+                        If DiasExentoVac > C.Item("21").Total Then
+                            C.Item("EX21").Total = C.Item("21").Total
+                            C.Item("21").Exento = C.Item("21").Total
+                            C.Item("21").Gravado = C.Item("21").Total - C.Item("21").Exento
 
                         Else
                             If DiasExentoVac > 0 Then
-                                C.ItemByKey("EX21").Total = DiasExentoVac
-                                C.ItemByKey("21").Exento = DiasExentoVac
-                                C.ItemByKey("21").Gravado = C.ItemByKey("21").Total - C.ItemByKey("21").Exento
+                                C.Item("EX21").Total = DiasExentoVac
+                                C.Item("21").Exento = DiasExentoVac
+                                C.Item("21").Gravado = C.Item("21").Total - C.Item("21").Exento
 
                             ElseIf DiasExentoVac = 0 Then
 
-                                C.ItemByKey("EX21").Total = 0
-                                C.ItemByKey("21").Exento = 0
-                                C.ItemByKey("21").Gravado = C.ItemByKey("21").Total - C.ItemByKey("21").Exento
+                                C.Item("EX21").Total = 0
+                                C.Item("21").Exento = 0
+                                C.Item("21").Gravado = C.Item("21").Total - C.Item("21").Exento
                             End If
                         End If
                     Else ' Se calcula el proporcional
-                        If DiasExentoVac > C.ItemByKey("21").Total And C.ItemByKey("21").Total > 0 Then
-                            C.ItemByKey("EX21").Total = DiasExentoVac
-                            C.ItemByKey("PGR1").Total += C.ItemByKey("21").Total - DiasExentoVac
-                            C.ItemByKey("21").Exento = DiasExentoVac
-                            C.ItemByKey("21").Gravado = C.ItemByKey("21").Total - C.ItemByKey("21").Exento
+                        If DiasExentoVac > C.Item("21").Total And C.Item("21").Total > 0 Then
+                            C.Item("EX21").Total = DiasExentoVac
+                            C.Item("PGR1").Total += C.Item("21").Total - DiasExentoVac
+                            C.Item("21").Exento = DiasExentoVac
+                            C.Item("21").Gravado = C.Item("21").Total - C.Item("21").Exento
                         Else
-                            C.ItemByKey("EX21").Total = C.ItemByKey("21").Total
-                            C.ItemByKey("21").Exento = C.ItemByKey("21").Total
-                            C.ItemByKey("21").Gravado = C.ItemByKey("21").Total - C.ItemByKey("21").Exento
+                            C.Item("EX21").Total = C.Item("21").Total
+                            C.Item("21").Exento = C.Item("21").Total
+                            C.Item("21").Gravado = C.Item("21").Total - C.Item("21").Exento
                         End If
 
                     End If
                 End If
-                C.ItemByKey("EXEN").Total += C.ItemByKey("EX21").Total
+                C.Item("EXEN").Total += C.Item("EX21").Total
             End If
         Catch ex As Exception
             MessageBox.Show("p_21_PRIMA_VACACIONAL_ANIVERSARIO_: " + ex.Message)
@@ -431,22 +431,22 @@ Partial Public Class CLS_CALDENOR2_029
 
 
             ' Verificar si el sueldo esta capturado diario o proporcional
-            Dim DiasExentoVac As Double = IIf(C.ItemByKey("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
+            Dim DiasExentoVac As Double = IIf(C.Item("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
 
-            If C.ItemByKey("21").Capturado Then
-                If C.ItemByKey("21").Cap1 <> 0 Then
+            If C.Item("21").Capturado Then
+                If C.Item("21").Cap1 <> 0 Then
                     ' Siempre debe ser mas el Sueldo Diario que el Factor de prima vacaacional
-                    C.ItemByKey("21").Cap2 = T.f_pvaca
+                    C.Item("21").Cap2 = T.f_pvaca
 
-                    C.ItemByKey("21").Total = C.ItemByKey("21").Cap1 * T.SueldoDiario * (C.ItemByKey("21").Cap2 / 100)
+                    C.Item("21").Total = C.Item("21").Cap1 * T.SueldoDiario * (C.Item("21").Cap2 / 100)
                 Else
-                    C.ItemByKey("21").Total = C.ItemByKey("21").Cap3
+                    C.Item("21").Total = C.Item("21").Cap3
                 End If
             End If
             ' Carry-over: the cap minus the exempt amount accumulated this year, except in the
             ' first period of the year, floored at 0.
             If Not (CA Is Nothing) Then
-                CONC = CA.ItemByKey("EX21")
+                CONC = CA.Item("EX21")
 
                 Dim DiasVac As Double
 
@@ -460,34 +460,34 @@ Partial Public Class CLS_CALDENOR2_029
 
                 If DiasVac < 0 Then DiasVac = 0
 
-                If DiasVac > C.ItemByKey("21").Total Then
-                    C.ItemByKey("EX21").Total = C.ItemByKey("21").Total
-                    C.ItemByKey("21").Exento = C.ItemByKey("21").Total
-                    C.ItemByKey("21").Gravado = C.ItemByKey("21").Total - C.ItemByKey("21").Exento
+                If DiasVac > C.Item("21").Total Then
+                    C.Item("EX21").Total = C.Item("21").Total
+                    C.Item("21").Exento = C.Item("21").Total
+                    C.Item("21").Gravado = C.Item("21").Total - C.Item("21").Exento
                 Else
                     If DiasVac > 0 Then
-                        C.ItemByKey("EX21").Total = DiasVac
-                        C.ItemByKey("21").Exento = DiasVac
-                        C.ItemByKey("21").Gravado = C.ItemByKey("21").Total - C.ItemByKey("21").Exento
+                        C.Item("EX21").Total = DiasVac
+                        C.Item("21").Exento = DiasVac
+                        C.Item("21").Gravado = C.Item("21").Total - C.Item("21").Exento
                     Else
-                        C.ItemByKey("EX21").Total = 0
-                        C.ItemByKey("21").Exento = 0
-                        C.ItemByKey("21").Gravado = C.ItemByKey("21").Total - C.ItemByKey("21").Exento
+                        C.Item("EX21").Total = 0
+                        C.Item("21").Exento = 0
+                        C.Item("21").Gravado = C.Item("21").Total - C.Item("21").Exento
                     End If
                 End If
             Else
-                If DiasExentoVac > C.ItemByKey("21").Total And C.ItemByKey("21").Total > 0 Then
-                    C.ItemByKey("EX21").Total = C.ItemByKey("21").Total
-                    C.ItemByKey("PGR1").Total += C.ItemByKey("21").Total - DiasExentoVac
-                    C.ItemByKey("21").Exento = C.ItemByKey("21").Total
-                    C.ItemByKey("21").Gravado = C.ItemByKey("21").Total - C.ItemByKey("21").Exento
+                If DiasExentoVac > C.Item("21").Total And C.Item("21").Total > 0 Then
+                    C.Item("EX21").Total = C.Item("21").Total
+                    C.Item("PGR1").Total += C.Item("21").Total - DiasExentoVac
+                    C.Item("21").Exento = C.Item("21").Total
+                    C.Item("21").Gravado = C.Item("21").Total - C.Item("21").Exento
                 Else
-                    C.ItemByKey("EX21").Total = DiasExentoVac
-                    C.ItemByKey("21").Exento = DiasExentoVac
-                    C.ItemByKey("21").Gravado = C.ItemByKey("21").Total - C.ItemByKey("21").Exento
+                    C.Item("EX21").Total = DiasExentoVac
+                    C.Item("21").Exento = DiasExentoVac
+                    C.Item("21").Gravado = C.Item("21").Total - C.Item("21").Exento
                 End If
             End If
-            C.ItemByKey("EXEN").Total += C.ItemByKey("EX21").Total
+            C.Item("EXEN").Total += C.Item("EX21").Total
         Catch ex As Exception
             MessageBox.Show("p_21_PRIMA_VACACIONAL_CAPTURADA_: " + ex.Message)
         End Try
@@ -501,12 +501,12 @@ Partial Public Class CLS_CALDENOR2_029
         Try
             Dim C = mCONCEPTOS
 
-            If C.ItemByKey("21A").Capturado Then
-                C.ItemByKey("21A").Total = C.ItemByKey("21A").Cap1
+            If C.Item("21A").Capturado Then
+                C.Item("21A").Total = C.Item("21A").Cap1
             End If
-            C.ItemByKey("PGR1").Total += C.ItemByKey("21A").Total
-            C.ItemByKey("21A").Exento = 0
-            C.ItemByKey("21A").Gravado = C.ItemByKey("21A").Total - C.ItemByKey("21A").Exento
+            C.Item("PGR1").Total += C.Item("21A").Total
+            C.Item("21A").Exento = 0
+            C.Item("21A").Gravado = C.Item("21A").Total - C.Item("21A").Exento
 
         Catch ex As Exception
             MessageBox.Show("p_21A_P_VACACION_EJER_ANT_ : " + ex.Message)
@@ -522,16 +522,16 @@ Partial Public Class CLS_CALDENOR2_029
         Try
             Dim C = mCONCEPTOS
 
-            If C.ItemByKey("22").Cap1 <> 0 Then
-                C.ItemByKey("22").Total = C.ItemByKey("22").Cap1
-            ElseIf C.ItemByKey("22").Cap2 <> 0 Then
-                C.ItemByKey("22").Total = C.ItemByKey("22").Cap2
-            ElseIf C.ItemByKey("22").Cap3 <> 0 Then
-                C.ItemByKey("22").Total = C.ItemByKey("22").Cap3
+            If C.Item("22").Cap1 <> 0 Then
+                C.Item("22").Total = C.Item("22").Cap1
+            ElseIf C.Item("22").Cap2 <> 0 Then
+                C.Item("22").Total = C.Item("22").Cap2
+            ElseIf C.Item("22").Cap3 <> 0 Then
+                C.Item("22").Total = C.Item("22").Cap3
             End If
-            C.ItemByKey("PGR1").Total += C.ItemByKey("22").Total
-            C.ItemByKey("22").Exento = 0
-            C.ItemByKey("22").Gravado = C.ItemByKey("22").Total - C.ItemByKey("22").Exento
+            C.Item("PGR1").Total += C.Item("22").Total
+            C.Item("22").Exento = 0
+            C.Item("22").Gravado = C.Item("22").Total - C.Item("22").Exento
 
         Catch ex As Exception
             MessageBox.Show("p_22_PREMIOxPRODUCTIVIDAD_() : " + ex.Message)
@@ -543,12 +543,12 @@ Partial Public Class CLS_CALDENOR2_029
         Try
             Dim C = mCONCEPTOS
 
-            If C.ItemByKey("23").Capturado Then
-                C.ItemByKey("23").Total = C.ItemByKey("23").Cap1
+            If C.Item("23").Capturado Then
+                C.Item("23").Total = C.Item("23").Cap1
             End If
-            C.ItemByKey("PGR1").Total += C.ItemByKey("23").Total
-            C.ItemByKey("23").Exento = 0
-            C.ItemByKey("23").Gravado = C.ItemByKey("23").Total - C.ItemByKey("23").Exento
+            C.Item("PGR1").Total += C.Item("23").Total
+            C.Item("23").Exento = 0
+            C.Item("23").Gravado = C.Item("23").Total - C.Item("23").Exento
 
         Catch ex As Exception
             MessageBox.Show("p_23_GRATIFICACION_10_MAYO_ : " + ex.Message)
@@ -563,11 +563,11 @@ Partial Public Class CLS_CALDENOR2_029
         Try
             Dim C = mCONCEPTOS
 
-            If C.ItemByKey("24").Capturado Then
-                C.ItemByKey("24").Total = C.ItemByKey("24").Cap1
+            If C.Item("24").Capturado Then
+                C.Item("24").Total = C.Item("24").Cap1
             End If
-            C.ItemByKey("24").Exento = 0
-            C.ItemByKey("24").Gravado = C.ItemByKey("24").Total - C.ItemByKey("24").Exento
+            C.Item("24").Exento = 0
+            C.Item("24").Gravado = C.Item("24").Total - C.Item("24").Exento
 
         Catch ex As Exception
             MessageBox.Show("p_24_DESCUENTO_PAGO_EN_EXCESO_ : " + ex.Message)
@@ -579,16 +579,16 @@ Partial Public Class CLS_CALDENOR2_029
         Try
             Dim C = mCONCEPTOS
 
-            If C.ItemByKey("25").Cap1 <> 0 Then
-                C.ItemByKey("25").Total = C.ItemByKey("25").Cap1
-            ElseIf C.ItemByKey("25").Cap2 <> 0 Then
-                C.ItemByKey("25").Total = C.ItemByKey("25").Cap2
-            ElseIf C.ItemByKey("25").Cap3 <> 0 Then
-                C.ItemByKey("25").Total = C.ItemByKey("25").Cap3
+            If C.Item("25").Cap1 <> 0 Then
+                C.Item("25").Total = C.Item("25").Cap1
+            ElseIf C.Item("25").Cap2 <> 0 Then
+                C.Item("25").Total = C.Item("25").Cap2
+            ElseIf C.Item("25").Cap3 <> 0 Then
+                C.Item("25").Total = C.Item("25").Cap3
             End If
-            C.ItemByKey("PGR1").Total += C.ItemByKey("25").Total
-            C.ItemByKey("25").Exento = 0
-            C.ItemByKey("25").Gravado = C.ItemByKey("25").Total - C.ItemByKey("25").Exento
+            C.Item("PGR1").Total += C.Item("25").Total
+            C.Item("25").Exento = 0
+            C.Item("25").Gravado = C.Item("25").Total - C.Item("25").Exento
 
         Catch ex As Exception
             MessageBox.Show("p_25_INCENTIVO_ : " + ex.Message)
@@ -610,24 +610,24 @@ Partial Public Class CLS_CALDENOR2_029
             Dim DiasT As Double
 
             'Se toman todos los dias incluidos en las faltas para este punto Vac+DVigenciai
-            DiasT = C.ItemByKey("DVIG").Total + C.ItemByKey("DVAC").Total + C.ItemByKey("SEPD").Total + C.ItemByKey("DPEND").Total
-            DiasT -= C.ItemByKey("DIASF").Total + C.ItemByKey("DIASP").Total + C.ItemByKey("DIASS").Total
+            DiasT = C.Item("DVIG").Total + C.Item("DVAC").Total + C.Item("SEPD").Total + C.Item("DPEND").Total
+            DiasT -= C.Item("DIASF").Total + C.Item("DIASP").Total + C.Item("DIASS").Total
 
             ' When not captured, Total keeps its prior value and is still added to PGR1.
-            If C.ItemByKey("27").Capturado Then
+            If C.Item("27").Capturado Then
                 If T.ClaveCompania.Trim = "008" Then
-                    C.ItemByKey("27").Total = (C.ItemByKey("27").Cap1 / 30) * DiasT
+                    C.Item("27").Total = (C.Item("27").Cap1 / 30) * DiasT
                 Else
                     If T.CategoriaFactor.Trim = "C" Then
-                        C.ItemByKey("27").Total = (C.ItemByKey("27").Cap1 / 15) * DiasT
+                        C.Item("27").Total = (C.Item("27").Cap1 / 15) * DiasT
                     Else
-                        C.ItemByKey("27").Total = (C.ItemByKey("27").Cap1 / D) * DiasT
+                        C.Item("27").Total = (C.Item("27").Cap1 / D) * DiasT
                     End If
                 End If
             End If
-            C.ItemByKey("PGR1").Total += C.ItemByKey("27").Total
-            C.ItemByKey("27").Exento = 0
-            C.ItemByKey("27").Gravado = C.ItemByKey("27").Total - C.ItemByKey("27").Exento
+            C.Item("PGR1").Total += C.Item("27").Total
+            C.Item("27").Exento = 0
+            C.Item("27").Gravado = C.Item("27").Total - C.Item("27").Exento
         Catch ex As Exception
             MessageBox.Show("p_27_AYUDA_RENTA_ : " + ex.Message)
         End Try

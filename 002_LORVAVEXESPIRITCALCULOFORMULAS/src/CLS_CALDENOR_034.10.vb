@@ -5,7 +5,7 @@ Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS.My.Resources
 Imports System.Windows.Forms
 
 Partial Public Class CLS_CALDENOR_034
-    Inherits I_FORMULARIO
+    Implements I_FORMULARIO
 
 
     ''' <summary>
@@ -351,17 +351,17 @@ Partial Public Class CLS_CALDENOR_034
         End Try
     End Function
 
-    Public Function c_PIMSP_PROVISION_IMSS_G_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As LORVAVEX.ESPIRIT.CLASES.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_PIMSP_PROVISION_IMSS_G_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
         ' The provision is computed in MOD_FUNCIONES. The annual concept collection is passed
         ' through unchanged.
         Call MOD_FUNCIONES.c_PIMSP_PROVISION_IMSS_G_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
     End Function
 
-    Public Function c_PINFP_PROVISION_INFONAVIT_G_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As LORVAVEX.ESPIRIT.CLASES.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_PINFP_PROVISION_INFONAVIT_G_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
         Call MOD_FUNCIONES.c_PINFP_PROVISION_INFONAVIT_G_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
     End Function
 
-    Public Function c_SAR_PROVISION_SAR_G_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As LORVAVEX.ESPIRIT.CLASES.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_SAR_PROVISION_SAR_G_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
         Call MOD_FUNCIONES.c_SAR_PROVISION_SAR_G_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
     End Function
     Public Overridable Function c_DIASF_DiasFaltaInjustificada(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
@@ -377,7 +377,7 @@ Partial Public Class CLS_CALDENOR_034
                         Else
                             ' Absences are counted only when PagoVigencia is NO. With any other
                             ' value, DIASF is left as it was.
-                            If MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                            If gPARAMS02.PagoVigencia = "NO" Then
                                 Dim ramoQuery As String
                                 Dim foundRows() As DataRow
                                 Dim FechaIni As Date
@@ -385,7 +385,7 @@ Partial Public Class CLS_CALDENOR_034
                                 ' A value of A reads the previous cut-off dates, and any other
                                 ' value reads the current period dates. Absences and paternity
                                 ' leave use TipoCorteAusentismo.
-                                If MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then   '**Tipo de corte Anterior
+                                If gPARAMS02.TipoCorteAusentismo = "A" Then   '**Tipo de corte Anterior
                                     FechaIni = .FechaCorteInicial
                                     FechaFin = .FechaCorteFinal
                                 Else    '** Corte Actual
@@ -433,7 +433,7 @@ Partial Public Class CLS_CALDENOR_034
                             Dim foundRows() As DataRow
                             Dim FechaIni As Date
                             Dim FechaFin As Date
-                            If MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then   '**Tipo de corte Anterior
+                            If gPARAMS02.TipoCorteAusentismo = "A" Then   '**Tipo de corte Anterior
                                 FechaIni = .FechaCorteInicial
                                 FechaFin = .FechaCorteFinal
                             Else    '** Corte Actual
@@ -472,7 +472,7 @@ Partial Public Class CLS_CALDENOR_034
                         If mCONCEPTOS.Item("DINCAP").Capturado Then
                             mCONCEPTOS.Item("DINCAP").Total = mCONCEPTOS.Item("DINCAP").Cap1
                         Else
-                            If MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                            If gPARAMS02.PagoVigencia = "NO" Then
                                 Dim ramoQuery As String
                                 Dim foundRows() As DataRow
                                 Dim FechaIni As Date
@@ -480,7 +480,7 @@ Partial Public Class CLS_CALDENOR_034
                                 ' Sick and maternity days follow TipoCorteIncapacidades, not
                                 ' TipoCorteAusentismo, so they can use a different window from
                                 ' absences.
-                                If MOD_GLOBAL.gPARAMS02.TipoCorteIncapacidades = "A" Then   '**Tipo de corte Anterior
+                                If gPARAMS02.TipoCorteIncapacidades = "A" Then   '**Tipo de corte Anterior
                                     FechaIni = .FechaCorteInicial
                                     FechaFin = .FechaCorteFinal
                                 Else    '** Corte Actual
@@ -502,7 +502,7 @@ Partial Public Class CLS_CALDENOR_034
                                 ' When the category starts with Q, the cap of 15 applies only if
                                 ' the worker's CategoriaFactor is C and PagoConfianza is set.
                                 ' Other Q workers are not capped.
-                                If Mid(mPERIODO.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor = "C" And MOD_GLOBAL.gPARAMS02.PagoConfianza And DiasF > 15 Then DiasF = 15 '*** Validación si es Confianza 2do pago
+                                If Mid(mPERIODO.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza And DiasF > 15 Then DiasF = 15 '*** Validación si es Confianza 2do pago
                                 ' Cap1 is written as well as Total, so a later rule that reads
                                 ' Cap1 sees the counted days.
                                 mCONCEPTOS.Item("DINCAP").Cap1 = DiasF
@@ -525,12 +525,12 @@ Partial Public Class CLS_CALDENOR_034
                         If mCONCEPTOS.Item("DIASM").Capturado Then
                             mCONCEPTOS.Item("DIASM").Total = mCONCEPTOS.Item("DIASM").Cap1
                         Else
-                            If MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                            If gPARAMS02.PagoVigencia = "NO" Then
                                 Dim ramoQuery As String
                                 Dim foundRows() As DataRow
                                 Dim FechaIni As Date
                                 Dim FechaFin As Date
-                                If MOD_GLOBAL.gPARAMS02.TipoCorteIncapacidades = "A" Then   '**Tipo de corte Anterior
+                                If gPARAMS02.TipoCorteIncapacidades = "A" Then   '**Tipo de corte Anterior
                                     FechaIni = .FechaCorteInicial
                                     FechaFin = .FechaCorteFinal
                                 Else    '** Corte Actual
@@ -550,7 +550,7 @@ Partial Public Class CLS_CALDENOR_034
                                 ' The caps are the same as for DINCAP: 6 for S periods, and 15 for
                                 ' Q periods when the worker is C and PagoConfianza is on.
                                 If Mid(mPERIODO.Categoria, 1, 1) = "S" And DiasF > 6 Then DiasF = 6
-                                If Mid(mPERIODO.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor = "C" And MOD_GLOBAL.gPARAMS02.PagoConfianza And DiasF > 15 Then DiasF = 15 '*** Validación si es Confianza 2do pago
+                                If Mid(mPERIODO.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza And DiasF > 15 Then DiasF = 15 '*** Validación si es Confianza 2do pago
                                 mCONCEPTOS.Item("DIASM").Cap1 = DiasF
                                 mCONCEPTOS.Item("DIASM").Total = DiasF
                             End If

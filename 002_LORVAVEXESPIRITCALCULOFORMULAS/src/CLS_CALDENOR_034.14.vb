@@ -10,12 +10,12 @@ Partial Public Class CLS_CALDENOR_034
     ' FONDO DE AHORRO
     ' REGLAMENTO 26
     '====================================================================
-    Public Sub ProcesarCalculoFondoAhorro(mTRABAJADOR As FORMULAS.CLS_TRABAJADORc, _
+    Public Sub ProcesarCalculoFondoAhorro(mTRABAJADOR As CLS_TRABAJADORc, _
                                mPERIODO As CLS_PERIODO, _
-                               mCONCEPTOS As FORMULAS.CLS_COLLECTION_CONCEPTOS, _
+                               mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                mSALDOS As CLS_SALDOS_COLLECTION, _
-                               mHORAsEXTRAS As FORMULAS.CLS_TIEMPoEXTRA_COLLECTION, _
-                               mANUALES As FORMULAS.CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoFondoAhorro
+                               mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
+                               mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoFondoAhorro
         ' An exception skips the remaining steps for this worker, and the earlier steps keep
         ' whatever they already set. The message is shown and the run goes on with the caller.
         Try
@@ -45,12 +45,12 @@ Partial Public Class CLS_CALDENOR_034
 
 #Region " P A R T I C I P A C I O N   D E   U T I L I D A D E S   (P T U)"
 
-    Public Sub ProcesarCalculoPTU(mTRABAJADOR As FORMULAS.CLS_TRABAJADORc, _
+    Public Sub ProcesarCalculoPTU(mTRABAJADOR As CLS_TRABAJADORc, _
                       mPERIODO As CLS_PERIODO, _
-                      mCONCEPTOS As FORMULAS.CLS_COLLECTION_CONCEPTOS, _
+                      mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                       mSALDOS As CLS_SALDOS_COLLECTION, _
-                      mHORAsEXTRAS As FORMULAS.CLS_TIEMPoEXTRA_COLLECTION, _
-                      mANUALES As FORMULAS.CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoPTU
+                      mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
+                      mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoPTU
         Try
 
             'SI ES TRABAJADOR NUEVO CALCULAR SU DIAS DE PTU  (DPTU)
@@ -89,12 +89,12 @@ Partial Public Class CLS_CALDENOR_034
     ' LOS CONCEPTOS APLICADOS AQUI NO SON PROYECTABLES, POR LO QUE SE 
     ' MANDAN LLAMAR LAS FUNCIONES PARA NO PROYECTAR..
     '====================================================================
-    Public Sub ProcesarCalculoPeriodoEspecial(mTRABAJADOR As FORMULAS.CLS_TRABAJADORc, _
+    Public Sub ProcesarCalculoPeriodoEspecial(mTRABAJADOR As CLS_TRABAJADORc, _
                                              mPERIODO As CLS_PERIODO, _
-                                             mCONCEPTOS As FORMULAS.CLS_COLLECTION_CONCEPTOS, _
+                                             mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                              mSALDOS As CLS_SALDOS_COLLECTION, _
-                                             mHORAsEXTRAS As FORMULAS.CLS_TIEMPoEXTRA_COLLECTION, _
-                                             mANUALES As FORMULAS.CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoPeriodoEspecial
+                                             mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
+                                             mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoPeriodoEspecial
         Try
 
             If mTRABAJADOR.CalcularNomina Then
@@ -150,12 +150,12 @@ Partial Public Class CLS_CALDENOR_034
 
 #Region " C O N T I N G E N C I A "
 
-    Public Sub ProcesarCalculoContingencia(mTRABAJADOR As FORMULAS.CLS_TRABAJADORc, _
+    Public Sub ProcesarCalculoContingencia(mTRABAJADOR As CLS_TRABAJADORc, _
                       mPERIODO As CLS_PERIODO, _
-                      mCONCEPTOS As FORMULAS.CLS_COLLECTION_CONCEPTOS, _
+                      mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                       mSALDOS As CLS_SALDOS_COLLECTION, _
-                      mHORAsEXTRAS As FORMULAS.CLS_TIEMPoEXTRA_COLLECTION, _
-                      mANUALES As FORMULAS.CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoContingencia
+                      mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
+                      mANUALES As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.ProcesarCalculoContingencia
         Try
 
             If mTRABAJADOR.CalcularNomina Then
@@ -172,12 +172,12 @@ Partial Public Class CLS_CALDENOR_034
 #Region " E S P E C I A L E S "
 
 
-    Public Sub ProcesarCalculoEspecial2(mTRABAJADOR As FORMULAS.CLS_TRABAJADORc, _
+    Public Sub ProcesarCalculoEspecial2(mTRABAJADOR As CLS_TRABAJADORc, _
                       mPERIODO As CLS_PERIODO, _
-                      mCONCEPTOS As FORMULAS.CLS_COLLECTION_CONCEPTOS, _
+                      mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                       mSALDOS As CLS_SALDOS_COLLECTION, _
-                      mHORAsEXTRAS As FORMULAS.CLS_TIEMPoEXTRA_COLLECTION, _
-                      mANUALES As FORMULAS.CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoEspecial2
+                      mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
+                      mANUALES As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.ProcesarCalculoEspecial2
         Try
 
             If mTRABAJADOR.CalcularNomina Then

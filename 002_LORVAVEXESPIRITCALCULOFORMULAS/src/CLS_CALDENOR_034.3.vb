@@ -122,8 +122,8 @@ Partial Public Class CLS_CALDENOR_034
 #End Region
 
 #Region "CONCEPTOS"
-    Public Function p_10A_HorasDobles(mTRABAJADOR As Procnasa.v5.CLS_TRABAJADORc, mPERIODO As Procnasa.v5.CLS_PERIODO, mCONCEPTOS As Procnasa.v5.CLS_COLLECTION_CONCEPTOS, mANUALES As Procnasa.v5.CLS_COLLECTION_CONCEPTOS, mSALDOS As Procnasa.v5.CLS_SALDOS_COLLECTION,
-                              mTIEMPoEXTRA As Procnasa.v5.CLS_TIEMPoEXTRA_COLLECTION) Implements Procnasa.v5.I_FORMULARIO.p_10A_HorasDobles
+    Public Function p_10A_HorasDobles(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION,
+                              mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements Procnasa.v5.I_FORMULARIO.p_10A_HorasDobles
         Try
             With mCONCEPTOS
                 ' When not captured, Total keeps whatever was set before this call. The whole
@@ -139,7 +139,7 @@ Partial Public Class CLS_CALDENOR_034
             MessageBox.Show("p_10A_HorasDobles : " & exp.Message)
         End Try
     End Function
-    Public Overridable Function p_10C_HORAS_EXTRAS_FIJAS_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mCONCEPTOSHrs As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_10C_HORAS_EXTRAS_FIJAS_
+    Public Overridable Function p_10C_HORAS_EXTRAS_FIJAS_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mCONCEPTOSHrs As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_10C_HORAS_EXTRAS_FIJAS_
         Try
             Dim PER As CLS_PERIODO
             Dim TRA As CLS_TRABAJADORc
@@ -190,7 +190,7 @@ Partial Public Class CLS_CALDENOR_034
             MessageBox.Show("p_10C_HORAS_EXTRAS_FIJAS_ : " & exp.Message)
         End Try
     End Function
-    Public Function p_12_COMPENSACION_SALARIO_(mTRABAJADOR As Procnasa.v5.CLS_TRABAJADORc, mPERIODO As Procnasa.v5.CLS_PERIODO, mCONCEPTOS As Procnasa.v5.CLS_COLLECTION_CONCEPTOS) Implements Procnasa.v5.I_FORMULARIO.p_12_COMPENSACION_SALARIO_
+    Public Function p_12_COMPENSACION_SALARIO_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements Procnasa.v5.I_FORMULARIO.p_12_COMPENSACION_SALARIO_
         Try
             With mCONCEPTOS
                 If .Item("12").Capturado Then .Item("12").Total = .Item("12").Cap1
@@ -202,8 +202,8 @@ Partial Public Class CLS_CALDENOR_034
             MessageBox.Show("p_12_COMPENSACION_SALARIO_ : " & exp.Message)
         End Try
     End Function
-    Public Function p_13_COMPENSACION_EJECUTIVA_(mTRABAJADOR As Procnasa.v5.CLS_TRABAJADORc, mPERIODO As Procnasa.v5.CLS_PERIODO, mCONCEPTOS As Procnasa.v5.CLS_COLLECTION_CONCEPTOS, mANUALES As Procnasa.v5.CLS_COLLECTION_CONCEPTOS, mSALDOS As Procnasa.v5.CLS_SALDOS_COLLECTION,
-                                                 mTIEMPoEXTRA As Procnasa.v5.CLS_TIEMPoEXTRA_COLLECTION) Implements Procnasa.v5.I_FORMULARIO.p_13_COMPENSACION_EJECUTIVA_
+    Public Function p_13_COMPENSACION_EJECUTIVA_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION,
+                                                 mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements Procnasa.v5.I_FORMULARIO.p_13_COMPENSACION_EJECUTIVA_
         Try
             Dim PER As CLS_PERIODO
             Dim TRA As CLS_TRABAJADORc
@@ -305,7 +305,7 @@ Partial Public Class CLS_CALDENOR_034
             MessageBox.Show("p_13_COMPENSACION_EJECUTIVA_ : " & exp.Message)
         End Try
     End Function
-    Public Function p_13A_COMPENSACION_EJECUTIVA_(mTRABAJADOR As Procnasa.v5.CLS_TRABAJADORc, mPERIODO As Procnasa.v5.CLS_PERIODO, mCONCEPTOS As Procnasa.v5.CLS_COLLECTION_CONCEPTOS) Implements Procnasa.v5.I_FORMULARIO.p_13A_COMPENSACION_EJECUTIVA_
+    Public Function p_13A_COMPENSACION_EJECUTIVA_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements Procnasa.v5.I_FORMULARIO.p_13A_COMPENSACION_EJECUTIVA_
         Try
             With mCONCEPTOS
                 If .Item("13A").Capturado Then .Item("13A").Total = .Item("13A").Cap1
@@ -318,7 +318,7 @@ Partial Public Class CLS_CALDENOR_034
         End Try
 
     End Function
-    Public Function p_14_COMPENSACION_RENTA_(mTRABAJADOR As Procnasa.v5.CLS_TRABAJADORc, mPERIODO As Procnasa.v5.CLS_PERIODO, mCONCEPTOS As Procnasa.v5.CLS_COLLECTION_CONCEPTOS) Implements Procnasa.v5.I_FORMULARIO.p_14_COMPENSACION_RENTA_
+    Public Function p_14_COMPENSACION_RENTA_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements Procnasa.v5.I_FORMULARIO.p_14_COMPENSACION_RENTA_
         Try
             With mCONCEPTOS
                 ' This depends on a non-zero Cap1, not on Capturado, so a captured zero keeps the
@@ -333,7 +333,7 @@ Partial Public Class CLS_CALDENOR_034
             MessageBox.Show("p_14_COMPENSACION_RENTA_ : " & exp.Message)
         End Try
     End Function
-    Public Function p_15_TURNOS_DOBLES_(mTRABAJADOR As Procnasa.v5.CLS_TRABAJADORc, mPERIODO As Procnasa.v5.CLS_PERIODO, mCONCEPTOS As Procnasa.v5.CLS_COLLECTION_CONCEPTOS) Implements Procnasa.v5.I_FORMULARIO.p_15_TURNOS_DOBLES_
+    Public Function p_15_TURNOS_DOBLES_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements Procnasa.v5.I_FORMULARIO.p_15_TURNOS_DOBLES_
         Try
             With mCONCEPTOS
                 ' A captured zero Cap1 forces the base to 0, while an uncaptured one is recomputed
@@ -355,7 +355,7 @@ Partial Public Class CLS_CALDENOR_034
             MessageBox.Show("p_15_TURNOS_DOBLES_() : " & exp.Message)
         End Try
     End Function
-    Public Function p_16_DEVOLUCION_FONACOT_(mTRABAJADOR As Procnasa.v5.CLS_TRABAJADORc, mPERIODO As Procnasa.v5.CLS_PERIODO, mCONCEPTOS As Procnasa.v5.CLS_COLLECTION_CONCEPTOS) Implements Procnasa.v5.I_FORMULARIO.p_16_DEVOLUCION_FONACOT_
+    Public Function p_16_DEVOLUCION_FONACOT_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements Procnasa.v5.I_FORMULARIO.p_16_DEVOLUCION_FONACOT_
         Try
             With mCONCEPTOS
                 If .Item("16").Capturado Then
@@ -375,7 +375,7 @@ Partial Public Class CLS_CALDENOR_034
             MessageBox.Show("p_16_DEVOLUCION_FONACOT_ : " & exp.Message)
         End Try
     End Function
-    Public Function p_16A_COMPENSACION_GRATIFICACION_(mTRABAJADOR As Procnasa.v5.CLS_TRABAJADORc, mPERIODO As Procnasa.v5.CLS_PERIODO, mCONCEPTOS As Procnasa.v5.CLS_COLLECTION_CONCEPTOS) Implements Procnasa.v5.I_FORMULARIO.p_16A_COMPENSACION_GRATIFICACION_
+    Public Function p_16A_COMPENSACION_GRATIFICACION_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements Procnasa.v5.I_FORMULARIO.p_16A_COMPENSACION_GRATIFICACION_
         Try
             With mCONCEPTOS
                 If .Item("16A").Capturado Then .Item("16A").Total = .Item("16A").Cap1
@@ -389,7 +389,7 @@ Partial Public Class CLS_CALDENOR_034
             MessageBox.Show("p_16A_COMPENSACION_GRATIFICACION_ : " & exp.Message)
         End Try
     End Function
-    Public Function p_16B_COMPENSACION_TEMPORAL_(mTRABAJADOR As Procnasa.v5.CLS_TRABAJADORc, mPERIODO As Procnasa.v5.CLS_PERIODO, mCONCEPTOS As Procnasa.v5.CLS_COLLECTION_CONCEPTOS) Implements Procnasa.v5.I_FORMULARIO.p_16B_COMPENSACION_TEMPORAL_
+    Public Function p_16B_COMPENSACION_TEMPORAL_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements Procnasa.v5.I_FORMULARIO.p_16B_COMPENSACION_TEMPORAL_
         Try
             With mCONCEPTOS
                 If .Item("16B").Capturado Then .Item("16B").Total = .Item("16B").Cap1
@@ -403,7 +403,7 @@ Partial Public Class CLS_CALDENOR_034
             MessageBox.Show("p_16B_COMPENSACION_TEMPORAL_ : " & exp.Message)
         End Try
     End Function
-    Public Function p_17B_FESTIVO_SINDICAL_(mTRABAJADOR As Procnasa.v5.CLS_TRABAJADORc, mPERIODO As Procnasa.v5.CLS_PERIODO, mCONCEPTOS As Procnasa.v5.CLS_COLLECTION_CONCEPTOS) Implements Procnasa.v5.I_FORMULARIO.p_17B_FESTIVO_SINDICAL_
+    Public Function p_17B_FESTIVO_SINDICAL_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements Procnasa.v5.I_FORMULARIO.p_17B_FESTIVO_SINDICAL_
         Try
             With mCONCEPTOS
                 If .Item("17B").Capturado Then .Item("17B").Total = .Item("17B").Cap1
@@ -417,7 +417,7 @@ Partial Public Class CLS_CALDENOR_034
             MessageBox.Show("p_17B_FESTIVO_SINDICAL_ : " & exp.Message)
         End Try
     End Function
-    Public Function p_17_FESTIVOTRABAJADO_(mTRABAJADOR As Procnasa.v5.CLS_TRABAJADORc, mPERIODO As Procnasa.v5.CLS_PERIODO, mCONCEPTOS As Procnasa.v5.CLS_COLLECTION_CONCEPTOS) Implements Procnasa.v5.I_FORMULARIO.p_17_FESTIVOTRABAJADO_
+    Public Function p_17_FESTIVOTRABAJADO_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements Procnasa.v5.I_FORMULARIO.p_17_FESTIVOTRABAJADO_
         Try
             With mCONCEPTOS
                 Dim Sal_Minimo As Double
@@ -455,7 +455,7 @@ Partial Public Class CLS_CALDENOR_034
         End Try
 
     End Function
-    Public Function p_18_DESCANSOTRABAJADO_(mTRABAJADOR As Procnasa.v5.CLS_TRABAJADORc, mPERIODO As Procnasa.v5.CLS_PERIODO, mCONCEPTOS As Procnasa.v5.CLS_COLLECTION_CONCEPTOS) Implements Procnasa.v5.I_FORMULARIO.p_18_DESCANSOTRABAJADO_
+    Public Function p_18_DESCANSOTRABAJADO_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements Procnasa.v5.I_FORMULARIO.p_18_DESCANSOTRABAJADO_
         Try
             With mCONCEPTOS
                 Dim Sal_Minimo As Double
@@ -495,7 +495,7 @@ Partial Public Class CLS_CALDENOR_034
             MessageBox.Show("p_18_DESCANSOTRABAJADO_ : " & exp.Message)
         End Try
     End Function
-    Public Function p_19_PRIMA_DOMINICAL_(mTRABAJADOR As Procnasa.v5.CLS_TRABAJADORc, mPERIODO As Procnasa.v5.CLS_PERIODO, mCONCEPTOS As Procnasa.v5.CLS_COLLECTION_CONCEPTOS) Implements Procnasa.v5.I_FORMULARIO.p_19_PRIMA_DOMINICAL_
+    Public Function p_19_PRIMA_DOMINICAL_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements Procnasa.v5.I_FORMULARIO.p_19_PRIMA_DOMINICAL_
         Try
             Dim PER As CLS_PERIODO
             Dim TRA As CLS_TRABAJADORc

@@ -6,7 +6,7 @@ Imports Procnasa.MOD_GLOBAL
 Partial Public Class CLS_CALDENOR_034
     Implements I_FORMULARIO
 
-    Public Function d_56C_ComplementoInfonavit(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_56C_ComplementoInfonavit(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                              ByVal mPERIODO As CLS_PERIODO, _
                              ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                              ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
@@ -31,7 +31,7 @@ Partial Public Class CLS_CALDENOR_034
         End Try
     End Function
     '///////////////////////////////////////////////////////////////////////////////
-    Public Function d_58_CUOTA_SINDICAL_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_58_CUOTA_SINDICAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                             ByVal mPERIODO As CLS_PERIODO, _
                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                             ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
@@ -116,7 +116,7 @@ Partial Public Class CLS_CALDENOR_034
         End Try
     End Function
     '////////////////////////////////////////////////////////////////////////////////////
-    Public Function d_58A_SEGURO_VIDA_CROC_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_58A_SEGURO_VIDA_CROC_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                             ByVal mPERIODO As CLS_PERIODO, _
                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                             ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
@@ -153,7 +153,7 @@ Partial Public Class CLS_CALDENOR_034
         End Try
     End Function
     '////////////////////////////////////////////////////////////////////////////////////
-    Public Function d_58B_OTROS_DESCUENTOS_SINDICAL_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_58B_OTROS_DESCUENTOS_SINDICAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                             ByVal mPERIODO As CLS_PERIODO, _
                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                             ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
@@ -187,7 +187,7 @@ Partial Public Class CLS_CALDENOR_034
         End Try
     End Function
     '////////////////////////////////////////////////////////////////////////////////////
-    Public Function d_59_COMEDOREMPLEADOS_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_59_COMEDOREMPLEADOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                 ByVal mPERIODO As CLS_PERIODO, _
                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
@@ -227,7 +227,7 @@ Partial Public Class CLS_CALDENOR_034
         End Try
     End Function
     '////////////////////////////////////////////////////////////////////////////////////
-    Public Function d_60A_SEGURO_VIDA_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_60A_SEGURO_VIDA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                             ByVal mPERIODO As CLS_PERIODO, _
                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
@@ -254,7 +254,7 @@ Partial Public Class CLS_CALDENOR_034
         End Try
     End Function
     '////////////////////////////////////////////////////////////////////////////////////
-    Public Function d_61_ANTICIPO_SUELDO_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_61_ANTICIPO_SUELDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                             ByVal mPERIODO As CLS_PERIODO, _
                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
@@ -270,7 +270,7 @@ Partial Public Class CLS_CALDENOR_034
         End Try
     End Function
     '////////////////////////////////////////////////////////////////////////////////////
-    Public Function d_63_PRES_CAJA_AHORRO_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_63_PRES_CAJA_AHORRO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                             ByVal mPERIODO As CLS_PERIODO, _
                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
@@ -287,7 +287,7 @@ Partial Public Class CLS_CALDENOR_034
         End Try
     End Function
     '////////////////////////////////////////////////////////////////////////////////////
-    Public Function d_65_OTRAS_DEDUCCIONES_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_65_OTRAS_DEDUCCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                             ByVal mPERIODO As CLS_PERIODO, _
                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
@@ -301,7 +301,7 @@ Partial Public Class CLS_CALDENOR_034
         End Try
     End Function
     '////////////////////////////////////////////////////////////////////////////////////
-    Public Function d_65A_GASTOS_FUNERALES_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_65A_GASTOS_FUNERALES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As CLS_PERIODO, _
                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mSALDOS As CLS_SALDOS_COLLECTION)
@@ -324,7 +324,7 @@ Partial Public Class CLS_CALDENOR_034
         End Try
     End Function
     '//////////////////////////////////////////////////////////////////////////////////
-    Public Function d_65B_ANTICIPO_CAJA_CHICA_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_65B_ANTICIPO_CAJA_CHICA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                          ByVal mPERIODO As CLS_PERIODO, _
                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
@@ -338,7 +338,7 @@ Partial Public Class CLS_CALDENOR_034
         End Try
     End Function
     '////////////////////////////////////////////////////////////////////////////////////
-    Public Function d_65C_DescuentoLlamadas_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_65C_DescuentoLlamadas_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                       ByVal mPERIODO As CLS_PERIODO, _
                                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
@@ -352,7 +352,7 @@ Partial Public Class CLS_CALDENOR_034
         End Try
     End Function
     '////////////////////////////////////////////////////////////////////////////////////
-    Public Function d_65F_ReposicionTarjeta_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_65F_ReposicionTarjeta_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As CLS_PERIODO, _
                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
@@ -366,7 +366,7 @@ Partial Public Class CLS_CALDENOR_034
         End Try
     End Function
     '//////////////////////////////////////////////////////////////////////////////////
-    Public Function d_66_SEGURO_VIVIENDA_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_66_SEGURO_VIVIENDA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                          ByVal mPERIODO As CLS_PERIODO, _
                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                          ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
@@ -426,7 +426,7 @@ Partial Public Class CLS_CALDENOR_034
             MessageBox.Show("d_66_SEGURO_VIVIENDA_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_67_HABITACION_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_67_HABITACION_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                             ByVal mPERIODO As CLS_PERIODO, _
                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
@@ -440,7 +440,7 @@ Partial Public Class CLS_CALDENOR_034
         End Try
     End Function
     '////////////////////////////////////////////////////////////////////////////////////
-    Public Function d_68_RESPONSABILIDADES_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_68_RESPONSABILIDADES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As CLS_PERIODO, _
                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
@@ -454,7 +454,7 @@ Partial Public Class CLS_CALDENOR_034
         End Try
     End Function
     '////////////////////////////////////////////////////////////////////////////////////
-    Public Function d_68A_DESCUENTO_DENTISTA_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_68A_DESCUENTO_DENTISTA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                             ByVal mPERIODO As CLS_PERIODO, _
                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
@@ -468,7 +468,7 @@ Partial Public Class CLS_CALDENOR_034
         End Try
     End Function
     '////////////////////////////////////////////////////////////////////////////////////
-    Public Function d_69_DESCUENTO_TIENDA_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_69_DESCUENTO_TIENDA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                  ByVal mPERIODO As CLS_PERIODO, _
                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
@@ -482,7 +482,7 @@ Partial Public Class CLS_CALDENOR_034
         End Try
     End Function
     '////////////////////////////////////////////////////////////////////////////////////
-    Public Function d_70_SEGURO_AUTOMOVIL_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_70_SEGURO_AUTOMOVIL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As CLS_PERIODO, _
                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
@@ -497,7 +497,7 @@ Partial Public Class CLS_CALDENOR_034
     End Function
     '////////////////////////////////////////////////////////////////////////////////////
     '////////////////////////////////////////////////////////////////////////////////////
-    Public Function d_71D_DESCUENTO_CALZADO_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_71D_DESCUENTO_CALZADO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As CLS_PERIODO, _
                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
@@ -511,7 +511,7 @@ Partial Public Class CLS_CALDENOR_034
         End Try
     End Function
     '////////////////////////////////////////////////////////////////////////////////////
-    Public Function d_72_FUNCIONARIOS_EMPLEADOS_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_72_FUNCIONARIOS_EMPLEADOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As CLS_PERIODO, _
                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
@@ -525,7 +525,7 @@ Partial Public Class CLS_CALDENOR_034
         End Try
     End Function
     '////////////////////////////////////////////////////////////////////////////////////
-    Public Function d_73_CUOTA_REPOSICION_EQ_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_73_CUOTA_REPOSICION_EQ_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As CLS_PERIODO, _
                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
@@ -539,7 +539,7 @@ Partial Public Class CLS_CALDENOR_034
         End Try
     End Function
     '////////////////////////////////////////////////////////////////////////////////////
-    Public Function d_74_UNIFORMES_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_74_UNIFORMES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As CLS_PERIODO, _
                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
@@ -552,7 +552,7 @@ Partial Public Class CLS_CALDENOR_034
             MessageBox.Show("d_74_UNIFORMES_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_75_DESCUENTOS_COMEDOR_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_75_DESCUENTOS_COMEDOR_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As CLS_PERIODO, _
                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
@@ -566,7 +566,7 @@ Partial Public Class CLS_CALDENOR_034
         End Try
     End Function
     '////////////////////////////////////////////////////////////////////////////////////
-    Public Function d_77_CUOTA_SINDICAL_MUSICOS_(ByVal mTRABAJADOR As Procnasa.clases.CLS_TRABAJADORc, _
+    Public Function d_77_CUOTA_SINDICAL_MUSICOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                 ByVal mPERIODO As CLS_PERIODO, _
                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try

@@ -32,8 +32,8 @@ Partial Public Class CLS_CALDENOR_CV
 
             ' Here only the Capturado flag lets a captured value win. c_DAUS_DiasAusentismos
             ' and c_DINCAP_DiasIncapacidad also accept a nonzero Cap1 without the flag.
-            If mCONS.ElItem("DVIG").Capturado Then
-                mCONS.ElItem("DVIG").Total = mCONS.ElItem("DVIG").Cap1
+            If mCONS.Item("DVIG").Capturado Then
+                mCONS.Item("DVIG").Total = mCONS.Item("DVIG").Cap1
 
             Else
 
@@ -42,15 +42,15 @@ Partial Public Class CLS_CALDENOR_CV
                 mDiasTotales = mCONS("DVAC").Total + mCONS("DIASC").Total + mCONS("DPXP").Total
                 mDiasBaja = mCONS("DIASF").Total + mCONS("DIASO").Total + mCONS("DIASP").Total + mCONS("DIASR").Total + mCONS("DIASS").Total
 
-                mCONS.ElItem("DVIG").Total = mCON.DiasTrabajados - mDiasTotales
+                mCONS.Item("DVIG").Total = mCON.DiasTrabajados - mDiasTotales
                 If gPARAMS02.PagoVigencia = "NO" Then
                     ' In "Q" periods with PagoVigencia "NO", when DIASF, DIASO, DIASP, DIASR
                     ' and DIASS together exceed the worker's days, DVIG becomes the full
                     ' worked days and the subtraction above is discarded.
-                    If Mid(mPER.Categoria, 1, 1) = "Q" And mDiasBaja > mCON.DiasTrabajados Then mCONS.ElItem("DVIG").Total = mCON.DiasTrabajados
+                    If Mid(mPER.Categoria, 1, 1) = "Q" And mDiasBaja > mCON.DiasTrabajados Then mCONS.Item("DVIG").Total = mCON.DiasTrabajados
                 End If
 
-                If mCONS.ElItem("DVIG").Total < 0 Then mCONS.ElItem("DVIG").Total = 0
+                If mCONS.Item("DVIG").Total < 0 Then mCONS.Item("DVIG").Total = 0
             End If
 
         Catch ex As Exception

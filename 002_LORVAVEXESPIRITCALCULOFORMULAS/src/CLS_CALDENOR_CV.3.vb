@@ -154,7 +154,7 @@ Partial Public Class CLS_CALDENOR_CV
 
                 ' The exempt limit is 15 times the daily UMA or the daily minimum wage, as
                 ' Exento_UMA selects.
-                Dim ImporteExento As Double = IIf(.Item("21").Exento_UMA, MOD_GLOBAL.gPARAMS02.UMA_Diario * 15, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15)
+                Dim ImporteExento As Double = IIf(.Item("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
 
                 ' Implmentado para el cliente
                 If mCONCEPTOS("21").Capturado = True Then
@@ -229,7 +229,7 @@ Partial Public Class CLS_CALDENOR_CV
             With mCONCEPTOS
 
                 Dim PrimaExenta As Double, Importe As Double
-                Dim ImporteExento As Double = IIf(.Item("21").Exento_UMA, MOD_GLOBAL.gPARAMS02.UMA_Diario * 15, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15)
+                Dim ImporteExento As Double = IIf(.Item("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
 
                 If .Item("21").Capturado = True Then
                     If .Item("21").Cap1 <> Nothing Then
@@ -362,7 +362,7 @@ Partial Public Class CLS_CALDENOR_CV
                     ' La obtenemos promporcionalmente
                     p_21_PRIMA_VACACIONAL_PROPORCIONAL_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mCONCEPTOSANUALES)
                 Else
-                    Importe = IIf(.Item("21").Exento_UMA, MOD_GLOBAL.gPARAMS02.UMA_Diario * 15, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15)
+                    Importe = IIf(.Item("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
 
                     ' A zero hire date falls back to FechaAlta.
                     FechaAniversario = IIf(mTRABAJADOR.FechaIngreso = Nothing, mTRABAJADOR.FechaAlta, mTRABAJADOR.FechaIngreso)
@@ -505,7 +505,7 @@ Partial Public Class CLS_CALDENOR_CV
 
                 Dim PrimaExenta As Double, Importe As Double
 
-                Importe = IIf(.Item("21").Exento_UMA, MOD_GLOBAL.gPARAMS02.UMA_Diario * 15, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15)
+                Importe = IIf(.Item("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
 
                 If .Item("21").Capturado = True Then
                     If .Item("21").Cap1 <> Nothing Then

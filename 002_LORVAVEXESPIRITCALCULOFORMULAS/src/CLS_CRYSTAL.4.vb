@@ -95,7 +95,7 @@ Partial Public Class CLS_CRYSTAL
                 ' 15 days gives 750. With minimum wage 60 the cap is 900, so 750 stands.
                 If trabajador.ClaveCompania.Trim = "006" Then
                     If trabajador.CategoriaFactor.Trim = "C" Then
-                        wSalarioMinimoDf = LORVAVEX.ESPIRIT.gPARAMS02.SalarioMinimoDf
+                        wSalarioMinimoDf = gPARAMS02.SalarioMinimoDf
                         SMRZ = wSalarioMinimoDf * DIAS
                         SMRZ = Math.Round(SMRZ, 0)
                         conceptos("45A").Total = trabajador.SueldoDiario * 0.1 * DIAS
@@ -429,7 +429,7 @@ Partial Public Class CLS_CRYSTAL
             periodo = mPERIODO
             manuales = mANUALES
 
-            DIASX = LORVAVEX.ESPIRIT.gPARAMS02.DiasProyecta
+            DIASX = gPARAMS02.DiasProyecta
             DIAS = conceptos("DVIG").Total + conceptos("SEPD").Total + conceptos("DPEND").Total + conceptos("DVAC").Total + conceptos("DIASC").Total
             DIAS = DIAS - (conceptos("DAUS").Total + conceptos("DINCAP").Total)
 

@@ -19,7 +19,7 @@ Partial Public Class CLS_CRYSTAL
     ''' The exempt share is capped at the minimum wage times the days paid (DNOM + DPEND), cut to a
     ''' whole number. Example: 100.50 x 15 = 1507.5, so the cap is 1507.
     ''' </summary>
-    Public Function c_49_PREVISION_SOCIAL_(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc,
+    Public Function c_49_PREVISION_SOCIAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
  ByVal mPERIODO As CLS_PERIODO,
  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 

@@ -299,7 +299,7 @@ Partial Public Class CLS_CRYSTAL
                     With mCONCEPTOS.Item("2%SN")
                         ' Example: a rate of 0.02 and a concept total of 5000 add 100 to 2%SN
                         ' and 5000 to B2%N.
-                        .Total = .Total + Concepto.Total * MOD_GLOBAL.gPARAMS02._2PorcientoSobreNomina
+                        .Total = .Total + Concepto.Total * gPARAMS02._2PorcientoSobreNomina
                     End With
                     With mCONCEPTOS.Item("B2%N")
                         .Total = .Total + Concepto.Total

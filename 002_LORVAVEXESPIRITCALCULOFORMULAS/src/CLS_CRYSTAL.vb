@@ -6,7 +6,7 @@ Imports System.Windows.Forms
 Imports System.Convert
 Imports System.Math
 Partial Public Class CLS_CRYSTAL
-    Implements LORVAVEX.ESPIRIT.CALCULO.CORE.I_FORMULARIO
+    Implements I_FORMULARIO
 
     ''' <summary>
     ''' Pending days are paid as concept 05 at the daily wage. A captured nonzero DPEND overrides

@@ -355,11 +355,11 @@ Partial Public Class CLS_CRYSTAL_B2B
 
                     ' When PagoVigencia is not "NO", nothing is computed and Total keeps its
                     ' prior value.
-                    If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                    If gPARAMS02.PagoVigencia = "NO" Then
 
                         ' "A" counts absences within the cut-off dates. Any other value counts
                         ' them within the pay period dates.
-                        If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                        If gPARAMS02.TipoCorteAusentismo = "A" Then
                             mINICIO = mPER.FechaCorteInicial
                             mFIN = mPER.FechaCorteFinal
                         Else
@@ -486,11 +486,11 @@ Partial Public Class CLS_CRYSTAL_B2B
 
                     ' Computed only when PagoVigencia is "NO". Otherwise Total is left as it
                     ' was.
-                    If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                    If gPARAMS02.PagoVigencia = "NO" Then
 
                         ' Disability counts follow TipoCorteIncapacidades, not the absence
                         ' cut-off setting.
-                        If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteIncapacidades = "A" Then
+                        If gPARAMS02.TipoCorteIncapacidades = "A" Then
                             mINICIO = mPER.FechaCorteInicial
                             mFIN = mPER.FechaCorteFinal
                         Else
@@ -549,10 +549,10 @@ Partial Public Class CLS_CRYSTAL_B2B
                     .Item("DIASM").Total = .Item("DIASM").Cap1
                 Else
 
-                    If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                    If gPARAMS02.PagoVigencia = "NO" Then
 
                         ' Same range rules as DINCAP. Only the clasificacion filter differs.
-                        If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteIncapacidades = "A" Then
+                        If gPARAMS02.TipoCorteIncapacidades = "A" Then
                             mINICIO = mPER.FechaCorteInicial
                             mFIN = mPER.FechaCorteFinal
                         Else
@@ -608,10 +608,10 @@ Partial Public Class CLS_CRYSTAL_B2B
                     .Item("DIAST").Total = .Item("DIAST").Cap1
                 Else
 
-                    If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                    If gPARAMS02.PagoVigencia = "NO" Then
 
                         ' Same range rules as DINCAP. Only the clasificacion filter differs.
-                        If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteIncapacidades = "A" Then
+                        If gPARAMS02.TipoCorteIncapacidades = "A" Then
                             mINICIO = mPER.FechaCorteInicial
                             mFIN = mPER.FechaCorteFinal
                         Else

@@ -28,7 +28,7 @@ Partial Public Class CLS_CRYSTAL_B2B
             Dim C_Conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim C_Periodo As CLS_PERIODO = mPERIODO
 
-            dP_Dias_Nominales = MOD_GLOBAL.gPARAMS02.DiasProyecta
+            dP_Dias_Nominales = gPARAMS02.DiasProyecta
             dP_Dias_Nominales = 30.4166
             'calculamos el percepcion ordinaria periodo bruto
             g = C_Conceptos("DNOM").Total + C_Conceptos("DPEND").Total
@@ -82,7 +82,7 @@ Partial Public Class CLS_CRYSTAL_B2B
             nf12 = tImpuestos14.CuotaFija  ' cuota fija 
             nf14 = tImpuestos14.Excedente / 100
 
-            nf15 = (((((mBase - nf11) * nf13) * nf14) + nf12) * MOD_GLOBAL.gPARAMS02.FactorSubcidio)
+            nf15 = (((((mBase - nf11) * nf13) * nf14) + nf12) * gPARAMS02.FactorSubcidio)
             C_Conceptos("SUBS").Total = (nf15 / dP_Dias_Nominales) * g
             ' SUBS receives the FactorSubcidio share of the subsidy amount and SUBN receives the
             ' remainder. With a factor of 0.8 and 500 monthly, SUBS gets 400 and SUBN gets 100,

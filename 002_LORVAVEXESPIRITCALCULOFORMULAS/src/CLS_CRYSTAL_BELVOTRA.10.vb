@@ -9,10 +9,10 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA : Implements I_FORMULARIO
     ''' into the DIASO concept and the function itself returns Nothing. Any exception is shown in a
     ''' message box and the concept keeps its earlier values.
     ''' </summary>
-    Public Overridable Function c_DIASO_DiasPermisoSolidario(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Overridable Function c_DIASO_DiasPermisoSolidario(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
     ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) As Object
         Try
-            Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+            Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
             Dim COLCON As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
             Dim TOTREG As Integer = 0
@@ -66,10 +66,10 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA : Implements I_FORMULARIO
 
     End Function
 
-    Public Overridable Function c_DIASP_DiasPermisoSinSueldo(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Overridable Function c_DIASP_DiasPermisoSinSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
     ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) As Object
         Try
-            Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+            Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
             Dim COLCON As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
             Dim TOTREG As Integer = 0
@@ -107,10 +107,10 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA : Implements I_FORMULARIO
         End Try
     End Function
 
-    Public Overridable Function c_DIASR_DiasRetardo(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Overridable Function c_DIASR_DiasRetardo(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
     ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) As Object
         Try
-            Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+            Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
             Dim COLCON As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
             Dim TOTREG As Integer = 0
@@ -148,10 +148,10 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA : Implements I_FORMULARIO
         End Try
     End Function
 
-    Public Overridable Function c_DIASS_DiasSuspendido(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Overridable Function c_DIASS_DiasSuspendido(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
     ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) As Object
         Try
-            Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+            Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
             Dim COLCON As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
             Dim TOTREG As Integer = 0
@@ -190,10 +190,10 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA : Implements I_FORMULARIO
 
     End Function
 
-    Public Overridable Function c_DAUS_DiasDeAusentismos(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Overridable Function c_DAUS_DiasDeAusentismos(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
     ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) As Object
         Try
-            Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+            Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
             Dim COLCON As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
             Dim TOTREG As Integer = 0
@@ -221,10 +221,10 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA : Implements I_FORMULARIO
         End Try
     End Function
 
-    Public Overridable Function c_DIASC_DiasPermisoConSueldo(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Overridable Function c_DIASC_DiasPermisoConSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
     ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) As Object
         Try
-            Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+            Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
             Dim COLCON As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
             Dim TOTREG As Integer = 0
@@ -260,10 +260,10 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA : Implements I_FORMULARIO
         End Try
     End Function
 
-    Public Overridable Function c_DDESC_DiasDeDescanso(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Overridable Function c_DDESC_DiasDeDescanso(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
     ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) As Object
         Try
-            Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+            Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
             Dim COLCON As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
             Dim TOTREG As Integer = 0
@@ -298,10 +298,10 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA : Implements I_FORMULARIO
         End Try
     End Function
 
-    Public Overridable Function c_DIASX_DiasDescansoXVacaciones(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Overridable Function c_DIASX_DiasDescansoXVacaciones(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
     ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) As Object
         Try
-            Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+            Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
             Dim COLCON As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
             Dim TOTREG As Integer = 0
@@ -335,10 +335,10 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA : Implements I_FORMULARIO
         End Try
     End Function
 
-    Public Overridable Function c_DVAC_DiasDeVacaciones(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Overridable Function c_DVAC_DiasDeVacaciones(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
     ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) As Object
         Try
-            Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+            Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
             Dim COLCON As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
             Dim TOTREG As Integer = 0
@@ -379,7 +379,7 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA : Implements I_FORMULARIO
     ''' results are written into the concepts and the function returns Nothing.
     ''' </summary>
     Public Function c_DNOM_DiasDeNomina( _
-    ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    ByVal mTRABAJADOR As CLS_TRABAJADORc, _
     ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) As Object
 
         Dim DVAC As Double = 0.0
@@ -387,7 +387,7 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA : Implements I_FORMULARIO
         Dim DPAG As Double = 0.0
         Dim COLCON As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS
         Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO
-        Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc
+        Dim TRABAJADOR As CLS_TRABAJADORc
         Try
             TRABAJADOR = mTRABAJADOR
             PERIODO = mPERIODO
@@ -455,7 +455,7 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA : Implements I_FORMULARIO
     ''' Adds up the perception concepts listed in the social-welfare parameter into concept 49 and
     ''' copies the sum to EX49.
     ''' </summary>
-    Public Function c_49_PREVISION_SOCIAL_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function c_49_PREVISION_SOCIAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                            ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                            ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) As Object
         Dim tmpce As LORVAVEX.ESPIRIT.CLS_CONCEPTO
@@ -466,7 +466,7 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA : Implements I_FORMULARIO
         Dim TOTALPRESTACIONES As Double, DOBLE_SALARIO_MIN As Double
         Dim SALARIO_MINIMO As Double
         Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO
-        Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc
+        Dim TRABAJADOR As CLS_TRABAJADORc
         Try
             TRABAJADOR = mTRABAJADOR
             PERIODO = mPERIODO
@@ -502,17 +502,17 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA : Implements I_FORMULARIO
         End Try
     End Function
 
-    Public Function c_DIAS_DiasVacaciones(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function c_DIAS_DiasVacaciones(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                             ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                             ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                             ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                            ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                            ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION) As Object
+                                            ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object
         Dim COLCON As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS
         Dim DVAC As Integer = 0
         Dim TOTCAP As Integer
         Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO
-        Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc
+        Dim TRABAJADOR As CLS_TRABAJADORc
         Try
             TRABAJADOR = mTRABAJADOR
             PERIODO = mPERIODO

@@ -6,7 +6,7 @@ Imports LORVAVEX.ESPIRIT
 Imports LORVAVEX.ESPIRIT.CALCULO.DATOS
 
 Partial Public Class CLS_CRYSTAL_BELVOTRA
-    Implements LORVAVEX.ESPIRIT.I_FORMULARIO
+    Implements I_FORMULARIO
 
     ''' <summary>
     ''' Runs one employee's regular payroll. The order matters: day counters first, then
@@ -18,7 +18,7 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
                                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                       ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                       ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
-                                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements LORVAVEX.ESPIRIT.I_FORMULARIO.ProcesarCalculoNomina
+                                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoNomina
         Try
             ' When CalcularNomina is false, nothing below runs and only
             ' c_NO_CALCULADO_INCAPACITADO is applied.
@@ -305,7 +305,7 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                         ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
-                                        ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements LORVAVEX.ESPIRIT.I_FORMULARIO.ProcesarCalculoAguinaldo
+                                        ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoAguinaldo
         Try
             ' Employees flagged not to calculate get the not-calculated treatment in both this
             ' bonus run and the regular payroll.

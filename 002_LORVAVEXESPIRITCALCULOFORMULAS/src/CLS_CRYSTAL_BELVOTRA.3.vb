@@ -3,7 +3,7 @@ Imports LORVAVEX.ESPIRIT.CALCULO
 Imports System.Windows.Forms
 
 Partial Public Class CLS_CRYSTAL_BELVOTRA
-    Implements LORVAVEX.ESPIRIT.I_FORMULARIO
+    Implements I_FORMULARIO
 
     ''' <summary>
     ''' PRIMA VACACIONAL UNICA
@@ -79,13 +79,13 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
             If Not mTRAB.ClaveCompania.Trim = "003" Then
                 ' Only "P", "A" and "C" are handled. Any other value leaves concept 21
                 ' untouched.
-                If MOD_GLOBAL.gPARAMS02.TipoPrimaVacacional = "P" Then
+                If gPARAMS02.TipoPrimaVacacional = "P" Then
                     p_21_PRIMA_VACACIONAL_PROPORCIONAL_(mTRAB, mPER, mCONCEPTONOM, mCONCEPTOSANU)
 
-                ElseIf MOD_GLOBAL.gPARAMS02.TipoPrimaVacacional = "A" Then
+                ElseIf gPARAMS02.TipoPrimaVacacional = "A" Then
                     p_21_PRIMA_VACACIONAL_ANIVERSARIO_(mTRAB, mPER, mCONCEPTONOM, mCONCEPTOSANU)
 
-                ElseIf MOD_GLOBAL.gPARAMS02.TipoPrimaVacacional = "C" Then
+                ElseIf gPARAMS02.TipoPrimaVacacional = "C" Then
                     p_21_PRIMA_VACACIONAL_CAPTURADA_(mTRAB, mPER, mCONCEPTONOM, mCONCEPTOSANU)
 
                 End If
@@ -254,16 +254,16 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
                 ' With "IM" or "FM" the window is the accumulation month, and only its first
                 ' or last period pays. With any other value gratifica stays False and nothing
                 ' is computed.
-                If MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "PA" Then
+                If gPARAMS02.Frecuencia_PrimaVac.Trim = "PA" Then
                     fecha_inicial_periodo = mPER.FechaInicial
                     fecha_final_periodo = mPER.FechaFinal
                     gratifica = True
                 End If
-                If MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
+                If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
                     fecha_inicial_periodo = CDate("1/" & mPER.MesAcumula & "/" & mPER.Ejercicio)
                     fecha_final_periodo = CDate(mPER.Dias_Mes & "/" & mPER.MesAcumula & "/" & mPER.Ejercicio)
-                    If mPER.IsMesInicio And MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then gratifica = True
-                    If mPER.IsMesFin And MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then gratifica = True
+                    If mPER.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then gratifica = True
+                    If mPER.IsMesFin And gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then gratifica = True
                 End If
                 Dim dvac As Integer = mTRAB.f_vaca
                 new_dias_pv = mTRAB.f_pvaca

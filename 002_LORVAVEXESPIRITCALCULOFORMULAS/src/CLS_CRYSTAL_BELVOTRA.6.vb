@@ -4,7 +4,7 @@ Imports LORVAVEX.ESPIRIT.CALCULO.__CLS_FORMULAS
 Imports LORVAVEX.ESPIRIT.REPORTES.LOGIC_REPORTES
 Imports Consoft
 Partial Public Class CLS_CRYSTAL_BELVOTRA
-    Implements LORVAVEX.ESPIRIT.CALCULO.__CLS_FORMULAS.I_FORMULARIO
+    Implements I_FORMULARIO
 
     ''' <summary>
     ''' Voucher complement 45A is 10% of daily salary per paid day, capped at minimum wage per paid

@@ -184,7 +184,7 @@ Partial Public Class CLS_CRYSTAL_CIS
                 Dim mPER As CLS_PERIODO = mPERIODO
                 Dim mTRABAJ As CLS_TRABAJADORc = mTRABAJADOR
                 mCONCEPTO = mCONCEPTOS
-                mAusentismoSM = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoZona
+                mAusentismoSM = gPARAMS02.SalarioMinimoZona
                 mDiasAusentismo = mCONCEPTO.Item("DVAC").Total()
                 ' Settlements leave vacation days out of both the cap and the day count.
                 If MOD_CALCULO = "F" Then 'se agrego el if para generar los cambios del finiquito
@@ -221,10 +221,10 @@ Partial Public Class CLS_CRYSTAL_CIS
                     ' The exit happens before 42, EX42 and EXEN are written, so they keep whatever
                     ' values they already had. A department matches only when it sits between
                     ' commas in the parameter, so the list needs a leading and a trailing comma.
-                    If InStr(LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.NoPagaFondoDepto, "," & mTRABAJ.ClaveDepartamento.Trim & ",") <> 0 Then
+                    If InStr(gPARAMS02.NoPagaFondoDepto, "," & mTRABAJ.ClaveDepartamento.Trim & ",") <> 0 Then
                         Exit Function
                     End If
-                    If InStr(LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.NoPagaFondoPuesto, "," & mTRABAJ.ClavePuesto.Trim & ",") <> 0 Then
+                    If InStr(gPARAMS02.NoPagaFondoPuesto, "," & mTRABAJ.ClavePuesto.Trim & ",") <> 0 Then
                         Exit Function
                     End If
                     mDiasFAHO = .Item("DVIG").Total() + mDiasAusentismo + .Item("SEPD").Total() + .Item("DPEND").Total()
@@ -241,9 +241,9 @@ Partial Public Class CLS_CRYSTAL_CIS
                     ' A TipoTrabajador starting with "S" takes the FondoAhorroSp rate; any other
                     ' value, including an empty one, takes FondoAhorroCp.
                     If Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "S" Then
-                        mPorcentajeDescuentoFA = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.FondoAhorroSp
+                        mPorcentajeDescuentoFA = gPARAMS02.FondoAhorroSp
                     Else
-                        mPorcentajeDescuentoFA = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.FondoAhorroCp
+                        mPorcentajeDescuentoFA = gPARAMS02.FondoAhorroCp
                     End If
                     mFondoAhorro = mTRABAJ.SueldoDiario() * mDiasFAHO * mPorcentajeDescuentoFA
                     ' Cap1 keeps the days used, so the contribution can be traced back to its day

@@ -480,7 +480,7 @@ Partial Public Class CLS_CRYSTAL_CIS
             vPERIODO = mPERIODO
             vmanuales = mANUALES
             '! DIAS DE PROYECCION
-            DiasPromedio = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.DiasProyecta
+            DiasPromedio = gPARAMS02.DiasProyecta
             '! DIAS PAGADOS EN EL PERIODO
             Dias = vconceptos("DVIG").Total + vconceptos("SEPD").Total + vconceptos("DPEND").Total + vconceptos("DVAC").Total + vconceptos("DIASC").Total
             Dias -= vconceptos("DAUS").Total

@@ -145,8 +145,8 @@ Partial Public Class CLS_CRYSTAL_CIS : Implements I_FORMULARIO
                 mPERIODO1 = mPERIODO
                 mTRABAJADOR1 = mTRABAJADOR
                 mANUALES1 = mANUALES
-                UMA_Diario = MOD_GLOBAL.gPARAMS02.UMA_Diario
-                UMA_Mensual = MOD_GLOBAL.gPARAMS02.UMA_Diario
+                UMA_Diario = gPARAMS02.UMA_Diario
+                UMA_Mensual = gPARAMS02.UMA_Diario
                 ' This uses the month of the period's start date, and only for the 31-day rule
                 ' below.
                 DiasMes = Date.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
@@ -171,7 +171,7 @@ Partial Public Class CLS_CRYSTAL_CIS : Implements I_FORMULARIO
                 AjusteDiasComplementarios = 0
                 ' A 31-day month ending a Q or M period adds one paid day. This applies only to
                 ' workers with factor "C" and only when PagoConfianza is set.
-                If DiasMes = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin = True And mTRABAJADOR1.CategoriaFactor = "C" And MOD_GLOBAL.gPARAMS02.PagoConfianza Then
+                If DiasMes = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin = True And mTRABAJADOR1.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
                     AjusteDiasComplementarios = 1
                 End If
 

@@ -133,10 +133,10 @@ Partial Public Class CLS_CRYSTAL_CIS_506
     Public Function c_EXEN_DEDUCIBLE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.FactorSubcidio <> 0 Then
+                If gPARAMS02.FactorSubcidio <> 0 Then
                     ' FactorSubcidio is a percentage. For example, 30 with EXEN 1000 gives EXDED
                     ' 300 and EXNDE 700. When it is zero, both totals keep their previous values.
-                    Dim DEDUCIBLE As Double = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.FactorSubcidio / 100
+                    Dim DEDUCIBLE As Double = gPARAMS02.FactorSubcidio / 100
                     Dim DEDUCIBLE_EXENTO As Double = (.Item("EXEN").Total * DEDUCIBLE)
                     Dim NO_DEDUCIBLE As Double = (.Item("EXEN").Total - DEDUCIBLE_EXENTO)
 
@@ -175,12 +175,12 @@ Partial Public Class CLS_CRYSTAL_CIS_506
                     If InStr(gPARAMS02.Conceptos2pSn, CADENA_CONCEPTO) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
                         ' The rate is used as stored, with no division by 100, unlike
                         ' FactorSubcidio. B2%N keeps the untaxed base.
-                        .Item("2%SN").Total += mCONCEPTO.Total * LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02._2PorcientoSobreNomina
+                        .Item("2%SN").Total += mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
                         .Item("B2%N").Total += mCONCEPTO.Total
                     End If
                     ' This test uses the bare key with no comma and does not depend on the concept
                     ' type.
-                    If InStr(LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
+                    If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
                         .Item("BIETU").Total += mCONCEPTO.Total
                     End If
                 Next
@@ -224,7 +224,7 @@ Partial Public Class CLS_CRYSTAL_CIS_506
                                 ' Cap1 is a foreign amount converted with TipoCambio, while Cap3
                                 ' is taken as a local amount. For example, Cap1 500 at rate 20
                                 ' gives 10000, and half of it, 5000, is the deposit.
-                                .Item("01A").Total = .Item("01A").Cap1 * LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCambio
+                                .Item("01A").Total = .Item("01A").Cap1 * gPARAMS02.TipoCambio
                                 TOTAL_DEPOSITO = .Item("01A").Total / 2
                             ElseIf .Item("01A").Cap3 <> 0 Then
                                 .Item("01A").Total = .Item("01A").Cap3
@@ -285,7 +285,7 @@ Partial Public Class CLS_CRYSTAL_CIS_506
             Dim mCONCEPTO As CLS_CONCEPTO
             With mCONCEPTOS
                 For Each mCONCEPTO In mCONCEPTOS
-                    If InStr(LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
+                    If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
                     End If
                 Next
             End With

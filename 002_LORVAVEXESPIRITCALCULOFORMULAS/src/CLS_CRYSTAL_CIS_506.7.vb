@@ -20,7 +20,7 @@ Partial Public Class CLS_CRYSTAL_CIS_506
 
         Try
 
-            Dim DiasPeriodos As Double = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.DiasProyecta
+            Dim DiasPeriodos As Double = gPARAMS02.DiasProyecta
             DiasPeriodos = 30.4166
 
             Dim TotalDepotismo As Double = Concepto("DNOM").Total + Concepto("DPEND").Total
@@ -78,7 +78,7 @@ Partial Public Class CLS_CRYSTAL_CIS_506
             ' table's rate (Excedente), then by the subsidy table's rate. It then adds the subsidy
             ' fixed fee and scales by FactorSubcidio. Example: base 6083.32, limit 5000, rates
             ' 0.10 and 0.50 and fee 200 give 254.17 before the factor.
-            Dim MontoSubsidio As Double = ((((BaseGravable - LimiteInferior6) * Excedente) * Excedente6) + CuotaFija6) * LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.FactorSubcidio
+            Dim MontoSubsidio As Double = ((((BaseGravable - LimiteInferior6) * Excedente) * Excedente6) + CuotaFija6) * gPARAMS02.FactorSubcidio
             Concepto("SUBS").Total = MontoSubsidio / DiasPeriodos * TotalDepotismo
 
             '[6]

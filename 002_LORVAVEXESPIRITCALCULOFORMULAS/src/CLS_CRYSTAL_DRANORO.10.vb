@@ -359,14 +359,14 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                         Else
                             ' When PagoVigencia is anything other than "NO", no count is made and
                             ' Total keeps its prior value.
-                            If CType(LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia, String) = "NO" Then
+                            If CType(gPARAMS02.PagoVigencia, String) = "NO" Then
                                 Dim mSQL As String
                                 Dim drs As DataRow()
                                 Dim mFI As Date
                                 Dim mFF As Date
                                 ' "A" takes the period's cut-off dates for absences; any other
                                 ' value takes the period's own start and end dates.
-                                If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                                If gPARAMS02.TipoCorteAusentismo = "A" Then
                                     mFI = mPERIODO.FechaCorteInicial
                                     mFF = mPERIODO.FechaCorteFinal
                                 Else
@@ -421,7 +421,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                             Dim mFI As Date
                             Dim mFF As Date
                             ' Paternity days use the absence cut-off setting, the same as DIASF.
-                            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                            If gPARAMS02.TipoCorteAusentismo = "A" Then
                                 mFI = mPERIODO.FechaCorteInicial
                                 mFF = mPERIODO.FechaCorteFinal
                             Else
@@ -460,14 +460,14 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                         Else
                             ' When PagoVigencia is anything other than "NO", no count is made and
                             ' Total keeps its prior value.
-                            If CType(LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia, String) = "NO" Then
+                            If CType(gPARAMS02.PagoVigencia, String) = "NO" Then
                                 Dim mSQL As String
                                 Dim drs As DataRow()
                                 Dim mFI As Date
                                 Dim mFF As Date
                                 ' Sick days use the incapacity cut-off setting, which is separate
                                 ' from the absence one.
-                                If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteIncapacidades = "A" Then
+                                If gPARAMS02.TipoCorteIncapacidades = "A" Then
                                     mFI = mPERIODO.FechaCorteInicial
                                     mFF = mPERIODO.FechaCorteFinal
                                 Else
@@ -492,7 +492,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                                     mVal = 6
                                 End If
                                 '********* QUINCENALES DE CONFIANZA MAXIMO 15 DIAS
-                                If Mid$(mPERIODO.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor = "C" And LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoConfianza And mVal > 15 Then
+                                If Mid$(mPERIODO.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza And mVal > 15 Then
                                     ' Periods starting with "Q" are capped at 15 only for
                                     ' CategoriaFactor "C" workers and only when PagoConfianza is
                                     ' on; every other case keeps the full count.
@@ -522,13 +522,13 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                         Else
                             ' When PagoVigencia is anything other than "NO", no count is made and
                             ' Total keeps its prior value.
-                            If CType(LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia, String) = "NO" Then
+                            If CType(gPARAMS02.PagoVigencia, String) = "NO" Then
                                 Dim mSQL As String
                                 Dim drs As DataRow()
                                 Dim mFI As Date
                                 Dim mFF As Date
                                 ' Maternity days share the incapacity cut-off setting with DINCAP.
-                                If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteIncapacidades = "A" Then
+                                If gPARAMS02.TipoCorteIncapacidades = "A" Then
                                     mFI = mPERIODO.FechaCorteInicial
                                     mFF = mPERIODO.FechaCorteFinal
                                 Else
@@ -550,7 +550,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                                     mVal = 6
                                 End If
                                 '********* QUINCENALES DE CONFIANZA MAXIMO 15 DIAS
-                                If Mid$(mPERIODO.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor = "C" And LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoConfianza And mVal > 15 Then
+                                If Mid$(mPERIODO.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza And mVal > 15 Then
                                     mVal = 15
                                 End If
                                 mCONCEPTOS.Item("DIASM").Cap1 = mVal

@@ -224,7 +224,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                 PreExcedente_SUBS = TI_ISPT14.Excedente / 100
                 ' The excess is multiplied by both the table-113 rate and the table-114 rate, and
                 ' the whole amount is then scaled by FactorSubcidio.
-                PreImpuesto_SUBS = ((PreTotalAplicar - PreLimiteInferior_SUBS) * PreExcedente * PreExcedente_SUBS + PreCuotaFija_SUBS) * MOD_GLOBAL.gPARAMS02.FactorSubcidio
+                PreImpuesto_SUBS = ((PreTotalAplicar - PreLimiteInferior_SUBS) * PreExcedente * PreExcedente_SUBS + PreCuotaFija_SUBS) * gPARAMS02.FactorSubcidio
                 .Item("SUBS").Total = PreImpuesto_SUBS / DIASPP * d__NOM
                 ' SUBN is the part removed by FactorSubcidio: the unscaled amount minus the scaled
                 ' one, moved to the period's days. With a factor of 1 it is zero.

@@ -151,7 +151,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
    End Function
    Public Function c_DOS_POR_CIENTO_SN_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
       Try
-         Dim Concepto As LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_CONCEPTO
+         Dim Concepto As CLS_CONCEPTO
          Dim ClaveBusqueda As String
 
          With mCONCEPTOS
@@ -268,7 +268,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
 
    Function c_IETU(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
       Try
-         Dim Concepto As LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_CONCEPTO
+         Dim Concepto As CLS_CONCEPTO
          For Each Concepto In mCONCEPTOS
             If InStr(gPARAMS02.ConceptosIETU, Concepto.Clave.Trim) Then
             End If

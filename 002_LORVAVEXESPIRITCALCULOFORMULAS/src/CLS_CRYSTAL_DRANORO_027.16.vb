@@ -143,7 +143,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                                       mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                       mSALDOS As CLS_SALDOS_COLLECTION,
                                mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION,
-                               mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoContingencia
+                               mANUALES As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.ProcesarCalculoContingencia
         Try
             If mTRABAJADOR.CalcularNomina Then
 
@@ -167,7 +167,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                                       mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                       mSALDOS As CLS_SALDOS_COLLECTION,
                                mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION,
-                               mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoEspecial2
+                               mANUALES As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.ProcesarCalculoEspecial2
         Try
             If mTRABAJADOR.CalcularNomina Then
 

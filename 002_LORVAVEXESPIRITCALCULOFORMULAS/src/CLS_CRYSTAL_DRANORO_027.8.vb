@@ -12,7 +12,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027 : Implements I_FORMULARIO
         Try
             Trabajador = mTRABAJADOR
             Dim mNomina As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim mPeriodo As CLS_PERIODO = mPERIODO
+            'Dim mPeriodo As CLS_PERIODO = mPERIODO
             Dim mPeriodosAnt As CLS_COLLECTION_CONCEPTOS = mANUALES
             Dim Limite, CFija, Tasa, ISPT As Double
             Dim TAB0113 As CLS_TABLAS_IMPUESTOS
@@ -123,7 +123,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027 : Implements I_FORMULARIO
         Try
             Trabajador = mTRABAJADOR
             Dim mNomina As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim mPeriodo As CLS_PERIODO = mPERIODO
+            'Dim mPeriodo As CLS_PERIODO = mPERIODO
             Dim DiasProyecta As Double = gPARAMS02.DiasProyecta
             ' This fixed value, 365 / 12 rounded, is the one every projection below uses.
             DiasProyecta = 30.4166
@@ -532,7 +532,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027 : Implements I_FORMULARIO
     Public Function d_51G_ISR_HONORARIOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Dim Trabajador As CLS_TRABAJADORc
         Dim mNomina As CLS_COLLECTION_CONCEPTOS
-        Dim mPeriodo As CLS_PERIODO
+        'Dim mPeriodo As CLS_PERIODO
         Dim mPeriodosAnt As CLS_COLLECTION_CONCEPTOS
         Try
             Trabajador = mTRABAJADOR

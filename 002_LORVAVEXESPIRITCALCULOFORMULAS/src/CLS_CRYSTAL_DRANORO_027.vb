@@ -519,14 +519,14 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                             ' Captured rooms are priced at the gPARAMS02.CuartosExtras rate, and
                             ' Cap2 is added as a separate amount. Example: 3 rooms at 150 plus 50
                             ' give 500.
-                            mCONCEPTOS("04").Total = mCONCEPTOS("04").Cap1 * LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.CuartosExtras
+                            mCONCEPTOS("04").Total = mCONCEPTOS("04").Cap1 * gPARAMS02.CuartosExtras
                             mCONCEPTOS("04").Total += mCONCEPTOS("04").Cap2
 
                         Else
                             ' The query is keyed by company, worker, the period dates, the room
                             ' rate and the upper-cased form key, all trimmed where they are
                             ' strings.
-                            dt = CLS_CALCULO.CalculoCuartosExtras(mTRABAJADOR.ClaveCompania.Trim(), mTRABAJADOR.Clave.Trim(), .FechaInicial, .FechaFinal, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.CuartosExtras, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.ClaveFormulario.ToUpper.Trim)
+                            dt = CLS_CALCULO.CalculoCuartosExtras(mTRABAJADOR.ClaveCompania.Trim(), mTRABAJADOR.Clave.Trim(), .FechaInicial, .FechaFinal, gPARAMS02.CuartosExtras, gPARAMS02.ClaveFormulario.ToUpper.Trim)
                             If dt IsNot Nothing Then
                                 If dt.Rows.Count > 0 Then
                                     ' Only the first row is read. With an empty table, Cap1 and

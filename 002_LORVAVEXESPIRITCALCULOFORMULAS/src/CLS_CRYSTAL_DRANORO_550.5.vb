@@ -216,7 +216,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
             ' Holds a daily amount, UMA or minimum wage as chosen by Exento_UMA. The cap below is
             ' 30 of them and, unlike p_30_AGUINALDO_, it is not reduced by the annual EX30
             ' accumulated. This method also adds nothing to PGR2.
-            Dim mDiasMaximoExento As Double = IIf(mCOLL_CON.Item("30").Exento_UMA, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+            Dim mDiasMaximoExento As Double = IIf(mCOLL_CON.Item("30").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
             Dim mMontoMaximoExento As Double = mDiasMaximoExento * 30
             ' The month's length is taken from the period's start date.
             Dim mDiasMesActual As Integer = System.DateTime.DaysInMonth(Year(mPER.FechaInicial), Month(mPER.FechaInicial))

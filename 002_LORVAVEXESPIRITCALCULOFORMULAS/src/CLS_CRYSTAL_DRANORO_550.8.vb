@@ -15,7 +15,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
     ''' result into mCONCEPTOS. Any exception is only shown in a message box, and totals stay as
     ''' far as they got.
     ''' </summary>
-    Public Function d_77_CUOTA_SINDICAL_MUSICOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.d_77_CUOTA_SINDICAL_MUSICOS_
+    Public Function d_77_CUOTA_SINDICAL_MUSICOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.d_77_CUOTA_SINDICAL_MUSICOS_
         Try
             With mCONCEPTOS
                 With mTRABAJADOR
@@ -52,7 +52,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
     ''' Pass-through concept: Total takes the captured Cap1, and Total is left unchanged when
     ''' nothing is captured. The other single-capture methods in this class behave the same way.
     ''' </summary>
-    Public Function d_78_ESTACIONAMIENTO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.d_78_ESTACIONAMIENTO_
+    Public Function d_78_ESTACIONAMIENTO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.d_78_ESTACIONAMIENTO_
         Try
             With mCONCEPTOS
                 If .Item("78").Capturado Then
@@ -64,7 +64,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
         End Try
     End Function
 
-    Public Function d_78A_PAGO_BOLETOS_AVION_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.d_78A_PAGO_BOLETOS_AVION_
+    Public Function d_78A_PAGO_BOLETOS_AVION_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.d_78A_PAGO_BOLETOS_AVION_
         Try
             With mCONCEPTOS
                 If .Item("78A").Capturado Then
@@ -76,7 +76,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
         End Try
     End Function
 
-    Public Function d_79_AGUINALDO_SINDICATO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.d_79_AGUINALDO_SINDICATO_
+    Public Function d_79_AGUINALDO_SINDICATO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.d_79_AGUINALDO_SINDICATO_
         Try
             With mCONCEPTOS
                 If .Item("79").Capturado Then
@@ -88,7 +88,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
         End Try
     End Function
 
-    Public Function d_80_AYUDA_PRO_FAMILIAR_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.d_80_AYUDA_PRO_FAMILIAR_
+    Public Function d_80_AYUDA_PRO_FAMILIAR_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.d_80_AYUDA_PRO_FAMILIAR_
         Try
             With mCONCEPTOS
                 If .Item("80").Capturado Then
@@ -100,7 +100,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
         End Try
     End Function
 
-    Public Function d_81_MULTA_SINDICAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.d_81_MULTA_SINDICAL_
+    Public Function d_81_MULTA_SINDICAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.d_81_MULTA_SINDICAL_
         Try
             With mCONCEPTOS
                 If .Item("81").Capturado Then
@@ -112,7 +112,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
         End Try
     End Function
 
-    Public Function d_82_GASTOS_MEDICOS_MENORES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.d_82_GASTOS_MEDICOS_MENORES_
+    Public Function d_82_GASTOS_MEDICOS_MENORES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.d_82_GASTOS_MEDICOS_MENORES_
         Try
             With mCONCEPTOS
                 If .Item("82").Capturado Then
@@ -124,7 +124,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
         End Try
     End Function
 
-    Public Function d_83_GASTOS_MEDICOS_MAYORES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.d_83_GASTOS_MEDICOS_MAYORES_
+    Public Function d_83_GASTOS_MEDICOS_MAYORES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.d_83_GASTOS_MEDICOS_MAYORES_
         Try
             With mCONCEPTOS
                 If .Item("83").Capturado Then
@@ -136,7 +136,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
         End Try
     End Function
 
-    Public Function d_84_DUPLICADO_GAFETE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.d_84_DUPLICADO_GAFETE_
+    Public Function d_84_DUPLICADO_GAFETE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.d_84_DUPLICADO_GAFETE_
         Try
             With mCONCEPTOS
                 If .Item("84").Capturado Then
@@ -149,7 +149,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
     End Function
 
 
-    Public Function d_84A_LITE_SUPPORT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.d_84A_LITE_SUPPORT_
+    Public Function d_84A_LITE_SUPPORT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.d_84A_LITE_SUPPORT_
         Try
             With mCONCEPTOS
                 If .Item("84A").Capturado Then
@@ -161,7 +161,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
         End Try
     End Function
 
-    Public Function d_69_NotasConsumo_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.d_69_NotasConsumo_
+    Public Function d_69_NotasConsumo_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.d_69_NotasConsumo_
         Try
             With mCONCEPTOS
                 If .Item("69").Capturado Then
@@ -173,7 +173,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
         End Try
     End Function
 
-    Public Function d_73_CuotaEMME_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.d_73_CuotaEMME_
+    Public Function d_73_CuotaEMME_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.d_73_CuotaEMME_
         Try
             With mCONCEPTOS
                 If .Item("73").Capturado Then
@@ -185,7 +185,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
         End Try
     End Function
 
-    Public Function d_77_HrsNoLaboradas_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.d_77_HrsNoLaboradas_
+    Public Function d_77_HrsNoLaboradas_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.d_77_HrsNoLaboradas_
         Try
             With mCONCEPTOS
                 With mTRABAJADOR
@@ -213,7 +213,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
     End Function
 
 
-    Public Function d_85_ReposicionTarjetaVales_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.d_85_ReposicionTarjetaVales_
+    Public Function d_85_ReposicionTarjetaVales_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.d_85_ReposicionTarjetaVales_
         Try
             With mCONCEPTOS
                 If .Item("85").Capturado Then
@@ -225,7 +225,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
         End Try
     End Function
 
-    Public Function d_86_ReposicionTarjetaNomina_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.d_86_ReposicionTarjetaNomina_
+    Public Function d_86_ReposicionTarjetaNomina_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.d_86_ReposicionTarjetaNomina_
         Try
             With mCONCEPTOS
                 If .Item("86").Capturado Then
@@ -237,7 +237,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
         End Try
     End Function
 
-    Public Function d_87_FONDO_FIJO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.d_87_FONDO_FIJO_
+    Public Function d_87_FONDO_FIJO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.d_87_FONDO_FIJO_
         Try
             With mCONCEPTOS
                 If .Item("87").Capturado Then
@@ -249,7 +249,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
         End Try
     End Function
 
-    Public Function d_90_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.d_90_DESC_ANTICIPO_NOMINA_
+    Public Function d_90_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.d_90_DESC_ANTICIPO_NOMINA_
         Try
             With mCONCEPTOS
                 If .Item("90").Capturado Then
@@ -261,7 +261,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
         End Try
     End Function
 
-    Public Function d_91_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.d_91_DESC_ANTICIPO_NOMINA_
+    Public Function d_91_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.d_91_DESC_ANTICIPO_NOMINA_
         Try
             With mCONCEPTOS
                 If .Item("91").Capturado Then
@@ -275,7 +275,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
         End Try
     End Function
 
-    Public Function d_99_SobreGiro_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.d_99_SobreGiro_
+    Public Function d_99_SobreGiro_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.d_99_SobreGiro_
         Try
             With mCONCEPTOS
                 With mTRABAJADOR
@@ -294,7 +294,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
     End Function
 
 #Region "Redondeos"
-    Public Function d_REDO_REDONDEO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.d_REDO_REDONDEO_
+    Public Function d_REDO_REDONDEO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.d_REDO_REDONDEO_
         Try
             With mCONCEPTOS
                 If UCase(mTRABAJADOR.TipoPago.Trim) = "EFECTIVO" Then
@@ -328,7 +328,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
     ''' Bonus days come only from capture. When nothing is captured, Total keeps its prior
     ''' value.
     ''' </summary>
-    Public Function c_DAGU_DIAS_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.c_DAGU_DIAS_AGUINALDO_
+    Public Function c_DAGU_DIAS_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.c_DAGU_DIAS_AGUINALDO_
         Try
             With mTRABAJADOR
                 With mPERIODO
@@ -344,7 +344,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
         End Try
     End Function
 
-    Public Function c_DPTU_DIAS_PTU_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.c_DPTU_DIAS_PTU_
+    Public Function c_DPTU_DIAS_PTU_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.c_DPTU_DIAS_PTU_
         Try
             With mTRABAJADOR
                 With mPERIODO
@@ -370,7 +370,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
     ''' <param name="mCONCEPTOS"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Overridable Function c_DIASF_DiasFaltaInjustificada(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.c_DIASF_DiasFaltaInjustificada
+    Public Overridable Function c_DIASF_DiasFaltaInjustificada(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.c_DIASF_DiasFaltaInjustificada
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -431,7 +431,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
         End Try
     End Function
 
-    Public Overridable Function c_DPXP_DiasPermisoPaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.c_DPXP_DiasPermisoPaternidad
+    Public Overridable Function c_DPXP_DiasPermisoPaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.c_DPXP_DiasPermisoPaternidad
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -476,7 +476,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
         End Try
     End Function
 
-    Public Overridable Function c_DINCAP_DiasIncapacidadEG(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.c_DINCAP_DiasIncapacidadEG
+    Public Overridable Function c_DINCAP_DiasIncapacidadEG(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.c_DINCAP_DiasIncapacidadEG
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -542,7 +542,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
             MessageBox.Show("c_DINCAP_DiasIncapacidadEG: " & ex.Message)
         End Try
     End Function
-    Public Overridable Function c_DIASM_DiasIncapacidadMaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements CALCULO.I_FORMULARIO.c_DIASM_DiasIncapacidadMaternidad
+    Public Overridable Function c_DIASM_DiasIncapacidadMaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements CALCULO.I_FORMULARIO.c_DIASM_DiasIncapacidadMaternidad
         Try
             With mTRABAJADOR
                 With mCONCEPTOS

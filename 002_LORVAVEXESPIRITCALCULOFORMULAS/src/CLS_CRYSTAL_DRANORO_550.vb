@@ -50,7 +50,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                                       ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                       ByVal mSALDOS As CLS_SALDOS_COLLECTION,
                                       ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION,
-                                      ByVal modo As String) As Object Implements I_FORMULARIO.p_01_Sueldo
+                                      ByVal modo As String) As Object 'Implements I_FORMULARIO.p_01_Sueldo
         ' Each routine returns Nothing. Its results live only in the shared concept collection
         ' that the caller passes in.
         Try
@@ -128,7 +128,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                                ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                               ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_01A_Honorarios
+                               ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_01A_Honorarios
 
         Try
             '==============================================================
@@ -180,7 +180,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                                ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                               ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_01B_HonorariosAsimilables
+                               ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_01B_HonorariosAsimilables
 
         Try
             '==============================================================
@@ -225,7 +225,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                      ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02_SeptimoDia
+                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02_SeptimoDia
         Try
             ' Seventh-day pay works on item "02" only. It writes SEPD and adds to DNOM, but it
             ' does not add its total to PGR1, so it stays out of the gross subtotal that this
@@ -296,7 +296,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                             ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                             ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02A_FaltaInjust
+                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02A_FaltaInjust
 
         Try
             '==============================================================
@@ -367,7 +367,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                             ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                             ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02B_IncapEG
+                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02B_IncapEG
 
         Try
             With mCONCEPTOS.Item("02B")
@@ -424,7 +424,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                             ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                             ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02C_IncapMaternidad
+                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02C_IncapMaternidad
 
         Try
             With mCONCEPTOS.Item("02C")
@@ -477,7 +477,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02D_IncapRT
+                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02D_IncapRT
 
         Try
 
@@ -532,7 +532,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02E_PermisoSolidario
+                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02E_PermisoSolidario
 
         Try
             '==============================================================
@@ -591,7 +591,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02F_PermisoSSueldo
+                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02F_PermisoSSueldo
 
         Try
             '==============================================================
@@ -650,7 +650,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02G_Retardos
+                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02G_Retardos
 
         Try
             '==============================================================
@@ -707,7 +707,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02H_Suspendido
+                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02H_Suspendido
 
 
         Try
@@ -766,7 +766,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02I_PermisoCSueldo
+                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02I_PermisoCSueldo
 
         Try
             '==============================================================
@@ -822,7 +822,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02P_PermisoPaternidad
+                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02P_PermisoPaternidad
 
         Try
             '==============================================================
@@ -877,7 +877,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02J_DescansoXVac
+                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02J_DescansoXVac
 
         Try
             '==============================================================
@@ -934,7 +934,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                     ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_03_Comisiones
+                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_03_Comisiones
         ' Commissions do not check Capturado. Any non-zero capture field is used directly as
         ' the amount.
         Try
@@ -994,7 +994,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                       ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                       ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                      ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_04_Cuartosextras
+                                      ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_04_Cuartosextras
         Dim dt As New DataTable
         Try
             With mCONCEPTOS

@@ -417,11 +417,11 @@ Partial Public Class CLS_CRYSTAL_INS
                         Else
                             ' When PagoVigencia is anything other than "NO" and nothing was
                             ' captured, Total is left unchanged.
-                            If MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                            If gPARAMS02.PagoVigencia = "NO" Then
                                 Dim mSELECT As String
                                 Dim mROWS() As DataRow
                                 Dim mFIni, mFFin As Date
-                                If MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                                If gPARAMS02.TipoCorteAusentismo = "A" Then
                                     mFIni = .FechaCorteInicial
                                     mFFin = .FechaCorteFinal
                                 Else
@@ -484,7 +484,7 @@ Partial Public Class CLS_CRYSTAL_INS
                             Dim mSELECT As String
                             Dim mROWS() As DataRow
                             Dim mFIni, mFFin As Date
-                            If MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                            If gPARAMS02.TipoCorteAusentismo = "A" Then
                                 mFIni = .FechaCorteInicial
                                 mFFin = .FechaCorteFinal
                             Else
@@ -527,11 +527,11 @@ Partial Public Class CLS_CRYSTAL_INS
                         If mCONCEPTOS.Item("DINCAP").Capturado Then
                             mCONCEPTOS.Item("DINCAP").Total = mCONCEPTOS.Item("DINCAP").Cap1
                         Else
-                            If MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                            If gPARAMS02.PagoVigencia = "NO" Then
                                 Dim mSELECT As String
                                 Dim mROWS() As DataRow
                                 Dim mFIni, mFFin As Date
-                                If MOD_GLOBAL.gPARAMS02.TipoCorteIncapacidades = "A" Then
+                                If gPARAMS02.TipoCorteIncapacidades = "A" Then
                                     mFIni = .FechaCorteInicial
                                     mFFin = .FechaCorteFinal
                                 Else
@@ -555,7 +555,7 @@ Partial Public Class CLS_CRYSTAL_INS
                                 End If
                                 ' The 15-day cap needs all three: a category starting with Q,
                                 ' CategoriaFactor "C", and PagoConfianza switched on.
-                                If Mid(.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor = "C" And MOD_GLOBAL.gPARAMS02.PagoConfianza And mINCAP > 15 Then
+                                If Mid(.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza And mINCAP > 15 Then
                                     mINCAP = 15
                                 End If
                                 mCONCEPTOS.Item("DINCAP").Cap1 = mINCAP
@@ -583,11 +583,11 @@ Partial Public Class CLS_CRYSTAL_INS
                         If mCONCEPTOS.Item("DIASM").Capturado Then
                             mCONCEPTOS.Item("DIASM").Total = mCONCEPTOS.Item("DIASM").Cap1
                         Else
-                            If MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                            If gPARAMS02.PagoVigencia = "NO" Then
                                 Dim mSELECT As String
                                 Dim mROWS() As DataRow
                                 Dim mFIni, mFFin As Date
-                                If MOD_GLOBAL.gPARAMS02.TipoCorteIncapacidades = "A" Then
+                                If gPARAMS02.TipoCorteIncapacidades = "A" Then
                                     mFIni = .FechaCorteInicial
                                     mFFin = .FechaCorteFinal
                                 Else
@@ -608,7 +608,7 @@ Partial Public Class CLS_CRYSTAL_INS
                                 End If
                                 ' Unlike DINCAP, this 15-day cap does not check
                                 ' CategoriaFactor.
-                                If Mid(.Categoria, 1, 1) = "Q" And MOD_GLOBAL.gPARAMS02.PagoConfianza And mINCAP > 15 Then
+                                If Mid(.Categoria, 1, 1) = "Q" And gPARAMS02.PagoConfianza And mINCAP > 15 Then
                                     mINCAP = 15
                                 End If
                                 mCONCEPTOS.Item("DIASM").Cap1 = mINCAP

@@ -46,7 +46,7 @@ Partial Public Class CLS_CRYSTAL_INS
                 If mPERIODO.Categoria.Trim = "SEMANAL" And mPERIODO.TipoNomina.ToString.Trim <> "6" Then
                     c_SEPD_SeptimoDia(mTRABAJADOR, mPERIODO, mCONCEPTOS)
                 End If
-                Dim mModoOperacion As String = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.Modo_Operacion
+                Dim mModoOperacion As String = gPARAMS02.Modo_Operacion
                 ' Only the first character of Modo_Operacion selects the path. "A" runs the full
                 ' payroll, "C" runs the fee path, and any other value runs only the final totals.
                 mModoOperacion = Mid(mModoOperacion, 1, 1)
@@ -150,7 +150,7 @@ Partial Public Class CLS_CRYSTAL_INS
                         ' setting other than 1, 2 or 3 leaves the base tax uncalculated, and any
                         ' other table uses d_51_ISPT_SegunTabla.
                         If mPERIODO.Tabla_Ispt.Trim = "99" Then
-                            Select Case LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                            Select Case gPARAMS02.ISPTProyectaPeriodo
                                 Case 1
                                     d_51_ISPT_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                                 Case 2
@@ -252,7 +252,7 @@ Partial Public Class CLS_CRYSTAL_INS
                 End If
                 ''IF ELSE DE MODO_OPERACION
 
-                If Mid(LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.Modo_Operacion, 1, 1) = "C" Then
+                If Mid(gPARAMS02.Modo_Operacion, 1, 1) = "C" Then
 
                     ' In mode "C", fees are the only earning calculated. The VAT and fee ISR
                     ' routines run right after them, and no day-based earning or other deduction
@@ -306,7 +306,7 @@ Partial Public Class CLS_CRYSTAL_INS
                 ' ISPTProyectaPeriodo, 86 uses d_51x_REGLAMENTO_86_, and any other value
                 ' calculates no income tax. Concept "30" must exist in mCONCEPTOS.
                 If mCONCEPTOS.Item("30").Reglamento = 80 Then
-                    Select Case LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                    Select Case gPARAMS02.ISPTProyectaPeriodo
                         Case 1
                             d_51_ISPT_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                         Case 2

@@ -48,7 +48,7 @@ Partial Public Class CLS_CRYSTAL_INS
             bTRABAJADOR = mTRABAJADOR
             bCONCEPTOS = mCONCEPTOS
             bPERIODO = mPERIODO
-            DIAS_PROYEC = LORVAVEX.ESPIRIT.gPARAMS02.DiasProyecta
+            DIAS_PROYEC = gPARAMS02.DiasProyecta
             DIAS_PROYEC = 30.4166
             DIAS_PERIODO = bCONCEPTOS("DNOM").Total + bCONCEPTOS("DPEND").Total
 
@@ -102,7 +102,7 @@ Partial Public Class CLS_CRYSTAL_INS
             LIM_INF2 = TablaSUBSDIO.LimiteInferior
             CUOT_FIJA2 = TablaSUBSDIO.CuotaFija
             EXCEDENTE2 = TablaSUBSDIO.Excedente / 100
-            FACTOR_SUBSIDIO = LORVAVEX.ESPIRIT.gPARAMS02.FactorSubcidio
+            FACTOR_SUBSIDIO = gPARAMS02.FactorSubcidio
             ' The subsidy uses both the tax rate EXCEDENTE and the subsidy-table rate, then scales
             ' by FACTOR_SUBSIDIO. SUBN gets the unscaled amount minus SUBS, so SUBS + SUBN always
             ' equals the unscaled subsidy. Example: unscaled 100 and factor 0.6 give SUBS 60 and

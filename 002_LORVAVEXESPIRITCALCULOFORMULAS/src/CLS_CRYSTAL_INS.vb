@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 
 Partial Public Class CLS_CRYSTAL_INS
-    Implements LORVAVEX.ESPIRIT.I_FORMULARIO
+    Implements I_FORMULARIO
 
     Private OPERACION As String
 
@@ -9,13 +9,13 @@ Partial Public Class CLS_CRYSTAL_INS
     ''' Each method reads and writes concepts in mCONCEPTOS by key. Capturado marks a manual capture
     ''' that overrides the computed value.
     ''' </summary>
-    Public Function p_01_Sueldo(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_01_Sueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                     ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                     ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                    ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                    ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION, _
-                                    ByVal modo As String) Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_01_Sueldo
+                                    ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION, _
+                                    ByVal modo As String) 'Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_01_Sueldo
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -77,12 +77,12 @@ Partial Public Class CLS_CRYSTAL_INS
         End Try
     End Function
 
-    Public Function p_01A_Honorarios(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_01A_Honorarios(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                     ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                     ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                    ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                    ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION) Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_01A_Honorarios
+                                    ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_01A_Honorarios
         Try
             With mCONCEPTOS
                 If .Item("01A").Capturado Then
@@ -103,12 +103,12 @@ Partial Public Class CLS_CRYSTAL_INS
         End Try
     End Function
 
-    Public Function p_01B_HonorariosAsimilables(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_01B_HonorariosAsimilables(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                     ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                     ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                    ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                    ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION) Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_01B_HonorariosAsimilables
+                                    ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_01B_HonorariosAsimilables
         Try
             With mCONCEPTOS
                 ' When the concept is not captured, Total is left as it was, and that existing
@@ -125,12 +125,12 @@ Partial Public Class CLS_CRYSTAL_INS
         End Try
     End Function
 
-    Public Function p_02_SeptimoDia(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_02_SeptimoDia(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                         ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                        ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                        ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION) Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02_SeptimoDia
+                                        ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02_SeptimoDia
         Try
             With mCONCEPTOS.Item("02")
                 If .Capturado Then
@@ -170,12 +170,12 @@ Partial Public Class CLS_CRYSTAL_INS
         End Try
     End Function
 
-    Public Function p_02A_FaltaInjust(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_02A_FaltaInjust(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                         ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                        ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                        ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION) Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02A_FaltaInjust
+                                        ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02A_FaltaInjust
         Try
             With mCONCEPTOS.Item("02A")
                 If .Capturado Then
@@ -213,12 +213,12 @@ Partial Public Class CLS_CRYSTAL_INS
         End Try
     End Function
 
-    Public Function p_02B_IncapEG(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_02B_IncapEG(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                         ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                        ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                        ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION) Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02B_IncapEG
+                                        ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02B_IncapEG
         Try
             With mCONCEPTOS.Item("02B")
                 If .Capturado Then
@@ -248,12 +248,12 @@ Partial Public Class CLS_CRYSTAL_INS
         End Try
     End Function
 
-    Public Function p_02C_IncapMaternidad(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_02C_IncapMaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                         ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                        ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                        ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION) Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02C_IncapMaternidad
+                                        ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02C_IncapMaternidad
         Try
             With mCONCEPTOS.Item("02C")
                 If .Capturado Then
@@ -281,12 +281,12 @@ Partial Public Class CLS_CRYSTAL_INS
         End Try
     End Function
 
-    Public Function p_02D_IncapRT(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_02D_IncapRT(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                         ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                        ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                        ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION) Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02D_IncapRT
+                                        ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02D_IncapRT
         Try
             With mCONCEPTOS.Item("02D")
                 If .Capturado Then
@@ -314,12 +314,12 @@ Partial Public Class CLS_CRYSTAL_INS
         End Try
     End Function
 
-    Public Function p_02E_PermisoSolidario(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_02E_PermisoSolidario(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                         ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                        ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                        ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION) Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02E_PermisoSolidario
+                                        ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02E_PermisoSolidario
         Try
             With mCONCEPTOS.Item("02E")
                 If .Capturado Then
@@ -347,12 +347,12 @@ Partial Public Class CLS_CRYSTAL_INS
         End Try
     End Function
 
-    Public Function p_02F_PermisoSSueldo(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_02F_PermisoSSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                         ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                        ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                        ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION) Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02F_PermisoSSueldo
+                                        ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02F_PermisoSSueldo
         Try
             With mCONCEPTOS.Item("02F")
                 If .Capturado Then
@@ -380,12 +380,12 @@ Partial Public Class CLS_CRYSTAL_INS
         End Try
     End Function
 
-    Public Function p_02G_Retardos(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_02G_Retardos(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                         ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                        ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                        ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION) Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02G_Retardos
+                                        ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02G_Retardos
         Try
             With mCONCEPTOS.Item("02G")
                 If .Capturado Then
@@ -413,12 +413,12 @@ Partial Public Class CLS_CRYSTAL_INS
         End Try
     End Function
 
-    Public Function p_02H_Suspendido(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_02H_Suspendido(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                         ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                        ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                        ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION) Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02H_Suspendido
+                                        ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02H_Suspendido
         Try
             With mCONCEPTOS.Item("02H")
                 If .Capturado Then
@@ -446,12 +446,12 @@ Partial Public Class CLS_CRYSTAL_INS
         End Try
     End Function
 
-    Public Function p_02I_PermisoCSueldo(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_02I_PermisoCSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                         ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                        ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                        ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION) Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02I_PermisoCSueldo
+                                        ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02I_PermisoCSueldo
         Try
             With mCONCEPTOS.Item("02I")
                 If .Capturado Then
@@ -477,12 +477,12 @@ Partial Public Class CLS_CRYSTAL_INS
         End Try
     End Function
 
-    Public Function p_02P_PermisoPaternidad(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_02P_PermisoPaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                         ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                        ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                        ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION) Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02P_PermisoPaternidad
+                                        ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02P_PermisoPaternidad
         Try
             ' Unlike the other absence concepts, a captured Cap1 here is an amount, not days. Cap2
             ' and Cap3 are ignored.
@@ -507,12 +507,12 @@ Partial Public Class CLS_CRYSTAL_INS
         End Try
     End Function
 
-    Public Function p_02J_DescansoXVac(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_02J_DescansoXVac(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                         ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                        ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                        ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION) Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02J_DescansoXVac
+                                        ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02J_DescansoXVac
         Try
             With mCONCEPTOS.Item("02J")
                 If .Capturado Then
@@ -540,12 +540,12 @@ Partial Public Class CLS_CRYSTAL_INS
         End Try
     End Function
 
-    Public Function p_03_Comisiones(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_03_Comisiones(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                         ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                        ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                        ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION) Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_03_Comisiones
+                                        ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_03_Comisiones
         Try
             With mCONCEPTOS
                 ' Capturado is not checked. The first non-zero of Cap1, Cap2 and Cap3 is taken as
@@ -567,12 +567,12 @@ Partial Public Class CLS_CRYSTAL_INS
         End Try
     End Function
 
-    Public Function p_04_CuartosExtras(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_04_CuartosExtras(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                        ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                        ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                        ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                       ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                       ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION) Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_04_CuartosExtras
+                                       ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                       ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_04_CuartosExtras
         Dim tabla_Cuartos_extras As New DataTable
         Try
             With mCONCEPTOS

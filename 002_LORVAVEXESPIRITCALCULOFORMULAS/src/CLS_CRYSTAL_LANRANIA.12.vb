@@ -51,7 +51,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
                                 ' Cap1 is in foreign currency, e.g. Cap1 = 1000 at an exchange
                                 ' rate of 20 gives Total 20000 and Auxxxx 10000. Cap3 is taken
                                 ' as already converted.
-                                .Item("01A").Total = .Item("01A").Cap1 * LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCambio
+                                .Item("01A").Total = .Item("01A").Cap1 * gPARAMS02.TipoCambio
                                 Auxxxx = .Item("01A").Total / 2 'P.Q 2 
                             Else
                                 If .Item("01A").Cap3 <> 0 Then
@@ -117,7 +117,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
         Try
             Dim mCONCEPTO As CLS_CONCEPTO
             For Each mCONCEPTO In mCONCEPTOS
-                If InStr(MOD_GLOBAL.gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
+                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
 
                 End If
             Next

@@ -135,7 +135,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
                 Dim SMG, Vacaciones, Dias_Fondo_Ahorro, Total_Percepcion, Porc_FA, SueldoDia, FARtopado As Double _
                 , Prima_Vacacional As Double
                 Dim DiasTrab As Integer
-                SMG = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoZona
+                SMG = gPARAMS02.SalarioMinimoZona
 
                 Vacaciones = .Item("DVAC").Total
 
@@ -177,9 +177,9 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
                     .Item("42").Exento = Total_Percepcion
                     .Item("42").Gravado = .Item("42").Total - .Item("42").Exento
 
-                ElseIf InStr(LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.NoPagaFondoDepto, "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
+                ElseIf InStr(gPARAMS02.NoPagaFondoDepto, "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
                     GoTo L_TERMINA
-                ElseIf InStr(LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.NoPagaFondoPuesto, "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
+                ElseIf InStr(gPARAMS02.NoPagaFondoPuesto, "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                     GoTo L_TERMINA
                 Else
                     Dias_Fondo_Ahorro = .Item("DVIG").Total + Vacaciones + .Item("SEPD").Total + .Item("DPEND").Total
@@ -571,9 +571,9 @@ L_TERMINA:
                     If mTRABAJADORt.CategoriaFactor.Trim = "S" Then
                         ' Category S gets a fixed period amount prorated by days. Example:
                         ' ValesDespensaSc 1500, 15-day period, 10 days gives 1000.
-                        ValesDespensa = (LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.ValesDespensaSc / mPERIODOt.Dias) * Vacaciones
+                        ValesDespensa = (gPARAMS02.ValesDespensaSc / mPERIODOt.Dias) * Vacaciones
                     Else
-                        Dim Porc As Double = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.ValesDespensaCp
+                        Dim Porc As Double = gPARAMS02.ValesDespensaCp
                         ValesDespensa = mTRABAJADORt.SueldoDiario * Vacaciones * Porc
                     End If
                 End If

@@ -9,7 +9,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     ''' </summary>
     Overridable Function c_DVAC_DiasDeVacaciones(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                 ByVal mPERIODO As CLS_PERIODO, _
-                                                ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DVAC_DiasDeVacaciones
+                                                ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DVAC_DiasDeVacaciones
         ' Any failure shows a message box and returns normally, leaving concept Totals as they
         ' stood when it failed.
         Try
@@ -67,7 +67,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     ''' </summary>
     Function c_DNOM_DiasDeNomina(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                  ByVal mPERIODO As CLS_PERIODO, _
-                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DNOM_DiasDeNomina
+                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DNOM_DiasDeNomina
         Try
             With mTRABAJADOR
                 With mPERIODO
@@ -182,7 +182,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     ''' </summary>
     Function c_49_PREVISION_SOCIAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As CLS_PERIODO, _
-                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_49_PREVISION_SOCIAL_
+                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_49_PREVISION_SOCIAL_
         Try
             With mTRABAJADOR
                 With mPERIODO
@@ -229,7 +229,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.c_DIAS_DiasVacaciones
+                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.c_DIAS_DiasVacaciones
 
         Try
             Dim iDias As Integer = 0
@@ -265,7 +265,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     ''' </summary>
     Public Function c_DVIG_DiasTrabajados(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                           ByVal mPERIODO As CLS_PERIODO, _
-                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DVIG_DiasTrabajados
+                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DVIG_DiasTrabajados
         Try
             With mTRABAJADOR
                 With mPERIODO
@@ -309,7 +309,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     ''' </summary>
     Public Function c_SEPD_SeptimoDia(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                       ByVal mPERIODO As CLS_PERIODO, _
-                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_SEPD_SeptimoDia
+                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_SEPD_SeptimoDia
         Try
             With mTRABAJADOR
                 With mPERIODO
@@ -365,7 +365,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                            ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                            ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                           ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.c_DAUS_DiasAusentismos
+                                           ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.c_DAUS_DiasAusentismos
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -393,7 +393,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                               ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                               ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                              ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.c_DPE_DiasPermisoEspecial
+                                              ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.c_DPE_DiasPermisoEspecial
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -429,7 +429,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                          ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                          ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                         ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.c_DDESC_DiasDescanso
+                                         ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.c_DDESC_DiasDescanso
         Try
             With mCONCEPTOS
                 mCONCEPTOS("DDESC").Total = mTRABAJADOR.DiasDescanso
@@ -444,7 +444,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                                              ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                              ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                              ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                             ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.c_DINCAP_DiasIncapacidad
+                                             ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.c_DINCAP_DiasIncapacidad
         Try
             With mCONCEPTOS
                 ' As with DAUS, a non-zero Cap1 overrides the worker's value even when not
@@ -467,7 +467,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     ''' </summary>
     Function c_PIMSP_PROVISION_IMSS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                      ByVal mPERIODO As CLS_PERIODO, _
-                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_PIMSP_PROVISION_IMSS_
+                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_PIMSP_PROVISION_IMSS_
         Try
             With mPERIODO
                 With mCONCEPTOS
@@ -596,7 +596,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     ''' </summary>
     Function c_PINFP_PROVISION_INFONAVIT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                           ByVal mPERIODO As CLS_PERIODO, _
-                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_PINFP_PROVISION_INFONAVIT_
+                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_PINFP_PROVISION_INFONAVIT_
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -634,7 +634,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     ''' </summary>
     Function c_PROAG_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                           ByVal mPERIODO As CLS_PERIODO, _
-                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_PROAG_PROVISION_AGUINALDO_
+                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_PROAG_PROVISION_AGUINALDO_
         Try
             With mCONCEPTOS
                 ' DateDiff by year counts calendar-year boundaries crossed, not full years of
@@ -659,7 +659,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
 
     Function c_AGUI_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                           ByVal mPERIODO As CLS_PERIODO, _
-                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_AGUI_PROVISION_AGUINALDO_
+                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_AGUI_PROVISION_AGUINALDO_
         Try
             With mCONCEPTOS
                 With mTRABAJADOR

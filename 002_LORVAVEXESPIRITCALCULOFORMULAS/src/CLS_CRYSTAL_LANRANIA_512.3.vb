@@ -15,30 +15,30 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                 With mCONCEPTOS
                     ' Cap1 holds days, paid at the daily wage. When Cap1 is zero, Cap2 is taken as
                     ' the amount itself.
-                    If .It("20").Capturado Then
-                        If .It("20").Cap1 <> 0 Then
-                            .It("20").Total = .It("20").Cap1 * mTRABAJADOR.SueldoDiario
+                    If .Item("20").Capturado Then
+                        If .Item("20").Cap1 <> 0 Then
+                            .Item("20").Total = .Item("20").Cap1 * mTRABAJADOR.SueldoDiario
                             ' The captured days are copied into DVAC Cap1 so that other concepts
                             ' see them.
-                            .It("DVAC").Cap1 = .It("20").Cap1
+                            .Item("DVAC").Cap1 = .Item("20").Cap1
                         Else
-                            .It("20").Total = .It("20").Cap2
+                            .Item("20").Total = .Item("20").Cap2
                         End If
                     Else
                         ' When 20 is not captured and DVAC is not positive, Total keeps its
                         ' previous value.
-                        If .It("DVAC").Total > 0 Then
-                            .It("20").Total = mTRABAJADOR.SueldoDiario * .It("DVAC").Total
-                            .It("20").Cap1 = .It("DVAC").Total
+                        If .Item("DVAC").Total > 0 Then
+                            .Item("20").Total = mTRABAJADOR.SueldoDiario * .Item("DVAC").Total
+                            .Item("20").Cap1 = .Item("DVAC").Total
                         End If
                     End If
 
                     ' PGR1 is a running sum, so calling this twice for one period adds the amount
                     ' twice.
-                    .It("PGR1").Total += .It("20").Total
+                    .Item("PGR1").Total += .Item("20").Total
                     ' Vacation pay is wholly taxable.
-                    .It("20").Exento = 0
-                    .It("20").Gravado = .It("20").Total - .It("20").Exento
+                    .Item("20").Exento = 0
+                    .Item("20").Gravado = .Item("20").Total - .Item("20").Exento
 
                 End With
             End With
@@ -88,14 +88,14 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                         ' Marking 21 as captured with this per-day factor in Cap1 makes
                         ' p_21_PRIMA_VACACIONAL_ take its captured branch, so this method has to
                         ' run before the premium is calculated.
-                        mCONCEPTOS.It("21").Cap1 = dias_por_ejercicios
-                        mCONCEPTOS.It("21").Capturado = True
-                        mCONCEPTOS.It("20A").Cap1 = dias_por_ejercicios
+                        mCONCEPTOS.Item("21").Cap1 = dias_por_ejercicios
+                        mCONCEPTOS.Item("21").Capturado = True
+                        mCONCEPTOS.Item("20A").Cap1 = dias_por_ejercicios
                         ' For example, 0.032877 × (15 payroll days + 0 pending + 1 extra) × 500
                         ' daily wage ≈ 263.01.
-                        mCONCEPTOS.It("20A").Total = dias_por_ejercicios * (mCONCEPTOS.It("DNOM").Total + mCONCEPTOS.It("DPEND").Total + DIAgratis) * mTRABAJADOR.SueldoDiario
-                        mCONCEPTOS.It("20A").Exento = 0
-                        mCONCEPTOS.It("20A").Gravado = mCONCEPTOS.It("20A").Total
+                        mCONCEPTOS.Item("20A").Total = dias_por_ejercicios * (mCONCEPTOS.Item("DNOM").Total + mCONCEPTOS.Item("DPEND").Total + DIAgratis) * mTRABAJADOR.SueldoDiario
+                        mCONCEPTOS.Item("20A").Exento = 0
+                        mCONCEPTOS.Item("20A").Gravado = mCONCEPTOS.Item("20A").Total
                     End With
                 End With
             End With
@@ -116,32 +116,32 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                         ' The yearly exemption cap is 15 times the daily UMA when 21 is flagged
                         ' Exento_UMA, otherwise 15 times the daily minimum wage. With a daily
                         ' value of 100 the cap is 1500.
-                        Dim EXENTO_MAX As Double = IIf(.It("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
+                        Dim EXENTO_MAX As Double = IIf(.Item("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
                         ' The captured path computes the premium in place and does not add EX21 to
                         ' EXEN. Only the sub-methods below do that.
-                        If .It("21").Capturado Then
-                            If .It("21").Cap1 <> 0 Then
+                        If .Item("21").Capturado Then
+                            If .Item("21").Cap1 <> 0 Then
                                 ' Cap1 is days of premium. For example, 6 days at a daily wage of
                                 ' 400 with f_pvaca of 25 gives 600.
-                                .It("21").Total = .It("21").Cap1 * mTRABAJADOR.SueldoDiario * (mTRABAJADOR.f_pvaca / 100)
-                            ElseIf .It("21").Cap2 <> 0 Then
-                                .It("21").Total = .It("21").Cap2
+                                .Item("21").Total = .Item("21").Cap1 * mTRABAJADOR.SueldoDiario * (mTRABAJADOR.f_pvaca / 100)
+                            ElseIf .Item("21").Cap2 <> 0 Then
+                                .Item("21").Total = .Item("21").Cap2
                             Else
-                                .It("21").Total = 0
+                                .Item("21").Total = 0
                             End If
 
-                            .It("EX21").Total = 0
-                            If .It("21").Total > 0 Then
-                                If .It("21").Total <> 0 Then
-                                    If EXENTO_MAX > .It("21").Total Then
-                                        .It("EX21").Total = .It("21").Total
-                                        .It("PGR1").Total += .It("21").Total - EXENTO_MAX
-                                        .It("21").Exento = .It("21").Total
-                                        .It("21").Gravado = .It("21").Total - .It("21").Exento
+                            .Item("EX21").Total = 0
+                            If .Item("21").Total > 0 Then
+                                If .Item("21").Total <> 0 Then
+                                    If EXENTO_MAX > .Item("21").Total Then
+                                        .Item("EX21").Total = .Item("21").Total
+                                        .Item("PGR1").Total += .Item("21").Total - EXENTO_MAX
+                                        .Item("21").Exento = .Item("21").Total
+                                        .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                                     Else
-                                        .It("EX21").Total = EXENTO_MAX
-                                        .It("21").Exento = EXENTO_MAX
-                                        .It("21").Gravado = .It("21").Total - .It("21").Exento
+                                        .Item("EX21").Total = EXENTO_MAX
+                                        .Item("21").Exento = EXENTO_MAX
+                                        .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                                     End If
                                 End If
                             End If
@@ -183,28 +183,28 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                     With mCONCEPTOS
                         Dim prima_vacacional As Double, dias As Double, dias_vacaciones, porcen_prima As Double, vac_prop_no_pag As Double
                         Dim ano As Integer
-                        Dim EXENTO_MAX As Double = IIf(.It("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
+                        Dim EXENTO_MAX As Double = IIf(.Item("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
                         Dim exento_ejercicio As Double
 
-                        If .It("21").Capturado Then
-                            If .It("21").Cap1 <> 0 Then
-                                .It("21").Total = .It("21").Cap1 * mTRABAJADOR.SueldoDiario * (mTRABAJADOR.f_pvaca / 100)
-                            ElseIf .It("21").Cap2 <> 0 Then
-                                .It("21").Total = .It("21").Cap2
-                            ElseIf .It("21").Cap3 <> 0 Then
+                        If .Item("21").Capturado Then
+                            If .Item("21").Cap1 <> 0 Then
+                                .Item("21").Total = .Item("21").Cap1 * mTRABAJADOR.SueldoDiario * (mTRABAJADOR.f_pvaca / 100)
+                            ElseIf .Item("21").Cap2 <> 0 Then
+                                .Item("21").Total = .Item("21").Cap2
+                            ElseIf .Item("21").Cap3 <> 0 Then
                                 ' Cap3 is a percentage of vacation pay, so concepts 20 and 20A
                                 ' must already hold this period's totals.
-                                .It("21").Total = (.It("20").Total + .It("20A").Total) * (.It("21").Cap3 / 100)
+                                .Item("21").Total = (.Item("20").Total + .Item("20A").Total) * (.Item("21").Cap3 / 100)
                             Else
-                                .It("21").Total = 0
+                                .Item("21").Total = 0
                             End If
                         Else
                             ' With the default branch the premium is f_pvaca percent of 20 plus
                             ' 20A. For example, (3000 + 263) at 25 gives 815.75.
-                            .It("21").Total = (.It("20").Total + .It("20A").Total) * (mTRABAJADOR.f_pvaca / 100)
+                            .Item("21").Total = (.Item("20").Total + .Item("20A").Total) * (mTRABAJADOR.f_pvaca / 100)
                             ' Cap1 records the vacation days behind the premium, taken from 20 and
                             ' 20A.
-                            .It("21").Cap1 = .It("20").Cap1 + .It("20A").Cap1
+                            .Item("21").Cap1 = .Item("20").Cap1 + .Item("20A").Cap1
                         End If
                         Dim COVI As CLS_CONCEPTO
                         ' With yearly accumulations, the cap left for this period is EXENTO_MAX
@@ -212,7 +212,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                         ' with a cap of 1500, 900 accumulated and a premium of 1000, 600 is exempt
                         ' and 400 is taxed.
                         If Not mCONCEPTOSANUALES Is Nothing Then
-                            COVI = mCONCEPTOSANUALES.It("EX21")
+                            COVI = mCONCEPTOSANUALES.Item("EX21")
 
                             ' The first period of the year gets the full cap whatever EX21 has
                             ' accumulated.
@@ -232,39 +232,39 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                             ' it is held at zero.
                             If exento_ejercicio < 0 Then exento_ejercicio = 0
 
-                            If exento_ejercicio > .It("21").Total Then
-                                .It("EX21").Total = .It("21").Total
-                                .It("21").Exento = .It("21").Total
-                                .It("21").Gravado = .It("21").Total - .It("21").Exento
+                            If exento_ejercicio > .Item("21").Total Then
+                                .Item("EX21").Total = .Item("21").Total
+                                .Item("21").Exento = .Item("21").Total
+                                .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
 
                             ElseIf exento_ejercicio > 0 Then
-                                .It("EX21").Total = exento_ejercicio
-                                .It("21").Exento = exento_ejercicio
-                                .It("21").Gravado = .It("21").Total - .It("21").Exento
+                                .Item("EX21").Total = exento_ejercicio
+                                .Item("21").Exento = exento_ejercicio
+                                .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
 
                             Else
-                                .It("EX21").Total = 0
-                                .It("21").Exento = 0
-                                .It("21").Gravado = .It("21").Total - .It("21").Exento
+                                .Item("EX21").Total = 0
+                                .Item("21").Exento = 0
+                                .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
 
                             End If
                         Else
                             ' Without yearly accumulations the cap is applied to this period
                             ' alone.
-                            If EXENTO_MAX > .It("21").Total And .It("21").Total > 0 Then
-                                .It("EX21").Total = .It("21").Total
-                                .It("PGR1").Total += .It("21").Total - EXENTO_MAX
-                                .It("21").Exento = .It("21").Total
-                                .It("21").Gravado = .It("21").Total - .It("21").Exento
+                            If EXENTO_MAX > .Item("21").Total And .Item("21").Total > 0 Then
+                                .Item("EX21").Total = .Item("21").Total
+                                .Item("PGR1").Total += .Item("21").Total - EXENTO_MAX
+                                .Item("21").Exento = .Item("21").Total
+                                .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                             Else
-                                .It("EX21").Total = EXENTO_MAX
-                                .It("21").Exento = EXENTO_MAX
-                                .It("21").Gravado = .It("21").Total - .It("21").Exento
+                                .Item("EX21").Total = EXENTO_MAX
+                                .Item("21").Exento = EXENTO_MAX
+                                .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                             End If
                         End If
                         ' EXEN is a running sum, so each call adds this period's EX21 exemption
                         ' again.
-                        .It("EXEN").Total += .It("EX21").Total
+                        .Item("EXEN").Total += .Item("EX21").Total
                     End With
                 End With
             End With
@@ -293,7 +293,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                         If mTRABAJADOR.ClaveCompania.Trim = "003" And mTRABAJADOR.CategoriaFactor = "S" Then
                             p_21_PRIMA_VACACIONAL_PROPORCIONAL_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mCONCEPTOSANUALES)
                         Else
-                            EXENTO_MAX = IIf(.It("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
+                            EXENTO_MAX = IIf(.Item("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
                             '========================================================================
                             '===  obtiene la prima, el dia exacto de la genera
                             '========================================================================
@@ -347,21 +347,21 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
 
                                 ' The full yearly entitlement is paid at once. For example, 12
                                 ' days at 500 with 25 percent gives 1500.
-                                .It("21").Total = dias_vacaciones * mTRABAJADOR.SueldoDiario * (porcen_prima / 100)
-                                .It("21").Cap1 = dias_vacaciones
+                                .Item("21").Total = dias_vacaciones * mTRABAJADOR.SueldoDiario * (porcen_prima / 100)
+                                .Item("21").Cap1 = dias_vacaciones
                                 If mTRABAJADOR.ClaveCompania.Trim = "009" Then
                                     ' Cap3 keeps the yearly premium per calendar day, and the
                                     ' total becomes that rate times dias_aplica.
-                                    .It("21").Cap3 = .It("21").Total / 365
+                                    .Item("21").Cap3 = .Item("21").Total / 365
                                     Dim dias_aplica As Integer
                                     dias_aplica = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(primer_ingreso.Day.ToString & "/" & primer_ingreso.Month.ToString & "/" & Date.Now.Year)) And mPERIODO.FechaFinal >= CDate(primer_ingreso.Day.ToString & "/" & primer_ingreso.Month.ToString & "/" & Date.Now.Year)
-                                    .It("21").Total = .It("21").Cap3 * dias_aplica
+                                    .Item("21").Total = .Item("21").Cap3 * dias_aplica
 
                                 End If
                                 If Not mCONCEPTOSANUALES Is Nothing Then
                                     Dim COVI As CLS_CONCEPTO
 
-                                    COVI = mCONCEPTOSANUALES.It("EX21")
+                                    COVI = mCONCEPTOSANUALES.Item("EX21")
 
                                     If mPERIODO.IsAnioInicio Then
                                         exento_ejercicio = EXENTO_MAX
@@ -375,37 +375,37 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
 
                                     If exento_ejercicio < 0 Then exento_ejercicio = 0
 
-                                    If exento_ejercicio > .It("21").Total Then
-                                        .It("EX21").Total = .It("21").Total
-                                        .It("21").Exento = .It("21").Total
-                                        .It("21").Gravado = .It("21").Total - .It("21").Exento
+                                    If exento_ejercicio > .Item("21").Total Then
+                                        .Item("EX21").Total = .Item("21").Total
+                                        .Item("21").Exento = .Item("21").Total
+                                        .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
 
                                     ElseIf exento_ejercicio > 0 Then
-                                        .It("EX21").Total = exento_ejercicio
-                                        .It("21").Exento = exento_ejercicio
-                                        .It("21").Gravado = .It("21").Total - .It("21").Exento
+                                        .Item("EX21").Total = exento_ejercicio
+                                        .Item("21").Exento = exento_ejercicio
+                                        .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
 
                                     ElseIf exento_ejercicio = 0 Then
-                                        .It("EX21").Total = 0
-                                        .It("21").Exento = 0
-                                        .It("21").Gravado = .It("21").Total - .It("21").Exento
+                                        .Item("EX21").Total = 0
+                                        .Item("21").Exento = 0
+                                        .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
 
                                     End If
                                 Else
-                                    If EXENTO_MAX > .It("21").Total And .It("21").Total > 0 Then
-                                        .It("EX21").Total = .It("21").Total
-                                        .It("PGR1").Total += .It("21").Total - EXENTO_MAX
-                                        .It("21").Exento = .It("21").Total
-                                        .It("21").Gravado = .It("21").Total - .It("21").Exento
+                                    If EXENTO_MAX > .Item("21").Total And .Item("21").Total > 0 Then
+                                        .Item("EX21").Total = .Item("21").Total
+                                        .Item("PGR1").Total += .Item("21").Total - EXENTO_MAX
+                                        .Item("21").Exento = .Item("21").Total
+                                        .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                                     Else
-                                        .It("EX21").Total = EXENTO_MAX
-                                        .It("21").Exento = EXENTO_MAX
-                                        .It("21").Gravado = .It("21").Total - .It("21").Exento
+                                        .Item("EX21").Total = EXENTO_MAX
+                                        .Item("21").Exento = EXENTO_MAX
+                                        .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                                     End If
                                 End If
                             End If
 
-                            .It("EXEN").Total += .It("EX21").Total
+                            .Item("EXEN").Total += .Item("EX21").Total
                         End If
                     End With
                 End With
@@ -419,24 +419,24 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
             With mPERIODO
                 With mTRABAJADOR
                     With mCONCEPTOS
-                        Dim EXENTO_MAX As Double = IIf(.It("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
+                        Dim EXENTO_MAX As Double = IIf(.Item("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
                         Dim exento_ejercicio As Double
                         ' When 21 is not captured, Total keeps whatever value it already held and
                         ' only the exemption split is recalculated.
-                        If .It("21").Capturado Then
-                            If .It("21").Cap1 <> 0 Then
+                        If .Item("21").Capturado Then
+                            If .Item("21").Cap1 <> 0 Then
                                 ' Cap2 is overwritten with the worker's f_pvaca percentage before
                                 ' it is used.
-                                .It("21").Cap2 = mTRABAJADOR.f_pvaca
-                                .It("21").Total = .It("21").Cap1 * mTRABAJADOR.SueldoDiario * (.It("21").Cap2 / 100)
+                                .Item("21").Cap2 = mTRABAJADOR.f_pvaca
+                                .Item("21").Total = .Item("21").Cap1 * mTRABAJADOR.SueldoDiario * (.Item("21").Cap2 / 100)
                             Else
-                                .It("21").Total = .It("21").Cap3
+                                .Item("21").Total = .Item("21").Cap3
                             End If
                         End If
 
                         Dim COVI As CLS_CONCEPTO
                         If Not mCONCEPTOSANUALES Is Nothing Then
-                            COVI = mCONCEPTOSANUALES.It("EX21")
+                            COVI = mCONCEPTOSANUALES.Item("EX21")
 
                             If mPERIODO.IsAnioInicio Then
                                 exento_ejercicio = EXENTO_MAX
@@ -447,35 +447,35 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
 
                             If exento_ejercicio < 0 Then exento_ejercicio = 0
 
-                            If exento_ejercicio > .It("21").Total Then
-                                .It("EX21").Total = .It("21").Total
-                                .It("21").Exento = .It("21").Total
-                                .It("21").Gravado = .It("21").Total - .It("21").Exento
+                            If exento_ejercicio > .Item("21").Total Then
+                                .Item("EX21").Total = .Item("21").Total
+                                .Item("21").Exento = .Item("21").Total
+                                .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
 
                             ElseIf exento_ejercicio > 0 Then
-                                .It("EX21").Total = exento_ejercicio
-                                .It("21").Exento = exento_ejercicio
-                                .It("21").Gravado = .It("21").Total - .It("21").Exento
+                                .Item("EX21").Total = exento_ejercicio
+                                .Item("21").Exento = exento_ejercicio
+                                .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
 
                             Else
-                                .It("EX21").Total = 0
-                                .It("21").Exento = 0
-                                .It("21").Gravado = .It("21").Total - .It("21").Exento
+                                .Item("EX21").Total = 0
+                                .Item("21").Exento = 0
+                                .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
 
                             End If
                         Else
-                            If EXENTO_MAX > .It("21").Total And .It("21").Total > 0 Then
-                                .It("EX21").Total = .It("21").Total
-                                .It("PGR1").Total += .It("21").Total - EXENTO_MAX
-                                .It("21").Exento = .It("21").Total
-                                .It("21").Gravado = .It("21").Total - .It("21").Exento
+                            If EXENTO_MAX > .Item("21").Total And .Item("21").Total > 0 Then
+                                .Item("EX21").Total = .Item("21").Total
+                                .Item("PGR1").Total += .Item("21").Total - EXENTO_MAX
+                                .Item("21").Exento = .Item("21").Total
+                                .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                             Else
-                                .It("EX21").Total = EXENTO_MAX
-                                .It("21").Exento = EXENTO_MAX
-                                .It("21").Gravado = .It("21").Total - .It("21").Exento
+                                .Item("EX21").Total = EXENTO_MAX
+                                .Item("21").Exento = EXENTO_MAX
+                                .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                             End If
                         End If
-                        .It("EXEN").Total += .It("EX21").Total
+                        .Item("EXEN").Total += .Item("EX21").Total
                     End With
                 End With
             End With
@@ -490,14 +490,14 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     Public Function p_21A_P_VACACION_EJER_ANT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                If .It("21A").Capturado Then
+                If .Item("21A").Capturado Then
                     ' Cap1 is the amount itself, and the amount is wholly taxable.
-                    .It("21A").Total = .It("21A").Cap1
+                    .Item("21A").Total = .Item("21A").Cap1
                 End If
 
-                .It("PGR1").Total += .It("21A").Total
-                .It("21A").Exento = 0
-                .It("21A").Gravado = .It("21A").Total - .It("21A").Exento
+                .Item("PGR1").Total += .Item("21A").Total
+                .Item("21A").Exento = 0
+                .Item("21A").Gravado = .Item("21A").Total - .Item("21A").Exento
 
             End With
         Catch ex As Exception
@@ -513,17 +513,17 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
             With mCONCEPTOS
                 ' The first nonzero of Cap1, Cap2, Cap3 is taken as the amount. When all are zero,
                 ' Total keeps its previous value.
-                If .It("22").Cap1 <> 0 Then
-                    .It("22").Total = .It("22").Cap1
-                ElseIf .It("22").Cap2 <> 0 Then
-                    .It("22").Total = .It("22").Cap2
-                ElseIf .It("22").Cap3 <> 0 Then
-                    .It("22").Total = .It("22").Cap3
+                If .Item("22").Cap1 <> 0 Then
+                    .Item("22").Total = .Item("22").Cap1
+                ElseIf .Item("22").Cap2 <> 0 Then
+                    .Item("22").Total = .Item("22").Cap2
+                ElseIf .Item("22").Cap3 <> 0 Then
+                    .Item("22").Total = .Item("22").Cap3
                 End If
 
-                .It("PGR1").Total += .It("22").Total
-                .It("22").Exento = 0
-                .It("22").Gravado = .It("22").Total - .It("22").Exento
+                .Item("PGR1").Total += .Item("22").Total
+                .Item("22").Exento = 0
+                .Item("22").Gravado = .Item("22").Total - .Item("22").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_22_PREMIOxPRODUCTIVIDAD_() : " & ex.Message)
@@ -536,14 +536,14 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     Public Function p_23_GRATIFICACION_10_MAYO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                If .It("23").Capturado Then
+                If .Item("23").Capturado Then
                     ' Cap1 is the amount itself, and the amount is wholly taxable.
-                    .It("23").Total = .It("23").Cap1
+                    .Item("23").Total = .Item("23").Cap1
                 End If
 
-                .It("PGR1").Total += .It("23").Total
-                .It("23").Exento = 0
-                .It("23").Gravado = .It("23").Total - .It("23").Exento
+                .Item("PGR1").Total += .Item("23").Total
+                .Item("23").Exento = 0
+                .Item("23").Gravado = .Item("23").Total - .Item("23").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_23_GRATIFICACION_10_MAYO_ : " & ex.Message)
@@ -557,14 +557,14 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     Public Function p_24_DESCUENTO_PAGO_EN_EXCESO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                If .It("24").Capturado Then
+                If .Item("24").Capturado Then
                     ' The captured amount is stored negative as a deduction, and unlike the other
                     ' concepts it is not added to PGR1.
-                    .It("24").Total = .It("24").Cap1 * -1
+                    .Item("24").Total = .Item("24").Cap1 * -1
                 End If
 
-                .It("24").Exento = 0
-                .It("24").Gravado = .It("24").Total - .It("24").Exento
+                .Item("24").Exento = 0
+                .Item("24").Gravado = .Item("24").Total - .Item("24").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_24_DESCUENTO_PAGO_EN_EXCESO_ : " & ex.Message)
@@ -579,17 +579,17 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
             With mCONCEPTOS
                 ' The first nonzero of Cap1, Cap2, Cap3 is taken as the amount. When all are zero,
                 ' Total keeps its previous value.
-                If .It("25").Cap1 <> 0 Then
-                    .It("25").Total = .It("25").Cap1
-                ElseIf .It("25").Cap2 <> 0 Then
-                    .It("25").Total = .It("25").Cap2
-                ElseIf .It("25").Cap3 <> 0 Then
-                    .It("25").Total = .It("25").Cap3
+                If .Item("25").Cap1 <> 0 Then
+                    .Item("25").Total = .Item("25").Cap1
+                ElseIf .Item("25").Cap2 <> 0 Then
+                    .Item("25").Total = .Item("25").Cap2
+                ElseIf .Item("25").Cap3 <> 0 Then
+                    .Item("25").Total = .Item("25").Cap3
                 End If
 
-                .It("PGR1").Total += .It("25").Total
-                .It("25").Exento = 0
-                .It("25").Gravado = .It("25").Total - .It("25").Exento
+                .Item("PGR1").Total += .Item("25").Total
+                .Item("25").Exento = 0
+                .Item("25").Gravado = .Item("25").Total - .Item("25").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_25_INCENTIVO_ : " & ex.Message)
@@ -610,31 +610,31 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                     ' another month.
                     dias_mes = Date.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
                     ' Days counted are DVIG, DVAC, SEPD and DPEND, minus DIASF, DIASP and DIASS.
-                    dias_trabajados = .It("DVIG").Total + .It("DVAC").Total + .It("SEPD").Total + .It("DPEND").Total
-                    dias_trabajados -= .It("DIASF").Total + .It("DIASP").Total + .It("DIASS").Total
+                    dias_trabajados = .Item("DVIG").Total + .Item("DVAC").Total + .Item("SEPD").Total + .Item("DPEND").Total
+                    dias_trabajados -= .Item("DIASF").Total + .Item("DIASP").Total + .Item("DIASS").Total
 
                     With mTRABAJADOR
-                        If mCONCEPTOS.It("27").Capturado Then
+                        If mCONCEPTOS.Item("27").Capturado Then
                             If .ClaveCompania.Trim = "008" Then
                                 ' Company 008 prorates over a 30-day month. For example, 3000/30 ×
                                 ' 15 = 1500.
-                                mCONCEPTOS.It("27").Total = mCONCEPTOS.It("27").Cap1 / 30 * dias_trabajados
+                                mCONCEPTOS.Item("27").Total = mCONCEPTOS.Item("27").Cap1 / 30 * dias_trabajados
                             Else
                                 If .CategoriaFactor.Trim = "C" Then
                                     ' Category C divides Cap1 by 15. For example, 3000/15 × 15
                                     ' days = 3000.
-                                    mCONCEPTOS.It("27").Total = mCONCEPTOS.It("27").Cap1 / 15 * dias_trabajados
+                                    mCONCEPTOS.Item("27").Total = mCONCEPTOS.Item("27").Cap1 / 15 * dias_trabajados
                                 Else
                                     ' Other categories divide by the days in the calendar month of
                                     ' FechaInicial. For example, 3000/31 × 31 = 3000.
-                                    mCONCEPTOS.It("27").Total = mCONCEPTOS.It("27").Cap1 / dias_mes * dias_trabajados
+                                    mCONCEPTOS.Item("27").Total = mCONCEPTOS.Item("27").Cap1 / dias_mes * dias_trabajados
                                 End If
                             End If
                         End If
                     End With
-                    .It("PGR1").Total += .It("27").Total
-                    .It("27").Exento = 0
-                    .It("27").Gravado = .It("27").Total - .It("27").Exento
+                    .Item("PGR1").Total += .Item("27").Total
+                    .Item("27").Exento = 0
+                    .Item("27").Gravado = .Item("27").Total - .Item("27").Exento
 
                 End With
             End With

@@ -19,8 +19,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     ''' </summary>
     Public Function p_01_Sueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
-                                  ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION, modo As String) _
-                                  Implements I_FORMULARIO.P_01_Sueldo
+                                  ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION, modo As String)
+                                  'Implements I_FORMULARIO.P_01_Sueldo
 
         Try
             With mTRABAJADOR
@@ -77,8 +77,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     'CLAVE #01A = "Honorarios"
     Public Function p_01A_Honorarios(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
-                                  ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) _
-                                  Implements I_FORMULARIO.P_01A_Honorarios
+                                  ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
+                                  'Implements I_FORMULARIO.P_01A_Honorarios
 
         ' Fees. A captured Cap1 is the amount itself. Otherwise the whole monthly salary is
         ' paid, whatever the length of the period.
@@ -108,8 +108,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     'CLAVE #01B = "Honorarios Asimilables"
     Public Function p_01B_HonorariosAsimilables(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
                                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
-                                          ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) _
-                                          Implements I_FORMULARIO.P_01B_HonorariosAsimilables
+                                          ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
+                                          'Implements I_FORMULARIO.P_01B_HonorariosAsimilables
 
         ' Assimilated fees. When not captured, Total is not reset. Whatever value it already
         ' holds is still added to PGR1 and taxed.
@@ -134,8 +134,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     'CLAVE #02 = "SEPTIMO DIA"
     Public Function p_02_SeptimoDia(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
                                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
-                                          ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) _
-                                          Implements I_FORMULARIO.P_02_SeptimoDia
+                                          ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
+                                          'Implements I_FORMULARIO.P_02_SeptimoDia
 
         ' Paid rest day. Unlike salary, fees, commissions and extra rooms, this amount is not
         ' added to PGR1. A captured Cap1 is days; Cap2, then Cap3, are taken as amounts in
@@ -182,8 +182,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     'CLAVE #02A = "FALTA INJUSTIFICADA"
     Public Function p_02A_FaltaInjust(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
-                                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) _
-                                         Implements I_FORMULARIO.P_02A_FaltaInjust
+                                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
+                                         'Implements I_FORMULARIO.P_02A_FaltaInjust
 
         ' Unjustified absence, stored as a negative amount. The absence concepts that follow
         ' (02B to 02H and 02J) share this pattern with their own day counter. A captured Cap1
@@ -229,8 +229,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     'CLAVE #02B = "INCAPACIDAD-ENF. GRAL"
     Public Function p_02B_IncapEG(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
-                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) _
-                                 Implements I_FORMULARIO.P_02B_IncapEG
+                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
+                                 'Implements I_FORMULARIO.P_02B_IncapEG
 
         ' Sick leave (general illness). Same pattern as p_02A_FaltaInjust, with DINCAP as the
         ' day counter.
@@ -263,8 +263,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     'CLAVE #02C = "INCAPACIDAD MATERNIDAD"
     Public Function p_02C_IncapMaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
-                                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) _
-                                         Implements I_FORMULARIO.P_02C_IncapMaternidad
+                                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
+                                         'Implements I_FORMULARIO.P_02C_IncapMaternidad
 
         ' Maternity leave. Same pattern as p_02A_FaltaInjust, with DIASM as the day counter.
         Try
@@ -295,8 +295,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     'CLAVE #02D = "INCAPACIDAD RIESGO DE TRABAJO"
     Public Function p_02D_IncapRT(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
-                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) _
-                                 Implements I_FORMULARIO.p_02D_IncapRT
+                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
+                                 'Implements I_FORMULARIO.p_02D_IncapRT
 
         ' Work-injury leave. Same pattern as p_02A_FaltaInjust, with DIAST as the day counter.
         Try
@@ -327,8 +327,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     'CLAVE #02E = "PERMISO SOLIDARIO"
     Public Function p_02E_PermisoSolidario(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
-                                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) _
-                                         Implements I_FORMULARIO.P_02E_PermisoSolidario
+                                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
+                                         'Implements I_FORMULARIO.P_02E_PermisoSolidario
 
         ' Solidarity leave. Same pattern as p_02A_FaltaInjust, with DIASO as the day counter.
         Try
@@ -359,8 +359,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     'CLAVE #02F = "PERMISO SIN SUELDO"
     Public Function p_02F_PermisoSSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
-                                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) _
-                                         Implements I_FORMULARIO.P_02F_PermisoSSueldo
+                                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
+                                         'Implements I_FORMULARIO.P_02F_PermisoSSueldo
 
         ' Unpaid leave. Same pattern as p_02A_FaltaInjust, with DIASP as the day counter.
         Try
@@ -391,8 +391,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     'CLAVE #02G = "RETARDOS"
     Public Function p_02G_Retardos(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
-                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) _
-                                 Implements I_FORMULARIO.P_02G_Retardos
+                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
+                                 'Implements I_FORMULARIO.P_02G_Retardos
 
         ' Lateness. Cap1 and DIASR are valued in whole days of salary, not minutes or hours.
         ' Example: 1 unit at 350.00 gives -350.00.
@@ -424,8 +424,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     'CLAVE #02H = "SUSPENDIDO"
     Public Function p_02H_Suspendido(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
-                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) _
-                                 Implements I_FORMULARIO.P_02H_Suspendido
+                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
+                                 'Implements I_FORMULARIO.P_02H_Suspendido
 
         ' Suspension. Same pattern as p_02A_FaltaInjust, with DIASS as the day counter.
         Try
@@ -456,8 +456,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     'CLAVE #02I = "PERMISO CON SUELDO"
     Public Function p_02I_PermisoCSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
-                                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) _
-                                     Implements I_FORMULARIO.P_02I_PermisoCSueldo
+                                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
+                                     'Implements I_FORMULARIO.P_02I_PermisoCSueldo
         ' Paid leave, with DIASC as the day counter. The captured Cap1 path writes the days to
         ' DIASC and values them negatively.
         Try
@@ -489,8 +489,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     'CLAVE #02P = "PERMISO PATERNIDAD"
     Public Function p_02P_PermisoPaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
-                                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) _
-                                     Implements I_FORMULARIO.P_02P_PermisoPaternidad
+                                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
+                                     'Implements I_FORMULARIO.P_02P_PermisoPaternidad
         ' Paternity leave. Unlike the other leave concepts, a captured Cap1 is taken as the
         ' amount itself, and DPXP is not updated. When not captured, the days in DPXP are paid
         ' at the daily salary as a positive amount.
@@ -519,8 +519,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     'CLAVE #02J = "DESCANSO X VACACIONES"
     Public Function p_02J_DescansoXVac(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
-                                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) _
-                                     Implements I_FORMULARIO.P_02J_DescansoXVac
+                                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
+                                     'Implements I_FORMULARIO.P_02J_DescansoXVac
 
         ' Rest for vacation days, stored as a negative amount. Same pattern as
         ' p_02A_FaltaInjust, with DIASX as the day counter.
@@ -554,8 +554,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     'CLAVE #03 = "COMISIONES"
     Public Function p_03_Comisiones(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
-                                    ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) _
-                                    Implements I_FORMULARIO.P_03_Comisiones
+                                    ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
+                                    'Implements I_FORMULARIO.P_03_Comisiones
 
         ' Commissions. There is no Capturado check: the first non-zero of Cap1, Cap2 and Cap3
         ' becomes Total. If all three are zero, Total keeps its previous value, which is still
@@ -585,8 +585,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
     'CLAVE #04 = "CUARTOS EXTRAS"
     Public Function p_04_CuartosExtras(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
-                                    ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) _
-                                    Implements I_FORMULARIO.P_04_CuartosExtras
+                                    ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
+                                    'Implements I_FORMULARIO.P_04_CuartosExtras
 
 
         ' Extra rooms. Captured values use the configured rate per room; otherwise counts and

@@ -96,7 +96,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
                         If mPERIODO.Tabla_Ispt.Trim = "99" Then
                             ' Only values 1, 2 and 3 compute ISPT. Any other setting skips the
                             ' withholding for table "99".
-                            Select Case LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                            Select Case gPARAMS02.ISPTProyectaPeriodo
                                 Case 1
                                     .d_51_ISPT_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                                 Case 2

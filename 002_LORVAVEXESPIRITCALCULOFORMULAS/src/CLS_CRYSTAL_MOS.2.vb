@@ -122,7 +122,7 @@ Partial Public Class CLS_CRYSTAL_MOS
             oPeriodo = mPERIODO
             mTrab = mTRABAJADOR
             oConceptos = mCONCEPTOS
-            dpSAL_MIN = MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+            dpSAL_MIN = gPARAMS02.SalarioMinimoDf
             iDIAS = oPeriodo.Dias
             dpTOTAL = 0
 
@@ -167,9 +167,9 @@ Partial Public Class CLS_CRYSTAL_MOS
                         ' InStr returns a position, so any nonzero match exits. Leaving here skips
                         ' setting Exento and Gravado, so they keep earlier values while Total is
                         ' 0.
-                        If InStr(MOD_GLOBAL.gPARAMS02.NoPagaFondoDepto, mTrab.ClaveDepartamento.Trim) Then Exit Function
+                        If InStr(gPARAMS02.NoPagaFondoDepto, mTrab.ClaveDepartamento.Trim) Then Exit Function
 
-                        If InStr(MOD_GLOBAL.gPARAMS02.NoPagaFondoPuesto, mTrab.ClavePuesto.Trim) Then Exit Function
+                        If InStr(gPARAMS02.NoPagaFondoPuesto, mTrab.ClavePuesto.Trim) Then Exit Function
 
                         dpHorasPlena = oConceptos("DVIG").Total + oConceptos("DVAC").Total + oConceptos("SEPD").Total 'd_plena_tre
 
@@ -536,7 +536,7 @@ Partial Public Class CLS_CRYSTAL_MOS
 
                     ElseIf oConceptos("19").Cap2 <> 0 Then
 
-                        oConceptos("19").Total = oConceptos("19").Cap2 * mTrab.SueldoDiario * MOD_GLOBAL.gPARAMS02.PrimaDominical
+                        oConceptos("19").Total = oConceptos("19").Cap2 * mTrab.SueldoDiario * gPARAMS02.PrimaDominical
                         dpSAL_MIN = GetSalarioMinimo_(mTrab, mPer)
 
                         If oConceptos("19").Total > dpSAL_MIN * oConceptos("19").Cap2 Then
@@ -554,17 +554,17 @@ Partial Public Class CLS_CRYSTAL_MOS
 
                         ' Each list must wrap every key in commas, ends included, because the
                         ' search looks for ",key,".
-                        If InStr(MOD_GLOBAL.gPARAMS02.NoPagaPrimaDominicalTT, "," & mTrab.TipoTrabajador.Trim & ",") Then Exit Function
+                        If InStr(gPARAMS02.NoPagaPrimaDominicalTT, "," & mTrab.TipoTrabajador.Trim & ",") Then Exit Function
 
-                        If InStr(MOD_GLOBAL.gPARAMS02.NoPagaPrimaDominicalDepto, "," & mTrab.ClaveDepartamento.Trim & ",") Then Exit Function
+                        If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, "," & mTrab.ClaveDepartamento.Trim & ",") Then Exit Function
 
-                        If InStr(MOD_GLOBAL.gPARAMS02.NoPagaPrimaDominicalPuesto, "," & mTrab.ClavePuesto.Trim & ",") Then Exit Function
+                        If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, "," & mTrab.ClavePuesto.Trim & ",") Then Exit Function
 
                         ' Workers resting on Sunday are skipped, and this exit also skips the EXEN
                         ' update.
                         If mTrab.Descanso1.Trim = "DOMINGO" Or mTrab.Descanso2.Trim = "DOMINGO" Then Exit Function
 
-                        oConceptos("19").Total = oConceptos("19").Cap1 * mTrab.SueldoDiario * MOD_GLOBAL.gPARAMS02.PrimaDominical
+                        oConceptos("19").Total = oConceptos("19").Cap1 * mTrab.SueldoDiario * gPARAMS02.PrimaDominical
                         dpSAL_MIN = GetSalarioMinimo_(mTrab, mPer)
 
                         If oConceptos("19").Total > dpSAL_MIN * oConceptos("19").Cap1 Then
@@ -657,7 +657,7 @@ Partial Public Class CLS_CRYSTAL_MOS
             ' One extra day is paid only when all of these hold: the month has 31 days, the period
             ' category starts with Q, the period closes the month, the worker type starts with C,
             ' and PagoConfianza is set.
-            If iDiasDelMes = 31 And Mid(mPer.Categoria, 1, 1) = "Q" And mPer.IsMesFin And Mid(mTrab.TipoTrabajador.Trim, 1, 1) = "C" And MOD_GLOBAL.gPARAMS02.PagoConfianza Then
+            If iDiasDelMes = 31 And Mid(mPer.Categoria, 1, 1) = "Q" And mPer.IsMesFin And Mid(mTrab.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                 bl_vaconfianza = 1
             End If
 

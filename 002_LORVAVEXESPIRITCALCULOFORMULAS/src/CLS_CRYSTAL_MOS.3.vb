@@ -2,13 +2,13 @@ Imports System.Windows.Forms
 Imports LORVAVEX.ESPIRIT.CONSOFT
 
 Partial Public Class CLS_CRYSTAL_MOS
-    Implements LORVAVEX.ESPIRIT.CALCULO.I_FORMULARIO
+    Implements I_FORMULARIO
 
     ''' <summary>
     ''' Entry point for concept 21, the vacation premium. It either computes a captured amount
     ''' directly or hands off to the proportional, anniversary or captured rule.
     ''' </summary>
-    Public Function p_21_PRIMA_VACACIONAL_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_21_PRIMA_VACACIONAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                           ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                           ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                           ByVal mCONCEPTOSANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) _
@@ -94,7 +94,7 @@ Partial Public Class CLS_CRYSTAL_MOS
     ''' Vacation premium as a percentage of the vacation pay in concepts 20 and 20A. It reads
     ''' their totals, so those concepts must be computed first.
     ''' </summary>
-    Public Function p_21_PRIMA_VACACIONAL_PROPORCIONAL_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_21_PRIMA_VACACIONAL_PROPORCIONAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                        ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                        ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                                        ByVal mCONCEPTOSANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) _
@@ -222,7 +222,7 @@ Partial Public Class CLS_CRYSTAL_MOS
     ''' Pays the premium once a year in the period that contains the hiring anniversary. Company
     ''' "003" with category "S" is handed to the proportional rule instead.
     ''' </summary>
-    Public Function p_21_PRIMA_VACACIONAL_ANIVERSARIO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_21_PRIMA_VACACIONAL_ANIVERSARIO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                       ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                       ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                                       ByVal mCONCEPTOSANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) _
@@ -408,7 +408,7 @@ Partial Public Class CLS_CRYSTAL_MOS
     ''' Cap2; otherwise Cap3 is taken as the amount. When the concept is not captured, Total
     ''' keeps its previous value.
     ''' </summary>
-    Public Function p_21_PRIMA_VACACIONAL_CAPTURADA_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_21_PRIMA_VACACIONAL_CAPTURADA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                     ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                     ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                                     ByVal mCONCEPTOSANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) _
@@ -491,7 +491,7 @@ Partial Public Class CLS_CRYSTAL_MOS
     ''' <summary>
     ''' Prior-year vacation premium. It is fully taxed and added to the PGR1 total.
     ''' </summary>
-    Public Function p_21A_P_VACACION_EJER_ANT_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_21A_P_VACACION_EJER_ANT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                           ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                           ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) _
                                           As Object
@@ -510,7 +510,7 @@ Partial Public Class CLS_CRYSTAL_MOS
         End Try
     End Function
 
-    Public Function p_22_PREMIOxPRODUCTIVIDAD_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_22_PREMIOxPRODUCTIVIDAD_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                       ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                       ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) _
                                       As Object
@@ -540,7 +540,7 @@ Partial Public Class CLS_CRYSTAL_MOS
         End Try
     End Function
 
-    Public Function p_23_GRATIFICACION_10_MAYO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_23_GRATIFICACION_10_MAYO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                            ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                            ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) _
                                            As Object
@@ -559,7 +559,7 @@ Partial Public Class CLS_CRYSTAL_MOS
         End Try
     End Function
 
-    Public Function p_24_DESCUENTO_PAGO_EN_EXCESO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_24_DESCUENTO_PAGO_EN_EXCESO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                      ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                      ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) _
                                                      As Object
@@ -580,7 +580,7 @@ Partial Public Class CLS_CRYSTAL_MOS
         End Try
     End Function
 
-    Public Function p_25_INCENTIVO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_25_INCENTIVO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                           ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                           ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) _
                                           As Object
@@ -609,7 +609,7 @@ Partial Public Class CLS_CRYSTAL_MOS
         End Try
     End Function
 
-    Public Function p_27_AYUDA_RENTA_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_27_AYUDA_RENTA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                           ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                           ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) _
                                           As Object
@@ -655,7 +655,7 @@ Partial Public Class CLS_CRYSTAL_MOS
         End Try
     End Function
 
-    Public Function p_27B_AYUDA_GASOLINA_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_27B_AYUDA_GASOLINA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                           ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                           ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) _
                                           As Object
@@ -674,7 +674,7 @@ Partial Public Class CLS_CRYSTAL_MOS
         End Try
     End Function
 
-    Public Function p_27D_AYUDA_TRANSPORTE_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_27D_AYUDA_TRANSPORTE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                   ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                   ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) _
                                    As Object

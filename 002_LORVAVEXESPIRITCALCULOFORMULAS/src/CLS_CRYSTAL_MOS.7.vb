@@ -16,7 +16,7 @@ Partial Public Class CLS_CRYSTAL_MOS
             TRABAJADOR = mTRABAJADOR
             Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim PERIODO As CLS_PERIODO = mPERIODO
-            Dim MANUALES As CLS_COLLECTION_CONCEPTOS = mANUALES
+            'Dim MANUALES As CLS_COLLECTION_CONCEPTOS = mANUALES
 
             ' Counts the current period plus the remaining ones in the month. Example:
             ' SecuenciasMes 4 and SecuenciaActual 2 give 3. The floor of 1 keeps the divisions
@@ -128,7 +128,7 @@ Partial Public Class CLS_CRYSTAL_MOS
             TRABAJADOR = mTRABAJADOR
             Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim PERIODO As CLS_PERIODO = mPERIODO
-            Dim MANUALES As CLS_COLLECTION_CONCEPTOS = mANUALES
+            'Dim MANUALES As CLS_COLLECTION_CONCEPTOS = mANUALES
 
             Dim SecuenciasAProyectar As Double = PERIODO.SecuenciasMes - PERIODO.SecuenciaActual + 1
             If SecuenciasAProyectar <= 0 Then SecuenciasAProyectar = 1

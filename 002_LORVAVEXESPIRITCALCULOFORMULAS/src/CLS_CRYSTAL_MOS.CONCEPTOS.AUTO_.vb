@@ -7,10 +7,10 @@ Imports LORVAVEX.CONTROLPERSONAL.CLS_LOG
 
 Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 
-	Public Function c_PINFP_PROVISION_INFONAVIT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS)
+	Public Function c_PINFP_PROVISION_INFONAVIT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 		Try
 			With mTRABAJADOR
-				Dim mCON As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS
+				Dim mCON As CLS_COLLECTION_CONCEPTOS
 				Dim mAJUSTE As Integer, fauS As Integer
 				Dim DIARIO As Integer
 
@@ -23,7 +23,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 					' evaluated.
 					DIARIO = System.DateTime.DaysInMonth(DateAndTime.Year(.FechaInicial), DateAndTime.Month(.FechaInicial))
 					mAJUSTE = 0
-					If DIARIO = 31 And Mid(.Categoria, 1, 1) = "Q" And .IsMesFin And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoConfianza Then
+					If DIARIO = 31 And Mid(.Categoria, 1, 1) = "Q" And .IsMesFin And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
 						mAJUSTE = 1
 					End If
 
@@ -41,7 +41,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 			MessageBox.Show("c_PINFP_PROVISION_INFONAVIT_ : " & ex.Message)
 		End Try
 	End Function
-	Public Function c_PROAG_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS)
+	Public Function c_PROAG_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 		Try
             With mCONCEPTOS
                 Dim mANTIGUEDAD As Integer
@@ -67,7 +67,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 			MessageBox.Show("c_PROAG_PROVISION_AGUINALDO_ : " & ex.Message)
 		End Try
 	End Function
-	Public Function c_AGUI_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS)
+	Public Function c_AGUI_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 		Try
 			With mCONCEPTOS
                 Dim mAJUSTE As Integer, DIARIO As Integer
@@ -81,7 +81,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
                         DIARIO = System.DateTime.DaysInMonth(DateAndTime.Year(.FechaInicial), DateAndTime.Month(.FechaInicial))
                         mAJUSTE = 0
 
-                        If DIARIO = 31 And Mid(.Categoria, 1, 1) = "Q" And .IsMesFin And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoConfianza Then
+                        If DIARIO = 31 And Mid(.Categoria, 1, 1) = "Q" And .IsMesFin And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                             mAJUSTE = 1
                         End If
 
@@ -101,7 +101,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 			MessageBox.Show("c_AGUI_PROVISION_AGUINALDO_() : " & ex.Message)
 		End Try
 	End Function
-	Public Function c_PVAC_PROVISION_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS)
+	Public Function c_PVAC_PROVISION_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 		Try
 			With mCONCEPTOS
                 Dim mAJUSTE As Integer, DIARIO As Integer
@@ -114,7 +114,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 
                         DIARIO = System.DateTime.DaysInMonth(DateAndTime.Year(.FechaInicial), DateAndTime.Month(.FechaInicial))
                         mAJUSTE = 0
-                        If DIARIO = 31 And Mid(.Categoria, 1, 1) = "Q" And .IsMesFin And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoConfianza Then
+                        If DIARIO = 31 And Mid(.Categoria, 1, 1) = "Q" And .IsMesFin And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                             mAJUSTE = 1
                         End If
                     End With
@@ -133,7 +133,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 			MessageBox.Show("c_PVAC_PROVISION_VACACIONES_() : " & ex.Message)
 		End Try
 	End Function
-	Public Function c_PROPV_PROVISION_PRIMA_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS)
+	Public Function c_PROPV_PROVISION_PRIMA_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 		Try
 			With mCONCEPTOS
                 Dim mANTIGUEDAD As Integer
@@ -156,9 +156,9 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 			MessageBox.Show("c_PROPV_PROVISION_PRIMA_VACACIONES_ : " & ex.Message)
 		End Try
 	End Function
-	Public Function c_SAR_PROVISION_SAR_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS)
+	Public Function c_SAR_PROVISION_SAR_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 		Try
-			Dim mCON As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS
+			Dim mCON As CLS_COLLECTION_CONCEPTOS
 			Dim mAJUSTE As Integer, fauS As Integer
 			Dim fSAR As Double
 			Dim DIARIO As Integer
@@ -168,7 +168,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 
 				DIARIO = System.DateTime.DaysInMonth(DateAndTime.Year(.FechaInicial), DateAndTime.Month(.FechaInicial))
 				mAJUSTE = 0
-				If DIARIO = 31 And Mid(.Categoria, 1, 1) = "Q" And .IsMesFin And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoConfianza Then
+				If DIARIO = 31 And Mid(.Categoria, 1, 1) = "Q" And .IsMesFin And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
 					mAJUSTE = 1
 				End If
 				fauS = mCONCEPTOS.Item("DAUS").Total
@@ -183,7 +183,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 		End Try
 	End Function
 
-	Public Function c_AYDE_Deportes_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS)
+	Public Function c_AYDE_Deportes_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 		Try
 			With mCONCEPTOS
                 Dim fDeportes As Double
@@ -204,7 +204,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 			MessageBox.Show("c_AYDE_Deportes_ : " & ex.Message)
 		End Try
 	End Function
-	Public Function c_PERC_PERCEPCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS)
+	Public Function c_PERC_PERCEPCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 		Try
 			' Both totals are reset before summing. This must run after every perception it
 			' aggregates has been calculated.
@@ -228,7 +228,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 			MessageBox.Show("c_PERC_PERCEPCIONES_ : " & ex.Message)
 		End Try
 	End Function
-	Public Function c_DEDU_DEDUCCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS)
+	Public Function c_DEDU_DEDUCCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 		Try
 			mCONCEPTOS.Item("DEDU").Total = 0
 			Dim mCON As CLS_CONCEPTO
@@ -243,7 +243,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 			MessageBox.Show("d_DEDU_DEDUCCIONES_ : " & ex.Message)
 		End Try
 	End Function
-	Public Function c_CHEQ_NOMINA_ELECTRONICA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS)
+	Public Function c_CHEQ_NOMINA_ELECTRONICA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 		Try
 			With mCONCEPTOS
                 Dim fCheque As Double
@@ -265,7 +265,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 			MessageBox.Show("c_CHEQ_NOMINA_ELECTRONICA_ : " & ex.Message)
 		End Try
 	End Function
-	Public Function c_CHEQ_NOMINA_ELECTRONICA2_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS)
+	Public Function c_CHEQ_NOMINA_ELECTRONICA2_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 		Try
 			With mCONCEPTOS
                 Dim fCheque As Double
@@ -309,7 +309,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 			MessageBox.Show("c_CHEQ_NOMINA_ELECTRONICA2_ : " & ex.Message)
 		End Try
 	End Function
-	Public Function c_CHEQ1_MONEDA_EXTRANJERA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS)
+	Public Function c_CHEQ1_MONEDA_EXTRANJERA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 		Try
 			If UCase(mTRABAJADOR.TipoPago.Trim) = "TARJETA" Or UCase(mTRABAJADOR.TipoPago.Trim) = "CHEQUE" Then
 				With mCONCEPTOS
@@ -322,7 +322,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 			MessageBox.Show("c_CHEQ1_ : " & ex.Message)
 		End Try
 	End Function
-	Public Function c_TOTA_NOMINA_EN_EFECTIVO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS)
+	Public Function c_TOTA_NOMINA_EN_EFECTIVO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 		Try
 			If UCase(mTRABAJADOR.TipoPago.Trim) = "EFECTIVO" Then
 				With mCONCEPTOS
@@ -334,7 +334,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 			MessageBox.Show("c_TOTA_NOMINA_EN_EFECTIVO_ : " & ex.Message)
 		End Try
 	End Function
-	Public Function c_EXEN_EXENTOS_NOMINA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS)
+	Public Function c_EXEN_EXENTOS_NOMINA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 		Try
             Dim fExento As Double = 0
             Dim mCON As CLS_CONCEPTO
@@ -349,7 +349,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
         End Try
     End Function
 
-    Public Function c_EXEN_DEDUCIBLE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_EXEN_DEDUCIBLE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 		Try
 			With mCONCEPTOS
 				' When the factor is 0, EXDED and EXNDE keep their previous totals. For example, a
@@ -367,7 +367,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 			MessageBox.Show("c_EXEN_DEDUCIBLE_ : " & ex.Message)
 		End Try
 	End Function
-    Public Function c_PGR1_PERCEPCION_GRAVADA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_PGR1_PERCEPCION_GRAVADA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim REgla79 As Double = 0
         Dim REgla86 As Double = 0
         Dim REgla45 As Double = 0
@@ -393,7 +393,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
             MessageBox.Show("c_PGR1_PERCEPCION_GRAVADA_ : " & ex.Message)
         End Try
     End Function
-	Public Function c_DOS_POR_CIENTO_SN_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS)
+	Public Function c_DOS_POR_CIENTO_SN_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 		Try
 			mCONCEPTOS.Item("2%SN").Total = 0
 			mCONCEPTOS.Item("B2%N").Total = 0

@@ -108,7 +108,7 @@ ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTI
                     ' Only the first character of Modo_Operacion is tested. "A" runs the full
                     ' salaried calculation and "C" runs only the fee-based path. With any other
                     ' value, only the totals at the end run.
-                    If Mid(MOD_GLOBAL.gPARAMS02.Modo_Operacion, 1, 1) = "A" Then
+                    If Mid(gPARAMS02.Modo_Operacion, 1, 1) = "A" Then
                         'PRIMER PASADA CONCEPTOS
                         .p_01_Sueldo(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS)
                         .p_01A_Honorarios(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS)
@@ -334,7 +334,7 @@ ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTI
                     ' The fee-based path computes its own IVA and ISR and skips ISPT, IMSS and
                     ' provisions. Since the first character cannot be both "A" and "C",
                     ' p_01A_Honorarios runs once per worker.
-                    If Mid(MOD_GLOBAL.gPARAMS02.Modo_Operacion, 1, 1) = "C" Then
+                    If Mid(gPARAMS02.Modo_Operacion, 1, 1) = "C" Then
                         .p_01A_Honorarios(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS)
                         .d_51J_IVA_CAUSADO_HONORARIOS_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS)
                         .d_51F_IVA_RETENIDO_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS)

@@ -80,7 +80,7 @@ Partial Public Class CLS_CRYSTAL_NAR
             End If
             'Determinar el Importe GRAVADO Y EXENTO del concepto
             'deteminar el limite del EXENTO
-            Dim mLimiteExento As Double = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoZona * 30
+            Dim mLimiteExento As Double = gPARAMS02.SalarioMinimoZona * 30
             ' Equality is tested on the string forms of the two Doubles, so values that print the
             ' same count as equal and leave no exempt room, even if their binary values differ
             ' slightly.
@@ -127,7 +127,7 @@ Partial Public Class CLS_CRYSTAL_NAR
             Dim mTR As CLS_TRABAJADORc = mTRABAJADOR
             Dim mPE As CLS_PERIODO = mPERIODO
             'este liit de exento 
-            Dim mSalarioMinimoZona As Double = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoZona
+            Dim mSalarioMinimoZona As Double = gPARAMS02.SalarioMinimoZona
             Dim mLimiteEXENTO As Double = mSalarioMinimoZona * 30
             Dim mDiasMes As Integer = DateTime.DaysInMonth(Year(mPE.FechaInicial), Month(mPE.FechaInicial))
             If mCO("30").Capturado Then
@@ -150,7 +150,7 @@ Partial Public Class CLS_CRYSTAL_NAR
                 ' closes the month, a worker type starting with C and PagoConfianza set. And does
                 ' not short-circuit, so every operand is evaluated, including the Trim on
                 ' TipoTrabajador.
-                If mDiasMes = 31 And Mid(mPE.Categoria, 1, 1) = "Q" And mPE.IsMesFin And Mid(mTR.TipoTrabajador.Trim(), 1, 1) = "C" And LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoConfianza Then
+                If mDiasMes = 31 And Mid(mPE.Categoria, 1, 1) = "Q" And mPE.IsMesFin And Mid(mTR.TipoTrabajador.Trim(), 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                     mDiasMatrix = 1
                 End If
                 'calcular los meses trabajados
@@ -279,8 +279,8 @@ Partial Public Class CLS_CRYSTAL_NAR
                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Try
             Dim mTR As CLS_TRABAJADORc = mTRABAJADOR
-            Dim mSalarioMinimoDf As Double = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
-            Dim mSalarioMinimoZona As Double = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoZona
+            Dim mSalarioMinimoDf As Double = gPARAMS02.SalarioMinimoDf
+            Dim mSalarioMinimoZona As Double = gPARAMS02.SalarioMinimoZona
             Dim mDiasPeriodo As Double = mCONCEPTOS("DNOM").Total
             ' Cap for the computed premium: DF minimum wage times DNOM days. Example: 100 × 15 =
             ' 1500. Captured amounts are not capped.
@@ -301,20 +301,20 @@ Partial Public Class CLS_CRYSTAL_NAR
                     ' Category C uses Cp, then Cc. Others use Sp, then Sc. If no parameter is
                     ' above zero, Total keeps its previous value.
                     If mTR.CategoriaFactor.Trim() = "C" Then
-                        If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioPuntualidadCp > 0 Then
+                        If gPARAMS02.PremioPuntualidadCp > 0 Then
                             ' Cp is applied per day effectively worked, DVIG minus DAUS. Example:
                             ' 100 × 0.1 × (15 − 2) = 130.
-                            .Total = mSalarioMinimoDf * LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioPuntualidadCp * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
-                        ElseIf LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioPuntualidadCc > 0 Then
-                            .Total = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioPuntualidadCc
+                            .Total = mSalarioMinimoDf * gPARAMS02.PremioPuntualidadCp * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
+                        ElseIf gPARAMS02.PremioPuntualidadCc > 0 Then
+                            .Total = gPARAMS02.PremioPuntualidadCc
                         End If
 
-                    ElseIf LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioPuntualidadSp > 0 Then
-                        .Total = mSalarioMinimoDf * LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioPuntualidadSp * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
-                    ElseIf LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioPuntualidadSc > 0 Then
+                    ElseIf gPARAMS02.PremioPuntualidadSp > 0 Then
+                        .Total = mSalarioMinimoDf * gPARAMS02.PremioPuntualidadSp * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
+                    ElseIf gPARAMS02.PremioPuntualidadSc > 0 Then
                         ' Sc is divided by 15 and prorated over days worked. Example: 300 / 15 ×
                         ' 13 = 260.
-                        .Total = (LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioPuntualidadSc / 15) * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
+                        .Total = (gPARAMS02.PremioPuntualidadSc / 15) * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
                     End If
                     If .Total >= ForceTOPE Then
                         .Total = ForceTOPE
@@ -383,8 +383,8 @@ Partial Public Class CLS_CRYSTAL_NAR
                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Try
             Dim mTR As CLS_TRABAJADORc = mTRABAJADOR
-            Dim mSalarioMinimoDf As Double = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
-            Dim mSalarioMinimoZona As Double = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoZona
+            Dim mSalarioMinimoDf As Double = gPARAMS02.SalarioMinimoDf
+            Dim mSalarioMinimoZona As Double = gPARAMS02.SalarioMinimoZona
             Dim mDiasPeriodo As Double = mCONCEPTOS("DNOM").Total
             Dim ForceTOPE As Double = mSalarioMinimoDf * mDiasPeriodo
 
@@ -402,17 +402,17 @@ Partial Public Class CLS_CRYSTAL_NAR
                     End If
                 Else
                     If mTR.CategoriaFactor.Trim() = "C" Then
-                        If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioAsistenciaCp > 0 Then
-                            .Total = mSalarioMinimoDf * LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioAsistenciaCp * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
-                        ElseIf LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioAsistenciaCc > 0 Then
-                            .Total = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioAsistenciaCc
+                        If gPARAMS02.PremioAsistenciaCp > 0 Then
+                            .Total = mSalarioMinimoDf * gPARAMS02.PremioAsistenciaCp * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
+                        ElseIf gPARAMS02.PremioAsistenciaCc > 0 Then
+                            .Total = gPARAMS02.PremioAsistenciaCc
                         End If
-                    ElseIf LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioAsistenciaSc > 0 Then
+                    ElseIf gPARAMS02.PremioAsistenciaSc > 0 Then
                         ' Here Sc is checked before Sp, the reverse of the order in
                         ' p_40_PremioPuntualidad.
-                        .Total = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioAsistenciaSc / 15 * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
-                    ElseIf LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioAsistenciaSp > 0 Then
-                        .Total = mSalarioMinimoDf * LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioAsistenciaSp * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
+                        .Total = gPARAMS02.PremioAsistenciaSc / 15 * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
+                    ElseIf gPARAMS02.PremioAsistenciaSp > 0 Then
+                        .Total = mSalarioMinimoDf * gPARAMS02.PremioAsistenciaSp * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
                     End If
                     If .Total >= ForceTOPE Then
                         .Total = ForceTOPE

@@ -3,7 +3,7 @@ Imports LORVAVEX.ESPIRIT.MOD_GLOBAL
 Imports LORVAVEX.ESPIRIT.MOD_TABLAS
 Imports System.Math
 Partial Public Class CLS_CRYSTAL_NAR_033
-    Implements LORVAVEX.ESPIRIT.CALCULO.I_FORMULARIO
+    Implements I_FORMULARIO
 
     ''' <summary>
     ''' Counts incapacity rows with tipo 'I' and clasificacion 'T' for the worker inside the period

@@ -47,7 +47,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033 : Implements I_FORMULARIO
                 ' Only the first character of Modo_Operacion is compared. The "A" and "C" blocks
                 ' are separate Ifs, not an ElseIf. With any other first character, neither runs,
                 ' and only the totals after them are computed.
-                If Mid(MOD_GLOBAL.gPARAMS02.Modo_Operacion, 1, 1) = "A" Then
+                If Mid(gPARAMS02.Modo_Operacion, 1, 1) = "A" Then
 
                     p_01_Sueldo(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS, "N")
                     p_01A_Honorarios(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS)
@@ -157,7 +157,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033 : Implements I_FORMULARIO
                         ' A table of "99" picks the tax method from ISPTProyectaPeriodo. Any value
                         ' other than 1, 2 or 3 computes no tax in this step.
                         If mPERIODO.Tabla_Ispt.Trim = "99" Then
-                            Select Case MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                            Select Case gPARAMS02.ISPTProyectaPeriodo
                                 Case 1
                                     d_51_ISPT_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                                 Case 2
@@ -255,7 +255,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033 : Implements I_FORMULARIO
 
                 ' In mode "C" only fees are calculated, with their VAT and income-tax
                 ' withholdings. No day-based earnings, social security or provisions are computed.
-                If Mid(MOD_GLOBAL.gPARAMS02.Modo_Operacion, 1, 1) = "C" Then
+                If Mid(gPARAMS02.Modo_Operacion, 1, 1) = "C" Then
                     p_01A_Honorarios(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS)
 
                     d_51J_IVA_CAUSADO_HONORARIOS_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS)
@@ -312,7 +312,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033 : Implements I_FORMULARIO
                 ' uses the same projection choice as regular payroll, 86 uses its own step, and
                 ' any other value withholds no tax here.
                 If mCONCEPTOS("30").Reglamento = 80 Then
-                    Select Case MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                    Select Case gPARAMS02.ISPTProyectaPeriodo
                         Case 1
                             d_51_ISPT_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                         Case 2

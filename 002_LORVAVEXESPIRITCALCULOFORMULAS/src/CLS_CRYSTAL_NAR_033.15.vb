@@ -161,7 +161,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                                 ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
-                                                ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoContingencia
+                                                ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.ProcesarCalculoContingencia
 
         Try
 
@@ -179,7 +179,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                             ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                             ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
-                                            ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoEspecial2
+                                            ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.ProcesarCalculoEspecial2
         Try
 
             If mTRABAJADOR.CalcularNomina Then

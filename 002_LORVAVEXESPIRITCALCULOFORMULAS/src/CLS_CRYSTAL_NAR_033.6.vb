@@ -12,7 +12,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                                                , ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                                , ByVal mANUALES As CLS_COLLECTION_CONCEPTOS _
                                                , ByVal mSALDOS As CLS_SALDOS_COLLECTION _
-                                               , ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_41A_PREMIO_ASISTENCIA_A_
+                                               , ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_41A_PREMIO_ASISTENCIA_A_
         Dim mCONCEPTOS_AUX = mCONCEPTOS
         Dim oTRAB = mTRABAJADOR
         Dim oPER = mPERIODO
@@ -70,7 +70,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                                                , ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                                , ByVal mANUALES As CLS_COLLECTION_CONCEPTOS _
                                                , ByVal mSALDOS As CLS_SALDOS_COLLECTION _
-                                               , ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_41B_ASISTENCIA_PERFECTA_
+                                               , ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_41B_ASISTENCIA_PERFECTA_
         Dim mCONCEPTOS_AUX = mCONCEPTOS
         Dim oTRAB = mTRABAJADOR
 
@@ -105,7 +105,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                                                , ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                                , ByVal mANUALES As CLS_COLLECTION_CONCEPTOS _
                                                , ByVal mSALDOS As CLS_SALDOS_COLLECTION _
-                                               , ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_41C_PREMIO_ASISTENCIA_CC_
+                                               , ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_41C_PREMIO_ASISTENCIA_CC_
         Dim mCONCEPTOS_AUX = mCONCEPTOS
         Dim oTRAB = mTRABAJADOR
         Dim xACUMULADO_DEPTO As Double
@@ -158,7 +158,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                                                , ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                                , ByVal mANUALES As CLS_COLLECTION_CONCEPTOS _
                                                , ByVal mSALDOS As CLS_SALDOS_COLLECTION _
-                                               , ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_41D_PREMIO_PRODUCTIVIDAD_
+                                               , ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_41D_PREMIO_PRODUCTIVIDAD_
         Dim mCONCEPTOS_AUX = mCONCEPTOS
 
 
@@ -186,7 +186,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                                                , ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                                , ByVal mANUALES As CLS_COLLECTION_CONCEPTOS _
                                                , ByVal mSALDOS As CLS_SALDOS_COLLECTION _
-                                               , ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_41E_PRODUCTIVIDAD_VENTAS_
+                                               , ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_41E_PRODUCTIVIDAD_VENTAS_
         Dim mCONCEPTOS_AUX = mCONCEPTOS
 
         Try
@@ -208,7 +208,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
         End Try
 
     End Function
-    Public Function p_42_FondoAhorro(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION, ByVal MOD_CALCULO As String) Implements I_FORMULARIO.p_42_FondoAhorro
+    Public Function p_42_FondoAhorro(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION, ByVal MOD_CALCULO As String) 'Implements I_FORMULARIO.p_42_FondoAhorro
         'EXENTO "EX42" SI ESTA CAPTURADO , SE PONE EL VALOR CAPTURADO
         ' GRAVADO "42"  SI ESTA CAPTURADO , SE PONE EL VALOR CAPTURADO 
 
@@ -425,7 +425,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
        , ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
        , ByVal mANUALES As CLS_COLLECTION_CONCEPTOS _
        , ByVal mSALDOS As CLS_SALDOS_COLLECTION _
-       , ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_42A_InteresesFondoAhorro
+       , ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_42A_InteresesFondoAhorro
 
 
         Try
@@ -457,7 +457,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
     End Function
     Public Function p_43_ValesGasolina_(ByVal mTRABAJADOR As CLS_TRABAJADORc _
                                         , ByVal mPERIODO As CLS_PERIODO _
-                                        , ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.p_43_ValesGasolina_
+                                        , ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.p_43_ValesGasolina_
 
         Dim mCONCEPTOS_AUX = mCONCEPTOS
 
@@ -487,7 +487,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                                         , ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                         , ByVal mANUALES As CLS_COLLECTION_CONCEPTOS _
                                         , ByVal mSALDOS As CLS_SALDOS_COLLECTION _
-                                        , ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_44_DevolucionFondoAhorroTrabajador
+                                        , ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_44_DevolucionFondoAhorroTrabajador
 
 
         Try
@@ -530,7 +530,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                                   , ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                   , ByVal mANUALES As CLS_COLLECTION_CONCEPTOS _
                                   , ByVal mSALDOS As CLS_SALDOS_COLLECTION _
-                                  , ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_44A_DevolucionFondoAhorroEmpresa
+                                  , ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_44A_DevolucionFondoAhorroEmpresa
 
         Try
 
@@ -570,7 +570,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                                         , ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                         , ByVal mANUALES As CLS_COLLECTION_CONCEPTOS _
                                         , ByVal mSALDOS As CLS_SALDOS_COLLECTION _
-                                        , ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_43_LiquidacionFondoAhorroTrabajador
+                                        , ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_43_LiquidacionFondoAhorroTrabajador
 
 
         Try
@@ -605,7 +605,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                                     , ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                     , ByVal mANUALES As CLS_COLLECTION_CONCEPTOS _
                                     , ByVal mSALDOS As CLS_SALDOS_COLLECTION _
-                                    , ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_43A_LiquidacionFondoAhorroEmpresa
+                                    , ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_43A_LiquidacionFondoAhorroEmpresa
 
 
         Try
@@ -637,7 +637,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
     Public Function p_44Z_LIQFAEMPTRAB_(ByVal mTRABAJADOR As CLS_TRABAJADORc _
                                    , ByVal mPERIODO As CLS_PERIODO _
                                    , ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
-                                   ) Implements I_FORMULARIO.p_44Z_LIQFAEMPTRAB_
+                                   ) 'Implements I_FORMULARIO.p_44Z_LIQFAEMPTRAB_
 
 
         Dim mCONCEPTOS_AUX = mCONCEPTOS

@@ -7,7 +7,7 @@ Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS.VARIABLES
 Imports LORVAVEX.ESPIRIT.MODELO
 Imports System
 Imports Microsoft.VisualBasic
-Partial Public Class CLS_CRYSTAL_NAR_033 : Implements LORVAVEX.ESPIRIT.I_FORMULARIO
+Partial Public Class CLS_CRYSTAL_NAR_033 : Implements I_FORMULARIO
    
 #Region " CONCEPTOS DE IMPUESTOS (51) "
 
@@ -175,7 +175,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033 : Implements LORVAVEX.ESPIRIT.I_FORMULA
             Dim vdls_cfdc As Double
             Dim vdls_dias As Double
 
-            Dim vdls_proy As Double = MOD_GLOBAL.gPARAMS02.DiasProyecta
+            Dim vdls_proy As Double = gPARAMS02.DiasProyecta
             ' The projection always uses 30.4166 days, about 365 / 12. The parameter read above is
             ' replaced.
             vdls_proy = 30.4166
@@ -233,7 +233,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033 : Implements LORVAVEX.ESPIRIT.I_FORMULA
             vdls_col = (vdls_lilc - vdls_li) * vdls_ex * vdls_ex2 + vdls_cf
             ' FactorSubcidio splits the amount. SUBS takes the factor's share and SUBN the rest;
             ' with a factor of 0.6 and 200 monthly, that is 120 and 80 before prorating.
-            Dim vdls_subs As Double = vdls_col * MOD_GLOBAL.gPARAMS02.FactorSubcidio
+            Dim vdls_subs As Double = vdls_col * gPARAMS02.FactorSubcidio
             mC("SUBS").Total = vdls_subs / vdls_proy * vdls_dias
             mC("SUBN").Total = (vdls_col - vdls_subs) / vdls_proy * vdls_dias
 

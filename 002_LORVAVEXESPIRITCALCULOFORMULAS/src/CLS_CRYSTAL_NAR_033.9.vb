@@ -51,7 +51,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
             Dim _TRABAJADOR = mTRABAJADOR
             Dim _ANUALES = mANUALES
             ' UMA_Diario when the concept's AplicaUma is exactly "SI", otherwise SalarioMinimoDf.
-            Dim _UMA As Double = IIf(_CONCEPTOS("58").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+            Dim _UMA As Double = IIf(_CONCEPTOS("58").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
             ' A captured concept always takes Cap1, even when Cap1 is zero. No fallback to Cap2 or
             ' Cap3 is made.
@@ -63,8 +63,8 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                 ' 005). The second group alone is enough: a company-005 worker outside branch 005
                 ' gets the flat amount whatever the category or configured amount. And/Or do not
                 ' short-circuit, so every Trim here runs.
-                If _TRABAJADOR.CategoriaFactor.Trim = "S" And MOD_GLOBAL.gPARAMS02.CuotaSindicalMonto <> 0 And (_TRABAJADOR.ClaveCompania.Trim <> "001" And _TRABAJADOR.ClaveCompania.Trim <> "002" And _TRABAJADOR.ClaveCompania.Trim <> "003" And _TRABAJADOR.ClaveCompania.Trim <> "004" And _TRABAJADOR.ClaveCompania.Trim <> "006" And _TRABAJADOR.ClaveCompania.Trim <> "012") Or (_TRABAJADOR.ClaveCompania.Trim = "005" And _TRABAJADOR.ClaveSucursal.Trim <> "005") Then
-                    _CONCEPTOS("58").Total = MOD_GLOBAL.gPARAMS02.CuotaSindicalMonto
+                If _TRABAJADOR.CategoriaFactor.Trim = "S" And gPARAMS02.CuotaSindicalMonto <> 0 And (_TRABAJADOR.ClaveCompania.Trim <> "001" And _TRABAJADOR.ClaveCompania.Trim <> "002" And _TRABAJADOR.ClaveCompania.Trim <> "003" And _TRABAJADOR.ClaveCompania.Trim <> "004" And _TRABAJADOR.ClaveCompania.Trim <> "006" And _TRABAJADOR.ClaveCompania.Trim <> "012") Or (_TRABAJADOR.ClaveCompania.Trim = "005" And _TRABAJADOR.ClaveSucursal.Trim <> "005") Then
+                    _CONCEPTOS("58").Total = gPARAMS02.CuotaSindicalMonto
                 Else
                     ' These checks are separate Ifs, not ElseIf, so a later match would overwrite
                     ' an earlier one. When none matches, Total keeps the value it had before this
@@ -89,18 +89,18 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                         End If
 
                         If _TRABAJADOR.ClaveCompania.Trim = "004" And _TRABAJADOR.TipoTrabajador.Trim <> "SMA" And _PERIODO.IsMesInicio Then
-                            _CONCEPTOS("58").Total = MOD_GLOBAL.gPARAMS02.CuotaSindicalMonto
+                            _CONCEPTOS("58").Total = gPARAMS02.CuotaSindicalMonto
                         End If
 
                         ' Month-end fallback for company 004 fires only when nothing for 58 has
                         ' accumulated this month. So the flat amount is charged once a month: at
                         ' month start, or at month end if the start charge left no accumulation.
                         If _TRABAJADOR.ClaveCompania.Trim = "004" And _TRABAJADOR.TipoTrabajador.Trim <> "SMA" And _ANUALES("58").AcumuladoMensual = 0 And _PERIODO.IsMesFin Then
-                            _CONCEPTOS("58").Total = MOD_GLOBAL.gPARAMS02.CuotaSindicalMonto
+                            _CONCEPTOS("58").Total = gPARAMS02.CuotaSindicalMonto
                         End If
 
                         If _TRABAJADOR.ClaveCompania.Trim = "005" And _TRABAJADOR.ClaveSucursal.Trim = "005" And _PERIODO.IsMesFin Then
-                            _CONCEPTOS("58").Total = MOD_GLOBAL.gPARAMS02.CuotaSindicalMonto
+                            _CONCEPTOS("58").Total = gPARAMS02.CuotaSindicalMonto
                         End If
 
                         If _TRABAJADOR.ClaveCompania.Trim = "006" Then
@@ -183,7 +183,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
             Dim _CONCEPTOS = mCONCEPTOS
             Dim _TRABAJADOR = mTRABAJADOR
             Dim _PERIODO = mPERIODO
-            Dim _UMA As Double = IIf(_CONCEPTOS("59").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+            Dim _UMA As Double = IIf(_CONCEPTOS("59").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
             Dim _UMAxDias As Double = _UMA * 2 * 1.2
 
             ' Reset first so that a worker matching no rule below ends with zero rather than a
@@ -196,7 +196,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
 
                 ElseIf _CONCEPTOS("59").Cap2 <> 0 Then
                     ' Cap2 is a count multiplied by the configured food price, e.g. 10 * 25 = 250.
-                    _CONCEPTOS("59").Total = _CONCEPTOS("59").Cap2 * MOD_GLOBAL.gPARAMS02.Alimentos
+                    _CONCEPTOS("59").Total = _CONCEPTOS("59").Cap2 * gPARAMS02.Alimentos
 
                 Else
                     _CONCEPTOS("59").Total = 0.0#
@@ -234,12 +234,12 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                     If _TRABAJADOR.ClaveCompania.Trim = "005" And _TRABAJADOR.ClaveSucursal.Trim = "005" Then
                         ' Branch 005 of company 005 gets the configured amount as a flat charge
                         ' per period, not per day.
-                        _CONCEPTOS("60A").Total = MOD_GLOBAL.gPARAMS02.SeguroVidaSindicato
+                        _CONCEPTOS("60A").Total = gPARAMS02.SeguroVidaSindicato
                     ElseIf (_TRABAJADOR.ClaveCompania.Trim = "021" Or _TRABAJADOR.ClaveCompania.Trim = "022") And (_TRABAJADOR.ClaveSucursal.Trim = "021" Or _TRABAJADOR.ClaveSucursal.Trim = "022") Then
                         ' Per-day amount times payroll days, e.g. 2 * 15 = 30. Any mix of company
                         ' 021/022 with branch 021/022 qualifies, including a worker of one company
                         ' in the other's branch.
-                        _CONCEPTOS("60A").Total = MOD_GLOBAL.gPARAMS02.SeguroVidaSindicato * _CONCEPTOS("DNOM").Total
+                        _CONCEPTOS("60A").Total = gPARAMS02.SeguroVidaSindicato * _CONCEPTOS("DNOM").Total
                     End If
                 End If
             End If
@@ -354,11 +354,11 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                     ' over 4 periods gives 7.5 each; at bimester end with 22.5 accumulated, 30 -
                     ' 22.5 = 7.5. Once the accumulated amount reaches the policy, nothing more is
                     ' charged.
-                    If _ANUALES("66").AcumuladoBimestral < MOD_GLOBAL.gPARAMS02.PolizaSeguroInfonavit Then
+                    If _ANUALES("66").AcumuladoBimestral < gPARAMS02.PolizaSeguroInfonavit Then
                         If _PERIODO.IsBimestreFin Then
-                            _CONCEPTOS("66").Total = MOD_GLOBAL.gPARAMS02.PolizaSeguroInfonavit - _ANUALES("66").AcumuladoBimestral
+                            _CONCEPTOS("66").Total = gPARAMS02.PolizaSeguroInfonavit - _ANUALES("66").AcumuladoBimestral
                         Else
-                            _CONCEPTOS("66").Total = MOD_GLOBAL.gPARAMS02.PolizaSeguroInfonavit / _PERIODO.PeriodosBimestre
+                            _CONCEPTOS("66").Total = gPARAMS02.PolizaSeguroInfonavit / _PERIODO.PeriodosBimestre
                         End If
 
                     Else

@@ -664,13 +664,13 @@ Partial Public Class CLS_CRYSTAL_NAR_033
             If Cps("04").Capturado Then
                 ' Rooms times the configured rate, plus any extra amount in Cap2. For example,
                 ' 3 rooms at 250.00 plus 100.00 gives 850.00.
-                Cps("04").Total = Cps("04").Cap1 * MOD_GLOBAL.gPARAMS02.CuartosExtras
+                Cps("04").Total = Cps("04").Cap1 * gPARAMS02.CuartosExtras
                 Cps("04").Total += Cps("04").Cap2
             Else
                 ' The room count and cost come from CalculoCuartosExtras for the employee's
                 ' company and key over the period dates, using the configured room rate and
                 ' form key.
-                Tabla_CX = CLS_CALCULO.CalculoCuartosExtras(Tra.ClaveCompania.Trim(), Tra.Clave.Trim(), Per.FechaInicial, Per.FechaFinal, MOD_GLOBAL.gPARAMS02.CuartosExtras, MOD_GLOBAL.gPARAMS02.ClaveFormulario.ToUpper.Trim())
+                Tabla_CX = CLS_CALCULO.CalculoCuartosExtras(Tra.ClaveCompania.Trim(), Tra.Clave.Trim(), Per.FechaInicial, Per.FechaFinal, gPARAMS02.CuartosExtras, gPARAMS02.ClaveFormulario.ToUpper.Trim())
                 If (Not Tabla_CX Is Nothing) Then
                     ' Only the first row is read. With an empty table, Cap1 and Total are both
                     ' set to 0 below.

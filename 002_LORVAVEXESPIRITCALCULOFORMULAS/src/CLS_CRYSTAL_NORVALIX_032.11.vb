@@ -16,7 +16,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
     ''' count in DIASO. A captured value overrides the count. When PagoVigencia is not "NO", DIASO
     ''' is left as it was.
     ''' </summary>
-    Overridable Function c_DIASO_DiasPermisoSolidario(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASO_DiasPermisoSolidario
+    Overridable Function c_DIASO_DiasPermisoSolidario(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASO_DiasPermisoSolidario
         Try
             Dim trabajador As CLS_TRABAJADORc = mTRABAJADOR
             Dim conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -78,7 +78,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
     ''' Same rules as DIASO (window, inclusive dates, cap of 6 for payroll type "1"), counting type
     ''' "P" rows of gdtFALTAS into DIASP.
     ''' </summary>
-    Overridable Function c_DIASP_DiasPermisoSinSueldo(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASP_DiasPermisoSinSueldo
+    Overridable Function c_DIASP_DiasPermisoSinSueldo(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASP_DiasPermisoSinSueldo
         Try
             Dim trabajador As CLS_TRABAJADORc = mTRABAJADOR
             Dim conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -128,7 +128,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
     ''' <summary>
     ''' Same rules as DIASO, counting type "R" rows of gdtFALTAS into DIASR.
     ''' </summary>
-    Overridable Function c_DIASR_DiasRetardo(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASR_DiasRetardo
+    Overridable Function c_DIASR_DiasRetardo(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASR_DiasRetardo
         Try
             Dim trabajador As CLS_TRABAJADORc = mTRABAJADOR
             Dim conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -178,7 +178,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
     ''' <summary>
     ''' Same rules as DIASO, counting type "S" rows of gdtFALTAS into DIASS.
     ''' </summary>
-    Overridable Function c_DIASS_DiasSuspendido(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASS_DiasSuspendido
+    Overridable Function c_DIASS_DiasSuspendido(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASS_DiasSuspendido
         Try
             Dim trabajador As CLS_TRABAJADORc = mTRABAJADOR
             Dim conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -230,7 +230,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
     ''' whatever those concepts hold, so their formulas must run first in the same pass. It only
     ''' acts when PagoVigencia is "NO".
     ''' </summary>
-    Overridable Function c_DAUS_DiasDeAusentismos(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DAUS_DiasDeAusentismos
+    Overridable Function c_DAUS_DiasDeAusentismos(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DAUS_DiasDeAusentismos
         Try
             Dim trabajador As CLS_TRABAJADORc = mTRABAJADOR
             Dim conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -267,7 +267,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
     ''' Counts type "C" rows of gdtAUSENTISMOSc into DIASC. There is no cap for payroll type "1",
     ''' and only Total is set, so Cap1 keeps its previous value.
     ''' </summary>
-    Overridable Function c_DIASC_DiasPermisoConSueldo(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASC_DiasPermisoConSueldo
+    Overridable Function c_DIASC_DiasPermisoConSueldo(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASC_DiasPermisoConSueldo
         Try
             Dim trabajador As CLS_TRABAJADORc = mTRABAJADOR
             Dim conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -312,7 +312,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
     ''' Same window and override rules as DIASC, counting type "D" rows of gdtAUSENTISMOSc into
     ''' DDESC. Only Total is set.
     ''' </summary>
-    Overridable Function c_DDESC_DiasDeDescanso(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DDESC_DiasDeDescanso
+    Overridable Function c_DDESC_DiasDeDescanso(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DDESC_DiasDeDescanso
         Try
             Dim trabajador As CLS_TRABAJADORc = mTRABAJADOR
             Dim conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -357,7 +357,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
     ''' Same window and override rules as DIASC, counting type "X" rows of gdtAUSENTISMOSc into
     ''' DIASX. Only Total is set.
     ''' </summary>
-    Overridable Function c_DIASX_DiasDescansoXVacaciones(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASX_DiasDescansoXVacaciones
+    Overridable Function c_DIASX_DiasDescansoXVacaciones(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASX_DiasDescansoXVacaciones
         Try
             Dim trabajador As CLS_TRABAJADORc = mTRABAJADOR
             Dim conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -402,7 +402,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
     ''' Counts type "V" rows of gdtVACACIONES into DVAC. It uses the vacation cut-off setting, not
     ''' the absence one, and it runs whatever PagoVigencia holds.
     ''' </summary>
-    Overridable Function c_DVAC_DiasDeVacaciones(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DVAC_DiasDeVacaciones
+    Overridable Function c_DVAC_DiasDeVacaciones(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DVAC_DiasDeVacaciones
         Try
             Dim trabajador As CLS_TRABAJADORc = mTRABAJADOR
             Dim conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -447,7 +447,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
     ''' a captured DVIG: that branch reads DVIG.Total, so DVIG must already be filled in this pass.
     ''' Otherwise the result depends on PagoVigencia.
     ''' </summary>
-    Function c_DNOM_DiasDeNomina(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DNOM_DiasDeNomina
+    Function c_DNOM_DiasDeNomina(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DNOM_DiasDeNomina
         Dim trabajador As CLS_TRABAJADORc
         Try
             trabajador = mTRABAJADOR
@@ -518,7 +518,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
     ''' ConceptosPrevisionSocial into concept 49. It then adds 49 into EX49. Both are added to, not
     ''' assigned, so each run builds on the values already there.
     ''' </summary>
-    Function c_49_PREVISION_SOCIAL_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_49_PREVISION_SOCIAL_
+    Function c_49_PREVISION_SOCIAL_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_49_PREVISION_SOCIAL_
 
         Try
             Dim trabajador As CLS_TRABAJADORc = mTRABAJADOR
@@ -553,7 +553,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
     ''' DiasVacaciones only when that is positive. In every other case the current DVAC Total is
     ''' kept.
     ''' </summary>
-    Function c_DIAS_DiasVacaciones(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOs As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.c_DIAS_DiasVacaciones
+    Function c_DIAS_DiasVacaciones(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOs As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.c_DIAS_DiasVacaciones
         Dim dias As Integer
         Dim trabajador As CLS_TRABAJADORc
         Dim periodo As CLS_PERIODO
@@ -587,7 +587,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
     ''' not subtracted here. Example: 15 days with 2 of DVAC gives 13. A captured DVIG overrides all
     ''' of this.
     ''' </summary>
-    Function c_DVIG_DiasTrabajados(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DVIG_DiasTrabajados
+    Function c_DVIG_DiasTrabajados(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DVIG_DiasTrabajados
         Dim trabajador As CLS_TRABAJADORc
         Try
             trabajador = mTRABAJADOR

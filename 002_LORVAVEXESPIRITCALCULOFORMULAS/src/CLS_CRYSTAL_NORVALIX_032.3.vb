@@ -127,13 +127,13 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Try
             With mCONCEPTOS
-                If .REPEAT("10A").Capturado Then .REPEAT("10A").Total = .REPEAT("10A").Cap1
+                If .Item("10A").Capturado Then .Item("10A").Total = .Item("10A").Cap1
                 ' PGR1 is increased, not assigned, so every call adds this item again. Run this
                 ' rule once per employee and period. When the item is not captured, the Total
                 ' already held is the one that is added.
-                .REPEAT("PGR1").Total += .REPEAT("10A").Total
-                .REPEAT("10A").Exento = 0
-                .REPEAT("10A").Gravado = .REPEAT("10A").Total - .REPEAT("10A").Exento
+                .Item("PGR1").Total += .Item("10A").Total
+                .Item("10A").Exento = 0
+                .Item("10A").Gravado = .Item("10A").Total - .Item("10A").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_10A_HorasDobles : " & ex.Message)
@@ -151,37 +151,37 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
             PERIODO = mPERIODO
             With mCONCEPTOS
                 TRABAJADOR = mTRABAJADOR
-                If .REPEAT("10C").Capturado Then
+                If .Item("10C").Capturado Then
                     ' Cap1 hours at double pay, where the hourly rate is SueldoDiario / 7.
                     ' Example: SueldoDiario 700, Cap1 3 gives 3 * 100 * 2 = 600.
-                    .REPEAT("10C").Total = .REPEAT("10C").Cap1 * (TRABAJADOR.SueldoDiario / 7) * 2
-                    .REPEAT("10C").Exento = 0
-                    .REPEAT("10C").Gravado = 0
-                    SALARIO_DIARIO = IIf(.REPEAT("10C").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                    .Item("10C").Total = .Item("10C").Cap1 * (TRABAJADOR.SueldoDiario / 7) * 2
+                    .Item("10C").Exento = 0
+                    .Item("10C").Gravado = 0
+                    SALARIO_DIARIO = IIf(.Item("10C").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                     Primer5Horas = SALARIO_DIARIO * 5
 
-                    If .REPEAT("10C").Total <> 0 Then
+                    If .Item("10C").Total <> 0 Then
                         Dim ExentoOtras As Double
                         If TRABAJADOR.SueldoDiario <= SALARIO_DIARIO Then
-                            .REPEAT("10C").Exento = .REPEAT("10C").Total
-                            .REPEAT("10C").Gravado = 0
+                            .Item("10C").Exento = .Item("10C").Total
+                            .Item("10C").Gravado = 0
                         Else
                             ' Half is exempt, up to 5 daily units. Example: daily unit 100 and
                             ' Total 1400 gives exempt 500 and taxable 900.
-                            If .REPEAT("10C").Total / 2 <= Primer5Horas Then
-                                .REPEAT("10C").Exento = .REPEAT("10C").Total / 2
-                                .REPEAT("10C").Gravado = .REPEAT("10C").Total / 2
+                            If .Item("10C").Total / 2 <= Primer5Horas Then
+                                .Item("10C").Exento = .Item("10C").Total / 2
+                                .Item("10C").Gravado = .Item("10C").Total / 2
                             Else
-                                .REPEAT("10C").Exento = Primer5Horas
-                                .REPEAT("10C").Gravado = .REPEAT("10C").Total - Primer5Horas
+                                .Item("10C").Exento = Primer5Horas
+                                .Item("10C").Gravado = .Item("10C").Total - Primer5Horas
                             End If
-                            ExentoOtras = .REPEAT("10").Exento + .REPEAT("17").Exento + .REPEAT("18").Exento
-                            If ExentoOtras > Primer5Horas Then .REPEAT("10C").Exento = Primer5Horas - ExentoOtras
+                            ExentoOtras = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
+                            If ExentoOtras > Primer5Horas Then .Item("10C").Exento = Primer5Horas - ExentoOtras
                         End If
                         ' EX10 and EXEN are increased rather than assigned, so they must be reset
                         ' before the period is calculated, and this rule must run once per period.
-                        .REPEAT("EX10").Total += .REPEAT("10C").Exento
-                        .REPEAT("EXEN").Total += .REPEAT("10C").Exento
+                        .Item("EX10").Total += .Item("10C").Exento
+                        .Item("EXEN").Total += .Item("10C").Exento
                     End If
                 End If
             End With
@@ -196,12 +196,12 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
         Try
             TRABAJADOR = mTRABAJADOR
             With mCONCEPTOS
-                If .REPEAT("12").Capturado Then
-                    .REPEAT("12").Total = .REPEAT("12").Cap1
+                If .Item("12").Capturado Then
+                    .Item("12").Total = .Item("12").Cap1
                 End If
-                .REPEAT("PGR1").Total += .REPEAT("12").Total
-                .REPEAT("12").Exento = 0
-                .REPEAT("12").Gravado = .REPEAT("12").Total - .REPEAT("12").Exento
+                .Item("PGR1").Total += .Item("12").Total
+                .Item("12").Exento = 0
+                .Item("12").Gravado = .Item("12").Total - .Item("12").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_12_COMPENSACION_SALARIO_ : " & ex.Message)
@@ -223,7 +223,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
             PERIODO = mPERIODO
             TRABAJADOR = mTRABAJADOR
             With mCONCEPTOS
-                Dim SalarioDiario As Double = IIf(mCONCEPTOS.REPEAT("13").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                Dim SalarioDiario As Double = IIf(mCONCEPTOS.Item("13").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                 Dim DiasTrab As Integer = PERIODO.Dias
                 Dim nDias As Double = 0.0
                 Dim Proporcional As Double
@@ -235,23 +235,23 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                 Dim MANIOBRAS_NM As Double = 0
 
                 TOTAL_CALCULO = 0
-                .REPEAT("13").Total = 0
+                .Item("13").Total = 0
                 ' Only these company keys are calculated. For any other company, Total is reset to
                 ' 0 and Exento and Gravado are left as they were.
                 If TRABAJADOR.ClaveCompania.Trim = "001" Or TRABAJADOR.ClaveCompania.Trim = "002" Or TRABAJADOR.ClaveCompania.Trim = "003" Or TRABAJADOR.ClaveCompania.Trim = "004" Or TRABAJADOR.ClaveCompania.Trim = "005" Then
                     ' A captured nonzero Cap1 is paid as entered. Captured with Cap1 = 0 is
                     ' calculated only when Cap3 = 1, and otherwise pays 0. Not captured is always
                     ' calculated.
-                    If mCONCEPTOS.REPEAT("13").Capturado Then
-                        If mCONCEPTOS.REPEAT("13").Cap1 <> 0 Then
-                            mCONCEPTOS.REPEAT("13").Total = mCONCEPTOS.REPEAT("13").Cap1
-                            TOTAL_CALCULO = mCONCEPTOS.REPEAT("13").Total
+                    If mCONCEPTOS.Item("13").Capturado Then
+                        If mCONCEPTOS.Item("13").Cap1 <> 0 Then
+                            mCONCEPTOS.Item("13").Total = mCONCEPTOS.Item("13").Cap1
+                            TOTAL_CALCULO = mCONCEPTOS.Item("13").Total
                         Else
-                            If mCONCEPTOS.REPEAT("13").Cap3 = 1 Then
+                            If mCONCEPTOS.Item("13").Cap3 = 1 Then
                                 COMPENSO = True
                             Else
                                 TOTAL_CALCULO = 0
-                                mCONCEPTOS.REPEAT("13").Total = TOTAL_CALCULO
+                                mCONCEPTOS.Item("13").Total = TOTAL_CALCULO
                             End If
                         End If
                     Else
@@ -272,13 +272,13 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                             ' of "13" keep whatever values they had before this call.
                             If InStr(gPARAMS02.NoPagaFondoDepto, TRABAJADOR.ClaveDepartamento.Trim) <> 0 Then Exit Function
                             If InStr(gPARAMS02.NoPagaFondoPuesto, TRABAJADOR.ClavePuesto.Trim) <> 0 Then Exit Function
-                            nDias = mCONCEPTOS.REPEAT("DVIG").Total + mCONCEPTOS.REPEAT("DVAC").Total + mCONCEPTOS.REPEAT("SEPD").Total
-                            ACUM_VAC = mCONCEPTOS.REPEAT("DVAC").Total + mCONCEPTOS.REPEAT("DIASC").Total + mCONCEPTOS.REPEAT("DPEND").Total
-                            ACUM_AUS = mCONCEPTOS.REPEAT("DAUS").Total
+                            nDias = mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("DVAC").Total + mCONCEPTOS.Item("SEPD").Total
+                            ACUM_VAC = mCONCEPTOS.Item("DVAC").Total + mCONCEPTOS.Item("DIASC").Total + mCONCEPTOS.Item("DPEND").Total
+                            ACUM_AUS = mCONCEPTOS.Item("DAUS").Total
                             ' Paid days are DVIG + DVAC + DIASC + DPEND + DIASO - DAUS. This
                             ' replaces the value set two lines above, so SEPD does not count.
-                            nDias = mCONCEPTOS.REPEAT("DVIG").Total + ACUM_VAC - ACUM_AUS
-                            nDias += mCONCEPTOS.REPEAT("DIASO").Total
+                            nDias = mCONCEPTOS.Item("DVIG").Total + ACUM_VAC - ACUM_AUS
+                            nDias += mCONCEPTOS.Item("DIASO").Total
                             ' More absences than paid days would otherwise give a negative amount.
                             If nDias <= 0 Then nDias = 0
                             Dim _factorFijoDias As Double = 0.13
@@ -286,14 +286,14 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                             TOTAL_CALCULO = TRABAJADOR.SueldoDiario * _factorFijoDias * nDias
                             If TOTAL_CALCULO > Proporcional Then TOTAL_CALCULO = Proporcional
                             ' Cap2 keeps the calculated amount, apart from the paid Total.
-                            .REPEAT("13").Cap2 = TOTAL_CALCULO
-                            .REPEAT("13").Total = TOTAL_CALCULO
+                            .Item("13").Cap2 = TOTAL_CALCULO
+                            .Item("13").Total = TOTAL_CALCULO
                         End If
                     End If
                     ' This compensation is fully taxable. Gravado takes TOTAL_CALCULO, which is 0
                     ' when nothing was captured or calculated.
-                    .REPEAT("13").Exento = 0
-                    .REPEAT("13").Gravado = TOTAL_CALCULO
+                    .Item("13").Exento = 0
+                    .Item("13").Gravado = TOTAL_CALCULO
 
                 End If
             End With
@@ -308,12 +308,12 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
         Try
             TRABAJADOR = mTRABAJADOR
             With mCONCEPTOS
-                If .REPEAT("13A").Capturado Then
-                    .REPEAT("13A").Total = .REPEAT("13A").Cap1
+                If .Item("13A").Capturado Then
+                    .Item("13A").Total = .Item("13A").Cap1
                 End If
-                .REPEAT("PGR1").Total += .REPEAT("13A").Total
-                .REPEAT("13A").Exento = 0
-                .REPEAT("13A").Gravado = .REPEAT("13A").Total - .REPEAT("13A").Exento
+                .Item("PGR1").Total += .Item("13A").Total
+                .Item("13A").Exento = 0
+                .Item("13A").Gravado = .Item("13A").Total - .Item("13A").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_13A_COMPENSACION_EJECUTIVA_ : " & ex.Message)
@@ -328,12 +328,12 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
             With mCONCEPTOS
                 ' This item depends on a nonzero Cap1 and not on Capturado. When Cap1 is 0, the
                 ' Total already held is kept and added to PGR1.
-                If .REPEAT("14").Cap1 <> 0 Then
-                    .REPEAT("14").Total = .REPEAT("14").Cap1
+                If .Item("14").Cap1 <> 0 Then
+                    .Item("14").Total = .Item("14").Cap1
                 End If
-                .REPEAT("PGR1").Total += .REPEAT("14").Total
-                .REPEAT("14").Exento = 0
-                .REPEAT("14").Gravado = .REPEAT("14").Total - .REPEAT("14").Exento
+                .Item("PGR1").Total += .Item("14").Total
+                .Item("14").Exento = 0
+                .Item("14").Gravado = .Item("14").Total - .Item("14").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_14_COMPENSACION_RENTA_ : " & ex.Message)
@@ -345,20 +345,20 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
             With mCONCEPTOS
                 ' A captured Cap1 of 0 pays 0 shifts. Cap2 is added afterwards as an extra amount
                 ' in every case.
-                If .REPEAT("15").Capturado Then
-                    If .REPEAT("15").Cap1 <> 0 Then
-                        .REPEAT("15").Total = .REPEAT("15").Cap1 * (mTRABAJADOR.SueldoDiario * 2)
+                If .Item("15").Capturado Then
+                    If .Item("15").Cap1 <> 0 Then
+                        .Item("15").Total = .Item("15").Cap1 * (mTRABAJADOR.SueldoDiario * 2)
                     Else
-                        .REPEAT("15").Total = 0
+                        .Item("15").Total = 0
                     End If
                 Else
-                    .REPEAT("15").Total = .REPEAT("15").Cap1 * (mTRABAJADOR.SueldoDiario * 2)
+                    .Item("15").Total = .Item("15").Cap1 * (mTRABAJADOR.SueldoDiario * 2)
                 End If
-                .REPEAT("15").Total += .REPEAT("15").Cap2
-                .REPEAT("PGR1").Total += .REPEAT("15").Total
+                .Item("15").Total += .Item("15").Cap2
+                .Item("PGR1").Total += .Item("15").Total
 
-                .REPEAT("15").Exento = 0
-                .REPEAT("15").Gravado = .REPEAT("15").Total - .REPEAT("15").Exento
+                .Item("15").Exento = 0
+                .Item("15").Gravado = .Item("15").Total - .Item("15").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_15_TURNOS_DOBLES_() : " & ex.Message)
@@ -371,17 +371,17 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
         Try
             TRABAJADOR = mTRABAJADOR
             With mCONCEPTOS
-                If .REPEAT("16").Capturado Then
+                If .Item("16").Capturado Then
                     ' Cap1 is days at the daily wage. When Cap1 is 0, Cap2 is taken as the amount.
-                    If .REPEAT("16").Cap1 <> 0 Then
-                        .REPEAT("16").Total = .REPEAT("16").Cap1 * TRABAJADOR.SueldoDiario
+                    If .Item("16").Cap1 <> 0 Then
+                        .Item("16").Total = .Item("16").Cap1 * TRABAJADOR.SueldoDiario
                     Else
-                        .REPEAT("16").Total = .REPEAT("16").Cap2
+                        .Item("16").Total = .Item("16").Cap2
                     End If
                 End If
                 ' This refund is always fully exempt and is not added to PGR1.
-                .REPEAT("16").Exento = .REPEAT("16").Total
-                .REPEAT("16").Gravado = 0
+                .Item("16").Exento = .Item("16").Total
+                .Item("16").Gravado = 0
             End With
         Catch ex As Exception
             MessageBox.Show("p_16_DEVOLUCION_FONACOT_ : " & ex.Message)
@@ -395,13 +395,13 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
         Try
             TRABAJADOR = mTRABAJADOR
             With mCONCEPTOS
-                If .REPEAT("16A").Capturado Then
-                    .REPEAT("16A").Total = .REPEAT("16A").Cap1
+                If .Item("16A").Capturado Then
+                    .Item("16A").Total = .Item("16A").Cap1
                 End If
-                .REPEAT("16A").Total += .REPEAT("16A").Cap2
-                .REPEAT("PGR1").Total += .REPEAT("16A").Total
-                .REPEAT("16A").Exento = 0
-                .REPEAT("16A").Gravado = .REPEAT("16A").Total - .REPEAT("16A").Exento
+                .Item("16A").Total += .Item("16A").Cap2
+                .Item("PGR1").Total += .Item("16A").Total
+                .Item("16A").Exento = 0
+                .Item("16A").Gravado = .Item("16A").Total - .Item("16A").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_16A_COMPENSACION_GRATIFICACION_ : " & ex.Message)
@@ -414,13 +414,13 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
         Try
             TRABAJADOR = mTRABAJADOR
             With mCONCEPTOS
-                If .REPEAT("16B").Capturado Then
-                    .REPEAT("16B").Total = .REPEAT("16B").Cap1
+                If .Item("16B").Capturado Then
+                    .Item("16B").Total = .Item("16B").Cap1
                 End If
-                .REPEAT("16B").Total += .REPEAT("16B").Cap2
-                .REPEAT("PGR1").Total += .REPEAT("16B").Total
-                .REPEAT("16B").Exento = 0
-                .REPEAT("16B").Gravado = .REPEAT("16B").Total - .REPEAT("16B").Exento
+                .Item("16B").Total += .Item("16B").Cap2
+                .Item("PGR1").Total += .Item("16B").Total
+                .Item("16B").Exento = 0
+                .Item("16B").Gravado = .Item("16B").Total - .Item("16B").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_16B_COMPENSACION_TEMPORAL_ : " & ex.Message)
@@ -433,13 +433,13 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
         Try
             TRABAJADOR = mTRABAJADOR
             With mCONCEPTOS
-                If .REPEAT("17B").Capturado Then
-                    .REPEAT("17B").Total = .REPEAT("17B").Cap1
+                If .Item("17B").Capturado Then
+                    .Item("17B").Total = .Item("17B").Cap1
                 End If
-                .REPEAT("17B").Total += .REPEAT("17B").Cap2
-                .REPEAT("PGR1").Total += .REPEAT("17B").Total
-                .REPEAT("17B").Exento = 0
-                .REPEAT("17B").Gravado = .REPEAT("17B").Total - .REPEAT("17B").Exento
+                .Item("17B").Total += .Item("17B").Cap2
+                .Item("PGR1").Total += .Item("17B").Total
+                .Item("17B").Exento = 0
+                .Item("17B").Gravado = .Item("17B").Total - .Item("17B").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_17B_FESTIVO_SINDICAL_ : " & ex.Message)
@@ -454,30 +454,30 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
             TRABAJADOR = mTRABAJADOR
             With mCONCEPTOS
                 PERIODO = mPERIODO
-                SALARIO_DIARIO = IIf(.REPEAT("17").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                SALARIO_DIARIO = IIf(.Item("17").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                 'Se multiplica por 2 del trabajo de los domingos
-                .REPEAT("17").Total = (.REPEAT("17").Cap1 * TRABAJADOR.SueldoDiario * 2) + .REPEAT("17").Cap2
-                .REPEAT("PGR1").Total += .REPEAT("17").Total
-                .REPEAT("17").Exento = 0
+                .Item("17").Total = (.Item("17").Cap1 * TRABAJADOR.SueldoDiario * 2) + .Item("17").Cap2
+                .Item("PGR1").Total += .Item("17").Total
+                .Item("17").Exento = 0
                 ' Fewer than 2 days allow up to 5 daily units exempt, and 2 or more allow 10. In
                 ' both cases the exempt part is at most half of Total. Example: daily unit 100,
                 ' Cap1 1, SueldoDiario 400 gives Total 800, exempt 400 and taxable 400.
-                If .REPEAT("17").Cap1 < 2 Then
-                    If .REPEAT("17").Total / 2 > SALARIO_DIARIO * 5 Then
-                        .REPEAT("17").Exento = SALARIO_DIARIO * 5
+                If .Item("17").Cap1 < 2 Then
+                    If .Item("17").Total / 2 > SALARIO_DIARIO * 5 Then
+                        .Item("17").Exento = SALARIO_DIARIO * 5
                     Else
-                        .REPEAT("17").Exento = .REPEAT("17").Total / 2
+                        .Item("17").Exento = .Item("17").Total / 2
                     End If
                 Else
-                    If .REPEAT("17").Total / 2 > SALARIO_DIARIO * 10 Then
-                        .REPEAT("17").Exento = SALARIO_DIARIO * 10
+                    If .Item("17").Total / 2 > SALARIO_DIARIO * 10 Then
+                        .Item("17").Exento = SALARIO_DIARIO * 10
                     Else
-                        .REPEAT("17").Exento = .REPEAT("17").Total / 2
+                        .Item("17").Exento = .Item("17").Total / 2
                     End If
                 End If
                 ' EX17 is assigned, not accumulated, so it holds only this item's exempt amount.
-                .REPEAT("EX17").Total = .REPEAT("17").Exento
-                .REPEAT("17").Gravado = .REPEAT("17").Total - .REPEAT("17").Exento
+                .Item("EX17").Total = .Item("17").Exento
+                .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_17_DESCANSO_ : " & ex.Message)
@@ -492,31 +492,31 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
             TRABAJADOR = mTRABAJADOR
             With mCONCEPTOS
                 PERIODO = mPERIODO
-                SALARIO_DIARIO = IIf(.REPEAT("18").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                SALARIO_DIARIO = IIf(.Item("18").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
                 'Se multiplica por 2 del trabajo de los domingos
-                .REPEAT("18").Total = (.REPEAT("18").Cap1 * TRABAJADOR.SueldoDiario * 2) + .REPEAT("18").Cap2
-                .REPEAT("PGR1").Total += .REPEAT("18").Total
+                .Item("18").Total = (.Item("18").Cap1 * TRABAJADOR.SueldoDiario * 2) + .Item("18").Cap2
+                .Item("PGR1").Total += .Item("18").Total
 
-                .REPEAT("18").Exento = 0
+                .Item("18").Exento = 0
                 ' Same limits as holidays worked: below 2 days the cap is 5 daily units, otherwise
                 ' 10, and never more than half of Total.
-                If .REPEAT("18").Cap1 < 2 Then
-                    If .REPEAT("18").Total / 2 > SALARIO_DIARIO * 5 Then
-                        .REPEAT("18").Exento = SALARIO_DIARIO * 5
+                If .Item("18").Cap1 < 2 Then
+                    If .Item("18").Total / 2 > SALARIO_DIARIO * 5 Then
+                        .Item("18").Exento = SALARIO_DIARIO * 5
                     Else
-                        .REPEAT("18").Exento = .REPEAT("18").Total / 2
+                        .Item("18").Exento = .Item("18").Total / 2
                     End If
                 Else
-                    If .REPEAT("18").Total / 2 > SALARIO_DIARIO * 10 Then
-                        .REPEAT("18").Exento = SALARIO_DIARIO * 10
+                    If .Item("18").Total / 2 > SALARIO_DIARIO * 10 Then
+                        .Item("18").Exento = SALARIO_DIARIO * 10
                     Else
-                        .REPEAT("18").Exento = .REPEAT("18").Total / 2
+                        .Item("18").Exento = .Item("18").Total / 2
                     End If
                 End If
                 ' EX18 is assigned, not accumulated.
-                .REPEAT("EX18").Total = .REPEAT("18").Exento
-                .REPEAT("18").Gravado = .REPEAT("18").Total - .REPEAT("18").Exento
+                .Item("EX18").Total = .Item("18").Exento
+                .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_18_DESCANSOTRABAJADO_ : " & ex.Message)
@@ -533,65 +533,65 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
             PERIODO = mPERIODO
             With mCONCEPTOS
                 ' When the item is captured but both Cap1 and Cap2 are 0, nothing is changed.
-                If .REPEAT("19").Cap1 <> 0 Or .REPEAT("19").Cap2 <> 0 Or .REPEAT("19").Capturado = True Then
+                If .Item("19").Cap1 <> 0 Or .Item("19").Cap2 <> 0 Or .Item("19").Capturado = True Then
                     ' A nonzero Cap2 is used first and skips the exclusion checks below.
-                    If .REPEAT("19").Cap2 <> 0 Then
-                        .REPEAT("19").Total = .REPEAT("19").Cap2 * TRABAJADOR.SueldoDiario * gPARAMS02.PrimaDominical
-                        AuxExentos = IIf(.REPEAT("19").Exento_UMA = True, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                    If .Item("19").Cap2 <> 0 Then
+                        .Item("19").Total = .Item("19").Cap2 * TRABAJADOR.SueldoDiario * gPARAMS02.PrimaDominical
+                        AuxExentos = IIf(.Item("19").Exento_UMA = True, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
                         ' The exempt part is one daily unit per Sunday. Example: SueldoDiario 500,
                         ' PrimaDominical 0.25, Cap1 2 gives Total 250. With a unit of 100 the cap
                         ' is 200, so 200 is exempt and 50 is taxable.
-                        If .REPEAT("19").Total > AuxExentos * .REPEAT("19").Cap2 Then
-                            .REPEAT("EX19").Total = AuxExentos * .REPEAT("19").Cap2
-                            .REPEAT("19").Exento = AuxExentos * .REPEAT("19").Cap2
-                            .REPEAT("19").Gravado = .REPEAT("19").Total - .REPEAT("19").Exento
+                        If .Item("19").Total > AuxExentos * .Item("19").Cap2 Then
+                            .Item("EX19").Total = AuxExentos * .Item("19").Cap2
+                            .Item("19").Exento = AuxExentos * .Item("19").Cap2
+                            .Item("19").Gravado = .Item("19").Total - .Item("19").Exento
                         Else
-                            .REPEAT("EX19").Total = .REPEAT("19").Total
-                            .REPEAT("19").Exento = .REPEAT("19").Total
-                            .REPEAT("19").Gravado = .REPEAT("19").Total - .REPEAT("19").Exento
+                            .Item("EX19").Total = .Item("19").Total
+                            .Item("19").Exento = .Item("19").Total
+                            .Item("19").Gravado = .Item("19").Total - .Item("19").Exento
                         End If
                     Else
 
-                        If .REPEAT("19").Cap1 <> 0 Then
+                        If .Item("19").Cap1 <> 0 Then
                             ' Keys are wrapped in commas so only a whole key matches. The
                             ' parameter lists must therefore start and end with a comma for their
                             ' first and last keys to match.
                             If InStr(gPARAMS02.NoPagaPrimaDominicalTT, "," & TRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then
                                 ' Excluded employees get Capturado cleared and leave the rule with
                                 ' Total, Exento and EX19 unchanged.
-                                .REPEAT("19").Capturado = False
+                                .Item("19").Capturado = False
                                 Exit Function
                             End If
 
                             If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, "," & TRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
-                                .REPEAT("19").Capturado = False
+                                .Item("19").Capturado = False
                                 Exit Function
                             End If
 
                             If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, "," & TRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
-                                .REPEAT("19").Capturado = False
+                                .Item("19").Capturado = False
                                 Exit Function
                             End If
 
                             ' No premium is paid when Sunday is one of the employee's rest days.
                             If TRABAJADOR.Descanso1.Trim = "DOMINGO" Or TRABAJADOR.Descanso2.Trim = "DOMINGO" Then
-                                .REPEAT("19").Capturado = False
+                                .Item("19").Capturado = False
                                 Exit Function
                             End If
 
-                            .REPEAT("19").Total = .REPEAT("19").Cap1 * TRABAJADOR.SueldoDiario * gPARAMS02.PrimaDominical
-                            AuxExentos = IIf(.REPEAT("19").Exento_UMA = True, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                            .Item("19").Total = .Item("19").Cap1 * TRABAJADOR.SueldoDiario * gPARAMS02.PrimaDominical
+                            AuxExentos = IIf(.Item("19").Exento_UMA = True, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
 
-                            If .REPEAT("19").Total > AuxExentos * .REPEAT("19").Cap1 Then
-                                .REPEAT("EX19").Total = AuxExentos * .REPEAT("19").Cap1
-                                .REPEAT("19").Exento = AuxExentos * .REPEAT("19").Cap1
-                                .REPEAT("19").Gravado = .REPEAT("19").Total - .REPEAT("19").Exento
+                            If .Item("19").Total > AuxExentos * .Item("19").Cap1 Then
+                                .Item("EX19").Total = AuxExentos * .Item("19").Cap1
+                                .Item("19").Exento = AuxExentos * .Item("19").Cap1
+                                .Item("19").Gravado = .Item("19").Total - .Item("19").Exento
                             Else
-                                .REPEAT("EX19").Total = .REPEAT("19").Total
-                                .REPEAT("19").Exento = .REPEAT("19").Total
-                                .REPEAT("19").Gravado = .REPEAT("19").Total - .REPEAT("19").Exento
+                                .Item("EX19").Total = .Item("19").Total
+                                .Item("19").Exento = .Item("19").Total
+                                .Item("19").Gravado = .Item("19").Total - .Item("19").Exento
                             End If
                         End If
                     End If

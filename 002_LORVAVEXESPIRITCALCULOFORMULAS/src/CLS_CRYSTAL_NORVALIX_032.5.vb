@@ -9,7 +9,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
     Public Function p_27B_AYUDA_GASOLINA_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                           ByVal mPERIODO As CLS_PERIODO,
-                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.p_27B_AYUDA_GASOLINA_
+                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.p_27B_AYUDA_GASOLINA_
         Try
             With mCONCEPTOS
 
@@ -38,7 +38,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
     Public Function p_27D_AYUDA_TRANSPORTE_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                             ByVal mPERIODO As CLS_PERIODO,
-                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.p_27D_AYUDA_TRANSPORTE_
+                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.p_27D_AYUDA_TRANSPORTE_
         Try
             With mPERIODO
                 With mCONCEPTOS
@@ -68,7 +68,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
     Public Function p_27E_UTILES_ESCOLARES_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                             ByVal mPERIODO As CLS_PERIODO,
-                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.p_27E_UTILES_ESCOLARES_
+                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.p_27E_UTILES_ESCOLARES_
         Try
             With mPERIODO
                 With mCONCEPTOS
@@ -95,7 +95,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
     Public Function p_28_AYUDA_DEFUNCION_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                           ByVal mPERIODO As CLS_PERIODO,
-                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.p_28_AYUDA_DEFUNCION_
+                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.p_28_AYUDA_DEFUNCION_
         Try
             With mPERIODO
                 With mCONCEPTOS
@@ -122,7 +122,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
     Public Function p_29_BONO_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                ByVal mPERIODO As CLS_PERIODO,
-                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.p_29_BONO_
+                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.p_29_BONO_
         Try
             With mPERIODO
                 With mCONCEPTOS
@@ -149,7 +149,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
     Public Function p_29B_BONO_PRODUCTIVIDAD_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                               ByVal mPERIODO As CLS_PERIODO,
-                                              ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.p_29B_BONO_PRODUCTIVIDAD_
+                                              ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.p_29B_BONO_PRODUCTIVIDAD_
         Try
             With mPERIODO
                 With mCONCEPTOS
@@ -176,7 +176,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
     Public Function p_29_OTRAS_PERCEPCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                              ByVal mPERIODO As CLS_PERIODO,
-                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.p_29_OTRAS_PERCEPCIONES_
+                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.p_29_OTRAS_PERCEPCIONES_
         Try
             With mCONCEPTOS
 
@@ -213,7 +213,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
     Public Overridable Function p_30_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                                 ByVal mPERIODO As CLS_PERIODO,
                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
-                                                ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.p_30_AGUINALDO_
+                                                ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.p_30_AGUINALDO_
 
         Try
 
@@ -292,7 +292,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
     Public Overridable Function p_30_AGUINALDONOM_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                                     ByVal mPERIODO As CLS_PERIODO,
                                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
-                                                    ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.p_30_AGUINALDONOM_
+                                                    ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.p_30_AGUINALDONOM_
         Dim PROPORCION As Double = 0
         Try
             With mCONCEPTOS
@@ -379,7 +379,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
     Public Function p_31_PTU_PAGO_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                    ByVal mPERIODO As CLS_PERIODO,
-                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.p_31_PTU_PAGO_
+                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.p_31_PTU_PAGO_
         Try
             Dim vTRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
             Dim vCONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -438,7 +438,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
     Public Function p_31A_GRATIFICACION_ESPECIAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                                   ByVal mPERIODO As CLS_PERIODO,
-                                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.p_31A_GRATIFICACION_ESPECIAL_
+                                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.p_31A_GRATIFICACION_ESPECIAL_
         Try
             With mCONCEPTOS
 
@@ -464,7 +464,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
     Public Function p_32B_GRATIF_RETIRO_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                          ByVal mPERIODO As CLS_PERIODO,
-                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.p_32B_GRATIF_RETIRO_
+                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.p_32B_GRATIF_RETIRO_
         Try
             With mCONCEPTOS
 
@@ -497,7 +497,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                            ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                            ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                           ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_40_PremioPuntualidad
+                                           ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_40_PremioPuntualidad
 
         Try
             With mTRABAJADOR
@@ -535,11 +535,11 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
                     Else
                         If mTRABAJADOR.CategoriaFactor.Trim = "C" Then
-                            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioPuntualidadCp > 0 Then
+                            If gPARAMS02.PremioPuntualidadCp > 0 Then
                                 ' Per-day factor applies to days in force minus absences. Example:
                                 ' uma 100, PremioPuntualidadCp 0.1, DVIG 15, DAUS 2 gives 100 ×
                                 ' 0.1 × 13 = 130.
-                                .Total = uma * LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioPuntualidadCp * (mCONCEPTOS.Item("DVIG").Total - mCONCEPTOS.Item("DAUS").Total)
+                                .Total = uma * gPARAMS02.PremioPuntualidadCp * (mCONCEPTOS.Item("DVIG").Total - mCONCEPTOS.Item("DAUS").Total)
                             ElseIf gPARAMS02.PremioPuntualidadCc > 0 Then
                                 .Total = gPARAMS02.PremioPuntualidadCc
                             End If
@@ -547,8 +547,8 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                             ' For non-"C" workers the percentage parameter is checked before the
                             ' fixed one. p_41_PremioAsistencia checks them in the opposite order.
                             ' If no parameter is positive, Total keeps its prior value.
-                            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioPuntualidadSp > 0 Then
-                                .Total = uma * LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioPuntualidadSp * (mCONCEPTOS.Item("DVIG").Total - mCONCEPTOS.Item("DAUS").Total)
+                            If gPARAMS02.PremioPuntualidadSp > 0 Then
+                                .Total = uma * gPARAMS02.PremioPuntualidadSp * (mCONCEPTOS.Item("DVIG").Total - mCONCEPTOS.Item("DAUS").Total)
                             ElseIf gPARAMS02.PremioPuntualidadSc > 0 Then
                                 ' PremioPuntualidadSc is spread over 15 days and paid per day
                                 ' present. Example: 300 / 15 × 13 = 260.
@@ -579,7 +579,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                       ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                       ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                      ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_40B_PREMIO_PUNTUALIDAD_A_
+                                      ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_40B_PREMIO_PUNTUALIDAD_A_
         Try
             Dim Dias_aus As Double
 
@@ -642,7 +642,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                             ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                             ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_41_PremioAsistencia
+                                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_41_PremioAsistencia
 
         Try
             With mTRABAJADOR

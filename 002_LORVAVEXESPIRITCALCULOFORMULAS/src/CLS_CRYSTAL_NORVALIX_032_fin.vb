@@ -1451,7 +1451,7 @@ Public Class CLS_CRYSTAL_NORVALIX_032_fin : Inherits CLS_CRYSTAL_NORVALIX_032
                             Dim vDiasAusentismos As Integer = 0
                             ' "A" counts over the cut-off dates, and anything else over the period
                             ' dates.
-                            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteIncapacidades = "A" Then
+                            If gPARAMS02.TipoCorteIncapacidades = "A" Then
                                 vFechaInicio = mPERIODO.FechaCorteInicial
                                 vFechaFin = mPERIODO.FechaCorteFinal
                             Else
@@ -1543,7 +1543,7 @@ Public Class CLS_CRYSTAL_NORVALIX_032_fin : Inherits CLS_CRYSTAL_NORVALIX_032
                             .Item("DVIG").Total = .Item("DVIG").Cap1
                         Else
                             'REGLAMENTO 86
-                            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoConfianza = True Then
+                            If gPARAMS02.PagoConfianza = True Then
                                 If mTRABAJADOR.TipoTrabajador.Trim <> "SA" And mPERIODO.IsMesFin = True Then
                                     ' For PagoConfianza, non-"SA" workers in a month-end period of
                                     ' 15 or more days are capped at 15 days less vacation.

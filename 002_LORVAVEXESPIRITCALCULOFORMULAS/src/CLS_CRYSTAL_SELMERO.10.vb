@@ -27,10 +27,10 @@ Partial Public Class CLS_CRYSTAL_SELMERO
             nDias = 0
 
             'Si el dato ya existe, respetar dato capturado
-            If gCon.INSTANCIA.Item("DIASF").Capturado Then
+            If gCon.Item("DIASF").Capturado Then
                 ' A captured value wins. Total is copied from Cap1 and nothing is recounted, so a
                 ' manually entered zero also stays zero.
-                gCon.INSTANCIA("DIASF").Total = gCon.INSTANCIA("DIASF").Cap1
+                gCon.Item("DIASF").Total = gCon.Item("DIASF").Cap1
                 Exit Function
             End If
 
@@ -71,8 +71,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
 
                 ' Both Cap1 and Total receive the count. This code never sets Capturado, so a
                 ' later call recounts instead of keeping this value.
-                gCon.INSTANCIA("DIASF").Cap1 = nDias
-                gCon.INSTANCIA("DIASF").Total = nDias
+                gCon.Item("DIASF").Cap1 = nDias
+                gCon.Item("DIASF").Total = nDias
             End If
 
         Catch ex As Exception
@@ -100,8 +100,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
             nDias = 0
 
             'Si el dato ya existe, respetar dato capturado
-            If gCon.INSTANCIA.Item("DPXP").Capturado Then
-                gCon.INSTANCIA("DPXP").Total = gCon.INSTANCIA("DPXP").Cap1
+            If gCon.Item("DPXP").Capturado Then
+                gCon.Item("DPXP").Total = gCon.Item("DPXP").Cap1
                 Exit Function
             End If
 
@@ -122,8 +122,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
             drSQL = gdtAUSENTISMOSc.Select(SQL)
             nDias = drSQL.Length
 
-            gCon.INSTANCIA("DPXP").Cap1 = nDias
-            gCon.INSTANCIA("DPXP").Total = nDias
+            gCon.Item("DPXP").Cap1 = nDias
+            gCon.Item("DPXP").Total = nDias
 
         Catch ex As Exception
             MessageBox.Show("c_DPXP_DiasPermisoPaternidad : " & ex.Message)
@@ -152,8 +152,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
             nDias = 0
 
             'Si el dato ya existe, respetar dato capturado
-            If gCon.INSTANCIA.Item("DINCAP").Capturado Then
-                gCon.INSTANCIA("DINCAP").Total = gCon.INSTANCIA("DINCAP").Cap1
+            If gCon.Item("DINCAP").Capturado Then
+                gCon.Item("DINCAP").Total = gCon.Item("DINCAP").Cap1
                 Exit Function
             End If
 
@@ -180,8 +180,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                 If gTrab.ClaveTipoNomina.Trim = "1" And nDias > 6 Then
                     nDias = 6
                 End If
-                gCon.INSTANCIA("DINCAP").Cap1 = nDias
-                gCon.INSTANCIA("DINCAP").Total = nDias
+                gCon.Item("DINCAP").Cap1 = nDias
+                gCon.Item("DINCAP").Total = nDias
             End If
 
 
@@ -206,8 +206,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
             nDias = 0
 
             'Si el dato ya existe, respetar dato capturado
-            If gCon.INSTANCIA.Item("DIASM").Capturado Then
-                gCon.INSTANCIA("DIASM").Total = gCon.INSTANCIA("DIASM").Cap1
+            If gCon.Item("DIASM").Capturado Then
+                gCon.Item("DIASM").Total = gCon.Item("DIASM").Cap1
                 Exit Function
             End If
 
@@ -234,8 +234,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                 If gTrab.ClaveTipoNomina.Trim = "1" And nDias > 6 Then
                     nDias = 6
                 End If
-                gCon.INSTANCIA("DIASM").Cap1 = nDias
-                gCon.INSTANCIA("DIASM").Total = nDias
+                gCon.Item("DIASM").Cap1 = nDias
+                gCon.Item("DIASM").Total = nDias
             End If
 
         Catch ex As Exception
@@ -259,8 +259,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
             nDias = 0
 
             'Si el dato ya existe, respetar dato capturado
-            If gCon.INSTANCIA.Item("DIAST").Capturado Then
-                gCon.INSTANCIA("DIAST").Total = gCon.INSTANCIA("DIAST").Cap1
+            If gCon.Item("DIAST").Capturado Then
+                gCon.Item("DIAST").Total = gCon.Item("DIAST").Cap1
                 Exit Function
             End If
 
@@ -287,8 +287,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                 If gTrab.ClaveTipoNomina.Trim = "1" And nDias > 6 Then
                     nDias = 6
                 End If
-                gCon.INSTANCIA("DIAST").Cap1 = nDias
-                gCon.INSTANCIA("DIAST").Total = nDias
+                gCon.Item("DIAST").Cap1 = nDias
+                gCon.Item("DIAST").Total = nDias
             End If
 
         Catch ex As Exception
@@ -315,8 +315,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
             nDias = 0
 
             'Si el dato ya existe, respetar dato capturado
-            If gCon.INSTANCIA.Item("DIASO").Capturado Then
-                gCon.INSTANCIA("DIASO").Total = gCon.INSTANCIA("DIASO").Cap1
+            If gCon.Item("DIASO").Capturado Then
+                gCon.Item("DIASO").Total = gCon.Item("DIASO").Cap1
                 Exit Function
             End If
 
@@ -346,8 +346,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                     nDias = 6
                 End If
 
-                gCon.INSTANCIA("DIASO").Cap1 = nDias
-                gCon.INSTANCIA("DIASO").Total = nDias
+                gCon.Item("DIASO").Cap1 = nDias
+                gCon.Item("DIASO").Total = nDias
             End If
         Catch ex As Exception
             MessageBox.Show("c_DIASO_DiasPermisoSolidario: " & ex.Message)
@@ -373,8 +373,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
             nDias = 0
 
             'Si el dato ya existe, respetar dato capturado
-            If gCon.INSTANCIA.Item("DIASP").Capturado Then
-                gCon.INSTANCIA("DIASP").Total = gCon.INSTANCIA("DIASP").Cap1
+            If gCon.Item("DIASP").Capturado Then
+                gCon.Item("DIASP").Total = gCon.Item("DIASP").Cap1
                 Exit Function
             End If
 
@@ -403,8 +403,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                     nDias = 6
                 End If
 
-                gCon.INSTANCIA("DIASP").Cap1 = nDias
-                gCon.INSTANCIA("DIASP").Total = nDias
+                gCon.Item("DIASP").Cap1 = nDias
+                gCon.Item("DIASP").Total = nDias
             End If
         Catch ex As Exception
             MessageBox.Show("c_DIASP_DiasPermisoSinSueldo: " & ex.Message)
@@ -429,8 +429,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
             nDias = 0
 
             'Si el dato ya existe, respetar dato capturado
-            If gCon.INSTANCIA.Item("DIASR").Capturado Then
-                gCon.INSTANCIA("DIASR").Total = gCon.INSTANCIA("DIASR").Cap1
+            If gCon.Item("DIASR").Capturado Then
+                gCon.Item("DIASR").Total = gCon.Item("DIASR").Cap1
                 Exit Function
             End If
 
@@ -455,8 +455,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                     nDias = 6
                 End If
 
-                gCon.INSTANCIA("DIASR").Cap1 = nDias
-                gCon.INSTANCIA("DIASR").Total = nDias
+                gCon.Item("DIASR").Cap1 = nDias
+                gCon.Item("DIASR").Total = nDias
             End If
         Catch ex As Exception
             MessageBox.Show("c_DIASR_DiasRetardo: " & ex.Message)
@@ -481,8 +481,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
             nDias = 0
 
             'Si el dato ya existe, respetar dato capturado
-            If gCon.INSTANCIA.Item("DIASS").Capturado Then
-                gCon.INSTANCIA("DIASS").Total = gCon.INSTANCIA("DIASS").Cap1
+            If gCon.Item("DIASS").Capturado Then
+                gCon.Item("DIASS").Total = gCon.Item("DIASS").Cap1
                 Exit Function
             End If
 
@@ -506,8 +506,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                 If gTrab.ClaveTipoNomina.Trim = "1" And nDias > 6 Then
                     nDias = 6
                 End If
-                gCon.INSTANCIA("DIASS").Cap1 = nDias
-                gCon.INSTANCIA("DIASS").Total = nDias
+                gCon.Item("DIASS").Cap1 = nDias
+                gCon.Item("DIASS").Total = nDias
             End If
         Catch ex As Exception
             MessageBox.Show("c_DIASS_DiasSuspendido: " & ex.Message)
@@ -551,17 +551,17 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                 End If
 
                 'ACUMULAR AUS
-                gCon.INSTANCIA("DAUS").Cap1 = _
-                gCon.INSTANCIA("DIASF").Cap1 + gCon.INSTANCIA("DIASO").Cap1 + gCon.INSTANCIA("DIASP").Cap1 + _
-                gCon.INSTANCIA("DIASR").Cap1 + gCon.INSTANCIA("DIASS").Cap1
+                gCon.Item("DAUS").Cap1 = _
+                gCon.Item("DIASF").Cap1 + gCon.Item("DIASO").Cap1 + gCon.Item("DIASP").Cap1 + _
+                gCon.Item("DIASR").Cap1 + gCon.Item("DIASS").Cap1
 
                 ' Cap1 and Total are summed separately. Example: 2 + 0 + 1 + 3 + 0 gives 6. The
                 ' six-day cap applies per concept, not to this sum, so for payroll type "1" the
                 ' total can reach 30 from counted values alone, and more with captured ones.
                 ' Paternity, paid-leave and disability days are not part of this sum.
-                gCon.INSTANCIA("DAUS").Total = _
-                gCon.INSTANCIA("DIASF").Total + gCon.INSTANCIA("DIASO").Total + gCon.INSTANCIA("DIASP").Total + _
-                gCon.INSTANCIA("DIASR").Total + gCon.INSTANCIA("DIASS").Total
+                gCon.Item("DAUS").Total = _
+                gCon.Item("DIASF").Total + gCon.Item("DIASO").Total + gCon.Item("DIASP").Total + _
+                gCon.Item("DIASR").Total + gCon.Item("DIASS").Total
             End If
 
         Catch ex As Exception
@@ -589,8 +589,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
             nDias = 0
 
             'Si el dato ya existe, respetar dato capturado
-            If gCon.INSTANCIA.Item("DIASC").Capturado Then
-                gCon.INSTANCIA("DIASC").Total = gCon.INSTANCIA("DIASC").Cap1
+            If gCon.Item("DIASC").Capturado Then
+                gCon.Item("DIASC").Total = gCon.Item("DIASC").Cap1
                 Exit Function
             End If
 
@@ -612,7 +612,7 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                 nDias = drSQL.Length
                 ' Only Total is written here, and Cap1 keeps its prior value, so the two can
                 ' differ for this concept unless it was captured.
-                gCon.INSTANCIA("DIASC").Total = nDias
+                gCon.Item("DIASC").Total = nDias
 
             End If
 

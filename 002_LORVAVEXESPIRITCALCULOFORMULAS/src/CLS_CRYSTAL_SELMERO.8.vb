@@ -196,7 +196,7 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                     With mTRABAJADOR
                         ' Only a captured Cap1 sets the refund. Otherwise Total is not touched
                         ' here.
-                        If mCONCEPTOS.CapturaD("56B").Capturado = True Then mCONCEPTOS.CapturaD("56B").Total = mCONCEPTOS.CapturaD("56B").Cap1
+                        If mCONCEPTOS.Item("56B").Capturado = True Then mCONCEPTOS.Item("56B").Total = mCONCEPTOS.Item("56B").Cap1
                     End With
                 End With
             End With
@@ -213,12 +213,12 @@ Partial Public Class CLS_CRYSTAL_SELMERO
             With mCONCEPTOS
                 ' Unlike concept 56, all three captures at zero leave Total untouched rather than
                 ' resetting it.
-                If Not .CapturaD("56A").Cap1 = 0 Then
-                    .CapturaD("56A").Total = .CapturaD("56A").Cap1
-                ElseIf Not .CapturaD("56A").Cap2 = 0 Then
-                    .CapturaD("56A").Total = .CapturaD("56A").Cap2
-                ElseIf Not .CapturaD("56A").Cap3 = 0 Then
-                    .CapturaD("56A").Total = .CapturaD("56A").Cap3
+                If Not .Item("56A").Cap1 = 0 Then
+                    .Item("56A").Total = .Item("56A").Cap1
+                ElseIf Not .Item("56A").Cap2 = 0 Then
+                    .Item("56A").Total = .Item("56A").Cap2
+                ElseIf Not .Item("56A").Cap3 = 0 Then
+                    .Item("56A").Total = .Item("56A").Cap3
                 End If
             End With
 
@@ -237,12 +237,12 @@ Partial Public Class CLS_CRYSTAL_SELMERO
             With mCONCEPTOS
                 ' Same precedence as 56A: the first nonzero capture wins, and if none is set,
                 ' Total is not reset.
-                If Not .CapturaD("56C").Cap1 = 0 Then
-                    .CapturaD("56C").Total = .CapturaD("56C").Cap1
-                ElseIf Not .CapturaD("56C").Cap2 = 0 Then
-                    .CapturaD("56C").Total = .CapturaD("56C").Cap2
-                ElseIf Not .CapturaD("56C").Cap3 = 0 Then
-                    .CapturaD("56C").Total = .CapturaD("56C").Cap3
+                If Not .Item("56C").Cap1 = 0 Then
+                    .Item("56C").Total = .Item("56C").Cap1
+                ElseIf Not .Item("56C").Cap2 = 0 Then
+                    .Item("56C").Total = .Item("56C").Cap2
+                ElseIf Not .Item("56C").Cap3 = 0 Then
+                    .Item("56C").Total = .Item("56C").Cap3
                 End If
             End With
         Catch ex As Exception
@@ -259,15 +259,15 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                 With mPERIODO
                     With mTRABAJADOR
 
-                        If mCONCEPTOS.CapturaD("58").Capturado = True Then
-                            mCONCEPTOS.CapturaD("58").Total = mCONCEPTOS.CapturaD("58").Cap1
+                        If mCONCEPTOS.Item("58").Capturado = True Then
+                            mCONCEPTOS.Item("58").Total = mCONCEPTOS.Item("58").Cap1
 
                         ElseIf (.CategoriaFactor.Trim = "S") And gPARAMS02.CuotaSindicalMonto <> 0 And _
                                     (.ClaveCompania.Trim <> "001" And .ClaveCompania.Trim <> "002" And .ClaveCompania.Trim <> "003" And _
                                     .ClaveCompania.Trim <> "004" And .ClaveCompania.Trim <> "006" And .ClaveCompania.Trim <> "012") Or _
                                    (.ClaveCompania.Trim = "005") And .ClaveSucursal.Trim <> "005" Then
 
-                            mCONCEPTOS.CapturaD("58").Total = gPARAMS02.CuotaSindicalMonto
+                            mCONCEPTOS.Item("58").Total = gPARAMS02.CuotaSindicalMonto
 
                         Else
                             ' The calculated union fee applies only to category S. A company with
@@ -278,26 +278,26 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                                 If .ClaveCompania.Trim = "001" And Mid(.TipoTrabajador.Trim, 1, 2) <> "SM" Then
                                     ' For example, a daily wage of 200 × 3% × 15 payroll days =
                                     ' 90.
-                                    mCONCEPTOS.CapturaD("58").Total = (.SueldoDiario * 0.03 * mCONCEPTOS.CapturaD("DNOM").Total)
+                                    mCONCEPTOS.Item("58").Total = (.SueldoDiario * 0.03 * mCONCEPTOS.Item("DNOM").Total)
                                 ElseIf .ClaveCompania.Trim = "002" And Mid(.TipoTrabajador.Trim, 1, 2) <> "SM" Then
-                                    mCONCEPTOS.CapturaD("58").Total = (.SueldoDiario * 0.02 * mCONCEPTOS.CapturaD("DNOM").Total)
+                                    mCONCEPTOS.Item("58").Total = (.SueldoDiario * 0.02 * mCONCEPTOS.Item("DNOM").Total)
                                 ElseIf .ClaveCompania.Trim = "003" Then
-                                    mCONCEPTOS.CapturaD("58").Total = (.SueldoDiario * 0.03 * (mCONCEPTOS.CapturaD("DNOM").Total + mCONCEPTOS.CapturaD("DVAC").Total + mCONCEPTOS.CapturaD("DPEND").Total))
+                                    mCONCEPTOS.Item("58").Total = (.SueldoDiario * 0.03 * (mCONCEPTOS.Item("DNOM").Total + mCONCEPTOS.Item("DVAC").Total + mCONCEPTOS.Item("DPEND").Total))
                                 ElseIf .ClaveCompania.Trim = "004" And .TipoTrabajador.Trim <> "SMA" And mPERIODO.IsMesInicio Then
-                                    mCONCEPTOS.CapturaD("58").Total = gPARAMS02.CuotaSindicalMonto
+                                    mCONCEPTOS.Item("58").Total = gPARAMS02.CuotaSindicalMonto
                                 ' Company 004 charges once a month. It charges in the month-start
                                 ' period, or at month end if nothing has accumulated for 58 yet
                                 ' this month.
-                                ElseIf .ClaveCompania.Trim = "004" And .TipoTrabajador.Trim <> "SMA" And mANUALES.CapturaD("58").AcumuladoMensual = 0 And mPERIODO.IsMesFin Then
-                                    mCONCEPTOS.CapturaD("58").Total = gPARAMS02.CuotaSindicalMonto
+                                ElseIf .ClaveCompania.Trim = "004" And .TipoTrabajador.Trim <> "SMA" And mANUALES.Item("58").AcumuladoMensual = 0 And mPERIODO.IsMesFin Then
+                                    mCONCEPTOS.Item("58").Total = gPARAMS02.CuotaSindicalMonto
                                 ElseIf .ClaveCompania.Trim = "005" And .ClaveSucursal.Trim = "005" And mPERIODO.IsMesFin Then
-                                    mCONCEPTOS.CapturaD("58").Total = gPARAMS02.CuotaSindicalMonto
+                                    mCONCEPTOS.Item("58").Total = gPARAMS02.CuotaSindicalMonto
                                 ElseIf .ClaveCompania.Trim = "006" Then
-                                    mCONCEPTOS.CapturaD("58").Total = (.SueldoDiario * 0.02 * mCONCEPTOS.CapturaD("DNOM").Total)
+                                    mCONCEPTOS.Item("58").Total = (.SueldoDiario * 0.02 * mCONCEPTOS.Item("DNOM").Total)
                                 ElseIf .ClaveCompania.Trim = "012" Then
                                     ' Half the zone minimum wage is charged in every period, not
                                     ' once a month.
-                                    mCONCEPTOS.CapturaD("58").Total = (mSMZ / 2)
+                                    mCONCEPTOS.Item("58").Total = (mSMZ / 2)
                                 End If
                             End If
                         End If
@@ -321,18 +321,18 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                         With mTRABAJADOR
                             If .ClaveCompania.Trim = "009" Or .ClaveCompania.Trim = "012" Then
                                 If .CategoriaFactor.Trim = "S" Then
-                                    If mCONCEPTOS.CapturaD("58A").Capturado = True Then
-                                        mCONCEPTOS.CapturaD("58A").Total = mCONCEPTOS.CapturaD("58A").Cap1
+                                    If mCONCEPTOS.Item("58A").Capturado = True Then
+                                        mCONCEPTOS.Item("58A").Total = mCONCEPTOS.Item("58A").Cap1
                                     Else
                                         ' The monthly total is capped at 69: each period charges
                                         ' half (34.50). At month end, whatever is missing to reach
                                         ' 69 is charged instead. For example, with 34.50
                                         ' accumulated, another 34.50 is charged; with 0
                                         ' accumulated, the full 69 is charged.
-                                        If mPERIODO.IsMesFin And mANUALES.CapturaD("58A").AcumuladoMensual < 69.0 Then
-                                            mCONCEPTOS.CapturaD("58A").Total = 69.0 - mANUALES.CapturaD("58A").AcumuladoMensual
+                                        If mPERIODO.IsMesFin And mANUALES.Item("58A").AcumuladoMensual < 69.0 Then
+                                            mCONCEPTOS.Item("58A").Total = 69.0 - mANUALES.Item("58A").AcumuladoMensual
                                         Else
-                                            mCONCEPTOS.CapturaD("58A").Total = 69.0 / 2
+                                            mCONCEPTOS.Item("58A").Total = 69.0 / 2
                                         End If
                                     End If
                                 End If
@@ -358,15 +358,15 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                         With mTRABAJADOR
                             If .ClaveCompania.Trim = "009" Or .ClaveCompania.Trim = "012" Then
                                 If .CategoriaFactor.Trim = "S" Then
-                                    If mCONCEPTOS.CapturaD("58B").Capturado = True Then
-                                        mCONCEPTOS.CapturaD("58B").Total = mCONCEPTOS.CapturaD("58B").Cap1
+                                    If mCONCEPTOS.Item("58B").Capturado = True Then
+                                        mCONCEPTOS.Item("58B").Total = mCONCEPTOS.Item("58B").Cap1
                                     Else
                                         ' Same scheme as 58A with a monthly total of 5. Each
                                         ' period charges 2.50, and month end tops up to 5.
-                                        If mPERIODO.IsMesFin And mANUALES.CapturaD("58B").AcumuladoMensual < 5.0 Then
-                                            mCONCEPTOS.CapturaD("58B").Total = 5.0 - mANUALES.CapturaD("58B").AcumuladoMensual
+                                        If mPERIODO.IsMesFin And mANUALES.Item("58B").AcumuladoMensual < 5.0 Then
+                                            mCONCEPTOS.Item("58B").Total = 5.0 - mANUALES.Item("58B").AcumuladoMensual
                                         Else
-                                            mCONCEPTOS.CapturaD("58B").Total = 5.0 / 2
+                                            mCONCEPTOS.Item("58B").Total = 5.0 / 2
                                         End If
                                     End If
                                 End If
@@ -392,23 +392,23 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                     Dim mTOPE50 As Double = (mSMDF * 2) * 1.2
                     ' Total is reset first, so a worker who is not captured and not category C
                     ' ends with 0.
-                    .CapturaD("59").Total = 0.0
+                    .Item("59").Total = 0.0
 
-                    If .CapturaD("59").Capturado = True Then
-                        If Not .CapturaD("59").Cap1 = 0 Then
-                            .CapturaD("59").Total = .CapturaD("59").Cap1
-                        ElseIf Not .CapturaD("59").Cap2 = 0.0 Then
+                    If .Item("59").Capturado = True Then
+                        If Not .Item("59").Cap1 = 0 Then
+                            .Item("59").Total = .Item("59").Cap1
+                        ElseIf Not .Item("59").Cap2 = 0.0 Then
                             ' Cap2 is a count multiplied by the Alimentos parameter.
-                            .CapturaD("59").Total = .CapturaD("59").Cap2 * gPARAMS02.Alimentos
+                            .Item("59").Total = .Item("59").Cap2 * gPARAMS02.Alimentos
                         Else
-                            .CapturaD("59").Total = 0.0
+                            .Item("59").Total = 0.0
                         End If
                     Else
                         If mTRABAJADOR.CategoriaFactor.Trim = "C" Then
 
                             ' Category C is charged the sum of concepts 40 and 41, which must
                             ' already be computed for this period.
-                            .CapturaD("59").Total = .CapturaD("40").Total + .CapturaD("41").Total
+                            .Item("59").Total = .Item("40").Total + .Item("41").Total
                         End If
                     End If
                 End With
@@ -427,13 +427,13 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                 With mTRABAJADOR
                     ' Reset first, so only a capture or the company 005 / branch 005 rule leaves a
                     ' nonzero amount.
-                    mCONCEPTOS.CapturaD("60A").Total = 0.0
-                    If mCONCEPTOS.CapturaD("60A").Capturado Then
-                        mCONCEPTOS.CapturaD("60A").Total = mCONCEPTOS.CapturaD("60A").Cap1
+                    mCONCEPTOS.Item("60A").Total = 0.0
+                    If mCONCEPTOS.Item("60A").Capturado Then
+                        mCONCEPTOS.Item("60A").Total = mCONCEPTOS.Item("60A").Cap1
                     Else
                         If .CategoriaFactor.Trim = "S" Then
                             If .ClaveCompania.Trim = "005" And .ClaveSucursal.Trim = "005" Then
-                                mCONCEPTOS.CapturaD("60A").Total = gPARAMS02.SeguroVidaSindicato
+                                mCONCEPTOS.Item("60A").Total = gPARAMS02.SeguroVidaSindicato
                             End If
                         End If
                     End If
@@ -453,7 +453,7 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                     ' This is computed whether or not the concept is captured. Cap1 is a number of
                     ' days at the daily wage and Cap2 a flat amount. For example, 200 × 3 + 500 =
                     ' 1100; both zero gives 0.
-                    .CapturaD("61").Total = mTRABAJADOR.SueldoDiario * .CapturaD("61").Cap1 + .CapturaD("61").Cap2
+                    .Item("61").Total = mTRABAJADOR.SueldoDiario * .Item("61").Cap1 + .Item("61").Cap2
                 End With
             End With
         Catch ex As Exception
@@ -468,8 +468,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
             With mCONCEPTOS
                 ' Without a capture, Total is left as it was, not set to zero. The same holds for
                 ' 65, 65B, 65C and 65F.
-                If .CapturaD("63").Capturado Then
-                    .CapturaD("63").Total = .CapturaD("63").Cap1
+                If .Item("63").Capturado Then
+                    .Item("63").Total = .Item("63").Cap1
                 End If
             End With
         Catch ex As Exception
@@ -482,8 +482,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                                      mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                If .CapturaD("65").Capturado = True Then
-                    .CapturaD("65").Total = .CapturaD("65").Cap1
+                If .Item("65").Capturado = True Then
+                    .Item("65").Total = .Item("65").Cap1
                 End If
             End With
         Catch ex As Exception
@@ -499,12 +499,12 @@ Partial Public Class CLS_CRYSTAL_SELMERO
         Try
             With mCONCEPTOS
                 With mTRABAJADOR
-                    If mCONCEPTOS.CapturaD("65A").Capturado Then
-                        mCONCEPTOS.CapturaD("65A").Total = mCONCEPTOS.CapturaD("65A").Cap1
+                    If mCONCEPTOS.Item("65A").Capturado Then
+                        mCONCEPTOS.Item("65A").Total = mCONCEPTOS.Item("65A").Cap1
                     ' Captured Cap1 wins. Otherwise a flat 5.0 applies only to category S in
                     ' company 001 whose worker type is not exactly "SMA".
                     ElseIf .CategoriaFactor.Trim = "S" And .ClaveCompania.Trim = "001" And .TipoTrabajador.Trim <> "SMA" Then
-                        mCONCEPTOS.CapturaD("65A").Total = 5.0
+                        mCONCEPTOS.Item("65A").Total = 5.0
                     End If
                 End With
             End With
@@ -519,8 +519,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                                         mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                If .CapturaD("65B").Capturado Then
-                    .CapturaD("65B").Total = .CapturaD("65B").Cap1
+                If .Item("65B").Capturado Then
+                    .Item("65B").Total = .Item("65B").Cap1
                 End If
             End With
         Catch ex As Exception
@@ -533,8 +533,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
         Try
 
             With mCONCEPTOS
-                If .CapturaD("65C").Capturado Then
-                    .CapturaD("65C").Total = .CapturaD("65C").Cap1
+                If .Item("65C").Capturado Then
+                    .Item("65C").Total = .Item("65C").Cap1
                 End If
             End With
         Catch ex As Exception
@@ -547,8 +547,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
         Try
 
             With mCONCEPTOS
-                If .CapturaD("65F").Capturado Then
-                    .CapturaD("65F").Total = .CapturaD("65F").Cap1
+                If .Item("65F").Capturado Then
+                    .Item("65F").Total = .Item("65F").Cap1
                 End If
             End With
         Catch ex As Exception

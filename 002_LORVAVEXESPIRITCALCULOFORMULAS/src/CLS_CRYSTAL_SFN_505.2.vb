@@ -25,7 +25,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
             oTRABAJADOR = mTRABAJADOR
             oPERIODO = mPERIODO
             If Dias > 0 Then
-                Exento = IIf(ExentoUMA, MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                Exento = IIf(ExentoUMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                 ' The cap is five days of the base for each exempt day. Example: base 250 and
                 ' nExentos 1 give 1250.
                 ExentoAreas = Exento * 5 * nExentos
@@ -34,7 +34,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                 Total(0) = oTRABAJADOR.SueldoDiario * 2 * Dias
                 ' The test for a fully exempt amount always uses the minimum wage, even when
                 ' ExentoUMA makes the cap use the UMA.
-                If oTRABAJADOR.SueldoDiario <= MOD_GLOBAL.gPARAMS02.SalarioMinimoDf Then
+                If oTRABAJADOR.SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                     Total(1) = Total(0)
                     Total(3) = Total(0)
                 Else
@@ -79,14 +79,14 @@ Partial Public Class CLS_CRYSTAL_SFN_505
             oTRABAJADOR = mTRABAJADOR
             oPERIODO = mPERIODO
             If Dias > 0 Then
-                Exento = IIf(ExentoUMA, MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                Exento = IIf(ExentoUMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                 ' The caller's nExentos is replaced by Dias rounded up, so a partial last day
                 ' earns a full day of exempt cap. Example: Dias 2.5 gives 3, and Dias 2 gives 2.
                 ' CDec keeps the fractional test in decimal.
                 nExentos = IIf(Dias - Math.Truncate(CDec(Dias)) > 0, Math.Truncate(CDec(Dias)) + 1, Math.Truncate(CDec(Dias)))  'SE REDEFINE EL PROCESO DE DEFINICION PARA METER EN FORMA CLARA LOS EXENTOS DEL ULTIMO DIA PARCIAL PERIODO Dias.
                 ExentoAreas = Exento * 5 * nExentos
                 Total(0) = oTRABAJADOR.SueldoDiario * 2 * Dias
-                If oTRABAJADOR.SueldoDiario <= MOD_GLOBAL.gPARAMS02.SalarioMinimoDf Then
+                If oTRABAJADOR.SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                     Total(1) = Total(0)
                     Total(3) = Total(0)
                 Else
@@ -149,7 +149,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                     .Item("10C").Total = .Item("10C").Cap1 * (oTRABAJADOR.SueldoDiario / 7) * 2
                     .Item("10C").Exento = 0
                     .Item("10C").Gravado = 0
-                    ExentoUma = IIf(.Item("10C").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                    ExentoUma = IIf(.Item("10C").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                     TopeExento = ExentoUma * 5
                     If .Item("10C").Total <> 0 Then
                         ' Here the full exemption compares the daily wage with the chosen base,
@@ -218,7 +218,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
             oPERIODO = mPERIODO
             oTRABAJADOR = mTRABAJADOR
             oCONCEPTOS = mCONCEPTOS
-            ExentoIMSS = IIf(oCONCEPTOS.Item("13").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+            ExentoIMSS = IIf(oCONCEPTOS.Item("13").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
             DiasPeriodo = oPERIODO.Dias
 
             Monto = 0
@@ -433,7 +433,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
             oTRABAJADOR = mTRABAJADOR
             oCONCEPTOS = mCONCEPTOS
             oPERIODO = mPERIODO
-            ExentoUMA = IIf(oCONCEPTOS.Item("17").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+            ExentoUMA = IIf(oCONCEPTOS.Item("17").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
             ' Cap2 is added before the half split, so it also counts toward the exempt half.
             oCONCEPTOS.Item("17").Total = (oCONCEPTOS.Item("17").Cap1 * oTRABAJADOR.SueldoDiario) * 2 + oCONCEPTOS.Item("17").Cap2
             oCONCEPTOS.Item("PGR1").Total += oCONCEPTOS.Item("17").Total
@@ -471,7 +471,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
             oTRABAJADOR = mTRABAJADOR
             oCONCEPTOS = mCONCEPTOS
             oPERIODO = mPERIODO
-            ExentoUMA = IIf(oCONCEPTOS.Item("18").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+            ExentoUMA = IIf(oCONCEPTOS.Item("18").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
             oCONCEPTOS.Item("18").Total = oCONCEPTOS.Item("18").Cap1 * oTRABAJADOR.SueldoDiario * 2 + oCONCEPTOS.Item("18").Cap2
             oCONCEPTOS.Item("PGR1").Total += oCONCEPTOS.Item("18").Total
             oCONCEPTOS.Item("18").Exento = 0
@@ -512,8 +512,8 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                 ' Cap2 takes priority over Cap1. On this path the department, position and
                 ' rest-day exclusions below are not checked.
                 If oCONCEPTOS.Item("19").Cap2 <> 0 Then ' se trata de dias proposicionales y hay que ponerlos exentos en su totalidad
-                    oCONCEPTOS.Item("19").Total = oCONCEPTOS.Item("19").Cap2 * oTRABAJADOR.SueldoDiario * MOD_GLOBAL.gPARAMS02.PrimaDominical
-                    ExentoUMA = IIf(oCONCEPTOS.Item("19").Exento_UMA, MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                    oCONCEPTOS.Item("19").Total = oCONCEPTOS.Item("19").Cap2 * oTRABAJADOR.SueldoDiario * gPARAMS02.PrimaDominical
+                    ExentoUMA = IIf(oCONCEPTOS.Item("19").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                     ' The exempt part is capped at one day of the base for each day. Example: 2
                     ' days at a wage of 500 with a PrimaDominical of 0.25 give 250, under 2 * 250,
                     ' so all of it is exempt.
@@ -545,8 +545,8 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                         oCONCEPTOS.Item("19").Capturado = False : Exit Function
                     End If
 
-                    oCONCEPTOS.Item("19").Total = oCONCEPTOS.Item("19").Cap1 * oTRABAJADOR.SueldoDiario * MOD_GLOBAL.gPARAMS02.PrimaDominical
-                    ExentoUMA = IIf(oCONCEPTOS.Item("19").Exento_UMA, MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                    oCONCEPTOS.Item("19").Total = oCONCEPTOS.Item("19").Cap1 * oTRABAJADOR.SueldoDiario * gPARAMS02.PrimaDominical
+                    ExentoUMA = IIf(oCONCEPTOS.Item("19").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                     If oCONCEPTOS.Item("19").Total > ExentoUMA * oCONCEPTOS.Item("19").Cap1 Then
                         oCONCEPTOS.Item("EX19").Total = ExentoUMA * oCONCEPTOS.Item("19").Cap1
                         oCONCEPTOS.Item("19").Exento = ExentoUMA * oCONCEPTOS.Item("19").Cap1

@@ -198,7 +198,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
 
             ' The exempt limit is 30 daily units of UMA or minimum wage. The part already used
             ' this year (EX30 annual accumulation) is then taken off.
-            Dim oTotalDiasAgui As Double = IIf(mCONCEPTOS("30").Exento_UMA = True, MOD_GLOBAL.gPARAMS02.UMA_Diario * 30, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 30)
+            Dim oTotalDiasAgui As Double = IIf(mCONCEPTOS("30").Exento_UMA = True, gPARAMS02.UMA_Diario * 30, gPARAMS02.SalarioMinimoDf * 30)
             ' Comparing the text forms treats values that print the same as equal, so the
             ' remaining limit becomes exactly 0 rather than a tiny residue.
             If CStr(oTotalDiasAgui) = CStr(mANUALES("EX30").AcumuladoAnual) Then
@@ -247,7 +247,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                 oPERI = mPERIODO
                 ' The daily reference is UMA when the concept is flagged Exento_UMA and the
                 ' minimum wage otherwise. The limit is 30 of those days.
-                Dim oDia30Exceto As Double = IIf(.Item("30").Exento_UMA = True, MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                Dim oDia30Exceto As Double = IIf(.Item("30").Exento_UMA = True, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                 oDiasLimiteExento = oDia30Exceto * 30
                 ' The month length comes from the period's start date, not its end date.
                 Dim oDiasDelMes As Integer = System.DateTime.DaysInMonth(Year(oPERI.FechaInicial), Month(oPERI.FechaInicial))
@@ -272,7 +272,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                     ' the month, for worker types starting with "C", and only when
                     ' PagoConfianza is set.
                     If oDiasDelMes = 31 And Mid(oPERI.Categoria, 1, 1) = "Q" And oPERI.IsMesFin _
-                        And Mid(oTRAB.TipoTrabajador.Trim, 1, 1) = "C" And MOD_GLOBAL.gPARAMS02.PagoConfianza Then
+                        And Mid(oTRAB.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                         oORDEN = 1
                     End If
                     ' DateDiff with DateInterval.Year counts calendar-year boundaries crossed,
@@ -336,7 +336,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                 End If
             End If
             'CALCULO DE LIMITE EXENTO
-            oLIMITEEXENTO = IIf(oCONCEPTOS("31").Exento_UMA = True, MOD_GLOBAL.gPARAMS02.UMA_Diario * 15, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15)
+            oLIMITEEXENTO = IIf(oCONCEPTOS("31").Exento_UMA = True, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
             'APLICAR EXENCION DEL 15 DEL SALARIO MINIMO
             If oCONCEPTOS("31").Total > oLIMITEEXENTO Then 'GRAVADO
                 oCONCEPTOS("EX31").Total = oLIMITEEXENTO
@@ -422,8 +422,8 @@ Partial Public Class CLS_CRYSTAL_SFN_505
             With mTRABAJADOR
                 ' The choice between UMA and minimum wage is made only when AplicaUma is
                 ' exactly "SI".
-                oTOPE_UMA = IIf(mCONCEPTOS("40").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
-                oUMA_DIARIO = IIf(mCONCEPTOS("40").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                oTOPE_UMA = IIf(mCONCEPTOS("40").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                oUMA_DIARIO = IIf(mCONCEPTOS("40").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
             End With
 
             oSUELDO_NORMAL = mCONCEPTOS("DNOM").Total
@@ -445,24 +445,24 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                 Else
 
                     If mTRABAJADOR.CategoriaFactor.Trim = "C" Then
-                        If MOD_GLOBAL.gPARAMS02.PremioPuntualidadCp > 0 Then
+                        If gPARAMS02.PremioPuntualidadCp > 0 Then
                             ' Per-day rate: parameter × daily unit × (DVIG − DAUS). Example:
                             ' 0.1 × 100 × (15 − 1) = 140.
-                            .Total = (oTOPE_UMA * MOD_GLOBAL.gPARAMS02.PremioPuntualidadCp) * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
-                        ElseIf MOD_GLOBAL.gPARAMS02.PremioPuntualidadCc > 0 Then
+                            .Total = (oTOPE_UMA * gPARAMS02.PremioPuntualidadCp) * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
+                        ElseIf gPARAMS02.PremioPuntualidadCc > 0 Then
                             ' The fixed amount is not pro-rated by days worked. It is used
                             ' only when the percentage parameter is 0 or less.
-                            .Total = MOD_GLOBAL.gPARAMS02.PremioPuntualidadCc
+                            .Total = gPARAMS02.PremioPuntualidadCc
                         End If
                     Else
-                        If MOD_GLOBAL.gPARAMS02.PremioPuntualidadSp > 0 Then
+                        If gPARAMS02.PremioPuntualidadSp > 0 Then
                             ' If neither parameter is positive, Total keeps its incoming
                             ' value.
-                            .Total = (oTOPE_UMA * MOD_GLOBAL.gPARAMS02.PremioPuntualidadSp) * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
-                        ElseIf MOD_GLOBAL.gPARAMS02.PremioPuntualidadSc > 0 Then
+                            .Total = (oTOPE_UMA * gPARAMS02.PremioPuntualidadSp) * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
+                        ElseIf gPARAMS02.PremioPuntualidadSc > 0 Then
                             ' The Sc parameter is treated as a 15-day amount. Example: 300 /
                             ' 15 = 20 per day × 14 days = 280.
-                            .Total = (MOD_GLOBAL.gPARAMS02.PremioPuntualidadSc / 15) * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
+                            .Total = (gPARAMS02.PremioPuntualidadSc / 15) * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
                         End If
 
                     End If
@@ -573,8 +573,8 @@ Partial Public Class CLS_CRYSTAL_SFN_505
 
             With mTRABAJADOR
 
-                oTOPE_UMA = IIf(mCONCEPTOS("41").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
-                oUMA_DIARIO = IIf(mCONCEPTOS("41").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                oTOPE_UMA = IIf(mCONCEPTOS("41").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                oUMA_DIARIO = IIf(mCONCEPTOS("41").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
             End With
 
@@ -597,19 +597,19 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                 Else
 
                     If mTRABAJADOR.CategoriaFactor.Trim = "C" Then
-                        If MOD_GLOBAL.gPARAMS02.PremioAsistenciaCp > 0 Then
-                            .Total = (oTOPE_UMA * MOD_GLOBAL.gPARAMS02.PremioAsistenciaCp) * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
-                        ElseIf MOD_GLOBAL.gPARAMS02.PremioAsistenciaCc > 0 Then
-                            .Total = MOD_GLOBAL.gPARAMS02.PremioAsistenciaCc
+                        If gPARAMS02.PremioAsistenciaCp > 0 Then
+                            .Total = (oTOPE_UMA * gPARAMS02.PremioAsistenciaCp) * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
+                        ElseIf gPARAMS02.PremioAsistenciaCc > 0 Then
+                            .Total = gPARAMS02.PremioAsistenciaCc
                         End If
                     Else
                         ' The order of precedence here is the reverse of the punctuality
                         ' award: the Sc amount (per 15 days) is checked before the Sp
                         ' percentage.
-                        If MOD_GLOBAL.gPARAMS02.PremioAsistenciaSc > 0 Then
-                            .Total = (MOD_GLOBAL.gPARAMS02.PremioAsistenciaSc / 15) * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
-                        ElseIf MOD_GLOBAL.gPARAMS02.PremioAsistenciaSp > 0 Then
-                            .Total = (oTOPE_UMA * MOD_GLOBAL.gPARAMS02.PremioAsistenciaSp) * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
+                        If gPARAMS02.PremioAsistenciaSc > 0 Then
+                            .Total = (gPARAMS02.PremioAsistenciaSc / 15) * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
+                        ElseIf gPARAMS02.PremioAsistenciaSp > 0 Then
+                            .Total = (oTOPE_UMA * gPARAMS02.PremioAsistenciaSp) * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
                         End If
                     End If
 

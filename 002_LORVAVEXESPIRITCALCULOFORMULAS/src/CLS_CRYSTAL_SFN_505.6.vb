@@ -18,7 +18,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION _
-                                  ) As Object Implements I_FORMULARIO.p_45_ValesDespensa
+                                  ) As Object 'Implements I_FORMULARIO.p_45_ValesDespensa
         Try
 
         Dim Periodo = mPERIODO
@@ -229,7 +229,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                      ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                      ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION _
-                                     ) As Object Implements I_FORMULARIO.p_45A_ComplementoVales
+                                     ) As Object 'Implements I_FORMULARIO.p_45A_ComplementoVales
         Try
 
 
@@ -345,7 +345,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                                           ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                           ByVal mPERIODO As CLS_PERIODO, _
                                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
-           ) As Object Implements I_FORMULARIO.p_46_SUBSIDIO_POR_INCAP_
+           ) As Object 'Implements I_FORMULARIO.p_46_SUBSIDIO_POR_INCAP_
         Try
             Dim Conceptos = mCONCEPTOS
             Dim Trabajador = mTRABAJADOR
@@ -396,7 +396,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                                          ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                          ByVal mPERIODO As CLS_PERIODO, _
                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
-         ) As Object Implements I_FORMULARIO.p_50_AJUSTE_SUELDOS_NETOS_
+         ) As Object 'Implements I_FORMULARIO.p_50_AJUSTE_SUELDOS_NETOS_
         Try
             Dim Conceptos = mCONCEPTOS
 
@@ -432,7 +432,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                                          ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                          ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                      ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION _
-                                     ) As Object Implements I_FORMULARIO.p_56B_RembolsoInfonavit
+                                     ) As Object 'Implements I_FORMULARIO.p_56B_RembolsoInfonavit
         Try
             Dim Conceptos = mCONCEPTOS
             If Conceptos("56B").Cap1 <> 0 Then
@@ -464,7 +464,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
     Function p_890Z_AJUSTE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As CLS_PERIODO, _
                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
-                                   ) As Object Implements I_FORMULARIO.p_890Z_AJUSTE_
+                                   ) As Object 'Implements I_FORMULARIO.p_890Z_AJUSTE_
         Try
 
             Dim Trabajador = mTRABAJADOR
@@ -490,7 +490,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
     Function d_590Z_AJUSTE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As CLS_PERIODO, _
                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
-                                   ) As Object Implements I_FORMULARIO.d_590Z_AJUSTE_
+                                   ) As Object 'Implements I_FORMULARIO.d_590Z_AJUSTE_
         Try
 
             Dim Trabajador = mTRABAJADOR
@@ -519,7 +519,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
     Function d_51x_REGLAMENTO_86_PTU_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                      ByVal mPERIODO As CLS_PERIODO, _
                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
-                                       ) As Object Implements I_FORMULARIO.d_51x_REGLAMENTO_86_PTU_
+                                       ) As Object 'Implements I_FORMULARIO.d_51x_REGLAMENTO_86_PTU_
 
         Dim ISPT_Sin_PTU As New CLS_IMPUESTOS
         Dim ISPT_Con_PTU As New CLS_IMPUESTOS
@@ -633,7 +633,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
     Overridable Function d_51_ISPT_SegunTabla(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                  ByVal mPERIODO As CLS_PERIODO, _
                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
-                                 ) As Object Implements I_FORMULARIO.d_51_ISPT_SegunTabla
+                                 ) As Object 'Implements I_FORMULARIO.d_51_ISPT_SegunTabla
 
 
         Try
@@ -651,7 +651,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                                  ByVal mPERIODO As CLS_PERIODO, _
                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                  ByVal mANUALES As CLS_COLLECTION_CONCEPTOS _
-                                 ) As Object Implements I_FORMULARIO.d_51_ISPT_
+                                 ) As Object 'Implements I_FORMULARIO.d_51_ISPT_
 
         Try
             Dim Trabajador = mTRABAJADOR
@@ -671,7 +671,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
             Dim dblIMPUESTOCorrecto As Double
 
             ' Number of days a partial period is projected to.
-            dblDiasMes = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.DiasProyecta
+            dblDiasMes = gPARAMS02.DiasProyecta
 
             ' IMSS days include DIASC but not DIASO.
             dblDiasIMSS = Conceptos("DVIG").Total + Conceptos("SEPD").Total + Conceptos("DPEND").Total + Conceptos("DVAC").Total + Conceptos("DIASC").Total

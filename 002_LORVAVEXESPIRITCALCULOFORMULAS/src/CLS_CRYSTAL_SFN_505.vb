@@ -159,7 +159,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                     Dim SalDiario As Double
                     ' "SI" in AplicaUma uses the daily UMA, and anything else uses the daily
                     ' minimum wage.
-                    SalDiario = IIf(.Item("08A").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                    SalDiario = IIf(.Item("08A").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
                     Dim IngresosTotales As Double
                     ' This is 16 days of the chosen base, for example 100 * 16 = 1600. Concept 08A
@@ -525,7 +525,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
             With mTRABAJADOR
                 With mPERIODO
                     If Horas > 0 Then
-                        SalarioMinimo = IIf(ExentoUMA, MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                        SalarioMinimo = IIf(ExentoUMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                         Dim DiasSemSel10 As Double = IIf(Mid(mPERIODO.Categoria, 1, 1) = "Q", 10, 5)
                         VecesExento = SalarioMinimo * DiasSemSel10
 
@@ -533,7 +533,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
 
                         ' The full-exemption test always compares against the minimum wage, even
                         ' when the cap is built from the UMA.
-                        If mTRABAJADOR.SueldoDiario <= MOD_GLOBAL.gPARAMS02.SalarioMinimoDf Then
+                        If mTRABAJADOR.SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                             arrResultado(1) = arrResultado(0)
                             arrResultado(3) = arrResultado(0)
                         Else
@@ -593,12 +593,12 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                 With mPERIODO
                     If Horas > 0 Then
 
-                        SalarioMinimo = IIf(ExentoUMA, MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                        SalarioMinimo = IIf(ExentoUMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                         VecesExento = SalarioMinimo * 5
 
                         arrResultado(0) = (mTRABAJADOR.SueldoDiario / 7) * 2 * Horas
 
-                        If mTRABAJADOR.SueldoDiario <= MOD_GLOBAL.gPARAMS02.SalarioMinimoDf Then
+                        If mTRABAJADOR.SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                             arrResultado(1) = arrResultado(0)
                             arrResultado(3) = arrResultado(0)
                         Else

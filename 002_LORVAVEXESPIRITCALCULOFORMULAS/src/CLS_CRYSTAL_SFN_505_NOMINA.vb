@@ -37,43 +37,43 @@ Partial Public Class CLS_CRYSTAL_SFN_505
             trabajador = mTRABAJADOR
             periodo = mPERIODO
 
-            If collConceptos.p_Concepto("01").Capturado = True _
+            If collConceptos.Item("01").Capturado = True _
             Then
-                If collConceptos.p_Concepto("01").Cap1 <> 0 _
+                If collConceptos.Item("01").Cap1 <> 0 _
                 Then
                     ' DNOM is assigned here, not added to. p_02_SeptimoDia later adds its rest
                     ' days to DNOM, so this method has to run first or those days are lost.
                     ' DNOM changes only when days are captured in Cap1.
-                    collConceptos.p_Concepto("DNOM").Total = collConceptos.p_Concepto("01").Cap1
-                    collConceptos.p_Concepto("01").Total = (trabajador.SueldoDiario * collConceptos.p_Concepto("01").Cap1)
+                    collConceptos.Item("DNOM").Total = collConceptos.Item("01").Cap1
+                    collConceptos.Item("01").Total = (trabajador.SueldoDiario * collConceptos.Item("01").Cap1)
 
-                ElseIf collConceptos.p_Concepto("01").Cap2 <> 0 _
+                ElseIf collConceptos.Item("01").Cap2 <> 0 _
                 Then
-                    collConceptos.p_Concepto("01").Total = (collConceptos.p_Concepto("01").Cap2)
+                    collConceptos.Item("01").Total = (collConceptos.Item("01").Cap2)
 
                 Else
-                    collConceptos.p_Concepto("01").Total = 0
+                    collConceptos.Item("01").Total = 0
                 End If
 
             Else
-                If collConceptos.p_Concepto("DVIG").Capturado = True _
+                If collConceptos.Item("DVIG").Capturado = True _
                 Then
-                    collConceptos.p_Concepto("01").Cap1 = collConceptos.p_Concepto("DVIG").Total
-                    collConceptos.p_Concepto("01").Total = (trabajador.SueldoDiario * collConceptos.p_Concepto("01").Cap1)
+                    collConceptos.Item("01").Cap1 = collConceptos.Item("DVIG").Total
+                    collConceptos.Item("01").Total = (trabajador.SueldoDiario * collConceptos.Item("01").Cap1)
 
                 Else
-                    collConceptos.p_Concepto("01").Cap1 = collConceptos.p_Concepto("DVIG").Total
-                    collConceptos.p_Concepto("01").Total = (trabajador.SueldoDiario * collConceptos.p_Concepto("01").Cap1)
+                    collConceptos.Item("01").Cap1 = collConceptos.Item("DVIG").Total
+                    collConceptos.Item("01").Total = (trabajador.SueldoDiario * collConceptos.Item("01").Cap1)
                 End If
             End If
 
             ' Salary is fully taxable. Exento is fixed at 0, so Gravado always equals Total.
-            collConceptos.p_Concepto("01").Exento = 0.0
-            collConceptos.p_Concepto("01").Gravado = collConceptos.p_Concepto("01").Total - collConceptos.p_Concepto("01").Exento
+            collConceptos.Item("01").Exento = 0.0
+            collConceptos.Item("01").Gravado = collConceptos.Item("01").Total - collConceptos.Item("01").Exento
 
             ' Accumulated with +=, so each call adds again. Running this twice for the same
             ' employee and payroll counts the salary twice in PGR1.
-            collConceptos.p_Concepto("PGR1").Total += collConceptos.p_Concepto("01").Total
+            collConceptos.Item("PGR1").Total += collConceptos.Item("01").Total
 
         Catch ex As Exception
             ' On any error the message is shown and the method returns with whatever concepts
@@ -103,20 +103,20 @@ Partial Public Class CLS_CRYSTAL_SFN_505
 
             With mCONCEPTOS
 
-                If .p_Concepto("01A").Capturado = True _
+                If .Item("01A").Capturado = True _
                 Then
-                    .p_Concepto("01A").Total = .p_Concepto("01A").Cap1
+                    .Item("01A").Total = .Item("01A").Cap1
 
                 Else
-                    .p_Concepto("01A").Total = mTRABAJADOR.SueldoMensual
+                    .Item("01A").Total = mTRABAJADOR.SueldoMensual
                 End If
 
                 ' PGR1 gets the fee before the taxable split. The order is free because the
                 ' split does not touch Total.
-                .p_Concepto("PGR1").Total += .p_Concepto("01A").Total
+                .Item("PGR1").Total += .Item("01A").Total
 
-                .p_Concepto("01A").Exento = 0.0
-                .p_Concepto("01A").Gravado = .p_Concepto("01A").Total - .p_Concepto("01A").Exento
+                .Item("01A").Exento = 0.0
+                .Item("01A").Gravado = .Item("01A").Total - .Item("01A").Exento
 
             End With
         Catch ex As Exception
@@ -133,16 +133,16 @@ Partial Public Class CLS_CRYSTAL_SFN_505
 
                 ' Without capture, Total is left as it already was, and that value is still
                 ' added to PGR1 below.
-                If .p_Concepto("01B").Capturado = True _
+                If .Item("01B").Capturado = True _
                 Then
-                    .p_Concepto("01B").Total = .p_Concepto("01B").Cap1
+                    .Item("01B").Total = .Item("01B").Cap1
 
                 End If
 
-                .p_Concepto("PGR1").Total += .p_Concepto("01B").Total
+                .Item("PGR1").Total += .Item("01B").Total
 
-                .p_Concepto("01B").Exento = 0.0
-                .p_Concepto("01B").Gravado = .p_Concepto("01B").Total - .p_Concepto("01B").Exento
+                .Item("01B").Exento = 0.0
+                .Item("01B").Gravado = .Item("01B").Total - .Item("01B").Exento
 
             End With
         Catch ex As Exception
@@ -514,23 +514,23 @@ Partial Public Class CLS_CRYSTAL_SFN_505
         Try
             With mCONCEPTOS
 
-                If .p_Concepto("03").Cap1 <> 0 _
+                If .Item("03").Cap1 <> 0 _
                 Then
-                    .p_Concepto("03").Total = .p_Concepto("03").Cap1
+                    .Item("03").Total = .Item("03").Cap1
 
-                ElseIf .p_Concepto("03").Cap2 <> 0 _
+                ElseIf .Item("03").Cap2 <> 0 _
                 Then
-                    .p_Concepto("03").Total = .p_Concepto("03").Cap2
+                    .Item("03").Total = .Item("03").Cap2
 
-                ElseIf .p_Concepto("03").Cap3 <> 0 _
+                ElseIf .Item("03").Cap3 <> 0 _
                 Then
-                    .p_Concepto("03").Total = .p_Concepto("03").Cap3
+                    .Item("03").Total = .Item("03").Cap3
                 End If
 
-                .p_Concepto("PGR1").Total += .p_Concepto("03").Total
+                .Item("PGR1").Total += .Item("03").Total
 
-                .p_Concepto("03").Exento = 0
-                .p_Concepto("03").Gravado = .p_Concepto("03").Total - .p_Concepto("03").Exento
+                .Item("03").Exento = 0
+                .Item("03").Gravado = .Item("03").Total - .Item("03").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_03_COMISIONES_() : " & ex.Message)
@@ -560,13 +560,13 @@ Partial Public Class CLS_CRYSTAL_SFN_505
 
             ' Reset first so a Total left from an earlier run is never carried into PGR1 when
             ' the query brings nothing back.
-            collConceptos.p_Concepto("04").Total = 0.0
+            collConceptos.Item("04").Total = 0.0
 
-            If collConceptos.p_Concepto("04").Capturado = True Then
+            If collConceptos.Item("04").Capturado = True Then
                 ' When captured, Cap1 counts rooms priced at gPARAMS02.CuartosExtras, and Cap2
                 ' adds a lump amount. For example, 3 rooms at 150 plus 50 give 500.
-                collConceptos.p_Concepto("04").Total = collConceptos.p_Concepto("04").Cap1 * gPARAMS02.CuartosExtras
-                collConceptos.p_Concepto("04").Total += collConceptos.p_Concepto("04").Cap2
+                collConceptos.Item("04").Total = collConceptos.Item("04").Cap1 * gPARAMS02.CuartosExtras
+                collConceptos.Item("04").Total += collConceptos.Item("04").Cap2
             Else
 
                 ' The keys are trimmed and the form key is upper-cased before the query. The
@@ -590,9 +590,9 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                     End If
                     ' With an empty table both counters stay 0, so Cap1 and Total are
                     ' overwritten with zeros rather than left as before.
-                    collConceptos.p_Concepto("04").Cap1 = Total_Cuartos
+                    collConceptos.Item("04").Cap1 = Total_Cuartos
 
-                    collConceptos.p_Concepto("04").Total = Costo_Total_Cuartos
+                    collConceptos.Item("04").Total = Costo_Total_Cuartos
 
                 End If
 
@@ -601,9 +601,9 @@ Partial Public Class CLS_CRYSTAL_SFN_505
 
             ' Added after Total is final in both branches. The Exento and Gravado split that
             ' follows does not change Total.
-            collConceptos.p_Concepto("PGR1").Total += collConceptos.p_Concepto("04").Total
-            collConceptos.p_Concepto("04").Exento = 0.0
-            collConceptos.p_Concepto("04").Gravado = collConceptos.p_Concepto("04").Total - collConceptos.p_Concepto("04").Exento
+            collConceptos.Item("PGR1").Total += collConceptos.Item("04").Total
+            collConceptos.Item("04").Exento = 0.0
+            collConceptos.Item("04").Gravado = collConceptos.Item("04").Total - collConceptos.Item("04").Exento
 
         Catch ex As Exception
             MessageBox.Show("p_04_CUARTOS_EXTRAS_() : " & ex.Message)

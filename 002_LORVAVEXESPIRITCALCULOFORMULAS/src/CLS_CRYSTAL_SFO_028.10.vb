@@ -18,7 +18,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
     ''' Only worker types starting with "SM" are computed. For other companies the Total is left as
     ''' it was.
     ''' </summary>
-    Public Function d_77_CUOTA_SINDICAL_MUSICOS_(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_77_CUOTA_SINDICAL_MUSICOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Try
             With mCONCEPTOS
@@ -54,7 +54,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
     ''' Captured-only concept. Without a capture, Total is left unchanged, and an error is shown in
     ''' a message box without stopping the run.
     ''' </summary>
-    Public Function d_78_ESTACIONAMIENTO_(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_78_ESTACIONAMIENTO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Try
             With mCONCEPTOS
@@ -67,7 +67,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
 
     End Function
-    Public Function d_78A_PAGO_BOLETOS_AVION_(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_78A_PAGO_BOLETOS_AVION_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Try
             With mCONCEPTOS
@@ -80,7 +80,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
 
     End Function
-    Public Function d_79_AGUINALDO_SINDICATO_(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_79_AGUINALDO_SINDICATO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Try
             With mCONCEPTOS
@@ -93,7 +93,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
 
     End Function
-    Public Function d_80_AYUDA_PRO_FAMILIAR_(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_80_AYUDA_PRO_FAMILIAR_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Try
             With mCONCEPTOS
@@ -106,7 +106,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
 
     End Function
-    Public Function d_81_MULTA_SINDICAL_(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_81_MULTA_SINDICAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Try
             With mCONCEPTOS
@@ -119,7 +119,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
 
     End Function
-    Public Function d_82_GASTOS_MEDICOS_MENORES_(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_82_GASTOS_MEDICOS_MENORES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Try
             With mCONCEPTOS
@@ -132,7 +132,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
 
     End Function
-    Public Function d_83_GASTOS_MEDICOS_MAYORES_(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_83_GASTOS_MEDICOS_MAYORES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Try
             With mCONCEPTOS
@@ -145,7 +145,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
 
     End Function
-    Public Function d_84_DUPLICADO_GAFETE_(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_84_DUPLICADO_GAFETE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Try
             With mCONCEPTOS
@@ -158,7 +158,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
 
     End Function
-    Public Function d_84A_LITE_SUPPORT_(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_84A_LITE_SUPPORT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Try
             With mCONCEPTOS
@@ -171,7 +171,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
 
     End Function
-    Public Function d_69_NotasConsumo_(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_69_NotasConsumo_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Try
             With mCONCEPTOS
@@ -184,7 +184,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
 
     End Function
-    Public Function d_73_CuotaEMME_(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_73_CuotaEMME_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("73").Capturado Then
@@ -200,7 +200,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
     ''' This also writes concept 77, the same item as d_77_CUOTA_SINDICAL_MUSICOS_. Whichever of the
     ''' two runs later decides the final Total.
     ''' </summary>
-    Public Function d_77_HrsNoLaboradas_(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_77_HrsNoLaboradas_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 With mTRABAJADOR
@@ -222,7 +222,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
     End Function
 
-    Public Function d_85_ReposicionTarjetaVales_(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_85_ReposicionTarjetaVales_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("85").Capturado Then
@@ -235,7 +235,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
             MessageBox.Show("d_85_ReposicionTarjetaVales_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_86_ReposicionTarjetaNomina_(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_86_ReposicionTarjetaNomina_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("86").Capturado Then
@@ -247,7 +247,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
             MessageBox.Show("d_86_ReposicionTarjetaNomina_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_87_FONDO_FIJO_(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_87_FONDO_FIJO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("87").Capturado Then
@@ -259,7 +259,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
             MessageBox.Show("d_87_FONDO_FIJO_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_90_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_90_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("90").Capturado Then
@@ -271,7 +271,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
             MessageBox.Show("d_90_DESC_ANTICIPO_NOMINA_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_91_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_91_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("91").Capturado Then
@@ -288,7 +288,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
     ''' Overdraft (concept 99) is always taken from the stored balance, so any captured Cap1 is
     ''' overwritten here.
     ''' </summary>
-    Public Function d_99_SobreGiro_(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_99_SobreGiro_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Try
             With mCONCEPTOS
@@ -313,7 +313,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
     ''' is added to DEDU. TOTA and DEDU must be final before this runs. A second run finds TOTA
     ''' already whole and sets REDO to 0, while DEDU keeps the first adjustment.
     ''' </summary>
-    Public Function d_REDO_REDONDEO_(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_REDO_REDONDEO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Dim rDec As Double, rent As Double
 
@@ -346,7 +346,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
 
     End Function
 
-    Public Function c_DAGU_DIAS_AGUINALDO_(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function c_DAGU_DIAS_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mTRABAJADOR
                 With mPERIODO
@@ -361,7 +361,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
             MessageBox.Show("c_DAGU_DIAS_AGUINALDO_ : " & ex.Message)
         End Try
     End Function
-    Public Function c_DPTU_DIAS_PTU_(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function c_DPTU_DIAS_PTU_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mTRABAJADOR
                 With mPERIODO
@@ -381,7 +381,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
     ''' function. Nothing is computed unless PagoVigencia is "NO", and in that case Total keeps its
     ''' earlier value.
     ''' </summary>
-    Public Overridable Function c_DIASF_DiasFaltaInjustificada(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIASF_DiasFaltaInjustificada(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim rDias As Integer
         Dim strFiltro As String
         Dim datRows() As DataRow
@@ -454,7 +454,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
     ''' Counts paternity leave days (DPXP). Unlike the other day counts, it has no PagoVigencia
     ''' check and no cap, and it reads rows of type "PP" from gdtAUSENTISMOSc.
     ''' </summary>
-    Public Overridable Function c_DPXP_DiasPermisoPaternidad(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DPXP_DiasPermisoPaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim rDias As Integer
         Dim strFiltro As String
         Dim datRows() As DataRow
@@ -507,7 +507,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
     ''' Counts general sickness days (DINCAP, classification "E"). A captured Cap1 wins and ends the
     ''' function. Days are counted only when PagoVigencia is "NO".
     ''' </summary>
-    Public Overridable Function c_DINCAP_DiasIncapacidadEG(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DINCAP_DiasIncapacidadEG(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim rDias As Integer
         Dim strFiltro As String
         Dim datRows() As DataRow
@@ -581,7 +581,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
     ''' Counts maternity days (DIASM, classification "M") with the same date range and caps as
     ''' DINCAP. A captured Cap1 wins and ends the function.
     ''' </summary>
-    Public Overridable Function c_DIASM_DiasIncapacidadMaternidad(ByVal mTRABAJADOR As ESPIRIT.DTO.CLS_TRABAJADORc, ByVal mPERIODO As ESPIRIT.DTO.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIASM_DiasIncapacidadMaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim rDias As Integer
         Dim strFiltro As String
         Dim datRows() As DataRow

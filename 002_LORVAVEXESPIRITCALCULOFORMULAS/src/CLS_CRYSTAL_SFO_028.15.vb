@@ -91,7 +91,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028 : Implements I_FORMULARIO
                     ' other table uses the table-based routine.
                     If mPERIODO.Tabla_Ispt.Trim = "99" Then
                         '08.12.2016 Selección si se usa proyección en periodo especial (M80 octubre 2005)
-                        Select Case MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                        Select Case gPARAMS02.ISPTProyectaPeriodo
                             Case 1 'Proporcional con ISR Julio 2016
                                 Call d_51_ISPT_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                             Case 2 'Proyección de la base gravable con ISR Julio 2017
@@ -120,8 +120,8 @@ Partial Public Class CLS_CRYSTAL_SFO_028 : Implements I_FORMULARIO
     End Sub
 
     Public Sub ProcesarCalculoContingencia(ByVal mTRABAJADOR As CLS_TRABAJADORc,
-                                           ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) _
-        Implements I_FORMULARIO.ProcesarCalculoContingencia
+                                           ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
+        'Implements I_FORMULARIO.ProcesarCalculoContingencia
         Try
             If mTRABAJADOR.CalcularNomina Then
             End If
@@ -131,8 +131,8 @@ Partial Public Class CLS_CRYSTAL_SFO_028 : Implements I_FORMULARIO
     End Sub
 
     Public Sub ProcesarCalculoEspecial2(ByVal mTRABAJADOR As CLS_TRABAJADORc,
-                                        ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) _
-        Implements I_FORMULARIO.ProcesarCalculoEspecial2
+                                        ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
+        'Implements I_FORMULARIO.ProcesarCalculoEspecial2
         Try
             If mTRABAJADOR.CalcularNomina Then
             End If

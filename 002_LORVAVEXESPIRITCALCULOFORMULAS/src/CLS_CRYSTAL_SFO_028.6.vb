@@ -446,7 +446,7 @@ Salida:
 
     Public Function p_43_ValesGasolina_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
             ByVal mPERIODO As CLS_PERIODO,
-            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.p_43_ValesGasolina_
+            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.p_43_ValesGasolina_
 
 
         'calcula el concepto: 43 Vales de Gasolina
@@ -638,7 +638,7 @@ Salida:
 
     Public Function p_44Z_LIQFAEMPTRAB_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                               ByVal mPERIODO As CLS_PERIODO,
-                                              ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.p_44Z_LIQFAEMPTRAB_
+                                              ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.p_44Z_LIQFAEMPTRAB_
 
         'calcula el concepto: 44Z ORD LIQUIDACION DE FONDO DE AHORRO
 

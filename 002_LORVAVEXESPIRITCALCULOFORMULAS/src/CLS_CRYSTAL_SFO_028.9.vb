@@ -15,7 +15,7 @@ Imports MinetraLogic.CLS_SALDOS_COLLECTION
 Partial Public Class CLS_CRYSTAL_SFO_028
     Implements I_FORMULARIO
 
-    Function d_56A_AJUSTE_INFONAVIT_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
+    Function d_56A_AJUSTE_INFONAVIT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 ' The first nonzero capture among Cap1, Cap2, Cap3 becomes the Total. When all
@@ -35,7 +35,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
     End Function
 
-    Function d_56C_ComplementoInfonavit(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As MinetraLogic.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As MinetraLogic.CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As MinetraLogic.CLS_TIEMPoEXTRA_COLLECTION)
+    Function d_56C_ComplementoInfonavit(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As MinetraLogic.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Try
             With mCONCEPTOS
                 ' Same precedence as 56A. With all three captures at zero, the earlier Total
@@ -53,7 +53,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
     End Function
 
-    Function d_58_CUOTA_SINDICAL_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
+    Function d_58_CUOTA_SINDICAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 ' IIf evaluates both values before choosing. The concept's AplicaUma flag "SI"
@@ -93,7 +93,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
     End Function
 
-    Function d_58A_SEGURO_VIDA_CROC_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
+    Function d_58A_SEGURO_VIDA_CROC_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 ' Only companies 009 and 012 with category "S" are charged. For everyone else
@@ -121,7 +121,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
     End Function
 
-    Function d_58B_OTROS_DESCUENTOS_SINDICAL_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
+    Function d_58B_OTROS_DESCUENTOS_SINDICAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If mTRABAJADOR.ClaveCompania.Trim = "009" Or mTRABAJADOR.ClaveCompania.Trim = "012" Then
@@ -145,7 +145,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
     End Function
 
-    Function d_59_COMEDOREMPLEADOS_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
+    Function d_59_COMEDOREMPLEADOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 Dim I_SalarioMinimoUmaAplica As Double = IIf(.Item("59").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
@@ -176,7 +176,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
     End Function
 
-    Function d_60A_SEGURO_VIDA_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
+    Function d_60A_SEGURO_VIDA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 ' Reset so that only a capture or the company 005, branch 005 rule below can leave
@@ -197,7 +197,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
     End Function
 
-    Function d_61_ANTICIPO_SUELDO_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
+    Function d_61_ANTICIPO_SUELDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 ' Cap1 is a number of days of salary and Cap2 a fixed amount. For example, 200
@@ -210,7 +210,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
     End Function
 
-    Function d_63_PRES_CAJA_AHORRO_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
+    Function d_63_PRES_CAJA_AHORRO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 ' This and the other capture-only concepts in this class set Total only when
@@ -222,7 +222,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
     End Function
 
-    Function d_65_OTRAS_DEDUCCIONES_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
+    Function d_65_OTRAS_DEDUCCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("65").Capturado Then .Item("65").Total = .Item("65").Cap1
@@ -232,7 +232,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
     End Function
 
-    Function d_65A_GASTOS_FUNERALES_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As MinetraLogic.CLS_SALDOS_COLLECTION)
+    Function d_65A_GASTOS_FUNERALES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION)
         Try
             With mCONCEPTOS
                 If .Item("65A").Capturado Then
@@ -247,7 +247,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
     End Function
 
-    Function d_65B_ANTICIPO_CAJA_CHICA_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
+    Function d_65B_ANTICIPO_CAJA_CHICA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("65B").Capturado Then .Item("65B").Total = .Item("65B").Cap1
@@ -257,7 +257,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
     End Function
 
-    Function d_65C_DescuentoLlamadas_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
+    Function d_65C_DescuentoLlamadas_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("65C").Capturado Then .Item("65C").Total = .Item("65C").Cap1
@@ -267,7 +267,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
     End Function
 
-    Function d_65F_ReposicionTarjeta_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
+    Function d_65F_ReposicionTarjeta_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("65F").Capturado Then .Item("65F").Total = .Item("65F").Cap1
@@ -276,7 +276,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
             System.Windows.Forms.MessageBox.Show("d_65F_ReposicionTarjeta_ : " & ex.Message)
         End Try
     End Function
-    Function d_66_SEGURO_VIVIENDA_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
+    Function d_66_SEGURO_VIVIENDA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 ' Housing insurance is charged only when concept 56 already has a nonzero Total
@@ -319,7 +319,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
     End Function
 
-    Function d_67_HABITACION_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
+    Function d_67_HABITACION_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("67").Capturado Then .Item("67").Total = .Item("67").Cap1
@@ -329,7 +329,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
     End Function
 
-    Function d_68_RESPONSABILIDADES_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
+    Function d_68_RESPONSABILIDADES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("68").Capturado Then .Item("68").Total = .Item("68").Cap1
@@ -339,7 +339,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
     End Function
 
-    Function d_68A_DESCUENTO_DENTISTA_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
+    Function d_68A_DESCUENTO_DENTISTA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("68A").Capturado Then .Item("68A").Total = .Item("68A").Cap1
@@ -349,7 +349,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
     End Function
 
-    Function d_69_DESCUENTO_TIENDA_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
+    Function d_69_DESCUENTO_TIENDA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("69").Capturado Then .Item("69").Total = .Item("69").Cap1
@@ -359,7 +359,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
     End Function
 
-    Function d_70_SEGURO_AUTOMOVIL_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
+    Function d_70_SEGURO_AUTOMOVIL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("70").Capturado Then .Item("70").Total = .Item("70").Cap1
@@ -369,7 +369,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
     End Function
 
-    Function d_71D_DESCUENTO_CALZADO_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
+    Function d_71D_DESCUENTO_CALZADO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("71D").Capturado Then .Item("71D").Total = .Item("71D").Cap1
@@ -379,7 +379,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
     End Function
 
-    Function d_72_FUNCIONARIOS_EMPLEADOS_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
+    Function d_72_FUNCIONARIOS_EMPLEADOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("72").Capturado Then .Item("72").Total = .Item("72").Cap1
@@ -389,7 +389,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
     End Function
 
-    Function d_73_CUOTA_REPOSICION_EQ_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
+    Function d_73_CUOTA_REPOSICION_EQ_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("73").Capturado Then .Item("73").Total = .Item("73").Cap1
@@ -399,7 +399,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         End Try
     End Function
 
-    Function d_74_UNIFORMES_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
+    Function d_74_UNIFORMES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("74").Capturado Then .Item("74").Total = .Item("74").Cap1
@@ -408,7 +408,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
             System.Windows.Forms.MessageBox.Show("d_74_UNIFORMES_ : " & ex.Message)
         End Try
     End Function
-    Function d_75_DESCUENTOS_COMEDOR_(ByVal mTRABAJADOR As MinetraLogic.CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
+    Function d_75_DESCUENTOS_COMEDOR_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As MinetraLogic.CLS_PERIODO, ByVal mCONCEPTOS As MinetraLogic.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("75").Capturado Then .Item("75").Total = .Item("75").Cap1

@@ -16,7 +16,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
     ''' Posts the captured Cap1 as the total. When nothing is captured, Total keeps its earlier
     ''' value. The function never sets a return value, so it returns Nothing.
     ''' </summary>
-    Public Function d_80_AYUDA_PRO_FAMILIAR_(ByVal mTRABAJADOR As CLS_TRABAJADOR.CLS_TRABAJADORc,
+    Public Function d_80_AYUDA_PRO_FAMILIAR_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                   ByVal mPERIODO As CLS_PERIODO,
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
@@ -35,7 +35,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
 #End Region
 
 #Region "     -----------------MULTA SINDICAL------------------------ "
-    Public Function d_81_MULTA_SINDICAL_(ByVal mTRABAJADOR As CLS_TRABAJADOR.CLS_TRABAJADORc,
+    Public Function d_81_MULTA_SINDICAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                   ByVal mPERIODO As CLS_PERIODO,
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
@@ -52,7 +52,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
 #End Region
 
 #Region "     -----------------GASTOS_MEDICOS_MENORES------------------------ "
-    Public Function d_82_GASTOS_MEDICOS_MENORES_(ByVal mTRABAJADOR As CLS_TRABAJADOR.CLS_TRABAJADORc,
+    Public Function d_82_GASTOS_MEDICOS_MENORES_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                   ByVal mPERIODO As CLS_PERIODO,
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
@@ -69,7 +69,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
 #End Region
 
 #Region "     -----------------GASTOS_MEDICOS_MAYORES------------------------ "
-    Public Function d_83_GASTOS_MEDICOS_MAYORES_(ByVal mTRABAJADOR As CLS_TRABAJADOR.CLS_TRABAJADORc,
+    Public Function d_83_GASTOS_MEDICOS_MAYORES_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                   ByVal mPERIODO As CLS_PERIODO,
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
@@ -86,7 +86,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
 #End Region
 
 #Region "     -----------------DUPLICADO_GAFETE------------------------ "
-    Public Function d_84_DUPLICADO_GAFETE_(ByVal mTRABAJADOR As CLS_TRABAJADOR.CLS_TRABAJADORc,
+    Public Function d_84_DUPLICADO_GAFETE_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                   ByVal mPERIODO As CLS_PERIODO,
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
@@ -103,7 +103,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
 #End Region
 
 #Region "     -----------------LITE_SUPPORT------------------------ "
-    Public Function d_84A_LITE_SUPPORT_(ByVal mTRABAJADOR As CLS_TRABAJADOR.CLS_TRABAJADORc,
+    Public Function d_84A_LITE_SUPPORT_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                   ByVal mPERIODO As CLS_PERIODO,
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
@@ -123,7 +123,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
     ''' <summary>
     ''' Same rule as the other captured deductions: Total changes only when concept 69 is captured.
     ''' </summary>
-    Public Function d_69_NotasConsumo_(ByVal mTRABAJADOR As CLS_TRABAJADOR.CLS_TRABAJADORc,
+    Public Function d_69_NotasConsumo_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                   ByVal mPERIODO As CLS_PERIODO,
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
@@ -145,7 +145,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
     ''' <summary>
     ''' Concept 73 is posted only when captured, and then Cap1 is copied as is.
     ''' </summary>
-    Public Function d_73_CuotaEMME_(ByVal mTRABAJADOR As CLS_TRABAJADOR.CLS_TRABAJADORc,
+    Public Function d_73_CuotaEMME_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                   ByVal mPERIODO As CLS_PERIODO,
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
@@ -162,7 +162,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
 #End Region
 
 #Region "     -----------------HORAS NO LALBORADAS------------------------ "
-    Public Function d_77_HrsNoLaboradas_(ByVal mTRABAJADOR As CLS_TRABAJADOR.CLS_TRABAJADORc,
+    Public Function d_77_HrsNoLaboradas_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                  ByVal mPERIODO As CLS_PERIODO,
                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
@@ -199,7 +199,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
     ''' <summary>
     ''' Concept 85 follows the captured-only rule.
     ''' </summary>
-    Public Function d_85_ReposicionTarjetaVales_(ByVal mTRABAJADOR As CLS_TRABAJADOR.CLS_TRABAJADORc,
+    Public Function d_85_ReposicionTarjetaVales_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                             ByVal mPERIODO As CLS_PERIODO,
                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
@@ -219,7 +219,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
     ''' <summary>
     ''' Concept 86 follows the captured-only rule.
     ''' </summary>
-    Public Function d_86_ReposicionTarjetaNomina_(ByVal mTRABAJADOR As CLS_TRABAJADOR.CLS_TRABAJADORc,
+    Public Function d_86_ReposicionTarjetaNomina_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                              ByVal mPERIODO As CLS_PERIODO,
                                              ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
@@ -236,7 +236,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
 #End Region
 
 #Region "     -----------------FONDO FIJO------------------------ "
-    Public Function d_87_FONDO_FIJO_(ByVal mTRABAJADOR As CLS_TRABAJADOR.CLS_TRABAJADORc,
+    Public Function d_87_FONDO_FIJO_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                             ByVal mPERIODO As CLS_PERIODO,
                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
@@ -253,7 +253,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
 #End Region
 
 #Region "     -----------------DESC ANTICIPO NOMINA------------------------ "
-    Public Function d_90_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As CLS_TRABAJADOR.CLS_TRABAJADORc,
+    Public Function d_90_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                             ByVal mPERIODO As CLS_PERIODO,
                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
@@ -270,7 +270,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
 #End Region
 
 #Region "     -----------------REINTEGRO ANTICIPO NOMINA------------------------ "
-    Public Function d_91_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As CLS_TRABAJADOR.CLS_TRABAJADORc,
+    Public Function d_91_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                             ByVal mPERIODO As CLS_PERIODO,
                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
@@ -287,7 +287,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
 #End Region
 
 #Region "SOBREGIRO"
-    Public Function d_99_SobreGiro_(ByVal mTRABAJADOR As CLS_TRABAJADOR.CLS_TRABAJADORc,
+    Public Function d_99_SobreGiro_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                           ByVal mPERIODO As CLS_PERIODO,
                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
@@ -311,7 +311,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
     ''' Adds the previous adjustment to the net amount, keeps the whole part as net pay and posts
     ''' the fraction to AJUS and DEDU.
     ''' </summary>
-    Public Function d_AJUS_AJUSTES_(ByVal mTRABAJADOR As CLS_TRABAJADOR.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
+    Public Function d_AJUS_AJUSTES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             With mCONCEPTOS
                 ' The match ignores case and surrounding spaces, so " efectivo" also counts as
@@ -356,7 +356,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
     ''' Rounds cash net pay to a whole amount and posts the difference to REDO and DEDU. Other pay
     ''' types are left unchanged. If AJUS has already cut TOTA to a whole amount, REDO comes out 0.
     ''' </summary>
-    Public Function d_REDO_REDONDEO_(ByVal mTRABAJADOR As CLS_TRABAJADOR.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
+    Public Function d_REDO_REDONDEO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             With mCONCEPTOS
                 If UCase(mTRABAJADOR.TipoPago.Trim) = "EFECTIVO" Then
@@ -387,7 +387,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
     ''' <summary>
     ''' Counts the employee's unjustified absences (tipo 'F') in the pay window.
     ''' </summary>
-    Public Overridable Function c_DIASF_DiasFaltaInjustificada(ByVal mTRABAJADOR As CLS_TRABAJADOR.CLS_TRABAJADORc,
+    Public Overridable Function c_DIASF_DiasFaltaInjustificada(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                                                ByVal mPERIODO As CLS_PERIODO,
                                                                ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) _
                                                                As Object
@@ -457,7 +457,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
     ''' Counts paternity-leave rows (tipo 'PP'). Unlike the other day counters, it runs whatever
     ''' PagoVigencia is and has no six-day cap.
     ''' </summary>
-    Public Overridable Function c_DPXP_DiasPermisoPaternidad(ByVal mTRABAJADOR As CLS_TRABAJADOR.CLS_TRABAJADORc,
+    Public Overridable Function c_DPXP_DiasPermisoPaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                                              ByVal mPERIODO As CLS_PERIODO,
                                                              ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
@@ -504,7 +504,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
     ''' <summary>
     ''' Counts disability days classified 'E' from gdtINCAPACIDADES.
     ''' </summary>
-    Public Overridable Function c_DINCAP_DiasIncapacidadEG(ByVal mTRABAJADOR As CLS_TRABAJADOR.CLS_TRABAJADORc,
+    Public Overridable Function c_DINCAP_DiasIncapacidadEG(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                                            ByVal mPERIODO As CLS_PERIODO,
                                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
@@ -561,7 +561,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
     ''' Counts disability days classified 'M', with the same window and cap rules as the other
     ''' disability counters.
     ''' </summary>
-    Public Overridable Function c_DIASM_DiasIncapacidadMaternidad(ByVal mTRABAJADOR As CLS_TRABAJADOR.CLS_TRABAJADORc,
+    Public Overridable Function c_DIASM_DiasIncapacidadMaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                                                   ByVal mPERIODO As CLS_PERIODO,
                                                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) _
                                                                   As Object
@@ -616,7 +616,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
     ''' <summary>
     ''' Counts disability days classified 'T', with the same window and cap rules.
     ''' </summary>
-    Public Overridable Function c_DIAST_DiasIncapacidadRT(ByVal mTRABAJADOR As CLS_TRABAJADOR.CLS_TRABAJADORc,
+    Public Overridable Function c_DIAST_DiasIncapacidadRT(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                                           ByVal mPERIODO As CLS_PERIODO,
                                                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try

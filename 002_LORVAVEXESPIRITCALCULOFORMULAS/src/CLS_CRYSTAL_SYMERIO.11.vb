@@ -36,7 +36,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
             Dim mtrabajador1 As CLS_TRABAJADORc = mTRABAJADOR
             Dim mperiodo1 As CLS_PERIODO = mPERIODO
 
-            SALARIO_MINIMO = MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+            SALARIO_MINIMO = gPARAMS02.SalarioMinimoDf
             SALARIO_MINIMO_25 = SALARIO_MINIMO * 25
             SALARIO_MINIMO_3 = SALARIO_MINIMO * 3
 

@@ -607,8 +607,8 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
                 Dim mdrFiltroSDRegistrado As DataRow
 
                 ' Both take the daily UMA; mvig drives the 3-UMA excess and the caps below.
-                mvig = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario
-                mpend = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario
+                mvig = gPARAMS02.UMA_Diario
+                mpend = gPARAMS02.UMA_Diario
                 mDiasMes = System.DateTime.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
 
                 mDiasi = mANUALES.Item("DAUS").AcumuladoMensual

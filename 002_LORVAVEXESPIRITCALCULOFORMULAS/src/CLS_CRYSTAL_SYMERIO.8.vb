@@ -136,18 +136,18 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
                                     ' becomes zero.
                                     .Item("66").Total = .Item("66").Cap1
                                 End If
-                            ElseIf mANUALES.Item("66").AcumuladoBimestral < MOD_GLOBAL.gPARAMS02.PolizaSeguroInfonavit Then
+                            ElseIf mANUALES.Item("66").AcumuladoBimestral < gPARAMS02.PolizaSeguroInfonavit Then
                                 ' The closing period charges whatever is still owed, so any
                                 ' rounding in the earlier installments is absorbed here. Example:
                                 ' policy 300 over 4 periods gives 75 each, and the closing period
                                 ' charges 300 - 225 = 75. If earlier periods were captured at 80
                                 ' each, the closing period charges 300 - 240 = 60.
                                 If mPERIODO.IsBimestreFin = True Then
-                                    .Item("66").Total = MOD_GLOBAL.gPARAMS02.PolizaSeguroInfonavit - mANUALES.Item("66").AcumuladoBimestral
+                                    .Item("66").Total = gPARAMS02.PolizaSeguroInfonavit - mANUALES.Item("66").AcumuladoBimestral
                                 Else
                                     ' Every period before the close charges an equal share of the
                                     ' policy, no matter how much has already accumulated.
-                                    .Item("66").Total = MOD_GLOBAL.gPARAMS02.PolizaSeguroInfonavit / mPERIODO.PeriodosBimestre
+                                    .Item("66").Total = gPARAMS02.PolizaSeguroInfonavit / mPERIODO.PeriodosBimestre
                                 End If
                             Else
                                 ' Reached when the accumulation is at or above the policy amount.

@@ -459,7 +459,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO_518
                         Dim Ref_Qna_half As Double = (Base_Impuesto * Ref_Q_Sm)
                         varTMP(0) = mTRABAJADOR.SueldoDiario / 8 * 2 * Horas
                         'NO SUPERA EL PISO DE 1 SALARIO MIN. '
-                        If mTRABAJADOR.SueldoDiario <= MOD_GLOBAL.gPARAMS02.SalarioMinimoDf Then
+                        If mTRABAJADOR.SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                             varTMP(1) = varTMP(0)
                             varTMP(3) = varTMP(0)
                         Else
@@ -521,7 +521,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO_518
                         ' accumulator check.
                         varTMP(0) = mTRABAJADOR.SueldoDiario / 7 * 2 * Horas
                         'NO SUPERA EL PISO DE 1 SALARIO MIN. '
-                        If mTRABAJADOR.SueldoDiario <= MOD_GLOBAL.gPARAMS02.SalarioMinimoDf Then
+                        If mTRABAJADOR.SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                             varTMP(1) = varTMP(0)
                             varTMP(3) = varTMP(0)
                         Else

@@ -78,7 +78,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
                 ' Only the first character of Modo_Operacion is checked. If it is not "A", every
                 ' earning, tax, deduction and provision step is skipped, but the totals at the end
                 ' still run over whatever mCONCEPTOS already holds.
-                If Mid(MOD_GLOBAL.gPARAMS02.Modo_Operacion, 1, 1) = "A" Then
+                If Mid(gPARAMS02.Modo_Operacion, 1, 1) = "A" Then
 
                     'SUELDO 
                     p_01_Sueldo(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS, "N")
@@ -219,7 +219,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
                             ' With ISR table "99" the projection mode picks the tax method. There
                             ' is no Case Else, so a mode other than 1, 2 or 3 computes no ISR at
                             ' all and gives no error.
-                            Select Case MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                            Select Case gPARAMS02.ISPTProyectaPeriodo
                                 Case 1
                                     d_51_ISPT_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                                 Case 2
@@ -386,7 +386,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
                 If mCONCEPTOS("30").Reglamento = 80 Then
                     ' The projection mode works as in regular payroll. A value outside 1 to 3
                     ' computes no ISR.
-                    Select Case MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                    Select Case gPARAMS02.ISPTProyectaPeriodo
                         Case 1
                             d_51_ISPT_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                         Case 2
@@ -432,7 +432,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
     ''' Savings fund payout run. It has no ISR step and no Else branch: if CalcularNomina is False,
     ''' nothing is written for the worker, not even the not-calculated step used by the other runs.
     ''' </summary>
-    Public Sub ProcesarCalculoFondoAhorro(mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoFondoAhorro
+    Public Sub ProcesarCalculoFondoAhorro(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoFondoAhorro
         Try
 
             If mTRABAJADOR.CalcularNomina Then
@@ -465,7 +465,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
     ''' Profit-sharing run. ISR always uses the PTU rule below, whatever the rule number on the
     ''' concept. The taxable total (c_PGR1) is not built in this run.
     ''' </summary>
-    Public Sub ProcesarCalculoPTU(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoPTU
+    Public Sub ProcesarCalculoPTU(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoPTU
         Try
             If mTRABAJADOR.CalcularNomina Then
 
@@ -508,7 +508,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
     ''' value means no ISR. There is no Else branch, so workers with CalcularNomina False are left
     ''' untouched.
     ''' </summary>
-    Public Sub ProcesarCalculoPeriodoEspecial(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoPeriodoEspecial
+    Public Sub ProcesarCalculoPeriodoEspecial(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoPeriodoEspecial
         Try
             If mTRABAJADOR.CalcularNomina Then
 
@@ -530,7 +530,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
                     If mPERIODO.Tabla_Ispt.Trim = "99" Then
                         ' Same ISR table and projection mode rules as regular payroll. A mode
                         ' outside 1 to 3 computes no ISR.
-                        Select Case MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                        Select Case gPARAMS02.ISPTProyectaPeriodo
                             Case 1
                                 d_51_ISPT_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                             Case 2
@@ -563,7 +563,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
     End Sub
 
 
-    Public Sub ProcesarCalculoContingencia(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoContingencia
+    Public Sub ProcesarCalculoContingencia(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.ProcesarCalculoContingencia
         Try
 
             If mTRABAJADOR.CalcularNomina Then
@@ -574,7 +574,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
         End Try
     End Sub
 
-    Public Sub ProcesarCalculoEspecial2(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoEspecial2
+    Public Sub ProcesarCalculoEspecial2(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.ProcesarCalculoEspecial2
         Try
 
             If mTRABAJADOR.CalcularNomina Then

@@ -9,12 +9,12 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
     ''' DPXP. Unlike the other counts here, this one runs whatever gPARAMS02.PagoVigencia holds, and
     ''' no cap by period type applies.
     ''' </summary>
-    Public Overridable Function c_DPXP_DiasPermisoPaternidad(ByVal mTRABAJADOR As LORVAVEX.Nomina.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.Nomina.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Overridable Function c_DPXP_DiasPermisoPaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             'Busca dias de permiso paternidad para el trabajador                  
             Dim _TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
-            Dim _CONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim _PERIODO As LORVAVEX.Nomina.CLS_PERIODO = mPERIODO
+            Dim _CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
+            Dim _PERIODO As CLS_PERIODO = mPERIODO
             Dim cFiltro As String
             Dim wINICIO As DateTime
             Dim wFIN As DateTime
@@ -75,11 +75,11 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
     ''' into DINCAP. DIASM and DIAST below repeat the same steps for clasificacion 'M' and 'T', so
     ''' keep all three in step if the window or the caps change.
     ''' </summary>
-    Public Overridable Function c_DINCAP_DiasIncapacidadEG(ByVal mTRABAJADOR As LORVAVEX.Nomina.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.Nomina.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Overridable Function c_DINCAP_DiasIncapacidadEG(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             Dim _TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
-            Dim _CONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim _PERIODO As LORVAVEX.Nomina.CLS_PERIODO = mPERIODO
+            Dim _CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
+            Dim _PERIODO As CLS_PERIODO = mPERIODO
             Dim cFiltro As String
             Dim wINICIO As DateTime
             Dim wFIN As DateTime
@@ -127,11 +127,11 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
     ''' Counts maternity disability days (clasificacion 'M') into DIASM, with the same window, guard
     ''' and caps as c_DINCAP.
     ''' </summary>
-    Public Overridable Function c_DIASM_DiasIncapacidadMaternidad(ByVal mTRABAJADOR As LORVAVEX.Nomina.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.Nomina.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Overridable Function c_DIASM_DiasIncapacidadMaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             Dim _TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
-            Dim _CONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim _PERIODO As LORVAVEX.Nomina.CLS_PERIODO = mPERIODO
+            Dim _CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
+            Dim _PERIODO As CLS_PERIODO = mPERIODO
             Dim cFiltro As String
             Dim wINICIO As DateTime
             Dim wFIN As DateTime
@@ -170,11 +170,11 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
     ''' Counts work-injury disability days (clasificacion 'T') into DIAST, with the same window,
     ''' guard and caps as c_DINCAP.
     ''' </summary>
-    Public Overridable Function c_DIAST_DiasIncapacidadRT(ByVal mTRABAJADOR As LORVAVEX.Nomina.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.Nomina.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Overridable Function c_DIAST_DiasIncapacidadRT(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             Dim _TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
-            Dim _CONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim _PERIODO As LORVAVEX.Nomina.CLS_PERIODO = mPERIODO
+            Dim _CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
+            Dim _PERIODO As CLS_PERIODO = mPERIODO
             Dim cFiltro As String
             Dim wINICIO As DateTime
             Dim wFIN As DateTime
@@ -213,11 +213,11 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
     ''' Counts tipo 'O' rows in gdtFALTAS into DIASO. DIASO, DIASP, DIASR and DIASS share this
     ''' pattern and the same cap.
     ''' </summary>
-    Public Overridable Function c_DIASO_DiasPermisoSolidario(ByVal mTRABAJADOR As LORVAVEX.Nomina.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.Nomina.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Overridable Function c_DIASO_DiasPermisoSolidario(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             Dim _TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
-            Dim _CONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim _PERIODO As LORVAVEX.Nomina.CLS_PERIODO = mPERIODO
+            Dim _CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
+            Dim _PERIODO As CLS_PERIODO = mPERIODO
             Dim cFiltro As String
             Dim wINICIO As DateTime
             Dim wFIN As DateTime
@@ -266,11 +266,11 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
     ''' Counts unpaid leave days (tipo 'P' in gdtFALTAS) into DIASP, with the same window, guard and
     ''' cap as c_DIASO.
     ''' </summary>
-    Public Overridable Function c_DIASP_DiasPermisoSinSueldo(ByVal mTRABAJADOR As LORVAVEX.Nomina.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.Nomina.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Overridable Function c_DIASP_DiasPermisoSinSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             Dim _TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
-            Dim _CONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim _PERIODO As LORVAVEX.Nomina.CLS_PERIODO = mPERIODO
+            Dim _CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
+            Dim _PERIODO As CLS_PERIODO = mPERIODO
             Dim cFiltro As String
             Dim wINICIO As DateTime
             Dim wFIN As DateTime
@@ -313,11 +313,11 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
     ''' Counts tardiness (tipo 'R' in gdtFALTAS) into DIASR. Each row counts as one, capped like
     ''' c_DIASO.
     ''' </summary>
-    Public Overridable Function c_DIASR_DiasRetardo(ByVal mTRABAJADOR As LORVAVEX.Nomina.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.Nomina.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Overridable Function c_DIASR_DiasRetardo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             Dim _TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
-            Dim _CONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim _PERIODO As LORVAVEX.Nomina.CLS_PERIODO = mPERIODO
+            Dim _CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
+            Dim _PERIODO As CLS_PERIODO = mPERIODO
             Dim cFiltro As String
             Dim wINICIO As DateTime
             Dim wFIN As DateTime
@@ -359,11 +359,11 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
     ''' Counts suspension days (tipo 'S' in gdtFALTAS) into DIASS, with the same window, guard and
     ''' cap as c_DIASO.
     ''' </summary>
-    Public Overridable Function c_DIASS_DiasSuspendido(ByVal mTRABAJADOR As LORVAVEX.Nomina.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.Nomina.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Overridable Function c_DIASS_DiasSuspendido(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             Dim _TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
-            Dim _CONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim _PERIODO As LORVAVEX.Nomina.CLS_PERIODO = mPERIODO
+            Dim _CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
+            Dim _PERIODO As CLS_PERIODO = mPERIODO
             Dim cFiltro As String
             Dim wINICIO As DateTime
             Dim wFIN As DateTime
@@ -410,11 +410,11 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
     ''' must run after the functions that fill DIASF, DIASO, DIASP, DIASR and DIASS for this worker,
     ''' or it adds values left from before.
     ''' </summary>
-    Public Overridable Function c_DAUS_DiasDeAusentismos(ByVal mTRABAJADOR As LORVAVEX.Nomina.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.Nomina.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Overridable Function c_DAUS_DiasDeAusentismos(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             Dim _TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
-            Dim _CONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim _PERIODO As LORVAVEX.Nomina.CLS_PERIODO = mPERIODO
+            Dim _CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
+            Dim _PERIODO As CLS_PERIODO = mPERIODO
             Dim cFiltro As String
             Dim wINICIO As DateTime
             Dim wFIN As DateTime
@@ -454,15 +454,15 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
     ''' writes only DPE Total, so Cap1 is left as it was. It always uses the period dates and
     ''' ignores the cut setting, the last movement date and PagoVigencia. It is not Overridable.
     ''' </summary>
-    Public Function c_DPE_DiasPermisoEspecial(ByVal mTRABAJADOR As LORVAVEX.Nomina.CLS_TRABAJADORc, _
-                                         ByVal mPERIODO As LORVAVEX.Nomina.CLS_PERIODO, _
-                                         ByVal mCONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS, _
+    Public Function c_DPE_DiasPermisoEspecial(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                         ByVal mPERIODO As CLS_PERIODO, _
+                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                          ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                          ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                          ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object
         Dim _TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
-        Dim _CONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-        Dim _PERIODO As LORVAVEX.Nomina.CLS_PERIODO = mPERIODO
+        Dim _CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
+        Dim _PERIODO As CLS_PERIODO = mPERIODO
 
         Dim cantidad As Integer = 0
 
@@ -499,11 +499,11 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
     ''' Counts paid leave days (tipo 'C' in gdtAUSENTISMOSc) into DIASC. Only Total is written, so
     ''' Cap1 keeps its prior value, and no cap applies.
     ''' </summary>
-    Public Overridable Function c_DIASC_DiasPermisoConSueldo(ByVal mTRABAJADOR As LORVAVEX.Nomina.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.Nomina.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Overridable Function c_DIASC_DiasPermisoConSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             Dim _TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
-            Dim _CONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim _PERIODO As LORVAVEX.Nomina.CLS_PERIODO = mPERIODO
+            Dim _CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
+            Dim _PERIODO As CLS_PERIODO = mPERIODO
             Dim cFiltro As String
             Dim wINICIO As DateTime
             Dim wFIN As DateTime
@@ -545,11 +545,11 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
     ''' Counts rest days (tipo 'D' in gdtAUSENTISMOSc) into DDESC. As with DIASC, only Total is
     ''' written and no cap applies.
     ''' </summary>
-    Public Overridable Function c_DDESC_DiasDeDescanso(ByVal mTRABAJADOR As LORVAVEX.Nomina.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.Nomina.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Overridable Function c_DDESC_DiasDeDescanso(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             Dim _TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
-            Dim _CONCEPTOS As LORVAVEX.Nomina.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim _PERIODO As LORVAVEX.Nomina.CLS_PERIODO = mPERIODO
+            Dim _CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
+            Dim _PERIODO As CLS_PERIODO = mPERIODO
             Dim cFiltro As String
             Dim wINICIO As DateTime
             Dim wFIN As DateTime

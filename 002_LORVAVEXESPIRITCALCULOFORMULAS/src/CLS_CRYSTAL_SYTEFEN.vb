@@ -17,7 +17,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
                                 ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                 ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION, _
-                                ByVal modo As String) Implements I_FORMULARIO.p_01_Sueldo
+                                ByVal modo As String) 'Implements I_FORMULARIO.p_01_Sueldo
 
         Try
             With mTRABAJADOR
@@ -87,7 +87,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02_SeptimoDia
+                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02_SeptimoDia
 
         Try
             With mCONCEPTOS.Item("02")
@@ -109,7 +109,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
                 Else
                     ' The match is exact and case-sensitive. Any value other than "NO" takes the
                     ' SEPD Total, not its Cap1.
-                    If Cn.gPARAMS02.PagoVigencia = "NO" Then
+                    If gPARAMS02.PagoVigencia = "NO" Then
                         .Cap1 = mCONCEPTOS("SEPD").Cap1
                     Else
                         .Cap1 = mCONCEPTOS("SEPD").Total
@@ -134,7 +134,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
                                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                       ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                       ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                      ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02A_FaltaInjust
+                                      ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02A_FaltaInjust
 
         Try
             With mCONCEPTOS.Item("02A")
@@ -181,7 +181,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02B_IncapEG
+                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02B_IncapEG
         Try
             With mCONCEPTOS.Item("02B")
                 If .Capturado Then
@@ -216,7 +216,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
                                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                           ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                           ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                          ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02C_IncapMaternidad
+                                          ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02C_IncapMaternidad
         Try
             With mCONCEPTOS.Item("02C")
                 If .Capturado Then
@@ -249,7 +249,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02D_IncapRT
+                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02D_IncapRT
         Try
             With mCONCEPTOS.Item("02D")
                 If .Capturado Then
@@ -285,7 +285,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                            ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                            ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                           ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02E_PermisoSolidario
+                                           ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02E_PermisoSolidario
         Try
             With mCONCEPTOS.Item("02E")
                 If .Capturado Then
@@ -318,7 +318,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
                                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                           ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                           ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                          ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02F_PermisoSSueldo
+                                          ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02F_PermisoSSueldo
         Try
             With mCONCEPTOS.Item("02F")
                 If .Capturado Then
@@ -351,7 +351,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02G_Retardos
+                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02G_Retardos
         Try
             With mCONCEPTOS.Item("02G")
                 If .Capturado Then
@@ -384,7 +384,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                      ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02H_Suspendido
+                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02H_Suspendido
         Try
             With mCONCEPTOS.Item("02H")
                 If .Capturado Then
@@ -419,7 +419,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                          ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                          ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                         ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02I_PermisoCSueldo
+                                         ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02I_PermisoCSueldo
         Try
             With mCONCEPTOS.Item("02I")
                 If .Capturado Then
@@ -453,7 +453,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                             ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                             ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02P_PermisoPaternidad
+                                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02P_PermisoPaternidad
         Try
             With mCONCEPTOS.Item("02P")
                 If .Capturado Then
@@ -487,7 +487,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_03_Comisiones
+                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_03_Comisiones
         Try
             With mCONCEPTOS
                 ' When not captured, Total keeps whatever value the concept already held; it is
@@ -510,7 +510,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
                                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                        ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                        ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                       ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_04_CuartosExtras
+                                       ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_04_CuartosExtras
 
         Dim mDATOS As New Data.DataTable
 
@@ -528,7 +528,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
                             If (mCONCEPTOS.Item("04").Cap1) <> 0 Then
                                 ' Cap1 is a room count priced at the CuartosExtras parameter.
                                 ' Example: 3 rooms at 150 gives 450.
-                                mCONCEPTOS.Item("04").Total = mCONCEPTOS.Item("04").Cap1 * Cn.gPARAMS02.CuartosExtras
+                                mCONCEPTOS.Item("04").Total = mCONCEPTOS.Item("04").Cap1 * gPARAMS02.CuartosExtras
                             ElseIf (mCONCEPTOS.Item("04").Cap2) <> 0 Then
                                 mCONCEPTOS.Item("04").Total = mCONCEPTOS.Item("04").Cap2
                             Else
@@ -539,8 +539,8 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
                                                                       mTRABAJADOR.Clave.Trim, _
                                                                       .FechaInicial, _
                                                                       .FechaFinal, _
-                                                                      Cn.gPARAMS02.CuartosExtras, _
-                                                                      Cn.gPARAMS02.ClaveFormulario.ToUpper.Trim)
+                                                                      gPARAMS02.CuartosExtras, _
+                                                                      gPARAMS02.ClaveFormulario.ToUpper.Trim)
                             ' Only the first row is read, and DBNull columns count as 0. An empty
                             ' table sets both Cap1 and Total to 0.
                             If Not (mDATOS Is Nothing) Then
@@ -574,7 +574,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
                                         ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                         ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION, _
-                                        ByVal Operacion As String) Implements I_FORMULARIO.p_05_DiasPendientes
+                                        ByVal Operacion As String) 'Implements I_FORMULARIO.p_05_DiasPendientes
         Try
             With mCONCEPTOS
                 ' Both totals are reset first, so every path below that assigns nothing leaves the
@@ -658,7 +658,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                            ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                            ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                           ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_06_RembolsoInfonavit
+                                           ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_06_RembolsoInfonavit
         Try
             With mCONCEPTOS
                 ' When not captured, the existing Total is kept. In either case the whole amount

@@ -36,10 +36,10 @@ Partial Public Class CLS_CRYSTAL_TORTANOR
                 ' Authorized Sundays in Cap2 are paid before the exclusion lists and rest-day
                 ' checks below, so none of those can block them. Example: 2 Sundays × daily
                 ' wage 400 × premium factor 0.25 = 200.
-                xCONCEPTOS.Item("19").Total = xCONCEPTOS.Item("19").Cap2 * xTRABAJADOR.SueldoDiario * LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PrimaDominical
+                xCONCEPTOS.Item("19").Total = xCONCEPTOS.Item("19").Cap2 * xTRABAJADOR.SueldoDiario * gPARAMS02.PrimaDominical
                 ' The exempt limit is one daily UMA or one daily minimum wage for each Sunday,
                 ' chosen by the concept's Exento_UMA flag.
-                mcSMG = IIf(xCONCEPTOS.Item("19").Exento_UMA, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                mcSMG = IIf(xCONCEPTOS.Item("19").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
                 ' Example: a daily limit of 100 and 2 Sundays exempt 200. A total of 250
                 ' leaves 50 taxable, while a total of 180 is fully exempt.
@@ -65,18 +65,18 @@ Partial Public Class CLS_CRYSTAL_TORTANOR
             ' Each list is matched with commas around the key, so "1" does not match "12". The
             ' parameter must therefore start and end with a comma, or its first and last
             ' entries never match.
-            If InStr(LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.NoPagaPrimaDominicalTT, "," + xTRABAJADOR.TipoTrabajador.Trim + ",") <> 0 Then
+            If InStr(gPARAMS02.NoPagaPrimaDominicalTT, "," + xTRABAJADOR.TipoTrabajador.Trim + ",") <> 0 Then
                 ' Clearing Capturado marks the concept as not captured for this worker.
                 xCONCEPTOS.Item("19").Capturado = False
                 GoTo SALE
             End If
 
-            If InStr(LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.NoPagaPrimaDominicalDepto, "," + xTRABAJADOR.ClaveDepartamento.Trim + ",") <> 0 Then
+            If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, "," + xTRABAJADOR.ClaveDepartamento.Trim + ",") <> 0 Then
                 xCONCEPTOS.Item("19").Capturado = False
                 GoTo SALE
             End If
 
-            If InStr(LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.NoPagaPrimaDominicalPuesto, "," + xTRABAJADOR.ClavePuesto.Trim + ",") <> 0 Then
+            If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, "," + xTRABAJADOR.ClavePuesto.Trim + ",") <> 0 Then
                 xCONCEPTOS.Item("19").Capturado = False
                 GoTo SALE
             End If
@@ -89,11 +89,11 @@ Partial Public Class CLS_CRYSTAL_TORTANOR
             End If
 
             ' Same formula as the Cap2 path, using Cap1 as the count of Sundays.
-            xCONCEPTOS.Item("19").Total = xCONCEPTOS.Item("19").Cap1 * xTRABAJADOR.SueldoDiario * LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PrimaDominical
+            xCONCEPTOS.Item("19").Total = xCONCEPTOS.Item("19").Cap1 * xTRABAJADOR.SueldoDiario * gPARAMS02.PrimaDominical
 
             mcSMG = IIf(xCONCEPTOS.Item("19").Exento_UMA, _
-                   LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario, _
-                   LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                   gPARAMS02.UMA_Diario, _
+                   gPARAMS02.SalarioMinimoDf)
 
             If xCONCEPTOS.Item("19").Total > (mcSMG * xCONCEPTOS.Item("19").Cap1) Then
                 xCONCEPTOS.Item("EX19").Total = (mcSMG * xCONCEPTOS.Item("19").Cap1)
@@ -251,8 +251,8 @@ SALE:
             ' The exempt limit is 15 days of daily UMA or daily minimum wage. Example: 15 ×
             ' 100 = 1500.
             mcSMG = IIf(xCONCEPTOS.Item("21").Exento_UMA, _
-                        LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario * 15, _
-                        LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15)
+                        gPARAMS02.UMA_Diario * 15, _
+                        gPARAMS02.SalarioMinimoDf * 15)
 
             If xCONCEPTOS.Item("21").Capturado Then
                 If xCONCEPTOS.Item("21").Cap1 <> 0 Then
@@ -320,8 +320,8 @@ SALE:
             xCONCEPTOSANUALES = mCONCEPTOSANUALES
 
             mcSMG = IIf(xCONCEPTOS.Item("21").Exento_UMA, _
-                        LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario * 15, _
-                        LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15)
+                        gPARAMS02.UMA_Diario * 15, _
+                        gPARAMS02.SalarioMinimoDf * 15)
 
 
             If xCONCEPTOS.Item("21").Capturado Then
@@ -436,8 +436,8 @@ SALE:
             xCONCEPTOSANUALES = mCONCEPTOSANUALES
 
             mcSMG = IIf(xCONCEPTOS.Item("21").Exento_UMA, _
-                        LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario * 15, _
-                        LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15)
+                        gPARAMS02.UMA_Diario * 15, _
+                        gPARAMS02.SalarioMinimoDf * 15)
 
             Dim t_fch_ingreso As Date
             ' FechaAlta is used when FechaIngreso holds Date.MinValue.
@@ -580,8 +580,8 @@ SALE:
             xCONCEPTOSANUALES = mCONCEPTOSANUALES
 
             mcSMG = IIf(xCONCEPTOS.Item("21").Exento_UMA, _
-                        LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario * 15, _
-                        LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15)
+                        gPARAMS02.UMA_Diario * 15, _
+                        gPARAMS02.SalarioMinimoDf * 15)
 
             '----------------------------------
             If xCONCEPTOS.Item("21").Capturado = True Or xCONCEPTOS.Item("21").Cap3 <> 0 Then
@@ -710,7 +710,7 @@ SALE:
             Dim El_Total As Double
             ' The exempt limit is 30 days of UMA or minimum wage per year, reduced by EX30
             ' already accumulated. Example: 30 × 100 = 3000 with 1000 accumulated leaves 2000.
-            El_Total = IIf(mCONCEPTOS.Item("30").Exento_UMA, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario * 30, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 30)
+            El_Total = IIf(mCONCEPTOS.Item("30").Exento_UMA, gPARAMS02.UMA_Diario * 30, gPARAMS02.SalarioMinimoDf * 30)
 
             ' The values are compared as text, so a limit that has already been used up
             ' exactly yields zero instead of a leftover from rounding.

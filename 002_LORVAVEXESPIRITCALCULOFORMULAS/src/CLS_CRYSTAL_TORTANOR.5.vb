@@ -21,7 +21,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR
                 ' This day count from DiasProyecta is the divisor and multiplier for
                 ' projecting to a month. If it is zero, the projections produce Infinity or
                 ' NaN rather than an exception.
-                Dim sueldoDiario As Double = MOD_GLOBAL.gPARAMS02.DiasProyecta
+                Dim sueldoDiario As Double = gPARAMS02.DiasProyecta
 
                 Dim diasTrabajados As Double
                 Dim diasAcumulados As Double
@@ -297,7 +297,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR
 
     Public Overridable Function d_51_ISPT_ProyectaSUBSMen(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal Operacion As String)
         Try
-            Call LORVAVEX.ESPIRIT.CALCULO.MOD_FUNCIONES.CalculaISRNominaIncisoCMixto(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, Operacion)
+            Call MOD_FUNCIONES.CalculaISRNominaIncisoCMixto(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, Operacion)
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show("d_51_ISPT_ProyectaSUBSMen: " & ex.Message)
         End Try
@@ -305,7 +305,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR
 
     Public Overridable Function d_51_ISPT_SegunTabla(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
-            Call LORVAVEX.ESPIRIT.CALCULO.MOD_FUNCIONES.CalculaISRNominaSegunTabla(mTRABAJADOR, mPERIODO, mCONCEPTOS)
+            Call MOD_FUNCIONES.CalculaISRNominaSegunTabla(mTRABAJADOR, mPERIODO, mCONCEPTOS)
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show("d_51_ISPT_SegunTabla : " & ex.Message)
         End Try

@@ -53,7 +53,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR
     ''' Housing loan repayment. Capture wins. Tipo_mov_infonavit = 1 forces 0. Loan types 1 to 4 are
     ''' computed. Any other type leaves Total as it was.
     ''' </summary>
-    Public Function d_56_CreditoInfonavit(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As MODELO.CLS_TIEMPoEXTRA_COLLECTION)
+    Public Function d_56_CreditoInfonavit(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Try
             Dim mMontoFicha As Double = 0
             Dim mVSM As Double

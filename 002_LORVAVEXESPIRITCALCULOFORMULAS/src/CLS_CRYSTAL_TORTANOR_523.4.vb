@@ -36,12 +36,12 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
                             Dim wPagoEstPagoM As Double
                             Dim wPagoEstFaltasM As Double
                             'codigo nuevo siempre al mes anterior mes en curso y los dias del periodo
-                            wDiasPagoM = mCONCEPTOS.TB_CONCEPTOs("DVIG").Total + mCONCEPTOS.TB_CONCEPTOs("SEPD").Total + mCONCEPTOS.TB_CONCEPTOs("DPEND").Total + mCONCEPTOS.TB_CONCEPTOs("DVAC").Total + mCONCEPTOS.TB_CONCEPTOs("DIASC").Total
+                            wDiasPagoM = mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("SEPD").Total + mCONCEPTOS.Item("DPEND").Total + mCONCEPTOS.Item("DVAC").Total + mCONCEPTOS.Item("DIASC").Total
                             ' Holds the current period's paid days
                             ' (DVIG+SEPD+DPEND+DVAC+DIASC) less DAUS. It is both the
                             ' projection divisor and the day count used to bring monthly
                             ' amounts back to this period.
-                            wFaltasM = wDiasPagoM - mCONCEPTOS.TB_CONCEPTOs("DAUS").Total
+                            wFaltasM = wDiasPagoM - mCONCEPTOS.Item("DAUS").Total
                             ' The bang lookups resolve against the innermost With, mANUALES,
                             ' so these are month-to-date accumulations from earlier periods,
                             ' not this period's values.
@@ -52,9 +52,9 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
 
 #End Region
 
-                            If (mCONCEPTOS.TB_CONCEPTOs("PGR1").Total + mCONCEPTOS.TB_CONCEPTOs("PSGR").Total) > 0 Then
+                            If (mCONCEPTOS.Item("PGR1").Total + mCONCEPTOS.Item("PSGR").Total) > 0 Then
                                 If mPERIODO.IsMesFin Then
-                                    wPGR1 = IIf(wFaltasM > 0, ![PGR1].AcumuladoMensual + mCONCEPTOS.TB_CONCEPTOs("PGR1").Total + ![PSGR].AcumuladoMensual + mCONCEPTOS.TB_CONCEPTOs("PSGR").Total, 0)
+                                    wPGR1 = IIf(wFaltasM > 0, ![PGR1].AcumuladoMensual + mCONCEPTOS.Item("PGR1").Total + ![PSGR].AcumuladoMensual + mCONCEPTOS.Item("PSGR").Total, 0)
                                 Else
                                     ' Off month end the base is projected to a month:
                                     ' month-to-date plus current base, divided by this
@@ -62,14 +62,14 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
                                     ' 7,500 over 15 days with a factor of 30.4 gives 15,200.
                                     ' When wFaltasM is 0 or less the base is 0, so there is no
                                     ' division by zero.
-                                    wPGR1 = IIf(wFaltasM > 0, (![PGR1].AcumuladoMensual + mCONCEPTOS.TB_CONCEPTOs("PGR1").Total + ![PSGR].AcumuladoMensual + mCONCEPTOS.TB_CONCEPTOs("PSGR").Total) / wFaltasM * FACTOR_DIAS_PROYECTADO, 0)
+                                    wPGR1 = IIf(wFaltasM > 0, (![PGR1].AcumuladoMensual + mCONCEPTOS.Item("PGR1").Total + ![PSGR].AcumuladoMensual + mCONCEPTOS.Item("PSGR").Total) / wFaltasM * FACTOR_DIAS_PROYECTADO, 0)
 
                                 End If
                                 ' A captured PGR1 replaces both the concept total and the
                                 ' base, and it is used as a monthly base with no projection.
-                                If mCONCEPTOS.TB_CONCEPTOs("PGR1").Capturado Then
-                                    mCONCEPTOS.TB_CONCEPTOs("PGR1").Total = mCONCEPTOS.TB_CONCEPTOs("PGR1").Cap1
-                                    wPGR1 = mCONCEPTOS.TB_CONCEPTOs("PGR1").Total
+                                If mCONCEPTOS.Item("PGR1").Capturado Then
+                                    mCONCEPTOS.Item("PGR1").Total = mCONCEPTOS.Item("PGR1").Cap1
+                                    wPGR1 = mCONCEPTOS.Item("PGR1").Total
                                 End If
                                 Dim ti113 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(wPGR1)
                                 Dim ti114 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(wPGR1)
@@ -94,16 +94,16 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
                                     ' period's days. E.g. 2,110.72 / 30.4 * 15 = 1,041.47.
                                     WISR = WISR / FACTOR_DIAS_PROYECTADO * wFaltasM
                                 End If
-                                mCONCEPTOS.TB_CONCEPTOs("IMP1").Total = WISR
+                                mCONCEPTOS.Item("IMP1").Total = WISR
                                 ' The computed tax is written first and a capture then
                                 ' replaces it. The subsidy and the 51/51A split below use
                                 ' whichever value is left.
-                                If mCONCEPTOS.TB_CONCEPTOs("IMP1").Capturado Then
-                                    mCONCEPTOS.TB_CONCEPTOs("IMP1").Total = mCONCEPTOS.TB_CONCEPTOs("IMP1").Cap1
+                                If mCONCEPTOS.Item("IMP1").Capturado Then
+                                    mCONCEPTOS.Item("IMP1").Total = mCONCEPTOS.Item("IMP1").Cap1
                                 End If
                                 ' SUBS is always zeroed here; the subsidy is carried only in
                                 ' CRED.
-                                mCONCEPTOS.TB_CONCEPTOs("SUBS").Total = 0
+                                mCONCEPTOS.Item("SUBS").Total = 0
                                 WSUBSIDIO = ti115.CuotaFija
                                 If mPERIODO.IsMesFin Then
                                     WSUBSIDIO = WSUBSIDIO - ![CRED].AcumuladoMensual
@@ -115,16 +115,16 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
                                     WSUBSIDIO = WSUBSIDIO / FACTOR_DIAS_PROYECTADO * wFaltasM
                                 End If
 
-                                mCONCEPTOS.TB_CONCEPTOs("CRED").Total = WSUBSIDIO
-                                If mCONCEPTOS.TB_CONCEPTOs("CRED").Capturado Then
-                                    mCONCEPTOS.TB_CONCEPTOs("CRED").Total = mCONCEPTOS.TB_CONCEPTOs("CRED").Cap1
+                                mCONCEPTOS.Item("CRED").Total = WSUBSIDIO
+                                If mCONCEPTOS.Item("CRED").Capturado Then
+                                    mCONCEPTOS.Item("CRED").Total = mCONCEPTOS.Item("CRED").Cap1
                                 End If
 
 
                             Else
-                                mCONCEPTOS.TB_CONCEPTOs("IMP1").Total = 0
-                                mCONCEPTOS.TB_CONCEPTOs("SUBS").Total = 0
-                                mCONCEPTOS.TB_CONCEPTOs("CRED").Total = 0
+                                mCONCEPTOS.Item("IMP1").Total = 0
+                                mCONCEPTOS.Item("SUBS").Total = 0
+                                mCONCEPTOS.Item("CRED").Total = 0
 
                             End If
 
@@ -132,20 +132,20 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
                             ' A positive net (tax minus subsidy) goes to 51 and a negative one
                             ' to 51A as a negative amount. When it is exactly zero neither
                             ' branch runs, and 51 and 51A keep their previous totals.
-                            wImp1Cred = mCONCEPTOS.TB_CONCEPTOs("IMP1").Total - mCONCEPTOS.TB_CONCEPTOs("CRED").Total
+                            wImp1Cred = mCONCEPTOS.Item("IMP1").Total - mCONCEPTOS.Item("CRED").Total
                             If wImp1Cred > 0 Then
-                                mCONCEPTOS.TB_CONCEPTOs("51").Total = wImp1Cred
-                                mCONCEPTOS.TB_CONCEPTOs("51A").Total = 0
+                                mCONCEPTOS.Item("51").Total = wImp1Cred
+                                mCONCEPTOS.Item("51A").Total = 0
 
                             ElseIf wImp1Cred < 0 Then
 
-                                mCONCEPTOS.TB_CONCEPTOs("51").Total = 0
-                                mCONCEPTOS.TB_CONCEPTOs("51A").Total = wImp1Cred
+                                mCONCEPTOS.Item("51").Total = 0
+                                mCONCEPTOS.Item("51A").Total = wImp1Cred
 
                             End If
                             'Devolucion de Subsidio cuando se genere ISR=0 siempre y cuando sea mes fin
                             Dim WDiasMes As Double
-                            If mPERIODO.IsMesFin And mCONCEPTOS.TB_CONCEPTOs("PERC").Total > 0 Then
+                            If mPERIODO.IsMesFin And mCONCEPTOS.Item("PERC").Total > 0 Then
 
                                 WDiasMes = DateTime.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial)) 'Dias del Mes
                                 Dim wTotalDiasPagados As Double
@@ -153,8 +153,8 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
                                 ' Unlike wDiasPagoM, DIASC is not counted here. DINCAP is
                                 ' subtracted by its absolute value, so a stored sign does not
                                 ' matter.
-                                wTotalDiasPagados = wTotalDiasPagados + (mCONCEPTOS.TB_CONCEPTOs("DVIG").Total + mCONCEPTOS.TB_CONCEPTOs("SEPD").Total + mCONCEPTOS.TB_CONCEPTOs("DPEND").Total + mCONCEPTOS.TB_CONCEPTOs("DVAC").Total)
-                                wTotalDiasPagados = wTotalDiasPagados - (mCONCEPTOS.TB_CONCEPTOs("DAUS").Total + IIf(mCONCEPTOS.TB_CONCEPTOs("DINCAP").Total < 0, mCONCEPTOS.TB_CONCEPTOs("DINCAP").Total * -1, mCONCEPTOS.TB_CONCEPTOs("DINCAP").Total))
+                                wTotalDiasPagados = wTotalDiasPagados + (mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("SEPD").Total + mCONCEPTOS.Item("DPEND").Total + mCONCEPTOS.Item("DVAC").Total)
+                                wTotalDiasPagados = wTotalDiasPagados - (mCONCEPTOS.Item("DAUS").Total + IIf(mCONCEPTOS.Item("DINCAP").Total < 0, mCONCEPTOS.Item("DINCAP").Total * -1, mCONCEPTOS.Item("DINCAP").Total))
 
                                 'sumamos mes actual con el historial
                                 wTotalDiasPagados = wTotalDiasPagados + (![DVIG].AcumuladoMensual +
@@ -170,33 +170,33 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
                                 ' refunded in 800. 51A carries the subsidy prorated over the
                                 ' month's paid days, e.g. CRED 400 in a 31-day month with 25
                                 ' days paid gives -322.58.
-                                If mTRABAJADOR.Aplica_Dev_ISR And mCONCEPTOS.TB_CONCEPTOs("IMP1").Total < 0 Then
-                                    mCONCEPTOS.TB_CONCEPTOs("800").Total = mCONCEPTOS.TB_CONCEPTOs("IMP1").Total * -1
-                                    mCONCEPTOS.TB_CONCEPTOs("51").Total = 0
-                                    mCONCEPTOS.TB_CONCEPTOs("51A").Total = mCONCEPTOS.TB_CONCEPTOs("CRED").Total / WDiasMes * wTotalDiasPagados * -1
-                                    If mCONCEPTOS.TB_CONCEPTOs("PERC").Total <= 0 Then
-                                        mCONCEPTOS.TB_CONCEPTOs("IMP1").Total = 0
-                                        mCONCEPTOS.TB_CONCEPTOs("CRED").Total = 0
-                                        mCONCEPTOS.TB_CONCEPTOs("800").Total = 0
+                                If mTRABAJADOR.Aplica_Dev_ISR And mCONCEPTOS.Item("IMP1").Total < 0 Then
+                                    mCONCEPTOS.Item("800").Total = mCONCEPTOS.Item("IMP1").Total * -1
+                                    mCONCEPTOS.Item("51").Total = 0
+                                    mCONCEPTOS.Item("51A").Total = mCONCEPTOS.Item("CRED").Total / WDiasMes * wTotalDiasPagados * -1
+                                    If mCONCEPTOS.Item("PERC").Total <= 0 Then
+                                        mCONCEPTOS.Item("IMP1").Total = 0
+                                        mCONCEPTOS.Item("CRED").Total = 0
+                                        mCONCEPTOS.Item("800").Total = 0
                                     End If
-                                ElseIf Not mTRABAJADOR.Aplica_Dev_ISR And mCONCEPTOS.TB_CONCEPTOs("IMP1").Total < 0 Then
-                                    mCONCEPTOS.TB_CONCEPTOs("IMP1").Total = 0
-                                    mCONCEPTOS.TB_CONCEPTOs("CRED").Total = 0
-                                    mCONCEPTOS.TB_CONCEPTOs("51").Total = 0
-                                    mCONCEPTOS.TB_CONCEPTOs("51A").Total = 0
+                                ElseIf Not mTRABAJADOR.Aplica_Dev_ISR And mCONCEPTOS.Item("IMP1").Total < 0 Then
+                                    mCONCEPTOS.Item("IMP1").Total = 0
+                                    mCONCEPTOS.Item("CRED").Total = 0
+                                    mCONCEPTOS.Item("51").Total = 0
+                                    mCONCEPTOS.Item("51A").Total = 0
                                 End If
                             End If
 
                             ' Captures are applied last so they override every computed value
                             ' above. If both 51 and 51A are captured, 51A wins because it runs
                             ' second and clears 51.
-                            If mCONCEPTOS.TB_CONCEPTOs("51").Capturado Then
-                                mCONCEPTOS.TB_CONCEPTOs("51").Total = mCONCEPTOS.TB_CONCEPTOs("51").Cap1
-                                mCONCEPTOS.TB_CONCEPTOs("51A").Total = 0
+                            If mCONCEPTOS.Item("51").Capturado Then
+                                mCONCEPTOS.Item("51").Total = mCONCEPTOS.Item("51").Cap1
+                                mCONCEPTOS.Item("51A").Total = 0
                             End If
-                            If mCONCEPTOS.TB_CONCEPTOs("51A").Capturado Then
-                                mCONCEPTOS.TB_CONCEPTOs("51").Total = 0
-                                mCONCEPTOS.TB_CONCEPTOs("51A").Total = mCONCEPTOS.TB_CONCEPTOs("51A").Cap1
+                            If mCONCEPTOS.Item("51A").Capturado Then
+                                mCONCEPTOS.Item("51").Total = 0
+                                mCONCEPTOS.Item("51A").Total = mCONCEPTOS.Item("51A").Cap1
                             End If
 
                         End With
@@ -238,75 +238,75 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
                                 WDiasProyecta = 1
                             End If
 
-                            If mCONCEPTOS.TB_CONCEPTOs("PGR1").Capturado Then
-                                mCONCEPTOS.TB_CONCEPTOs("PGR1").Total = mCONCEPTOS.TB_CONCEPTOs("PGR1").Cap1
-                                wPGR1 = mCONCEPTOS.TB_CONCEPTOs("PGR1").Total
+                            If mCONCEPTOS.Item("PGR1").Capturado Then
+                                mCONCEPTOS.Item("PGR1").Total = mCONCEPTOS.Item("PGR1").Cap1
+                                wPGR1 = mCONCEPTOS.Item("PGR1").Total
                             Else
                                 ' Monthly base = current base times remaining periods plus
                                 ' month-to-date, e.g. 3,000 * 3 + 3,000 = 12,000.
-                                wPGR1 = mCONCEPTOS.TB_CONCEPTOs("PGR1").Total * WDiasProyecta + ![PGR1].AcumuladoMensual
+                                wPGR1 = mCONCEPTOS.Item("PGR1").Total * WDiasProyecta + ![PGR1].AcumuladoMensual
 
                             End If
 
                             ' Tests the PGR1 total after any capture, not the projected base.
-                            If mCONCEPTOS.TB_CONCEPTOs("PGR1").Total > 0 Then
+                            If mCONCEPTOS.Item("PGR1").Total > 0 Then
 
                                 Dim ti113 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(wPGR1)
                                 Dim ti114 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(wPGR1)
                                 Dim ti115 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos115(wPGR1)
 
-                                If mCONCEPTOS.TB_CONCEPTOs("IMP1").Capturado Then
-                                    mCONCEPTOS.TB_CONCEPTOs("IMP1").Total = mCONCEPTOS.TB_CONCEPTOs("IMP1").Cap1
+                                If mCONCEPTOS.Item("IMP1").Capturado Then
+                                    mCONCEPTOS.Item("IMP1").Total = mCONCEPTOS.Item("IMP1").Cap1
                                 Else
                                     fTABLA_INFERIOR = ti113.LimiteInferior
                                     fCUOTA_FIJA = ti113.CuotaFija
                                     fTASA_EXEDENTE = ti113.Excedente / 100
 
                                     WISPT = (wPGR1 - fTABLA_INFERIOR) * fTASA_EXEDENTE + fCUOTA_FIJA
-                                    mCONCEPTOS.TB_CONCEPTOs("IMP1").Total = (WISPT - ![IMP1].AcumuladoMensual)
+                                    mCONCEPTOS.Item("IMP1").Total = (WISPT - ![IMP1].AcumuladoMensual)
 
                                 End If
 
-                                If mCONCEPTOS.TB_CONCEPTOs("CRED").Capturado Then
-                                    mCONCEPTOS.TB_CONCEPTOs("CRED").Total = mCONCEPTOS.TB_CONCEPTOs("CRED").Cap1
+                                If mCONCEPTOS.Item("CRED").Capturado Then
+                                    mCONCEPTOS.Item("CRED").Total = mCONCEPTOS.Item("CRED").Cap1
                                 Else
                                     TotalCreditoSalario = ti115.CuotaFija
-                                    mCONCEPTOS.TB_CONCEPTOs("CRED").Total = (TotalCreditoSalario - ![CRED].AcumuladoMensual)
+                                    mCONCEPTOS.Item("CRED").Total = (TotalCreditoSalario - ![CRED].AcumuladoMensual)
 
                                 End If
                                 ' The remaining month tax and subsidy are split evenly over
                                 ' the remaining periods. Captured IMP1 and CRED values are
                                 ' divided here too.
-                                mCONCEPTOS.TB_CONCEPTOs("IMP1").Total = mCONCEPTOS.TB_CONCEPTOs("IMP1").Total / WDiasProyecta
-                                mCONCEPTOS.TB_CONCEPTOs("CRED").Total = mCONCEPTOS.TB_CONCEPTOs("CRED").Total / WDiasProyecta
+                                mCONCEPTOS.Item("IMP1").Total = mCONCEPTOS.Item("IMP1").Total / WDiasProyecta
+                                mCONCEPTOS.Item("CRED").Total = mCONCEPTOS.Item("CRED").Total / WDiasProyecta
                             Else
-                                mCONCEPTOS.TB_CONCEPTOs("IMP1").Total = 0
-                                mCONCEPTOS.TB_CONCEPTOs("CRED").Total = 0
-                                mCONCEPTOS.TB_CONCEPTOs("SUBS").Total = 0
+                                mCONCEPTOS.Item("IMP1").Total = 0
+                                mCONCEPTOS.Item("CRED").Total = 0
+                                mCONCEPTOS.Item("SUBS").Total = 0
                             End If
 
                             Dim wImp1Cred As Double
-                            wImp1Cred = mCONCEPTOS.TB_CONCEPTOs("IMP1").Total - mCONCEPTOS.TB_CONCEPTOs("CRED").Total
+                            wImp1Cred = mCONCEPTOS.Item("IMP1").Total - mCONCEPTOS.Item("CRED").Total
                             If wImp1Cred > 0 Then
-                                mCONCEPTOS.TB_CONCEPTOs("51").Total = wImp1Cred
-                                mCONCEPTOS.TB_CONCEPTOs("51A").Total = 0
+                                mCONCEPTOS.Item("51").Total = wImp1Cred
+                                mCONCEPTOS.Item("51A").Total = 0
 
                             ElseIf wImp1Cred < 0 Then
 
-                                mCONCEPTOS.TB_CONCEPTOs("51").Total = 0
-                                mCONCEPTOS.TB_CONCEPTOs("51A").Total = wImp1Cred
+                                mCONCEPTOS.Item("51").Total = 0
+                                mCONCEPTOS.Item("51A").Total = wImp1Cred
 
                             End If
 
-                            If mCONCEPTOS.TB_CONCEPTOs("51").Capturado Then
-                                mCONCEPTOS.TB_CONCEPTOs("51").Total = mCONCEPTOS.TB_CONCEPTOs("51").Cap1
-                                mCONCEPTOS.TB_CONCEPTOs("51A").Total = 0
+                            If mCONCEPTOS.Item("51").Capturado Then
+                                mCONCEPTOS.Item("51").Total = mCONCEPTOS.Item("51").Cap1
+                                mCONCEPTOS.Item("51A").Total = 0
                             End If
                             ' Applied after the 51 capture, so a captured 51A clears 51 and
                             ' wins.
-                            If mCONCEPTOS.TB_CONCEPTOs("51A").Capturado Then
-                                mCONCEPTOS.TB_CONCEPTOs("51A").Total = mCONCEPTOS.TB_CONCEPTOs("51A").Cap1
-                                mCONCEPTOS.TB_CONCEPTOs("51").Total = 0
+                            If mCONCEPTOS.Item("51A").Capturado Then
+                                mCONCEPTOS.Item("51A").Total = mCONCEPTOS.Item("51A").Cap1
+                                mCONCEPTOS.Item("51").Total = 0
                             End If
 
                         End With
@@ -348,9 +348,9 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
     Function d_51C_ISR_INDEM_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION, mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object
         Try
             With mCONCEPTOS
-                If .TB_CONCEPTOs("51C").Capturado Then .TB_CONCEPTOs("51C").Total = .TB_CONCEPTOs("51C").Cap1
-                .TB_CONCEPTOs("51C").Exento = 0
-                .TB_CONCEPTOs("51C").Gravado = 0
+                If .Item("51C").Capturado Then .Item("51C").Total = .Item("51C").Cap1
+                .Item("51C").Exento = 0
+                .Item("51C").Gravado = 0
             End With
         Catch ex As Exception
             MessageBox.Show("d_51C_ISR_INDEM_ : " & ex.Message)
@@ -364,9 +364,9 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
     Function d_51D_ISR_AJUSTE_ANUAL_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION, mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object
         Try
             With mCONCEPTOS
-                If .TB_CONCEPTOs("51D").Capturado Then .TB_CONCEPTOs("51D").Total = .TB_CONCEPTOs("51D").Cap1
-                .TB_CONCEPTOs("51D").Exento = 0
-                .TB_CONCEPTOs("51D").Gravado = 0
+                If .Item("51D").Capturado Then .Item("51D").Total = .Item("51D").Cap1
+                .Item("51D").Exento = 0
+                .Item("51D").Gravado = 0
             End With
         Catch ex As Exception
             MessageBox.Show("d_51D_ISR_AJUSTE_ANUAL_ : " & ex.Message)
@@ -410,13 +410,13 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
                 wCorrepondeExen30 = mTRABAJADOR.SueldoDiario * wDiasCorrepondeExen30
                 cISR113.CalculoReglamento113SinSubsEmp_(wCorrepondeExen30)  'ISR SIN subsidio al empleo
 
-                If .TB_CONCEPTOs("30").Reglamento = 86 Then
+                If .Item("30").Reglamento = 86 Then
 
-                    If .TB_CONCEPTOs("51B").Capturado Then
-                        wPERC86_30 = .TB_CONCEPTOs("51B").Cap1
+                    If .Item("51B").Capturado Then
+                        wPERC86_30 = .Item("51B").Cap1
                     Else
                         ' *** 30 ****************************************************************************
-                        wTotal30 = .TB_CONCEPTOs("30").Total - .TB_CONCEPTOs("EX30").Total
+                        wTotal30 = .Item("30").Total - .Item("EX30").Total
                         ' The taxable amount is spread over a year and a 30-day share is
                         ' taken, e.g. 36,500 / 365 * 30 = 3,000.
                         wFactor = wTotal30 / 365 * wDiasCorrepondeExen30
@@ -441,15 +441,15 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
 
                         ' Any non-zero captured 890Z or 590Z cancels the concept 30 part only;
                         ' the 21 and 29 parts are still computed.
-                        If (.TB_CONCEPTOs("890Z").Capturado Or .TB_CONCEPTOs("590Z").Capturado) And (.TB_CONCEPTOs("890Z").Cap1 <> 0 Or .TB_CONCEPTOs("590Z").Cap1 <> 0) Then wPERC86_30 = 0
+                        If (.Item("890Z").Capturado Or .Item("590Z").Capturado) And (.Item("890Z").Cap1 <> 0 Or .Item("590Z").Cap1 <> 0) Then wPERC86_30 = 0
                     End If
                 Else
                     wPERC86_30 = 0
                 End If
 
                 ' *** 21 ****************************************************************************
-                If .TB_CONCEPTOs("21").Reglamento = 86 Then
-                    wTotal86 = .TB_CONCEPTOs("21").Total - .TB_CONCEPTOs("EX21").Total
+                If .Item("21").Reglamento = 86 Then
+                    wTotal86 = .Item("21").Total - .Item("EX21").Total
                     wFactor = wTotal86 / 365 * wDiasCorrepondeExen30
                     wISRDif = wCorrepondeExen30 + wFactor
 
@@ -468,9 +468,9 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
                 End If
 
                 ' *** 29 ****************************************************************************
-                If .TB_CONCEPTOs("29").Reglamento = 86 Then
+                If .Item("29").Reglamento = 86 Then
                     ' For concept 29 the full total is taxed; no exempt amount is subtracted.
-                    wTotal86 = .TB_CONCEPTOs("29").Total
+                    wTotal86 = .Item("29").Total
                     wFactor = wTotal86 / 365 * wDiasCorrepondeExen30
                     wISRDif = wCorrepondeExen30 + wFactor
 
@@ -490,23 +490,23 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
                     wPERC86_29 = 0
                 End If
 
-                If .TB_CONCEPTOs("51B").Capturado Then
-                    .TB_CONCEPTOs("51B").Total = .TB_CONCEPTOs("51B").Cap1
+                If .Item("51B").Capturado Then
+                    .Item("51B").Total = .Item("51B").Cap1
                 Else
-                    .TB_CONCEPTOs("51B").Total = wPERC86_30 + wPERC86_21 + wPERC86_29
+                    .Item("51B").Total = wPERC86_30 + wPERC86_21 + wPERC86_29
                     ' Negative results are floored at 0. A captured 51B is taken as entered,
                     ' without the floor.
-                    If .TB_CONCEPTOs("51B").Total < 0 Then .TB_CONCEPTOs("51B").Total = 0
+                    If .Item("51B").Total < 0 Then .Item("51B").Total = 0
                 End If
 
                 ' In special periods that are not IsEspecial2, the ordinary withholding
                 ' concepts are zeroed so only 51B applies. This holds only if the regular
                 ' withholding formulas do not run afterwards.
                 If mPERIODO.IsEspecial And Not mPERIODO.IsEspecial2 Then
-                    .TB_CONCEPTOs("51A").Total = 0
-                    .TB_CONCEPTOs("51").Total = 0
-                    .TB_CONCEPTOs("IMP1").Total = 0
-                    .TB_CONCEPTOs("CRED").Total = 0
+                    .Item("51A").Total = 0
+                    .Item("51").Total = 0
+                    .Item("IMP1").Total = 0
+                    .Item("CRED").Total = 0
                 End If
             End With
         Catch ex As Exception
@@ -525,21 +525,21 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
 
         Try
             Dim wC51D_890Z As CLS_CONCEPTO
-            wC51D_890Z = mCONCEPTOS.TB_CONCEPTOs("51D")
+            wC51D_890Z = mCONCEPTOS.Item("51D")
             If wC51D_890Z.Capturado Then
                 If wC51D_890Z.Cap1 <> 0 Then
                     If wC51D_890Z.Cap1 < 0 Then
-                        mCONCEPTOS.TB_CONCEPTOs("890Z").Total = wC51D_890Z.Cap1 * -1
+                        mCONCEPTOS.Item("890Z").Total = wC51D_890Z.Cap1 * -1
                     ElseIf wC51D_890Z.Cap1 > 0 Then
-                        mCONCEPTOS.TB_CONCEPTOs("590Z").Total = wC51D_890Z.Cap1
+                        mCONCEPTOS.Item("590Z").Total = wC51D_890Z.Cap1
                     End If
                 End If
-                mCONCEPTOS.TB_CONCEPTOs("51D").Cap1 = 0
-                mCONCEPTOS.TB_CONCEPTOs("51D").Cap2 = 0
-                mCONCEPTOS.TB_CONCEPTOs("51D").Cap3 = 0
-                mCONCEPTOS.TB_CONCEPTOs("51D").Total = 0
-                mCONCEPTOS.TB_CONCEPTOs("51D").Exento = 0
-                mCONCEPTOS.TB_CONCEPTOs("51D").Capturado = False
+                mCONCEPTOS.Item("51D").Cap1 = 0
+                mCONCEPTOS.Item("51D").Cap2 = 0
+                mCONCEPTOS.Item("51D").Cap3 = 0
+                mCONCEPTOS.Item("51D").Total = 0
+                mCONCEPTOS.Item("51D").Exento = 0
+                mCONCEPTOS.Item("51D").Capturado = False
             End If
         Catch ex As Exception
             MessageBox.Show("d_51D_AjusteAnualIspt : " & ex.Message)
@@ -605,27 +605,27 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
 
             ' Both values are the UMA when concept 52 has AplicaUma = "SI", and the minimum
             ' wage otherwise.
-            wUMA_Diario = IIf(wCONCEPTOS.TB_CONCEPTOs("52").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)   'Factor de UMA
-            SalarioMinimoDf = IIf(wCONCEPTOS.TB_CONCEPTOs("52").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)   'Factor de 1 SM
+            wUMA_Diario = IIf(wCONCEPTOS.Item("52").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)   'Factor de UMA
+            SalarioMinimoDf = IIf(wCONCEPTOS.Item("52").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)   'Factor de 1 SM
             Dim wDiasDeFaltasAnt As Integer
             Dim wDiasAFaltarAnt As Integer
             Dim WDiasMes As Integer = DateTime.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial)) 'Dias del Mes
             'obteniendo factores faltantes del primer mes historico
-            wDiasDeFaltasAnt = mANUALES.TB_CONCEPTOs("DAUS").AcumuladoMensual
+            wDiasDeFaltasAnt = mANUALES.Item("DAUS").AcumuladoMensual
             ' Month-to-date absences net of incapacity, DIASM and DIAST days.
-            wDiasDeFaltasAnt = wDiasDeFaltasAnt - (mANUALES.TB_CONCEPTOs("DINCAP").AcumuladoMensual + mANUALES.TB_CONCEPTOs("DIASM").AcumuladoMensual + mANUALES.TB_CONCEPTOs("DIAST").AcumuladoMensual)
+            wDiasDeFaltasAnt = wDiasDeFaltasAnt - (mANUALES.Item("DINCAP").AcumuladoMensual + mANUALES.Item("DIASM").AcumuladoMensual + mANUALES.Item("DIAST").AcumuladoMensual)
             If wDiasCubiertos >= 7 Then wDiasDeFaltasAnt = wDiasDeFaltasAnt - 7 Else wDiasDeFaltasAnt = 0
 
             'cuantos dias a faltar del mes actual
-            wDiasAFaltarAnt = mCONCEPTOS.TB_CONCEPTOs("DAUS").Total
-            wDiasAFaltarAnt = wDiasAFaltarAnt - (mCONCEPTOS.TB_CONCEPTOs("DINCAP").Total + mCONCEPTOS.TB_CONCEPTOs("DIASM").Total + mCONCEPTOS.TB_CONCEPTOs("DIAST").Total)
+            wDiasAFaltarAnt = mCONCEPTOS.Item("DAUS").Total
+            wDiasAFaltarAnt = wDiasAFaltarAnt - (mCONCEPTOS.Item("DINCAP").Total + mCONCEPTOS.Item("DIASM").Total + mCONCEPTOS.Item("DIAST").Total)
             wDiasDif = wDiasDeFaltasAnt + wDiasAFaltarAnt
             ' Negative net absences are floored at 0.
             wDiasDif = IIf(wDiasDif < 0, 0, wDiasDif)
 
 
             'dias cotizados en el imss, periodo actual sujeto a modificacion
-            _dias_base_ = mCONCEPTOS.TB_CONCEPTOs("DVIG").Total + mCONCEPTOS.TB_CONCEPTOs("DPEND").Total
+            _dias_base_ = mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("DPEND").Total
 
             Dim wDiasPagoEstabilizado As Integer = 0
 
@@ -636,22 +636,22 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
                 wDiasPagoEstabilizado = 1
             End If
 
-            With mCONCEPTOS.TB_CONCEPTOs("52")
+            With mCONCEPTOS.Item("52")
                 'agregamos 1 dia para el imss por el pago de estabilizados
                 _dias_base_ = _dias_base_ + wDiasPagoEstabilizado
 
                 ' The first three day factors deduct incapacity and DIASM/DIAST days. The last
                 ' two also deduct the net absence days of the current period. All five are
                 ' floored at 0 below.
-                wFactorEnfermedadM = _dias_base_ - (mCONCEPTOS.TB_CONCEPTOs("DINCAP").Total + mCONCEPTOS.TB_CONCEPTOs("DIASM").Total + mCONCEPTOS.TB_CONCEPTOs("DIAST").Total)
+                wFactorEnfermedadM = _dias_base_ - (mCONCEPTOS.Item("DINCAP").Total + mCONCEPTOS.Item("DIASM").Total + mCONCEPTOS.Item("DIAST").Total)
 
-                wFactorPagosCero = _dias_base_ - (mCONCEPTOS.TB_CONCEPTOs("DINCAP").Total + mCONCEPTOS.TB_CONCEPTOs("DIASM").Total + mCONCEPTOS.TB_CONCEPTOs("DIAST").Total)
+                wFactorPagosCero = _dias_base_ - (mCONCEPTOS.Item("DINCAP").Total + mCONCEPTOS.Item("DIASM").Total + mCONCEPTOS.Item("DIAST").Total)
 
-                wFactorPagosEspecie = _dias_base_ - (mCONCEPTOS.TB_CONCEPTOs("DINCAP").Total + mCONCEPTOS.TB_CONCEPTOs("DIASM").Total + mCONCEPTOS.TB_CONCEPTOs("DIAST").Total)
+                wFactorPagosEspecie = _dias_base_ - (mCONCEPTOS.Item("DINCAP").Total + mCONCEPTOS.Item("DIASM").Total + mCONCEPTOS.Item("DIAST").Total)
 
-                wFactorRiesgoTrabajo = _dias_base_ - wDiasAFaltarAnt - (mCONCEPTOS.TB_CONCEPTOs("DINCAP").Total + mCONCEPTOS.TB_CONCEPTOs("DIASM").Total + mCONCEPTOS.TB_CONCEPTOs("DIAST").Total)
+                wFactorRiesgoTrabajo = _dias_base_ - wDiasAFaltarAnt - (mCONCEPTOS.Item("DINCAP").Total + mCONCEPTOS.Item("DIASM").Total + mCONCEPTOS.Item("DIAST").Total)
 
-                wFactorGuarderiati = _dias_base_ - wDiasAFaltarAnt - (mCONCEPTOS.TB_CONCEPTOs("DINCAP").Total + mCONCEPTOS.TB_CONCEPTOs("DIASM").Total + mCONCEPTOS.TB_CONCEPTOs("DIAST").Total)
+                wFactorGuarderiati = _dias_base_ - wDiasAFaltarAnt - (mCONCEPTOS.Item("DINCAP").Total + mCONCEPTOS.Item("DIASM").Total + mCONCEPTOS.Item("DIAST").Total)
 
 
                 wFactorEnfermedadM = IIf(wFactorEnfermedadM < 0, 0, wFactorEnfermedadM)
@@ -667,7 +667,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
                     If .Cap1 <> 0 Then
                         .Total = .Cap1
 
-                        mCONCEPTOS.TB_CONCEPTOs("DNOM").Total += .Cap1
+                        mCONCEPTOS.Item("DNOM").Total += .Cap1
                     Else
                         If .Cap2 <> 0 Then
                             .Total = .Cap2
@@ -683,13 +683,13 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
                     ' method returns at once; 52A is left unchanged. This test always uses the
                     ' minimum wage, even when AplicaUma is "SI".
                     If wTRABAJADOR.SueldoDiario < gPARAMS02.SalarioMinimoDf * 1.0452 Then
-                        wCONCEPTOS.TB_CONCEPTOs("52").Total = 0
+                        wCONCEPTOS.Item("52").Total = 0
                         Exit Function
                     End If
 
-                    wSDIVariable = (wCONCEPTOS.TB_CONCEPTOs("DVAC").Total * wCONCEPTOS.TB_CONCEPTOs("21").Total + wCONCEPTOS.TB_CONCEPTOs("30").Total) / 365
+                    wSDIVariable = (wCONCEPTOS.Item("DVAC").Total * wCONCEPTOS.Item("21").Total + wCONCEPTOS.Item("30").Total) / 365
 
-                    wSDISDIVariable = (wCONCEPTOS.TB_CONCEPTOs("10").Total + wCONCEPTOS.TB_CONCEPTOs("19").Total + wCONCEPTOS.TB_CONCEPTOs("18").Total + wCONCEPTOS.TB_CONCEPTOs("17").Total + wCONCEPTOS.TB_CONCEPTOs("45").Total) / _dias_base_
+                    wSDISDIVariable = (wCONCEPTOS.Item("10").Total + wCONCEPTOS.Item("19").Total + wCONCEPTOS.Item("18").Total + wCONCEPTOS.Item("17").Total + wCONCEPTOS.Item("45").Total) / _dias_base_
                     _sdi = wTRABAJADOR.SueldoIntegrado
 
                     'tabla de cotizaciones patronales
@@ -736,8 +736,8 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
                     If wCuotExed < 0 Then wCuotExed = 0
 
                     'Totalizamos las cuotas
-                    wCONCEPTOS.TB_CONCEPTOs("52").Total = wCuotExed + wCuotPatnl + wCuotRiesgo + wIVSM + CuotPatnlVar
-                    wCONCEPTOS.TB_CONCEPTOs("52A").Total = wIVSM + CuotPatnlVar
+                    wCONCEPTOS.Item("52").Total = wCuotExed + wCuotPatnl + wCuotRiesgo + wIVSM + CuotPatnlVar
+                    wCONCEPTOS.Item("52A").Total = wIVSM + CuotPatnlVar
 #End Region
 
                 End If
@@ -758,9 +758,9 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
     Function d_53A_CUOTA_SIND_EXTRAORD_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION, mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object
         Try
             With mCONCEPTOS
-                If .TB_CONCEPTOs("53A").Capturado Then .TB_CONCEPTOs("53A").Total = .TB_CONCEPTOs("53A").Cap1
-                .TB_CONCEPTOs("53A").Exento = 0
-                .TB_CONCEPTOs("53A").Gravado = 0
+                If .Item("53A").Capturado Then .Item("53A").Total = .Item("53A").Cap1
+                .Item("53A").Exento = 0
+                .Item("53A").Gravado = 0
             End With
         Catch ex As Exception
             MessageBox.Show("d_53A_CUOTA_SIND_EXTRAORD_ : " & ex.Message)
@@ -778,18 +778,18 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
         Try
             With mCONCEPTOS
                 With mPERIODO
-                    If mCONCEPTOS.TB_CONCEPTOs("54").Capturado Then
-                        mCONCEPTOS.TB_CONCEPTOs("54").Total = mCONCEPTOS.TB_CONCEPTOs("54").Cap1
-                        mCONCEPTOS.TB_CONCEPTOs("54A").Total = mCONCEPTOS.TB_CONCEPTOs("54").Cap1
+                    If mCONCEPTOS.Item("54").Capturado Then
+                        mCONCEPTOS.Item("54").Total = mCONCEPTOS.Item("54").Cap1
+                        mCONCEPTOS.Item("54A").Total = mCONCEPTOS.Item("54").Cap1
                     Else
-                        If mCONCEPTOS.TB_CONCEPTOs("54").Capturado Then
-                            mCONCEPTOS.TB_CONCEPTOs("54").Total = mCONCEPTOS.TB_CONCEPTOs("54").Cap1
-                            mCONCEPTOS.TB_CONCEPTOs("54A").Total = mCONCEPTOS.TB_CONCEPTOs("54").Cap1
+                        If mCONCEPTOS.Item("54").Capturado Then
+                            mCONCEPTOS.Item("54").Total = mCONCEPTOS.Item("54").Cap1
+                            mCONCEPTOS.Item("54A").Total = mCONCEPTOS.Item("54").Cap1
                         Else
-                            mCONCEPTOS.TB_CONCEPTOs("54").Total = mCONCEPTOS.TB_CONCEPTOs("42").Total
-                            mCONCEPTOS.TB_CONCEPTOs("54A").Total = mCONCEPTOS.TB_CONCEPTOs("42").Total
-                            If mSALDOS.TB_CONCEPTOs("54") IsNot Nothing Then mCONCEPTOS.TB_CONCEPTOs("54").Saldo = mSALDOS.TB_CONCEPTOs("54").Saldo
-                            If mSALDOS.TB_CONCEPTOs("54A") IsNot Nothing Then mCONCEPTOS.TB_CONCEPTOs("54A").Saldo = mSALDOS.TB_CONCEPTOs("54A").Saldo
+                            mCONCEPTOS.Item("54").Total = mCONCEPTOS.Item("42").Total
+                            mCONCEPTOS.Item("54A").Total = mCONCEPTOS.Item("42").Total
+                            If mSALDOS.TB_CONCEPTOs("54") IsNot Nothing Then mCONCEPTOS.Item("54").Saldo = mSALDOS.TB_CONCEPTOs("54").Saldo
+                            If mSALDOS.TB_CONCEPTOs("54A") IsNot Nothing Then mCONCEPTOS.Item("54A").Saldo = mSALDOS.TB_CONCEPTOs("54A").Saldo
                         End If
                     End If
                 End With

@@ -14,13 +14,13 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
   ''' recounts unless the value was entered by hand. Results go only into CONCEPTOS; the function
   ''' itself always returns Nothing.
   ''' </summary>
-  Public Overridable Function c_DPXP_DiasPermisoPaternidad(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+  Public Overridable Function c_DPXP_DiasPermisoPaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                            ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                            ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) _
                                                            As Object
     Try
 
-      Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+      Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
       Dim CONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
       Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
       Dim contador_registros As Integer = 0
@@ -81,13 +81,13 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
   ''' Counts sickness incapacity days (tipo 'I', clasificacion 'E') in gdtINCAPACIDADES, with caps
   ''' by period category.
   ''' </summary>
-  Public Overridable Function c_DINCAP_DiasIncapacidadEG(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+  Public Overridable Function c_DINCAP_DiasIncapacidadEG(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                          ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                          ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) _
                                                          As Object
     Try
 
-      Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+      Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
       Dim CONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
       Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
       Dim contador_registros As Integer = 0
@@ -162,13 +162,13 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
   ''' Same rules as c_DINCAP_DiasIncapacidadEG, but counts maternity incapacity rows (clasificacion
   ''' 'M'), with the same 6 and 15 caps.
   ''' </summary>
-  Public Overridable Function c_DIASM_DiasIncapacidadMaternidad(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+  Public Overridable Function c_DIASM_DiasIncapacidadMaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                                 ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                                 ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) _
                                                                 As Object
     Try
 
-      Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+      Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
       Dim CONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
       Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
       Dim contador_registros As Integer = 0
@@ -229,13 +229,13 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
   ''' Same rules as c_DINCAP_DiasIncapacidadEG, but counts work-accident incapacity rows
   ''' (clasificacion 'T'), with the same 6 and 15 caps.
   ''' </summary>
-  Public Overridable Function c_DIAST_DiasIncapacidadRT(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+  Public Overridable Function c_DIAST_DiasIncapacidadRT(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                         ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) _
                                                         As Object
     Try
 
-      Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+      Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
       Dim CONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
       Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
       Dim contador_registros As Integer = 0
@@ -297,12 +297,12 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
   ''' Counts solidarity-leave rows (tipo 'O') in gdtFALTAS. The result feeds the sum in
   ''' c_DAUS_DiasDeAusentismos.
   ''' </summary>
-  Public Overridable Function c_DIASO_DiasPermisoSolidario(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+  Public Overridable Function c_DIASO_DiasPermisoSolidario(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                            ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                            ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) _
                                                            As Object
     Try
-      Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+      Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
       Dim CONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
       Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
       Dim contador_registros As Integer = 0
@@ -361,12 +361,12 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
   ''' Counts unpaid-permit rows (tipo 'P') in gdtFALTAS, capped at 6 for payroll type "1". The
   ''' result feeds c_DAUS_DiasDeAusentismos.
   ''' </summary>
-  Public Overridable Function c_DIASP_DiasPermisoSinSueldo(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+  Public Overridable Function c_DIASP_DiasPermisoSinSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                            ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                            ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) _
                                                            As Object
     Try
-      Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+      Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
       Dim CONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
       Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
       Dim contador_registros As Integer = 0
@@ -424,12 +424,12 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
   ''' Counts late-arrival rows (tipo 'R') in gdtFALTAS, capped at 6 for payroll type "1". The result
   ''' feeds c_DAUS_DiasDeAusentismos.
   ''' </summary>
-  Public Overridable Function c_DIASR_DiasRetardo(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+  Public Overridable Function c_DIASR_DiasRetardo(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                   ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                   ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) _
                                                   As Object
     Try
-      Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+      Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
       Dim CONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
       Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
       Dim contador_registros As Integer = 0
@@ -487,12 +487,12 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
   ''' Counts suspension rows (tipo 'S') in gdtFALTAS, capped at 6 for payroll type "1". The result
   ''' feeds c_DAUS_DiasDeAusentismos.
   ''' </summary>
-  Public Overridable Function c_DIASS_DiasSuspendido(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+  Public Overridable Function c_DIASS_DiasSuspendido(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                      ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                      ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) _
                                                      As Object
     Try
-      Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+      Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
       Dim CONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
       Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
       Dim contador_registros As Integer = 0
@@ -551,12 +551,12 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
   ''' DIASP, DIASR and DIASS have been set in the same run, or it adds stale or empty values. It has
   ''' no Capturado check, so when PagoVigencia is "NO" both fields are always overwritten.
   ''' </summary>
-  Public Overridable Function c_DAUS_DiasDeAusentismos(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+  Public Overridable Function c_DAUS_DiasDeAusentismos(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                        ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                        ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) _
                                                        As Object
     Try
-      Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+      Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
       Dim CONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
       Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
       Dim contador_registros As Integer = 0
@@ -609,15 +609,15 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
   ''' PagoVigencia, the cut-off setting and FechaUltimoMov, and always uses the period's
   ''' FechaInicial to FechaFinal.
   ''' </summary>
-  Public Function c_DPE_DiasPermisoEspecial(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+  Public Function c_DPE_DiasPermisoEspecial(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                             ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                             ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                             ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                            ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                            ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION) _
+                                            ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) _
                                             As Object
     Try
-      Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+      Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
       Dim CONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
       Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
       Dim dtTable As DataTable
@@ -660,12 +660,12 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
   ''' Counts paid-permit rows (tipo 'C') in gdtAUSENTISMOSc, with no cap. It is not part of the sum
   ''' in c_DAUS_DiasDeAusentismos.
   ''' </summary>
-  Public Overridable Function c_DIASC_DiasPermisoConSueldo(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+  Public Overridable Function c_DIASC_DiasPermisoConSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                            ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                            ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) _
                                                            As Object
     Try
-      Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+      Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
       Dim CONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
       Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
       Dim contador_registros As Integer = 0
@@ -719,12 +719,12 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
   ''' Counts rest-day rows (tipo 'D') in gdtAUSENTISMOSc, with no cap. Only Total is written, and
   ''' only when PagoVigencia is "NO".
   ''' </summary>
-  Public Overridable Function c_DDESC_DiasDeDescanso(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+  Public Overridable Function c_DDESC_DiasDeDescanso(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                      ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                      ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS) _
                                                      As Object
     Try
-      Dim TRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+      Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
       Dim CONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
       Dim PERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
       Dim contador_registros As Integer = 0

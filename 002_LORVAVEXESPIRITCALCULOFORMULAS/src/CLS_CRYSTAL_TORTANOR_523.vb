@@ -12,7 +12,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
     ''' is a fixed amount used only when Cap1 is zero. When not captured, the day count comes
     ''' from the DVIG total. The whole amount is taxable.
     ''' </summary>
-    Public Function p_01_Sueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION, ByVal modo As String) Implements I_FORMULARIO.p_01_Sueldo
+    Public Function p_01_Sueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION, ByVal modo As String) 'Implements I_FORMULARIO.p_01_Sueldo
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -59,7 +59,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
     ''' as the SEPD total. Otherwise the days come from SEPD: its Cap1 when
     ''' gPARAMS02.PagoVigencia is "NO", its Total in every other case.
     ''' </summary>
-    Public Function p_02_SeptimoDia(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02_SeptimoDia
+    Public Function p_02_SeptimoDia(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02_SeptimoDia
         Try
             With mCONCEPTOS.Item("02")
                 If .Capturado Then
@@ -98,7 +98,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
     ''' Unjustified-absence deduction "02A". Captured Cap1 is days, Cap2 is an amount. The
     ''' captured result always ends at zero or below.
     ''' </summary>
-    Public Function p_02A_FaltaInjust(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02A_FaltaInjust
+    Public Function p_02A_FaltaInjust(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02A_FaltaInjust
         Try
             With mCONCEPTOS.Item("02A")
                 If .Capturado Then
@@ -136,7 +136,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
     ''' Sick-leave deduction "02B". It follows the same rules as p_02A_FaltaInjust, with DINCAP
     ''' as the day counter.
     ''' </summary>
-    Public Function p_02B_IncapEG(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02B_IncapEG
+    Public Function p_02B_IncapEG(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02B_IncapEG
         Try
             With mCONCEPTOS.Item("02B")
                 If .Capturado Then
@@ -170,7 +170,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
     ''' Maternity-leave deduction "02C". It follows the same rules as p_02A_FaltaInjust, with
     ''' DIASM as the day counter.
     ''' </summary>
-    Public Function p_02C_IncapMaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02C_IncapMaternidad
+    Public Function p_02C_IncapMaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02C_IncapMaternidad
         Try
             With mCONCEPTOS.Item("02C")
                 If .Capturado Then
@@ -202,7 +202,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
     ''' Work-risk leave deduction "02D". It follows the same rules as p_02A_FaltaInjust, with
     ''' DIAST as the day counter.
     ''' </summary>
-    Public Function p_02D_IncapRT(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02D_IncapRT
+    Public Function p_02D_IncapRT(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02D_IncapRT
         Try
             With mCONCEPTOS.Item("02D")
                 If .Capturado Then
@@ -234,7 +234,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
     ''' Permit deduction "02E". It follows the same rules as p_02A_FaltaInjust, with DIASO as
     ''' the day counter.
     ''' </summary>
-    Public Function p_02E_PermisoSolidario(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02E_PermisoSolidario
+    Public Function p_02E_PermisoSolidario(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02E_PermisoSolidario
         Try
             With mCONCEPTOS.Item("02E")
                 If .Capturado Then
@@ -266,7 +266,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
     ''' Unpaid-permit deduction "02F". It follows the same rules as p_02A_FaltaInjust, with
     ''' DIASP as the day counter.
     ''' </summary>
-    Public Function p_02F_PermisoSSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02F_PermisoSSueldo
+    Public Function p_02F_PermisoSSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02F_PermisoSSueldo
         Try
             With mCONCEPTOS.Item("02F")
                 If .Capturado Then
@@ -298,7 +298,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
     ''' Tardiness deduction "02G". It follows the same rules as p_02A_FaltaInjust, with DIASR as
     ''' the day counter.
     ''' </summary>
-    Public Function p_02G_Retardos(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02G_Retardos
+    Public Function p_02G_Retardos(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02G_Retardos
         Try
             With mCONCEPTOS.Item("02G")
                 If .Capturado Then
@@ -332,7 +332,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
     ''' with, because nothing here negates them.
     ''' </summary>
     Public Function p_02H_Suspendido(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02H_Suspendido
+ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02H_Suspendido
         Try
             With mCONCEPTOS.Item("02H")
                 If .Capturado Then
@@ -363,7 +363,7 @@ ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02H_
     ''' Permit item "02I", with DIASC as the day counter. The captured branch works like
     ''' p_02A_FaltaInjust, including the forced negative sign.
     ''' </summary>
-    Public Function p_02I_PermisoCSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02I_PermisoCSueldo
+    Public Function p_02I_PermisoCSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02I_PermisoCSueldo
         Try
             With mCONCEPTOS.Item("02I")
                 If .Capturado Then
@@ -395,7 +395,7 @@ ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02H_
     ''' Paternity item "02P". It is paid rather than deducted, so captured days and DPXP days
     ''' both give a positive amount at SueldoDiario.
     ''' </summary>
-    Public Function p_02P_PermisoPaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02P_PermisoPaternidad
+    Public Function p_02P_PermisoPaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02P_PermisoPaternidad
         Try
             With mCONCEPTOS.Item("02P")
                 If .Capturado Then
@@ -425,7 +425,7 @@ ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02H_
     ''' Commissions item "03". Cap1 is taken as an amount, not days. When the item is not
     ''' captured, Total keeps whatever value it already held and is fully taxed.
     ''' </summary>
-    Public Function p_03_Comisiones(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_03_Comisiones
+    Public Function p_03_Comisiones(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_03_Comisiones
         Try
             With mCONCEPTOS
                 If .Item("03").Capturado Then
@@ -444,7 +444,7 @@ ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02H_
     ''' each, so 3 rooms at 150 gives 450. Captured Cap2 is a fixed amount. Otherwise cost and
     ''' room count come from CLS_CALCULO.CalculoCuartosExtras for the period dates.
     ''' </summary>
-    Public Function p_04_CuartosExtras(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_04_CuartosExtras
+    Public Function p_04_CuartosExtras(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_04_CuartosExtras
         Dim mTABLA As New DataTable
         Try
             With mCONCEPTOS
@@ -492,7 +492,7 @@ ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02H_
     ''' Pending-days item "05", with the day count in DPEND. A captured DPEND takes precedence,
     ''' then a captured "05". The automatic count runs only when Operacion is "N".
     ''' </summary>
-    Public Function p_05_DiasPendientes(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION, ByVal Operacion As String) Implements I_FORMULARIO.p_05_DiasPendientes
+    Public Function p_05_DiasPendientes(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION, ByVal Operacion As String) 'Implements I_FORMULARIO.p_05_DiasPendientes
         Try
             With mCONCEPTOS
                 ' Both totals are cleared on every call, so any path that sets nothing leaves
@@ -564,7 +564,7 @@ ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_02H_
     ''' Housing-fund refund "06". Captured Cap1 is the amount. When not captured, Total keeps
     ''' its prior value.
     ''' </summary>
-    Public Function p_06_RembolsoInfonavit(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.p_06_RembolsoInfonavit
+    Public Function p_06_RembolsoInfonavit(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_06_RembolsoInfonavit
         Try
             With mCONCEPTOS
                 If .Item("06").Capturado Then

@@ -75,8 +75,8 @@ Partial Public Class CLS_CRYSTAL_VTA
             Dim mA_MANUALES As CLS_COLLECTION_CONCEPTOS
             mA_MANUALES = mANUALES
 
-            FDia = CAGLOBAL.gPARAMS02.UMA_Diario
-            DIMSS_R2 = CAGLOBAL.gPARAMS02.UMA_Diario
+            FDia = gPARAMS02.UMA_Diario
+            DIMSS_R2 = gPARAMS02.UMA_Diario
 
             ' Actual number of days, 28 to 31, in the month where the period starts.
             Dim mes_30 As Integer = DateTime.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
@@ -126,7 +126,7 @@ Partial Public Class CLS_CRYSTAL_VTA
             ' Adds one extra day only when all of these hold: the start month has 31 days, the
             ' category begins with Q or M, the period closes the month, the worker category factor
             ' is "C", and the global PagoConfianza switch is on.
-            If mes_30 = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And mTRABAJADOR1.CategoriaFactor = "C" And CAGLOBAL.gPARAMS02.PagoConfianza = True Then
+            If mes_30 = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And mTRABAJADOR1.CategoriaFactor = "C" And gPARAMS02.PagoConfianza = True Then
                 _pagoConfianza = 1
             End If
 
@@ -172,7 +172,7 @@ Partial Public Class CLS_CRYSTAL_VTA
             Else
                 ' Below the minimum wage times 1.0452 the whole concept is zero, and 52A keeps
                 ' whatever value it already had.
-                If mTRABAJADOR1.SueldoDiario < (CAGLOBAL.gPARAMS02.SalarioMinimoDf * 1.0452) Then
+                If mTRABAJADOR1.SueldoDiario < (gPARAMS02.SalarioMinimoDf * 1.0452) Then
                     Conceptos("52").Total = 0
                 Else
                     pat1 = ((Conceptos("DVAC").Total * Conceptos("21").Total) + Conceptos("30").Total) / 365
@@ -535,7 +535,7 @@ Partial Public Class CLS_CRYSTAL_VTA
 
             _pagoConfianza = 0
             ' Same extra-day rule as in d_52_Imss; it only affects the non-proportional day count.
-            If (Dias_mes = 31) And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And mTRABAJADOR1.CategoriaFactor = "C" And CAGLOBAL.gPARAMS02.PagoConfianza = True Then
+            If (Dias_mes = 31) And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And mTRABAJADOR1.CategoriaFactor = "C" And gPARAMS02.PagoConfianza = True Then
                 _pagoConfianza = 1
             End If
 
@@ -638,7 +638,7 @@ Partial Public Class CLS_CRYSTAL_VTA
                             Dim UMAX As Double
                             ' UMA applies only when Aplica_Uma is exactly "SI"; any other value
                             ' uses the minimum wage.
-                            UMAX = IIf(mTRABAJADOR1.Aplica_Uma = "SI", CAGLOBAL.gPARAMS02.UMA_Diario, CAGLOBAL.gPARAMS02.SalarioMinimoDf)
+                            UMAX = IIf(mTRABAJADOR1.Aplica_Uma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                             ' For example, UMA 100, value 30, 60 days in the bimester and 15 days
                             ' give 100 * 30 * 2 / 60 * 15 = 1500.
                             d56.Total = (UMAX * mTRABAJADOR.ValorCredito * 2 / Periodo.Dias_Bim) * Dias

@@ -9,8 +9,8 @@ Partial Public Class CLS_CRYSTAL_VTA
     '''''''''''''''' CALCULO DE TRABAJADORES MUSICOS  '''''''''''''''''
 
     Public Function d_77_CUOTA_SINDICAL_MUSICOS_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                                 ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                                 ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                                 ByVal mPERIODO As CLS_PERIODO, _
+                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                                  ) As Object
         Try
 
@@ -55,8 +55,8 @@ Partial Public Class CLS_CRYSTAL_VTA
     '''''''''''''''''''''''' CUOTAS '''''''''''''''''''''''''''
 
     Public Function d_78_ESTACIONAMIENTO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                          ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                          ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                          ByVal mPERIODO As CLS_PERIODO, _
+                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                           ) As Object
         Try
 
@@ -75,8 +75,8 @@ Partial Public Class CLS_CRYSTAL_VTA
     End Function
 
     Public Function d_78A_PAGO_BOLETOS_AVION_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                              ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                              ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                              ByVal mPERIODO As CLS_PERIODO, _
+                                              ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                               ) As Object
         Try
 
@@ -92,8 +92,8 @@ Partial Public Class CLS_CRYSTAL_VTA
     End Function
 
     Public Function d_79_AGUINALDO_SINDICATO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                              ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                              ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                              ByVal mPERIODO As CLS_PERIODO, _
+                                              ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                               ) As Object
         Try
 
@@ -108,8 +108,8 @@ Partial Public Class CLS_CRYSTAL_VTA
         End Try
     End Function
     Public Function d_80_AYUDA_PRO_FAMILIAR_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                             ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                             ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                             ByVal mPERIODO As CLS_PERIODO, _
+                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                              ) As Object
         Try
 
@@ -125,8 +125,8 @@ Partial Public Class CLS_CRYSTAL_VTA
     End Function
 
     Public Function d_81_MULTA_SINDICAL_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                         ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                         ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                         ByVal mPERIODO As CLS_PERIODO, _
+                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                          ) As Object
         Try
 
@@ -142,8 +142,8 @@ Partial Public Class CLS_CRYSTAL_VTA
     End Function
 
     Public Function d_82_GASTOS_MEDICOS_MENORES_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                                  ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                                  ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                                  ByVal mPERIODO As CLS_PERIODO, _
+                                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                                   ) As Object
         Try
 
@@ -159,8 +159,8 @@ Partial Public Class CLS_CRYSTAL_VTA
     End Function
 
     Public Function d_83_GASTOS_MEDICOS_MAYORES_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                                  ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                                  ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                                  ByVal mPERIODO As CLS_PERIODO, _
+                                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                                   ) As Object
         Try
 
@@ -176,8 +176,8 @@ Partial Public Class CLS_CRYSTAL_VTA
     End Function
 
     Public Function d_84_DUPLICADO_GAFETE_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                           ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                           ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                           ByVal mPERIODO As CLS_PERIODO, _
+                                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                            ) As Object
         Try
 
@@ -193,8 +193,8 @@ Partial Public Class CLS_CRYSTAL_VTA
     End Function
 
     Public Function d_84A_LITE_SUPPORT_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                        ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                        ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                        ByVal mPERIODO As CLS_PERIODO, _
+                                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                         ) As Object
         Try
 
@@ -210,8 +210,8 @@ Partial Public Class CLS_CRYSTAL_VTA
     End Function
 
     Public Function d_69_NotasConsumo_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                       ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                       ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                       ByVal mPERIODO As CLS_PERIODO, _
+                                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                        ) As Object
         Try
 
@@ -229,8 +229,8 @@ Partial Public Class CLS_CRYSTAL_VTA
     End Function
 
     Public Function d_73_CuotaEMME_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                    ByVal mPERIODO As CLS_PERIODO, _
+                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                     ) As Object
         Try
 
@@ -247,8 +247,8 @@ Partial Public Class CLS_CRYSTAL_VTA
 
     ''''''''''''''''''' HORAS NO LABORADAS''''''''''''
     Public Function d_77_HrsNoLaboradas_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                         ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                         ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                         ByVal mPERIODO As CLS_PERIODO, _
+                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                          ) As Object
         Try
 
@@ -282,8 +282,8 @@ Partial Public Class CLS_CRYSTAL_VTA
     End Function
 
     Public Function d_85_ReposicionTarjetaVales_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                                 ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                                 ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                                 ByVal mPERIODO As CLS_PERIODO, _
+                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                                  ) As Object
         Try
 
@@ -299,8 +299,8 @@ Partial Public Class CLS_CRYSTAL_VTA
     End Function
 
     Public Function d_86_ReposicionTarjetaNomina_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                                  ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                                  ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                                  ByVal mPERIODO As CLS_PERIODO, _
+                                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                                   ) As Object
         Try
 
@@ -316,8 +316,8 @@ Partial Public Class CLS_CRYSTAL_VTA
     End Function
 
     Public Function d_87_FONDO_FIJO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                     ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                     ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                     ByVal mPERIODO As CLS_PERIODO, _
+                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                      ) As Object
         Try
 
@@ -333,8 +333,8 @@ Partial Public Class CLS_CRYSTAL_VTA
     End Function
 
     Public Function d_90_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                             ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                             ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                             ByVal mPERIODO As CLS_PERIODO, _
+                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                              ) As Object
         Try
 
@@ -352,8 +352,8 @@ Partial Public Class CLS_CRYSTAL_VTA
     End Function
 
     Public Function d_91_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                               ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                               ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                               ByVal mPERIODO As CLS_PERIODO, _
+                                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                                ) As Object
         Try
 

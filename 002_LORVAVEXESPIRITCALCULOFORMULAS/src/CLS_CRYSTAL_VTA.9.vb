@@ -5,7 +5,7 @@ Partial Public Class CLS_CRYSTAL_VTA
     ''' Counts work-risk incapacity rows (tipo I, clasificacion T) from gdtINCAPACIDADES into
     ''' DIAST. Results go only into the concept collection; no return value is set.
     ''' </summary>
-    Public Overridable Function c_DIAST_DiasIncapacidadRT(ByVal mTRABAJADOR As Tablas.CLS_TRABAJADORc, ByVal mPERIODO As Tablas.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIAST_DiasIncapacidadRT(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As Tablas.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim DIAST As CLS_COLLECTION_CONCEPTOS
 
         Dim lFECHA_INICIAL_NOMINA As Date
@@ -13,7 +13,7 @@ Partial Public Class CLS_CRYSTAL_VTA
         Dim lNUM_REG As Integer
         Dim DRs() As System.Data.DataRow
         Dim Strs As String
-        Dim Trabajador As Tablas.CLS_TRABAJADORc
+        Dim Trabajador As CLS_TRABAJADORc
         Try
 
             Trabajador = mTRABAJADOR
@@ -84,7 +84,7 @@ Partial Public Class CLS_CRYSTAL_VTA
     ''' Counts rows of tipo O in gdtFALTAS into DIASO. The window follows the absence cutoff
     ''' setting, not the incapacity one.
     ''' </summary>
-    Public Overridable Function c_DIASO_DiasPermisoSolidario(ByVal mTRABAJADOR As Tablas.CLS_TRABAJADORc, ByVal mPERIODO As Tablas.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIASO_DiasPermisoSolidario(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As Tablas.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Dim DIASO As CLS_COLLECTION_CONCEPTOS
 
@@ -93,7 +93,7 @@ Partial Public Class CLS_CRYSTAL_VTA
         Dim lNUM_REG As Integer
         Dim DRs() As System.Data.DataRow
         Dim Strs As String
-        Dim Trabajador As Tablas.CLS_TRABAJADORc
+        Dim Trabajador As CLS_TRABAJADORc
         Try
 
             Trabajador = mTRABAJADOR
@@ -145,7 +145,7 @@ Partial Public Class CLS_CRYSTAL_VTA
     ''' <summary>
     ''' Same rules as DIASO, counting rows of tipo P into DIASP.
     ''' </summary>
-    Public Overridable Function c_DIASP_DiasPermisoSinSueldo(ByVal mTRABAJADOR As Tablas.CLS_TRABAJADORc, ByVal mPERIODO As Tablas.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIASP_DiasPermisoSinSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As Tablas.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Dim DIASP As CLS_COLLECTION_CONCEPTOS
 
@@ -154,7 +154,7 @@ Partial Public Class CLS_CRYSTAL_VTA
         Dim lNUM_REG As Integer
         Dim DRs() As System.Data.DataRow
         Dim Strs As String
-        Dim Trabajador As Tablas.CLS_TRABAJADORc
+        Dim Trabajador As CLS_TRABAJADORc
         Try
             Trabajador = mTRABAJADOR
             DIASP = mCONCEPTOS
@@ -202,7 +202,7 @@ Partial Public Class CLS_CRYSTAL_VTA
     ''' <summary>
     ''' Same rules as DIASO, counting rows of tipo R into DIASR; each row counts as one day.
     ''' </summary>
-    Public Overridable Function c_DIASR_DiasRetardo(ByVal mTRABAJADOR As Tablas.CLS_TRABAJADORc, ByVal mPERIODO As Tablas.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIASR_DiasRetardo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As Tablas.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim DIASR As CLS_COLLECTION_CONCEPTOS
 
         Dim lFECHA_INICIAL_NOMINA As Date
@@ -210,7 +210,7 @@ Partial Public Class CLS_CRYSTAL_VTA
         Dim lNUM_REG As Integer
         Dim DRs() As System.Data.DataRow
         Dim Strs As String
-        Dim Trabajador As Tablas.CLS_TRABAJADORc
+        Dim Trabajador As CLS_TRABAJADORc
         Try
             Trabajador = mTRABAJADOR
             DIASR = mCONCEPTOS
@@ -258,7 +258,7 @@ Partial Public Class CLS_CRYSTAL_VTA
     ''' <summary>
     ''' Same rules as DIASO, counting rows of tipo S into DIASS.
     ''' </summary>
-    Public Overridable Function c_DIASS_DiasSuspendido(ByVal mTRABAJADOR As Tablas.CLS_TRABAJADORc, ByVal mPERIODO As Tablas.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIASS_DiasSuspendido(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As Tablas.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim DIASS As CLS_COLLECTION_CONCEPTOS
 
         Dim lFECHA_INICIAL_NOMINA As Date
@@ -266,7 +266,7 @@ Partial Public Class CLS_CRYSTAL_VTA
         Dim lNUM_REG As Integer
         Dim DRs() As System.Data.DataRow
         Dim Strs As String
-        Dim Trabajador As Tablas.CLS_TRABAJADORc
+        Dim Trabajador As CLS_TRABAJADORc
 
         Try
             Trabajador = mTRABAJADOR
@@ -318,7 +318,7 @@ Partial Public Class CLS_CRYSTAL_VTA
     ''' <summary>
     ''' Adds five absence concepts into DAUS, in both Cap1 and Total.
     ''' </summary>
-    Public Overridable Function c_DAUS_DiasDeAusentismos(ByVal mTRABAJADOR As Tablas.CLS_TRABAJADORc, ByVal mPERIODO As Tablas.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DAUS_DiasDeAusentismos(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As Tablas.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim DAUS As CLS_COLLECTION_CONCEPTOS
 
         Dim lFECHA_INICIAL_NOMINA As Date
@@ -326,7 +326,7 @@ Partial Public Class CLS_CRYSTAL_VTA
         Dim lNUM_REG As Integer
         Dim DRs() As System.Data.DataRow
         Dim Strs As String
-        Dim Trabajador As Tablas.CLS_TRABAJADORc
+        Dim Trabajador As CLS_TRABAJADORc
 
         Try
             Trabajador = mTRABAJADOR
@@ -371,7 +371,7 @@ Partial Public Class CLS_CRYSTAL_VTA
     ''' Counts tipo C rows from gdtAUSENTISMOSc into DIASC. Unlike the absence counts, there is
     ''' no cap of 6 and only Total is set, so Cap1 keeps its previous value.
     ''' </summary>
-    Public Overridable Function c_DIASC_DiasPermisoConSueldo(ByVal mTRABAJADOR As Tablas.CLS_TRABAJADORc, ByVal mPERIODO As Tablas.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIASC_DiasPermisoConSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As Tablas.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim DIASC As CLS_COLLECTION_CONCEPTOS
 
         Dim lFECHA_INICIAL_NOMINA As Date
@@ -379,7 +379,7 @@ Partial Public Class CLS_CRYSTAL_VTA
         Dim lNUM_REG As Integer
         Dim DRs() As System.Data.DataRow
         Dim Strs As String
-        Dim Trabajador As Tablas.CLS_TRABAJADORc
+        Dim Trabajador As CLS_TRABAJADORc
 
         Try
             Trabajador = mTRABAJADOR
@@ -426,7 +426,7 @@ Partial Public Class CLS_CRYSTAL_VTA
     ''' <summary>
     ''' Counts tipo D rows from gdtAUSENTISMOSc into DDESC, with no cap and only Total set.
     ''' </summary>
-    Public Overridable Function c_DDESC_DiasDeDescanso(ByVal mTRABAJADOR As Tablas.CLS_TRABAJADORc, ByVal mPERIODO As Tablas.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DDESC_DiasDeDescanso(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As Tablas.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim DDESC As CLS_COLLECTION_CONCEPTOS
 
         Dim lFECHA_INICIAL_NOMINA As Date
@@ -434,7 +434,7 @@ Partial Public Class CLS_CRYSTAL_VTA
         Dim lNUM_REG As Integer
         Dim DRs() As System.Data.DataRow
         Dim Strs As String
-        Dim Trabajador As Tablas.CLS_TRABAJADORc
+        Dim Trabajador As CLS_TRABAJADORc
 
         Try
             Trabajador = mTRABAJADOR
@@ -481,7 +481,7 @@ Partial Public Class CLS_CRYSTAL_VTA
     ''' <summary>
     ''' Counts tipo X rows from gdtAUSENTISMOSc into DIASX, with no cap and only Total set.
     ''' </summary>
-    Public Overridable Function c_DIASX_DiasDescansoXVacaciones(ByVal mTRABAJADOR As Tablas.CLS_TRABAJADORc, ByVal mPERIODO As Tablas.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIASX_DiasDescansoXVacaciones(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As Tablas.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim DIASX As CLS_COLLECTION_CONCEPTOS
 
         Dim lFECHA_INICIAL_NOMINA As Date
@@ -489,7 +489,7 @@ Partial Public Class CLS_CRYSTAL_VTA
         Dim lNUM_REG As Integer
         Dim DRs() As System.Data.DataRow
         Dim Strs As String
-        Dim Trabajador As Tablas.CLS_TRABAJADORc
+        Dim Trabajador As CLS_TRABAJADORc
 
         Try
             Trabajador = mTRABAJADOR
@@ -537,7 +537,7 @@ Partial Public Class CLS_CRYSTAL_VTA
     ''' other counts, this one does not depend on PagoVigencia and uses its own cutoff setting,
     ''' TipoCorteVacaciones.
     ''' </summary>
-    Public Overridable Function c_DVAC_DiasDeVacaciones(ByVal mTRABAJADOR As Tablas.CLS_TRABAJADORc, ByVal mPERIODO As Tablas.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DVAC_DiasDeVacaciones(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As Tablas.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim DVAC As CLS_COLLECTION_CONCEPTOS
 
         Dim lFECHA_INICIAL_NOMINA As Date
@@ -545,7 +545,7 @@ Partial Public Class CLS_CRYSTAL_VTA
         Dim lNUM_REG As Integer
         Dim DRs() As System.Data.DataRow
         Dim Strs As String
-        Dim Trabajador As Tablas.CLS_TRABAJADORc
+        Dim Trabajador As CLS_TRABAJADORc
 
         Try
             Trabajador = mTRABAJADOR
@@ -587,12 +587,12 @@ Partial Public Class CLS_CRYSTAL_VTA
     ''' Works out payable payroll days in DNOM from concepts filled earlier, so it has to run
     ''' after all of them. Unlike the counting methods, it is not Overridable.
     ''' </summary>
-    Public Function c_DNOM_DiasDeNomina(ByVal mTRABAJADOR As Tablas.CLS_TRABAJADORc, ByVal mPERIODO As Tablas.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function c_DNOM_DiasDeNomina(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As Tablas.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim DIAS_VAC As Double = 0.0
         Dim DIAS_AUS As Double = 0.0
         Dim DIAS_TRA As Double = 0.0
         Dim DNOM As CLS_COLLECTION_CONCEPTOS
-        Dim Trabajador As Tablas.CLS_TRABAJADORc = Nothing
+        Dim Trabajador As CLS_TRABAJADORc = Nothing
 
         Try
 

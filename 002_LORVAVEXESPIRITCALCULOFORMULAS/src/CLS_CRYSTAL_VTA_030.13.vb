@@ -11,7 +11,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                                ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
-                               ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
+                               ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoNomina
         ' Runs the whole payroll for one worker in a fixed order: day counts, then earnings, then
         ' tax and deductions, then provisions, then final totals. Any exception stops the
         ' remaining steps for this worker, shows a message box and returns normally. The caller
@@ -275,7 +275,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                         ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
-                                        ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
+                                        ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoAguinaldo
         ' Calculates the year-end bonus for one worker as a separate run. It uses the same
         ' exception handling as the regular payroll: a message box, then a normal return.
         Try

@@ -384,7 +384,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
 
                         ' When PagoVigencia is anything other than "NO", nothing is counted and
                         ' Total keeps its previous value.
-                        If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                        If gPARAMS02.PagoVigencia = "NO" Then
 
                             Dim lsWhere As String
                             Dim lrRow() As DataRow
@@ -394,7 +394,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
 
                             ' With "A" the count uses the period's cut-off dates; any other value
                             ' uses the period's own dates.
-                            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                            If gPARAMS02.TipoCorteAusentismo = "A" Then
                                 vInicial = mPERIODO.FechaCorteInicial
                                 vFinal = mPERIODO.FechaCorteFinal
                             Else
@@ -456,7 +456,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                         Dim vInicial As Date
                         Dim vFinal As Date
 
-                        If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                        If gPARAMS02.TipoCorteAusentismo = "A" Then
                             vInicial = mPERIODO.FechaCorteInicial
                             vFinal = mPERIODO.FechaCorteFinal
                         Else
@@ -494,7 +494,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                         If .Item("DINCAP").Capturado Then .Item("DINCAP").Total = .Item("DINCAP").Cap1 : Exit Function
 
 
-                        If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                        If gPARAMS02.PagoVigencia = "NO" Then
 
                             Dim lsWhere As String
                             Dim lrRow() As DataRow
@@ -504,7 +504,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
 
                             ' Sick-leave counts follow TipoCorteIncapacidades, not the absence
                             ' cut-off setting.
-                            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteIncapacidades = "A" Then
+                            If gPARAMS02.TipoCorteIncapacidades = "A" Then
                                 vInicial = mPERIODO.FechaCorteInicial
                                 vFinal = mPERIODO.FechaCorteFinal
                             Else
@@ -527,7 +527,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                             ' caps it at 15, but only when CategoriaFactor is "C" and
                             ' PagoConfianza is on. Other categories are not capped.
                             If Mid(mPERIODO.Categoria, 1, 1) = "S" And vDias > 6 Then vDias = 6
-                            If Mid(mPERIODO.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor = "C" And LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoConfianza = True And vDias > 15 Then vDias = 15
+                            If Mid(mPERIODO.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza = True And vDias > 15 Then vDias = 15
 
                             .Item("DINCAP").Cap1 = vDias
                             .Item("DINCAP").Total = vDias
@@ -553,7 +553,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                         If .Item("DIASM").Capturado Then .Item("DIASM").Total = .Item("DIASM").Cap1 : Exit Function
 
 
-                        If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                        If gPARAMS02.PagoVigencia = "NO" Then
 
                             Dim lsWhere As String
                             Dim lrRow() As DataRow
@@ -561,7 +561,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                             Dim vInicial As Date
                             Dim vFinal As Date
 
-                            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteIncapacidades = "A" Then
+                            If gPARAMS02.TipoCorteIncapacidades = "A" Then
                                 vInicial = mPERIODO.FechaCorteInicial
                                 vFinal = mPERIODO.FechaCorteFinal
                             Else
@@ -580,7 +580,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                             vDias = lrRow.Length
 
                             If Mid(mPERIODO.Categoria, 1, 1) = "S" And vDias > 6 Then vDias = 6
-                            If Mid(mPERIODO.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor = "C" And LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoConfianza = True And vDias > 15 Then vDias = 15
+                            If Mid(mPERIODO.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza = True And vDias > 15 Then vDias = 15
 
                             .Item("DIASM").Cap1 = vDias
                             .Item("DIASM").Total = vDias

@@ -7,7 +7,7 @@ Imports LORVAVEX.ESPIRIT.CALCULO.PROCESAR
 Partial Public Class CLS_CRYSTAL_VTA_CV
      Implements I_FORMULARIO
 
-     Sub ProcesarCalculoNomina(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements ESPIRIT.I_FORMULARIO.ProcesarCalculoNomina
+     Sub ProcesarCalculoNomina(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoNomina
 
          ' Any exception ends this worker's calculation at the failing step and is only shown
          ' in a message box. Nothing is rethrown, so the caller cannot tell that the concepts
@@ -329,7 +329,7 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
      ''' few deductions, then net. Unlike regular payroll, nothing checks for nonzero earnings or
      ''' days before deducting.
      ''' </summary>
-     Sub ProcesarCalculoAguinaldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements ESPIRIT.I_FORMULARIO.ProcesarCalculoAguinaldo
+     Sub ProcesarCalculoAguinaldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoAguinaldo
          ' Same handling as the payroll method: an exception ends the worker's calculation and
          ' is only shown, not rethrown.
          Try

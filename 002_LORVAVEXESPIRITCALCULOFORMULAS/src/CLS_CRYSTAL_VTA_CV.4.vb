@@ -63,7 +63,7 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
             ' One extra day is paid only when all of these hold: a 31-day month, a period category
             ' starting with "Q", the month's closing period, a worker type starting with "C", and
             ' PagoConfianza enabled. VB And evaluates every part.
-            If _Dias_Mes_T = 31 And Mid(_CLS_PERIODO.Categoria, 1, 1) = "Q" And _CLS_PERIODO.IsMesFin = True And Mid(_CLS_TRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And MOD_GLOBAL.gPARAMS02.PagoConfianza Then dias_vaca = 1
+            If _Dias_Mes_T = 31 And Mid(_CLS_PERIODO.Categoria, 1, 1) = "Q" And _CLS_PERIODO.IsMesFin = True And Mid(_CLS_TRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then dias_vaca = 1
 
 
             Dim anio_acumulado As Integer
@@ -117,7 +117,7 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
         Try
             ' Per-year exemption cap is 15 days of either the daily UMA or the minimum wage,
             ' chosen by the concept's Exento_UMA flag. At 100 a day this is 1,500.
-            Dim _SAL_LIMITE_3 As Double = IIf(mCONCEPTOS.Item("21").Exento_UMA = True, MOD_GLOBAL.gPARAMS02.UMA_Diario * 15, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15)
+            Dim _SAL_LIMITE_3 As Double = IIf(mCONCEPTOS.Item("21").Exento_UMA = True, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
 
             If mCONCEPTOS.Item("21").Capturado = True Then
                 '   Conceptos Extras o No considerados
@@ -189,7 +189,7 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
                 ' Non-captured premiums are routed by the configured premium type. Any other value
                 ' leaves "21" unchanged. Only these three procedures add "EX21" to "EXEN"; the
                 ' captured branch above does not.
-                Select Case MOD_GLOBAL.gPARAMS02.TipoPrimaVacacional
+                Select Case gPARAMS02.TipoPrimaVacacional
                     Case "P"  'PROPORCIONAL
                         Call p_21_PRIMA_VACACIONAL_PROPORCIONAL_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mCONCEPTOSANUALES)
                     Case "A"  'ANIVERSARIO
@@ -212,7 +212,7 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
             Dim _CLS_PERIODO As CLS_PERIODO = mPERIODO
             Dim _CLS_CONCEPTOS_ANUALES As CLS_COLLECTION_CONCEPTOS = mCONCEPTOSANUALES
 
-            Dim _SAL_LIMITE_3 As Double = IIf(_CLS_CONCEPTOS("21").Exento_UMA = True, MOD_GLOBAL.gPARAMS02.UMA_Diario * 15, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15)
+            Dim _SAL_LIMITE_3 As Double = IIf(_CLS_CONCEPTOS("21").Exento_UMA = True, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
 
             If _CLS_CONCEPTOS.Item("21").Capturado = True Then
                 '   Conceptos Extras o No considerados
@@ -316,7 +316,7 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
             Dim str As String
             Dim dFechaInicio As Date
             Dim dFechaFin As Date
-            Dim _SAL_LIMITE_3 As Double = IIf(_CLS_CONCEPTOS("21").Exento_UMA = True, MOD_GLOBAL.gPARAMS02.UMA_Diario * 15, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15)
+            Dim _SAL_LIMITE_3 As Double = IIf(_CLS_CONCEPTOS("21").Exento_UMA = True, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
             Dia_vacas = 0
             pvaca = 0
 
@@ -330,18 +330,18 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
             ' The anniversary is built as day/month/year text. CDate parses text by the current
             ' culture, so this order is read correctly only where dates are day-first.
             str = dFechaIngresoTrabajador.Day.ToString & "/" & dFechaIngresoTrabajador.Month.ToString & "/" + mPERIODO.Ejercicio.ToString.Trim
-            If MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "PA" Then
+            If gPARAMS02.Frecuencia_PrimaVac.Trim = "PA" Then
                 dFechaInicio = mPERIODO.FechaInicial
                 dFechaFin = mPERIODO.FechaFinal
                 OK = True
             End If
-            If MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
+            If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
                 ' Whole-month window built from text by the current culture, like the anniversary
                 ' string above. "IM" pays in the month's first period and "FM" in its last.
                 dFechaInicio = CDate("1" & "/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio)
                 dFechaFin = CDate(mPERIODO.Dias_Mes & "/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio)
-                If mPERIODO.IsMesInicio = True And MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then OK = True
-                If mPERIODO.IsMesFin = True And MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then OK = True
+                If mPERIODO.IsMesInicio = True And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then OK = True
+                If mPERIODO.IsMesFin = True And gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then OK = True
             End If
             ' The worker's own vacation days and premium percentage are used when the table has no
             ' row for the computed seniority.
@@ -420,7 +420,7 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
             Dim _CLS_PERIODO As CLS_PERIODO = mPERIODO
             Dim _CLS_CONCEPTOS_ANUALES As CLS_COLLECTION_CONCEPTOS = mCONCEPTOSANUALES
 
-            Dim _SAL_LIMITE_3 As Double = IIf(_CLS_CONCEPTOS.Item("21").Exento_UMA = True, MOD_GLOBAL.gPARAMS02.UMA_Diario * 15, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15)
+            Dim _SAL_LIMITE_3 As Double = IIf(_CLS_CONCEPTOS.Item("21").Exento_UMA = True, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
 
             ' When not captured, "21" keeps whatever Total it already had before the exemption is
             ' applied.

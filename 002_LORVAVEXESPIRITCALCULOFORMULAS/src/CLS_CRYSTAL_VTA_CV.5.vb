@@ -4,7 +4,7 @@ Imports System.Data.OleDb
 Imports LORVAVEX.ESPIRIT
 Imports LORVAVEX.ESPIRIT.CALCULO.MOD_CALCULO
 Partial Public Class CLS_CRYSTAL_VTA_CV
-    Implements LORVAVEX.ESPIRIT.CALCULO.I_FORMULARIO
+    Implements I_FORMULARIO
 
 #Region "PERCEPCIONES COMPLEMENTO"
     ''' <summary>

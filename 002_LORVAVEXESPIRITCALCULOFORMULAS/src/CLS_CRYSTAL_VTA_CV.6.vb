@@ -4,7 +4,7 @@ Imports System.Data.OleDb
 Imports VB = Microsoft.VisualBasic
 
 Partial Public Class CLS_CRYSTAL_VTA_CV
-    Implements LORVAVEX.ESPIRIT.I_FORMULARIO
+    Implements I_FORMULARIO
 
 
 #Region " CONCEPTOS "

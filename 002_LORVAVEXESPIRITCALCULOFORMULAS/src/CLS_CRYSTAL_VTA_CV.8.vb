@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports LORVAVEX.ESPIRIT.MOD_GLOBAL
 Imports LORVAVEX.ESPIRIT.MOD_FORMULAS
 Partial Public Class CLS_CRYSTAL_VTA_CV
-    Inherits I_FORMULARIO
+    Implements I_FORMULARIO
 
 
 #Region "I. S. P ."

@@ -1304,7 +1304,7 @@ Public Class CLS_DALVOBEX
                                       ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                       ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object
 
-        Dim MANUALES As CLS_COLLECTION_CONCEPTOS = mANUALES
+        'Dim MANUALES As CLS_COLLECTION_CONCEPTOS = mANUALES
         Dim Concept As CLS_CONCEPTO
         Try
             Concept = mCONCEPTOS.Item("44")
@@ -1339,7 +1339,7 @@ Public Class CLS_DALVOBEX
                                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                                 ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object
 
-        Dim MANUALES As CLS_COLLECTION_CONCEPTOS = mANUALES
+        'Dim MANUALES As CLS_COLLECTION_CONCEPTOS = mANUALES
         Dim Concept As CLS_CONCEPTO
         Try
             Concept = mCONCEPTOS.Item("44A")
@@ -1375,7 +1375,7 @@ Public Class CLS_DALVOBEX
                                      ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                      ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object
 
-        Dim MANUALES As CLS_COLLECTION_CONCEPTOS = mANUALES
+        'Dim MANUALES As CLS_COLLECTION_CONCEPTOS = mANUALES
         Dim Concept As CLS_CONCEPTO
         Try
             Concept = mCONCEPTOS.Item("44B")
@@ -1412,7 +1412,7 @@ Public Class CLS_DALVOBEX
                                                    ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object
 
-        Dim MANUALES As CLS_COLLECTION_CONCEPTOS = mANUALES
+        'Dim MANUALES As CLS_COLLECTION_CONCEPTOS = mANUALES
         Dim Concept As CLS_CONCEPTO
         Try
             Concept = mCONCEPTOS.Item("44C")

@@ -23,7 +23,7 @@ Partial Public Class CLS_DISENO : Implements I_FORMULARIO
             Dim PERIODO As CLS_PERIODO = mPERIODO
             Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
-            Dim isf As Double = MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+            Dim isf As Double = gPARAMS02.SalarioMinimoDf
             Dim VUMA As Double = isf * 25
             Dim VUMT As Double = isf * 3
             ' MDQ adds one day for categories whose first letter is "S".

@@ -103,7 +103,7 @@ Partial Public Class CLS_DISENO
                         ' Total stays as it was.
                         If AplicaSaldos Then
                             If oCONCEPTO.IsManejaSaldo Then
-                                Call LORVAVEX.ESPIRIT.CALCULO.FORMULAS.MOD_FUNCIONES.fnCALCULaSALDoCONCEPTo(oCONCEPTO, mSALDOS, Operacion)
+                                Call MOD_FUNCIONES.fnCALCULaSALDoCONCEPTo(oCONCEPTO, mSALDOS, Operacion)
                             End If
                         End If
                     End If

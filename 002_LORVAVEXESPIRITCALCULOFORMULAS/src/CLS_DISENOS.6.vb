@@ -29,8 +29,8 @@ Partial Public Class CLS_DISENOS
             Dim mTRABAJADORNAL As CLS_TRABAJADORc = mTRABAJADOR
             Dim mANUALESNAL As CLS_COLLECTION_CONCEPTOS = mANUALES
 
-            Dim uSumaSMBD As Double = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario
-            Dim uSMBD As Double = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario
+            Dim uSumaSMBD As Double = gPARAMS02.UMA_Diario
+            Dim uSMBD As Double = gPARAMS02.UMA_Diario
             Dim diasEnElMes As Integer = System.DateTime.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
             Dim uDiasCorte As Integer
 
@@ -53,7 +53,7 @@ Partial Public Class CLS_DISENOS
             Dim uFa_Dia As Integer = 0
             ' One extra paid day is added for 31-day months, on the month-closing Q or M period,
             ' for category "C" workers, and only when PagoConfianza is on.
-            If diasEnElMes = 31 And (Mid(mPERIODONAL.Categoria, 1, 1) = "Q" Or Mid(mPERIODONAL.Categoria, 1, 1) = "M") And mPERIODONAL.IsMesFin And mTRABAJADORNAL.CategoriaFactor = "C" And LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoConfianza Then
+            If diasEnElMes = 31 And (Mid(mPERIODONAL.Categoria, 1, 1) = "Q" Or Mid(mPERIODONAL.Categoria, 1, 1) = "M") And mPERIODONAL.IsMesFin And mTRABAJADORNAL.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
                 uFa_Dia = 1
             End If
             Dim UCONC52 As CLS_CONCEPTO = mCONCEPTOSNAL("52")
@@ -81,7 +81,7 @@ Partial Public Class CLS_DISENOS
             Else
                 ' Workers whose daily salary is under the minimum wage times this factor have no
                 ' employee contribution.
-                If mTRABAJADORNAL.SueldoDiario < LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 1.0452 Then
+                If mTRABAJADORNAL.SueldoDiario < gPARAMS02.SalarioMinimoDf * 1.0452 Then
                     mCONCEPTOSNAL("52").Total = 0
                 Else
                     Dim PMeses As Double = ((mCONCEPTOSNAL("DVAC").Total * mCONCEPTOSNAL("21").Total) + mCONCEPTOSNAL("30").Total) / 365
@@ -259,7 +259,7 @@ Partial Public Class CLS_DISENOS
 
             Dim d_INF_DIAS As Double = System.DateTime.DaysInMonth(mPERIODONAL.FechaInicial.Year, mPERIODONAL.FechaInicial.Month)
             Dim f_Dia As Integer = 0
-            If d_INF_DIAS = 31 And (Mid(mPERIODONAL.Categoria, 1, 1) = "Q" Or Mid(mPERIODONAL.Categoria, 1, 1) = "M") And mPERIODONAL.IsMesFin And mTRABAJADORNAL.CategoriaFactor = "C" And LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoConfianza Then
+            If d_INF_DIAS = 31 And (Mid(mPERIODONAL.Categoria, 1, 1) = "Q" Or Mid(mPERIODONAL.Categoria, 1, 1) = "M") And mPERIODONAL.IsMesFin And mTRABAJADORNAL.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
                 f_Dia = 1
             End If
             Dim Divisor_Factor_Salario As Integer
@@ -347,7 +347,7 @@ Partial Public Class CLS_DISENOS
                             DestNetoAux = DestNetoAux / 30 * d_INF_DIAS
                         ElseIf mTRABAJADOR.TipoCredito = 3 Then
                             Dim SM_ As Double
-                            SM_ = IIf(mTRABAJADORNAL.Aplica_Uma = "SI", LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                            SM_ = IIf(mTRABAJADORNAL.Aplica_Uma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                             ' The credit is expressed as a number of daily UMA when Aplica_Uma is
                             ' "SI", otherwise as daily minimum wages. It is split the same way as
                             ' type 2.
@@ -399,7 +399,7 @@ Partial Public Class CLS_DISENOS
             Else
                 ' DAUS is subtracted in full and the result is not floored, so absences beyond
                 ' paid days give a negative amount.
-                mCONCEPTOSNAL("58").Total = (mCONCEPTOSNAL("DVIG").Total + mCONCEPTOSNAL("SEPD").Total - mCONCEPTOSNAL("DAUS").Total) * mTRABAJADORNAL.SueldoDiario * LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.CuotaSindicalPorcentaje
+                mCONCEPTOSNAL("58").Total = (mCONCEPTOSNAL("DVIG").Total + mCONCEPTOSNAL("SEPD").Total - mCONCEPTOSNAL("DAUS").Total) * mTRABAJADORNAL.SueldoDiario * gPARAMS02.CuotaSindicalPorcentaje
 
             End If
         Catch ex As Exception
@@ -425,7 +425,7 @@ Partial Public Class CLS_DISENOS
                 If mCONCEPTOSNAL("59").Cap1 <> 0 Then
                     mCONCEPTOSNAL("59").Total = mCONCEPTOSNAL("59").Cap1
                 ElseIf mCONCEPTOSNAL("59").Cap2 <> 0 Then
-                    mCONCEPTOSNAL("59").Total = (mCONCEPTOSNAL("59").Cap2 * LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.Alimentos)
+                    mCONCEPTOSNAL("59").Total = (mCONCEPTOSNAL("59").Cap2 * gPARAMS02.Alimentos)
                 Else
                     mCONCEPTOSNAL("59").Total = 0
                 End If
@@ -448,9 +448,9 @@ Partial Public Class CLS_DISENOS
                 ' Only category "S" workers get the union rate; every other category gets the
                 ' confianza rate.
                 If mTRABAJADORNAL.CategoriaFactor = "S" Then
-                    mCONCEPTOSNAL("60A").Total = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SeguroVidaSindicato
+                    mCONCEPTOSNAL("60A").Total = gPARAMS02.SeguroVidaSindicato
                 Else
-                    mCONCEPTOSNAL("60A").Total = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SeguroVidaConfianza
+                    mCONCEPTOSNAL("60A").Total = gPARAMS02.SeguroVidaConfianza
                 End If
             End If
         Catch ex As Exception
@@ -527,11 +527,11 @@ Partial Public Class CLS_DISENOS
                     ' period charges whatever is still missing. Example: policy 30 over 4 periods
                     ' gives 7.5 each. If 25 is already accumulated, the last period charges 5.
                     ' Once the policy is reached, nothing more is charged.
-                    If mANUALESNAL("66").AcumuladoBimestral < LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PolizaSeguroInfonavit Then
+                    If mANUALESNAL("66").AcumuladoBimestral < gPARAMS02.PolizaSeguroInfonavit Then
                         If mPERIODONAL.IsBimestreFin Then
-                            mCONCEPTOSNAL("66").Total = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PolizaSeguroInfonavit - mANUALESNAL("66").AcumuladoBimestral
+                            mCONCEPTOSNAL("66").Total = gPARAMS02.PolizaSeguroInfonavit - mANUALESNAL("66").AcumuladoBimestral
                         Else
-                            mCONCEPTOSNAL("66").Total = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PolizaSeguroInfonavit / mPERIODONAL.PeriodosBimestre
+                            mCONCEPTOSNAL("66").Total = gPARAMS02.PolizaSeguroInfonavit / mPERIODONAL.PeriodosBimestre
                         End If
                     Else
                         mCONCEPTOSNAL("66").Total = 0

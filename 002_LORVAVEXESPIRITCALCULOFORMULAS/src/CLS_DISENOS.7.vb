@@ -9,7 +9,7 @@ Partial Public Class CLS_DISENOS
     ''' Copies the captured amount into the total. If the amount is not captured, Total is left
     ''' untouched.
     ''' </summary>
-    Public Function d_84_DUPLICADO_GAFETE_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CORE.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_84_DUPLICADO_GAFETE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim C As CLS_COLLECTION_CONCEPTOS
         Try
             C = mCONCEPTOS
@@ -21,7 +21,7 @@ Partial Public Class CLS_DISENOS
         End Try
     End Function
 
-    Public Function d_85_ReposicionTarjetaVales_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CORE.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_85_ReposicionTarjetaVales_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim C As CLS_COLLECTION_CONCEPTOS
         Try
             C = mCONCEPTOS
@@ -33,7 +33,7 @@ Partial Public Class CLS_DISENOS
         End Try
     End Function
 
-    Public Function d_86_ReposicionTarjetaNomina_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CORE.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_86_ReposicionTarjetaNomina_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim C As CLS_COLLECTION_CONCEPTOS
         Try
             C = mCONCEPTOS
@@ -50,7 +50,7 @@ Partial Public Class CLS_DISENOS
     ''' Concepts 08A, 31 and 31A are each taxed at their own marginal rate over monthly salary,
     ''' and the result goes into 51B.
     ''' </summary>
-    Public Function d_51x_REGLAMENTO_86_PTU_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CORE.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function d_51x_REGLAMENTO_86_PTU_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim neto86 As Double
         Dim tbase As Double
         Dim base113 As Double
@@ -161,7 +161,7 @@ Partial Public Class CLS_DISENOS
     ''' Applies the salary's average tax rate to the PGR3 amount and stores the result in 51C,
     ''' unless 51C was captured.
     ''' </summary>
-    Public Function d_51xx_REGLAMENTO_79_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CORE.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION)
+    Public Function d_51xx_REGLAMENTO_79_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION)
         Dim sueldo113 As Double
         Dim tasaEfectiva113 As Double = 0
         Dim lngDiasMes As Integer
@@ -207,7 +207,7 @@ Partial Public Class CLS_DISENOS
     ''' Cap1 and Total of DIASF. Like every rule here, it returns nothing and reports errors
     ''' only through a message box.
     ''' </summary>
-    Public Overridable Function c_DIASF_DiasFaltaInjustificada(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CORE.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIASF_DiasFaltaInjustificada(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim C As CLS_COLLECTION_CONCEPTOS
         Dim F As Date, F1 As Date
         Dim val As Integer
@@ -267,7 +267,7 @@ Partial Public Class CLS_DISENOS
     ''' Counts paternity leave rows (type PP). Unlike the other counters, it runs whatever
     ''' PagoVigencia is set to, and its count is never capped at 6.
     ''' </summary>
-    Public Overridable Function c_DPXP_DiasPermisoPaternidad(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CORE.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DPXP_DiasPermisoPaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim C As CLS_COLLECTION_CONCEPTOS
         Dim F As Date, F1 As Date
         Dim val As Integer
@@ -308,7 +308,7 @@ Partial Public Class CLS_DISENOS
     ''' Counts general-illness incapacity rows (type I, class E) in gdtINCAPACIDADES. That table
     ''' is filtered by CLAVE_TRABAJADOR and FECHA, not by cve146 and fha194.
     ''' </summary>
-    Public Overridable Function c_DINCAP_DiasIncapacidadEG(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CORE.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DINCAP_DiasIncapacidadEG(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim C As CLS_COLLECTION_CONCEPTOS
         Dim F As Date, F1 As Date
         Dim val As Integer
@@ -355,7 +355,7 @@ Partial Public Class CLS_DISENOS
     ''' <summary>
     ''' Same as DINCAP, but counts maternity incapacities (class M) into DIASM.
     ''' </summary>
-    Public Overridable Function c_DIASM_DiasIncapacidadMaternidad(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CORE.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIASM_DiasIncapacidadMaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim C As CLS_COLLECTION_CONCEPTOS
         Dim F As Date, F1 As Date
         Dim val As Integer
@@ -399,7 +399,7 @@ Partial Public Class CLS_DISENOS
     ''' <summary>
     ''' Same as DINCAP, but counts class T incapacities into DIAST.
     ''' </summary>
-    Public Overridable Function c_DIAST_DiasIncapacidadRT(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CORE.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIAST_DiasIncapacidadRT(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim C As CLS_COLLECTION_CONCEPTOS
         Dim F As Date, F1 As Date
         Dim val As Integer
@@ -443,7 +443,7 @@ Partial Public Class CLS_DISENOS
     ''' Same as DIASF, but counts type O rows from gdtFALTAS into DIASO, with the same cap of 6
     ''' for payroll type "1".
     ''' </summary>
-    Public Overridable Function c_DIASO_DiasPermisoSolidario(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CORE.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIASO_DiasPermisoSolidario(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim C As CLS_COLLECTION_CONCEPTOS
         Dim F As Date, F1 As Date
         Dim val As Integer
@@ -487,7 +487,7 @@ Partial Public Class CLS_DISENOS
     ''' <summary>
     ''' Same as DIASF, but counts type P rows into DIASP.
     ''' </summary>
-    Public Overridable Function c_DIASP_DiasPermisoSinSueldo(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CORE.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIASP_DiasPermisoSinSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim C As CLS_COLLECTION_CONCEPTOS
         Dim F As Date, F1 As Date
         Dim val As Integer
@@ -532,7 +532,7 @@ Partial Public Class CLS_DISENOS
     ''' Same as DIASF, but counts type R rows into DIASR. Each row counts as one, whatever its
     ''' length.
     ''' </summary>
-    Public Overridable Function c_DIASR_DiasRetardo(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CORE.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIASR_DiasRetardo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim C As CLS_COLLECTION_CONCEPTOS
         Dim F As Date, F1 As Date
         Dim val As Integer
@@ -578,7 +578,7 @@ Partial Public Class CLS_DISENOS
     ''' <summary>
     ''' Same as DIASF, but counts type S rows into DIASS.
     ''' </summary>
-    Public Overridable Function c_DIASS_DiasSuspendido(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CORE.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIASS_DiasSuspendido(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim C As CLS_COLLECTION_CONCEPTOS
         Dim F As Date, F1 As Date
         Dim val As Integer

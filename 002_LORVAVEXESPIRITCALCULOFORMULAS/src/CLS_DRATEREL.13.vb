@@ -1,11 +1,11 @@
 Imports System.Windows.Forms
 Imports LORVAVEX.ESPIRIT.CALCULO.MOD_FUNCIONES
 Partial Public Class CLS_DRATEREL
-    Implements LORVAVEX.ESPIRIT.CALCULO.I_FORMULARIO
+    Implements I_FORMULARIO
 #Region "DEDUCCIONES NO AFECTA I.S.R."
-    Protected Sub fnAplicaPercepciones(ByVal mTRABAJADOR As Procnasa.CLS_TRABAJADORc, ByVal mPERIODO As Procnasa.CLS_PERIODO, _
-                                        ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS, _
-                                        ByVal mANUALES As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS, _
+    Protected Sub fnAplicaPercepciones(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, _
+                                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
+                                        ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mSALDOS As LORVAVEX.ESPIRIT.CALCULO.CLS_SALDOS_COLLECTION, _
                                         ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CALCULO.CLS_TIEMPoEXTRA_COLLECTION, ByVal Operacion As String)
         Try
@@ -37,7 +37,7 @@ Partial Public Class CLS_DRATEREL
             MessageBox.Show("fnAplicaPercepciones : " & ex.Message)
         End Try
     End Sub
-    Protected Sub fnREGLAMENTO_IMPUESTOS(ByVal mCONCEPTO As Procnasa.CLS_CONCEPTO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS)
+    Protected Sub fnREGLAMENTO_IMPUESTOS(ByVal mCONCEPTO As CLS_CONCEPTO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim oConcepto As CLS_CONCEPTO
             Select Case mCONCEPTO.Reglamento
@@ -57,9 +57,9 @@ Partial Public Class CLS_DRATEREL
             MessageBox.Show("f_REGLAMENTO_IMPUESTOS : " & ex.Message)
         End Try
     End Sub
-    Protected Sub fnAplicaSaldoSyDeducciones(ByVal mTRABAJADOR As Procnasa.CLS_TRABAJADORc, ByVal mPERIODO As Procnasa.CLS_PERIODO, _
-                                        ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS, _
-                                        ByVal mANUALES As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS, _
+    Protected Sub fnAplicaSaldoSyDeducciones(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, _
+                                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
+                                        ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mSALDOS As LORVAVEX.ESPIRIT.CALCULO.CLS_SALDOS_COLLECTION, _
                                         ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CALCULO.CLS_TIEMPoEXTRA_COLLECTION, _
                                         ByVal AplicaSaldos As Boolean, ByVal Operacion As String)

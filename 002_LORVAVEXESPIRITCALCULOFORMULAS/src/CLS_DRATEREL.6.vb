@@ -293,7 +293,7 @@ Partial Public Class CLS_DRATEREL
                 If Tr.ClaveCompania.Trim = "006" Then
                     If Tr.CategoriaFactor.Trim = "C" Then
 
-                        SalarioMinimo = MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+                        SalarioMinimo = gPARAMS02.SalarioMinimoDf
                         InsertSalarioMinimoVales = SalarioMinimo * DiasTrabajaActual
                         InsertSalarioMinimoVales = Round(InsertSalarioMinimoVales, 0)
 

@@ -289,7 +289,7 @@ Partial Public Class CLS_DRATEREL
         Dim TABLA113, TABLA114, TABLA115 As CLS_TABLAS_IMPUESTOS
         Try
             With mCONCEPTOS
-                DIAS_PROYECTA = MOD_GLOBAL.gPARAMS02.DiasProyecta
+                DIAS_PROYECTA = gPARAMS02.DiasProyecta
                 DIAS_PROYECTA = 30.4166
                 DT_IMSS = .Item("DNOM").Total + .Item("DPEND").Total
                 ' The period's PGR1 per day is scaled to a month. For example, 3,000 over 15 days
@@ -333,7 +333,7 @@ Partial Public Class CLS_DRATEREL
                 ' The subsidy multiplies the table 113 rate by the table 114 rate and is scaled by
                 ' FactorSubcidio. SUBN receives the remainder, so SUBS + SUBN equals the unscaled
                 ' amount.
-                SUBSIDIO = ((PROYECTADO - LIMITE_INFERIOR2) * FACTOR1 * FACTOR2 + CUOTA_FIJA2) * MOD_GLOBAL.gPARAMS02.FactorSubcidio
+                SUBSIDIO = ((PROYECTADO - LIMITE_INFERIOR2) * FACTOR1 * FACTOR2 + CUOTA_FIJA2) * gPARAMS02.FactorSubcidio
                 .Item("SUBS").Total = SUBSIDIO / DIAS_PROYECTA * DT_IMSS
                 .Item("SUBN").Total = ((PROYECTADO - LIMITE_INFERIOR2) * FACTOR1 * FACTOR2 + CUOTA_FIJA2 - SUBSIDIO) / DIAS_PROYECTA * DT_IMSS
                 CREDITO = TABLA115.CuotaFija

@@ -11,7 +11,7 @@ Partial Public Class CLS_DRATEREL_514
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION,
                                   ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION,
-                                  ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
+                                  ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoPTU
         Try
             ' Employees excluded from payroll get none of the steps; they are only marked as not
             ' calculated.
@@ -55,7 +55,7 @@ Partial Public Class CLS_DRATEREL_514
                                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                               ByVal mSALDOS As CLS_SALDOS_COLLECTION,
                                               ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION,
-                                              ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
+                                              ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoPeriodoEspecial
         Try
             If mTRABAJADOR.CalcularNomina Then
                 '029 Bono Retroactivo
@@ -73,7 +73,7 @@ Partial Public Class CLS_DRATEREL_514
                     ' Table code "99" picks the tax method from the global ISPTProyectaPeriodo
                     ' setting. Any value other than 1, 2 or 3 leaves ISPT uncalculated.
                     If mPERIODO.Tabla_Ispt.Trim = "99" Then
-                        Select Case MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                        Select Case gPARAMS02.ISPTProyectaPeriodo
                             Case 1
                                 d_51_ISPT_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                             Case 2

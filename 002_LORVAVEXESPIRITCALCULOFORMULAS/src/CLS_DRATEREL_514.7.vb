@@ -20,7 +20,7 @@ Partial Public Class CLS_DRATEREL_514
                       ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                       ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                       ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION, _
-                      ByVal operacion As String) As Object Implements I_FORMULARIO.d_52_Imss
+                      ByVal operacion As String) As Object 'Implements I_FORMULARIO.d_52_Imss
 
         Dim objC As CLS_CONCEPTO
 
@@ -255,7 +255,7 @@ Partial Public Class CLS_DRATEREL_514
                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                         ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.d_52A_IMSS_CESENTIA_VEJEZ_
+                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.d_52A_IMSS_CESENTIA_VEJEZ_
 
         Dim e As CLS_COLLECTION_CONCEPTOS
         Try
@@ -278,7 +278,7 @@ Partial Public Class CLS_DRATEREL_514
                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                         ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.d_52D_DEVOLUCION_IMSS_
+                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.d_52D_DEVOLUCION_IMSS_
 
         Dim e As CLS_COLLECTION_CONCEPTOS
         Try
@@ -296,7 +296,7 @@ Partial Public Class CLS_DRATEREL_514
 
     Function d_53_VALES_DESPENSA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                   ByVal mPERIODO As CLS_PERIODO, _
-                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_53_VALES_DESPENSA_
+                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_53_VALES_DESPENSA_
 
         Dim e As CLS_COLLECTION_CONCEPTOS
         Try
@@ -324,7 +324,7 @@ Partial Public Class CLS_DRATEREL_514
                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.d_53A_CUOTA_SIND_EXTRAORD_
+                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.d_53A_CUOTA_SIND_EXTRAORD_
 
         Dim e As CLS_COLLECTION_CONCEPTOS
         Try
@@ -342,7 +342,7 @@ Partial Public Class CLS_DRATEREL_514
 
     Function d_53B_CUOTA_SINDICAL_DEFUNCION_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                             ByVal mPERIODO As CLS_PERIODO, _
-                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_53B_CUOTA_SINDICAL_DEFUNCION_
+                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_53B_CUOTA_SINDICAL_DEFUNCION_
 
         Dim e As CLS_COLLECTION_CONCEPTOS
         Try
@@ -360,7 +360,7 @@ Partial Public Class CLS_DRATEREL_514
 
     Function d_53C_SEGURO_DEFUNCION_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                      ByVal mPERIODO As CLS_PERIODO, _
-                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_53C_SEGURO_DEFUNCION_
+                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_53C_SEGURO_DEFUNCION_
 
         Dim e As CLS_COLLECTION_CONCEPTOS
         Try
@@ -378,7 +378,7 @@ Partial Public Class CLS_DRATEREL_514
 
     Function d_53D_VALES_DESPENSA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As CLS_PERIODO, _
-                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_53D_VALES_DESPENSA_
+                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_53D_VALES_DESPENSA_
 
         Dim e As CLS_COLLECTION_CONCEPTOS
         Try
@@ -412,7 +412,7 @@ Partial Public Class CLS_DRATEREL_514
                                 ByVal mPERIODO As CLS_PERIODO, _
                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_54_FONDO_AHORRO_
+                                ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_54_FONDO_AHORRO_
 
         Dim e As CLS_COLLECTION_CONCEPTOS
         Try
@@ -453,7 +453,7 @@ Partial Public Class CLS_DRATEREL_514
 
     Function d_54D_ANTICIPO_FONDO_AHORRO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                           ByVal mPERIODO As CLS_PERIODO, _
-                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_54D_ANTICIPO_FONDO_AHORRO_
+                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_54D_ANTICIPO_FONDO_AHORRO_
 
         Dim e As CLS_COLLECTION_CONCEPTOS
         Try
@@ -471,7 +471,7 @@ Partial Public Class CLS_DRATEREL_514
 
     Function d_55_PENSION_ALIMENTICIA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                        ByVal mPERIODO As CLS_PERIODO, _
-                                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_55_PENSION_ALIMENTICIA_
+                                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_55_PENSION_ALIMENTICIA_
 
         Dim e As CLS_COLLECTION_CONCEPTOS
         Try
@@ -512,7 +512,7 @@ Partial Public Class CLS_DRATEREL_514
                                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                      ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                      ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION _
-                                   ) As Object Implements I_FORMULARIO.d_56_CreditoInfonavit
+                                   ) As Object 'Implements I_FORMULARIO.d_56_CreditoInfonavit
 
         Dim objC As CLS_CONCEPTO
         Dim Periodo As CLS_PERIODO
@@ -679,7 +679,7 @@ Partial Public Class CLS_DRATEREL_514
 
     Function d_56B_REEMBOLSO_INFONAVIT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As CLS_PERIODO, _
-                                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_56B_REEMBOLSO_INFONAVIT_
+                                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_56B_REEMBOLSO_INFONAVIT_
 
         Dim e As CLS_COLLECTION_CONCEPTOS
         Try

@@ -42,7 +42,7 @@ Partial Public Class CLS_DRYCLEAN
             CONCEPTOS = mCONCEPTOS
             PERIODO = mPERIODO
 
-            DIASPROYECTADO = GLO.gPARAMS02.DiasProyecta
+            DIASPROYECTADO = gPARAMS02.DiasProyecta
             DIASPROYECTADO = 30.4166
 
             DIASP = CONCEPTOS.Item("DNOM").Total + CONCEPTOS.Item("DPEND").Total
@@ -88,7 +88,7 @@ Partial Public Class CLS_DRYCLEAN
             EXCEDENTE = dtItem114.Excedente
             ' Reuses the marginal rate from table 113, scaled by table 114's percentage. The
             ' global factor then sets the share reported in SUBS.
-            SUBSIDIO_MENSUAL = ((GRAVADO - LIMITE_INFERIOR) * PORC_EXCEDENTE * (EXCEDENTE / 100) + CUOTA_FIJA) * GLO.gPARAMS02.FactorSubcidio
+            SUBSIDIO_MENSUAL = ((GRAVADO - LIMITE_INFERIOR) * PORC_EXCEDENTE * (EXCEDENTE / 100) + CUOTA_FIJA) * gPARAMS02.FactorSubcidio
             CONCEPTOS.Item("SUBS").Total = SUBSIDIO_MENSUAL / DIASPROYECTADO * DIASP
             ' SUBN carries the rest of the same monthly amount, so SUBS + SUBN equals the
             ' unfactored amount prorated to the period.
@@ -535,8 +535,8 @@ Partial Public Class CLS_DRYCLEAN
             TRABAJADOR = mTRABAJADOR
             ANUALES = mANUALES
 
-            SALARIO_MINIMO_GENERAL = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
-            SALARIOMINIMO = LORVAVEX.ESPIRIT.MOD_FUNCIONES.GetSalarioMinimo_(TRABAJADOR, PERIODO)
+            SALARIO_MINIMO_GENERAL = gPARAMS02.SalarioMinimoDf
+            SALARIOMINIMO = MOD_FUNCIONES.GetSalarioMinimo_(TRABAJADOR, PERIODO)
 
             VACACIONES = System.DateTime.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
             DIFERENCIA_FALTAS = ANUALES.Item("DAUS").AcumuladoMensual - ANUALES.Item("DIASP").AcumuladoMensual
@@ -553,7 +553,7 @@ Partial Public Class CLS_DRYCLEAN
             PERCEPCION_FIJA_BASE = CONCEPTOS.Item("DVIG").Total + CONCEPTOS.Item("DVAC").Total + CONCEPTOS.Item("DPEND").Total + CONCEPTOS.Item("DIASC").Total + CONCEPTOS.Item("SEPD").Total + _
             CONCEPTOS.Item("DFXV").Total - CONCEPTOS.Item("DIASP").Total + CONCEPTOS.Item("DPXP").Total
             DIASAGUINALDO = 0
-            If VACACIONES = 31 And Mid(mPERIODO.Categoria, 1, 1) = "Q" And mPERIODO.IsMesFin And Mid(TRABAJADOR.TipoTrabajador.Trim(), 1, 1) = "C" And LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoConfianza Then
+            If VACACIONES = 31 And Mid(mPERIODO.Categoria, 1, 1) = "Q" And mPERIODO.IsMesFin And Mid(TRABAJADOR.TipoTrabajador.Trim(), 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                 DIASAGUINALDO = 1
             End If
 

@@ -764,10 +764,10 @@ Public Class CLS_ELLAVO_fin
             ElseIf JORNADAS <> 0 Then
                 ' The rate depends on whether the worker type starts with S.
                 If Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "S" Then
-                    VALOR_UNITARIO = MOD_GLOBAL.gPARAMS02.ValesDespensaSp
+                    VALOR_UNITARIO = gPARAMS02.ValesDespensaSp
                     VALOR_VALES = mTRABAJADOR.SueldoDiario * CANTIDAD_VALES * VALOR_UNITARIO
                 Else
-                    VALOR_UNITARIO = MOD_GLOBAL.gPARAMS02.ValesDespensaCp
+                    VALOR_UNITARIO = gPARAMS02.ValesDespensaCp
                     VALOR_VALES = mTRABAJADOR.SueldoDiario * CANTIDAD_VALES * VALOR_UNITARIO
 
 
@@ -1426,7 +1426,7 @@ Public Class CLS_ELLAVO_fin
                 fnAplicaSaldoSyDeducciones(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS, LiqPrestamos, "F")
 
                 ' Any other setting value runs no ISPT rule.
-                Select Case MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                Select Case gPARAMS02.ISPTProyectaPeriodo
                     Case 1
                         .d_51_ISPT_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                     Case 2

@@ -9,7 +9,7 @@ Partial Public Class CLS_FENDAZO
     ''' Each formula reads and writes concepts of mCONCEPTOS by key. Any exception is shown in a
     ''' message box and not rethrown, so later formulas run with whatever totals already exist.
     ''' </summary>
-    Public Function c_PROPV_PROVISION_PRIMA_VACACIONES_(ByVal mTRABAJADOR As TRABAJADOR.CLS_TRABAJADORc, ByVal mPERIODO As TRABAJADOR.CLS_PERIODO, ByVal mCONCEPTOS As TRABAJADOR.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_PROPV_PROVISION_PRIMA_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         'Base = ((Vigentes + Pendientes) * SBC/365) * Prima
         Try
             With mCONCEPTOS
@@ -41,7 +41,7 @@ Partial Public Class CLS_FENDAZO
         End Try
     End Function
 
-    Public Function c_SAR_PROVISION_SAR_(ByVal mTRABAJADOR As TRABAJADOR.CLS_TRABAJADORc, ByVal mPERIODO As TRABAJADOR.CLS_PERIODO, ByVal mCONCEPTOS As TRABAJADOR.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_SAR_PROVISION_SAR_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         'Base = (Dias Periodo - Dias Ausentismo) * 2% * Salario Base
         Try
             With mCONCEPTOS
@@ -58,12 +58,12 @@ Partial Public Class CLS_FENDAZO
         End Try
     End Function
 
-    Public Function c_PERC_PERCEPCIONES_(ByVal mTRABAJADOR As TRABAJADOR.CLS_TRABAJADORc, ByVal mPERIODO As TRABAJADOR.CLS_PERIODO, ByVal mCONCEPTOS As TRABAJADOR.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_PERC_PERCEPCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         'Suma los conceptos tipoDeConcepto = PERCEPCIONES()
         Try
             ' Resetting first keeps repeated runs from accumulating onto the previous sum.
             mCONCEPTOS.Item("PERC").Total = 0
-            For Each Concepto As TRABAJADOR.CLS_CONCEPTO In mCONCEPTOS
+            For Each Concepto As CLS_CONCEPTO In mCONCEPTOS
                 If Concepto.TipoConcepto.Trim = "P" And Concepto.Totaliza = True Then
                     mCONCEPTOS.Item("PERC").Total += Concepto.Total
                 End If
@@ -73,11 +73,11 @@ Partial Public Class CLS_FENDAZO
         End Try
     End Function
 
-    Public Function c_DEDU_DEDUCCIONES_(ByVal mTRABAJADOR As TRABAJADOR.CLS_TRABAJADORc, ByVal mPERIODO As TRABAJADOR.CLS_PERIODO, ByVal mCONCEPTOS As TRABAJADOR.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_DEDU_DEDUCCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         'Suma los conceptos TipoDeConcepto = DEDUCCIONES()
         Try
             mCONCEPTOS.Item("DEDU").Total = 0
-            For Each Concepto As TRABAJADOR.CLS_CONCEPTO In mCONCEPTOS
+            For Each Concepto As CLS_CONCEPTO In mCONCEPTOS
                 If Concepto.TipoConcepto.Trim = "D" And Concepto.Totaliza = True Then
                     mCONCEPTOS.Item("DEDU").Total += Concepto.Total
                 End If
@@ -87,7 +87,7 @@ Partial Public Class CLS_FENDAZO
         End Try
     End Function
 
-    Public Function c_CHEQ_NOMINA_ELECTRONICA_(ByVal mTRABAJADOR As TRABAJADOR.CLS_TRABAJADORc, ByVal mPERIODO As TRABAJADOR.CLS_PERIODO, ByVal mCONCEPTOS As TRABAJADOR.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_CHEQ_NOMINA_ELECTRONICA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         'Si existe nomina eletrocnica y la forma de pago es diferente a efectivo
         'Se asigna la solo al concepto de CHEQ, si ahu mas de una nomina, 
         'si fue por el campo nominas.ne_forma_dispercion_pago o por concepto con id_tipo_formula 5
@@ -104,7 +104,7 @@ Partial Public Class CLS_FENDAZO
         End Try
     End Function
 
-    Public Function c_CHEQ1_MONEDA_EXTRANJERA_(ByVal mTRABAJADOR As TRABAJADOR.CLS_TRABAJADORc, ByVal mPERIODO As TRABAJADOR.CLS_PERIODO, ByVal mCONCEPTOS As TRABAJADOR.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_CHEQ1_MONEDA_EXTRANJERA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         'Si existe nomina eletrocnica y la forma de pago es diferente a efectivo
         'Se asigna la solo al concepto de CHEQ, si ahu mas de una nomina, 
@@ -125,7 +125,7 @@ Partial Public Class CLS_FENDAZO
         End Try
     End Function
 
-    Public Function c_TOTA_NOMINA_EN_EFECTIVO_(ByVal mTRABAJADOR As TRABAJADOR.CLS_TRABAJADORc, ByVal mPERIODO As TRABAJADOR.CLS_PERIODO, ByVal mCONCEPTOS As TRABAJADOR.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_TOTA_NOMINA_EN_EFECTIVO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         'Si la forma de pago es efectivo 
         Try
             ' Only EFECTIVO writes TOTA; card or cheque pay leaves it as it was.
@@ -139,7 +139,7 @@ Partial Public Class CLS_FENDAZO
         End Try
     End Function
 
-    Public Function c_CHEQ_NOMINA_ELECTRONICA2_(ByVal mTRABAJADOR As TRABAJADOR.CLS_TRABAJADORc, ByVal mPERIODO As TRABAJADOR.CLS_PERIODO, ByVal mCONCEPTOS As TRABAJADOR.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_CHEQ_NOMINA_ELECTRONICA2_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         'Si la forma de pago es diferente a efectivo, transferencia o cheque
         'Le asigna el total al concepto TARJ
         Try
@@ -163,12 +163,12 @@ Partial Public Class CLS_FENDAZO
         End Try
     End Function
 
-    Public Function c_EXEN_EXENTOS_NOMINA_(ByVal mTRABAJADOR As TRABAJADOR.CLS_TRABAJADORc, ByVal mPERIODO As TRABAJADOR.CLS_PERIODO, ByVal mCONCEPTOS As TRABAJADOR.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_EXEN_EXENTOS_NOMINA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         'Suma los exentos de todos los conceptos
         Try
             ' Exento is summed over every concept, whatever its type or Totaliza flag.
             Dim Exento As Double = 0
-            For Each CONCEPTO As TRABAJADOR.CLS_CONCEPTO In mCONCEPTOS
+            For Each CONCEPTO As CLS_CONCEPTO In mCONCEPTOS
                 Exento += CONCEPTO.Exento
             Next
             mCONCEPTOS.Item("EXEN").Total = Exento
@@ -177,7 +177,7 @@ Partial Public Class CLS_FENDAZO
         End Try
     End Function
 
-    Public Function c_EXEN_DEDUCIBLE_(ByVal mTRABAJADOR As TRABAJADOR.CLS_TRABAJADORc, ByVal mPERIODO As TRABAJADOR.CLS_PERIODO, ByVal mCONCEPTOS As TRABAJADOR.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_EXEN_DEDUCIBLE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         'Calcula el exento deducible y el no deducible 
         Try
             With mCONCEPTOS
@@ -199,7 +199,7 @@ Partial Public Class CLS_FENDAZO
         End Try
     End Function
 
-    Public Function c_PGR1_PERCEPCION_GRAVADA_(ByVal mTRABAJADOR As TRABAJADOR.CLS_TRABAJADORc, ByVal mPERIODO As TRABAJADOR.CLS_PERIODO, ByVal mCONCEPTOS As TRABAJADOR.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_PGR1_PERCEPCION_GRAVADA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         'Suma el gravado de todos los conceptos para calcular el ISP (Impuesto Salarios)
         Try
             Dim PGR1 As Double = 0
@@ -207,7 +207,7 @@ Partial Public Class CLS_FENDAZO
             Dim PGR3 As Double = 0
             ' Reglamento values other than 80, 86 and 79 are ignored. This overwrites PGR1-PGR3
             ' with summed Gravado, while fnREGLAMENTO_IMPUESTOS adds Total - Exento onto them.
-            For Each CONCEPTO As TRABAJADOR.CLS_CONCEPTO In mCONCEPTOS
+            For Each CONCEPTO As CLS_CONCEPTO In mCONCEPTOS
                 Select Case CONCEPTO.Reglamento
                     Case 80
                         PGR1 += CONCEPTO.Gravado
@@ -225,12 +225,12 @@ Partial Public Class CLS_FENDAZO
         End Try
     End Function
 
-    Public Function c_DOS_POR_CIENTO_SN_(ByVal mTRABAJADOR As TRABAJADOR.CLS_TRABAJADORc, ByVal mPERIODO As TRABAJADOR.CLS_PERIODO, ByVal mCONCEPTOS As TRABAJADOR.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_DOS_POR_CIENTO_SN_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         'Base es el importe de percepciones que hay en el parametro 200 operativo y en el concepto 2%SN
         Try
             Dim Concepto2pSn As String
             mCONCEPTOS.Item("2%SN").Total = 0
-            For Each CONCEPTO As TRABAJADOR.CLS_CONCEPTO In mCONCEPTOS
+            For Each CONCEPTO As CLS_CONCEPTO In mCONCEPTOS
                 ' The parameter list is matched as text with a comma appended to the key. InStr
                 ' returns a position, and any nonzero position counts as True.
                 Concepto2pSn = CONCEPTO.Clave.Trim + ","
@@ -247,7 +247,7 @@ Partial Public Class CLS_FENDAZO
         End Try
     End Function
 
-    Public Function c_NO_CALCULADO_INCAPACITADO(ByVal mTRABAJADOR As TRABAJADOR.CLS_TRABAJADORc, ByVal mPERIODO As TRABAJADOR.CLS_PERIODO, ByVal mCONCEPTOS As TRABAJADOR.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_NO_CALCULADO_INCAPACITADO(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         '18/ENE/2017
         Try
             'El campo ausent.deincapacidad se copia en el concepto DINCAP
@@ -267,7 +267,7 @@ Partial Public Class CLS_FENDAZO
         End Try
     End Function
 
-    Public Function c_01A_DIVISAS_EXTRANJERAS_(ByVal mTRABAJADOR As TRABAJADOR.CLS_TRABAJADORc, ByVal mPERIODO As TRABAJADOR.CLS_PERIODO, ByVal mCONCEPTOS As TRABAJADOR.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_01A_DIVISAS_EXTRANJERAS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         '20/ENE/2016
         '07/FEB/2017 nueva regla: 
         'NN_50 es el importe del reporte, menos devengado CHEQ (El total no deducible), que es lo que se va a depositar
@@ -345,10 +345,10 @@ Partial Public Class CLS_FENDAZO
 
     End Function
 
-    Public Function c_IETU(ByVal mTRABAJADOR As TRABAJADOR.CLS_TRABAJADORc, ByVal mPERIODO As TRABAJADOR.CLS_PERIODO, ByVal mCONCEPTOS As TRABAJADOR.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_IETU(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
 
-            For Each oCONCEPTO As TRABAJADOR.CLS_CONCEPTO In mCONCEPTOS
+            For Each oCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
                 If InStr(gPARAMS02.ConceptosIETU, oCONCEPTO.Clave.Trim) Then
                 End If
             Next
@@ -357,7 +357,7 @@ Partial Public Class CLS_FENDAZO
         End Try
     End Function
 
-    Protected Sub fnREGLAMENTO_IMPUESTOS(mCONCEPTO As TRABAJADOR.CLS_CONCEPTO, mCONCEPTOS As TRABAJADOR.CLS_COLLECTION_CONCEPTOS)
+    Protected Sub fnREGLAMENTO_IMPUESTOS(mCONCEPTO As CLS_CONCEPTO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         'Asigna el Impote gravado del concepto
         '79 = Percepciones ISP 2%
         '80 = Percepciones ISP 0%
@@ -379,9 +379,9 @@ Partial Public Class CLS_FENDAZO
         End Try
     End Sub
 
-    Protected Sub fnAplicaSaldoSyDeducciones(ByVal mTRABAJADOR As TRABAJADOR.CLS_TRABAJADORc, ByVal mPERIODO As TRABAJADOR.CLS_PERIODO,
-                                              ByVal mCONCEPTOS As TRABAJADOR.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As TRABAJADOR.CLS_COLLECTION_CONCEPTOS,
-                                              ByVal mSALDOS As TRABAJADOR.CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As TRABAJADOR.CLS_TIEMPoEXTRA_COLLECTION,
+    Protected Sub fnAplicaSaldoSyDeducciones(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
+                                              ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
+                                              ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION,
                                               ByVal AplicaSaldos As Boolean, ByVal Operacion As String)
         '20 Dic 2016: El importe capturado manualmente en las deducciones es el importe total a descontar, no importa si tiene saldos, no se acumula
         'a lo saldos que tenga el trabajador.
@@ -390,7 +390,7 @@ Partial Public Class CLS_FENDAZO
         '26 Dic 2016: Se corrige un bug reportado en un trabajador, habia clausulas agregadas
         Try
 
-            For Each concepto As TRABAJADOR.CLS_CONCEPTO In mCONCEPTOS
+            For Each concepto As CLS_CONCEPTO In mCONCEPTOS
                 ' This comparison upper-cases the type, unlike the other formulas.
                 If concepto.TipoConcepto.Trim.ToUpper = "D" Then        'Si es una Concepto de DEDUCCIONES
                     If concepto.Capturado Then

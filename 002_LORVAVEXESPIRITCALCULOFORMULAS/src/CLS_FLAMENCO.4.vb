@@ -20,7 +20,7 @@ Partial Public Class CLS_FLAMENCO
     ''' between 15000 and 18000, the rate is 0.2 and the part is 7300. On error a message is shown
     ''' and totals already written stay as they are.
     ''' </summary>
-    Function d_51x_REGLAMENTO_86_(mTRABAJADOR As CLASES.CLS_TRABAJADORc,
+    Function d_51x_REGLAMENTO_86_(mTRABAJADOR As CLS_TRABAJADORc,
                                  mPERIODO As CLS_PERIODO,
                                  mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim mTO As Double, mPOBRAS1 As Double
@@ -159,7 +159,7 @@ Partial Public Class CLS_FLAMENCO
         End Try
     End Function
     '51XX       = GRATIFICACION REGLAMENTO=79
-    Function d_51xx_REGLAMENTO_79_(mTRABAJADOR As CLASES.CLS_TRABAJADOR,
+    Function d_51xx_REGLAMENTO_79_(mTRABAJADOR As CLS_TRABAJADOR,
                                    mPERIODO As CLS_PERIODO,
                                    mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
@@ -203,7 +203,7 @@ Partial Public Class CLS_FLAMENCO
     ''' Only a captured 51D is changed; a non-zero Cap3 replaces Cap1 with a fixed total of 0.01.
     ''' When not captured, Total keeps what it already holds.
     ''' </summary>
-    Function d_51D_AjusteAnualIspt(mTRABAJADOR As CLASES.CLS_TRABAJADORc,
+    Function d_51D_AjusteAnualIspt(mTRABAJADOR As CLS_TRABAJADORc,
                                    mPERIODO As CLS_PERIODO,
                                    mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                    mANUALES As CLS_COLLECTION_CONCEPTOS,
@@ -233,7 +233,7 @@ Partial Public Class CLS_FLAMENCO
     ''' Takes the first non-zero of Cap1, Cap2 and Cap3; when all three are zero, Total is left
     ''' unchanged.
     ''' </summary>
-    Function d_51B_AJUSTE_ISPT_(mTRABAJADOR As CLASES.CLS_TRABAJADORc,
+    Function d_51B_AJUSTE_ISPT_(mTRABAJADOR As CLS_TRABAJADORc,
                                 mPERIODO As CLS_PERIODO,
                                 mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim mCOLLECT As CLS_COLLECTION_CONCEPTOS
@@ -257,7 +257,7 @@ Partial Public Class CLS_FLAMENCO
     ''' A captured 51E sets Total to Cap1, even 0. Otherwise Total comes from the worker's 51E
     ''' balances, and nothing is written when mSALDOS is Nothing.
     ''' </summary>
-    Function d_51E_AJUSTE_CREDITO_(mTRABAJADOR As CLASES.CLS_TRABAJADORc,
+    Function d_51E_AJUSTE_CREDITO_(mTRABAJADOR As CLS_TRABAJADORc,
                                    mPERIODO As CLS_PERIODO,
                                    mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                    mSALDOS As CLS_SALDOS_COLLECTION)
@@ -301,7 +301,7 @@ Partial Public Class CLS_FLAMENCO
     ''' SueldoIntegrado. Rates are percentages, and caps are multiples of the daily UMA held in
     ''' mSALMIN.
     ''' </summary>
-    Function d_52_IMSS_(mTRABAJADOR As CLASES.CLS_TRABAJADORc,
+    Function d_52_IMSS_(mTRABAJADOR As CLS_TRABAJADORc,
                         mPERIODO As CLS_PERIODO,
                         mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         '52         = CUOTA OBRERO IMSS BASE
@@ -436,7 +436,7 @@ Partial Public Class CLS_FLAMENCO
             MessageBox.Show("d_52_IMSS_ : " & ex.Message)
         End Try
     End Function
-    Function d_53_VALES_DESPENSA_(mTRABAJADOR As CLASES.CLS_TRABAJADORc,
+    Function d_53_VALES_DESPENSA_(mTRABAJADOR As CLS_TRABAJADORc,
                               mPERIODO As CLS_PERIODO,
                               mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         '53         = VALES DESPENSA
@@ -464,7 +464,7 @@ Partial Public Class CLS_FLAMENCO
         End Try
     End Function
 
-    Function d_54_FONDO_AHORRO_(mTRABAJADOR As CLASES.CLS_TRABAJADORc,
+    Function d_54_FONDO_AHORRO_(mTRABAJADOR As CLS_TRABAJADORc,
                                 mPERIODO As CLS_PERIODO,
                                 mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                 mSALDOS As CLS_SALDOS_COLLECTION, mANUALES As CLS_COLLECTION_CONCEPTOS)
@@ -489,14 +489,14 @@ Partial Public Class CLS_FLAMENCO
             MessageBox.Show("d_54_FONDO_AHORRO_ : " & ex.Message)
         End Try
     End Function
-    Function d_55_PENSION_ALIMENTICIA_(mTRABAJADOR As CLASES.CLS_TRABAJADORc,
+    Function d_55_PENSION_ALIMENTICIA_(mTRABAJADOR As CLS_TRABAJADORc,
                                      mPERIODO As CLS_PERIODO,
                                      mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         '55         = PENSION ALIMENTICIA
         '---------------------------------------------------------------------------
         Dim mCOLLECT As CLS_COLLECTION_CONCEPTOS
         Dim mPERIODO_ As CLS_PERIODO
-        Dim mTRABAJADOR_ As CLASES.CLS_TRABAJADORc
+        Dim mTRABAJADOR_ As CLS_TRABAJADORc
 
 
         Try
@@ -523,14 +523,14 @@ Partial Public Class CLS_FLAMENCO
             MessageBox.Show("d_55_PENSION_ALIMENTICIA_ : " & ex.Message)
         End Try
     End Function
-    Function d_56_CREDITO_INFONAVIT_(mTRABAJADOR As CLASES.CLS_TRABAJADORc,
+    Function d_56_CREDITO_INFONAVIT_(mTRABAJADOR As CLS_TRABAJADORc,
                                    mPERIODO As CLS_PERIODO,
                                mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         '56         = CREDITO INFONAVIT
         '---------------------------------------------------------------------------
         Dim mCOLLECT As CLS_COLLECTION_CONCEPTOS
         Dim mPERIODO_ As CLS_PERIODO
-        Dim mTRABAJADOR_ As CLASES.CLS_TRABAJADORc
+        Dim mTRABAJADOR_ As CLS_TRABAJADORc
         Dim mDIASBIMESTRE As Integer, mDIAGUINA As Double
 
         Dim mINFONAVCAP As Integer = 0
@@ -652,7 +652,7 @@ Partial Public Class CLS_FLAMENCO
     ''' <summary>
     ''' Same first-non-zero rule as 51B; with all three at zero, Total is left unchanged.
     ''' </summary>
-    Function d_56A_AJUSTE_INFONAVIT_(mTRABAJADOR As CLASES.CLS_TRABAJADORc,
+    Function d_56A_AJUSTE_INFONAVIT_(mTRABAJADOR As CLS_TRABAJADORc,
                                    mPERIODO As CLS_PERIODO,
                                    mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         '-----------------------------------------------------------
@@ -675,7 +675,7 @@ Partial Public Class CLS_FLAMENCO
         End Try
     End Function
 
-    Function d_56B_SEGURO_VIVIENDA_(mTRABAJADOR As CLASES.CLS_TRABAJADORc,
+    Function d_56B_SEGURO_VIVIENDA_(mTRABAJADOR As CLS_TRABAJADORc,
                                   mPERIODO As CLS_PERIODO,
                                   mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                   mANUALES As CLS_COLLECTION_CONCEPTOS)
@@ -683,7 +683,7 @@ Partial Public Class CLS_FLAMENCO
         '---------------------------------------------------------------------------
         Dim mCOLLECT As CLS_COLLECTION_CONCEPTOS
         Dim mPERIODO_ As CLS_PERIODO
-        Dim mTRABAJADOR_ As CLASES.CLS_TRABAJADORc
+        Dim mTRABAJADOR_ As CLS_TRABAJADORc
         Dim mANUALES_ As CLS_COLLECTION_CONCEPTOS
         Try
             mTRABAJADOR_ = mTRABAJADOR
@@ -722,7 +722,7 @@ Partial Public Class CLS_FLAMENCO
         End Try
     End Function
 
-    Function d_57_FONACOT_(mTRABAJADOR As CLASES.CLS_TRABAJADORc,
+    Function d_57_FONACOT_(mTRABAJADOR As CLS_TRABAJADORc,
                         mPERIODO As CLS_PERIODO,
                         mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         '57        = FONACOT INFONAC
@@ -746,7 +746,7 @@ Partial Public Class CLS_FLAMENCO
         End Try
     End Function
 
-    Function d_58_CUOTA_SINDICAL_(mTRABAJADOR As CLASES.CLS_TRABAJADORc,
+    Function d_58_CUOTA_SINDICAL_(mTRABAJADOR As CLS_TRABAJADORc,
                                   mPERIODO As CLS_PERIODO,
                                   mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         '58        = CUOTA_SINDICAL

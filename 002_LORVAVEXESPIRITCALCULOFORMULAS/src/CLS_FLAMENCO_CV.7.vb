@@ -5,7 +5,7 @@ Imports System.Windows.Forms
 Imports LORVAVEX.ESPIRIT.CLS_LOGIC
 
 Partial Public Class CLS_FLAMENCO_CV
-    Implements LORVAVEX.ESPIRIT.CALCULO.I_FORMULARIO
+    Implements I_FORMULARIO
 
 
     ''' <summary>

@@ -7,14 +7,14 @@ Imports System.Data.SqlClient
 
 
 Partial Public Class CLS_GALMETOR
-    Implements LORVAVEX.ESPIRIT.I_FORMULARIO
+    Implements I_FORMULARIO
 
     ''' <summary>
     ''' Each formula here takes the worker, the period and the concept collection, and writes into
     ''' the collection. Any exception is shown in a message box and swallowed, and Nothing is
     ''' returned either way. Writes made before the exception stay in place.
     ''' </summary>
-    Public Function d_67_HABITACION_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_67_HABITACION_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                      ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -31,7 +31,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_67_HABITACION_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_68_RESPONSABILIDADES_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_68_RESPONSABILIDADES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                             ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -45,7 +45,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_68_RESPONSABILIDADES_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_68A_DESCUENTO_DENTISTA_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_68A_DESCUENTO_DENTISTA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                               ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -59,7 +59,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_68A_DESCUENTO_DENTISTA_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_69_DESCUENTO_TIENDA_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_69_DESCUENTO_TIENDA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                            ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -73,7 +73,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_69_DESCUENTO_TIENDA_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_70_SEGURO_AUTOMOVIL_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_70_SEGURO_AUTOMOVIL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                            ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -87,7 +87,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_70_SEGURO_AUTOMOVIL_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_71D_DESCUENTO_CALZADO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_71D_DESCUENTO_CALZADO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                              ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                              ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -101,7 +101,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_71D_DESCUENTO_CALZADO_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_72_FUNCIONARIOS_EMPLEADOS_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_72_FUNCIONARIOS_EMPLEADOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                  ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -116,7 +116,7 @@ Partial Public Class CLS_GALMETOR
         End Try
     End Function
 
-    Public Function d_73_CUOTA_REPOSICION_EQ_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_73_CUOTA_REPOSICION_EQ_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                              ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                              ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -130,7 +130,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_73_CUOTA_REPOSICION_EQ_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_74_UNIFORMES_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_74_UNIFORMES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                     ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -144,7 +144,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_74_UNIFORMES_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_75_DESCUENTOS_COMEDOR_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_75_DESCUENTOS_COMEDOR_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                              ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                              ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -159,11 +159,11 @@ Partial Public Class CLS_GALMETOR
         End Try
     End Function
 
-    Public Function d_77_CUOTA_SINDICAL_MUSICOS_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_77_CUOTA_SINDICAL_MUSICOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                  ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
-        Dim mTRABAJADOR2 As LORVAVEX.ESPIRIT.CLS_TRABAJADORc
+        Dim mTRABAJADOR2 As CLS_TRABAJADORc
         Try
             mCONCEPTO = mCONCEPTOS
             mTRABAJADOR2 = mTRABAJADOR
@@ -192,7 +192,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_77_CUOTA_SINDICAL_MUSICOS_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_78_ESTACIONAMIENTO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_78_ESTACIONAMIENTO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                           ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -206,7 +206,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_78_ESTACIONAMIENTO_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_78A_PAGO_BOLETOS_AVION_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_78A_PAGO_BOLETOS_AVION_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                               ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -220,7 +220,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_78A_PAGO_BOLETOS_AVION_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_79_AGUINALDO_SINDICATO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_79_AGUINALDO_SINDICATO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                               ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -234,7 +234,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_79_AGUINALDO_SINDICATO_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_80_AYUDA_PRO_FAMILIAR_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_80_AYUDA_PRO_FAMILIAR_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                              ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                              ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -248,7 +248,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_80_AYUDA_PRO_FAMILIAR_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_81_MULTA_SINDICAL_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_81_MULTA_SINDICAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                          ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -262,7 +262,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_81_MULTA_SINDICAL_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_82_GASTOS_MEDICOS_MENORES_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_82_GASTOS_MEDICOS_MENORES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                  ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -276,7 +276,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_82_GASTOS_MEDICOS_MENORES_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_83_GASTOS_MEDICOS_MAYORES_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_83_GASTOS_MEDICOS_MAYORES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                  ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -290,7 +290,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_83_GASTOS_MEDICOS_MAYORES_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_84_DUPLICADO_GAFETE_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_84_DUPLICADO_GAFETE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                            ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -304,7 +304,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_84_DUPLICADO_GAFETE_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_84A_LITE_SUPPORT_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_84A_LITE_SUPPORT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -324,7 +324,7 @@ Partial Public Class CLS_GALMETOR
     ''' This applies the same rule to the same concept 69 as d_69_DESCUENTO_TIENDA_, so running both
     ''' leaves the same Total.
     ''' </summary>
-    Public Function d_69_NotasConsumo_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_69_NotasConsumo_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                        ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -341,7 +341,7 @@ Partial Public Class CLS_GALMETOR
     ''' <summary>
     ''' This applies the same rule to the same concept 73 as d_73_CUOTA_REPOSICION_EQ_.
     ''' </summary>
-    Public Function d_73_CuotaEMME_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_73_CuotaEMME_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                     ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -359,11 +359,11 @@ Partial Public Class CLS_GALMETOR
     ''' This writes concept 77, which d_77_CUOTA_SINDICAL_MUSICOS_ also writes. Whichever runs later
     ''' decides its Total.
     ''' </summary>
-    Public Function d_77_HrsNoLaboradas_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_77_HrsNoLaboradas_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
-        Dim mTRABAJADOR2 As LORVAVEX.ESPIRIT.CLS_TRABAJADORc
+        Dim mTRABAJADOR2 As CLS_TRABAJADORc
         Try
             mCONCEPTO = mCONCEPTOS
             mTRABAJADOR2 = mTRABAJADOR
@@ -386,7 +386,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_77_HrsNoLaboradas_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_85_ReposicionTarjetaVales_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_85_ReposicionTarjetaVales_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                 ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -400,7 +400,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_85_ReposicionTarjetaVales_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_86_ReposicionTarjetaNomina_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_86_ReposicionTarjetaNomina_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                 ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -414,7 +414,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_86_ReposicionTarjetaNomina_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_87_FONDO_FIJO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_87_FONDO_FIJO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                     ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -428,7 +428,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_87_FONDO_FIJO_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_90_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_90_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                 ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -442,7 +442,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_90_DESC_ANTICIPO_NOMINA_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_91_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_91_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -456,7 +456,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_91_DESC_ANTICIPO_NOMINA_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_99_SobreGiro_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_99_SobreGiro_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                     ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -476,7 +476,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_99_SobreGiro_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_AJUS_AJUSTES_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_AJUS_AJUSTES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                     ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -509,7 +509,7 @@ Partial Public Class CLS_GALMETOR
             MessageBox.Show("d_AJUS_AJUSTES_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_REDO_REDONDEO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function d_REDO_REDONDEO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                      ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -540,7 +540,7 @@ Partial Public Class CLS_GALMETOR
     ''' This is Overridable, so a derived formula class can replace how the absence days are
     ''' counted.
     ''' </summary>
-    Public Overridable Function c_DIASF_DiasFaltaInjustificada(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Overridable Function c_DIASF_DiasFaltaInjustificada(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                                 ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS

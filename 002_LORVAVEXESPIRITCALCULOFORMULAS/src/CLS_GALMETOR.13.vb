@@ -2,7 +2,7 @@ Partial Public Class CLS_GALMETOR
     Implements I_FORMULARIO
 
 
-    Public Function c_AGUI_PROVISION_AGUINALDO_(mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_AGUI_PROVISION_AGUINALDO_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mC As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim mT As CLS_TRABAJADORc = mTRABAJADOR
@@ -20,7 +20,7 @@ Partial Public Class CLS_GALMETOR
             ' starts with "Q", the period closes the month, the worker type starts with "C" and
             ' PagoConfianza is on. VB's And evaluates every operand, so a Nothing TipoTrabajador
             ' throws here and AGUI keeps its previous value.
-            If (uDiasBisiesto = 31) And Mid(mP.Categoria, 1, 1) = "Q" And mP.IsMesFin And Mid(mT.TipoTrabajador.Trim, 1, 1) = "C" And MOD_GLOBAL.gPARAMS02.PagoConfianza Then uBisiesto = 1
+            If (uDiasBisiesto = 31) And Mid(mP.Categoria, 1, 1) = "Q" And mP.IsMesFin And Mid(mT.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then uBisiesto = 1
             ' DateDiff by year counts calendar-year boundaries, not anniversaries: hired in
             ' December with a period ending the next January gives 1 + 1 = 2.
             uAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
@@ -41,7 +41,7 @@ Partial Public Class CLS_GALMETOR
     End Function
 
 
-    Public Function c_PVAC_PROVISION_VACACIONES_(mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_PVAC_PROVISION_VACACIONES_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mC As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim mT As CLS_TRABAJADORc = mTRABAJADOR
@@ -55,7 +55,7 @@ Partial Public Class CLS_GALMETOR
 
             uDiasBisiesto = System.DateTime.DaysInMonth(Year(mP.FechaInicial), Month(mP.FechaInicial))
             uBisiesto = 0
-            If (uDiasBisiesto = 31) And Mid(mP.Categoria, 1, 1) = "Q" And mP.IsMesFin And Mid(mT.TipoTrabajador.Trim, 1, 1) = "C" And MOD_GLOBAL.gPARAMS02.PagoConfianza Then uBisiesto = 1
+            If (uDiasBisiesto = 31) And Mid(mP.Categoria, 1, 1) = "Q" And mP.IsMesFin And Mid(mT.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then uBisiesto = 1
             uAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             uTiposIntegracion = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & Replace(mTRABAJADOR.TipoTrabajador.Trim, "'", "''") & "' AND antiguedad = '" & uAntiguedad & "'")
             If uTiposIntegracion.Length > 0 Then
@@ -70,7 +70,7 @@ Partial Public Class CLS_GALMETOR
         End Try
     End Function
 
-    Public Function c_PROPV_PROVISION_PRIMA_VACACIONES_(mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_PROPV_PROVISION_PRIMA_VACACIONES_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mC As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim uAntiguedad As Integer
@@ -96,7 +96,7 @@ Partial Public Class CLS_GALMETOR
     End Function
 
 
-    Public Function c_SAR_PROVISION_SAR_(mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_SAR_PROVISION_SAR_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mC As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim mT As CLS_TRABAJADORc = mTRABAJADOR
@@ -108,7 +108,7 @@ Partial Public Class CLS_GALMETOR
 
             uDiasBisiesto = System.DateTime.DaysInMonth(Year(mP.FechaInicial), Month(mP.FechaInicial))
             uBisiesto = 0
-            If (uDiasBisiesto = 31) And Mid(mP.Categoria, 1, 1) = "Q" And mP.IsMesFin And Mid(mT.TipoTrabajador.Trim, 1, 1) = "C" And MOD_GLOBAL.gPARAMS02.PagoConfianza Then uBisiesto = 1
+            If (uDiasBisiesto = 31) And Mid(mP.Categoria, 1, 1) = "Q" And mP.IsMesFin And Mid(mT.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then uBisiesto = 1
             ' DAUS is one of the values c_NO_CALCULADO_INCAPACITADO writes. CInt rounds halves to
             ' even, so 2.5 becomes 2.
             uDiasFalta = CInt(mC("DAUS").Total)
@@ -122,7 +122,7 @@ Partial Public Class CLS_GALMETOR
     End Function
 
 
-    Public Function c_AYDE_Deportes_(mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_AYDE_Deportes_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mC As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim mT As CLS_TRABAJADORc = mTRABAJADOR
@@ -138,7 +138,7 @@ Partial Public Class CLS_GALMETOR
         End Try
     End Function
 
-    Public Function c_PERC_PERCEPCIONES_(mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function c_PERC_PERCEPCIONES_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             ' Both totals are reset first so a rerun does not add on top of the previous sum.
             mCONCEPTOS("PERC").Total = 0
@@ -159,7 +159,7 @@ Partial Public Class CLS_GALMETOR
         End Try
     End Function
 
-    Function c_DEDU_DEDUCCIONES_(mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Function c_DEDU_DEDUCCIONES_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             ' Reset so a rerun does not double the total.
             mCONCEPTOS("DEDU").Total = 0
@@ -173,7 +173,7 @@ Partial Public Class CLS_GALMETOR
         End Try
     End Function
 
-    Function c_CHEQ_NOMINA_ELECTRONICA_(mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Function c_CHEQ_NOMINA_ELECTRONICA_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim uTOTAL As Double
@@ -199,7 +199,7 @@ Partial Public Class CLS_GALMETOR
 
     End Function
 
-    Function c_CHEQ_NOMINA_ELECTRONICA2_(mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Function c_CHEQ_NOMINA_ELECTRONICA2_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim mT As CLS_TRABAJADORc = mTRABAJADOR
@@ -243,7 +243,7 @@ Partial Public Class CLS_GALMETOR
     End Function
 
 
-    Function c_CHEQ1_MONEDA_EXTRANJERA_(mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Function c_CHEQ1_MONEDA_EXTRANJERA_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             ' For cash payment, CHEQ1 is not touched.
             If UCase(mTRABAJADOR.TipoPago.Trim) = "TARJETA" Or UCase(mTRABAJADOR.TipoPago.Trim) = "CHEQUE" Then
@@ -256,7 +256,7 @@ Partial Public Class CLS_GALMETOR
         End Try
     End Function
 
-    Function c_TOTA_NOMINA_EN_EFECTIVO_(mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Function c_TOTA_NOMINA_EN_EFECTIVO_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             ' For any other payment type, TOTA keeps its previous value.
             If UCase(mTRABAJADOR.TipoPago.Trim) = "EFECTIVO" Then
@@ -268,7 +268,7 @@ Partial Public Class CLS_GALMETOR
         End Try
     End Function
 
-    Function c_EXEN_EXENTOS_NOMINA_(mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Function c_EXEN_EXENTOS_NOMINA_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
 
             Dim uExentoNomina As Double = 0
@@ -297,8 +297,8 @@ Partial Public Class CLS_GALMETOR
 
             ' With a factor of 0, EXDED and EXNDE keep their previous values. Example: factor 40
             ' and EXEN 500 give EXDED 200 and EXNDE 300.
-            If MOD_GLOBAL.gPARAMS02.FactorSubcidio <> 0 Then
-                Pct = MOD_GLOBAL.gPARAMS02.FactorSubcidio / 100
+            If gPARAMS02.FactorSubcidio <> 0 Then
+                Pct = gPARAMS02.FactorSubcidio / 100
                 _deducible = mC("EXEN").Total * Pct
                 _exento = mC("EXEN").Total - _deducible
 
@@ -344,7 +344,7 @@ Partial Public Class CLS_GALMETOR
     End Function
 
 
-    Function c_DOS_POR_CIENTO_SN_(mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Function c_DOS_POR_CIENTO_SN_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
 
             mCONCEPTOS("2%SN").Total = 0
@@ -376,7 +376,7 @@ Partial Public Class CLS_GALMETOR
         End Try
     End Function
 
-    Public Function c_NO_CALCULADO_INCAPACITADO(mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_NO_CALCULADO_INCAPACITADO(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             ' These feed later steps, for example DAUS in the SAR provision.
             mCONCEPTOS("DINCAP").Total = mTRABAJADOR.DiasIncapacidad

@@ -248,7 +248,7 @@ salespromotoria:
             Dim Dias_mes_calculo As Double
 
             ''20190203 editar por enero 2018 las tablas de SA
-            Dias_mes_calculo = MOD_GLOBAL.gPARAMS02.DiasProyecta
+            Dias_mes_calculo = gPARAMS02.DiasProyecta
 
             ' ''*** invariable a partir de la información Nominal 2013-2014 ****
             Dias_mes_calculo = 30.4166
@@ -309,7 +309,7 @@ salespromotoria:
 
             ' FactorSubcidio splits the table subsidy. Example: full 200 at factor 0.8 gives 160
             ' paid and 40 to SUBN before pro-rating.
-            _2B = (((t01 - _limite_inferior_subs) * (_tasa_excedente) * (_tasa_excedente_subs)) + _cuota_fija_subs) * MOD_GLOBAL.gPARAMS02.FactorSubcidio
+            _2B = (((t01 - _limite_inferior_subs) * (_tasa_excedente) * (_tasa_excedente_subs)) + _cuota_fija_subs) * gPARAMS02.FactorSubcidio
 
             pCONCEPTOS("SUBS").Total = _2B / Dias_mes_calculo * tDiasPagados 'SUBSIDIO
             pCONCEPTOS("SUBN").Total = ((((t01 - _limite_inferior_subs) * (_tasa_excedente) * (_tasa_excedente_subs)) + _cuota_fija_subs) - _2B) / Dias_mes_calculo * tDiasPagados 'SUBSIDIO NO PAGADO

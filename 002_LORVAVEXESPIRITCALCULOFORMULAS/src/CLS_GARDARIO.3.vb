@@ -387,9 +387,9 @@ Partial Public Class CLS_GARDARIO
                 ' Only a type starting with "C" gets the Cp rate. Any other value, including an
                 ' empty type, gets Sp.
                 If Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" Then
-                    rC.Total = mBASES * MOD_GLOBAL.gPARAMS02.PremioPuntualidadCp
+                    rC.Total = mBASES * gPARAMS02.PremioPuntualidadCp
                 Else
-                    rC.Total = mBASES * MOD_GLOBAL.gPARAMS02.PremioPuntualidadSp
+                    rC.Total = mBASES * gPARAMS02.PremioPuntualidadSp
                 End If
             End If
             rC.Exento = 0
@@ -417,9 +417,9 @@ Partial Public Class CLS_GARDARIO
                 Dim mBASES As Double = mCONCEPTOS.Item("01").Total + mCONCEPTOS.Item("02").Total
 
                 If Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" Then
-                    rC.Total = mBASES * MOD_GLOBAL.gPARAMS02.PremioAsistenciaCp
+                    rC.Total = mBASES * gPARAMS02.PremioAsistenciaCp
                 Else
-                    rC.Total = mBASES * MOD_GLOBAL.gPARAMS02.PremioAsistenciaSp
+                    rC.Total = mBASES * gPARAMS02.PremioAsistenciaSp
                 End If
             End If
             rC.Exento = 0
@@ -460,9 +460,9 @@ Partial Public Class CLS_GARDARIO
                     ' This tests for "S", while concepts 40 and 41 test for "C". Any other or
                     ' empty type gets the Cp rate here but the Sp rate there.
                     If Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "S" Then
-                        TASA_INFONAVIT = MOD_GLOBAL.gPARAMS02.FondoAhorroSp
+                        TASA_INFONAVIT = gPARAMS02.FondoAhorroSp
                     Else
-                        TASA_INFONAVIT = MOD_GLOBAL.gPARAMS02.FondoAhorroCp
+                        TASA_INFONAVIT = gPARAMS02.FondoAhorroCp
                     End If
 
                     ' The full-period amount is compared with the cap, but the payment uses

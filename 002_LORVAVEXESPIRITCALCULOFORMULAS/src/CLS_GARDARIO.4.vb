@@ -293,8 +293,8 @@ Partial Public Class CLS_GARDARIO
             mSUBSIDIO = 0
 
             If mBASE_ISR > 0 Then
-                mIMPUESTO = LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_IMPUESTOS.CalculoImpuestoSegunTabla(mPERIODO.Tabla_Ispt.Trim, mBASE_ISR)
-                mSUBSIDIO = LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_IMPUESTOS.CalculoSubsidioSegunTabla(mPERIODO.Tabla_Ispt.Trim, mBASE_ISR)
+                mIMPUESTO = CLS_IMPUESTOS.CalculoImpuestoSegunTabla(mPERIODO.Tabla_Ispt.Trim, mBASE_ISR)
+                mSUBSIDIO = CLS_IMPUESTOS.CalculoSubsidioSegunTabla(mPERIODO.Tabla_Ispt.Trim, mBASE_ISR)
             End If
 
             'NO aplica subsidio al empleo cuando el trabajador laboro dos salarios y determino aguinaldos y otros.

@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 Imports DALC.CN_Personal_infBasica
 Partial Public Class CLS_GARDAZO
-  Implements I_FORMULARIO
+  'Implements I_FORMULARIO
 
 
   ''' <summary>

@@ -1,5 +1,5 @@
 Partial Public Class CLS_GARDAZO
-    Implements I_FORMULARIO
+    'Implements I_FORMULARIO
 
     ''' <summary>
     ''' Employer social security charge for concept 52. The result is written to the concept's

@@ -1,7 +1,7 @@
 Imports LORVAVEX.ESPIRIT.MOD_GLOBAL
 
 Partial Public Class CLS_GARDAZO
-    Implements I_FORMULARIO
+    'Implements I_FORMULARIO
 
     '----------------------------------------------------------------------
     'GLOBAL D_67_AJUSTE_SUELDO_NETO_

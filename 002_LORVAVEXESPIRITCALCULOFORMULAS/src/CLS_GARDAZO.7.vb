@@ -1,5 +1,5 @@
 Partial Public Class CLS_GARDAZO
-    Implements LORVAVEX.ESPIRIT.Calculos.[Interface].I_FORMULARIO
+    'Implements I_FORMULARIO
 
 #Region " FORMULAS "
 #Region " PERCEPCIONES "

@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 Imports LORVAVEX.ESPIRIT.MOD_GLOBAL
 Partial Public Class CLS_GARDAZO
-    Implements I_FORMULARIO
+    'Implements I_FORMULARIO
 
     Public Function p_01_Sueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try

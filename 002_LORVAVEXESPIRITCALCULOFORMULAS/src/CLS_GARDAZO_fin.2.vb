@@ -2,7 +2,7 @@ Imports System.Math
 Imports System.Windows.Forms
 Imports LORVAVEX.ESPIRIT.CALCULO.FINIQUITOS
 Partial Public Class CLS_GARDAZO
-    Implements I_FORMULARIO
+    'Implements I_FORMULARIO
 
 #Region "AYUDA PRIMA VACACIONAL ANIVERSARIO"
     ''' <summary>

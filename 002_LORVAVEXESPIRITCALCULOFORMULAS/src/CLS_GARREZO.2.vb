@@ -263,7 +263,7 @@ Partial Public Class CLS_GARREZO
                     ' A Cap2 day count takes precedence and skips the exclusion lists and the
                     ' Sunday rest check.
                     If mCP("19").Cap2 <> 0 Then
-                        mCP("19").Total = mCP("19").Cap2 * .SueldoDiario * LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PrimaDominical
+                        mCP("19").Total = mCP("19").Cap2 * .SueldoDiario * gPARAMS02.PrimaDominical
 
                         Dim mUMA As Double = IIf(mCP("19").Exento_UMA = True, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
@@ -306,7 +306,7 @@ Partial Public Class CLS_GARREZO
                             Exit Function
                         End If
 
-                        mCP("19").Total = mCP("19").Cap1 * .SueldoDiario * LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PrimaDominical
+                        mCP("19").Total = mCP("19").Cap1 * .SueldoDiario * gPARAMS02.PrimaDominical
 
                         Dim mUMA As Double = IIf(mCP("19").Exento_UMA = True, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
@@ -340,7 +340,7 @@ Partial Public Class CLS_GARREZO
 
                 If mCP("19").Cap1 <> 0 Or mCP("19").Capturado Then
                     If mCP("19").Cap1 <> 0 Then
-                        mCP("19").Total = mCP("19").Cap1 * .SueldoDiario * LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PrimaDominical
+                        mCP("19").Total = mCP("19").Cap1 * .SueldoDiario * gPARAMS02.PrimaDominical
 
                         Dim mUMA As Double = IIf(mCP("19").Exento_UMA = True, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
@@ -468,12 +468,12 @@ Partial Public Class CLS_GARREZO
 
                         ' Only "P" and "A" are dispatched. Any other setting leaves concept 21
                         ' with the values it already held.
-                        If ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoPrimaVacacional = "P" Then ''Tipo, Proporcional
+                        If gPARAMS02.TipoPrimaVacacional = "P" Then ''Tipo, Proporcional
                             p_21_PRIMA_VACACIONAL_PROPORCIONAL_(mTRABAJADOR,
                                              mPERIODO,
                                              mCONCEPTOS,
                                              mCONCEPTOSANUALES)
-                        ElseIf ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoPrimaVacacional = "A" Then ''Tipo, Aniversario
+                        ElseIf gPARAMS02.TipoPrimaVacacional = "A" Then ''Tipo, Aniversario
                             p_21_PRIMA_VACACIONAL_ANIVERSARIO_(mTRABAJADOR,
                                              mPERIODO,
                                              mCONCEPTOS,

@@ -28,7 +28,7 @@ Partial Public Class CLS_GARREZO
             Dim vPORCENTAJE_PRIMA As Integer = 0
             ' The yearly exemption cap is 15 days of UMA or of the daily minimum wage, chosen
             ' by the concept's Exento_UMA flag.
-            Dim vSALARIO_UMA As Double = CDbl(IIf(mCONCEPTOS("21").Exento_UMA, MOD_GLOBAL.gPARAMS02.UMA_Diario * 15, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15))
+            Dim vSALARIO_UMA As Double = CDbl(IIf(mCONCEPTOS("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15))
             Dim vEXENTO_PRIMA_VACACIONAL_ACUMULADA As Double
 
             With mCONCEPTOS
@@ -57,7 +57,7 @@ Partial Public Class CLS_GARREZO
 
                         ' PA pays when the anniversary falls within the payroll period's own
                         ' dates.
-                        If MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "PA" Then
+                        If gPARAMS02.Frecuencia_PrimaVac.Trim = "PA" Then
                             mFECHA_INICIO_VACACIONES = mPERIODO.FechaInicial
                             mFECHA_FIN_VACACIONES = mPERIODO.FechaFinal
                             APLICA_PRIMA_VACACIONAL = True
@@ -66,14 +66,14 @@ Partial Public Class CLS_GARREZO
                         ' IM and FM use the whole accumulation month as the window. IM pays
                         ' only in the month's first period and FM only in its last. Any other
                         ' frequency code leaves the bonus unapplied.
-                        If MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
+                        If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
                             mFECHA_INICIO_VACACIONES = CDate("1/" & CStr(mPERIODO.MesAcumula) & "/" & CStr(mPERIODO.Ejercicio))
                             ' Dias_Mes provides the last day of the accumulation month.
                             mFECHA_FIN_VACACIONES = CDate(CStr(mPERIODO.Dias_Mes) & "/" & CStr(mPERIODO.MesAcumula) & "/" & CStr(mPERIODO.Ejercicio))
-                            If mPERIODO.IsMesInicio And MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then
+                            If mPERIODO.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then
                                 APLICA_PRIMA_VACACIONAL = True
                             End If
-                            If mPERIODO.IsMesFin And MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
+                            If mPERIODO.IsMesFin And gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
                                 APLICA_PRIMA_VACACIONAL = True
                             End If
                         End If
@@ -177,7 +177,7 @@ Partial Public Class CLS_GARREZO
                                                 ByVal mCONCEPTOSANUALES As CLS_COLLECTION_CONCEPTOS)
         Try
             ' Same 15-day cap as the anniversary version.
-            Dim vSALARIO_UMA As Double = CDbl(IIf(mCONCEPTOS("21").Exento_UMA, MOD_GLOBAL.gPARAMS02.UMA_Diario * 15, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15))
+            Dim vSALARIO_UMA As Double = CDbl(IIf(mCONCEPTOS("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15))
             Dim vEXENTO_PRIMA_VACACIONAL_ACUMULADA As Double
 
             With mCONCEPTOS
@@ -598,7 +598,7 @@ Partial Public Class CLS_GARREZO
 
 
             'vSalarioDf almacena el concepto de exento del aguinaldo
-            vSalarioDf = CDbl(IIf(mCONCEPTOS("30").Exento_UMA, MOD_GLOBAL.gPARAMS02.UMA_Diario * 30, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 30))
+            vSalarioDf = CDbl(IIf(mCONCEPTOS("30").Exento_UMA, gPARAMS02.UMA_Diario * 30, gPARAMS02.SalarioMinimoDf * 30))
 
             ' The cap is 30 days of UMA or minimum wage. It is compared to the yearly EX30
             ' accumulation as text: equal printed values leave no exemption, otherwise the
@@ -675,7 +675,7 @@ Partial Public Class CLS_GARREZO
 
 
                         'vSalarioDf almacena el concepto de exento de la PTU
-                        vSalarioDf = CDbl(IIf(mCONCEPTOS("31").Exento_UMA, MOD_GLOBAL.gPARAMS02.UMA_Diario * 15, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15))
+                        vSalarioDf = CDbl(IIf(mCONCEPTOS("31").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15))
 
                         If mCONCEPTOS("31").Total > vSalarioDf Then
 

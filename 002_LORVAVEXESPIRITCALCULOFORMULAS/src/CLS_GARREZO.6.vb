@@ -17,7 +17,7 @@ Partial Public Class CLS_GARREZO
     ''' and Cap3 is taken, or zero when all three are zero. Otherwise the total is built from the
     ''' integrated salary and the newest rate row of dbPORCIMSS. Errors are shown in a message box.
     ''' </summary>
-    Public Function d_52_Imss(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.d_52_Imss
+    Public Function d_52_Imss(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.d_52_Imss
         Try
             Dim mCONCEPTO As CLS_CONCEPTO
             Dim mCveCompania As String = ""
@@ -153,7 +153,7 @@ Partial Public Class CLS_GARREZO
     ''' A captured non-zero Cap1 sets both 53 and 45. When the concept is captured with Cap1 at
     ''' zero, both totals stay as they were. Otherwise 53 is the sum of 45 and 45A.
     ''' </summary>
-    Public Function d_53_VALES_DESPENSA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_53_VALES_DESPENSA_
+    Public Function d_53_VALES_DESPENSA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_53_VALES_DESPENSA_
         Try
             With mCONCEPTOS
                 If .Item("53").Capturado Then
@@ -175,7 +175,7 @@ Partial Public Class CLS_GARREZO
     ''' when 53 is non-zero, and left untouched in every other case. It reads 53, so 53 must already
     ''' hold this period's value.
     ''' </summary>
-    Public Function d_53B_VALES_DESPENSA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_53B_VALES_DESPENSA_
+    Public Function d_53B_VALES_DESPENSA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_53B_VALES_DESPENSA_
         Try
             With mCONCEPTOS
                 If .Item("53B").Capturado Then
@@ -196,7 +196,7 @@ Partial Public Class CLS_GARREZO
     ''' 54A both mirror the total of 42.
     ''' </summary>
     Public Function d_54_FONDO_AHORRO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
-                                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_54_FONDO_AHORRO_
+                                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_54_FONDO_AHORRO_
         Try
             With mCONCEPTOS
                 If .Item("54").Capturado Then
@@ -229,7 +229,7 @@ Partial Public Class CLS_GARREZO
     ''' A captured Cap1 wins, even when it is zero. Otherwise the amount comes from
     ''' CalculaPensionAlimenticia.
     ''' </summary>
-    Public Function d_55_PENSION_ALIMENTICIA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_55_PENSION_ALIMENTICIA_
+    Public Function d_55_PENSION_ALIMENTICIA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_55_PENSION_ALIMENTICIA_
         Dim mTRABAJADOR_TMP As CLS_TRABAJADORc
         Dim mPERIODO_TMP As CLS_PERIODO
         Dim gdtCOL_CONCEPTO As CLS_COLLECTION_CONCEPTOS
@@ -274,7 +274,7 @@ Partial Public Class CLS_GARREZO
     ''' </summary>
     Public Function d_56_CreditoInfonavit(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
                                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
-                                          ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.d_56_CreditoInfonavit
+                                          ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.d_56_CreditoInfonavit
         Dim mTRABAJADOR_TMP As CLS_TRABAJADORc, gdtCOL_CONCEPTO As CLS_COLLECTION_CONCEPTOS
         Dim mCONCEPTO As CLS_CONCEPTO
         Dim mPERIODO_TMP As CLS_PERIODO
@@ -462,7 +462,7 @@ Partial Public Class CLS_GARREZO
     ''' The Capturado flag is not consulted. The first non-zero of Cap1, Cap2 and Cap3 sets the
     ''' total, and with all three at zero the total is left as it was.
     ''' </summary>
-    Public Function d_56A_AJUSTE_INFONAVIT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_56A_AJUSTE_INFONAVIT_
+    Public Function d_56A_AJUSTE_INFONAVIT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_56A_AJUSTE_INFONAVIT_
         Try
             With mCONCEPTOS
                 If .Item("56A").Cap1 <> 0 Then
@@ -478,7 +478,7 @@ Partial Public Class CLS_GARREZO
         End Try
     End Function
 
-    Public Function d_57_FONACOT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_57_FONACOT_
+    Public Function d_57_FONACOT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_57_FONACOT_
         Try
             With mCONCEPTOS
                 ' A captured concept takes Cap1 even when it is zero, so Cap2 and Cap3 are used
@@ -502,7 +502,7 @@ Partial Public Class CLS_GARREZO
     ''' CategoriaFactor "S" with a positive 01 total. In every other case the total is left
     ''' untouched.
     ''' </summary>
-    Public Function d_58_CUOTA_SINDICAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_58_CUOTA_SINDICAL_
+    Public Function d_58_CUOTA_SINDICAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_58_CUOTA_SINDICAL_
         Dim mCONCEPTOS_TMP As CLS_COLLECTION_CONCEPTOS
         Dim mPERIODO_TMP As CLS_PERIODO
 
@@ -528,7 +528,7 @@ Partial Public Class CLS_GARREZO
         End Try
     End Function
 
-    Public Function d_58A_CUOTA_INSCRIP_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_58A_CUOTA_INSCRIP_
+    Public Function d_58A_CUOTA_INSCRIP_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_58A_CUOTA_INSCRIP_
         Dim mPERIODO_TMP As CLS_PERIODO
         Dim mCONCEPTOS_TMP, mANUALES_TMP As CLS_COLLECTION_CONCEPTOS
 
@@ -557,7 +557,7 @@ Partial Public Class CLS_GARREZO
         End Try
     End Function
 
-    Public Function d_58B_CUOTA_EXTRAORDINARIA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_58B_CUOTA_EXTRAORDINARIA_
+    Public Function d_58B_CUOTA_EXTRAORDINARIA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_58B_CUOTA_EXTRAORDINARIA_
         'Sindicalizado Extraordinario
 
         Dim mCONCEPTOS_TMP As CLS_COLLECTION_CONCEPTOS
@@ -585,7 +585,7 @@ Partial Public Class CLS_GARREZO
         End Try
     End Function
 
-    Public Function d_59_COMEDOREMPLEADOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_59_COMEDOREMPLEADOS_
+    Public Function d_59_COMEDOREMPLEADOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_59_COMEDOREMPLEADOS_
         Dim mCONCEPTOS_TMP As CLS_COLLECTION_CONCEPTOS
         Dim mTRABAJADOR_TMP As CLS_TRABAJADORc
         Dim mPERIODO_TMP As CLS_PERIODO

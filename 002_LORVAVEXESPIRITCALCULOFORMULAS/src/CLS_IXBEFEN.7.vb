@@ -68,7 +68,7 @@ Partial Public Class CLS_IXBEFEN : Implements I_FORMULARIO
 
 
 
-			vDiasProyeccion = MOD_GLOBAL.gPARAMS02.DiasProyecta
+			vDiasProyeccion = gPARAMS02.DiasProyecta
 
 			vDiasMensuales_Real = vPERIODO.Dias
 			' Nominal month length: 7 days per sequence when the category starts with "S",
@@ -875,7 +875,7 @@ Partial Public Class CLS_IXBEFEN : Implements I_FORMULARIO
 			Dim vDIAS_LABORADOS As Double
 
 
-			vDiasProyeccion = MOD_GLOBAL.gPARAMS02.DiasProyecta
+			vDiasProyeccion = gPARAMS02.DiasProyecta
 
 			vDIAS_LABORADOS = vCONCEPTOS.Item("DVIG").Total + vCONCEPTOS.Item("DPEND").Total + vCONCEPTOS.Item("DVAC").Total + vCONCEPTOS.Item("DIASC").Total + vCONCEPTOS.Item("SEPD").Total + vCONCEPTOS.Item("DFXV").Total
 			vDIAS_LABORADOS -= vCONCEPTOS.Item("DAUS").Total

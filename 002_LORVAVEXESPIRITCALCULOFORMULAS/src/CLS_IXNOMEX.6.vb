@@ -219,7 +219,7 @@ Partial Public Class CLS_IXNOMEX
                         Dim AntiguedadMensual As Double = 0
                         Dim FaltasMensual As Double = 0
 
-                        Dim ImpuestoSM As Double = MOD_GLOBAL.gPARAMS02.SalarioMinimoZona
+                        Dim ImpuestoSM As Double = gPARAMS02.SalarioMinimoZona
                         Dim xDVAC As Double = .Item("DVAC").Total 'PARA ANTIGUEDAD
 
 
@@ -265,7 +265,7 @@ Partial Public Class CLS_IXNOMEX
                             .Item("42").Exento = MontoF
                             .Item("42").Gravado = .Item("42").Total - .Item("42").Exento
 
-                        ElseIf InStr(MOD_GLOBAL.gPARAMS02.NoPagaFondoDepto, "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
+                        ElseIf InStr(gPARAMS02.NoPagaFondoDepto, "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
 
                             ' For departments listed in NoPagaFondoDepto, concept 42 keeps its
                             ' previous values and nothing is added to EXEN. The company 001
@@ -273,7 +273,7 @@ Partial Public Class CLS_IXNOMEX
                             ' in the list needs a comma on both sides.
                             Exit Function
 
-                        ElseIf InStr(MOD_GLOBAL.gPARAMS02.NoPagaFondoPuesto, "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
+                        ElseIf InStr(gPARAMS02.NoPagaFondoPuesto, "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
 
                             ' Positions listed in NoPagaFondoPuesto leave the function the same
                             ' way. That list also needs a comma on both sides of each key.
@@ -301,9 +301,9 @@ Partial Public Class CLS_IXNOMEX
                             ' Worker types starting with "S" use the Sp rate; every other type
                             ' uses the Cp rate.
                             If Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "S" Then
-                                FAPOR = MOD_GLOBAL.gPARAMS02.FondoAhorroSp
+                                FAPOR = gPARAMS02.FondoAhorroSp
                             Else
-                                FAPOR = MOD_GLOBAL.gPARAMS02.FondoAhorroCp
+                                FAPOR = gPARAMS02.FondoAhorroCp
                             End If
 
                             ' The contribution is daily wage × days × rate. For example, 200 × 13

@@ -1,6 +1,6 @@
 Imports System.Windows.Forms
 
-Partial Public Class CLS_IXNOMEX_507 : Implements LORVAVEX.ESPIRIT.CALCULO.I_FORMULARIO
+Partial Public Class CLS_IXNOMEX_507 : Implements I_FORMULARIO
 
 #Region "SUBRUTINAS"
     ''' <summary>

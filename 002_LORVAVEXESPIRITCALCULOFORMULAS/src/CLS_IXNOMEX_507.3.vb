@@ -95,7 +95,7 @@ Partial Public Class CLS_IXNOMEX_507
             Dim mCONCEPTANUAL As CLS_COLLECTION_CONCEPTOS = mCONCEPTOSANUALES
             ' The exempt ceiling is 15 times either the daily UMA or the daily minimum wage,
             ' depending on Exento_UMA. For example, 100 × 15 = 1500.
-            Dim uma_cien As Double = IIf(mCONCEPT("21").Exento_UMA = True, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario * 15, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15)
+            Dim uma_cien As Double = IIf(mCONCEPT("21").Exento_UMA = True, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
 
             If mCONCEPT("21").Capturado Then
                 If mCONCEPT("21").Cap1 <> 0 Then
@@ -156,7 +156,7 @@ Partial Public Class CLS_IXNOMEX_507
             Dim periodo As CLS_PERIODO = mPERIODO
             Dim mCONCEPTANUAL As CLS_COLLECTION_CONCEPTOS = mCONCEPTOSANUALES
             Dim CONANUAL As CLS_CONCEPTO
-            Dim uma_sincuenta As Double = IIf(mCONCEPT("21").Exento_UMA = True, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario * 15, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15)
+            Dim uma_sincuenta As Double = IIf(mCONCEPT("21").Exento_UMA = True, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
             Dim EXENTO As Double
             If mCONCEPT("21").Capturado Then
                 If mCONCEPT("21").Cap1 <> 0 Then
@@ -268,7 +268,7 @@ Partial Public Class CLS_IXNOMEX_507
             End If
 
 
-            uma_sincuenta = IIf(mCONCEPT("21").Exento_UMA = True, (LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario * 15), (LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15))
+            uma_sincuenta = IIf(mCONCEPT("21").Exento_UMA = True, (gPARAMS02.UMA_Diario * 15), (gPARAMS02.SalarioMinimoDf * 15))
 
 
             ' The default DateTime value means no FechaIngreso was set, so FechaAlta is used
@@ -286,7 +286,7 @@ Partial Public Class CLS_IXNOMEX_507
             fperiodo = fecha_ing.Day.ToString & "/" & fecha_ing.Month.ToString & "/" & periodo.Ejercicio.ToString.Trim
 
             ' PA pays in every period, with the period itself as the window.
-            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "PA" Then
+            If gPARAMS02.Frecuencia_PrimaVac.Trim = "PA" Then
                 f_perIni = periodo.FechaInicial
                 f_perFin = periodo.FechaFinal
                 prima_vacacional_pagada = True
@@ -295,11 +295,11 @@ Partial Public Class CLS_IXNOMEX_507
             ' only in the first period of that month (IM) or the last one (FM). Any other
             ' Frecuencia_PrimaVac value leaves prima_vacacional_pagada False, so nothing is
             ' computed.
-            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
+            If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
                 f_perIni = CDate("1" & "/" & periodo.MesAcumula & "/" & periodo.Ejercicio)
                 f_perFin = CDate(periodo.Dias_Mes & "/" & periodo.MesAcumula & "/" & periodo.Ejercicio)
-                If periodo.IsMesInicio = True And LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then prima_vacacional_pagada = True
-                If periodo.IsMesFin = True And LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then prima_vacacional_pagada = True
+                If periodo.IsMesInicio = True And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then prima_vacacional_pagada = True
+                If periodo.IsMesFin = True And gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then prima_vacacional_pagada = True
             End If
             v_vaca = empleado.f_vaca
             v_pvaca = empleado.f_pvaca
@@ -382,7 +382,7 @@ Partial Public Class CLS_IXNOMEX_507
             Dim periodo As CLS_PERIODO = mPERIODO
             Dim mCONCEPTANUAL As CLS_COLLECTION_CONCEPTOS = mCONCEPTOSANUALES
             Dim CONANUAL As CLS_CONCEPTO
-            Dim uma_sincuenta As Double = IIf(mCONCEPT("21").Exento_UMA = True, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario * 15, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15)
+            Dim uma_sincuenta As Double = IIf(mCONCEPT("21").Exento_UMA = True, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
             Dim EXENTO As Double
             ' Only captured values set the total. Otherwise Total keeps its previous value and
             ' only the exempt split is recomputed.

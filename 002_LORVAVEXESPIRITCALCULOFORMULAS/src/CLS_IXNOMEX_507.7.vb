@@ -21,8 +21,8 @@ Partial Public Class CLS_IXNOMEX_507 : Implements I_FORMULARIO
             Dim mANUALES1 As CLS_COLLECTION_CONCEPTOS = mANUALES
             ' The base is UMA_Diario only when AplicaUma is exactly "SI". Any other value uses
             ' SalarioMinimoDf.
-            Dim SalarioMinimo As Double = IIf(mCONCEPTOS1("52").AplicaUma = "SI", LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
-            Dim dblUSMGT As Double = IIf(mCONCEPTOS1("52").AplicaUma = "SI", LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+            Dim SalarioMinimo As Double = IIf(mCONCEPTOS1("52").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+            Dim dblUSMGT As Double = IIf(mCONCEPTOS1("52").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
             Dim DiasPeriodoMes As Integer = DateTime.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
             Dim DiasFondoAhorro As Integer
             '**********************29/01/2024
@@ -425,7 +425,7 @@ Partial Public Class CLS_IXNOMEX_507 : Implements I_FORMULARIO
                             ' column, and any other value is used as the percentage itself. With
                             ' no matching row, the percentage stays 0.
                             If mTRABAJADOR1.FechaOtorgamiento <= CDate("30/1/1998") Then
-                                AuxSMGVzf = IIf(mCONCEPTOS("56").AplicaUma = "SI", LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                                AuxSMGVzf = IIf(mCONCEPTOS("56").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                                 Dim wSMG_30 As Double = mTRABAJADOR1.SueldoIntegrado / AuxSMGVzf
                                 Dim R() As DataRow = MOD_TABLAS.gdtDESCUENTOsINFONAVIT.Select("Rango_inferior < " & wSMG_30 & " AND Rango_superior >= " & wSMG_30)
                                 If R.Length > 0 Then
@@ -457,14 +457,14 @@ Partial Public Class CLS_IXNOMEX_507 : Implements I_FORMULARIO
                             ' two-month days. FactorSubcidio is used when positive, else the UMA
                             ' or minimum wage. Example: factor 100, value 5, Dias_Bim 61, 15 days
                             ' gives 100 * 5 * 2 / 61 * 15 = 245.90.
-                            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.FactorSubcidio > 0 Then
-                                Dim FactorSubcidio = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.FactorSubcidio
+                            If gPARAMS02.FactorSubcidio > 0 Then
+                                Dim FactorSubcidio = gPARAMS02.FactorSubcidio
                                 mCONCEPTO.Total = (FactorSubcidio * mTRABAJADOR.ValorCredito * 2) / mPERIODO1.Dias_Bim * AuxN
                                 ValorCredito = FactorSubcidio * mTRABAJADOR.ValorCredito
                                 ValorCredito = (ValorCredito / 30) * wDias_del_Mes
                             Else
                                 Dim ValorPagoMes As Double
-                                ValorPagoMes = IIf(mCONCEPTOS("56").AplicaUma = "SI", LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                                ValorPagoMes = IIf(mCONCEPTOS("56").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                                 mCONCEPTO.Total = (ValorPagoMes * mTRABAJADOR.ValorCredito * 2) / mPERIODO1.Dias_Bim * AuxN
                                 ValorCredito = ValorPagoMes * mTRABAJADOR.ValorCredito
                                 ValorCredito = (ValorCredito / 30) * wDias_del_Mes

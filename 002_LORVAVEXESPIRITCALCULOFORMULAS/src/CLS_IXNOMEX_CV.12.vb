@@ -8,7 +8,7 @@ Imports LORVAVEX.ESPIRIT.MOD_UTILERIAS
 
 
 Partial Public Class CLS_IXNOMEX_CV
-    Implements LORVAVEX.ESPIRIT.I_FORMULARIO
+    Implements I_FORMULARIO
 
     ''' <summary>
     ''' Counts work-risk disability days (tipo "I", clasificacion "T") from gdtINCAPACIDADES into

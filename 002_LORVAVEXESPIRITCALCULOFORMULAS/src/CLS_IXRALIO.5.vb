@@ -341,7 +341,7 @@ Partial Public Class CLS_IXRALIO
         Try
             ' DiasProyecta is the length of the projected month. It divides the monthly amounts,
             ' so it must not be zero.
-            mDiasaPagar = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.DiasProyecta
+            mDiasaPagar = gPARAMS02.DiasProyecta
 
             With mCONCEPTOS
                 'Dias para proyectar impuestos

@@ -528,8 +528,8 @@ Partial Public Class CLS_IXRALIO
                     ElseIf mTRABAJADOR.TipoCredito = 3 Then
                         ' For credit type 3, ValorCredito counts multiples of the daily UMA when
                         ' Aplica_Uma is "SI", and multiples of the minimum wage otherwise.
-                        IntegradoSM = IIf(gTrabajador.Aplica_Uma = "SI", LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario, _
-                                   LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                        IntegradoSM = IIf(gTrabajador.Aplica_Uma = "SI", gPARAMS02.UMA_Diario, _
+                                   gPARAMS02.SalarioMinimoDf)
                         AlicuotaDiaria = (IntegradoSM * mTRABAJADOR.ValorCredito) * 2 / mPERIODON.PeriodosBimestre
                         AlicuotaDiaria = AlicuotaDiaria / 7
                         gConc.Total = (AlicuotaDiaria * DINFONAVIT)

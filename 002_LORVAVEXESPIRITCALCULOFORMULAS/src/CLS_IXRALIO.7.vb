@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 
 Partial Public Class CLS_IXRALIO
 
-    Implements LORVAVEX.ESPIRIT.I_FORMULARIO
+    Implements I_FORMULARIO
 
 
 #Region "93. COMEDOR"

@@ -58,7 +58,7 @@ Partial Public Class CLS_JALDETRO
         Dim uma As Double
         Try
             con = mCONCEPTOS : tra = mTRABAJADOR : per = mPERIODO
-            uma = MOD_GLOBAL.gPARAMS02.UMA_Diario
+            uma = gPARAMS02.UMA_Diario
             topeAyudaComer = uma * 2 * 1.2
 
             con("59").Total = 0
@@ -89,10 +89,10 @@ Partial Public Class CLS_JALDETRO
                     ' which does not start with "N", so the discount still applies.
                     usarComedor = IIf(Not IsDBNull(periodos(0)("uso_comedor")), periodos(0)("uso_comedor"), "")
                 End If
-                If MOD_GLOBAL.gPARAMS02.DescuentoComedor And Mid(usarComedor.Trim.ToUpper, 1, 1) <> "N" Then
+                If gPARAMS02.DescuentoComedor And Mid(usarComedor.Trim.ToUpper, 1, 1) <> "N" Then
                     ' Example: Alimentos 20 and 14 days give 280. A negative day count yields a
                     ' negative deduction.
-                    con("59").Total = MOD_GLOBAL.gPARAMS02.Alimentos * diasdesc
+                    con("59").Total = gPARAMS02.Alimentos * diasdesc
                 End If
             End If
         Catch error_Renamed As Exception
@@ -220,17 +220,17 @@ Partial Public Class CLS_JALDETRO
                 ' The charge tops the bimonthly accumulation up to PolizaSeguroInfonavit. Example:
                 ' policy 30 with 12 accumulated charges 18. Once the accumulation reaches the
                 ' policy, nothing more is charged.
-                If conm("66").AcumuladoBimestral < MOD_GLOBAL.gPARAMS02.PolizaSeguroInfonavit Then
+                If conm("66").AcumuladoBimestral < gPARAMS02.PolizaSeguroInfonavit Then
                     'Bimestre
                     If per.IsBimestreFin Then
-                        con("66").Total = MOD_GLOBAL.gPARAMS02.PolizaSeguroInfonavit - conm("66").AcumuladoBimestral
+                        con("66").Total = gPARAMS02.PolizaSeguroInfonavit - conm("66").AcumuladoBimestral
 
                     ElseIf (per.IsBimestreInicio) Then
                         ' At the start of a bimester the full policy is charged whatever the
                         ' accumulation holds.
-                        con("66").Total = MOD_GLOBAL.gPARAMS02.PolizaSeguroInfonavit
+                        con("66").Total = gPARAMS02.PolizaSeguroInfonavit
                     Else
-                        con("66").Total = MOD_GLOBAL.gPARAMS02.PolizaSeguroInfonavit - conm("66").AcumuladoBimestral
+                        con("66").Total = gPARAMS02.PolizaSeguroInfonavit - conm("66").AcumuladoBimestral
                     End If
 
                 Else
@@ -461,7 +461,7 @@ Partial Public Class CLS_JALDETRO
             Else
                 ' Unlike DIASF and DIASJ, this count does not depend on PagoVigencia, and it reads
                 ' gdtAUSENTISMOSc rather than gdtFALTAS.
-                If MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                If gPARAMS02.TipoCorteAusentismo = "A" Then
                     dateINICIO = per.FechaCorteInicial : dateFINAL = per.FechaCorteFinal
                 Else
                     dateINICIO = per.FechaInicial : dateFINAL = per.FechaFinal

@@ -1,7 +1,7 @@
 Imports LORVAVEX.ESPIRIT
 
 Partial Public Class CLS_JALDETRO
-    Implements LORVAVEX.esPIRIT.CALCULO.I_FORMULARIO
+    Implements I_FORMULARIO
 
 #Region "IMPUESTOS"
 

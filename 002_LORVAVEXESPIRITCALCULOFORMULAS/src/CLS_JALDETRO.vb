@@ -17,7 +17,7 @@ Partial Public Class CLS_JALDETRO
     ''' recorded in DNOM, times SueldoDiario, for example 15 days at 300 give 4500. A captured
     ''' Cap2 is the amount itself, and Cap1 wins when both are set.
     ''' </summary>
-    Public Function p_01_Sueldo(ByVal mTRABAJADOR As Nomina.CLS_TRABAJADORc, _
+    Public Function p_01_Sueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                  ByVal mPERIODO As TABLAS.CLS_PERIODO, _
                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                  ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
@@ -72,7 +72,7 @@ Partial Public Class CLS_JALDETRO
         End Try
     End Function
 
-    Public Function p_02_SeptimoDia(ByVal mTRABAJADOR As Nomina.CLS_TRABAJADORc, _
+    Public Function p_02_SeptimoDia(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                   ByVal mPERIODO As TABLAS.CLS_PERIODO, _
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
@@ -140,7 +140,7 @@ Partial Public Class CLS_JALDETRO
     ''' order. The days are stored in DIASF and charged as a negative amount, for example 2 days
     ''' at 250 give -500.
     ''' </summary>
-    Public Function p_02A_FaltaInjust(ByVal mTRABAJADOR As Nomina.CLS_TRABAJADORc, _
+    Public Function p_02A_FaltaInjust(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                     ByVal mPERIODO As TABLAS.CLS_PERIODO, _
                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
@@ -181,7 +181,7 @@ Partial Public Class CLS_JALDETRO
     ''' General illness leave follows the same pattern as p_02A, with the day count kept in
     ''' DINCAP. The result is negative.
     ''' </summary>
-    Public Function p_02B_IncapEG(ByVal mTRABAJADOR As Nomina.CLS_TRABAJADORc, _
+    Public Function p_02B_IncapEG(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                   ByVal mPERIODO As TABLAS.CLS_PERIODO, _
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
@@ -216,7 +216,7 @@ Partial Public Class CLS_JALDETRO
     ''' Maternity leave follows the same pattern as p_02A, with the day count kept in DIASM. The
     ''' result is negative.
     ''' </summary>
-    Public Function p_02C_IncapMaternidad(ByVal mTRABAJADOR As Nomina.CLS_TRABAJADORc, _
+    Public Function p_02C_IncapMaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                           ByVal mPERIODO As TABLAS.CLS_PERIODO, _
                                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                           ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
@@ -251,7 +251,7 @@ Partial Public Class CLS_JALDETRO
     ''' Work accident leave follows the same pattern as p_02A, with the day count kept in DIAST.
     ''' The result is negative.
     ''' </summary>
-    Public Function p_02D_IncapRT(ByVal mTRABAJADOR As Nomina.CLS_TRABAJADORc, _
+    Public Function p_02D_IncapRT(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                   ByVal mPERIODO As TABLAS.CLS_PERIODO, _
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
@@ -286,7 +286,7 @@ Partial Public Class CLS_JALDETRO
     ''' Follows the same pattern as p_02A, with the day count kept in DIASO. The result is
     ''' negative.
     ''' </summary>
-    Public Function p_02E_PermisoSolidario(ByVal mTRABAJADOR As Nomina.CLS_TRABAJADORc, _
+    Public Function p_02E_PermisoSolidario(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                            ByVal mPERIODO As TABLAS.CLS_PERIODO, _
                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                            ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
@@ -322,7 +322,7 @@ Partial Public Class CLS_JALDETRO
     ''' Follows the same pattern as p_02A, with the day count kept in DIASP. The result is
     ''' negative.
     ''' </summary>
-    Public Function p_02F_PermisoSSueldo(ByVal mTRABAJADOR As Nomina.CLS_TRABAJADORc, _
+    Public Function p_02F_PermisoSSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                          ByVal mPERIODO As TABLAS.CLS_PERIODO, _
                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                          ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
@@ -358,7 +358,7 @@ Partial Public Class CLS_JALDETRO
     ''' Follows the same pattern as p_02A, with the count kept in DIASR. Each unit of Cap1 is
     ''' charged at one full SueldoDiario.
     ''' </summary>
-    Public Function p_02G_Retardos(ByVal mTRABAJADOR As Nomina.CLS_TRABAJADORc, _
+    Public Function p_02G_Retardos(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As TABLAS.CLS_PERIODO, _
                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
@@ -394,7 +394,7 @@ Partial Public Class CLS_JALDETRO
     ''' Follows the same pattern as p_02A, with the day count kept in DIASS. The result is
     ''' negative.
     ''' </summary>
-    Public Function p_02H_Suspendido(ByVal mTRABAJADOR As Nomina.CLS_TRABAJADORc, _
+    Public Function p_02H_Suspendido(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                      ByVal mPERIODO As TABLAS.CLS_PERIODO, _
                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
@@ -430,7 +430,7 @@ Partial Public Class CLS_JALDETRO
     ''' Same pattern as p_02A, with the day count kept in DIASC. The result is positive because
     ''' this permit is paid.
     ''' </summary>
-    Public Function p_02I_PermisoCSueldo(ByVal mTRABAJADOR As Nomina.CLS_TRABAJADORc, _
+    Public Function p_02I_PermisoCSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                          ByVal mPERIODO As TABLAS.CLS_PERIODO, _
                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                          ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
@@ -466,7 +466,7 @@ Partial Public Class CLS_JALDETRO
     ''' Same pattern as p_02A, with the day count kept in DIASX. The result is positive because
     ''' the rest days are paid.
     ''' </summary>
-    Public Function p_02J_DescansoXVac(ByVal mTRABAJADOR As Nomina.CLS_TRABAJADORc, _
+    Public Function p_02J_DescansoXVac(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                        ByVal mPERIODO As TABLAS.CLS_PERIODO, _
                                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                        ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
@@ -502,7 +502,7 @@ Partial Public Class CLS_JALDETRO
     ''' Writes the same 02J concept as p_02J_DescansoXVac. Here a captured Cap1 is taken as an
     ''' amount, not as days, and the result is also added to PGR1.
     ''' </summary>
-    Public Function p_02J_DESCANSO_X_VAC(ByVal mTRABAJADOR As Nomina.CLS_TRABAJADORc, _
+    Public Function p_02J_DESCANSO_X_VAC(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                          ByVal mPERIODO As TABLAS.CLS_PERIODO, _
                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                          ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
@@ -530,7 +530,7 @@ Partial Public Class CLS_JALDETRO
         End Try
     End Function
 
-    Public Function P_02K_PERMISOS_AL_50(ByVal mTRABAJADOR As Nomina.CLS_TRABAJADORc, _
+    Public Function P_02K_PERMISOS_AL_50(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                          ByVal mPERIODO As TABLAS.CLS_PERIODO, _
                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                          ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
@@ -556,7 +556,7 @@ Partial Public Class CLS_JALDETRO
     ''' Justified absence follows the same pattern as p_02A, with the day count kept in DIASJ.
     ''' The result is still a negative amount.
     ''' </summary>
-    Public Function p_02L_FaltaJust(ByVal mTRABAJADOR As Nomina.CLS_TRABAJADORc, _
+    Public Function p_02L_FaltaJust(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                     ByVal mPERIODO As TABLAS.CLS_PERIODO, _
                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
@@ -587,7 +587,7 @@ Partial Public Class CLS_JALDETRO
         End Try
     End Function
 
-    Public Function p_02M_DiasPagadosMas(ByVal mTRABAJADOR As Nomina.CLS_TRABAJADORc, _
+    Public Function p_02M_DiasPagadosMas(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                     ByVal mPERIODO As TABLAS.CLS_PERIODO, _
                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
@@ -618,7 +618,7 @@ Partial Public Class CLS_JALDETRO
         End Try
     End Function
 
-    Public Function p_02P_PermisoPaternidad(ByVal mTRABAJADOR As Nomina.CLS_TRABAJADORc, _
+    Public Function p_02P_PermisoPaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                     ByVal mPERIODO As TABLAS.CLS_PERIODO, _
                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
@@ -651,7 +651,7 @@ Partial Public Class CLS_JALDETRO
     End Function
 
 
-    Public Function p_03_Comisiones(ByVal mTRABAJADOR As Nomina.CLS_TRABAJADORc, _
+    Public Function p_03_Comisiones(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                     ByVal mPERIODO As TABLAS.CLS_PERIODO, _
                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _

@@ -229,7 +229,7 @@ Partial Public Class CLS_JALSARA
                     If oCONCEPTOS.Item("50").Capturado Then
                         oCONCEPTOS.Item("DVIG").Total = 15
                     Else
-                        If MOD_GLOBAL.gPARAMS02.PagoConfianza Then
+                        If gPARAMS02.PagoConfianza Then
                             If (.TipoTrabajador.Trim = "CA" Or .TipoTrabajador.Trim = "CAA") And oPERIODO.IsMesFin Then
                                 If oPERIODO.Dias >= 15 And .DiasTrabajados > 15 Then
                                     oCONCEPTOS.Item("DVIG").Total = .DiasTrabajados - oCONCEPTOS.Item("DVAC").Total - oCONCEPTOS.Item("DPXP").Total

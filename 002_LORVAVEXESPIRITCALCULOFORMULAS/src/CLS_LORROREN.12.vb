@@ -443,7 +443,7 @@ Partial Public Class CLS_LORROREN : Implements I_FORMULARIO
             Dim GASTOS_MEDICOS_PROV As Double
             Dim IVPA_PROV As Double
 
-            SM = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+            SM = gPARAMS02.SalarioMinimoDf
             SM25 = SM * 25
             SM3 = SM * 3
 

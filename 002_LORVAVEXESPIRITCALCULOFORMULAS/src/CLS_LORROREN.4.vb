@@ -59,12 +59,12 @@ Partial Public Class CLS_LORROREN
 
         Else
 
-          If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoPrimaVacacional = "P" Then
+          If gPARAMS02.TipoPrimaVacacional = "P" Then
             p_21_PRIMA_VACACIONAL_PROPORCIONAL_(mTRABAJ, mPERIOD, mCONCEPTOS, mCONCEPTOSANUAL)
-          ElseIf LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoPrimaVacacional = "A" Then
+          ElseIf gPARAMS02.TipoPrimaVacacional = "A" Then
             p_21_PRIMA_VACACIONAL_ANIVERSARIO_(mTRABAJ, mPERIOD, mCONCEPTOS, mCONCEPTOSANUAL)
 
-          ElseIf LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoPrimaVacacional = "C" Then
+          ElseIf gPARAMS02.TipoPrimaVacacional = "C" Then
             p_21_PRIMA_VACACIONAL_CAPTURADA_(mTRABAJ, mPERIOD, mCONCEPTOS, mCONCEPTOSANUAL)
 
           End If
@@ -234,21 +234,21 @@ Partial Public Class CLS_LORROREN
 
         ' PA checks every period against its own dates. IM and FM use the whole accumulation month
         ' but pay only in its first (IM) or last (FM) period. Any other value pays nothing.
-        If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "PA" Then
+        If gPARAMS02.Frecuencia_PrimaVac.Trim = "PA" Then
           FechaInicial = mPERIOD.FechaInicial
           FechaFin = mPERIOD.FechaFinal
           EsPagoQuincen = True
         End If
 
-        If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
+        If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
           FechaInicial = "1/" & mPERIOD.MesAcumula & "/" & mPERIOD.Ejercicio
           FechaFin = mPERIOD.Dias_Mes & "/" & mPERIOD.MesAcumula & "/" & mPERIOD.Ejercicio
 
-          If mPERIOD.IsMesInicio = True And LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then
+          If mPERIOD.IsMesInicio = True And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then
             EsPagoQuincen = True
           End If
 
-          If mPERIOD.IsMesFin = True And LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
+          If mPERIOD.IsMesFin = True And gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
             EsPagoQuincen = True
           End If
 

@@ -4,12 +4,12 @@ Partial Public Class CLS_LORROREN
  Dim OPERACION As String
 #Region "I_FORMULARIO"
 #Region "GRUPO 1 - PERCEPCIONES"
- Public Function p_01_Sueldo(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+ Public Function p_01_Sueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                   ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                   ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
      Try
          Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
          Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -80,12 +80,12 @@ Partial Public Class CLS_LORROREN
      End Try
  End Function
 
- Public Function p_01A_Honorarios(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+ Public Function p_01A_Honorarios(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                   ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                   ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
      Try
          Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
          Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
@@ -106,12 +106,12 @@ Partial Public Class CLS_LORROREN
      End Try
  End Function
 
- Public Function p_01B_HonorariosAsimilables(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+ Public Function p_01B_HonorariosAsimilables(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                   ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                   ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
      Try
          Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
@@ -126,12 +126,12 @@ Partial Public Class CLS_LORROREN
      End Try
  End Function
 
- Public Function p_02_SeptimoDia(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+ Public Function p_02_SeptimoDia(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                   ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                   ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
      Try
          Dim CONCEPTO As CLS_CONCEPTO = mCONCEPTOS.Item("02")
          ' Captured values are checked in order Cap1, Cap2, Cap3. Cap1 is days and also becomes
@@ -170,12 +170,12 @@ Partial Public Class CLS_LORROREN
      End Try
  End Function
 
- Public Function p_02A_FaltaInjust(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+ Public Function p_02A_FaltaInjust(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                   ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                   ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
      Try
          Dim CONCEPTO As CLS_CONCEPTO = mCONCEPTOS.Item("02A")
          If CONCEPTO.Capturado Then
@@ -206,12 +206,12 @@ Partial Public Class CLS_LORROREN
      End Try
  End Function
 
- Public Function p_02B_IncapEG(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+ Public Function p_02B_IncapEG(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                   ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                   ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
      Try
          Dim CONCEPTO As CLS_CONCEPTO = mCONCEPTOS.Item("02B")
 
@@ -238,12 +238,12 @@ Partial Public Class CLS_LORROREN
      End Try
  End Function
 
- Public Function p_02C_IncapMaternidad(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+ Public Function p_02C_IncapMaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                   ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                   ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
      Try
          Dim CONCEPTO As CLS_CONCEPTO = mCONCEPTOS.Item("02C")
 
@@ -270,12 +270,12 @@ Partial Public Class CLS_LORROREN
      End Try
  End Function
 
- Public Function p_02D_IncapRT(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+ Public Function p_02D_IncapRT(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                   ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                   ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
      Try
          Dim CONCEPTO As CLS_CONCEPTO = mCONCEPTOS.Item("02D")
 
@@ -303,12 +303,12 @@ Partial Public Class CLS_LORROREN
  End Function
 
 
- Public Function p_02E_PermisoSolidario(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+ Public Function p_02E_PermisoSolidario(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                   ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                   ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
      Try
          Dim CONCEPTO As CLS_CONCEPTO = mCONCEPTOS.Item("02E")
 
@@ -335,12 +335,12 @@ Partial Public Class CLS_LORROREN
      End Try
  End Function
 
- Public Function p_02F_PermisoSSueldo(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+ Public Function p_02F_PermisoSSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                   ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                   ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
      Try
          Dim CONCEPTO As CLS_CONCEPTO = mCONCEPTOS.Item("02F")
@@ -368,12 +368,12 @@ Partial Public Class CLS_LORROREN
      End Try
  End Function
  'RETARDOS 
- Public Function p_02G_Retardos(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+ Public Function p_02G_Retardos(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                   ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                   ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
      Try
          Dim CONCEPTO As CLS_CONCEPTO = mCONCEPTOS.Item("02G")
 
@@ -400,12 +400,12 @@ Partial Public Class CLS_LORROREN
      End Try
  End Function
 
- Public Function p_02H_Suspendido(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+ Public Function p_02H_Suspendido(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                   ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                   ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
      Try
          Dim CONCEPTO As CLS_CONCEPTO = mCONCEPTOS.Item("02H")
 
@@ -432,12 +432,12 @@ Partial Public Class CLS_LORROREN
      End Try
  End Function
 
- Public Function p_02I_PermisoCSueldo(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+ Public Function p_02I_PermisoCSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                   ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                   ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
      Try
          Dim CONCEPTO As CLS_CONCEPTO = mCONCEPTOS.Item("02I")
 
@@ -465,12 +465,12 @@ Partial Public Class CLS_LORROREN
  End Function
 
 
- Public Function p_02P_PermisoPaternidad(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+ Public Function p_02P_PermisoPaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                   ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                   ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
      Try
          Dim CONCEPTO As CLS_CONCEPTO = mCONCEPTOS.Item("02P")
 
@@ -494,12 +494,12 @@ Partial Public Class CLS_LORROREN
      End Try
  End Function
 
- Public Function p_02J_DescansoXVac(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+ Public Function p_02J_DescansoXVac(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                   ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                   ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
      Try
          Dim CONCEPTO As CLS_CONCEPTO = mCONCEPTOS.Item("02J")
 
@@ -526,12 +526,12 @@ Partial Public Class CLS_LORROREN
      End Try
  End Function
 
- Public Function p_03_Comisiones(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+ Public Function p_03_Comisiones(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                   ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                   ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
      Try
          Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
@@ -553,12 +553,12 @@ Partial Public Class CLS_LORROREN
      End Try
  End Function
 
- Public Function p_04_CuartosExtras(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+ Public Function p_04_CuartosExtras(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                   ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                   ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
      Try
          Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
          Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR

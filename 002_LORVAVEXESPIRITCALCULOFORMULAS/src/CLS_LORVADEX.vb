@@ -127,7 +127,7 @@ Partial Public Class CLS_LORVADEX
                     If .Item("04").Cap1 <> 0 Then
                         ' Cap1 is a count multiplied by the rate in gPARAMS02.CuartosExtras. When
                         ' nothing is captured or Cap1 is 0, Total keeps its prior value.
-                        .Item("04").Total = .Item("04").Cap1 * MOD_GLOBAL.gPARAMS02.CuartosExtras
+                        .Item("04").Total = .Item("04").Cap1 * gPARAMS02.CuartosExtras
                     End If
                 End If
                 mCONCEPTOS.Item("PGR1").Total += mCONCEPTOS.Item("04").Total

@@ -8,7 +8,7 @@ Imports MINETRA.CLS_PROGRAMAR
 Imports ESPIRIT.MOD_TABLAS
 
 Partial Public Class CLS_LORVAVEX
-    Implements LORVAVEX.ESPIRIT.CALCULO.I_FORMULARIO
+    Implements I_FORMULARIO
 
     ''' <summary>
     ''' Counts the employee's late days (tipo 'R' in gdtFALTAS) for the period. Like the other c_

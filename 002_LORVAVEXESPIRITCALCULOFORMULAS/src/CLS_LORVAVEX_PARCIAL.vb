@@ -9,7 +9,7 @@ Partial Public Class CLS_LORVAVEX
     ' Procedure : c_EXEN_DEDUCIBLE_
     ' DateTime  : 27/03/2007 14:55
     '---------------------------------------------------------------------------------------
-    Public Function c_EXEN_DEDUCIBLE_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_EXEN_DEDUCIBLE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         ' Results go only into mCONCEPTOS, and the function returns no value. Every method here
         ' shows an exception in a message box and carries on, so any totals written before the
         ' failure stay as they are.
@@ -325,7 +325,7 @@ Partial Public Class CLS_LORVAVEX
         End Try
     End Function
 
-    Public Function c_SAR_PROVISION_SAR_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_SAR_PROVISION_SAR_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 With mTRABAJADOR

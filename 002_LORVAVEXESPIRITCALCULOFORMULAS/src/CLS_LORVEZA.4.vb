@@ -136,7 +136,7 @@ Partial Public Class CLS_LORVEZA
                 ' Only the first letter of the trimmed worker type picks the branch. An empty type
                 ' falls to the other branch.
                 If Mid(Trabajador.TipoTrabajador.Trim, 1, 1) = "S" Then
-                    VALOR_DIARIO_VD = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.ValesDespensaSc
+                    VALOR_DIARIO_VD = gPARAMS02.ValesDespensaSc
                     DIAS_MES = System.DateTime.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
                     TOTAL_PERCEPCION_VD = VALOR_DIARIO_VD / 30 * DIAS_PAGADOS
 
@@ -161,7 +161,7 @@ Partial Public Class CLS_LORVEZA
                         TOTAL_PERCEPCION_VD = 16.466666666666665 * DIAS_PAGADOS
                     End If
                 Else
-                    VALOR_DIARIO_VD = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.ValesDespensaCp
+                    VALOR_DIARIO_VD = gPARAMS02.ValesDespensaCp
                     DIAS_MES = System.DateTime.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial)) + PASO("DPEND").Total
                     ' Voucher amount = (totals of 01 + 20 + 05A) × ValesDespensaCp, unless
                     ' ClavePuesto 117 or 229 gets 16.666…×days (500 for 30 days).
@@ -498,7 +498,7 @@ Partial Public Class CLS_LORVEZA
             EXCEDENTE114_SUBSIDIO = TABLAS114.Excedente / 100
             ' Subsidy = ((base − lower limit) × table-113 rate × table-114 rate + table-114 fixed
             ' fee) × FactorSubcidio.
-            FACTOR114_SUBSIDIO = ((mPERCEPCION - LIMITE114_SUBSIDIO) * EXCEDENTE113_PERCEPCION * EXCEDENTE114_SUBSIDIO + CUOTAFIJA114_SUBSIDIO) * LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.FactorSubcidio
+            FACTOR114_SUBSIDIO = ((mPERCEPCION - LIMITE114_SUBSIDIO) * EXCEDENTE113_PERCEPCION * EXCEDENTE114_SUBSIDIO + CUOTAFIJA114_SUBSIDIO) * gPARAMS02.FactorSubcidio
             If PERIODO.IsMesInicio Then     'SUBSIDIO
                 PASO("SUBS").Total = FACTOR114_SUBSIDIO / 30.4166 * DIAS_PERIODO_   '   valor diario * dias pagados
             Else

@@ -1524,7 +1524,7 @@ Public Class CLS_LORVEZA_fin
 
     '--- 58 CUOTA SINDICAL ----------------------------------------------
     '--------------------------------------------------------------------
-    Public Overrides Function d_58_CUOTA_SINDICAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+    Public Function d_58_CUOTA_SINDICAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                          ByVal mPERIODO As CLS_PERIODO, _
                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         ' Only a captured value is handled here. Without capture the total keeps whatever an
@@ -1549,7 +1549,7 @@ Public Class CLS_LORVEZA_fin
 
     '--- 60 SEGURO DE VIDA CROC -----------------------------------------
     '--------------------------------------------------------------------
-    Public Overrides Function d_60_SEG_VIDA_CROC_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+    Public Function d_60_SEG_VIDA_CROC_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As CLS_PERIODO, _
                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 

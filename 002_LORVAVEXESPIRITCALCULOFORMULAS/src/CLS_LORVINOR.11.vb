@@ -14,7 +14,7 @@ Partial Public Class CLS_LORVINOR
     ''' tax, annual adjustment and alimony steps, so the final totals include whatever those steps
     ''' posted.
     ''' </summary>
-    Public Sub ProcesarCalculoAguinaldo(ByVal mTRABAJADOR As FORMULAS.CLS_TRABAJADORc, ByVal mPERIODO As FORMULAS.CLS_PERIODO, ByVal mCONCEPTOS As FORMULAS.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As FORMULAS.CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As FORMULAS.CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As FORMULAS.CLS_COLLECTION_CONCEPTOS) Implements FORMULAS.I_FORMULARIO.ProcesarCalculoAguinaldo
+    Public Sub ProcesarCalculoAguinaldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements FORMULAS.I_FORMULARIO.ProcesarCalculoAguinaldo
         Try
             If (mTRABAJADOR.CalcularNomina) Then
                 With Me
@@ -66,7 +66,7 @@ Partial Public Class CLS_LORVINOR
     ''' Savings fund run: interest, then the employee and company refunds, then the combined
     ''' liquidation, which comes after both refunds.
     ''' </summary>
-    Public Sub ProcesarCalculoFondoAhorro(ByVal mTRABAJADOR As FORMULAS.CLS_TRABAJADORc, ByVal mPERIODO As FORMULAS.CLS_PERIODO, ByVal mCONCEPTOS As FORMULAS.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As FORMULAS.CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As FORMULAS.CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As FORMULAS.CLS_COLLECTION_CONCEPTOS) Implements FORMULAS.I_FORMULARIO.ProcesarCalculoFondoAhorro
+    Public Sub ProcesarCalculoFondoAhorro(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements FORMULAS.I_FORMULARIO.ProcesarCalculoFondoAhorro
         Try
             If (mTRABAJADOR.CalcularNomina) Then
                 With Me
@@ -89,7 +89,7 @@ Partial Public Class CLS_LORVINOR
         End Try
 
     End Sub
-    Public Sub ProcesarCalculoPTU(ByVal mTRABAJADOR As FORMULAS.CLS_TRABAJADORc, ByVal mPERIODO As FORMULAS.CLS_PERIODO, ByVal mCONCEPTOS As FORMULAS.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As FORMULAS.CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As FORMULAS.CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As FORMULAS.CLS_COLLECTION_CONCEPTOS) Implements FORMULAS.I_FORMULARIO.ProcesarCalculoPTU
+    Public Sub ProcesarCalculoPTU(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements FORMULAS.I_FORMULARIO.ProcesarCalculoPTU
         Try
             If (mTRABAJADOR.CalcularNomina) Then
                 With Me
@@ -116,7 +116,7 @@ Partial Public Class CLS_LORVINOR
     ''' <summary>
     ''' Only totals are computed here. No concept is calculated before them.
     ''' </summary>
-    Public Sub ProcesarCalculoPeriodoEspecial(ByVal mTRABAJADOR As FORMULAS.CLS_TRABAJADORc, ByVal mPERIODO As FORMULAS.CLS_PERIODO, ByVal mCONCEPTOS As FORMULAS.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As FORMULAS.CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As FORMULAS.CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As FORMULAS.CLS_COLLECTION_CONCEPTOS) Implements FORMULAS.I_FORMULARIO.ProcesarCalculoPeriodoEspecial
+    Public Sub ProcesarCalculoPeriodoEspecial(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements FORMULAS.I_FORMULARIO.ProcesarCalculoPeriodoEspecial
         Try
             If (mTRABAJADOR.CalcularNomina) Then
                 With Me

@@ -23,22 +23,22 @@ Partial Public Class CLS_LORVINOR
                 ' Truncation goes toward zero, so a negative sum keeps a negative fraction:
                 ' -10.40 gives -10 and AJUS -0.40. A sum outside the Int32 range throws and
                 ' ends in the message box below.
-                Dim valor As Integer = Convert.ToInt32(Decimal.Truncate(cCONCEPTOS.d("TOTA").Total + mTRABAJADOR.AJUSTE_anterior))
+                Dim valor As Integer = Convert.ToInt32(Decimal.Truncate(cCONCEPTOS.Item("TOTA").Total + mTRABAJADOR.AJUSTE_anterior))
                 ' AJUS must be taken from TOTA before TOTA is overwritten on the next line.
                 ' With the two lines swapped, AJUS would equal the prior adjustment alone.
-                cCONCEPTOS.d("AJUS").Total = cCONCEPTOS.d("TOTA").Total + mTRABAJADOR.AJUSTE_anterior - valor
+                cCONCEPTOS.Item("AJUS").Total = cCONCEPTOS.Item("TOTA").Total + mTRABAJADOR.AJUSTE_anterior - valor
                 ' From here on TOTA already includes the carried-over adjustment, not only
                 ' this period's net.
-                cCONCEPTOS.d("TOTA").Total = valor
+                cCONCEPTOS.Item("TOTA").Total = valor
                 ' The fraction cut from the net is added to DEDU, so DEDU carries the amount
                 ' removed from TOTA.
-                cCONCEPTOS.d("DEDU").Total += cCONCEPTOS.d("AJUS").Total
+                cCONCEPTOS.Item("DEDU").Total += cCONCEPTOS.Item("AJUS").Total
             Else
-                Dim valor As Integer = Convert.ToInt32(Decimal.Truncate(cCONCEPTOS.d("CHEQ").Total + mTRABAJADOR.AJUSTE_anterior))
-                cCONCEPTOS.d("AJUS").Total = cCONCEPTOS.d("CHEQ").Total + mTRABAJADOR.AJUSTE_anterior - valor
-                cCONCEPTOS.d("CHEQ").Total = valor
+                Dim valor As Integer = Convert.ToInt32(Decimal.Truncate(cCONCEPTOS.Item("CHEQ").Total + mTRABAJADOR.AJUSTE_anterior))
+                cCONCEPTOS.Item("AJUS").Total = cCONCEPTOS.Item("CHEQ").Total + mTRABAJADOR.AJUSTE_anterior - valor
+                cCONCEPTOS.Item("CHEQ").Total = valor
                 ' Same bookkeeping as the cash branch, applied to CHEQ instead of TOTA.
-                cCONCEPTOS.d("DEDU").Total += cCONCEPTOS.d("AJUS").Total
+                cCONCEPTOS.Item("DEDU").Total += cCONCEPTOS.Item("AJUS").Total
             End If
         Catch ex As Exception
             ' Errors are only shown, not rethrown. The calculation goes on, and any concept
@@ -62,17 +62,17 @@ Partial Public Class CLS_LORVINOR
             If UCase(mTRABAJADOR.TipoPago.Trim) = "EFECTIVO" Then
                 ' Math.Round with no rounding mode sends halves to the even number: 1234.50
                 ' gives 1234 and 1235.50 gives 1236.
-                mRedondeado = Round(cCONCEPTOS.d("TOTA").Total, 0)
-                mRedonIniciales = cCONCEPTOS.d("TOTA").Total - mRedondeado
+                mRedondeado = Round(cCONCEPTOS.Item("TOTA").Total, 0)
+                mRedonIniciales = cCONCEPTOS.Item("TOTA").Total - mRedondeado
                 ' Keeps REDO at two decimals, as a money amount.
                 mRedonIniciales = Round(mRedonIniciales, 2)
-                cCONCEPTOS.d("REDO").Total = mRedonIniciales
+                cCONCEPTOS.Item("REDO").Total = mRedonIniciales
                 ' mRedondeado holds the rounded value apart, so REDO was taken from the
                 ' unrounded TOTA before this overwrite.
-                cCONCEPTOS.d("TOTA").Total = mRedondeado
+                cCONCEPTOS.Item("TOTA").Total = mRedondeado
                 ' As with AJUS, the difference is added to DEDU, so a negative REDO lowers
                 ' DEDU.
-                cCONCEPTOS.d("DEDU").Total += cCONCEPTOS.d("REDO").Total
+                cCONCEPTOS.Item("DEDU").Total += cCONCEPTOS.Item("REDO").Total
             End If
         Catch ex As Exception
             MessageBox.Show("d_REDO_REDONDEO_ : " & ex.Message)
@@ -99,8 +99,8 @@ Partial Public Class CLS_LORVINOR
             cPERIODO = mPERIODO
             mCantOri = 0
             With cCONCEPTOS
-                If .d("DIASF").Capturado Then
-                    .d("DIASF").Total = .d("DIASF").Cap1
+                If .Item("DIASF").Capturado Then
+                    .Item("DIASF").Total = .Item("DIASF").Cap1
                 Else
                     ' When PagoVigencia is anything but NO and there is no capture, DIASF
                     ' keeps whatever Cap1 and Total it already held.
@@ -138,8 +138,8 @@ Partial Public Class CLS_LORVINOR
 
                         ' Cap1 is overwritten with the computed count so that DAUS, which sums
                         ' Cap1, sees it.
-                        .d("DIASF").Cap1 = mCantOri
-                        .d("DIASF").Total = mCantOri
+                        .Item("DIASF").Cap1 = mCantOri
+                        .Item("DIASF").Total = mCantOri
                     End If
                 End If
             End With
@@ -169,8 +169,8 @@ Partial Public Class CLS_LORVINOR
             cPERIODO = mPERIODO
             mCantOri = 0
             With cCONCEPTOS
-                If .d("DPXP").Capturado Then
-                    .d("DPXP").Total = .d("DPXP").Cap1
+                If .Item("DPXP").Capturado Then
+                    .Item("DPXP").Total = .Item("DPXP").Cap1
                 Else
                     If gPARAMS02.TipoCorteAusentismo = "A" Then
                         mFechaInicial = cPERIODO.FechaCorteInicial
@@ -187,8 +187,8 @@ Partial Public Class CLS_LORVINOR
                     mstrSQL = "(cve146='" & cTRABAJADOR.Clave.Trim.Replace("'", "''") & "') and (fha194>='" & Format(mFechaInicial, "dd/MM/yyyy") & "' and fha194<='" & Format(mFechaFinal, "dd/MM/yyyy") & "') and (tipo ='PP')"
                     mRows = MOD_TABLAS.gdtAUSENTISMOSc.Select(mstrSQL)
                     mCantOri = mRows.Length
-                    .d("DPXP").Cap1 = mCantOri
-                    .d("DPXP").Total = mCantOri
+                    .Item("DPXP").Cap1 = mCantOri
+                    .Item("DPXP").Total = mCantOri
                 End If
             End With
         Catch ex As Exception
@@ -217,8 +217,8 @@ Partial Public Class CLS_LORVINOR
             cPERIODO = mPERIODO
             mCantOri = 0
             With cCONCEPTOS
-                If .d("DINCAP").Capturado Then
-                    .d("DINCAP").Total = .d("DINCAP").Cap1
+                If .Item("DINCAP").Capturado Then
+                    .Item("DINCAP").Total = .Item("DINCAP").Cap1
                 Else
                     ' Without PagoVigencia NO and without a capture, DINCAP keeps its earlier
                     ' values.
@@ -244,8 +244,8 @@ Partial Public Class CLS_LORVINOR
                         End If
 
                         ' Cap1 takes the adjusted count, not the raw number of rows.
-                        .d("DINCAP").Cap1 = mCantOri
-                        .d("DINCAP").Total = mCantOri
+                        .Item("DINCAP").Cap1 = mCantOri
+                        .Item("DINCAP").Total = mCantOri
                     End If
                 End If
             End With
@@ -274,8 +274,8 @@ Partial Public Class CLS_LORVINOR
             cPERIODO = mPERIODO
             mCantOri = 0
             With cCONCEPTOS
-                If .d("DIASM").Capturado Then
-                    .d("DIASM").Total = .d("DIASM").Cap1
+                If .Item("DIASM").Capturado Then
+                    .Item("DIASM").Total = .Item("DIASM").Cap1
                 Else
                     If gPARAMS02.PagoVigencia = "NO" Then
                         If gPARAMS02.TipoCorteIncapacidades = "A" Then
@@ -295,8 +295,8 @@ Partial Public Class CLS_LORVINOR
                         If cTRABAJADOR.ClaveTipoNomina.Trim = "1" And mCantOri > 6 Then
                             mCantOri = 6
                         End If
-                        .d("DIASM").Cap1 = mCantOri
-                        .d("DIASM").Total = mCantOri
+                        .Item("DIASM").Cap1 = mCantOri
+                        .Item("DIASM").Total = mCantOri
                     End If
                 End If
             End With
@@ -325,8 +325,8 @@ Partial Public Class CLS_LORVINOR
             cPERIODO = mPERIODO
             mCantOri = 0
             With cCONCEPTOS
-                If .d("DIAST").Capturado Then
-                    .d("DIAST").Total = .d("DIAST").Cap1
+                If .Item("DIAST").Capturado Then
+                    .Item("DIAST").Total = .Item("DIAST").Cap1
                 Else
                     If gPARAMS02.PagoVigencia = "NO" Then
                         If gPARAMS02.TipoCorteIncapacidades = "A" Then
@@ -348,8 +348,8 @@ Partial Public Class CLS_LORVINOR
                             mCantOri = 6
                         End If
 
-                        .d("DIAST").Cap1 = mCantOri
-                        .d("DIAST").Total = mCantOri
+                        .Item("DIAST").Cap1 = mCantOri
+                        .Item("DIAST").Total = mCantOri
                     End If
                 End If
             End With
@@ -378,8 +378,8 @@ Partial Public Class CLS_LORVINOR
             cPERIODO = mPERIODO
             mCantOri = 0
             With cCONCEPTOS
-                If .d("DIASO").Capturado Then
-                    .d("DIASO").Total = .d("DIASO").Cap1
+                If .Item("DIASO").Capturado Then
+                    .Item("DIASO").Total = .Item("DIASO").Cap1
                 Else
                     If gPARAMS02.PagoVigencia = "NO" Then
                         If gPARAMS02.TipoCorteAusentismo = "A" Then
@@ -401,8 +401,8 @@ Partial Public Class CLS_LORVINOR
                             mCantOri = 6
                         End If
 
-                        .d("DIASO").Cap1 = mCantOri
-                        .d("DIASO").Total = mCantOri
+                        .Item("DIASO").Cap1 = mCantOri
+                        .Item("DIASO").Total = mCantOri
                     End If
                 End If
             End With
@@ -431,8 +431,8 @@ Partial Public Class CLS_LORVINOR
             cPERIODO = mPERIODO
             mCantOri = 0
             With cCONCEPTOS
-                If .d("DIASP").Capturado Then
-                    .d("DIASP").Total = .d("DIASP").Cap1
+                If .Item("DIASP").Capturado Then
+                    .Item("DIASP").Total = .Item("DIASP").Cap1
                 Else
                     If gPARAMS02.PagoVigencia = "NO" Then
                         If gPARAMS02.TipoCorteAusentismo = "A" Then
@@ -454,8 +454,8 @@ Partial Public Class CLS_LORVINOR
                             mCantOri = 6
                         End If
 
-                        .d("DIASP").Cap1 = mCantOri
-                        .d("DIASP").Total = mCantOri
+                        .Item("DIASP").Cap1 = mCantOri
+                        .Item("DIASP").Total = mCantOri
                     End If
                 End If
             End With
@@ -484,8 +484,8 @@ Partial Public Class CLS_LORVINOR
             cPERIODO = mPERIODO
             mCantOri = 0
             With cCONCEPTOS
-                If .d("DIASR").Capturado Then
-                    .d("DIASR").Total = .d("DIASR").Cap1
+                If .Item("DIASR").Capturado Then
+                    .Item("DIASR").Total = .Item("DIASR").Cap1
                 Else
                     If gPARAMS02.PagoVigencia = "NO" Then
                         If gPARAMS02.TipoCorteAusentismo = "A" Then
@@ -507,8 +507,8 @@ Partial Public Class CLS_LORVINOR
                             mCantOri = 6
                         End If
 
-                        .d("DIASR").Cap1 = mCantOri
-                        .d("DIASR").Total = mCantOri
+                        .Item("DIASR").Cap1 = mCantOri
+                        .Item("DIASR").Total = mCantOri
                     End If
                 End If
             End With
@@ -537,8 +537,8 @@ Partial Public Class CLS_LORVINOR
             cPERIODO = mPERIODO
             mCantOri = 0
             With cCONCEPTOS
-                If .d("DIASS").Capturado Then
-                    .d("DIASS").Total = .d("DIASS").Cap1
+                If .Item("DIASS").Capturado Then
+                    .Item("DIASS").Total = .Item("DIASS").Cap1
                 Else
                     If gPARAMS02.PagoVigencia = "NO" Then
                         If gPARAMS02.TipoCorteAusentismo = "A" Then
@@ -560,8 +560,8 @@ Partial Public Class CLS_LORVINOR
                             mCantOri = 6
                         End If
 
-                        .d("DIASS").Cap1 = mCantOri
-                        .d("DIASS").Total = mCantOri
+                        .Item("DIASS").Cap1 = mCantOri
+                        .Item("DIASS").Total = mCantOri
                     End If
                 End If
             End With
@@ -605,11 +605,11 @@ Partial Public Class CLS_LORVINOR
                     End If
                     ' Each part is capped at 6 on its own for payroll type 1, so this sum can
                     ' reach 30. Example: 2 F, 1 O, 0 P, 3 R and 1 S give 7.
-                    .d("DAUS").Cap1 = .d("DIASF").Cap1 + .d("DIASO").Cap1 + .d("DIASP").Cap1 + .d("DIASR").Cap1 + .d("DIASS").Cap1
+                    .Item("DAUS").Cap1 = .Item("DIASF").Cap1 + .Item("DIASO").Cap1 + .Item("DIASP").Cap1 + .Item("DIASR").Cap1 + .Item("DIASS").Cap1
                     ' Totals are summed separately from Cap1. After each part runs, with
                     ' either a capture or a count, its Total equals its Cap1, so the two sums
                     ' agree.
-                    .d("DAUS").Total = .d("DIASF").Total + .d("DIASO").Total + .d("DIASP").Total + .d("DIASR").Total + .d("DIASS").Total
+                    .Item("DAUS").Total = .Item("DIASF").Total + .Item("DIASO").Total + .Item("DIASP").Total + .Item("DIASR").Total + .Item("DIASS").Total
                 End If
             End With
         Catch ex As Exception

@@ -450,9 +450,9 @@ Partial Public Class CLS_MELRIVAN
                 ' anything else, including an empty type, uses Sp.
                 mBase = mCONCEPTOS.Item("01").Total + mCONCEPTOS.Item("02").Total
                 If Mid(mTRABAJADOR.TipoTrabajador.Trim(), 1, 1) = "C" Then
-                    mConcepto.Total = mBase * MOD_GLOBAL.gPARAMS02.PremioPuntualidadCp
+                    mConcepto.Total = mBase * gPARAMS02.PremioPuntualidadCp
                 Else
-                    mConcepto.Total = mBase * MOD_GLOBAL.gPARAMS02.PremioPuntualidadSp
+                    mConcepto.Total = mBase * gPARAMS02.PremioPuntualidadSp
                 End If
             End If
 
@@ -488,9 +488,9 @@ Partial Public Class CLS_MELRIVAN
                 ' calculated.
                 mBase = mCONCEPTOS.Item("01").Total + mCONCEPTOS.Item("02").Total
                 If Mid(mTRABAJADOR.TipoTrabajador.Trim(), 1, 1) = "C" Then
-                    mConcepto.Total = mBase * MOD_GLOBAL.gPARAMS02.PremioAsistenciaCp
+                    mConcepto.Total = mBase * gPARAMS02.PremioAsistenciaCp
                 Else
-                    mConcepto.Total = mBase * MOD_GLOBAL.gPARAMS02.PremioAsistenciaSp
+                    mConcepto.Total = mBase * gPARAMS02.PremioAsistenciaSp
                 End If
             End If
 
@@ -536,9 +536,9 @@ Partial Public Class CLS_MELRIVAN
                 ' Only a type starting with "S" gets the Sp percentage. Any other type, including
                 ' an empty one, gets Cp.
                 If Mid(mTRABAJADOR.TipoTrabajador.Trim(), 1, 1) = "S" Then
-                    mPorcentaje = MOD_GLOBAL.gPARAMS02.FondoAhorroSp
+                    mPorcentaje = gPARAMS02.FondoAhorroSp
                 Else
-                    mPorcentaje = MOD_GLOBAL.gPARAMS02.FondoAhorroCp
+                    mPorcentaje = gPARAMS02.FondoAhorroCp
                 End If
 
                 ' The cap test uses the full period days, but the amount paid uses paid days. At a

@@ -12,7 +12,7 @@ Partial Public Class CLS_MELRIVAN
             ' These methods return nothing. Their results are the totals written into the concept
             ' collection. Errors are only shown in a message box, so a failed step leaves partial
             ' totals and the run continues.
-            With mCONCEPTOS.campos("44")
+            With mCONCEPTOS.Item("44")
                 ' If it is not captured, Total keeps its earlier value. Exento and Gravado are
                 ' cleared either way, so the refund never counts as taxable or exempt income.
                 If .Capturado Then
@@ -40,7 +40,7 @@ Partial Public Class CLS_MELRIVAN
 
     Public Function p_44A_DevolucionFondoAhorroEmpresa(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Try
-            With mCONCEPTOS.campos("44A")
+            With mCONCEPTOS.Item("44A")
                 If .Capturado Then
                     If .Cap1 <> 0 Then
                         .Total = .Cap1
@@ -68,7 +68,7 @@ Partial Public Class CLS_MELRIVAN
 
     Public Function p_43_LiquidacionFondoAhorroTrabajador(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Try
-            With mCONCEPTOS.campos("43")
+            With mCONCEPTOS.Item("43")
                 If .Capturado Then
                     If .Cap1 <> 0 Then
                         .Total = .Cap1
@@ -96,7 +96,7 @@ Partial Public Class CLS_MELRIVAN
 
     Public Function p_43A_LiquidacionFondoAhorroEmpresa(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Try
-            With mCONCEPTOS.campos("43A")
+            With mCONCEPTOS.Item("43A")
                 If .Capturado Then
                     If .Cap1 <> 0 Then
                         .Total = .Cap1
@@ -188,24 +188,24 @@ Partial Public Class CLS_MELRIVAN
                 ' A zero Subsidio_Incap skips the concept entirely and leaves its totals
                 ' untouched.
                 If gPARAMS02.Subsidio_Incap <> 0 Then
-                    If .campos("46").Cap1 <> 0 Then
+                    If .Item("46").Cap1 <> 0 Then
                         'Porcentaje
-                        .campos("46").Total = TRABAJADOR.SueldoDiario * 0.4 * .campos("46").Cap1
+                        .Item("46").Total = TRABAJADOR.SueldoDiario * 0.4 * .Item("46").Cap1
                     Else
-                        If .campos("46").Cap2 <> 0 Then
+                        If .Item("46").Cap2 <> 0 Then
                             'SueldoDiario
-                            .campos("46").Total = TRABAJADOR.SueldoDiario * .campos("46").Cap2
+                            .Item("46").Total = TRABAJADOR.SueldoDiario * .Item("46").Cap2
                         Else
-                            If .campos("46").Cap3 <> 0 Then
+                            If .Item("46").Cap3 <> 0 Then
                                 'Importe Directo
-                                .campos("46").Total = .campos("46").Cap3
+                                .Item("46").Total = .Item("46").Cap3
                             End If
                         End If
                     End If
                     ' A value of 1 makes the whole subsidy taxable. Any other nonzero value makes
                     ' it wholly exempt.
-                    .campos("46").Exento = IIf(gPARAMS02.Subsidio_Incap = 1, 0, .campos("46").Total)
-                    .campos("46").Gravado = IIf(gPARAMS02.Subsidio_Incap = 1, .campos("46").Total, 0)
+                    .Item("46").Exento = IIf(gPARAMS02.Subsidio_Incap = 1, 0, .Item("46").Total)
+                    .Item("46").Gravado = IIf(gPARAMS02.Subsidio_Incap = 1, .Item("46").Total, 0)
 
                 End If
 
@@ -220,23 +220,23 @@ Partial Public Class CLS_MELRIVAN
             With mCONCEPTOS
                 ' There is no Capturado check here. If all three captures are zero, Total keeps
                 ' its earlier value and that value is still added to PGR1.
-                If .campos("50").Cap1 <> 0 Then
-                    .campos("50").Total = .campos("50").Cap1
+                If .Item("50").Cap1 <> 0 Then
+                    .Item("50").Total = .Item("50").Cap1
                 Else
-                    If .campos("50").Cap2 <> 0 Then
-                        .campos("50").Total = .campos("50").Cap2
+                    If .Item("50").Cap2 <> 0 Then
+                        .Item("50").Total = .Item("50").Cap2
                     Else
-                        If .campos("50").Cap3 <> 0 Then
-                            .campos("50").Total = .campos("50").Cap3
+                        If .Item("50").Cap3 <> 0 Then
+                            .Item("50").Total = .Item("50").Cap3
                         End If
                     End If
                 End If
                 ' PGR1 accumulates, so each call adds again. It must run before the income tax
                 ' steps.
-                .campos("PGR1").Total += .campos("50").Total
+                .Item("PGR1").Total += .Item("50").Total
 
-                .campos("50").Exento = 0
-                .campos("50").Gravado = .campos("50").Total - .campos("50").Exento
+                .Item("50").Exento = 0
+                .Item("50").Gravado = .Item("50").Total - .Item("50").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_50_AJUSTE_SUELDOS_NETOS_() : " & ex.Message)

@@ -9,7 +9,7 @@ Partial Public Class CLS_MELRIVAN
     ''' error it shows a message and returns, keeping any totals already set, so the calculation
     ''' goes on with partial values.
     ''' </summary>
-    Public Overridable Function c_DPXP_DiasPermisoPaternidad(ByVal mTRABAJADOR As TABLAS.CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DPXP_DiasPermisoPaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS)
         Dim xFECHA_INICIAL, xFECHA_FINAL As Date
         Dim xTRABAJADOR As CLS_TRABAJADORc
         Dim xPERIODO As TABLAS.CLS_PERIODO
@@ -26,7 +26,7 @@ Partial Public Class CLS_MELRIVAN
             Else
                 ' Mode "A" counts leave within the absence cut-off dates. Any other value uses
                 ' the period's own dates.
-                If MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                If gPARAMS02.TipoCorteAusentismo = "A" Then
                     xFECHA_INICIAL = xPERIODO.FechaCorteInicial
                     xFECHA_FINAL = xPERIODO.FechaCorteFinal
                 Else
@@ -51,12 +51,12 @@ Partial Public Class CLS_MELRIVAN
         End Try
     End Function
 
-    Public Function c_DVIG_DiasTrabajados(ByVal mTRABAJADOR As TABLAS.CLS_TRABAJADORc,
+    Public Function c_DVIG_DiasTrabajados(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                                       ByVal mPERIODO As TABLAS.CLS_PERIODO,
                                                       ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS,
                                                       ByVal mANUALES As TABLAS.CLS_COLLECTION_CONCEPTOS,
                                                       ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                                      ByVal mTIEMPoEXTRA As TABLAS.CLS_TIEMPoEXTRA_COLLECTION)
+                                                      ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Dim xTRABAJADOR As CLS_TRABAJADORc
         Dim xPERIODO As CLS_PERIODO
         Dim xCONCEPTOS As CLS_COLLECTION_CONCEPTOS
@@ -99,7 +99,7 @@ Partial Public Class CLS_MELRIVAN
         End Try
     End Function
 
-    Public Function c_DAUS_DiasAusentismos(ByVal mTRABAJADOR As TABLAS.CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As TABLAS.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As TABLAS.CLS_TIEMPoEXTRA_COLLECTION)
+    Public Function c_DAUS_DiasAusentismos(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As TABLAS.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Dim xTRABAJADOR As CLS_TRABAJADORc
         Dim xCONCEPTOS As CLS_COLLECTION_CONCEPTOS
         Try
@@ -119,7 +119,7 @@ Partial Public Class CLS_MELRIVAN
         End Try
     End Function
 
-    Public Function c_DDESC_DiasDescanso(ByVal mTRABAJADOR As TABLAS.CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As TABLAS.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As TABLAS.CLS_TIEMPoEXTRA_COLLECTION)
+    Public Function c_DDESC_DiasDescanso(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As TABLAS.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Dim xCONCEPTOS As CLS_COLLECTION_CONCEPTOS
         Try
             xCONCEPTOS = mCONCEPTOS
@@ -129,7 +129,7 @@ Partial Public Class CLS_MELRIVAN
         End Try
     End Function
 
-    Public Function c_DINCAP_DiasIncapacidad(ByVal mTRABAJADOR As TABLAS.CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As TABLAS.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As TABLAS.CLS_TIEMPoEXTRA_COLLECTION)
+    Public Function c_DINCAP_DiasIncapacidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As TABLAS.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Dim xCONCEPTOS As CLS_COLLECTION_CONCEPTOS
         Try
             xCONCEPTOS = mCONCEPTOS
@@ -146,7 +146,7 @@ Partial Public Class CLS_MELRIVAN
         End Try
     End Function
 
-    Public Function c_PIMSP_PROVISION_IMSS_(mTRABAJADOR As TABLAS.CLS_TRABAJADORc,
+    Public Function c_PIMSP_PROVISION_IMSS_(mTRABAJADOR As CLS_TRABAJADORc,
                                              mPERIODO As TABLAS.CLS_PERIODO,
                                              mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS)
         Dim xCONCEPTOS As CLS_COLLECTION_CONCEPTOS
@@ -155,7 +155,7 @@ Partial Public Class CLS_MELRIVAN
             xPERIODO = mPERIODO
             xCONCEPTOS = mCONCEPTOS
 
-            Dim xSALARIO_MINIMO_DF As Double = MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+            Dim xSALARIO_MINIMO_DF As Double = gPARAMS02.SalarioMinimoDf
 
             Dim xDSPORCIMSS As DataRow()
             Dim xDRPORCIMSS As DataRow
@@ -278,7 +278,7 @@ Partial Public Class CLS_MELRIVAN
         End Try
     End Function
 
-    Public Function c_PINFP_PROVISION_INFONAVIT_(ByVal mTRABAJADOR As TABLAS.CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_PINFP_PROVISION_INFONAVIT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS)
         Dim xCONCEPTOS As CLS_COLLECTION_CONCEPTOS
         Try
             Dim xDIAS_FALTA As Integer
@@ -292,7 +292,7 @@ Partial Public Class CLS_MELRIVAN
         End Try
     End Function
 
-    Public Function c_PROAG_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As TABLAS.CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_PROAG_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS)
         Dim xCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS
         Try
             Dim xANTIGUEDAD As Integer
@@ -322,7 +322,7 @@ Partial Public Class CLS_MELRIVAN
         End Try
     End Function
 
-    Public Function c_AGUI_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As TABLAS.CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_AGUI_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS)
         Dim xCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS
         Try
             Dim xANTIGUEDAD As Integer
@@ -343,7 +343,7 @@ Partial Public Class CLS_MELRIVAN
         End Try
     End Function
 
-    Public Function c_PVAC_PROVISION_VACACIONES_(ByVal mTRABAJADOR As TABLAS.CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_PVAC_PROVISION_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS)
         Dim xCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS
         Try
             Dim xANTIGUEDAD As Integer
@@ -364,7 +364,7 @@ Partial Public Class CLS_MELRIVAN
         End Try
     End Function
 
-    Public Function c_PROPV_PROVISION_PRIMA_VACACIONES_(ByVal mTRABAJADOR As TABLAS.CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_PROPV_PROVISION_PRIMA_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS)
         Dim xCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS
         Try
             Dim xANTIGUEDAD As Integer
@@ -388,7 +388,7 @@ Partial Public Class CLS_MELRIVAN
         End Try
     End Function
 
-    Public Function c_SAR_PROVISION_SAR_(mTRABAJADOR As TABLAS.CLS_TRABAJADORc, mPERIODO As TABLAS.CLS_PERIODO, mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_SAR_PROVISION_SAR_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As TABLAS.CLS_PERIODO, mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS)
         Dim xCONCEPTOS As CLS_COLLECTION_CONCEPTOS
         Try
             xCONCEPTOS = mCONCEPTOS
@@ -401,13 +401,13 @@ Partial Public Class CLS_MELRIVAN
         End Try
     End Function
 
-    Public Function c_EXENTOS_INDEMNIZACION_(ByVal mTRABAJADOR As TABLAS.CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_EXENTOS_INDEMNIZACION_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim xANTIGUEDAD As Integer
             xANTIGUEDAD = Math.Round(mTRABAJADOR.Antiguedad, 0)
             Dim xSALARIO_DF As Double
             Dim xMONTO_DE_EXENCION As Double
-            xSALARIO_DF = MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+            xSALARIO_DF = gPARAMS02.SalarioMinimoDf
             ' Exemption cap is 90 minimum wages per year of seniority. Math.Round rounds
             ' halves to even, so 2.5 years counts as 2. Example: wage 100 and 3 years gives
             ' 27,000.
@@ -470,7 +470,7 @@ Partial Public Class CLS_MELRIVAN
         End Try
     End Function
 
-    Public Function c_PERC_PERCEPCIONES_(ByVal mTRABAJADOR As TABLAS.CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_PERC_PERCEPCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS)
         Try
             ' Reset first so that running the formula again does not add onto the previous
             ' total.
@@ -490,7 +490,7 @@ Partial Public Class CLS_MELRIVAN
         End Try
     End Function
 
-    Public Function c_DEDU_DEDUCCIONES_(ByVal mTRABAJADOR As TABLAS.CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_DEDU_DEDUCCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS)
         Try
             ' Reset first so that a rerun starts from zero.
             mCONCEPTOS("DEDU").Total = 0
@@ -504,7 +504,7 @@ Partial Public Class CLS_MELRIVAN
         End Try
     End Function
 
-    Public Function c_CHEQ_NOMINA_ELECTRONICA_(ByVal mTRABAJADOR As TABLAS.CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS)
+    Public Function c_CHEQ_NOMINA_ELECTRONICA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As TABLAS.CLS_PERIODO, ByVal mCONCEPTOS As TABLAS.CLS_COLLECTION_CONCEPTOS)
         Dim xCONCEPTOS As CLS_COLLECTION_CONCEPTOS
         Try
             ' Comparison ignores case and surrounding spaces. For other payment types CHEQ is

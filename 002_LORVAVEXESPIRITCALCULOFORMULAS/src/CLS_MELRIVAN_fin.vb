@@ -12,7 +12,7 @@ Public Class CLS_MELRIVAN_fin
     ''' <summary>
     ''' Results are written into mCONCEPTOS; the function itself returns Nothing.
     ''' </summary>
-    Public Overridable Function p_10_HORAS_EXTRAS_FIN_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Overridable Function p_10_HORAS_EXTRAS_FIN_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
         ByVal mCONCEPTOSHrs As CLS_TIEMPoEXTRA_COLLECTION)
 
@@ -455,7 +455,7 @@ Public Class CLS_MELRIVAN_fin
     ''' Cap3 as a fixed amount, else 0. Otherwise the settlement's amount, months or days are used,
     ''' in that order.
     ''' </summary>
-    Public Function p_32_GratificacionRetiro(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_32_GratificacionRetiro(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
         ByVal mFINIQUITO As CLS_FINIQUITO)
         Dim oCon As CLS_CONCEPTO
@@ -498,7 +498,7 @@ Public Class CLS_MELRIVAN_fin
     ''' <summary>
     ''' Same rules as p_32_GratificacionRetiro, driven by the settlement's Antiguedad fields.
     ''' </summary>
-    Public Function p_32A_Indemnizacion(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_32A_Indemnizacion(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
             ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
             ByVal mFINIQUITO As CLS_FINIQUITO)
         Dim oCon As CLS_CONCEPTO
@@ -535,7 +535,7 @@ Public Class CLS_MELRIVAN_fin
     End Function
 
 
-    Public Function p_33_PrimaAntiguedad(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_33_PrimaAntiguedad(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
 ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
 mFINIQUITO As CLS_FINIQUITO)
         Dim oCon As CLS_CONCEPTO
@@ -585,7 +585,7 @@ mFINIQUITO As CLS_FINIQUITO)
     ''' totals, balances and deductions, tax, other deductions, provisions, then net pay. An
     ''' exception not caught inside a step shows one message and skips every later step.
     ''' </summary>
-    Public Sub ProcesarCalculoFiniquito(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Sub ProcesarCalculoFiniquito(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
         ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
         ByVal mFINIQUITO As CLS_FINIQUITO, ByVal LiqPrestamos As Boolean)

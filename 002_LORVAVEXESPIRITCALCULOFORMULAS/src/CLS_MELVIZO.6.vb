@@ -75,7 +75,7 @@ Partial Public Class CLS_MELVIZO
     '------------------------------------------------------------------
     '   58  : CUOTA SINDICAL
     '------------------------------------------------------------------
-    Overridable Function d_58_CUOTA_SINDICAL_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Overridable Function d_58_CUOTA_SINDICAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                   ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                   ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
@@ -97,7 +97,7 @@ Partial Public Class CLS_MELVIZO
                         mTRABAJADOR.TipoTrabajador.Trim = "SA" Or mTRABAJADOR.TipoTrabajador.Trim = "SB" Then
                     ' If TipoTrabajador is Nothing, Trim raises an error above, and the Catch
                     ' reports it. The rule on PERC below is then skipped.
-                    .Item("58").Total = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.CuotaSindicalMonto
+                    .Item("58").Total = gPARAMS02.CuotaSindicalMonto
                 End If
                 ' This runs after both branches, so it also clears a captured amount. When
                 ' total perceptions (PERC) minus concept 45 is zero, no dues are taken; PERC
@@ -114,7 +114,7 @@ Partial Public Class CLS_MELVIZO
     '------------------------------------------------------------------
     '   58A  : CUOTA INSCRIPCION
     '------------------------------------------------------------------
-    Function d_58A_CUOTA_INSCRIP_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_58A_CUOTA_INSCRIP_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                           ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                           ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                           ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
@@ -144,7 +144,7 @@ Partial Public Class CLS_MELVIZO
                     ' (DPEND) must be above zero. The And and Or operators evaluate every
                     ' operand, so a TipoTrabajador of Nothing raises an error that the Catch
                     ' reports.
-                    .Item("58A").Total = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.InscripcionSindical
+                    .Item("58A").Total = gPARAMS02.InscripcionSindical
                 End If
 
             End With
@@ -157,7 +157,7 @@ Partial Public Class CLS_MELVIZO
     '------------------------------------------------------------------
     '   59  : ALIMENTOS
     '------------------------------------------------------------------
-    Function d_59_ALIMENTOS_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_59_ALIMENTOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                          ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                          ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
@@ -169,7 +169,7 @@ Partial Public Class CLS_MELVIZO
 
             Dim vDias, vDiasFaltosAsistencia As Double
             Dim mvarConceptos As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS 'Variable local para hacer mas rapido el acceso para mCONCEPTOS collection
-            Dim mvarTrabajador As LORVAVEX.ESPIRIT.CLS_TRABAJADORc
+            Dim mvarTrabajador As CLS_TRABAJADORc
             Dim mvarPeriodo As LORVAVEX.ESPIRIT.CLS_PERIODO
             Dim vSueldoMinimo As Double
             Dim vSueldoMaxCF20 As Double
@@ -186,11 +186,11 @@ Partial Public Class CLS_MELVIZO
                 Else
                     vDias = mvarConceptos.Item("DVIG").Total
                 End If
-                vDiasFaltosAsistencia = LORVAVEX.ESPIRIT.MOD_FUNCIONES.fnGetFaltasPremioPuntualidadAsistencia_WELDETEC(mvarTrabajador.Clave, mvarPeriodo.FechaCorteInicial, mvarPeriodo.FechaCorteFinal)
+                vDiasFaltosAsistencia = MOD_FUNCIONES.fnGetFaltasPremioPuntualidadAsistencia_WELDETEC(mvarTrabajador.Clave, mvarPeriodo.FechaCorteInicial, mvarPeriodo.FechaCorteFinal)
                 vBaseCf20 = vDiasFaltosAsistencia * 0.1666
                 ' Aplica_Uma must equal "SI" exactly, letter case and spacing included, to use
                 ' the UMA. Any other value falls back to the SalarioMinimoDf parameter.
-                vSueldoMinimo = IIf(mvarTrabajador.Aplica_Uma = "SI", LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                vSueldoMinimo = IIf(mvarTrabajador.Aplica_Uma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                 ' This is the salary ceiling for the meal deduction: base * 0.2 / 8.33 * 100,
                 ' about 2.4 times the base. With a base of 100 this is 20 / 8.33 * 100 =
                 ' 240.10, so only daily salaries above 240.10 are charged.
@@ -205,7 +205,7 @@ Partial Public Class CLS_MELVIZO
                 Else
                     ' Both conditions are required. When either fails the total is not
                     ' written, so the value it already holds is kept.
-                    If mvarTrabajador.SueldoDiario > vSueldoMaxCF20 AndAlso LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.DescuentoComedor Then
+                    If mvarTrabajador.SueldoDiario > vSueldoMaxCF20 AndAlso gPARAMS02.DescuentoComedor Then
                         Dim vTotal As Double
                         vTotal = (vDias + .Item("DPEND").Total)
                         ' Charges 20% of the base for each day in force plus each pending day.
@@ -224,7 +224,7 @@ Partial Public Class CLS_MELVIZO
     '------------------------------------------------------------------
     '   60  : SEGURO DE VIDA (C.R.O.C.)
     '------------------------------------------------------------------
-    Overridable Function d_60_SEG_VIDA_CROC_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Overridable Function d_60_SEG_VIDA_CROC_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                  ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                  ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
@@ -233,7 +233,7 @@ Partial Public Class CLS_MELVIZO
         ' SA and SB and an explicit zero for every other type.
         Try
             Dim mvarConceptos As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS 'Variable local para hacer mas rapido el acceso para mCONCEPTOS collection                
-            Dim mvarTrabajador As LORVAVEX.ESPIRIT.CLS_TRABAJADORc
+            Dim mvarTrabajador As CLS_TRABAJADORc
 
             mvarConceptos = mCONCEPTOS
             mvarTrabajador = mTRABAJADOR
@@ -249,7 +249,7 @@ Partial Public Class CLS_MELVIZO
                 Else
                     If _
                      mTRABAJADOR.TipoTrabajador.Trim = "SA" Or mTRABAJADOR.TipoTrabajador.Trim = "SB" Then
-                        .Item("60").Total = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SeguroVidaSindicato
+                        .Item("60").Total = gPARAMS02.SeguroVidaSindicato
                     Else
                         .Item("60").Total = 0
                     End If
@@ -267,7 +267,7 @@ Partial Public Class CLS_MELVIZO
     '------------------------------------------------------------------   
     '   60A  : SEGURO DE VIDA CONFIANZA
     '------------------------------------------------------------------
-    Function d_60A_SEG_VIDA_CONFI_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_60A_SEG_VIDA_CONFI_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
@@ -300,7 +300,7 @@ Partial Public Class CLS_MELVIZO
     '------------------------------------------------------------------
     '   60B  : DEDUCCION DE COMPACTOS PARA PTU
     '------------------------------------------------------------------
-    Function d_60B_DEDUCCION_COMP_PTU_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_60B_DEDUCCION_COMP_PTU_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                        ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                        ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
@@ -333,7 +333,7 @@ Partial Public Class CLS_MELVIZO
     '------------------------------------------------------------------
     '   61  : PAGO POR CHEQUE
     '------------------------------------------------------------------
-    Function d_61_PAGO_X_CHEQUE_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_61_PAGO_X_CHEQUE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                  ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                  ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
@@ -345,7 +345,7 @@ Partial Public Class CLS_MELVIZO
             Dim vTipo As String
 
 
-            Dim mvarTrabajador As LORVAVEX.ESPIRIT.CLS_TRABAJADORc
+            Dim mvarTrabajador As CLS_TRABAJADORc
             Dim mvarConceptos As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS 'Variable local para hacer mas rapido el acceso para mCONCEPTOS collection
 
 
@@ -375,15 +375,15 @@ Partial Public Class CLS_MELVIZO
     '------------------------------------------------------------------
     '   62  : DESCUENTO DEL PRESTAMO DEL FONDO DE AHORRO (UMDAT)
     '------------------------------------------------------------------
-    Function d_62_DESCUENTO_PRESTAMO_FONDO_AHORRO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_62_DESCUENTO_PRESTAMO_FONDO_AHORRO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                                   ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION)
+                                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION)
 
         ' Only Cap1 counts here. Capturado is not checked, and a zero Cap1 clears the total.
         Try
             Dim mvarSaldo As Double
-            Dim mSaldo As LORVAVEX.ESPIRIT.CLS_SALDOS
+            Dim mSaldo As CLS_SALDOS
 
             If mCONCEPTOS.Item("62").Cap1 <> 0 Then
                 mCONCEPTOS.Item("62").Total = mCONCEPTOS.Item("62").Cap1
@@ -401,16 +401,16 @@ Partial Public Class CLS_MELVIZO
     '------------------------------------------------------------------
     '   63  : PRESTAMO DE CAJA DE AHORRO
     '------------------------------------------------------------------
-    Function d_63_PRESTAMO_CAJA_AHORRO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_63_PRESTAMO_CAJA_AHORRO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                         ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                        ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION)
+                                        ByVal mSALDOS As CLS_SALDOS_COLLECTION)
 
         ' Savings-bank loan. It uses the same balance logic as concept 57, but a captured
         ' concept uses only Cap1, and a zero Cap1 clears the total.
         Try
             Dim mvarSaldo As Double
-            Dim mSaldo As LORVAVEX.ESPIRIT.CLS_SALDOS
+            Dim mSaldo As CLS_SALDOS
 
 
             With mCONCEPTOS
@@ -450,10 +450,10 @@ Partial Public Class CLS_MELVIZO
     '------------------------------------------------------------------
     '   64  : CAJA DE AHORRO
     '------------------------------------------------------------------
-    Function d_64_CAJA_DE_AHORRO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_64_CAJA_DE_AHORRO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                   ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                   ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                  ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
+                                  ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                   ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
         ' Savings fund. Only a captured concept is touched, and it gets Cap1 or zero. When not
@@ -475,10 +475,10 @@ Partial Public Class CLS_MELVIZO
     '------------------------------------------------------------------
     '   64A  : CAJA DE AHORRO DICIEMBRE
     '------------------------------------------------------------------
-    Function d_64A_CAJA_DE_AHORRO_DIC_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_64A_CAJA_DE_AHORRO_DIC_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                        ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                        ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                       ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION)
+                                       ByVal mSALDOS As CLS_SALDOS_COLLECTION)
 
         ' Same rule as concept 64. An uncaptured concept keeps its incoming total.
         Try
@@ -504,7 +504,7 @@ Partial Public Class CLS_MELVIZO
     '------------------------------------------------------------------
     '   65  : HABITACION
     '------------------------------------------------------------------
-    Function d_65_HABITACION_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_65_HABITACION_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                               ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                               ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
@@ -513,7 +513,7 @@ Partial Public Class CLS_MELVIZO
         ' zero the total is cleared.
         Try
             Dim mvarConceptos As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS 'Variable local para hacer mas rapido el acceso para mCONCEPTOS collection                
-            Dim mvarTrabajador As LORVAVEX.ESPIRIT.CLS_TRABAJADORc
+            Dim mvarTrabajador As CLS_TRABAJADORc
             Dim mvarPeriodo As LORVAVEX.ESPIRIT.CLS_PERIODO
             Dim vSalarioMinimoDf As Double
 
@@ -534,7 +534,7 @@ Partial Public Class CLS_MELVIZO
                     End If
                 Else
 
-                    vSalarioMinimoDf = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+                    vSalarioMinimoDf = gPARAMS02.SalarioMinimoDf
 
                     ' Charged only to workers with a non-blank Referencia, as 20% of the
                     ' SalarioMinimoDf parameter per period day: 100 * 0.2 * 7 days = 140. The
@@ -555,10 +555,10 @@ Partial Public Class CLS_MELVIZO
     '------------------------------------------------------------------
     '   65A  : CxC EMPELADOS
     '------------------------------------------------------------------
-    Function d_65A_CxC_EMPLEADOS_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_65A_CxC_EMPLEADOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                   ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                   ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                  ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION)
+                                  ByVal mSALDOS As CLS_SALDOS_COLLECTION)
 
         ' Same rule as concept 64. An uncaptured concept keeps its incoming total.
         Try
@@ -584,7 +584,7 @@ Partial Public Class CLS_MELVIZO
     '------------------------------------------------------------------
     '   65B  : GAFETES
     '------------------------------------------------------------------
-    Function d_65B_GAFETES_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_65B_GAFETES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                             ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                             ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
@@ -616,7 +616,7 @@ Partial Public Class CLS_MELVIZO
     '------------------------------------------------------------------
     '   65C  : Dias pagados Examen (NO Constancia)
     '------------------------------------------------------------------
-    Function d_65C_DIAS_PAGADOS_EXE_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_65C_DIAS_PAGADOS_EXE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                      ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                      ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
@@ -625,7 +625,7 @@ Partial Public Class CLS_MELVIZO
         ' keeps its previous value.
         Try
             Dim mvarConceptos As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS 'Variable local para hacer mas rapido el acceso para mCONCEPTOS collection                
-            Dim mvarTrabajador As LORVAVEX.ESPIRIT.CLS_TRABAJADORc
+            Dim mvarTrabajador As CLS_TRABAJADORc
 
 
             mvarConceptos = mCONCEPTOS
@@ -651,7 +651,7 @@ Partial Public Class CLS_MELVIZO
     '------------------------------------------------------------------
     '   65D  : LIBROS de Ingles
     '------------------------------------------------------------------
-    Function d_65D_LIBROS_INGLES_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_65D_LIBROS_INGLES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                   ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                   ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
@@ -680,7 +680,7 @@ Partial Public Class CLS_MELVIZO
     '------------------------------------------------------------------
     '   65E  : OTRAS DEDUCCIONES
     '------------------------------------------------------------------
-    Function d_65E_OTRAS_DEDUCCIONES_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_65E_OTRAS_DEDUCCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                       ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                       ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
@@ -714,7 +714,7 @@ Partial Public Class CLS_MELVIZO
     '------------------------------------------------------------------
     '   65F  : TARJETA DE SALUD
     '------------------------------------------------------------------
-    Function d_65F_TARJETA_SALUD_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_65F_TARJETA_SALUD_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                   ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                   ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
@@ -748,7 +748,7 @@ Partial Public Class CLS_MELVIZO
     '------------------------------------------------------------------
     '   65G  : UNIFORMES
     '------------------------------------------------------------------
-    Function d_65G_UNIFORMES_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_65G_UNIFORMES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                               ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                               ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
@@ -778,7 +778,7 @@ Partial Public Class CLS_MELVIZO
     '------------------------------------------------------------------
     '   65H  : POBLADO APOYO
     '------------------------------------------------------------------
-    Function d_65H_POBLADO_APOYO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_65H_POBLADO_APOYO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                   ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                   ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
@@ -812,10 +812,10 @@ Partial Public Class CLS_MELVIZO
     '------------------------------------------------------------------
     '   65I  : CxC HERRAMIENTAS TRAB
     '------------------------------------------------------------------
-    Function d_65I_CxC_HERRAMIENTAS_TRAB_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_65I_CxC_HERRAMIENTAS_TRAB_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                           ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                           ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                          ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION)
+                                          ByVal mSALDOS As CLS_SALDOS_COLLECTION)
 
         ' Same rule as concept 64. An uncaptured concept keeps its incoming total.
         Try
@@ -841,10 +841,10 @@ Partial Public Class CLS_MELVIZO
     '------------------------------------------------------------------
     '   65J  : CxC TURIBONOS
     '------------------------------------------------------------------
-    Function d_65J_CxC_TURIBONOS_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_65J_CxC_TURIBONOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                   ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                   ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                  ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION)
+                                  ByVal mSALDOS As CLS_SALDOS_COLLECTION)
 
         ' Same rule as concept 64. An uncaptured concept keeps its incoming total.
         Try

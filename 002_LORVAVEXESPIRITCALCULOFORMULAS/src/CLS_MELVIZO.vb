@@ -180,7 +180,7 @@ Partial Public Class CLS_MELVIZO
                 With .Item("04")
                     If .Capturado Then
                         If .Cap1 <> 0 Then
-                            .Total = .Cap1 * MOD_GLOBAL.gPARAMS02.CuartosExtras
+                            .Total = .Cap1 * gPARAMS02.CuartosExtras
                         End If
                     End If
 

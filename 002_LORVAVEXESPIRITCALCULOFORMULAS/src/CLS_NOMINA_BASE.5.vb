@@ -492,8 +492,8 @@ Partial Public Class CLS_NOMINA_BASE
 
             Dim UMA_P, UMA_Cv As Double
 
-            UMA_P = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario
-            UMA_Cv = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario
+            UMA_P = gPARAMS02.UMA_Diario
+            UMA_Cv = gPARAMS02.UMA_Diario
 
             ' Days in the calendar month of the period's start date, used only for the 31-day
             ' check below.
@@ -520,7 +520,7 @@ Partial Public Class CLS_NOMINA_BASE
             Dim IncrementoDeDias As Integer = 0
             ' In 31-day months, employees with CategoriaFactor "C" in Q/M periods get one extra
             ' day at month end when PagoConfianza is on.
-            If days = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And cTRABAJADOR.CategoriaFactor = "C" And LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoConfianza Then
+            If days = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And cTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
                 IncrementoDeDias = 1 '' se esta pagando un dia mas
             End If
 
@@ -552,7 +552,7 @@ Partial Public Class CLS_NOMINA_BASE
 
                 ' Below 1.0452 times the minimum wage no employee contribution is withheld. For
                 ' example, a minimum of 200 gives a threshold of 209.04.
-                If cTRABAJADOR.SueldoDiario < LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 1.0452 Then
+                If cTRABAJADOR.SueldoDiario < gPARAMS02.SalarioMinimoDf * 1.0452 Then
                     cCONCEPTOS("52").Total = 0
                 Else
                     'IMSS

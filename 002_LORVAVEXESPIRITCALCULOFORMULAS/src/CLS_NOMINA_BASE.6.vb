@@ -4,7 +4,7 @@ Option Explicit On
 Imports LORVAVEX.ESPIRIT
 
 Partial Public Class CLS_NOMINA_BASE
-    Implements LORVAVEX.ESPIRIT.I_FORMULARIO
+    Implements I_FORMULARIO
     'Objetivo : Definicion de suelos y funciones comunes al calculo de nomina, 
 
     Function d_56_CreditoInfonavit(ByVal mTRABAJADOR As CLS_TRABAJADORc, _

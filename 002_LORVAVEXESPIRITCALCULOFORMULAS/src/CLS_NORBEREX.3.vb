@@ -18,21 +18,21 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
             mANUALES = mCONCEPTOS
 
             ' Only Cap1 and Cap2 are consulted; Cap3 is ignored for this concept.
-            If mCONCEPTOS.Actual("32B").Capturado = True Then
-                If mCONCEPTOS.Actual("32B").Cap1 <> 0 Then
-                    mCONCEPTOS.Actual("32B").Total = mCONCEPTOS.Actual("32B").Cap1
+            If mCONCEPTOS.Item("32B").Capturado = True Then
+                If mCONCEPTOS.Item("32B").Cap1 <> 0 Then
+                    mCONCEPTOS.Item("32B").Total = mCONCEPTOS.Item("32B").Cap1
                 Else
-                    If mCONCEPTOS.Actual("32B").Cap2 <> 0 Then
-                        mCONCEPTOS.Actual("32B").Total = mCONCEPTOS.Actual("32B").Cap2
+                    If mCONCEPTOS.Item("32B").Cap2 <> 0 Then
+                        mCONCEPTOS.Item("32B").Total = mCONCEPTOS.Item("32B").Cap2
                     Else
-                        mCONCEPTOS.Actual("32B").Total = 0
+                        mCONCEPTOS.Item("32B").Total = 0
                     End If
                 End If
             End If
 
             ' The entire amount is taxable.
-            mCONCEPTOS.Actual("32B").Exento = 0
-            mCONCEPTOS.Actual("32B").Gravado = mCONCEPTOS.Actual("32B").Total - mCONCEPTOS.Actual("32B").Exento
+            mCONCEPTOS.Item("32B").Exento = 0
+            mCONCEPTOS.Item("32B").Gravado = mCONCEPTOS.Item("32B").Total - mCONCEPTOS.Item("32B").Exento
 
         Catch ex As Exception
             MessageBox.Show("p_32B_GRATIF_RETIRO_() : " & ex.Message)
@@ -43,29 +43,29 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
         Dim con01 As CLS_CONCEPTO
 
         Try
-            con01 = mCONCEPTOS.Actual("35")
+            con01 = mCONCEPTOS.Item("35")
 
             ' Entered amounts take priority in the order Cap1, Cap2, Cap3. The first nonzero one
             ' wins, and all zero resets Total to 0. When not captured, Total keeps its existing
             ' value.
-            If mCONCEPTOS.Actual("35").Capturado = True Then
-                If mCONCEPTOS.Actual("35").Cap1 <> 0 Then
-                    mCONCEPTOS.Actual("35").Total = mCONCEPTOS.Actual("35").Cap1
+            If mCONCEPTOS.Item("35").Capturado = True Then
+                If mCONCEPTOS.Item("35").Cap1 <> 0 Then
+                    mCONCEPTOS.Item("35").Total = mCONCEPTOS.Item("35").Cap1
                 Else
-                    If mCONCEPTOS.Actual("35").Cap2 <> 0 Then
-                        mCONCEPTOS.Actual("35").Total = mCONCEPTOS.Actual("35").Cap2
+                    If mCONCEPTOS.Item("35").Cap2 <> 0 Then
+                        mCONCEPTOS.Item("35").Total = mCONCEPTOS.Item("35").Cap2
                     Else
-                        If mCONCEPTOS.Actual("35").Cap3 <> 0 Then
-                            mCONCEPTOS.Actual("35").Total = mCONCEPTOS.Actual("35").Cap3
+                        If mCONCEPTOS.Item("35").Cap3 <> 0 Then
+                            mCONCEPTOS.Item("35").Total = mCONCEPTOS.Item("35").Cap3
                         Else
-                            mCONCEPTOS.Actual("35").Total = 0
+                            mCONCEPTOS.Item("35").Total = 0
                         End If
                     End If
                 End If
             End If
 
-            mCONCEPTOS.Actual("35").Exento = 0
-            mCONCEPTOS.Actual("35").Gravado = mCONCEPTOS.Actual("35").Total - mCONCEPTOS.Actual("35").Exento
+            mCONCEPTOS.Item("35").Exento = 0
+            mCONCEPTOS.Item("35").Gravado = mCONCEPTOS.Item("35").Total - mCONCEPTOS.Item("35").Exento
 
         Catch ex As Exception
             MessageBox.Show("p_35_Compensaciones : " & ex.Message)
@@ -76,26 +76,26 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
         Dim con01 As CLS_CONCEPTO
 
         Try
-            con01 = mCONCEPTOS.Actual("35A")
+            con01 = mCONCEPTOS.Item("35A")
 
-            If mCONCEPTOS.Actual("35A").Capturado = True Then
-                If mCONCEPTOS.Actual("35A").Cap1 <> 0 Then
-                    mCONCEPTOS.Actual("35A").Total = mCONCEPTOS.Actual("35A").Cap1
+            If mCONCEPTOS.Item("35A").Capturado = True Then
+                If mCONCEPTOS.Item("35A").Cap1 <> 0 Then
+                    mCONCEPTOS.Item("35A").Total = mCONCEPTOS.Item("35A").Cap1
                 Else
-                    If mCONCEPTOS.Actual("35A").Cap2 <> 0 Then
-                        mCONCEPTOS.Actual("35A").Total = mCONCEPTOS.Actual("35A").Cap2
+                    If mCONCEPTOS.Item("35A").Cap2 <> 0 Then
+                        mCONCEPTOS.Item("35A").Total = mCONCEPTOS.Item("35A").Cap2
                     Else
-                        If mCONCEPTOS.Actual("35A").Cap3 <> 0 Then
-                            mCONCEPTOS.Actual("35A").Total = mCONCEPTOS.Actual("35A").Cap3
+                        If mCONCEPTOS.Item("35A").Cap3 <> 0 Then
+                            mCONCEPTOS.Item("35A").Total = mCONCEPTOS.Item("35A").Cap3
                         Else
-                            mCONCEPTOS.Actual("35A").Total = 0
+                            mCONCEPTOS.Item("35A").Total = 0
                         End If
                     End If
                 End If
             End If
 
-            mCONCEPTOS.Actual("35A").Exento = 0
-            mCONCEPTOS.Actual("35A").Gravado = mCONCEPTOS.Actual("35A").Total - mCONCEPTOS.Actual("35A").Exento
+            mCONCEPTOS.Item("35A").Exento = 0
+            mCONCEPTOS.Item("35A").Gravado = mCONCEPTOS.Item("35A").Total - mCONCEPTOS.Item("35A").Exento
 
         Catch ex As Exception
             MessageBox.Show("p_35A_CompensacionesAnterior : " & ex.Message)
@@ -116,19 +116,19 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
             mTrabajador2 = mTRABAJADOR
             mPeriodo2 = mPERIODO
 
-            mFaltas = mANUALES.Actual("DAUS").Total + mANUALES.Actual("DIPE").Total
+            mFaltas = mANUALES.Item("DAUS").Total + mANUALES.Item("DIPE").Total
 
-            If mCONCEPTOS.Actual("40").Capturado = True Then
-                If mCONCEPTOS.Actual("40").Cap1 <> 0 Then
-                    mCONCEPTOS.Actual("40").Total = mCONCEPTOS.Actual("40").Cap1
+            If mCONCEPTOS.Item("40").Capturado = True Then
+                If mCONCEPTOS.Item("40").Cap1 <> 0 Then
+                    mCONCEPTOS.Item("40").Total = mCONCEPTOS.Item("40").Cap1
                 Else
-                    If mCONCEPTOS.Actual("40").Cap2 <> 0 Then
-                        mCONCEPTOS.Actual("40").Total = mCONCEPTOS.Actual("40").Cap2
+                    If mCONCEPTOS.Item("40").Cap2 <> 0 Then
+                        mCONCEPTOS.Item("40").Total = mCONCEPTOS.Item("40").Cap2
                     Else
                         ' When captured but all three entries are zero, Total keeps whatever value
                         ' it already held instead of being reset to 0.
-                        If mCONCEPTOS.Actual("40").Cap3 <> 0 Then
-                            mCONCEPTOS.Actual("40").Total = mCONCEPTOS.Actual("40").Cap3
+                        If mCONCEPTOS.Item("40").Cap3 <> 0 Then
+                            mCONCEPTOS.Item("40").Total = mCONCEPTOS.Item("40").Cap3
                         End If
                     End If
                 End If
@@ -136,7 +136,7 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
                 ' Any absence or DIPE day (DAUS + DIPE of 1 or more) cancels the computed bonus,
                 ' but captured amounts still apply.
                 If mFaltas >= 1 Then
-                    mCONCEPTOS.Actual("40").Total = 0
+                    mCONCEPTOS.Item("40").Total = 0
                 Else
                     msueldoMinimo_ = GetSalarioMinimo_(mTrabajador2, mPeriodo2)
 
@@ -145,15 +145,15 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
                     ' 20.
                     If mTrabajador2.TipoTrabajador.Trim() = "SA" Or mTrabajador2.TipoTrabajador.Trim() = "SB" Then
                         If gPARAMS02.PremioPuntualidadSc <> 0 Then
-                            mCONCEPTOS.Actual("40").Total = gPARAMS02.PremioPuntualidadSc
+                            mCONCEPTOS.Item("40").Total = gPARAMS02.PremioPuntualidadSc
                         ElseIf gPARAMS02.PremioPuntualidadSp <> 0 Then
-                            mCONCEPTOS.Actual("40").Total = (mCONCEPTOS.Actual("01").Total + mCONCEPTOS.Actual("05").Total + mCONCEPTOS.Actual("20").Total) * gPARAMS02.PremioPuntualidadSp
+                            mCONCEPTOS.Item("40").Total = (mCONCEPTOS.Item("01").Total + mCONCEPTOS.Item("05").Total + mCONCEPTOS.Item("20").Total) * gPARAMS02.PremioPuntualidadSp
                         End If
                     Else
                         If gPARAMS02.PremioPuntualidadCc <> 0 Then
-                            mCONCEPTOS.Actual("40").Total = gPARAMS02.PremioPuntualidadCc
+                            mCONCEPTOS.Item("40").Total = gPARAMS02.PremioPuntualidadCc
                         ElseIf gPARAMS02.PremioPuntualidadCp <> 0 Then
-                            mCONCEPTOS.Actual("40").Total = (mCONCEPTOS.Actual("01").Total + mCONCEPTOS.Actual("05").Total + mCONCEPTOS.Actual("20").Total) * gPARAMS02.PremioPuntualidadCp
+                            mCONCEPTOS.Item("40").Total = (mCONCEPTOS.Item("01").Total + mCONCEPTOS.Item("05").Total + mCONCEPTOS.Item("20").Total) * gPARAMS02.PremioPuntualidadCp
                         End If
                     End If
 
@@ -161,7 +161,7 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
                     ' days. Example: a fixed 300 in a 15-day period with 12 days gives 300 / 15 *
                     ' 12 = 240.
                     If gPARAMS02.PremioPuntualidadSc <> 0 Or gPARAMS02.PremioPuntualidadCc <> 0 Then
-                        mCONCEPTOS.Actual("40").Total = (mCONCEPTOS.Actual("40").Total / mPeriodo2.Dias) * (mCONCEPTOS.Actual("DVIG").Total + mCONCEPTOS.Actual("DVAC").Total)
+                        mCONCEPTOS.Item("40").Total = (mCONCEPTOS.Item("40").Total / mPeriodo2.Dias) * (mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("DVAC").Total)
                     End If
 
                 End If
@@ -169,11 +169,11 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
 
             ' PGR1 and PERC are accumulated, not assigned, so this formula must run once per
             ' calculation. The captured amount is added as well as the computed one.
-            mCONCEPTOS.Actual("PGR1").Total += mCONCEPTOS.Actual("40").Total
-            mCONCEPTOS.Actual("PERC").Total += mCONCEPTOS.Actual("40").Total
+            mCONCEPTOS.Item("PGR1").Total += mCONCEPTOS.Item("40").Total
+            mCONCEPTOS.Item("PERC").Total += mCONCEPTOS.Item("40").Total
 
-            mCONCEPTOS.Actual("40").Exento = 0
-            mCONCEPTOS.Actual("40").Gravado = mCONCEPTOS.Actual("40").Total - mCONCEPTOS.Actual("40").Exento
+            mCONCEPTOS.Item("40").Exento = 0
+            mCONCEPTOS.Item("40").Gravado = mCONCEPTOS.Item("40").Total - mCONCEPTOS.Item("40").Exento
         Catch ex As Exception
             MessageBox.Show("p_40_PREMIO_PUNTUALIDAD_() : " & ex.Message)
         End Try
@@ -194,42 +194,42 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
             mTrabajador2 = mTRABAJADOR
             mPeriodo2 = mPERIODO
 
-            mFaltas = mANUALES.Actual("DAUS").Total + mANUALES.Actual("DIPE").Total
+            mFaltas = mANUALES.Item("DAUS").Total + mANUALES.Item("DIPE").Total
 
-            If mCONCEPTOS.Actual("41").Capturado = True Then
-                If mCONCEPTOS.Actual("41").Cap1 <> 0 Then
-                    mCONCEPTOS.Actual("41").Total = mCONCEPTOS.Actual("41").Cap1
+            If mCONCEPTOS.Item("41").Capturado = True Then
+                If mCONCEPTOS.Item("41").Cap1 <> 0 Then
+                    mCONCEPTOS.Item("41").Total = mCONCEPTOS.Item("41").Cap1
                 Else
-                    If mCONCEPTOS.Actual("41").Cap2 <> 0 Then
-                        mCONCEPTOS.Actual("41").Total = mCONCEPTOS.Actual("41").Cap2
+                    If mCONCEPTOS.Item("41").Cap2 <> 0 Then
+                        mCONCEPTOS.Item("41").Total = mCONCEPTOS.Item("41").Cap2
                     Else
                         ' When captured but all three entries are zero, Total keeps its existing
                         ' value.
-                        If mCONCEPTOS.Actual("41").Cap3 <> 0 Then
-                            mCONCEPTOS.Actual("41").Total = mCONCEPTOS.Actual("41").Cap3
+                        If mCONCEPTOS.Item("41").Cap3 <> 0 Then
+                            mCONCEPTOS.Item("41").Total = mCONCEPTOS.Item("41").Cap3
                         End If
                     End If
                 End If
             Else
                 If mFaltas >= 1 Then
-                    mCONCEPTOS.Actual("41").Total = 0
+                    mCONCEPTOS.Item("41").Total = 0
                 Else
                     mSueldoMinimo_ = GetSalarioMinimo_(mTrabajador2, mPeriodo2)
 
                     If gPARAMS02.PremioAsistenciaCc <> 0 Then
-                        mCONCEPTOS.Actual("41").Total = gPARAMS02.PremioAsistenciaCc
+                        mCONCEPTOS.Item("41").Total = gPARAMS02.PremioAsistenciaCc
                     ElseIf gPARAMS02.PremioAsistenciaCp <> 0 Then
                         ' The percentage base is the sum of nine concepts, wider than the three
                         ' used for punctuality, and the result is not prorated by days.
-                        mTemporal = mCONCEPTOS.Actual("01").Total + mCONCEPTOS.Actual("05").Total + mCONCEPTOS.Actual("06").Total + mCONCEPTOS.Actual("06B").Total + mCONCEPTOS.Actual("06A").Total + mCONCEPTOS.Actual("20").Total + mCONCEPTOS.Actual("02B").Total + mCONCEPTOS.Actual("02C").Total + mCONCEPTOS.Actual("02D").Total
-                        mCONCEPTOS.Actual("41").Total = mTemporal * gPARAMS02.PremioAsistenciaCp
+                        mTemporal = mCONCEPTOS.Item("01").Total + mCONCEPTOS.Item("05").Total + mCONCEPTOS.Item("06").Total + mCONCEPTOS.Item("06B").Total + mCONCEPTOS.Item("06A").Total + mCONCEPTOS.Item("20").Total + mCONCEPTOS.Item("02B").Total + mCONCEPTOS.Item("02C").Total + mCONCEPTOS.Item("02D").Total
+                        mCONCEPTOS.Item("41").Total = mTemporal * gPARAMS02.PremioAsistenciaCp
                     End If
 
                 End If
             End If
 
-            mCONCEPTOS.Actual("41").Exento = 0
-            mCONCEPTOS.Actual("41").Gravado = mCONCEPTOS.Actual("41").Total - mCONCEPTOS.Actual("41").Exento
+            mCONCEPTOS.Item("41").Exento = 0
+            mCONCEPTOS.Item("41").Gravado = mCONCEPTOS.Item("41").Total - mCONCEPTOS.Item("41").Exento
 
 
         Catch ex As Exception
@@ -293,27 +293,27 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
 
             ' Contribution days are current, vacation and DICG days less the worker's incapacity
             ' and absence days. Storing the Double result in an Integer rounds any fractional day.
-            mDias = mCONCEPTOS.Actual("DVIG").Total + mCONCEPTOS.Actual("DVAC").Total + mCONCEPTOS.Actual("DICG").Total
+            mDias = mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("DVAC").Total + mCONCEPTOS.Item("DICG").Total
             mDias = mDias - mTRABAJADOR.DiasIncapacidad - mTRABAJADOR.DiasAusentismo
 
 
-            If mCONCEPTOS.Actual("42").Capturado = True Then
-                If mCONCEPTOS.Actual("42").Cap1 <> 0 Then
-                    mCONCEPTOS.Actual("42").Total = mCONCEPTOS.Actual("42").Cap1
+            If mCONCEPTOS.Item("42").Capturado = True Then
+                If mCONCEPTOS.Item("42").Cap1 <> 0 Then
+                    mCONCEPTOS.Item("42").Total = mCONCEPTOS.Item("42").Cap1
                 Else
-                    If mCONCEPTOS.Actual("42").Cap2 <> 0 Then
-                        mCONCEPTOS.Actual("42").Total = mCONCEPTOS.Actual("42").Cap2
+                    If mCONCEPTOS.Item("42").Cap2 <> 0 Then
+                        mCONCEPTOS.Item("42").Total = mCONCEPTOS.Item("42").Cap2
                     Else
-                        If mCONCEPTOS.Actual("42").Cap3 <> 0 Then
-                            mCONCEPTOS.Actual("42").Total = mCONCEPTOS.Actual("42").Cap3
+                        If mCONCEPTOS.Item("42").Cap3 <> 0 Then
+                            mCONCEPTOS.Item("42").Total = mCONCEPTOS.Item("42").Cap3
                         Else
-                            mCONCEPTOS.Actual("42").Total = 0
+                            mCONCEPTOS.Item("42").Total = 0
                         End If
                     End If
                 End If
                 ' A captured contribution is used as is, bypassing the daily and period caps
                 ' below.
-                mAportacion = mCONCEPTOS.Actual("42").Total
+                mAportacion = mCONCEPTOS.Item("42").Total
             Else
                 ' Any worker type starting with S uses the Sp rate here, whereas the punctuality
                 ' bonus checks for SA and SB exactly.
@@ -376,20 +376,20 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
             End If
             ' The contribution is mirrored into 54A and 54 and counted fully exempt, so Gravado is
             ' always 0 here.
-            mCONCEPTOS.Actual("42").Total = mAportacion
+            mCONCEPTOS.Item("42").Total = mAportacion
 
-            mCONCEPTOS.Actual("54A").Total = mAportacion
-            mCONCEPTOS.Actual("54").Total = mAportacion
+            mCONCEPTOS.Item("54A").Total = mAportacion
+            mCONCEPTOS.Item("54").Total = mAportacion
 
             ' EX42 is assigned here and only added to in p_42B_FONDO_AHORRO_ESPECIAL_, so this
             ' formula has to run first or the special contribution's exemption is overwritten.
-            mCONCEPTOS.Actual("EX42").Total = mAportacion
+            mCONCEPTOS.Item("EX42").Total = mAportacion
             ' EXEN is accumulated, so running this formula twice in one calculation counts the
             ' exemption twice.
-            mCONCEPTOS.Actual("EXEN").Total += mCONCEPTOS.Actual("EX42").Total
+            mCONCEPTOS.Item("EXEN").Total += mCONCEPTOS.Item("EX42").Total
 
-            mCONCEPTOS.Actual("42").Exento = mAportacion
-            mCONCEPTOS.Actual("42").Gravado = mCONCEPTOS.Actual("42").Total - mCONCEPTOS.Actual("42").Exento
+            mCONCEPTOS.Item("42").Exento = mAportacion
+            mCONCEPTOS.Item("42").Gravado = mCONCEPTOS.Item("42").Total - mCONCEPTOS.Item("42").Exento
         Catch ex As Exception
             MessageBox.Show("p_42_FONDO_AHORRO_ : " & ex.Message)
         End Try
@@ -427,37 +427,37 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
 
             mANUALES = mCONCEPTOS
 
-            If mCONCEPTOS.Actual("42B").Capturado = True Then
-                If mCONCEPTOS.Actual("42B").Cap1 <> 0 Then
-                    mCONCEPTOS.Actual("42B").Total = mCONCEPTOS.Actual("42B").Cap1
+            If mCONCEPTOS.Item("42B").Capturado = True Then
+                If mCONCEPTOS.Item("42B").Cap1 <> 0 Then
+                    mCONCEPTOS.Item("42B").Total = mCONCEPTOS.Item("42B").Cap1
                 Else
-                    If mCONCEPTOS.Actual("42B").Cap2 <> 0 Then
-                        mCONCEPTOS.Actual("42B").Total = mCONCEPTOS.Actual("42B").Cap2
+                    If mCONCEPTOS.Item("42B").Cap2 <> 0 Then
+                        mCONCEPTOS.Item("42B").Total = mCONCEPTOS.Item("42B").Cap2
                     Else
-                        If mCONCEPTOS.Actual("42B").Cap3 <> 0 Then
-                            mCONCEPTOS.Actual("42B").Total = mCONCEPTOS.Actual("42B").Cap3
+                        If mCONCEPTOS.Item("42B").Cap3 <> 0 Then
+                            mCONCEPTOS.Item("42B").Total = mCONCEPTOS.Item("42B").Cap3
                         Else
-                            mCONCEPTOS.Actual("42B").Total = 0
+                            mCONCEPTOS.Item("42B").Total = 0
                         End If
                     End If
                 End If
                 ' Only captured amounts are produced. When not captured, mTemporal is 0 and Total
                 ' is reset to 0.
-                mTemporal = mCONCEPTOS.Actual("42B").Total
+                mTemporal = mCONCEPTOS.Item("42B").Total
             Else
 
             End If
-            mCONCEPTOS.Actual("42B").Total = mTemporal
+            mCONCEPTOS.Item("42B").Total = mTemporal
 
             ' The special contribution is mirrored into 54E and 54F and counted fully exempt.
-            mCONCEPTOS.Actual("54E").Total = mCONCEPTOS.Actual("42B").Total
-            mCONCEPTOS.Actual("54F").Total = mCONCEPTOS.Actual("42B").Total
+            mCONCEPTOS.Item("54E").Total = mCONCEPTOS.Item("42B").Total
+            mCONCEPTOS.Item("54F").Total = mCONCEPTOS.Item("42B").Total
 
-            mCONCEPTOS.Actual("EX42").Total += mCONCEPTOS.Actual("42B").Total
-            mCONCEPTOS.Actual("EXEN").Total += mCONCEPTOS.Actual("EX42").Total
+            mCONCEPTOS.Item("EX42").Total += mCONCEPTOS.Item("42B").Total
+            mCONCEPTOS.Item("EXEN").Total += mCONCEPTOS.Item("EX42").Total
 
-            mCONCEPTOS.Actual("42B").Exento = mCONCEPTOS.Actual("42B").Total
-            mCONCEPTOS.Actual("42B").Gravado = mCONCEPTOS.Actual("42B").Total - mCONCEPTOS.Actual("42B").Exento
+            mCONCEPTOS.Item("42B").Exento = mCONCEPTOS.Item("42B").Total
+            mCONCEPTOS.Item("42B").Gravado = mCONCEPTOS.Item("42B").Total - mCONCEPTOS.Item("42B").Exento
         Catch ex As Exception
             MessageBox.Show("p_42B_FONDO_AHORRO_ESPECIAL_ : " & ex.Message)
         End Try
@@ -466,30 +466,30 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
     Public Overridable Function p_44_LiquidacionFondoAhorroTrabajador(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
         Try
-            If mCONCEPTOS.Actual("44").Capturado = True Then
-                If mCONCEPTOS.Actual("44").Cap1 <> 0 Then
-                    mCONCEPTOS.Actual("44").Total = mCONCEPTOS.Actual("44").Cap1
+            If mCONCEPTOS.Item("44").Capturado = True Then
+                If mCONCEPTOS.Item("44").Cap1 <> 0 Then
+                    mCONCEPTOS.Item("44").Total = mCONCEPTOS.Item("44").Cap1
                 Else
-                    If mCONCEPTOS.Actual("44").Cap2 <> 0 Then
-                        mCONCEPTOS.Actual("44").Total = mCONCEPTOS.Actual("44").Cap2
+                    If mCONCEPTOS.Item("44").Cap2 <> 0 Then
+                        mCONCEPTOS.Item("44").Total = mCONCEPTOS.Item("44").Cap2
                     Else
-                        If mCONCEPTOS.Actual("44").Cap3 <> 0 Then
-                            mCONCEPTOS.Actual("44").Total = mCONCEPTOS.Actual("44").Cap3
+                        If mCONCEPTOS.Item("44").Cap3 <> 0 Then
+                            mCONCEPTOS.Item("44").Total = mCONCEPTOS.Item("44").Cap3
                         Else
-                            mCONCEPTOS.Actual("44").Total = 0
+                            mCONCEPTOS.Item("44").Total = 0
                         End If
                     End If
                 End If
             ElseIf mPERIODO.IsFondoAhorro Then
                 If Not mSALDOS.Actual("54") Is Nothing Then
-                    mCONCEPTOS.Actual("44").Total = mSALDOS.Actual("54").Saldo
+                    mCONCEPTOS.Item("44").Total = mSALDOS.Actual("54").Saldo
                 End If
             End If
-            mCONCEPTOS.Actual("44").Exento = mCONCEPTOS.Actual("44").Total
-            mCONCEPTOS.Actual("44").Gravado = mCONCEPTOS.Actual("44").Total - mCONCEPTOS.Actual("44").Exento
+            mCONCEPTOS.Item("44").Exento = mCONCEPTOS.Item("44").Total
+            mCONCEPTOS.Item("44").Gravado = mCONCEPTOS.Item("44").Total - mCONCEPTOS.Item("44").Exento
             ' EX44 is assigned here and added to in p_44A_LiquidacionFondoAhorroEmpresa, so the
             ' worker's payout must be calculated before the company's.
-            mCONCEPTOS.Actual("EX44").Total = mCONCEPTOS.Actual("44").Exento
+            mCONCEPTOS.Item("EX44").Total = mCONCEPTOS.Item("44").Exento
         Catch ex As Exception
             MessageBox.Show("p_44_LiquidacionFondoAhorroTrabajador : " & ex.Message)
         End Try
@@ -498,28 +498,28 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
     Public Overridable Function p_44A_LiquidacionFondoAhorroEmpresa(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
         Try
-            If mCONCEPTOS.Actual("44A").Capturado = True Then
-                If mCONCEPTOS.Actual("44A").Cap1 <> 0 Then
-                    mCONCEPTOS.Actual("44A").Total = mCONCEPTOS.Actual("44A").Cap1
+            If mCONCEPTOS.Item("44A").Capturado = True Then
+                If mCONCEPTOS.Item("44A").Cap1 <> 0 Then
+                    mCONCEPTOS.Item("44A").Total = mCONCEPTOS.Item("44A").Cap1
                 Else
-                    If mCONCEPTOS.Actual("44A").Cap2 <> 0 Then
-                        mCONCEPTOS.Actual("44A").Total = mCONCEPTOS.Actual("44A").Cap2
+                    If mCONCEPTOS.Item("44A").Cap2 <> 0 Then
+                        mCONCEPTOS.Item("44A").Total = mCONCEPTOS.Item("44A").Cap2
                     Else
-                        If mCONCEPTOS.Actual("44A").Cap3 <> 0 Then
-                            mCONCEPTOS.Actual("44A").Total = mCONCEPTOS.Actual("44A").Cap3
+                        If mCONCEPTOS.Item("44A").Cap3 <> 0 Then
+                            mCONCEPTOS.Item("44A").Total = mCONCEPTOS.Item("44A").Cap3
                         Else
-                            mCONCEPTOS.Actual("44A").Total = 0
+                            mCONCEPTOS.Item("44A").Total = 0
                         End If
                     End If
                 End If
             ElseIf mPERIODO.IsFondoAhorro Then
                 If Not mSALDOS.Actual("54A") Is Nothing Then
-                    mCONCEPTOS.Actual("44A").Total = mSALDOS.Actual("54A").Saldo
+                    mCONCEPTOS.Item("44A").Total = mSALDOS.Actual("54A").Saldo
                 End If
             End If
-            mCONCEPTOS.Actual("44A").Exento = mCONCEPTOS.Actual("44A").Total
-            mCONCEPTOS.Actual("44A").Gravado = mCONCEPTOS.Actual("44A").Total - mCONCEPTOS.Actual("44A").Exento
-            mCONCEPTOS.Actual("EX44").Total += mCONCEPTOS.Actual("44A").Exento
+            mCONCEPTOS.Item("44A").Exento = mCONCEPTOS.Item("44A").Total
+            mCONCEPTOS.Item("44A").Gravado = mCONCEPTOS.Item("44A").Total - mCONCEPTOS.Item("44A").Exento
+            mCONCEPTOS.Item("EX44").Total += mCONCEPTOS.Item("44A").Exento
 
         Catch ex As Exception
             MessageBox.Show("p_44A_LiquidacionFondoAhorroEmpresa : " & ex.Message)
@@ -552,7 +552,7 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
 
             ' Voucher days add pending days (DPEND) to current, vacation and DICG days, less
             ' incapacity and absence days.
-            mDAYS45A = mCONCEPTOS.Actual("DVIG").Total + mCONCEPTOS.Actual("DVAC").Total + mCONCEPTOS.Actual("DPEND").Total + mCONCEPTOS.Actual("DICG").Total
+            mDAYS45A = mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("DVAC").Total + mCONCEPTOS.Item("DPEND").Total + mCONCEPTOS.Item("DICG").Total
 
             mDAYS45A = mDAYS45A - mTRABAJADOR.DiasIncapacidad - mTRABAJADOR.DiasAusentismo
 
@@ -571,15 +571,15 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
 
             mSueldoDespensa = IIf(mTrabajador2.Aplica_Uma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
-            If mCONCEPTOS.Actual("45A").Capturado = True Then
-                If mCONCEPTOS.Actual("45A").Cap1 <> 0 Then
-                    mDespensa = mCONCEPTOS.Actual("45A").Cap1
+            If mCONCEPTOS.Item("45A").Capturado = True Then
+                If mCONCEPTOS.Item("45A").Cap1 <> 0 Then
+                    mDespensa = mCONCEPTOS.Item("45A").Cap1
                 Else
-                    If mCONCEPTOS.Actual("45A").Cap2 <> 0 Then
-                        mDespensa = mCONCEPTOS.Actual("45A").Cap2
+                    If mCONCEPTOS.Item("45A").Cap2 <> 0 Then
+                        mDespensa = mCONCEPTOS.Item("45A").Cap2
                     Else
-                        If mCONCEPTOS.Actual("45A").Cap3 <> 0 Then
-                            mDespensa = mCONCEPTOS.Actual("45A").Cap3
+                        If mCONCEPTOS.Item("45A").Cap3 <> 0 Then
+                            mDespensa = mCONCEPTOS.Item("45A").Cap3
                         Else
                             mDespensa = 0
                         End If
@@ -593,7 +593,7 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
                 End If
                 ' Days already paid in the month come from the monthly accumulations of eight day
                 ' concepts, so the month-end payment covers the whole month.
-                mSueldoAcumulado = mANUALES.Actual("DVIG").AcumuladoMensual + mANUALES.Actual("DVAC").AcumuladoMensual + mANUALES.Actual("DICG").AcumuladoMensual + mANUALES.Actual("DAUS").AcumuladoMensual + mANUALES.Actual("DIASM").AcumuladoMensual + mANUALES.Actual("DIPE").AcumuladoMensual + mANUALES.Actual("DIAST").AcumuladoMensual + mANUALES.Actual("DINCAP").AcumuladoMensual
+                mSueldoAcumulado = mANUALES.Item("DVIG").AcumuladoMensual + mANUALES.Item("DVAC").AcumuladoMensual + mANUALES.Item("DICG").AcumuladoMensual + mANUALES.Item("DAUS").AcumuladoMensual + mANUALES.Item("DIASM").AcumuladoMensual + mANUALES.Item("DIPE").AcumuladoMensual + mANUALES.Item("DIAST").AcumuladoMensual + mANUALES.Item("DINCAP").AcumuladoMensual
                 ' Vouchers are computed only in the month's closing period. In other periods
                 ' mDespensa stays 0 unless captured.
                 If mPERIODO.IsMesFin = True Then
@@ -629,15 +629,15 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
             ' Branch prefix 29 never receives vouchers. Elsewhere, amounts of 19 or less leave
             ' Total as it was rather than setting it.
             If Mid(mTRABAJADOR.ClaveSucursal.Trim, 1, 2) = "29" Then
-                mCONCEPTOS.Actual("45A").Total = 0
+                mCONCEPTOS.Item("45A").Total = 0
 
             ElseIf mDespensa > 19 Then
-                mCONCEPTOS.Actual("45A").Total = mDespensa
+                mCONCEPTOS.Item("45A").Total = mDespensa
             End If
 
             ' The voucher amount is entirely taxable.
-            mCONCEPTOS.Actual("45A").Exento = 0
-            mCONCEPTOS.Actual("45A").Gravado = mCONCEPTOS.Actual("45A").Total - mCONCEPTOS.Actual("45A").Exento
+            mCONCEPTOS.Item("45A").Exento = 0
+            mCONCEPTOS.Item("45A").Gravado = mCONCEPTOS.Item("45A").Total - mCONCEPTOS.Item("45A").Exento
         Catch ex As Exception
             MessageBox.Show("p_45A_DESPENSA_EFECTIVO (" & mTrabajador2.Clave.Trim() & "): " & ex.Message)
         End Try
@@ -646,17 +646,17 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
 
         Try
 
-            If mCONCEPTOS.Actual("46").Capturado = True Then
-                If mCONCEPTOS.Actual("46").Cap1 <> 0 Then
-                    mCONCEPTOS.Actual("46").Total = mCONCEPTOS.Actual("46").Cap1
+            If mCONCEPTOS.Item("46").Capturado = True Then
+                If mCONCEPTOS.Item("46").Cap1 <> 0 Then
+                    mCONCEPTOS.Item("46").Total = mCONCEPTOS.Item("46").Cap1
                 Else
-                    If mCONCEPTOS.Actual("46").Cap2 <> 0 Then
-                        mCONCEPTOS.Actual("46").Total = mCONCEPTOS.Actual("46").Cap2
+                    If mCONCEPTOS.Item("46").Cap2 <> 0 Then
+                        mCONCEPTOS.Item("46").Total = mCONCEPTOS.Item("46").Cap2
                     Else
-                        If mCONCEPTOS.Actual("46").Cap3 <> 0 Then
-                            mCONCEPTOS.Actual("46").Total = mCONCEPTOS.Actual("46").Cap3
+                        If mCONCEPTOS.Item("46").Cap3 <> 0 Then
+                            mCONCEPTOS.Item("46").Total = mCONCEPTOS.Item("46").Cap3
                         Else
-                            mCONCEPTOS.Actual("46").Total = 0
+                            mCONCEPTOS.Item("46").Total = 0
                         End If
                     End If
                 End If
@@ -665,8 +665,8 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
             End If
             ' The item is fully exempt regardless of amount. When not captured, Total keeps its
             ' existing value.
-            mCONCEPTOS.Actual("46").Exento = mCONCEPTOS.Actual("46").Total
-            mCONCEPTOS.Actual("46").Gravado = 0
+            mCONCEPTOS.Item("46").Exento = mCONCEPTOS.Item("46").Total
+            mCONCEPTOS.Item("46").Gravado = 0
         Catch ex As Exception
             MessageBox.Show("p_46_Percepcion : " & ex.Message)
         End Try
@@ -680,21 +680,21 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
 
             ' There is no Capturado check, so entries apply whenever nonzero, and all zero leaves
             ' Total unchanged. The amount is fully exempt.
-            If mCONCEPTOS.Actual("46A").Cap1 <> 0 Then
-                mCONCEPTOS.Actual("46A").Total = mCONCEPTOS.Actual("46A").Cap1
+            If mCONCEPTOS.Item("46A").Cap1 <> 0 Then
+                mCONCEPTOS.Item("46A").Total = mCONCEPTOS.Item("46A").Cap1
             Else
-                If mCONCEPTOS.Actual("46A").Cap2 <> 0 Then
-                    mCONCEPTOS.Actual("46A").Total = mCONCEPTOS.Actual("46A").Cap2
+                If mCONCEPTOS.Item("46A").Cap2 <> 0 Then
+                    mCONCEPTOS.Item("46A").Total = mCONCEPTOS.Item("46A").Cap2
                 Else
-                    If mCONCEPTOS.Actual("46A").Cap3 <> 0 Then
-                        mCONCEPTOS.Actual("46A").Total = mCONCEPTOS.Actual("46A").Cap3
+                    If mCONCEPTOS.Item("46A").Cap3 <> 0 Then
+                        mCONCEPTOS.Item("46A").Total = mCONCEPTOS.Item("46A").Cap3
                     End If
                 End If
             End If
 
 
-            mCONCEPTOS.Actual("46A").Exento = mCONCEPTOS.Actual("46A").Total
-            mCONCEPTOS.Actual("46A").Gravado = 0
+            mCONCEPTOS.Item("46A").Exento = mCONCEPTOS.Item("46A").Total
+            mCONCEPTOS.Item("46A").Gravado = 0
         Catch ex As Exception
             MessageBox.Show("p_46A_Percepcion : " & ex.Message)
         End Try
@@ -713,24 +713,24 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
 
             ' There is no Capturado check, so entries apply whenever nonzero, and all zero leaves
             ' Total unchanged.
-            If mCONCEPTOS.Actual("50").Cap1 <> 0 Then
-                mCONCEPTOS.Actual("50").Total = mCONCEPTOS.Actual("50").Cap1
+            If mCONCEPTOS.Item("50").Cap1 <> 0 Then
+                mCONCEPTOS.Item("50").Total = mCONCEPTOS.Item("50").Cap1
             Else
-                If mCONCEPTOS.Actual("50").Cap2 <> 0 Then
-                    mCONCEPTOS.Actual("50").Total = mCONCEPTOS.Actual("50").Cap2
+                If mCONCEPTOS.Item("50").Cap2 <> 0 Then
+                    mCONCEPTOS.Item("50").Total = mCONCEPTOS.Item("50").Cap2
                 Else
-                    If mCONCEPTOS.Actual("50").Cap3 <> 0 Then
-                        mCONCEPTOS.Actual("50").Total = mCONCEPTOS.Actual("50").Cap3
+                    If mCONCEPTOS.Item("50").Cap3 <> 0 Then
+                        mCONCEPTOS.Item("50").Total = mCONCEPTOS.Item("50").Cap3
                     End If
                 End If
             End If
 
             ' The amount is added to PGR1 but not to PERC, and since it accumulates, the formula
             ' must run once per calculation.
-            mCONCEPTOS.Actual("PGR1").Total += mCONCEPTOS.Actual("50").Total
-            mCONCEPTOS.Actual("50").Exento = 0
+            mCONCEPTOS.Item("PGR1").Total += mCONCEPTOS.Item("50").Total
+            mCONCEPTOS.Item("50").Exento = 0
 
-            mCONCEPTOS.Actual("50").Gravado = mCONCEPTOS.Actual("50").Total - mCONCEPTOS.Actual("50").Exento
+            mCONCEPTOS.Item("50").Gravado = mCONCEPTOS.Item("50").Total - mCONCEPTOS.Item("50").Exento
 
         Catch ex As Exception
             MessageBox.Show("p_50_AJUSTE_SUELDOS_NETOS_() : " & ex.Message)
@@ -741,24 +741,24 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
 
         Try
             ' Only captured entries set the amount, and the entire amount is taxable.
-            If mCONCEPTOS.Actual("PSGR").Capturado = True Then
-                If mCONCEPTOS.Actual("PSGR").Cap1 <> 0 Then
-                    mCONCEPTOS.Actual("PSGR").Total = mCONCEPTOS.Actual("PSGR").Cap1
+            If mCONCEPTOS.Item("PSGR").Capturado = True Then
+                If mCONCEPTOS.Item("PSGR").Cap1 <> 0 Then
+                    mCONCEPTOS.Item("PSGR").Total = mCONCEPTOS.Item("PSGR").Cap1
                 Else
-                    If mCONCEPTOS.Actual("PSGR").Cap2 <> 0 Then
-                        mCONCEPTOS.Actual("PSGR").Total = mCONCEPTOS.Actual("PSGR").Cap2
+                    If mCONCEPTOS.Item("PSGR").Cap2 <> 0 Then
+                        mCONCEPTOS.Item("PSGR").Total = mCONCEPTOS.Item("PSGR").Cap2
                     Else
-                        If mCONCEPTOS.Actual("PSGR").Cap3 <> 0 Then
-                            mCONCEPTOS.Actual("PSGR").Total = mCONCEPTOS.Actual("PSGR").Cap3
+                        If mCONCEPTOS.Item("PSGR").Cap3 <> 0 Then
+                            mCONCEPTOS.Item("PSGR").Total = mCONCEPTOS.Item("PSGR").Cap3
                         Else
-                            mCONCEPTOS.Actual("PSGR").Total = 0
+                            mCONCEPTOS.Item("PSGR").Total = 0
                         End If
                     End If
                 End If
             End If
 
-            mCONCEPTOS.Actual("PSGR").Exento = 0
-            mCONCEPTOS.Actual("PSGR").Gravado = mCONCEPTOS.Actual("PSGR").Total - mCONCEPTOS.Actual("PSGR").Exento
+            mCONCEPTOS.Item("PSGR").Exento = 0
+            mCONCEPTOS.Item("PSGR").Gravado = mCONCEPTOS.Item("PSGR").Total - mCONCEPTOS.Item("PSGR").Exento
 
         Catch ex As Exception
             MessageBox.Show("p_PSGR_PrevisionSocialGravable : " & ex.Message)

@@ -318,7 +318,7 @@ Partial Public Class CLS_NORBEREX
             gPERIODO = mPERIODO
             gCONCEPTOS = mCONCEPTOS
 
-            lDIAS = MOD_GLOBAL.gPARAMS02.DiasProyecta
+            lDIAS = gPARAMS02.DiasProyecta
 
             lSALARIO = mTRABAJADOR.SueldoDiario * lDIAS
             lCLS_IMPUESTOS_SALDOS_BASE.CalculoReglamento113_(lSALARIO)
@@ -701,8 +701,8 @@ Partial Public Class CLS_NORBEREX
             gPERIODO = mPERIODO
             gTARABAJADOR = mTRABAJADOR
 
-            lUMA_2008 = MOD_GLOBAL.gPARAMS02.UMA_Diario
-            lUMA = MOD_GLOBAL.gPARAMS02.UMA_Diario
+            lUMA_2008 = gPARAMS02.UMA_Diario
+            lUMA = gPARAMS02.UMA_Diario
 
             ' Day counts are Integer, so fractional totals are rounded to the nearest whole
             ' number, halves to even (2.5 becomes 2).
@@ -795,7 +795,7 @@ Partial Public Class CLS_NORBEREX
 
             ' At or below the minimum wage, 52 is zeroed and the same amounts are moved: all but
             ' VII to PIMTP, and VII to PIMTPC. Above it, PIMTP and PIMTPC are not written here.
-            If mTRABAJADOR.SueldoDiario <= MOD_GLOBAL.gPARAMS02.SalarioMinimoDf Then
+            If mTRABAJADOR.SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                 gCONCEPTO.Total = 0
                 mCONCEPTOS("PIMTP").Total = (VI_E + VI_P + VII_P + PATRONAL_PDT_P)
                 mCONCEPTOS("PIMTPC").Total = VII 'trabajador

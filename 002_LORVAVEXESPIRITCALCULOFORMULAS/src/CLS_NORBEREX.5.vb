@@ -4,7 +4,7 @@ Imports LORVAVEX.ESPIRIT
 Imports LORVAVEX.ESPIRIT.CALCULO
 
 Partial Public Class CLS_NORBEREX
-    Implements LORVAVEX.ESPIRIT.CALCULO.I_FORMULARIO
+    Implements I_FORMULARIO
 
     '============================================================================ 54D PRESTAMO FONDO DE AHORRO
     Public Function d_54D_PRESTAMO_FONDO_A_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION)

@@ -90,7 +90,7 @@ Partial Public Class CLS_NORBEREX
                 Dim DiasCalculo As Integer = .Item("DVIG").Total + .Item("DICG").Total
                 DiasCalculo = DiasCalculo - mTRABAJADOR.DiasIncapacidad - mTRABAJADOR.DiasAusentismo
                 With .Item("26")
-                    Dim SalarioMinimoDf As Double = MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+                    Dim SalarioMinimoDf As Double = gPARAMS02.SalarioMinimoDf
                     If .Capturado Then
                         If .Cap1 <> 0 Then
                             .Total = .Cap1

@@ -9,7 +9,7 @@ Partial Public Class CLS_OBMEVAN
     ''' Maternity disability days. A captured value wins; otherwise each matching row in
     ''' gdtINCAPACIDADES counts as one day, so two rows on the same date count as two.
     ''' </summary>
-    Public Overridable Function c_DIASM_DiasIncapacidadMaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASM_DiasIncapacidadMaternidad
+    Public Overridable Function c_DIASM_DiasIncapacidadMaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASM_DiasIncapacidadMaternidad
         Try
             Dim mTRA As CLS_TRABAJADORc = mTRABAJADOR
             Dim mMES As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -68,7 +68,7 @@ Partial Public Class CLS_OBMEVAN
     ''' Work-risk disability days. This uses the same flow as DIASM but selects rows with
     ''' clasificacion 'T'.
     ''' </summary>
-    Public Overridable Function c_DIAST_DiasIncapacidadRT(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIAST_DiasIncapacidadRT
+    Public Overridable Function c_DIAST_DiasIncapacidadRT(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIAST_DiasIncapacidadRT
         Try
             Dim mTRA As CLS_TRABAJADORc = mTRABAJADOR
             Dim mMES As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -109,7 +109,7 @@ Partial Public Class CLS_OBMEVAN
     ''' <summary>
     ''' Solidarity leave days, counted from gdtFALTAS rows of tipo 'O'.
     ''' </summary>
-    Public Overridable Function c_DIASO_DiasPermisoSolidario(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASO_DiasPermisoSolidario
+    Public Overridable Function c_DIASO_DiasPermisoSolidario(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASO_DiasPermisoSolidario
         Try
             Dim mTRA As CLS_TRABAJADORc = mTRABAJADOR
             Dim mMES As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -157,7 +157,7 @@ Partial Public Class CLS_OBMEVAN
     ''' <summary>
     ''' Unpaid leave days, counted from gdtFALTAS rows of tipo 'P'.
     ''' </summary>
-    Public Overridable Function c_DIASP_DiasPermisoSinSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASP_DiasPermisoSinSueldo
+    Public Overridable Function c_DIASP_DiasPermisoSinSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASP_DiasPermisoSinSueldo
         Try
             Dim mTRA As CLS_TRABAJADORc = mTRABAJADOR
             Dim mMES As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -204,7 +204,7 @@ Partial Public Class CLS_OBMEVAN
     ''' <summary>
     ''' Lateness days for tipo 'R' in gdtFALTAS.
     ''' </summary>
-    Public Overridable Function c_DIASR_DiasRetardo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASR_DiasRetardo
+    Public Overridable Function c_DIASR_DiasRetardo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASR_DiasRetardo
         Try
             Dim mTRA As CLS_TRABAJADORc = mTRABAJADOR
             Dim mMES As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -249,7 +249,7 @@ Partial Public Class CLS_OBMEVAN
     ''' Suspension days, counted from gdtFALTAS rows of tipo 'S' and capped at 6 for payroll type
     ''' "1".
     ''' </summary>
-    Public Overridable Function c_DIASS_DiasSuspendido(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASS_DiasSuspendido
+    Public Overridable Function c_DIASS_DiasSuspendido(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASS_DiasSuspendido
         Try
             Dim mTRA As CLS_TRABAJADORc = mTRABAJADOR
             Dim mMES As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -293,7 +293,7 @@ Partial Public Class CLS_OBMEVAN
     ''' Marriage leave days. These are counted from gdtAUSENTISMOSc rather than gdtFALTAS, using
     ''' rows of tipo 'K'.
     ''' </summary>
-    Public Overridable Function c_DMAT_DiasMatrimonio(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DMAT_DiasMatrimonio
+    Public Overridable Function c_DMAT_DiasMatrimonio(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DMAT_DiasMatrimonio
         Try
             Dim mTRA As CLS_TRABAJADORc = mTRABAJADOR
             Dim mMES As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -336,7 +336,7 @@ Partial Public Class CLS_OBMEVAN
     ''' Bereavement days, counted from gdtAUSENTISMOSc rows of tipo 'Z' and capped at 6 for payroll
     ''' type "1".
     ''' </summary>
-    Public Overridable Function c_DDEF_DiasDefunsion(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DDEF_DiasDefunsion
+    Public Overridable Function c_DDEF_DiasDefunsion(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DDEF_DiasDefunsion
         Try
             Dim mTRA As CLS_TRABAJADORc = mTRABAJADOR
             Dim mMES As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -380,7 +380,7 @@ Partial Public Class CLS_OBMEVAN
     ''' Total absence days. There is no Capturado check, so whenever PagoVigencia is "NO" both Cap1
     ''' and Total are overwritten with the sums.
     ''' </summary>
-    Public Overridable Function c_DAUS_DiasDeAusentismos(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DAUS_DiasDeAusentismos
+    Public Overridable Function c_DAUS_DiasDeAusentismos(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DAUS_DiasDeAusentismos
         Try
             Dim mTRA As CLS_TRABAJADORc = mTRABAJADOR
             Dim mMES As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -423,7 +423,7 @@ Partial Public Class CLS_OBMEVAN
     ''' <summary>
     ''' Paid leave days, counted from gdtAUSENTISMOSc rows of tipo 'C'.
     ''' </summary>
-    Public Overridable Function c_DIASC_DiasPermisoConSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASC_DiasPermisoConSueldo
+    Public Overridable Function c_DIASC_DiasPermisoConSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASC_DiasPermisoConSueldo
         Try
             Dim mTRA As CLS_TRABAJADORc = mTRABAJADOR
             Dim mMES As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -466,7 +466,7 @@ Partial Public Class CLS_OBMEVAN
     ''' <summary>
     ''' Rest days, counted from gdtAUSENTISMOSc rows of tipo 'D'. Only Total receives the count.
     ''' </summary>
-    Public Overridable Function c_DDESC_DiasDeDescanso(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DDESC_DiasDeDescanso
+    Public Overridable Function c_DDESC_DiasDeDescanso(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DDESC_DiasDeDescanso
         Try
             Dim mTRA As CLS_TRABAJADORc = mTRABAJADOR
             Dim mMES As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -509,7 +509,7 @@ Partial Public Class CLS_OBMEVAN
     ''' Rest days attributed to vacations, counted from gdtAUSENTISMOSc rows of tipo 'X'. Only Total
     ''' receives the count.
     ''' </summary>
-    Public Overridable Function c_DIASX_DiasDescansoXVacaciones(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASX_DiasDescansoXVacaciones
+    Public Overridable Function c_DIASX_DiasDescansoXVacaciones(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASX_DiasDescansoXVacaciones
         Try
             Dim mTRA As CLS_TRABAJADORc = mTRABAJADOR
             Dim mMES As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -552,7 +552,7 @@ Partial Public Class CLS_OBMEVAN
     ''' Vacation days are counted from gdtVACACIONES whenever DVAC is not captured. There is no
     ''' PagoVigencia check, so this count runs whatever that setting is.
     ''' </summary>
-    Public Overridable Function c_DVAC_DiasDeVacaciones(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DVAC_DiasDeVacaciones
+    Public Overridable Function c_DVAC_DiasDeVacaciones(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DVAC_DiasDeVacaciones
         Try
             Dim mTRA As CLS_TRABAJADORc = mTRABAJADOR
             Dim mMES As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS

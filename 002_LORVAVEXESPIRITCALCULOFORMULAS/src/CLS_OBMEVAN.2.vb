@@ -7,12 +7,12 @@ Imports LORVAVEX.ESPIRIT
 Partial Public Class CLS_OBMEVAN
   Implements I_FORMULARIO
 
-  Public Function p_05_DiasPendientes(ByVal mTRABAJADOR As FW.CLS_TRABAJADORc, _
+  Public Function p_05_DiasPendientes(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                            ByVal mPERIODO As FW.CLS_PERIODO, _
                            ByVal mCONCEPTOS As FW.CLS_COLLECTION_CONCEPTOS, _
                            ByVal mANUALES As FW.CLS_COLLECTION_CONCEPTOS, _
-                           ByVal mSALDOS As FW.CLS_SALDOS_COLLECTION, _
-                           ByVal mTIEMPoEXTRA As FW.CLS_TIEMPoEXTRA_COLLECTION) Implements FW.I_FORMULARIO.p_05_DiasPendientes
+                           ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                           ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements FW.I_FORMULARIO.p_05_DiasPendientes
     Try
       With mCONCEPTOS
         ' Reset first so an uncaptured or zero day count adds nothing to DIASPA below.
@@ -38,12 +38,12 @@ Partial Public Class CLS_OBMEVAN
     End Try
     Return Nothing
   End Function
-  Public Function p_06_RembolsoInfonavit(ByVal mTRABAJADOR As FW.CLS_TRABAJADORc, _
+  Public Function p_06_RembolsoInfonavit(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                          ByVal mPERIODO As FW.CLS_PERIODO, _
                                          ByVal mCONCEPTOS As FW.CLS_COLLECTION_CONCEPTOS, _
                                          ByVal mANUALES As FW.CLS_COLLECTION_CONCEPTOS, _
-                                         ByVal mSALDOS As FW.CLS_SALDOS_COLLECTION, _
-                                         ByVal mTIEMPoEXTRA As FW.CLS_TIEMPoEXTRA_COLLECTION) Implements FW.I_FORMULARIO.p_06_RembolsoInfonavit
+                                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                         ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements FW.I_FORMULARIO.p_06_RembolsoInfonavit
     Try
       With mCONCEPTOS
         ' When not captured, the existing total is kept and is still treated as fully exempt.

@@ -127,8 +127,8 @@ Partial Public Class CLS_OBMEVAN
             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
             ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
             ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
-            ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) _
-                Implements I_FORMULARIO.ProcesarCalculoContingencia
+            ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
+                'Implements I_FORMULARIO.ProcesarCalculoContingencia
         Try
             If mTRABAJADOR.CalcularNomina Then
 
@@ -144,8 +144,8 @@ Partial Public Class CLS_OBMEVAN
             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
             ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
             ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
-            ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) _
-                Implements I_FORMULARIO.ProcesarCalculoEspecial2
+            ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
+                'Implements I_FORMULARIO.ProcesarCalculoEspecial2
         Try
             If mTRABAJADOR.CalcularNomina Then
             End If

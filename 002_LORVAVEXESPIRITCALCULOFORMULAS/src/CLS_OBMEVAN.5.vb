@@ -77,7 +77,7 @@ Partial Public Class CLS_OBMEVAN
                                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                       ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                       ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                      ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_10A_HorasDobles
+                                      ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_10A_HorasDobles
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -147,7 +147,7 @@ Partial Public Class CLS_OBMEVAN
                                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                                      ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_10B_HorasDobles_SemanaAnterior
+                                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_10B_HorasDobles_SemanaAnterior
         Try
             With mTRABAJADOR
                 With mCONCEPTOS

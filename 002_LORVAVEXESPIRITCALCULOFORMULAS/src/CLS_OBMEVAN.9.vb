@@ -19,7 +19,7 @@ Partial Public Class CLS_OBMEVAN
 
             ' The yearly exemption limit is 15 days of the daily UMA, or of the minimum wage
             ' when Exento_UMA is off. Example: a daily value of 100 gives a limit of 1500.
-            Dim EXEN_UMA As Double = IIf(mCONCEPTO.Item("21").Exento_UMA, MOD_GLOBAL.gPARAMS02.UMA_Diario * 15, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15)
+            Dim EXEN_UMA As Double = IIf(mCONCEPTO.Item("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
 
             If mCONCEPTO.Item("21").Capturado Then
                 If mCONCEPTO.Item("21").Cap1 <> 0 Then
@@ -129,7 +129,7 @@ Partial Public Class CLS_OBMEVAN
             End If
 
             'EXENTO MENSUAL
-            Dim EXEN_UMA As Double = IIf(mCONCEPTO.Item("21").Exento_UMA, MOD_GLOBAL.gPARAMS02.UMA_Diario * 15, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15)
+            Dim EXEN_UMA As Double = IIf(mCONCEPTO.Item("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
 
             ' A FechaIngreso equal to Nothing is the Date default, so FechaAlta is used
             ' instead.
@@ -149,18 +149,18 @@ Partial Public Class CLS_OBMEVAN
             ' With "PA" the window is the payroll period itself. With "IM" or "FM" it is the
             ' whole accumulation month, paid only in its first or last period. Any other value
             ' leaves Paga false and computes nothing.
-            If MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "PA" Then
+            If gPARAMS02.Frecuencia_PrimaVac.Trim = "PA" Then
                 FECHA_INICIO = mPER.FechaInicial
                 FECHA_FIN = mPER.FechaFinal
                 Paga = True
             End If
-            If MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
+            If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
                 FECHA_INICIO = "1/" & mPER.MesAcumula & "/" & mPER.Ejercicio
                 FECHA_FIN = mPER.Dias_Mes & "/" & mPER.MesAcumula & "/" & mPER.Ejercicio
-                If mPER.IsMesInicio And MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then
+                If mPER.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then
                     Paga = True
                 End If
-                If mPER.IsMesFin And MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
+                If mPER.IsMesFin And gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
                     Paga = True
                 End If
             End If
@@ -246,7 +246,7 @@ Partial Public Class CLS_OBMEVAN
             Dim mCONC_ANUALES As CLS_COLLECTION_CONCEPTOS = mCONCEPTOSANUALES
             Dim PTU_EXEN_ANUAL As Double = 0
 
-            Dim EXEN_UMA As Double = IIf(mCONCEPTO.Item("21").Exento_UMA, MOD_GLOBAL.gPARAMS02.UMA_Diario * 15, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15)
+            Dim EXEN_UMA As Double = IIf(mCONCEPTO.Item("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
 
             ' The premium is recomputed when it is captured or when Cap3 is set. Otherwise
             ' Total keeps the value it arrived with.

@@ -23,7 +23,7 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
                                                  ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                  ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION, _
-                                             ByVal modo As String) As Object Implements I_FORMULARIO.p_01_Sueldo
+                                             ByVal modo As String) As Object 'Implements I_FORMULARIO.p_01_Sueldo
 
 
         ' Results are written into the concept collection, and no return value is assigned.
@@ -120,7 +120,7 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
                                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_01A_Honorarios
+                                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_01A_Honorarios
         Try
             With mCONCEPTOS
                 If .Item("01A").Capturado Then
@@ -145,7 +145,7 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_01B_HonorariosAsimilables
+                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_01B_HonorariosAsimilables
         Try
             With mCONCEPTOS
                 ' Only a captured concept sets Total. Otherwise Total keeps its current value,
@@ -181,7 +181,7 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02_SeptimoDia
+                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02_SeptimoDia
         Dim concepto As CLS_CONCEPTO
         Dim PERIODO As CLS_PERIODO = mPERIODO
 
@@ -251,7 +251,7 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02A_FaltaInjust
+                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02A_FaltaInjust
         Try
             Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
             Dim concepto As CLS_CONCEPTO
@@ -302,7 +302,7 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02B_IncapEG
+                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02B_IncapEG
         Try
             Dim concepto As CLS_CONCEPTO
             concepto = mCONCEPTOS("02B")
@@ -343,7 +343,7 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02C_IncapMaternidad
+                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02C_IncapMaternidad
         Try
             Dim concepto As CLS_CONCEPTO
             concepto = mCONCEPTOS("02C")
@@ -383,7 +383,7 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02D_IncapRT
+                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02D_IncapRT
         Try
             Dim concepto As CLS_CONCEPTO
             concepto = mCONCEPTOS("02D")
@@ -423,7 +423,7 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02E_PermisoSolidario
+                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02E_PermisoSolidario
         Try
             Dim concepto As CLS_CONCEPTO
             concepto = mCONCEPTOS("02E")
@@ -463,7 +463,7 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                          ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                          ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                         ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02F_PermisoSSueldo
+                                         ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02F_PermisoSSueldo
         Try
 
             Dim concepto As CLS_CONCEPTO
@@ -509,7 +509,7 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02G_Retardos
+                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02G_Retardos
 
         Try
 
@@ -564,7 +564,7 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                            ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                            ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                           ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02H_Suspendido
+                           ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02H_Suspendido
         Try
             Dim concepto As CLS_CONCEPTO
             concepto = mCONCEPTOS("02H")
@@ -605,7 +605,7 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                      ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02I_PermisoCSueldo
+                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02I_PermisoCSueldo
         Try
             Dim concepto As CLS_CONCEPTO
             concepto = mCONCEPTOS("02I")
@@ -648,7 +648,7 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02P_PermisoPaternidad
+                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02P_PermisoPaternidad
         Try
             Dim concepto As CLS_CONCEPTO
             concepto = mCONCEPTOS("02P")
@@ -674,7 +674,7 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02Q_PermisoMatrimonio
+                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02Q_PermisoMatrimonio
         Try
             Dim concepto As CLS_CONCEPTO
             concepto = mCONCEPTOS("02Q")
@@ -701,7 +701,7 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                 ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02S_PermisoDefunsion
+                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02S_PermisoDefunsion
         Try
             Dim concepto As CLS_CONCEPTO
             concepto = mCONCEPTOS("02S")
@@ -727,7 +727,7 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                             ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                             ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02T_PermisoXhoras
+                                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02T_PermisoXhoras
         Try
             With mCONCEPTOS
                 If .Item("02T").Capturado Then
@@ -749,7 +749,7 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                             ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                             ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02J_DescansoXVac
+                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02J_DescansoXVac
         Try
             Dim concepto As CLS_CONCEPTO
             concepto = mCONCEPTOS("02J")
@@ -794,7 +794,7 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
                                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                  ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                  ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                 ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_03_Comisiones
+                                                 ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_03_Comisiones
         Try
             With mCONCEPTOS
                 ' Capturado is not checked, and the first nonzero of Cap1, Cap2 and Cap3 is
@@ -829,7 +829,7 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
                                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                  ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                  ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                 ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_04_CuartosExtras
+                                                 ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_04_CuartosExtras
         Try
             With mCONCEPTOS
                 ' Total is reset first so an uncaptured concept pays 0 rather than a value

@@ -11,7 +11,7 @@ Partial Public Class CLS_PELBENEX
     ''' twice in one pass counts the amount twice. These functions return nothing; their work is
     ''' done on the concepts.
     ''' </summary>
-    Function d_53A_CUOTA_SIND_EXTRAORD(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc,
+    Function d_53A_CUOTA_SIND_EXTRAORD(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                     ByVal mPERIODO As CLS_PERIODO,
                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
@@ -36,7 +36,7 @@ Partial Public Class CLS_PELBENEX
         End Try
     End Function
 
-    Function d_53B_C_SINDICAL_ORDINARIA(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc,
+    Function d_53B_C_SINDICAL_ORDINARIA(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                     ByVal mPERIODO As CLS_PERIODO,
                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
@@ -80,7 +80,7 @@ Partial Public Class CLS_PELBENEX
     End Function
 
     'CONCEPTO CAPTURADO
-    Function d_54_FONDO_AHORRO_(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc,
+    Function d_54_FONDO_AHORRO_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                             ByVal mPERIODO As CLS_PERIODO,
                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                             ByVal mSALDOS As CLS_SALDOS_COLLECTION,
@@ -106,7 +106,7 @@ Partial Public Class CLS_PELBENEX
     End Function
 
     'CONCEPTO CAPTURADO
-    Function d_55_PENSION_ALIMENTICIA_(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Function d_55_PENSION_ALIMENTICIA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -133,7 +133,7 @@ Partial Public Class CLS_PELBENEX
     End Function
 
 
-    Function d_55A_PENSION_ALIMENTICIA2(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc,
+    Function d_55A_PENSION_ALIMENTICIA2(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                   ByVal mPERIODO As CLS_PERIODO,
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
@@ -156,7 +156,7 @@ Partial Public Class CLS_PELBENEX
     ''' Housing-loan withholding. Cap1, then Cap2, then Cap3 wins when captured. Otherwise
     ''' Tipo_mov_infonavit = 1 gives 0. TipoCredito outside 1–4 leaves Total unchanged.
     ''' </summary>
-    Function d_56_CreditoInfonavit(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc,
+    Function d_56_CreditoInfonavit(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                 ByVal mPERIODO As CLS_PERIODO,
                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                 ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
@@ -324,7 +324,7 @@ Partial Public Class CLS_PELBENEX
         End Try
     End Function
 
-    Function d_56A_AJUSTE_INFONAVIT_(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Function d_56A_AJUSTE_INFONAVIT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 ' There is no Capturado check. The first nonzero of Cap1, Cap2 and Cap3 wins.
@@ -366,7 +366,7 @@ Partial Public Class CLS_PELBENEX
     End Function
 
     'CONCEPTO CAPTURADO
-    Function d_57A_FONACOT2(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc,
+    Function d_57A_FONACOT2(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                   ByVal mPERIODO As CLS_PERIODO,
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
@@ -386,7 +386,7 @@ Partial Public Class CLS_PELBENEX
     End Function
 
     'CONCEPTO CAPTURADO
-    Function d_58_CUOTA_SINDICAL_(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Function d_58_CUOTA_SINDICAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 With mPERIODO
@@ -437,7 +437,7 @@ Partial Public Class CLS_PELBENEX
     End Function
 
     'CONCEPTO CAPTURADO
-    Function d_58A_CUOTA_INSCRIP_(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
+    Function d_58A_CUOTA_INSCRIP_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("58A").Capturado Then
@@ -462,7 +462,7 @@ Partial Public Class CLS_PELBENEX
     End Function
 
     'CONCEPTO CAPTURADO
-    Function d_58B_CUOTA_EXTRAORDINARIA_(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Function d_58B_CUOTA_EXTRAORDINARIA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 With mPERIODO
@@ -477,7 +477,7 @@ Partial Public Class CLS_PELBENEX
     End Function
 
     'CONCEPTO CAPTURADO
-    Function d_58C_CUOTA_POR_PORCENTAJE_(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
+    Function d_58C_CUOTA_POR_PORCENTAJE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 With mPERIODO
@@ -508,7 +508,7 @@ Partial Public Class CLS_PELBENEX
         End Try
     End Function
 
-    Function d_59_COMEDOREMPLEADOS_(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Function d_59_COMEDOREMPLEADOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim dblUMA As Double
         Dim dblALIM As Double
         Dim dblDIAS As Integer
@@ -604,7 +604,7 @@ Partial Public Class CLS_PELBENEX
     End Function
 
     'CONCEPTO CAPTURADO
-    Function d_61_ANTICIPO_SUELDO_(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Function d_61_ANTICIPO_SUELDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -620,7 +620,7 @@ Partial Public Class CLS_PELBENEX
     End Function
 
     'CONCEPTO CAPTURADO
-    Function d_63A_PRESTAMO_PERSONAL_(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Function d_63A_PRESTAMO_PERSONAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("63A").Capturado Then .Item("63A").Total = .Item("63A").Cap1
@@ -631,7 +631,7 @@ Partial Public Class CLS_PELBENEX
     End Function
 
     'CONCEPTO CAPTURADO
-    Function d_65_OTRAS_DEDUCCIONES_(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Function d_65_OTRAS_DEDUCCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 ' Same precedence: Cap1, then Cap2, then Cap3. All zeros leave the prior

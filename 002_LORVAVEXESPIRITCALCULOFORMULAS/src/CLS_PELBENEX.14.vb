@@ -21,10 +21,10 @@ Partial Public Class CLS_PELBENEX
                     ffDIAS_DE_VACACIONES = dv(0)("dias_vacaciones")
                     ' The day count times SueldoDiario gives pay for the period, prorated by
                     ' vacation days per year. Example: 12 / 365 * 14 days * 500 = 230.14.
-                    PVAC = ffDIAS_DE_VACACIONES / 365 * (.Concepto("DNOM").Total + .Concepto("DPEND").Total + .Concepto("SEPD").Total) * mTRABAJADOR.SueldoDiario
+                    PVAC = ffDIAS_DE_VACACIONES / 365 * (.Item("DNOM").Total + .Item("DPEND").Total + .Item("SEPD").Total) * mTRABAJADOR.SueldoDiario
                 End If
                 '
-                .Concepto("PVAC").Total = PVAC
+                .Item("PVAC").Total = PVAC
             End With
         Catch ex As Exception
             ' Errors are shown and swallowed, so calculation of the other concepts goes on with
@@ -47,10 +47,10 @@ Partial Public Class CLS_PELBENEX
                     Dim ffPORCENTAJE_DE_PRIMA As Double = dv(0)("porcentaje_prima")
                     ' porcentaje_prima is stored as a percent. With 25 and the PVAC example,
                     ' 230.14 * 0.25 = 57.53.
-                    PROPV = ffDIAS_DE_VACACIONES / 365 * (.Concepto("DNOM").Total + .Concepto("DPEND").Total + .Concepto("SEPD").Total) * mTRABAJADOR.SueldoDiario * (ffPORCENTAJE_DE_PRIMA / 100)
+                    PROPV = ffDIAS_DE_VACACIONES / 365 * (.Item("DNOM").Total + .Item("DPEND").Total + .Item("SEPD").Total) * mTRABAJADOR.SueldoDiario * (ffPORCENTAJE_DE_PRIMA / 100)
                 End If
 
-                .Concepto("PROPV").Total = PROPV
+                .Item("PROPV").Total = PROPV
             End With
         Catch ex As Exception
             MessageBox.Show("c_PROPV_PROVISION_PRIMA_VACACIONES_ : " & ex.Message)
@@ -63,13 +63,13 @@ Partial Public Class CLS_PELBENEX
                 Dim SAR As Double
                 ' Assigning the Double total to Integer rounds to the nearest whole day, with
                 ' halves going to even: 2.5 becomes 2.
-                Dim ffDIAS_AUSENTISMO As Integer = .Concepto("DAUS").Total
-                Dim ffDIAS_NOMINA As Double = .Concepto("DNOM").Total + .Concepto("SEPD").Total + .Concepto("DVAC").Total + .Concepto("DPEND").Total + .Concepto("DIASC").Total + .Concepto("DIASZ").Total
+                Dim ffDIAS_AUSENTISMO As Integer = .Item("DAUS").Total
+                Dim ffDIAS_NOMINA As Double = .Item("DNOM").Total + .Item("SEPD").Total + .Item("DVAC").Total + .Item("DPEND").Total + .Item("DIASC").Total + .Item("DIASZ").Total
                 ' Two percent of integrated salary over paid days less absences. Example: 600 *
                 ' (15 - 1) * 0.02 = 168.
                 SAR = mTRABAJADOR.SueldoIntegrado * (ffDIAS_NOMINA - ffDIAS_AUSENTISMO) * 0.02
                 '
-                .Concepto("SAR").Total = SAR
+                .Item("SAR").Total = SAR
             End With
         Catch ex As Exception
             MessageBox.Show("c_SAR_PROVISION_SAR_ : " & ex.Message)
@@ -80,17 +80,17 @@ Partial Public Class CLS_PELBENEX
         Try
             ' Both totals are reset first because the loop accumulates with +=, so a second run
             ' would otherwise double them.
-            mCONCEPTOS.Concepto("PERC").Total = 0
-            mCONCEPTOS.Concepto("NOGR").Total = 0
+            mCONCEPTOS.Item("PERC").Total = 0
+            mCONCEPTOS.Item("NOGR").Total = 0
             For Each oCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
                 If oCONCEPTO.TipoConcepto.Trim = "P" And oCONCEPTO.Totaliza Then
-                    mCONCEPTOS.Concepto("PERC").Total += oCONCEPTO.Total
+                    mCONCEPTOS.Item("PERC").Total += oCONCEPTO.Total
                 End If
 
                 ' Adjustments go to NOGR whether or not they have Totaliza. And does not
                 ' short-circuit, so ClaseCon is read for every concept.
                 If oCONCEPTO.TipoConcepto.Trim = "P" And oCONCEPTO.ClaseCon.Trim = "AJUSTE" Then
-                    mCONCEPTOS.Concepto("NOGR").Total += oCONCEPTO.Total
+                    mCONCEPTOS.Item("NOGR").Total += oCONCEPTO.Total
                 End If
 
             Next
@@ -100,10 +100,10 @@ Partial Public Class CLS_PELBENEX
     End Function
     Public Function c_DEDU_DEDUCCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
-            mCONCEPTOS.Concepto("DEDU").Total = 0
+            mCONCEPTOS.Item("DEDU").Total = 0
 
             For Each oCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
-                If oCONCEPTO.TipoConcepto.Trim = "D" And oCONCEPTO.Totaliza Then mCONCEPTOS.Concepto("DEDU").Total += oCONCEPTO.Total
+                If oCONCEPTO.TipoConcepto.Trim = "D" And oCONCEPTO.Totaliza Then mCONCEPTOS.Item("DEDU").Total += oCONCEPTO.Total
 
             Next
         Catch ex As Exception
@@ -117,23 +117,23 @@ Partial Public Class CLS_PELBENEX
                 Dim ffTotal As Double
                 ' PERC and DEDU must already be totalled for this period, so this runs after
                 ' c_PERC_PERCEPCIONES_ and c_DEDU_DEDUCCIONES_.
-                ffTotal = .Concepto("PERC").Total - .Concepto("DEDU").Total
+                ffTotal = .Item("PERC").Total - .Item("DEDU").Total
 
 
                 ' All three are cleared so only the matching payment method carries the net. A
                 ' TipoPago other than the three values leaves all of them 0.
-                .Concepto("CHEQ").Total = 0
-                .Concepto("TOTA").Total = 0
-                .Concepto("TARJ").Total = 0
+                .Item("CHEQ").Total = 0
+                .Item("TOTA").Total = 0
+                .Item("TARJ").Total = 0
 
                 If UCase(mTRABAJADOR.TipoPago.Trim) = "TARJETA" Then
-                    .Concepto("TARJ").Total = ffTotal
+                    .Item("TARJ").Total = ffTotal
 
                 ElseIf UCase(mTRABAJADOR.TipoPago.Trim) = "CHEQUE" Then
-                    .Concepto("CHEQ").Total = ffTotal
+                    .Item("CHEQ").Total = ffTotal
 
                 ElseIf UCase(mTRABAJADOR.TipoPago.Trim) = "EFECTIVO" Then
-                    .Concepto("TOTA").Total = ffTotal
+                    .Item("TOTA").Total = ffTotal
 
                 End If
 
@@ -147,11 +147,11 @@ Partial Public Class CLS_PELBENEX
     Public Function c_CHEQ_NOMINA_ELECTRONICA2_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                Dim Total As Double = .Concepto("PERC").Total - .Concepto("DEDU").Total
+                Dim Total As Double = .Item("PERC").Total - .Item("DEDU").Total
 
                 ' Overdraft handling runs only when there are deductions. Otherwise SGIRO keeps
                 ' whatever value it already had.
-                If .Concepto("DEDU").Total <> 0 Then
+                If .Item("DEDU").Total <> 0 Then
 
                     '---------------CONFIGURAR SOBRE GIROS---------------
                     Dim Res As Integer = CLS_CONCEPTO.CreaSobreGiro(mTRABAJADOR.Clave.Trim, mPERIODO.SecuenciaActual, Total, mPERIODO.Clave.Trim)
@@ -161,25 +161,25 @@ Partial Public Class CLS_PELBENEX
                         ' SGIRO stores the shortfall as a positive amount: net -350 gives 350. The
                         ' payment concept below still receives the negative net.
                         Dim SGIRO As Double = Total * -1
-                        .Concepto("SGIRO").Total = SGIRO
+                        .Item("SGIRO").Total = SGIRO
                     Else
-                        .Concepto("SGIRO").Total = 0
+                        .Item("SGIRO").Total = 0
                     End If
                 End If
 
                 '----
-                .Concepto("CHEQ").Total = 0
-                .Concepto("TOTA").Total = 0
-                .Concepto("TARJ").Total = 0
+                .Item("CHEQ").Total = 0
+                .Item("TOTA").Total = 0
+                .Item("TARJ").Total = 0
 
                 If UCase(mTRABAJADOR.TipoPago.Trim) = "TARJETA" Then
-                    .Concepto("TARJ").Total = Total
+                    .Item("TARJ").Total = Total
 
                 ElseIf UCase(mTRABAJADOR.TipoPago.Trim) = "CHEQUE" Then
-                    .Concepto("CHEQ").Total = Total
+                    .Item("CHEQ").Total = Total
 
                 ElseIf UCase(mTRABAJADOR.TipoPago.Trim) = "EFECTIVO" Then
-                    .Concepto("TOTA").Total = Total
+                    .Item("TOTA").Total = Total
 
                 End If
 
@@ -196,7 +196,7 @@ Partial Public Class CLS_PELBENEX
                 With mCONCEPTOS
                     ' This subtracts concepts 51, 59, 65 and REDO, not DEDU. For other payment
                     ' types CHEQ1 keeps its previous value.
-                    .Concepto("CHEQ1").Total = .Concepto("PERC").Total - (.Concepto("51").Total + .Concepto("59").Total + .Concepto("65").Total + .Concepto("REDO").Total)
+                    .Item("CHEQ1").Total = .Item("PERC").Total - (.Item("51").Total + .Item("59").Total + .Item("65").Total + .Item("REDO").Total)
                 End With
             End If
         Catch ex As Exception
@@ -209,7 +209,7 @@ Partial Public Class CLS_PELBENEX
             If UCase(mTRABAJADOR.TipoPago.Trim) = "EFECTIVO" Then
                 With mCONCEPTOS
                     ' Only cash workers get TOTA set here. Other payment types leave it as it was.
-                    .Concepto("TOTA").Total = .Concepto("PERC").Total - .Concepto("DEDU").Total
+                    .Item("TOTA").Total = .Item("PERC").Total - .Item("DEDU").Total
                 End With
             End If
         Catch ex As Exception
@@ -227,7 +227,7 @@ Partial Public Class CLS_PELBENEX
                     ffEXEN += oCONCEPTO.Exento
                 End If
             Next
-            mCONCEPTOS.Concepto("EXEN").Total = ffEXEN
+            mCONCEPTOS.Item("EXEN").Total = ffEXEN
         Catch ex As Exception
             MessageBox.Show("c_EXEN_EXENTOS_NOMINA_ : " & ex.Message)
         End Try
@@ -241,11 +241,11 @@ Partial Public Class CLS_PELBENEX
                 ' = 700. With factor 0, both keep their previous values.
                 If gPARAMS02.FactorSubcidio <> 0 Then
                     Dim Porcentaje As Double = gPARAMS02.FactorSubcidio / 100
-                    Dim EXDED As Double = .Concepto("EXEN").Total * Porcentaje
-                    Dim EXNDE As Double = .Concepto("EXEN").Total - EXDED
+                    Dim EXDED As Double = .Item("EXEN").Total * Porcentaje
+                    Dim EXNDE As Double = .Item("EXEN").Total - EXDED
 
-                    .Concepto("EXDED").Total = EXDED
-                    .Concepto("EXNDE").Total = EXNDE
+                    .Item("EXDED").Total = EXDED
+                    .Item("EXNDE").Total = EXNDE
                 End If
 
 
@@ -265,9 +265,9 @@ Partial Public Class CLS_PELBENEX
 
     Public Function c_DOS_POR_CIENTO_SN_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
-            mCONCEPTOS.Concepto("2%SN").Total = 0
-            mCONCEPTOS.Concepto("B2%N").Total = 0
-            mCONCEPTOS.Concepto("BIETU").Total = 0
+            mCONCEPTOS.Item("2%SN").Total = 0
+            mCONCEPTOS.Item("B2%N").Total = 0
+            mCONCEPTOS.Item("BIETU").Total = 0
             For Each oCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
                 Dim Cve As String = oCONCEPTO.Clave.Trim & ","
 
@@ -276,14 +276,14 @@ Partial Public Class CLS_PELBENEX
                 ' real Booleans. The key gets a trailing comma, so list entries are expected
                 ' comma-terminated.
                 If InStr(gPARAMS02.Conceptos2pSn, Cve) And oCONCEPTO.TipoConcepto.Trim = "P" And oCONCEPTO.Total <> 0 And oCONCEPTO.Totaliza Then
-                    mCONCEPTOS.Concepto("2%SN").Total += oCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
-                    mCONCEPTOS.Concepto("B2%N").Total += oCONCEPTO.Total
+                    mCONCEPTOS.Item("2%SN").Total += oCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
+                    mCONCEPTOS.Item("B2%N").Total += oCONCEPTO.Total
                 End If
 
                 ' The IETU list is searched for the bare key with no type, total or Totaliza
                 ' filter, so any concept whose key occurs in the list text adds to BIETU.
                 If InStr(gPARAMS02.ConceptosIETU, oCONCEPTO.Clave.Trim) Then
-                    mCONCEPTOS.Concepto("BIETU").Total += oCONCEPTO.Total
+                    mCONCEPTOS.Item("BIETU").Total += oCONCEPTO.Total
                 End If
 
 
@@ -297,17 +297,17 @@ Partial Public Class CLS_PELBENEX
     Public Function c_NO_CALCULADO_INCAPACITADO(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             ' Day counts come straight from the worker record, replacing any computed values.
-            mCONCEPTOS.Concepto("DINCAP").Total = mTRABAJADOR.DiasIncapacidad
-            mCONCEPTOS.Concepto("DVAC").Total = mTRABAJADOR.DiasVacaciones
-            mCONCEPTOS.Concepto("DAUS").Total = mTRABAJADOR.DiasAusentismo
+            mCONCEPTOS.Item("DINCAP").Total = mTRABAJADOR.DiasIncapacidad
+            mCONCEPTOS.Item("DVAC").Total = mTRABAJADOR.DiasVacaciones
+            mCONCEPTOS.Item("DAUS").Total = mTRABAJADOR.DiasAusentismo
 
             ' Only the concept for the worker's payment type is cleared. Any TipoPago other than
             ' card or cheque clears TOTA.
             If UCase(mTRABAJADOR.TipoPago.Trim) = "TARJETA" Or UCase(mTRABAJADOR.TipoPago.Trim) = "CHEQUE" Then
-                mCONCEPTOS.Concepto("CHEQ").Total = 0
+                mCONCEPTOS.Item("CHEQ").Total = 0
 
             Else
-                mCONCEPTOS.Concepto("TOTA").Total = 0
+                mCONCEPTOS.Item("TOTA").Total = 0
             End If
         Catch ex As Exception
             MessageBox.Show("c_NO_CALCULADO_INCAPACITADO : " & ex.Message)
@@ -320,64 +320,64 @@ Partial Public Class CLS_PELBENEX
                 With mPERIODO
                     With mCONCEPTOS
                         Dim ffDIAS_MES As Integer = Date.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
-                        Dim DIVI As Double = .Concepto("50").Total
+                        Dim DIVI As Double = .Item("50").Total
 
                         Dim TOT As Double
 
                         ' Nothing in 01A, 61 or 50 changes unless one of the 01A captures is
                         ' nonzero.
-                        If .Concepto("01A").Cap1 <> 0 Or .Concepto("01A").Cap2 <> 0 Or .Concepto("01A").Cap3 <> 0 Then
+                        If .Item("01A").Cap1 <> 0 Or .Item("01A").Cap2 <> 0 Or .Item("01A").Cap3 <> 0 Then
 
-                            If .Concepto("01A").Cap1 <> 0 Then
+                            If .Item("01A").Cap1 <> 0 Then
                                 ' Cap1 is converted with TipoCambio, while Cap3 is taken as
                                 ' already converted. Example: 100 * 20 = 2000, so TOT = 1000. With
                                 ' only Cap2 set, 01A is untouched and TOT stays 0.
-                                .Concepto("01A").Total = CDbl(.Concepto("01A").Cap1 * gPARAMS02.TipoCambio)
-                                TOT = CDbl(.Concepto("01A").Total / 2)
-                            ElseIf .Concepto("01A").Cap3 <> 0 Then
-                                .Concepto("01A").Total = .Concepto("01A").Cap3
-                                TOT = CDbl(.Concepto("01A").Total / 2)
+                                .Item("01A").Total = CDbl(.Item("01A").Cap1 * gPARAMS02.TipoCambio)
+                                TOT = CDbl(.Item("01A").Total / 2)
+                            ElseIf .Item("01A").Cap3 <> 0 Then
+                                .Item("01A").Total = .Item("01A").Cap3
+                                TOT = CDbl(.Item("01A").Total / 2)
                             End If
 
-                            If .Concepto("61").Cap1 <> 0 Then
-                                .Concepto("61").Total = .Concepto("61").Cap1
+                            If .Item("61").Cap1 <> 0 Then
+                                .Item("61").Total = .Item("61").Cap1
 
-                            ElseIf .Concepto("61").Cap2 <> 0 Then
-                                .Concepto("61").Total = .Concepto("61").Cap2
+                            ElseIf .Item("61").Cap2 <> 0 Then
+                                .Item("61").Total = .Item("61").Cap2
 
-                            ElseIf .Concepto("61").Cap3 <> 0 Then
-                                .Concepto("61").Total = .Concepto("61").Cap3
+                            ElseIf .Item("61").Cap3 <> 0 Then
+                                .Item("61").Total = .Item("61").Cap3
 
                             Else
                                 ' When 61 has no capture it is derived from TOT, then saved back
                                 ' as Cap1 and marked captured. Later runs take the Cap1 branch and
                                 ' keep this value instead of recomputing it.
-                                .Concepto("61").Total = CDbl(TOT - .Concepto("65A").Total)
-                                .Concepto("61").Cap1 = .Concepto("61").Total
-                                .Concepto("61").Capturado = True
-                                .Concepto("61").InsertIncidencia(mTRABAJADOR.Clave)
+                                .Item("61").Total = CDbl(TOT - .Item("65A").Total)
+                                .Item("61").Cap1 = .Item("61").Total
+                                .Item("61").Capturado = True
+                                .Item("61").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
 
 
-                            If .Concepto("50").Cap1 <> 0 Then
-                                .Concepto("50").Cap1 = .Concepto("50").Cap1 - .Concepto("CHEQ").Total
-                                .Concepto("50").Total = .Concepto("50").Cap1
-                                .Concepto("50").Capturado = True
-                                .Concepto("50").InsertIncidencia(mTRABAJADOR.Clave)
+                            If .Item("50").Cap1 <> 0 Then
+                                .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
+                                .Item("50").Total = .Item("50").Cap1
+                                .Item("50").Capturado = True
+                                .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
 
-                            ElseIf .Concepto("50").Cap2 <> 0 Then
-                                .Concepto("50").Total = .Concepto("50").Cap2
+                            ElseIf .Item("50").Cap2 <> 0 Then
+                                .Item("50").Total = .Item("50").Cap2
 
-                            ElseIf .Concepto("50").Cap3 <> 0 Then
-                                .Concepto("50").Total = .Concepto("50").Cap3
+                            ElseIf .Item("50").Cap3 <> 0 Then
+                                .Item("50").Total = .Item("50").Cap3
 
                             Else
                                 ' Net 50 is 61 minus CHEQ, so CHEQ must already hold its value for
                                 ' this period. Example: 800 - 300 = 500.
-                                .Concepto("50").Cap1 = .Concepto("61").Total - .Concepto("CHEQ").Total
-                                .Concepto("50").Total = .Concepto("50").Cap1
-                                .Concepto("50").Capturado = True
-                                .Concepto("50").InsertIncidencia(mTRABAJADOR.Clave)
+                                .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
+                                .Item("50").Total = .Item("50").Cap1
+                                .Item("50").Capturado = True
+                                .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
 
                         End If
@@ -446,9 +446,9 @@ Partial Public Class CLS_PELBENEX
                 ' Only the taxable part (Total - Exento) is added. Example: 1000 - 400 = 600. The
                 ' += means the caller must clear PGR1 to PGR3 first. Other Reglamento values add
                 ' nothing.
-                Case 80 : mCONCEPTOS.Concepto("PGR1").Total += (mCONCEPTO.Total - mCONCEPTO.Exento)
-                Case 86 : mCONCEPTOS.Concepto("PGR2").Total += (mCONCEPTO.Total - mCONCEPTO.Exento)
-                Case 79 : mCONCEPTOS.Concepto("PGR3").Total += (mCONCEPTO.Total - mCONCEPTO.Exento)
+                Case 80 : mCONCEPTOS.Item("PGR1").Total += (mCONCEPTO.Total - mCONCEPTO.Exento)
+                Case 86 : mCONCEPTOS.Item("PGR2").Total += (mCONCEPTO.Total - mCONCEPTO.Exento)
+                Case 79 : mCONCEPTOS.Item("PGR3").Total += (mCONCEPTO.Total - mCONCEPTO.Exento)
             End Select
         Catch ex As Exception
             MessageBox.Show("f_REGLAMENTO_IMPUESTOS : " & ex.Message)

@@ -17,7 +17,7 @@ Partial Public Class CLS_PELBENEX
 
 #Region " DICCIONARIO CONCEPTOS_FRMLENCG "
     ''--------------------------------------------------------------------()
-    Public Function p_20_VACACIONES_(ByVal mTRABAJADOR As CONCEPTOS.CLS_TRABAJADORc, ByVal mPERIODO As CONCEPTOS.CLS_PERIODO, ByVal mCONCEPTOS As CONCEPTOS.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Function p_20_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         ' Vacation pay for concept 20. Results are written into the concept collection, and the
         ' function itself returns Nothing. Any error is shown in a message box and the calculation
         ' continues.
@@ -76,7 +76,7 @@ Partial Public Class CLS_PELBENEX
         End Try
     End Function
     ''--------------------------------------------------------------------()
-    Public Function p_20A_VAC_NO_DISF_(ByVal mTRABAJADOR As CONCEPTOS.CLS_TRABAJADORc, ByVal mPERIODO As CONCEPTOS.CLS_PERIODO, ByVal mCONCEPTOS As CONCEPTOS.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Function p_20A_VAC_NO_DISF_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             Dim v_trab As CLS_TRABAJADORc, v_concep As CLS_COLLECTION_CONCEPTOS
             v_concep = mCONCEPTOS
@@ -110,7 +110,7 @@ Partial Public Class CLS_PELBENEX
         End Try
     End Function
     ''--------------------------------------------------------------------()
-    Public Function p_20B_GRATIF_X_VACACIONES(ByVal mTRABAJADOR As CONCEPTOS.CLS_TRABAJADORc, ByVal mPERIODO As CONCEPTOS.CLS_PERIODO, ByVal mCONCEPTOS As CONCEPTOS.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CONCEPTOS.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CONCEPTOS.CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CONCEPTOS.CLS_TIEMPoEXTRA_COLLECTION) As Object
+    Public Function p_20B_GRATIF_X_VACACIONES(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object
         Try
             Dim v_concep As CLS_COLLECTION_CONCEPTOS, v_trab As CLS_TRABAJADORc
             v_concep = mCONCEPTOS : v_trab = mTRABAJADOR
@@ -132,7 +132,7 @@ Partial Public Class CLS_PELBENEX
         End Try
     End Function
     ''--------------------------------------------------------------------()
-    Public Function p_20C_VACACIONSEPTIMODIA(ByVal mTRABAJADOR As CONCEPTOS.CLS_TRABAJADORc, ByVal mPERIODO As CONCEPTOS.CLS_PERIODO, ByVal mCONCEPTOS As CONCEPTOS.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CONCEPTOS.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CONCEPTOS.CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CONCEPTOS.CLS_TIEMPoEXTRA_COLLECTION) As Object
+    Public Function p_20C_VACACIONSEPTIMODIA(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object
         Try
             Dim v_concep As CLS_COLLECTION_CONCEPTOS, v_trab As CLS_TRABAJADORc, v_periodo As CLS_PERIODO
             v_concep = mCONCEPTOS : v_trab = mTRABAJADOR : v_periodo = mPERIODO
@@ -165,7 +165,7 @@ Partial Public Class CLS_PELBENEX
         End Try
     End Function
     ''--------------------------------------------------------------------()
-    Public Function p_21_PRIMA_VACACIONAL_(ByVal mTRABAJADOR As CONCEPTOS.CLS_TRABAJADORc, ByVal mPERIODO As CONCEPTOS.CLS_PERIODO, ByVal mCONCEPTOS As CONCEPTOS.CLS_COLLECTION_CONCEPTOS, ByVal mCONCEPTOSANUALES As CONCEPTOS.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Function p_21_PRIMA_VACACIONAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mCONCEPTOSANUALES As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             Dim v_concep As CLS_COLLECTION_CONCEPTOS, v_trab As CLS_TRABAJADORc, v_periodo As CLS_PERIODO
             Dim v_concepA As CLS_COLLECTION_CONCEPTOS
@@ -270,7 +270,7 @@ Partial Public Class CLS_PELBENEX
         End Try
     End Function
     ''--------------------------------------------------------------------()
-    Public Function p_21_PRIMA_VACACIONAL_PROPORCIONAL_(ByVal mTRABAJADOR As CONCEPTOS.CLS_TRABAJADORc, ByVal mPERIODO As CONCEPTOS.CLS_PERIODO, ByVal mCONCEPTOS As CONCEPTOS.CLS_COLLECTION_CONCEPTOS, ByVal mCONCEPTOSANUALES As CONCEPTOS.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Function p_21_PRIMA_VACACIONAL_PROPORCIONAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mCONCEPTOSANUALES As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             Dim v_concep As CLS_COLLECTION_CONCEPTOS, v_trab As CLS_TRABAJADORc, v_periodo As CLS_PERIODO
             Dim v_concepA As CLS_COLLECTION_CONCEPTOS
@@ -338,7 +338,7 @@ Partial Public Class CLS_PELBENEX
         End Try
     End Function
     ''--------------------------------------------------------------------()
-    Public Function p_21_PRIMA_VACACIONAL_ANIVERSARIO_(ByVal mTRABAJADOR As CONCEPTOS.CLS_TRABAJADORc, ByVal mPERIODO As CONCEPTOS.CLS_PERIODO, ByVal mCONCEPTOS As CONCEPTOS.CLS_COLLECTION_CONCEPTOS, ByVal mCONCEPTOSANUALES As CONCEPTOS.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Function p_21_PRIMA_VACACIONAL_ANIVERSARIO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mCONCEPTOSANUALES As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             Dim v_concep As CLS_COLLECTION_CONCEPTOS, v_trab As CLS_TRABAJADORc, v_periodo As CLS_PERIODO
             Dim v_concepA As CLS_COLLECTION_CONCEPTOS
@@ -456,7 +456,7 @@ Partial Public Class CLS_PELBENEX
         End Try
     End Function
     ''--------------------------------------------------------------------()
-    Public Function p_21_PRIMA_VACACIONAL_CAPTURADA_(ByVal mTRABAJADOR As CONCEPTOS.CLS_TRABAJADORc, ByVal mPERIODO As CONCEPTOS.CLS_PERIODO, ByVal mCONCEPTOS As CONCEPTOS.CLS_COLLECTION_CONCEPTOS, ByVal mCONCEPTOSANUALES As CONCEPTOS.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Function p_21_PRIMA_VACACIONAL_CAPTURADA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mCONCEPTOSANUALES As CLS_COLLECTION_CONCEPTOS) As Object
         ' This splits the amount already stored in 21's Total into exempt and taxable parts, and
         ' it never computes the premium itself.
         Try
@@ -507,7 +507,7 @@ Partial Public Class CLS_PELBENEX
         End Try
     End Function
     ''--------------------------------------------------------------------()
-    Public Function p_22_PREMIOxPRODUCTIVIDAD_(ByVal mTRABAJADOR As CONCEPTOS.CLS_TRABAJADORc, ByVal mPERIODO As CONCEPTOS.CLS_PERIODO, ByVal mCONCEPTOS As CONCEPTOS.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Function p_22_PREMIOxPRODUCTIVIDAD_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             Dim v_concep As CLS_COLLECTION_CONCEPTOS : v_concep = mCONCEPTOS
 
@@ -530,7 +530,7 @@ Partial Public Class CLS_PELBENEX
         End Try
     End Function
     ''--------------------------------------------------------------------()
-    Public Function p_23_COMPENSACION_F_(ByVal mTRABAJADOR As CONCEPTOS.CLS_TRABAJADORc, ByVal mPERIODO As CONCEPTOS.CLS_PERIODO, ByVal mCONCEPTOS As CONCEPTOS.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Function p_23_COMPENSACION_F_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             Dim v_concep As CLS_COLLECTION_CONCEPTOS : v_concep = mCONCEPTOS
 
@@ -551,7 +551,7 @@ Partial Public Class CLS_PELBENEX
         End Try
     End Function
     ''--------------------------------------------------------------------()
-    Public Function p_23A_SEGURO_DE_VIDA(ByVal mTRABAJADOR As CONCEPTOS.CLS_TRABAJADORc, ByVal mPERIODO As CONCEPTOS.CLS_PERIODO, ByVal mCONCEPTOS As CONCEPTOS.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CONCEPTOS.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CONCEPTOS.CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CONCEPTOS.CLS_TIEMPoEXTRA_COLLECTION) As Object
+    Public Function p_23A_SEGURO_DE_VIDA(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object
         Try
             Dim v_concep As CLS_COLLECTION_CONCEPTOS : v_concep = mCONCEPTOS
 
@@ -569,7 +569,7 @@ Partial Public Class CLS_PELBENEX
         End Try
     End Function
     ''--------------------------------------------------------------------()
-    Public Function p_24_FONDO_FIJO_(ByVal mTRABAJADOR As CONCEPTOS.CLS_TRABAJADORc, ByVal mPERIODO As CONCEPTOS.CLS_PERIODO, ByVal mCONCEPTOS As CONCEPTOS.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Function p_24_FONDO_FIJO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         ' Amounts are taken from the first nonzero value among Cap1, Cap2 and Cap3.
         Try
             Dim v_concep As CLS_COLLECTION_CONCEPTOS : v_concep = mCONCEPTOS

@@ -10,7 +10,7 @@ Partial Public Class CLS_PELBENEX
     ''' </summary>
     Public Function p_43_ValesGasolina_(mTRABAJADOR As CLS_TRABAJADORc, _
                                          mPERIODO As CLS_PERIODO, _
-                                         mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.p_43_ValesGasolina_
+                                         mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.p_43_ValesGasolina_
 
         Try
             With mCONCEPTOS
@@ -42,7 +42,7 @@ Partial Public Class CLS_PELBENEX
                                         mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                         mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                         mSALDOS As CLS_SALDOS_COLLECTION, _
-                                        mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_44_DevolucionFondoAhorroTrabajador
+                                        mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_44_DevolucionFondoAhorroTrabajador
         Try
             With mANUALES
                 With mCONCEPTOS.Item("44")
@@ -78,7 +78,7 @@ Partial Public Class CLS_PELBENEX
                                        mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                        mANUALES As CLS_COLLECTION_CONCEPTOS,
                                        mSALDOS As CLS_SALDOS_COLLECTION,
-                                       mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_44A_DevolucionFondoAhorroEmpresa
+                                       mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_44A_DevolucionFondoAhorroEmpresa
         Try
             With mANUALES
                 With mCONCEPTOS.Item("44A")
@@ -114,7 +114,7 @@ Partial Public Class CLS_PELBENEX
                                        mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                        mANUALES As CLS_COLLECTION_CONCEPTOS,
                                        mSALDOS As CLS_SALDOS_COLLECTION,
-                                       mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_43_LiquidacionFondoAhorroTrabajador
+                                       mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_43_LiquidacionFondoAhorroTrabajador
         Try
             With mCONCEPTOS.Item("43")
                 If .Capturado Then
@@ -147,7 +147,7 @@ Partial Public Class CLS_PELBENEX
                                            mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                            mANUALES As CLS_COLLECTION_CONCEPTOS,
                                            mSALDOS As CLS_SALDOS_COLLECTION,
-                                           mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_43A_LiquidacionFondoAhorroEmpresa
+                                           mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_43A_LiquidacionFondoAhorroEmpresa
         Try
             With mCONCEPTOS.Item("43A")
                 If .Capturado Then
@@ -175,7 +175,7 @@ Partial Public Class CLS_PELBENEX
     ''' </summary>
     Public Function p_44Z_LIQFAEMPTRAB_(mTRABAJADOR As CLS_TRABAJADORc, _
                                          mPERIODO As CLS_PERIODO, _
-                                         mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.p_44Z_LIQFAEMPTRAB_
+                                         mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.p_44Z_LIQFAEMPTRAB_
         Try
             With mCONCEPTOS
                 If .Item("44Z").Capturado Then
@@ -213,7 +213,7 @@ Partial Public Class CLS_PELBENEX
                                         mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                         mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                         mSALDOS As CLS_SALDOS_COLLECTION, _
-                                        mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_45_ValesDespensa
+                                        mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_45_ValesDespensa
         Dim mvDIAS_PAGO_X_COBRAR As Double
         Dim mvUMA_BRUTA As Double    'Salario minimo o Umaximo
         Dim mvUMA_NETA As Double    'Salario minimo o umaximo que no paga impuestos
@@ -340,7 +340,7 @@ Partial Public Class CLS_PELBENEX
     ''' </summary>
     Public Function p_46_SUBSIDIO_POR_INCAP_(mTRABAJADOR As CLS_TRABAJADORc, _
                                           mPERIODO As CLS_PERIODO, _
-                                          mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.p_46_SUBSIDIO_POR_INCAP_
+                                          mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.p_46_SUBSIDIO_POR_INCAP_
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -381,7 +381,7 @@ Partial Public Class CLS_PELBENEX
                                         mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                         mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                         mSALDOS As CLS_SALDOS_COLLECTION, _
-                                        mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_46A_INCAPACIDAD_AL_40
+                                        mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_46A_INCAPACIDAD_AL_40
         Dim mvTRABAJADOR As CLS_TRABAJADORc
         Dim mvDIAS_INCAPACIDAD As Integer
         Dim mvCLASIFICACION As String
@@ -513,7 +513,7 @@ Partial Public Class CLS_PELBENEX
                                        mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                        mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                        mSALDOS As CLS_SALDOS_COLLECTION, _
-                                       mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_46B_INCAPACIDAD_AL_60
+                                       mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_46B_INCAPACIDAD_AL_60
         Try
             With mCONCEPTOS
                 If .Item("46B").Capturado Then
@@ -536,7 +536,7 @@ Partial Public Class CLS_PELBENEX
                                    mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                    mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                    mSALDOS As CLS_SALDOS_COLLECTION, _
-                                   mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_46C_INC_R_TRABAJO
+                                   mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_46C_INC_R_TRABAJO
         Try
             With mCONCEPTOS
                 If .Item("46C").Capturado Then
@@ -559,7 +559,7 @@ Partial Public Class CLS_PELBENEX
                                mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                mSALDOS As CLS_SALDOS_COLLECTION, _
-                               mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_46D_INC_MATERNIDAD
+                               mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_46D_INC_MATERNIDAD
         Try
             With mCONCEPTOS
                 If .Item("46D").Capturado Then
@@ -582,7 +582,7 @@ Partial Public Class CLS_PELBENEX
                                         mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                         mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                         mSALDOS As CLS_SALDOS_COLLECTION, _
-                                        mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_46E_INC_IMSS_60_N
+                                        mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_46E_INC_IMSS_60_N
         Try
             With mCONCEPTOS
                 If .Item("46E").Capturado Then
@@ -605,7 +605,7 @@ Partial Public Class CLS_PELBENEX
                                            mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                            mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                            mSALDOS As CLS_SALDOS_COLLECTION, _
-                                           mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_47_REMBOLSO_GAS_MEDI
+                                           mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_47_REMBOLSO_GAS_MEDI
         Try
             With mCONCEPTOS
                 If .Item("47").Capturado Then
@@ -628,7 +628,7 @@ Partial Public Class CLS_PELBENEX
                                        mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                        mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                        mSALDOS As CLS_SALDOS_COLLECTION, _
-                                       mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_48_INDEM_X_RIESGO_ENFE
+                                       mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_48_INDEM_X_RIESGO_ENFE
         Try
             With mCONCEPTOS
                 If .Item("48").Capturado Then
@@ -651,7 +651,7 @@ Partial Public Class CLS_PELBENEX
                                         mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                         mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                         mSALDOS As CLS_SALDOS_COLLECTION, _
-                                        mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_49Y_LIQ_CAJA_AHORRO
+                                        mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_49Y_LIQ_CAJA_AHORRO
         Try
             With mCONCEPTOS
                 If .Item("49Y").Capturado Then
@@ -674,7 +674,7 @@ Partial Public Class CLS_PELBENEX
                                            mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                            mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                            mSALDOS As CLS_SALDOS_COLLECTION, _
-                                           mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_49Z_LIQ_INTERESES_CAJA
+                                           mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_49Z_LIQ_INTERESES_CAJA
         Try
             With mCONCEPTOS
                 If .Item("49Z").Capturado Then
@@ -694,7 +694,7 @@ Partial Public Class CLS_PELBENEX
     ''' </summary>
     Public Function p_50_AJUSTE_SUELDOS_NETOS_(mTRABAJADOR As CLS_TRABAJADORc, _
                                           mPERIODO As CLS_PERIODO, _
-                                          mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.p_50_AJUSTE_SUELDOS_NETOS_
+                                          mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.p_50_AJUSTE_SUELDOS_NETOS_
         Try
             With mCONCEPTOS
                 If .Item("50").Cap1 <> 0 Then

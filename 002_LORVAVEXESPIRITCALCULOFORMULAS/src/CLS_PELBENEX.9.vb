@@ -806,7 +806,7 @@ Partial Public Class CLS_PELBENEX
                 ' This test uses the minimum wage, not the UMA base. At or below it, the employee
                 ' pays nothing, and the amount goes to PCOSM instead. 52A is cleared only in the
                 ' other branch.
-                If mT.SueldoDiario <= LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf Then
+                If mT.SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                     mCONCEPTOS.Item("52").Total = 0
                     mCONCEPTOS("PCOSM").Total = mIPT02 + mIPT03 + mIPT05 + mIPT06 + mIPT13
                 Else

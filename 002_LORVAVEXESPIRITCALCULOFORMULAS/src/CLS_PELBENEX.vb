@@ -46,7 +46,7 @@ Partial Public Class CLS_PELBENEX
                     Else
                         ' Only the exact text "NO" selects the payroll-days count. Any other
                         ' value, including an empty one, pays by days in force.
-                        If MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                        If gPARAMS02.PagoVigencia = "NO" Then
                             mCNO("01").Cap1 = mCNO("DNOM").Total
                         Else
                             'PAGA VIGENCIA
@@ -114,7 +114,7 @@ Partial Public Class CLS_PELBENEX
                         mCPTO.Total = 0
                     End If
                 Else
-                    If MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                    If gPARAMS02.PagoVigencia = "NO" Then
                         ' With PagoVigencia "NO", the day count comes from SEPD.Cap1; otherwise it
                         ' comes from SEPD.Total. Either way, the amount below does not use this
                         ' Cap1; it is only recorded.

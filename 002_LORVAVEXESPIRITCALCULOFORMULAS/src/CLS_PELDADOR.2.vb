@@ -7,22 +7,22 @@ Partial Public Class CLS_PELDADOR
 
 #Region "PERCEPCIONES"
 
-    Public Function p_21_PRIMA_VACACIONAL_ANIVERSARIO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_21_PRIMA_VACACIONAL_ANIVERSARIO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                        ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
-                                                       ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS, _
-                                                       ByVal mCONCEPTOSANUALES As LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS)
+                                                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
+                                                       ByVal mCONCEPTOSANUALES As CLS_COLLECTION_CONCEPTOS)
         Try
 
             Dim _DIAS_VACA As Integer = 0
             Dim _PORCENT_PRIMAVACA As Integer = 0
 
             Dim mCollectionCONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim mTRABAJADOR_ As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+            Dim mTRABAJADOR_ As CLS_TRABAJADORc = mTRABAJADOR
             Dim mPERIODO_ As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
 
-            Dim mCONCEPTOSANUALES_ As LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS = mCONCEPTOSANUALES
+            Dim mCONCEPTOSANUALES_ As CLS_COLLECTION_CONCEPTOS = mCONCEPTOSANUALES
             ' The yearly exempt cap for this premium is 15 daily minimum wages.
-            Dim mTopeExento As Double = LORVAVEX.ESPIRIT.CALCULO.FORMULAS.MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR_, mPERIODO_) * 15
+            Dim mTopeExento As Double = MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR_, mPERIODO_) * 15
             Dim mMaxExento As Double
 
 
@@ -167,12 +167,12 @@ Partial Public Class CLS_PELDADOR
     ''' Captured vacation premium, computed as Cap1 days × daily wage × Cap2 percent, or Cap3 as a
     ''' fixed amount. 6 × 300 × 25% = 450. It is always fully taxable and is added to PGR1.
     ''' </summary>
-    Public Function p_21A_PRIMA_VACACIONAL_CAPTURADA_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_21A_PRIMA_VACACIONAL_CAPTURADA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                       ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
-                                                      ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS)
+                                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mCONCEPTOS_ As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim mTRABAJADOR_ As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+            Dim mTRABAJADOR_ As CLS_TRABAJADORc = mTRABAJADOR
             Dim mPERIODO_ As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
 
             With mCONCEPTOS_
@@ -202,16 +202,16 @@ Partial Public Class CLS_PELDADOR
     ''' Production bonus. A captured value uses the first nonzero of Cap1, Cap2 or Cap3. Otherwise
     ''' it is computed only in the first period of the month and is zero in every other period.
     ''' </summary>
-    Public Overridable Function p_22_PremioProduccion(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Overridable Function p_22_PremioProduccion(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                       ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
-                                                      ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS, _
-                                                      ByVal mANUALES As LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS)
+                                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
+                                                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
 
 
         Try
 
             Dim mCONCEPTOS_ As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim mTRABAJADOR_ As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+            Dim mTRABAJADOR_ As CLS_TRABAJADORc = mTRABAJADOR
             Dim mPERIODO_ As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
             Dim mCONCEPTO As CLS_CONCEPTO = mCONCEPTOS("22")
 
@@ -230,7 +230,7 @@ Partial Public Class CLS_PELDADOR
 
                     ' The previous period is taken as this period's numeric key minus one, so
                     ' Clave must hold digits.
-                    Dim mDIAS_PA As Integer = LORVAVEX.ESPIRIT.CLS_TRABAJADORc.GetDiasPeriodoAnterior(mTRABAJADOR_.Clave, mPERIODO_.TipoNomina, CInt(mPERIODO_.Clave.Trim) - 1, mPERIODO_.Ejercicio) 'DIAS DEL PERIODO ANTERIOR
+                    Dim mDIAS_PA As Integer = CLS_TRABAJADORc.GetDiasPeriodoAnterior(mTRABAJADOR_.Clave, mPERIODO_.TipoNomina, CInt(mPERIODO_.Clave.Trim) - 1, mPERIODO_.Ejercicio) 'DIAS DEL PERIODO ANTERIOR
 
                     ' Zero days in the previous period means no bonus, and it also keeps the
                     ' divisor above zero.
@@ -243,7 +243,7 @@ Partial Public Class CLS_PELDADOR
                         ' 28 = 466.67.
                         Dim mINCENTIVO As Double = 500 / mDIAS
 
-                        Dim mDNETO As Double = LORVAVEX.ESPIRIT.CLS_TRABAJADORc.GetConceptoConsulta(mTRABAJADOR_.Clave.Trim, "DNETO", "PAN", CInt(mPERIODO_.Clave.Trim) - 1, mPERIODO_.Ejercicio)
+                        Dim mDNETO As Double = CLS_TRABAJADORc.GetConceptoConsulta(mTRABAJADOR_.Clave.Trim, "DNETO", "PAN", CInt(mPERIODO_.Clave.Trim) - 1, mPERIODO_.Ejercicio)
                         mDNETO += mCONCEPTOS_("DNETO").Total
 
                         Dim mTOTAL As Double = mINCENTIVO * (CDbl(mDNETO))
@@ -284,9 +284,9 @@ Partial Public Class CLS_PELDADOR
         End Try
     End Function
 
-    Public Function p_27_Intereses(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_27_Intereses(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                  ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
-                                                 ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS)
+                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
 
             With mCONCEPTOS("27")
@@ -314,9 +314,9 @@ Partial Public Class CLS_PELDADOR
         End Try
     End Function
 
-    Public Function p_29_OtrasPercep(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_29_OtrasPercep(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                  ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
-                                                 ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS)
+                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
 
             With mCONCEPTOS("29")
@@ -345,10 +345,10 @@ Partial Public Class CLS_PELDADOR
     ''' <summary>
     ''' Year-end bonus. Cap1 holds days at the daily wage, and Cap2 holds a fixed amount.
     ''' </summary>
-    Public Function p_30_Aguinaldo(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_30_Aguinaldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                          ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
-                                                         ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS, _
-                                                         ByVal mANUALES As LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS)
+                                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
+                                                         ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
         Try
 
             If mCONCEPTOS("30").Capturado = True Then
@@ -365,7 +365,7 @@ Partial Public Class CLS_PELDADOR
                 mCONCEPTOS("30").Total = (mCONCEPTOS("30").Cap1 * mTRABAJADOR.SueldoDiario)
             End If
 
-            Dim mTopeExento As Double = LORVAVEX.ESPIRIT.CALCULO.FORMULAS.MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR, mPERIODO) * 30
+            Dim mTopeExento As Double = MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR, mPERIODO) * 30
 
             ' The yearly exempt cap is 30 minimum wages minus what EX30 already exempted this
             ' year, floored at zero. With a minimum wage of 200 and 2000 already used, 4000
@@ -399,10 +399,10 @@ Partial Public Class CLS_PELDADOR
     ''' Prorated year-end bonus. When not captured, it is based on days worked less absences, from
     ''' the start of the year or the hire date up to the leave date.
     ''' </summary>
-    Public Function p_30_AguinaldoProporcion(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_30_AguinaldoProporcion(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                                      ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
-                                                                     ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS, _
-                                                                     ByVal mANUALES As LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS)
+                                                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
+                                                                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
 
         Try
 
@@ -488,7 +488,7 @@ Partial Public Class CLS_PELDADOR
 
             End If
 
-            Dim mTopeExento As Double = LORVAVEX.ESPIRIT.CALCULO.FORMULAS.MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR, mPERIODO) * 30
+            Dim mTopeExento As Double = MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR, mPERIODO) * 30
 
             mTopeExento -= mANUALES("EX30").AcumuladoAnual
             mTopeExento = IIf(mTopeExento < 0, 0, mTopeExento)
@@ -518,15 +518,15 @@ Partial Public Class CLS_PELDADOR
     End Function
 
 
-    Public Function p_31_PTU_PAGO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_31_PTU_PAGO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
-                                   ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS, _
-                                   ByVal mANUALES As LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS)
+                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
+                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
         Try
 
             Dim mCONCEPTOS_ As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim mCONCEPTOSANUALES_ As CLS_COLLECTION_CONCEPTOS = mANUALES
-            Dim mTRABAJADOR_ As LORVAVEX.ESPIRIT.CLS_TRABAJADORc = mTRABAJADOR
+            Dim mTRABAJADOR_ As CLS_TRABAJADORc = mTRABAJADOR
             Dim mPERIODO_ As LORVAVEX.ESPIRIT.CLS_PERIODO = mPERIODO
 
             With mCONCEPTOS_
@@ -545,7 +545,7 @@ Partial Public Class CLS_PELDADOR
 
                 ' The exempt cap for this payment is 15 minimum wages, reduced by the Total field
                 ' of the annual EX31, not its AcumuladoAnual.
-                Dim mTopeExento As Double = LORVAVEX.ESPIRIT.CALCULO.FORMULAS.MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR_, mPERIODO_) * 15
+                Dim mTopeExento As Double = MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR_, mPERIODO_) * 15
 
                 mTopeExento -= mCONCEPTOSANUALES_("EX31").Total
 
@@ -576,9 +576,9 @@ Partial Public Class CLS_PELDADOR
     ''' Cap3 is a fixed amount. Otherwise the total is Cap1 × Cap2, so 10 × 300 = 3000. It is fully
     ''' taxable and added to PGR2.
     ''' </summary>
-    Public Function p_31A_COMPENSACION_PTU_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_31A_COMPENSACION_PTU_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                             ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
-                                            ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS)
+                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
 
             Dim mCONCEPTOS_ As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -602,9 +602,9 @@ Partial Public Class CLS_PELDADOR
         End Try
     End Function
 
-    Public Function p_31B_GARANTIA_PTU_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_31B_GARANTIA_PTU_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
-                                        ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS)
+                                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
 
 
@@ -639,9 +639,9 @@ Partial Public Class CLS_PELDADOR
     ''' Otherwise the first nonzero settlement field sets the days or the amount. This method sets
     ''' no exempt or taxable split.
     ''' </summary>
-    Public Function p_32_Indemnizacion(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_32_Indemnizacion(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
-                                        ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS, ByVal mFINIQUITO As LORVAVEX.ESPIRIT.CALCULO.FINIQUITOS.CLS_FINIQUITO)
+                                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mFINIQUITO As LORVAVEX.ESPIRIT.CALCULO.FINIQUITOS.CLS_FINIQUITO)
         Try
 
             With mCONCEPTOS("32")
@@ -687,9 +687,9 @@ Partial Public Class CLS_PELDADOR
     ''' <summary>
     ''' Twenty-day gratuity. Captured values follow the same rules as the indemnity.
     ''' </summary>
-    Public Function p_32A_Gratificacion20(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_32A_Gratificacion20(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
-                                        ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS, ByVal mFINIQUITO As LORVAVEX.ESPIRIT.CALCULO.FINIQUITOS.CLS_FINIQUITO)
+                                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mFINIQUITO As LORVAVEX.ESPIRIT.CALCULO.FINIQUITOS.CLS_FINIQUITO)
         Try
 
             With mCONCEPTOS("32A")

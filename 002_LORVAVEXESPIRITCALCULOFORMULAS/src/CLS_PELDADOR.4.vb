@@ -191,8 +191,8 @@ Partial Public Class CLS_PELDADOR 'PLUGS Y FORMULAS CALCULOS "F"
             dImpuesto = 0
             dCredito = 0
             If pSUELDO > 0 Then
-                dImpuesto = LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_IMPUESTOS.CalculoImpuestoSegunTabla(mPERIODO.Tabla_Ispt.Trim, pSUELDO)
-                dCredito = LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_IMPUESTOS.CalculoSubsidioSegunTabla(mPERIODO.Tabla_Ispt.Trim, pSUELDO)
+                dImpuesto = CLS_IMPUESTOS.CalculoImpuestoSegunTabla(mPERIODO.Tabla_Ispt.Trim, pSUELDO)
+                dCredito = CLS_IMPUESTOS.CalculoSubsidioSegunTabla(mPERIODO.Tabla_Ispt.Trim, pSUELDO)
             End If
             pCONCEPTOS("IMP1").Total = dImpuesto
             pCONCEPTOS("CRED").Total = dCredito

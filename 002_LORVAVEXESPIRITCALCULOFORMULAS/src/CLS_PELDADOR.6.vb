@@ -600,7 +600,7 @@ Partial Public Class CLS_PELDADOR : Implements I_FORMULARIO
             lperiodo = mPERIODO
             lCONCEPTOS = mCONCEPTOS
 
-            salMinimoDF = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+            salMinimoDF = gPARAMS02.SalarioMinimoDf
             salDF25d = salMinimoDF * 25
             salDF3d = salMinimoDF * 3
 

@@ -2,7 +2,7 @@ Imports LORVAVEX.ESPIRIT.CALCULO.CLS_FUNCIONES
 
 
 
-Partial Public Class CLS_PELDADOR : Implements LORVAVEX.ESPIRIT.CALCULO.I_FORMULARIO
+Partial Public Class CLS_PELDADOR : Implements I_FORMULARIO
 
     ''' <summary>
     ''' Procesa el calculo del fondo de ahorro de los trabajadores.
@@ -13,7 +13,7 @@ Partial Public Class CLS_PELDADOR : Implements LORVAVEX.ESPIRIT.CALCULO.I_FORMUL
                           ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                           ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
                           ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) _
-                                  Implements LORVAVEX.ESPIRIT.CALCULO.I_FORMULARIO.ProcesarCalculoFondoAhorro
+                                  Implements I_FORMULARIO.ProcesarCalculoFondoAhorro
         ' Any exception is shown to the user and swallowed, so the remaining steps for this worker
         ' are skipped and the caller is not told.
         Try
@@ -53,7 +53,7 @@ Partial Public Class CLS_PELDADOR : Implements LORVAVEX.ESPIRIT.CALCULO.I_FORMUL
                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                           ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                           ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
-                          ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements LORVAVEX.ESPIRIT.CALCULO.I_FORMULARIO.ProcesarCalculoPTU
+                          ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoPTU
 
 
         ' Any exception is shown to the user and swallowed, so the remaining steps for this worker
@@ -93,7 +93,7 @@ Partial Public Class CLS_PELDADOR : Implements LORVAVEX.ESPIRIT.CALCULO.I_FORMUL
                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                           ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                           ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
-                          ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements LORVAVEX.ESPIRIT.CALCULO.I_FORMULARIO.ProcesarCalculoPeriodoEspecial
+                          ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoPeriodoEspecial
 
         Try
             ' There is no Else branch here, so workers with CalcularNomina off get no

@@ -417,8 +417,8 @@ Partial Public Class CLS_PELRIRIO
         (ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
          ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION,
-         ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) _
-        Implements I_FORMULARIO.ProcesarCalculoContingencia
+         ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
+        'Implements I_FORMULARIO.ProcesarCalculoContingencia
         Try
             If (mTRABAJADOR.CalcularNomina = True) Then
             End If
@@ -433,8 +433,8 @@ Partial Public Class CLS_PELRIRIO
         (ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
          ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION,
-         ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) _
-            Implements I_FORMULARIO.ProcesarCalculoEspecial2
+         ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
+            'Implements I_FORMULARIO.ProcesarCalculoEspecial2
         Try
             If (mTRABAJADOR.CalcularNomina = True) Then
             End If

@@ -13,7 +13,7 @@ Partial Public Class CLS_PM_BAQ
                                  ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                  ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                                      ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION _
-                                           ) Implements I_FORMULARIO.d_52_Imss
+                                           ) 'Implements I_FORMULARIO.d_52_Imss
 
 
         Try
@@ -215,7 +215,7 @@ Partial Public Class CLS_PM_BAQ
                                       ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                       ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                                      ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION _
-                                            ) Implements I_FORMULARIO.d_53A_CUOTA_SIND_EXTRAORD_
+                                            ) 'Implements I_FORMULARIO.d_53A_CUOTA_SIND_EXTRAORD_
 
         Try
 
@@ -248,7 +248,7 @@ Partial Public Class CLS_PM_BAQ
                                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                      ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS _
-                                                     ) Implements I_FORMULARIO.d_54_FONDO_AHORRO_
+                                                     ) 'Implements I_FORMULARIO.d_54_FONDO_AHORRO_
 
         Try
 
@@ -297,7 +297,7 @@ Partial Public Class CLS_PM_BAQ
 
     Public Function d_55_PENSION_ALIMENTICIA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                   ByVal mPERIODO As CLS_PERIODO, _
-                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.d_55_PENSION_ALIMENTICIA_
+                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.d_55_PENSION_ALIMENTICIA_
 
 
         Try
@@ -338,7 +338,7 @@ Partial Public Class CLS_PM_BAQ
                                       ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                      ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                                                             ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION _
-                                            ) Implements I_FORMULARIO.d_56_CreditoInfonavit
+                                            ) 'Implements I_FORMULARIO.d_56_CreditoInfonavit
 
 
         Dim oPER As CLS_PERIODO
@@ -506,7 +506,7 @@ Partial Public Class CLS_PM_BAQ
     Public Function d_56A_AJUSTE_INFONAVIT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                      ByVal mPERIODO As CLS_PERIODO, _
                                                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
-                                               ) Implements I_FORMULARIO.d_56A_AJUSTE_INFONAVIT_
+                                               ) 'Implements I_FORMULARIO.d_56A_AJUSTE_INFONAVIT_
 
         Try
 
@@ -529,7 +529,7 @@ Partial Public Class CLS_PM_BAQ
     Public Function d_58_CUOTA_SINDICAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                      ByVal mPERIODO As CLS_PERIODO, _
                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
-                                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.d_58_CUOTA_SINDICAL_
+                                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.d_58_CUOTA_SINDICAL_
 
         Try
 
@@ -573,7 +573,7 @@ Partial Public Class CLS_PM_BAQ
 
     Public Function d_59_COMEDOREMPLEADOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                     ByVal mPERIODO As CLS_PERIODO, _
-                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.d_59_COMEDOREMPLEADOS_
+                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.d_59_COMEDOREMPLEADOS_
 
         Try
 
@@ -612,7 +612,7 @@ Partial Public Class CLS_PM_BAQ
 
     Public Function d_60A_SEGURO_VIDA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As CLS_PERIODO, _
-                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.d_60A_SEGURO_VIDA_
+                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.d_60A_SEGURO_VIDA_
 
         Try
 
@@ -644,7 +644,7 @@ Partial Public Class CLS_PM_BAQ
 
     Public Function d_61_ANTICIPO_SUELDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As CLS_PERIODO, _
-                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.d_61_ANTICIPO_SUELDO_
+                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.d_61_ANTICIPO_SUELDO_
 
         Try
             Dim oTR As CLS_TRABAJADORc
@@ -673,7 +673,7 @@ Partial Public Class CLS_PM_BAQ
 
     Public Function d_63_PRES_CAJA_AHORRO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                      ByVal mPERIODO As CLS_PERIODO, _
-                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.d_63_PRES_CAJA_AHORRO_
+                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.d_63_PRES_CAJA_AHORRO_
         Try
 
             Dim oCC As CLS_COLLECTION_CONCEPTOS
@@ -693,7 +693,7 @@ Partial Public Class CLS_PM_BAQ
 
     Public Function d_65_OTRAS_DEDUCCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As CLS_PERIODO, _
-                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.d_65_OTRAS_DEDUCCIONES_
+                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.d_65_OTRAS_DEDUCCIONES_
 
         Try
             Dim oCC As CLS_COLLECTION_CONCEPTOS
@@ -719,7 +719,7 @@ Partial Public Class CLS_PM_BAQ
     Public Function d_66_SEGURO_VIVIENDA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                   ByVal mPERIODO As CLS_PERIODO, _
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
-                                  ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.d_66_SEGURO_VIVIENDA_
+                                  ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.d_66_SEGURO_VIVIENDA_
 
 
         Try
@@ -766,7 +766,7 @@ Partial Public Class CLS_PM_BAQ
 
     Public Function d_68_RESPONSABILIDADES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                       ByVal mPERIODO As CLS_PERIODO, _
-                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.d_68_RESPONSABILIDADES_
+                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.d_68_RESPONSABILIDADES_
 
         Try
 

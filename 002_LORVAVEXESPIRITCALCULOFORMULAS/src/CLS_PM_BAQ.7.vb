@@ -8,7 +8,7 @@ Partial Public Class CLS_PM_BAQ
 #Region "DEDUCCIONES gobierno"
     Function d_84_DUPLICADO_GAFETE_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                ByVal mPERIODO As CLS_PERIODO,
-                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.d_84_DUPLICADO_GAFETE_
+                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.d_84_DUPLICADO_GAFETE_
         Try
             With mCONCEPTOS
                 ' Only a captured amount is used. When concept 84 is not captured, its total is
@@ -26,7 +26,7 @@ Partial Public Class CLS_PM_BAQ
     End Function
     Function d_85_ReposicionTarjetaVales_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                ByVal mPERIODO As CLS_PERIODO,
-                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.d_85_ReposicionTarjetaVales_
+                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.d_85_ReposicionTarjetaVales_
         Try
             With mCONCEPTOS
                 ' Only a captured amount is used. When concept 85 is not captured, its total is
@@ -42,7 +42,7 @@ Partial Public Class CLS_PM_BAQ
     End Function
     Function d_86_ReposicionTarjetaNomina_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                ByVal mPERIODO As CLS_PERIODO,
-                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.d_86_ReposicionTarjetaNomina_
+                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.d_86_ReposicionTarjetaNomina_
         Try
             With mCONCEPTOS
                 ' Only a captured amount is used. When concept 86 is not captured, its total is
@@ -58,7 +58,7 @@ Partial Public Class CLS_PM_BAQ
     End Function
     Function d_51x_REGLAMENTO_86_PTU_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                       ByVal mPERIODO As CLS_PERIODO,
-                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.d_51x_REGLAMENTO_86_PTU_
+                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.d_51x_REGLAMENTO_86_PTU_
         Dim Impuesto86 As CLS_IMPUESTOS = New CLS_IMPUESTOS
         Dim Impuesto113 As CLS_IMPUESTOS = New CLS_IMPUESTOS
         Dim Impuesto113B As CLS_IMPUESTOS = New CLS_IMPUESTOS
@@ -176,7 +176,7 @@ Termina:
     Function d_51xx_REGLAMENTO_79_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                    ByVal mPERIODO As CLS_PERIODO,
                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
-                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION) Implements I_FORMULARIO.d_51xx_REGLAMENTO_79_
+                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION) 'Implements I_FORMULARIO.d_51xx_REGLAMENTO_79_
 
         Try
 
@@ -226,7 +226,7 @@ Termina:
 
     Function c_DAGU_DIAS_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                    ByVal mPERIODO As CLS_PERIODO,
-                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DAGU_DIAS_AGUINALDO_
+                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DAGU_DIAS_AGUINALDO_
         Try
             With mCONCEPTOS
                 ' Only a captured value is copied. When DAGU is not captured, its total is left
@@ -241,7 +241,7 @@ Termina:
     End Function
     Function c_DPTU_DIAS_PTU_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                     ByVal mPERIODO As CLS_PERIODO,
-                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DPTU_DIAS_PTU_
+                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DPTU_DIAS_PTU_
         Try
             With mCONCEPTOS
                 ' Only a captured value is copied. When DPTU is not captured, its total is left
@@ -257,7 +257,7 @@ Termina:
 
     Public Overridable Function c_DIASF_DiasFaltaInjustificada(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                        ByVal mPERIODO As CLS_PERIODO,
-                                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASF_DiasFaltaInjustificada
+                                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASF_DiasFaltaInjustificada
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -324,7 +324,7 @@ Termina:
     End Function
     Public Overridable Function c_DPXP_DiasPermisoPaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                            ByVal mPERIODO As CLS_PERIODO,
-                                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DPXP_DiasPermisoPaternidad
+                                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DPXP_DiasPermisoPaternidad
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -373,7 +373,7 @@ Termina:
     End Function
     Public Overridable Function c_DINCAP_DiasIncapacidadEG(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                           ByVal mPERIODO As CLS_PERIODO,
-                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DINCAP_DiasIncapacidadEG
+                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DINCAP_DiasIncapacidadEG
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -439,7 +439,7 @@ Termina:
     End Function
     Public Overridable Function c_DIASM_DiasIncapacidadMaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                    ByVal mPERIODO As CLS_PERIODO,
-                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASM_DiasIncapacidadMaternidad
+                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASM_DiasIncapacidadMaternidad
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -497,7 +497,7 @@ Termina:
     End Function
     Public Overridable Function c_DIAST_DiasIncapacidadRT(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                  ByVal mPERIODO As CLS_PERIODO,
-                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIAST_DiasIncapacidadRT
+                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIAST_DiasIncapacidadRT
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -557,7 +557,7 @@ Termina:
 
     Public Overridable Function c_DIASO_DiasPermisoSolidario(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                ByVal mPERIODO As CLS_PERIODO,
-                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASO_DiasPermisoSolidario
+                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASO_DiasPermisoSolidario
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -612,7 +612,7 @@ Termina:
     End Function
     Public Overridable Function c_DIASP_DiasPermisoSinSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                            ByVal mPERIODO As CLS_PERIODO,
-                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASP_DiasPermisoSinSueldo
+                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASP_DiasPermisoSinSueldo
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -665,7 +665,7 @@ Termina:
     End Function
     Public Overridable Function c_DIASR_DiasRetardo(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                           ByVal mPERIODO As CLS_PERIODO,
-                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASR_DiasRetardo
+                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASR_DiasRetardo
         Try
             With mTRABAJADOR
                 With mCONCEPTOS

@@ -13,7 +13,7 @@ Partial Public Class CLS_PM_BAQ
                                ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION, _
-                               ByVal modo As String) As Object Implements I_FORMULARIO.p_01_Sueldo
+                               ByVal modo As String) As Object 'Implements I_FORMULARIO.p_01_Sueldo
         ' Returns Nothing on every path; the results are written into the concept entries. On an
         ' error a modal message box is shown, and the entries keep whatever was assigned before
         ' the failure.
@@ -72,7 +72,7 @@ Partial Public Class CLS_PM_BAQ
                                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_01B_HonorariosAsimilables
+                                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_01B_HonorariosAsimilables
 
 
         Try
@@ -104,7 +104,7 @@ Partial Public Class CLS_PM_BAQ
                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02_SeptimoDia
+                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02_SeptimoDia
 
         '*****************************************************************************************
         ' --- p_02 Septimo dia que se capturo manualmente
@@ -154,7 +154,7 @@ Partial Public Class CLS_PM_BAQ
                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02A_FaltaInjust
+                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02A_FaltaInjust
 
         '---faltas
 
@@ -194,7 +194,7 @@ Partial Public Class CLS_PM_BAQ
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02B_IncapEG
+                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02B_IncapEG
 
         '---enfermedad general
 
@@ -231,7 +231,7 @@ Partial Public Class CLS_PM_BAQ
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02C_IncapMaternidad
+                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02C_IncapMaternidad
 
         '---maternidad
 
@@ -267,7 +267,7 @@ Partial Public Class CLS_PM_BAQ
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02D_IncapRT
+                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02D_IncapRT
 
         '---riesgo de trabajo
 
@@ -303,7 +303,7 @@ Partial Public Class CLS_PM_BAQ
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02E_PermisoSolidario
+                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02E_PermisoSolidario
 
         '---permiso solidario
 
@@ -339,7 +339,7 @@ Partial Public Class CLS_PM_BAQ
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02F_PermisoSSueldo
+                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02F_PermisoSSueldo
 
         '---permiso sin sueldo
 
@@ -375,7 +375,7 @@ Partial Public Class CLS_PM_BAQ
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02G_Retardos
+                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02G_Retardos
 
         '---retardos
 
@@ -412,7 +412,7 @@ Partial Public Class CLS_PM_BAQ
                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                      ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02H_Suspendido
+                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02H_Suspendido
         '---S Suspendido
         Try
             With mCONCEPTOS("02H")
@@ -447,7 +447,7 @@ Partial Public Class CLS_PM_BAQ
                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                 ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02I_PermisoCSueldo
+                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02I_PermisoCSueldo
 
         '---permiso con sueldo
 
@@ -483,7 +483,7 @@ Partial Public Class CLS_PM_BAQ
                                                                                ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                                                ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                                                ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                                               ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02P_PermisoPaternidad
+                                                                               ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02P_PermisoPaternidad
         '---permiso de paternidad
 
         Try
@@ -517,7 +517,7 @@ Partial Public Class CLS_PM_BAQ
                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_03_Comisiones
+                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_03_Comisiones
 
         Try
             ' comision: la funcion COM-VAR acaba de sumar estos datos aqui
@@ -545,7 +545,7 @@ Partial Public Class CLS_PM_BAQ
                                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                        ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                        ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                       ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_04_CuartosExtras
+                                       ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_04_CuartosExtras
         Try
             Dim CC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim TR As CLS_TRABAJADORc = mTRABAJADOR
@@ -609,8 +609,8 @@ Partial Public Class CLS_PM_BAQ
                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object _
-                                        Implements I_FORMULARIO.p_05_DiasPendientes
+                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object
+                                        'Implements I_FORMULARIO.p_05_DiasPendientes
         Try
             With mCONCEPTOS
                 'p_05
@@ -677,8 +677,8 @@ Partial Public Class CLS_PM_BAQ
                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                            ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                            ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                           ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object _
-                                           Implements I_FORMULARIO.p_06_RembolsoInfonavit
+                                           ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object
+                                           'Implements I_FORMULARIO.p_06_RembolsoInfonavit
         Try
             With mCONCEPTOS
                 'p_06 APROVECHAMIENTO DE REINTRO DE INFONAVIT

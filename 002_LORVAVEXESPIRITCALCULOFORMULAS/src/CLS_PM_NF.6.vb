@@ -28,7 +28,7 @@ Partial Public Class CLS_PM_NF
             Dim Conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim Periodo As CLS_PERIODO = mPERIODO
             Dim Trb As CLS_TRABAJADORc = mTRABAJADOR
-            Dim Manuales As CLS_COLLECTION_CONCEPTOS = mANUALES
+            'Dim Manuales As CLS_COLLECTION_CONCEPTOS = mANUALES
 
             Dim ValorUMA As Double
             ValorUMA = IIf(Conceptos("52").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
@@ -298,7 +298,7 @@ Partial Public Class CLS_PM_NF
         Dim Concepto As CLS_CONCEPTO
         Dim Valor As Double
         Dim Periodo As CLS_PERIODO = mPERIODO
-        Dim Manuales As CLS_COLLECTION_CONCEPTOS = mANUALES
+        'Dim Manuales As CLS_COLLECTION_CONCEPTOS = mANUALES
         Dim Trb As CLS_TRABAJADORc = mTRABAJADOR
 
         Dim InfSBC As Double
@@ -441,7 +441,7 @@ Partial Public Class CLS_PM_NF
             Dim Conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim Periodo As CLS_PERIODO = mPERIODO
             Dim Trb As CLS_TRABAJADORc = mTRABAJADOR
-            Dim Manuales As CLS_COLLECTION_CONCEPTOS = mANUALES
+            'Dim Manuales As CLS_COLLECTION_CONCEPTOS = mANUALES
             Dim Valor As Double
 
             If Conceptos("58").Capturado Then
@@ -606,7 +606,7 @@ Partial Public Class CLS_PM_NF
             Dim Trabajador As CLS_TRABAJADORc = mTRABAJADOR
             Dim Periodo As CLS_PERIODO = mPERIODO
             Dim Conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim Manuales As CLS_COLLECTION_CONCEPTOS = mANUALES
+            'Dim Manuales As CLS_COLLECTION_CONCEPTOS = mANUALES
             Dim Dias As Double
 
             ' The policy is charged only when concept 56 already has a nonzero total, so 56

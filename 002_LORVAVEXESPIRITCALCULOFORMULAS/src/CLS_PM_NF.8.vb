@@ -11,11 +11,11 @@ Imports System.Runtime.InteropServices.Marshal
 
 Partial Public Class CLS_PM_NF : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS.I_FORMULARIO
 
-    Public Overridable Function c_DIASS_DiasSuspendido(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Overridable Function c_DIASS_DiasSuspendido(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             Dim CTRAB As CALCULO.CLS_TRABAJADORc = mTRABAJADOR
-            Dim ccNOM As CALCULO.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim PERIODO As CALCULO.CLS_PERIODO = mPERIODO
+            Dim ccNOM As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
+            Dim PERIODO As CLS_PERIODO = mPERIODO
             Dim dias As Integer = 0
             ' A captured value always wins over the computed count. The result goes into the
             ' concept collection, and the function's own return value is never set.
@@ -67,11 +67,11 @@ Partial Public Class CLS_PM_NF : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS.I_
             MessageBox.Show("c_DIASS_DiasSuspendido : " & ex.Message)
         End Try
     End Function
-    Public Overridable Function c_DAUS_DiasDeAusentismos(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Overridable Function c_DAUS_DiasDeAusentismos(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             Dim CTRAB As CALCULO.CLS_TRABAJADORc = mTRABAJADOR
-            Dim ccNOM As CALCULO.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim PERIODO As CALCULO.CLS_PERIODO = mPERIODO
+            Dim ccNOM As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
+            Dim PERIODO As CLS_PERIODO = mPERIODO
 
             Dim dias As Integer = 0
             If gPARAMS02.PagoVigencia = "NO" Then
@@ -94,11 +94,11 @@ Partial Public Class CLS_PM_NF : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS.I_
             MessageBox.Show("c_DAUS_DiasDeAusentismos : " & ex.Message)
         End Try
     End Function
-    Public Function c_DPE_DiasPermisoEspecial(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CALCULO.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CALCULO.CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CALCULO.CLS_TIEMPoEXTRA_COLLECTION) As Object
+    Public Function c_DPE_DiasPermisoEspecial(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CALCULO.CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CALCULO.CLS_TIEMPoEXTRA_COLLECTION) As Object
         Try
             Dim CTRAB As CALCULO.CLS_TRABAJADORc = mTRABAJADOR
-            Dim ccNOM As CALCULO.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim PERIODO As CALCULO.CLS_PERIODO = mPERIODO
+            Dim ccNOM As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
+            Dim PERIODO As CLS_PERIODO = mPERIODO
             Dim dtAUSENTISMOS As DataTable
             Dim filtro As String
             Dim rows() As DataRow
@@ -126,11 +126,11 @@ Partial Public Class CLS_PM_NF : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS.I_
         End Try
     End Function
 
-    Public Overridable Function c_DIASC_DiasPermisoConSueldo(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Overridable Function c_DIASC_DiasPermisoConSueldo(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             Dim CTRAB As CALCULO.CLS_TRABAJADORc = mTRABAJADOR
-            Dim ccNOM As CALCULO.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim PERIODO As CALCULO.CLS_PERIODO = mPERIODO
+            Dim ccNOM As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
+            Dim PERIODO As CLS_PERIODO = mPERIODO
             Dim dias As Integer = 0
 
             ' Unlike DIASS, only Total is set here. Cap1 keeps its captured or earlier value.
@@ -166,11 +166,11 @@ Partial Public Class CLS_PM_NF : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS.I_
             MessageBox.Show("c_DIASC_DiasPermisoConSueldo : " & ex.Message)
         End Try
     End Function
-    Public Overridable Function c_DDESC_DiasDeDescanso(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Overridable Function c_DDESC_DiasDeDescanso(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             Dim CTRAB As CALCULO.CLS_TRABAJADORc = mTRABAJADOR
-            Dim ccNOM As CALCULO.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim PERIODO As CALCULO.CLS_PERIODO = mPERIODO
+            Dim ccNOM As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
+            Dim PERIODO As CLS_PERIODO = mPERIODO
             Dim dias As Integer = 0
 
             If ccNOM("DDESC").Capturado Then
@@ -205,11 +205,11 @@ Partial Public Class CLS_PM_NF : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS.I_
             MessageBox.Show("c_DDESC_DiasDeDescanso : " & ex.Message)
         End Try
     End Function
-    Public Overridable Function c_DIASX_DiasDescansoXVacaciones(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Overridable Function c_DIASX_DiasDescansoXVacaciones(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             Dim CTRAB As CALCULO.CLS_TRABAJADORc = mTRABAJADOR
-            Dim ccNOM As CALCULO.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim PERIODO As CALCULO.CLS_PERIODO = mPERIODO
+            Dim ccNOM As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
+            Dim PERIODO As CLS_PERIODO = mPERIODO
             Dim dias As Integer = 0
 
             If ccNOM("DIASX").Capturado Then
@@ -244,11 +244,11 @@ Partial Public Class CLS_PM_NF : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS.I_
             MessageBox.Show("c_DIASX_DiasDescansoXVacaciones : " & ex.Message)
         End Try
     End Function
-    Public Overridable Function c_DVAC_DiasDeVacaciones(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Overridable Function c_DVAC_DiasDeVacaciones(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             Dim CTRAB As CALCULO.CLS_TRABAJADORc = mTRABAJADOR
-            Dim ccNOM As CALCULO.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim PERIODO As CALCULO.CLS_PERIODO = mPERIODO
+            Dim ccNOM As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
+            Dim PERIODO As CLS_PERIODO = mPERIODO
             Dim filtro As String
             Dim rows() As DataRow
             Dim dias As Integer = 0
@@ -285,11 +285,11 @@ Partial Public Class CLS_PM_NF : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS.I_
             MessageBox.Show("c_DVAC_DiasDeVacaciones : " & ex.Message)
         End Try
     End Function
-    Public Overridable Function c_DVAA_DiasDeVacAnticipadas(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Overridable Function c_DVAA_DiasDeVacAnticipadas(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             Dim CTRAB As CALCULO.CLS_TRABAJADORc = mTRABAJADOR
-            Dim ccNOM As CALCULO.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim PERIODO As CALCULO.CLS_PERIODO = mPERIODO
+            Dim ccNOM As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
+            Dim PERIODO As CLS_PERIODO = mPERIODO
             Dim filtro As String
             Dim rows() As DataRow
             Dim dias As Integer = 0
@@ -327,10 +327,10 @@ Partial Public Class CLS_PM_NF : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS.I_
         End Try
     End Function
 
-    Public Function c_DVIG_DiasTrabajados(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Function c_DVIG_DiasTrabajados(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim CTRAB As CALCULO.CLS_TRABAJADORc
-        Dim PERIODO As CALCULO.CLS_PERIODO
-        Dim ccNOM As CALCULO.CLS_COLLECTION_CONCEPTOS
+        Dim PERIODO As CLS_PERIODO
+        Dim ccNOM As CLS_COLLECTION_CONCEPTOS
         Dim diasAusent As Double = 0
         Dim diasAusentNo As Double = 0
 
@@ -385,10 +385,10 @@ Partial Public Class CLS_PM_NF : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS.I_
     ''' SEPD is itself derived from DNOM or DVIG, so the SEPD value read in this method is whatever
     ''' SEPD holds when it runs. Changing the order of DNOM and SEPD changes the pay days.
     ''' </summary>
-    Public Function c_DNOM_DiasDeNomina(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Function c_DNOM_DiasDeNomina(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim CTRAB As CALCULO.CLS_TRABAJADORc
-        Dim PERIODO As CALCULO.CLS_PERIODO
-        Dim ccNOM As CALCULO.CLS_COLLECTION_CONCEPTOS
+        Dim PERIODO As CLS_PERIODO
+        Dim ccNOM As CLS_COLLECTION_CONCEPTOS
         Dim diasAusent As Double = 0
         Dim diasAusentNo As Double = 0
         Dim Dias As Double = 0
@@ -460,10 +460,10 @@ Partial Public Class CLS_PM_NF : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS.I_
             MessageBox.Show("c_DNOM_DiasDeNomina(" & CTRAB.Clave.Trim & "): " & ex.Message)
         End Try
     End Function
-    Public Function c_SEPD_SeptimoDia(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Function c_SEPD_SeptimoDia(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim CTRAB As CALCULO.CLS_TRABAJADORc
-        Dim PERIODO As CALCULO.CLS_PERIODO
-        Dim ccNOM As CALCULO.CLS_COLLECTION_CONCEPTOS
+        Dim PERIODO As CLS_PERIODO
+        Dim ccNOM As CLS_COLLECTION_CONCEPTOS
         Dim Total
         Dim dias As Integer = 0
 
@@ -502,12 +502,12 @@ Partial Public Class CLS_PM_NF : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS.I_
 
         End Try
     End Function
-    Public Function c_SEPVA_SepDiaVacAnticipadas(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Function c_SEPVA_SepDiaVacAnticipadas(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim CTRAB As CALCULO.CLS_TRABAJADORc
         Try
             CTRAB = mTRABAJADOR
-            Dim PERIODO As CALCULO.CLS_PERIODO = mPERIODO
-            Dim ccNOM As CALCULO.CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
+            Dim PERIODO As CLS_PERIODO = mPERIODO
+            Dim ccNOM As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
             If ccNOM("SEPVA").Capturado Then
                 ccNOM("SEPVA").Total = ccNOM("SEPVA").Cap1
@@ -521,11 +521,11 @@ Partial Public Class CLS_PM_NF : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS.I_
 
         End Try
     End Function
-    Public Function c_49_PREVISION_SOCIAL_(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Function c_49_PREVISION_SOCIAL_(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim CTRAB As CALCULO.CLS_TRABAJADORc
-        Dim PERIODO As CALCULO.CLS_PERIODO
-        Dim ccNOM As CALCULO.CLS_COLLECTION_CONCEPTOS
-        Dim oC As CALCULO.CLS_CONCEPTO
+        Dim PERIODO As CLS_PERIODO
+        Dim ccNOM As CLS_COLLECTION_CONCEPTOS
+        Dim oC As CLS_CONCEPTO
         Dim lC As String
         Try
             CTRAB = mTRABAJADOR
@@ -550,11 +550,11 @@ Partial Public Class CLS_PM_NF : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS.I_
             MessageBox.Show("c_49_PREVISION_SOCIAL_ : " & ex.Message)
         End Try
     End Function
-    Public Function c_EXEN_EXENTOS_NOMINA_(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Function c_EXEN_EXENTOS_NOMINA_(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim CTRAB As CALCULO.CLS_TRABAJADORc
-        Dim PERIODO As CALCULO.CLS_PERIODO
-        Dim ccNOM As CALCULO.CLS_COLLECTION_CONCEPTOS
-        Dim oC As CALCULO.CLS_CONCEPTO
+        Dim PERIODO As CLS_PERIODO
+        Dim ccNOM As CLS_COLLECTION_CONCEPTOS
+        Dim oC As CLS_CONCEPTO
         Dim Total As Double
 
         Try
@@ -572,9 +572,9 @@ Partial Public Class CLS_PM_NF : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS.I_
             MessageBox.Show("c_EXEN_EXENTOS_NOMINA_ : " & ex.Message)
         End Try
     End Function
-    Public Function c_EXEN_DEDUCIBLE_(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Function c_EXEN_DEDUCIBLE_(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
-            Dim ccNOM As CALCULO.CLS_COLLECTION_CONCEPTOS
+            Dim ccNOM As CLS_COLLECTION_CONCEPTOS
             Dim Factor As Double
             Dim EXEN_DEDUCIBLE As Double
             Dim EXEN_NO_DEDUCIBLE As Double
@@ -595,7 +595,7 @@ Partial Public Class CLS_PM_NF : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS.I_
             MessageBox.Show("c_EXEN_DEDUCIBLE_ : " & ex.Message)
         End Try
     End Function
-    Public Function c_PGR1_PERCEPCION_GRAVADA_(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.CLS_COLLECTION_CONCEPTOS) As Object
+    Public Function c_PGR1_PERCEPCION_GRAVADA_(ByVal mTRABAJADOR As CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             ' Errors raised in GENERA_PERCEPCION_GRAVADA_ are shown under this method's name.
             GENERA_PERCEPCION_GRAVADA_(mTRABAJADOR, mPERIODO, mCONCEPTOS)

@@ -32,29 +32,29 @@ Partial Public Class CLS_PM_NF
                 Dim intOperador As Integer
 
                 With c
-                    If mCONCEPTOS.getItem("01").Capturado Then
-                        If mCONCEPTOS.getItem("01").Cap1 <> 0.0 Then
-                            mCONCEPTOS.getItem("DNOM").Total = mCONCEPTOS.getItem("01").Cap1
+                    If mCONCEPTOS.Item("01").Capturado Then
+                        If mCONCEPTOS.Item("01").Cap1 <> 0.0 Then
+                            mCONCEPTOS.Item("DNOM").Total = mCONCEPTOS.Item("01").Cap1
                             ' DNOM is overwritten here, while the seventh-day concept adds its
                             ' days to DNOM with +=. This concept must therefore run before
                             ' p_02_SeptimoDia, or those seventh-day days are lost.
-                            mCONCEPTOS.getItem("01").Total = c.SueldoDiario * mCONCEPTOS.getItem("01").Cap1
-                        ElseIf mCONCEPTOS.getItem("01").Cap2 <> 0.0 Then
-                            mCONCEPTOS.getItem("01").Total = mCONCEPTOS.getItem("01").Cap2
+                            mCONCEPTOS.Item("01").Total = c.SueldoDiario * mCONCEPTOS.Item("01").Cap1
+                        ElseIf mCONCEPTOS.Item("01").Cap2 <> 0.0 Then
+                            mCONCEPTOS.Item("01").Total = mCONCEPTOS.Item("01").Cap2
 
                         Else
-                            mCONCEPTOS.getItem("01").Total = 0.0
+                            mCONCEPTOS.Item("01").Total = 0.0
                         End If
                     Else
 
                         ' Both settings currently load the same day count from DVIG.
                         If gPARAMS02.PagoVigencia = "NO" Then
                             'Se debe pagar en proporcion dependiendo de la vigencia
-                            mCONCEPTOS.getItem("01").Cap1 = mCONCEPTOS.getItem("DVIG").Total
+                            mCONCEPTOS.Item("01").Cap1 = mCONCEPTOS.Item("DVIG").Total
                         Else
                             ' se paga lo completo el sueldo del periodo
                             ' esta instruccion sustituye la información existente mandándole el total de pago del sueldo clave 01
-                            mCONCEPTOS.getItem("01").Cap1 = mCONCEPTOS.getItem("DVIG").Total
+                            mCONCEPTOS.Item("01").Cap1 = mCONCEPTOS.Item("DVIG").Total
 
                         End If
 
@@ -68,19 +68,19 @@ Partial Public Class CLS_PM_NF
                             c.MovimientoEnPeriodoActualVigenciasSueldoDiario(c, mPERIODO.TipoNomina.ToString().Trim())
                             ' Total takes vig_sueldo_diario as it stands, with no multiplication
                             ' by Cap1, unlike the branch below.
-                            mCONCEPTOS.getItem("01").Total = c.vig_sueldo_diario
+                            mCONCEPTOS.Item("01").Total = c.vig_sueldo_diario
 
                         Else
                             ' Uncaptured salary is the DVIG days copied into Cap1 times the daily
                             ' salary.
-                            mCONCEPTOS.getItem("01").Total = (c.SueldoDiario * mCONCEPTOS.getItem("01").Cap1)
+                            mCONCEPTOS.Item("01").Total = (c.SueldoDiario * mCONCEPTOS.Item("01").Cap1)
                         End If
 
                     End If
 
                     ' Salary is fully taxable.
-                    mCONCEPTOS.getItem("01").Exento = 0.0
-                    mCONCEPTOS.getItem("01").Gravado = mCONCEPTOS.getItem("01").Total - mCONCEPTOS.getItem("01").Exento
+                    mCONCEPTOS.Item("01").Exento = 0.0
+                    mCONCEPTOS.Item("01").Gravado = mCONCEPTOS.Item("01").Total - mCONCEPTOS.Item("01").Exento
                 End With
             End With
         Catch ex As Exception
@@ -102,15 +102,15 @@ Partial Public Class CLS_PM_NF
         Try
 
             With mCONCEPTOS
-                If .getItem("01B").Capturado Then
-                    .getItem("01B").Total = .getItem("01B").Cap1
+                If .Item("01B").Capturado Then
+                    .Item("01B").Total = .Item("01B").Cap1
                 End If
                 ' PGR1 is accumulated rather than assigned, so running this formula twice in one
                 ' calculation counts the fee twice. The add also happens when 01B is not captured,
                 ' using whatever Total already holds.
-                .getItem("PGR1").Total += .getItem("01B").Total
-                .getItem("01B").Exento = 0.0
-                .getItem("01B").Gravado = .getItem("01B").Total - .getItem("01B").Exento
+                .Item("PGR1").Total += .Item("01B").Total
+                .Item("01B").Exento = 0.0
+                .Item("01B").Gravado = .Item("01B").Total - .Item("01B").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_01B_HonorariosAsimilables : " & ex.Message)
@@ -128,12 +128,12 @@ Partial Public Class CLS_PM_NF
 
         Try
 
-            With mCONCEPTOS.getItem("02")
+            With mCONCEPTOS.Item("02")
                 If .Capturado Then
                     If .Cap1 <> 0.0 Then
                         .Total = (.Cap1 * mTRABAJADOR.SueldoDiario)
-                        mCONCEPTOS.getItem("DNOM").Total += .Cap1
-                        mCONCEPTOS.getItem("SEPD").Total = .Cap1
+                        mCONCEPTOS.Item("DNOM").Total += .Cap1
+                        mCONCEPTOS.Item("SEPD").Total = .Cap1
                     ElseIf .Cap2 <> 0.0 Then
                         .Total = .Cap2
                     Else
@@ -145,17 +145,17 @@ Partial Public Class CLS_PM_NF
                     ' from SEPD.Total.
                     If gPARAMS02.PagoVigencia = "NO" Then
                         'Si el sistema solo calcula el pago proporcional de los dias laborados en vigencia se  aplica el calculo automatico
-                        .Cap1 = mCONCEPTOS.getItem("SEPD").Cap1
+                        .Cap1 = mCONCEPTOS.Item("SEPD").Cap1
 
                     Else
                         ' si el  sistema calcula la vigencia completa (con la excepcion de las bajas que tienen salida el periodo actual)
-                        .Cap1 = mCONCEPTOS.getItem("SEPD").Total
+                        .Cap1 = mCONCEPTOS.Item("SEPD").Total
                     End If
 
                     .Total = (.Cap1 * mTRABAJADOR.SueldoDiario)
                 End If
-                mCONCEPTOS.getItem("02").Exento = 0.0
-                mCONCEPTOS.getItem("02").Gravado = mCONCEPTOS.getItem("02").Total - mCONCEPTOS.getItem("02").Exento
+                mCONCEPTOS.Item("02").Exento = 0.0
+                mCONCEPTOS.Item("02").Gravado = mCONCEPTOS.Item("02").Total - mCONCEPTOS.Item("02").Exento
             End With
 
         Catch ex As Exception
@@ -176,10 +176,10 @@ Partial Public Class CLS_PM_NF
 
         Try
 
-            With mCONCEPTOS.getItem("02A")
+            With mCONCEPTOS.Item("02A")
                 If .Capturado Then
                     If .Cap1 <> 0.0 Then
-                        mCONCEPTOS.getItem("DIASF").Total = .Cap1
+                        mCONCEPTOS.Item("DIASF").Total = .Cap1
                         .Total = (.Cap1 * mTRABAJADOR.SueldoDiario) * -1
                     ElseIf .Cap2 <> 0.0 Then
                         .Total = .Cap2
@@ -192,8 +192,8 @@ Partial Public Class CLS_PM_NF
                     ' end as -600.
                     If .Total > 0.0 Then .Total = (.Total * -1)
                 Else
-                    .Cap1 = mCONCEPTOS.getItem("DIASF").Total
-                    .Total = (mCONCEPTOS.getItem("DIASF").Total * mTRABAJADOR.SueldoDiario) * -1
+                    .Cap1 = mCONCEPTOS.Item("DIASF").Total
+                    .Total = (mCONCEPTOS.Item("DIASF").Total * mTRABAJADOR.SueldoDiario) * -1
                 End If
 
                 .Exento = 0.0
@@ -216,10 +216,10 @@ Partial Public Class CLS_PM_NF
 
         Try
 
-            With mCONCEPTOS.getItem("02B")
+            With mCONCEPTOS.Item("02B")
                 If .Capturado Then
                     If .Cap1 <> 0.0 Then
-                        mCONCEPTOS.getItem("DINCAP").Total = .Cap1
+                        mCONCEPTOS.Item("DINCAP").Total = .Cap1
                         .Total = (.Cap1 * mTRABAJADOR.SueldoDiario) * -1
                     ElseIf .Cap2 <> 0.0 Then
                         .Total = .Cap2
@@ -228,8 +228,8 @@ Partial Public Class CLS_PM_NF
                     End If
                     If .Total > 0.0 Then .Total = (.Total * -1)
                 Else
-                    .Cap1 = mCONCEPTOS.getItem("DINCAP").Total
-                    .Total = (mCONCEPTOS.getItem("DINCAP").Total * mTRABAJADOR.SueldoDiario) * -1
+                    .Cap1 = mCONCEPTOS.Item("DINCAP").Total
+                    .Total = (mCONCEPTOS.Item("DINCAP").Total * mTRABAJADOR.SueldoDiario) * -1
                 End If
                 .Exento = 0.0
                 .Gravado = .Total - .Exento
@@ -251,10 +251,10 @@ Partial Public Class CLS_PM_NF
 
         Try
 
-            With mCONCEPTOS.getItem("02C")
+            With mCONCEPTOS.Item("02C")
                 If .Capturado Then
                     If .Cap1 <> 0.0 Then
-                        mCONCEPTOS.getItem("DIASM").Total = .Cap1
+                        mCONCEPTOS.Item("DIASM").Total = .Cap1
                         .Total = (.Cap1 * mTRABAJADOR.SueldoDiario) * -1
                     ElseIf .Cap2 <> 0.0 Then
                         .Total = .Cap2
@@ -263,8 +263,8 @@ Partial Public Class CLS_PM_NF
                     End If
                     If .Total > 0.0 Then .Total = (.Total * -1)
                 Else
-                    .Cap1 = mCONCEPTOS.getItem("DIASM").Total
-                    .Total = (mCONCEPTOS.getItem("DIASM").Total * mTRABAJADOR.SueldoDiario) * -1
+                    .Cap1 = mCONCEPTOS.Item("DIASM").Total
+                    .Total = (mCONCEPTOS.Item("DIASM").Total * mTRABAJADOR.SueldoDiario) * -1
                 End If
                 .Exento = 0.0
                 .Gravado = .Total - .Exento
@@ -286,10 +286,10 @@ Partial Public Class CLS_PM_NF
 
         Try
 
-            With mCONCEPTOS.getItem("02D")
+            With mCONCEPTOS.Item("02D")
                 If .Capturado Then
                     If .Cap1 <> 0.0 Then
-                        mCONCEPTOS.getItem("DIAST").Total = .Cap1
+                        mCONCEPTOS.Item("DIAST").Total = .Cap1
                         .Total = (.Cap1 * mTRABAJADOR.SueldoDiario) * -1
                     ElseIf .Cap2 <> 0.0 Then
                         .Total = .Cap2
@@ -298,8 +298,8 @@ Partial Public Class CLS_PM_NF
                     End If
                     If .Total > 0.0 Then .Total = (.Total * -1)
                 Else
-                    .Cap1 = mCONCEPTOS.getItem("DIAST").Total
-                    .Total = (mCONCEPTOS.getItem("DIAST").Total * mTRABAJADOR.SueldoDiario) * -1
+                    .Cap1 = mCONCEPTOS.Item("DIAST").Total
+                    .Total = (mCONCEPTOS.Item("DIAST").Total * mTRABAJADOR.SueldoDiario) * -1
                 End If
                 .Exento = 0.0
                 .Gravado = .Total - .Exento
@@ -321,10 +321,10 @@ Partial Public Class CLS_PM_NF
 
         Try
 
-            With mCONCEPTOS.getItem("02E")
+            With mCONCEPTOS.Item("02E")
                 If .Capturado Then
                     If .Cap1 <> 0.0 Then
-                        mCONCEPTOS.getItem("DIASO").Total = .Cap1
+                        mCONCEPTOS.Item("DIASO").Total = .Cap1
                         .Total = (.Cap1 * mTRABAJADOR.SueldoDiario) * -1
                     ElseIf .Cap2 <> 0.0 Then
                         .Total = .Cap2
@@ -333,8 +333,8 @@ Partial Public Class CLS_PM_NF
                     End If
                     If .Total > 0.0 Then .Total = (.Total * -1)
                 Else
-                    .Cap1 = mCONCEPTOS.getItem("DIASO").Total
-                    .Total = (mCONCEPTOS.getItem("DIASO").Total * mTRABAJADOR.SueldoDiario) * -1
+                    .Cap1 = mCONCEPTOS.Item("DIASO").Total
+                    .Total = (mCONCEPTOS.Item("DIASO").Total * mTRABAJADOR.SueldoDiario) * -1
                 End If
                 .Exento = 0.0
                 .Gravado = .Total - .Exento
@@ -356,10 +356,10 @@ Partial Public Class CLS_PM_NF
 
         Try
 
-            With mCONCEPTOS.getItem("02F")
+            With mCONCEPTOS.Item("02F")
                 If .Capturado Then
                     If .Cap1 <> 0.0 Then
-                        mCONCEPTOS.getItem("DIASP").Total = .Cap1
+                        mCONCEPTOS.Item("DIASP").Total = .Cap1
                         .Total = (.Cap1 * mTRABAJADOR.SueldoDiario) * -1
                     ElseIf .Cap2 <> 0.0 Then
                         .Total = .Cap2
@@ -368,8 +368,8 @@ Partial Public Class CLS_PM_NF
                     End If
                     If .Total > 0.0 Then .Total = (.Total * -1)
                 Else
-                    .Cap1 = mCONCEPTOS.getItem("DIASP").Total
-                    .Total = (mCONCEPTOS.getItem("DIASP").Total * mTRABAJADOR.SueldoDiario) * -1
+                    .Cap1 = mCONCEPTOS.Item("DIASP").Total
+                    .Total = (mCONCEPTOS.Item("DIASP").Total * mTRABAJADOR.SueldoDiario) * -1
                 End If
                 .Exento = 0.0
                 .Gravado = .Total - .Exento
@@ -391,10 +391,10 @@ Partial Public Class CLS_PM_NF
 
         Try
 
-            With mCONCEPTOS.getItem("02G")
+            With mCONCEPTOS.Item("02G")
                 If .Capturado Then
                     If .Cap1 <> 0.0 Then
-                        mCONCEPTOS.getItem("DIASR").Total = .Cap1
+                        mCONCEPTOS.Item("DIASR").Total = .Cap1
                         .Total = (.Cap1 * mTRABAJADOR.SueldoDiario) * -1
                     ElseIf .Cap2 <> 0.0 Then
                         .Total = .Cap2
@@ -403,8 +403,8 @@ Partial Public Class CLS_PM_NF
                     End If
                     If .Total > 0.0 Then .Total = (.Total * -1)
                 Else
-                    .Cap1 = mCONCEPTOS.getItem("DIASR").Total
-                    .Total = (mCONCEPTOS.getItem("DIASR").Total * mTRABAJADOR.SueldoDiario) * -1
+                    .Cap1 = mCONCEPTOS.Item("DIASR").Total
+                    .Total = (mCONCEPTOS.Item("DIASR").Total * mTRABAJADOR.SueldoDiario) * -1
                 End If
                 .Exento = 0.0
                 .Gravado = .Total - .Exento
@@ -426,10 +426,10 @@ Partial Public Class CLS_PM_NF
 
         Try
 
-            With mCONCEPTOS.getItem("02H")
+            With mCONCEPTOS.Item("02H")
                 If .Capturado Then
                     If .Cap1 <> 0.0 Then
-                        mCONCEPTOS.getItem("DIASS").Total = .Cap1
+                        mCONCEPTOS.Item("DIASS").Total = .Cap1
                         .Total = (.Cap1 * mTRABAJADOR.SueldoDiario) * -1
                     ElseIf .Cap2 <> 0.0 Then
                         .Total = .Cap2
@@ -441,8 +441,8 @@ Partial Public Class CLS_PM_NF
                         .Total = 0.0
                     End If
                 Else
-                    .Cap1 = mCONCEPTOS.getItem("DIASS").Total
-                    .Total = (mCONCEPTOS.getItem("DIASS").Total * mTRABAJADOR.SueldoDiario) * -1
+                    .Cap1 = mCONCEPTOS.Item("DIASS").Total
+                    .Total = (mCONCEPTOS.Item("DIASS").Total * mTRABAJADOR.SueldoDiario) * -1
                 End If
                 .Exento = 0.0
                 .Gravado = .Total - .Exento
@@ -464,10 +464,10 @@ Partial Public Class CLS_PM_NF
 
         Try
 
-            With mCONCEPTOS.getItem("02I")
+            With mCONCEPTOS.Item("02I")
                 If .Capturado Then
                     If .Cap1 <> 0.0 Then
-                        mCONCEPTOS.getItem("DIASC").Total = .Cap1
+                        mCONCEPTOS.Item("DIASC").Total = .Cap1
                         .Total = (.Cap1 * mTRABAJADOR.SueldoDiario) * -1
                     ElseIf .Cap2 <> 0.0 Then
                         .Total = .Cap2
@@ -476,8 +476,8 @@ Partial Public Class CLS_PM_NF
                     End If
                     If .Total > 0.0 Then .Total = (.Total * -1)
                 Else
-                    .Cap1 = mCONCEPTOS.getItem("DIASC").Total
-                    .Total = (mCONCEPTOS.getItem("DIASC").Total * mTRABAJADOR.SueldoDiario)
+                    .Cap1 = mCONCEPTOS.Item("DIASC").Total
+                    .Total = (mCONCEPTOS.Item("DIASC").Total * mTRABAJADOR.SueldoDiario)
                 End If
                 .Exento = 0.0
                 .Gravado = .Total - .Exento
@@ -499,10 +499,10 @@ Partial Public Class CLS_PM_NF
 
         Try
 
-            With mCONCEPTOS.getItem("02P")
+            With mCONCEPTOS.Item("02P")
                 If .Capturado Then
                     If .Cap1 <> 0.0 Then
-                        mCONCEPTOS.getItem("DPXP").Total = .Cap1
+                        mCONCEPTOS.Item("DPXP").Total = .Cap1
                         .Total = (.Cap1 * mTRABAJADOR.SueldoDiario)
                     ElseIf .Cap2 <> 0.0 Then
                         .Total = .Cap2
@@ -510,8 +510,8 @@ Partial Public Class CLS_PM_NF
                         .Total = 0.0
                     End If
                 Else
-                    .Cap1 = mCONCEPTOS.getItem("DPXP").Total
-                    .Total = (mCONCEPTOS.getItem("DPXP").Total * mTRABAJADOR.SueldoDiario)
+                    .Cap1 = mCONCEPTOS.Item("DPXP").Total
+                    .Total = (mCONCEPTOS.Item("DPXP").Total * mTRABAJADOR.SueldoDiario)
                 End If
                 .Exento = 0.0
                 .Gravado = .Total - .Exento
@@ -534,11 +534,11 @@ Partial Public Class CLS_PM_NF
 
         Try
             With mCONCEPTOS
-                If .getItem("03").Capturado Then
-                    .getItem("03").Total = .getItem("03").Cap1
+                If .Item("03").Capturado Then
+                    .Item("03").Total = .Item("03").Cap1
                 End If
-                .getItem("03").Exento = 0.0
-                .getItem("03").Gravado = .getItem("03").Total - .getItem("03").Exento
+                .Item("03").Exento = 0.0
+                .Item("03").Gravado = .Item("03").Total - .Item("03").Exento
             End With
 
         Catch ex As Exception
@@ -571,17 +571,17 @@ Partial Public Class CLS_PM_NF
 
             ' Total is reset first, so a non-captured run with no query result leaves zero rather
             ' than a previous value.
-            c.getItem("04").Total = 0.0
+            c.Item("04").Total = 0.0
 
-            If c.getItem("04").Capturado Then
-                If c.getItem("04").Cap1 <> 0.0 Then
+            If c.Item("04").Capturado Then
+                If c.Item("04").Cap1 <> 0.0 Then
                     ' Captured rooms are priced at the parameter rate. For example, 3 rooms at 150
                     ' gives 450.
-                    c.getItem("04").Total = (c.getItem("04").Cap1 * gPARAMS02.CuartosExtras)
-                ElseIf c.getItem("04").Cap2 <> 0.0 Then
-                    c.getItem("04").Total = c.getItem("04").Cap2
+                    c.Item("04").Total = (c.Item("04").Cap1 * gPARAMS02.CuartosExtras)
+                ElseIf c.Item("04").Cap2 <> 0.0 Then
+                    c.Item("04").Total = c.Item("04").Cap2
                 Else
-                    c.getItem("04").Total = 0.0
+                    c.Item("04").Total = 0.0
                 End If
             Else
                 dtTmp = CLS_CALCULO.CalculoCuartosExtras(t.ClaveCompania.Trim, t.Clave.Trim, pr.FechaInicial, pr.FechaFinal, gPARAMS02.CuartosExtras, gPARAMS02.ClaveFormulario.ToUpper.Trim)
@@ -597,14 +597,14 @@ Partial Public Class CLS_PM_NF
                         ' on assignment.
                         nCantidad = IIf(Not IsDBNull(row.Item("TOTAL_CUARTOS")), row.Item("TOTAL_CUARTOS"), 0)
                     End If
-                    c.getItem("04").Cap1 = nCantidad
-                    c.getItem("04").Total = dblValor
+                    c.Item("04").Cap1 = nCantidad
+                    c.Item("04").Total = dblValor
                 End If
 
             End If
 
-            c.getItem("04").Exento = 0.0
-            c.getItem("04").Gravado = c.getItem("04").Total - c.getItem("04").Exento
+            c.Item("04").Exento = 0.0
+            c.Item("04").Gravado = c.Item("04").Total - c.Item("04").Exento
 
         Catch ex As Exception
             MessageBox.Show("p_04_CUARTOS_EXTRAS_() : " & ex.Message)
@@ -625,18 +625,18 @@ Partial Public Class CLS_PM_NF
 
             With mCONCEPTOS
                 ' Both items are reset so that a path which computes nothing leaves zero.
-                .getItem("DPEND").Total = 0.0
-                .getItem("05").Total = 0.0
-                If .getItem("DPEND").Capturado Then
-                    If .getItem("DPEND").Cap1 <> 0.0 Then
-                        .getItem("DPEND").Total = .getItem("DPEND").Cap1
-                        .getItem("05").Cap1 = .getItem("DPEND").Total
-                        .getItem("05").Total = (.getItem("DPEND").Total * mTRABAJADOR.SueldoDiario)
+                .Item("DPEND").Total = 0.0
+                .Item("05").Total = 0.0
+                If .Item("DPEND").Capturado Then
+                    If .Item("DPEND").Cap1 <> 0.0 Then
+                        .Item("DPEND").Total = .Item("DPEND").Cap1
+                        .Item("05").Cap1 = .Item("DPEND").Total
+                        .Item("05").Total = (.Item("DPEND").Total * mTRABAJADOR.SueldoDiario)
                     End If
                 Else
-                    If .getItem("05").Capturado Then
-                        If .getItem("05").Cap1 <> 0.0 Then
-                            .getItem("05").Total = .getItem("05").Cap1
+                    If .Item("05").Capturado Then
+                        If .Item("05").Cap1 <> 0.0 Then
+                            .Item("05").Total = .Item("05").Cap1
                         End If
                     Else
                         'Buscando los faltantes
@@ -650,16 +650,16 @@ Partial Public Class CLS_PM_NF
                                 ' on the 10th and a period starting on the 16th give 6 days; at a
                                 ' daily salary of 300 that is 1800. A negative gap is clamped to
                                 ' zero on the next line.
-                                .getItem("DPEND").Total = DateDiff(DateInterval.DayOfYear, mTRABAJADOR.FechaUltimoMov, mPERIODO.FechaInicial)
-                                If .getItem("DPEND").Total < 0 Then .getItem("DPEND").Total = 0
-                                .getItem("05").Cap1 = .getItem("DPEND").Total
-                                .getItem("05").Total = (.getItem("DPEND").Total * mTRABAJADOR.SueldoDiario)
+                                .Item("DPEND").Total = DateDiff(DateInterval.DayOfYear, mTRABAJADOR.FechaUltimoMov, mPERIODO.FechaInicial)
+                                If .Item("DPEND").Total < 0 Then .Item("DPEND").Total = 0
+                                .Item("05").Cap1 = .Item("DPEND").Total
+                                .Item("05").Total = (.Item("DPEND").Total * mTRABAJADOR.SueldoDiario)
                             End If
                         End If
                     End If
                 End If
-                .getItem("05").Exento = 0.0
-                .getItem("05").Gravado = .getItem("05").Total - .getItem("05").Exento
+                .Item("05").Exento = 0.0
+                .Item("05").Gravado = .Item("05").Total - .Item("05").Exento
             End With
 
         Catch ex As Exception
@@ -680,11 +680,11 @@ Partial Public Class CLS_PM_NF
         Try
 
             With mCONCEPTOS
-                If .getItem("06").Capturado Then
-                    .getItem("06").Total = .getItem("06").Cap1
+                If .Item("06").Capturado Then
+                    .Item("06").Total = .Item("06").Cap1
                 End If
-                .getItem("06").Exento = .getItem("06").Total
-                .getItem("06").Gravado = 0.0
+                .Item("06").Exento = .Item("06").Total
+                .Item("06").Gravado = 0.0
             End With
 
         Catch ex As Exception

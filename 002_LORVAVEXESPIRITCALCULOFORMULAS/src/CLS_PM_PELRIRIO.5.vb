@@ -1,7 +1,7 @@
 Imports LORVAVEX.ESPIRIT
 
 Partial Public Class CLS_PM_PELRIRIO
-    Implements LORVAVEX.ESPIRIT.I_FORMULARIO
+    Implements I_FORMULARIO
 
     Public Function p_45_ValesDespensa(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                        ByVal mPERIODO As CLS_PERIODO,

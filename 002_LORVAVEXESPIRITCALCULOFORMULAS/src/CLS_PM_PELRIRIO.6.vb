@@ -22,7 +22,7 @@ Partial Public Class CLS_PM_PELRIRIO
     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
     ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.d_52_Imss
+    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.d_52_Imss
         Try
             Dim mc As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim p As CLS_PERIODO = mPERIODO
@@ -228,7 +228,7 @@ Partial Public Class CLS_PM_PELRIRIO
             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
             ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
             ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.d_53A_CUOTA_SIND_EXTRAORD_
+            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.d_53A_CUOTA_SIND_EXTRAORD_
 
         Try
             Dim mc As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -253,7 +253,7 @@ Partial Public Class CLS_PM_PELRIRIO
     ByVal mPERIODO As CLS_PERIODO,
     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
     ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-    ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_54_FONDO_AHORRO_
+    ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_54_FONDO_AHORRO_
         Try
             Dim mc As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim p As CLS_PERIODO = mPERIODO
@@ -285,7 +285,7 @@ Partial Public Class CLS_PM_PELRIRIO
             ByVal mTRABAJADOR As CLS_TRABAJADORc, _
             ByVal mPERIODO As CLS_PERIODO, _
             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
-            ) As Object Implements I_FORMULARIO.d_55_PENSION_ALIMENTICIA_
+            ) As Object 'Implements I_FORMULARIO.d_55_PENSION_ALIMENTICIA_
         Try
             Dim mt As CLS_TRABAJADORc = mTRABAJADOR
             Dim mc As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -312,7 +312,7 @@ Partial Public Class CLS_PM_PELRIRIO
     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
     ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.d_56_CreditoInfonavit
+    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.d_56_CreditoInfonavit
         Try
             Dim c As CLS_CONCEPTO
             Dim p As CLS_PERIODO = mPERIODO
@@ -418,7 +418,7 @@ Partial Public Class CLS_PM_PELRIRIO
     ''' Only a captured amount is used. Otherwise the total is left unchanged.
     ''' </summary>
     Function d_56A_AJUSTE_INFONAVIT_(
-            ByVal mTRABAJADOR As CLS_TRABAJADORc,                                 ByVal mPERIODO As CLS_PERIODO,                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_56A_AJUSTE_INFONAVIT_
+            ByVal mTRABAJADOR As CLS_TRABAJADORc,                                 ByVal mPERIODO As CLS_PERIODO,                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_56A_AJUSTE_INFONAVIT_
         Try
             Dim mc As CLS_COLLECTION_CONCEPTOS
             mc = mCONCEPTOS
@@ -436,7 +436,7 @@ Partial Public Class CLS_PM_PELRIRIO
              ByVal mPERIODO As CLS_PERIODO, _
              ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
              ByVal mANUALES As CLS_COLLECTION_CONCEPTOS _
-             ) As Object Implements I_FORMULARIO.d_58_CUOTA_SINDICAL_
+             ) As Object 'Implements I_FORMULARIO.d_58_CUOTA_SINDICAL_
         Try
             Dim mc As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim p As CLS_PERIODO = mPERIODO
@@ -467,7 +467,7 @@ Partial Public Class CLS_PM_PELRIRIO
             ByVal mTRABAJADOR As CLS_TRABAJADORc, _
             ByVal mPERIODO As CLS_PERIODO, _
             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
-            ) As Object Implements I_FORMULARIO.d_59_COMEDOREMPLEADOS_
+            ) As Object 'Implements I_FORMULARIO.d_59_COMEDOREMPLEADOS_
         Try
             Dim mc As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim p As CLS_PERIODO = mPERIODO
@@ -496,7 +496,7 @@ Partial Public Class CLS_PM_PELRIRIO
             ByVal mTRABAJADOR As CLS_TRABAJADORc, _
             ByVal mPERIODO As CLS_PERIODO, _
             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
-            ) As Object Implements I_FORMULARIO.d_60A_SEGURO_VIDA_
+            ) As Object 'Implements I_FORMULARIO.d_60A_SEGURO_VIDA_
         Try
             Dim mc As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim mt As CLS_TRABAJADORc = mTRABAJADOR
@@ -524,7 +524,7 @@ Partial Public Class CLS_PM_PELRIRIO
         ByVal mTRABAJADOR As CLS_TRABAJADORc, _
         ByVal mPERIODO As CLS_PERIODO, _
         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
-        ) As Object Implements I_FORMULARIO.d_61_ANTICIPO_SUELDO_
+        ) As Object 'Implements I_FORMULARIO.d_61_ANTICIPO_SUELDO_
         Try
             Dim mt As CLS_TRABAJADORc = mTRABAJADOR
             Dim mc As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -548,7 +548,7 @@ Partial Public Class CLS_PM_PELRIRIO
         ByVal mTRABAJADOR As CLS_TRABAJADORc, _
         ByVal mPERIODO As CLS_PERIODO, _
         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
-        ) As Object Implements I_FORMULARIO.d_63_PRES_CAJA_AHORRO_
+        ) As Object 'Implements I_FORMULARIO.d_63_PRES_CAJA_AHORRO_
         Try
             Dim mc As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             If mc("63").Capturado Then
@@ -563,7 +563,7 @@ Partial Public Class CLS_PM_PELRIRIO
         ByVal mTRABAJADOR As CLS_TRABAJADORc, _
         ByVal mPERIODO As CLS_PERIODO, _
         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
-        ) As Object Implements I_FORMULARIO.d_65_OTRAS_DEDUCCIONES_
+        ) As Object 'Implements I_FORMULARIO.d_65_OTRAS_DEDUCCIONES_
         Try
             Dim mc As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             If mc("65").Capturado Then
@@ -581,7 +581,7 @@ Partial Public Class CLS_PM_PELRIRIO
             ByVal mTRABAJADOR As CLS_TRABAJADORc, _
             ByVal mPERIODO As CLS_PERIODO, _
             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
-            ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_66_SEGURO_VIVIENDA_
+            ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_66_SEGURO_VIVIENDA_
         Try
             Dim mt As CLS_TRABAJADORc = mTRABAJADOR
             Dim p As CLS_PERIODO = mPERIODO
@@ -621,7 +621,7 @@ Partial Public Class CLS_PM_PELRIRIO
             ByVal mTRABAJADOR As CLS_TRABAJADORc, _
             ByVal mPERIODO As CLS_PERIODO, _
             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
-            ) As Object Implements I_FORMULARIO.d_68_RESPONSABILIDADES_
+            ) As Object 'Implements I_FORMULARIO.d_68_RESPONSABILIDADES_
         Try
             Dim mc As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             ' Only a captured amount is used. Otherwise the total is left unchanged.

@@ -144,7 +144,7 @@ Partial Public Class CLS_PRIRERA
 
         Try
             'Elementos comunes en todos los procedimientos de Cálculo
-            Dim Manuales As CLS_COLLECTION_CONCEPTOS = mANUALES
+            'Dim Manuales As CLS_COLLECTION_CONCEPTOS = mANUALES
             Dim Concepto As CLS_CONCEPTO = mCONCEPTOS("44")
 
             If Concepto.Capturado = True Then
@@ -181,7 +181,7 @@ Partial Public Class CLS_PRIRERA
 
         Try
             'Elementos comunes en todos los procedimientos de Cálculo
-            Dim Manuales As CLS_COLLECTION_CONCEPTOS = mANUALES
+            'Dim Manuales As CLS_COLLECTION_CONCEPTOS = mANUALES
             Dim Concepto As CLS_CONCEPTO = mCONCEPTOS("44A")
 
             If Concepto.Capturado = True Then
@@ -582,7 +582,7 @@ Partial Public Class CLS_PRIRERA
 
         Dim Conceptos As CLS_COLLECTION_CONCEPTOS
         Dim PERIODO As CLS_PERIODO = mPERIODO
-        Dim Manuales As CLS_COLLECTION_CONCEPTOS = mANUALES
+        'Dim Manuales As CLS_COLLECTION_CONCEPTOS = mANUALES
 
         'Elementos comunes en todos los procedimientos de Cálculo
         Dim Trabajador As CLS_TRABAJADORc = mTRABAJADOR

@@ -11,12 +11,12 @@ Partial Public Class CLS_RALMEDOR
     ''' Sets the grocery-voucher total (45) from a capture or from daily salary, then caps it,
     ''' rounds it, and splits it into an exempt and a taxable part.
     ''' </summary>
-    Function p_45_ValesDespensa(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function p_45_ValesDespensa(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                 ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                 ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                 ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                                ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
 
         Dim mCONCEPTO As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS
@@ -34,7 +34,7 @@ Partial Public Class CLS_RALMEDOR
         Dim mGRAVADO As Double
 
         Dim mPERIODO_ As LORVAVEX.ESPIRIT.CLS_PERIODO
-        Dim mTRABAJADOR_ As LORVAVEX.ESPIRIT.CLS_TRABAJADORc
+        Dim mTRABAJADOR_ As CLS_TRABAJADORc
 
         Try
 
@@ -137,13 +137,13 @@ Partial Public Class CLS_RALMEDOR
     ''' Cap2 and Cap3 are direct amounts. The first nonzero capture wins, and with none the
     ''' Total is left unchanged.
     ''' </summary>
-    Function p_46_SUBSIDIO_POR_INCAP_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function p_46_SUBSIDIO_POR_INCAP_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                 ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                 ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
         Dim mCONCEPTO As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS
 
-        Dim mTRABAJADOR_ As LORVAVEX.ESPIRIT.CLS_TRABAJADORc
+        Dim mTRABAJADOR_ As CLS_TRABAJADORc
 
 
         Try
@@ -178,7 +178,7 @@ Partial Public Class CLS_RALMEDOR
     ''' Net salary adjustment (50). The first nonzero of Cap1, Cap2 or Cap3 becomes the Total.
     ''' With none, the Total is left as it was.
     ''' </summary>
-    Function p_50_AJUSTE_SUELDOS_NETOS_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function p_50_AJUSTE_SUELDOS_NETOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                 ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                 ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
@@ -223,7 +223,7 @@ Partial Public Class CLS_RALMEDOR
     ''' compared with the tax on salary alone, and the resulting rate is applied to the whole
     ''' taxable amount.
     ''' </summary>
-    Function d_51x_REGLAMENTO_86_PTU_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_51x_REGLAMENTO_86_PTU_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                 ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                 ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
@@ -310,7 +310,7 @@ Partial Public Class CLS_RALMEDOR
     ''' <summary>
     ''' Period tax computed straight from the period table on PGR1, with no monthly projection.
     ''' </summary>
-    Public Overridable Function d_51_ISPT_SegunTabla(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Overridable Function d_51_ISPT_SegunTabla(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                 ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                 ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
@@ -322,7 +322,7 @@ Partial Public Class CLS_RALMEDOR
         Dim mN As Double
 
         Dim mPERIODO_ As LORVAVEX.ESPIRIT.CLS_PERIODO
-        Dim mTRABAJADOR_ As LORVAVEX.ESPIRIT.CLS_TRABAJADORc
+        Dim mTRABAJADOR_ As CLS_TRABAJADORc
 
         Try
             mTRABAJADOR_ = mTRABAJADOR
@@ -402,7 +402,7 @@ Partial Public Class CLS_RALMEDOR
     ''' subsidy are taken from the tables, then scaled back to the days worked so far this
     ''' month, minus what was already charged.
     ''' </summary>
-    Public Overridable Function d_51_ISPT_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Overridable Function d_51_ISPT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                     ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                     ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
@@ -426,7 +426,7 @@ Partial Public Class CLS_RALMEDOR
         Dim mTABLA3 As CLS_TABLAS_IMPUESTOS
 
         Dim mPERIODO_ As LORVAVEX.ESPIRIT.CLS_PERIODO
-        Dim mTRABAJADOR_ As LORVAVEX.ESPIRIT.CLS_TRABAJADORc
+        Dim mTRABAJADOR_ As CLS_TRABAJADORc
 
         Try
 
@@ -624,7 +624,7 @@ Partial Public Class CLS_RALMEDOR
     ''' Rule-86 extra tax for concepts 30 and 21 on a fixed 30-day month. Both parts are added
     ''' into 51B.
     ''' </summary>
-    Function d_51x_REGLAMENTO_86_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_51x_REGLAMENTO_86_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                 ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                 ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
@@ -820,12 +820,12 @@ Partial Public Class CLS_RALMEDOR
     ''' Annual adjustment (51D). It changes only when captured: Cap3 = 0 uses Cap1, and any
     ''' nonzero Cap3 forces a Total of 0.01, not Cap3's own value.
     ''' </summary>
-    Function d_51D_AjusteAnualIspt(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_51D_AjusteAnualIspt(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                 ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                 ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                 ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                                ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
 
         Dim mCONCEPTO As CLS_CONCEPTO
@@ -851,7 +851,7 @@ Partial Public Class CLS_RALMEDOR
     ''' Manual ISPT adjustment. The first nonzero of Cap1, Cap2 or Cap3 replaces 51B. With none,
     ''' 51B is left as earlier formulas set it.
     ''' </summary>
-    Function d_51B_AJUSTE_ISPT_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_51B_AJUSTE_ISPT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                 ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                 ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
@@ -880,13 +880,13 @@ Partial Public Class CLS_RALMEDOR
     ''' 51C from a capture, or else from carried-over 51C balances. A Nothing balance collection
     ''' leaves 51C unchanged.
     ''' </summary>
-    Function d_51C_AJUSTE_CREDITO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_51C_AJUSTE_CREDITO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                       ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                       ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                      ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION)
+                                      ByVal mSALDOS As CLS_SALDOS_COLLECTION)
 
         Dim mG51C As Double
-        Dim mSALDO As LORVAVEX.ESPIRIT.CLS_SALDOS
+        Dim mSALDO As CLS_SALDOS
         Try
 
             ' When captured, only Cap1 counts. Cap2 and Cap3 are ignored, and Cap1 = 0 sets
@@ -929,12 +929,12 @@ Partial Public Class CLS_RALMEDOR
     ''' Employee social-security contribution (52) from the rate row in effect, or from a
     ''' capture.
     ''' </summary>
-    Function d_52_Imss(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Function d_52_Imss(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                 ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                 ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                 ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                   ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                   ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
 
         Dim mCONCEPTO As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS
@@ -969,7 +969,7 @@ Partial Public Class CLS_RALMEDOR
         Dim mIVST As Integer
 
         Dim mPERIODO_ As LORVAVEX.ESPIRIT.CLS_PERIODO
-        Dim mTRABAJADOR_ As LORVAVEX.ESPIRIT.CLS_TRABAJADORc
+        Dim mTRABAJADOR_ As CLS_TRABAJADORc
 
         Dim mSMGV As Double
 

@@ -9,16 +9,16 @@ Imports LORVAVEX.DATOS.CONSULTA
 #End Region
 
 Partial Public Class CLS_RALMEDOR
-    Implements LORVAVEX.ESPIRIT.I_FORMULARIO
+    Implements I_FORMULARIO
 
 
 
 
-    Public Function c_01A_DIVISAS_EXTRANJERAS_(ByVal mTRABAJADOR As LORVAVEX.DATOS.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.DATOS.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function c_01A_DIVISAS_EXTRANJERAS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
 
-            Dim tra As LORVAVEX.DATOS.CLS_TRABAJADORc = mTRABAJADOR
-            Dim peri As LORVAVEX.DATOS.CLS_PERIODO = mPERIODO
+            Dim tra As CLS_TRABAJADORc = mTRABAJADOR
+            Dim peri As CLS_PERIODO = mPERIODO
             Dim Con As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
             Dim diasDelMes = System.DateTime.DaysInMonth(Year(peri.FechaInicial), Month(peri.FechaInicial))
@@ -123,7 +123,7 @@ Partial Public Class CLS_RALMEDOR
     End Function
 
 
-    Public Function c_IETU(ByVal mTRABAJADOR As LORVAVEX.DATOS.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.DATOS.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function c_IETU(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim pConcepto As CLS_CONCEPTO
             For Each pConcepto In mCONCEPTOS
@@ -167,8 +167,8 @@ Partial Public Class CLS_RALMEDOR
 
 #End Region
 
-    Protected Sub fnAplicaSaldoSyDeducciones(ByVal mTRABAJADOR As DATOS.CLS_TRABAJADORc, _
-                                      ByVal mPERIODO As DATOS.CLS_PERIODO, _
+    Protected Sub fnAplicaSaldoSyDeducciones(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                      ByVal mPERIODO As CLS_PERIODO, _
                                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                       ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                       ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
@@ -257,8 +257,8 @@ Partial Public Class CLS_RALMEDOR
 
 
 #Region "Procesa Calculo de Nomina"
-    Public Sub ProcesarCalculoNomina(ByVal mTRABAJADOR As DATOS.CLS_TRABAJADORc, _
-                              ByVal mPERIODO As DATOS.CLS_PERIODO, _
+    Public Sub ProcesarCalculoNomina(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                              ByVal mPERIODO As CLS_PERIODO, _
                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                               ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                               ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
@@ -449,8 +449,8 @@ Partial Public Class CLS_RALMEDOR
 
 
 #Region "Procesa Calculo de Aguinaldo"
-    Public Sub ProcesarCalculoAguinaldo(ByVal mTRABAJADOR As DATOS.CLS_TRABAJADORc, _
-                                      ByVal mPERIODO As DATOS.CLS_PERIODO, _
+    Public Sub ProcesarCalculoAguinaldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                      ByVal mPERIODO As CLS_PERIODO, _
                                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                       ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                       ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
@@ -509,8 +509,8 @@ Partial Public Class CLS_RALMEDOR
 
 
 #Region "Procesa Calculo de Fondo Ahorro"
-    Public Sub ProcesarCalculoFondoAhorro(ByVal mTRABAJADOR As DATOS.CLS_TRABAJADORc, _
-                                      ByVal mPERIODO As DATOS.CLS_PERIODO, _
+    Public Sub ProcesarCalculoFondoAhorro(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                      ByVal mPERIODO As CLS_PERIODO, _
                                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                       ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                       ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
@@ -560,8 +560,8 @@ Partial Public Class CLS_RALMEDOR
 
 
 #Region "Procesa Calculo de PTU"
-    Public Sub ProcesarCalculoPTU(ByVal mTRABAJADOR As DATOS.CLS_TRABAJADORc, _
-                                      ByVal mPERIODO As DATOS.CLS_PERIODO, _
+    Public Sub ProcesarCalculoPTU(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                      ByVal mPERIODO As CLS_PERIODO, _
                                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                       ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                       ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _

@@ -146,7 +146,7 @@ Partial Public Class CLS_RALMEDOR
                     If .Item("04").Cap1 <> 0 Then
                         ' Cap1 units are priced at the global CuartosExtras rate: 2 units at
                         ' 150 give 300. Without a captured Cap1, Total keeps its prior value.
-                        .Item("04").Total = .Item("04").Cap1 * MOD_GLOBAL.gPARAMS02.CuartosExtras
+                        .Item("04").Total = .Item("04").Cap1 * gPARAMS02.CuartosExtras
                     End If
                 End If
 

@@ -313,7 +313,7 @@ Partial Public Class CLS_REEF
                     .Item("30").Total = .Item("30").Cap1 * mTRABAJADOR.SueldoDiario
                 End If
                 Dim salario_Exen As Double
-                salario_Exen = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoZona * 30
+                salario_Exen = gPARAMS02.SalarioMinimoZona * 30
                 ' The cap is 30 zone minimum wages less the year's accumulated EX30. The
                 ' string comparison sends the cap to zero only when both values print
                 ' identically. mANUALES has no Nothing check here, unlike p_21, so it must be

@@ -4,7 +4,7 @@ Imports LORVAVEX.ESPIRIT.MOD_TABLAS
 Imports LORVAVEX.ESPIRIT
 
 Partial Public Class CLS_RENBERO
-    Implements LORVAVEX.ESPIRIT.CALCULO.I_FORMULARIO
+    Implements I_FORMULARIO
 
 #Region "Metodos de calculo 20.10.2009 "
 
@@ -620,7 +620,7 @@ Partial Public Class CLS_RENBERO
             CONCEPTOS = mCONCEPTOS
             TRABAJADOR = mTRABAJADOR
 
-            SalarioMinimo = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+            SalarioMinimo = gPARAMS02.SalarioMinimoDf
 
             ' SDI3SMG holds 25 minimum wages. At or above it, the IVST and cv branches use
             ' SalarioMinimo * apinf as base instead of SueldoIntegrado.

@@ -1,11 +1,11 @@
 Imports System.Windows.Forms
 
 Partial Public Class CLS_RENBERO_031
-    Inherits I_FORMULARIO
+    Implements I_FORMULARIO
 
     Public Sub ProcesarCalculoPTU(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, _
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                  ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
+                                  ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoPTU
         ' Any exception stops the remaining steps for this worker. It is only shown in a message
         ' box, and the method then returns normally.
         Try
@@ -53,7 +53,7 @@ Partial Public Class CLS_RENBERO_031
 
     Public Sub ProcesarCalculoPeriodoEspecial(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, _
                                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                          ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
+                                          ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoPeriodoEspecial
         Try
             ' With CalcularNomina off, this run does nothing for the worker and adds no
             ' not-calculated step.
@@ -84,7 +84,7 @@ Partial Public Class CLS_RENBERO_031
                     If mPERIODO.Tabla_Ispt.Trim = "99" Then
                         ' Values other than 1, 2 or 3 match no case, so no ISPT step runs for the
                         ' worker.
-                        Select Case MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                        Select Case gPARAMS02.ISPTProyectaPeriodo
 
                             Case 1
                                 Me.d_51_ISPT_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)

@@ -154,7 +154,7 @@ Partial Public Class CLS_RENBERO_031
 
             ' The exempt cap is 30 days of either the daily UMA or the minimum wage, chosen per
             ' concept by Exento_UMA.
-            Dim lEXCENTO As Double = IIf(mCONCEPTOS.Item("30").Exento_UMA, MOD_GLOBAL.gPARAMS02.UMA_Diario * 30.0R, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 30.0R)
+            Dim lEXCENTO As Double = IIf(mCONCEPTOS.Item("30").Exento_UMA, gPARAMS02.UMA_Diario * 30.0R, gPARAMS02.SalarioMinimoDf * 30.0R)
             ' Comparing the text forms treats a year-to-date exempt amount that prints the same as
             ' the cap as fully used, so a tiny floating-point remainder does not leave a sliver of
             ' exemption.
@@ -196,7 +196,7 @@ Partial Public Class CLS_RENBERO_031
 
                         ' This variant applies the full 30-day cap on every run, without the
                         ' annual accumulation that p_30_AGUINALDO_ subtracts.
-                        Dim lEXCENTO As Double = IIf(mCONCEPTOS.Item("30").Exento_UMA, MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                        Dim lEXCENTO As Double = IIf(mCONCEPTOS.Item("30").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                         Dim lEXCE_AGUI As Double = lEXCENTO * 30.0R
                         Dim lDiasMes As Integer = DateTime.DaysInMonth(Year(.FechaInicial), Month(.FechaInicial))
                         If mCONCEPTOS.Item("30").Capturado Then
@@ -219,7 +219,7 @@ Partial Public Class CLS_RENBERO_031
                             ' extra day is paid only in 31-day months, for a Q category on a
                             ' month-end period, when the worker type starts with C and
                             ' PagoConfianza is set.
-                            If lDiasMes = 31 And Mid(.Categoria, 1, 1) = "Q" And .IsMesFin And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And MOD_GLOBAL.gPARAMS02.PagoConfianza Then
+                            If lDiasMes = 31 And Mid(.Categoria, 1, 1) = "Q" And .IsMesFin And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                                 lAguinaldo_confianza = 1
                             End If
                             ' DateDiff by year counts calendar-year boundaries, not full years. A
@@ -279,7 +279,7 @@ Partial Public Class CLS_RENBERO_031
                         End If
                         '............CAL EXENTO POR UMA..............'
 
-                        Dim lEXCENTO As Double = IIf(.Item("31").Exento_UMA, MOD_GLOBAL.gPARAMS02.UMA_Diario * 15.0R, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15.0R)
+                        Dim lEXCENTO As Double = IIf(.Item("31").Exento_UMA, gPARAMS02.UMA_Diario * 15.0R, gPARAMS02.SalarioMinimoDf * 15.0R)
                         ' The PTU cap is 15 days and is not reduced by any annual accumulation.
                         ' For example, 15 × 100 = 1500 against a total of 2000 exempts 1500 and
                         ' adds 500 to PGR2.
@@ -346,8 +346,8 @@ Partial Public Class CLS_RENBERO_031
         Try
             Dim lPARA As CLS_CONCEPTO
             With mTRABAJADOR
-                Dim lUMA As Double = IIf(mCONCEPTOS.Item("40").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
-                Dim lSMG As Double = IIf(mCONCEPTOS.Item("40").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                Dim lUMA As Double = IIf(mCONCEPTOS.Item("40").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                Dim lSMG As Double = IIf(mCONCEPTOS.Item("40").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                 Dim lDOMIN As Double = mCONCEPTOS.Item("DNOM").Total
                 ' The computed premium is capped at one daily UMA or minimum wage per payroll day.
                 ' For example, 100 × 15 = 1500.
@@ -368,22 +368,22 @@ Partial Public Class CLS_RENBERO_031
                     Else
                         If mTRABAJADOR.CategoriaFactor.Trim = "C" Then
                             'TRABAJADORES CON CONFIANZA
-                            If MOD_GLOBAL.gPARAMS02.PremioPuntualidadCp > 0.0 Then
+                            If gPARAMS02.PremioPuntualidadCp > 0.0 Then
                                 ' A daily rate is multiplied by the factor and by the days in
                                 ' force less absences.
-                                .Total = lUMA * MOD_GLOBAL.gPARAMS02.PremioPuntualidadCp * (mCONCEPTOS.Item("DVIG").Total - mCONCEPTOS.Item("DAUS").Total) ' Nivel 4,  quincena
-                            ElseIf MOD_GLOBAL.gPARAMS02.PremioPuntualidadCc > 0.0 Then
+                                .Total = lUMA * gPARAMS02.PremioPuntualidadCp * (mCONCEPTOS.Item("DVIG").Total - mCONCEPTOS.Item("DAUS").Total) ' Nivel 4,  quincena
+                            ElseIf gPARAMS02.PremioPuntualidadCc > 0.0 Then
                                 ' This is a fixed amount per period, not prorated by days.
-                                .Total = MOD_GLOBAL.gPARAMS02.PremioPuntualidadCc ' Nivel 4 catorcena
+                                .Total = gPARAMS02.PremioPuntualidadCc ' Nivel 4 catorcena
                             End If
                         Else
                             'TRABAJADORES SINDICALIZADOS
-                            If MOD_GLOBAL.gPARAMS02.PremioPuntualidadSp > 0.0 Then
-                                .Total = lUMA * MOD_GLOBAL.gPARAMS02.PremioPuntualidadSp * (mCONCEPTOS.Item("DVIG").Total - mCONCEPTOS.Item("DAUS").Total) ' Nivel 4,  quincena
-                            ElseIf MOD_GLOBAL.gPARAMS02.PremioPuntualidadSc > 0.0 Then
+                            If gPARAMS02.PremioPuntualidadSp > 0.0 Then
+                                .Total = lUMA * gPARAMS02.PremioPuntualidadSp * (mCONCEPTOS.Item("DVIG").Total - mCONCEPTOS.Item("DAUS").Total) ' Nivel 4,  quincena
+                            ElseIf gPARAMS02.PremioPuntualidadSc > 0.0 Then
                                 ' Sc is taken as a 15-day amount and prorated. For example, 300 /
                                 ' 15 × 13 days = 260.
-                                .Total = MOD_GLOBAL.gPARAMS02.PremioPuntualidadSc / 15.0 * (mCONCEPTOS.Item("DVIG").Total - mCONCEPTOS.Item("DAUS").Total)
+                                .Total = gPARAMS02.PremioPuntualidadSc / 15.0 * (mCONCEPTOS.Item("DVIG").Total - mCONCEPTOS.Item("DAUS").Total)
                             End If
                         End If
                         ' The cap applies only to the computed path. Captured amounts pass through
@@ -452,8 +452,8 @@ Partial Public Class CLS_RENBERO_031
         Dim lPARA As CLS_CONCEPTO
         Try
             With mTRABAJADOR
-                Dim lUMA As Double = IIf(mCONCEPTOS.Item("41").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
-                Dim lSMG As Double = IIf(mCONCEPTOS.Item("41").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                Dim lUMA As Double = IIf(mCONCEPTOS.Item("41").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                Dim lSMG As Double = IIf(mCONCEPTOS.Item("41").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                 Dim lDOMIN As Double = mCONCEPTOS.Item("DNOM").Total
                 Dim lLIMIT As Double = lUMA * lDOMIN
                 ' PREMIO ASISTENCIA
@@ -473,17 +473,17 @@ Partial Public Class CLS_RENBERO_031
 
                         If mTRABAJADOR.CategoriaFactor.Trim = "C" Then
                             'TRABAJADORES CON CONFIANZA
-                            If MOD_GLOBAL.gPARAMS02.PremioAsistenciaCp > 0.0 Then
-                                .Total = lUMA * MOD_GLOBAL.gPARAMS02.PremioAsistenciaCp * (mCONCEPTOS.Item("DVIG").Total - mCONCEPTOS.Item("DAUS").Total) ' Nivel 2,  quincena
-                            ElseIf MOD_GLOBAL.gPARAMS02.PremioAsistenciaCc > 0.0 Then
-                                .Total = MOD_GLOBAL.gPARAMS02.PremioAsistenciaCc ' Nivel 2 catorcena
+                            If gPARAMS02.PremioAsistenciaCp > 0.0 Then
+                                .Total = lUMA * gPARAMS02.PremioAsistenciaCp * (mCONCEPTOS.Item("DVIG").Total - mCONCEPTOS.Item("DAUS").Total) ' Nivel 2,  quincena
+                            ElseIf gPARAMS02.PremioAsistenciaCc > 0.0 Then
+                                .Total = gPARAMS02.PremioAsistenciaCc ' Nivel 2 catorcena
                             End If
                         Else
                             'TRABAJADORES SINDICALIZADOS
-                            If MOD_GLOBAL.gPARAMS02.PremioAsistenciaSc > 0.0 Then
-                                .Total = MOD_GLOBAL.gPARAMS02.PremioAsistenciaSc / 15.0 * (mCONCEPTOS.Item("DVIG").Total - mCONCEPTOS.Item("DAUS").Total) ' Nivel 2,  quincena
-                            ElseIf MOD_GLOBAL.gPARAMS02.PremioAsistenciaSp > 0.0 Then
-                                .Total = lUMA * MOD_GLOBAL.gPARAMS02.PremioAsistenciaSp * (mCONCEPTOS.Item("DVIG").Total - mCONCEPTOS.Item("DAUS").Total) ' Nivel 2,  quincena
+                            If gPARAMS02.PremioAsistenciaSc > 0.0 Then
+                                .Total = gPARAMS02.PremioAsistenciaSc / 15.0 * (mCONCEPTOS.Item("DVIG").Total - mCONCEPTOS.Item("DAUS").Total) ' Nivel 2,  quincena
+                            ElseIf gPARAMS02.PremioAsistenciaSp > 0.0 Then
+                                .Total = lUMA * gPARAMS02.PremioAsistenciaSp * (mCONCEPTOS.Item("DVIG").Total - mCONCEPTOS.Item("DAUS").Total) ' Nivel 2,  quincena
                             End If
                         End If
                         ' As in concept 40, only the computed amount is capped at the UMA or

@@ -14,7 +14,7 @@ Partial Public Class CLS_RENBERO_031
     ''' Grocery vouchers (45) and their exempt part. This writes 45, 49 and EX49 and adds the
     ''' taxable excess to PSGR. Errors show a message box and return Nothing.
     ''' </summary>
-    Public Function p_45_ValesDespensa(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION, mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_45_ValesDespensa
+    Public Function p_45_ValesDespensa(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION, mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_45_ValesDespensa
         Try
             Dim DiasProyectados As Double
             Dim SalarioMinimo As Double
@@ -117,7 +117,7 @@ Partial Public Class CLS_RENBERO_031
         End Try
     End Function
 
-    Public Function p_45A_ComplementoVales(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION, mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_45A_ComplementoVales
+    Public Function p_45A_ComplementoVales(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION, mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_45A_ComplementoVales
         Try
             With mCONCEPTOS
                 .Item("45A").Total = 0
@@ -172,7 +172,7 @@ Partial Public Class CLS_RENBERO_031
         End Try
     End Function
 
-    Public Function p_46_SUBSIDIO_POR_INCAP_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.p_46_SUBSIDIO_POR_INCAP_
+    Public Function p_46_SUBSIDIO_POR_INCAP_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.p_46_SUBSIDIO_POR_INCAP_
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -205,7 +205,7 @@ Partial Public Class CLS_RENBERO_031
         End Try
     End Function
 
-    Public Function p_50_AJUSTE_SUELDOS_NETOS_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.p_50_AJUSTE_SUELDOS_NETOS_
+    Public Function p_50_AJUSTE_SUELDOS_NETOS_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.p_50_AJUSTE_SUELDOS_NETOS_
         Try
             With mCONCEPTOS
                 If .Item("50").Cap1 <> 0 Then 'a pesos
@@ -227,7 +227,7 @@ Partial Public Class CLS_RENBERO_031
         End Try
     End Function
 
-    Public Function p_56B_RembolsoInfonavit(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION, mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_56B_RembolsoInfonavit
+    Public Function p_56B_RembolsoInfonavit(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION, mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_56B_RembolsoInfonavit
         Try
             With mCONCEPTOS
                 If .Item("56B").Cap1 <> 0 Then
@@ -249,7 +249,7 @@ Partial Public Class CLS_RENBERO_031
         End Try
     End Function
 
-    Public Function p_890Z_AJUSTE_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.p_890Z_AJUSTE_
+    Public Function p_890Z_AJUSTE_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.p_890Z_AJUSTE_
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -269,7 +269,7 @@ Partial Public Class CLS_RENBERO_031
 
 #Region "DEDUCCIONES"
 
-    Public Function d_590Z_AJUSTE_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_590Z_AJUSTE_
+    Public Function d_590Z_AJUSTE_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_590Z_AJUSTE_
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -293,8 +293,8 @@ Partial Public Class CLS_RENBERO_031
     ''' Example: daily wage 500 gives 15000; a bonus of 3650 gives ug 304; if tax rises by 60,
     ''' the rate is about 0.197 and the bonus tax is about 720.
     ''' </summary>
-    Public Function d_51x_REGLAMENTO_86_PTU_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object _
-    Implements I_FORMULARIO.d_51x_REGLAMENTO_86_PTU_
+    Public Function d_51x_REGLAMENTO_86_PTU_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
+    'Implements I_FORMULARIO.d_51x_REGLAMENTO_86_PTU_
 
         ' ENTRO POR ISR REGLAMENTO 86 EN PTU 
 
@@ -426,7 +426,7 @@ Partial Public Class CLS_RENBERO_031
         End Try
     End Function
 
-    Public Overridable Function d_51_ISPT_SegunTabla(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_51_ISPT_SegunTabla
+    Public Overridable Function d_51_ISPT_SegunTabla(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_51_ISPT_SegunTabla
         Try
             CalculaISRNominaSegunTabla(mTRABAJADOR, mPERIODO, mCONCEPTOS)
         Catch ex As Exception
@@ -441,7 +441,7 @@ Partial Public Class CLS_RENBERO_031
     ''' DiasProyecta to reach a monthly base. The table tax is then scaled back by the same
     ''' ratio. Example: 5000 over 15 days with DiasProyecta 30.4 gives a base of about 10133.
     ''' </summary>
-    Public Overridable Function d_51_ISPT_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_51_ISPT_
+    Public Overridable Function d_51_ISPT_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_51_ISPT_
         Try
             With mTRABAJADOR
                 Dim mCONCEPTOS_ As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -617,7 +617,7 @@ Partial Public Class CLS_RENBERO_031
     ''' sequences in the month, now on the 2nd, gives 3 remaining. The floor of 1 keeps a
     ''' sequence past the month's count from dividing by zero or a negative number.
     ''' </summary>
-    Public Overridable Function d_51_ISPT_Proyecta(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS) As Object Implements I_FORMULARIO.d_51_ISPT_Proyecta
+    Public Overridable Function d_51_ISPT_Proyecta(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS) As Object 'Implements I_FORMULARIO.d_51_ISPT_Proyecta
         Try
             With mTRABAJADOR
                 Dim mCONCEPTOS_ As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -716,7 +716,7 @@ Partial Public Class CLS_RENBERO_031
         End Try
     End Function
 
-    Public Overridable Function d_51_ISPT_ProyectaSUBSMen(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS, Operacion As String) As Object Implements I_FORMULARIO.d_51_ISPT_ProyectaSUBSMen
+    Public Overridable Function d_51_ISPT_ProyectaSUBSMen(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS, Operacion As String) As Object 'Implements I_FORMULARIO.d_51_ISPT_ProyectaSUBSMen
         Try
             CalculaISRNominaIncisoCMixto(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, Operacion)
         Catch ex As Exception

@@ -122,7 +122,7 @@ Partial Public Class CLS_RENBERO_031
                 Else
                     ' This is an exact, case-sensitive string comparison, so any value other than
                     ' "NO" reads SEPD.Total.
-                    If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                    If gPARAMS02.PagoVigencia = "NO" Then
                         .Cap1 = mCONCEPTOS.Item("SEPD").Cap1
                     Else
                         .Cap1 = mCONCEPTOS.Item("SEPD").Total
@@ -491,12 +491,12 @@ Partial Public Class CLS_RENBERO_031
                 If .Item("04").Capturado Then
                     ' Captured rooms times the configured rate, plus Cap2 as an extra amount. For
                     ' example, 3 rooms at a rate of 150 plus 50 gives 500.
-                    .Item("04").Total = .Item("04").Cap1 * LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.CuartosExtras
+                    .Item("04").Total = .Item("04").Cap1 * gPARAMS02.CuartosExtras
                     .Item("04").Total += .Item("04").Cap2
                 Else
                     ' The company and employee keys are trimmed and the form key is upper-cased
                     ' before the lookup.
-                    DT = CLS_CALCULO.CalculoCuartosExtras(mTRABAJADOR.ClaveCompania.Trim, mTRABAJADOR.Clave.Trim, mPERIODO.FechaInicial, mPERIODO.FechaFinal, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.CuartosExtras, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.ClaveFormulario.ToUpper.Trim)
+                    DT = CLS_CALCULO.CalculoCuartosExtras(mTRABAJADOR.ClaveCompania.Trim, mTRABAJADOR.Clave.Trim, mPERIODO.FechaInicial, mPERIODO.FechaFinal, gPARAMS02.CuartosExtras, gPARAMS02.ClaveFormulario.ToUpper.Trim)
 
                     If Not DT Is Nothing Then
                         If DT.Rows.Count > 0 Then

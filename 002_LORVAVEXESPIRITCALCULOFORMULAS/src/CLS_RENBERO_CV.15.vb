@@ -78,7 +78,7 @@ Partial Public Class CLS_RENBERO_CV
                 ' Trim lets a padded "99" still select the settings-driven method. With table 99,
                 ' an ISPTProyectaPeriodo value other than 1, 2 or 3 runs no tax routine here.
                 If mPERIODO.Tabla_Ispt.Trim = "99" Then
-                    Select Case MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                    Select Case gPARAMS02.ISPTProyectaPeriodo
                         Case 2
                             d_51_ISPT_Proyecta(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                         Case 1
@@ -114,7 +114,7 @@ Partial Public Class CLS_RENBERO_CV
                                            mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                            mSALDOS As CLS_SALDOS_COLLECTION,
                                            mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION,
-                                           mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoContingencia
+                                           mANUALES As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.ProcesarCalculoContingencia
 
         Try
             If mTRABAJADOR.CalcularNomina Then
@@ -135,7 +135,7 @@ Partial Public Class CLS_RENBERO_CV
                                         mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                         mSALDOS As CLS_SALDOS_COLLECTION,
                                         mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION,
-                                        mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoEspecial2
+                                        mANUALES As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.ProcesarCalculoEspecial2
         Try
             If mTRABAJADOR.CalcularNomina Then
 

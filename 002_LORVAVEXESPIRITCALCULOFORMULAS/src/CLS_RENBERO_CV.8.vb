@@ -38,8 +38,8 @@ Partial Public Class CLS_RENBERO_CV
 
             ' The daily reference is the UMA when concept 52 has AplicaUma "SI", otherwise the
             ' minimum wage.
-            aplicauma = IIf(CONCEPTOS.Item("52").AplicaUma = "SI", LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
-            aplicaumaAux = IIf(CONCEPTOS.Item("52").AplicaUma = "SI", LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+            aplicauma = IIf(CONCEPTOS.Item("52").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+            aplicaumaAux = IIf(CONCEPTOS.Item("52").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
             '----para corregir problema de calculo 2.2.4.18-----
             Dim diasMes As Integer
@@ -69,7 +69,7 @@ Partial Public Class CLS_RENBERO_CV
             vSDI = CONCEPTOS.Item("DVIG").Total + CONCEPTOS.Item("DPEND").Total
             diaPF = 0
             ''--para quin y primera con extemporaneo-----------
-            If (diasMes = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or (Mid(mPERIODO.Categoria, 1, 1) = "M")) And mPERIODO.IsMesFin And TRABAJADOR.CategoriaFactor = "C" And LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoConfianza = True And operacion = "N") Then
+            If (diasMes = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or (Mid(mPERIODO.Categoria, 1, 1) = "M")) And mPERIODO.IsMesFin And TRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza = True And operacion = "N") Then
                 diaPF = 1
             End If
             mc_52 = mCONCEPTOS.Item("52")
@@ -119,7 +119,7 @@ Partial Public Class CLS_RENBERO_CV
 
                 ' The threshold is always the minimum wage, even when aplicauma is the UMA. 52A is
                 ' not touched on this path.
-                If TRABAJADOR.SueldoDiario <= LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf Then
+                If TRABAJADOR.SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                     CONCEPTOS.Item("52").Total = 0
                 Else
 
@@ -445,7 +445,7 @@ Partial Public Class CLS_RENBERO_CV
             Dim PagoConfianza As Integer = 0
 
             'para quin y primera con extemporaneo
-            If DiasBim = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or (Mid(mPERIODO.Categoria, 1, 1) = "M")) And mPERIODO.IsMesFin And TRABAJADOR.CategoriaFactor = "C" And LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoConfianza = True Then
+            If DiasBim = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or (Mid(mPERIODO.Categoria, 1, 1) = "M")) And mPERIODO.IsMesFin And TRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza = True Then
                 PagoConfianza = 1
             End If
 
@@ -507,7 +507,7 @@ Partial Public Class CLS_RENBERO_CV
                             ' percentage from the range table. Later credits use ValorCredito
                             ' directly as the percentage.
                             If CDate(TRABAJADOR.FechaOtorgamiento) <= CDate("30/1/1998") Then
-                                aplicauma = IIf(mCONCEPTOS.Item("56").AplicaUma = "SI", LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                                aplicauma = IIf(mCONCEPTOS.Item("56").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                                 Dim NumeroVsa As Double
                                 ' This is the salary expressed in multiples of aplicauma. For
                                 ' example, 500 / 100 = 5.
@@ -549,13 +549,13 @@ Partial Public Class CLS_RENBERO_CV
                             ' A positive FactorSubcidio replaces aplicauma as the daily reference.
                             ' For example, with 100 * 20 * 2 / 60 Dias_Bim * 15 days the result is
                             ' 1000.
-                            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.FactorSubcidio <= 0 Then
-                                aplicauma = IIf(mCONCEPTOS.Item("56").AplicaUma = "SI", LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.UMA_Diario, LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                            If gPARAMS02.FactorSubcidio <= 0 Then
+                                aplicauma = IIf(mCONCEPTOS.Item("56").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                                 c56.Total = (aplicauma * mTRABAJADOR.ValorCredito * 2 / PERIODO.Dias_Bim) * vDias
                                 SalNeto = aplicauma * mTRABAJADOR.ValorCredito
                                 SalNeto = (SalNeto / 30) * DiasBim
                             Else
-                                Dim Fsub As Double = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.FactorSubcidio
+                                Dim Fsub As Double = gPARAMS02.FactorSubcidio
                                 c56.Total = (Fsub * mTRABAJADOR.ValorCredito * 2 / PERIODO.Dias_Bim) * vDias
                                 SalNeto = Fsub * mTRABAJADOR.ValorCredito
                                 SalNeto = (SalNeto / 30) * DiasBim

@@ -8,7 +8,7 @@ Partial Public Class CLS_RENVOTIX
     ''' the other counts here, and applies no cap. It has no return value; results go into the DPXP
     ''' concept.
     ''' </summary>
-    Public Overridable Function c_DPXP_DiasPermisoPaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DPXP_DiasPermisoPaternidad
+    Public Overridable Function c_DPXP_DiasPermisoPaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DPXP_DiasPermisoPaternidad
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -66,7 +66,7 @@ Partial Public Class CLS_RENVOTIX
     ''' Counts incapacity days of classification "E" from gdtINCAPACIDADES, then applies the
     ''' category caps. Results go into the DINCAP concept.
     ''' </summary>
-    Public Overridable Function c_DINCAP_DiasIncapacidadEG(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DINCAP_DiasIncapacidadEG
+    Public Overridable Function c_DINCAP_DiasIncapacidadEG(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DINCAP_DiasIncapacidadEG
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -136,7 +136,7 @@ Partial Public Class CLS_RENVOTIX
     ''' <summary>
     ''' Same rules as DINCAP, for incapacity classification "M", with results going into DIASM.
     ''' </summary>
-    Public Overridable Function c_DIASM_DiasIncapacidadMaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASM_DiasIncapacidadMaternidad
+    Public Overridable Function c_DIASM_DiasIncapacidadMaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASM_DiasIncapacidadMaternidad
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -195,7 +195,7 @@ Partial Public Class CLS_RENVOTIX
     ''' <summary>
     ''' Same rules as DINCAP, for incapacity classification "T", with results going into DIAST.
     ''' </summary>
-    Public Overridable Function c_DIAST_DiasIncapacidadRT(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIAST_DiasIncapacidadRT
+    Public Overridable Function c_DIAST_DiasIncapacidadRT(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIAST_DiasIncapacidadRT
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -255,7 +255,7 @@ Partial Public Class CLS_RENVOTIX
     ''' Counts rows of type "O" in gdtFALTAS for the window and writes the count to DIASO. DAUS
     ''' reads this concept's Cap1 and Total, so this must run before DAUS.
     ''' </summary>
-    Public Overridable Function c_DIASO_DiasPermisoSolidario(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASO_DiasPermisoSolidario
+    Public Overridable Function c_DIASO_DiasPermisoSolidario(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASO_DiasPermisoSolidario
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -310,7 +310,7 @@ Partial Public Class CLS_RENVOTIX
     ''' <summary>
     ''' Same rules as DIASO, for type "P". The result also feeds DAUS.
     ''' </summary>
-    Public Overridable Function c_DIASP_DiasPermisoSinSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASP_DiasPermisoSinSueldo
+    Public Overridable Function c_DIASP_DiasPermisoSinSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASP_DiasPermisoSinSueldo
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -360,7 +360,7 @@ Partial Public Class CLS_RENVOTIX
     ''' <summary>
     ''' Same rules as DIASO, for type "R". Each row counts as one unit and feeds DAUS.
     ''' </summary>
-    Public Overridable Function c_DIASR_DiasRetardo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASR_DiasRetardo
+    Public Overridable Function c_DIASR_DiasRetardo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASR_DiasRetardo
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -410,7 +410,7 @@ Partial Public Class CLS_RENVOTIX
     ''' <summary>
     ''' Same rules as DIASO, for type "S". The result also feeds DAUS.
     ''' </summary>
-    Public Overridable Function c_DIASS_DiasSuspendido(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASS_DiasSuspendido
+    Public Overridable Function c_DIASS_DiasSuspendido(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASS_DiasSuspendido
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -461,7 +461,7 @@ Partial Public Class CLS_RENVOTIX
     ''' Builds DAUS from five absence concepts and reads no absence table itself. It has no return
     ''' value; its result is the DAUS concept.
     ''' </summary>
-    Public Overridable Function c_DAUS_DiasDeAusentismos(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DAUS_DiasDeAusentismos
+    Public Overridable Function c_DAUS_DiasDeAusentismos(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DAUS_DiasDeAusentismos
         With mTRABAJADOR
             With mCONCEPTOS
                 With mPERIODO
@@ -509,7 +509,7 @@ Partial Public Class CLS_RENVOTIX
     ''' <summary>
     ''' Counts type "C" rows in gdtAUSENTISMOSc for the window, with no cap.
     ''' </summary>
-    Public Overridable Function c_DIASC_DiasPermisoConSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASC_DiasPermisoConSueldo
+    Public Overridable Function c_DIASC_DiasPermisoConSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASC_DiasPermisoConSueldo
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -556,7 +556,7 @@ Partial Public Class CLS_RENVOTIX
     ''' <summary>
     ''' Same rules as DIASC, for type "D" in gdtAUSENTISMOSc, with no cap.
     ''' </summary>
-    Public Overridable Function c_DDESC_DiasDeDescanso(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DDESC_DiasDeDescanso
+    Public Overridable Function c_DDESC_DiasDeDescanso(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DDESC_DiasDeDescanso
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -602,7 +602,7 @@ Partial Public Class CLS_RENVOTIX
     ''' <summary>
     ''' Same rules as DIASC, for type "X" in gdtAUSENTISMOSc, with no cap.
     ''' </summary>
-    Public Overridable Function c_DIASX_DiasDescansoXVacaciones(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.c_DIASX_DiasDescansoXVacaciones
+    Public Overridable Function c_DIASX_DiasDescansoXVacaciones(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_DIASX_DiasDescansoXVacaciones
         Try
             With mTRABAJADOR
                 With mCONCEPTOS

@@ -236,8 +236,8 @@ Partial Public Class CLS_RENVOTIX
                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                            ByVal mSALDOS As CLS_SALDOS_COLLECTION,
                                            ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION,
-                                           ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) _
-                                           Implements I_FORMULARIO.ProcesarCalculoContingencia
+                                           ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
+                                           'Implements I_FORMULARIO.ProcesarCalculoContingencia
 
 
         Try
@@ -257,8 +257,8 @@ Partial Public Class CLS_RENVOTIX
                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                            ByVal mSALDOS As CLS_SALDOS_COLLECTION,
                                            ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION,
-                                           ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) _
-                                           Implements I_FORMULARIO.ProcesarCalculoEspecial2
+                                           ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
+                                           'Implements I_FORMULARIO.ProcesarCalculoEspecial2
         Try
             If mTRABAJADOR.CalcularNomina Then
 

@@ -41,7 +41,7 @@ Partial Public Class CLS_RENVOTIX
 
                 DiasTotales = DiasPagar + DiasAnuales
 
-                Dim ValorDiaUMA2 As Double = IIf(.Item("45A").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                Dim ValorDiaUMA2 As Double = IIf(.Item("45A").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                 Dim ValorSMDFAnual As Double = ValorDiaUMA2 * DiasPagar
 
                 ' A captured amount Cap1 is a monthly figure prorated by paid days. With Cap1 =
@@ -89,7 +89,7 @@ Partial Public Class CLS_RENVOTIX
                     ' Every other worker keeps 0.
                     If T_CONCEPTO.ClaveCompania.Trim = "006" Then
                         If T_CONCEPTO.CategoriaFactor.Trim = "C" Then
-                            ValorDiaUMA2 = IIf(.Item("45A").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                            ValorDiaUMA2 = IIf(.Item("45A").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                             ValorSMDFAnual = ValorDiaUMA2 * DiasPagar
                             ValorSMDFAnual = Math.Round(ValorSMDFAnual, 0)
                             ' Ten percent of daily salary per paid day, capped at the daily UMA or

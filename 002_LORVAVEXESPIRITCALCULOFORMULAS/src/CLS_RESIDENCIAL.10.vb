@@ -126,7 +126,7 @@ Partial Public Class CLS_RESIDENCIAL
                     ' value other than 1, 2 or 3 matches no Case, so no ISPT step runs for this
                     ' worker and nothing reports it.
                     If mPERIODO.Tabla_Ispt.Trim() = "99" Then
-                        Select Case ESPIRIT.MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                        Select Case gPARAMS02.ISPTProyectaPeriodo
                             Case 1 : .d_51_ISPT_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                             Case 2 : .d_51_ISPT_Proyecta(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                             Case 3 : .d_51_ISPT_ProyectaSUBSMen(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
@@ -238,7 +238,7 @@ Partial Public Class CLS_RESIDENCIAL
                     ' and 86 calls d_51x_REGLAMENTO_86_. Any other value runs no ISPT step, but
                     ' d_51D_AjusteAnualIspt still runs.
                     If mCONCEPTOS("30").Reglamento = 80 Then
-                        Select Case ESPIRIT.MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                        Select Case gPARAMS02.ISPTProyectaPeriodo
                             Case 1 : .d_51_ISPT_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                             Case 2 : .d_51_ISPT_Proyecta(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                             Case 3 : .d_51_ISPT_ProyectaSUBSMen(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)

@@ -8,7 +8,7 @@ Partial Public Class CLS_RESIDENCIAL
     ''' <summary>
     ''' Other earnings are taken from the first non-zero cap and are fully taxable.
     ''' </summary>
-    Public Function p_29_OTRAS_PERCEPCIONES_(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_29_OTRAS_PERCEPCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As ESPIRIT.CLS_PERIODO, _
                                         ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Dim mCOL_CONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS
@@ -43,7 +43,7 @@ Partial Public Class CLS_RESIDENCIAL
     ''' The year-end bonus is split into an exempt part, limited by minimum wage and the annual
     ''' exempt accumulation, and a taxable part.
     ''' </summary>
-    Public Overridable Function p_30_AGUINALDO_(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc, _
+    Public Overridable Function p_30_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As ESPIRIT.CLS_PERIODO, _
                                         ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mANUALES As ESPIRIT.CLS_COLLECTION_CONCEPTOS)
@@ -69,7 +69,7 @@ Partial Public Class CLS_RESIDENCIAL
                 ' The year-end bonus is exempt up to 30 days of minimum wage, less what EX30 has
                 ' already accumulated this year, and never below zero. Example: a minimum wage of
                 ' 100 gives 3000, and with 1000 already accumulated the limit is 2000.
-                mSalarioMinimo = (ESPIRIT.MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR, mPERIODO) * 30)
+                mSalarioMinimo = (MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR, mPERIODO) * 30)
                 ' --- Se le resta las percepciones exentas y gravadas la ejercicio anterior
                 mSalarioMinimo -= mANUALES.Item("EX30").AcumuladoAnual
                 mSalarioMinimo = IIf(mSalarioMinimo < 0, 0, mSalarioMinimo)
@@ -104,13 +104,13 @@ Partial Public Class CLS_RESIDENCIAL
     ''' <summary>
     ''' Profit-sharing payment with an exempt part limited to 15 days of minimum wage.
     ''' </summary>
-    Public Function p_31_PTU_PAGO_(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_31_PTU_PAGO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                 ByVal mPERIODO As ESPIRIT.CLS_PERIODO, _
                                 ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
         Dim mCOL_CONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS
         Dim mPERIODO00 As ESPIRIT.CLS_PERIODO
-        Dim mTRABAJADOR00 As ESPIRIT.CLS_TRABAJADORc
+        Dim mTRABAJADOR00 As CLS_TRABAJADORc
         Dim mSalarioMinimo As Double
         Try
             mTRABAJADOR00 = mTRABAJADOR
@@ -132,7 +132,7 @@ Partial Public Class CLS_RESIDENCIAL
                 ' Profit sharing is exempt up to 15 days of minimum wage. No annual accumulation
                 ' is subtracted here. Example: a minimum wage of 100 gives 1500, so a payment of
                 ' 2000 leaves 500 taxable in PGR3.
-                mSalarioMinimo = (ESPIRIT.MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR00, mPERIODO00) * 15)
+                mSalarioMinimo = (MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR00, mPERIODO00) * 15)
                 If .Item("31").Total > mSalarioMinimo Then
                     .Item("EX31").Total = mSalarioMinimo
                     '// Participaciones
@@ -159,7 +159,7 @@ Partial Public Class CLS_RESIDENCIAL
     ''' <summary>
     ''' Profit-sharing compensation with no exempt part.
     ''' </summary>
-    Public Function p_31A_COMPENSACION_PTU_(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_31A_COMPENSACION_PTU_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                               ByVal mPERIODO As ESPIRIT.CLS_PERIODO, _
                               ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
@@ -190,7 +190,7 @@ Partial Public Class CLS_RESIDENCIAL
     ''' <summary>
     ''' Retirement bonus with no exempt part.
     ''' </summary>
-    Public Function p_32B_GRATIF_RETIRO_(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_32B_GRATIF_RETIRO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                               ByVal mPERIODO As ESPIRIT.CLS_PERIODO, _
                               ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
@@ -226,19 +226,19 @@ Partial Public Class CLS_RESIDENCIAL
     ''' <summary>
     ''' Punctuality bonus, fully taxable.
     ''' </summary>
-    Public Function p_40_PremioPuntualidad(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_40_PremioPuntualidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                ByVal mPERIODO As ESPIRIT.CLS_PERIODO, _
                                ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                ByVal mANUALES As ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                               ByVal mSALDOS As ESPIRIT.CLS_SALDOS_COLLECTION, _
-                               ByVal mTIEMPoEXTRA As ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                               ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                               ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
         Dim mConcepExac As ESPIRIT.CLS_CONCEPTO
         Dim mSalarioMinimoDf As Double
         Dim Nreal As Double
 
         Try
-            mSalarioMinimoDf = ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+            mSalarioMinimoDf = gPARAMS02.SalarioMinimoDf
 
             With mCONCEPTOS
                 mConcepExac = mCONCEPTOS.Item("40")
@@ -275,12 +275,12 @@ Partial Public Class CLS_RESIDENCIAL
     ''' <summary>
     ''' Attendance bonus, fully taxable.
     ''' </summary>
-    Public Function p_41_PremioAsistencia(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_41_PremioAsistencia(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                ByVal mPERIODO As ESPIRIT.CLS_PERIODO, _
                                ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                ByVal mANUALES As ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                               ByVal mSALDOS As ESPIRIT.CLS_SALDOS_COLLECTION, _
-                               ByVal mTIEMPoEXTRA As ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                               ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                               ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
 
         Dim mConcepExac As ESPIRIT.CLS_CONCEPTO
@@ -288,7 +288,7 @@ Partial Public Class CLS_RESIDENCIAL
         Dim Nreal As Double
 
         Try
-            mSalarioMinimoDf = ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+            mSalarioMinimoDf = gPARAMS02.SalarioMinimoDf
 
             With mCONCEPTOS
                 mConcepExac = mCONCEPTOS.Item("41")
@@ -324,12 +324,12 @@ Partial Public Class CLS_RESIDENCIAL
     ''' counted entirely as exempt. The function returns no value and writes its results into the
     ''' items.
     ''' </summary>
-    Public Function p_42_FondoAhorro(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_42_FondoAhorro(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                               ByVal mPERIODO As ESPIRIT.CLS_PERIODO, _
                               ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                               ByVal mANUALES As ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                              ByVal mSALDOS As ESPIRIT.CLS_SALDOS_COLLECTION, _
-                              ByVal mTIEMPoEXTRA As ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION, ByVal MOD_CALCULO As String)
+                              ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                              ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION, ByVal MOD_CALCULO As String)
 
 
         Dim mMONTO_MENSUAL As Double = 0
@@ -344,7 +344,7 @@ Partial Public Class CLS_RESIDENCIAL
         Dim mTOPE As Double
         Dim mPERIODO00 As ESPIRIT.CLS_PERIODO
         Dim SActu As String
-        Dim mTRABAJADOR00 As ESPIRIT.CLS_TRABAJADORc
+        Dim mTRABAJADOR00 As CLS_TRABAJADORc
         Try
 
             'Funcion que calcula el Fondo de Ahora
@@ -352,7 +352,7 @@ Partial Public Class CLS_RESIDENCIAL
             mPERIODO00 = mPERIODO
             mTRABAJADOR00 = mTRABAJADOR
             mCOL_CONCEPTOS = mCONCEPTOS
-            mSalarioMinimo = ESPIRIT.MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR00, mPERIODO00)
+            mSalarioMinimo = MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR00, mPERIODO00)
             ' The savings-fund cap is half of 13% of ten months of minimum wage, with 30.4166 days
             ' per month. Example: a minimum wage of 100 gives 100 × 30.4166 × 10 × 0.13 = 3954.16,
             ' halved to 1977.08.
@@ -402,9 +402,9 @@ Partial Public Class CLS_RESIDENCIAL
                     ' Only the first character of the trimmed worker type picks the rate: "S" uses
                     ' FondoAhorroSp and anything else uses FondoAhorroCp.
                     If Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "S" Then
-                        RetFonAhr = ESPIRIT.MOD_GLOBAL.gPARAMS02.FondoAhorroSp
+                        RetFonAhr = gPARAMS02.FondoAhorroSp
                     Else
-                        RetFonAhr = ESPIRIT.MOD_GLOBAL.gPARAMS02.FondoAhorroCp
+                        RetFonAhr = gPARAMS02.FondoAhorroCp
                     End If
 
                     ' Item 14 is added to the wage before the rate is applied. Example: a daily
@@ -460,12 +460,12 @@ Partial Public Class CLS_RESIDENCIAL
     ''' <summary>
     ''' Savings-fund interest, with zero exempt and zero taxable parts.
     ''' </summary>
-    Public Function p_42A_InteresesFondoAhorro(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_42A_InteresesFondoAhorro(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                           ByVal mPERIODO As ESPIRIT.CLS_PERIODO, _
                           ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                           ByVal mANUALES As ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                          ByVal mSALDOS As ESPIRIT.CLS_SALDOS_COLLECTION, _
-                          ByVal mTIEMPoEXTRA As ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                          ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                          ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
 
         Dim mCONCEPTO As ESPIRIT.CLS_CONCEPTO
@@ -498,7 +498,7 @@ Partial Public Class CLS_RESIDENCIAL
     ''' <summary>
     ''' Fuel vouchers, fully taxable.
     ''' </summary>
-    Public Function p_43_ValesGasolina_(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_43_ValesGasolina_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                        ByVal mPERIODO As ESPIRIT.CLS_PERIODO, _
                        ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
@@ -534,12 +534,12 @@ Partial Public Class CLS_RESIDENCIAL
     ''' <summary>
     ''' The worker's savings-fund refund is taken from the capture or from balance "54".
     ''' </summary>
-    Public Function p_44_DevolucionFondoAhorroTrabajador(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_44_DevolucionFondoAhorroTrabajador(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                             ByVal mPERIODO As ESPIRIT.CLS_PERIODO, _
                             ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                             ByVal mANUALES As ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                            ByVal mSALDOS As ESPIRIT.CLS_SALDOS_COLLECTION, _
-                            ByVal mTIEMPoEXTRA As ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                            ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         'VARIABLES LOCALES
         Dim mANU As ESPIRIT.CLS_COLLECTION_CONCEPTOS
         Dim mCONCEPTO As ESPIRIT.CLS_CONCEPTO
@@ -578,12 +578,12 @@ Partial Public Class CLS_RESIDENCIAL
     ''' <summary>
     ''' The employer's savings-fund refund is taken from the capture or from balance "54A".
     ''' </summary>
-    Public Function p_44A_DevolucionFondoAhorroEmpresa(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_44A_DevolucionFondoAhorroEmpresa(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                          ByVal mPERIODO As ESPIRIT.CLS_PERIODO, _
                          ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                          ByVal mANUALES As ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                         ByVal mSALDOS As ESPIRIT.CLS_SALDOS_COLLECTION, _
-                         ByVal mTIEMPoEXTRA As ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                         ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         'VARIABLES LOCALES
         Dim mANU As ESPIRIT.CLS_COLLECTION_CONCEPTOS
         Dim mCONCEPTO As ESPIRIT.CLS_CONCEPTO
@@ -620,12 +620,12 @@ Partial Public Class CLS_RESIDENCIAL
     ''' <summary>
     ''' The worker's savings-fund settlement is written into item "43".
     ''' </summary>
-    Public Function p_43_LiquidacionFondoAhorroTrabajador(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_43_LiquidacionFondoAhorroTrabajador(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                     ByVal mPERIODO As ESPIRIT.CLS_PERIODO, _
                                                     ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                                     ByVal mANUALES As ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                                    ByVal mSALDOS As ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                                    ByVal mTIEMPoEXTRA As ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                                                    ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Dim mCONCEPTO As ESPIRIT.CLS_CONCEPTO
 
         Try
@@ -659,12 +659,12 @@ Partial Public Class CLS_RESIDENCIAL
     ''' <summary>
     ''' The employer's savings-fund settlement is written into item "43A".
     ''' </summary>
-    Public Function p_43A_LiquidacionFondoAhorroEmpresa(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_43A_LiquidacionFondoAhorroEmpresa(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                     ByVal mPERIODO As ESPIRIT.CLS_PERIODO, _
                                                     ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                                     ByVal mANUALES As ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                                    ByVal mSALDOS As ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                                    ByVal mTIEMPoEXTRA As ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+                                                    ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Dim mCONCEPTO As ESPIRIT.CLS_CONCEPTO
 
         Try
@@ -694,7 +694,7 @@ Partial Public Class CLS_RESIDENCIAL
     ''' <summary>
     ''' Consolidates the savings-fund refunds and item 28 into 44Z, then zeroes them.
     ''' </summary>
-    Public Function p_44Z_LIQFAEMPTRAB_(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_44Z_LIQFAEMPTRAB_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                             ByVal mPERIODO As ESPIRIT.CLS_PERIODO, _
                             ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 

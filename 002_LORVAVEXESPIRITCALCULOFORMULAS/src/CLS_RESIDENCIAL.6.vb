@@ -18,7 +18,7 @@ Partial Public Class CLS_RESIDENCIAL
             Trabajador = mTRABAJADOR
             Dim Conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim Periodos As CLS_PERIODO = mPERIODO
-            Dim Manuales As CLS_COLLECTION_CONCEPTOS = mANUALES
+            'Dim Manuales As CLS_COLLECTION_CONCEPTOS = mANUALES
 
             ' Periods left in the month, counting the current one. With SecuenciasMes 4 and
             ' SecuenciaActual 2 this gives 3. The clamp to at least 1 keeps dblDiasTrabajados

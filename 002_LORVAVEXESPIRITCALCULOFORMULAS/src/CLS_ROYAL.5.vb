@@ -49,15 +49,15 @@ Partial Public Class CLS_ROYAL
                                 ' already deducted this bimester. For example, a policy of 150
                                 ' with 60 accumulated gives 90. Once the accumulated value reaches
                                 ' the policy, nothing more is charged.
-                                If (.Item("56B").AcumuladoBimestral < MOD_GLOBAL.gPARAMS02.PolizaSeguroInfonavit) Then
+                                If (.Item("56B").AcumuladoBimestral < gPARAMS02.PolizaSeguroInfonavit) Then
                                     If mPERIODO.IsBimestreFin Then
-                                        mCONCEPTOS.Item("56B").Total = MOD_GLOBAL.gPARAMS02.PolizaSeguroInfonavit - .Item("56B").AcumuladoBimestral
+                                        mCONCEPTOS.Item("56B").Total = gPARAMS02.PolizaSeguroInfonavit - .Item("56B").AcumuladoBimestral
                                     ElseIf mPERIODO.IsBimestreInicio Then
                                         ' At the start of a bimester the full policy amount is
                                         ' charged, and the accumulated value is not subtracted.
-                                        mCONCEPTOS.Item("56B").Total = MOD_GLOBAL.gPARAMS02.PolizaSeguroInfonavit
+                                        mCONCEPTOS.Item("56B").Total = gPARAMS02.PolizaSeguroInfonavit
                                     Else
-                                        mCONCEPTOS.Item("56B").Total = MOD_GLOBAL.gPARAMS02.PolizaSeguroInfonavit - .Item("56B").AcumuladoBimestral
+                                        mCONCEPTOS.Item("56B").Total = gPARAMS02.PolizaSeguroInfonavit - .Item("56B").AcumuladoBimestral
                                     End If
                                 Else
                                     mCONCEPTOS.Item("56B").Total = 0
@@ -104,7 +104,7 @@ Partial Public Class CLS_ROYAL
                 Else
                     ' Only types that are exactly "SA" or "SB" after trimming get the parameter
                     ' amount. Other types keep whatever Total they already had.
-                    If mTRABAJADOR.TipoTrabajador.Trim = "SA" Or mTRABAJADOR.TipoTrabajador.Trim = "SB" Then .Item("58").Total = MOD_GLOBAL.gPARAMS02.CuotaSindicalMonto
+                    If mTRABAJADOR.TipoTrabajador.Trim = "SA" Or mTRABAJADOR.TipoTrabajador.Trim = "SB" Then .Item("58").Total = gPARAMS02.CuotaSindicalMonto
                 End If
             End With
         Catch ex As Exception
@@ -133,7 +133,7 @@ Partial Public Class CLS_ROYAL
                             Or mCONCEPTOS.Item("DPEND").Total > 0) Then
                             ' When the condition fails, the total is not reset and keeps its
                             ' previous value.
-                            mCONCEPTOS.Item("58A").Total = MOD_GLOBAL.gPARAMS02.InscripcionSindical
+                            mCONCEPTOS.Item("58A").Total = gPARAMS02.InscripcionSindical
                         End If
                     End If
                 End With
@@ -189,7 +189,7 @@ Partial Public Class CLS_ROYAL
 
                         ' Aplica_Uma must equal "SI" exactly to use the daily UMA. Any other value
                         ' uses SalarioMinimoDf.
-                        mSalario_Minimo = IIf(mTRABAJADOR.Aplica_Uma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                        mSalario_Minimo = IIf(mTRABAJADOR.Aplica_Uma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                         ' This is the wage threshold for the meal discount: 20% of the base
                         ' divided by 8.33, times 100. A base of 100 gives 20 / 8.33 × 100 ≈
                         ' 240.10, so the daily charge of 20 is 8.33% of a wage at the threshold.
@@ -205,7 +205,7 @@ Partial Public Class CLS_ROYAL
                             ' The charge applies only when the daily wage is strictly above the
                             ' threshold and DescuentoComedor is enabled. Otherwise the total is
                             ' not touched.
-                            If mTRABAJADOR.SueldoDiario > mCapital_Alimento AndAlso MOD_GLOBAL.gPARAMS02.DescuentoComedor Then
+                            If mTRABAJADOR.SueldoDiario > mCapital_Alimento AndAlso gPARAMS02.DescuentoComedor Then
                                 Dim mVIGENCIA As Double
 
                                 mVIGENCIA = mDIAS_LABORADOS_CALCULO + mCONCEPTOS.Item("DPEND").Total
@@ -243,7 +243,7 @@ Partial Public Class CLS_ROYAL
                         ' Only "SA" and "SB" types pay the union life insurance; every other type
                         ' is set to zero rather than left as it was.
                         If mTRABAJADOR.TipoTrabajador.Trim = "SA" Or mTRABAJADOR.TipoTrabajador.Trim = "SB" Then
-                            mCONCEPTOS.Item("60").Total = MOD_GLOBAL.gPARAMS02.SeguroVidaSindicato
+                            mCONCEPTOS.Item("60").Total = gPARAMS02.SeguroVidaSindicato
                         Else
                             mCONCEPTOS.Item("60").Total = 0
                         End If
@@ -411,7 +411,7 @@ Partial Public Class CLS_ROYAL
                     End If
                 Else
                     'Se usa el salario mínimo general y no el de la zona A.
-                    mSalario = MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+                    mSalario = gPARAMS02.SalarioMinimoDf
                     With mTRABAJADOR
                         If Not .Referencia.Trim() = "" Then
                             With mPERIODO

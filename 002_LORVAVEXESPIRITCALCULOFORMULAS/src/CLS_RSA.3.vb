@@ -6,7 +6,7 @@ Partial Public Class CLS_RSA
     Implements I_FORMULARIO
 
 
-    Public Function p_32B_GRATIF_RETIRO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS)
+    Public Function p_32B_GRATIF_RETIRO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim oCONCEPTOS As CLS_COLLECTION_CONCEPTOS
         Try
 
@@ -41,7 +41,7 @@ Partial Public Class CLS_RSA
     Public Function p_40_PremioPuntualidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Try
             Dim salmin As Double, uma As Double
-            salmin = ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+            salmin = gPARAMS02.SalarioMinimoDf
             Dim oFORMULA As CLS_CONCEPTO
 
             oFORMULA = mCONCEPTOS("40")
@@ -96,7 +96,7 @@ Partial Public Class CLS_RSA
         Try
 
             Dim salmin As Double, uma As Double
-            salmin = ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+            salmin = gPARAMS02.SalarioMinimoDf
             Dim oFORMULA As CLS_CONCEPTO
 
             oFORMULA = mCONCEPTOS("41")

@@ -10,7 +10,7 @@ Partial Public Class CLS_RSA
     ''' This returns no value; its result is left in DIASP's Cap1 and Total, which later
     ''' formulas read.
     ''' </summary>
-    Public Overridable Function c_DIASP_DiasPermisoSinSueldo(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIASP_DiasPermisoSinSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim trabajadorActual As CLS_TRABAJADORc = mTRABAJADOR
             Dim gCONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -340,7 +340,7 @@ Partial Public Class CLS_RSA
         End Try
     End Function
 
-    Public Function c_DNOM_DiasDeNomina(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function c_DNOM_DiasDeNomina(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim diasDescanso As Integer = 0
         Dim faltas As Integer = 0
         Dim diasLaborados As Integer = 0

@@ -228,7 +228,7 @@ Partial Public Class CLS_RSA
                                 ' Cap1 is converted with TipoCambio, for example 100 * 20 = 2000,
                                 ' giving a half of 1000. Cap3 is taken as it stands. If only Cap2
                                 ' is set, 01A is left unchanged and xTOTA_ stays 0.
-                                .Item("01A").Total = .Item("01A").Cap1 * MOD_GLOBAL.gPARAMS02.TipoCambio
+                                .Item("01A").Total = .Item("01A").Cap1 * gPARAMS02.TipoCambio
                                 xTOTA_ = .Item("01A").Total / 2
                             ElseIf .Item("01A").Cap3 <> 0 Then
                                 .Item("01A").Total = .Item("01A").Cap3
@@ -289,7 +289,7 @@ Partial Public Class CLS_RSA
         Try
             Dim mCONCEPTO As CLS_CONCEPTO
             For Each mCONCEPTO In mCONCEPTOS
-                If InStr(MOD_GLOBAL.gPARAMS02.ConceptosIETU, _
+                If InStr(gPARAMS02.ConceptosIETU, _
                     mCONCEPTO.Clave.Trim) Then
                 End If
             Next

@@ -111,7 +111,7 @@ Partial Public Class CLS_SELTERA
 
             ' Adds onto the existing total of 49, so running this twice in one period counts
             ' each concept twice.
-            For Each ConceptoPrevisionSocial As Object In LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.ConceptosPrevisionSocial
+            For Each ConceptoPrevisionSocial As Object In gPARAMS02.ConceptosPrevisionSocial
                 cCOL_CONCEPTOS("49").Total += cCOL_CONCEPTOS.Item(ConceptoPrevisionSocial).Total
             Next
 
@@ -197,7 +197,7 @@ Partial Public Class CLS_SELTERA
             Else
                 ' "A" measures the window by the period's cut-off dates instead of its pay
                 ' dates.
-                If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                If gPARAMS02.TipoCorteAusentismo = "A" Then
                     FechaInicial = cPERIODO.FechaCorteInicial
                     FechaFinal = cPERIODO.FechaCorteFinal
                 Else
@@ -334,10 +334,10 @@ Partial Public Class CLS_SELTERA
             ' A captured value is used as is, even zero.
             If cCOL_CONCEPTOS("DINCAP").Capturado Then
                 cCOL_CONCEPTOS("DINCAP").Total = cCOL_CONCEPTOS("DINCAP").Cap1
-            ElseIf LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia.Trim = "NO" Then
+            ElseIf gPARAMS02.PagoVigencia.Trim = "NO" Then
                 ' "A" measures the window by the period's cut-off dates instead of its pay
                 ' dates.
-                If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteIncapacidades.Trim = "A" Then
+                If gPARAMS02.TipoCorteIncapacidades.Trim = "A" Then
                     FechaInicial = cPERIODO.FechaCorteInicial
                     FechaFinal = cPERIODO.FechaCorteFinal
                 Else
@@ -406,7 +406,7 @@ Partial Public Class CLS_SELTERA
             cPERIODO = mPERIODO
             cCOL_CONCEPTOS = mCONCEPTOS
 
-            SalarioMinimoDf = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+            SalarioMinimoDf = gPARAMS02.SalarioMinimoDf
 
             ' With a minimum wage of 100, the caps are 2500 and 300.
             TopeEnfermedad = SalarioMinimoDf * 25.0

@@ -478,7 +478,7 @@ Public Class CLS_SELTERA_fin
                         DVACMN = 0
                         DAUS = 0
                     End If
-                    SMin = LORVAVEX.ESPIRIT.CALCULO.FORMULAS.MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR, mPERIODO)
+                    SMin = MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR, mPERIODO)
                     ' The exempt cap is 15.2 minimum wages, rounded to a whole amount.
                     ' Example: 100 × 15.2 = 1520.
                     PERCEPCIONES = SMin * 15.2
@@ -973,7 +973,7 @@ Public Class CLS_SELTERA_fin
             Else
                 Antiguedad = Decimal.Truncate(CDec(mTRABAJADOR.Antiguedad))
             End If
-            SalarioMinimo = LORVAVEX.ESPIRIT.CALCULO.FORMULAS.MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR, mPERIODO)
+            SalarioMinimo = MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR, mPERIODO)
             ' The exempt cap is 90 minimum wages per year of service. Example: 100 × 90 × 5
             ' years = 45000.
             Pmas = SalarioMinimo * (90) * Antiguedad

@@ -52,7 +52,7 @@ Partial Public Class CLS_SOLBENO
                 ' Only an operation mode whose first character is "A" computes earnings,
                 ' deductions and provisions. Any other mode leaves just the day counts and the
                 ' final totals.
-                If Mid(MOD_GLOBAL.gPARAMS02.Modo_Operacion, 1, 1) = "A" Then
+                If Mid(gPARAMS02.Modo_Operacion, 1, 1) = "A" Then
 
                     p_01_Sueldo(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS, "N")
                     If mPERIODO.Categoria.Trim = "SEMANAL" Then
@@ -142,7 +142,7 @@ Partial Public Class CLS_SOLBENO
                         Else
                             '1=Actual, 2 Proyecta rango, 3=Proyecta solo subsidio al empleo
 
-                            Select Case MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                            Select Case gPARAMS02.ISPTProyectaPeriodo
                                 ' A projection setting other than 1, 2 or 3 matches no case, so no
                                 ' regular income tax is computed.
                                 Case 1 : d_51_ISPT_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
@@ -253,7 +253,7 @@ Partial Public Class CLS_SOLBENO
                 If mCONCEPTOS("30").Reglamento = 80 Then
 
                     '1=Actual, 2 Proyecta rango, 3=Proyecta solo subsidio al empleo
-                    Select Case MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                    Select Case gPARAMS02.ISPTProyectaPeriodo
                         Case 1 : d_51_ISPT_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                         Case 2 : d_51_ISPT_Proyecta(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                         Case 3 : d_51_ISPT_ProyectaSUBSMen(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, "N")
@@ -407,7 +407,7 @@ Partial Public Class CLS_SOLBENO
                     Else
                         '1=Actual, 2 Proyecta rango, 3=Proyecta solo subsidio al empleo
 
-                        Select Case MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                        Select Case gPARAMS02.ISPTProyectaPeriodo
                             Case 1 : d_51_ISPT_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                             Case 2 : d_51_ISPT_Proyecta(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                             Case 3 : d_51_ISPT_ProyectaSUBSMen(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, "N")
@@ -437,7 +437,7 @@ Partial Public Class CLS_SOLBENO
                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                            ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                            ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
-                                           ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoContingencia
+                                           ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.ProcesarCalculoContingencia
         Try
             If mTRABAJADOR.CalcularNomina Then
             End If
@@ -452,7 +452,7 @@ Partial Public Class CLS_SOLBENO
                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                         ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
-                                        ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoEspecial2
+                                        ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.ProcesarCalculoEspecial2
         Try
             If mTRABAJADOR.CalcularNomina Then
             End If

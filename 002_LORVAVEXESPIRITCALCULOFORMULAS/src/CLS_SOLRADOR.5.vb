@@ -62,8 +62,8 @@ Partial Public Class CLS_SOLRADOR
 
             Dim dcLin4 As Double
 
-            UMA = MOD_GLOBAL.gPARAMS02.UMA_Diario
-            dcUMA = MOD_GLOBAL.gPARAMS02.UMA_Diario
+            UMA = gPARAMS02.UMA_Diario
+            dcUMA = gPARAMS02.UMA_Diario
 
             DIAS_DEL_MES = System.DateTime.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
 
@@ -422,8 +422,8 @@ Partial Public Class CLS_SOLRADOR
             ' only used for credit type 3.
             dcBASE = IIf( _
             lTRABAJADOR.Aplica_Uma = "SI", _
-            MOD_GLOBAL.gPARAMS02.UMA_Diario, _
-            MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+            gPARAMS02.UMA_Diario, _
+            gPARAMS02.SalarioMinimoDf)
 
             lCONCEPTOS = mCONCEPTOS("56")
             If lCONCEPTOS.Capturado Then

@@ -251,9 +251,9 @@ Partial Public Class CLS_SOLRADOR
         Try
             cCONCEPTOS = mCONCEPTOS
             ' With a factor of 0, EXDED and EXNDE keep their previous values.
-            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.FactorSubcidio <> 0 Then
+            If gPARAMS02.FactorSubcidio <> 0 Then
                 Dim vEXDE, VNDE As Double
-                Dim vPORC As Double = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.FactorSubcidio / 100
+                Dim vPORC As Double = gPARAMS02.FactorSubcidio / 100
 
                 ' EXEN must be computed first. Example: EXEN 1000 with a factor of 30 gives EXDED
                 ' 300 and EXNDE 700.

@@ -23,8 +23,8 @@ Partial Public Class CLS_SOLTANEX
     ''' </summary>
     Public Overridable Function c_DIAST_DiasIncapacidadRT( _
                                     ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                    ByVal mPERIODO As CLS_PERIODO, _
+                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                                                                                            )
         Try
             With mTRABAJADOR
@@ -101,8 +101,8 @@ Partial Public Class CLS_SOLTANEX
     ''' </summary>
     Public Overridable Function c_DIASO_DiasPermisoSolidario( _
                                     ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                    ByVal mPERIODO As CLS_PERIODO, _
+                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                             )
         Try
             With mTRABAJADOR
@@ -156,8 +156,8 @@ Partial Public Class CLS_SOLTANEX
     ''' </summary>
     Public Overridable Function c_DIASP_DiasPermisoSinSueldo( _
                                     ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                    ByVal mPERIODO As CLS_PERIODO, _
+                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                             )
         Try
             With mTRABAJADOR
@@ -212,8 +212,8 @@ Partial Public Class CLS_SOLTANEX
     ''' </summary>
     Public Overridable Function c_DIASR_DiasRetardo( _
                                     ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                    ByVal mPERIODO As CLS_PERIODO, _
+                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                             )
         Try
             With mTRABAJADOR
@@ -267,8 +267,8 @@ Partial Public Class CLS_SOLTANEX
     ''' </summary>
     Public Overridable Function c_DIASS_DiasSuspendido( _
                                     ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                    ByVal mPERIODO As CLS_PERIODO, _
+                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                             )
         Try
             With mTRABAJADOR
@@ -324,8 +324,8 @@ Partial Public Class CLS_SOLTANEX
     ''' </summary>
     Public Overridable Function c_DAUS_DiasDeAusentismos( _
                                     ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                    ByVal mPERIODO As CLS_PERIODO, _
+                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                             )
         Try
             With mTRABAJADOR
@@ -386,8 +386,8 @@ Partial Public Class CLS_SOLTANEX
 
     Public Overridable Function c_DIASC_DiasPermisoConSueldo( _
                                     ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                    ByVal mPERIODO As CLS_PERIODO, _
+                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                             )
         Try
             With mTRABAJADOR
@@ -438,8 +438,8 @@ Partial Public Class CLS_SOLTANEX
 
     Public Overridable Function c_DDESC_DiasDeDescanso( _
                                     ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                    ByVal mPERIODO As CLS_PERIODO, _
+                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                             )
         Try
             With mTRABAJADOR
@@ -489,8 +489,8 @@ Partial Public Class CLS_SOLTANEX
 
     Public Overridable Function c_DIASX_DiasDescansoXVacaciones( _
                                     ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                    ByVal mPERIODO As CLS_PERIODO, _
+                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                             )
         Try
             With mTRABAJADOR
@@ -542,8 +542,8 @@ Partial Public Class CLS_SOLTANEX
     ''' </summary>
     Public Overridable Function c_DVAC_DiasDeVacaciones( _
                                     ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                    ByVal mPERIODO As CLS_PERIODO, _
+                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                             )
         Try
             With mTRABAJADOR
@@ -609,8 +609,8 @@ Partial Public Class CLS_SOLTANEX
     ''' </summary>
     Public Function c_DNOM_DiasDeNomina( _
                                     ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, _
-                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, _
-                                    ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                    ByVal mPERIODO As CLS_PERIODO, _
+                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                             )
         Dim mTRABAJADOR_ As CLS_TRABAJADORc
         Dim mPERIODO_ As CLS_PERIODO

@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports LORVAVEX.ESPIRIT
 Imports LORVAVEX.APPFUNCIONES02
 
-Partial Public Class CLS_SOLTANEX : Implements CALCULO.I_FORMULARIO
+Partial Public Class CLS_SOLTANEX : Implements I_FORMULARIO
 
 
     ''' <summary>

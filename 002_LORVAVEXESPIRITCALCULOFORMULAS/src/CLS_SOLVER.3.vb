@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 Imports LORVAVEX.ESPIRIT.MOD_FUNCIONES
 
 Partial Public Class CLS_SOLVER
-    Implements LORVAVEX.ESPIRIT.I_FORMULARIO
+    Implements I_FORMULARIO
 
 #Region " PERCEPCIONES "
 

@@ -430,7 +430,7 @@ Partial Public Class CLS_SOLVER
                 ' With zero days the cap is 0 and the whole amount is taxable.
                 Dim mTopeExento As Double = mSalarioMinimo * mDiasTrabajado
                 mTopeExento = Decimal.Truncate(mTopeExento)
-                For Each mCONCEPTO In LORVAVEX.ESPIRIT.gPARAMS02.ConceptosPrevisionSocial
+                For Each mCONCEPTO In gPARAMS02.ConceptosPrevisionSocial
                     ' This adds onto whatever "49" already holds, and it does not reset first. A
                     ' second run in the same pass doubles the total, and EXEN and PGR1 below as
                     ' well.
@@ -500,7 +500,7 @@ Partial Public Class CLS_SOLVER
                     End If
                     ' TipoCorteAusentismo "A" counts over the cut-off dates. Any other value
                     ' counts over the period's own dates.
-                    If LORVAVEX.ESPIRIT.gPARAMS02.TipoCorteAusentismo = "A" Then
+                    If gPARAMS02.TipoCorteAusentismo = "A" Then
                         mFechaInicial = .FechaCorteInicial
                         mFechaFinal = .FechaCorteFinal
                     Else

@@ -15,7 +15,7 @@ Partial Public Class CLS_TALVITIA
     Implements I_FORMULARIO
 
     Function p_31_PTU_PAGO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) _
-        As Object Implements I_FORMULARIO.p_31_PTU_PAGO_
+        As Object 'Implements I_FORMULARIO.p_31_PTU_PAGO_
         Try
             Dim ClsTrabajador As CLS_TRABAJADORc = mTRABAJADOR
             Dim ClsPeriodo As CLS_PERIODO = mPERIODO
@@ -68,7 +68,7 @@ Partial Public Class CLS_TALVITIA
     End Function
 
     Function p_40_PremioPuntualidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) _
-    As Object Implements I_FORMULARIO.p_40_PremioPuntualidad
+    As Object 'Implements I_FORMULARIO.p_40_PremioPuntualidad
         Try
             Dim ClsTrabajador As CLS_TRABAJADORc = mTRABAJADOR
             Dim ClsPeriodo As CLS_PERIODO = mPERIODO
@@ -171,7 +171,7 @@ Partial Public Class CLS_TALVITIA
 
 
     Function p_41_PremioAsistencia(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) _
-    As Object Implements I_FORMULARIO.p_41_PremioAsistencia
+    As Object 'Implements I_FORMULARIO.p_41_PremioAsistencia
         Try
             Dim ClsTrabajador As CLS_TRABAJADORc = mTRABAJADOR
             Dim ClsPeriodo As CLS_PERIODO = mPERIODO
@@ -269,7 +269,7 @@ Partial Public Class CLS_TALVITIA
     End Function
 
     Function p_42_FondoAhorro(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION, ByVal MOD_CALCULO As String) _
-        As Object Implements I_FORMULARIO.p_42_FondoAhorro
+        As Object 'Implements I_FORMULARIO.p_42_FondoAhorro
         Dim Im_fondo42 As Double
         Try
             Dim Bimestre As Integer
@@ -414,7 +414,7 @@ Partial Public Class CLS_TALVITIA
     End Function
 
     Function p_44_DevolucionFondoAhorroTrabajador(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) _
-As Object Implements I_FORMULARIO.p_44_DevolucionFondoAhorroTrabajador
+As Object 'Implements I_FORMULARIO.p_44_DevolucionFondoAhorroTrabajador
         Try
             Dim ClsTrabajador As CLS_TRABAJADORc = mTRABAJADOR
             Dim ClsPeriodo As CLS_PERIODO = mPERIODO
@@ -458,7 +458,7 @@ As Object Implements I_FORMULARIO.p_44_DevolucionFondoAhorroTrabajador
 
 
     Function p_44A_DevolucionFondoAhorroEmpresa(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) _
-As Object Implements I_FORMULARIO.p_44A_DevolucionFondoAhorroEmpresa
+As Object 'Implements I_FORMULARIO.p_44A_DevolucionFondoAhorroEmpresa
         Try
             Dim ClsTrabajador As CLS_TRABAJADORc = mTRABAJADOR
             Dim ClsPeriodo As CLS_PERIODO = mPERIODO
@@ -495,7 +495,7 @@ As Object Implements I_FORMULARIO.p_44A_DevolucionFondoAhorroEmpresa
     End Function
 
     Function p_44Z_LIQFAEMPTRAB_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) _
-As Object Implements I_FORMULARIO.p_44Z_LIQFAEMPTRAB_
+As Object 'Implements I_FORMULARIO.p_44Z_LIQFAEMPTRAB_
         Try
             With mCONCEPTOS
                 ' If all captured values are zero, Total keeps its prior value.
@@ -529,7 +529,7 @@ As Object Implements I_FORMULARIO.p_44Z_LIQFAEMPTRAB_
 
 
     Function p_45_ValesDespensa(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) _
-        As Object Implements I_FORMULARIO.p_45_ValesDespensa
+        As Object 'Implements I_FORMULARIO.p_45_ValesDespensa
         ' This is declared outside Try so that the error message can include the worker key.
         Dim ClsTrabajador As CLS_TRABAJADORc
 

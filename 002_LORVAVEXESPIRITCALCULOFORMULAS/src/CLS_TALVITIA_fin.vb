@@ -20,111 +20,111 @@ Partial Public Class CLS_TALVITIA_fin
             oPeriodos = mPERIODO
             ' Only 10, 11 and EX10 start from zero. Totals of 17, 18 and 19, and EX17 and EX18,
             ' keep their incoming values when those concepts are not captured.
-            oColConceptos.Keys("10").Total = 0.0
-            oColConceptos.Keys("11").Total = 0.0
-            oColConceptos.Keys("EX10").Total = 0.0
+            oColConceptos.Item("10").Total = 0.0
+            oColConceptos.Item("11").Total = 0.0
+            oColConceptos.Item("EX10").Total = 0.0
             ' Chooses one or two weekly exemption blocks: fewer than 9 hours on concept 10 gives
             ' 1, and 9 or more gives 2. The same factor is reused for 17 and 18. Example: Tope 100
             ' with 10 hours gives Exento10 = 100 * 5 * 2 = 1000.
-            Dim dblCapturado As Integer = IIf(oColConceptos.Keys("10").Cap1 < 9, 1, 2)
-            If oColConceptos.Keys("10").Capturado Then
+            Dim dblCapturado As Integer = IIf(oColConceptos.Item("10").Cap1 < 9, 1, 2)
+            If oColConceptos.Item("10").Capturado Then
                 ' For hours only, the hourly rate is SueldoDiario / 8, doubled. Example:
                 ' SueldoDiario 400 and 5 hours give 50 * 2 * 5 = 500. When both Cap1 and Cap2 are
                 ' non-zero, neither line applies and Total stays 0.
-                If oColConceptos.Keys("10").Cap1 <> 0 And oColConceptos.Keys("10").Cap2 = 0 Then oColConceptos.Keys("10").Total = oTrabajador.SueldoDiario / 8 * (2) * oColConceptos.Keys("10").Cap1
-                If oColConceptos.Keys("10").Cap1 = 0 And oColConceptos.Keys("10").Cap2 <> 0 Then oColConceptos.Keys("10").Total = oColConceptos.Keys("10").Cap2
-                Dim Tope10 As Double = IIf(oColConceptos.Keys("10").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                If oColConceptos.Item("10").Cap1 <> 0 And oColConceptos.Item("10").Cap2 = 0 Then oColConceptos.Item("10").Total = oTrabajador.SueldoDiario / 8 * (2) * oColConceptos.Item("10").Cap1
+                If oColConceptos.Item("10").Cap1 = 0 And oColConceptos.Item("10").Cap2 <> 0 Then oColConceptos.Item("10").Total = oColConceptos.Item("10").Cap2
+                Dim Tope10 As Double = IIf(oColConceptos.Item("10").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                 Dim Exento10 As Double = Tope10 * 5 * dblCapturado
                 ' At or below the minimum daily wage the whole payment is exempt, and nothing is
                 ' added to PGR1.
                 If (oTrabajador.SueldoDiario <= gPARAMS02.SalarioMinimoDf) Then
-                    oColConceptos.Keys("EX10").Total = oColConceptos.Keys("10").Total
-                    oColConceptos.Keys("10").Exento = oColConceptos.Keys("10").Total
-                    oColConceptos.Keys("10").Gravado = oColConceptos.Keys("10").Total - oColConceptos.Keys("10").Exento
+                    oColConceptos.Item("EX10").Total = oColConceptos.Item("10").Total
+                    oColConceptos.Item("10").Exento = oColConceptos.Item("10").Total
+                    oColConceptos.Item("10").Gravado = oColConceptos.Item("10").Total - oColConceptos.Item("10").Exento
                 Else
                     ' Above it, half the payment is exempt up to Exento10 and the rest is taxable.
                     ' Example: Exento10 500 with Total 600 exempts 300; with Total 1200 it exempts
                     ' 500 and adds 700 to PGR1.
-                    If (oColConceptos.Keys("10").Total / 2 <= Exento10) Then
-                        oColConceptos.Keys("EX10").Total = oColConceptos.Keys("10").Total / 2
+                    If (oColConceptos.Item("10").Total / 2 <= Exento10) Then
+                        oColConceptos.Item("EX10").Total = oColConceptos.Item("10").Total / 2
                         ' PGR1 is only ever added to in these methods, so running this one twice
                         ' on the same collection counts the taxable part twice.
-                        oColConceptos.Keys("PGR1").Total += oColConceptos.Keys("10").Total / 2
-                        oColConceptos.Keys("10").Exento = oColConceptos.Keys("10").Total / 2
-                        oColConceptos.Keys("10").Gravado = oColConceptos.Keys("10").Total - oColConceptos.Keys("10").Exento
+                        oColConceptos.Item("PGR1").Total += oColConceptos.Item("10").Total / 2
+                        oColConceptos.Item("10").Exento = oColConceptos.Item("10").Total / 2
+                        oColConceptos.Item("10").Gravado = oColConceptos.Item("10").Total - oColConceptos.Item("10").Exento
                     Else
-                        oColConceptos.Keys("EX10").Total = Exento10
-                        oColConceptos.Keys("PGR1").Total += (oColConceptos.Keys("10").Total - Exento10)
-                        oColConceptos.Keys("10").Exento = Exento10
-                        oColConceptos.Keys("10").Gravado = oColConceptos.Keys("10").Total - oColConceptos.Keys("10").Exento
+                        oColConceptos.Item("EX10").Total = Exento10
+                        oColConceptos.Item("PGR1").Total += (oColConceptos.Item("10").Total - Exento10)
+                        oColConceptos.Item("10").Exento = Exento10
+                        oColConceptos.Item("10").Gravado = oColConceptos.Item("10").Total - oColConceptos.Item("10").Exento
                     End If
                 End If
             End If
-            If oColConceptos.Keys("11").Capturado Then
+            If oColConceptos.Item("11").Capturado Then
                 ' Triple-time hours use SueldoDiario / 8 times 3 and are fully taxable. Example:
                 ' SueldoDiario 400 and 4 hours give 50 * 3 * 4 = 600.
-                oColConceptos.Keys("11").Total = oTrabajador.SueldoDiario / 8 * (3) * oColConceptos.Keys("11").Cap1
-                oColConceptos.Keys("PGR1").Total += oColConceptos.Keys("11").Total
-                oColConceptos.Keys("11").Exento = 0
-                oColConceptos.Keys("11").Gravado = oColConceptos.Keys("11").Total - oColConceptos.Keys("11").Exento
+                oColConceptos.Item("11").Total = oTrabajador.SueldoDiario / 8 * (3) * oColConceptos.Item("11").Cap1
+                oColConceptos.Item("PGR1").Total += oColConceptos.Item("11").Total
+                oColConceptos.Item("11").Exento = 0
+                oColConceptos.Item("11").Gravado = oColConceptos.Item("11").Total - oColConceptos.Item("11").Exento
             End If
 
-            If (oColConceptos.Keys("17").Capturado) Then
+            If (oColConceptos.Item("17").Capturado) Then
                 ' Concept 17 is paid per day, not per hour: twice the daily wage for each captured
                 ' day.
-                If oColConceptos.Keys("17").Cap1 <> 0 And oColConceptos.Keys("17").Cap2 = 0 Then oColConceptos.Keys("17").Total = oTrabajador.SueldoDiario * 2 * oColConceptos.Keys("17").Cap1
-                If oColConceptos.Keys("17").Cap1 = 0 And oColConceptos.Keys("17").Cap2 <> 0 Then oColConceptos.Keys("17").Total = oColConceptos.Keys("17").Cap2
-                Dim Tope17 As Double = IIf(oColConceptos.Keys("17").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                If oColConceptos.Item("17").Cap1 <> 0 And oColConceptos.Item("17").Cap2 = 0 Then oColConceptos.Item("17").Total = oTrabajador.SueldoDiario * 2 * oColConceptos.Item("17").Cap1
+                If oColConceptos.Item("17").Cap1 = 0 And oColConceptos.Item("17").Cap2 <> 0 Then oColConceptos.Item("17").Total = oColConceptos.Item("17").Cap2
+                Dim Tope17 As Double = IIf(oColConceptos.Item("17").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                 Dim Exento17 As Double = Tope17 * 5 * dblCapturado
                 If (oTrabajador.SueldoDiario <= gPARAMS02.SalarioMinimoDf) Then
-                    oColConceptos.Keys("EX17").Total = oColConceptos.Keys("17").Total
-                    oColConceptos.Keys("17").Exento = oColConceptos.Keys("17").Total
-                    oColConceptos.Keys("17").Gravado = oColConceptos.Keys("17").Total - oColConceptos.Keys("17").Exento
+                    oColConceptos.Item("EX17").Total = oColConceptos.Item("17").Total
+                    oColConceptos.Item("17").Exento = oColConceptos.Item("17").Total
+                    oColConceptos.Item("17").Gravado = oColConceptos.Item("17").Total - oColConceptos.Item("17").Exento
                 Else
                     ' The exemption cap is shared by 10, 17 and 18, so what EX10 already used
                     ' counts against Exento17. Example: Exento17 500, EX10 300 and Total17 600
                     ' give 300 + 300 = 600 > 500, so EX17 is 200 and 400 goes to PGR1.
-                    If (oColConceptos.Keys("17").Total / 2 + oColConceptos.Keys("EX10").Total <= Exento17) Then
-                        oColConceptos.Keys("EX17").Total = oColConceptos.Keys("17").Total / 2
-                        oColConceptos.Keys("PGR1").Total += oColConceptos.Keys("17").Total / 2
-                        oColConceptos.Keys("17").Exento = oColConceptos.Keys("17").Total / 2
-                        oColConceptos.Keys("17").Gravado = oColConceptos.Keys("17").Total - oColConceptos.Keys("17").Exento
+                    If (oColConceptos.Item("17").Total / 2 + oColConceptos.Item("EX10").Total <= Exento17) Then
+                        oColConceptos.Item("EX17").Total = oColConceptos.Item("17").Total / 2
+                        oColConceptos.Item("PGR1").Total += oColConceptos.Item("17").Total / 2
+                        oColConceptos.Item("17").Exento = oColConceptos.Item("17").Total / 2
+                        oColConceptos.Item("17").Gravado = oColConceptos.Item("17").Total - oColConceptos.Item("17").Exento
                     Else
-                        oColConceptos.Keys("EX17").Total = Exento17 - oColConceptos.Keys("EX10").Total
-                        oColConceptos.Keys("PGR1").Total += (oColConceptos.Keys("17").Total - oColConceptos.Keys("EX17").Total)
-                        oColConceptos.Keys("17").Exento = Exento17 - oColConceptos.Keys("EX10").Total
-                        oColConceptos.Keys("17").Gravado = oColConceptos.Keys("17").Total - oColConceptos.Keys("17").Exento
+                        oColConceptos.Item("EX17").Total = Exento17 - oColConceptos.Item("EX10").Total
+                        oColConceptos.Item("PGR1").Total += (oColConceptos.Item("17").Total - oColConceptos.Item("EX17").Total)
+                        oColConceptos.Item("17").Exento = Exento17 - oColConceptos.Item("EX10").Total
+                        oColConceptos.Item("17").Gravado = oColConceptos.Item("17").Total - oColConceptos.Item("17").Exento
                     End If
                 End If
             End If
-            If (oColConceptos.Keys("18").Capturado) Then
+            If (oColConceptos.Item("18").Capturado) Then
                 ' Concept 18 follows the same per-day rule as 17.
-                If oColConceptos.Keys("18").Cap1 <> 0 And oColConceptos.Keys("18").Cap2 = 0 Then oColConceptos.Keys("18").Total = oTrabajador.SueldoDiario * 2 * oColConceptos.Keys("18").Cap1
-                If oColConceptos.Keys("18").Cap1 = 0 And oColConceptos.Keys("18").Cap2 <> 0 Then oColConceptos.Keys("18").Total = oColConceptos.Keys("18").Cap2
-                Dim Tope18 As Double = IIf(oColConceptos.Keys("18").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                If oColConceptos.Item("18").Cap1 <> 0 And oColConceptos.Item("18").Cap2 = 0 Then oColConceptos.Item("18").Total = oTrabajador.SueldoDiario * 2 * oColConceptos.Item("18").Cap1
+                If oColConceptos.Item("18").Cap1 = 0 And oColConceptos.Item("18").Cap2 <> 0 Then oColConceptos.Item("18").Total = oColConceptos.Item("18").Cap2
+                Dim Tope18 As Double = IIf(oColConceptos.Item("18").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                 Dim Exento18 As Double = Tope18 * 5 * dblCapturado
                 If (oTrabajador.SueldoDiario <= gPARAMS02.SalarioMinimoDf) Then
-                    oColConceptos.Keys("EX18").Total = oColConceptos.Keys("18").Total
-                    oColConceptos.Keys("18").Exento = oColConceptos.Keys("18").Total
-                    oColConceptos.Keys("18").Gravado = oColConceptos.Keys("18").Total - oColConceptos.Keys("18").Exento
+                    oColConceptos.Item("EX18").Total = oColConceptos.Item("18").Total
+                    oColConceptos.Item("18").Exento = oColConceptos.Item("18").Total
+                    oColConceptos.Item("18").Gravado = oColConceptos.Item("18").Total - oColConceptos.Item("18").Exento
                 Else
                     ' This is the same shared cap, now reduced by both EX10 and EX17. Concepts 10
                     ' and 17 must therefore be worked out before 18 in this method.
-                    If (oColConceptos.Keys("18").Total / 2 + oColConceptos.Keys("EX10").Total + oColConceptos.Keys("EX17").Total <= Exento18) Then
-                        oColConceptos.Keys("EX18").Total = oColConceptos.Keys("18").Total / 2
-                        oColConceptos.Keys("PGR1").Total += oColConceptos.Keys("18").Total / 2
-                        oColConceptos.Keys("18").Exento = oColConceptos.Keys("18").Total / 2
-                        oColConceptos.Keys("18").Gravado = oColConceptos.Keys("18").Total - oColConceptos.Keys("18").Exento
+                    If (oColConceptos.Item("18").Total / 2 + oColConceptos.Item("EX10").Total + oColConceptos.Item("EX17").Total <= Exento18) Then
+                        oColConceptos.Item("EX18").Total = oColConceptos.Item("18").Total / 2
+                        oColConceptos.Item("PGR1").Total += oColConceptos.Item("18").Total / 2
+                        oColConceptos.Item("18").Exento = oColConceptos.Item("18").Total / 2
+                        oColConceptos.Item("18").Gravado = oColConceptos.Item("18").Total - oColConceptos.Item("18").Exento
                     Else
-                        oColConceptos.Keys("EX18").Total = Exento18 - oColConceptos.Keys("EX10").Total - oColConceptos.Keys("EX17").Total
-                        oColConceptos.Keys("PGR1").Total += (oColConceptos.Keys("18").Total - oColConceptos.Keys("EX18").Total)
-                        oColConceptos.Keys("18").Exento = Exento18 - oColConceptos.Keys("EX10").Total - oColConceptos.Keys("EX17").Total
-                        oColConceptos.Keys("18").Gravado = oColConceptos.Keys("18").Total - oColConceptos.Keys("18").Exento
+                        oColConceptos.Item("EX18").Total = Exento18 - oColConceptos.Item("EX10").Total - oColConceptos.Item("EX17").Total
+                        oColConceptos.Item("PGR1").Total += (oColConceptos.Item("18").Total - oColConceptos.Item("EX18").Total)
+                        oColConceptos.Item("18").Exento = Exento18 - oColConceptos.Item("EX10").Total - oColConceptos.Item("EX17").Total
+                        oColConceptos.Item("18").Gravado = oColConceptos.Item("18").Total - oColConceptos.Item("18").Exento
                     End If
                     ' EX18 drops below zero when EX10 and EX17 together already exceed Exento18.
                     ' Only the EX18 total is floored here; the 18 Exento and Gravado fields keep
                     ' the values set above.
-                    If (oColConceptos.Keys("EX18").Total <= 0) Then oColConceptos.Keys("EX18").Total = 0
+                    If (oColConceptos.Item("EX18").Total <= 0) Then oColConceptos.Item("EX18").Total = 0
                 End If
             End If
         Catch ex As Exception
@@ -144,59 +144,59 @@ Partial Public Class CLS_TALVITIA_fin
             oTrabajador = mTRABAJADOR
             oPeriodos = mPERIODO
             oColConceptos = mCONCEPTOS
-            If oColConceptos.Keys("19").Cap1 <> 0 Or oColConceptos.Keys("19").Cap2 <> 0 Or oColConceptos.Keys("19").Capturado = True Then
+            If oColConceptos.Item("19").Cap1 <> 0 Or oColConceptos.Item("19").Cap2 <> 0 Or oColConceptos.Item("19").Capturado = True Then
                 ' A Sunday count in Cap2 takes priority and bypasses the type, department,
                 ' position and rest-day exclusions below, which apply only to Cap1.
-                If oColConceptos.Keys("19").Cap2 <> 0 Then
-                    oColConceptos.Keys("19").Total = oColConceptos.Keys("19").Cap2 * oTrabajador.SueldoDiario * gPARAMS02.PrimaDominical
-                    Dim Tope19 As Double = IIf(oColConceptos.Keys("19").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                If oColConceptos.Item("19").Cap2 <> 0 Then
+                    oColConceptos.Item("19").Total = oColConceptos.Item("19").Cap2 * oTrabajador.SueldoDiario * gPARAMS02.PrimaDominical
+                    Dim Tope19 As Double = IIf(oColConceptos.Item("19").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                     ' The exemption is one Tope19 per Sunday, and only the excess is taxable.
                     ' Example: 2 Sundays, SueldoDiario 800 and PrimaDominical 0.25 give 400; with
                     ' Tope19 100, 200 is exempt and 200 goes to PGR1.
-                    If (oColConceptos.Keys("19").Total > Tope19 * oColConceptos.Keys("19").Cap2) Then
-                        oColConceptos.Keys("EX19").Total = Tope19 * oColConceptos.Keys("19").Cap2
-                        oColConceptos.Keys("PGR1").Total += (oColConceptos.Keys("19").Total - Tope19 * oColConceptos.Keys("19").Cap2)
-                        oColConceptos.Keys("19").Exento = Tope19 * oColConceptos.Keys("19").Cap2
-                        oColConceptos.Keys("19").Gravado = oColConceptos.Keys("19").Total - oColConceptos.Keys("19").Exento
+                    If (oColConceptos.Item("19").Total > Tope19 * oColConceptos.Item("19").Cap2) Then
+                        oColConceptos.Item("EX19").Total = Tope19 * oColConceptos.Item("19").Cap2
+                        oColConceptos.Item("PGR1").Total += (oColConceptos.Item("19").Total - Tope19 * oColConceptos.Item("19").Cap2)
+                        oColConceptos.Item("19").Exento = Tope19 * oColConceptos.Item("19").Cap2
+                        oColConceptos.Item("19").Gravado = oColConceptos.Item("19").Total - oColConceptos.Item("19").Exento
                     Else
-                        oColConceptos.Keys("EX19").Total = oColConceptos.Keys("19").Total
-                        oColConceptos.Keys("19").Exento = oColConceptos.Keys("19").Total
-                        oColConceptos.Keys("19").Gravado = oColConceptos.Keys("19").Total - oColConceptos.Keys("19").Exento
+                        oColConceptos.Item("EX19").Total = oColConceptos.Item("19").Total
+                        oColConceptos.Item("19").Exento = oColConceptos.Item("19").Total
+                        oColConceptos.Item("19").Gravado = oColConceptos.Item("19").Total - oColConceptos.Item("19").Exento
                     End If
                 Else
-                    If oColConceptos.Keys("19").Cap1 <> 0 Then
+                    If oColConceptos.Item("19").Cap1 <> 0 Then
                         ' InStr returns the match position, so the key counts as excluded whenever
                         ' it appears anywhere inside the parameter text.
                         If InStr(gPARAMS02.NoPagaPrimaDominicalTT, oTrabajador.TipoTrabajador.Trim) Then
                             ' Leaving here clears Capturado but leaves the 19 and EX19 totals
                             ' untouched.
-                            oColConceptos.Keys("19").Capturado = False
+                            oColConceptos.Item("19").Capturado = False
                             Exit Function
                         End If
                         If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, oTrabajador.ClaveDepartamento.Trim) Then
-                            oColConceptos.Keys("19").Capturado = False
+                            oColConceptos.Item("19").Capturado = False
                             Exit Function
                         End If
                         If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, oTrabajador.ClavePuesto.Trim) Then
-                            oColConceptos.Keys("19").Capturado = False
+                            oColConceptos.Item("19").Capturado = False
                             Exit Function
                         End If
                         ' Workers whose rest day is Sunday get no premium.
                         If oTrabajador.Descanso1.Trim = "DOMINGO" Or oTrabajador.Descanso2.Trim = "DOMINGO" Then
-                            oColConceptos.Keys("19").Capturado = False
+                            oColConceptos.Item("19").Capturado = False
                             Exit Function
                         End If
-                        oColConceptos.Keys("19").Total = oColConceptos.Keys("19").Cap1 * oTrabajador.SueldoDiario * gPARAMS02.PrimaDominical
-                        Dim Tope19 As Double = IIf(oColConceptos.Keys("19").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
-                        If (oColConceptos.Keys("19").Total > Tope19 * oColConceptos.Keys("19").Cap1) Then
-                            oColConceptos.Keys("EX19").Total = Tope19 * oColConceptos.Keys("19").Cap1
-                            oColConceptos.Keys("PGR1").Total += (oColConceptos.Keys("19").Total - Tope19 * oColConceptos.Keys("19").Cap1)
-                            oColConceptos.Keys("19").Exento = Tope19 * oColConceptos.Keys("19").Cap1
-                            oColConceptos.Keys("19").Gravado = oColConceptos.Keys("19").Total - oColConceptos.Keys("19").Exento
+                        oColConceptos.Item("19").Total = oColConceptos.Item("19").Cap1 * oTrabajador.SueldoDiario * gPARAMS02.PrimaDominical
+                        Dim Tope19 As Double = IIf(oColConceptos.Item("19").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                        If (oColConceptos.Item("19").Total > Tope19 * oColConceptos.Item("19").Cap1) Then
+                            oColConceptos.Item("EX19").Total = Tope19 * oColConceptos.Item("19").Cap1
+                            oColConceptos.Item("PGR1").Total += (oColConceptos.Item("19").Total - Tope19 * oColConceptos.Item("19").Cap1)
+                            oColConceptos.Item("19").Exento = Tope19 * oColConceptos.Item("19").Cap1
+                            oColConceptos.Item("19").Gravado = oColConceptos.Item("19").Total - oColConceptos.Item("19").Exento
                         Else
-                            oColConceptos.Keys("EX19").Total = oColConceptos.Keys("19").Total
-                            oColConceptos.Keys("19").Exento = oColConceptos.Keys("19").Total
-                            oColConceptos.Keys("19").Gravado = oColConceptos.Keys("19").Total - oColConceptos.Keys("19").Exento
+                            oColConceptos.Item("EX19").Total = oColConceptos.Item("19").Total
+                            oColConceptos.Item("19").Exento = oColConceptos.Item("19").Total
+                            oColConceptos.Item("19").Gravado = oColConceptos.Item("19").Total - oColConceptos.Item("19").Exento
                         End If
                     End If
                 End If
@@ -221,17 +221,17 @@ Partial Public Class CLS_TALVITIA_fin
         Try
             oTrabajador = mTRABAJADOR
             oConceptos = mCONCEPTOS
-            If (oConceptos.Keys("20A").Capturado) Then
-                If oConceptos.Keys("20A").Cap1 <> 0 Then
+            If (oConceptos.Item("20A").Capturado) Then
+                If oConceptos.Item("20A").Cap1 <> 0 Then
 
                     ' Captured days are priced at the daily wage. When Cap1 is zero, the Cap2
                     ' amount is taken as is and DVAC gets 0.
-                    oConceptos.Keys("20A").Total = oConceptos.Keys("20A").Cap1 * oTrabajador.SueldoDiario
+                    oConceptos.Item("20A").Total = oConceptos.Item("20A").Cap1 * oTrabajador.SueldoDiario
                 Else
-                    oConceptos.Keys("20A").Total = oConceptos.Keys("20A").Cap2
+                    oConceptos.Item("20A").Total = oConceptos.Item("20A").Cap2
                 End If
-                oConceptos.Keys("20A").Exento = 0
-                oConceptos.Keys("20A").Gravado = oConceptos.Keys("20A").Total - oConceptos.Keys("20A").Exento
+                oConceptos.Item("20A").Exento = 0
+                oConceptos.Item("20A").Gravado = oConceptos.Item("20A").Total - oConceptos.Item("20A").Exento
             ElseIf mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
                 Dim DiasAusente As Double = 0
                 Dim fechaAniversario As Date = fnUltimoAniversario(mFINIQUITO.FechaIngreso)
@@ -249,11 +249,11 @@ Partial Public Class CLS_TALVITIA_fin
                 Dim dias As Double = DiasAusente
                 dias += factor * DiasFiniquito
                 Dim monto As Double = dias * oTrabajador.SueldoDiario
-                Dim pvaca As Double = (monto + oConceptos.Keys("20A").Total) * (oTrabajador.PrestacionPrimaVacacional / 100)
-                oConceptos.Keys("20A").Cap1 = dias
-                oConceptos.Keys("20A").Total = monto
-                oConceptos.Keys("20A").Exento = 0
-                oConceptos.Keys("20A").Gravado = oConceptos.Keys("20A").Total - oConceptos.Keys("20A").Exento
+                Dim pvaca As Double = (monto + oConceptos.Item("20A").Total) * (oTrabajador.PrestacionPrimaVacacional / 100)
+                oConceptos.Item("20A").Cap1 = dias
+                oConceptos.Item("20A").Total = monto
+                oConceptos.Item("20A").Exento = 0
+                oConceptos.Item("20A").Gravado = oConceptos.Item("20A").Total - oConceptos.Item("20A").Exento
 
             Else
                 If mFINIQUITO.ClaveFiniquito.Trim = "F09" Then 'F09=Vacaciones Proporcionales en dias
@@ -276,22 +276,22 @@ Partial Public Class CLS_TALVITIA_fin
                         ' A null VACACIONES_DIF pays zero days.
                         dias = IIf(Not IsDBNull(rowDatos("VACACIONES_DIF")), rowDatos("VACACIONES_DIF"), 0)
                     End If
-                    oConceptos.Keys("20A").Cap1 = dias
-                    oConceptos.Keys("20A").Total = dias * oTrabajador.SueldoDiario
-                    oConceptos.Keys("20A").Exento = 0
-                    oConceptos.Keys("20A").Gravado = oConceptos.Keys("20A").Total - oConceptos.Keys("20A").Exento
+                    oConceptos.Item("20A").Cap1 = dias
+                    oConceptos.Item("20A").Total = dias * oTrabajador.SueldoDiario
+                    oConceptos.Item("20A").Exento = 0
+                    oConceptos.Item("20A").Gravado = oConceptos.Item("20A").Total - oConceptos.Item("20A").Exento
                 End If
                 '------------------------------------------------------------
             End If
             'DVAC_VACACIONES "DVAC
-            mCONCEPTOS.Keys("DVAC").Total = oConceptos.Keys("20A").Cap1
+            mCONCEPTOS.Item("DVAC").Total = oConceptos.Item("20A").Cap1
             ' Concept 21 takes the vacation days only when it has no Cap3, no Cap1 and was not
             ' captured. Marking it Capturado makes it be treated as captured from then on.
-            If mCONCEPTOS.Keys("21").Cap3 = 0 And mCONCEPTOS.Keys("21").Capturado = False Then
-                If mCONCEPTOS.Keys("21").Cap1 = 0 And mCONCEPTOS.Keys("21").Capturado = False Then
+            If mCONCEPTOS.Item("21").Cap3 = 0 And mCONCEPTOS.Item("21").Capturado = False Then
+                If mCONCEPTOS.Item("21").Cap1 = 0 And mCONCEPTOS.Item("21").Capturado = False Then
 
-                    mCONCEPTOS.Keys("21").Cap1 = oConceptos.Keys("20A").Cap1
-                    mCONCEPTOS.Keys("21").Capturado = True
+                    mCONCEPTOS.Item("21").Cap1 = oConceptos.Item("20A").Cap1
+                    mCONCEPTOS.Item("21").Capturado = True
                 End If
 
             End If
@@ -328,8 +328,8 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
             SaldoVacaciones = 0
             DiasPrestacion = 0
             DuracionPrestacion = 0
-            If oConceptos.Keys("20B").Capturado Then
-                SaldoVacaciones = oConceptos.Keys("20B").Cap1
+            If oConceptos.Item("20B").Capturado Then
+                SaldoVacaciones = oConceptos.Item("20B").Cap1
             Else
                 If Finiquito.PagaVac = "SI" Then
                     ' Single quotes are doubled so that a key containing a quote still forms a
@@ -340,21 +340,21 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
                         SaldoVacaciones = rowSaldo(0)("SALDO")
                         DiasPrestacion = rowSaldo(0)("PRESTACION")
                         DuracionPrestacion = rowSaldo(0)("DURACION")
-                        oConceptos.Keys("20B").Cap1 = SaldoVacaciones
-                        oConceptos.Keys("20B").Cap2 = DiasPrestacion
-                        oConceptos.Keys("20B").Cap3 = DuracionPrestacion
+                        oConceptos.Item("20B").Cap1 = SaldoVacaciones
+                        oConceptos.Item("20B").Cap2 = DiasPrestacion
+                        oConceptos.Item("20B").Cap3 = DuracionPrestacion
                     End If
                 End If
             End If
             ' These are written on every path. A captured 20B keeps Cap1 but loses Cap2 and Cap3
             ' to 0. PagaVac other than SI, or no balance row, gives zero.
-            oConceptos.Keys("20B").Cap1 = SaldoVacaciones
-            oConceptos.Keys("20B").Cap2 = DiasPrestacion
-            oConceptos.Keys("20B").Cap3 = DuracionPrestacion
-            oConceptos.Keys("20B").Total = SaldoVacaciones * oTrabajador.SueldoDiario
-            oConceptos.Keys("20B").Exento = 0
+            oConceptos.Item("20B").Cap1 = SaldoVacaciones
+            oConceptos.Item("20B").Cap2 = DiasPrestacion
+            oConceptos.Item("20B").Cap3 = DuracionPrestacion
+            oConceptos.Item("20B").Total = SaldoVacaciones * oTrabajador.SueldoDiario
+            oConceptos.Item("20B").Exento = 0
             ' The whole balance payment is taxable.
-            oConceptos.Keys("20B").Gravado = oConceptos.Keys("20B").Total
+            oConceptos.Item("20B").Gravado = oConceptos.Item("20B").Total
         Catch ex As Exception
             MessageBox.Show("p_20B_LiqSaldoVacaciones : " & ex.Message)
         End Try
@@ -375,8 +375,8 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
             oColConceptosAnuales = mCONCEPTOSANUALES
             ' A captured 21, or one with Cap3, takes the captured route with Cap2 taken from
             ' f_pvaca; otherwise the proportional routine works it out.
-            If oColConceptos.Keys("21").Capturado Or oColConceptos.Keys("21").Cap3 <> 0 Then
-                oColConceptos.Keys("21").Cap2 = oTrabajador.f_pvaca
+            If oColConceptos.Item("21").Capturado Or oColConceptos.Item("21").Cap3 <> 0 Then
+                oColConceptos.Item("21").Cap2 = oTrabajador.f_pvaca
                 p_21_PRIMA_VACACIONAL_CAPTURADA_(oTrabajador, oPeriodos, oColConceptos, oColConceptosAnuales)
             Else
                 p_21_PRIMA_VACACIONAL_PROPORCIONAL_(oTrabajador, oPeriodos, oColConceptos, oColConceptosAnuales)
@@ -397,13 +397,13 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
             oTrabajador = mTRABAJADOR
             oPeriodos = mPERIODO
             ' On the captured path, Cap1 and then Cap2 are taken as amounts, not days.
-            If oColConceptos.Keys("30").Capturado = True Then
-                If oColConceptos.Keys("30").Cap1 <> 0 Then
-                    oColConceptos.Keys("30").Total = oColConceptos.Keys("30").Cap1
-                ElseIf oColConceptos.Keys("30").Cap2 <> 0 Then
-                    oColConceptos.Keys("30").Total = oColConceptos.Keys("30").Cap2
+            If oColConceptos.Item("30").Capturado = True Then
+                If oColConceptos.Item("30").Cap1 <> 0 Then
+                    oColConceptos.Item("30").Total = oColConceptos.Item("30").Cap1
+                ElseIf oColConceptos.Item("30").Cap2 <> 0 Then
+                    oColConceptos.Item("30").Total = oColConceptos.Item("30").Cap2
                 Else
-                    oColConceptos.Keys("30").Total = 0
+                    oColConceptos.Item("30").Total = 0
                 End If
 
             Else
@@ -456,29 +456,29 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
                 Dim monto As Double = factor * dias * oTrabajador.SueldoDiario
 
                 ' Cap1 holds proportional days on this path but an amount on the captured path.
-                oColConceptos.Keys("30").Cap1 = factor * dias
-                oColConceptos.Keys("30").Total = monto
+                oColConceptos.Item("30").Cap1 = factor * dias
+                oColConceptos.Item("30").Total = monto
             End If
             ' The yearly exemption is 30 daily UMA or minimum wages, less what EX30 already took
             ' this year, and never below zero. Example: UMA 100 gives 3000; with 1000 already
             ' exempt, 2000 remains.
-            fltExento = IIf(oColConceptos.Keys("30").Exento_UMA, gPARAMS02.UMA_Diario * 30, gPARAMS02.SalarioMinimoDf * 30)
-            fltExento = fltExento - mANUALES.Keys("EX30").AcumuladoAnual
+            fltExento = IIf(oColConceptos.Item("30").Exento_UMA, gPARAMS02.UMA_Diario * 30, gPARAMS02.SalarioMinimoDf * 30)
+            fltExento = fltExento - mANUALES.Item("EX30").AcumuladoAnual
             fltExento = IIf(fltExento < 0, 0, fltExento)
             ' When Total equals the remaining exemption exactly, none of the three branches runs.
             ' EX30, Exento and Gravado then keep their earlier values.
-            If oColConceptos.Keys("30").Total > fltExento And fltExento > 0 Then
-                oColConceptos.Keys("EX30").Total = fltExento
-                oColConceptos.Keys("30").Exento = fltExento
-                oColConceptos.Keys("30").Gravado = oColConceptos.Keys("30").Total - oColConceptos.Keys("30").Exento
-            ElseIf oColConceptos.Keys("30").Total < fltExento And fltExento > 0 Then
-                oColConceptos.Keys("EX30").Total = oColConceptos.Keys("30").Total
-                oColConceptos.Keys("30").Exento = oColConceptos.Keys("30").Total
-                oColConceptos.Keys("30").Gravado = oColConceptos.Keys("30").Total - oColConceptos.Keys("30").Exento
+            If oColConceptos.Item("30").Total > fltExento And fltExento > 0 Then
+                oColConceptos.Item("EX30").Total = fltExento
+                oColConceptos.Item("30").Exento = fltExento
+                oColConceptos.Item("30").Gravado = oColConceptos.Item("30").Total - oColConceptos.Item("30").Exento
+            ElseIf oColConceptos.Item("30").Total < fltExento And fltExento > 0 Then
+                oColConceptos.Item("EX30").Total = oColConceptos.Item("30").Total
+                oColConceptos.Item("30").Exento = oColConceptos.Item("30").Total
+                oColConceptos.Item("30").Gravado = oColConceptos.Item("30").Total - oColConceptos.Item("30").Exento
             ElseIf fltExento = 0 Then
-                oColConceptos.Keys("EX30").Total = 0
-                oColConceptos.Keys("30").Exento = 0
-                oColConceptos.Keys("30").Gravado = oColConceptos.Keys("30").Total - oColConceptos.Keys("30").Exento
+                oColConceptos.Item("EX30").Total = 0
+                oColConceptos.Item("30").Exento = 0
+                oColConceptos.Item("30").Gravado = oColConceptos.Item("30").Total - oColConceptos.Item("30").Exento
             End If
         Catch ex As Exception
             MessageBox.Show("p_30_AGUINALDO_ : " & ex.Message)
@@ -488,13 +488,13 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
     Public Function p_32_Indemnizacion(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
         Try
             ' A captured Cap1 is days at the daily wage; otherwise Cap2 is the amount.
-            If mCONCEPTOS.Keys("32").Capturado = True Then
-                If mCONCEPTOS.Keys("32").Cap1 <> 0 Then
-                    mCONCEPTOS.Keys("32").Total = (mCONCEPTOS.Keys("32").Cap1 * mTRABAJADOR.SueldoDiario)
-                ElseIf mCONCEPTOS.Keys("32").Cap2 <> 0 Then
-                    mCONCEPTOS.Keys("32").Total = mCONCEPTOS.Keys("32").Cap2
+            If mCONCEPTOS.Item("32").Capturado = True Then
+                If mCONCEPTOS.Item("32").Cap1 <> 0 Then
+                    mCONCEPTOS.Item("32").Total = (mCONCEPTOS.Item("32").Cap1 * mTRABAJADOR.SueldoDiario)
+                ElseIf mCONCEPTOS.Item("32").Cap2 <> 0 Then
+                    mCONCEPTOS.Item("32").Total = mCONCEPTOS.Item("32").Cap2
                 Else
-                    mCONCEPTOS.Keys("32").Total = 0
+                    mCONCEPTOS.Item("32").Total = 0
                 End If
             Else
                 ' When not captured, precedence is fixed amount, then months counted as 30 days,
@@ -502,15 +502,15 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
                 If mFINIQUITO.IndemnizacionMonto <> 0 Then
                     ' Cap1 is the amount expressed in days of wage. A SueldoDiario of zero gives
                     ' an infinite Double rather than an exception.
-                    mCONCEPTOS.Keys("32").Cap1 = (mFINIQUITO.IndemnizacionMonto / mTRABAJADOR.SueldoDiario)
-                    mCONCEPTOS.Keys("32").Total = mFINIQUITO.IndemnizacionMonto
+                    mCONCEPTOS.Item("32").Cap1 = (mFINIQUITO.IndemnizacionMonto / mTRABAJADOR.SueldoDiario)
+                    mCONCEPTOS.Item("32").Total = mFINIQUITO.IndemnizacionMonto
                 ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                    mCONCEPTOS.Keys("32").Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                    mCONCEPTOS.Item("32").Cap1 = mFINIQUITO.IndemnizacionMeses * 30
                     ' Example: 3 months at SueldoDiario 400 is 90 days and 36000.
-                    mCONCEPTOS.Keys("32").Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
+                    mCONCEPTOS.Item("32").Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                 ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
-                    mCONCEPTOS.Keys("32").Cap1 = mFINIQUITO.IndeminizacionDias
-                    mCONCEPTOS.Keys("32").Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
+                    mCONCEPTOS.Item("32").Cap1 = mFINIQUITO.IndeminizacionDias
+                    mCONCEPTOS.Item("32").Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
                 End If
             End If
         Catch ex As Exception
@@ -526,14 +526,14 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
 
         Try
             oColConceptos = mCONCEPTOS
-            TopeIndem = IIf(oColConceptos.Keys("32A").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
-            If oColConceptos.Keys("32A").Capturado = True Then
-                If oColConceptos.Keys("32A").Cap1 <> 0 Then
-                    oColConceptos.Keys("32A").Total = mTRABAJADOR.SueldoDiario * oColConceptos.Keys("32A").Cap1
-                ElseIf oColConceptos.Keys("32A").Cap2 <> 0 Then
-                    oColConceptos.Keys("32A").Total = oColConceptos.Keys("32A").Cap2
+            TopeIndem = IIf(oColConceptos.Item("32A").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+            If oColConceptos.Item("32A").Capturado = True Then
+                If oColConceptos.Item("32A").Cap1 <> 0 Then
+                    oColConceptos.Item("32A").Total = mTRABAJADOR.SueldoDiario * oColConceptos.Item("32A").Cap1
+                ElseIf oColConceptos.Item("32A").Cap2 <> 0 Then
+                    oColConceptos.Item("32A").Total = oColConceptos.Item("32A").Cap2
                 Else
-                    oColConceptos.Keys("32A").Total = 0
+                    oColConceptos.Item("32A").Total = 0
                 End If
             Else
                 If mFINIQUITO.ClaveFiniquito = "F03" Then 'indemnizacion 20 dias por año
@@ -549,8 +549,8 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
                         Dias = mFINIQUITO.AntiguedadDias / 365
                     End If
 
-                    oColConceptos.Keys("32A").Cap1 = Dias * (mTRABAJADOR.Antiguedad * 365)
-                    oColConceptos.Keys("32A").Total = mTRABAJADOR.SueldoDiario * oColConceptos.Keys("32A").Cap1
+                    oColConceptos.Item("32A").Cap1 = Dias * (mTRABAJADOR.Antiguedad * 365)
+                    oColConceptos.Item("32A").Total = mTRABAJADOR.SueldoDiario * oColConceptos.Item("32A").Cap1
                 End If
 
                 'proyectar dias para 20 dias por año
@@ -564,15 +564,15 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
                         Dias = mFINIQUITO.AntiguedadDias / 365
                     End If
 
-                    oColConceptos.Keys("32A").Cap1 = Dias * (mTRABAJADOR.Antiguedad * 365)
-                    oColConceptos.Keys("32A").Total = mTRABAJADOR.SueldoDiario * oColConceptos.Keys("32A").Cap1
+                    oColConceptos.Item("32A").Cap1 = Dias * (mTRABAJADOR.Antiguedad * 365)
+                    oColConceptos.Item("32A").Total = mTRABAJADOR.SueldoDiario * oColConceptos.Item("32A").Cap1
                 End If
             End If
 
             ' All of 32A is taxable here; c_EXENTOS_INDEMNIZACION_ runs after this in
             ' ProcesarCalculoFiniquito.
-            oColConceptos.Keys("32A").Exento = 0
-            oColConceptos.Keys("32A").Gravado = oColConceptos.Keys("32A").Total - oColConceptos.Keys("32A").Exento
+            oColConceptos.Item("32A").Exento = 0
+            oColConceptos.Item("32A").Gravado = oColConceptos.Item("32A").Total - oColConceptos.Item("32A").Exento
         Catch ex As Exception
             MessageBox.Show("p_32A_INDEMNIZACION_20_DIAS_AÑO_ : " & ex.Message)
         End Try
@@ -588,7 +588,7 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
             oTrabajador = mTRABAJADOR
             oPeriodos = mPERIODO
             ' Only a captured Cap1 amount is used; otherwise Total is left as it was.
-            If oColConceptos.Keys("32B").Capturado Then oColConceptos.Keys("32B").Total = oColConceptos.Keys("32B").Cap1
+            If oColConceptos.Item("32B").Capturado Then oColConceptos.Item("32B").Total = oColConceptos.Item("32B").Cap1
         Catch ex As Exception
             MessageBox.Show("p_32B_GRATIF_RETIRO_FIN_ : " & ex.Message)
         End Try
@@ -599,31 +599,31 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
 
         Try
             ' The wage used is capped at twice the UMA or minimum wage, chosen by AplicaUma.
-            SalarioMinimo = IIf(mCONCEPTOS.Keys("33").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
-            If mCONCEPTOS.Keys("33").Capturado = True Then
-                If mCONCEPTOS.Keys("33").Cap1 <> 0 Then
+            SalarioMinimo = IIf(mCONCEPTOS.Item("33").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+            If mCONCEPTOS.Item("33").Capturado = True Then
+                If mCONCEPTOS.Item("33").Cap1 <> 0 Then
                     If mTRABAJADOR.SueldoDiario > SalarioMinimo * 2 Then
                         ' A captured Cap1 is the total number of days, so it is not multiplied by
                         ' years of service.
-                        mCONCEPTOS.Keys("33").Total = mCONCEPTOS.Keys("33").Cap1 * (SalarioMinimo * 2)
+                        mCONCEPTOS.Item("33").Total = mCONCEPTOS.Item("33").Cap1 * (SalarioMinimo * 2)
                     Else
-                        mCONCEPTOS.Keys("33").Total = mCONCEPTOS.Keys("33").Cap1 * mTRABAJADOR.SueldoDiario
+                        mCONCEPTOS.Item("33").Total = mCONCEPTOS.Item("33").Cap1 * mTRABAJADOR.SueldoDiario
                     End If
-                ElseIf mCONCEPTOS.Keys("33").Cap2 <> 0 Then
-                    mCONCEPTOS.Keys("33").Total = mCONCEPTOS.Keys("33").Cap2
+                ElseIf mCONCEPTOS.Item("33").Cap2 <> 0 Then
+                    mCONCEPTOS.Item("33").Total = mCONCEPTOS.Item("33").Cap2
                 Else
-                    mCONCEPTOS.Keys("33").Total = 0
+                    mCONCEPTOS.Item("33").Total = 0
                 End If
             Else
                 If mTRABAJADOR.SueldoDiario > SalarioMinimo * 2 Then
-                    mCONCEPTOS.Keys("33").Cap1 = mFINIQUITO.PrimaAntiguedad
+                    mCONCEPTOS.Item("33").Cap1 = mFINIQUITO.PrimaAntiguedad
                     ' PrimaAntiguedad is days per year of service. Example: a minimum of 200 with
                     ' SueldoDiario 500 caps the wage at 400, and 12 days for 10 years gives 400 *
                     ' 12 * 10 = 48000.
-                    mCONCEPTOS.Keys("33").Total = (SalarioMinimo * 2) * mFINIQUITO.PrimaAntiguedad * mTRABAJADOR.Antiguedad
+                    mCONCEPTOS.Item("33").Total = (SalarioMinimo * 2) * mFINIQUITO.PrimaAntiguedad * mTRABAJADOR.Antiguedad
                 Else
-                    mCONCEPTOS.Keys("33").Cap1 = mFINIQUITO.PrimaAntiguedad
-                    mCONCEPTOS.Keys("33").Total = (mTRABAJADOR.SueldoDiario * mFINIQUITO.PrimaAntiguedad * mTRABAJADOR.Antiguedad)
+                    mCONCEPTOS.Item("33").Cap1 = mFINIQUITO.PrimaAntiguedad
+                    mCONCEPTOS.Item("33").Total = (mTRABAJADOR.SueldoDiario * mFINIQUITO.PrimaAntiguedad * mTRABAJADOR.Antiguedad)
                 End If
             End If
         Catch ex As Exception
@@ -649,14 +649,14 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
             oTrabajador = mTRABAJADOR
             ' When not captured, whatever 40B.Total already holds, including a value copied from
             ' 41C, is added to PGR1 as taxable.
-            If oConceptos.Keys("40B").Capturado Then
-                oConceptos.Keys("40B").Total = oConceptos.Keys("40B").Cap1
+            If oConceptos.Item("40B").Capturado Then
+                oConceptos.Item("40B").Total = oConceptos.Item("40B").Cap1
             End If
 
             'ACUMULAR AL ANUAL DE PERCEPCIONES
-            oConceptos.Keys("PGR1").Total += oConceptos.Keys("40B").Total
-            oConceptos.Keys("40B").Exento = 0
-            oConceptos.Keys("40B").Gravado = oConceptos.Keys("40B").Total - oConceptos.Keys("40B").Exento
+            oConceptos.Item("PGR1").Total += oConceptos.Item("40B").Total
+            oConceptos.Item("40B").Exento = 0
+            oConceptos.Item("40B").Gravado = oConceptos.Item("40B").Total - oConceptos.Item("40B").Exento
 
             '****************************************
         Catch ex As Exception
@@ -682,20 +682,20 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
         Try
             oConceptos = mCONCEPTOS
             oTrabajador = mTRABAJADOR
-            If oConceptos.Keys("41A").Capturado Then
-                If oConceptos.Keys("41A").Cap2 <> 0 Then
-                    oConceptos.Keys("41A").Total = oConceptos.Keys("41A").Cap2
+            If oConceptos.Item("41A").Capturado Then
+                If oConceptos.Item("41A").Cap2 <> 0 Then
+                    oConceptos.Item("41A").Total = oConceptos.Item("41A").Cap2
                 Else
-                    oConceptos.Keys("41A").Total = oConceptos.Keys("41A").Cap1
+                    oConceptos.Item("41A").Total = oConceptos.Item("41A").Cap1
                 End If
                 ' The same amount is mirrored into 53E.
-                oConceptos.Keys("53E").Total = oConceptos.Keys("41A").Total
+                oConceptos.Item("53E").Total = oConceptos.Item("41A").Total
             End If
 
             'ACUMULAR AL ANUAL DE PERCEPCIONES
-            oConceptos.Keys("PGR1").Total += oConceptos.Keys("41A").Total
-            oConceptos.Keys("41A").Exento = 0
-            oConceptos.Keys("41A").Gravado = oConceptos.Keys("41A").Total - oConceptos.Keys("41A").Exento
+            oConceptos.Item("PGR1").Total += oConceptos.Item("41A").Total
+            oConceptos.Item("41A").Exento = 0
+            oConceptos.Item("41A").Gravado = oConceptos.Item("41A").Total - oConceptos.Item("41A").Exento
 
             '****************************************
         Catch ex As Exception
@@ -721,21 +721,21 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
         Try
             oConceptos = mCONCEPTOS
             oTrabajador = mTRABAJADOR
-            If oConceptos.Keys("41C").Capturado Then
-                oConceptos.Keys("41C").Total = oConceptos.Keys("41C").Cap1 * oTrabajador.SueldoDiario
+            If oConceptos.Item("41C").Capturado Then
+                oConceptos.Item("41C").Total = oConceptos.Item("41C").Cap1 * oTrabajador.SueldoDiario
                 ' The 41C amount is copied into 40B with its own fully taxable split, but it
                 ' reaches PGR1 here only under 41C.
-                oConceptos.Keys("40B").Total = oConceptos.Keys("41C").Total
+                oConceptos.Item("40B").Total = oConceptos.Item("41C").Total
 
-                oConceptos.Keys("40B").Exento = 0
-                oConceptos.Keys("40B").Gravado = oConceptos.Keys("40B").Total - oConceptos.Keys("40B").Exento
+                oConceptos.Item("40B").Exento = 0
+                oConceptos.Item("40B").Gravado = oConceptos.Item("40B").Total - oConceptos.Item("40B").Exento
             End If
 
             'ACUMULAR AL ANUAL DE PERCEPCIONES
-            oConceptos.Keys("PGR1").Total += oConceptos.Keys("41C").Total
+            oConceptos.Item("PGR1").Total += oConceptos.Item("41C").Total
 
-            oConceptos.Keys("41C").Exento = 0
-            oConceptos.Keys("41C").Gravado = oConceptos.Keys("41C").Total - oConceptos.Keys("41C").Exento
+            oConceptos.Item("41C").Exento = 0
+            oConceptos.Item("41C").Gravado = oConceptos.Item("41C").Total - oConceptos.Item("41C").Exento
 
             '****************************************
 
@@ -750,7 +750,7 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
         Dim mCONCEPTO As CLS_CONCEPTO
 
         Try
-            mCONCEPTO = mCONCEPTOS.Keys("44")
+            mCONCEPTO = mCONCEPTOS.Item("44")
             If mCONCEPTO.Capturado Then
                 ' The first non-zero of Cap1, Cap2 and Cap3 is the amount, and all of it is
                 ' exempt.
@@ -761,7 +761,7 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
                 mCONCEPTO.Exento = mCONCEPTO.Total
                 ' EX44 is assigned here and only added to by p_44A. Concept 44 therefore has to
                 ' run before 44A, or the worker's part overwrites the company's.
-                mCONCEPTOS.Keys("EX44").Total = mCONCEPTO.Exento
+                mCONCEPTOS.Item("EX44").Total = mCONCEPTO.Exento
             Else
                 ' Without a 54 balance, Total is not reset, so the 42 contribution below is added
                 ' to whatever 44 held before.
@@ -772,10 +772,10 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
 
                 ' The current period's 42 contribution is paid out with the balance and is also
                 ' exempt.
-                mCONCEPTO.Total += mCONCEPTOS.Keys("42").Total
-                mCONCEPTO.Exento += mCONCEPTOS.Keys("42").Total
+                mCONCEPTO.Total += mCONCEPTOS.Item("42").Total
+                mCONCEPTO.Exento += mCONCEPTOS.Item("42").Total
 
-                mCONCEPTOS.Keys("EX44").Total = mCONCEPTO.Exento
+                mCONCEPTOS.Item("EX44").Total = mCONCEPTO.Exento
 
             End If
         Catch ex As Exception
@@ -787,7 +787,7 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
         Dim mCONCEPTO As CLS_CONCEPTO
 
         Try
-            mCONCEPTO = mCONCEPTOS.Keys("44A")
+            mCONCEPTO = mCONCEPTOS.Item("44A")
             If mCONCEPTO.Capturado Then
                 If mCONCEPTO.Cap1 <> 0 Then mCONCEPTO.Total = mCONCEPTO.Cap1 Else _
                     If mCONCEPTO.Cap2 <> 0 Then mCONCEPTO.Total = mCONCEPTO.Cap2 Else _
@@ -795,7 +795,7 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
 
                 mCONCEPTO.Exento = mCONCEPTO.Total
                 ' This adds to the EX44 that p_44 assigned.
-                mCONCEPTOS.Keys("EX44").Total += mCONCEPTO.Exento
+                mCONCEPTOS.Item("EX44").Total += mCONCEPTO.Exento
             Else
                 If Not mSALDOS.Keys("54A") Is Nothing Then
 
@@ -805,10 +805,10 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
 
                 ' The same 42 amount is added again for the company side; d_54B counts 42 twice to
                 ' match.
-                mCONCEPTO.Total += mCONCEPTOS.Keys("42").Total
-                mCONCEPTO.Exento += mCONCEPTOS.Keys("42").Total
+                mCONCEPTO.Total += mCONCEPTOS.Item("42").Total
+                mCONCEPTO.Exento += mCONCEPTOS.Item("42").Total
 
-                mCONCEPTOS.Keys("EX44").Total += mCONCEPTO.Exento
+                mCONCEPTOS.Item("EX44").Total += mCONCEPTO.Exento
             End If
         Catch ex As Exception
             MessageBox.Show("p_44A_LiquidacionFondoAhorroEmpresa : " & ex.Message)
@@ -851,18 +851,18 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
             intDiasNomina45 += CLS_TRABAJADORc.GetTrabajadorVigenteMesActual(oTrabajador.Clave.Trim, oPeriodos.Ejercicio, oPeriodos.MesAcumula)
 
             '----------- Calculo de Dias Gravados-----------------------
-            If oColConceptos.Keys("DVIG").Total <> 0 And oColConceptos.Keys("DNOM").Total = 0 Then
-                Dias = oColConceptos.Keys("DVIG").Total
-            ElseIf oColConceptos.Keys("DVIG").Total = 0 And oColConceptos.Keys("DNOM").Total <> 0 Then
-                Dias = oColConceptos.Keys("DNOM").Total
-            ElseIf oColConceptos.Keys("DVIG").Total <> 0 And oColConceptos.Keys("DNOM").Total <> 0 Then
-                Dias = oColConceptos.Keys("DNOM").Total
+            If oColConceptos.Item("DVIG").Total <> 0 And oColConceptos.Item("DNOM").Total = 0 Then
+                Dias = oColConceptos.Item("DVIG").Total
+            ElseIf oColConceptos.Item("DVIG").Total = 0 And oColConceptos.Item("DNOM").Total <> 0 Then
+                Dias = oColConceptos.Item("DNOM").Total
+            ElseIf oColConceptos.Item("DVIG").Total <> 0 And oColConceptos.Item("DNOM").Total <> 0 Then
+                Dias = oColConceptos.Item("DNOM").Total
             End If
 
             'Dias Pendientes
-            Dias = Dias + oColConceptos.Keys("SEPD").Total + oColConceptos.Keys("DPEND").Total
+            Dias = Dias + oColConceptos.Item("SEPD").Total + oColConceptos.Item("DPEND").Total
 
-            SalarioMinimoDia2 = IIf(oColConceptos.Keys("45").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+            SalarioMinimoDia2 = IIf(oColConceptos.Item("45").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
             SalarioMinimoGrav = SalarioMinimoDia2 * 30
 
             ' The 30 in SalarioMinimoGrav cancels out, leaving the daily cap times days. Example:
@@ -872,10 +872,10 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
 
             '--ajuste Proporcional---
             dblVales = 0.0
-            oColConceptos.Keys("45").Total = dblVales
+            oColConceptos.Item("45").Total = dblVales
             'CAPTURADos
-            If oColConceptos.Keys("45").Capturado Then
-                dblVales = oColConceptos.Keys("45").Cap1
+            If oColConceptos.Item("45").Capturado Then
+                dblVales = oColConceptos.Item("45").Cap1
             Else
                 ' The factor depends on whether the worker type starts with S.
                 If Mid(oTrabajador.TipoTrabajador.Trim, 1, 1) = "S" Then
@@ -888,12 +888,12 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
                 dblVales = oTrabajador.SueldoDiario * Dias * dblValesAnteriores
 
             End If
-            oColConceptos.Keys("45").Total = dblVales
+            oColConceptos.Item("45").Total = dblVales
             ' A non-zero Cap2 skips the exemption, so none of 45 reaches EX49 or PGR1.
-            If dblVales <> 0 And oColConceptos.Keys("45").Cap2 = 0 Then
+            If dblVales <> 0 And oColConceptos.Item("45").Cap2 = 0 Then
 
                 If SalarioMinimoMes > 0 Then
-                    If dblVales + oColConceptosAnuales.Keys("45").AcumuladoMensual > SalarioMinimoMes Then
+                    If dblVales + oColConceptosAnuales.Item("45").AcumuladoMensual > SalarioMinimoMes Then
                         dblVales = SalarioMinimoMes
                     End If
                 End If
@@ -905,16 +905,16 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
                     dblVales = (CDbl(Decimal.Truncate(dblVales)))
                 End If
                 'CALCULO DE EXENTO
-                Dim dblExento49 As Double = IIf(oColConceptos.Keys("45").Total + oColConceptosAnuales.Keys("45").AcumuladoMensual <= SalarioMinimoMes, oColConceptos.Keys("45").Total, SalarioMinimoMes)
+                Dim dblExento49 As Double = IIf(oColConceptos.Item("45").Total + oColConceptosAnuales.Item("45").AcumuladoMensual <= SalarioMinimoMes, oColConceptos.Item("45").Total, SalarioMinimoMes)
 
 
                 ' The exemption is booked under 49 and EX49, not under 45, and is also added to
                 ' EXEN.
-                oColConceptos.Keys("EX49").Total = dblExento49
-                oColConceptos.Keys("EXEN").Total += oColConceptos.Keys("EX49").Total
-                oColConceptos.Keys("PGR1").Total += (oColConceptos.Keys("45").Total - oColConceptos.Keys("EX49").Total)
-                oColConceptos.Keys("49").Exento = dblExento49
-                oColConceptos.Keys("49").Gravado = oColConceptos.Keys("49").Total - oColConceptos.Keys("49").Exento
+                oColConceptos.Item("EX49").Total = dblExento49
+                oColConceptos.Item("EXEN").Total += oColConceptos.Item("EX49").Total
+                oColConceptos.Item("PGR1").Total += (oColConceptos.Item("45").Total - oColConceptos.Item("EX49").Total)
+                oColConceptos.Item("49").Exento = dblExento49
+                oColConceptos.Item("49").Gravado = oColConceptos.Item("49").Total - oColConceptos.Item("49").Exento
             End If
 
         Catch ex As Exception
@@ -942,48 +942,48 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
             oPeriodos = mPERIODO
 
             ' Reset so that an uncaptured 45A pays nothing.
-            oColConceptos.Keys("45A").Total = 0
+            oColConceptos.Item("45A").Total = 0
             oTrabajador.LoadKardexBasico()
 
             Dim DiasPeriodo45 As Double = System.DateTime.DaysInMonth(DateAdd(DateInterval.Year, 0, oPeriodos.FechaInicial).Year, DateAdd(DateInterval.Month, 0, oPeriodos.FechaInicial).Month)
 
             ' Current days are worked, vacation, seventh-day and pending days, less absences, plus
             ' DIASO.
-            Dim DiasActuales45 As Double = oColConceptos.Keys("DVIG").Total + oColConceptos.Keys("DVAC").Total + oColConceptos.Keys("SEPD").Total + oColConceptos.Keys("DPEND").Total
-            DiasActuales45 = DiasActuales45 - oColConceptos.Keys("DAUS").Total
-            DiasActuales45 = DiasActuales45 + oColConceptos.Keys("DIASO").Total
+            Dim DiasActuales45 As Double = oColConceptos.Item("DVIG").Total + oColConceptos.Item("DVAC").Total + oColConceptos.Item("SEPD").Total + oColConceptos.Item("DPEND").Total
+            DiasActuales45 = DiasActuales45 - oColConceptos.Item("DAUS").Total
+            DiasActuales45 = DiasActuales45 + oColConceptos.Item("DIASO").Total
 
 
-            Dim DiasAcumulados45 As Double = oColConceptosAnuales.Keys("DVIG").AcumuladoMensual + oColConceptosAnuales.Keys("DVAC").AcumuladoMensual + oColConceptosAnuales.Keys("SEPD").AcumuladoMensual + oColConceptosAnuales.Keys("DPEND").AcumuladoMensual
-            DiasAcumulados45 = DiasAcumulados45 - oColConceptosAnuales.Keys("DAUS").AcumuladoMensual
-            DiasAcumulados45 = DiasAcumulados45 + oColConceptosAnuales.Keys("DIASO").AcumuladoMensual
+            Dim DiasAcumulados45 As Double = oColConceptosAnuales.Item("DVIG").AcumuladoMensual + oColConceptosAnuales.Item("DVAC").AcumuladoMensual + oColConceptosAnuales.Item("SEPD").AcumuladoMensual + oColConceptosAnuales.Item("DPEND").AcumuladoMensual
+            DiasAcumulados45 = DiasAcumulados45 - oColConceptosAnuales.Item("DAUS").AcumuladoMensual
+            DiasAcumulados45 = DiasAcumulados45 + oColConceptosAnuales.Item("DIASO").AcumuladoMensual
 
             Dim DiasT_AC_CMG As Double = DiasActuales45 + DiasAcumulados45
             '---------------------------------------------------------------
 
 
-            Dim SalarioMinimoDS As Double = IIf(oColConceptos.Keys("45A").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+            Dim SalarioMinimoDS As Double = IIf(oColConceptos.Item("45A").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
             Dim TopeMensual As Double = SalarioMinimoDS * 30
             ' Math.Round rounds halves to even: 3256.5 gives 3256, and 3257.1 gives 3257.
             TopeMensual = System.Math.Round(TopeMensual, 0)
 
-            If oColConceptos.Keys("45A").Capturado Then
-                If oColConceptos.Keys("45A").Cap2 <> 0 Then
-                    oColConceptos.Keys("45A").Total = oColConceptos.Keys("45A").Cap2
+            If oColConceptos.Item("45A").Capturado Then
+                If oColConceptos.Item("45A").Cap2 <> 0 Then
+                    oColConceptos.Item("45A").Total = oColConceptos.Item("45A").Cap2
                 Else
                     ' Cap1 is a monthly amount prorated over 30 days. Example: Cap1 3000 and 10
                     ' days give 1000, then capped at TopeMensual.
-                    oColConceptos.Keys("45A").Total = (oColConceptos.Keys("45A").Cap1 / 30) * (DiasActuales45)
-                    If oColConceptos.Keys("45A").Total > TopeMensual Then
-                        oColConceptos.Keys("45A").Total = TopeMensual
+                    oColConceptos.Item("45A").Total = (oColConceptos.Item("45A").Cap1 / 30) * (DiasActuales45)
+                    If oColConceptos.Item("45A").Total > TopeMensual Then
+                        oColConceptos.Item("45A").Total = TopeMensual
                     End If
                 End If
             Else
             End If
             'ACUMULAR AL ANUAL DE PERCEPCIONES
-            oColConceptos.Keys("PGR1").Total += oColConceptos.Keys("45A").Total
-            oColConceptos.Keys("45A").Exento = 0
-            oColConceptos.Keys("45A").Gravado = oColConceptos.Keys("45A").Total - oColConceptos.Keys("45A").Exento
+            oColConceptos.Item("PGR1").Total += oColConceptos.Item("45A").Total
+            oColConceptos.Item("45A").Exento = 0
+            oColConceptos.Item("45A").Gravado = oColConceptos.Item("45A").Total - oColConceptos.Item("45A").Exento
 
         Catch ex As Exception
             MessageBox.Show("p_45A_ComplementoVales : " & ex.Message)
@@ -996,7 +996,7 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
         Dim oConcepto As CLS_CONCEPTO
         Dim ColConceptos As CLS_COLLECTION_CONCEPTOS
         Try
-            oConcepto = mCONCEPTOS.Keys("49Y")
+            oConcepto = mCONCEPTOS.Item("49Y")
             ColConceptos = mCONCEPTOS
 
             If oConcepto.Capturado Then
@@ -1017,7 +1017,7 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
         Dim oConcepto As CLS_CONCEPTO
         Dim ColConceptos As CLS_COLLECTION_CONCEPTOS
         Try
-            oConcepto = mCONCEPTOS.Keys("49Z")
+            oConcepto = mCONCEPTOS.Item("49Z")
             ColConceptos = mCONCEPTOS
 
             ' Only a captured Cap1 is used; otherwise Total is left as it was.
@@ -1054,14 +1054,14 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
             oConceptos = mCONCEPTOS
             oTrabajador = mTRABAJADOR
             oPeriodos = mPERIODO
-            If oConceptos.Keys("53").Capturado Then
-                oConceptos.Keys("53").Total = oConceptos.Keys("53").Cap1
+            If oConceptos.Item("53").Capturado Then
+                oConceptos.Item("53").Total = oConceptos.Item("53").Cap1
             Else
                 ' The deduction mirrors the voucher total and never goes below zero.
-                If oConceptos.Keys("45").Total < 0 Then
-                    oConceptos.Keys("53").Total = 0
+                If oConceptos.Item("45").Total < 0 Then
+                    oConceptos.Item("53").Total = 0
                 Else
-                    oConceptos.Keys("53").Total = oConceptos.Keys("45").Total
+                    oConceptos.Item("53").Total = oConceptos.Item("45").Total
                 End If
             End If
         Catch ex As Exception
@@ -1078,8 +1078,8 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
         Dim SaldoParaRet As Double
 
         Try
-            AcumuladoAnual = mANUALES.Keys("54B").AcumuladoAnual
-            mCONCEPTO = mCONCEPTOS.Keys("54B")
+            AcumuladoAnual = mANUALES.Item("54B").AcumuladoAnual
+            mCONCEPTO = mCONCEPTOS.Item("54B")
             ColConceptos = mCONCEPTOS
             If mCONCEPTO.Capturado Then
                 If mCONCEPTO.Cap1 <> 0 Then mCONCEPTO.Total = mCONCEPTO.Cap1 Else _
@@ -1091,7 +1091,7 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
                 ' Example: 5000 + 5000 + 2 * 200 - 1000 = 9400.
                 If Not mSALDOS.Keys("54") Is Nothing Then
                     ' Saldo = Saldo de la CA + Lo de la emprea - Mi retiro de este mes
-                    mCONCEPTO.Total = mSALDOS.Keys("54").Saldo + mSALDOS.Keys("54A").Saldo + (ColConceptos.Keys("42").Total * 2) - AcumuladoAnual
+                    mCONCEPTO.Total = mSALDOS.Keys("54").Saldo + mSALDOS.Keys("54A").Saldo + (ColConceptos.Item("42").Total * 2) - AcumuladoAnual
                 End If
             End If
         Catch ex As Exception
@@ -1112,23 +1112,23 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
             oPeriodos = mPERIODO
             oTrabajador = mTRABAJADOR
             oAnual = mANUALES
-            TopeCuotaSindical = IIf(oConceptos.Keys("58").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+            TopeCuotaSindical = IIf(oConceptos.Item("58").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
             ' Reset so that non-S categories, or a DVIG of zero, give no dues.
-            oConceptos.Keys("58").Total = 0
-            If oConceptos.Keys("58").Capturado Then
-                oConceptos.Keys("58").Total = oConceptos.Keys("58").Cap1
+            oConceptos.Item("58").Total = 0
+            If oConceptos.Item("58").Capturado Then
+                oConceptos.Item("58").Total = oConceptos.Item("58").Cap1
             Else
-                If oConceptos.Keys("DVIG").Total <> 0 Then
+                If oConceptos.Item("DVIG").Total <> 0 Then
                     ' A non-zero CuotaSindicalMonto replaces the percentage.
                     If (oTrabajador.CategoriaFactor.Trim = "S" And gPARAMS02.CuotaSindicalMonto <> 0) Then
-                        oConceptos.Keys("58").Total = gPARAMS02.CuotaSindicalMonto
+                        oConceptos.Item("58").Total = gPARAMS02.CuotaSindicalMonto
                     Else
                         If oTrabajador.CategoriaFactor.Trim = "S" Then
                             ' Example: SueldoDiario 500, DVIG 15, DPEND 2 and DAUS 2 give 500 *
                             ' 0.03 * 15 = 225.
-                            Dim dDiaPago As Double = oConceptos.Keys("DVIG").Total + oConceptos.Keys("DPEND").Total - oConceptos.Keys("DAUS").Total
-                            oConceptos.Keys("58").Total = oTrabajador.SueldoDiario * 0.03 * dDiaPago
+                            Dim dDiaPago As Double = oConceptos.Item("DVIG").Total + oConceptos.Item("DPEND").Total - oConceptos.Item("DAUS").Total
+                            oConceptos.Item("58").Total = oTrabajador.SueldoDiario * 0.03 * dDiaPago
                         End If
                     End If
                 End If
@@ -1154,14 +1154,14 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
             ' This applies only to companies 009 and 012, and only to category S with at least one
             ' payroll day.
             If oTrabajador.ClaveCompania.Trim = "009" Or oTrabajador.ClaveCompania.Trim = "012" Then
-                If oTrabajador.CategoriaFactor.Trim = "S" And oConceptos.Keys("DNOM").Total >= 1 Then
-                    If oConceptos.Keys("58A").Capturado Then
-                        oConceptos.Keys("58A").Total = oConceptos.Keys("58A").Cap1
+                If oTrabajador.CategoriaFactor.Trim = "S" And oConceptos.Item("DNOM").Total >= 1 Then
+                    If oConceptos.Item("58A").Capturado Then
+                        oConceptos.Item("58A").Total = oConceptos.Item("58A").Cap1
                     Else
                         ' Tops the month up to 69: with 40 already deducted this month, 29 is
                         ' charged. At 69 or more, Total is left as it was.
-                        If oAnual.Keys("58A").AcumuladoMensual < 69 Then
-                            oConceptos.Keys("58A").Total = 69 - oAnual.Keys("58A").AcumuladoMensual
+                        If oAnual.Item("58A").AcumuladoMensual < 69 Then
+                            oConceptos.Item("58A").Total = 69 - oAnual.Item("58A").AcumuladoMensual
                         End If
                     End If
                 End If
@@ -1184,13 +1184,13 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
             oAnual = mANUALES
 
             If oTrabajador.ClaveCompania.Trim = "009" Or oTrabajador.ClaveCompania.Trim = "012" Then
-                If oTrabajador.CategoriaFactor.Trim = "S" And oConceptos.Keys("DNOM").Total >= 1 Then
-                    If oConceptos.Keys("58B").Capturado Then
-                        oConceptos.Keys("58B").Total = oConceptos.Keys("58B").Cap1
+                If oTrabajador.CategoriaFactor.Trim = "S" And oConceptos.Item("DNOM").Total >= 1 Then
+                    If oConceptos.Item("58B").Capturado Then
+                        oConceptos.Item("58B").Total = oConceptos.Item("58B").Cap1
                     Else
                         ' Same top-up rule, with a monthly ceiling of 5.
-                        If oAnual.Keys("58B").AcumuladoMensual < 5 Then
-                            oConceptos.Keys("58B").Total = 5 - oAnual.Keys("58B").AcumuladoMensual
+                        If oAnual.Item("58B").AcumuladoMensual < 5 Then
+                            oConceptos.Item("58B").Total = 5 - oAnual.Item("58B").AcumuladoMensual
                         End If
                     End If
                 End If
@@ -1212,20 +1212,20 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
             oConceptos = mCONCEPTOS
             oAnual = mANUALES
             ' Only workers with a concept 56 amount are charged.
-            If oConceptos.Keys("56").Total <> 0 Then
-                If oConceptos.Keys("66").Capturado Then
-                    oConceptos.Keys("66").Total = oConceptos.Keys("66").Cap1
+            If oConceptos.Item("56").Total <> 0 Then
+                If oConceptos.Item("66").Capturado Then
+                    oConceptos.Item("66").Total = oConceptos.Item("66").Cap1
                 Else
                     ' Tops the bimonthly accumulated amount up to PolizaSeguroInfonavit, so this
                     ' concept never takes the bimester past it.
-                    If oAnual.Keys("66").AcumuladoBimestral < gPARAMS02.PolizaSeguroInfonavit Then
-                        oConceptos.Keys("66").Total = gPARAMS02.PolizaSeguroInfonavit - oAnual.Keys("66").AcumuladoBimestral
+                    If oAnual.Item("66").AcumuladoBimestral < gPARAMS02.PolizaSeguroInfonavit Then
+                        oConceptos.Item("66").Total = gPARAMS02.PolizaSeguroInfonavit - oAnual.Item("66").AcumuladoBimestral
                     Else
-                        oConceptos.Keys("66").Total = 0
+                        oConceptos.Item("66").Total = 0
                     End If
                 End If
             Else
-                oConceptos.Keys("66").Total = 0
+                oConceptos.Item("66").Total = 0
             End If
         Catch ex As Exception
             MessageBox.Show("d_66_SEGURO_VIVIENDA_FIN_ : " & ex.Message)
@@ -1248,8 +1248,8 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
             iCapitulo11 = 0
 
             ' A captured value is final and skips the absence count.
-            If oConceptos.Keys("DINCAP").Capturado = True Then
-                oConceptos.Keys("DINCAP").Total = oConceptos.Keys("DINCAP").Cap1
+            If oConceptos.Item("DINCAP").Capturado = True Then
+                oConceptos.Item("DINCAP").Total = oConceptos.Item("DINCAP").Cap1
                 Exit Function
             End If
 
@@ -1279,7 +1279,7 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
                 rowsAusentismos = dtAusentismos.Select(oQuery)
                 DiasIncap += rowsAusentismos.Length
             End If
-            oConceptos.Keys("DINCAP").Total = DiasIncap
+            oConceptos.Item("DINCAP").Total = DiasIncap
         Catch ex As Exception
             MessageBox.Show("c_DINCAP_DiasIncapacidadEGFIN : " & ex.Message)
         End Try
@@ -1298,8 +1298,8 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
             oTrabajador = mTRABAJADOR
             oPeriodos = mPERIODO
             Dias = 0
-            If oColConceptos.Keys("DIASF").Capturado = True Then
-                oColConceptos.Keys("DIASF").Total = oColConceptos.Keys("DIASF").Cap1
+            If oColConceptos.Item("DIASF").Capturado = True Then
+                oColConceptos.Item("DIASF").Total = oColConceptos.Item("DIASF").Cap1
             Else
                 ' Faults are counted only when PagoVigencia is NO; otherwise DIASF is left as it
                 ' was.
@@ -1325,8 +1325,8 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
                         Dias = 6
                     End If
 
-                    oColConceptos.Keys("DIASF").Cap1 = Dias
-                    oColConceptos.Keys("DIASF").Total = Dias
+                    oColConceptos.Item("DIASF").Cap1 = Dias
+                    oColConceptos.Item("DIASF").Total = Dias
                 End If
             End If
 
@@ -1347,8 +1347,8 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
             oConceptos = mCONCEPTOS
 
             ' A non-zero Cap1 is used even without Capturado.
-            If oConceptos.Keys("DVIG").Cap1 <> 0 Or oConceptos.Keys("DVIG").Capturado = True Then
-                oConceptos.Keys("DVIG").Total = oConceptos.Keys("DVIG").Cap1
+            If oConceptos.Item("DVIG").Cap1 <> 0 Or oConceptos.Item("DVIG").Capturado = True Then
+                oConceptos.Item("DVIG").Total = oConceptos.Item("DVIG").Cap1
             Else
                 If gPARAMS02.PagoConfianza = True Then
                     '31-DICIEMBRE-2009
@@ -1357,20 +1357,20 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
                         ' vacation. Example: 16 days worked in a 16-day period with 3 vacation
                         ' days gives 12.
                         If oPeriodos.Dias >= 15 And oTrabajador.DiasTrabajados > 15 Then
-                            oConceptos.Keys("DVIG").Total = 15 - oConceptos.Keys("DVAC").Total
+                            oConceptos.Item("DVIG").Total = 15 - oConceptos.Item("DVAC").Total
                         Else
-                            oConceptos.Keys("DVIG").Total = oTrabajador.DiasTrabajados - oConceptos.Keys("DVAC").Total
+                            oConceptos.Item("DVIG").Total = oTrabajador.DiasTrabajados - oConceptos.Item("DVAC").Total
                         End If
                     Else
-                        oConceptos.Keys("DVIG").Total = oTrabajador.DiasTrabajados - oConceptos.Keys("DVAC").Total
+                        oConceptos.Item("DVIG").Total = oTrabajador.DiasTrabajados - oConceptos.Item("DVAC").Total
                     End If
                 Else
-                    oConceptos.Keys("DVIG").Total = oTrabajador.DiasTrabajados - oConceptos.Keys("DVAC").Total
+                    oConceptos.Item("DVIG").Total = oTrabajador.DiasTrabajados - oConceptos.Item("DVAC").Total
                 End If
 
             End If
             ' Vacation days can exceed days worked, so the result is floored at zero.
-            If oConceptos.Keys("DVIG").Total < 0 Then oConceptos.Keys("DVIG").Total = 0
+            If oConceptos.Item("DVIG").Total < 0 Then oConceptos.Item("DVIG").Total = 0
         Catch ex As Exception
             MessageBox.Show("c_DVIG_DIAS_TRABAJADOR_ (" & oTrabajador.Clave.Trim & "): " & ex.Message)
         End Try
@@ -1411,12 +1411,12 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
                 rowsAusentismos = dtAusentismos.Select(oQuery)
                 DiasAusente += rowsAusentismos.Length
             End If
-            oConceptos.Keys("DAUS").Total = 0
-            oConceptos.Keys("DAUS").Total = DiasAusente
+            oConceptos.Item("DAUS").Total = 0
+            oConceptos.Item("DAUS").Total = DiasAusente
             ' This subtracts from DVIG, so it must run after DVIG is set, and only once; a second
             ' run subtracts the absences again.
-            oConceptos.Keys("DVIG").Total = oConceptos.Keys("DVIG").Total - oConceptos.Keys("DAUS").Total
-            If oConceptos.Keys("DVIG").Total < 0 Then oConceptos.Keys("DVIG").Total = 0
+            oConceptos.Item("DVIG").Total = oConceptos.Item("DVIG").Total - oConceptos.Item("DAUS").Total
+            If oConceptos.Item("DVIG").Total < 0 Then oConceptos.Item("DVIG").Total = 0
 
         Catch ex As Exception
             MessageBox.Show("c_DAUS_DiasAusentismos_FIN: " & ex.Message)
@@ -1437,18 +1437,18 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
 
 
             oConceptos = mCONCEPTOS
-            oConceptos.Keys("TOTA").Total = oConceptos.Keys("PERC").Total - oConceptos.Keys("DEDU").Total
+            oConceptos.Item("TOTA").Total = oConceptos.Item("PERC").Total - oConceptos.Item("DEDU").Total
             ' Math.Round rounds halves to even by default, so 10234.50 becomes 10234 and 10235.50
             ' becomes 10236.
-            Redondeo0 = Math.Round(oConceptos.Keys("TOTA").Total, 0)
-            Redondeo = oConceptos.Keys("TOTA").Total - Redondeo0
+            Redondeo0 = Math.Round(oConceptos.Item("TOTA").Total, 0)
+            Redondeo = oConceptos.Item("TOTA").Total - Redondeo0
             Redondeo = Math.Round(Redondeo, 2)
             ' REDO is the signed amount removed by rounding, and adding it to DEDU keeps PERC -
             ' DEDU equal to TOTA. Example: 10234.60 becomes 10235, REDO is -0.40 and DEDU drops by
             ' 0.40.
-            oConceptos.Keys("REDO").Total = Redondeo
-            oConceptos.Keys("TOTA").Total = Redondeo0
-            oConceptos.Keys("DEDU").Total += oConceptos.Keys("REDO").Total
+            oConceptos.Item("REDO").Total = Redondeo
+            oConceptos.Item("TOTA").Total = Redondeo0
+            oConceptos.Item("DEDU").Total += oConceptos.Item("REDO").Total
         Catch ex As Exception
             MessageBox.Show("c_TOTA_NOMINA_EN_EFECTIVO_FIN : " & ex.Message)
         End Try
@@ -1586,7 +1586,7 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
             Call d_54_FONDO_AHORRO_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mSALDOS, mANUALES)
             Call d_55_PENSION_ALIMENTICIA_(mTRABAJADOR, mPERIODO, mCONCEPTOS)
             'DESCUENTO INFONAVIT
-            If mCONCEPTOS.Keys("DVIG").Total > 0 Then
+            If mCONCEPTOS.Item("DVIG").Total > 0 Then
                 Call d_56_CreditoInfonavit(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS)
             End If
             Call d_58_CUOTA_SINDICAL_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
@@ -1595,7 +1595,7 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
             Call d_61_ANTICIPO_SUELDO_(mTRABAJADOR, mPERIODO, mCONCEPTOS)
             ' d_66 reads concept 56, so it follows the credit step, and it too needs DVIG above
             ' zero.
-            If mCONCEPTOS.Keys("DVIG").Total > 0 Then
+            If mCONCEPTOS.Item("DVIG").Total > 0 Then
                 Call d_66_SEGURO_VIVIENDA_FIN_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
             End If
             Call d_590Z_AJUSTE_(mTRABAJADOR, mPERIODO, mCONCEPTOS)

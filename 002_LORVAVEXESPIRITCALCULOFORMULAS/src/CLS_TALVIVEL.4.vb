@@ -23,7 +23,7 @@ Partial Public Class CLS_TALVIVEL
             vTrabajador = mTRABAJADOR
 
             With mCONCEPTOS
-                TOTAL_DIAS_DESP = .c("DVIG").Total + .c("DVAC").Total + .c("DIASC").Total
+                TOTAL_DIAS_DESP = .Item("DVIG").Total + .Item("DVAC").Total + .Item("DIASC").Total
 
                 SMDF = gPARAMS02.salariominimodf
 
@@ -34,9 +34,9 @@ Partial Public Class CLS_TALVIVEL
 
                 ' A captured amount replaces the salary formula. A capture with no Cap1 gives zero
                 ' vouchers.
-                If .c("45").Capturado = True Then
-                    If .c("45").Cap1 <> Nothing Then
-                        DESP_TRAB = .c("45").Cap1
+                If .Item("45").Capturado = True Then
+                    If .Item("45").Cap1 <> Nothing Then
+                        DESP_TRAB = .Item("45").Cap1
                     Else
                         DESP_TRAB = 0
                     End If
@@ -64,23 +64,23 @@ Partial Public Class CLS_TALVIVEL
                     DESP_TRAB = Fix(CDec(DESP_TRAB))
                 End If
 
-                .c("45").Total = DESP_TRAB
+                .Item("45").Total = DESP_TRAB
                 '   Calculo exento
 
-                ISPT = IIf(.c("45").Total <= MAXIMO_ISR, .c("45").Total, MAXIMO_ISR)
+                ISPT = IIf(.Item("45").Total <= MAXIMO_ISR, .Item("45").Total, MAXIMO_ISR)
 
                 ' The exempt share is the rounded total limited by the cap. Rounding up can push
                 ' the total above the cap: a cap of 600.70 gives a total of 601 with 600.70 exempt
                 ' and 0.30 taxable.
-                .c("EX49").Total = ISPT
+                .Item("EX49").Total = ISPT
 
-                .c("EXEN").Total += .c("EX49").Total
+                .Item("EXEN").Total += .Item("EX49").Total
                 ' Only the taxable remainder enters PGR1. Because these are additions, each call
                 ' adds again.
-                .c("PGR1").Total += .c("45").Total - .c("EX49").Total
+                .Item("PGR1").Total += .Item("45").Total - .Item("EX49").Total
 
-                .c("49").Exento = ISPT
-                .c("49").Gravado = .c("49").Total - .c("49").Exento
+                .Item("49").Exento = ISPT
+                .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
 
             End With
         Catch ex As Exception
@@ -101,23 +101,23 @@ Partial Public Class CLS_TALVIVEL
             With mCONCEPTOS
                 vTrabajador = mTRABAJADOR
 
-                If .c("46").Cap1 <> Nothing Then
+                If .Item("46").Cap1 <> Nothing Then
                     ' Cap1 is days at 40% of daily salary, e.g. 200 * 0.4 * 5 = 400. Cap2 is days
                     ' at full daily salary, and Cap3 is a fixed amount. The first one set wins.
-                    .c("46").Total = vTrabajador.SueldoDiario * 0.4 * .c("46").Cap1
-                ElseIf .c("46").Cap2 <> Nothing Then
-                    .c("46").Total = vTrabajador.SueldoDiario * .c("46").Cap2
+                    .Item("46").Total = vTrabajador.SueldoDiario * 0.4 * .Item("46").Cap1
+                ElseIf .Item("46").Cap2 <> Nothing Then
+                    .Item("46").Total = vTrabajador.SueldoDiario * .Item("46").Cap2
                 Else
-                    If .c("46").Cap3 <> Nothing Then
-                        .c("46").Total = .c("46").Cap3
+                    If .Item("46").Cap3 <> Nothing Then
+                        .Item("46").Total = .Item("46").Cap3
                     End If
                 End If
                 ' The subsidy is fully taxable. If no Cap is set, whatever Total already holds is
                 ' still added to PGR1. The d_51 functions read PGR1, so this must run before them
                 ' for the amount to be taxed.
-                .c("PGR1").Total += .c("46").Total
-                .c("46").Exento = 0
-                .c("46").Gravado = .c("46").Total - .c("46").Exento
+                .Item("PGR1").Total += .Item("46").Total
+                .Item("46").Exento = 0
+                .Item("46").Gravado = .Item("46").Total - .Item("46").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_46_SUBSIDIO_POR_INCAP_() : " & ex.Message)
@@ -130,20 +130,20 @@ Partial Public Class CLS_TALVIVEL
 
         Try
             With mCONCEPTOS
-                If .c("50").Cap1 <> Nothing Then
-                    .c("50").Total = .c("50").Cap1
-                ElseIf .c("50").Cap2 <> Nothing Then
-                    .c("50").Total = .c("50").Cap2
+                If .Item("50").Cap1 <> Nothing Then
+                    .Item("50").Total = .Item("50").Cap1
+                ElseIf .Item("50").Cap2 <> Nothing Then
+                    .Item("50").Total = .Item("50").Cap2
                 Else
-                    If .c("50").Cap3 <> Nothing Then
-                        .c("50").Total = .c("50").Cap3
+                    If .Item("50").Cap3 <> Nothing Then
+                        .Item("50").Total = .Item("50").Cap3
                     End If
                 End If
                 ' The adjustment is fully taxable and is added to PGR1 on every call. If no Cap is
                 ' set, the existing Total is added.
-                .c("PGR1").Total += .c("50").Total
-                .c("50").Exento = 0
-                .c("50").Gravado = .c("50").Total - .c("50").Exento
+                .Item("PGR1").Total += .Item("50").Total
+                .Item("50").Exento = 0
+                .Item("50").Gravado = .Item("50").Total - .Item("50").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_50_AJUSTE_SUELDOS_NETOS_() : " & ex.Message)
@@ -157,20 +157,20 @@ Partial Public Class CLS_TALVIVEL
 
         Try
             With mCONCEPTOS
-                If .c("56B").Cap1 <> Nothing Then
-                    .c("56B").Total = .c("56B").Cap1
-                ElseIf .c("56B").Cap2 <> Nothing Then
-                    .c("56B").Total = .c("56B").Cap2
+                If .Item("56B").Cap1 <> Nothing Then
+                    .Item("56B").Total = .Item("56B").Cap1
+                ElseIf .Item("56B").Cap2 <> Nothing Then
+                    .Item("56B").Total = .Item("56B").Cap2
                 Else
-                    If .c("56B").Cap3 <> Nothing Then
-                        .c("56B").Total = .c("56B").Cap3
+                    If .Item("56B").Cap3 <> Nothing Then
+                        .Item("56B").Total = .Item("56B").Cap3
                     End If
                 End If
                 ' The refund is fully taxable and is added to PGR1 on every call. If no Cap is
                 ' set, the existing Total is added.
-                .c("PGR1").Total += .c("56B").Total
-                .c("56B").Exento = 0
-                .c("56B").Gravado = .c("56B").Total - .c("56B").Exento
+                .Item("PGR1").Total += .Item("56B").Total
+                .Item("56B").Exento = 0
+                .Item("56B").Gravado = .Item("56B").Total - .Item("56B").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_56B_RembolsoInfonavit : " & ex.Message)
@@ -198,9 +198,9 @@ Partial Public Class CLS_TALVIVEL
                 'Calculo del impuesto actual base
                 impActual.CalculoReglamento113_(iSDM)
 
-                If .c("31").Reglamento = 86 Then
+                If .Item("31").Reglamento = 86 Then
                     ' Only the taxable part of 31 counts. 31A below is taken in full.
-                    iBAno = .c("31").Total - .c("EX31").Total
+                    iBAno = .Item("31").Total - .Item("EX31").Total
 
                     ' The annual amount is brought to a monthly equivalent, e.g. 10000 / 365 *
                     ' 30.4 = 832.88.
@@ -229,8 +229,8 @@ Partial Public Class CLS_TALVIVEL
                     iTasa += 0
                 End If
 
-                If .c("31A").Reglamento = 86 Then
-                    iBAno = .c("31A").Total
+                If .Item("31A").Reglamento = 86 Then
+                    iBAno = .Item("31A").Total
 
                     iBaseA = iBAno / 365 * 30.4
                     iBaseM = iSDM + iBaseA
@@ -255,7 +255,7 @@ Partial Public Class CLS_TALVIVEL
 
                 ' This is the tax for 31 and 31A under rule 86 combined. It is 0 when neither
                 ' applies.
-                .c("51B").Total = iTasa
+                .Item("51B").Total = iTasa
 
             End With
         Catch ex As Exception

@@ -19,7 +19,7 @@ Imports LORVAVEX.ESPIRIT.MOD_FUNCIONES
 Partial Public Class CLS_TALVIVEL
     Implements I_FORMULARIO
 
-    Public Function d_56_CreditoInfonavit(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+    Public Function d_56_CreditoInfonavit(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         ' Any exception is only shown in a message box. The concept keeps whatever Total it had
         ' when the failure happened, and the payroll run goes on.
         Try
@@ -37,7 +37,7 @@ Partial Public Class CLS_TALVIVEL
             Dim Sql As String
             Dim mResto As Double
             Dim mTope As Double
-            Dim c56 As CLS_CONCEPTO = mCONCEPTOS.oCLAVE_CONCEPTO("56")
+            Dim c56 As CLS_CONCEPTO = mCONCEPTOS.Item("56")
             Dim Base__ As Double
 
             ' A captured amount wins over every rule below, including the movement-type check. The
@@ -74,8 +74,8 @@ Partial Public Class CLS_TALVIVEL
                     Else
                         ' Non-proportional days are DVIG + DVAC + DIASC + DPEND + SEPD minus DAUS.
                         ' Unlike the proportional branch, this count is not floored at zero.
-                        aDias = mCONCEPTOS.oCLAVE_CONCEPTO("DVIG").Total + mCONCEPTOS.oCLAVE_CONCEPTO("DVAC").Total + mCONCEPTOS.oCLAVE_CONCEPTO("DIASC").Total + mCONCEPTOS.oCLAVE_CONCEPTO("DPEND").Total + mCONCEPTOS.oCLAVE_CONCEPTO("SEPD").Total
-                        aDias -= mCONCEPTOS.oCLAVE_CONCEPTO("DAUS").Total
+                        aDias = mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("DVAC").Total + mCONCEPTOS.Item("DIASC").Total + mCONCEPTOS.Item("DPEND").Total + mCONCEPTOS.Item("SEPD").Total
+                        aDias -= mCONCEPTOS.Item("DAUS").Total
                     End If
 
                     ' DiasTopeInfonavit is used only for the cap, never for the period amount.
@@ -130,10 +130,10 @@ Partial Public Class CLS_TALVIVEL
                         ' monthly cap is added on top. Example: cap 2500, month accumulated 1250,
                         ' this period 1200, so 50 is added and Total becomes 1250.
                         If mPER.IsMesFin Then
-                            If anuales.oCLAVE_CONCEPTO("DVIG").AcumuladoMensual + anuales.oCLAVE_CONCEPTO("SEPD").AcumuladoMensual + mCONCEPTOS.oCLAVE_CONCEPTO("DVIG").Total + mCONCEPTOS.oCLAVE_CONCEPTO("SEPD").Total >= 30 Then
+                            If anuales.Item("DVIG").AcumuladoMensual + anuales.Item("SEPD").AcumuladoMensual + mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("SEPD").Total >= 30 Then
                                 If c56.Total > 0 Then
                                     'Calcular Diferencia
-                                    mResto = mTope - (anuales.oCLAVE_CONCEPTO("56").AcumuladoMensual + c56.Total)
+                                    mResto = mTope - (anuales.Item("56").AcumuladoMensual + c56.Total)
                                     ' A negative difference is ignored, so an amount already over
                                     ' the cap is never reduced here. The top-up is also written to
                                     ' Cap3.
@@ -159,15 +159,15 @@ Partial Public Class CLS_TALVIVEL
     ''' The first nonzero of Cap1, Cap2 and Cap3 is used. If all three are zero, Total is left
     ''' unchanged rather than reset.
     ''' </summary>
-    Public Function d_56A_AJUSTE_INFONAVIT_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_56A_AJUSTE_INFONAVIT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            If mCONC.oCLAVE_CONCEPTO("56A").Cap1 <> 0 Then
-                mCONC.oCLAVE_CONCEPTO("56A").Total = mCONC.oCLAVE_CONCEPTO("56A").Cap1
-            ElseIf mCONC.oCLAVE_CONCEPTO("56A").Cap2 <> 0 Then
-                mCONC.oCLAVE_CONCEPTO("56A").Total = mCONC.oCLAVE_CONCEPTO("56A").Cap2
-            ElseIf mCONC.oCLAVE_CONCEPTO("56A").Cap3 <> 0 Then
-                mCONC.oCLAVE_CONCEPTO("56A").Total = mCONC.oCLAVE_CONCEPTO("56A").Cap3
+            If mCONC.Item("56A").Cap1 <> 0 Then
+                mCONC.Item("56A").Total = mCONC.Item("56A").Cap1
+            ElseIf mCONC.Item("56A").Cap2 <> 0 Then
+                mCONC.Item("56A").Total = mCONC.Item("56A").Cap2
+            ElseIf mCONC.Item("56A").Cap3 <> 0 Then
+                mCONC.Item("56A").Total = mCONC.Item("56A").Cap3
             End If
         Catch ex As Exception
             MessageBox.Show("d_56A_AJUSTE_INFONAVIT_() : " & ex.Message)
@@ -177,73 +177,73 @@ Partial Public Class CLS_TALVIVEL
     ''' <summary>
     ''' The first nonzero capture is used. With none, Total is left as it was.
     ''' </summary>
-    Public Function d_56C_ComplementoInfonavit(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+    Public Function d_56C_ComplementoInfonavit(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Try
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            If mCONC.oCLAVE_CONCEPTO("56C").Cap1 <> 0 Then
-                mCONC.oCLAVE_CONCEPTO("56C").Total = mCONC.oCLAVE_CONCEPTO("56C").Cap1
-            ElseIf mCONC.oCLAVE_CONCEPTO("56C").Cap2 <> 0 Then
-                mCONC.oCLAVE_CONCEPTO("56C").Total = mCONC.oCLAVE_CONCEPTO("56C").Cap2
-            ElseIf mCONC.oCLAVE_CONCEPTO("56C").Cap3 <> 0 Then
-                mCONC.oCLAVE_CONCEPTO("56C").Total = mCONC.oCLAVE_CONCEPTO("56C").Cap3
+            If mCONC.Item("56C").Cap1 <> 0 Then
+                mCONC.Item("56C").Total = mCONC.Item("56C").Cap1
+            ElseIf mCONC.Item("56C").Cap2 <> 0 Then
+                mCONC.Item("56C").Total = mCONC.Item("56C").Cap2
+            ElseIf mCONC.Item("56C").Cap3 <> 0 Then
+                mCONC.Item("56C").Total = mCONC.Item("56C").Cap3
             End If
         Catch ex As Exception
             MessageBox.Show("p_56C_ComplementoInfonavit : " & ex.Message)
         End Try
     End Function
 
-    Public Function d_58_CUOTA_SINDICAL_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_58_CUOTA_SINDICAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim Periodo As CLS_PERIODO = mPERIODO
 
-            If mCONC.oCLAVE_CONCEPTO("58").Capturado Then
-                If mCONC.oCLAVE_CONCEPTO("58").Cap1 <> 0 Then
-                    mCONC.oCLAVE_CONCEPTO("58").Total = mCONC.oCLAVE_CONCEPTO("58").Cap1
+            If mCONC.Item("58").Capturado Then
+                If mCONC.Item("58").Cap1 <> 0 Then
+                    mCONC.Item("58").Total = mCONC.Item("58").Cap1
                 Else
-                    mCONC.oCLAVE_CONCEPTO("58").Total = 0
+                    mCONC.Item("58").Total = 0
                 End If
             Else
                 ' Not captured: only workers with CategoriaFactor "S" get the parameter amount.
                 ' For others, Total is left untouched.
-                If mTRABAJADOR.CategoriaFactor.Trim = "S" Then mCONC.oCLAVE_CONCEPTO("58").Total = gPARAMS02.CuotaSindicalMonto
+                If mTRABAJADOR.CategoriaFactor.Trim = "S" Then mCONC.Item("58").Total = gPARAMS02.CuotaSindicalMonto
             End If
         Catch ex As Exception
             MessageBox.Show("d_58_CUOTA_SINDICAL_() : " & ex.Message)
         End Try
     End Function
 
-    Public Function d_58A_CUOTA_INSCRIP_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_58A_CUOTA_INSCRIP_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            If mCONC.oCLAVE_CONCEPTO("58A").Capturado Then
-                If mCONC.oCLAVE_CONCEPTO("58A").Cap1 <> 0 Then
-                    mCONC.oCLAVE_CONCEPTO("58A").Total = mCONC.oCLAVE_CONCEPTO("58A").Cap1
+            If mCONC.Item("58A").Capturado Then
+                If mCONC.Item("58A").Cap1 <> 0 Then
+                    mCONC.Item("58A").Total = mCONC.Item("58A").Cap1
                 Else
-                    mCONC.oCLAVE_CONCEPTO("58A").Total = 0
+                    mCONC.Item("58A").Total = 0
                 End If
             Else
                 ' The enrolment fee applies only while PERC has no annual accumulation. Once
                 ' anything is accumulated, it is not charged again.
-                If mTRABAJADOR.CategoriaFactor.Trim = "S" And mANUALES.oCLAVE_CONCEPTO("PERC").AcumuladoAnual = 0 Then mCONC.oCLAVE_CONCEPTO("58A").Total = gPARAMS02.InscripcionSindical
+                If mTRABAJADOR.CategoriaFactor.Trim = "S" And mANUALES.Item("PERC").AcumuladoAnual = 0 Then mCONC.Item("58A").Total = gPARAMS02.InscripcionSindical
             End If
         Catch ex As Exception
             MessageBox.Show("d_58A_CUOTA_INSCRIP_() : " & ex.Message)
         End Try
     End Function
 
-    Public Function d_58B_CUOTA_EXTRAORDINARIA_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_58B_CUOTA_EXTRAORDINARIA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim Periodo As CLS_PERIODO = mPERIODO
 
             ' The reset makes an uncaptured concept end at 0 instead of keeping a previous Total.
-            mCONC.oCLAVE_CONCEPTO("58B").Total = 0
-            If mCONC.oCLAVE_CONCEPTO("58B").Capturado Then
-                If mCONC.oCLAVE_CONCEPTO("58B").Cap1 <> 0 Then
-                    mCONC.oCLAVE_CONCEPTO("58B").Total = mCONC.oCLAVE_CONCEPTO("58B").Cap1
+            mCONC.Item("58B").Total = 0
+            If mCONC.Item("58B").Capturado Then
+                If mCONC.Item("58B").Cap1 <> 0 Then
+                    mCONC.Item("58B").Total = mCONC.Item("58B").Cap1
                 Else
-                    mCONC.oCLAVE_CONCEPTO("58B").Total = 0
+                    mCONC.Item("58B").Total = 0
                 End If
             End If
         Catch ex As Exception
@@ -251,7 +251,7 @@ Partial Public Class CLS_TALVIVEL
         End Try
     End Function
 
-    Public Function d_59_COMEDOREMPLEADOS_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_59_COMEDOREMPLEADOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim tra As CLS_TRABAJADORc = mTRABAJADOR
@@ -265,11 +265,11 @@ Partial Public Class CLS_TALVIVEL
             mSalarioMinimo = gPARAMS02.SalarioMinimoDf
             Tope = mSalarioMinimo * 2 * 1.2
 
-            If mCONC.oCLAVE_CONCEPTO("59").Capturado Then
-                If mCONC.oCLAVE_CONCEPTO("59").Cap1 <> 0 Then
-                    mCONC.oCLAVE_CONCEPTO("59").Total = mCONC.oCLAVE_CONCEPTO("59").Cap1
+            If mCONC.Item("59").Capturado Then
+                If mCONC.Item("59").Cap1 <> 0 Then
+                    mCONC.Item("59").Total = mCONC.Item("59").Cap1
                 Else
-                    mCONC.oCLAVE_CONCEPTO("59").Total = 0
+                    mCONC.Item("59").Total = 0
                 End If
             Else
                 uso_comedor = ""
@@ -279,12 +279,12 @@ Partial Public Class CLS_TALVIVEL
                 ' excludes the worker.
                 If drA.Length > 0 Then uso_comedor = IIf(Not IsDBNull(drA(0)("uso_comedor")), drA(0)("uso_comedor"), "")
                 ' Needs the DescuentoComedor parameter on and positive PERC this period.
-                If gPARAMS02.DescuentoComedor And mCONC.oCLAVE_CONCEPTO("PERC").Total > 0 And Mid(uso_comedor.Trim.ToUpper, 1, 1) <> "N" Then
+                If gPARAMS02.DescuentoComedor And mCONC.Item("PERC").Total > 0 And Mid(uso_comedor.Trim.ToUpper, 1, 1) <> "N" Then
                     'Trae numero de dias de pago del periodo
-                    Dias = mCONC.oCLAVE_CONCEPTO("DVIG").Total + mCONC.oCLAVE_CONCEPTO("DPEND").Total + mCONC.oCLAVE_CONCEPTO("SEPD").Total
+                    Dias = mCONC.Item("DVIG").Total + mCONC.Item("DPEND").Total + mCONC.Item("SEPD").Total
 
                     'Restamos dias de Ausentismo
-                    Dias -= mCONC.oCLAVE_CONCEPTO("DAUS").Total
+                    Dias -= mCONC.Item("DAUS").Total
 
                     'Evitamos el Valor Negativo	
                     Dias = IIf(Dias < 0, 0, Dias)
@@ -293,7 +293,7 @@ Partial Public Class CLS_TALVIVEL
                     If CD.TipoNomina = 2 Then Dias -= 2
 
                     ' Example: Alimentos 50, 15 days, TipoNomina 2 gives 13 * 50 = 650.
-                    mCONC.oCLAVE_CONCEPTO("59").Total = IIf(Dias > 0, gPARAMS02.Alimentos * Dias, 0)
+                    mCONC.Item("59").Total = IIf(Dias > 0, gPARAMS02.Alimentos * Dias, 0)
                 End If
             End If
 
@@ -302,17 +302,17 @@ Partial Public Class CLS_TALVIVEL
         End Try
     End Function
 
-    Public Function d_60A_SEGVIDAMONT_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_60A_SEGVIDAMONT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
             ' The reset makes an uncaptured concept end at 0. Only Cap1 is read.
-            mCONC.oCLAVE_CONCEPTO("60A").Total = 0
-            If mCONC.oCLAVE_CONCEPTO("60A").Capturado Then
-                If mCONC.oCLAVE_CONCEPTO("60A").Cap1 <> 0 Then
-                    mCONC.oCLAVE_CONCEPTO("60A").Total = mCONC.oCLAVE_CONCEPTO("60A").Cap1
+            mCONC.Item("60A").Total = 0
+            If mCONC.Item("60A").Capturado Then
+                If mCONC.Item("60A").Cap1 <> 0 Then
+                    mCONC.Item("60A").Total = mCONC.Item("60A").Cap1
                 Else
-                    mCONC.oCLAVE_CONCEPTO("60A").Total = 0
+                    mCONC.Item("60A").Total = 0
                 End If
             End If
         Catch ex As Exception
@@ -320,14 +320,14 @@ Partial Public Class CLS_TALVIVEL
         End Try
     End Function
 
-    Public Function d_61_ANTICIPO_SUELDO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_61_ANTICIPO_SUELDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim tra As CLS_TRABAJADORc = mTRABAJADOR
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
             ' Cap1 is days of daily salary and Cap2 a fixed amount. Example: 2 * 300 + 100 = 700.
             ' Total is always overwritten.
-            mCONC.oCLAVE_CONCEPTO("61").Total = (tra.SueldoDiario * mCONC.oCLAVE_CONCEPTO("61").Cap1) + mCONC.oCLAVE_CONCEPTO("61").Cap2
+            mCONC.Item("61").Total = (tra.SueldoDiario * mCONC.Item("61").Cap1) + mCONC.Item("61").Cap2
         Catch ex As Exception
             MessageBox.Show("d_61_ANTICIPO_SUELDO_() : " & ex.Message)
         End Try
@@ -336,29 +336,29 @@ Partial Public Class CLS_TALVIVEL
     ''' <summary>
     ''' The first nonzero capture is used. With none, Total is left as it was.
     ''' </summary>
-    Public Function d_65_OTRAS_DEDUCCIONES_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_65_OTRAS_DEDUCCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            If mCONC.oCLAVE_CONCEPTO("65").Cap1 <> 0 Then
-                mCONC.oCLAVE_CONCEPTO("65").Total = mCONC.oCLAVE_CONCEPTO("65").Cap1
-            ElseIf mCONC.oCLAVE_CONCEPTO("65").Cap2 <> 0 Then
-                mCONC.oCLAVE_CONCEPTO("65").Total = mCONC.oCLAVE_CONCEPTO("65").Cap2
-            ElseIf mCONC.oCLAVE_CONCEPTO("65").Cap3 <> 0 Then
-                mCONC.oCLAVE_CONCEPTO("65").Total = mCONC.oCLAVE_CONCEPTO("65").Cap3
+            If mCONC.Item("65").Cap1 <> 0 Then
+                mCONC.Item("65").Total = mCONC.Item("65").Cap1
+            ElseIf mCONC.Item("65").Cap2 <> 0 Then
+                mCONC.Item("65").Total = mCONC.Item("65").Cap2
+            ElseIf mCONC.Item("65").Cap3 <> 0 Then
+                mCONC.Item("65").Total = mCONC.Item("65").Cap3
             End If
         Catch ex As Exception
             MessageBox.Show("d_65_OTRAS_DEDUCCIONES_() : " & ex.Message)
         End Try
     End Function
 
-    Public Function d_65A_Descuento_Tintoreria_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION)
+    Public Function d_65A_Descuento_Tintoreria_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION)
         Try
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            If mCONC.oCLAVE_CONCEPTO("65A").Capturado Then
-                If mCONC.oCLAVE_CONCEPTO("65A").Cap1 <> 0 Then
-                    mCONC.oCLAVE_CONCEPTO("65A").Total = mCONC.oCLAVE_CONCEPTO("65A").Cap1
+            If mCONC.Item("65A").Capturado Then
+                If mCONC.Item("65A").Cap1 <> 0 Then
+                    mCONC.Item("65A").Total = mCONC.Item("65A").Cap1
                 Else
-                    mCONC.oCLAVE_CONCEPTO("65A").Total = 0
+                    mCONC.Item("65A").Total = 0
                 End If
             End If
         Catch ex As Exception
@@ -366,39 +366,39 @@ Partial Public Class CLS_TALVIVEL
         End Try
     End Function
 
-    Public Function d_65B_Retroactivo_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_65B_Retroactivo_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
             ' Same shape as the salary advance: Cap1 days of SueldoDiario plus the Cap2 amount.
-            mCONC.oCLAVE_CONCEPTO("65B").Total = (mCONC.oCLAVE_CONCEPTO("65B").Cap1 * mTRABAJADOR.SueldoDiario) + mCONC.oCLAVE_CONCEPTO("65B").Cap2
+            mCONC.Item("65B").Total = (mCONC.Item("65B").Cap1 * mTRABAJADOR.SueldoDiario) + mCONC.Item("65B").Cap2
         Catch ex As Exception
             MessageBox.Show("d_65B_GAFETES_() : " & ex.Message)
         End Try
     End Function
 
-    Public Function d_65C_DescuentoLlamadas_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_65C_DescuentoLlamadas_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
             ' Total always mirrors Cap1, so zero capture means zero deduction.
-            mCONC.oCLAVE_CONCEPTO("65C").Total = mCONC.oCLAVE_CONCEPTO("65C").Cap1
+            mCONC.Item("65C").Total = mCONC.Item("65C").Cap1
         Catch ex As Exception
             MessageBox.Show("d_65C_DescuentoLlamadas_ : " & ex.Message)
         End Try
     End Function
 
-    Public Function d_65E_ReposicionTarjeta_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_65E_ReposicionTarjeta_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
-            mCONC.oCLAVE_CONCEPTO("65E").Total = mCONC.oCLAVE_CONCEPTO("65E").Cap1
+            mCONC.Item("65E").Total = mCONC.Item("65E").Cap1
         Catch ex As Exception
             MessageBox.Show("d_65E_ReposicionTarjeta_ : " & ex.Message)
         End Try
     End Function
 
-    Public Function d_66_SEGURO_VIVIENDA_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_66_SEGURO_VIVIENDA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim tra As CLS_TRABAJADORc = mTRABAJADOR
             Dim Periodo As CLS_PERIODO = mPERIODO
@@ -407,99 +407,99 @@ Partial Public Class CLS_TALVIVEL
 
             ' Housing insurance depends on this period's concept 56 Total, so it must be worked
             ' out after d_56_CreditoInfonavit.
-            If mCONC.oCLAVE_CONCEPTO("56").Total <> 0 Then
-                If mCONC.oCLAVE_CONCEPTO("66").Capturado Then
-                    If mCONC.oCLAVE_CONCEPTO("66").Cap1 <> 0 Then
-                        mCONC.oCLAVE_CONCEPTO("66").Total = mCONC.oCLAVE_CONCEPTO("66").Cap1
-                    ElseIf mCONC.oCLAVE_CONCEPTO("66").Cap2 <> 0 Then
-                        mCONC.oCLAVE_CONCEPTO("66").Total = mCONC.oCLAVE_CONCEPTO("66").Cap2
-                    ElseIf mCONC.oCLAVE_CONCEPTO("66").Cap3 <> 0 Then
-                        mCONC.oCLAVE_CONCEPTO("66").Total = mCONC.oCLAVE_CONCEPTO("66").Cap3
+            If mCONC.Item("56").Total <> 0 Then
+                If mCONC.Item("66").Capturado Then
+                    If mCONC.Item("66").Cap1 <> 0 Then
+                        mCONC.Item("66").Total = mCONC.Item("66").Cap1
+                    ElseIf mCONC.Item("66").Cap2 <> 0 Then
+                        mCONC.Item("66").Total = mCONC.Item("66").Cap2
+                    ElseIf mCONC.Item("66").Cap3 <> 0 Then
+                        mCONC.Item("66").Total = mCONC.Item("66").Cap3
                     Else
-                        mCONC.oCLAVE_CONCEPTO("66").Total = mCONC.oCLAVE_CONCEPTO("66").Cap1
+                        mCONC.Item("66").Total = mCONC.Item("66").Cap1
                     End If
-                ElseIf anuales.oCLAVE_CONCEPTO("66").AcumuladoBimestral < gPARAMS02.PolizaSeguroInfonavit Then
+                ElseIf anuales.Item("66").AcumuladoBimestral < gPARAMS02.PolizaSeguroInfonavit Then
                     If Periodo.IsBimestreFin Then
-                        mCONC.oCLAVE_CONCEPTO("66").Total = gPARAMS02.PolizaSeguroInfonavit - anuales.oCLAVE_CONCEPTO("66").AcumuladoBimestral
+                        mCONC.Item("66").Total = gPARAMS02.PolizaSeguroInfonavit - anuales.Item("66").AcumuladoBimestral
                     ElseIf Periodo.IsBimestreInicio Then
                         ' At the bimester's first period the full premium is charged, with no
                         ' reduction for AcumuladoBimestral.
-                        mCONC.oCLAVE_CONCEPTO("66").Total = gPARAMS02.PolizaSeguroInfonavit
+                        mCONC.Item("66").Total = gPARAMS02.PolizaSeguroInfonavit
                     Else
-                        mCONC.oCLAVE_CONCEPTO("66").Total = gPARAMS02.PolizaSeguroInfonavit - anuales.oCLAVE_CONCEPTO("66").AcumuladoBimestral
+                        mCONC.Item("66").Total = gPARAMS02.PolizaSeguroInfonavit - anuales.Item("66").AcumuladoBimestral
                     End If
                 Else
-                    mCONC.oCLAVE_CONCEPTO("66").Total = 0
+                    mCONC.Item("66").Total = 0
                 End If
             Else
-                mCONC.oCLAVE_CONCEPTO("66").Total = 0
+                mCONC.Item("66").Total = 0
             End If
         Catch ex As Exception
             MessageBox.Show("d_66_SEGURO_VIVIENDA_ : " & ex.Message)
         End Try
     End Function
 
-    Public Function d_69_NotasConsumo_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_69_NotasConsumo_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            mCONC.oCLAVE_CONCEPTO("69").Total = mCONC.oCLAVE_CONCEPTO("69").Cap1
+            mCONC.Item("69").Total = mCONC.Item("69").Cap1
         Catch ex As Exception
             MessageBox.Show("d_69_NotasConsumo_ : " & ex.Message)
         End Try
     End Function
 
-    Public Function d_73_SeguroCroc_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_73_SeguroCroc_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
-            mCONC.oCLAVE_CONCEPTO("73").Total = 0
+            mCONC.Item("73").Total = 0
             ' A fixed amount in code, unlike the union dues that come from gPARAMS02. All other
             ' workers get 0.
-            If mTRABAJADOR.CategoriaFactor.Trim = "S" Then mCONC.oCLAVE_CONCEPTO("73").Total = 33
+            If mTRABAJADOR.CategoriaFactor.Trim = "S" Then mCONC.Item("73").Total = 33
         Catch ex As Exception
             MessageBox.Show("d_73_SeguroCroc_ : " & ex.Message)
         End Try
     End Function
 
-    Public Function d_77_ServiCroc_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_77_ServiCroc_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
-            mCONC.oCLAVE_CONCEPTO("77").Total = 0
+            mCONC.Item("77").Total = 0
             ' A fixed amount in code. All other workers get 0.
-            If mTRABAJADOR.CategoriaFactor.Trim = "S" Then mCONC.oCLAVE_CONCEPTO("77").Total = 2.5
+            If mTRABAJADOR.CategoriaFactor.Trim = "S" Then mCONC.Item("77").Total = 2.5
         Catch ex As Exception
             MessageBox.Show("d_77_SeguroCroc_ : " & ex.Message)
         End Try
     End Function
 
-    Public Function d_85_ReposicionTarjetaVales_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_85_ReposicionTarjetaVales_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            mCONC.oCLAVE_CONCEPTO("85").Total = mCONC.oCLAVE_CONCEPTO("85").Cap1
+            mCONC.Item("85").Total = mCONC.Item("85").Cap1
         Catch ex As Exception
             MessageBox.Show("d_85_ReposicionTarjetaVales_ : " & ex.Message)
         End Try
     End Function
 
-    Public Function d_86_ReposicionTarjetaNomina_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_86_ReposicionTarjetaNomina_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            mCONC.oCLAVE_CONCEPTO("86").Total = mCONC.oCLAVE_CONCEPTO("86").Cap1
+            mCONC.Item("86").Total = mCONC.Item("86").Cap1
         Catch ex As Exception
             MessageBox.Show("d_86_ReposicionTarjetaNomina_ : " & ex.Message)
         End Try
     End Function
 
-    Public Function d_99_SobreGiro_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_99_SobreGiro_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim tra As CLS_TRABAJADORc = mTRABAJADOR
             Dim Per As CLS_PERIODO = mPERIODO
             ' The amount is fetched by worker, current sequence and period key and written into
             ' Cap1. Any manual Cap1 is overwritten before Total copies it.
-            mCONC.oCLAVE_CONCEPTO("99").Cap1 = CLS_CONCEPTO.GetSobreGiro(tra.Clave.Trim, Per.SecuenciaActual, Per.Clave)
-            mCONC.oCLAVE_CONCEPTO("99").Total = mCONC.oCLAVE_CONCEPTO("99").Cap1
+            mCONC.Item("99").Cap1 = CLS_CONCEPTO.GetSobreGiro(tra.Clave.Trim, Per.SecuenciaActual, Per.Clave)
+            mCONC.Item("99").Total = mCONC.Item("99").Cap1
         Catch ex As Exception
             MessageBox.Show("d_99_SobreGiro_ : " & ex.Message)
         End Try

@@ -365,7 +365,7 @@ Partial Public Class CLS_TELBEREN
                             Base_56 = mTRABAJADOR.ValorCredito
                             Base_56 = Base_56 / 30 * DiasBaseBimestre1
                         ElseIf mTRABAJADOR.TipoCredito = 3 Then
-                            SalarioMinimoDF = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+                            SalarioMinimoDF = gPARAMS02.SalarioMinimoDf
 
                             ' ValorCredito counts minimum wages per month. Example: minimum 100,
                             ' value 15 and 15 days give 100 × 15 / 30 × 15 = 750.
@@ -489,7 +489,7 @@ Partial Public Class CLS_TELBEREN
                             Base_56 = mTRABAJADOR.ValorCredito
                             Base_56 = Base_56 / 30 * DiasMes
                         ElseIf mTRABAJADOR.TipoCredito = 3 Then
-                            SalarioMinimoDF = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+                            SalarioMinimoDF = gPARAMS02.SalarioMinimoDf
                             lcConcepto.Total = SalarioMinimoDF * mTRABAJADOR.ValorCredito / 30 * DiasAportacion
                             Base_56 = SalarioMinimoDF * mTRABAJADOR.ValorCredito
                             Base_56 = Base_56 / 30 * DiasMes

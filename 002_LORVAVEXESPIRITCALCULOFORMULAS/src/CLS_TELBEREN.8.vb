@@ -8,8 +8,8 @@ Partial Public Class CLS_TELBEREN
 
 #Region "Calculos"
     Public Sub ProcesarCalculoNomina(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc _
-                                 , ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO _
-                                 , ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                 , ByVal mPERIODO As CLS_PERIODO _
+                                 , ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                  , ByVal mSALDOS As CLS_SALDOS_COLLECTION _
                                  , ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION _
                                  , ByVal mANUALES As CLS_COLLECTION_CONCEPTOS
@@ -222,8 +222,8 @@ Partial Public Class CLS_TELBEREN
     ''' adjustment instead of the period income tax and has no operating-mode check.
     ''' </summary>
     Public Sub ProcesarCalculoAguinaldo(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc _
-                                     , ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO _
-                                     , ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                     , ByVal mPERIODO As CLS_PERIODO _
+                                     , ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                      , ByVal mSALDOS As CLS_SALDOS_COLLECTION _
                                      , ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION _
                                      , ByVal mANUALES As CLS_COLLECTION_CONCEPTOS
@@ -262,8 +262,8 @@ Partial Public Class CLS_TELBEREN
     ''' not even the not-calculated mark.
     ''' </summary>
     Public Sub ProcesarCalculoFondoAhorro(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc _
-                             , ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO _
-                             , ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                             , ByVal mPERIODO As CLS_PERIODO _
+                             , ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                              , ByVal mSALDOS As CLS_SALDOS_COLLECTION _
                              , ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION _
                              , ByVal mANUALES As CLS_COLLECTION_CONCEPTOS
@@ -302,8 +302,8 @@ Partial Public Class CLS_TELBEREN
     ''' holds. Its own article 86 variant follows.
     ''' </summary>
     Public Sub ProcesarCalculoPTU(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc _
-                                 , ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO _
-                                 , ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                 , ByVal mPERIODO As CLS_PERIODO _
+                                 , ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                  , ByVal mSALDOS As CLS_SALDOS_COLLECTION _
                                  , ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION _
                                  , ByVal mANUALES As CLS_COLLECTION_CONCEPTOS
@@ -337,8 +337,8 @@ Partial Public Class CLS_TELBEREN
     ''' mCONCEPTOS already holds. A worker flagged not to be calculated gets nothing written.
     ''' </summary>
     Public Sub ProcesarCalculoPeriodoEspecial(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc _
-                                             , ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO _
-                                             , ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS _
+                                             , ByVal mPERIODO As CLS_PERIODO _
+                                             , ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
                                              , ByVal mSALDOS As CLS_SALDOS_COLLECTION _
                                              , ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION _
                                              , ByVal mANUALES As CLS_COLLECTION_CONCEPTOS

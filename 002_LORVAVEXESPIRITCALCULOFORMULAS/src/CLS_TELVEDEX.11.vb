@@ -122,7 +122,7 @@ Partial Public Class CLS_TELVEDEX
 
                     ' The caps are multiples of the daily UMA. With a UMA of 100, the excess
                     ' threshold is 300 and the upper cap is 2500.
-                    salario_topeado = MOD_GLOBAL.gPARAMS02.UMA_Diario
+                    salario_topeado = gPARAMS02.UMA_Diario
                     topevsm = salario_topeado * 25
                     topeuma = salario_topeado * 3
 

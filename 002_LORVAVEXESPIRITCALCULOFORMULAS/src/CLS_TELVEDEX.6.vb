@@ -480,8 +480,8 @@ Partial Public Class CLS_TELVEDEX
     Public Overridable Function d_51_ISPT_Proyecta(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim PERIODO As CLS_PERIODO = mPERIODO _
-                , CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS _
-                , MANUALES As CLS_COLLECTION_CONCEPTOS = mANUALES
+                , CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
+                ', MANUALES As CLS_COLLECTION_CONCEPTOS = mANUALES
             Dim _
                 mBaseProyectada As Double _
                 , mSubsidio As Double _

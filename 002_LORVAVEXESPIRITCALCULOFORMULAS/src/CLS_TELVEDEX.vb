@@ -46,7 +46,7 @@ Partial Public Class CLS_TELVEDEX
                         Else
                             ' Only the exact text "NO" selects DNOM as the day count. Any other
                             ' value, including lower case or blank, uses DVIG.
-                            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                            If gPARAMS02.PagoVigencia = "NO" Then
                                 mCONCEPTOS.Item("01").Cap1 = mCONCEPTOS("DNOM").Total
                             Else
                                 mCONCEPTOS.Item("01").Cap1 = mCONCEPTOS("DVIG").Total
@@ -118,7 +118,7 @@ Partial Public Class CLS_TELVEDEX
                             End If
                         Else
 
-                            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                            If gPARAMS02.PagoVigencia = "NO" Then
                                 ' Same choice as in p_01_Sueldo: "NO" takes SEPD's Cap1, anything
                                 ' else takes SEPD's Total.
                                 .Cap1 = mCONCEPTOS.Item("SEPD").Cap1

@@ -98,7 +98,7 @@ Partial Public Class CLS_TORLERA : Implements I_FORMULARIO
                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                        ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                        ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
-                       ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoContingencia
+                       ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.ProcesarCalculoContingencia
         Try
             If mTRABAJADOR.CalcularNomina Then
 
@@ -114,7 +114,7 @@ Partial Public Class CLS_TORLERA : Implements I_FORMULARIO
                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                       ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                       ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
-                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoEspecial2
+                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.ProcesarCalculoEspecial2
         Try
             If mTRABAJADOR.CalcularNomina Then
 

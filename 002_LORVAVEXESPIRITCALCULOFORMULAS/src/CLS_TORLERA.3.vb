@@ -213,18 +213,18 @@ Implements I_FORMULARIO
                ' period. With "IM" or "FM", the window is the whole accumulation month, but
                ' payment is allowed only in its first period (IM) or its last period (FM). With
                ' any other value nothing is paid.
-               If MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim() = "PA" Then
+               If gPARAMS02.Frecuencia_PrimaVac.Trim() = "PA" Then
                    mFechaInicio = mPERIODO_.FechaInicial
                    mFechaFin = mPERIODO_.FechaFinal
                    mPagaAguinaldo = True
                End If
-               If MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim() = "IM" Or MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim() = "FM" Then
+               If gPARAMS02.Frecuencia_PrimaVac.Trim() = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim() = "FM" Then
                    mFechaInicio = "1" & "/" & mPERIODO_.MesAcumula & "/" & mPERIODO_.Ejercicio
                    mFechaFin = mPERIODO_.Dias_Mes & "/" & mPERIODO_.MesAcumula & "/" & mPERIODO_.Ejercicio
-                   If mPERIODO_.IsMesInicio And MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim() = "IM" Then
+                   If mPERIODO_.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim() = "IM" Then
                        mPagaAguinaldo = True
                    End If
-                   If mPERIODO_.IsMesFin And MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim() = "FM" Then
+                   If mPERIODO_.IsMesFin And gPARAMS02.Frecuencia_PrimaVac.Trim() = "FM" Then
                        mPagaAguinaldo = True
                    End If
                End If

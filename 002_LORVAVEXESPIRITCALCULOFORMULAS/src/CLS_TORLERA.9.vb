@@ -10,7 +10,7 @@ Partial Public Class CLS_TORLERA
     ''' Each rule of this shape copies the captured Cap1 into Total. When the item is not captured,
     ''' Total is not reset and keeps its earlier value.
     ''' </summary>
-    Function d_70_SEGURO_AUTOMOVIL_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_70_SEGURO_AUTOMOVIL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("70").Capturado Then .Item("70").Total = .Item("70").Cap1
@@ -22,7 +22,7 @@ Partial Public Class CLS_TORLERA
         End Try
     End Function
 
-    Function d_71D_DESCUENTO_CALZADO_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_71D_DESCUENTO_CALZADO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("71D").Capturado Then .Item("71D").Total = .Item("71D").Cap1
@@ -32,7 +32,7 @@ Partial Public Class CLS_TORLERA
         End Try
     End Function
 
-    Function d_72_FUNCIONARIOS_EMPLEADOS_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_72_FUNCIONARIOS_EMPLEADOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("72").Capturado Then .Item("72").Total = .Item("72").Cap1
@@ -45,7 +45,7 @@ Partial Public Class CLS_TORLERA
     ''' <summary>
     ''' Item 73 is also written by d_73_CuotaEMME_. Whichever of the two runs later sets the Total.
     ''' </summary>
-    Function d_73_CUOTA_REPOSICION_EQ_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_73_CUOTA_REPOSICION_EQ_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("73").Capturado Then .Item("73").Total = .Item("73").Cap1
@@ -55,7 +55,7 @@ Partial Public Class CLS_TORLERA
         End Try
     End Function
 
-    Function d_74_UNIFORMES_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_74_UNIFORMES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("74").Capturado Then .Item("74").Total = .Item("74").Cap1
@@ -66,7 +66,7 @@ Partial Public Class CLS_TORLERA
     End Function
 
 
-    Function d_75_DESCUENTOS_COMEDOR_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_75_DESCUENTOS_COMEDOR_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("75").Capturado Then .Item("75").Total = .Item("75").Cap1
@@ -80,7 +80,7 @@ Partial Public Class CLS_TORLERA
     ''' Item 77 is also written by d_77_HrsNoLaboradas_, which resets the Total to 0 first.
     ''' Whichever of the two runs later sets the Total.
     ''' </summary>
-    Function d_77_CUOTA_SINDICAL_MUSICOS_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_77_CUOTA_SINDICAL_MUSICOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("77").Capturado Then .Item("77").Total = .Item("77").Cap1
@@ -90,7 +90,7 @@ Partial Public Class CLS_TORLERA
         End Try
     End Function
 
-    Function d_78_ESTACIONAMIENTO_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_78_ESTACIONAMIENTO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("78").Capturado Then .Item("78").Total = .Item("78").Cap1
@@ -100,7 +100,7 @@ Partial Public Class CLS_TORLERA
         End Try
     End Function
 
-    Function d_78A_PAGO_BOLETOS_AVION_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_78A_PAGO_BOLETOS_AVION_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("78A").Capturado Then .Item("78A").Total = .Item("78A").Cap1
@@ -110,7 +110,7 @@ Partial Public Class CLS_TORLERA
         End Try
     End Function
 
-    Function d_79_AGUINALDO_SINDICATO_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_79_AGUINALDO_SINDICATO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("79").Capturado Then .Item("79").Total = .Item("79").Cap1
@@ -120,7 +120,7 @@ Partial Public Class CLS_TORLERA
         End Try
     End Function
 
-    Function d_80_AYUDA_PRO_FAMILIAR_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_80_AYUDA_PRO_FAMILIAR_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("80").Capturado Then .Item("80").Total = .Item("80").Cap1
@@ -131,7 +131,7 @@ Partial Public Class CLS_TORLERA
     End Function
 
 
-    Function d_81_MULTA_SINDICAL_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_81_MULTA_SINDICAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("81").Capturado Then .Item("81").Total = .Item("81").Cap1
@@ -141,7 +141,7 @@ Partial Public Class CLS_TORLERA
         End Try
     End Function
 
-    Function d_82_GASTOS_MEDICOS_MENORES_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_82_GASTOS_MEDICOS_MENORES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("82").Capturado Then .Item("82").Total = .Item("82").Cap1
@@ -151,7 +151,7 @@ Partial Public Class CLS_TORLERA
         End Try
     End Function
 
-    Function d_83_GASTOS_MEDICOS_MAYORES_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_83_GASTOS_MEDICOS_MAYORES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("83").Capturado Then .Item("83").Total = .Item("83").Cap1
@@ -161,7 +161,7 @@ Partial Public Class CLS_TORLERA
         End Try
     End Function
 
-    Function d_84_DUPLICADO_GAFETE_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_84_DUPLICADO_GAFETE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("84").Capturado Then .Item("84").Total = .Item("84").Cap1
@@ -170,7 +170,7 @@ Partial Public Class CLS_TORLERA
             MessageBox.Show("d_84_DUPLICADO_GAFETE_ : " + ex.Message)
         End Try
     End Function
-    Function d_84A_LITE_SUPPORT_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_84A_LITE_SUPPORT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("84A").Capturado Then .Item("84A").Total = .Item("84A").Cap1
@@ -182,7 +182,7 @@ Partial Public Class CLS_TORLERA
 
 
 
-    Function d_69_NotasConsumo_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_69_NotasConsumo_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("69").Capturado Then .Item("69").Total = .Item("69").Cap1
@@ -196,7 +196,7 @@ Partial Public Class CLS_TORLERA
     ''' <summary>
     ''' This writes the same item 73 as d_73_CUOTA_REPOSICION_EQ_.
     ''' </summary>
-    Function d_73_CuotaEMME_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_73_CuotaEMME_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("73").Capturado Then .Item("73").Total = .Item("73").Cap1
@@ -209,7 +209,7 @@ Partial Public Class CLS_TORLERA
     ''' <summary>
     ''' This writes the same item 77 as d_77_CUOTA_SINDICAL_MUSICOS_.
     ''' </summary>
-    Function d_77_HrsNoLaboradas_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_77_HrsNoLaboradas_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -231,7 +231,7 @@ Partial Public Class CLS_TORLERA
         End Try
     End Function
 
-    Function d_85_ReposicionTarjetaVales_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_85_ReposicionTarjetaVales_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("85").Capturado Then .Item("85").Total = .Item("85").Cap1
@@ -241,7 +241,7 @@ Partial Public Class CLS_TORLERA
         End Try
     End Function
 
-    Function d_86_ReposicionTarjetaNomina_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_86_ReposicionTarjetaNomina_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("86").Capturado Then .Item("86").Total = .Item("86").Cap1
@@ -251,7 +251,7 @@ Partial Public Class CLS_TORLERA
         End Try
     End Function
 
-    Function d_87_FONDO_FIJO_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_87_FONDO_FIJO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("87").Capturado Then .Item("87").Total = .Item("87").Cap1
@@ -261,7 +261,7 @@ Partial Public Class CLS_TORLERA
         End Try
     End Function
 
-    Function d_89_DESCUENTO_HORAS_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_89_DESCUENTO_HORAS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -285,7 +285,7 @@ Partial Public Class CLS_TORLERA
         End Try
     End Function
 
-    Function d_90_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_90_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("90").Capturado Then .Item("90").Total = .Item("90").Cap1
@@ -295,7 +295,7 @@ Partial Public Class CLS_TORLERA
         End Try
     End Function
 
-    Function d_91_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_91_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 If .Item("91").Capturado Then .Item("91").Total = .Item("91").Cap1
@@ -306,7 +306,7 @@ Partial Public Class CLS_TORLERA
     End Function
 
 
-    Function d_99_SobreGiro_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_99_SobreGiro_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 With mTRABAJADOR
@@ -324,7 +324,7 @@ Partial Public Class CLS_TORLERA
         End Try
     End Function
 
-    Function d_REDO_REDONDEO_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function d_REDO_REDONDEO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 ' Cash rounding applies only when TipoPago, trimmed and in any letter case, is
@@ -356,7 +356,7 @@ Partial Public Class CLS_TORLERA
         End Try
     End Function
 
-    Function c_DAGU_DIAS_AGUINALDO_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function c_DAGU_DIAS_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
 
             With mTRABAJADOR
@@ -373,7 +373,7 @@ Partial Public Class CLS_TORLERA
         End Try
     End Function
 
-    Function c_DPTU_DIAS_PTU_(ByVal mTRABAJADOR As CCnNomina.CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
+    Function c_DPTU_DIAS_PTU_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CCnNomina.CLS_PERIODO, ByVal mCONCEPTOS As CCnNomina.CLS_COLLECTION_CONCEPTOS)
         Try
 
             With mTRABAJADOR

@@ -18,7 +18,7 @@ Partial Public Class CLS_TORLERA
                                 ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                 ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION, _
-                                ByVal modo As String) As Object Implements I_FORMULARIO.p_01_Sueldo
+                                ByVal modo As String) As Object 'Implements I_FORMULARIO.p_01_Sueldo
         Try
             Dim xTRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
             Dim xCONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -85,7 +85,7 @@ Partial Public Class CLS_TORLERA
                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                      ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_01A_Honorarios
+                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_01A_Honorarios
         Try
             With mCONCEPTOS
                 Dim xTRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
@@ -111,7 +111,7 @@ Partial Public Class CLS_TORLERA
                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_01B_HonorariosAsimilables
+                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_01B_HonorariosAsimilables
         Try
             With mCONCEPTOS
                 ' Without a capture Total is left as it was, and that value is still added to
@@ -133,7 +133,7 @@ Partial Public Class CLS_TORLERA
                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02_SeptimoDia
+                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02_SeptimoDia
         Try
             With mCONCEPTOS.Item("02")
                 Dim CapSeptimoDia As Double
@@ -180,7 +180,7 @@ Partial Public Class CLS_TORLERA
                                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                       ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                       ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                      ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02A_FaltaInjust
+                                      ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02A_FaltaInjust
         Try
             Dim xTRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
 
@@ -229,7 +229,7 @@ Partial Public Class CLS_TORLERA
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02B_IncapEG
+                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02B_IncapEG
         Try
             With mCONCEPTOS.Item("02B")
                 If .Capturado Then
@@ -262,7 +262,7 @@ Partial Public Class CLS_TORLERA
                                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                           ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                           ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                          ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02C_IncapMaternidad
+                                          ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02C_IncapMaternidad
         Try
             With mCONCEPTOS.Item("02C")
                 If .Capturado Then
@@ -295,7 +295,7 @@ Partial Public Class CLS_TORLERA
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02D_IncapRT
+                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02D_IncapRT
         Try
             With mCONCEPTOS.Item("02D")
                 If .Capturado Then
@@ -328,7 +328,7 @@ Partial Public Class CLS_TORLERA
                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                            ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                            ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                           ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02E_PermisoSolidario
+                                           ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02E_PermisoSolidario
         Try
             With mCONCEPTOS.Item("02E")
                 If .Capturado Then
@@ -361,7 +361,7 @@ Partial Public Class CLS_TORLERA
                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                          ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                          ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                         ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02F_PermisoSSueldo
+                                         ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02F_PermisoSSueldo
         Try
             With mCONCEPTOS.Item("02F")
                 If .Capturado Then
@@ -394,7 +394,7 @@ Partial Public Class CLS_TORLERA
                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                    ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02G_Retardos
+                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02G_Retardos
         Try
             With mCONCEPTOS.Item("02G") 'RETARDOS
                 'RETARDOS
@@ -441,7 +441,7 @@ Partial Public Class CLS_TORLERA
                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                      ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02H_Suspendido
+                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02H_Suspendido
         Try
             With mCONCEPTOS.Item("02H")
                 If .Capturado Then
@@ -474,7 +474,7 @@ Partial Public Class CLS_TORLERA
                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                          ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                          ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                         ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02I_PermisoCSueldo
+                                         ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02I_PermisoCSueldo
         Try
             With mCONCEPTOS.Item("02I")
                 If .Capturado Then
@@ -507,7 +507,7 @@ Partial Public Class CLS_TORLERA
                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                             ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                             ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02P_PermisoPaternidad
+                                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02P_PermisoPaternidad
         Try
             With mCONCEPTOS.Item("02P")
                 If .Capturado Then
@@ -532,7 +532,7 @@ Partial Public Class CLS_TORLERA
                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                             ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                             ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02Q_PermisoMatrimonio
+                                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02Q_PermisoMatrimonio
         Try
             With mCONCEPTOS.Item("02Q")
                 If .Capturado Then
@@ -557,7 +557,7 @@ Partial Public Class CLS_TORLERA
                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                             ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                             ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02S_PermisoDefunsion
+                                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02S_PermisoDefunsion
         Try
             With mCONCEPTOS.Item("02S")
                 If .Capturado Then
@@ -582,7 +582,7 @@ Partial Public Class CLS_TORLERA
                                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                    ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                    ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02T_Permiso_Por_Horas
+                                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02T_Permiso_Por_Horas
         Try
             With mCONCEPTOS
                 Dim xTRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
@@ -605,7 +605,7 @@ Partial Public Class CLS_TORLERA
                                ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                               ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02J_DescansoXVac
+                               ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02J_DescansoXVac
         Try
             With mCONCEPTOS.Item("02J")
                 If .Capturado Then
@@ -638,7 +638,7 @@ Partial Public Class CLS_TORLERA
                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_03_Comisiones
+                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_03_Comisiones
         Try
             With mCONCEPTOS
                 ' Capturado is not checked. The first nonzero of Cap1, Cap2 and Cap3 becomes
@@ -665,7 +665,7 @@ Partial Public Class CLS_TORLERA
                                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                        ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                        ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                       ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_04_CuartosExtras
+                                       ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_04_CuartosExtras
         Try
             Dim xTRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
             Dim xPERIODO As CLS_PERIODO = mPERIODO

@@ -63,8 +63,8 @@ Partial Public Class CLS_TORMEVIO
         End Try
     End Sub
 
-    Public Sub ProcesarCalculoContingencia(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION, mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, mANUALES As CLS_COLLECTION_CONCEPTOS) _
-        Implements I_FORMULARIO.ProcesarCalculoContingencia
+    Public Sub ProcesarCalculoContingencia(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION, mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, mANUALES As CLS_COLLECTION_CONCEPTOS)
+        'Implements I_FORMULARIO.ProcesarCalculoContingencia
         Try
             ' No step runs, so this call changes no concept, whether the worker is marked for
             ' calculation or not.
@@ -76,8 +76,8 @@ Partial Public Class CLS_TORMEVIO
         End Try
     End Sub
 
-    Public Sub ProcesarCalculoEspecial2(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION, mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, mANUALES As CLS_COLLECTION_CONCEPTOS) _
-        Implements I_FORMULARIO.ProcesarCalculoEspecial2
+    Public Sub ProcesarCalculoEspecial2(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION, mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, mANUALES As CLS_COLLECTION_CONCEPTOS)
+        'Implements I_FORMULARIO.ProcesarCalculoEspecial2
         Try
             ' Runs no step either way, like the contingency procedure.
             If mTRABAJADOR.CalcularNomina = True Then

@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 
 Partial Public Class CLS_TORRELIX
-	Implements LORVAVEX.ESPIRIT.I_FORMULARIO
+	Implements I_FORMULARIO
 
 #Region "formulas"
     ''' <summary>

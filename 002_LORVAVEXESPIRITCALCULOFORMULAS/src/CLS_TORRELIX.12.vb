@@ -526,7 +526,7 @@ Partial Public Class CLS_TORRELIX : Implements I_FORMULARIO
                oCONCEPTOS = mCONCEPTOS
                oTRABADOR = mTRABAJADOR
 
-               SMD = MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+               SMD = gPARAMS02.SalarioMinimoDf
                ' Thresholds are 25 and 3 times the minimum wage. Example: minimum 100 gives 2500
                ' and 300.
                Zn25VeZMD = SMD * 25

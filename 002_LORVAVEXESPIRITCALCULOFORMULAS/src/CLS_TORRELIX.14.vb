@@ -10,7 +10,7 @@ Imports LORVAVEX.ESPIRIT.MOD_FUNCIONES
 
 
 Partial Public Class CLS_TORRELIX
-    Implements LORVAVEX.ESPIRIT.I_FORMULARIO
+    Implements I_FORMULARIO
 
     ''' <summary>
     ''' Records sick and absence days and zeroes the net-pay concept for the payment type. Errors

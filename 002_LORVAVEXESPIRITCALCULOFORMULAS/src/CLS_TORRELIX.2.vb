@@ -104,7 +104,7 @@ Partial Public Class CLS_TORRELIX
           ' The amount is 16 minimum wages minus concept 31, so concept 31 must be computed before
           ' this. Example: 200 × 16 = 3200; with 31 = 2000 the result is 1200. If 31 is larger,
           ' the result is negative.
-          Dim SM As Double = sc.gPARAMS02.SalarioMinimoZona
+          Dim SM As Double = gPARAMS02.SalarioMinimoZona
           Dim HRS As Double = SM * 16
 
           ' When concept 31 is 0, 08A stays 0.

@@ -7,7 +7,7 @@ Imports LORVAVEX.ESPIRIT.MOD_GLOBAL
 #End Region
 
 Partial Public Class CLS_TORVAVEX
-    Implements LORVAVEX.ESPIRIT.CALCULO.I_FORMULARIO
+    Implements I_FORMULARIO
 
 
 

@@ -27,65 +27,65 @@ Partial Public Class CLS_TORVAVEX
             Dim mVarPERIODO As CLS_PERIODO = mPERIODO
             Dim UMA_AUMENTADO As Double
 
-            If mVarCONCEPTOS.COLL_CONCEPTOS("19").Capturado Then
-                If mVarCONCEPTOS.COLL_CONCEPTOS("19").Cap1 <> 0 Then
+            If mVarCONCEPTOS.Item("19").Capturado Then
+                If mVarCONCEPTOS.Item("19").Cap1 <> 0 Then
                     ' The exclusion lists are matched as ",key," inside the parameter string, so
                     ' each list must start and end with a comma for its first and last entries to
                     ' match.
                     If InStr(gPARAMS02.NoPagaPrimaDominicalTT, "," & mVarTRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then
-                        mVarCONCEPTOS.COLL_CONCEPTOS("19").Cap1 = 0
+                        mVarCONCEPTOS.Item("19").Cap1 = 0
                     End If
                     If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, "," & mVarTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
-                        mVarCONCEPTOS.COLL_CONCEPTOS("19").Cap1 = 0
+                        mVarCONCEPTOS.Item("19").Cap1 = 0
                     End If
                     If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, "," & mVarTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
-                        mVarCONCEPTOS.COLL_CONCEPTOS("19").Cap1 = 0
+                        mVarCONCEPTOS.Item("19").Cap1 = 0
                     End If
                     ' A worker with Sunday as either rest day gets no captured Sunday count in
                     ' Cap1.
                     If mVarTRABAJADOR.Descanso1.Trim = "DOMINGO" Or mVarTRABAJADOR.Descanso2.Trim = "DOMINGO" Then
-                        mVarCONCEPTOS.COLL_CONCEPTOS("19").Cap1 = 0
+                        mVarCONCEPTOS.Item("19").Cap1 = 0
                     End If
                 End If
 
                 ' Cap2 takes precedence over Cap1. The exclusions above only clear Cap1, so a Cap2
                 ' count is paid whatever the worker's type, department, post or rest days.
-                If mVarCONCEPTOS.COLL_CONCEPTOS("19").Cap2 <> 0 Then
+                If mVarCONCEPTOS.Item("19").Cap2 <> 0 Then
                     ' With 2 Sundays, SueldoDiario 400 and PrimaDominical 0.25, Total is 200. If
                     ' UMA_Diario is 80, the cap is 160, so 160 is exempt and 40 goes to PGR1.
-                    mVarCONCEPTOS.COLL_CONCEPTOS("19").Total = mVarCONCEPTOS.COLL_CONCEPTOS("19").Cap2 * mVarTRABAJADOR.SueldoDiario * gPARAMS02.PrimaDominical
+                    mVarCONCEPTOS.Item("19").Total = mVarCONCEPTOS.Item("19").Cap2 * mVarTRABAJADOR.SueldoDiario * gPARAMS02.PrimaDominical
                     UMA_AUMENTADO = gPARAMS02.UMA_Diario
                     ' At exactly the cap the whole amount stays exempt, because the test is
                     ' strictly greater.
-                    If mVarCONCEPTOS.COLL_CONCEPTOS("19").Total > UMA_AUMENTADO * mVarCONCEPTOS.COLL_CONCEPTOS("19").Cap2 Then
-                        mVarCONCEPTOS.COLL_CONCEPTOS("EX19").Total = UMA_AUMENTADO * mVarCONCEPTOS.COLL_CONCEPTOS("19").Cap2
+                    If mVarCONCEPTOS.Item("19").Total > UMA_AUMENTADO * mVarCONCEPTOS.Item("19").Cap2 Then
+                        mVarCONCEPTOS.Item("EX19").Total = UMA_AUMENTADO * mVarCONCEPTOS.Item("19").Cap2
 
 
-                        mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total = mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total + (mVarCONCEPTOS.COLL_CONCEPTOS("19").Total - UMA_AUMENTADO * mVarCONCEPTOS.COLL_CONCEPTOS("19").Cap2)
-                        mVarCONCEPTOS.COLL_CONCEPTOS("19").Exento = UMA_AUMENTADO * mVarCONCEPTOS.COLL_CONCEPTOS("19").Cap2
-                        mVarCONCEPTOS.COLL_CONCEPTOS("19").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("19").Total - mVarCONCEPTOS.COLL_CONCEPTOS("19").Exento
+                        mVarCONCEPTOS.Item("PGR1").Total = mVarCONCEPTOS.Item("PGR1").Total + (mVarCONCEPTOS.Item("19").Total - UMA_AUMENTADO * mVarCONCEPTOS.Item("19").Cap2)
+                        mVarCONCEPTOS.Item("19").Exento = UMA_AUMENTADO * mVarCONCEPTOS.Item("19").Cap2
+                        mVarCONCEPTOS.Item("19").Gravado = mVarCONCEPTOS.Item("19").Total - mVarCONCEPTOS.Item("19").Exento
                     Else
-                        mVarCONCEPTOS.COLL_CONCEPTOS("EX19").Total = mVarCONCEPTOS.COLL_CONCEPTOS("19").Total
-                        mVarCONCEPTOS.COLL_CONCEPTOS("19").Exento = mVarCONCEPTOS.COLL_CONCEPTOS("19").Total
-                        mVarCONCEPTOS.COLL_CONCEPTOS("19").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("19").Total - mVarCONCEPTOS.COLL_CONCEPTOS("19").Exento
+                        mVarCONCEPTOS.Item("EX19").Total = mVarCONCEPTOS.Item("19").Total
+                        mVarCONCEPTOS.Item("19").Exento = mVarCONCEPTOS.Item("19").Total
+                        mVarCONCEPTOS.Item("19").Gravado = mVarCONCEPTOS.Item("19").Total - mVarCONCEPTOS.Item("19").Exento
                     End If
-                ElseIf mVarCONCEPTOS.COLL_CONCEPTOS("19").Cap1 <> 0 Then
-                    mVarCONCEPTOS.COLL_CONCEPTOS("19").Total = mVarCONCEPTOS.COLL_CONCEPTOS("19").Cap1 * mVarTRABAJADOR.SueldoDiario * gPARAMS02.PrimaDominical
+                ElseIf mVarCONCEPTOS.Item("19").Cap1 <> 0 Then
+                    mVarCONCEPTOS.Item("19").Total = mVarCONCEPTOS.Item("19").Cap1 * mVarTRABAJADOR.SueldoDiario * gPARAMS02.PrimaDominical
                     UMA_AUMENTADO = gPARAMS02.UMA_Diario
-                    If mVarCONCEPTOS.COLL_CONCEPTOS("19").Total > UMA_AUMENTADO * mVarCONCEPTOS.COLL_CONCEPTOS("19").Cap1 Then
-                        mVarCONCEPTOS.COLL_CONCEPTOS("EX19").Total = UMA_AUMENTADO * mVarCONCEPTOS.COLL_CONCEPTOS("19").Cap1
-                        mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total = mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total + (mVarCONCEPTOS.COLL_CONCEPTOS("19").Total - UMA_AUMENTADO * mVarCONCEPTOS.COLL_CONCEPTOS("19").Cap1)
-                        mVarCONCEPTOS.COLL_CONCEPTOS("19").Exento = UMA_AUMENTADO * mVarCONCEPTOS.COLL_CONCEPTOS("19").Cap1
-                        mVarCONCEPTOS.COLL_CONCEPTOS("19").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("19").Total - mVarCONCEPTOS.COLL_CONCEPTOS("19").Exento
+                    If mVarCONCEPTOS.Item("19").Total > UMA_AUMENTADO * mVarCONCEPTOS.Item("19").Cap1 Then
+                        mVarCONCEPTOS.Item("EX19").Total = UMA_AUMENTADO * mVarCONCEPTOS.Item("19").Cap1
+                        mVarCONCEPTOS.Item("PGR1").Total = mVarCONCEPTOS.Item("PGR1").Total + (mVarCONCEPTOS.Item("19").Total - UMA_AUMENTADO * mVarCONCEPTOS.Item("19").Cap1)
+                        mVarCONCEPTOS.Item("19").Exento = UMA_AUMENTADO * mVarCONCEPTOS.Item("19").Cap1
+                        mVarCONCEPTOS.Item("19").Gravado = mVarCONCEPTOS.Item("19").Total - mVarCONCEPTOS.Item("19").Exento
                     Else
-                        mVarCONCEPTOS.COLL_CONCEPTOS("EX19").Total = mVarCONCEPTOS.COLL_CONCEPTOS("19").Total
-                        mVarCONCEPTOS.COLL_CONCEPTOS("19").Exento = mVarCONCEPTOS.COLL_CONCEPTOS("19").Total
-                        mVarCONCEPTOS.COLL_CONCEPTOS("19").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("19").Total - mVarCONCEPTOS.COLL_CONCEPTOS("19").Exento
+                        mVarCONCEPTOS.Item("EX19").Total = mVarCONCEPTOS.Item("19").Total
+                        mVarCONCEPTOS.Item("19").Exento = mVarCONCEPTOS.Item("19").Total
+                        mVarCONCEPTOS.Item("19").Gravado = mVarCONCEPTOS.Item("19").Total - mVarCONCEPTOS.Item("19").Exento
                     End If
                 End If
             End If
             ' This sits outside the Capturado branch, so EX19 is added to EXEN on every call.
-            mVarCONCEPTOS.COLL_CONCEPTOS("EXEN").Total = mVarCONCEPTOS.COLL_CONCEPTOS("EXEN").Total + mVarCONCEPTOS.COLL_CONCEPTOS("EX19").Total
+            mVarCONCEPTOS.Item("EXEN").Total = mVarCONCEPTOS.Item("EXEN").Total + mVarCONCEPTOS.Item("EX19").Total
         Catch ex As Exception
             MessageBox.Show("p_19_PRIMA_DOMINICAL_: " & ex.Message)
         End Try
@@ -106,43 +106,43 @@ Partial Public Class CLS_TORVAVEX
             Dim Sept_Dia As Double = 0
             Dim dias_vaca As Double = 0
 
-            If mVarCONCEPTOS.COLL_CONCEPTOS("20").Capturado Then
-                If mVarCONCEPTOS.COLL_CONCEPTOS("20").Cap1 <> 0 Then
-                    mVarCONCEPTOS.COLL_CONCEPTOS("20").Total = mVarCONCEPTOS.COLL_CONCEPTOS("20").Cap1 * mVarTRABAJADOR.SueldoDiario
+            If mVarCONCEPTOS.Item("20").Capturado Then
+                If mVarCONCEPTOS.Item("20").Cap1 <> 0 Then
+                    mVarCONCEPTOS.Item("20").Total = mVarCONCEPTOS.Item("20").Cap1 * mVarTRABAJADOR.SueldoDiario
                     ' DVAC is written here so that 20A, if it runs later uncaptured, reads the
                     ' same day count from DVAC.Total.
-                    mVarCONCEPTOS.COLL_CONCEPTOS("DVAC").Cap1 = mVarCONCEPTOS.COLL_CONCEPTOS("20").Cap1
-                    mVarCONCEPTOS.COLL_CONCEPTOS("DVAC").Total = mVarCONCEPTOS.COLL_CONCEPTOS("20").Cap1
-                ElseIf mVarCONCEPTOS.COLL_CONCEPTOS("20").Cap2 <> 0 Then
+                    mVarCONCEPTOS.Item("DVAC").Cap1 = mVarCONCEPTOS.Item("20").Cap1
+                    mVarCONCEPTOS.Item("DVAC").Total = mVarCONCEPTOS.Item("20").Cap1
+                ElseIf mVarCONCEPTOS.Item("20").Cap2 <> 0 Then
                     ' Paid as a plain amount. Cap1 stays 0, so 20B and the proportional premium
                     ' see no days from this path.
-                    mVarCONCEPTOS.COLL_CONCEPTOS("20").Total = mVarCONCEPTOS.COLL_CONCEPTOS("20").Cap2
+                    mVarCONCEPTOS.Item("20").Total = mVarCONCEPTOS.Item("20").Cap2
                 End If
             Else
-                If mVarCONCEPTOS.COLL_CONCEPTOS("DVAC").Total > 0 Then
-                    dias_vaca = mVarCONCEPTOS.COLL_CONCEPTOS("DVAC").Total
+                If mVarCONCEPTOS.Item("DVAC").Total > 0 Then
+                    dias_vaca = mVarCONCEPTOS.Item("DVAC").Total
                     Mid_Categoria = Mid(mVarPERIODO.Categoria, 1, 1)
                     If Mid_Categoria = "S" Then
-                        mVarCONCEPTOS.COLL_CONCEPTOS("20").Total = mVarTRABAJADOR.SueldoDiario * dias_vaca
-                        mVarCONCEPTOS.COLL_CONCEPTOS("20").Cap1 = dias_vaca
-                        mVarCONCEPTOS.COLL_CONCEPTOS("20").Cap2 = Sept_Dia
+                        mVarCONCEPTOS.Item("20").Total = mVarTRABAJADOR.SueldoDiario * dias_vaca
+                        mVarCONCEPTOS.Item("20").Cap1 = dias_vaca
+                        mVarCONCEPTOS.Item("20").Cap2 = Sept_Dia
                     Else
                         Sept_Dia = 0
-                        mVarCONCEPTOS.COLL_CONCEPTOS("20").Total = mVarTRABAJADOR.SueldoDiario * dias_vaca
-                        mVarCONCEPTOS.COLL_CONCEPTOS("20").Cap1 = dias_vaca
-                        mVarCONCEPTOS.COLL_CONCEPTOS("20").Cap2 = Sept_Dia
+                        mVarCONCEPTOS.Item("20").Total = mVarTRABAJADOR.SueldoDiario * dias_vaca
+                        mVarCONCEPTOS.Item("20").Cap1 = dias_vaca
+                        mVarCONCEPTOS.Item("20").Cap2 = Sept_Dia
                     End If
                 Else
-                    mVarCONCEPTOS.COLL_CONCEPTOS("20").Total = 0
-                    mVarCONCEPTOS.COLL_CONCEPTOS("20").Cap1 = 0
-                    mVarCONCEPTOS.COLL_CONCEPTOS("20").Cap2 = 0
+                    mVarCONCEPTOS.Item("20").Total = 0
+                    mVarCONCEPTOS.Item("20").Cap1 = 0
+                    mVarCONCEPTOS.Item("20").Cap2 = 0
                 End If
             End If
 
-            mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total = mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total + mVarCONCEPTOS.COLL_CONCEPTOS("20").Total
+            mVarCONCEPTOS.Item("PGR1").Total = mVarCONCEPTOS.Item("PGR1").Total + mVarCONCEPTOS.Item("20").Total
             ' Vacation pay has no exempt share, so the whole Total goes to PGR1 and Gravado.
-            mVarCONCEPTOS.COLL_CONCEPTOS("20").Exento = 0
-            mVarCONCEPTOS.COLL_CONCEPTOS("20").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("20").Total - mVarCONCEPTOS.COLL_CONCEPTOS("20").Exento
+            mVarCONCEPTOS.Item("20").Exento = 0
+            mVarCONCEPTOS.Item("20").Gravado = mVarCONCEPTOS.Item("20").Total - mVarCONCEPTOS.Item("20").Exento
         Catch ex As Exception
             MessageBox.Show("p_20_VACACIONES_: " & ex.Message)
         End Try
@@ -155,22 +155,22 @@ Partial Public Class CLS_TORVAVEX
     Public Function p_20A_VAC_NO_DISF_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mVarCONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            If mVarCONCEPTOS.COLL_CONCEPTOS("20A").Capturado Then
-                If mVarCONCEPTOS.COLL_CONCEPTOS("20A").Cap1 <> 0 Then
-                    mVarCONCEPTOS.COLL_CONCEPTOS("20A").Total = mVarCONCEPTOS.COLL_CONCEPTOS("20A").Cap1 * mTRABAJADOR.SueldoDiario
-                    mVarCONCEPTOS.COLL_CONCEPTOS("DVAC").Cap1 = mVarCONCEPTOS.COLL_CONCEPTOS("20A").Cap1
+            If mVarCONCEPTOS.Item("20A").Capturado Then
+                If mVarCONCEPTOS.Item("20A").Cap1 <> 0 Then
+                    mVarCONCEPTOS.Item("20A").Total = mVarCONCEPTOS.Item("20A").Cap1 * mTRABAJADOR.SueldoDiario
+                    mVarCONCEPTOS.Item("DVAC").Cap1 = mVarCONCEPTOS.Item("20A").Cap1
                 Else
-                    mVarCONCEPTOS.COLL_CONCEPTOS("20A").Total = 0
+                    mVarCONCEPTOS.Item("20A").Total = 0
                     ' Captured with Cap1 = 0 clears DVAC.Cap1 as well as the amount.
-                    mVarCONCEPTOS.COLL_CONCEPTOS("DVAC").Cap1 = mVarCONCEPTOS.COLL_CONCEPTOS("20A").Cap1
+                    mVarCONCEPTOS.Item("DVAC").Cap1 = mVarCONCEPTOS.Item("20A").Cap1
                 End If
             Else
-                mVarCONCEPTOS.COLL_CONCEPTOS("20A").Total = mTRABAJADOR.SueldoDiario * mVarCONCEPTOS.COLL_CONCEPTOS("DVAC").Total
-                mVarCONCEPTOS.COLL_CONCEPTOS("20A").Cap1 = mVarCONCEPTOS.COLL_CONCEPTOS("DVAC").Total
+                mVarCONCEPTOS.Item("20A").Total = mTRABAJADOR.SueldoDiario * mVarCONCEPTOS.Item("DVAC").Total
+                mVarCONCEPTOS.Item("20A").Cap1 = mVarCONCEPTOS.Item("DVAC").Total
             End If
-            mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total = mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total + mVarCONCEPTOS.COLL_CONCEPTOS("20A").Total
-            mVarCONCEPTOS.COLL_CONCEPTOS("20A").Exento = 0
-            mVarCONCEPTOS.COLL_CONCEPTOS("20A").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("20A").Total - mVarCONCEPTOS.COLL_CONCEPTOS("20A").Exento
+            mVarCONCEPTOS.Item("PGR1").Total = mVarCONCEPTOS.Item("PGR1").Total + mVarCONCEPTOS.Item("20A").Total
+            mVarCONCEPTOS.Item("20A").Exento = 0
+            mVarCONCEPTOS.Item("20A").Gravado = mVarCONCEPTOS.Item("20A").Total - mVarCONCEPTOS.Item("20A").Exento
         Catch ex As Exception
             MessageBox.Show("p_20A_VAC_NO_DISF_: " & ex.Message)
         End Try
@@ -184,19 +184,19 @@ Partial Public Class CLS_TORVAVEX
         Try
             Dim mVarCONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim mVarTRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
-            mVarCONCEPTOS.COLL_CONCEPTOS("20B").Total = 0
+            mVarCONCEPTOS.Item("20B").Total = 0
             If InStr("SA,SE", mVarTRABAJADOR.TipoFactor.Trim) <> 0 Then
-                If mVarCONCEPTOS.COLL_CONCEPTOS("20B").Capturado Then
+                If mVarCONCEPTOS.Item("20B").Capturado Then
                     ' The captured Cap1 is taken as the amount itself.
-                    mVarCONCEPTOS.COLL_CONCEPTOS("20B").Total = mVarCONCEPTOS.COLL_CONCEPTOS("20B").Cap1
+                    mVarCONCEPTOS.Item("20B").Total = mVarCONCEPTOS.Item("20B").Cap1
                 Else
                     ' Fixed 6 per vacation day from 20 and 20A. For example, 5 + 2 days gives 42.
                     ' Both concepts must be calculated before this one.
-                    mVarCONCEPTOS.COLL_CONCEPTOS("20B").Total = 6 * (mVarCONCEPTOS.COLL_CONCEPTOS("20").Cap1 + mVarCONCEPTOS.COLL_CONCEPTOS("20A").Cap1)
+                    mVarCONCEPTOS.Item("20B").Total = 6 * (mVarCONCEPTOS.Item("20").Cap1 + mVarCONCEPTOS.Item("20A").Cap1)
                 End If
-                mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total = mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total + mVarCONCEPTOS.COLL_CONCEPTOS("20B").Total
-                mVarCONCEPTOS.COLL_CONCEPTOS("20B").Exento = 0
-                mVarCONCEPTOS.COLL_CONCEPTOS("20B").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("20B").Total - mVarCONCEPTOS.COLL_CONCEPTOS("20B").Exento
+                mVarCONCEPTOS.Item("PGR1").Total = mVarCONCEPTOS.Item("PGR1").Total + mVarCONCEPTOS.Item("20B").Total
+                mVarCONCEPTOS.Item("20B").Exento = 0
+                mVarCONCEPTOS.Item("20B").Gravado = mVarCONCEPTOS.Item("20B").Total - mVarCONCEPTOS.Item("20B").Exento
             End If
         Catch ex As Exception
             MessageBox.Show("p_20B_GRATIF_X_VACACIONES : " & ex.Message)
@@ -219,17 +219,17 @@ Partial Public Class CLS_TORVAVEX
             Dim mVarTRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
             Dim mVarPERIODO As CLS_PERIODO = mPERIODO
             If Mid(mVarPERIODO.Categoria, 1, 1) = "S" Then
-                If mVarCONCEPTOS.COLL_CONCEPTOS("20C").Capturado Then
-                    mVarCONCEPTOS.COLL_CONCEPTOS("20C").Total = mVarCONCEPTOS.COLL_CONCEPTOS("20C").Cap1
+                If mVarCONCEPTOS.Item("20C").Capturado Then
+                    mVarCONCEPTOS.Item("20C").Total = mVarCONCEPTOS.Item("20C").Cap1
                 Else
                     SePago_Vac = 0
-                    mVarCONCEPTOS.COLL_CONCEPTOS("20C").Cap1 = SePago_Vac
-                    mVarCONCEPTOS.COLL_CONCEPTOS("20C").Total = SePago_Vac * mVarTRABAJADOR.SueldoDiario
-                    mVarCONCEPTOS.COLL_CONCEPTOS("SEPD").Total = mVarCONCEPTOS.COLL_CONCEPTOS("SEPD").Total + SePago_Vac
+                    mVarCONCEPTOS.Item("20C").Cap1 = SePago_Vac
+                    mVarCONCEPTOS.Item("20C").Total = SePago_Vac * mVarTRABAJADOR.SueldoDiario
+                    mVarCONCEPTOS.Item("SEPD").Total = mVarCONCEPTOS.Item("SEPD").Total + SePago_Vac
                 End If
-                mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total = mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total + mVarCONCEPTOS.COLL_CONCEPTOS("20C").Total
-                mVarCONCEPTOS.COLL_CONCEPTOS("20C").Exento = 0
-                mVarCONCEPTOS.COLL_CONCEPTOS("20C").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("20C").Total - mVarCONCEPTOS.COLL_CONCEPTOS("20C").Exento
+                mVarCONCEPTOS.Item("PGR1").Total = mVarCONCEPTOS.Item("PGR1").Total + mVarCONCEPTOS.Item("20C").Total
+                mVarCONCEPTOS.Item("20C").Exento = 0
+                mVarCONCEPTOS.Item("20C").Gravado = mVarCONCEPTOS.Item("20C").Total - mVarCONCEPTOS.Item("20C").Exento
             End If
         Catch ex As Exception
             MessageBox.Show("p_20C_VACACIONSEPTIMODIA : " & ex.Message)
@@ -251,32 +251,32 @@ Partial Public Class CLS_TORVAVEX
             Dim mVarPERIODO As CLS_PERIODO = mPERIODO
             Dim mVarCONCEPTOSANUALES As CLS_COLLECTION_CONCEPTOS = mCONCEPTOSANUALES
             Dim UMA_1 As Double
-            If mVarCONCEPTOS.COLL_CONCEPTOS("21").Capturado Then
-                If mVarCONCEPTOS.COLL_CONCEPTOS("21").Cap1 <> 0 Then   'SI ES PAGO DE FINIQUITO MANDAN LOS DIAS QUE CORRESPONDAN
+            If mVarCONCEPTOS.Item("21").Capturado Then
+                If mVarCONCEPTOS.Item("21").Cap1 <> 0 Then   'SI ES PAGO DE FINIQUITO MANDAN LOS DIAS QUE CORRESPONDAN
                     ' Cap1 days × SueldoDiario × worker's f_pvaca percent. For example, 6 days ×
                     ' 500 × 25% gives 750.
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Total = _
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Cap1 * mVarTRABAJADOR.SueldoDiario * (mVarTRABAJADOR.f_pvaca / 100)
-                ElseIf mVarCONCEPTOS.COLL_CONCEPTOS("21").Cap2 <> 0 Then   'SI ES PAGO DE FINIQUITO MANDAN LOS DIAS QUE CORRESPONDAN
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Total = _
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Cap1 * mVarTRABAJADOR.SueldoDiario * (mVarCONCEPTOS.COLL_CONCEPTOS("21").Cap2 / 100)
+                    mVarCONCEPTOS.Item("21").Total = _
+                    mVarCONCEPTOS.Item("21").Cap1 * mVarTRABAJADOR.SueldoDiario * (mVarTRABAJADOR.f_pvaca / 100)
+                ElseIf mVarCONCEPTOS.Item("21").Cap2 <> 0 Then   'SI ES PAGO DE FINIQUITO MANDAN LOS DIAS QUE CORRESPONDAN
+                    mVarCONCEPTOS.Item("21").Total = _
+                    mVarCONCEPTOS.Item("21").Cap1 * mVarTRABAJADOR.SueldoDiario * (mVarCONCEPTOS.Item("21").Cap2 / 100)
                 Else
                     ' With neither Cap1 nor Cap2, Cap3 is taken as the ready amount.
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Total = mVarCONCEPTOS.COLL_CONCEPTOS("21").Cap3
+                    mVarCONCEPTOS.Item("21").Total = mVarCONCEPTOS.Item("21").Cap3
                 End If
                 ' The exempt cap is 15 daily UMAs. With UMA_Diario 100 the cap is 1500, so a
                 ' premium of 2000 splits into 1500 exempt and 500 taxable added to PGR1.
                 UMA_1 = gPARAMS02.UMA_Diario * 15
-                If mVarCONCEPTOS.COLL_CONCEPTOS("21").Total > UMA_1 And mVarCONCEPTOS.COLL_CONCEPTOS("21").Total > 0 Then
-                    mVarCONCEPTOS.COLL_CONCEPTOS("EX21").Total = UMA_1
-                    mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total = mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total + (mVarCONCEPTOS.COLL_CONCEPTOS("21").Total - UMA_1)
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Total = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento = UMA_1
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total - mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento
+                If mVarCONCEPTOS.Item("21").Total > UMA_1 And mVarCONCEPTOS.Item("21").Total > 0 Then
+                    mVarCONCEPTOS.Item("EX21").Total = UMA_1
+                    mVarCONCEPTOS.Item("PGR1").Total = mVarCONCEPTOS.Item("PGR1").Total + (mVarCONCEPTOS.Item("21").Total - UMA_1)
+                    mVarCONCEPTOS.Item("21").Total = mVarCONCEPTOS.Item("21").Total
+                    mVarCONCEPTOS.Item("21").Exento = UMA_1
+                    mVarCONCEPTOS.Item("21").Gravado = mVarCONCEPTOS.Item("21").Total - mVarCONCEPTOS.Item("21").Exento
                 Else
-                    mVarCONCEPTOS.COLL_CONCEPTOS("EX21").Total = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total - mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento
+                    mVarCONCEPTOS.Item("EX21").Total = mVarCONCEPTOS.Item("21").Total
+                    mVarCONCEPTOS.Item("21").Exento = mVarCONCEPTOS.Item("21").Total
+                    mVarCONCEPTOS.Item("21").Gravado = mVarCONCEPTOS.Item("21").Total - mVarCONCEPTOS.Item("21").Exento
                 End If
             Else
                 If gPARAMS02.TipoPrimaVacacional = "P" Then 'PROPORCIONAL
@@ -289,8 +289,8 @@ Partial Public Class CLS_TORVAVEX
             End If
             ' DPVA takes Cap1 only when a premium was produced. In amount-based paths Cap1 is 0,
             ' so DPVA becomes 0.
-            If mVarCONCEPTOS.COLL_CONCEPTOS("21").Total <> 0 Then
-                mVarCONCEPTOS.COLL_CONCEPTOS("DPVA").Total = mVarCONCEPTOS.COLL_CONCEPTOS("21").Cap1
+            If mVarCONCEPTOS.Item("21").Total <> 0 Then
+                mVarCONCEPTOS.Item("DPVA").Total = mVarCONCEPTOS.Item("21").Cap1
             End If
 
         Catch ex As Exception
@@ -317,24 +317,24 @@ Partial Public Class CLS_TORVAVEX
             UMA_1 = gPARAMS02.UMA_Diario * 15
             ' Days come from the Cap1 of both vacation concepts. When both are 0 (amount-only
             ' capture), the premium is taken on their amounts instead.
-            Dias_Vac = mVarCONCEPTOS.COLL_CONCEPTOS("20").Cap1 + mVarCONCEPTOS.COLL_CONCEPTOS("20A").Cap1
+            Dias_Vac = mVarCONCEPTOS.Item("20").Cap1 + mVarCONCEPTOS.Item("20A").Cap1
             If Dias_Vac <> 0 Then
-                mVarCONCEPTOS.COLL_CONCEPTOS("21").Total = Dias_Vac * mVarTRABAJADOR.SueldoDiario * (mVarTRABAJADOR.f_pvaca / 100)
-                mVarCONCEPTOS.COLL_CONCEPTOS("21").Cap1 = Dias_Vac
-                mVarCONCEPTOS.COLL_CONCEPTOS("21").Cap2 = mVarTRABAJADOR.f_pvaca
-                mVarCONCEPTOS.COLL_CONCEPTOS("21").Cap3 = 0
+                mVarCONCEPTOS.Item("21").Total = Dias_Vac * mVarTRABAJADOR.SueldoDiario * (mVarTRABAJADOR.f_pvaca / 100)
+                mVarCONCEPTOS.Item("21").Cap1 = Dias_Vac
+                mVarCONCEPTOS.Item("21").Cap2 = mVarTRABAJADOR.f_pvaca
+                mVarCONCEPTOS.Item("21").Cap3 = 0
             Else
-                mVarCONCEPTOS.COLL_CONCEPTOS("21").Total = (mVarCONCEPTOS.COLL_CONCEPTOS("20").Total + mVarCONCEPTOS.COLL_CONCEPTOS("20A").Total) * (mVarTRABAJADOR.f_pvaca / 100)
-                mVarCONCEPTOS.COLL_CONCEPTOS("21").Cap1 = 0
-                mVarCONCEPTOS.COLL_CONCEPTOS("21").Cap2 = mVarTRABAJADOR.f_pvaca
+                mVarCONCEPTOS.Item("21").Total = (mVarCONCEPTOS.Item("20").Total + mVarCONCEPTOS.Item("20A").Total) * (mVarTRABAJADOR.f_pvaca / 100)
+                mVarCONCEPTOS.Item("21").Cap1 = 0
+                mVarCONCEPTOS.Item("21").Cap2 = mVarTRABAJADOR.f_pvaca
                 ' Cap3 records the amount base used when no days were available.
-                mVarCONCEPTOS.COLL_CONCEPTOS("21").Cap3 = mVarCONCEPTOS.COLL_CONCEPTOS("20").Total + mVarCONCEPTOS.COLL_CONCEPTOS("20A").Total
+                mVarCONCEPTOS.Item("21").Cap3 = mVarCONCEPTOS.Item("20").Total + mVarCONCEPTOS.Item("20A").Total
             End If
             ' With annual totals available, the cap left for the year is 15 UMAs minus EX21
             ' already accumulated. In the first period of the year the full cap applies regardless
             ' of the accumulated value.
             If Not mVarCONCEPTOSANUALES Is Nothing Then
-                With mVarCONCEPTOSANUALES.COLL_CONCEPTOS("EX21")
+                With mVarCONCEPTOSANUALES.Item("EX21")
                     If mVarPERIODO.IsAnioInicio Then
                         PV_Monto1 = UMA_1
                     Else
@@ -355,36 +355,36 @@ Partial Public Class CLS_TORVAVEX
                 End With
                 ' The premium fits in what remains, so it is entirely exempt and nothing is added
                 ' to PGR1.
-                If PV_Monto1 > mVarCONCEPTOS.COLL_CONCEPTOS("21").Total Then
-                    mVarCONCEPTOS.COLL_CONCEPTOS("EX21").Total = CDbl(mVarCONCEPTOS.COLL_CONCEPTOS("21").Total)
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento = CDbl(mVarCONCEPTOS.COLL_CONCEPTOS("21").Total)  'Para no haya DIFERENCIAS PROY vs FISCAL
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total - mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento
+                If PV_Monto1 > mVarCONCEPTOS.Item("21").Total Then
+                    mVarCONCEPTOS.Item("EX21").Total = CDbl(mVarCONCEPTOS.Item("21").Total)
+                    mVarCONCEPTOS.Item("21").Exento = CDbl(mVarCONCEPTOS.Item("21").Total)  'Para no haya DIFERENCIAS PROY vs FISCAL
+                    mVarCONCEPTOS.Item("21").Gravado = mVarCONCEPTOS.Item("21").Total - mVarCONCEPTOS.Item("21").Exento
                 ElseIf PV_Monto1 > 0 Then
-                    mVarCONCEPTOS.COLL_CONCEPTOS("EX21").Total = PV_Monto1
-                    mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total = mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total + (mVarCONCEPTOS.COLL_CONCEPTOS("21").Total - PV_Monto1)
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento = CDbl(PV_Monto1)
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total - mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento
+                    mVarCONCEPTOS.Item("EX21").Total = PV_Monto1
+                    mVarCONCEPTOS.Item("PGR1").Total = mVarCONCEPTOS.Item("PGR1").Total + (mVarCONCEPTOS.Item("21").Total - PV_Monto1)
+                    mVarCONCEPTOS.Item("21").Exento = CDbl(PV_Monto1)
+                    mVarCONCEPTOS.Item("21").Gravado = mVarCONCEPTOS.Item("21").Total - mVarCONCEPTOS.Item("21").Exento
                 Else
                     ' With the cap used up, a 0.01 exempt marker is kept instead of zero, and the
                     ' whole Total is reported as Gravado.
-                    mVarCONCEPTOS.COLL_CONCEPTOS("EX21").Total = 0.01
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento = CDbl(0.01)  'Para no haya DIFERENCIAS PROY vs FISCAL
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total
+                    mVarCONCEPTOS.Item("EX21").Total = 0.01
+                    mVarCONCEPTOS.Item("21").Exento = CDbl(0.01)  'Para no haya DIFERENCIAS PROY vs FISCAL
+                    mVarCONCEPTOS.Item("21").Gravado = mVarCONCEPTOS.Item("21").Total
                 End If
             Else
-                If UMA_1 > mVarCONCEPTOS.COLL_CONCEPTOS("21").Total And mVarCONCEPTOS.COLL_CONCEPTOS("21").Total > 0 Then
-                    mVarCONCEPTOS.COLL_CONCEPTOS("EX21").Total = UMA_1
-                    mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total = mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total + (mVarCONCEPTOS.COLL_CONCEPTOS("21").Total - UMA_1)
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento = UMA_1
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total - mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento
+                If UMA_1 > mVarCONCEPTOS.Item("21").Total And mVarCONCEPTOS.Item("21").Total > 0 Then
+                    mVarCONCEPTOS.Item("EX21").Total = UMA_1
+                    mVarCONCEPTOS.Item("PGR1").Total = mVarCONCEPTOS.Item("PGR1").Total + (mVarCONCEPTOS.Item("21").Total - UMA_1)
+                    mVarCONCEPTOS.Item("21").Exento = UMA_1
+                    mVarCONCEPTOS.Item("21").Gravado = mVarCONCEPTOS.Item("21").Total - mVarCONCEPTOS.Item("21").Exento
                 Else
-                    mVarCONCEPTOS.COLL_CONCEPTOS("EX21").Total = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento = CDbl(mVarCONCEPTOS.COLL_CONCEPTOS("21").Total)  'Para no haya DIFERENCIAS PROY vs FISCAL
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total - mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento
+                    mVarCONCEPTOS.Item("EX21").Total = mVarCONCEPTOS.Item("21").Total
+                    mVarCONCEPTOS.Item("21").Exento = CDbl(mVarCONCEPTOS.Item("21").Total)  'Para no haya DIFERENCIAS PROY vs FISCAL
+                    mVarCONCEPTOS.Item("21").Gravado = mVarCONCEPTOS.Item("21").Total - mVarCONCEPTOS.Item("21").Exento
                 End If
             End If
             ' EX21 is added to EXEN whichever branch set it.
-            mVarCONCEPTOS.COLL_CONCEPTOS("EXEN").Total = mVarCONCEPTOS.COLL_CONCEPTOS("EXEN").Total + mVarCONCEPTOS.COLL_CONCEPTOS("EX21").Total
+            mVarCONCEPTOS.Item("EXEN").Total = mVarCONCEPTOS.Item("EXEN").Total + mVarCONCEPTOS.Item("EX21").Total
         Catch ex As Exception
             MessageBox.Show("p_21_PRIMA_VACACIONAL_PROPORCIONAL_: " & ex.Message)
         End Try
@@ -446,10 +446,10 @@ Partial Public Class CLS_TORVAVEX
                 Antig = Decimal.Truncate(CDec(Antig))
                 Antig = Antig + 1
                 ' 12 days × 400 × 25% gives 1200.
-                mVarCONCEPTOS.COLL_CONCEPTOS("21").Total = Ben_Vac * mVarTRABAJADOR.SueldoDiario * (Ben_Vac_P / 100)
-                mVarCONCEPTOS.COLL_CONCEPTOS("21").Cap1 = Ben_Vac
+                mVarCONCEPTOS.Item("21").Total = Ben_Vac * mVarTRABAJADOR.SueldoDiario * (Ben_Vac_P / 100)
+                mVarCONCEPTOS.Item("21").Cap1 = Ben_Vac
                 If Not mVarCONCEPTOSANUALES Is Nothing Then
-                    With mVarCONCEPTOSANUALES.COLL_CONCEPTOS("EX21")
+                    With mVarCONCEPTOSANUALES.Item("EX21")
                         Dim Monto As Double
                         If mVarPERIODO.IsAnioInicio Then
                             Monto = Monto_Maximo_Ctrl
@@ -466,35 +466,35 @@ Partial Public Class CLS_TORVAVEX
                             Monto = 0
                         End If
 
-                        If Monto > mVarCONCEPTOS.COLL_CONCEPTOS("21").Total Then
-                            mVarCONCEPTOS.COLL_CONCEPTOS("EX21").Total = CDbl(mVarCONCEPTOS.COLL_CONCEPTOS("21").Total)
-                            mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento = CDbl(mVarCONCEPTOS.COLL_CONCEPTOS("21").Total)
-                            mVarCONCEPTOS.COLL_CONCEPTOS("21").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total - mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento
+                        If Monto > mVarCONCEPTOS.Item("21").Total Then
+                            mVarCONCEPTOS.Item("EX21").Total = CDbl(mVarCONCEPTOS.Item("21").Total)
+                            mVarCONCEPTOS.Item("21").Exento = CDbl(mVarCONCEPTOS.Item("21").Total)
+                            mVarCONCEPTOS.Item("21").Gravado = mVarCONCEPTOS.Item("21").Total - mVarCONCEPTOS.Item("21").Exento
                         ElseIf Monto > 0 Then
-                            mVarCONCEPTOS.COLL_CONCEPTOS("EX21").Total = Monto
-                            mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento = Monto  'Para no haya DIFERENCIAS PROY vs FISCAL
-                            mVarCONCEPTOS.COLL_CONCEPTOS("21").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total - mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento
+                            mVarCONCEPTOS.Item("EX21").Total = Monto
+                            mVarCONCEPTOS.Item("21").Exento = Monto  'Para no haya DIFERENCIAS PROY vs FISCAL
+                            mVarCONCEPTOS.Item("21").Gravado = mVarCONCEPTOS.Item("21").Total - mVarCONCEPTOS.Item("21").Exento
                         ElseIf Monto = 0 Then
-                            mVarCONCEPTOS.COLL_CONCEPTOS("EX21").Total = CDbl(0.01)
-                            mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento = CDbl(0.01)
-                            mVarCONCEPTOS.COLL_CONCEPTOS("21").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total - mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento
+                            mVarCONCEPTOS.Item("EX21").Total = CDbl(0.01)
+                            mVarCONCEPTOS.Item("21").Exento = CDbl(0.01)
+                            mVarCONCEPTOS.Item("21").Gravado = mVarCONCEPTOS.Item("21").Total - mVarCONCEPTOS.Item("21").Exento
                         End If
                     End With
                 Else
-                    If Monto_Maximo_Ctrl > mVarCONCEPTOS.COLL_CONCEPTOS("21").Total And mVarCONCEPTOS.COLL_CONCEPTOS("21").Total > 0 Then
-                        mVarCONCEPTOS.COLL_CONCEPTOS("EX21").Total = Monto_Maximo_Ctrl
-                        mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total = mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total + (mVarCONCEPTOS.COLL_CONCEPTOS("21").Total - Monto_Maximo_Ctrl)
-                        mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento = Monto_Maximo_Ctrl
-                        mVarCONCEPTOS.COLL_CONCEPTOS("21").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total - mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento
+                    If Monto_Maximo_Ctrl > mVarCONCEPTOS.Item("21").Total And mVarCONCEPTOS.Item("21").Total > 0 Then
+                        mVarCONCEPTOS.Item("EX21").Total = Monto_Maximo_Ctrl
+                        mVarCONCEPTOS.Item("PGR1").Total = mVarCONCEPTOS.Item("PGR1").Total + (mVarCONCEPTOS.Item("21").Total - Monto_Maximo_Ctrl)
+                        mVarCONCEPTOS.Item("21").Exento = Monto_Maximo_Ctrl
+                        mVarCONCEPTOS.Item("21").Gravado = mVarCONCEPTOS.Item("21").Total - mVarCONCEPTOS.Item("21").Exento
                     Else
-                        mVarCONCEPTOS.COLL_CONCEPTOS("EX21").Total = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total
-                        mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total  'Para no haya DIFERENCIAS PROY vs FISCAL
-                        mVarCONCEPTOS.COLL_CONCEPTOS("21").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total - mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento
+                        mVarCONCEPTOS.Item("EX21").Total = mVarCONCEPTOS.Item("21").Total
+                        mVarCONCEPTOS.Item("21").Exento = mVarCONCEPTOS.Item("21").Total  'Para no haya DIFERENCIAS PROY vs FISCAL
+                        mVarCONCEPTOS.Item("21").Gravado = mVarCONCEPTOS.Item("21").Total - mVarCONCEPTOS.Item("21").Exento
                     End If
                 End If
             End If
             ' This runs even when no anniversary falls in the window, adding whatever EX21 holds.
-            mVarCONCEPTOS.COLL_CONCEPTOS("EXEN").Total = mVarCONCEPTOS.COLL_CONCEPTOS("EXEN").Total + mVarCONCEPTOS.COLL_CONCEPTOS("EX21").Total
+            mVarCONCEPTOS.Item("EXEN").Total = mVarCONCEPTOS.Item("EXEN").Total + mVarCONCEPTOS.Item("EX21").Total
         Catch ex As Exception
             MessageBox.Show("p_21_PRIMA_VACACIONAL_ANIVERSARIO_: " & ex.Message)
         End Try
@@ -517,7 +517,7 @@ Partial Public Class CLS_TORVAVEX
             Dim Monto_Maximo_Ctrl As Double
             Monto_Maximo_Ctrl = gPARAMS02.UMA_Diario * 15
             If Not mVarCONCEPTOSANUALES Is Nothing Then
-                With mVarCONCEPTOSANUALES.COLL_CONCEPTOS("EX21")
+                With mVarCONCEPTOSANUALES.Item("EX21")
                     If mVarPERIODO.IsAnioInicio Then
                         Monto_Maximo = Monto_Maximo_Ctrl
                     Else
@@ -531,30 +531,30 @@ Partial Public Class CLS_TORVAVEX
                     ' When the premium is at or above the remaining cap, the remaining cap is
                     ' exempt and the excess goes to PGR1. With zero remaining, the whole Total is
                     ' taxable.
-                    If Monto_Maximo > mVarCONCEPTOS.COLL_CONCEPTOS("21").Total Then
-                        mVarCONCEPTOS.COLL_CONCEPTOS("EX21").Total = CDbl(mVarCONCEPTOS.COLL_CONCEPTOS("21").Total)
-                        mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento = CDbl(mVarCONCEPTOS.COLL_CONCEPTOS("21").Total)  'Para no haya DIFERENCIAS PROY vs FISCAL
-                        mVarCONCEPTOS.COLL_CONCEPTOS("21").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total - mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento
+                    If Monto_Maximo > mVarCONCEPTOS.Item("21").Total Then
+                        mVarCONCEPTOS.Item("EX21").Total = CDbl(mVarCONCEPTOS.Item("21").Total)
+                        mVarCONCEPTOS.Item("21").Exento = CDbl(mVarCONCEPTOS.Item("21").Total)  'Para no haya DIFERENCIAS PROY vs FISCAL
+                        mVarCONCEPTOS.Item("21").Gravado = mVarCONCEPTOS.Item("21").Total - mVarCONCEPTOS.Item("21").Exento
                     Else
-                        mVarCONCEPTOS.COLL_CONCEPTOS("EX21").Total = Monto_Maximo
-                        mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total = mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total + (mVarCONCEPTOS.COLL_CONCEPTOS("21").Total - Monto_Maximo)
-                        mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento = Monto_Maximo
-                        mVarCONCEPTOS.COLL_CONCEPTOS("21").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total - mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento
+                        mVarCONCEPTOS.Item("EX21").Total = Monto_Maximo
+                        mVarCONCEPTOS.Item("PGR1").Total = mVarCONCEPTOS.Item("PGR1").Total + (mVarCONCEPTOS.Item("21").Total - Monto_Maximo)
+                        mVarCONCEPTOS.Item("21").Exento = Monto_Maximo
+                        mVarCONCEPTOS.Item("21").Gravado = mVarCONCEPTOS.Item("21").Total - mVarCONCEPTOS.Item("21").Exento
                     End If
                 End With
             Else
-                If Monto_Maximo_Ctrl > mVarCONCEPTOS.COLL_CONCEPTOS("21").Total And mVarCONCEPTOS.COLL_CONCEPTOS("21").Total > 0 Then
-                    mVarCONCEPTOS.COLL_CONCEPTOS("EX21").Total = Monto_Maximo_Ctrl
-                    mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total = mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total + (mVarCONCEPTOS.COLL_CONCEPTOS("21").Total - Monto_Maximo_Ctrl)
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento = Monto_Maximo_Ctrl
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total - mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento
+                If Monto_Maximo_Ctrl > mVarCONCEPTOS.Item("21").Total And mVarCONCEPTOS.Item("21").Total > 0 Then
+                    mVarCONCEPTOS.Item("EX21").Total = Monto_Maximo_Ctrl
+                    mVarCONCEPTOS.Item("PGR1").Total = mVarCONCEPTOS.Item("PGR1").Total + (mVarCONCEPTOS.Item("21").Total - Monto_Maximo_Ctrl)
+                    mVarCONCEPTOS.Item("21").Exento = Monto_Maximo_Ctrl
+                    mVarCONCEPTOS.Item("21").Gravado = mVarCONCEPTOS.Item("21").Total - mVarCONCEPTOS.Item("21").Exento
                 Else
-                    mVarCONCEPTOS.COLL_CONCEPTOS("EX21").Total = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total  'Para no haya DIFERENCIAS PROY vs FISCAL
-                    mVarCONCEPTOS.COLL_CONCEPTOS("21").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("21").Total - mVarCONCEPTOS.COLL_CONCEPTOS("21").Exento
+                    mVarCONCEPTOS.Item("EX21").Total = mVarCONCEPTOS.Item("21").Total
+                    mVarCONCEPTOS.Item("21").Exento = mVarCONCEPTOS.Item("21").Total  'Para no haya DIFERENCIAS PROY vs FISCAL
+                    mVarCONCEPTOS.Item("21").Gravado = mVarCONCEPTOS.Item("21").Total - mVarCONCEPTOS.Item("21").Exento
                 End If
             End If
-            mVarCONCEPTOS.COLL_CONCEPTOS("EXEN").Total = mVarCONCEPTOS.COLL_CONCEPTOS("EXEN").Total + mVarCONCEPTOS.COLL_CONCEPTOS("EX21").Total
+            mVarCONCEPTOS.Item("EXEN").Total = mVarCONCEPTOS.Item("EXEN").Total + mVarCONCEPTOS.Item("EX21").Total
         Catch ex As Exception
             MessageBox.Show("p_21_PRIMA_VACACIONAL_CAPTURADA_: " & ex.Message)
         End Try
@@ -571,16 +571,16 @@ Partial Public Class CLS_TORVAVEX
                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mVarCONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            If mVarCONCEPTOS.COLL_CONCEPTOS("22").Cap1 <> 0 Then
-                mVarCONCEPTOS.COLL_CONCEPTOS("22").Total = mVarCONCEPTOS.COLL_CONCEPTOS("22").Cap1
-            ElseIf mVarCONCEPTOS.COLL_CONCEPTOS("22").Cap2 <> 0 Then
-                mVarCONCEPTOS.COLL_CONCEPTOS("22").Total = mVarCONCEPTOS.COLL_CONCEPTOS("22").Cap2
-            ElseIf mVarCONCEPTOS.COLL_CONCEPTOS("22").Cap3 <> 0 Then
-                mVarCONCEPTOS.COLL_CONCEPTOS("22").Total = mVarCONCEPTOS.COLL_CONCEPTOS("22").Cap3
+            If mVarCONCEPTOS.Item("22").Cap1 <> 0 Then
+                mVarCONCEPTOS.Item("22").Total = mVarCONCEPTOS.Item("22").Cap1
+            ElseIf mVarCONCEPTOS.Item("22").Cap2 <> 0 Then
+                mVarCONCEPTOS.Item("22").Total = mVarCONCEPTOS.Item("22").Cap2
+            ElseIf mVarCONCEPTOS.Item("22").Cap3 <> 0 Then
+                mVarCONCEPTOS.Item("22").Total = mVarCONCEPTOS.Item("22").Cap3
             End If
-            mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total = mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total + mVarCONCEPTOS.COLL_CONCEPTOS("22").Total
-            mVarCONCEPTOS.COLL_CONCEPTOS("22").Exento = 0
-            mVarCONCEPTOS.COLL_CONCEPTOS("22").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("22").Total - mVarCONCEPTOS.COLL_CONCEPTOS("22").Exento
+            mVarCONCEPTOS.Item("PGR1").Total = mVarCONCEPTOS.Item("PGR1").Total + mVarCONCEPTOS.Item("22").Total
+            mVarCONCEPTOS.Item("22").Exento = 0
+            mVarCONCEPTOS.Item("22").Gravado = mVarCONCEPTOS.Item("22").Total - mVarCONCEPTOS.Item("22").Exento
         Catch ex As Exception
             MessageBox.Show("p_22_PREMIOxPRODUCTIVIDAD_() : " & ex.Message)
         End Try
@@ -595,15 +595,15 @@ Partial Public Class CLS_TORVAVEX
                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim mVarCONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            If mVarCONCEPTOS.COLL_CONCEPTOS("23").Cap1 <> 0 Then
-                mVarCONCEPTOS.COLL_CONCEPTOS("23").Total = mVarCONCEPTOS.COLL_CONCEPTOS("23").Cap1
-            ElseIf mVarCONCEPTOS.COLL_CONCEPTOS("23").Cap2 <> 0 Then
+            If mVarCONCEPTOS.Item("23").Cap1 <> 0 Then
+                mVarCONCEPTOS.Item("23").Total = mVarCONCEPTOS.Item("23").Cap1
+            ElseIf mVarCONCEPTOS.Item("23").Cap2 <> 0 Then
                 ' 3000 / 30 × 15 days gives 1500.
-                mVarCONCEPTOS.COLL_CONCEPTOS("23").Total = (mVarCONCEPTOS.COLL_CONCEPTOS("23").Cap2 / 30) * mVarCONCEPTOS.COLL_CONCEPTOS("DNOM").Total
+                mVarCONCEPTOS.Item("23").Total = (mVarCONCEPTOS.Item("23").Cap2 / 30) * mVarCONCEPTOS.Item("DNOM").Total
             End If
-            mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total = mVarCONCEPTOS.COLL_CONCEPTOS("PGR1").Total + mVarCONCEPTOS.COLL_CONCEPTOS("23").Total
-            mVarCONCEPTOS.COLL_CONCEPTOS("23").Exento = 0
-            mVarCONCEPTOS.COLL_CONCEPTOS("23").Gravado = mVarCONCEPTOS.COLL_CONCEPTOS("23").Total - mVarCONCEPTOS.COLL_CONCEPTOS("23").Exento
+            mVarCONCEPTOS.Item("PGR1").Total = mVarCONCEPTOS.Item("PGR1").Total + mVarCONCEPTOS.Item("23").Total
+            mVarCONCEPTOS.Item("23").Exento = 0
+            mVarCONCEPTOS.Item("23").Gravado = mVarCONCEPTOS.Item("23").Total - mVarCONCEPTOS.Item("23").Exento
         Catch ex As Exception
             MessageBox.Show("p_23_COMPENSACION_F_() : " & ex.Message)
         End Try

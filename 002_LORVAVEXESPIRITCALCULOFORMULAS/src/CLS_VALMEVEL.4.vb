@@ -299,7 +299,7 @@ Partial Public Class CLS_VALMEVEL
                     Dim mISPT As Double
                     Dim mSubsidio As Double
                     Dim mCreditoSal As Double
-                    Dim mDias_Proyectados = MOD_GLOBAL.gPARAMS02.DiasProyecta
+                    Dim mDias_Proyectados = gPARAMS02.DiasProyecta
                     Dim mTabla113 As CLS_TABLAS_IMPUESTOS
                     Dim mTabla114 As CLS_TABLAS_IMPUESTOS
                     Dim mTabla115 As CLS_TABLAS_IMPUESTOS

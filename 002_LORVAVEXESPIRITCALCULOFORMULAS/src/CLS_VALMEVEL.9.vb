@@ -4,7 +4,7 @@ Imports Microsoft.VisualBasic
 Partial Public Class CLS_VALMEVEL
     Implements I_FORMULARIO
 
-    Public Function c_NO_CALCULADO_INCAPACITADO(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function c_NO_CALCULADO_INCAPACITADO(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                 ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                 ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
@@ -28,7 +28,7 @@ Partial Public Class CLS_VALMEVEL
     End Function
 
 
-    Public Function c_01A_DIVISAS_EXTRANJERAS_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function c_01A_DIVISAS_EXTRANJERAS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                         ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
 
@@ -106,7 +106,7 @@ Partial Public Class CLS_VALMEVEL
     End Function
 
 
-    Public Function c_IETU(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function c_IETU(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                            ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                            ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
@@ -148,12 +148,12 @@ Partial Public Class CLS_VALMEVEL
         End Try
     End Sub
 
-    Protected Sub fnAplicaSaldoSyDeducciones(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Protected Sub fnAplicaSaldoSyDeducciones(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                        ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                        ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
                                        ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, _
-                                       ByVal mSALDOS As LORVAVEX.ESPIRIT.CLS_SALDOS_COLLECTION, _
-                                       ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION, _
+                                       ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
+                                       ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION, _
                                        ByVal AplicaSaldos As Boolean, _
                                        ByVal Operacion As String)
         Try

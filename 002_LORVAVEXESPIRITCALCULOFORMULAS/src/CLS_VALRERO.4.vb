@@ -21,7 +21,7 @@ Partial Public Class CLS_VALRERO : Implements I_FORMULARIO
         Try
 
             Dim empleado As CLS_TRABAJADORc = mTRABAJADOR
-            Dim mConceptos = mCONCEPTOS
+            'Dim mConceptos = mCONCEPTOS
             Dim mp As CLS_PERIODO = mPERIODO
             Dim mUMA_Diario As Double = gPARAMS02.UMA_Diario
 
@@ -71,7 +71,7 @@ Partial Public Class CLS_VALRERO : Implements I_FORMULARIO
 
         Try
 
-            Dim mConceptos = mCONCEPTOS
+            'Dim mConceptos = mCONCEPTOS
             Dim empleado As CLS_TRABAJADORc = mTRABAJADOR
             Dim mp As CLS_PERIODO = mPERIODO
             Dim mUMA_Diario As Double = gPARAMS02.UMA_Diario
@@ -127,7 +127,7 @@ Partial Public Class CLS_VALRERO : Implements I_FORMULARIO
         Try
 
             Dim empleado As CLS_TRABAJADORc = mTRABAJADOR
-            Dim mConceptos = mCONCEPTOS
+            'Dim mConceptos = mCONCEPTOS
             Dim mp As CLS_PERIODO = mPERIODO
             Dim mUMA_Diario As Double = gPARAMS02.UMA_Diario
 
@@ -180,7 +180,7 @@ Partial Public Class CLS_VALRERO : Implements I_FORMULARIO
         Try
 
             Dim empleado As CLS_TRABAJADORc = mTRABAJADOR
-            Dim mConceptos = mCONCEPTOS
+            'Dim mConceptos = mCONCEPTOS
             Dim mp As CLS_PERIODO = mPERIODO
             Dim mUMA_Diario As Double = gPARAMS02.UMA_Diario
 
@@ -231,7 +231,7 @@ Partial Public Class CLS_VALRERO : Implements I_FORMULARIO
 
             Dim empleado As CLS_TRABAJADORc = mTRABAJADOR
             Dim mP As CLS_PERIODO = mPERIODO
-            Dim mConceptos = mCONCEPTOS
+            'Dim mConceptos = mCONCEPTOS
             Dim mUMA_Diario As Double
 
             If mConceptos.Item("19").Capturado Then
@@ -312,7 +312,7 @@ Partial Public Class CLS_VALRERO : Implements I_FORMULARIO
         Try
 
             Dim empleado As CLS_TRABAJADORc = mTRABAJADOR
-            Dim mConceptos = mCONCEPTOS
+            'Dim mConceptos = mCONCEPTOS
             Dim mdias As Double = 0.0
             Dim mANIVERSARIO As Double = 0.0
             Dim mp As CLS_PERIODO = mPERIODO
@@ -379,7 +379,7 @@ Partial Public Class CLS_VALRERO : Implements I_FORMULARIO
         Try
 
 
-            Dim mConceptos = mCONCEPTOS
+            'Dim mConceptos = mCONCEPTOS
 
             If mConceptos.Item("20A").Capturado Then
                 ' A captured zero here also clears DVAC, including days that p_20 may have set.
@@ -425,7 +425,7 @@ Partial Public Class CLS_VALRERO : Implements I_FORMULARIO
 
         Try
 
-            Dim mConceptos = mCONCEPTOS
+            'Dim mConceptos = mCONCEPTOS
             Dim empleado As CLS_TRABAJADORc = mTRABAJADOR
 
 
@@ -456,7 +456,7 @@ Partial Public Class CLS_VALRERO : Implements I_FORMULARIO
 
         Try
 
-            Dim mConceptos = mCONCEPTOS
+            'Dim mConceptos = mCONCEPTOS
             Dim empleado As CLS_TRABAJADORc = mTRABAJADOR
             Dim mp As CLS_PERIODO = mPERIODO
             Dim mDIAS As Double
@@ -492,7 +492,7 @@ Partial Public Class CLS_VALRERO : Implements I_FORMULARIO
         Try
 
             Dim empleado As CLS_TRABAJADORc = mTRABAJADOR
-            Dim mConceptos = mCONCEPTOS
+            'Dim mConceptos = mCONCEPTOS
             Dim mANUALES = mCONCEPTOSANUALES
             Dim mp As CLS_PERIODO = mPERIODO
             Dim mUMAX15 As Double
@@ -594,7 +594,7 @@ Partial Public Class CLS_VALRERO : Implements I_FORMULARIO
         Try
 
             Dim empleado As CLS_TRABAJADORc = mTRABAJADOR
-            Dim mConceptos = mCONCEPTOS
+            'Dim mConceptos = mCONCEPTOS
             Dim mANUALES = mCONCEPTOSANUALES
             Dim mp As CLS_PERIODO = mPERIODO
             Dim mUMAX15 As Double = gPARAMS02.UMA_Diario * 15

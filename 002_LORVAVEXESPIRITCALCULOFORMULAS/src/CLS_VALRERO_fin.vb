@@ -17,7 +17,7 @@ Imports LORVAVEX.ESPIRIT.MOD_FUNCIONES
 ''' results. None of these functions returns a value; their output lives in mCONCEPTOS.
 ''' </summary>
 Public Class CLS_VALRERO_fin
-    Inherits LORVAVEX.ESPIRIT.CLS_VALRERO
+    Inherits CLS_VALRERO
 
     Dim OPERACION As String
 

@@ -9,7 +9,7 @@ Partial Public Class CLS_VALVOVIA
     ''' Like the other formulas in this class, this declares no return type. Its result is the
     ''' Total written into the concept collection, which the caller reads.
     ''' </summary>
-    Public Function d_59_R_COMEDOREMPLEADOS_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_59_R_COMEDOREMPLEADOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Dim n_faltas As Double
         Dim usocomedor As String
@@ -94,7 +94,7 @@ Partial Public Class CLS_VALVOVIA
 
 
     End Function
-    Public Function d_60A_SEGVIDAMONT_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_60A_SEGVIDAMONT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
@@ -117,7 +117,7 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_60A_SEGVIDAMONT_() : " & ex.Message)
         End Try
     End Function
-    Public Function d_60A_R_SEGVIDAMONT_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_60A_R_SEGVIDAMONT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
@@ -139,7 +139,7 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_60A_R_SEGVIDAMONT_() : " & ex.Message)
         End Try
     End Function
-    Public Function d_61_ANTICIPO_SUELDO_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_61_ANTICIPO_SUELDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
@@ -157,7 +157,7 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_61_ANTICIPO_SUELDO_() : " & ex.Message)
         End Try
     End Function
-    Public Function d_61_R_ANTICIPO_SUELDO_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_61_R_ANTICIPO_SUELDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
@@ -177,9 +177,9 @@ Partial Public Class CLS_VALVOVIA
     ''' <summary>
     ''' Only captured amounts are applied. When nothing is captured, Total is not touched.
     ''' </summary>
-    Public Function d_64_CAJA_AHORRO_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, _
-                                      ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, _
-                                      ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_64_CAJA_AHORRO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                      ByVal mPERIODO As CLS_PERIODO, _
+                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
@@ -200,9 +200,9 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_64_CAJA_AHORRO_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_65_OTRAS_DEDUCCIONES_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, _
-                                            ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, _
-                                            ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_65_OTRAS_DEDUCCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                            ByVal mPERIODO As CLS_PERIODO, _
+                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
@@ -259,9 +259,9 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_65_OTRAS_DEDUCCIONES_() : " & ex.Message)
         End Try
     End Function
-    Public Function d_65_R_OTRAS_DEDUCCIONES_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, _
-                                              ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, _
-                                              ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_65_R_OTRAS_DEDUCCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                              ByVal mPERIODO As CLS_PERIODO, _
+                                              ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
@@ -283,10 +283,10 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_65_R_OTRAS_DEDUCCIONES_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_65A_Descuento_Tintoreria_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, _
-                                                ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, _
-                                                ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS, _
-                                                ByVal mSALDOS As Calculo.OBJETOS.CLS_SALDOS_COLLECTION)
+    Public Function d_65A_Descuento_Tintoreria_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                                ByVal mPERIODO As CLS_PERIODO, _
+                                                ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
+                                                ByVal mSALDOS As CLS_SALDOS_COLLECTION)
 
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
@@ -306,10 +306,10 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_65A_Descuento_Tintoreria_ :  : " & ex.Message)
         End Try
     End Function
-    Public Function d_65A_R_Descuento_Tintoreria_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, _
-                                                        ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, _
-                                                        ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS, _
-                                                        ByVal mSALDOS As Calculo.OBJETOS.CLS_SALDOS_COLLECTION)
+    Public Function d_65A_R_Descuento_Tintoreria_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                                        ByVal mPERIODO As CLS_PERIODO, _
+                                                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
+                                                        ByVal mSALDOS As CLS_SALDOS_COLLECTION)
 
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
@@ -329,9 +329,9 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_65A_R_Descuento_Tintoreria_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_65B_Retroactivo_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, _
-                                       ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, _
-                                       ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_65B_Retroactivo_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                       ByVal mPERIODO As CLS_PERIODO, _
+                                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
@@ -344,9 +344,9 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_65B_Retroactivo_() : " & ex.Message)
         End Try
     End Function
-    Public Function d_65B_R_Retroactivo_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, _
-                                         ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, _
-                                         ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_65B_R_Retroactivo_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                         ByVal mPERIODO As CLS_PERIODO, _
+                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
@@ -358,9 +358,9 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_65B_R_Retroactivo_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_65C_DescuentoLlamadas_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, _
-                                             ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, _
-                                             ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_65C_DescuentoLlamadas_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                             ByVal mPERIODO As CLS_PERIODO, _
+                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
@@ -374,9 +374,9 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_65C_DescuentoLlamadas_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_65C_R_DescuentoLlamadas_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, _
-                                               ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, _
-                                               ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_65C_R_DescuentoLlamadas_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                               ByVal mPERIODO As CLS_PERIODO, _
+                                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
@@ -388,9 +388,9 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_65C_R_DescuentoLlamadas_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_65F_R_ReposicionTarjeta_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, _
-                                               ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, _
-                                               ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_65F_R_ReposicionTarjeta_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                               ByVal mPERIODO As CLS_PERIODO, _
+                                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
@@ -407,9 +407,9 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_65F_R_ReposicionTarjeta_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_65E_ReposicionTarjeta_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, _
-                                             ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, _
-                                             ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_65E_ReposicionTarjeta_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                             ByVal mPERIODO As CLS_PERIODO, _
+                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
@@ -421,10 +421,10 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_65E_ReposicionTarjeta_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_66_SEGURO_VIVIENDA_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, _
-                                          ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, _
-                                          ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS, _
-                                          ByVal mANUALES As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_66_SEGURO_VIVIENDA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                          ByVal mPERIODO As CLS_PERIODO, _
+                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
+                                          ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
 
         Dim mc, cmanuales As CLS_COLLECTION_CONCEPTOS
         Dim p As CLS_PERIODO
@@ -468,10 +468,10 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_66_SEGURO_VIVIENDA_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_66_R_SEGURO_VIVIENDA_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, _
-                                            ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, _
-                                            ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS, _
-                                            ByVal mANUALES As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_66_R_SEGURO_VIVIENDA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                            ByVal mPERIODO As CLS_PERIODO, _
+                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
+                                            ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
 
         Dim mc, cmanuales As CLS_COLLECTION_CONCEPTOS
         Dim p As CLS_PERIODO
@@ -512,7 +512,7 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_66_R_SEGURO_VIVIENDA_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_68_R_RESPONSABILIDADES_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_68_R_RESPONSABILIDADES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
@@ -530,7 +530,7 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_68_R_RESPONSABILIDADES_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_69_NotasConsumo_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_69_NotasConsumo_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
@@ -543,7 +543,7 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_69_NotasConsumo_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_69_R_NotasConsumo_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_69_R_NotasConsumo_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
@@ -555,7 +555,7 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_69_R_NotasConsumo_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_73_CuotaEMME_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_73_CuotaEMME_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
@@ -569,9 +569,9 @@ Partial Public Class CLS_VALVOVIA
         End Try
     End Function
 
-    Public Function d_84_DUPLICADO_GAFETE_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, _
-                                           ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, _
-                                           ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_84_DUPLICADO_GAFETE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                           ByVal mPERIODO As CLS_PERIODO, _
+                                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
 
@@ -585,9 +585,9 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_84_DUPLICADO_GAFETE_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_84_R_DUPLICADO_GAFETE_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, _
-                                           ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, _
-                                           ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_84_R_DUPLICADO_GAFETE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                           ByVal mPERIODO As CLS_PERIODO, _
+                                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
 
@@ -601,9 +601,9 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_84_R_DUPLICADO_GAFETE_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_85_ReposicionTarjetaVales_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, _
-                                           ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, _
-                                           ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_85_ReposicionTarjetaVales_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                           ByVal mPERIODO As CLS_PERIODO, _
+                                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
 
@@ -614,9 +614,9 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_85_ReposicionTarjetaVales_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_85_R_ReposicionTarjetaVales_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, _
-                                           ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, _
-                                           ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_85_R_ReposicionTarjetaVales_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                           ByVal mPERIODO As CLS_PERIODO, _
+                                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
 
@@ -628,9 +628,9 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_85_R_ReposicionTarjetaVales_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_86_ReposicionTarjetaNomina_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, _
-                                           ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, _
-                                           ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_86_ReposicionTarjetaNomina_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                           ByVal mPERIODO As CLS_PERIODO, _
+                                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
 
@@ -641,9 +641,9 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_86_ReposicionTarjetaNomina_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_86_R_ReposicionTarjetaNomina_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, _
-                                           ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, _
-                                           ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_86_R_ReposicionTarjetaNomina_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                           ByVal mPERIODO As CLS_PERIODO, _
+                                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
 
@@ -654,9 +654,9 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_86_R_ReposicionTarjetaNomina_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_90_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, _
-                                               ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, _
-                                               ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_90_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                               ByVal mPERIODO As CLS_PERIODO, _
+                                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
 
@@ -670,9 +670,9 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_90_DESC_ANTICIPO_NOMINA_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_90_R_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, _
-                                               ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, _
-                                               ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_90_R_DESC_ANTICIPO_NOMINA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                               ByVal mPERIODO As CLS_PERIODO, _
+                                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
 
@@ -686,9 +686,9 @@ Partial Public Class CLS_VALVOVIA
             MessageBox.Show("d_90_R_DESC_ANTICIPO_NOMINA_ : " & ex.Message)
         End Try
     End Function
-    Public Function d_99_SobreGiro_(ByVal mTRABAJADOR As Calculo.OBJETOS.CLS_TRABAJADORc, _
-                                    ByVal mPERIODO As Calculo.OBJETOS.CLS_PERIODO, _
-                                    ByVal mCONCEPTOS As Calculo.OBJETOS.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_99_SobreGiro_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
+                                    ByVal mPERIODO As CLS_PERIODO, _
+                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Dim mc As CLS_COLLECTION_CONCEPTOS
         Try
 

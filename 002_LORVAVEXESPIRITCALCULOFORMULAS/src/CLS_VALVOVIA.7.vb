@@ -49,7 +49,7 @@ Partial Public Class CLS_VALVOVIA
             lmConceptosAnual = mANUALES
 
 
-            DiasPeriodoProyecta = MOD_GLOBAL.gPARAMS02.DiasProyecta
+            DiasPeriodoProyecta = gPARAMS02.DiasProyecta
 
             ' This period's days come from five day concepts. The month-to-date sum below takes
             ' only three of them from the accumulations.

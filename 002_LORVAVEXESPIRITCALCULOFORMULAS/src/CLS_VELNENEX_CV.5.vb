@@ -7,8 +7,8 @@ Partial Public Class CLS_VELNENEX_CV
     ''' Results are written into conceptos rather than returned; no return value is assigned, so
     ''' callers receive Nothing. Every method in this class follows this pattern.
     ''' </summary>
-    Public Function d_56_CREDITO_INFONAVIT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object _
-                                         Implements I_FORMULARIO.d_56_CREDITO_INFONAVIT_
+    Public Function d_56_CREDITO_INFONAVIT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
+                                         'Implements I_FORMULARIO.d_56_CREDITO_INFONAVIT_
         Try
             Dim trabajador As CLS_TRABAJADORc = mTRABAJADOR,
                 conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS,
@@ -136,8 +136,8 @@ Partial Public Class CLS_VELNENEX_CV
         End Try
     End Function
 
-    Public Function d_56A_AJUSTE_INFONAVIT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object _
-                                         Implements I_FORMULARIO.d_56A_AJUSTE_INFONAVIT_
+    Public Function d_56A_AJUSTE_INFONAVIT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
+                                         'Implements I_FORMULARIO.d_56A_AJUSTE_INFONAVIT_
 
         Try
             Dim conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -159,8 +159,8 @@ Partial Public Class CLS_VELNENEX_CV
         End Try
     End Function
 
-    Public Function d_56B_SEGURO_VIVIENDA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) As Object _
-                                         Implements I_FORMULARIO.d_56B_SEGURO_VIVIENDA_
+    Public Function d_56B_SEGURO_VIVIENDA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) As Object
+                                         'Implements I_FORMULARIO.d_56B_SEGURO_VIVIENDA_
         Try
             Dim trabajador As CLS_TRABAJADORc = mTRABAJADOR,
                 periodo As CLS_PERIODO = mPERIODO,
@@ -208,8 +208,8 @@ Partial Public Class CLS_VELNENEX_CV
         End Try
     End Function
 
-    Public Function d_57_FONACOT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION) As Object _
-                                           Implements I_FORMULARIO.d_57_FONACOT_
+    Public Function d_57_FONACOT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION) As Object
+                                           'Implements I_FORMULARIO.d_57_FONACOT_
         Try
             Dim conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim monto As Double
@@ -253,8 +253,8 @@ Partial Public Class CLS_VELNENEX_CV
             MessageBox.Show("d_57_FONACOT_ : " & ex.Message)
         End Try
     End Function
-    Public Overridable Function d_58_CUOTA_SINDICAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object _
-                                           Implements I_FORMULARIO.d_58_CUOTA_SINDICAL_
+    Public Overridable Function d_58_CUOTA_SINDICAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
+                                           'Implements I_FORMULARIO.d_58_CUOTA_SINDICAL_
         Try
             Dim conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             If conceptos.Item("58").Capturado Then
@@ -283,8 +283,8 @@ Partial Public Class CLS_VELNENEX_CV
         End Try
     End Function
 
-    Public Function d_58A_CUOTA_INSCRIP_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) As Object _
-                                           Implements I_FORMULARIO.d_58A_CUOTA_INSCRIP_
+    Public Function d_58A_CUOTA_INSCRIP_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) As Object
+                                           'Implements I_FORMULARIO.d_58A_CUOTA_INSCRIP_
         Try
             Dim conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS,
                 anuales As CLS_COLLECTION_CONCEPTOS = mANUALES
@@ -313,8 +313,8 @@ Partial Public Class CLS_VELNENEX_CV
         End Try
     End Function
 
-    Public Function d_59_ALIMENTOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object _
-                                           Implements I_FORMULARIO.d_59_ALIMENTOS_
+    Public Function d_59_ALIMENTOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
+                                           'Implements I_FORMULARIO.d_59_ALIMENTOS_
         Try
             Dim conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS,
                 trabajador As CLS_TRABAJADORc = mTRABAJADOR,
@@ -364,8 +364,8 @@ Partial Public Class CLS_VELNENEX_CV
         End Try
     End Function
 
-    Public Overridable Function d_60_SEG_VIDA_CROC_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object _
-                                           Implements I_FORMULARIO.d_60_SEG_VIDA_CROC_
+    Public Overridable Function d_60_SEG_VIDA_CROC_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
+                                           'Implements I_FORMULARIO.d_60_SEG_VIDA_CROC_
         Try
             Dim conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS,
                 trabajador As CLS_TRABAJADORc = mTRABAJADOR
@@ -396,8 +396,8 @@ Partial Public Class CLS_VELNENEX_CV
         End Try
     End Function
 
-    Public Function d_60A_SEG_VIDA_CONFI_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object _
-                                           Implements I_FORMULARIO.d_60A_SEG_VIDA_CONFI_
+    Public Function d_60A_SEG_VIDA_CONFI_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
+                                           'Implements I_FORMULARIO.d_60A_SEG_VIDA_CONFI_
         Try
             Dim conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
@@ -414,8 +414,8 @@ Partial Public Class CLS_VELNENEX_CV
     End Function
 
 
-    Public Function d_60B_DEDUCCION_COMP_PTU_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object _
-                                           Implements I_FORMULARIO.d_60B_DEDUCCION_COMP_PTU_
+    Public Function d_60B_DEDUCCION_COMP_PTU_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
+                                           'Implements I_FORMULARIO.d_60B_DEDUCCION_COMP_PTU_
         Try
             Dim conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
@@ -431,8 +431,8 @@ Partial Public Class CLS_VELNENEX_CV
         End Try
     End Function
 
-    Public Function d_61_PAGO_X_CHEQUE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object _
-                                           Implements I_FORMULARIO.d_61_PAGO_X_CHEQUE_
+    Public Function d_61_PAGO_X_CHEQUE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
+                                           'Implements I_FORMULARIO.d_61_PAGO_X_CHEQUE_
         Try
             Dim trabajador As CLS_TRABAJADORc = mTRABAJADOR,
                 conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -450,8 +450,8 @@ Partial Public Class CLS_VELNENEX_CV
         End Try
     End Function
 
-    Public Function d_62_DESCUENTO_PRESTAMO_FONDO_AHORRO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION) As Object _
-                                           Implements I_FORMULARIO.d_62_DESCUENTO_PRESTAMO_FONDO_AHORRO_
+    Public Function d_62_DESCUENTO_PRESTAMO_FONDO_AHORRO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION) As Object
+                                           'Implements I_FORMULARIO.d_62_DESCUENTO_PRESTAMO_FONDO_AHORRO_
         Try
             Dim monto As Double
 
@@ -467,8 +467,8 @@ Partial Public Class CLS_VELNENEX_CV
         End Try
     End Function
 
-    Public Function d_63_PRESTAMO_CAJA_AHORRO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION) As Object _
-                                           Implements I_FORMULARIO.d_63_PRESTAMO_CAJA_AHORRO_
+    Public Function d_63_PRESTAMO_CAJA_AHORRO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION) As Object
+                                           'Implements I_FORMULARIO.d_63_PRESTAMO_CAJA_AHORRO_
         Try
             Dim saldo As CLS_SALDOS,
                 monto As Double
@@ -503,8 +503,8 @@ Partial Public Class CLS_VELNENEX_CV
         End Try
     End Function
 
-    Public Function d_64_CAJA_DE_AHORRO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) As Object _
-                                           Implements I_FORMULARIO.d_64_CAJA_DE_AHORRO_
+    Public Function d_64_CAJA_DE_AHORRO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) As Object
+                                           'Implements I_FORMULARIO.d_64_CAJA_DE_AHORRO_
         Try
 
             ' Without a capture the Total is not touched; 64A and 65A behave the same way.
@@ -521,8 +521,8 @@ Partial Public Class CLS_VELNENEX_CV
         End Try
     End Function
 
-    Public Function d_64A_CAJA_DE_AHORRO_DIC_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION) As Object _
-                                           Implements I_FORMULARIO.d_64A_CAJA_DE_AHORRO_DIC_
+    Public Function d_64A_CAJA_DE_AHORRO_DIC_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION) As Object
+                                           'Implements I_FORMULARIO.d_64A_CAJA_DE_AHORRO_DIC_
         Try
             Dim conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
@@ -539,8 +539,8 @@ Partial Public Class CLS_VELNENEX_CV
         End Try
     End Function
 
-    Public Function d_65_HABITACION_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object _
-                                           Implements I_FORMULARIO.d_65_HABITACION_
+    Public Function d_65_HABITACION_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
+                                           'Implements I_FORMULARIO.d_65_HABITACION_
         Try
             Dim conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS,
                 trabajador As CLS_TRABAJADORc = mTRABAJADOR,
@@ -574,8 +574,8 @@ Partial Public Class CLS_VELNENEX_CV
         End Try
     End Function
 
-    Public Function d_65A_CxC_EMPLEADOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION) As Object _
-                                           Implements I_FORMULARIO.d_65A_CxC_EMPLEADOS_
+    Public Function d_65A_CxC_EMPLEADOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION) As Object
+                                           'Implements I_FORMULARIO.d_65A_CxC_EMPLEADOS_
         Try
             Dim conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
@@ -592,8 +592,8 @@ Partial Public Class CLS_VELNENEX_CV
         End Try
     End Function
 
-    Public Function d_65B_GAFETES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object _
-                                           Implements I_FORMULARIO.d_65B_GAFETES_
+    Public Function d_65B_GAFETES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
+                                           'Implements I_FORMULARIO.d_65B_GAFETES_
         Try
             Dim conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 

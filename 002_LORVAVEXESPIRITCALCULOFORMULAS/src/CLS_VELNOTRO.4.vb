@@ -140,14 +140,14 @@ Partial Public Class CLS_VELNOTRO
                 ' culture. The comparisons below therefore depend on a day-first date order.
                 ldteFHA_AO = ldteFRM_DO.Day.ToString & "/" & ldteFRM_DO.Month.ToString & "/" & mPERIODO.Ejercicio.ToString.Trim
 
-                If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "PA" Then
+                If gPARAMS02.Frecuencia_PrimaVac.Trim = "PA" Then
                     ' With PA the window is the period itself, and the flag is always set.
                     ldteFHA_DO = mPERIODO.FechaInicial  ' Si El periodo es P A GO DE VACACIONES
                     ldteFHA_AF = mPERIODO.FechaFinal  ' Si El periodo es P A GO DE VACACIONES
                     lbolFLAG_MES = True
                 End If
 
-                If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
+                If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
                     ' The window is the whole accumulation month, from 1/MesAcumula to
                     ' Dias_Mes/MesAcumula of Ejercicio, for example 1/5 to 31/5. It relies on the
                     ' same day-first parsing.
@@ -155,8 +155,8 @@ Partial Public Class CLS_VELNOTRO
                     ldteFHA_AF = mPERIODO.Dias_Mes & "/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio
                     ' With IM the premium is paid only in the first period of the month, and with
                     ' FM only in the last period.
-                    If mPERIODO.IsMesInicio And LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then lbolFLAG_MES = True
-                    If mPERIODO.IsMesFin And LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then lbolFLAG_MES = True
+                    If mPERIODO.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then lbolFLAG_MES = True
+                    If mPERIODO.IsMesFin And gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then lbolFLAG_MES = True
                 End If
 
                 lintREGION_PROPER = mTRABAJADOR.f_vaca

@@ -11,7 +11,7 @@ Partial Public Class CLS_VELNOTRO
     '============================================
     '= CONCEPTO DIASM = 1er Dia Captura Manual
     '============================================
-    Public Overridable Function c_DIASM_DiasIncapacidadMaternidad(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIASM_DiasIncapacidadMaternidad(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         ' A manual capture wins over the count. Otherwise, and only when PagoVigencia is "NO",
         ' the day count comes from maternity disability rows in gdtINCAPACIDADES. Results go
         ' into the DIASM concept, and the function itself returns Nothing.
@@ -30,13 +30,13 @@ Partial Public Class CLS_VELNOTRO
                         Else
                             ' With any other PagoVigencia value nothing is written here, and
                             ' DIASM keeps whatever Cap1 and Total it already had.
-                            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                            If gPARAMS02.PagoVigencia = "NO" Then
                                 Dim FECHAINI As Date
                                 Dim FECHAFIN As Date
                                 ' Disabilities follow TipoCorteIncapacidades, while the
                                 ' absence concepts further down follow TipoCorteAusentismo, so
                                 ' the two can use different windows in the same period.
-                                If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteIncapacidades = "A" Then
+                                If gPARAMS02.TipoCorteIncapacidades = "A" Then
                                     FECHAINI = .FechaCorteInicial
                                     FECHAFIN = .FechaCorteFinal
                                 Else
@@ -81,7 +81,7 @@ Partial Public Class CLS_VELNOTRO
     '============================================
     '= CONCEPTO DIAST = 1er Dia Captura Manual
     '============================================
-    Public Overridable Function c_DIAST_DiasIncapacidadRT(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIAST_DiasIncapacidadRT(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         ' Same rules as DIASM, for disability rows with classification 'T'.
         Try
             With mTRABAJADOR
@@ -92,10 +92,10 @@ Partial Public Class CLS_VELNOTRO
                         If mCONCEPTOS.Item("DIAST").Capturado = True Then
                             mCONCEPTOS.Item("DIAST").Total = mCONCEPTOS.Item("DIAST").Cap1
                         Else
-                            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                            If gPARAMS02.PagoVigencia = "NO" Then
                                 Dim FECHAINI As Date
                                 Dim FECHAFIN As Date
-                                If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteIncapacidades = "A" Then
+                                If gPARAMS02.TipoCorteIncapacidades = "A" Then
                                     FECHAINI = .FechaCorteInicial
                                     FECHAFIN = .FechaCorteFinal
                                 Else
@@ -124,7 +124,7 @@ Partial Public Class CLS_VELNOTRO
     '============================================
     '= CONCEPTO DIASO = 1er Dia Captura Manual
     '============================================
-    Public Overridable Function c_DIASO_DiasPermisoSolidario(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIASO_DiasPermisoSolidario(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         ' The absence concepts DIASO, DIASP, DIASR and DIASS read gdtFALTAS, whose key and
         ' date columns are cve146 and fha194, and take their window from TipoCorteAusentismo.
         Try
@@ -136,10 +136,10 @@ Partial Public Class CLS_VELNOTRO
                         If mCONCEPTOS.Item("DIASO").Capturado = True Then
                             mCONCEPTOS.Item("DIASO").Total = mCONCEPTOS.Item("DIASO").Cap1
                         Else
-                            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                            If gPARAMS02.PagoVigencia = "NO" Then
                                 Dim FECHAINI As Date
                                 Dim FECHAFIN As Date
-                                If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                                If gPARAMS02.TipoCorteAusentismo = "A" Then
                                     FECHAINI = .FechaCorteInicial
                                     FECHAFIN = .FechaCorteFinal
                                 Else
@@ -178,7 +178,7 @@ Partial Public Class CLS_VELNOTRO
     '============================================
     '= CONCEPTO DIASP = 1er Dia Captura Manual
     '============================================
-    Public Overridable Function c_DIASP_DiasPermisoSinSueldo(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIASP_DiasPermisoSinSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         ' Same flow as DIASO, for type 'P' records, with the same cap of 6 for payroll type
         ' "1".
         Try
@@ -190,10 +190,10 @@ Partial Public Class CLS_VELNOTRO
                         If mCONCEPTOS.Item("DIASP").Capturado = True Then
                             mCONCEPTOS.Item("DIASP").Total = mCONCEPTOS.Item("DIASP").Cap1
                         Else
-                            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                            If gPARAMS02.PagoVigencia = "NO" Then
                                 Dim FECHAINI As Date
                                 Dim FECHAFIN As Date
-                                If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                                If gPARAMS02.TipoCorteAusentismo = "A" Then
                                     FECHAINI = .FechaCorteInicial
                                     FECHAFIN = .FechaCorteFinal
                                 Else
@@ -226,7 +226,7 @@ Partial Public Class CLS_VELNOTRO
     '============================================
     '= CONCEPTO DIASR = 1er Dia Captura Manual
     '============================================
-    Public Overridable Function c_DIASR_DiasRetardo(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIASR_DiasRetardo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         ' Uses the same capture override and date window as DIASO, over type 'R' records in
         ' gdtFALTAS.
         Try
@@ -238,10 +238,10 @@ Partial Public Class CLS_VELNOTRO
                         If mCONCEPTOS.Item("DIASR").Capturado = True Then
                             mCONCEPTOS.Item("DIASR").Total = mCONCEPTOS.Item("DIASR").Cap1
                         Else
-                            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                            If gPARAMS02.PagoVigencia = "NO" Then
                                 Dim FECHAINI As Date
                                 Dim FECHAFIN As Date
-                                If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                                If gPARAMS02.TipoCorteAusentismo = "A" Then
                                     FECHAINI = .FechaCorteInicial
                                     FECHAFIN = .FechaCorteFinal
                                 Else
@@ -273,7 +273,7 @@ Partial Public Class CLS_VELNOTRO
     '============================================
     '= CONCEPTO DIASS = 1er Dia Captura Manual
     '============================================
-    Public Overridable Function c_DIASS_DiasSuspendido(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIASS_DiasSuspendido(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         ' Same flow as DIASO, for type 'S' records. Its Cap1 and Total feed DAUS.
         Try
             With mTRABAJADOR
@@ -284,10 +284,10 @@ Partial Public Class CLS_VELNOTRO
                         If mCONCEPTOS.Item("DIASS").Capturado = True Then
                             mCONCEPTOS.Item("DIASS").Total = mCONCEPTOS.Item("DIASS").Cap1
                         Else
-                            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                            If gPARAMS02.PagoVigencia = "NO" Then
                                 Dim FECHAINI As Date
                                 Dim FECHAFIN As Date
-                                If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                                If gPARAMS02.TipoCorteAusentismo = "A" Then
                                     FECHAINI = .FechaCorteInicial
                                     FECHAFIN = .FechaCorteFinal
                                 Else
@@ -319,7 +319,7 @@ Partial Public Class CLS_VELNOTRO
     '============================================
     '= CONCEPTO DMAT = 1er Dia Captura Manual
     '============================================
-    Public Overridable Function c_DMAT_DiasMatrimonio(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DMAT_DiasMatrimonio(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         ' Marriage days are read from gdtAUSENTISMOSc rather than gdtFALTAS, with type 'K'.
         ' The window and the cap of 6 for payroll type "1" work as in DIASO. DMAT is not part
         ' of DAUS.
@@ -332,10 +332,10 @@ Partial Public Class CLS_VELNOTRO
                         If mCONCEPTOS.Item("DMAT").Capturado = True Then
                             mCONCEPTOS.Item("DMAT").Total = mCONCEPTOS.Item("DMAT").Cap1
                         Else
-                            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                            If gPARAMS02.PagoVigencia = "NO" Then
                                 Dim FECHAINI As Date
                                 Dim FECHAFIN As Date
-                                If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                                If gPARAMS02.TipoCorteAusentismo = "A" Then
                                     FECHAINI = .FechaCorteInicial
                                     FECHAFIN = .FechaCorteFinal
                                 Else
@@ -367,7 +367,7 @@ Partial Public Class CLS_VELNOTRO
     '============================================
     '= CONCEPTO DDEF = 1er Dia Captura Manual
     '============================================
-    Public Overridable Function c_DDEF_DiasDefunsion(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DDEF_DiasDefunsion(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         ' As DMAT, for type 'Z' records in gdtAUSENTISMOSc. Not part of DAUS.
         Try
             With mTRABAJADOR
@@ -378,10 +378,10 @@ Partial Public Class CLS_VELNOTRO
                         If mCONCEPTOS.Item("DDEF").Capturado = True Then
                             mCONCEPTOS.Item("DDEF").Total = mCONCEPTOS.Item("DDEF").Cap1
                         Else
-                            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                            If gPARAMS02.PagoVigencia = "NO" Then
                                 Dim FECHAINI As Date
                                 Dim FECHAFIN As Date
-                                If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                                If gPARAMS02.TipoCorteAusentismo = "A" Then
                                     FECHAINI = .FechaCorteInicial
                                     FECHAFIN = .FechaCorteFinal
                                 Else
@@ -413,7 +413,7 @@ Partial Public Class CLS_VELNOTRO
     '============================================
     '= CONCEPTO DAUS = 1er Dia Captura Manual
     '============================================
-    Public Overridable Function c_DAUS_DiasDeAusentismos(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DAUS_DiasDeAusentismos(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         ' DAUS has no manual capture. When PagoVigencia is "NO" it is always rebuilt from
         ' DIASF, DIASO, DIASP, DIASR and DIASS, so those formulas must already have run for
         ' this worker.
@@ -424,10 +424,10 @@ Partial Public Class CLS_VELNOTRO
                         Dim total As Integer = 0
                         ' With any other PagoVigencia value DAUS keeps its previous Cap1 and
                         ' Total.
-                        If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                        If gPARAMS02.PagoVigencia = "NO" Then
                             Dim FECHAINI As Date
                             Dim FECHAFIN As Date
-                            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                            If gPARAMS02.TipoCorteAusentismo = "A" Then
                                 FECHAINI = .FechaCorteInicial
                                 FECHAFIN = .FechaCorteFinal
                             Else
@@ -454,7 +454,7 @@ Partial Public Class CLS_VELNOTRO
     '============================================
     '= CONCEPTO DIASC = 1er Dia Captura Manual
     '============================================
-    Public Overridable Function c_DIASC_DiasPermisoConSueldo(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DIASC_DiasPermisoConSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         ' Paid leave counts type 'C' records in gdtAUSENTISMOSc, with no cap by payroll type.
         ' A captured value overrides the count. DIASC is not part of DAUS.
         Try
@@ -466,10 +466,10 @@ Partial Public Class CLS_VELNOTRO
                         If mCONCEPTOS.Item("DIASC").Capturado = True Then
                             mCONCEPTOS.Item("DIASC").Total = mCONCEPTOS.Item("DIASC").Cap1
                         Else
-                            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                            If gPARAMS02.PagoVigencia = "NO" Then
                                 Dim FECHAINI As Date
                                 Dim FECHAFIN As Date
-                                If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                                If gPARAMS02.TipoCorteAusentismo = "A" Then
                                     FECHAINI = .FechaCorteInicial
                                     FECHAFIN = .FechaCorteFinal
                                 Else
@@ -496,7 +496,7 @@ Partial Public Class CLS_VELNOTRO
     '============================================
     '= CONCEPTO DDESC = 1er Dia Captura Manual
     '============================================
-    Public Overridable Function c_DDESC_DiasDeDescanso(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function c_DDESC_DiasDeDescanso(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         ' Rest days count type 'D' records in gdtAUSENTISMOSc, uncapped, with the same capture
         ' override and window as the other absence concepts. DDESC is not part of DAUS.
         Try
@@ -508,10 +508,10 @@ Partial Public Class CLS_VELNOTRO
                         If mCONCEPTOS.Item("DDESC").Capturado = True Then
                             mCONCEPTOS.Item("DDESC").Total = mCONCEPTOS.Item("DDESC").Cap1
                         Else
-                            If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                            If gPARAMS02.PagoVigencia = "NO" Then
                                 Dim FECHAINI As Date
                                 Dim FECHAFIN As Date
-                                If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                                If gPARAMS02.TipoCorteAusentismo = "A" Then
                                     FECHAINI = .FechaCorteInicial
                                     FECHAFIN = .FechaCorteFinal
                                 Else

@@ -132,7 +132,7 @@ Partial Public Class CLS_WELDETEC : Implements FORMULAS.I_FORMULARIO
                 ' The exempt limit is 30 times the zone minimum wage, less what EX30 has already
                 ' exempted this year. For example, a minimum wage of 100 gives 3000; with 2500
                 ' already exempt, 500 remains.
-                Dim mLIMITE_EXENTO As Double = ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoZona * 30
+                Dim mLIMITE_EXENTO As Double = gPARAMS02.SalarioMinimoZona * 30
 
                 ' Both sides are compared as strings, so an annual exempt amount that prints the
                 ' same as the limit counts as fully used, even if the two doubles differ in their
@@ -306,16 +306,16 @@ Partial Public Class CLS_WELDETEC : Implements FORMULAS.I_FORMULARIO
                         ' calculated. For example, (1400+200+400)*0.10 = 200. If both parameters
                         ' are zero, Total keeps its prior value and is still added.
                         If mTRABAJADOR.TipoTrabajador.Trim = "SA" Or mTRABAJADOR.TipoTrabajador.Trim = "SB" Then
-                            If ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioPuntualidadSc <> 0 Then
-                                .Item("40").Total = ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioPuntualidadSc
-                            ElseIf ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioPuntualidadSp <> 0 Then
-                                .Item("40").Total = (.Item("01").Total + .Item("02P").Total + .Item("05").Total) * ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioPuntualidadSp
+                            If gPARAMS02.PremioPuntualidadSc <> 0 Then
+                                .Item("40").Total = gPARAMS02.PremioPuntualidadSc
+                            ElseIf gPARAMS02.PremioPuntualidadSp <> 0 Then
+                                .Item("40").Total = (.Item("01").Total + .Item("02P").Total + .Item("05").Total) * gPARAMS02.PremioPuntualidadSp
                             End If
                         Else
-                            If ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioPuntualidadCc <> 0 Then
-                                .Item("40").Total = ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioPuntualidadCc
-                            ElseIf ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioPuntualidadCp <> 0 Then
-                                .Item("40").Total = (.Item("01").Total + .Item("02P").Total + .Item("05").Total) * ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioPuntualidadCp
+                            If gPARAMS02.PremioPuntualidadCc <> 0 Then
+                                .Item("40").Total = gPARAMS02.PremioPuntualidadCc
+                            ElseIf gPARAMS02.PremioPuntualidadCp <> 0 Then
+                                .Item("40").Total = (.Item("01").Total + .Item("02P").Total + .Item("05").Total) * gPARAMS02.PremioPuntualidadCp
                             End If
                         End If
 
@@ -376,16 +376,16 @@ Partial Public Class CLS_WELDETEC : Implements FORMULAS.I_FORMULARIO
                         ' The same precedence as in p_40 applies, using the PremioAsistencia
                         ' parameters.
                         If mTRABAJADOR.TipoTrabajador.Trim = "SA" Or mTRABAJADOR.TipoTrabajador.Trim = "SB" Then
-                            If ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioAsistenciaSc <> 0 Then
-                                .Item("41").Total = ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioAsistenciaSc
-                            ElseIf ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioAsistenciaSp <> 0 Then
-                                .Item("41").Total = (.Item("01").Total + .Item("02P").Total + .Item("05").Total) * ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioAsistenciaSp
+                            If gPARAMS02.PremioAsistenciaSc <> 0 Then
+                                .Item("41").Total = gPARAMS02.PremioAsistenciaSc
+                            ElseIf gPARAMS02.PremioAsistenciaSp <> 0 Then
+                                .Item("41").Total = (.Item("01").Total + .Item("02P").Total + .Item("05").Total) * gPARAMS02.PremioAsistenciaSp
                             End If
                         Else
-                            If ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioAsistenciaCc <> 0 Then
-                                .Item("41").Total = ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioAsistenciaCc
-                            ElseIf ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioAsistenciaCp <> 0 Then
-                                .Item("41").Total = (.Item("01").Total + .Item("02P").Total + .Item("05").Total) * ESPIRIT.MOD_GLOBAL.gPARAMS02.PremioAsistenciaCp
+                            If gPARAMS02.PremioAsistenciaCc <> 0 Then
+                                .Item("41").Total = gPARAMS02.PremioAsistenciaCc
+                            ElseIf gPARAMS02.PremioAsistenciaCp <> 0 Then
+                                .Item("41").Total = (.Item("01").Total + .Item("02P").Total + .Item("05").Total) * gPARAMS02.PremioAsistenciaCp
                             End If
                         End If
 

@@ -5,7 +5,7 @@ Imports LORVAVEX.ESPIRIT.APLICACION
 Imports System.Windows.Forms
 
 Partial Public Class CLS_WELDETEC
-    Implements LORVAVEX.ESPIRIT.I_FORMULARIO
+    Implements I_FORMULARIO
 
 #Region " CALCULO DE CONCEPTOS "
 #Region " SECCION 65 "

@@ -168,7 +168,7 @@ Partial Public Class CLS_WELDETEC_CV : Implements I_FORMULARIO
     ''' When captured, Cap1 days win, then Cap2 as a fixed amount, else zero. mANUALES supplies the
     ''' year's EX30 total, so the exemption cap is shared across every payment in the year.
     ''' </summary>
-    Public Overridable Function p_30_AGUINALDO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CALCULO.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As LORVAVEX.ESPIRIT.CALCULO.CLS_COLLECTION_CONCEPTOS) As Object Implements LORVAVEX.ESPIRIT.CALCULO.I_FORMULARIO.p_30_AGUINALDO_
+    Public Overridable Function p_30_AGUINALDO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) As Object 'Implements LORVAVEX.ESPIRIT.CALCULO.I_FORMULARIO.p_30_AGUINALDO_
         Try
             If mCONCEPTOS.Item("30").Capturado Then
                 If mCONCEPTOS.Item("30").Cap1 <> 0.0# Then

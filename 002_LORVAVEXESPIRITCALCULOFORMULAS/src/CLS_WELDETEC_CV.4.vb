@@ -377,7 +377,7 @@ Partial Public Class CLS_WELDETEC_CV
                     If .Item("01").Total > 0 Then
                         ' Below this integrated-salary threshold no employee contribution is
                         ' taken. When 01 is not positive, 52 is left untouched.
-                        If mTRABAJADOR.SueldoIntegrado < (MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 1.0452) Then
+                        If mTRABAJADOR.SueldoIntegrado < (gPARAMS02.SalarioMinimoDf * 1.0452) Then
                             .Item("52").Total = 0
                             .Item("52A").Total = 0
                         Else

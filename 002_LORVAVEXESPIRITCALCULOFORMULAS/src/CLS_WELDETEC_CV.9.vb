@@ -332,8 +332,8 @@ Partial Public Class CLS_WELDETEC_CV : Implements I_FORMULARIO
     Public Sub ProcesarCalculoContingencia(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                         ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
-                        ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) _
-                        Implements I_FORMULARIO.ProcesarCalculoContingencia
+                        ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
+                        'Implements I_FORMULARIO.ProcesarCalculoContingencia
 
         Try
 
@@ -348,8 +348,8 @@ Partial Public Class CLS_WELDETEC_CV : Implements I_FORMULARIO
     Public Sub ProcesarCalculoEspecial2(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                             ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                             ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
-                            ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) _
-                            Implements I_FORMULARIO.ProcesarCalculoEspecial2
+                            ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
+                            'Implements I_FORMULARIO.ProcesarCalculoEspecial2
         Try
 
             If mTRABAJADOR.CalcularNomina = True Then

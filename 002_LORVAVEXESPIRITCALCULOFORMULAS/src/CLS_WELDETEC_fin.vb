@@ -5,7 +5,7 @@ Partial Public Class CLS_WELDETEC_fin
     Inherits CLS_WELDETEC
 
 
-    Public Overrides Function p_10_HORAS_EXTRAS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mCONCEPTOSHrs As Ns_CONCEPTOS.CLS_TIEMPoEXTRA_COLLECTION)
+    Public Overrides Function p_10_HORAS_EXTRAS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mCONCEPTOSHrs As CLS_TIEMPoEXTRA_COLLECTION)
         Try
             Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim TRABAJADOR As CLS_TRABAJADOR = mTRABAJADOR
@@ -1184,7 +1184,7 @@ Partial Public Class CLS_WELDETEC_fin
     '26-ENE-2016
     Protected Sub fnAplicaPercepciones(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
                                       ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
-                                      ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As Ns_CONCEPTOS.CLS_TIEMPoEXTRA_COLLECTION,
+                                      ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION,
                                       ByVal Operacion As String)
 
         ' Fills only type "P" concepts whose Total is still 0, so amounts set by the specific
@@ -1278,7 +1278,7 @@ Partial Public Class CLS_WELDETEC_fin
     ''' run goes on.
     ''' </summary>
     Public Sub ProcesarCalculoFiniquito(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
-                                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As Ns_CONCEPTOS.CLS_TIEMPoEXTRA_COLLECTION,
+                                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION,
                                          ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mFINIQUITO As CLS_FINIQUITO, ByVal LiqPrestamos As Boolean)
         Try
             With Me

@@ -155,7 +155,7 @@ Partial Public Class CLS_WELMEDEX
                                 BASE = mTRABAJADOR.ValorCredito
                                 BASE = ((BASE / 30) * TOPE)
                             ElseIf mTRABAJADOR.TipoCredito = 3 Then
-                                SALARIOMINIMO = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+                                SALARIOMINIMO = gPARAMS02.SalarioMinimoDf
                                 ' Minimum wage times credit value, prorated per day. Example: 100
                                 ' * 25 / 30 * 15 = 1250. BASE is the full-month amount scaled to
                                 ' TOPE days: 2500 / 30 * 30 = 2500.

@@ -34,7 +34,7 @@ Partial Public Class CLS_WELMEDEX
                 If mCONCEPTOS("30").Reglamento = 80 Then
                     ' Only 1, 2 and 3 are handled. Any other setting leaves withholding
                     ' uncalculated for regulation 80.
-                    Select Case MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                    Select Case gPARAMS02.ISPTProyectaPeriodo
                         Case 1
                             .d_51_ISPT_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                         Case 2

@@ -694,10 +694,10 @@ Private OPERACION As String
                 If Tot_VD <> 0 Then
                     '--- Dependiendo del tipo de trabajador (Confianza / Sindicalizado) se toma % de Vales de Desp.
                     If Mid(TRABAJADOR.TipoTrabajador.Trim, 1, 1) = "S" Then
-                        Porcentaje = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.ValesDespensaSp
+                        Porcentaje = gPARAMS02.ValesDespensaSp
                         CantidadVale = (TRABAJADOR.SueldoDiario * Faltas) * Porcentaje
                     Else
-                        Porcentaje = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.ValesDespensaCp
+                        Porcentaje = gPARAMS02.ValesDespensaCp
                         CantidadVale = (TRABAJADOR.SueldoDiario * Faltas) * Porcentaje
                     End If
                 End If
@@ -1003,7 +1003,7 @@ Private OPERACION As String
             If conceptos("DVIG").Cap1 <> 0 Or conceptos("DVIG").Capturado = True Then
                 conceptos("DVIG").Total = conceptos("DVIG").Cap1
             Else
-                If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoConfianza Then
+                If gPARAMS02.PagoConfianza Then
                     ' For non-SA workers with PagoConfianza in a month-end period of 15 days or
                     ' more, the days are capped at 15 minus vacation days. Example: 20 worked and
                     ' 3 vacation days gives 12. DVAC must already be computed.
@@ -1331,7 +1331,7 @@ Private OPERACION As String
 
                 ' Only the values 1, 2 and 3 run a tax routine. Any other value leaves 51 and 51A
                 ' as they were.
-                Select Case LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                Select Case gPARAMS02.ISPTProyectaPeriodo
                     Case 1
                         .d_51_ISPT_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                     Case 2

@@ -530,7 +530,7 @@ Partial Public Class CLS_WELNOMEX
                                 mCONCEPTOS.Item("59").Total = 0
                             End If
                         Else
-                            If mTRABAJADOR.SueldoDiario > MONTOmaximo AndAlso LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.DescuentoComedor Then
+                            If mTRABAJADOR.SueldoDiario > MONTOmaximo AndAlso gPARAMS02.DescuentoComedor Then
                                 asist = mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("DPEND").Total 'Asistencia Normal
                                 ' The charge is 20% of a DF minimum wage per attended day, so 15
                                 ' days at SMGdf 100 give 300.

@@ -22,7 +22,7 @@ Imports System.Math
 #End Region
 
 Partial Public Class CLS_WELNOMEX
-    Implements LORVAVEX.I_FORMULARIO
+    Implements I_FORMULARIO
 
 #Region "CALCULOS ESPECIALES CONCEPTOS"
 

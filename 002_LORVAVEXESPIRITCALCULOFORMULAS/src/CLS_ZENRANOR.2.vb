@@ -7,7 +7,7 @@ Partial Public Class CLS_ZENRANOR
     ''' Grocery vouchers are Cap1 days at twice the daily wage plus a fixed Cap2 amount, all
     ''' taxable. When the concept is not captured, the existing Total is kept.
     ''' </summary>
-    Public Function p_08_DescDespensa(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'p_08_DescDespensa
+    Public Function p_08_DescDespensa(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'p_08_DescDespensa
 
         With mCONCEPTOS
             Try
@@ -37,7 +37,7 @@ Partial Public Class CLS_ZENRANOR
     ''' worked rest days. Taxable parts go to PGR1 and exempt parts to EXEN. When the collection is
     ''' Nothing, nothing is reset or added.
     ''' </summary>
-    Public Overridable Function p_10_HORAS_EXTRAS_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mCONCEPTOSHrs As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION)
+    Public Overridable Function p_10_HORAS_EXTRAS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mCONCEPTOSHrs As CLS_TIEMPoEXTRA_COLLECTION)
 
         Dim p As Integer
 
@@ -54,11 +54,11 @@ Partial Public Class CLS_ZENRANOR
                     Dim IMSS As Double = 0
 
                     Dim mMYTECC As CLS_TIEMPoEXTRA_COLLECTION
-                    mMYTECC = New LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION
+                    mMYTECC = New CLS_TIEMPoEXTRA_COLLECTION
 
                     Dim mMyCCONCEPTOHRS As CLS_TIEMPoEXTRA
 
-                    For Each mTIEMPO As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA In CType(mCONCEPTOSHrs, System.Collections.ICollection)
+                    For Each mTIEMPO As CLS_TIEMPoEXTRA In CType(mCONCEPTOSHrs, System.Collections.ICollection)
 
                         ' Only consecutive entries with the same Semana are merged, so the input
                         ' must be ordered by week. A week split by another week forms two groups.
@@ -92,7 +92,7 @@ Partial Public Class CLS_ZENRANOR
                         p = mTIEMPO.Semana
                     Next
 
-                    For Each mTIEMPO As LORVAVEX.ESPIRIT.CLS_TIEMPoEXTRA In CType(mMYTECC, System.Collections.ICollection)
+                    For Each mTIEMPO As CLS_TIEMPoEXTRA In CType(mMYTECC, System.Collections.ICollection)
                         Dim NoExtras As Double
                         NoExtras = 1
                         ' The first 9 extra hours of each week are paid double and the rest
@@ -203,7 +203,7 @@ Partial Public Class CLS_ZENRANOR
     ''' Triple hours are fully taxable: (0) and (2) hold the pay and (1) stays 0. Example: daily
     ''' wage 400 and 3 hours give 50 × 3 × 3 = 450.
     ''' </summary>
-    Private Function SUB_HORAS_EXTRAS_TRIPLES_01_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Private Function SUB_HORAS_EXTRAS_TRIPLES_01_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                  ByVal Horas As Double) As Double()
 
 
@@ -235,7 +235,7 @@ Partial Public Class CLS_ZENRANOR
     ''' total after this call. All stay 0 when Horas is 0 or less. On an exception the message is
     ''' shown and Nothing is returned.
     ''' </summary>
-    Private Function SUB_HORAS_EXTRAS_DOBLES_P_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Private Function SUB_HORAS_EXTRAS_DOBLES_P_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                                ByVal Horas As Double, _
                                                ByVal MontoAnterior As Double, _
@@ -305,7 +305,7 @@ Partial Public Class CLS_ZENRANOR
     ''' Same split and cap as for double hours, but Dias counts days at twice the full daily wage
     ''' rather than hours.
     ''' </summary>
-    Private Function SUB_DESCANSO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Private Function SUB_DESCANSO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                    ByVal Dias As Double, _
                                    ByVal MontoAnterior As Double, _
@@ -359,7 +359,7 @@ Partial Public Class CLS_ZENRANOR
     ''' <summary>
     ''' Same split as for rest days, with the cap based on the days worked rounded up.
     ''' </summary>
-    Private Function SUB_FESTIVO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Private Function SUB_FESTIVO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                   ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                   ByVal Dias As Double, _
                                   ByVal MontoAnterior As Double, _
@@ -422,7 +422,7 @@ Partial Public Class CLS_ZENRANOR
     ''' <summary>
     ''' Cap1 is taken as an amount, not hours, and is all taxable.
     ''' </summary>
-    Public Function p_10A_HorasDobles(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
+    Public Function p_10A_HorasDobles(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         With mCONCEPTOS
             Try
                 '--------------------
@@ -448,7 +448,7 @@ Partial Public Class CLS_ZENRANOR
     ''' <summary>
     ''' Cap1 is days at the daily wage and Cap2 a fixed amount, all taxable.
     ''' </summary>
-    Public Function p_12_ANTICIPO_SUELDO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function p_12_ANTICIPO_SUELDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         With mCONCEPTOS
             Try
@@ -471,7 +471,7 @@ Partial Public Class CLS_ZENRANOR
     ''' <summary>
     ''' Same rule as the salary advance: Cap1 days at the daily wage plus Cap2, all taxable.
     ''' </summary>
-    Public Function p_13_GRATIFICACIONES_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function p_13_GRATIFICACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         With mCONCEPTOS
             Try
@@ -493,7 +493,7 @@ Partial Public Class CLS_ZENRANOR
     ''' Cap1 is the taxable amount, added to PGR1, and Cap2 the exempt amount, added to EXEN. Total
     ''' is their sum.
     ''' </summary>
-    Public Function p_14_RETROACTIVO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function p_14_RETROACTIVO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         With mCONCEPTOS
             Try
                 '--------------------
@@ -518,7 +518,7 @@ Partial Public Class CLS_ZENRANOR
     ''' Double shifts pay twice the daily wage per Cap1 day, plus Cap2, all taxable. Both branches
     ''' give Cap1 × 2 × wage, which is 0 when Cap1 is 0.
     ''' </summary>
-    Public Function p_15_TURNOS_DOBLES_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function p_15_TURNOS_DOBLES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         With mCONCEPTOS
             Try
@@ -547,7 +547,7 @@ Partial Public Class CLS_ZENRANOR
     ''' <summary>
     ''' Same rule as the salary advance: Cap1 days at the daily wage plus Cap2, all taxable.
     ''' </summary>
-    Public Function p_16_COMPENSACIONES_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function p_16_COMPENSACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         With mCONCEPTOS
             Try
@@ -572,7 +572,7 @@ Partial Public Class CLS_ZENRANOR
     ''' <summary>
     ''' Cap1 is taken as the amount on every run, all taxable.
     ''' </summary>
-    Public Function p_16A_EVENTOS_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function p_16A_EVENTOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         With mCONCEPTOS
             Try
                 '--------------------
@@ -591,7 +591,7 @@ Partial Public Class CLS_ZENRANOR
     ''' <summary>
     ''' Cap1 is taken as the amount on every run, all taxable.
     ''' </summary>
-    Public Function p_16B_PMOMES_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+    Public Function p_16B_PMOMES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         With mCONCEPTOS
             Try
                 '--------------------
@@ -614,7 +614,7 @@ Partial Public Class CLS_ZENRANOR
     ''' Total is always recomputed from Cap1 days at twice the daily wage plus Cap2. The full amount
     ''' goes to PGR1, and the exempt part is set separately.
     ''' </summary>
-    Public Function p_17_FESTIVOTRABAJADO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_17_FESTIVOTRABAJADO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                            ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
@@ -658,7 +658,7 @@ Partial Public Class CLS_ZENRANOR
     ''' <summary>
     ''' Same rule as worked holidays, applied to concept 18 and EX18.
     ''' </summary>
-    Public Function p_18_DESCANSOTRABAJADO_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.CLS_TRABAJADORc, _
+    Public Function p_18_DESCANSOTRABAJADO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                             ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, _
                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 

@@ -7,7 +7,7 @@ Imports LORVAVEX.ESPIRIT.FORMULAS
 Imports System.Windows.Forms
 
 Partial Public Class CLS_ZENRANOR
-    Implements LORVAVEX.ESPIRIT.I_FORMULARIO
+    Implements I_FORMULARIO
 
 #Region "51_ISPT_SUByS"
 
@@ -292,7 +292,7 @@ Partial Public Class CLS_ZENRANOR
             Dim TablaImp114 As CLS_TABLAS_IMPUESTOS
             Dim TablaImp115 As CLS_TABLAS_IMPUESTOS
 
-            dTotalDias = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.DiasProyecta
+            dTotalDias = gPARAMS02.DiasProyecta
             dTotalDias = 30.4166
 
             dbRazon = mCONCEP("DNOM").Total + mCONCEP("DPEND").Total
@@ -343,7 +343,7 @@ Partial Public Class CLS_ZENRANOR
 
             ' The gross subsidy uses both the ISPT excess rate and the table 114 rate.
             ' FactorSubcidio decides the share booked to SUBS.
-            dbSubsidio = (((dbResultAX - dbLimInfSS) * dbPorcExcedenteISPT * dbPorcExcedenteSS) + dbCuotasFijasSS) * LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.FactorSubcidio
+            dbSubsidio = (((dbResultAX - dbLimInfSS) * dbPorcExcedenteISPT * dbPorcExcedenteSS) + dbCuotasFijasSS) * gPARAMS02.FactorSubcidio
             mCONCEP("SUBS").Total = (dbSubsidio / dTotalDias) * dbRazon
 
             ' SUBN is the gross subsidy minus the factored part, so SUBS + SUBN equals the

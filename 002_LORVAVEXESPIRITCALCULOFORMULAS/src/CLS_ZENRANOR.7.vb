@@ -3,7 +3,7 @@ Imports LORVAVEX.ESPIRIT.MOD_TABLAS
 Imports System.Windows.Forms
 
 Partial Public Class CLS_ZENRANOR
-    Implements LORVAVEX.ESPIRIT.I_FORMULARIO
+    Implements I_FORMULARIO
 
     ''' <summary>
     ''' Each method writes its result into the concept's Total in the passed collection and returns

@@ -11,7 +11,7 @@ Partial Public Class CLS_ZENRANOR
     ''' through concept totals. Any exception is shown in a message box and swallowed, and the
     ''' run continues with whatever totals were already written.
     ''' </summary>
-    Public Function c_PROPV_PROVISION_PRIMA_VACACIONES_(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc _
+    Public Function c_PROPV_PROVISION_PRIMA_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc _
                                                 , ByVal mPERIODO As ESPIRIT.CLS_PERIODO _
                                                 , ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS _
                                                 ) As Object
@@ -50,7 +50,7 @@ Partial Public Class CLS_ZENRANOR
         End Try
     End Function
 
-    Public Function c_SAR_PROVISION_SAR_(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc _
+    Public Function c_SAR_PROVISION_SAR_(ByVal mTRABAJADOR As CLS_TRABAJADORc _
                                                 , ByVal mPERIODO As ESPIRIT.CLS_PERIODO _
                                                 , ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS _
                                                 ) As Object
@@ -76,7 +76,7 @@ Partial Public Class CLS_ZENRANOR
         End Try
     End Function
 
-    Public Function c_AYDE_Deportes_(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc _
+    Public Function c_AYDE_Deportes_(ByVal mTRABAJADOR As CLS_TRABAJADORc _
                                         , ByVal mPERIODO As ESPIRIT.CLS_PERIODO _
                                         , ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS _
                                         ) As Object
@@ -103,7 +103,7 @@ Partial Public Class CLS_ZENRANOR
         End Try
     End Function
 
-    Public Function c_PERC_PERCEPCIONES_(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc _
+    Public Function c_PERC_PERCEPCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc _
                                             , ByVal mPERIODO As ESPIRIT.CLS_PERIODO _
                                             , ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS _
                                             ) As Object
@@ -122,7 +122,7 @@ Partial Public Class CLS_ZENRANOR
         End Try
     End Function
 
-    Public Function c_DEDU_DEDUCCIONES_(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc _
+    Public Function c_DEDU_DEDUCCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc _
                                                 , ByVal mPERIODO As ESPIRIT.CLS_PERIODO _
                                                 , ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS _
                                                 ) As Object
@@ -140,7 +140,7 @@ Partial Public Class CLS_ZENRANOR
         End Try
     End Function
 
-    Public Function c_CHEQ_NOMINA_ELECTRONICA_(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc _
+    Public Function c_CHEQ_NOMINA_ELECTRONICA_(ByVal mTRABAJADOR As CLS_TRABAJADORc _
                                                , ByVal mPERIODO As ESPIRIT.CLS_PERIODO _
                                                , ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS _
                                                ) As Object
@@ -168,7 +168,7 @@ Partial Public Class CLS_ZENRANOR
         End Try
     End Function
 
-    Public Function c_CHEQ_NOMINA_ELECTRONICA2_(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc _
+    Public Function c_CHEQ_NOMINA_ELECTRONICA2_(ByVal mTRABAJADOR As CLS_TRABAJADORc _
                                                , ByVal mPERIODO As ESPIRIT.CLS_PERIODO _
                                                , ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS _
                                                ) As Object
@@ -219,7 +219,7 @@ Partial Public Class CLS_ZENRANOR
         End Try
     End Function
 
-    Public Function c_CHEQ1_MONEDA_EXTRANJERA_(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc _
+    Public Function c_CHEQ1_MONEDA_EXTRANJERA_(ByVal mTRABAJADOR As CLS_TRABAJADORc _
                                                   , ByVal mPERIODO As ESPIRIT.CLS_PERIODO _
                                                   , ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS _
                                                   ) As Object
@@ -238,7 +238,7 @@ Partial Public Class CLS_ZENRANOR
         End Try
     End Function
 
-    Public Function c_TOTA_NOMINA_EN_EFECTIVO_(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc _
+    Public Function c_TOTA_NOMINA_EN_EFECTIVO_(ByVal mTRABAJADOR As CLS_TRABAJADORc _
                                                   , ByVal mPERIODO As ESPIRIT.CLS_PERIODO _
                                                   , ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS _
                                                   ) As Object
@@ -255,7 +255,7 @@ Partial Public Class CLS_ZENRANOR
         End Try
     End Function
 
-    Public Function c_EXEN_EXENTOS_NOMINA_(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc _
+    Public Function c_EXEN_EXENTOS_NOMINA_(ByVal mTRABAJADOR As CLS_TRABAJADORc _
                                                   , ByVal mPERIODO As ESPIRIT.CLS_PERIODO _
                                                   , ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS _
                                                   ) As Object
@@ -277,7 +277,7 @@ Partial Public Class CLS_ZENRANOR
         End Try
     End Function
 
-    Public Function c_EXEN_DEDUCIBLE_(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc _
+    Public Function c_EXEN_DEDUCIBLE_(ByVal mTRABAJADOR As CLS_TRABAJADORc _
                                                    , ByVal mPERIODO As ESPIRIT.CLS_PERIODO _
                                                    , ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS _
                                                    ) As Object
@@ -302,7 +302,7 @@ Partial Public Class CLS_ZENRANOR
         End Try
     End Function
 
-    Public Function c_PGR1_PERCEPCION_GRAVADA_(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc _
+    Public Function c_PGR1_PERCEPCION_GRAVADA_(ByVal mTRABAJADOR As CLS_TRABAJADORc _
                                                   , ByVal mPERIODO As ESPIRIT.CLS_PERIODO _
                                                   , ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS _
                                                   ) As Object
@@ -321,11 +321,11 @@ Partial Public Class CLS_ZENRANOR
             For Each cnc In mCONCEPTOS
 
                 Select Case cnc.Reglamento
-                    Case ESPIRIT.MOD_TABLAS.REGLAMENTO_CONCEPTO.ALFA_I
+                    Case MOD_TABLAS.REGLAMENTO_CONCEPTO.ALFA_I
                         nI += cnc.Gravado
-                    Case ESPIRIT.MOD_TABLAS.REGLAMENTO_CONCEPTO.ALFA_V
+                    Case MOD_TABLAS.REGLAMENTO_CONCEPTO.ALFA_V
                         nV += cnc.Gravado
-                    Case ESPIRIT.MOD_TABLAS.REGLAMENTO_CONCEPTO.ALFA_S
+                    Case MOD_TABLAS.REGLAMENTO_CONCEPTO.ALFA_S
                         nS += cnc.Gravado
                 End Select
 
@@ -341,7 +341,7 @@ Partial Public Class CLS_ZENRANOR
     End Function
 
 
-    Public Function c_DOS_POR_CIENTO_SN_(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc _
+    Public Function c_DOS_POR_CIENTO_SN_(ByVal mTRABAJADOR As CLS_TRABAJADORc _
                                                  , ByVal mPERIODO As ESPIRIT.CLS_PERIODO _
                                                  , ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS _
                                                  ) As Object
@@ -379,7 +379,7 @@ Partial Public Class CLS_ZENRANOR
         End Try
     End Function
 
-    Public Function c_NO_CALCULADO_INCAPACITADO(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc _
+    Public Function c_NO_CALCULADO_INCAPACITADO(ByVal mTRABAJADOR As CLS_TRABAJADORc _
                                                 , ByVal mPERIODO As ESPIRIT.CLS_PERIODO _
                                                 , ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS _
                                                 ) As Object
@@ -402,7 +402,7 @@ Partial Public Class CLS_ZENRANOR
         End Try
     End Function
 
-    Public Function c_01A_DIVISAS_EXTRANJERAS_(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc _
+    Public Function c_01A_DIVISAS_EXTRANJERAS_(ByVal mTRABAJADOR As CLS_TRABAJADORc _
                                                 , ByVal mPERIODO As ESPIRIT.CLS_PERIODO _
                                                 , ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS _
                                                 ) As Object
@@ -472,7 +472,7 @@ Partial Public Class CLS_ZENRANOR
         End Try
     End Function
 
-    Public Function c_IETU(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc _
+    Public Function c_IETU(ByVal mTRABAJADOR As CLS_TRABAJADORc _
                                                  , ByVal mPERIODO As ESPIRIT.CLS_PERIODO _
                                                  , ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS _
                                                  ) As Object
@@ -499,13 +499,13 @@ Partial Public Class CLS_ZENRANOR
         Try
 
             Select Case mCONCEPTO.Reglamento
-                Case ESPIRIT.MOD_TABLAS.REGLAMENTO_CONCEPTO.ALFA_I
+                Case MOD_TABLAS.REGLAMENTO_CONCEPTO.ALFA_I
                     mCONCEPTOS.Item("PGR1").Total += (mCONCEPTO.Total - mCONCEPTO.Exento)
 
-                Case ESPIRIT.MOD_TABLAS.REGLAMENTO_CONCEPTO.ALFA_V
+                Case MOD_TABLAS.REGLAMENTO_CONCEPTO.ALFA_V
                     mCONCEPTOS.Item("PGR2").Total += (mCONCEPTO.Total - mCONCEPTO.Exento)
 
-                Case ESPIRIT.MOD_TABLAS.REGLAMENTO_CONCEPTO.ALFA_S
+                Case MOD_TABLAS.REGLAMENTO_CONCEPTO.ALFA_S
                     mCONCEPTOS.Item("PGR3").Total += (mCONCEPTO.Total - mCONCEPTO.Exento)
             End Select
 
@@ -514,12 +514,12 @@ Partial Public Class CLS_ZENRANOR
         End Try
     End Sub
 
-    Protected Sub fnAplicaSaldoSyDeducciones(ByVal mTRABAJADOR As ESPIRIT.CLS_TRABAJADORc _
+    Protected Sub fnAplicaSaldoSyDeducciones(ByVal mTRABAJADOR As CLS_TRABAJADORc _
                                                      , ByVal mPERIODO As ESPIRIT.CLS_PERIODO _
                                                      , ByVal mCONCEPTOS As ESPIRIT.CLS_COLLECTION_CONCEPTOS _
                                                      , ByVal mANUALES As ESPIRIT.CLS_COLLECTION_CONCEPTOS _
-                                                     , ByVal mSALDOS As ESPIRIT.CLS_SALDOS_COLLECTION _
-                                                     , ByVal mTIEMPoEXTRA As ESPIRIT.CLS_TIEMPoEXTRA_COLLECTION _
+                                                     , ByVal mSALDOS As CLS_SALDOS_COLLECTION _
+                                                     , ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION _
                                                      , ByVal AplicaSaldos As Boolean _
                                                      , ByVal Operacion As String _
                                                      )

@@ -590,10 +590,10 @@ Partial Public Class CLS_ZENRANOR_fin
                     ' Worker types starting with "S" use the ValesDespensaSp factor, and all
                     ' others use ValesDespensaCp. Example: 300 * 30 days * 0.1 = 900.
                     If Mid(TRABAJADOR.TipoTrabajador.Trim, 1, 1) = "S" Then
-                        FACTOR = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.ValesDespensaSp
+                        FACTOR = gPARAMS02.ValesDespensaSp
                         total = TRABAJADOR.SueldoDiario * DIASTRAB * FACTOR
                     Else
-                        FACTOR = LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.ValesDespensaCp
+                        FACTOR = gPARAMS02.ValesDespensaCp
                         total = TRABAJADOR.SueldoDiario * DIASTRAB * FACTOR
                     End If
                 End If
@@ -821,7 +821,7 @@ Partial Public Class CLS_ZENRANOR_fin
             If CONCEPTOS("DVIG").Cap1 <> 0 Or CONCEPTOS("DVIG").Capturado Then
                 CONCEPTOS("DVIG").Total = CONCEPTOS("DVIG").Cap1
             Else
-                If LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.PagoConfianza Then
+                If gPARAMS02.PagoConfianza Then
                     ' With PagoConfianza on, workers other than type SA are capped at 15 days in a
                     ' month-end period of at least 15 days. Vacation days are then subtracted, so
                     ' DVAC must be computed first.
@@ -1062,7 +1062,7 @@ Partial Public Class CLS_ZENRANOR_fin
                 fnAplicaSaldoSyDeducciones(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS, LiqPrestamos, "F")
                 ' Only values 1, 2 and 3 run an ISR routine. Any other setting leaves 51 and 51A
                 ' as they were.
-                Select Case LORVAVEX.ESPIRIT.MOD_GLOBAL.gPARAMS02.ISPTProyectaPeriodo
+                Select Case gPARAMS02.ISPTProyectaPeriodo
                     Case 1
                         .d_51_ISPT_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES)
                     Case 2

@@ -39,7 +39,7 @@ Partial Public Class CLS_ZENROZO : Implements I_FORMULARIO
             Dim SU_COTI As Double
             Dim SU_COTI_25 As Double
             Dim SU_COTI_3 As Double
-            SU_COTI = MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+            SU_COTI = gPARAMS02.SalarioMinimoDf
             ' The thresholds are multiples of SalarioMinimoDf. With 100 they are 2500 (25x)
             ' and 300 (3x).
             SU_COTI_25 = SU_COTI * 25
@@ -176,7 +176,7 @@ Partial Public Class CLS_ZENROZO : Implements I_FORMULARIO
             ' month, a category starting with "Q", a month-end period, a worker type starting
             ' with "C" and the PagoConfianza parameter. And evaluates every operand, so
             ' TipoTrabajador must not be Nothing even when an earlier test is false.
-            If DM = 31 And Mid(gPERIODO.Categoria, 1, 1) = "Q" And gPERIODO.IsMesFin = True And Mid(gTRABAJADOR.TipoTrabajador.Trim(), 1, 1) = "C" And MOD_GLOBAL.gPARAMS02.PagoConfianza = True Then
+            If DM = 31 And Mid(gPERIODO.Categoria, 1, 1) = "Q" And gPERIODO.IsMesFin = True And Mid(gTRABAJADOR.TipoTrabajador.Trim(), 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then
                 C_CONFIANZA = 1
             End If
 
@@ -207,7 +207,7 @@ Partial Public Class CLS_ZENROZO : Implements I_FORMULARIO
             CalSue = IIf(Mid(gPERIODO.Categoria, 1, 1) = "S", 1, 0)
             DM = DateTime.DaysInMonth(Year(gPERIODO.FechaInicial), Month(gPERIODO.FechaInicial))
             C_CONFIANZA = 0
-            If DM = 31 And Mid(gPERIODO.Categoria, 1, 1) = "Q" And gPERIODO.IsMesFin = True And Mid(gTRABAJADOR.TipoTrabajador.Trim(), 1, 1) = "C" And MOD_GLOBAL.gPARAMS02.PagoConfianza = True Then
+            If DM = 31 And Mid(gPERIODO.Categoria, 1, 1) = "Q" And gPERIODO.IsMesFin = True And Mid(gTRABAJADOR.TipoTrabajador.Trim(), 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then
                 C_CONFIANZA = 1
             End If
 
@@ -254,7 +254,7 @@ Partial Public Class CLS_ZENROZO : Implements I_FORMULARIO
             DM = DateTime.DaysInMonth(Year(gPERIODO.FechaInicial), Month(gPERIODO.FechaInicial))
             C_CONFIANZA = 0
 
-            If DM = 31 And Mid(gPERIODO.Categoria, 1, 1) = "Q" And gPERIODO.IsMesFin = True And Mid(gTRABAJADOR.TipoTrabajador.Trim(), 1, 1) = "C" And MOD_GLOBAL.gPARAMS02.PagoConfianza = True Then
+            If DM = 31 And Mid(gPERIODO.Categoria, 1, 1) = "Q" And gPERIODO.IsMesFin = True And Mid(gTRABAJADOR.TipoTrabajador.Trim(), 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then
                 C_CONFIANZA = 1
             End If
 
@@ -292,7 +292,7 @@ Partial Public Class CLS_ZENROZO : Implements I_FORMULARIO
 
             C_CONFIANZA = 0
 
-            If DM = 31 And Mid(gPERIODO.Categoria, 1, 1) = "Q" And gPERIODO.IsMesFin = True And Mid(gTRABAJADOR.TipoTrabajador.Trim(), 1, 1) = "C" And MOD_GLOBAL.gPARAMS02.PagoConfianza = True Then
+            If DM = 31 And Mid(gPERIODO.Categoria, 1, 1) = "Q" And gPERIODO.IsMesFin = True And Mid(gTRABAJADOR.TipoTrabajador.Trim(), 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then
                 C_CONFIANZA = 1
             End If
 
@@ -361,17 +361,17 @@ Partial Public Class CLS_ZENROZO : Implements I_FORMULARIO
                 ' InStr returns a position. Combined with And and True = -1, any nonzero
                 ' position counts as a match. Conceptos2pSn must list each key followed by a
                 ' comma, including the last one.
-                If InStr(MOD_GLOBAL.gPARAMS02.Conceptos2pSn, lsCALC) And mCONCEPTO.TipoConcepto.Trim() = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
+                If InStr(gPARAMS02.Conceptos2pSn, lsCALC) And mCONCEPTO.TipoConcepto.Trim() = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
                     ' _2PorcientoSobreNomina is used as a fraction, not a percent. Example:
                     ' 0.02 on 1000 adds 20.
-                    mCONCEPTOS.Item("2%SN").Total += mCONCEPTO.Total * MOD_GLOBAL.gPARAMS02._2PorcientoSobreNomina
+                    mCONCEPTOS.Item("2%SN").Total += mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
                     mCONCEPTOS.Item("B2%N").Total += mCONCEPTO.Total
                 End If
 
 
                 ' The IETU base matches the key anywhere in ConceptosIETU without a trailing
                 ' comma. It applies no type, Totaliza or zero filter.
-                If InStr(MOD_GLOBAL.gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) <> 0 Then
+                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) <> 0 Then
                     mCONCEPTOS.Item("BIETU").Total += mCONCEPTO.Total
                 End If
 

@@ -13,7 +13,7 @@ Imports LORVAVEX.ESPIRIT.MOD_CALCULOS
 #End Region
 
 Partial Public Class CLS_CRYSTAL_BELVOTRA
-    Implements LORVAVEX.ESPIRIT.CALCULO.I_FORMULARIO
+    Implements I_FORMULARIO
 
 
 #Region "Procedimientos"

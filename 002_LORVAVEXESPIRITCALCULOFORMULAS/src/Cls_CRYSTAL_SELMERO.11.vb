@@ -7,7 +7,7 @@ Imports LORVAVEX.ESPIRIT.MOD_TABLAS
 Imports LORVAVEX.ESPIRIT.MOD_FUNCIONES
 
 Partial Public Class CLS_CRYSTAL_SELMERO
-    Implements LORVAVEX.ESPIRIT.I_FORMULARIO
+    Implements I_FORMULARIO
     ''' <summary>
     ''' Counts type "D" absence rows in the period. A captured value takes precedence. When
     ''' PagoVigencia is not "NO", Total is left as it was.

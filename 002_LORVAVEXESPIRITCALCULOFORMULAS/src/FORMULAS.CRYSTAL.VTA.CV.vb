@@ -329,10 +329,10 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
                         Else
                             Dim mFechaInicial As Date
                             Dim mFechaFinal As Date
-                            If MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                            If gPARAMS02.PagoVigencia = "NO" Then
                                 ' "A" selects the period's cutoff dates, and anything else selects
                                 ' its pay dates.
-                                If MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                                If gPARAMS02.TipoCorteAusentismo = "A" Then
                                     mFechaInicial = .FechaCorteInicial
                                     mFechaFinal = .FechaCorteFinal
                                 Else
@@ -384,7 +384,7 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
                         Else
                             Dim mFechaInicial As Date
                             Dim mFechaFinal As Date
-                            If MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                            If gPARAMS02.TipoCorteAusentismo = "A" Then
                                 mFechaInicial = .FechaCorteInicial
                                 mFechaFinal = .FechaCorteFinal
                             Else
@@ -423,11 +423,11 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
                         If mCONCEPTOS.Item("DINCAP").Capturado = True Then
                             mCONCEPTOS.Item("DINCAP").Total = mCONCEPTOS.Item("DINCAP").Cap1
                         Else
-                            If MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                            If gPARAMS02.PagoVigencia = "NO" Then
 
                                 Dim mFechaInicial As Date
                                 Dim mFechaFinal As Date
-                                If MOD_GLOBAL.gPARAMS02.TipoCorteIncapacidades = "A" Then
+                                If gPARAMS02.TipoCorteIncapacidades = "A" Then
                                     mFechaInicial = .FechaCorteInicial
                                     mFechaFinal = .FechaCorteFinal
                                 Else
@@ -449,7 +449,7 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
                                 ' cap below needs all three conditions. A first letter cannot be
                                 ' both S and Q, so at most one cap applies.
                                 If Mid(.Categoria, 1, 1) = "S" And mDINCAP > 6 Then mDINCAP = 6
-                                If Mid(.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor = "C" And MOD_GLOBAL.gPARAMS02.PagoConfianza Then
+                                If Mid(.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
                                     If mDINCAP > 15 Then mDINCAP = 15 'no paga mas de 15 días
                                 End If
 
@@ -476,11 +476,11 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
                         If mCONCEPTOS.Item("DIASM").Capturado = True Then
                             mCONCEPTOS.Item("DIASM").Total = mCONCEPTOS.Item("DIASM").Cap1
                         Else
-                            If MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                            If gPARAMS02.PagoVigencia = "NO" Then
 
                                 Dim mFechaInicial As Date
                                 Dim mFechaFinal As Date
-                                If MOD_GLOBAL.gPARAMS02.TipoCorteIncapacidades = "A" Then
+                                If gPARAMS02.TipoCorteIncapacidades = "A" Then
                                     mFechaInicial = .FechaCorteInicial
                                     mFechaFinal = .FechaCorteFinal
                                 Else
@@ -501,7 +501,7 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
 
                                 If Mid(.Categoria, 1, 1) = "S" And mDIASM > 6 Then mDIASM = 6
 
-                                If Mid(.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor = "C" And MOD_GLOBAL.gPARAMS02.PagoConfianza Then
+                                If Mid(.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
                                     If mDIASM > 15 Then mDIASM = 15 'no paga mas de 15 días
                                 End If
 

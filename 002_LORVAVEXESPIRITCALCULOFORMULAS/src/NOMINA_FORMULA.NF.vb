@@ -15,7 +15,7 @@ Partial Public Class CLS_PM_NF
 
          'Salarios minimo para aportaciones
          Dim xAPORTACIONES As Double
-         xAPORTACIONES = CDbl(IIf(xCONCEPTOS.Item("PIMSP").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf))
+         xAPORTACIONES = CDbl(IIf(xCONCEPTOS.Item("PIMSP").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf))
 
          'Sueldo minimo para proporcionar vivienda
          Dim xSUELDO_MINIMO_VIVIENDA As Double
@@ -362,7 +362,7 @@ Partial Public Class CLS_PM_NF
             Dim xEXENTO As Double
             ' Cap is 15 monthly UMA, with a month taken as 30.4 days, split per pay sequence. UMA
             ' 100 gives 45600, and 2 sequences give 22800.
-            xEXENTO = ((MOD_GLOBAL.gPARAMS02.UMA_Diario * 30.4) * 15)
+            xEXENTO = ((gPARAMS02.UMA_Diario * 30.4) * 15)
 
             xEXENTO = xEXENTO / xPERIODO.SecuenciasMes
 

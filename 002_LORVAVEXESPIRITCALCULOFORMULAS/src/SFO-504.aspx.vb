@@ -10,9 +10,9 @@ Imports System.Data
 Imports System.Windows.Forms
 
 Partial Public Class CLS_CRYSTAL_SFO_504
-    Implements LORVAVEX.ESPIRIT.MINETRA.I_FORMULARIO
+    Implements I_FORMULARIO
 
-    Public Function p_45_ValesDespensa(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.MINETRA.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.MINETRA.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.MINETRA.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As LORVAVEX.ESPIRIT.MINETRA.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As LORVAVEX.ESPIRIT.MINETRA.CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.MINETRA.CLS_TIEMPoEXTRA_COLLECTION)
+    Public Function p_45_ValesDespensa(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Try
             With mPERIODO
                 With mTRABAJADOR
@@ -181,7 +181,7 @@ Partial Public Class CLS_CRYSTAL_SFO_504
             MessageBox.Show("p_45_VALES_DESPENSA_ (" & mTRABAJADOR.Clave.Trim() & "): " & ex.Message)
         End Try
     End Function
-    Public Function p_45A_ComplementoVales(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.MINETRA.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.MINETRA.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.MINETRA.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As LORVAVEX.ESPIRIT.MINETRA.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As LORVAVEX.ESPIRIT.MINETRA.CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.MINETRA.CLS_TIEMPoEXTRA_COLLECTION)
+    Public Function p_45A_ComplementoVales(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Try
             With mTRABAJADOR
                 With mANUALES
@@ -244,7 +244,7 @@ Partial Public Class CLS_CRYSTAL_SFO_504
             MessageBox.Show("p_45A_ComplementoVales : " & ex.Message)
         End Try
     End Function
-    Public Function p_46_SUBSIDIO_POR_INCAP_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.MINETRA.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.MINETRA.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.MINETRA.CLS_COLLECTION_CONCEPTOS)
+    Public Function p_46_SUBSIDIO_POR_INCAP_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -278,7 +278,7 @@ Partial Public Class CLS_CRYSTAL_SFO_504
         End Try
 
     End Function
-    Public Function p_50_AJUSTE_SUELDOS_NETOS_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.MINETRA.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.MINETRA.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.MINETRA.CLS_COLLECTION_CONCEPTOS)
+    Public Function p_50_AJUSTE_SUELDOS_NETOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
                 ' The first nonzero capture wins; with all three zero, Total keeps its earlier
@@ -301,7 +301,7 @@ Partial Public Class CLS_CRYSTAL_SFO_504
         End Try
 
     End Function
-    Public Function p_56B_RembolsoInfonavit(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.MINETRA.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.MINETRA.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.MINETRA.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As LORVAVEX.ESPIRIT.MINETRA.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As LORVAVEX.ESPIRIT.MINETRA.CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As LORVAVEX.ESPIRIT.MINETRA.CLS_TIEMPoEXTRA_COLLECTION)
+    Public Function p_56B_RembolsoInfonavit(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Try
             With mCONCEPTOS
                 ' Same capture rule and PGR1 accumulation as concept 50.
@@ -321,7 +321,7 @@ Partial Public Class CLS_CRYSTAL_SFO_504
         End Try
 
     End Function
-    Public Function p_890Z_AJUSTE_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.MINETRA.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.MINETRA.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.MINETRA.CLS_COLLECTION_CONCEPTOS)
+    Public Function p_890Z_AJUSTE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Try
             With mTRABAJADOR
@@ -337,7 +337,7 @@ Partial Public Class CLS_CRYSTAL_SFO_504
         End Try
 
     End Function
-    Public Function d_590Z_AJUSTE_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.MINETRA.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.MINETRA.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.MINETRA.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_590Z_AJUSTE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mTRABAJADOR
                 With mCONCEPTOS
@@ -352,16 +352,16 @@ Partial Public Class CLS_CRYSTAL_SFO_504
         End Try
 
     End Function
-    Public Function d_51x_REGLAMENTO_86_PTU_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.MINETRA.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.MINETRA.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.MINETRA.CLS_COLLECTION_CONCEPTOS)
+    Public Function d_51x_REGLAMENTO_86_PTU_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         '-------------------------------------------------------------------
         'La formula calcula concepto ficticio 51X con base en calculo de
         'promedio diario de periodo reglamento 86 (PROMEDIO DIARIO DEL PTU)
         '-------------------------------------------------------------------
-        Dim lImpuestosMonto1 As New LORVAVEX.ESPIRIT.MINETRA.CLS_IMPUESTOS
+        Dim lImpuestosMonto1 As New CLS_IMPUESTOS
         ' One object is reused for all three concepts; its ISPT is read straight after each
         ' calculation, before the next call overwrites it.
-        Dim lImpuestosPromDiario As New LORVAVEX.ESPIRIT.MINETRA.CLS_IMPUESTOS
-        Dim lImpuestosAumentos As New LORVAVEX.ESPIRIT.MINETRA.CLS_IMPUESTOS
+        Dim lImpuestosPromDiario As New CLS_IMPUESTOS
+        Dim lImpuestosAumentos As New CLS_IMPUESTOS
         Try
             With mCONCEPTOS
                 Dim lDias As Integer = Date.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
@@ -451,14 +451,14 @@ Partial Public Class CLS_CRYSTAL_SFO_504
         End Try
 
     End Function
-    Public Overridable Function d_51_ISPT_SegunTabla(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.MINETRA.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.MINETRA.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.MINETRA.CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function d_51_ISPT_SegunTabla(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             CalculaISRNominaSegunTabla(mTRABAJADOR, mPERIODO, mCONCEPTOS)
         Catch ex As Exception
             MessageBox.Show("d_51_ISPT_SegunTabla : " & ex.Message)
         End Try
     End Function
-    Public Overridable Function d_51_ISPT_(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.MINETRA.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.MINETRA.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.MINETRA.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As LORVAVEX.ESPIRIT.MINETRA.CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function d_51_ISPT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
         '-------------------------------------------------------------------
         'La formula calcula concepto fiscal 51 ISR debido ISPT
         '-------------------------------------------------------------------
@@ -521,9 +521,9 @@ Partial Public Class CLS_CRYSTAL_SFO_504
                                     baseimpuesto1 = .Item("PGR1").Total
                                 End If
 
-                                Dim impuestos113_1 As LORVAVEX.ESPIRIT.MINETRA.CLS_TABLAS_IMPUESTOS = LORVAVEX.ESPIRIT.MINETRA.CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(baseimpuesto1)
-                                Dim impuestos114_1 As LORVAVEX.ESPIRIT.MINETRA.CLS_TABLAS_IMPUESTOS = LORVAVEX.ESPIRIT.MINETRA.CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(baseimpuesto1)
-                                Dim impuestos115_1 As LORVAVEX.ESPIRIT.MINETRA.CLS_TABLAS_IMPUESTOS = LORVAVEX.ESPIRIT.MINETRA.CLS_TABLAS_IMPUESTOS.GetTablaImpuestos115(baseimpuesto1)
+                                Dim impuestos113_1 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(baseimpuesto1)
+                                Dim impuestos114_1 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(baseimpuesto1)
+                                Dim impuestos115_1 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos115(baseimpuesto1)
 
                                 LimiteInferior1 = impuestos113_1.LimiteInferior
                                 CuotaFija1 = impuestos113_1.CuotaFija
@@ -642,7 +642,7 @@ Partial Public Class CLS_CRYSTAL_SFO_504
     End Function
 
     'NUEVO ISPT PROYECTADO
-    Public Overridable Function d_51_ISPT_Proyecta(ByVal mTRABAJADOR As LORVAVEX.ESPIRIT.MINETRA.CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.MINETRA.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.MINETRA.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As LORVAVEX.ESPIRIT.MINETRA.CLS_COLLECTION_CONCEPTOS)
+    Public Overridable Function d_51_ISPT_Proyecta(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
         '-------------------------------------------------------------------
         'La formula calcula concepto fiscal 51 ISR debido ISPT
         '-------------------------------------------------------------------

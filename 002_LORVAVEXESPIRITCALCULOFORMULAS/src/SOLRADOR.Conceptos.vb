@@ -30,7 +30,7 @@ Partial Public Class CLS_SOLRADOR
                             .Item("19").Gravado = .Item("19").Total - .Item("19").Exento
                         End If
                     ElseIf .Item("19").Cap2 <> 0 Then
-                        .Item("19").Total = .Item("19").Cap2 * mTRABAJADOR.SueldoDiario * MOD_GLOBAL.gPARAMS02.PrimaDominical
+                        .Item("19").Total = .Item("19").Cap2 * mTRABAJADOR.SueldoDiario * gPARAMS02.PrimaDominical
 
                         mPrimaDomingo = GetSalarioMinimo_(mTRABAJADOR, mPERIODO)
                         If .Item("19").Total > mPrimaDomingo * .Item("19").Cap2 Then
@@ -47,14 +47,14 @@ Partial Public Class CLS_SOLRADOR
                         ' Only the Cap1 path applies exclusions. Keys are matched as ",key,", so
                         ' each list needs a comma at both ends, as in ",A,B,". Exiting here also
                         ' skips the EXEN update at the end.
-                        If InStr(MOD_GLOBAL.gPARAMS02.NoPagaPrimaDominicalTT, "," & mTRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then Exit Function
-                        If InStr(MOD_GLOBAL.gPARAMS02.NoPagaPrimaDominicalDepto, "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
-                        If InStr(MOD_GLOBAL.gPARAMS02.NoPagaPrimaDominicalPuesto, "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then Exit Function
+                        If InStr(gPARAMS02.NoPagaPrimaDominicalTT, "," & mTRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then Exit Function
+                        If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                        If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then Exit Function
 
                         ' On this path, a worker with Sunday as either rest day gets no premium.
                         If mTRABAJADOR.Descanso1.Trim = "DOMINGO" Or mTRABAJADOR.Descanso2.Trim = "DOMINGO" Then Exit Function
 
-                        .Item("19").Total = .Item("19").Cap1 * mTRABAJADOR.SueldoDiario * MOD_GLOBAL.gPARAMS02.PrimaDominical
+                        .Item("19").Total = .Item("19").Cap1 * mTRABAJADOR.SueldoDiario * gPARAMS02.PrimaDominical
 
                         mPrimaDomingo = GetSalarioMinimo_(mTRABAJADOR, mPERIODO)
                         If .Item("19").Total > mPrimaDomingo * .Item("19").Cap1 Then
@@ -157,13 +157,13 @@ Partial Public Class CLS_SOLRADOR
                     .Item("EX21").Total = .Item("21").Total
                 Else
                     'Comentarios: Aqui depende de la prima
-                    If MOD_GLOBAL.gPARAMS02.TipoPrimaVacacional = "P" Then
+                    If gPARAMS02.TipoPrimaVacacional = "P" Then
                         ' P, A and C choose the mode for an uncaptured premium. Any other value
                         ' leaves concept 21 unchanged.
                         Call p_21_PRIMA_VACACIONAL_PROPORCIONAL_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mCONCEPTOSANUALES)
-                    ElseIf MOD_GLOBAL.gPARAMS02.TipoPrimaVacacional = "A" Then
+                    ElseIf gPARAMS02.TipoPrimaVacacional = "A" Then
                         Call p_21_PRIMA_VACACIONAL_ANIVERSARIO_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mCONCEPTOSANUALES)
-                    ElseIf MOD_GLOBAL.gPARAMS02.TipoPrimaVacacional = "C" Then
+                    ElseIf gPARAMS02.TipoPrimaVacacional = "C" Then
                         Call p_21_PRIMA_VACACIONAL_CAPTURADA_(mTRABAJADOR, mPERIODO, mCONCEPTOS, mCONCEPTOSANUALES)
                     End If
                 End If
@@ -296,14 +296,14 @@ Partial Public Class CLS_SOLRADOR
                 ' the current culture. The comparisons below depend on day-first parsing.
                 mAniversarioActual = mFI_TRAB.Day.ToString + "/" + mFI_TRAB.Month.ToString + "/" + mPERIODO.Ejercicio.ToString.Trim
                 '---- inicializandovariables -------
-                If MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "PA" Then    '-----  pago anual es imposible que se pueda aplicar el anniversario --
+                If gPARAMS02.Frecuencia_PrimaVac.Trim = "PA" Then    '-----  pago anual es imposible que se pueda aplicar el anniversario --
                     ' For annual frequency the window is the period itself, and the premium always
                     ' qualifies when the anniversary falls inside it.
                     mInicioAnioVac = mPERIODO.FechaInicial
                     mFinalAnioVac = mPERIODO.FechaFinal
                     mProcede = True
 
-                ElseIf MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
+                ElseIf gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
                     ' Monthly frequencies use the whole accumulation month as the window, from day
                     ' 1 to Dias_Mes.
                     mInicioAnioVac = CDate("1" & "/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio)
@@ -312,8 +312,8 @@ Partial Public Class CLS_SOLRADOR
 
                     ' IM proceeds only in the month's first period and FM only in its last. Any
                     ' other frequency value leaves mProcede False, so nothing is computed.
-                    If mPERIODO.IsMesInicio = True And MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then mProcede = True
-                    If mPERIODO.IsMesFin = True And MOD_GLOBAL.gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then mProcede = True
+                    If mPERIODO.IsMesInicio = True And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then mProcede = True
+                    If mPERIODO.IsMesFin = True And gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then mProcede = True
 
                 End If
 

@@ -8,7 +8,7 @@ Imports Minetra_Logic.Reportes
 Imports System.Windows.Forms
 
 Partial Public Class ZENNOVEX_CUN
-    Implements I_FORMULARIO
+    'Implements I_FORMULARIO
 
 #Region "                     DIAS NORMALES DE TRABAJO "
 

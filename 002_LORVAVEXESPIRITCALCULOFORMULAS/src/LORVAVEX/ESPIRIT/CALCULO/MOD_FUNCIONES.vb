@@ -13,7 +13,7 @@ Public Class CLS_COLLECTION_TRABAJADORES
     Private _ITEMS As New ArrayList
 
 
-    Public ReadOnly Property Count() As Integer Implements ICollection.Count, IList.Count
+    Public ReadOnly Property Count() As Integer Implements ICollection.Count
         Get
             Count = _ITEMS.Count
         End Get

@@ -1718,7 +1718,7 @@ Public Class CLS_FINIQUITO
                 Case "BRISAVAN"
                     objGenericFiniquito = New CALCULO.FORMULAS.CLS_BRISAVAN_fin()
                 Case "HYATTRM"
-                    objGenericFiniquito = New CALCULO.FORMULAS.CLS_HYATTrm_fin()
+                    'objGenericFiniquito = New CALCULO.FORMULAS.CLS_HYATTrm_fin()
                 Case "LORVAVEX"
                     objGenericFiniquito = New CALCULO.FORMULAS.CLS_LORVAVEX_fin()
                 Case "ALLE"

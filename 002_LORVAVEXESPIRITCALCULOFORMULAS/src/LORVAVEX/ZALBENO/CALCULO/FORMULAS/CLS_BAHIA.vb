@@ -6,7 +6,7 @@ Imports LORVAVEX.ZALBENO.CONSOFT.LOGIC.EXTENSIONS
 Imports System.Windows.Forms
 
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
     Partial Public Class CLS_BAHIA
 

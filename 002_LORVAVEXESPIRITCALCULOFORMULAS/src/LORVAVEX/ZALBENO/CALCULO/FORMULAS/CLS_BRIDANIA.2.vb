@@ -5,7 +5,7 @@ Imports System.Windows.Forms
 Imports LORVAVEX.ZALBENO.MOD_GLOBAL
 #End Region
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
 Partial Public Class CLS_BRIDANIA
     Implements I_FORMULARIO

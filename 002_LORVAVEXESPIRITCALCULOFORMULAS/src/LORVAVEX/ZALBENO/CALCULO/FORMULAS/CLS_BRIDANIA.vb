@@ -6,7 +6,7 @@ Imports System.Data.SqlClient
 Imports System.Windows.Forms
 Imports Minetra
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_BRIDANIA
     Implements I_FORMULARIO
 

@@ -4,7 +4,7 @@ Option Explicit On
 Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Imports System.Windows.Forms
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
 ''' <summary>
 ''' Clase que calcula FORMULAS , en esta clase se implementa la interface  I_FORMULARIO

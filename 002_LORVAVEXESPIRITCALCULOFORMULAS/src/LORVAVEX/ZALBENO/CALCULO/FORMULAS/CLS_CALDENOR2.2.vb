@@ -1,14 +1,14 @@
 Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Imports System.Windows.Forms
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
     Partial Public Class CLS_CALDENOR2
         Implements I_FORMULARIO
 
 #Region "TRABAJADOR"
 
-        Public Function p_27B_AYUDA_GASOLINA_(ByVal mTRABAJADOR As CALCULO.FORMULAS.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.FORMULAS.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS)
+        Public Function p_27B_AYUDA_GASOLINA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
             ' Exceptions are shown in a message box and swallowed, so the calculation goes on with
             ' whatever was already written.
             Try
@@ -31,7 +31,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
         End Function
 
 
-        Public Function p_27D_AYUDA_TRANSPORTE_(ByVal mTRABAJADOR As CALCULO.FORMULAS.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.FORMULAS.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS)
+        Public Function p_27D_AYUDA_TRANSPORTE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
             Try
                 With mCONCEPTOS
                     .Item("27D").Total = 0
@@ -51,7 +51,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
             End Try
         End Function
 
-        Public Function p_27E_UTILES_ESCOLARES_(ByVal mTRABAJADOR As CALCULO.FORMULAS.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.FORMULAS.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS)
+        Public Function p_27E_UTILES_ESCOLARES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
             Try
                 With mCONCEPTOS
                     .Item("27E").Total = 0
@@ -71,7 +71,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
             End Try
         End Function
 
-        Public Function p_28_AYUDA_DEFUNCION_(ByVal mTRABAJADOR As CALCULO.FORMULAS.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.FORMULAS.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS)
+        Public Function p_28_AYUDA_DEFUNCION_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
             Try
                 With mCONCEPTOS
                     .Item("28").Total = 0
@@ -91,7 +91,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
             End Try
         End Function
 
-        Public Function p_29_BONO_(ByVal mTRABAJADOR As CALCULO.FORMULAS.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.FORMULAS.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS)
+        Public Function p_29_BONO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
             Try
                 With mCONCEPTOS
                     .Item("29").Total = 0
@@ -111,7 +111,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
             End Try
         End Function
 
-        Public Function p_29B_BONO_PRODUCTIVIDAD_(ByVal mTRABAJADOR As CALCULO.FORMULAS.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.FORMULAS.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS)
+        Public Function p_29B_BONO_PRODUCTIVIDAD_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
             Try
                 With mCONCEPTOS
                     .Item("29B").Total = 0
@@ -132,7 +132,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
         End Function
 
         'FUNCIONES NUEVAS CONCEPTOS PNL ======================================================================================
-        Public Function p_29_OTRAS_PERCEPCIONES_(ByVal mTRABAJADOR As CALCULO.FORMULAS.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.FORMULAS.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS)
+        Public Function p_29_OTRAS_PERCEPCIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
             Try
                 With mCONCEPTOS
                     ' Cap1 takes precedence over Cap2, and Cap2 over Cap3. When all three are 0,
@@ -347,7 +347,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
         End Function
 
         '---------------------------------------------
-        Public Function p_31A_GRATIFICACION_ESPECIAL_(ByVal mTRABAJADOR As CALCULO.FORMULAS.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.FORMULAS.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS)
+        Public Function p_31A_GRATIFICACION_ESPECIAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
             Try
                 With mCONCEPTOS
                     If .Item("31A").Capturado = True Then
@@ -366,7 +366,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
         End Function
 
         ' NOMINAS =========================================================================================
-        Public Function p_32B_GRATIF_RETIRO_(ByVal mTRABAJADOR As CALCULO.FORMULAS.CLS_TRABAJADORc, ByVal mPERIODO As CALCULO.FORMULAS.CLS_PERIODO, ByVal mCONCEPTOS As CALCULO.FORMULAS.CLS_COLLECTION_CONCEPTOS)
+        Public Function p_32B_GRATIF_RETIRO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
             Try
                 With mCONCEPTOS
                     If mCONCEPTOS.Item("32B").Capturado = True Then

@@ -5,7 +5,7 @@ Imports System.Math
 Imports LORVAVEX.ZALBENO.CALCULOS
 
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS 'CLS_CALDENOR2
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS 'CLS_CALDENOR2
     Partial Public Class CLS_CALDENOR2
         Implements I_FORMULARIO
         Private OPERACION As String

@@ -2,7 +2,7 @@ Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Imports MinetraLogic
 Imports System.Data.OleDb
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_CALDENOR2_029
     Implements I_FORMULARIO
 

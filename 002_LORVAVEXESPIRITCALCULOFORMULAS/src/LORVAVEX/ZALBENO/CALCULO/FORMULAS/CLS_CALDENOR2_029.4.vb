@@ -2,12 +2,12 @@ Option Explicit On
 
 Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Imports System.Windows.Forms
-Imports CLI = NOMINA5c.CLS_TRABAJADORc
+Imports CLI = LORVAVEX.ESPIRIT.CALCULO.CLS_TRABAJADORc
 Imports CAN = NOMINA5c.CLS_ANUAL
 Imports CCH = NOMINA5c.CLS_CALCULO_HONORARIOS_ASIMILADOS
 Imports System.DBNull
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_CALDENOR2_029
     Implements I_FORMULARIO
 
@@ -181,7 +181,7 @@ Partial Public Class CLS_CALDENOR2_029
     Public Sub ProcesarCalculoContingencia(ByVal mTRABAJADOR As CLI, _
                                     ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
-                                    ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoContingencia
+                                    ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.ProcesarCalculoContingencia
         Try
             If mTRABAJADOR.CalcularNomina Then
             End If
@@ -194,7 +194,7 @@ Partial Public Class CLS_CALDENOR2_029
     Public Sub ProcesarCalculoEspecial2(ByVal mTRABAJADOR As CLI, _
                                     ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, _
-                                    ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoEspecial2
+                                    ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.ProcesarCalculoEspecial2
 
         ' NOTA: NO INCLUIR EL PROCEDIMIENTO NOMINAS ESPECIALES PORQUE YA SE PROCESO YA
         '  1: PR_CALCULO_NOMINA_ESPECIAL

@@ -4,7 +4,7 @@ Imports Zalbeno.Calculos
 Imports Zalbeno.Constantes
 
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_CALDENOR2_029
     Implements I_FORMULARIO
 

@@ -1,7 +1,7 @@
 Option Explicit On
 Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Imports LORVAVEX.ZALBENO.CALCULO.FINIQUITOS
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 ''' <summary>
 ''' These are settlement formulas built on CLS_CALDENOR_CV. Each method reads and writes concept
 ''' entries by code in a shared collection, so call order decides which values a method sees.
@@ -9,7 +9,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
 ''' catches its own errors, shows them in a MessageBox and returns no value.
 ''' </summary>
 Public Class CLS_CALDENOR_CV_fin
-    Inherits LORVAVEX.ZALBENO.CALCULO.FORMULAS.CLS_CALDENOR_CV
+    Inherits CLS_CALDENOR_CV
 
     Private OPERACION As String
 

@@ -11,9 +11,9 @@ Imports LORVAVEX.ZALBENO.CALCULO.FORMULAS
 Imports LORVAVEX.ZALBENO.MOD_TABLAS.clsFONACOT
 Imports LORVAVEX.ZALBENO.MOD_PROCESOS
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_CRYSTAL
-    Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO
+    Implements I_FORMULARIO
 
     ''' <summary>
     ''' Fixed overtime (concept 10C), split into exempt and taxable parts against the minimum wage.

@@ -7,7 +7,7 @@ Imports System
 Imports System.Data
 Imports System.Windows.Forms
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
     Partial Public Class CLS_CRYSTAL
         Implements I_FORMULARIO
 

@@ -8,7 +8,7 @@ Imports System.Windows.Forms
 Imports LORVAVEX.ZALBENO
 Imports LORVAVEX.ZALBENO.CALCULO
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_CRYSTAL_B2B : Implements I_FORMULARIO
 
 #Region " Conceptos Deducciones "

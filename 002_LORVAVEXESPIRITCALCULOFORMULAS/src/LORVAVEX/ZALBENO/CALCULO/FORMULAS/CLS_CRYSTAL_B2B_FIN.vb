@@ -5,7 +5,7 @@ Imports Microsoft.VisualBasic
 Imports LORVAVEX.ZALBENO.CALCULO.FINIQUITOS
 Imports System.Windows.Forms
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 ''' <summary>
 ''' Settlement versions of the concept calculations, built on CLS_CRYSTAL_B2B. Every method writes
 ''' its results into the concepts collection by key and sets no return value. Errors are only shown

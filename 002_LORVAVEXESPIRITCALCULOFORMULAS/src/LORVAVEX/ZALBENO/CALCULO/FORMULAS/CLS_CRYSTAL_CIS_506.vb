@@ -4,7 +4,7 @@ Imports LORVAVEX.ZALBENO.CALCULO.MODULOS
 Imports System.Data.OleDb
 Imports System.Runtime.InteropServices
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
     Partial Public Class CLS_CRYSTAL_CIS_506
         Implements I_FORMULARIO
 

@@ -6,7 +6,7 @@ Imports MINETRA.CORE
 Imports System.Data.SqlClient
 Imports System.Windows.Forms
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_CRYSTAL_DRANORO
     Implements I_FORMULARIO
 

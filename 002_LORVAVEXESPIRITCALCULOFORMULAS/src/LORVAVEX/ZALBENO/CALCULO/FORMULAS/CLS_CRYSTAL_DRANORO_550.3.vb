@@ -2,7 +2,7 @@ Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Imports LORVAVEX.ZALBENO.DllDevExpress.Extensiones
 Imports LORVAVEX.ZALBENO.MOD_GLOBAL
 Imports System.Data.SqlClient
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_CRYSTAL_DRANORO_550
     Implements I_FORMULARIO
 #Region "Impuestos Proyectados"

@@ -6,7 +6,7 @@ Imports System.Data
 Imports System.Windows.Forms
 Imports System.Math
 Imports System.DateTime
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_CRYSTAL_LANRANIA_512
     Implements I_FORMULARIO
 

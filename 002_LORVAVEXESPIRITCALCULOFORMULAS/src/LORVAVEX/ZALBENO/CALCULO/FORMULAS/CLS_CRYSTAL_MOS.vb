@@ -2,7 +2,7 @@ Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Imports System.Windows.Forms
 
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 
     ''' <summary>

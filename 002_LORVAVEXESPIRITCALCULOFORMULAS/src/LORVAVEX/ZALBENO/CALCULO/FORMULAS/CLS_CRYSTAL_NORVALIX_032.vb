@@ -10,7 +10,7 @@ Imports MINETRA.LORVAVEX.ZALBENO.CALCULO.ALIAS.FUNCTIONS
 Imports MINETRA.LORVAVEX.ZALBENO.CALCULO.MODULES
 Imports MINETRA.LORVAVEX.ZALBENO._system.ENUMERACIONES
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_CRYSTAL_NORVALIX_032
     Implements I_FORMULARIO
 
@@ -19,9 +19,9 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                                   , ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
         Dim mTrab As CLS_TRABAJADORc
-        Dim Mconceptos As CLS_COLLECTION_CONCEPTOS
+        'Dim Mconceptos As CLS_COLLECTION_CONCEPTOS
         Dim mTablaISR As System.Data.DataTable
-        Dim mPeriodo As CLS_PERIODO
+        'Dim mPeriodo As CLS_PERIODO
         Dim dSalSinMin As Double
 
         Dim lDiasBaseISR As Double
@@ -194,7 +194,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                                        , ByVal mPERIODO As CLS_PERIODO _
                                        , ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
-        Dim mConceptos As CLS_COLLECTION_CONCEPTOS
+        'Dim mConceptos As CLS_COLLECTION_CONCEPTOS
         Dim mConcepto As CLS_CONCEPTO
 
         Dim lSueldoNormalPeriodo As Double
@@ -536,7 +536,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
     Public Function d_51B_AJUSTE_ISPT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO _
                                                    , ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
-        Dim Mconceptos As CLS_COLLECTION_CONCEPTOS
+        'Dim Mconceptos As CLS_COLLECTION_CONCEPTOS
 
 
         Try
@@ -623,7 +623,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                                    , ByVal mSALDOS As CLS_SALDOS_COLLECTION _
                                    , ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
-        Dim Mconceptos As CLS_COLLECTION_CONCEPTOS
+        'Dim Mconceptos As CLS_COLLECTION_CONCEPTOS
 
         Try
             Mconceptos = mCONCEPTOS
@@ -656,7 +656,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
 
         Try
-            Dim Mconceptos = mCONCEPTOS
+            'Dim Mconceptos = mCONCEPTOS
 
             If Mconceptos("51B").Capturado Then
                 Mconceptos("51B").Total = Mconceptos("51B").Cap1
@@ -684,7 +684,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
 
         Try
-            Dim Mconceptos = mCONCEPTOS
+            'Dim Mconceptos = mCONCEPTOS
 
             If Mconceptos("51C").Capturado Then
                 Mconceptos("51C").Total = Mconceptos("51C").Cap1
@@ -712,7 +712,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
 
         Try
-            Dim Mconceptos = mCONCEPTOS
+            'Dim Mconceptos = mCONCEPTOS
 
             If Mconceptos("51D").Capturado Then
                 Mconceptos("51D").Total = Mconceptos("51D").Cap1
@@ -740,7 +740,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
 
         Try
-            Dim Mconceptos = mCONCEPTOS
+            'Dim Mconceptos = mCONCEPTOS
 
             If Mconceptos("51E").Capturado Then
                 Mconceptos("51E").Total = Mconceptos("51E").Cap1
@@ -767,10 +767,10 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                                , ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
         Dim mTrab As CLS_TRABAJADORc
-        Dim Mconceptos As CLS_COLLECTION_CONCEPTOS
+        'Dim Mconceptos As CLS_COLLECTION_CONCEPTOS
         Dim mTablaISR As System.Data.DataTable
         ''Variables para el calculo
-        Dim mPeriodo As CLS_PERIODO
+        'Dim mPeriodo As CLS_PERIODO
         Dim mANUAL As CLS_COLLECTION_CONCEPTOS
 
         Dim lSalPorDia As Double
@@ -835,7 +835,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
 
         Try
-            Dim Mconceptos = mCONCEPTOS
+            'Dim Mconceptos = mCONCEPTOS
 
             If Mconceptos("51H").Capturado Then
                 Mconceptos("51H").Total = Mconceptos("51H").Cap1
@@ -863,7 +863,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
 
         Try
-            Dim Mconceptos = mCONCEPTOS
+            'Dim Mconceptos = mCONCEPTOS
 
             If Mconceptos("51I").Capturado Then
                 Mconceptos("51I").Total = Mconceptos("51I").Cap1
@@ -892,7 +892,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
 
         Try
-            Dim Mconceptos = mCONCEPTOS
+            'Dim Mconceptos = mCONCEPTOS
 
             If Mconceptos("51J").Capturado Then
                 Mconceptos("51J").Total = Mconceptos("51J").Cap1
@@ -923,7 +923,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
 
         Try
-            Dim Mconceptos = mCONCEPTOS
+            'Dim Mconceptos = mCONCEPTOS
 
             If Mconceptos("51F").Capturado Then
                 Mconceptos("51F").Total = Mconceptos("51F").Cap1

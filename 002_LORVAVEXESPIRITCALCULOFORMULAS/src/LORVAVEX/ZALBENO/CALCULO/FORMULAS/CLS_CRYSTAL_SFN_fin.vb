@@ -11,7 +11,7 @@ Imports LORVAVEX.ZALBENO.ADO
 Imports LORVAVEX.ZALBENO.TSQL
 
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 ''' <summary>
 ''' Severance formulas on top of CLS_CRYSTAL_SFN. Each method reads and writes concepts by key in
 ''' the shared collection. A perception's split is stored as Gravado = Total - Exento. Several

@@ -3,7 +3,7 @@ Imports LORVAVEX.ZALBENO.MOD_GLOBAL
 Imports LORVAVEX.ZALBENO.MOD_FUNCIONES
 Imports System.Text.RegularExpressions 'libreria para REGEX
 Imports System.Windows.Forms
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_CRYSTAL_SFO : Implements I_FORMULARIO
 
 #Region "INGRESOS"

@@ -5,7 +5,7 @@ Imports System.Windows.Forms
 Imports LORVAVEX.ZALBENO.MOD_GLOBAL
 Imports DALSOFT.PROCNOM
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
     Partial Public Class CLS_CRYSTAL_SFO : Implements I_FORMULARIO
 

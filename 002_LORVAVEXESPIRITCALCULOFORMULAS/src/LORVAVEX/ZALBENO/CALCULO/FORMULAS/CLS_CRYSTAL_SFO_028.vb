@@ -8,7 +8,7 @@ Imports System.Math
 Imports System.Windows.Forms
 
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_CRYSTAL_SFO_028
     Implements I_FORMULARIO
 

@@ -4,7 +4,7 @@ Imports LORVAVEX.ZALBENO
 Imports LORVAVEX.ZALBENO.FUNCIONES
 Imports LORVAVEX.ZALBENO.CALCULO.FINIQUITOS
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 ''' <summary>
 ''' Settlement-pay formulas that extend CLS_CRYSTAL_SFO_028. Each formula reads and writes entries
 ''' of the concept collection by code. Where a formula splits an amount, it keeps Gravado = Total -

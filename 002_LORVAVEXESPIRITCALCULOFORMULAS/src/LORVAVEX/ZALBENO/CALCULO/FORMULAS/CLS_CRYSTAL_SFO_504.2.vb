@@ -9,7 +9,7 @@ Imports System.Data.SqlClient
 Imports System.Windows.Forms
 Imports LORVAVEX.ZALBENO.MOD_GLOBAL
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_CRYSTAL_SFO_504
     Implements I_FORMULARIO
 

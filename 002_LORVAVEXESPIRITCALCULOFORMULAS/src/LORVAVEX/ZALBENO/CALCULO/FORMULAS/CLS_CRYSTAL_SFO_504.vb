@@ -2,7 +2,7 @@ Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Imports System.Data.OleDb
 Imports System.Windows.Forms
 Imports LORVAVEX.BaseDeDatos
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_CRYSTAL_SFO_504 : Implements I_FORMULARIO
 
     ''' <summary>

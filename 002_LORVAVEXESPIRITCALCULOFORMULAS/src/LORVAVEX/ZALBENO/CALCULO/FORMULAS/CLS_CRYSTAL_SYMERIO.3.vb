@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports LORVAVEX.ZALBENO.MatDb.Servidor.Ados
 Imports LORVAVEX.ZALBENO.MOD_GLOBAL
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_CRYSTAL_SYMERIO
     Implements I_FORMULARIO
 

@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports LORVAVEX.ZALBENO.MOD_GLOBAL
 Imports LORVAVEX.ZALBENO.MOD_FUNCIONES
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_CRYSTAL_SYMERIO_518
     Implements I_FORMULARIO '--> Implementa la Interface I_FORMULARIOS. el programador esta obligado a crear los metodos que se ven en esta Clase.
 

@@ -4,7 +4,7 @@ Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Imports MinetraLogic
 Imports MinetraCommon
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
     Partial Public Class CLS_CRYSTAL_TORTANOR_523
         Implements I_FORMULARIO

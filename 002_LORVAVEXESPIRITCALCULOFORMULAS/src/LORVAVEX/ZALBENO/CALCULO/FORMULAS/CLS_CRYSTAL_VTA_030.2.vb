@@ -5,7 +5,7 @@ Imports LORVAVEX.DATOS
 Imports System.Data.SqlClient
 Imports System.Windows.Forms
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
     Partial Public Class CLS_CRYSTAL_VTA_030
         Implements I_FORMULARIO

@@ -2,7 +2,7 @@ Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Imports System.Windows.Forms
 Imports LORVAVEX.ZALBENO
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_CRYSTAL_VTA_030
     Implements I_FORMULARIO
 
@@ -247,7 +247,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                 ''********************************************************************************************************
                 ''CALCULAR LIMITE EXENTO
                 ''********************************************************************************************************
-                Dim mEXENTO As Double = IIf(.Item("30").Exento_UMA, MOD_GLOBAL.gPARAMS02.UMA_Diario * 30, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 30)
+                Dim mEXENTO As Double = IIf(.Item("30").Exento_UMA, gPARAMS02.UMA_Diario * 30, gPARAMS02.SalarioMinimoDf * 30)
 
                 '********************************************************************************************************
                 'RESTAR ACUMULADO EN AÑO DE CONCEPTO EXCENTO DE IMSS
@@ -300,7 +300,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                         '********************************************************************************************************
                         'EXENTO
                         '********************************************************************************************************
-                        Dim mEXENTO_UMA As Double = IIf(.Item("30").Exento_UMA, MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                        Dim mEXENTO_UMA As Double = IIf(.Item("30").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                         ' Example: a daily value of 100 gives an exempt limit of 3000.
                         Dim mEXENTO_30_DIAS_UMA As Double = mEXENTO_UMA * 30
 
@@ -330,7 +330,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                             ' All five conditions must hold to add one extra day to the prorated
                             ' days. VB's And evaluates every operand, so TipoTrabajador and
                             ' Categoria are read even when the month has fewer than 31 days.
-                            If mDIAS_DEL_MES = 31 And Mid(mPERIODO.Categoria, 1, 1) = "Q" And mPERIODO.IsMesFin And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And MOD_GLOBAL.gPARAMS02.PagoConfianza Then
+                            If mDIAS_DEL_MES = 31 And Mid(mPERIODO.Categoria, 1, 1) = "Q" And mPERIODO.IsMesFin And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                                 mAguinaldoGlobal = 1
                             End If
 
@@ -407,7 +407,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                         ''********************************************************************************************************
                         ''CALCULO EXENTO
                         ''********************************************************************************************************
-                        Dim mEXENTO As Double = IIf(.Item("31").Exento_UMA, MOD_GLOBAL.gPARAMS02.UMA_Diario * 15, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf * 15)
+                        Dim mEXENTO As Double = IIf(.Item("31").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
                         ' Example: daily value 100 gives a limit of 1500. A total of 2000 splits
                         ' into 1500 exempt and 500 taxable, and PGR2 grows by 500.
                         If .Item("31").Total > mEXENTO Then
@@ -504,8 +504,8 @@ Partial Public Class CLS_CRYSTAL_VTA_030
             ''********************************************************************************************************
             With mTRABAJADOR
 
-                Dim mUMA_DIARIO As Double = IIf(mCONCEPTOS.Item("40").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
-                Dim mSMGDF As Double = IIf(mCONCEPTOS.Item("40").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                Dim mUMA_DIARIO As Double = IIf(mCONCEPTOS.Item("40").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                Dim mSMGDF As Double = IIf(mCONCEPTOS.Item("40").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                 Dim mDIAS_NOMINA As Double = mCONCEPTOS.Item("DNOM").Total()
                 ' Example: daily value 100 and DNOM 15 give a cap of 1500.
                 Dim mLIMITE_EXENTO As Double = mUMA_DIARIO * mDIAS_NOMINA
@@ -530,23 +530,23 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                         ''CALCULO
                         ''********************************************************************************************************
                         If mTRABAJADOR.CategoriaFactor.Trim = "C" Then
-                            If MOD_GLOBAL.gPARAMS02.PremioPuntualidadCp > 0 Then
+                            If gPARAMS02.PremioPuntualidadCp > 0 Then
                                 ' Example: daily value 100, PremioPuntualidadCp 0.1, DVIG 15 and
                                 ' DAUS 2 give 100 × 0.1 × 13 = 130. Nothing clamps DVIG minus
                                 ' DAUS, so more DAUS than DVIG gives a negative amount.
-                                .Total = mUMA_DIARIO * MOD_GLOBAL.gPARAMS02.PremioPuntualidadCp * ((mCONCEPTOS.Item("DVIG").Total) - (mCONCEPTOS.Item("DAUS").Total))
-                            ElseIf MOD_GLOBAL.gPARAMS02.PremioPuntualidadCc > 0 Then
-                                .Total = MOD_GLOBAL.gPARAMS02.PremioPuntualidadCc
+                                .Total = mUMA_DIARIO * gPARAMS02.PremioPuntualidadCp * ((mCONCEPTOS.Item("DVIG").Total) - (mCONCEPTOS.Item("DAUS").Total))
+                            ElseIf gPARAMS02.PremioPuntualidadCc > 0 Then
+                                .Total = gPARAMS02.PremioPuntualidadCc
                             End If
                         Else
                             ' For other categories Sp is tried before Sc here, the reverse of the
                             ' attendance award.
-                            If MOD_GLOBAL.gPARAMS02.PremioPuntualidadSp > 0 Then
-                                .Total = mUMA_DIARIO * MOD_GLOBAL.gPARAMS02.PremioPuntualidadSp * ((mCONCEPTOS.Item("DVIG").Total) - (mCONCEPTOS.Item("DAUS").Total))
-                            ElseIf MOD_GLOBAL.gPARAMS02.PremioPuntualidadSc > 0 Then
+                            If gPARAMS02.PremioPuntualidadSp > 0 Then
+                                .Total = mUMA_DIARIO * gPARAMS02.PremioPuntualidadSp * ((mCONCEPTOS.Item("DVIG").Total) - (mCONCEPTOS.Item("DAUS").Total))
+                            ElseIf gPARAMS02.PremioPuntualidadSc > 0 Then
                                 ' Sc is treated as a 15-day amount and prorated by day. Sc 1500
                                 ' with 13 days gives 100 × 13 = 1300.
-                                .Total = (MOD_GLOBAL.gPARAMS02.PremioPuntualidadSc / 15) * ((mCONCEPTOS.Item("DVIG").Total) - (mCONCEPTOS.Item("DAUS").Total))
+                                .Total = (gPARAMS02.PremioPuntualidadSc / 15) * ((mCONCEPTOS.Item("DVIG").Total) - (mCONCEPTOS.Item("DAUS").Total))
                             End If
                         End If
 
@@ -654,8 +654,8 @@ Partial Public Class CLS_CRYSTAL_VTA_030
             ''********************************************************************************************************
             With mTRABAJADOR
 
-                Dim mUMA_DIARIO As Double = IIf(mCONCEPTOS.Item("41").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
-                Dim mSMGDF As Double = IIf(mCONCEPTOS.Item("41").AplicaUma = "SI", MOD_GLOBAL.gPARAMS02.UMA_Diario, MOD_GLOBAL.gPARAMS02.SalarioMinimoDf)
+                Dim mUMA_DIARIO As Double = IIf(mCONCEPTOS.Item("41").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                Dim mSMGDF As Double = IIf(mCONCEPTOS.Item("41").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                 Dim mDIAS_NOMINA As Double = mCONCEPTOS.Item("DNOM").Total()
                 Dim mLIMITE_EXENTO As Double = mUMA_DIARIO * mDIAS_NOMINA
 
@@ -679,20 +679,20 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                         ''CALCULO
                         ''********************************************************************************************************
                         If mTRABAJADOR.CategoriaFactor.Trim = "C" Then
-                            If MOD_GLOBAL.gPARAMS02.PremioAsistenciaCp > 0 Then
-                                .Total = mUMA_DIARIO * MOD_GLOBAL.gPARAMS02.PremioAsistenciaCp * ((mCONCEPTOS.Item("DVIG").Total) - (mCONCEPTOS.Item("DAUS").Total))
-                            ElseIf MOD_GLOBAL.gPARAMS02.PremioAsistenciaCc > 0 Then
-                                .Total = MOD_GLOBAL.gPARAMS02.PremioAsistenciaCc
+                            If gPARAMS02.PremioAsistenciaCp > 0 Then
+                                .Total = mUMA_DIARIO * gPARAMS02.PremioAsistenciaCp * ((mCONCEPTOS.Item("DVIG").Total) - (mCONCEPTOS.Item("DAUS").Total))
+                            ElseIf gPARAMS02.PremioAsistenciaCc > 0 Then
+                                .Total = gPARAMS02.PremioAsistenciaCc
                             End If
                         Else
                             ' Unlike the punctuality award, Sc is checked before Sp for non-C
                             ' workers.
-                            If MOD_GLOBAL.gPARAMS02.PremioAsistenciaSc > 0 Then
+                            If gPARAMS02.PremioAsistenciaSc > 0 Then
                                 ' Example: Sc 1500, DVIG 15 and DAUS 0 give 100 × 15 = 1500, which
                                 ' equals a cap of 1500 when the daily value is 100 and DNOM is 15.
-                                .Total = (MOD_GLOBAL.gPARAMS02.PremioAsistenciaSc / 15) * ((mCONCEPTOS.Item("DVIG").Total) - (mCONCEPTOS.Item("DAUS").Total))
-                            ElseIf MOD_GLOBAL.gPARAMS02.PremioAsistenciaSp > 0 Then
-                                .Total = mUMA_DIARIO * MOD_GLOBAL.gPARAMS02.PremioAsistenciaSp * ((mCONCEPTOS.Item("DVIG").Total) - (mCONCEPTOS.Item("DAUS").Total))
+                                .Total = (gPARAMS02.PremioAsistenciaSc / 15) * ((mCONCEPTOS.Item("DVIG").Total) - (mCONCEPTOS.Item("DAUS").Total))
+                            ElseIf gPARAMS02.PremioAsistenciaSp > 0 Then
+                                .Total = mUMA_DIARIO * gPARAMS02.PremioAsistenciaSp * ((mCONCEPTOS.Item("DVIG").Total) - (mCONCEPTOS.Item("DAUS").Total))
                             End If
                         End If
 

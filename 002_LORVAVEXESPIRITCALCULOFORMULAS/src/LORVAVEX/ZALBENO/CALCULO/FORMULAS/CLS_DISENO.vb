@@ -3,17 +3,17 @@ Imports System.Windows.Forms
 Imports LORVAVEX.ZALBENO.CALCULO.COLLECTIONS
 Imports LORVAVEX.ZALBENO.CALCULO.CLASES
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
 Partial Public Class CLS_DISENO
-    Implements LORVAVEX.ZALBENO.CALCULO.I_FORMULARIO
+    Implements I_FORMULARIO
 
     ''' <summary>
     ''' Pending days' pay goes into "05". In priority order, it comes from: captured DPEND days, a
     ''' captured "05" amount, or days since a last movement of "A" or "R" dated in the previous
     ''' period when nothing was paid in it. Both totals are reset first, so any other case leaves 0.
     ''' </summary>
-    Public Function p_05_DiasPendientes(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLASES.CLS_PERIODO, ByVal mCONCEPTOS As COLLECTIONS.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As COLLECTIONS.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object
+    Public Function p_05_DiasPendientes(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object
         Dim lngDifFechasFaltas As Double
         Try
             With mCONCEPTOS
@@ -80,7 +80,7 @@ Partial Public Class CLS_DISENO
     ''' A captured Cap1 replaces Total; otherwise the Total already present is kept. The whole
     ''' amount is exempt.
     ''' </summary>
-    Public Function p_06_RembolsoInfonavit(ByVal mTRABAJADOR As CLASES.CLS_TRABAJADORc, ByVal mPERIODO As CLASES.CLS_PERIODO, ByVal mCONCEPTOS As COLLECTIONS.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As COLLECTIONS.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object
+    Public Function p_06_RembolsoInfonavit(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object
         Try
             With mCONCEPTOS
                 If .Item("06").Capturado = True Then

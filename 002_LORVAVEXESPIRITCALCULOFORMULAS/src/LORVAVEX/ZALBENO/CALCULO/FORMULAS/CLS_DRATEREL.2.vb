@@ -1,7 +1,7 @@
 Option Strict Off
 Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Imports System.Math
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_DRATEREL
     Implements I_FORMULARIO
 

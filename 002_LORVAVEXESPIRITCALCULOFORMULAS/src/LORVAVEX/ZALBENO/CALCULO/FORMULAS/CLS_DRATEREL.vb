@@ -1,6 +1,6 @@
 Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Imports LORVAVEX.ZALBENO.CALCULO.MODELO
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
     Partial Public Class CLS_DRATEREL : Implements I_FORMULARIO
         ''' <summary>
         ''' Fills DPEND with pending days and concept 05 with their pay. The pay is fully taxable

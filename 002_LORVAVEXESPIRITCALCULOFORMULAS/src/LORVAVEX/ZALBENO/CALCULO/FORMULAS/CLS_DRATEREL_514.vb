@@ -11,7 +11,7 @@ Imports LORVAVEX.ZALBENO.CALCULO.FORMULAS
 Imports LORVAVEX.ZALBENO
 
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
     Partial Public Class CLS_DRATEREL_514
         Implements I_FORMULARIO
 
@@ -29,7 +29,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                               ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                               ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                               ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION, _
-                                              ByVal modo As String) As Object Implements I_FORMULARIO.p_01_Sueldo
+                                              ByVal modo As String) As Object 'Implements I_FORMULARIO.p_01_Sueldo
             Try
                 Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
                 Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
@@ -88,7 +88,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                    ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                    ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_01A_Honorarios
+                                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_01A_Honorarios
             Try
                 With mCONCEPTOS
                     ' Inside this inner With the leading dot refers to mTRABAJADOR, which is why
@@ -125,7 +125,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                               ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                               ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                              ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_01B_HonorariosAsimilables
+                                                              ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_01B_HonorariosAsimilables
             Try
                 With mCONCEPTOS
                     If .Item("01B").Capturado Then
@@ -151,7 +151,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02_SeptimoDia
+                                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02_SeptimoDia
             Try
 
                 With mCONCEPTOS.Item("02")
@@ -210,7 +210,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                     ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                     ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                     ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02A_FaltaInjust
+                                                    ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02A_FaltaInjust
             Try
                 With mCONCEPTOS.Item("02A")
                     If .Capturado Then
@@ -262,7 +262,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02B_IncapEG
+                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02B_IncapEG
             Try
                 With mCONCEPTOS.Item("02B")
                     If .Capturado Then
@@ -297,7 +297,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                         ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02C_IncapMaternidad
+                                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02C_IncapMaternidad
             Try
                 With mCONCEPTOS.Item("02C")
                     If .Capturado Then
@@ -332,7 +332,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02D_IncapRT
+                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02D_IncapRT
             Try
                 With mCONCEPTOS.Item("02D")
                     If .Capturado Then
@@ -370,7 +370,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                          ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                          ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                          ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                         ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02E_PermisoSolidario
+                                                         ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02E_PermisoSolidario
             Try
                 With mCONCEPTOS.Item("02E")
                     If .Capturado Then
@@ -407,7 +407,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                        ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                        ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                       ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02F_PermisoSSueldo
+                                                       ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02F_PermisoSSueldo
             Try
                 With mCONCEPTOS.Item("02F")
                     If .Capturado Then
@@ -445,7 +445,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                  ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                  ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                 ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02G_Retardos
+                                                 ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02G_Retardos
             Try
                 With mCONCEPTOS.Item("02G")
                     If .Capturado Then
@@ -482,7 +482,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                    ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                    ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02H_Suspendido
+                                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02H_Suspendido
             Try
                 With mCONCEPTOS.Item("02H")
                     If .Capturado Then
@@ -520,7 +520,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                        ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                        ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                       ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02I_PermisoCSueldo
+                                                       ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02I_PermisoCSueldo
             Try
                 With mCONCEPTOS.Item("02I")
                     If .Capturado Then
@@ -601,7 +601,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                      ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_02J_DescansoXVac
+                                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_02J_DescansoXVac
             Try
                 With mCONCEPTOS.Item("02J")
                     If .Capturado Then
@@ -639,7 +639,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_03_Comisiones
+                                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_03_Comisiones
             Try
                 With mCONCEPTOS
                     If .Item("03").Cap1 <> 0 Then
@@ -675,7 +675,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                      ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                      ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements I_FORMULARIO.p_04_CuartosExtras
+                                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.p_04_CuartosExtras
 
             Dim DtCuartosExtra As New DataTable
 

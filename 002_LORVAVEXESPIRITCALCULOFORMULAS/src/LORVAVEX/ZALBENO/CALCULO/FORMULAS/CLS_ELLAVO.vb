@@ -9,7 +9,7 @@ Imports LORVAVEX.ZALBENO.DAC.Data
 Imports LORVAVEX.ZALBENO.CALCULO.FORMULAS
 
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_ELLAVO
     Implements FORMULAS.I_FORMULARIO
 
@@ -20,7 +20,7 @@ Partial Public Class CLS_ELLAVO
     ''' Runs the special-period formula for one worker, calling each calculation routine in a fixed
     ''' sequence.
     ''' </summary>
-    Sub ProcesarCalculoPeriodoEspecial(ByVal mTRABAJADOR As FORMULAS.CLS_TRABAJADORc, _
+    Sub ProcesarCalculoPeriodoEspecial(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                        ByVal mPERIODO As CLS_PERIODO, _
                                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                        ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoPeriodoEspecial

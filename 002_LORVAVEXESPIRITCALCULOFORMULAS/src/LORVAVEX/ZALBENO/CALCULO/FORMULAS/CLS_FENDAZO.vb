@@ -1,9 +1,9 @@
 Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Imports System.Windows.Forms
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_FENDAZO
-    Implements LORVAVEX.ZALBENO.I_FORMULARIO
+    Implements I_FORMULARIO
 
 #Region "DIVISION"
 

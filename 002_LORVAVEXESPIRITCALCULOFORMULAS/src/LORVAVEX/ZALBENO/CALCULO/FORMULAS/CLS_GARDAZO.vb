@@ -1,7 +1,7 @@
 Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_GARDAZO
-    Implements I_FORMULARIO
+    'Implements I_FORMULARIO
 
     ''' <summary>
     ''' Returns the holiday amount as an array: (0) total, (1) exempt part, (2) taxable part; (3) is

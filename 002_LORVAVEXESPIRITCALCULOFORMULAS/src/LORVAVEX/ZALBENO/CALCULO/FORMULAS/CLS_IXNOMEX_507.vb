@@ -3,7 +3,7 @@ Imports LORVAVEX.ZALBENO.MOD_GLOBAL
 Imports Microsoft.VisualBasic
 Imports System.Drawing.Printing
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_IXNOMEX_507
     Implements I_FORMULARIO
 

@@ -3,8 +3,8 @@ Imports System.Windows.Forms
 Imports LORVAVEX.ZALBENO.CLSVARIOS
 Imports Procnasa.Class_Fechas
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
-Partial Public Class CLS_IXRALIO : Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
+Partial Public Class CLS_IXRALIO : Implements I_FORMULARIO
 
 
     Public Overridable Function d_51_ISPT_ProyectaSUBSMen(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS)
@@ -279,7 +279,7 @@ Partial Public Class CLS_IXRALIO : Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.
             DATOS_PERIODO = mPERIODO
 
 
-            DIAS_MES = MOD_GLOBAL.gPARAMS02.DiasProyecta
+            DIAS_MES = gPARAMS02.DiasProyecta
             ' Every projection below uses 30.4166 days per month.
             DIAS_MES = 30.4166
 
@@ -336,7 +336,7 @@ Partial Public Class CLS_IXRALIO : Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.
             factorSubsidio = tablaSubsidio.Excedente / 100
             ' The subsidy scales the bracket amount by the tax rate, the subsidy rate and the
             ' FactorSubcidio parameter.
-            subsidioEmpleo = (((IMPUESTO_ANUAL - limiteInferiorSubsidio) * factorCredito * factorSubsidio) + cuotaFijaSubsidio) * MOD_GLOBAL.gPARAMS02.FactorSubcidio
+            subsidioEmpleo = (((IMPUESTO_ANUAL - limiteInferiorSubsidio) * factorCredito * factorSubsidio) + cuotaFijaSubsidio) * gPARAMS02.FactorSubcidio
 
             CONCEPTOS("SUBS").Total = subsidioEmpleo / DIAS_MES * SALARIO_BASE_IMPUESTOS
             ' SUBN gets the part not granted. Example: an unscaled amount of 200 with a factor of

@@ -12,7 +12,7 @@ Imports LORVAVEX.ZALBENO.CALCULO.CALCULO
 
 
 #End Region
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_LORVADEX : Implements I_FORMULARIO
 
 #Region "Volumen 3.3"

@@ -8,7 +8,7 @@ Imports System.Data
 Imports System.Math
 Imports LORVAVEX.CLS_FUNCTIONS0
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
 
     Partial Public Class CLS_LORVAVEX

@@ -9,7 +9,7 @@ Imports System.Windows.Forms
 
 
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_NASAF : Implements I_FORMULARIO
 
     Dim OPERACION As String

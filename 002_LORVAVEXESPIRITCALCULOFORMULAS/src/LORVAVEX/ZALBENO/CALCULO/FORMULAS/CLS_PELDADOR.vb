@@ -6,7 +6,7 @@ Imports LORVAVEX.ZALBENO.MOD_GLOBAL
 Imports MINETRA.ADO
 
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_PELDADOR
     Implements I_FORMULARIO
 #Region " Formularios "

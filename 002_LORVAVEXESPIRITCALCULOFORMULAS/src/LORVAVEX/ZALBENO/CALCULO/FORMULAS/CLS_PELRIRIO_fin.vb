@@ -4,7 +4,7 @@ Imports LORVAVEX.ZALBENO.MOD_FUNCIONES
 Imports LORVAVEX.ZALBENO.MOD_GLOBAL
 Imports LORVAVEX.ZALBENO.CALCULO.FINIQUITOS
 Imports MINETRA.CORE
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
     ''' <summary>
     ''' Settlement (finiquito) variants of the CLS_PELRIRIO formulas. Every method reads and writes

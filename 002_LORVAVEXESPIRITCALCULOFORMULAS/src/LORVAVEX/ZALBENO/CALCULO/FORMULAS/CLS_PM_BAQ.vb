@@ -5,7 +5,7 @@ Imports LORVAVEX.ZALBENO.MODELO
 
 
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_PM_BAQ
     Implements I_FORMULARIO
 
@@ -30,7 +30,7 @@ Partial Public Class CLS_PM_BAQ
 
                 ' When PagoVigencia is "SI", nothing is calculated here and DIASS keeps the values
                 ' it already had.
-                If MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                If gPARAMS02.PagoVigencia = "NO" Then
 
                     Dim FilterAbs As String
                     Dim rowsAbs() As DataRow
@@ -39,7 +39,7 @@ Partial Public Class CLS_PM_BAQ
 
                     ' "A" counts absences between the period's cut-off dates instead of its pay
                     ' dates.
-                    If MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                    If gPARAMS02.TipoCorteAusentismo = "A" Then
                         FECHASIMSS = PERIODO.FechaCorteInicial
                         FECHAFINALIMSS = PERIODO.FechaCorteFinal
                     Else
@@ -96,13 +96,13 @@ Partial Public Class CLS_PM_BAQ
             Dim PERIODO As CLS_PERIODO = mPERIODO
             Dim ABS As Integer = 0
 
-            If MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+            If gPARAMS02.PagoVigencia = "NO" Then
 
                 Dim FECHASIMSS As DateTime
                 Dim FECHAFINALIMSS As DateTime
 
 
-                If MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                If gPARAMS02.TipoCorteAusentismo = "A" Then
                     FECHASIMSS = PERIODO.FechaCorteInicial
                     FECHAFINALIMSS = PERIODO.FechaCorteFinal
                 Else
@@ -190,14 +190,14 @@ Partial Public Class CLS_PM_BAQ
                 CONCEPTOS("DIASC").Total = CONCEPTOS("DIASC").Cap1
             Else
 
-                If MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                If gPARAMS02.PagoVigencia = "NO" Then
 
                     Dim FilterAbs As String
                     Dim rowsAbs() As DataRow
                     Dim FECHASIMSS As DateTime
                     Dim FECHAFINALIMSS As DateTime
 
-                    If MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                    If gPARAMS02.TipoCorteAusentismo = "A" Then
                         FECHASIMSS = PERIODO.FechaCorteInicial
                         FECHAFINALIMSS = PERIODO.FechaCorteFinal
                     Else
@@ -241,14 +241,14 @@ Partial Public Class CLS_PM_BAQ
                 CONCEPTOS("DDESC").Total = CONCEPTOS("DDESC").Cap1
             Else
 
-                If MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                If gPARAMS02.PagoVigencia = "NO" Then
 
                     Dim FilterAbs As String
                     Dim rowsAbs() As DataRow
                     Dim FECHASIMSS As DateTime
                     Dim FECHAFINALIMSS As DateTime
 
-                    If MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                    If gPARAMS02.TipoCorteAusentismo = "A" Then
                         FECHASIMSS = PERIODO.FechaCorteInicial
                         FECHAFINALIMSS = PERIODO.FechaCorteFinal
                     Else
@@ -291,14 +291,14 @@ Partial Public Class CLS_PM_BAQ
                 CONCEPTOS("DIASX").Total = CONCEPTOS("DIASX").Cap1
             Else
 
-                If MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                If gPARAMS02.PagoVigencia = "NO" Then
 
                     Dim FilterAbs As String
                     Dim rowsAbs() As DataRow
                     Dim FECHASIMSS As DateTime
                     Dim FECHAFINALIMSS As DateTime
 
-                    If MOD_GLOBAL.gPARAMS02.TipoCorteAusentismo = "A" Then
+                    If gPARAMS02.TipoCorteAusentismo = "A" Then
                         FECHASIMSS = PERIODO.FechaCorteInicial
                         FECHAFINALIMSS = PERIODO.FechaCorteFinal
                     Else
@@ -350,7 +350,7 @@ Partial Public Class CLS_PM_BAQ
 
                 ' Vacations have their own cut-off setting, separate from TipoCorteAusentismo, and
                 ' are counted whether or not PagoVigencia is "NO".
-                If MOD_GLOBAL.gPARAMS02.TipoCorteVacaciones = "A" Then
+                If gPARAMS02.TipoCorteVacaciones = "A" Then
                     FECHASIMSS = PERIODO.FechaCorteInicial
                     FECHAFINALIMSS = PERIODO.FechaCorteFinal
                 Else
@@ -399,7 +399,7 @@ Partial Public Class CLS_PM_BAQ
                 Dim FECHAFINALIMSS As DateTime
 
 
-                If MOD_GLOBAL.gPARAMS02.TipoCorteVacaciones = "A" Then
+                If gPARAMS02.TipoCorteVacaciones = "A" Then
                     FECHASIMSS = PERIODO.FechaCorteInicial
                     FECHAFINALIMSS = PERIODO.FechaCorteFinal
                 Else
@@ -458,7 +458,7 @@ Partial Public Class CLS_PM_BAQ
 
                 CONCEPTOS("DVIG").Total = TRABAJADOR.DiasTrabajados - TOTAL
 
-                If MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                If gPARAMS02.PagoVigencia = "NO" Then
                     ' On fortnightly categories, 15 or more absence days force DVIG to 15.
                     If Mid(PERIODO.Categoria, 1, 1) = "Q" And TOTAL1 >= 15 Then
 
@@ -502,7 +502,7 @@ Partial Public Class CLS_PM_BAQ
                 If CONCEPTOS("DVIG").Capturado = True Then
                     CONCEPTOS("DNOM").Total = CONCEPTOS("DVIG").Total
                 Else
-                    If MOD_GLOBAL.gPARAMS02.PagoVigencia = "SI" Then
+                    If gPARAMS02.PagoVigencia = "SI" Then
                         CONCEPTOS("DNOM").Total = TRABAJADOR.DiasTrabajados - CONCEPTOS("DVAC").Total
 
 
@@ -576,7 +576,7 @@ Partial Public Class CLS_PM_BAQ
             Else
 
 
-                If MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+                If gPARAMS02.PagoVigencia = "NO" Then
                     ' The seventh-day proportion is one sixth of the days paid. For example, 12
                     ' days gives 2.
                     SEP = CONCEPTOS("DNOM").Total / 6
@@ -600,7 +600,7 @@ Partial Public Class CLS_PM_BAQ
             End If
 
             ' DAUS is recomputed over the eight absence concepts even when SEPD was captured.
-            If MOD_GLOBAL.gPARAMS02.PagoVigencia = "NO" Then
+            If gPARAMS02.PagoVigencia = "NO" Then
                 CONCEPTOS("DAUS").Total = CONCEPTOS("DIASF").Total + CONCEPTOS("DINCAP").Total + CONCEPTOS("DIASM").Total + CONCEPTOS("DIAST").Total + CONCEPTOS("DIASO").Total + CONCEPTOS("DIASP").Total + CONCEPTOS("DIASR").Total + CONCEPTOS("DIASS").Total
             End If
 

@@ -6,7 +6,7 @@ Imports LORVAVEX.ZALBENO.MOD_GLOBAL
 Imports LORVAVEX.ZALBENO.MOD_TABLAS
 Imports LORVAVEX.ZALBENO.CALCULO.FORMULAS
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
     ''' <summary>
     ''' funciones para conceptos generales

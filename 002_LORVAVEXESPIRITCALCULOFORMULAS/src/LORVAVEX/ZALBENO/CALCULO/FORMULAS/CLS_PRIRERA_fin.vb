@@ -10,7 +10,7 @@ Imports LORVAVEX.ZALBENO.CALCULO.FORMULAS.MOD_FUNCIONES
 Imports LORVAVEX.ZALBENO.MOD_GLOBAL
 Imports LORVAVEX.ZALBENO.CALCULO.FINIQUITOS
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 ''' <summary>
 ''' Settlement versions of the concept routines. Each routine reads and writes concepts by key in
 ''' shared collections and returns no value. For every concept, Gravado = Total - Exento. Taxable

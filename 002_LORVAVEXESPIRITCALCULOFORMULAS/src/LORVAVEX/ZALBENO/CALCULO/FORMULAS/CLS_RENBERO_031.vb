@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Imports VB = Microsoft.VisualBasic
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_RENBERO_031
     Implements I_FORMULARIO
 

@@ -4,7 +4,7 @@ Imports LORVAVEX.ZALBENO ' PROYECTO DE ORIGEN PARA ACCEDER A MODULOS GLOBALES
 Imports MINETRA.NOMINA
 Imports MINETRACore
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
     Partial Public Class CLS_RENBERO_CV : Implements I_FORMULARIO
 
 #Region "DECLARACION DE VARIABLES"
@@ -16,7 +16,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
         ''' including a missing concept key, is shown in a message box and not rethrown, so the run
         ''' goes on with whatever values were already set.
         ''' </summary>
-        Public Function p_45A_ComplementoVales(ByVal mTRABAJADOR As LORVAVEX.ZALBENO.CLS_TRABAJADORc,
+        Public Function p_45A_ComplementoVales(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                            ByVal mPERIODO As CLS_PERIODO,
                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                            ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
@@ -166,7 +166,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
         ''' A value of 1 makes it fully taxable and 2 fully exempt. Any other value sets Total but
         ''' leaves the Exento and Gravado split as it was.
         ''' </summary>
-        Public Function p_46_SUBSIDIO_POR_INCAP_(ByVal mTRABAJADOR As LORVAVEX.ZALBENO.CLS_TRABAJADORc,
+        Public Function p_46_SUBSIDIO_POR_INCAP_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                              ByVal mPERIODO As CLS_PERIODO,
                                              ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
@@ -205,7 +205,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
 
         End Function
 
-        Public Function p_50_AJUSTE_SUELDOS_NETOS_(ByVal mTRABAJADOR As LORVAVEX.ZALBENO.CLS_TRABAJADORc,
+        Public Function p_50_AJUSTE_SUELDOS_NETOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                                ByVal mPERIODO As CLS_PERIODO,
                                                ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
@@ -236,7 +236,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
 
         End Function
 
-        Public Function p_56B_RembolsoInfonavit(ByVal mTRABAJADOR As LORVAVEX.ZALBENO.CLS_TRABAJADORc,
+        Public Function p_56B_RembolsoInfonavit(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                            ByVal mPERIODO As CLS_PERIODO,
                                            ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                            ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
@@ -269,7 +269,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
 
         End Function
 
-        Public Function p_890Z_AJUSTE_(ByVal mTRABAJADOR As LORVAVEX.ZALBENO.CLS_TRABAJADORc,
+        Public Function p_890Z_AJUSTE_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                    ByVal mPERIODO As CLS_PERIODO,
                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
@@ -291,7 +291,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
 
         End Function
 
-        Public Function d_590Z_AJUSTE_(ByVal mTRABAJADOR As LORVAVEX.ZALBENO.CLS_TRABAJADORc,
+        Public Function d_590Z_AJUSTE_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                    ByVal mPERIODO As CLS_PERIODO,
                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
@@ -317,7 +317,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
         ''' Concept 51B is ISR on indemnity (08A) and profit sharing (31, 31A) for concepts flagged
         ''' with Reglamento 86. It uses a rate method on a monthly salary of daily salary times 30.
         ''' </summary>
-        Public Function d_51x_REGLAMENTO_86_PTU_(ByVal mTRABAJADOR As LORVAVEX.ZALBENO.CLS_TRABAJADORc,
+        Public Function d_51x_REGLAMENTO_86_PTU_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                                  ByVal mPERIODO As CLS_PERIODO,
                                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
@@ -416,7 +416,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
         ''' <summary>
         ''' This delegates entirely. Failures are shown in a message box and not rethrown.
         ''' </summary>
-        Public Overridable Function d_51_ISPT_SegunTabla(ByVal mTRABAJADOR As LORVAVEX.ZALBENO.CLS_TRABAJADORc,
+        Public Overridable Function d_51_ISPT_SegunTabla(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                                  ByVal mPERIODO As CLS_PERIODO,
                                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
@@ -431,7 +431,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
         End Function
 
         'esta es la sub que se dejo de usar 12/01/2016
-        Public Overridable Function d_51_ISPT_(ByVal mTRABAJADOR As LORVAVEX.ZALBENO.CLS_TRABAJADORc,
+        Public Overridable Function d_51_ISPT_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                               ByVal mPERIODO As CLS_PERIODO,
                                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                               ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
@@ -632,7 +632,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
         ''' split evenly among them. Positive and negative net amounts go to 51 and 51A as in the
         ''' method above.
         ''' </summary>
-        Public Overridable Function d_51_ISPT_Proyecta(ByVal mTRABAJADOR As LORVAVEX.ZALBENO.CLS_TRABAJADORc,
+        Public Overridable Function d_51_ISPT_Proyecta(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                               ByVal mPERIODO As CLS_PERIODO,
                                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                               ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
@@ -771,7 +771,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
         ''' This delegates entirely, passing Operacion through. Failures are shown in a message box
         ''' and not rethrown.
         ''' </summary>
-        Public Overridable Function d_51_ISPT_ProyectaSUBSMen(ByVal mTRABAJADOR As LORVAVEX.ZALBENO.CLS_TRABAJADORc,
+        Public Overridable Function d_51_ISPT_ProyectaSUBSMen(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                                   ByVal mPERIODO As CLS_PERIODO,
                                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,

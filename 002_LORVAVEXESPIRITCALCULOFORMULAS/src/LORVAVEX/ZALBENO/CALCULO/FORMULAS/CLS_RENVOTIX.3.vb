@@ -9,7 +9,7 @@ Imports LORVAVEX.ZALBENO.MOD_FUNCIONES
 Imports MinetraLogic
 
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_RENVOTIX
     Implements I_FORMULARIO
 

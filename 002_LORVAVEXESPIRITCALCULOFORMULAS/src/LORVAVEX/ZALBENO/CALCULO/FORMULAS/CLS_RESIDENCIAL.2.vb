@@ -1,7 +1,7 @@
 Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Imports System.Windows.Forms
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
 
     ''' <summary>
@@ -16,12 +16,12 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
 
             ' The first nonzero capture wins, checked in the order Cap1, Cap2, Cap3. If all three
             ' are zero, Total is not touched and keeps its earlier value.
-            If (mTC.Concepto("65").Cap1 <> 0) Then
-                mTC.Concepto("65").Total = mTC.Concepto("65").Cap1
-            ElseIf (mTC.Concepto("65").Cap2 <> 0) Then
-                mTC.Concepto("65").Total = mTC.Concepto("65").Cap2
-            ElseIf (mTC.Concepto("65").Cap3 <> 0) Then
-                mTC.Concepto("65").Total = mTC.Concepto("65").Cap3
+            If (mTC.Item("65").Cap1 <> 0) Then
+                mTC.Item("65").Total = mTC.Item("65").Cap1
+            ElseIf (mTC.Item("65").Cap2 <> 0) Then
+                mTC.Item("65").Total = mTC.Item("65").Cap2
+            ElseIf (mTC.Item("65").Cap3 <> 0) Then
+                mTC.Item("65").Total = mTC.Item("65").Cap3
             End If
         Catch ex As Exception
             MessageBox.Show("d_65_OTRAS_DEDUCCIONES_() : " & ex.Message)
@@ -34,11 +34,11 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
             mTC = mCONCEPTOS
             ' When the concept was not captured, Total is left as it was rather than being reset
             ' to zero.
-            If mTC.Concepto("65A").Capturado Then
-                If (mTC.Concepto("65A").Cap1 <> 0) Then
-                    mTC.Concepto("65A").Total = mTC.Concepto("65A").Cap1
+            If mTC.Item("65A").Capturado Then
+                If (mTC.Item("65A").Cap1 <> 0) Then
+                    mTC.Item("65A").Total = mTC.Item("65A").Cap1
                 Else
-                    mTC.Concepto("65A").Total = 0
+                    mTC.Item("65A").Total = 0
                 End If
             End If
         Catch ex As Exception
@@ -52,7 +52,7 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
             mTC = mCONCEPTOS
             ' Cap1 is scaled by the daily salary and Cap2 is added as a flat amount. For example,
             ' 2 × 300.00 + 50.00 = 650.00.
-            mTC.Concepto("65B").Total = (mTC.Concepto("65B").Cap1 * mTRABAJADOR.SueldoDiario) + mTC.Concepto("65B").Cap2
+            mTC.Item("65B").Total = (mTC.Item("65B").Cap1 * mTRABAJADOR.SueldoDiario) + mTC.Item("65B").Cap2
         Catch ex As Exception
             MessageBox.Show("d_65B_GAFETES_() : " & ex.Message)
         End Try
@@ -62,7 +62,7 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
         Dim mTC As CLS_COLLECTION_CONCEPTOS
         Try
             mTC = mCONCEPTOS
-            mTC.Concepto("65C").Total = mTC.Concepto("65C").Cap1
+            mTC.Item("65C").Total = mTC.Item("65C").Cap1
         Catch ex As Exception
             MessageBox.Show("d_65C_DescuentoLlamadas_ : " & ex.Message)
         End Try
@@ -72,7 +72,7 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
         Dim mTC As CLS_COLLECTION_CONCEPTOS
         Try
             mTC = mCONCEPTOS
-            mTC.Concepto("65E").Total = mTC.Concepto("65E").Cap1
+            mTC.Item("65E").Total = mTC.Item("65E").Cap1
         Catch ex As Exception
             MessageBox.Show("d_65E_ReposicionTarjeta_ : " & ex.Message)
         End Try
@@ -85,19 +85,19 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
             mTcMan = mANUALES
             ' Concept 56 must already hold its Total for this period before this runs. A zero
             ' there forces this deduction to zero.
-            If mTC.Concepto("56").Total <> 0 Then
-                If mTC.Concepto("66").Capturado Then
-                    If mTC.Concepto("66").Cap1 <> 0 Then
-                        mTC.Concepto("66").Total = mTC.Concepto("66").Cap1
+            If mTC.Item("56").Total <> 0 Then
+                If mTC.Item("66").Capturado Then
+                    If mTC.Item("66").Cap1 <> 0 Then
+                        mTC.Item("66").Total = mTC.Item("66").Cap1
                     Else
-                        If mTC.Concepto("66").Cap2 <> 0 Then
-                            mTC.Concepto("66").Total = mTC.Concepto("66").Cap2
+                        If mTC.Item("66").Cap2 <> 0 Then
+                            mTC.Item("66").Total = mTC.Item("66").Cap2
                         Else
-                            If mTC.Concepto("66").Cap3 <> 0 Then
-                                mTC.Concepto("66").Total = mTC.Concepto("66").Cap3
+                            If mTC.Item("66").Cap3 <> 0 Then
+                                mTC.Item("66").Total = mTC.Item("66").Cap3
                             Else
                                 ' All three captures are zero at this point, so this writes zero.
-                                mTC.Concepto("66").Total = mTC.Concepto("66").Cap1
+                                mTC.Item("66").Total = mTC.Item("66").Cap1
                             End If
                         End If
                     End If
@@ -105,24 +105,24 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
                     ' Without a capture, the charge tops up what has already accrued in the
                     ' bimester to the policy amount. Once the accrual reaches the policy amount,
                     ' nothing more is charged.
-                    If mTcMan.Concepto("66").AcumuladoBimestral < gPARAMS02.PolizaSeguroInfonavit Then
+                    If mTcMan.Item("66").AcumuladoBimestral < gPARAMS02.PolizaSeguroInfonavit Then
                         If mPERIODO.IsBimestreFin Then
                             ' The charge is the policy amount minus the accrual. For example, a
                             ' policy of 500.00 with 300.00 already accrued charges 200.00.
-                            mTC.Concepto("66").Total = gPARAMS02.PolizaSeguroInfonavit - mTcMan.Concepto("66").AcumuladoBimestral
+                            mTC.Item("66").Total = gPARAMS02.PolizaSeguroInfonavit - mTcMan.Item("66").AcumuladoBimestral
                         ElseIf mPERIODO.IsBimestreInicio Then
                             ' At the start of a bimester the full policy amount is charged,
                             ' whatever the accrual holds.
-                            mTC.Concepto("66").Total = gPARAMS02.PolizaSeguroInfonavit
+                            mTC.Item("66").Total = gPARAMS02.PolizaSeguroInfonavit
                         Else
-                            mTC.Concepto("66").Total = gPARAMS02.PolizaSeguroInfonavit - mTcMan.Concepto("66").AcumuladoBimestral
+                            mTC.Item("66").Total = gPARAMS02.PolizaSeguroInfonavit - mTcMan.Item("66").AcumuladoBimestral
                         End If
                     Else
-                        mTC.Concepto("66").Total = 0
+                        mTC.Item("66").Total = 0
                     End If
                 End If
             Else
-                mTC.Concepto("66").Total = 0
+                mTC.Item("66").Total = 0
             End If
         Catch ex As Exception
             MessageBox.Show("d_66_SEGURO_VIVIENDA_ : " & ex.Message)
@@ -133,7 +133,7 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
         Dim mTC As CLS_COLLECTION_CONCEPTOS
         Try
             mTC = mCONCEPTOS
-            mTC.Concepto("69").Total = mTC.Concepto("69").Cap1
+            mTC.Item("69").Total = mTC.Item("69").Cap1
         Catch ex As Exception
             MessageBox.Show("d_69_NotasConsumo_ : " & ex.Message)
         End Try
@@ -143,7 +143,7 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
         Dim mTC As CLS_COLLECTION_CONCEPTOS
         Try
             mTC = mCONCEPTOS
-            mTC.Concepto("73").Total = mTC.Concepto("73").Cap1
+            mTC.Item("73").Total = mTC.Item("73").Cap1
         Catch ex As Exception
             MessageBox.Show("d_73_CuotaEMME_ : " & ex.Message)
         End Try
@@ -153,7 +153,7 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
         Dim mTC As CLS_COLLECTION_CONCEPTOS
         Try
             mTC = mCONCEPTOS
-            mTC.Concepto("85").Total = mTC.Concepto("85").Cap1
+            mTC.Item("85").Total = mTC.Item("85").Cap1
         Catch ex As Exception
             MessageBox.Show("d_85_ReposicionTarjetaVales_ : " & ex.Message)
         End Try
@@ -163,7 +163,7 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
         Dim mTC As CLS_COLLECTION_CONCEPTOS
         Try
             mTC = mCONCEPTOS
-            mTC.Concepto("86").Total = mTC.Concepto("86").Cap1
+            mTC.Item("86").Total = mTC.Item("86").Cap1
         Catch ex As Exception
             MessageBox.Show("d_86_ReposicionTarjetaNomina_ : " & ex.Message)
         End Try
@@ -175,8 +175,8 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
             mTC = mCONCEPTOS
             ' Cap1 is replaced on every run with the overdraft looked up for this employee,
             ' sequence and period, so any value typed into Cap1 is overwritten.
-            mTC.Concepto("99").Cap1 = CLS_CONCEPTO.GetSobreGiro(mTRABAJADOR.Clave.Trim, mPERIODO.SecuenciaActual, mPERIODO.Clave)
-            mTC.Concepto("99").Total = mTC.Concepto("99").Cap1
+            mTC.Item("99").Cap1 = CLS_CONCEPTO.GetSobreGiro(mTRABAJADOR.Clave.Trim, mPERIODO.SecuenciaActual, mPERIODO.Clave)
+            mTC.Item("99").Total = mTC.Item("99").Cap1
         Catch ex As Exception
             MessageBox.Show("d_99_SobreGiro_ : " & ex.Message)
         End Try
@@ -195,21 +195,21 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
                 ' Decimal.Truncate drops the fraction toward zero, so a negative net pay is raised
                 ' toward zero. A value outside the Int32 range makes Convert.ToInt32 throw, and
                 ' that error ends up in the message box.
-                mTOTAL = Convert.ToInt32(Decimal.Truncate(mTC.Concepto("TOTA").Total + mTRABAJADOR.AJUSTE_anterior))
+                mTOTAL = Convert.ToInt32(Decimal.Truncate(mTC.Item("TOTA").Total + mTRABAJADOR.AJUSTE_anterior))
                 ' AJUS must be computed before TOTA is overwritten, because it needs the
                 ' untruncated amount. For example, 1234.75 + 0.40 = 1235.15 truncates to 1235,
                 ' which leaves 0.15 in AJUS.
-                mTC.Concepto("AJUS").Total = mTC.Concepto("TOTA").Total + mTRABAJADOR.AJUSTE_anterior - mTOTAL
-                mTC.Concepto("TOTA").Total = mTOTAL
+                mTC.Item("AJUS").Total = mTC.Item("TOTA").Total + mTRABAJADOR.AJUSTE_anterior - mTOTAL
+                mTC.Item("TOTA").Total = mTOTAL
                 ' The cut-off fraction is added to deductions, so the deductions still account for
                 ' the amount removed from net pay.
-                mTC.Concepto("DEDU").Total += mTC.Concepto("AJUS").Total
+                mTC.Item("DEDU").Total += mTC.Item("AJUS").Total
             Else
                 ' Payment types other than cash apply the same truncation to CHEQ instead of TOTA.
-                mTOTAL = Convert.ToInt32(Decimal.Truncate(mTC.Concepto("CHEQ").Total + mTRABAJADOR.AJUSTE_anterior))
-                mTC.Concepto("AJUS").Total = mTC.Concepto("CHEQ").Total + mTRABAJADOR.AJUSTE_anterior - mTOTAL
-                mTC.Concepto("CHEQ").Total = mTOTAL
-                mTC.Concepto("DEDU").Total += mTC.Concepto("AJUS").Total
+                mTOTAL = Convert.ToInt32(Decimal.Truncate(mTC.Item("CHEQ").Total + mTRABAJADOR.AJUSTE_anterior))
+                mTC.Item("AJUS").Total = mTC.Item("CHEQ").Total + mTRABAJADOR.AJUSTE_anterior - mTOTAL
+                mTC.Item("CHEQ").Total = mTOTAL
+                mTC.Item("DEDU").Total += mTC.Item("AJUS").Total
             End If
         Catch ex As Exception
             MessageBox.Show("d_AJUS_AJUSTES_ : " & ex.Message)
@@ -226,16 +226,16 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
             If UCase(mTRABAJADOR.TipoPago.Trim) = "EFECTIVO" Then
                 ' Math.Round without a MidpointRounding argument rounds halves to the even number.
                 ' For example, 1234.50 becomes 1234 and 1235.50 becomes 1236.
-                mTOTAL = System.Math.Round(mTC.Concepto("TOTA").Total, 0)
-                diferencia = mTC.Concepto("TOTA").Total - mTOTAL
+                mTOTAL = System.Math.Round(mTC.Item("TOTA").Total, 0)
+                diferencia = mTC.Item("TOTA").Total - mTOTAL
                 ' Rounding to two decimals removes Double subtraction residue such as 0.4999999,
                 ' so REDO holds whole cents.
                 diferencia = System.Math.Round(diferencia, 2)
-                mTC.Concepto("REDO").Total = diferencia
-                mTC.Concepto("TOTA").Total = mTOTAL
+                mTC.Item("REDO").Total = diferencia
+                mTC.Item("TOTA").Total = mTOTAL
                 ' REDO can be negative when TOTA is rounded up. For example, 1235.50 becomes 1236,
                 ' so REDO is -0.50 and deductions go down by 0.50.
-                mTC.Concepto("DEDU").Total += mTC.Concepto("REDO").Total
+                mTC.Item("DEDU").Total += mTC.Item("REDO").Total
 
             End If
         Catch ex As Exception
@@ -255,8 +255,8 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
 
                 ' A captured value always takes precedence over the count from the attendance
                 ' table.
-                If mTC.Concepto("DIASF").Capturado Then
-                    mTC.Concepto("DIASF").Total = mTC.Concepto("DIASF").Cap1
+                If mTC.Item("DIASF").Capturado Then
+                    mTC.Item("DIASF").Total = mTC.Item("DIASF").Cap1
 
                 Else
 
@@ -289,8 +289,8 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
                         If .ClaveTipoNomina.Trim = "1" And mDias > 6 Then mDias = 6
                         ' Cap1 is filled as well as Total, so the computed count is stored in the
                         ' same field a capture would use.
-                        mTC.Concepto("DIASF").Cap1 = mDias
-                        mTC.Concepto("DIASF").Total = mDias
+                        mTC.Item("DIASF").Cap1 = mDias
+                        mTC.Item("DIASF").Total = mDias
                     End If
                 End If
             End With
@@ -310,8 +310,8 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
                 Dim mFinalAusentismo As Date
                 Dim mDias As Integer = 0
 
-                If mTC.Concepto("DPXP").Capturado Then
-                    mTC.Concepto("DPXP").Total = mTC.Concepto("DPXP").Cap1
+                If mTC.Item("DPXP").Capturado Then
+                    mTC.Item("DPXP").Total = mTC.Item("DPXP").Cap1
 
                 Else
 
@@ -332,8 +332,8 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
                     ' cve146/fha194 columns.
                     Dim mRows() As DataRow = gdtAUSENTISMOSc.Select(mFilterFaltas)
                     mDias = mRows.Length
-                    mTC.Concepto("DPXP").Cap1 = mDias
-                    mTC.Concepto("DPXP").Total = mDias
+                    mTC.Item("DPXP").Cap1 = mDias
+                    mTC.Item("DPXP").Total = mDias
 
                 End If
             End With
@@ -354,8 +354,8 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
                 Dim mFinalAusentismo As Date
                 Dim mDias As Integer = 0
 
-                If mTC.Concepto("DINCAP").Capturado Then
-                    mTC.Concepto("DINCAP").Total = mTC.Concepto("DINCAP").Cap1
+                If mTC.Item("DINCAP").Capturado Then
+                    mTC.Item("DINCAP").Total = mTC.Item("DINCAP").Cap1
 
                 Else
 
@@ -380,8 +380,8 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
                         ' For ClaveTipoNomina "1", a count of 6 or more is set to exactly 7. For
                         ' example, 6 rows give 7 and 9 rows give 7.
                         If .ClaveTipoNomina.Trim = "1" And mDias >= 6 Then mDias = 7
-                        mTC.Concepto("DINCAP").Cap1 = mDias
-                        mTC.Concepto("DINCAP").Total = mDias
+                        mTC.Item("DINCAP").Cap1 = mDias
+                        mTC.Item("DINCAP").Total = mDias
                     End If
                 End If
             End With
@@ -401,8 +401,8 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
                 Dim mFinalAusentismo As Date
                 Dim mDias As Integer = 0
 
-                If mTC.Concepto("DIASM").Capturado Then
-                    mTC.Concepto("DIASM").Total = mTC.Concepto("DIASM").Cap1
+                If mTC.Item("DIASM").Capturado Then
+                    mTC.Item("DIASM").Total = mTC.Item("DIASM").Cap1
 
                 Else
 
@@ -422,8 +422,8 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
                         ' For ClaveTipoNomina "1" the count is limited to 6, unlike DINCAP, which
                         ' sets 7.
                         If .ClaveTipoNomina.Trim = "1" And mDias > 6 Then mDias = 6
-                        mTC.Concepto("DIASM").Cap1 = mDias
-                        mTC.Concepto("DIASM").Total = mDias
+                        mTC.Item("DIASM").Cap1 = mDias
+                        mTC.Item("DIASM").Total = mDias
 
                     End If
                 End If
@@ -444,9 +444,9 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
                 Dim mFinalAusentismo As Date
                 Dim mDias As Integer = 0
 
-                If mTC.Concepto("DIAST").Capturado Then
+                If mTC.Item("DIAST").Capturado Then
 
-                    mTC.Concepto("DIAST").Total = mTC.Concepto("DIAST").Cap1
+                    mTC.Item("DIAST").Total = mTC.Item("DIAST").Cap1
 
                 Else
 
@@ -465,8 +465,8 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
                         Dim mRows() As DataRow = gdtINCAPACIDADES.Select(mFilterFaltas)
                         mDias = mRows.Length
                         If .ClaveTipoNomina.Trim = "1" And mDias > 6 Then mDias = 6
-                        mTC.Concepto("DIAST").Cap1 = mDias
-                        mTC.Concepto("DIAST").Total = mDias
+                        mTC.Item("DIAST").Cap1 = mDias
+                        mTC.Item("DIAST").Total = mDias
                     End If
                 End If
             End With
@@ -486,8 +486,8 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
                 Dim mFinalAusentismo As Date
                 Dim mDias As Integer = 0
 
-                If mTC.Concepto("DIASO").Capturado Then
-                    mTC.Concepto("DIASO").Total = mTC.Concepto("DIASO").Cap1
+                If mTC.Item("DIASO").Capturado Then
+                    mTC.Item("DIASO").Total = mTC.Item("DIASO").Cap1
 
                 Else
 
@@ -508,8 +508,8 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
                         Dim mRows() As DataRow = gdtFALTAS.Select(mFilterFaltas)
                         mDias = mRows.Length
                         If .ClaveTipoNomina.Trim = "1" And mDias > 6 Then mDias = 6
-                        mTC.Concepto("DIASO").Cap1 = mDias
-                        mTC.Concepto("DIASO").Total = mDias
+                        mTC.Item("DIASO").Cap1 = mDias
+                        mTC.Item("DIASO").Total = mDias
 
                     End If
                 End If

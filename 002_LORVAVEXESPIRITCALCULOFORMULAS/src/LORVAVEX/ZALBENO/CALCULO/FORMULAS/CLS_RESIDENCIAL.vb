@@ -14,7 +14,7 @@ Imports System.Data.SqlClient
 Imports MINETRA_GLOBALES.NSMinetra_bss_pub
 Imports MINETRA_GLOBALES.NSMinetra_VBS_pub
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
     Partial Public Class CLS_RESIDENCIAL
         Implements I_FORMULARIO

@@ -3,7 +3,7 @@ Imports System.Data.SqlClient
 Imports System.Windows.Forms
 Imports LORVAVEX.ZALBENO.CALCULO.FORMULAS.MOD_FUNCIONES
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_ROYAL
     Implements I_FORMULARIO
 

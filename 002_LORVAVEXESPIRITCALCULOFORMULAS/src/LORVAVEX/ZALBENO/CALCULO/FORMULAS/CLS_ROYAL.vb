@@ -6,7 +6,7 @@ Imports LORVAVEX.ZALBENO.MOD_TABLAS
 Imports System.Windows.Forms
 Imports System.Data.OleDb
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
     Partial Public Class CLS_ROYAL
         Implements I_FORMULARIO

@@ -1,7 +1,7 @@
 Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Imports System.Data.SqlClient
 Imports LORVAVEX.ZALBENO.CALCULO.CLASES
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_SOLBENO
     Implements I_FORMULARIO
 
@@ -11,7 +11,7 @@ Partial Public Class CLS_SOLBENO
                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.F_01_01
+                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.F_01_01
         Try
             Dim xPuntualidad As CLS_CONCEPTO
             Dim xUMA As Double
@@ -76,7 +76,7 @@ Partial Public Class CLS_SOLBENO
                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.F_01_02
+                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.F_01_02
 
         Try
             Dim xSMZ As Double
@@ -148,8 +148,8 @@ Partial Public Class CLS_SOLBENO
                                         ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
                                         ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION, _
-                                        ByVal MOD_CALCULO As String) _
-                                        Implements I_FORMULARIO.F_04_02
+                                        ByVal MOD_CALCULO As String)
+                                        'Implements I_FORMULARIO.F_04_02
 
         Try
             Dim xPorcentajeCotizacion As Double
@@ -282,7 +282,7 @@ Partial Public Class CLS_SOLBENO
                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                 ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.F_04_04
+                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.F_04_04
         Try
             Dim xDevolucionFondoAhorroTrabajador As CLS_CONCEPTO
             Dim mANUALE As CLS_COLLECTION_CONCEPTOS
@@ -320,7 +320,7 @@ Partial Public Class CLS_SOLBENO
                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.F_04_041
+                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.F_04_041
         Try
             Dim xDevolucionFondoAhorroEmpresa As CLS_CONCEPTO
             Dim mANUALE As CLS_COLLECTION_CONCEPTOS
@@ -352,8 +352,8 @@ Partial Public Class CLS_SOLBENO
 
     Public Function p_44Z_LIQFAEMPTRAB_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                         ByVal mPERIODO As CLS_PERIODO, _
-                                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) _
-                                        Implements I_FORMULARIO.F_04_04Z
+                                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+                                        'Implements I_FORMULARIO.F_04_04Z
         Try
             Dim xConceptos As CLS_COLLECTION_CONCEPTOS
             xConceptos = mCONCEPTOS
@@ -389,7 +389,7 @@ Partial Public Class CLS_SOLBENO
                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
                                         ByVal mSALDOS As CLS_SALDOS_COLLECTION, _
-                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) Implements I_FORMULARIO.F_01_15
+                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.F_01_15
         Dim xTrabajador As CLS_TRABAJADORc = Nothing
         Try
             Dim xPeriodo As CLS_PERIODO
@@ -498,7 +498,7 @@ Partial Public Class CLS_SOLBENO
     Public Function p_46_SUBSIDIO_POR_INCAP_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                              ByVal mPERIODO As CLS_PERIODO, _
                                              ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
-                                             ) Implements I_FORMULARIO.F_01_16
+                                             ) 'Implements I_FORMULARIO.F_01_16
         Try
             Dim xConceptos As CLS_COLLECTION_CONCEPTOS
             Dim xTrabajador As CLS_TRABAJADORc
@@ -521,7 +521,7 @@ Partial Public Class CLS_SOLBENO
     Public Function p_890Z_AJUSTE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As CLS_PERIODO, _
                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
-                                   ) Implements I_FORMULARIO.F_86300_02
+                                   ) 'Implements I_FORMULARIO.F_86300_02
         Try
             Dim xTrabajador As CLS_TRABAJADORc
             Dim xConceptos As CLS_COLLECTION_CONCEPTOS
@@ -542,7 +542,7 @@ Partial Public Class CLS_SOLBENO
     Public Function d_590Z_AJUSTE_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                    ByVal mPERIODO As CLS_PERIODO, _
                                    ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS _
-                                   ) Implements I_FORMULARIO.F_86300_04
+                                   ) 'Implements I_FORMULARIO.F_86300_04
         Try
             Dim xTrabajador As CLS_TRABAJADORc
             Dim xConceptos As CLS_COLLECTION_CONCEPTOS
@@ -562,7 +562,7 @@ Partial Public Class CLS_SOLBENO
 
     Public Function p_50_AJUSTE_SUELDOS_NETOS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                ByVal mPERIODO As CLS_PERIODO, _
-                                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.F_01_17
+                                               ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.F_01_17
         Try
             Dim xConceptos As CLS_COLLECTION_CONCEPTOS
             xConceptos = mCONCEPTOS
@@ -584,7 +584,7 @@ Partial Public Class CLS_SOLBENO
 #Region "DESTAJO"
     Public Function d_53_VALES_DESPENSA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                          ByVal mPERIODO As CLS_PERIODO, _
-                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.D_01_15
+                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.D_01_15
         Try
             Dim xConceptos As CLS_COLLECTION_CONCEPTOS
             Dim xTrabajador As CLS_TRABAJADORc

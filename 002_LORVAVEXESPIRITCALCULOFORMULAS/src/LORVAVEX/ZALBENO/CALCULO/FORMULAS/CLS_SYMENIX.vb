@@ -4,7 +4,7 @@ Imports VB = Microsoft.VisualBasic
 Imports System.Math
 Imports LORVAVEX.ZALBENO.MOD_FUNCIONES
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 ''' <summary>
 ''' Payroll formulas for one employee, run through I_FORMULARIO. Each step reads and writes concept
 ''' items by key on mCONCEPTOS, and the results stay on those items. Each step catches its own

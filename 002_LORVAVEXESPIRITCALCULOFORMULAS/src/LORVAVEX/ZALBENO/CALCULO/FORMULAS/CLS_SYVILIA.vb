@@ -5,9 +5,9 @@ Imports LORVAVEX.ZALBENO.MOD_GLOBAL
 Imports LORVAVEX.ZALBENO.MOD_LISTAS
 Imports LORVAVEX.ZALBENO.MOD_RECURSOS_HUMANOS
 Imports System.Windows.Forms
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_SYVILIA
-    Implements NomGeneric.I_FORMULARIO
+    Implements I_FORMULARIO
 #Region "CODIGO VB.NET"
 
     Function p_43A_LiquidacionFondoAhorroEmpresa(ByVal mTRABAJADOR As CLS_TRABAJADORc, _

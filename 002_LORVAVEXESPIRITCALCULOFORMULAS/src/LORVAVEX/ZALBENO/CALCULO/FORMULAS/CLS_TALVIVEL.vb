@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports LORVAVEX.ZALBENO.MOD_GLOBAL
 
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_TALVIVEL
     Implements I_FORMULARIO
 
@@ -24,24 +24,24 @@ Partial Public Class CLS_TALVIVEL
             Dim obj As CLS_TRABAJADORc : obj = mTRABAJADOR
             Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS : CONCEPTOS = mCONCEPTOS
             Dim PERIODO As CLS_PERIODO : PERIODO = mPERIODO
-            If CONCEPTOS.Col("01").Capturado = True Then
-                If CONCEPTOS.Col("01").Cap1 <> 0 Then
+            If CONCEPTOS.Item("01").Capturado = True Then
+                If CONCEPTOS.Item("01").Cap1 <> 0 Then
                     ' DNOM is assigned here, and p_02_SeptimoDia adds its captured days to it, so
                     ' this must run before p_02 or the seventh days are lost.
-                    CONCEPTOS.Col("DNOM").Total = CONCEPTOS.Col("01").Cap1 ''Dias Nominales trabajador
-                    CONCEPTOS.Col("01").Total = obj.SueldoDiario * CONCEPTOS.Col("01").Cap1 ''Dias Nominales trabajador * sueldo diario
-                ElseIf CONCEPTOS.Col("01").Cap2 <> 0 Then
-                    CONCEPTOS.Col("01").Total = CONCEPTOS.Col("01").Cap2
+                    CONCEPTOS.Item("DNOM").Total = CONCEPTOS.Item("01").Cap1 ''Dias Nominales trabajador
+                    CONCEPTOS.Item("01").Total = obj.SueldoDiario * CONCEPTOS.Item("01").Cap1 ''Dias Nominales trabajador * sueldo diario
+                ElseIf CONCEPTOS.Item("01").Cap2 <> 0 Then
+                    CONCEPTOS.Item("01").Total = CONCEPTOS.Item("01").Cap2
                 Else
-                    CONCEPTOS.Col("01").Total = 0
+                    CONCEPTOS.Item("01").Total = 0
                 End If
             Else
                 If gPARAMS02.PagoVigencia = "NO" Then 'Se normaliza
                     ' With PagoVigencia "NO", the nominal days are used; any other value uses the
                     ' days the worker was in force (DVIG).
-                    CONCEPTOS.Col("01").Cap1 = CONCEPTOS.Col("DNOM").Total 'Dias Nominales trabajador
+                    CONCEPTOS.Item("01").Cap1 = CONCEPTOS.Item("DNOM").Total 'Dias Nominales trabajador
                 Else
-                    CONCEPTOS.Col("01").Cap1 = CONCEPTOS.Col("DVIG").Total 'Dias de vigencia de trabajador
+                    CONCEPTOS.Item("01").Cap1 = CONCEPTOS.Item("DVIG").Total 'Dias de vigencia de trabajador
                 End If
                 Dim PERC_CC As Double
                 Dim PERC_SC As Double
@@ -63,18 +63,18 @@ Partial Public Class CLS_TALVIVEL
                     ' With the one-day adjustment and DVIG 16, DiasMovimiento 6 becomes 5: 200 * 5
                     ' = 1000 and 180 * (16 - 5) = 1980, so the old-salary part absorbs the removed
                     ' day.
-                    PERC_SC = obj.SalarioAnterior * (CONCEPTOS.Col("DVIG").Total - (obj.DiasMovimiento - LIQ_POR_AJUSTE_DIAS_MES))
-                    CONCEPTOS.Col("01").Total = PERC_CC + PERC_SC
+                    PERC_SC = obj.SalarioAnterior * (CONCEPTOS.Item("DVIG").Total - (obj.DiasMovimiento - LIQ_POR_AJUSTE_DIAS_MES))
+                    CONCEPTOS.Item("01").Total = PERC_CC + PERC_SC
                 Else
-                    CONCEPTOS.Col("01").Total = obj.SueldoDiario * CONCEPTOS.Col("01").Cap1 'Sueldo Diario * Dias Capturados
+                    CONCEPTOS.Item("01").Total = obj.SueldoDiario * CONCEPTOS.Item("01").Cap1 'Sueldo Diario * Dias Capturados
                 End If
             End If
-            CONCEPTOS.Col("01").Exento = 0
-            CONCEPTOS.Col("01").Gravado = CONCEPTOS.Col("01").Total - CONCEPTOS.Col("01").Exento
+            CONCEPTOS.Item("01").Exento = 0
+            CONCEPTOS.Item("01").Gravado = CONCEPTOS.Item("01").Total - CONCEPTOS.Item("01").Exento
 
             ' PGR1 is only ever added to, so it must be zeroed before each worker's run; calling
             ' this twice counts the salary twice.
-            CONCEPTOS.Col("PGR1").Total += CONCEPTOS.Col("01").Total 'PERCEPCIONES GRAVADAS
+            CONCEPTOS.Item("PGR1").Total += CONCEPTOS.Item("01").Total 'PERCEPCIONES GRAVADAS
 
         Catch ex As Exception
             ' Errors are only shown, and the run continues with whatever values were already
@@ -95,14 +95,14 @@ Partial Public Class CLS_TALVIVEL
                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
         Try
-            Dim oCONCEPTO As CLS_CONCEPTO : oCONCEPTO = mCONCEPTOS.Col("02")
+            Dim oCONCEPTO As CLS_CONCEPTO : oCONCEPTO = mCONCEPTOS.Item("02")
             If oCONCEPTO.Capturado = True Then
                 If oCONCEPTO.Cap1 <> 0 Then
                     oCONCEPTO.Total = oCONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario  'Total = dias aplicados x Sueldo Diario
                     ' The captured seventh days are folded into DNOM, which p_01 has already
                     ' assigned, and SEPD.Total keeps the bare count.
-                    mCONCEPTOS.Col("DNOM").Total += oCONCEPTO.Cap1 'Dias a pagar nominales(Sin incluir los 7mos dias ) 
-                    mCONCEPTOS.Col("SEPD").Total = oCONCEPTO.Cap1 'Dias de 7mo dia (Solo el numero)
+                    mCONCEPTOS.Item("DNOM").Total += oCONCEPTO.Cap1 'Dias a pagar nominales(Sin incluir los 7mos dias ) 
+                    mCONCEPTOS.Item("SEPD").Total = oCONCEPTO.Cap1 'Dias de 7mo dia (Solo el numero)
                 ElseIf oCONCEPTO.Cap2 <> 0 Then
                     oCONCEPTO.Total = oCONCEPTO.Cap2  'Total = total capturado
                 ElseIf oCONCEPTO.Cap3 <> 0 Then
@@ -114,14 +114,14 @@ Partial Public Class CLS_TALVIVEL
                 If gPARAMS02.PagoVigencia = "NO" Then 'Se normaliza
                     ' When PagoVigencia is "NO", the day count is read from SEPD.Cap1; otherwise
                     ' it is read from SEPD.Total.
-                    oCONCEPTO.Cap1 = mCONCEPTOS.Col("SEPD").Cap1 'Dias de 7mo dia (Solo el numero)
+                    oCONCEPTO.Cap1 = mCONCEPTOS.Item("SEPD").Cap1 'Dias de 7mo dia (Solo el numero)
                 Else
-                    oCONCEPTO.Cap1 = mCONCEPTOS.Col("SEPD").Total  'Dias de 7mo dia (Solo el numero)
+                    oCONCEPTO.Cap1 = mCONCEPTOS.Item("SEPD").Total  'Dias de 7mo dia (Solo el numero)
                 End If
                 oCONCEPTO.Total = oCONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario 'Total = Dias de 7mo dia(Que encontro) x Sueldo diario
             End If
-            mCONCEPTOS.Col("02").Exento = 0 'Monto exento es 0
-            mCONCEPTOS.Col("02").Gravado = mCONCEPTOS.Col("02").Total - mCONCEPTOS.Col("02").Exento
+            mCONCEPTOS.Item("02").Exento = 0 'Monto exento es 0
+            mCONCEPTOS.Item("02").Gravado = mCONCEPTOS.Item("02").Total - mCONCEPTOS.Item("02").Exento
         Catch ex As Exception
             MessageBox.Show("p_02_SeptimoDia : " & ex.Message)
         End Try
@@ -140,10 +140,10 @@ Partial Public Class CLS_TALVIVEL
                           ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
         Try
-            Dim CONCEPTO As CLS_CONCEPTO : CONCEPTO = mCONCEPTOS.Col("02A")
+            Dim CONCEPTO As CLS_CONCEPTO : CONCEPTO = mCONCEPTOS.Item("02A")
             If CONCEPTO.Capturado = True Then
                 If CONCEPTO.Cap1 <> 0 Then
-                    mCONCEPTOS.Col("DIASF").Total = CONCEPTO.Cap1
+                    mCONCEPTOS.Item("DIASF").Total = CONCEPTO.Cap1
                     ' Example: 2 days at SueldoDiario 200 gives -400.
                     CONCEPTO.Total = CONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario * -1
                 ElseIf CONCEPTO.Cap2 <> 0 Then
@@ -158,8 +158,8 @@ Partial Public Class CLS_TALVIVEL
             Else
                 ' Without a capture, the days come from DIASF as filled elsewhere. A zero there
                 ' yields a zero deduction.
-                CONCEPTO.Cap1 = mCONCEPTOS.Col("DIASF").Total
-                CONCEPTO.Total = mCONCEPTOS.Col("DIASF").Total * mTRABAJADOR.SueldoDiario * -1
+                CONCEPTO.Cap1 = mCONCEPTOS.Item("DIASF").Total
+                CONCEPTO.Total = mCONCEPTOS.Item("DIASF").Total * mTRABAJADOR.SueldoDiario * -1
             End If
             ' Deductions have no exempt part, so Gravado always equals Total, negative sign
             ' included.
@@ -182,10 +182,10 @@ Partial Public Class CLS_TALVIVEL
                           ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
         Try
-            Dim CONCEPTO As CLS_CONCEPTO : CONCEPTO = mCONCEPTOS.Col("02B")
+            Dim CONCEPTO As CLS_CONCEPTO : CONCEPTO = mCONCEPTOS.Item("02B")
             If CONCEPTO.Capturado = True Then
                 If CONCEPTO.Cap1 <> 0 Then
-                    mCONCEPTOS.Col("DINCAP").Total = CONCEPTO.Cap1
+                    mCONCEPTOS.Item("DINCAP").Total = CONCEPTO.Cap1
                     CONCEPTO.Total = CONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario * -1
                 ElseIf CONCEPTO.Cap2 <> 0 Then
                     CONCEPTO.Total = CONCEPTO.Cap2
@@ -195,8 +195,8 @@ Partial Public Class CLS_TALVIVEL
                     CONCEPTO.Total = 0
                 End If
             Else
-                CONCEPTO.Cap1 = mCONCEPTOS.Col("DINCAP").Total
-                CONCEPTO.Total = mCONCEPTOS.Col("DINCAP").Total * mTRABAJADOR.SueldoDiario * -1
+                CONCEPTO.Cap1 = mCONCEPTOS.Item("DINCAP").Total
+                CONCEPTO.Total = mCONCEPTOS.Item("DINCAP").Total * mTRABAJADOR.SueldoDiario * -1
             End If
             CONCEPTO.Exento = 0
             CONCEPTO.Gravado = CONCEPTO.Total - CONCEPTO.Exento
@@ -217,10 +217,10 @@ Partial Public Class CLS_TALVIVEL
                               ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
         Try
-            Dim CONCEPTO As CLS_CONCEPTO : CONCEPTO = mCONCEPTOS.Col("02C")
+            Dim CONCEPTO As CLS_CONCEPTO : CONCEPTO = mCONCEPTOS.Item("02C")
             If CONCEPTO.Capturado = True Then
                 If CONCEPTO.Cap1 <> 0 Then
-                    mCONCEPTOS.Col("DIASM").Total = CONCEPTO.Cap1
+                    mCONCEPTOS.Item("DIASM").Total = CONCEPTO.Cap1
                     CONCEPTO.Total = CONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario * -1
                 ElseIf CONCEPTO.Cap2 <> 0 Then
                     CONCEPTO.Total = CONCEPTO.Cap2
@@ -230,8 +230,8 @@ Partial Public Class CLS_TALVIVEL
                     CONCEPTO.Total = 0
                 End If
             Else
-                CONCEPTO.Cap1 = mCONCEPTOS.Col("DIASM").Total
-                CONCEPTO.Total = mCONCEPTOS.Col("DIASM").Total * mTRABAJADOR.SueldoDiario * -1
+                CONCEPTO.Cap1 = mCONCEPTOS.Item("DIASM").Total
+                CONCEPTO.Total = mCONCEPTOS.Item("DIASM").Total * mTRABAJADOR.SueldoDiario * -1
             End If
             CONCEPTO.Exento = 0
             CONCEPTO.Gravado = CONCEPTO.Total - CONCEPTO.Exento
@@ -251,10 +251,10 @@ Partial Public Class CLS_TALVIVEL
                           ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
         Try
-            Dim CONCEPTO As CLS_CONCEPTO : CONCEPTO = mCONCEPTOS.Col("02D")
+            Dim CONCEPTO As CLS_CONCEPTO : CONCEPTO = mCONCEPTOS.Item("02D")
             If CONCEPTO.Capturado = True Then
                 If CONCEPTO.Cap1 <> 0 Then
-                    mCONCEPTOS.Col("DIAST").Total = CONCEPTO.Cap1
+                    mCONCEPTOS.Item("DIAST").Total = CONCEPTO.Cap1
                     CONCEPTO.Total = CONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario * -1
                 ElseIf CONCEPTO.Cap2 <> 0 Then
                     CONCEPTO.Total = CONCEPTO.Cap2
@@ -264,8 +264,8 @@ Partial Public Class CLS_TALVIVEL
                     CONCEPTO.Total = 0
                 End If
             Else
-                CONCEPTO.Cap1 = mCONCEPTOS.Col("DIAST").Total
-                CONCEPTO.Total = mCONCEPTOS.Col("DIAST").Total * mTRABAJADOR.SueldoDiario * -1
+                CONCEPTO.Cap1 = mCONCEPTOS.Item("DIAST").Total
+                CONCEPTO.Total = mCONCEPTOS.Item("DIAST").Total * mTRABAJADOR.SueldoDiario * -1
             End If
             CONCEPTO.Exento = 0
             CONCEPTO.Gravado = CONCEPTO.Total - CONCEPTO.Exento
@@ -285,10 +285,10 @@ Partial Public Class CLS_TALVIVEL
                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
         Try
-            Dim CONCEPTO As CLS_CONCEPTO : CONCEPTO = mCONCEPTOS.Col("02E")
+            Dim CONCEPTO As CLS_CONCEPTO : CONCEPTO = mCONCEPTOS.Item("02E")
             If CONCEPTO.Capturado = True Then
                 If CONCEPTO.Cap1 <> 0 Then
-                    mCONCEPTOS.Col("DIASO").Total = CONCEPTO.Cap1
+                    mCONCEPTOS.Item("DIASO").Total = CONCEPTO.Cap1
                     CONCEPTO.Total = CONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario * -1
                 ElseIf CONCEPTO.Cap2 <> 0 Then
                     CONCEPTO.Total = CONCEPTO.Cap2
@@ -298,8 +298,8 @@ Partial Public Class CLS_TALVIVEL
                     CONCEPTO.Total = 0
                 End If
             Else
-                CONCEPTO.Cap1 = mCONCEPTOS.Col("DIASO").Total
-                CONCEPTO.Total = mCONCEPTOS.Col("DIASO").Total * mTRABAJADOR.SueldoDiario * -1
+                CONCEPTO.Cap1 = mCONCEPTOS.Item("DIASO").Total
+                CONCEPTO.Total = mCONCEPTOS.Item("DIASO").Total * mTRABAJADOR.SueldoDiario * -1
             End If
             CONCEPTO.Exento = 0
             CONCEPTO.Gravado = CONCEPTO.Total - CONCEPTO.Exento
@@ -320,10 +320,10 @@ Partial Public Class CLS_TALVIVEL
                              ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
         Try
-            Dim CONCEPTO As CLS_CONCEPTO : CONCEPTO = mCONCEPTOS.Col("02F")
+            Dim CONCEPTO As CLS_CONCEPTO : CONCEPTO = mCONCEPTOS.Item("02F")
             If CONCEPTO.Capturado = True Then
                 If CONCEPTO.Cap1 <> 0 Then
-                    mCONCEPTOS.Col("DIASP").Total = CONCEPTO.Cap1
+                    mCONCEPTOS.Item("DIASP").Total = CONCEPTO.Cap1
                     CONCEPTO.Total = CONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario * -1
                 ElseIf CONCEPTO.Cap2 <> 0 Then
                     CONCEPTO.Total = CONCEPTO.Cap2
@@ -333,8 +333,8 @@ Partial Public Class CLS_TALVIVEL
                     CONCEPTO.Total = 0
                 End If
             Else
-                CONCEPTO.Cap1 = mCONCEPTOS.Col("DIASP").Total
-                CONCEPTO.Total = mCONCEPTOS.Col("DIASP").Total * mTRABAJADOR.SueldoDiario * -1
+                CONCEPTO.Cap1 = mCONCEPTOS.Item("DIASP").Total
+                CONCEPTO.Total = mCONCEPTOS.Item("DIASP").Total * mTRABAJADOR.SueldoDiario * -1
             End If
             CONCEPTO.Exento = 0
             CONCEPTO.Gravado = CONCEPTO.Total - CONCEPTO.Exento
@@ -356,10 +356,10 @@ Partial Public Class CLS_TALVIVEL
                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
         Try
-            Dim CONCEPTO As CLS_CONCEPTO : CONCEPTO = mCONCEPTOS.Col("02G")
+            Dim CONCEPTO As CLS_CONCEPTO : CONCEPTO = mCONCEPTOS.Item("02G")
             If CONCEPTO.Capturado = True Then
                 If CONCEPTO.Cap1 <> 0 Then
-                    mCONCEPTOS.Col("DIASR").Total = CONCEPTO.Cap1
+                    mCONCEPTOS.Item("DIASR").Total = CONCEPTO.Cap1
                     CONCEPTO.Total = CONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario * -1
                 ElseIf CONCEPTO.Cap2 <> 0 Then
                     CONCEPTO.Total = CONCEPTO.Cap2
@@ -369,8 +369,8 @@ Partial Public Class CLS_TALVIVEL
                     CONCEPTO.Total = 0
                 End If
             Else
-                CONCEPTO.Cap1 = mCONCEPTOS.Col("DIASR").Total
-                CONCEPTO.Total = mCONCEPTOS.Col("DIASR").Total * mTRABAJADOR.SueldoDiario * -1
+                CONCEPTO.Cap1 = mCONCEPTOS.Item("DIASR").Total
+                CONCEPTO.Total = mCONCEPTOS.Item("DIASR").Total * mTRABAJADOR.SueldoDiario * -1
             End If
             CONCEPTO.Exento = 0
             CONCEPTO.Gravado = CONCEPTO.Total - CONCEPTO.Exento
@@ -391,10 +391,10 @@ Partial Public Class CLS_TALVIVEL
                          ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
         Try
-            Dim CONCEPTO As CLS_CONCEPTO : CONCEPTO = mCONCEPTOS.Col("02H")
+            Dim CONCEPTO As CLS_CONCEPTO : CONCEPTO = mCONCEPTOS.Item("02H")
             If CONCEPTO.Capturado = True Then
                 If CONCEPTO.Cap1 <> 0 Then
-                    mCONCEPTOS.Col("DIASS").Total = CONCEPTO.Cap1
+                    mCONCEPTOS.Item("DIASS").Total = CONCEPTO.Cap1
                     CONCEPTO.Total = CONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario * -1
                 ElseIf CONCEPTO.Cap2 <> 0 Then
                     CONCEPTO.Total = CONCEPTO.Cap2
@@ -404,8 +404,8 @@ Partial Public Class CLS_TALVIVEL
                     CONCEPTO.Total = 0
                 End If
             Else
-                CONCEPTO.Cap1 = mCONCEPTOS.Col("DIASS").Total
-                CONCEPTO.Total = mCONCEPTOS.Col("DIASS").Total * mTRABAJADOR.SueldoDiario * -1
+                CONCEPTO.Cap1 = mCONCEPTOS.Item("DIASS").Total
+                CONCEPTO.Total = mCONCEPTOS.Item("DIASS").Total * mTRABAJADOR.SueldoDiario * -1
             End If
             CONCEPTO.Exento = 0
             CONCEPTO.Gravado = CONCEPTO.Total - CONCEPTO.Exento
@@ -427,10 +427,10 @@ Partial Public Class CLS_TALVIVEL
                              ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
         Try
-            Dim CONCEPTO As CLS_CONCEPTO : CONCEPTO = mCONCEPTOS.Col("02I")
+            Dim CONCEPTO As CLS_CONCEPTO : CONCEPTO = mCONCEPTOS.Item("02I")
             If CONCEPTO.Capturado = True Then
                 If CONCEPTO.Cap1 <> 0 Then
-                    mCONCEPTOS.Col("DIASC").Total = CONCEPTO.Cap1
+                    mCONCEPTOS.Item("DIASC").Total = CONCEPTO.Cap1
                     CONCEPTO.Total = CONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario * -1
                 ElseIf CONCEPTO.Cap2 <> 0 Then
                     CONCEPTO.Total = CONCEPTO.Cap2
@@ -440,8 +440,8 @@ Partial Public Class CLS_TALVIVEL
                     CONCEPTO.Total = 0
                 End If
             Else
-                CONCEPTO.Cap1 = mCONCEPTOS.Col("DIASC").Total
-                CONCEPTO.Total = mCONCEPTOS.Col("DIASC").Total * mTRABAJADOR.SueldoDiario
+                CONCEPTO.Cap1 = mCONCEPTOS.Item("DIASC").Total
+                CONCEPTO.Total = mCONCEPTOS.Item("DIASC").Total * mTRABAJADOR.SueldoDiario
             End If
             CONCEPTO.Exento = 0
             CONCEPTO.Gravado = CONCEPTO.Total - CONCEPTO.Exento
@@ -463,7 +463,7 @@ Partial Public Class CLS_TALVIVEL
                                         ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
         Try
-            Dim CONCEPTO As CLS_CONCEPTO : CONCEPTO = mCONCEPTOS.Col("02P")
+            Dim CONCEPTO As CLS_CONCEPTO : CONCEPTO = mCONCEPTOS.Item("02P")
             If CONCEPTO.Capturado = True Then
                 If CONCEPTO.Cap1 <> 0 Then
                     CONCEPTO.Total = CONCEPTO.Cap1
@@ -471,8 +471,8 @@ Partial Public Class CLS_TALVIVEL
                     CONCEPTO.Total = 0
                 End If
             Else
-                CONCEPTO.Cap1 = mCONCEPTOS.Col("DPXP").Total
-                CONCEPTO.Total = mCONCEPTOS.Col("DPXP").Total * mTRABAJADOR.SueldoDiario
+                CONCEPTO.Cap1 = mCONCEPTOS.Item("DPXP").Total
+                CONCEPTO.Total = mCONCEPTOS.Item("DPXP").Total * mTRABAJADOR.SueldoDiario
             End If
             CONCEPTO.Exento = 0
             CONCEPTO.Gravado = CONCEPTO.Total - CONCEPTO.Exento
@@ -493,10 +493,10 @@ Partial Public Class CLS_TALVIVEL
                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
         Try
-            Dim CONCEPTO As CLS_CONCEPTO : CONCEPTO = mCONCEPTOS.Col("02J")
+            Dim CONCEPTO As CLS_CONCEPTO : CONCEPTO = mCONCEPTOS.Item("02J")
             If CONCEPTO.Capturado = True Then
                 If CONCEPTO.Cap1 <> 0 Then
-                    mCONCEPTOS.Col("DIASX").Total = CONCEPTO.Cap1
+                    mCONCEPTOS.Item("DIASX").Total = CONCEPTO.Cap1
                     CONCEPTO.Total = CONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario * -1
                 ElseIf CONCEPTO.Cap2 <> 0 Then
                     CONCEPTO.Total = CONCEPTO.Cap2
@@ -506,8 +506,8 @@ Partial Public Class CLS_TALVIVEL
                     CONCEPTO.Total = 0
                 End If
             Else
-                CONCEPTO.Cap1 = mCONCEPTOS.Col("DIASX").Total
-                CONCEPTO.Total = mCONCEPTOS.Col("DIASX").Total * mTRABAJADOR.SueldoDiario * -1
+                CONCEPTO.Cap1 = mCONCEPTOS.Item("DIASX").Total
+                CONCEPTO.Total = mCONCEPTOS.Item("DIASX").Total * mTRABAJADOR.SueldoDiario * -1
             End If
             CONCEPTO.Exento = 0
             CONCEPTO.Gravado = CONCEPTO.Total - CONCEPTO.Exento
@@ -532,18 +532,18 @@ Partial Public Class CLS_TALVIVEL
             With mCONCEPTOS
                 ' When all three captures are zero, Total keeps whatever value it already had, and
                 ' that value still goes into PGR1.
-                If .Col("03").Cap1 <> 0 Then
-                    .Col("03").Total = .Col("03").Cap1
-                ElseIf .Col("03").Cap2 <> 0 Then
-                    .Col("03").Total = .Col("03").Cap2
-                ElseIf .Col("03").Cap3 <> 0 Then
-                    .Col("03").Total = .Col("03").Cap3
+                If .Item("03").Cap1 <> 0 Then
+                    .Item("03").Total = .Item("03").Cap1
+                ElseIf .Item("03").Cap2 <> 0 Then
+                    .Item("03").Total = .Item("03").Cap2
+                ElseIf .Item("03").Cap3 <> 0 Then
+                    .Item("03").Total = .Item("03").Cap3
                 End If
 
-                .Col("PGR1").Total += .Col("03").Total 'PERCEPCIONES GRAVADAS
+                .Item("PGR1").Total += .Item("03").Total 'PERCEPCIONES GRAVADAS
 
-                .Col("03").Exento = 0
-                .Col("03").Gravado = .Col("03").Total - .Col("03").Exento
+                .Item("03").Exento = 0
+                .Item("03").Gravado = .Item("03").Total - .Item("03").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_03_COMISIONES_() : " & ex.Message)
@@ -563,19 +563,19 @@ Partial Public Class CLS_TALVIVEL
 
         Try
             With mCONCEPTOS
-                If .Col("04").Capturado = True Then
-                    If .Col("04").Cap1 <> 0 Then
+                If .Item("04").Capturado = True Then
+                    If .Item("04").Cap1 <> 0 Then
                         ' Example: 3 rooms at a rate of 50 plus Cap2 20 gives 150 + 20 = 170.
-                        .Col("04").Total = .Col("04").Cap1 * gPARAMS02.CuartosExtras
+                        .Item("04").Total = .Item("04").Cap1 * gPARAMS02.CuartosExtras
                     End If
                     ' With Cap1 zero, Cap2 is added to whatever Total already holds rather than to
                     ' zero.
-                    .Col("04").Total += .Col("04").Cap2
+                    .Item("04").Total += .Item("04").Cap2
                 End If
-                .Col("PGR1").Total += .Col("04").Total 'PERCEPCIONES GRAVADAS
+                .Item("PGR1").Total += .Item("04").Total 'PERCEPCIONES GRAVADAS
 
-                .Col("04").Exento = 0
-                .Col("04").Gravado = .Col("04").Total - .Col("04").Exento
+                .Item("04").Exento = 0
+                .Item("04").Gravado = .Item("04").Total - .Item("04").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_04_CUARTOS_EXTRAS_() : " & ex.Message)
@@ -599,13 +599,13 @@ Partial Public Class CLS_TALVIVEL
 
                 ' DPEND is cleared first so a value left from an earlier calculation is not reused
                 ' when neither branch below sets it.
-                .Col("DPEND").Total = 0
+                .Item("DPEND").Total = 0
 
-                If .Col("DPEND").Capturado = True Then
-                    If .Col("DPEND").Cap1 <> 0 Then
-                        .Col("DPEND").Total = .Col("DPEND").Cap1
-                        .Col("05").Cap1 = .Col("DPEND").Total
-                        .Col("05").Total = .Col("DPEND").Total * mTRABAJADOR.SueldoDiario
+                If .Item("DPEND").Capturado = True Then
+                    If .Item("DPEND").Cap1 <> 0 Then
+                        .Item("DPEND").Total = .Item("DPEND").Cap1
+                        .Item("05").Cap1 = .Item("DPEND").Total
+                        .Item("05").Total = .Item("DPEND").Total * mTRABAJADOR.SueldoDiario
                     End If
                 Else  '----> Se calcula automaticamente
                     ' The automatic count only applies when the previous period paid nothing and
@@ -617,9 +617,9 @@ Partial Public Class CLS_TALVIVEL
                             ' DayOfYear in DateDiff counts whole days, crossing year ends
                             ' correctly. Example: movement on the 10th, period starting the 16th:
                             ' 6 days, which at SueldoDiario 200 gives 1200.
-                            .Col("DPEND").Total = DateDiff(DateInterval.DayOfYear, mTRABAJADOR.FechaUltimoMov, mPERIODO.FechaInicial)
-                            .Col("05").Cap1 = .Col("DPEND").Total
-                            .Col("05").Total = .Col("DPEND").Total * mTRABAJADOR.SueldoDiario
+                            .Item("DPEND").Total = DateDiff(DateInterval.DayOfYear, mTRABAJADOR.FechaUltimoMov, mPERIODO.FechaInicial)
+                            .Item("05").Cap1 = .Item("DPEND").Total
+                            .Item("05").Total = .Item("DPEND").Total * mTRABAJADOR.SueldoDiario
                         End If
                     End If
                 End If
@@ -627,10 +627,10 @@ Partial Public Class CLS_TALVIVEL
 
                 ' Concept 05 is added to PGR1 even when no branch above set it, so it must start
                 ' each run at zero.
-                .Col("PGR1").Total += .Col("05").Total 'PERCEPCIONES GRAVADAS
+                .Item("PGR1").Total += .Item("05").Total 'PERCEPCIONES GRAVADAS
 
-                .Col("05").Exento = 0
-                .Col("05").Gravado = .Col("05").Total - .Col("05").Exento
+                .Item("05").Exento = 0
+                .Item("05").Gravado = .Item("05").Total - .Item("05").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_05_DIAS_PENDIENTES_() : " & ex.Message)
@@ -651,18 +651,18 @@ Partial Public Class CLS_TALVIVEL
 
         Try
             With mCONCEPTOS
-                If .Col("06").Cap1 <> 0 Then
-                    .Col("06").Total = .Col("06").Cap1
-                ElseIf .Col("06").Cap2 <> 0 Then
-                    .Col("06").Total = .Col("06").Cap2
-                ElseIf .Col("06").Cap3 <> 0 Then
-                    .Col("06").Total = .Col("06").Cap3
+                If .Item("06").Cap1 <> 0 Then
+                    .Item("06").Total = .Item("06").Cap1
+                ElseIf .Item("06").Cap2 <> 0 Then
+                    .Item("06").Total = .Item("06").Cap2
+                ElseIf .Item("06").Cap3 <> 0 Then
+                    .Item("06").Total = .Item("06").Cap3
                 End If
 
-                .Col("PGR1").Total += .Col("06").Total 'PERCEPCIONES GRAVADAS
+                .Item("PGR1").Total += .Item("06").Total 'PERCEPCIONES GRAVADAS
 
-                .Col("06").Exento = 0
-                .Col("06").Gravado = .Col("06").Total - .Col("06").Exento
+                .Item("06").Exento = 0
+                .Item("06").Gravado = .Item("06").Total - .Item("06").Exento
             End With
         Catch ex As Exception
             MessageBox.Show("p_06_DESTAJOS_() : " & ex.Message)

@@ -7,7 +7,7 @@ Imports System.Data.SqlClient
 Imports ZALBENO.PROCNASA.BaseClass
 Imports LORVAVEX.ZALBENO.MOD_GLOBAL
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
     Partial Public Class CLS_TORMEVIO
         Implements I_FORMULARIO

@@ -2,7 +2,7 @@ Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Imports ConsoftLogic
 
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
     Partial Public Class CLS_TORMEVIO
         Implements I_FORMULARIO
 

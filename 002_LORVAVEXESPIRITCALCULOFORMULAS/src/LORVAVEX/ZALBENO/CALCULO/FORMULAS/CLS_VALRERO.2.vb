@@ -11,7 +11,7 @@ Imports CFDI33
 Imports System.Xml.Serialization
 
 #End Region
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_VALRERO
     Implements I_FORMULARIO
 
@@ -60,7 +60,7 @@ Partial Public Class CLS_VALRERO
             ' Asiganando valores de los oBjetos
             xCONCEPTOS = mCONCEPTOS
             pPERIODO = mPERIODO
-            mDiasPromedio = MOD_GLOBAL.gPARAMS02.DiasProyecta
+            mDiasPromedio = gPARAMS02.DiasProyecta
             mDiasPromedio = 30.4166
 
             P07 = xCONCEPTOS.Item("DNOM").Total + xCONCEPTOS.Item("DPEND").Total
@@ -199,7 +199,7 @@ Partial Public Class CLS_VALRERO
             xCONCEPTOS = mCONCEPTOS
 
 
-            PDias = MOD_GLOBAL.gPARAMS02.DiasProyecta
+            PDias = gPARAMS02.DiasProyecta
             PBase = mTRABAJADOR.SueldoDiario * PDias
 
             ISPT1.CalculoReglamento113_(PBase)
@@ -496,8 +496,8 @@ Partial Public Class CLS_VALRERO
             mTrab = mTRABAJADOR
             mCON01 = mANUALES
 
-            SMGDF = MOD_GLOBAL.gPARAMS02.UMA_Diario
-            UMA = MOD_GLOBAL.gPARAMS02.UMA_Diario
+            SMGDF = gPARAMS02.UMA_Diario
+            UMA = gPARAMS02.UMA_Diario
 
             diasPromedio = DateTime.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
 
@@ -543,7 +543,7 @@ Partial Public Class CLS_VALRERO
 
 
             ' At or below SalarioMinimoDf this concept is 0.
-            If mTrab.SueldoDiario <= MOD_GLOBAL.gPARAMS02.SalarioMinimoDf Then
+            If mTrab.SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                 xCONCEPTOS("52").Total = 0
                 Exit Function
             End If

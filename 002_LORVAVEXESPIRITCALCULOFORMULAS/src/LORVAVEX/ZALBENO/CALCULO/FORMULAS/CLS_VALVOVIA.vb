@@ -5,7 +5,7 @@ Option Explicit On
 Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Imports System.Windows.Forms
 Imports LORVAVEX.ZALBENO.MOD_GLOBAL
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_VALVOVIA : Implements I_FORMULARIO
 
     Private OPERACION As String

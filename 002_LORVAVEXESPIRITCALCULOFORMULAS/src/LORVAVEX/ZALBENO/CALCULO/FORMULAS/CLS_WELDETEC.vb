@@ -1,6 +1,6 @@
 Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Imports System.Data.SqlClient
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
     Partial Public Class CLS_WELDETEC
         Implements I_FORMULARIO
@@ -32,14 +32,14 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                 If vFALTASPJSA >= 1 Then
                     Dim VDIASVIGPJSA As Double  'dias de vigencia proporcional el cual se pierde
                     VDIASVIGPJSA = (vFALTASPJSA * 0.1666)
-                    vCONCEPTOS.getITEM("DVIG").Total -= VDIASVIGPJSA
+                    vCONCEPTOS.Item("DVIG").Total -= VDIASVIGPJSA
                     ' Dias vigentes (DVIG) is decreased in place, so running this twice on the
                     ' same concept set subtracts twice. PROAG, AGUI, PVAC and PROPV read DVIG, so
                     ' it has to be settled before they run. Worked example: 3 PJSA absences take 3
                     ' × 0.1666 = 0.4998 days off DVIG, and DAUS = DES + 3 + 0.4998 + LET.
-                    vCONCEPTOS.getITEM("DAUS").Total = vFALTASDES + vFALTASPJSA + VDIASVIGPJSA + vFALTASLET
+                    vCONCEPTOS.Item("DAUS").Total = vFALTASDES + vFALTASPJSA + VDIASVIGPJSA + vFALTASLET
                 Else
-                    vCONCEPTOS.getITEM("DAUS").Total = vFALTASDES + vFALTASPJSA + vFALTASLET
+                    vCONCEPTOS.Item("DAUS").Total = vFALTASDES + vFALTASPJSA + vFALTASLET
                 End If
 
             Catch ex As Exception
@@ -55,7 +55,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
 
             Try
                 Dim vCONCEPTOS = mCONCEPTOS
-                vCONCEPTOS.getITEM("DDESC").Total = mTRABAJADOR.DiasDescanso
+                vCONCEPTOS.Item("DDESC").Total = mTRABAJADOR.DiasDescanso
 
             Catch ex As Exception
                 MessageBox.Show("c_DDESC_DIAS_DESCANSO_() : " & ex.Message)
@@ -71,11 +71,11 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
 
                 ' A nonzero Cap1 or a capture replaces the day count and is also taken from DVIG.
                 ' Otherwise the employee's incapacity days are used and DVIG is left unchanged.
-                If vCONCEPTOS.getITEM("DINCAP").Cap1 <> 0 Or vCONCEPTOS.getITEM("DINCAP").Capturado = True Then
-                    vCONCEPTOS.getITEM("DINCAP").Total = vCONCEPTOS.getITEM("DINCAP").Cap1
-                    vCONCEPTOS.getITEM("DVIG").Total -= vCONCEPTOS.getITEM("DINCAP").Cap1
+                If vCONCEPTOS.Item("DINCAP").Cap1 <> 0 Or vCONCEPTOS.Item("DINCAP").Capturado = True Then
+                    vCONCEPTOS.Item("DINCAP").Total = vCONCEPTOS.Item("DINCAP").Cap1
+                    vCONCEPTOS.Item("DVIG").Total -= vCONCEPTOS.Item("DINCAP").Cap1
                 Else
-                    vCONCEPTOS.getITEM("DINCAP").Total = mTRABAJADOR.DiasIncapacidad
+                    vCONCEPTOS.Item("DINCAP").Total = mTRABAJADOR.DiasIncapacidad
                 End If
 
             Catch ex As Exception
@@ -148,8 +148,8 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                 ' DAUS and DINCAP must already be calculated. Assigning them to Integer rounds
                 ' them, so the fractional days from DAUS are dropped. For example, 2.4998 becomes
                 ' 2.
-                Dim vDAUSFALTASPJSA As Integer = vCONCEPTOS.getITEM("DAUS").Total
-                Dim vDINCAP As Integer = vCONCEPTOS.getITEM("DINCAP").Total
+                Dim vDAUSFALTASPJSA As Integer = vCONCEPTOS.Item("DAUS").Total
+                Dim vDINCAP As Integer = vCONCEPTOS.Item("DINCAP").Total
                 Dim vPORCENTAJESST As Double
 
                 'SE CONSULTA EL REGISTRO PATRONAL
@@ -201,19 +201,19 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                     ' inside the same expression, so it must not be reused afterwards as a
                     ' percentage.
                     CVP = VTCAMB * PORCIVST * (vPER.Dias - (vDINCAP + vDAUSFALTASPJSA)) * (CVP / 100)
-                    APINF = (VTCAMB * PORCIVST * (vCONCEPTOS.getITEM("DVIG").Total + vCONCEPTOS.getITEM("DVAC").Total + vCONCEPTOS.getITEM("DPEND").Total)) * (APINF / 100)
+                    APINF = (VTCAMB * PORCIVST * (vCONCEPTOS.Item("DVIG").Total + vCONCEPTOS.Item("DVAC").Total + vCONCEPTOS.Item("DPEND").Total)) * (APINF / 100)
                 Else
                     CVP = mTRABAJADOR.SueldoIntegrado * (vPER.Dias - (vDINCAP + vDAUSFALTASPJSA)) * (CVP / 100)
-                    APINF = (mTRABAJADOR.SueldoIntegrado * (vCONCEPTOS.getITEM("DVIG").Total + vCONCEPTOS.getITEM("DVAC").Total + vCONCEPTOS.getITEM("DPEND").Total)) * (APINF / 100)
+                    APINF = (mTRABAJADOR.SueldoIntegrado * (vCONCEPTOS.Item("DVIG").Total + vCONCEPTOS.Item("DVAC").Total + vCONCEPTOS.Item("DPEND").Total)) * (APINF / 100)
                 End If
 
-                vCONCEPTOS.getITEM("PROIV").Total = IVP
-                vCONCEPTOS.getITEM("PROCV").Total = CVP
+                vCONCEPTOS.Item("PROIV").Total = IVP
+                vCONCEPTOS.Item("PROCV").Total = CVP
 
 
                 ' PIMSP is the sum of all eight parts. IVP and CVP are also stored on their own in
                 ' PROIV and PROCV.
-                vCONCEPTOS.getITEM("PIMSP").Total = CFP + CPP + PDP + CVPC + SST + IVP + GUARD + CVP
+                vCONCEPTOS.Item("PIMSP").Total = CFP + CPP + PDP + CVPC + SST + IVP + GUARD + CVP
             Catch ex As Exception
                 MessageBox.Show("c_PIMSP_PROVISION_IMSS_ : " & ex.Message)
             End Try
@@ -226,10 +226,10 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                 Dim vEMPL = mTRABAJADOR
                 Dim vCONCEPTOS = mCONCEPTOS
 
-                Dim vDAUSFALTASPJSA As Integer = vCONCEPTOS.getITEM("DAUS").Total
+                Dim vDAUSFALTASPJSA As Integer = vCONCEPTOS.Item("DAUS").Total
                 ' Example: integrated salary 500, 15 days, 2 absence days gives 500 × 13 × 0.05 =
                 ' 325.
-                vCONCEPTOS.getITEM("PINFP").Total = vEMPL.SueldoIntegrado * (mPERIODO.Dias - vDAUSFALTASPJSA) * 0.05
+                vCONCEPTOS.Item("PINFP").Total = vEMPL.SueldoIntegrado * (mPERIODO.Dias - vDAUSFALTASPJSA) * 0.05
 
             Catch ex As Exception
                 MessageBox.Show("c_PINFP_PROVISION_INFONAVIT_ : " & ex.Message)
@@ -259,10 +259,10 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                     vDIASAGUI = vROWS(0)("dias_aguinaldo")
                     ' Example: 15 bonus days, DVIG + DVAC + DPEND = 15, daily salary 300 gives 15
                     ' / 365 × 15 × 300 ≈ 184.93.
-                    vPROAG = ((vDIASAGUI / 365) * (vCONCEPTOS.getITEM("DVIG").Total + vCONCEPTOS.getITEM("DVAC").Total + vCONCEPTOS.getITEM("DPEND").Total)) * mTRABAJADOR.SueldoDiario
+                    vPROAG = ((vDIASAGUI / 365) * (vCONCEPTOS.Item("DVIG").Total + vCONCEPTOS.Item("DVAC").Total + vCONCEPTOS.Item("DPEND").Total)) * mTRABAJADOR.SueldoDiario
                 End If
 
-                vCONCEPTOS.getITEM("PROAG").Total = vPROAG
+                vCONCEPTOS.Item("PROAG").Total = vPROAG
 
             Catch ex As Exception
                 MessageBox.Show("c_PROAG_PROVISION_AGUINALDO_ : " & ex.Message)
@@ -288,10 +288,10 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                     vDIASAGUI = vROWS(0)("dias_aguinaldo")
                     ' This is the same formula and lookup as PROAG, but the result is written to
                     ' AGUI.
-                    vPROAG = ((vDIASAGUI / 365) * (mCONCEPTOS.getITEM("DVIG").Total + mCONCEPTOS.getITEM("DVAC").Total + mCONCEPTOS.getITEM("DPEND").Total)) * mTRABAJADOR.SueldoDiario
+                    vPROAG = ((vDIASAGUI / 365) * (mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("DVAC").Total + mCONCEPTOS.Item("DPEND").Total)) * mTRABAJADOR.SueldoDiario
                 End If
 
-                vCONCEPTOS.getITEM("AGUI").Total = vPROAG
+                vCONCEPTOS.Item("AGUI").Total = vPROAG
 
             Catch ex As Exception
                 MessageBox.Show("c_AGUI_PROVISION_AGUINALDO_() : " & ex.Message)
@@ -316,10 +316,10 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
 
                 If vROWS.Length > 0 Then
                     vDIASVAC = vROWS(0)("dias_vacaciones")
-                    vPVAC = ((vDIASVAC / 365) * (vCONCEPTOS.getITEM("DVIG").Total + vCONCEPTOS.getITEM("DVAC").Total + vCONCEPTOS.getITEM("DPEND").Total)) * mTRABAJADOR.SueldoDiario
+                    vPVAC = ((vDIASVAC / 365) * (vCONCEPTOS.Item("DVIG").Total + vCONCEPTOS.Item("DVAC").Total + vCONCEPTOS.Item("DPEND").Total)) * mTRABAJADOR.SueldoDiario
                 End If
 
-                vCONCEPTOS.getITEM("PVAC").Total = vPVAC
+                vCONCEPTOS.Item("PVAC").Total = vPVAC
 
             Catch ex As Exception
                 MessageBox.Show("c_PVAC_PROVISION_VACACIONES_() : " & ex.Message)
@@ -346,10 +346,10 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                     vPORCPRIMVAC = vROWS(0)("porcentaje_prima")
                     ' porcentaje_prima is a percentage. Example: 12 vacation days, 15 base days,
                     ' daily salary 300, 25% gives 12 / 365 × 15 × 300 × 0.25 ≈ 36.99.
-                    vPROPV = ((vDIASVAC / 365) * (vCONCEPTOS.getITEM("DVIG").Total + vCONCEPTOS.getITEM("DVAC").Total + vCONCEPTOS.getITEM("DPEND").Total)) * mTRABAJADOR.SueldoDiario * (vPORCPRIMVAC / 100)
+                    vPROPV = ((vDIASVAC / 365) * (vCONCEPTOS.Item("DVIG").Total + vCONCEPTOS.Item("DVAC").Total + vCONCEPTOS.Item("DPEND").Total)) * mTRABAJADOR.SueldoDiario * (vPORCPRIMVAC / 100)
                 End If
 
-                vCONCEPTOS.getITEM("PROPV").Total = vPROPV
+                vCONCEPTOS.Item("PROPV").Total = vPROPV
 
             Catch ex As Exception
                 MessageBox.Show("c_PROPV_PROVISION_PRIMA_VACACIONES_ : " & ex.Message)
@@ -361,12 +361,12 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
             Try
                 Dim vCONCEPTOS = mCONCEPTOS
 
-                Dim vDAUSFALTASPJSA As Integer = vCONCEPTOS.getITEM("DAUS").Total             'dias de ausentismo
+                Dim vDAUSFALTASPJSA As Integer = vCONCEPTOS.Item("DAUS").Total             'dias de ausentismo
                 Dim vSAR As Double
                 ' Absence days are truncated to whole days through the Integer assignment above.
                 ' Example: 500 × 13 × 0.02 = 130.
                 vSAR = mTRABAJADOR.SueldoIntegrado * (mPERIODO.Dias - vDAUSFALTASPJSA) * 0.02
-                vCONCEPTOS.getITEM("SAR").Total = vSAR
+                vCONCEPTOS.Item("SAR").Total = vSAR
 
             Catch ex As Exception
                 MessageBox.Show("c_SAR_PROVISION_SAR_ : " & ex.Message)
@@ -379,17 +379,17 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                 Dim item As CLS_CONCEPTO
                 ' Both totals are reset first because the loop adds with +=. Without the reset, a
                 ' second run would double them.
-                mCONCEPTOS.getITEM("PERC").Total = 0
-                mCONCEPTOS.getITEM("NOGR").Total = 0
+                mCONCEPTOS.Item("PERC").Total = 0
+                mCONCEPTOS.Item("NOGR").Total = 0
 
                 For Each item In mCONCEPTOS
                     If item.TipoConcepto.Trim = "P" And item.Totaliza Then
-                        mCONCEPTOS.getITEM("PERC").Total += item.Total
+                        mCONCEPTOS.Item("PERC").Total += item.Total
                     End If
 
                     ' NOGR counts AJUSTE earnings whether or not they have Totaliza set.
                     If item.TipoConcepto.Trim = "P" And item.ClaseCon.Trim = "AJUSTE" Then
-                        mCONCEPTOS.getITEM("NOGR").Total += item.Total
+                        mCONCEPTOS.Item("NOGR").Total += item.Total
                     End If
                 Next
 
@@ -403,10 +403,10 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
             Try
                 Dim item As CLS_CONCEPTO
                 ' The total is reset because the loop accumulates into it.
-                mCONCEPTOS.getITEM("DEDU").Total = 0
+                mCONCEPTOS.Item("DEDU").Total = 0
                 For Each item In mCONCEPTOS
                     If item.TipoConcepto.Trim = "D" And item.Totaliza Then
-                        mCONCEPTOS.getITEM("DEDU").Total += item.Total
+                        mCONCEPTOS.Item("DEDU").Total += item.Total
                     End If
                 Next
 
@@ -430,15 +430,15 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                 ' A captured CHEQ takes its first nonzero value from Cap1, Cap2, Cap3 in that
                 ' order, or 0 if all are zero. Without a capture, only TARJETA or CHEQUE employees
                 ' get a computed value; other payment types leave CHEQ unchanged.
-                If vCONCEPTOS.getITEM("CHEQ").Capturado = True Then
-                    If vCONCEPTOS.getITEM("CHEQ").Cap1 <> 0 Then
-                        vCONCEPTOS.getITEM("CHEQ").Total = vCONCEPTOS.getITEM("CHEQ").Cap1
-                    ElseIf vCONCEPTOS.getITEM("CHEQ").Cap2 <> 0 Then
-                        vCONCEPTOS.getITEM("CHEQ").Total = vCONCEPTOS.getITEM("CHEQ").Cap2
-                    ElseIf vCONCEPTOS.getITEM("CHEQ").Cap3 <> 0 Then
-                        vCONCEPTOS.getITEM("CHEQ").Total = vCONCEPTOS.getITEM("CHEQ").Cap3
-                    ElseIf vCONCEPTOS.getITEM("CHEQ").Cap1 = 0 Then
-                        vCONCEPTOS.getITEM("CHEQ").Total = vCONCEPTOS.getITEM("CHEQ").Cap1
+                If vCONCEPTOS.Item("CHEQ").Capturado = True Then
+                    If vCONCEPTOS.Item("CHEQ").Cap1 <> 0 Then
+                        vCONCEPTOS.Item("CHEQ").Total = vCONCEPTOS.Item("CHEQ").Cap1
+                    ElseIf vCONCEPTOS.Item("CHEQ").Cap2 <> 0 Then
+                        vCONCEPTOS.Item("CHEQ").Total = vCONCEPTOS.Item("CHEQ").Cap2
+                    ElseIf vCONCEPTOS.Item("CHEQ").Cap3 <> 0 Then
+                        vCONCEPTOS.Item("CHEQ").Total = vCONCEPTOS.Item("CHEQ").Cap3
+                    ElseIf vCONCEPTOS.Item("CHEQ").Cap1 = 0 Then
+                        vCONCEPTOS.Item("CHEQ").Total = vCONCEPTOS.Item("CHEQ").Cap1
                     End If
                 ElseIf UCase(mTRABAJADOR.TipoPago.Trim) = "TARJETA" Or UCase(mTRABAJADOR.TipoPago.Trim) = "CHEQUE" Then
                     ' In a PTU period, an employee with exactly one dbENC77 row where cve343 =
@@ -461,9 +461,9 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                         vSqlDa.Fill(vRecursosTable)
 
                         If vRecursosTable.Rows.Count = 1 Then
-                            vCONCEPTOS.getITEM("TOTA").Total = vCONCEPTOS.getITEM("PERC").Total - vCONCEPTOS.getITEM("DEDU").Total
+                            vCONCEPTOS.Item("TOTA").Total = vCONCEPTOS.Item("PERC").Total - vCONCEPTOS.Item("DEDU").Total
                         Else
-                            vCONCEPTOS.getITEM("CHEQ").Total = vCONCEPTOS.getITEM("PERC").Total - vCONCEPTOS.getITEM("DEDU").Total
+                            vCONCEPTOS.Item("CHEQ").Total = vCONCEPTOS.Item("PERC").Total - vCONCEPTOS.Item("DEDU").Total
                         End If
 
                         'cerramos la conexion y el comando
@@ -476,7 +476,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                         'cerramos el connecction
                         vSqlConn.Dispose()
                     Else
-                        vCONCEPTOS.getITEM("CHEQ").Total = vCONCEPTOS.getITEM("PERC").Total - vCONCEPTOS.getITEM("DEDU").Total
+                        vCONCEPTOS.Item("CHEQ").Total = vCONCEPTOS.Item("PERC").Total - vCONCEPTOS.Item("DEDU").Total
                     End If
                 End If
 
@@ -492,7 +492,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                 ' keeps its previous value.
                 If UCase(mTRABAJADOR.TipoPago.Trim) = "TARJETA" Or UCase(mTRABAJADOR.TipoPago.Trim) = "CHEQUE" Then
                     Dim vCONCEPTOS = mCONCEPTOS
-                    vCONCEPTOS.getITEM("CHEQ1").Total = vCONCEPTOS.getITEM("PERC").Total - (vCONCEPTOS.getITEM("51").Total + vCONCEPTOS.getITEM("59").Total + vCONCEPTOS.getITEM("65").Total + vCONCEPTOS.getITEM("REDO").Total)
+                    vCONCEPTOS.Item("CHEQ1").Total = vCONCEPTOS.Item("PERC").Total - (vCONCEPTOS.Item("51").Total + vCONCEPTOS.Item("59").Total + vCONCEPTOS.Item("65").Total + vCONCEPTOS.Item("REDO").Total)
                 End If
 
             Catch ex As Exception
@@ -505,18 +505,18 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
             Try
                 Dim vCONCEPTOS = mCONCEPTOS
                 'TOTA  
-                If vCONCEPTOS.getITEM("TOTA").Capturado = True Then
-                    If vCONCEPTOS.getITEM("TOTA").Cap1 <> 0 Then
-                        vCONCEPTOS.getITEM("TOTA").Total = vCONCEPTOS.getITEM("TOTA").Cap1
-                    ElseIf vCONCEPTOS.getITEM("TOTA").Cap2 <> 0 Then
-                        vCONCEPTOS.getITEM("TOTA").Total = vCONCEPTOS.getITEM("TOTA").Cap2
-                    ElseIf vCONCEPTOS.getITEM("TOTA").Cap3 <> 0 Then
-                        vCONCEPTOS.getITEM("TOTA").Total = vCONCEPTOS.getITEM("TOTA").Cap3
-                    ElseIf vCONCEPTOS.getITEM("TOTA").Cap1 = 0 Then
-                        vCONCEPTOS.getITEM("TOTA").Total = vCONCEPTOS.getITEM("TOTA").Cap1
+                If vCONCEPTOS.Item("TOTA").Capturado = True Then
+                    If vCONCEPTOS.Item("TOTA").Cap1 <> 0 Then
+                        vCONCEPTOS.Item("TOTA").Total = vCONCEPTOS.Item("TOTA").Cap1
+                    ElseIf vCONCEPTOS.Item("TOTA").Cap2 <> 0 Then
+                        vCONCEPTOS.Item("TOTA").Total = vCONCEPTOS.Item("TOTA").Cap2
+                    ElseIf vCONCEPTOS.Item("TOTA").Cap3 <> 0 Then
+                        vCONCEPTOS.Item("TOTA").Total = vCONCEPTOS.Item("TOTA").Cap3
+                    ElseIf vCONCEPTOS.Item("TOTA").Cap1 = 0 Then
+                        vCONCEPTOS.Item("TOTA").Total = vCONCEPTOS.Item("TOTA").Cap1
                     End If
                 ElseIf UCase(mTRABAJADOR.TipoPago.Trim) = "EFECTIVO" Then
-                    vCONCEPTOS.getITEM("TOTA").Total = vCONCEPTOS.getITEM("PERC").Total - vCONCEPTOS.getITEM("DEDU").Total
+                    vCONCEPTOS.Item("TOTA").Total = vCONCEPTOS.Item("PERC").Total - vCONCEPTOS.Item("DEDU").Total
                 End If
             Catch ex As Exception
                 MessageBox.Show("c_TOTA_NOMINA_EN_EFECTIVO_ : " & ex.Message)

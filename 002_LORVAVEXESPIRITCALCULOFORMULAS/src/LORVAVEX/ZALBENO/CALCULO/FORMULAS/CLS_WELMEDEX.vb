@@ -1,7 +1,7 @@
 Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Imports System.Windows.Forms
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_WELMEDEX
     Implements I_FORMULARIO
 

@@ -2,7 +2,7 @@ Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Imports System.Data.OleDb
 Imports ZALBENO.MOD_CALENDARIO
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Partial Public Class CLS_ZENRANOR
     Implements I_FORMULARIO
 
@@ -58,7 +58,7 @@ Partial Public Class CLS_ZENRANOR
             TRABAJADOR = mTRABAJADOR
             ANUALES = mANUALES
 
-            SMDF = MOD_GLOBAL.gPARAMS02.SalarioMinimoDf
+            SMDF = gPARAMS02.SalarioMinimoDf
             SMSF = GetSalarioMinimo_(TRABAJADOR, PERIODO)
 
             DIASPeriodoCompleto = Date.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))

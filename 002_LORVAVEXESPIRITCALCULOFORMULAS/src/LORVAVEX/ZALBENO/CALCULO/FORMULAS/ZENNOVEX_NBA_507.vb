@@ -4,9 +4,9 @@ Imports LORVAVEX.ZALBENO.MOD_GLOBAL
 Imports LORVAVEX.ZALBENO.MOD_FUNCIONES
 Imports LORVAVEX.ZALBENO.CALCULO.FORMULAS
 
-Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
+Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
-    Partial Public Class ZENNOVEX_NBA_507 : Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO
+    Partial Public Class ZENNOVEX_NBA_507 ': Implements I_FORMULARIO
         Dim OPERACION As String
 
 #Region " _01_ "
@@ -21,7 +21,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                  ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                                  ByVal mSALDOS As CLS_SALDOS_COLLECTION,
                                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION,
-                                                 ByVal modo As String) As Object Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_01_Sueldo
+                                                 ByVal modo As String) As Object 'Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_01_Sueldo
             Try
                 ' Only the innermost With applies, so bare members below resolve against
                 ' mCONCEPTOS. Worker fields are reached by naming mTRABAJADOR explicitly.
@@ -77,7 +77,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                      ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                                      ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_01A_Honorarios
+                                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_01A_Honorarios
             Try
                 With mTRABAJADOR
                     With mCONCEPTOS
@@ -106,7 +106,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                                 ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                                                 ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                                                 ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_01B_HonorariosAsimilables
+                                                                ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_01B_HonorariosAsimilables
             Try
                 With mCONCEPTOS
 
@@ -136,7 +136,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                      ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                                      ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02_SeptimoDia
+                                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02_SeptimoDia
             Try
 
                 With mCONCEPTOS
@@ -193,7 +193,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                        ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                                        ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                                        ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                                       ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02A_FaltaInjust
+                                                       ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02A_FaltaInjust
             Try
                 With mCONCEPTOS
 
@@ -248,7 +248,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                   ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02B_IncapEG
+                                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02B_IncapEG
             Try
                 With mCONCEPTOS
 
@@ -294,7 +294,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                           ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                                           ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                                           ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                                          ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02C_IncapMaternidad
+                                                          ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02C_IncapMaternidad
             Try
                 With mCONCEPTOS
 
@@ -339,7 +339,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                   ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                                   ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                                   ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02D_IncapRT
+                                                  ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02D_IncapRT
             Try
                 With mCONCEPTOS
 
@@ -383,7 +383,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                            ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                                            ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                                            ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                                           ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02E_PermisoSolidario
+                                                           ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02E_PermisoSolidario
             Try
                 With mCONCEPTOS
 
@@ -427,7 +427,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                          ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                                          ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                                          ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                                         ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02F_PermisoSSueldo
+                                                         ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02F_PermisoSSueldo
             Try
                 With mCONCEPTOS
 
@@ -470,7 +470,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                    ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                                    ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                                    ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02G_Retardos
+                                                   ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02G_Retardos
             Try
                 With mCONCEPTOS
 
@@ -514,7 +514,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                      ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                                      ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02H_Suspendido
+                                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02H_Suspendido
             Try
                 With mCONCEPTOS
 
@@ -558,7 +558,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                          ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                                          ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                                          ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                                         ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02I_PermisoCSueldo
+                                                         ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02I_PermisoCSueldo
             Try
                 With mCONCEPTOS
 
@@ -602,7 +602,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                             ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                                             ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                                             ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02P_PermisoPaternidad
+                                                            ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02P_PermisoPaternidad
             Try
                 With mCONCEPTOS
 
@@ -639,7 +639,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                        ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                                        ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                                        ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                                       ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02J_DescansoXVac
+                                                       ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_02J_DescansoXVac
             Try
                 With mCONCEPTOS
 
@@ -687,7 +687,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                      ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                                      ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                                      ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_03_Comisiones
+                                                     ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_03_Comisiones
             Try
                 With mCONCEPTOS
 
@@ -725,7 +725,7 @@ Namespace Global.LORVAVEX.ZALBENO.CALCULO.FORMULAS
                                                         ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
                                                         ByVal mANUALES As CLS_COLLECTION_CONCEPTOS,
                                                         ByVal mSALDOS As CLS_SALDOS_COLLECTION,
-                                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_04_CuartosExtras
+                                                        ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements LORVAVEX.ZALBENO.CALCULO.FORMULAS.I_FORMULARIO.p_04_CuartosExtras
             Dim Tabla As New DataTable
             Try
 
