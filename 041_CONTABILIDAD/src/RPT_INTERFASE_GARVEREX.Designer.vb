@@ -159,7 +159,7 @@ Public Class CachedRPT_INTERFASE_GARVEREX
         Return rpt
     End Function
 
-    Public Overridable Function GetCustomizedCacheKey(ByVal request As Global.CrystalDecisions.Shared.RequestContext) As String
+    Public Overridable Function GetCustomizedCacheKey(ByVal request As Global.CrystalDecisions.Shared.RequestContext) As String Implements CrystalDecisions.ReportSource.ICachedReport.GetCustomizedCacheKey
         Dim key As String = Nothing
         ' The key is default(null) unless overridden
         Return key

@@ -309,7 +309,7 @@ Namespace BusinessLayer
         End Function
         Public Function SaveRegla(Data As DataSet) As Integer
             Try
-                Dim BalBook As New DataLayer.CLS_StructureBook_DAL
+                Dim BalBook As New LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.CLS_StructureBook_DAL
 
                 Dim DataBAj As New DataLayer.CLS_ReglasConceptos_Zalbeno_DAL
 

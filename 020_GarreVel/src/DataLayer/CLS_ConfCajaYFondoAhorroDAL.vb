@@ -1,7 +1,7 @@
 Option Explicit On
 Option Strict On
 Imports System.Data.SqlClient
-Imports LORVAVEX.PROCNASA.GLOBAL.CONFIG
+Imports LORVAVEX.PROCNASA.GLOBAL
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions 'GetHeaderTableName 
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums
 Imports LORVAVEX.PROCNASA.DataAccess.SqlHelper
@@ -44,11 +44,11 @@ Public Class CLS_ConfCajaYFondoAhorroDAL
 
             ' The table name is looked up from BookName at run time. This local hides the class
             ' constant of the same name, so the constant does not choose the table read here.
-            Dim HeaderTableName As String = GetHeaderTableName(CLS_ConfCajaYFondoAhorroDAL.BookName, SystemConnectionString)
+            Dim HeaderTableName As String = GetHeaderTableName(CLS_ConfCajaYFondoAhorroDAL.BookName, CONFIG.SystemConnectionString)
             ' Id is an Integer, so it is written as plain digits. For example, Id 7 gives "Select
             ' * from <table> where num_doc = 7".
             Dim T_sSql As String = String.Format("Select * from {0} where num_doc = {1}", HeaderTableName, Id)
-            Dim DT As DataTable = LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(T_sSql, SystemConnectionString)
+            Dim DT As DataTable = LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(T_sSql, CONFIG.SystemConnectionString)
 
             Dim EO As New CLS_ConfCajaYFondoAhorroInfo
             If DT IsNot Nothing Then
@@ -109,7 +109,7 @@ Public Class CLS_ConfCajaYFondoAhorroDAL
                     Return LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(CLS_ConfCajaYFondoAhorroDAL.BookName, _
                                                   T_HValues, _
                                                   Nothing, _
-                                                  SystemConnectionString)
+                                                  CONFIG.SystemConnectionString)
                 End With
             Else
                 Throw New Exception("No recibí el parámetro de ConfCajaYFondoAhorro.")
@@ -152,7 +152,7 @@ Public Class CLS_ConfCajaYFondoAhorroDAL
                     Return LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(CLS_ConfCajaYFondoAhorroDAL.BookName, _
                                                   T_HValues, _
                                                   Nothing, _
-                                                  SystemConnectionString)
+                                                  CONFIG.SystemConnectionString)
                 End With
             Else
                 Throw New Exception("No recibí el parámetro de ConfCajaYFondoAhorro.")

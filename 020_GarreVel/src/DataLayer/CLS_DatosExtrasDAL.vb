@@ -1,4 +1,4 @@
-Imports Config = LORVAVEX.PROCNASA.GLOBAL.CONFIG
+Imports LORVAVEX.PROCNASA.GLOBAL
 Imports Header = LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues
 Imports BookFunctions = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions
 Imports FieldType = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType

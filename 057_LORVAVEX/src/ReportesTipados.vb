@@ -1,0 +1,136 @@
+' Reportes tipados que el código de esta parte crea (New X, o el CreateReport de un Cached*) y que el primer
+' commit no trae: cada uno es la clase que el diseñador de Crystal Reports genera sobre su X.rpt, reducida a lo que el
+' código usa (ResourceName y FullResourceName). El sustituto de Crystal Reports (stubs/CrystalDecisions) no lee el
+' diseño, así que no se incrusta ningún .rpt; exportar escribe el nombre, los parámetros, la fórmula y las filas.
+
+Public Class NL890010_R
+    Inherits CrystalDecisions.CrystalReports.Engine.ReportClass
+
+    Public Overrides Property ResourceName() As String
+        Get
+            Return "NL890010_R.rpt"
+        End Get
+        Set(ByVal value As String)
+            ' Do nothing
+        End Set
+    End Property
+
+    Public Overrides Property FullResourceName() As String
+        Get
+            Return "LORVAVEX.NL890010_R.rpt"
+        End Get
+        Set(ByVal value As String)
+            ' Do nothing
+        End Set
+    End Property
+End Class
+
+Public Class NL9A0010_R
+    Inherits CrystalDecisions.CrystalReports.Engine.ReportClass
+
+    Public Overrides Property ResourceName() As String
+        Get
+            Return "NL9A0010_R.rpt"
+        End Get
+        Set(ByVal value As String)
+            ' Do nothing
+        End Set
+    End Property
+
+    Public Overrides Property FullResourceName() As String
+        Get
+            Return "LORVAVEX.NL9A0010_R.rpt"
+        End Get
+        Set(ByVal value As String)
+            ' Do nothing
+        End Set
+    End Property
+End Class
+
+Public Class NL9E0010_R
+    Inherits CrystalDecisions.CrystalReports.Engine.ReportClass
+
+    Public Overrides Property ResourceName() As String
+        Get
+            Return "NL9E0010_R.rpt"
+        End Get
+        Set(ByVal value As String)
+            ' Do nothing
+        End Set
+    End Property
+
+    Public Overrides Property FullResourceName() As String
+        Get
+            Return "LORVAVEX.NL9E0010_R.rpt"
+        End Get
+        Set(ByVal value As String)
+            ' Do nothing
+        End Set
+    End Property
+End Class
+
+Public Class NL9F0010_R
+    Inherits CrystalDecisions.CrystalReports.Engine.ReportClass
+
+    Public Overrides Property ResourceName() As String
+        Get
+            Return "NL9F0010_R.rpt"
+        End Get
+        Set(ByVal value As String)
+            ' Do nothing
+        End Set
+    End Property
+
+    Public Overrides Property FullResourceName() As String
+        Get
+            Return "LORVAVEX.NL9F0010_R.rpt"
+        End Get
+        Set(ByVal value As String)
+            ' Do nothing
+        End Set
+    End Property
+End Class
+
+Public Class NL9G0010_R
+    Inherits CrystalDecisions.CrystalReports.Engine.ReportClass
+
+    Public Overrides Property ResourceName() As String
+        Get
+            Return "NL9G0010_R.rpt"
+        End Get
+        Set(ByVal value As String)
+            ' Do nothing
+        End Set
+    End Property
+
+    Public Overrides Property FullResourceName() As String
+        Get
+            Return "LORVAVEX.NL9G0010_R.rpt"
+        End Get
+        Set(ByVal value As String)
+            ' Do nothing
+        End Set
+    End Property
+End Class
+
+Public Class NL9H0010_R
+    Inherits CrystalDecisions.CrystalReports.Engine.ReportClass
+
+    Public Overrides Property ResourceName() As String
+        Get
+            Return "NL9H0010_R.rpt"
+        End Get
+        Set(ByVal value As String)
+            ' Do nothing
+        End Set
+    End Property
+
+    Public Overrides Property FullResourceName() As String
+        Get
+            Return "LORVAVEX.NL9H0010_R.rpt"
+        End Get
+        Set(ByVal value As String)
+            ' Do nothing
+        End Set
+    End Property
+End Class
