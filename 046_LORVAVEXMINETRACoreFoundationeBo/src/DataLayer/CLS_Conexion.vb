@@ -33,6 +33,32 @@ Namespace DataLayer
             Return Omision
         End Function
 
+        ''' <summary>
+        ''' Base Estuder (menús, ribbon y configuración del cliente): CONFIG.EstuderConnectionString;
+        ''' sin ella, la del sistema.
+        ''' </summary>
+        Friend Shared ReadOnly Property Estuder As String
+            Get
+                If LORVAVEX.PROCNASA.GLOBAL.CONFIG IsNot Nothing AndAlso Not String.IsNullOrEmpty(LORVAVEX.PROCNASA.GLOBAL.CONFIG.EstuderConnectionString) Then
+                    Return LORVAVEX.PROCNASA.GLOBAL.CONFIG.EstuderConnectionString
+                End If
+                Return Cadena("")
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Base de usuarios ABCP (sistemas y sus permisos): CONFIG.PassConnectionString; sin ella,
+        ''' la del sistema.
+        ''' </summary>
+        Friend Shared ReadOnly Property Pass As String
+            Get
+                If LORVAVEX.PROCNASA.GLOBAL.CONFIG IsNot Nothing AndAlso Not String.IsNullOrEmpty(LORVAVEX.PROCNASA.GLOBAL.CONFIG.PassConnectionString) Then
+                    Return LORVAVEX.PROCNASA.GLOBAL.CONFIG.PassConnectionString
+                End If
+                Return Cadena("")
+            End Get
+        End Property
+
         Private Shared Function Comando(ByVal cn As SqlConnection, ByVal SQL As String, ByVal Parametros As Object()) As SqlCommand
             Dim cmd As New SqlCommand(SQL, cn)
             cmd.CommandType = CommandType.Text

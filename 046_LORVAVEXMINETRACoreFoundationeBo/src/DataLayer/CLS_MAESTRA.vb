@@ -83,11 +83,12 @@ Namespace DataLayer
 
         ''' <summary>
         ''' Regresa el registro maestro del book a su tabla de encabezado dbENCnn / dbDETnn
-        ''' (nn = id del book) cuando apunta a otra.
+        ''' (nn = id del book, o BookId cuando se da) cuando apunta a otra.
         ''' </summary>
-        Public Function RestoreBookHeaderTableName(ByVal BookName As String) As Boolean
+        Public Function RestoreBookHeaderTableName(ByVal BookName As String, Optional ByVal BookId As Integer = 0) As Boolean
             Dim dr As DataRow = GetBookRowObligatorio(BookName)
             Dim Id As Integer = CInt(dr("CVE_BLOQ"))
+            If BookId > 0 Then Id = BookId
             CLS_Conexion.Ejecutar("UPDATE dbMAESTRA SET TAB_ENC = @ENC, TAB_DET = @DET WHERE CVE_BLOQ = @ID", ConnectionString,
                                   "@ENC", "dbENC" & Id, "@DET", "dbDET" & Id, "@ID", Id)
             Return True

@@ -27,7 +27,7 @@ Namespace DataLayer
         ''' y un renglón de detalle por cada lista de DetailValues. Regresa el NUM_DOC nuevo.
         ''' </summary>
         Public Function InsertinBook(ByVal BookName As String, ByVal HeaderValues As List(Of CLS_FieldValues),
-                                     ByVal DetailValues As List(Of List(Of CLS_FieldValues)), ByVal ConnectionString As String) As Integer
+                                     Optional ByVal DetailValues As List(Of List(Of CLS_FieldValues)) = Nothing, Optional ByVal ConnectionString As String = "") As Integer
             Dim Maestra As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
             Dim dr As DataRow = Maestra.GetBookRow(BookName)
             If dr Is Nothing Then Throw New Exception(String.Format("InsertinBook: no existe el book '{0}'.", BookName))
@@ -59,8 +59,8 @@ Namespace DataLayer
         ''' de encabezado cambiaron (0 si el documento no existe).
         ''' </summary>
         Public Function UpdateinBook(ByVal BookName As String, ByVal HeaderValues As List(Of CLS_FieldValues),
-                                     ByVal DetailValues As List(Of List(Of CLS_FieldValues)), ByVal Id As Long,
-                                     ByVal ConnectionString As String) As Integer
+                                     Optional ByVal DetailValues As List(Of List(Of CLS_FieldValues)) = Nothing, Optional ByVal Id As Long = 0,
+                                     Optional ByVal ConnectionString As String = "") As Integer
             Dim Maestra As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
             Dim dr As DataRow = Maestra.GetBookRow(BookName)
             If dr Is Nothing Then Throw New Exception(String.Format("UpdateinBook: no existe el book '{0}'.", BookName))

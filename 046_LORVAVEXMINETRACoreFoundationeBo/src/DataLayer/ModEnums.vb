@@ -196,6 +196,26 @@ Namespace DataLayer
             [tabla] = Catalog
             [typenumlong] = [Integer]
             [enumber] = Numeric
+            ' Grafías de GarreVel (020/054) y LORVAVEX.ESPIRIT (014)
+            [campotexto] = Text
+            [tipocadena] = Text
+            [ttexto] = Text
+            [fdstring] = Text
+            [readwrite] = Text
+            [campofecha] = [Date]
+            [tfecha] = [Date]
+            [fddate] = [Date]
+            [camponumerico] = Numeric
+            [cdouble] = Numeric
+            [tnumerico] = Numeric
+            [typenumber] = Numeric
+            [readwrite_noevaluate] = Numeric
+            [clong] = [Integer]
+            [typeinteger] = [Integer]
+            [code] = Key
+            [tclave] = Key
+            [ccatalog] = Catalog
+            [list] = Catalog
         End Enum
 
     End Module

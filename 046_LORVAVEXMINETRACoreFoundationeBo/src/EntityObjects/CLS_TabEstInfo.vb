@@ -6,6 +6,8 @@ Namespace EntityObjects
         Public Enum eStatus
             Inactivo = 0
             Activo = 1
+            ' Una ayuda incluida en las listas (F4) es una ayuda activa.
+            Included = Activo
         End Enum
 
         Public Property Id As Integer
