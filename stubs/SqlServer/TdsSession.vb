@@ -1,6 +1,7 @@
 ' Stands in for Microsoft SQL Server: one client connection. It logs the client in (Initial Catalog = schema),
 ' runs SQL batches, stored-procedure RPCs (= PostgreSQL functions, parameters by name), sp_executesql and bulk
-' loads on PostgreSQL, and answers in TDS: rows, row counts and errors.
+' loads on PostgreSQL, and answers in TDS: rows, row counts and errors. CREATE / ALTER / DROP PROCEDURE make and
+' drop those functions (ProcTranslator).
 Imports System.Net.Sockets
 Imports System.Text.RegularExpressions
 Imports Npgsql
@@ -18,6 +19,8 @@ Public Class TdsSession
     Private userTran, browse, fmtOnly As Boolean
     Private bulkTable As String
     Private ReadOnly procs As New Dictionary(Of String, ProcInfo)(StringComparer.OrdinalIgnoreCase)
+    Private Shared procGeneration As Integer ' counts CREATE / ALTER / DROP PROCEDURE: every session's procs go stale
+    Private seenGeneration As Integer
 
     ''' <summary>A T-SQL variable's value computed by PostgreSQL: passed back with its type.</summary>
     Private Class Typed
@@ -287,8 +290,12 @@ Public Class TdsSession
             Case "EXEC", "EXECUTE"
                 ExecText(s, 1)
             Case Else
-                If (first = "CREATE" OrElse first = "ALTER" OrElse first = "DROP") AndAlso second.Is("PROC", "PROCEDURE", "FUNCTION", "TRIGGER") Then
-                    Program.Log("skipped (the procedures are PostgreSQL functions in db/): " & first & " " & second.Text)
+                If (first = "CREATE" OrElse first = "ALTER" OrElse first = "DROP") AndAlso second.Is("PROC", "PROCEDURE") Then
+                    DefineProcedure(s)
+                    Return
+                End If
+                If (first = "CREATE" OrElse first = "ALTER" OrElse first = "DROP") AndAlso second.Is("FUNCTION", "TRIGGER") Then
+                    Program.Log("skipped (functions and triggers are PostgreSQL's, in db/): " & first & " " & second.Text)
                     Return
                 End If
                 If first = "SELECT" AndAlso second.Kind = "v"c AndAlso s.Count > 2 AndAlso s(2).IsOp("=") Then
@@ -450,7 +457,62 @@ Public Class TdsSession
         End Try
     End Sub
 
+    ''' <summary>CREATE / ALTER PROCEDURE: the PostgreSQL function of that name, made by ProcTranslator (ALTER replaces it);
+    ''' DROP PROCEDURE [IF EXISTS] a, b: drops the functions of those names.</summary>
+    Private Sub DefineProcedure(s As List(Of Tok))
+        Dim own = Not userTran
+        If own Then PgExec("BEGIN")
+        Try
+            If s(0).Is("DROP") Then
+                Dim i = 2
+                Dim ifExists = i + 1 < s.Count AndAlso s(i).Is("IF") AndAlso s(i + 1).Is("EXISTS")
+                If ifExists Then i += 2
+                Do
+                    Dim parts = ProcTranslator.ReadName(s, i)
+                    Dim name = parts(parts.Count - 1)
+                    If DropFunctions(If(parts.Count >= 3, parts(0).ToLowerInvariant(), schema), name) = 0 AndAlso Not ifExists Then
+                        Throw New ApplicationException("Cannot drop the procedure '" & name & "', because it does not exist or you do not have permission.")
+                    End If
+                    If i >= s.Count OrElse Not s(i).IsOp(",") Then Exit Do
+                    i += 1
+                Loop
+            Else
+                Dim p As New ProcTranslator(s, schema)
+                If DropFunctions(p.Schema, p.Name) > 0 AndAlso s(0).Is("CREATE") Then
+                    Throw New ApplicationException("There is already an object named '" & p.Name & "' in the database.")
+                End If
+                Program.Log("  pg: " & p.Sql)
+                PgExec(p.Sql)
+            End If
+            If own Then PgExec("COMMIT")
+        Catch
+            If own Then
+                Try : PgExec("ROLLBACK") : Catch : End Try
+            End If
+            Throw
+        Finally
+            Threading.Interlocked.Increment(procGeneration)
+        End Try
+    End Sub
+
+    ''' <summary>Drops the functions named name in schema nsp; returns how many.</summary>
+    Private Function DropFunctions(nsp As String, name As String) As Integer
+        Dim sigs As New List(Of String)
+        Using cmd As New NpgsqlCommand("SELECT p.oid::regprocedure::text FROM pg_proc p JOIN pg_namespace n ON n.oid = p.pronamespace " &
+                                       "WHERE lower(p.proname) = lower($1) AND n.nspname = $2 AND p.prokind = 'f'", pg)
+            cmd.Parameters.Add(New NpgsqlParameter With {.Value = name})
+            cmd.Parameters.Add(New NpgsqlParameter With {.Value = nsp})
+            Using rd = cmd.ExecuteReader()
+                While rd.Read() : sigs.Add(rd.GetString(0)) : End While
+            End Using
+        End Using
+        For Each sig In sigs : PgExec("DROP FUNCTION " & sig) : Next
+        Return sigs.Count
+    End Function
+
     Private Function FindProc(hint As String, name As String) As ProcInfo
+        Dim generation = Threading.Volatile.Read(procGeneration)
+        If generation <> seenGeneration Then procs.Clear() : seenGeneration = generation
         Dim key = hint & "." & name
         If procs.ContainsKey(key) Then Return procs(key)
         Const sql = "SELECT n.nspname::text, p.proname::text, format_type(p.prorettype, NULL), " &

@@ -106,7 +106,8 @@ CREATE OR REPLACE FUNCTION compat.object_id(name text, kind text DEFAULT NULL) R
         AND (kind IS NULL OR upper(kind) IN ('U', 'V')) LIMIT 1),
     (SELECT p.oid::integer FROM pg_proc p WHERE p.proname = lower(regexp_replace(name, '^.*[.]', ''))
         AND p.pronamespace = (SELECT n.oid FROM pg_namespace n WHERE n.nspname = current_schema())
-        AND (kind IS NULL OR upper(kind) IN ('P', 'FN', 'TF', 'IF')) LIMIT 1)) $f$;
+        AND (kind IS NULL OR upper(kind) IN ('P', 'FN', 'TF', 'IF')) LIMIT 1))
+  FROM (SELECT translate(object_id.name, '[]', '') AS name) AS unbracketed $f$;
 CREATE OR REPLACE VIEW compat.sys_objects AS
   SELECT c.oid::integer AS object_id, c.relname::citext AS name,
          (CASE c.relkind WHEN 'v' THEN 'V' ELSE 'U' END)::citext AS type,

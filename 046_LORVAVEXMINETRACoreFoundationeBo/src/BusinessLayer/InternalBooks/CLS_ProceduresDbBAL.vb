@@ -35,7 +35,7 @@ Namespace BusinessLayer.InternalBooks
             Return Info.Id
         End Function
 
-        ''' <summary>Borra el procedimiento, sus parámetros y su función usp_Name. Regresa cuántos procedimientos borró.</summary>
+        ''' <summary>Borra el procedimiento, sus parámetros y su procedimiento usp_Name. Regresa cuántos procedimientos borró.</summary>
         Public Function Delete(ByVal Id As Integer) As Integer
             Dim Info As CLS_ProceduresDbInfo = GetEntityObjects(Id)
             If Info IsNot Nothing AndAlso NombreValido(Info.Name) Then BorraObjeto(Info.Name)
@@ -47,17 +47,15 @@ Namespace BusinessLayer.InternalBooks
             Return Not String.IsNullOrEmpty(Name) AndAlso System.Text.RegularExpressions.Regex.IsMatch("usp_" & Name.Trim, "^[A-Za-z_][A-Za-z0-9_]*$")
         End Function
 
-        ''' <summary>Quita de la base la función usp_Name (sus parámetros pueden haber cambiado).</summary>
+        ''' <summary>Quita de la base el procedimiento usp_Name si existe (sus parámetros pueden haber cambiado).</summary>
         Private Shared Sub BorraObjeto(ByVal Name As String)
-            ' En un bloque DO: el stand-in de SQL Server salta (no corre) las sentencias DROP FUNCTION / DROP PROCEDURE.
-            CLS_Conexion.Ejecutar(String.Format("DO 'BEGIN DROP FUNCTION IF EXISTS usp_{0}; END'", Name.Trim.ToLowerInvariant), "")
+            CLS_Conexion.Ejecutar(String.Format("IF OBJECT_ID(@NOMBRE, 'P') IS NOT NULL DROP PROCEDURE [usp_{0}]", Name.Trim), "", "@NOMBRE", "usp_" & Name.Trim)
         End Sub
 
         ''' <summary>
-        ''' Crea (o reemplaza) en la base del sistema la función usp_Name con los parámetros guardados
-        ''' del procedimiento: los de entrada (ENTRADA) como argumentos y los de salida (SALIDA) como
-        ''' columnas de su resultado; su cuerpo es el T-SQL guardado en StoredProcedure pasado a PL/pgSQL
-        ''' (CLS_TraduceProcedimiento).
+        ''' Crea (o reemplaza) en la base del sistema el procedimiento usp_Name con los parámetros guardados
+        ''' del procedimiento: los de entrada (ENTRADA) y los de salida (SALIDA, OUTPUT); su cuerpo es el
+        ''' T-SQL guardado en StoredProcedure.
         ''' </summary>
         Public Sub UpdateBaseStoredProcedure(ByVal Info As CLS_ProceduresDbInfo)
             If Info Is Nothing OrElse String.IsNullOrEmpty(Info.Name) Then Throw New Exception("UpdateBaseStoredProcedure: el procedimiento no tiene nombre.")
@@ -66,24 +64,20 @@ Namespace BusinessLayer.InternalBooks
                 Throw New Exception(String.Format("UpdateBaseStoredProcedure: nombre no válido '{0}'.", Nombre))
             End If
             Dim Argumentos As New List(Of String)
-            Dim Nombres As New List(Of String)
             For Each Parametro As CLS_ProgramParametersInfo In New CLS_ProgramParametersBAL().GetEntityObjectsList(Info.Id)
                 Dim Argumento As String = Parametro.Name.Trim.TrimStart("@"c)
                 If Not System.Text.RegularExpressions.Regex.IsMatch(Argumento, "^[A-Za-z_][A-Za-z0-9_]*$") Then Continue For
                 Dim Tipo As String
                 Select Case Parametro.FieldType.Trim.ToUpperInvariant
-                    Case "NUMERO", "NUMERICO", "IMPORTE", "MONEDA" : Tipo = "numeric"
-                    Case "FECHA" : Tipo = "timestamp"
-                    Case Else : Tipo = "citext"
+                    Case "NUMERO", "NUMERICO", "IMPORTE", "MONEDA" : Tipo = "float"
+                    Case "FECHA" : Tipo = "datetime"
+                    Case Else : Tipo = "nvarchar(4000)"
                 End Select
                 Dim Salida As Boolean = String.Equals(Parametro.Type.Trim, "SALIDA", StringComparison.OrdinalIgnoreCase)
-                Argumentos.Add(If(Salida, "OUT ", "") & Argumento.ToLowerInvariant & " " & Tipo)
-                Nombres.Add(Argumento.ToLowerInvariant)
+                Argumentos.Add("@" & Argumento & " " & Tipo & If(Salida, " OUTPUT", ""))
             Next
-            Dim Cuerpo As String = CLS_TraduceProcedimiento.Traduce(Info.StoredProcedure, Nombre, Nombres)
             BorraObjeto(Info.Name)
-            CLS_Conexion.Ejecutar(String.Format("CREATE OR REPLACE FUNCTION {0}({1}) LANGUAGE plpgsql AS '{2}'",
-                                                Nombre.ToLowerInvariant, String.Join(", ", Argumentos), Cuerpo.Replace("'", "''")), "")
+            CLS_Conexion.Ejecutar(String.Format("CREATE PROCEDURE [{0}] {1}{2}AS{2}{3}", Nombre, String.Join(", ", Argumentos), vbCrLf, Info.StoredProcedure), "")
         End Sub
 
     End Class
