@@ -1,3 +1,4 @@
+Namespace EntityLayer
 Public Class CLS_GeneralConfigInfo
     Private m_Id As Integer
     Private m_IdGuardataProject As Integer
@@ -97,3 +98,4 @@ Public Class CLS_GeneralConfigInfo
         Public Const PrintOrderSecondary As String = "PrintOrderSecundary"
     End Class
 End Class
+End Namespace

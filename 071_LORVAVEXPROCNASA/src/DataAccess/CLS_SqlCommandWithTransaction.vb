@@ -1,0 +1,61 @@
+' Clase de LORVAVEX.PROCNASA (DataAccess) que el primer commit no trae y que sólo ReciboNETCore usa. Por su espacio
+' de nombres va con LORVAVEX.PROCNASA (071); está aquí hasta que 071 la tome.
+Imports System.Data.SqlClient
+
+Namespace Global.LORVAVEX.PROCNASA.DataAccess
+    ''' <summary>
+    ''' Una conexión abierta con una transacción: las sentencias que se ejecutan con ella quedan pendientes hasta
+    ''' CommitTransaction, y RollBackTransaction las deshace. Dispose cierra la conexión (lo no confirmado se deshace).
+    ''' </summary>
+    Public Class CLS_SqlCommandWithTransaction
+        Implements IDisposable
+
+        Private m_Connection As SqlConnection
+        Private m_Transaction As SqlTransaction
+
+        Public ReadOnly Property Transaction As SqlTransaction
+            Get
+                Return m_Transaction
+            End Get
+        End Property
+
+        Public Sub New(ByVal ConnectionString As String)
+            m_Connection = New SqlConnection(ConnectionString)
+            m_Connection.Open()
+            m_Transaction = m_Connection.BeginTransaction()
+        End Sub
+
+        Public Function ExecuteNonQuery(ByVal Sql As String) As Integer
+            Using Command As New SqlCommand(Sql, m_Connection, m_Transaction)
+                Command.CommandTimeout = 0
+                Return Command.ExecuteNonQuery()
+            End Using
+        End Function
+
+        Public Sub CommitTransaction()
+            If m_Transaction IsNot Nothing Then
+                m_Transaction.Commit()
+                m_Transaction = Nothing
+            End If
+        End Sub
+
+        Public Sub RollBackTransaction()
+            If m_Transaction IsNot Nothing Then
+                m_Transaction.Rollback()
+                m_Transaction = Nothing
+            End If
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            If m_Transaction IsNot Nothing Then
+                m_Transaction.Dispose()
+                m_Transaction = Nothing
+            End If
+            If m_Connection IsNot Nothing Then
+                m_Connection.Dispose()
+                m_Connection = Nothing
+            End If
+        End Sub
+
+    End Class
+End Namespace
