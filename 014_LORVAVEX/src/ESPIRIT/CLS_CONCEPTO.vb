@@ -117,6 +117,16 @@ Public Class CLS_CONCEPTO
         End Set
     End Property
 
+    ''' <summary>
+    ''' EXENTO_UMA del catálogo ('SI' / 'NO') como lo leen las fórmulas de 002: True cuando el exento
+    ''' se topa en UMA y no en salario mínimo.
+    ''' </summary>
+    Public ReadOnly Property Exento_UMA As Boolean
+        Get
+            Return String.Equals(Trim(_ExentoUMA), "SI", StringComparison.OrdinalIgnoreCase)
+        End Get
+    End Property
+
     Public Property RefNeg As String
         Get
             Return _refneg
@@ -440,6 +450,8 @@ Public Class CLS_CONCEPTO
             Return _total
         End Get
         Set(ByVal Value As Double)
+            ' Regla del cálculo (CLS_CONCEPTO.2.vb): un concepto que el cargador marcó no vigente guarda 0.
+            If _is_vigente.HasValue AndAlso Not _is_vigente.Value Then Value = 0
             _total = Math.Round(Value, 2)
         End Set
     End Property

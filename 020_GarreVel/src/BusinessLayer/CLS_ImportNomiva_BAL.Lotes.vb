@@ -1,5 +1,5 @@
 Imports System.IO
-Imports LORVAVEX.MINETRA.Satelites.Facturak.Business
+Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Interfaces
 Imports LORVAVEX.PROCNASA.BackgroundTask
 
 Namespace BusinessLayer

@@ -13,7 +13,7 @@ Partial Public Class CLS_CHKEspiritBAL
     ''' </summary>
     Private Sub VerifyEspiritMenu()
         Try
-            Dim oMenuInfo As New EntityObjects.CLS_MenuInfo
+            Dim oMenuInfo As New MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_MenuInfo
             Dim oBook As New MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Book
             Dim oSubSet As New MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_SubSet
             ' A ParentId of 0 selects root entries only. Together with ProgramCode, this is the
@@ -22,7 +22,7 @@ Partial Public Class CLS_CHKEspiritBAL
             oMenuInfo.ParentId = 0
             ' The same instance both reads the existing roots and creates every new row below.
             Dim oBAL As New BusinessLayer.CLS_MENU
-            Dim lstMenu As List(Of EntityObjects.CLS_MenuInfo) = oBAL.FindBy(oMenuInfo)
+            Dim lstMenu As List(Of MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_MenuInfo) = oBAL.FindBy(oMenuInfo)
             ' Both a Nothing result and an empty list count as "no menu yet", so the whole tree is
             ' built only then. Any root entry already present, even one left by a run that stopped
             ' partway, skips the entire block.

@@ -2,39 +2,20 @@ Imports LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 Imports System.Data.SqlClient
 Imports System.Windows.Forms
 
-Namespace Global.LORVAVEX.ESPIRIT.CALCULO
+Namespace ESPIRIT
 ''' <summary>
 ''' A payroll concept with its capture values (Cap1 to Cap4), amounts and catalogue flags. Shared
 ''' loaders build concept collections, and thin wrappers call the payroll stored procedures. Every
 ''' database method opens its own connection and shows a message box on error instead of throwing,
 ''' then returns 0 or Nothing.
 ''' </summary>
-Public Class CLS_CONCEPTO
+Partial Public Class CLS_CONCEPTO
 #Region "Propiedades Privadas"
-    Protected _ID As Integer = 0
-    Protected _CLAVE_CONCEPTO As String = ""
-    Protected _descripcion As String = ""
-    Protected _cap1 As Double = 0
-    Protected _cap2 As Double = 0
-    Protected _cap3 As Double = 0
-    Protected _cap4 As Double
-    Protected _total As Double = 0
-    Protected _saldo As Double = 0
-    Private _exento As Double = 0
-    Private _gravado As Double = 0
-    Protected _tipo As String = ""
-    Private _capturado As Boolean = False
     Protected _id_prestamo As Integer = 0
     Protected _cveempresa As String
-    Private _ordenInsert As Integer = 0
-    Private _frecuencia As String = ""
-    Private _reglamento As Integer = 0
-    Private _totaliza As Boolean = True
-    Private _impresion As Boolean = True
-    Private _is_manejaSaldo As Boolean = False
-    Private _is_restaSaldo As Boolean = False
     Private _is_finiquito As Boolean
-    Private _is_vigente As Boolean
+    ' Nothing mientras ningún cargador del cálculo lo asigne (así Total guarda lo que se le da fuera del cálculo).
+    Private _is_vigente As Boolean?
     Private _aplica_nomina As Boolean
     Private _aplica_ptu As Boolean
     Private _aplica_aguinaldo As Boolean
@@ -44,37 +25,6 @@ Public Class CLS_CONCEPTO
     Private _acumulado_mensual As Double = 0
     Private _acumulado_bimestral As Double = 0
 #End Region
-
-    Private _AplicaFiniquito As Integer
-    Private _ClaseCon As String
-    Private _PS_Fiscal As String
-    Private _AplicaUma As String
-    Public Property AplicaUma() As String
-        Get
-            Return _AplicaUma
-        End Get
-        Set(ByVal value As String)
-            _AplicaUma = value
-        End Set
-    End Property
-
-    Public Property PS_Fiscal() As String
-        Get
-            Return _PS_Fiscal
-        End Get
-        Set(ByVal value As String)
-            _PS_Fiscal = value
-        End Set
-    End Property
-
-    Public Property ClaseCon() As String
-        Get
-            Return _ClaseCon
-        End Get
-        Set(ByVal value As String)
-            _ClaseCon = value
-        End Set
-    End Property
 
     Public Property Aplica_Especial() As Boolean
         Get
@@ -116,137 +66,12 @@ Public Class CLS_CONCEPTO
             _aplica_nomina = value
         End Set
     End Property
-    Public Property Id() As Integer
-        Get
-            Return _ID
-        End Get
-        Set(ByVal value As Integer)
-            _ID = value
-        End Set
-    End Property
-    Public Property Clave() As String
-        Get
-            Return _CLAVE_CONCEPTO
-        End Get
-        Set(ByVal value As String)
-            _CLAVE_CONCEPTO = value
-        End Set
-    End Property
     Public Property CveEmpresa() As String
         Get
             Return _cveempresa
         End Get
         Set(ByVal Value As String)
             _cveempresa = Value
-        End Set
-    End Property
-    Public Property Descripcion() As String
-        Get
-            Return _descripcion
-        End Get
-        Set(ByVal value As String)
-            _descripcion = value
-        End Set
-    End Property
-    '-- Cap1 Cap2 Cap3 Cap4 -------------------------------------------------------------------------
-    Public Property Cap1() As Double
-        Get
-            Return _cap1
-        End Get
-        Set(ByVal value As Double)
-            ' Math.Round with two arguments rounds a midpoint to the even digit. For example,
-            ' 0.125 becomes 0.12 and 0.375 becomes 0.38. Cap2 to Cap4, Exento, Gravado and Total
-            ' round the same way.
-            _cap1 = Math.Round(value, 2)
-        End Set
-    End Property
-    Public Property Cap2() As Double
-        Get
-            Return _cap2
-        End Get
-        Set(ByVal value As Double)
-            _cap2 = Math.Round(value, 2)
-        End Set
-    End Property
-    Public Property Cap3() As Double
-        Get
-            Return _cap3
-        End Get
-        Set(ByVal value As Double)
-            _cap3 = Math.Round(value, 2)
-        End Set
-    End Property
-    Public Property Cap4() As Double
-        Get
-            Return _cap4
-        End Get
-        Set(ByVal value As Double)
-            _cap4 = Math.Round(value, 2)
-        End Set
-    End Property
-    Public Property Total() As Double
-        Get
-            Return _total
-        End Get
-        Set(ByVal value As Double)
-            ' Total keeps a value only while IsVigente is True; otherwise any assignment stores 0.
-            ' _is_vigente starts False, so IsVigente must be set before Total or the amount is
-            ' lost. For example, Total = 150.5 on a fresh object reads back 0.
-            If _is_vigente Then
-                _total = Math.Round(value, 2)
-            Else
-                _total = 0
-            End If
-        End Set
-    End Property
-    Public Property TipoConcepto() As String
-        Get
-            Return _tipo
-        End Get
-        Set(ByVal value As String)
-            _tipo = value
-        End Set
-    End Property
-    Public Property Exento() As Double
-        Get
-            Return _exento
-        End Get
-        Set(ByVal value As Double)
-            _exento = Math.Round(value, 2)
-        End Set
-    End Property
-    Public Property Gravado() As Double
-        Get
-            Return _gravado
-        End Get
-        Set(ByVal value As Double)
-            _gravado = Math.Round(value, 2)
-        End Set
-    End Property
-    Public Property Saldo() As Double
-        Get
-            Return _saldo
-        End Get
-        Set(ByVal value As Double)
-            ' Saldo is stored exactly as given, unlike the capture and amount properties, which
-            ' round to two decimals.
-            _saldo = value
-        End Set
-    End Property
-    Public Property IsManejaSaldo() As Boolean
-        Get
-            Return _is_manejaSaldo
-        End Get
-        Set(ByVal value As Boolean)
-            _is_manejaSaldo = value
-        End Set
-    End Property
-    Public Property IsRestaSaldo() As Boolean
-        Get
-            Return _is_restaSaldo
-        End Get
-        Set(ByVal value As Boolean)
-            _is_restaSaldo = value
         End Set
     End Property
     Public Property IsFiniquito() As Boolean
@@ -259,26 +84,10 @@ Public Class CLS_CONCEPTO
     End Property
     Public Property IsVigente() As Boolean
         Get
-            Return _is_vigente
+            Return _is_vigente.GetValueOrDefault
         End Get
         Set(ByVal value As Boolean)
             _is_vigente = value
-        End Set
-    End Property
-    Public Property Orden() As Integer
-        Get
-            Return _ordenInsert
-        End Get
-        Set(ByVal value As Integer)
-            _ordenInsert = value
-        End Set
-    End Property
-    Public Property Capturado() As Boolean
-        Get
-            Return _capturado
-        End Get
-        Set(ByVal value As Boolean)
-            _capturado = value
         End Set
     End Property
     Public Property id_prestamo() As Integer
@@ -289,86 +98,7 @@ Public Class CLS_CONCEPTO
             _id_prestamo = value
         End Set
     End Property
-    Public Property Frecuencia() As String
-        Get
-            Return _frecuencia
-        End Get
-        Set(ByVal value As String)
-            _frecuencia = value
-        End Set
-    End Property
-    Public Property Reglamento() As Integer
-        Get
-            Return _reglamento
-        End Get
-        Set(ByVal value As Integer)
-            _reglamento = value
-        End Set
-    End Property
-    Public Property Impresion() As Boolean
-        Get
-            Return _impresion
-        End Get
-        Set(ByVal value As Boolean)
-            _impresion = value
-        End Set
-    End Property
-    Public Property Totaliza() As Boolean
-        Get
-            Return _totaliza
-        End Get
-        Set(ByVal value As Boolean)
-            _totaliza = value
-        End Set
-    End Property
-
     '-- propiedades derivadas -----------------------------
-    Public Property Dias() As Double
-        Get
-            ' Dias, AcumuladoAnual and Cap1 all share _cap1, so writing any of them changes the
-            ' others. Unlike Cap1, these setters do not round: Dias = 7.125 keeps 7.125, while
-            ' Cap1 = 7.125 stores 7.12.
-            Return _cap1
-        End Get
-        Set(value As Double)
-            _cap1 = value
-        End Set
-    End Property
-    Public Property Horas() As Double
-        Get
-            ' Horas and Aguinaldo share _cap2 with Cap2, and they store the value unrounded.
-            Return _cap2
-        End Get
-        Set(value As Double)
-            _cap2 = value
-        End Set
-    End Property
-    Public Property Monto() As Double
-        Get
-            ' Monto and Finiquito share _cap3 with Cap3, and they store the value unrounded.
-            Return _cap3
-        End Get
-        Set(value As Double)
-            _cap3 = value
-        End Set
-    End Property
-    Public Property Porcentaje() As Double
-        Get
-            ' Porcentaje shares _cap4 with Cap4, and it stores the value unrounded.
-            Return _cap4
-        End Get
-        Set(value As Double)
-            _cap4 = value
-        End Set
-    End Property
-    Public Property AplicaFiniquito() As Integer
-        Get
-            Return _AplicaFiniquito
-        End Get
-        Set(value As Integer)
-            _AplicaFiniquito = value
-        End Set
-    End Property
     Public Property AcumuladoAnual() As Double
         Get
             ' AcumuladoAnual is stored in _cap1, the same field as Cap1 and Dias. Loading
@@ -412,58 +142,7 @@ Public Class CLS_CONCEPTO
             _cap3 = value
         End Set
     End Property
-    Sub New()
-    End Sub
-
     '-- metodos publicos ----------------------------------------------------------------------------
-    Public Function InsertIncidencia(ClaveTrabajador As String) As Integer
-        ' Stores this concept's captured values for one worker; the user's initials are sent for
-        ' the audit trail. Returns the procedure's scalar result, or 0 after a failure.
-        Dim Cmd As SqlCommand
-        Dim Conn As SqlConnection
-
-        Dim intAffectedRows As Integer
-        Try
-
-            Conn = New SqlConnection(gCONFIG.CONN_STRING_SIST)
-            Conn.Open()
-
-            Cmd = New SqlCommand
-            With Cmd
-                .Connection = Conn
-                ' CommandTimeout is in seconds, so 30000 lets a call run for about 8.3 hours
-                ' before the client stops waiting.
-                .CommandTimeout = 30000
-                .CommandType = CommandType.StoredProcedure
-                .CommandText = "sp_CLS_CONCEPTOS_InsertIncidencia_"
-
-                .Parameters.Add("@CLAVE_TRABAJADOR", ClaveTrabajador)
-                .Parameters.Add("@CLAVE_CONCEPTO", _CLAVE_CONCEPTO)
-                .Parameters.Add("@cap1", _cap1)
-                .Parameters.Add("@cap2", _cap2)
-                .Parameters.Add("@cap3", _cap3)
-                .Parameters.Add("@total", _total)
-                .Parameters.Add("@exento", _exento)
-                .Parameters.Add("@capturado", _capturado)
-                .Parameters.Add("@USUARIO", gUSUARIO.Iniciales)
-                ' ExecuteScalar returns the first column of the first row the procedure selects,
-                ' not a row count, converted to Integer. No result gives 0. Only cap1 to cap3,
-                ' total, exento and capturado are sent, so Cap4, Gravado and Saldo are not stored
-                ' by this call.
-                intAffectedRows = .ExecuteScalar()
-            End With
-
-            Return intAffectedRows
-        Catch ex As Exception
-            MessageBox.Show("InsertIncidencia : " & ex.Message)
-        Finally
-            Conn.Close()
-            Cmd.Dispose()
-            Conn.Dispose()
-        End Try
-
-
-    End Function
     Public Function UpdateIncidencia(ClaveTrabajador As String, CveEmpresa As String) As Integer
         ' Writes this concept's current values for one worker and company in the current period.
         ' Returns the affected-row count, or 0 after a failure.
