@@ -1,7 +1,8 @@
 ' Stands in for Microsoft SQL Server: one client connection. It logs the client in (Initial Catalog = schema),
 ' runs SQL batches, stored-procedure RPCs (= PostgreSQL functions, parameters by name), sp_executesql and bulk
 ' loads on PostgreSQL, and answers in TDS: rows, row counts and errors. CREATE / ALTER / DROP PROCEDURE make and
-' drop those functions (ProcTranslator).
+' drop those functions (ProcTranslator). Output parameters of an RPC come back as RETURNVALUE tokens: the function's
+' OUT parameters by name, else the value sent.
 Imports System.Net.Sockets
 Imports System.Text.RegularExpressions
 Imports Npgsql
@@ -30,6 +31,7 @@ Public Class TdsSession
     Private Class ProcInfo
         Public Schema, Name, Returns As String
         Public ArgNames, ArgTypes As String()
+        Public HasOut As Boolean ' OUT parameters: the function returns one row of them
     End Class
 
     Public Sub New(c As TcpClient)
@@ -147,30 +149,58 @@ Public Class TdsSession
         End If
         r.ReadUInt16() ' option flags
         Dim args As New List(Of (String, Object))
+        Dim outs As New List(Of (Integer, String, TdsColumn)) ' output parameters (status fByRefValue): ordinal, name as sent, type
         While Not r.AtEnd AndAlso r.Peek() <> &H80 AndAlso r.Peek() <> &HFF AndAlso r.Peek() <> &HFE
             Dim pn = r.ReadBVarChar()
-            r.ReadByte() ' status
+            Dim status = r.ReadByte()
             Dim c = r.ReadTypeInfo()
+            If (status And 1) <> 0 Then outs.Add((args.Count, pn, c))
             args.Add((pn.TrimStart("@"c), r.ReadValue(c)))
         End While
         Dim failed = False
+        Dim outValues As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
         Try
             If name.Equals("sp_executesql", StringComparison.OrdinalIgnoreCase) Then
                 Dim ps As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
                 For Each a In args.Skip(2) : ps(a.Item1) = a.Item2 : Next
                 Program.Log("sp_executesql: " & CStr(args(0).Item2) & " | " & String.Join(", ", ps.Select(Function(p) p.Key & "=" & Convert.ToString(p.Value))))
                 failed = Not RunBatch(CStr(args(0).Item2), ps)
+                outValues = ps
             Else
                 Program.Log("rpc: " & name & " " & String.Join(", ", args.Select(Function(p) p.Item1 & "=" & Convert.ToString(p.Item2))))
-                CallProcedure(name, args)
+                CallProcedure(name, args, Nothing, If(outs.Count > 0, outValues, Nothing))
             End If
         Catch ex As Exception
             SendError(ex)
             failed = True
         End Try
         resp.ReturnStatus(0)
+        For Each o In outs ' as SQL Server: the value the procedure left, else the one sent
+            Dim v As Object = Nothing
+            If Not outValues.TryGetValue(o.Item2.TrimStart("@"c), v) Then v = args(o.Item1).Item2
+            If TypeOf v Is Typed Then v = CType(v, Typed).Value
+            resp.ReturnValue(o.Item1, o.Item2, AsDeclared(o.Item3, v))
+        Next
         resp.Done(&HFE, If(failed, TdsResponse.DoneError, 0US), 0, 0)
     End Sub
+
+    ''' <summary>An output value in the type the client gave its parameter (PostgreSQL's types differ: float OUT is numeric).</summary>
+    Private Shared Function AsDeclared(c As TdsColumn, v As Object) As Object
+        If v Is Nothing OrElse TypeOf v Is DBNull Then Return v
+        Dim inv = Globalization.CultureInfo.InvariantCulture
+        Try
+            Select Case c.Type
+                Case &H6D, &H3E, &H3B : Return Convert.ToDouble(v, inv)
+                Case &H6A, &H6C, &H6E, &H3C, &H7A : Return Convert.ToDecimal(v, inv)
+                Case &H7F : Return Convert.ToInt64(v, inv)
+                Case &H26, &H38 : Return If(c.MaxLen = 8, CObj(Convert.ToInt64(v, inv)), Convert.ToInt32(v, inv))
+                Case &H68, &H32 : Return Convert.ToBoolean(v, inv)
+                Case &HE7, &HEF, &HA7, &HAF : Return Convert.ToString(v, inv)
+            End Select
+        Catch ex As Exception When TypeOf ex Is InvalidCastException OrElse TypeOf ex Is FormatException OrElse TypeOf ex Is OverflowException
+        End Try
+        Return v
+    End Function
 
     Private Sub SendError(ex As Exception)
         Dim pe = TryCast(ex, PostgresException)
@@ -404,7 +434,9 @@ Public Class TdsSession
     End Sub
 
     ' ---- stored procedures = PostgreSQL functions ----
-    Private Sub CallProcedure(fullName As String, args As List(Of (String, Object)), Optional insertInto As String = Nothing)
+    ''' <summary>outValues (output parameters asked for): receives the function's OUT parameters, by name, instead of a result set.</summary>
+    Private Sub CallProcedure(fullName As String, args As List(Of (String, Object)), Optional insertInto As String = Nothing,
+                              Optional outValues As Dictionary(Of String, Object) = Nothing)
         Dim parts = fullName.Trim().Split("."c).Select(Function(p) p.Trim("["c, "]"c, " "c)).ToArray()
         Dim name = parts(parts.Length - 1)
         Dim hint = If(parts.Length >= 3 AndAlso parts(0) <> "", parts(0).ToLowerInvariant(), schema)
@@ -445,6 +477,12 @@ Public Class TdsSession
                 rowCount = RunPg(insertInto & " SELECT * FROM " & target, params, True, Nothing)
             ElseIf f.Returns = "void" Then
                 Using cmd = Command("SELECT " & target, params) : cmd.ExecuteNonQuery() : End Using
+            ElseIf outValues IsNot Nothing AndAlso f.HasOut Then
+                Using cmd = Command("SELECT * FROM " & target, params), rd = cmd.ExecuteReader()
+                    If rd.Read() Then
+                        For k = 0 To rd.FieldCount - 1 : outValues(rd.GetName(k)) = rd.GetValue(k) : Next
+                    End If
+                End Using
             Else
                 RunPg("SELECT * FROM " & target, params, True, Nothing)
             End If
@@ -519,7 +557,8 @@ Public Class TdsSession
             "array(SELECT a.nm FROM unnest(coalesce(p.proargnames, array_fill(''::text, array[p.pronargs::int])), " &
             "      coalesce(p.proargmodes::text[], array_fill('i'::text, array[p.pronargs::int]))) WITH ORDINALITY a(nm, md, o) " &
             "      WHERE a.md IN ('i', 'b', 'v') ORDER BY a.o), " &
-            "array(SELECT format_type(u.t, NULL) FROM unnest(p.proargtypes::oid[]) WITH ORDINALITY u(t, o) ORDER BY u.o) " &
+            "array(SELECT format_type(u.t, NULL) FROM unnest(p.proargtypes::oid[]) WITH ORDINALITY u(t, o) ORDER BY u.o), " &
+            "coalesce(NOT p.proretset AND p.proargmodes::text[] && array['o', 'b'], false) " &
             "FROM pg_proc p JOIN pg_namespace n ON n.oid = p.pronamespace " &
             "WHERE lower(p.proname) = lower($1) AND p.prokind = 'f' AND n.nspname NOT IN ('pg_catalog', 'information_schema') " &
             "ORDER BY n.nspname = $2 DESC, n.nspname = 'public' DESC, n.nspname LIMIT 1"
@@ -531,7 +570,7 @@ Public Class TdsSession
                 If rd.Read() Then
                     info = New ProcInfo With {.Schema = rd.GetString(0), .Name = rd.GetString(1), .Returns = rd.GetString(2),
                         .ArgNames = CType(rd.GetValue(3), String()).Select(Function(a) a.ToLowerInvariant()).ToArray(),
-                        .ArgTypes = CType(rd.GetValue(4), String())}
+                        .ArgTypes = CType(rd.GetValue(4), String()), .HasOut = rd.GetBoolean(5)}
                 End If
             End Using
         End Using

@@ -365,15 +365,50 @@ Public Class TdsResponse
         For Each c In cols
             w.Write(0UI)
             w.Write(c.Flags)
-            w.Write(c.Type)
-            Select Case c.Type
-                Case &H26, &H68, &H6D, &H6F, &H24 : w.Write(CByte(c.MaxLen))
-                Case &H6A : w.Write(CByte(17)) : w.Write(c.Precision) : w.Write(c.Scale)
-                Case &HE7 : w.Write(CUShort(c.MaxLen)) : w.Write(Collation)
-                Case &HA5 : w.Write(CUShort(c.MaxLen))
-            End Select
+            TypeInfo(c)
             BVarChar(c.Name)
         Next
+    End Sub
+
+    Private Sub TypeInfo(c As TdsColumn)
+        w.Write(c.Type)
+        Select Case c.Type
+            Case &H26, &H68, &H6D, &H6F, &H24 : w.Write(CByte(c.MaxLen))
+            Case &H6A : w.Write(CByte(17)) : w.Write(c.Precision) : w.Write(c.Scale)
+            Case &HE7 : w.Write(CUShort(c.MaxLen)) : w.Write(Collation)
+            Case &HA5 : w.Write(CUShort(c.MaxLen))
+        End Select
+    End Sub
+
+    ''' <summary>RETURNVALUE (after RETURNSTATUS, before DONEPROC): an output parameter's value; its type follows the value.</summary>
+    Public Sub ReturnValue(ordinal As Integer, name As String, v As Object)
+        Dim c As New TdsColumn With {.Name = name}
+        Select Case True
+            Case TypeOf v Is Integer : c.Type = &H26 : c.MaxLen = 4
+            Case TypeOf v Is Long : c.Type = &H26 : c.MaxLen = 8
+            Case TypeOf v Is Short OrElse TypeOf v Is Byte : c.Type = &H26 : c.MaxLen = 2
+            Case TypeOf v Is Boolean : c.Type = &H68 : c.MaxLen = 1
+            Case TypeOf v Is Double : c.Type = &H6D : c.MaxLen = 8
+            Case TypeOf v Is Single : c.Type = &H6D : c.MaxLen = 4
+            Case TypeOf v Is Decimal : c.Type = &H6A : c.Precision = 38 : c.Scale = CByte((Decimal.GetBits(CDec(v))(3) >> 16) And &HFF)
+            Case TypeOf v Is DateTime : c.Type = &H6F : c.MaxLen = 8
+            Case TypeOf v Is Guid : c.Type = &H24 : c.MaxLen = 16
+            Case TypeOf v Is Byte() : c.Type = &HA5 : c.MaxLen = &HFFFF
+            Case Else
+                c.Type = &HE7
+                If v IsNot Nothing AndAlso Not TypeOf v Is DBNull AndAlso Not TypeOf v Is String Then
+                    v = If(TypeOf v Is IFormattable, CType(v, IFormattable).ToString(Nothing, Globalization.CultureInfo.InvariantCulture), v.ToString())
+                End If
+                c.MaxLen = If(TypeOf v Is String AndAlso CStr(v).Length > 4000, &HFFFF, 8000)
+        End Select
+        w.Write(CByte(&HAC))
+        w.Write(CUShort(ordinal))
+        BVarChar(name)
+        w.Write(CByte(1)) ' output parameter
+        w.Write(0UI)
+        w.Write(c.Flags)
+        TypeInfo(c)
+        Row({c}, {v}, False)
     End Sub
 
     ''' <summary>TABNAME and COLINFO (browse mode: what SqlCommandBuilder needs to find base table and key).</summary>
@@ -395,8 +430,9 @@ Public Class TdsResponse
         w.Write(CByte(&HA5)) : w.Write(CUShort(tm.Length)) : w.Write(tm.ToArray())
     End Sub
 
-    Public Sub Row(cols As IList(Of TdsColumn), values As Object())
-        w.Write(CByte(&HD1))
+    ''' <summary>ROW; withToken False: the values alone (a RETURNVALUE's).</summary>
+    Public Sub Row(cols As IList(Of TdsColumn), values As Object(), Optional withToken As Boolean = True)
+        If withToken Then w.Write(CByte(&HD1))
         For i = 0 To cols.Count - 1
             Dim c = cols(i)
             Dim v = values(i)
