@@ -81,7 +81,7 @@ Public Class xINC380010
                     ' the header). For example, 10 rows and 5 columns gives C2:E11. The first two
                     ' columns, CATALOGO SAT and Concepto, stay text.
                     With wsA.Range(2, 3, Tab.Rows.Count + 1, Tab.Columns.Count)
-                        .DataType = XLCellValues.Number
+                        ' ClosedXML 0.105 no tiene DataType que asignar: el tipo lo da el valor (los números del DataTable llegan como Number).
                         .Style.NumberFormat.Format = "###,##0.00"
                     End With
                     wsA.Worksheet.Cell(1, 1).InsertTable(Tab)

@@ -88,7 +88,7 @@ Public Class xINC380011
                     ' Rows.Count + 1. Columns 1 and 2 hold the catalog and concept text and get no
                     ' number format. With 3 data rows the range is C2 to the last column of row 4.
                     rango = hoja.Range(2, 3, dt.Rows.Count + 1, dt.Columns.Count)
-                    rango.DataType = ClosedXML.Excel.XLCellValues.Number
+                    ' ClosedXML 0.105 no tiene DataType que asignar: el tipo lo da el valor (los números del DataTable llegan como Number).
                     rango.Style.NumberFormat.Format = "###,##0.00"
 
                     ' The format is set before InsertTable writes the table at A1, so the inserted

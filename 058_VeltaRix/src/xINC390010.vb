@@ -110,7 +110,7 @@ Public Class xINC390010
                 ' RowCount counts only the rows the view shows after filtering, so an all-filtered
                 ' grid is treated as empty.
                 If GridViewXML.RowCount > 0 Then
-                    Classes.CLS_Excel.ExportAndOpenExcelFile(GridControlXML)
+                    LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(GridControlXML)
                 Else
                     MessageBox.Show("No se encontraron registros para exportar", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If

@@ -246,7 +246,7 @@ Public Class xINC310010
                 Tabla.ShowTableStyleRowStripes = False
                 Tabla.ShowTableStyleColumnStripes = False
 
-                workbook.SaveDocument(FileName, DocumentFormat.Xlsx)
+                workbook.SaveDocument(FileName, DevExpress.Spreadsheet.DocumentFormat.Xlsx)
             End Using
             ' Collection is forced after each part so one workbook's memory is reclaimed before
             ' the next is built.
