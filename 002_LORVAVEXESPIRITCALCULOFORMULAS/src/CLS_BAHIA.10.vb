@@ -60,13 +60,13 @@ Partial Public Class CLS_BAHIA
         , ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Select Case mCONCEPTO.Reglamento
-                Case "P"c
+                Case AscW("P"c)
                     ' The accumulator keys must exist in mCONCEPTOS. A missing key raises, and
                     ' the catch only shows a message.
                     mCONCEPTOS("PGR1").Total += mCONCEPTO.Total - mCONCEPTO.Exento
-                Case "V"c
+                Case AscW("V"c)
                     mCONCEPTOS("PGR2").Total += mCONCEPTO.Total - mCONCEPTO.Exento
-                Case "O"c
+                Case AscW("O"c)
                     mCONCEPTOS("PGR3").Total += mCONCEPTO.Total - mCONCEPTO.Exento
             End Select
         Catch ex As Exception

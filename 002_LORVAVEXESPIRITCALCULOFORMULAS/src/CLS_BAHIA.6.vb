@@ -189,7 +189,7 @@ Partial Public Class CLS_BAHIA : Implements I_FORMULARIO
                 Dim DiasLaborados%, SM_Local#
                 Dim EstadoComedor$
 
-                Dim SM_MAXIMO#, TRABAJADOR As CLS_TRABAJADORc, oPERIODO As CLS_PERIODO
+                Dim SM_MAXIMO As Double, TRABAJADOR As CLS_TRABAJADORc, oPERIODO As CLS_PERIODO
                 Dim rows() As DataRow
                 TRABAJADOR = mTRABAJADOR
                 oPERIODO = mPERIODO

@@ -284,7 +284,7 @@ Partial Public Class CLS_BRISATIX
                         Dim UMAGRAVADO As Double
                         UMAGRAVADO = IIf(ExentoUMA = True, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                         CTE_NUM_HRS_EXEN = UMAGRAVADO * 5
-                        HORAS01(0) = .SueldoDiario / 8 * 2 * Horas
+                        HORAS01(0) = mTRABAJADOR.SueldoDiario / 8 * 2 * Horas
                         If HORAS01(0) / 2 <= CTE_NUM_HRS_EXEN Then
                             HORAS01(1) = HORAS01(0) / 2
                             HORAS01(2) = HORAS01(0) / 2
@@ -313,7 +313,7 @@ Partial Public Class CLS_BRISATIX
                         Dim UMAGRAVADO As Double
                         UMAGRAVADO = IIf(ExentoUMA = True, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                         CTE_NUM_HRS_EXEN = UMAGRAVADO * 5
-                        HORAS01(0) = .SueldoDiario / 7 * 2 * Horas
+                        HORAS01(0) = mTRABAJADOR.SueldoDiario / 7 * 2 * Horas
                         If HORAS01(0) / 2 <= CTE_NUM_HRS_EXEN Then
                             HORAS01(1) = HORAS01(0) / 2
                             HORAS01(2) = HORAS01(0) / 2
@@ -349,7 +349,7 @@ Partial Public Class CLS_BRISATIX
                         Dim UMAGRAVADO As Double
                         UMAGRAVADO = IIf(ExentoUMA = True, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                         CTE_NUM_HRS_EXEN = UMAGRAVADO * 5 * nExentos
-                        DESCANSO01(0) = .SueldoDiario * 2 * Dias
+                        DESCANSO01(0) = mTRABAJADOR.SueldoDiario * 2 * Dias
                         If DESCANSO01(0) / 2 <= CTE_NUM_HRS_EXEN Then
                             DESCANSO01(1) = DESCANSO01(0) / 2
                             DESCANSO01(2) = DESCANSO01(0) / 2
@@ -385,7 +385,7 @@ Partial Public Class CLS_BRISATIX
                         ' Half is 600, the cap is 100*5*2 = 1000, so 600 is exempt.
                         nExentos = IIf(Dias - ToDouble(Decimal.Truncate(Dias)) > 0, Decimal.Add(Decimal.Truncate(Dias), 1), Decimal.Truncate(Dias))
                         CTE_NUM_HRS_EXEN = UMAGRAVADO * 5 * nExentos
-                        FESTIVO01(0) = .SueldoDiario * 2 * Dias
+                        FESTIVO01(0) = mTRABAJADOR.SueldoDiario * 2 * Dias
                         If FESTIVO01(0) / 2 <= CTE_NUM_HRS_EXEN Then
                             FESTIVO01(1) = FESTIVO01(0) / 2
                             FESTIVO01(2) = FESTIVO01(0) / 2
@@ -410,21 +410,21 @@ Partial Public Class CLS_BRISATIX
         Try
             With mCONCEPTOS : With mTRABAJADOR : With mPERIODO
                     Dim CTE_UMA As Double
-                    CTE_UMA = IIf(.Item("10A").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
-                    .Item("10A").Exento = 0
-                    .Item("10A").Gravado = 0
+                    CTE_UMA = IIf(mCONCEPTOS.Item("10A").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                    mCONCEPTOS.Item("10A").Exento = 0
+                    mCONCEPTOS.Item("10A").Gravado = 0
                     ' When 10A is not captured, Total keeps its prior value but is still made
                     ' fully taxable below.
-                    If .Item("10A").Capturado = True Then
-                        .Item("10A").Total = .Item("10A").Cap1
+                    If mCONCEPTOS.Item("10A").Capturado = True Then
+                        mCONCEPTOS.Item("10A").Total = mCONCEPTOS.Item("10A").Cap1
                     End If
 
-                    If .Item("10A").Total <> 0 Then
+                    If mCONCEPTOS.Item("10A").Total <> 0 Then
 
-                        .Item("10A").Exento = 0
+                        mCONCEPTOS.Item("10A").Exento = 0
                         ' The total is always fully taxable here, so EX10 receives 0.
-                        .Item("10A").Gravado = .Item("10A").Total
-                        .Item("EX10").Total += .Item("10A").Exento
+                        mCONCEPTOS.Item("10A").Gravado = mCONCEPTOS.Item("10A").Total
+                        mCONCEPTOS.Item("EX10").Total += mCONCEPTOS.Item("10A").Exento
                     End If
                 End With : End With : End With
         Catch ex As Exception
@@ -439,32 +439,32 @@ Partial Public Class CLS_BRISATIX
             With mCONCEPTOS : With mTRABAJADOR : With mPERIODO
                     Dim CTE_UMA As Double,
                     CTE_NUM_HRS_EXEN As Double
-                    CTE_UMA = IIf(.Item("10B").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                    CTE_UMA = IIf(mCONCEPTOS.Item("10B").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                     CTE_NUM_HRS_EXEN = CTE_UMA * 5 * 1
-                    .Item("10B").Exento = 0
-                    .Item("10B").Gravado = 0
-                    If .Item("10B").Capturado = True Then
-                        .Item("10B").Total = .Item("10B").Cap1
+                    mCONCEPTOS.Item("10B").Exento = 0
+                    mCONCEPTOS.Item("10B").Gravado = 0
+                    If mCONCEPTOS.Item("10B").Capturado = True Then
+                        mCONCEPTOS.Item("10B").Total = mCONCEPTOS.Item("10B").Cap1
                         ' At or below the reference wage the whole captured amount is exempt and
                         ' the cap is not applied. Above it, half is exempt up to five times the
                         ' reference. For example, with a wage of 200 and a reference of 100, a
                         ' total of 1400 gives 500 exempt and 900 taxable.
                         If mTRABAJADOR.SueldoDiario <= CTE_UMA Then
-                            .Item("10B").Exento = .Item("10B").Total
-                            .Item("10B").Gravado = 0
+                            mCONCEPTOS.Item("10B").Exento = mCONCEPTOS.Item("10B").Total
+                            mCONCEPTOS.Item("10B").Gravado = 0
                         Else
-                            If .Item("10B").Total / 2 <= CTE_NUM_HRS_EXEN Then
-                                .Item("10B").Exento = .Item("10B").Total / 2
-                                .Item("10B").Gravado = .Item("10B").Total / 2
+                            If mCONCEPTOS.Item("10B").Total / 2 <= CTE_NUM_HRS_EXEN Then
+                                mCONCEPTOS.Item("10B").Exento = mCONCEPTOS.Item("10B").Total / 2
+                                mCONCEPTOS.Item("10B").Gravado = mCONCEPTOS.Item("10B").Total / 2
                             Else
-                                .Item("10B").Exento = CTE_NUM_HRS_EXEN
-                                .Item("10B").Gravado = .Item("10B").Total - CTE_NUM_HRS_EXEN
+                                mCONCEPTOS.Item("10B").Exento = CTE_NUM_HRS_EXEN
+                                mCONCEPTOS.Item("10B").Gravado = mCONCEPTOS.Item("10B").Total - CTE_NUM_HRS_EXEN
                             End If
 
                         End If
 
 
-                        .Item("EX10").Total += .Item("10B").Exento
+                        mCONCEPTOS.Item("EX10").Total += mCONCEPTOS.Item("10B").Exento
                     End If
                 End With : End With : End With
         Catch ex As Exception
@@ -477,45 +477,45 @@ Partial Public Class CLS_BRISATIX
             With mPERIODO
                 With mCONCEPTOS
                     With mTRABAJADOR
-                        If .Item("10C").Capturado = True Then
+                        If mCONCEPTOS.Item("10C").Capturado = True Then
                             ' Cap1 holds hours here, priced at SueldoDiario/7*2 per hour. For
                             ' example, 3 hours at a wage of 350 give 300.
-                            .Item("10C").Total = .Item("10C").Cap1 * (mTRABAJADOR.SueldoDiario / 7) * 2
-                            .Item("10C").Exento = 0
-                            .Item("10C").Gravado = 0
+                            mCONCEPTOS.Item("10C").Total = mCONCEPTOS.Item("10C").Cap1 * (mTRABAJADOR.SueldoDiario / 7) * 2
+                            mCONCEPTOS.Item("10C").Exento = 0
+                            mCONCEPTOS.Item("10C").Gravado = 0
                             Dim CTE_UMA As Double,
                                CTE_NUM_HRS_EXEN As Double,
                                accum_10 As Double
-                            CTE_UMA = IIf(.Item("10C").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                            CTE_UMA = IIf(mCONCEPTOS.Item("10C").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                             CTE_NUM_HRS_EXEN = CTE_UMA * 5
-                            If .Item("10C").Total <> 0 Then
+                            If mCONCEPTOS.Item("10C").Total <> 0 Then
                                 If mTRABAJADOR.SueldoDiario <= CTE_UMA Then
-                                    .Item("10C").Exento = .Item("10C").Total
-                                    .Item("10C").Gravado = 0
+                                    mCONCEPTOS.Item("10C").Exento = mCONCEPTOS.Item("10C").Total
+                                    mCONCEPTOS.Item("10C").Gravado = 0
                                 Else
-                                    If .Item("10C").Total / 2 <= CTE_NUM_HRS_EXEN Then
-                                        .Item("10C").Exento = .Item("10C").Total / 2
-                                        .Item("10C").Gravado = .Item("10C").Total / 2
+                                    If mCONCEPTOS.Item("10C").Total / 2 <= CTE_NUM_HRS_EXEN Then
+                                        mCONCEPTOS.Item("10C").Exento = mCONCEPTOS.Item("10C").Total / 2
+                                        mCONCEPTOS.Item("10C").Gravado = mCONCEPTOS.Item("10C").Total / 2
                                     Else
-                                        .Item("10C").Exento = CTE_NUM_HRS_EXEN
-                                        .Item("10C").Gravado = .Item("10C").Total - CTE_NUM_HRS_EXEN
+                                        mCONCEPTOS.Item("10C").Exento = CTE_NUM_HRS_EXEN
+                                        mCONCEPTOS.Item("10C").Gravado = mCONCEPTOS.Item("10C").Total - CTE_NUM_HRS_EXEN
                                     End If
 
                                     ' When the exempt parts of 10, 17 and 18 together exceed the
                                     ' cap, the fixed hours become fully taxable. Those values are
                                     ' only filled once p_10_HORAS_EXTRAS_ has run. The comparison
                                     ' is strict, so an equal sum keeps the exemption.
-                                    accum_10 = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
+                                    accum_10 = mCONCEPTOS.Item("10").Exento + mCONCEPTOS.Item("17").Exento + mCONCEPTOS.Item("18").Exento
                                     If accum_10 > CTE_NUM_HRS_EXEN Then
-                                        .Item("10C").Exento = 0
-                                        .Item("10C").Gravado = .Item("10C").Total
+                                        mCONCEPTOS.Item("10C").Exento = 0
+                                        mCONCEPTOS.Item("10C").Gravado = mCONCEPTOS.Item("10C").Total
                                     End If
 
                                 End If
                                 ' Unlike 10A and 10B, this also adds the exempt part directly to
                                 ' EXEN.
-                                .Item("EX10").Total += .Item("10C").Exento
-                                .Item("EXEN").Total += .Item("10C").Exento
+                                mCONCEPTOS.Item("EX10").Total += mCONCEPTOS.Item("10C").Exento
+                                mCONCEPTOS.Item("EXEN").Total += mCONCEPTOS.Item("10C").Exento
                             End If
                         End If
                     End With
@@ -532,13 +532,13 @@ Partial Public Class CLS_BRISATIX
             With mCONCEPTOS : With mTRABAJADOR : With mPERIODO
                     Dim CTE_UMA As Double,
                     CTE_NUM_HRS_EXEN As Double
-                    CTE_UMA = IIf(.Item("11A").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                    CTE_UMA = IIf(mCONCEPTOS.Item("11A").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                     CTE_NUM_HRS_EXEN = CTE_UMA * 5 * 1
                     ' Cap1 is taken as an amount and is all taxable. Exento is neither set nor
                     ' reset here.
-                    If .Item("11A").Capturado = True Then
-                        .Item("11A").Total = .Item("11A").Cap1
-                        .Item("11A").Gravado = .Item("11A").Cap1
+                    If mCONCEPTOS.Item("11A").Capturado = True Then
+                        mCONCEPTOS.Item("11A").Total = mCONCEPTOS.Item("11A").Cap1
+                        mCONCEPTOS.Item("11A").Gravado = mCONCEPTOS.Item("11A").Cap1
                     End If
                 End With : End With : End With
         Catch ex As Exception

@@ -456,11 +456,11 @@ Partial Public Class CLS_CALDENOR2
 								dias_descuento_infonavit = mTRABAJADOR.DiasCalculoInfonavit
 								Dim filtro As String
 								Dim TotalFaltas As Integer
-								filtro = "(cve146='" & trabajador.Clave.Trim & "') and (fha194>='" & Format(trabajador.FechaIniciaCredito, "dd/MM/yyyy") & "' and fha194<='" & Format(.FechaFinal, "dd/MM/yyyy") & "') and (tipo IN ('F','O','P','R','S'))"
+								filtro = "(cve146='" & trabajador.Clave.Trim & "') and (fha194>='" & Strings.Format(trabajador.FechaIniciaCredito, "dd/MM/yyyy") & "' and fha194<='" & Strings.Format(.FechaFinal, "dd/MM/yyyy") & "') and (tipo IN ('F','O','P','R','S'))"
 								Dim dtFALTAS() As DataRow = gdtFALTAS.Select(filtro)
 								TotalFaltas = dtFALTAS.Length
 
-								filtro = "(CLAVE_TRABAJADOR='" & trabajador.Clave.Trim & "') and (FECHA>='" & Format(trabajador.FechaIniciaCredito, "dd/MM/yyyy") & "' and FECHA<='" & Format(.FechaFinal, "dd/MM/yyyy") & "') and (tipo in ('I','M','T'))"
+								filtro = "(CLAVE_TRABAJADOR='" & trabajador.Clave.Trim & "') and (FECHA>='" & Strings.Format(trabajador.FechaIniciaCredito, "dd/MM/yyyy") & "' and FECHA<='" & Strings.Format(.FechaFinal, "dd/MM/yyyy") & "') and (tipo in ('I','M','T'))"
 								Dim dtINCAPACIDADES() As DataRow = gdtINCAPACIDADES.Select(filtro)
 								TotalFaltas += dtINCAPACIDADES.Length
 

@@ -420,7 +420,7 @@ Partial Public Class CLS_CALDENOR_CV
 
                         If mTRABAJADOR.ClaveCompania.Trim = "009" Then
                             .Item("21").Cap3 = .Item("21").Total / 365
-                            cpropV = DateDiff(DateInterval.Day, "16/01/2014", FechaAniversario.Day.ToString & "/" & FechaAniversario.Month.ToString & "/" & Date.Now.Year) And (mPERIODO.FechaFinal >= (FechaAniversario.Day.ToString & "/" & FechaAniversario.Month.ToString & "/" & Date.Now.Year))
+                            cpropV = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(FechaAniversario.Day.ToString & "/" & FechaAniversario.Month.ToString & "/" & Date.Now.Year)) And (mPERIODO.FechaFinal >= (FechaAniversario.Day.ToString & "/" & FechaAniversario.Month.ToString & "/" & Date.Now.Year))
                             .Item("21").Total = .Item("21").Cap3 * (cpropV)
                         End If
 

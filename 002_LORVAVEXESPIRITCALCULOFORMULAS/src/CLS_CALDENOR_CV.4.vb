@@ -47,16 +47,16 @@ Partial Public Class CLS_CALDENOR_CV
             With mCONCEPTOS : With mPERIODO
                     ' Reset so that a non-captured concept contributes 0 to PGR1 instead of a
                     ' stale value.
-                    .Item("27D").Total = 0
+                    mCONCEPTOS.Item("27D").Total = 0
 
-                    If .Item("27D").Capturado Then
-                        .Item("27D").Total = .Item("27D").Cap1
+                    If mCONCEPTOS.Item("27D").Capturado Then
+                        mCONCEPTOS.Item("27D").Total = mCONCEPTOS.Item("27D").Cap1
                     End If
 
-                    .Item("PGR1").Total += .Item("27D").Total
+                    mCONCEPTOS.Item("PGR1").Total += mCONCEPTOS.Item("27D").Total
 
-                    .Item("27D").Exento = 0
-                    .Item("27D").Gravado = .Item("27D").Total - .Item("27D").Exento
+                    mCONCEPTOS.Item("27D").Exento = 0
+                    mCONCEPTOS.Item("27D").Gravado = mCONCEPTOS.Item("27D").Total - mCONCEPTOS.Item("27D").Exento
                 End With : End With
         Catch ex As Exception
             MessageBox.Show("p_27D_AYUDA_TRANSPORTE_ : " & ex.Message)
@@ -73,15 +73,15 @@ Partial Public Class CLS_CALDENOR_CV
             With mCONCEPTOS : With mPERIODO
 
 
-                    .Item("27E").Total = 0
-                    If .Item("27E").Capturado Then
-                        .Item("27E").Total = .Item("27E").Cap1
+                    mCONCEPTOS.Item("27E").Total = 0
+                    If mCONCEPTOS.Item("27E").Capturado Then
+                        mCONCEPTOS.Item("27E").Total = mCONCEPTOS.Item("27E").Cap1
                     End If
 
-                    .Item("PGR1").Total += .Item("27E").Total
+                    mCONCEPTOS.Item("PGR1").Total += mCONCEPTOS.Item("27E").Total
 
-                    .Item("27E").Exento = 0
-                    .Item("27E").Gravado = .Item("27E").Total - .Item("27E").Exento
+                    mCONCEPTOS.Item("27E").Exento = 0
+                    mCONCEPTOS.Item("27E").Gravado = mCONCEPTOS.Item("27E").Total - mCONCEPTOS.Item("27E").Exento
                 End With : End With
         Catch ex As Exception
             MessageBox.Show("p_27E_UTILES_ESCOLARES_ : " & ex.Message)
@@ -98,15 +98,15 @@ Partial Public Class CLS_CALDENOR_CV
             With mCONCEPTOS : With mPERIODO
 
 
-                    .Item("28").Total = 0
-                    If .Item("28").Capturado Then
-                        .Item("28").Total = .Item("28").Cap1
+                    mCONCEPTOS.Item("28").Total = 0
+                    If mCONCEPTOS.Item("28").Capturado Then
+                        mCONCEPTOS.Item("28").Total = mCONCEPTOS.Item("28").Cap1
                     End If
 
-                    .Item("PGR1").Total += .Item("28").Total
+                    mCONCEPTOS.Item("PGR1").Total += mCONCEPTOS.Item("28").Total
 
-                    .Item("28").Exento = 0
-                    .Item("28").Gravado = .Item("28").Total - .Item("28").Exento
+                    mCONCEPTOS.Item("28").Exento = 0
+                    mCONCEPTOS.Item("28").Gravado = mCONCEPTOS.Item("28").Total - mCONCEPTOS.Item("28").Exento
                 End With : End With
         Catch ex As Exception
             MessageBox.Show("p_28_AYUDA_DEFUNCION_ : " & ex.Message)
@@ -123,15 +123,15 @@ Partial Public Class CLS_CALDENOR_CV
             With mCONCEPTOS : With mPERIODO
 
 
-                    .Item("29").Total = 0
-                    If .Item("29").Capturado Then
-                        .Item("29").Total = .Item("29").Cap1
+                    mCONCEPTOS.Item("29").Total = 0
+                    If mCONCEPTOS.Item("29").Capturado Then
+                        mCONCEPTOS.Item("29").Total = mCONCEPTOS.Item("29").Cap1
                     End If
 
-                    .Item("PGR1").Total += .Item("29").Total
+                    mCONCEPTOS.Item("PGR1").Total += mCONCEPTOS.Item("29").Total
 
-                    .Item("29").Exento = 0
-                    .Item("29").Gravado = .Item("29").Total - .Item("29").Exento
+                    mCONCEPTOS.Item("29").Exento = 0
+                    mCONCEPTOS.Item("29").Gravado = mCONCEPTOS.Item("29").Total - mCONCEPTOS.Item("29").Exento
                 End With : End With
         Catch ex As Exception
             MessageBox.Show("p_29_BONO_ : " & ex.Message)
@@ -149,16 +149,16 @@ Partial Public Class CLS_CALDENOR_CV
             With mCONCEPTOS : With mPERIODO
 
 
-                    .Item("29B").Total = 0
-                    If .Item("29B").Capturado Then
-                        .Item("29B").Total = .Item("29B").Cap1
+                    mCONCEPTOS.Item("29B").Total = 0
+                    If mCONCEPTOS.Item("29B").Capturado Then
+                        mCONCEPTOS.Item("29B").Total = mCONCEPTOS.Item("29B").Cap1
                     End If
 
-                    .Item("PGR1").Total += .Item("29B").Total
+                    mCONCEPTOS.Item("PGR1").Total += mCONCEPTOS.Item("29B").Total
 
-                    .Item("29B").Exento = 0
+                    mCONCEPTOS.Item("29B").Exento = 0
 
-                    .Item("29B").Gravado = .Item("29B").Total - .Item("29B").Exento
+                    mCONCEPTOS.Item("29B").Gravado = mCONCEPTOS.Item("29B").Total - mCONCEPTOS.Item("29B").Exento
 
 
                 End With : End With
@@ -278,25 +278,25 @@ Partial Public Class CLS_CALDENOR_CV
                         Dim dias_factor_ag As Integer
                         Dim calc_agui As Double
 
-                        Dim VALOR_ACTUAL As Double = IIf(.Item("30").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                        Dim VALOR_ACTUAL As Double = IIf(mCONCEPTOS.Item("30").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                         Dim LIMITE_ACTUAL As Double = VALOR_ACTUAL * 30
 
                         Dim Dias_Mes As Integer = System.DateTime.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
 
-                        If .Item("30").Capturado Then
-                            .Item("30").Total = .Item("30").Cap1
+                        If mCONCEPTOS.Item("30").Capturado Then
+                            mCONCEPTOS.Item("30").Total = mCONCEPTOS.Item("30").Cap1
                             ' The test is strict, so a total exactly equal to the limit takes the
                             ' Else branch. The result is the same: all of it exempt and 0 taxable.
                             ' Unlike p_30_AGUINALDO_, this limit is not reduced by the annual EX30
                             ' accumulated, and nothing is added to PGR2.
-                            If LIMITE_ACTUAL > .Item("30").Total Then
-                                .Item("30").Exento = .Item("30").Total
-                                .Item("30").Gravado = 0
+                            If LIMITE_ACTUAL > mCONCEPTOS.Item("30").Total Then
+                                mCONCEPTOS.Item("30").Exento = mCONCEPTOS.Item("30").Total
+                                mCONCEPTOS.Item("30").Gravado = 0
                             Else
-                                .Item("30").Exento = LIMITE_ACTUAL
-                                .Item("30").Gravado = .Item("30").Total - LIMITE_ACTUAL
+                                mCONCEPTOS.Item("30").Exento = LIMITE_ACTUAL
+                                mCONCEPTOS.Item("30").Gravado = mCONCEPTOS.Item("30").Total - LIMITE_ACTUAL
                             End If
-                            .Item("EX30").Total = .Item("30").Exento
+                            mCONCEPTOS.Item("EX30").Total = mCONCEPTOS.Item("30").Exento
                         Else
                             mesfin = 0
                             ' mesfin adds one extra day only when all of these hold: the month has
@@ -328,19 +328,19 @@ Partial Public Class CLS_CALDENOR_CV
 
                             ' Cap1 is overwritten with the daily factor, so after this runs it no
                             ' longer holds a captured value.
-                            .Item("30").Cap1 = calc_agui
+                            mCONCEPTOS.Item("30").Cap1 = calc_agui
                             ' Example: factor 0.0411, DNOM 15, DPEND 0, mesfin 0 and daily salary
                             ' 500 give 0.0411 × 15 × 500 ≈ 308.22.
-                            .Item("30").Total = (calc_agui * (.Item("DNOM").Total + .Item("DPEND").Total + mesfin) * mTRABAJADOR.SueldoDiario)
+                            mCONCEPTOS.Item("30").Total = (calc_agui * (mCONCEPTOS.Item("DNOM").Total + mCONCEPTOS.Item("DPEND").Total + mesfin) * mTRABAJADOR.SueldoDiario)
 
-                            If LIMITE_ACTUAL > .Item("30").Total Then
-                                .Item("30").Exento = .Item("30").Total
-                                .Item("30").Gravado = 0
+                            If LIMITE_ACTUAL > mCONCEPTOS.Item("30").Total Then
+                                mCONCEPTOS.Item("30").Exento = mCONCEPTOS.Item("30").Total
+                                mCONCEPTOS.Item("30").Gravado = 0
                             Else
-                                .Item("30").Exento = LIMITE_ACTUAL
-                                .Item("30").Gravado = .Item("30").Total - LIMITE_ACTUAL
+                                mCONCEPTOS.Item("30").Exento = LIMITE_ACTUAL
+                                mCONCEPTOS.Item("30").Gravado = mCONCEPTOS.Item("30").Total - LIMITE_ACTUAL
                             End If
-                            .Item("EX30").Total = .Item("30").Exento
+                            mCONCEPTOS.Item("EX30").Total = mCONCEPTOS.Item("30").Exento
                         End If
 
                     End With : End With : End With
@@ -553,32 +553,32 @@ Partial Public Class CLS_CALDENOR_CV
             With mCONCEPTOS : With mTRABAJADOR
 
 
-                    If .Item("40B").Capturado Then
-                        .Item("40B").Total = .Item("40B").Cap1
+                    If mCONCEPTOS.Item("40B").Capturado Then
+                        mCONCEPTOS.Item("40B").Total = mCONCEPTOS.Item("40B").Cap1
                     Else
 
 
                         ' Unpaid days are absences not covered by DIAST, never below 0.
-                        DIAS_NOPAGADOS = .Item("DAUS").Total - .Item("DIAST").Total
+                        DIAS_NOPAGADOS = mCONCEPTOS.Item("DAUS").Total - mCONCEPTOS.Item("DIAST").Total
                         DIAS_NOPAGADOS = IIf(DIAS_NOPAGADOS < 0, 0, DIAS_NOPAGADOS)
 
                         ' Fixed amounts by job code within company "001". The five codes and
                         ' prefixes do not overlap, so at most one assignment applies. Other
                         ' positions keep their previous Total.
                         If .ClaveCompania.Trim = "001" And Mid(.ClavePuesto.Trim, 1, 3) = "188" Then
-                            .Item("40B").Total = 300
+                            mCONCEPTOS.Item("40B").Total = 300
                         End If
                         If .ClaveCompania.Trim = "001" And Mid(.ClavePuesto.Trim, 1, 3) = "187" Then
-                            .Item("40B").Total = 300
+                            mCONCEPTOS.Item("40B").Total = 300
                         End If
                         If .ClaveCompania.Trim = "001" And Mid(.ClavePuesto.Trim, 1, 2) = "32" Then
-                            .Item("40B").Total = 400
+                            mCONCEPTOS.Item("40B").Total = 400
                         End If
                         If .ClaveCompania.Trim = "001" And .ClavePuesto.Trim = "018332" Then
-                            .Item("40B").Total = 400
+                            mCONCEPTOS.Item("40B").Total = 400
                         End If
                         If .ClaveCompania.Trim = "001" And .ClavePuesto.Trim = "0122187" Then
-                            .Item("40B").Total = 300
+                            mCONCEPTOS.Item("40B").Total = 300
                         End If
 
 
@@ -589,7 +589,7 @@ Partial Public Class CLS_CALDENOR_CV
                             Or .ClavePuesto.Trim = "0122187") Then
 
                             If DIAS_NOPAGADOS > 0 Then
-                                .Item("40B").Total = 0
+                                mCONCEPTOS.Item("40B").Total = 0
                             End If
 
                         End If
@@ -597,8 +597,8 @@ Partial Public Class CLS_CALDENOR_CV
                     End If
 
                     ' The award is fully taxable and is not added to PGR1 or PGR2 here.
-                    .Item("40B").Exento = 0
-                    .Item("40B").Gravado = .Item("40B").Total - .Item("40B").Exento
+                    mCONCEPTOS.Item("40B").Exento = 0
+                    mCONCEPTOS.Item("40B").Gravado = mCONCEPTOS.Item("40B").Total - mCONCEPTOS.Item("40B").Exento
 
                 End With : End With
 

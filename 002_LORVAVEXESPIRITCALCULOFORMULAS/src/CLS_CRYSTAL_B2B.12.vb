@@ -116,7 +116,7 @@ Partial Public Class CLS_CRYSTAL_B2B
             DIAS = 0
             If Not ausentismos Is Nothing Then
                 'BUSCAR EN LA TABLA DE INCIDENCIAS
-                Filtro = "(fecha_ausentismo>=#" & Format(PERIODO.FechaInicial, "MM/dd/yyyy") & "#) AND (fecha_ausentismo<=#" & Format(PERIODO.FechaFinal, "MM/dd/yyyy") & "#) AND (tipo_ausentismo IN ('PE'))"
+                Filtro = "(fecha_ausentismo>=#" & Strings.Format(PERIODO.FechaInicial, "MM/dd/yyyy") & "#) AND (fecha_ausentismo<=#" & Strings.Format(PERIODO.FechaFinal, "MM/dd/yyyy") & "#) AND (tipo_ausentismo IN ('PE'))"
                 rns = ausentismos.Select(Filtro)
                 DIAS = rns.Length
             End If
@@ -184,7 +184,7 @@ Partial Public Class CLS_CRYSTAL_B2B
             ' Example: UMA 100 gives UMA_1SM 2500 and UMA_3SM 300.
             UMA_1SM = UMA_SALARIO_MINIMO * 25
             UMA_3SM = UMA_SALARIO_MINIMO * 3
-            DiasDelMes = Date.DaysInMonth(Year(PERIODO.FechaInicial), Month(PERIODO.FechaInicial))
+            DiasDelMes = Date.DaysInMonth(DateAndTime.Year(PERIODO.FechaInicial), DateAndTime.Month(PERIODO.FechaInicial))
             DIAS_HAB = 0
             ' Uses the most recent rate row dated up to now. With no row, every rate loaded here
             ' stays 0.
@@ -260,7 +260,7 @@ Partial Public Class CLS_CRYSTAL_B2B
         Dim PINFONAVIT As Double
         Try
             PERIODO = mPERIODO : CONCEPTOS = mCONCEPTOS : TRABAJADOR = mTRABAJADOR
-            DiasTotalMes = Date.DaysInMonth(Year(PERIODO.FechaInicial), Month(PERIODO.FechaInicial))
+            DiasTotalMes = Date.DaysInMonth(DateAndTime.Year(PERIODO.FechaInicial), DateAndTime.Month(PERIODO.FechaInicial))
             DIAS_HAB = 0
             ' Adds one day only when the month has 31 days, the category starts with "Q", the
             ' period closes the month, the worker type starts with "C" and PagoConfianza is set.
@@ -312,7 +312,7 @@ Partial Public Class CLS_CRYSTAL_B2B
         Dim rns() As DataRow
         Try
             CONCEPTOS = mCONCEPTOS : TRABAJADOR = mTRABAJADOR : PERIODO = mPERIODO
-            DiasTotalMes = Date.DaysInMonth(Year(PERIODO.FechaInicial), Month(PERIODO.FechaInicial))
+            DiasTotalMes = Date.DaysInMonth(DateAndTime.Year(PERIODO.FechaInicial), DateAndTime.Month(PERIODO.FechaInicial))
             DiasHabtoDelMes = 0
             If DiasTotalMes = 31 And Mid(PERIODO.Categoria, 1, 1) = "Q" And PERIODO.IsMesFin And Mid(TRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then DiasHabtoDelMes = 1
             ANTIGUEDAD = DateDiff(YEAR, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
@@ -341,7 +341,7 @@ Partial Public Class CLS_CRYSTAL_B2B
         Dim TRABAJADOR As CLS_TRABAJADORc
         Try
             CONCEPTOS = mCONCEPTOS : TRABAJADOR = mTRABAJADOR : PERIODO = mPERIODO
-            DiasTotalMes = Date.DaysInMonth(Year(PERIODO.FechaInicial), Month(PERIODO.FechaInicial))
+            DiasTotalMes = Date.DaysInMonth(DateAndTime.Year(PERIODO.FechaInicial), DateAndTime.Month(PERIODO.FechaInicial))
             DiasHabtoDelMes = 0
             If DiasTotalMes = 31 And Mid(PERIODO.Categoria, 1, 1) = "Q" And PERIODO.IsMesFin And Mid(TRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then DiasHabtoDelMes = 1
             ANTIGUEDAD = DateDiff(YEAR, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
@@ -388,7 +388,7 @@ Partial Public Class CLS_CRYSTAL_B2B
         Try
             CONCEPTOS = mCONCEPTOS
             TRABAJADOR = mTRABAJADOR : PERIODO = mPERIODO
-            DiasTotalMes = Date.DaysInMonth(Year(PERIODO.FechaInicial), Month(PERIODO.FechaInicial))
+            DiasTotalMes = Date.DaysInMonth(DateAndTime.Year(PERIODO.FechaInicial), DateAndTime.Month(PERIODO.FechaInicial))
             DiasHabtoDelMes = 0
             If DiasTotalMes = 31 And Mid(PERIODO.Categoria, 1, 1) = "Q" And PERIODO.IsMesFin And Mid(TRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then DiasHabtoDelMes = 1
             DAUS = CONCEPTOS("DAUS").Total

@@ -25,7 +25,7 @@ Partial Public Class CLS_CRYSTAL_B2B_513
             Peri = mPERIODO
 
             If Dias > 0 Then
-                EXE_UMA = CDbl(IIf(ExentoUMA = True, UMA_Diario, SalarioMinimoDf))
+                EXE_UMA = CDbl(IIf(ExentoUMA = True, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf))
                 ' The exempt cap is five daily base amounts per exempt day. With base 100 and
                 ' nExentos 2, the cap is 1000.
                 EXE_DESCANSO = EXE_UMA * 5 * nExentos
@@ -33,7 +33,7 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                 ' At or below minimum wage the whole double pay is exempt and the taxable part
                 ' stays 0. Otherwise half the pay is exempt, up to the cap. For example, a wage of
                 ' 400 over 1.5 days gives 1200, and its half (600) fits under a cap of 1000.
-                If Trab.SueldoDiario <= SalarioMinimoDf Then
+                If Trab.SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                     Montos(1) = Montos(0)
                     Montos(3) = Montos(0)
                 ElseIf (Montos(0) / 2) <= EXE_DESCANSO Then
@@ -86,13 +86,13 @@ Partial Public Class CLS_CRYSTAL_B2B_513
 
             If Dias > 0 Then
 
-                EXE_UMA = CDbl(IIf(ExentoUMA = True, UMA_Diario, SalarioMinimoDf))
+                EXE_UMA = CDbl(IIf(ExentoUMA = True, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf))
                 ' The passed nExentos is ignored and replaced by Dias rounded up, so 2.5 days
                 ' gives 3 and 2 days gives 2. That count sets the exempt cap, e.g. 3 × 5 × base.
                 nExentos = IIf((Dias - Decimal.Truncate(Dias)) > 0, Decimal.Truncate(Dias) + 1, Decimal.Truncate(Dias))
                 EXE_DESCANSO = EXE_UMA * 5 * nExentos
                 Montos(0) = Trab.SueldoDiario * 2 * Dias
-                If Trab.SueldoDiario <= SalarioMinimoDf Then
+                If Trab.SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                     Montos(1) = Montos(0)
                     Montos(3) = Montos(0)
                 ElseIf (Montos(0) / 2) <= EXE_DESCANSO Then
@@ -147,7 +147,7 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                         .Item("10C").Exento = 0
                         .Item("10C").Gravado = 0
                         Dim UMA As Double
-                        UMA = CDbl(IIf(.Item("10C").AplicaUma = "SI", UMA_Diario, SalarioMinimoDf))
+                        UMA = CDbl(IIf(.Item("10C").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf))
                         Dim EXE_DIAS As Double
                         EXE_DIAS = UMA * 5
                         If .Item("10C").Total <> 0 Then
@@ -209,7 +209,7 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                     With mCONCEPTOS
 
                         Dim UMA As Double
-                        UMA = CDbl(IIf(.Item("13").AplicaUma = "SI", UMA_Diario, SalarioMinimoDf))
+                        UMA = CDbl(IIf(.Item("13").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf))
                         Dim cDIAS As Integer
                         cDIAS = mPERIODO.Dias
                         Dim sdoDiario As Double
@@ -435,7 +435,7 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                 With mCONCEPTOS
                     With mPERIODO
                         Dim UMA As Double
-                        UMA = CDbl(IIf(mCONCEPTOS.Item("17").AplicaUma = "SI", UMA_Diario, SalarioMinimoDf))
+                        UMA = CDbl(IIf(mCONCEPTOS.Item("17").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf))
                         ' Computed on every call with no Capturado check. Cap1 is days at double
                         ' pay and Cap2 is a fixed extra amount.
                         mCONCEPTOS.Item("17").Total = mCONCEPTOS.Item("17").Cap1 * mTRABAJADOR.SueldoDiario * 2 + mCONCEPTOS.Item("17").Cap2
@@ -468,7 +468,7 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                 With mCONCEPTOS
                     With mPERIODO
                         Dim UMA As Double
-                        UMA = CDbl(IIf(mCONCEPTOS.Item("18").AplicaUma = "SI", UMA_Diario, SalarioMinimoDf))
+                        UMA = CDbl(IIf(mCONCEPTOS.Item("18").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf))
                         mCONCEPTOS.Item("18").Total = mCONCEPTOS.Item("18").Cap1 * mTRABAJADOR.SueldoDiario * 2 + mCONCEPTOS.Item("18").Cap2
                         mCONCEPTOS.Item("PGR1").Total += mCONCEPTOS.Item("18").Total
                         mCONCEPTOS.Item("18").Exento = 0
@@ -503,7 +503,7 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                                 'PRIMA DOMINICAL CON CAPTURA   
                                 .Item("19").Total = .Item("19").Cap2 * mTRABAJADOR.SueldoDiario * gPARAMS02.PrimaDominical
                                 Dim UMA As Double
-                                UMA = CDbl(IIf(.Item("19").Exento_UMA = True, UMA_Diario, SalarioMinimoDf))
+                                UMA = CDbl(IIf(.Item("19").Exento_UMA = True, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf))
                                 ' The exemption is one daily base per Sunday. Anything above that
                                 ' is taxable.
                                 If .Item("19").Total > UMA * .Item("19").Cap2 Then
@@ -539,7 +539,7 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                                 End If
                                 .Item("19").Total = .Item("19").Cap1 * mTRABAJADOR.SueldoDiario * gPARAMS02.PrimaDominical
                                 Dim UMA As Double
-                                UMA = CDbl(IIf(.Item("19").Exento_UMA = True, UMA_Diario, SalarioMinimoDf))
+                                UMA = CDbl(IIf(.Item("19").Exento_UMA = True, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf))
                                 If .Item("19").Total > UMA * .Item("19").Cap1 Then
                                     .Item("EX19").Total = UMA * .Item("19").Cap1
                                     .Item("19").Exento = UMA * .Item("19").Cap1

@@ -67,7 +67,7 @@ Partial Public Class CLS_CRYSTAL_CIS
             With mTRABAJADOR
                 With mPERIODO
                     With mCONCEPTOS
-                        Dim DiasDelMes As Integer = DateTime.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
+                        Dim DiasDelMes As Integer = DateTime.DaysInMonth(DateAndTime.Year(mPERIODO.FechaInicial), DateAndTime.Month(mPERIODO.FechaInicial))
 
                         Dim CHEQUE As Double = mCONCEPTOS("50").Total
 

@@ -56,7 +56,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
             ' PERC 1000 and DEDU 1200 give a net of -200 and SGIRO 200. The negative net still
             ' goes to the payment concept.
             If Not .Item("DEDU").Total = 0 Then
-               lintError = LORVAVEX.ESPIRIT.CALCULO.FORMULAS.CLS_CONCEPTO.CreaSobreGiro(mTRABAJADOR.Clave.Trim, mPERIODO.SecuenciaActual, Percepciones_Netas, mPERIODO.Clave.Trim)
+               lintError = LORVAVEX.ESPIRIT.CLS_CONCEPTO.CreaSobreGiro(mTRABAJADOR.Clave.Trim, mPERIODO.SecuenciaActual, Percepciones_Netas, mPERIODO.Clave.Trim)
                If Percepciones_Netas < 0 Then
                   Dim Sobregiro As Double = Percepciones_Netas * -1
                   .Item("SGIRO").Total = Sobregiro

@@ -270,7 +270,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                     ' This is not gated by Capturado and is recomputed on every run as Cap1
                     ' times the daily wage plus Cap2. Example: a wage of 300, Cap1 of 2 and
                     ' Cap2 of 100 give 700. With no capture both are 0, and so is the total.
-                    mCONCEPTOS.Item("61").Total = .SueldoDiario * mCONCEPTOS.Item("61").Cap1 + mCONCEPTOS.Item("61").Cap2
+                    mCONCEPTOS.Item("61").Total = mTRABAJADOR.SueldoDiario * mCONCEPTOS.Item("61").Cap1 + mCONCEPTOS.Item("61").Cap2
                 End With
 
             End With

@@ -1019,7 +1019,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                 Else
                     ' Company and worker keys are passed trimmed, and the form key is passed
                     ' upper-cased and trimmed, together with the period's start and end dates.
-                    dt = CalculoCuartosExtras(TRABAJADOR.ClaveCompania.Trim,
+                    dt = CLS_CALCULO.CalculoCuartosExtras(TRABAJADOR.ClaveCompania.Trim,
                                               TRABAJADOR.Clave.Trim,
                                               PERIODO.FechaInicial,
                                               PERIODO.FechaFinal,

@@ -407,13 +407,13 @@ Partial Public Class CLS_CRYSTAL_INS
     Protected Sub fnREGLAMENTO_IMPUESTOS(ByVal mCONCEPTO As CLS_CONCEPTO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Select Case mCONCEPTO.Reglamento
-                Case CLS_CONCEPTO.TipoReglamento.Reglamento1
+                Case TipoReglamento.Reglamento1
                     ' These add the taxable part into PGR1, PGR2 or PGR3, so the caller must reset
                     ' those totals. Any other Reglamento value is ignored.
                     mCONCEPTOS.Item("PGR1").Total += (mCONCEPTO.Total - mCONCEPTO.Exento)
-                Case CLS_CONCEPTO.TipoReglamento.Reglamento2
+                Case TipoReglamento.Reglamento2
                     mCONCEPTOS.Item("PGR2").Total += (mCONCEPTO.Total - mCONCEPTO.Exento)
-                Case CLS_CONCEPTO.TipoReglamento.Reglamento3
+                Case TipoReglamento.Reglamento3
                     mCONCEPTOS.Item("PGR3").Total += (mCONCEPTO.Total - mCONCEPTO.Exento)
             End Select
         Catch ex As Exception

@@ -547,16 +547,16 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
                 ' PGR total.
                 Select Case El_Con.Reglamento
 
-                    Case CLS_CONCEPTO.reglamento.BONOS
+                    Case reglamento.BONOS
 
                         vPGR1 = vPGR1 + El_Con.Gravado
 
 
-                    Case CLS_CONCEPTO.reglamento.DESPENSA
+                    Case reglamento.DESPENSA
                         vPGR2 = vPGR2 + El_Con.Gravado
 
 
-                    Case CLS_CONCEPTO.reglamento.OTROS ''REGULARMENTE SON LAS INSIDENCIAS
+                    Case reglamento.OTROS ''REGULARMENTE SON LAS INSIDENCIAS
 
                         vPGR3 = vPGR3 + El_Con.Gravado
 

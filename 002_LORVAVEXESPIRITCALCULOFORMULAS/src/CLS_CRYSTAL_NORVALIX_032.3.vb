@@ -265,7 +265,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                         Dim dr() As DataRow = gdtDATOsEXTRAS.Select("CLAVE_TRABAJADOR = '" & Replace(TRABAJADOR.Clave.Trim, "'", "''") & "'")
                         Dim bComp As Boolean = False
                         If dr.Length > 0 Then
-                            bComp = IIf(Not IsDBNull(dr.Item(0)("COMP_EJECUTIVA")), dr.Item(0)("COMP_EJECUTIVA"), False)
+                            bComp = IIf(Not IsDBNull(dr(0)("COMP_EJECUTIVA")), dr(0)("COMP_EJECUTIVA"), False)
                         End If
                         If bComp = True Then
                             ' Leaving here keeps Total at the 0 set above, but Exento and Gravado

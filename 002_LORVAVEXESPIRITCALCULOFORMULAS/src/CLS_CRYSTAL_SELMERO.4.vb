@@ -246,7 +246,7 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                 If lTRABAJADOR.ClaveCompania.Trim = "009" Then
                     ' Cap3 keeps the premium per calendar day, e.g. 1200 / 365 ≈ 3.29.
                     lCONCEPTOS("21").Cap3 = lCONCEPTOS("21").Total / 365 'SE OBTIENE LA PRIMA POR DIA ANUAL
-                    N_Aniver = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(Day(Fec_Ingreso).ToString + "/" + Month(Fec_Ingreso).ToString + "/" + CStr(Date.Now.Year))) And lPERIODO.FechaFinal >= CDate(Day(Fec_Ingreso).ToString + "/" + Month(Fec_Ingreso).ToString + "/" + CStr(Date.Now.Year))
+                    N_Aniver = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(DateAndTime.Day(Fec_Ingreso).ToString + "/" + Month(Fec_Ingreso).ToString + "/" + CStr(Date.Now.Year))) And lPERIODO.FechaFinal >= CDate(DateAndTime.Day(Fec_Ingreso).ToString + "/" + Month(Fec_Ingreso).ToString + "/" + CStr(Date.Now.Year))
                     lnPrima = lCONCEPTOS("21").Cap3 * N_Aniver
                     lCONCEPTOS("21").Total = lnPrima
                 End If

@@ -494,9 +494,9 @@ Partial Public Class CLS_CRYSTAL_SFO
             If mvarCONCEPTOS.Item("DIASF").Capturado Then
                 mvarCONCEPTOS.Item("DIASF").Total = mvarCONCEPTOS.Item("DIASF").Cap1
             Else
-                If PagoVigencia = "NO" Then
+                If gPARAMS02.PagoVigencia = "NO" Then
                     ' "A" selects the absence cut-off dates instead of the period dates.
-                    If TipoCorteAusentismo = "A" Then
+                    If gPARAMS02.TipoCorteAusentismo = "A" Then
                         lFECHAINICIAL = mvarPERIODO.FechaCorteInicial
                         lFECHAFINAL = mvarPERIODO.FechaCorteFinal
                     Else
@@ -559,7 +559,7 @@ Partial Public Class CLS_CRYSTAL_SFO
             If mvarCONCEPTOS.Item("DPXP").Capturado Then
                 mvarCONCEPTOS.Item("DPXP").Total = mvarCONCEPTOS.Item("DPXP").Cap1
             Else
-                If TipoCorteAusentismo = "A" Then
+                If gPARAMS02.TipoCorteAusentismo = "A" Then
                     lFECHAINICIAL = mvarPERIODO.FechaCorteInicial
                     lFECHAFINAL = mvarPERIODO.FechaCorteFinal
                 Else
@@ -610,8 +610,8 @@ Partial Public Class CLS_CRYSTAL_SFO
             If mvarCONCEPTOS.Item("DINCAP").Capturado Then
                 mvarCONCEPTOS.Item("DINCAP").Total = mvarCONCEPTOS.Item("DINCAP").Cap1
             Else
-                If PagoVigencia = "NO" Then
-                    If TipoCorteIncapacidades = "A" Then
+                If gPARAMS02.PagoVigencia = "NO" Then
+                    If gPARAMS02.TipoCorteIncapacidades = "A" Then
                         lFECHAINICIAL = mvarPERIODO.FechaCorteInicial
                         lFECHAFINAL = mvarPERIODO.FechaCorteFinal
                     Else
@@ -668,8 +668,8 @@ Partial Public Class CLS_CRYSTAL_SFO
             If mvarCONCEPTOS.Item("DIASM").Capturado Then
                 mvarCONCEPTOS.Item("DIASM").Total = mvarCONCEPTOS.Item("DIASM").Cap1
             Else
-                If PagoVigencia = "NO" Then
-                    If TipoCorteIncapacidades = "A" Then
+                If gPARAMS02.PagoVigencia = "NO" Then
+                    If gPARAMS02.TipoCorteIncapacidades = "A" Then
                         lFECHAINICIAL = mvarPERIODO.FechaCorteInicial
                         lFECHAFINAL = mvarPERIODO.FechaCorteFinal
                     Else

@@ -459,7 +459,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
 
     Public Function fnUltimoAniversario(ByVal FechaIngreso As Date) As Date
         Dim mMES As Integer = Month(FechaIngreso)
-        Dim mDIA As Integer = Day(FechaIngreso)
+        Dim mDIA As Integer = DateAndTime.Day(FechaIngreso)
         Dim mFechastr As String
         Dim mFecha As Date
         Dim mDias As Integer

@@ -336,7 +336,7 @@ Partial Public Class CLS_CRYSTAL_SFO_504
                             ' 4.11.
                             .Item("21").Cap3 = (.Item("21").Total / 365)
                             ' 16/01/2014
-                            Dim AninverServ As Integer = CInt(DateDiff(DateInterval.Day, "16/01/2014", fecha_Ingreso.Day.ToString() & "/" & fecha_Ingreso.Month.ToString() & "/" & Date.Now.Year()) And mPERIODO_.FechaFinal >= (CDate(fecha_Ingreso.Day.ToString() & "/" & fecha_Ingreso.Month.ToString() & "/" & Date.Now.Year())))
+                            Dim AninverServ As Integer = CInt(DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(fecha_Ingreso.Day.ToString() & "/" & fecha_Ingreso.Month.ToString() & "/" & Date.Now.Year())) And mPERIODO_.FechaFinal >= (CDate(fecha_Ingreso.Day.ToString() & "/" & fecha_Ingreso.Month.ToString() & "/" & Date.Now.Year())))
                             .Item("21").Total = (.Item("21").Cap3 * AninverServ)
 
                         End If

@@ -243,7 +243,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
           .Item("55").Total = CLS_CONCEPTO.CalculaPensionAlimenticia(mTRABAJADOR.ClaveCompania, mTRABAJADOR.Clave, mPERIODO.TipoNomina, _
                                         mPERIODO.Clave, .Item("PERC").Total, _
                                         mACUMULADO, _
-                                        .Item("51A").Total, .Item("52").Total)
+                                        .Item("51A").Total, .Item("52").Total, 0, 0, 0, 0, 0)
 
         End If
       End With

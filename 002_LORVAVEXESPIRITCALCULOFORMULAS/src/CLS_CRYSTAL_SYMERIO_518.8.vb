@@ -272,7 +272,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO_518
                             ' so they must be computed before this.
                             Dim mpercep_55 As Double = (mCONCEPTOS.Item("51").Total + mCONCEPTOS.Item("51B").Total + mCONCEPTOS.Item("51C").Total)
                             mTRABAJADOR.LoadKardexBasico()
-                            mCONCEPTOS.Item("55").Total = LORVAVEX.ESPIRIT.CALCULO.CONCEPTOS.CLS_CONCEPTO.CalculaPensionAlimenticia(mTRABAJADOR.ClaveCompania, mTRABAJADOR.Clave, mPERIODO.TipoNomina, mPERIODO.Clave, mCONCEPTOS.Item("PERC").Total, mpercep_55, mCONCEPTOS.Item("51A").Total, mCONCEPTOS.Item("52").Total, 0, 0, 0, 0, 0, 0, mCONCEPTOS.Item("NOGR").Total)
+                            mCONCEPTOS.Item("55").Total = LORVAVEX.ESPIRIT.CLS_CONCEPTO.CalculaPensionAlimenticia(mTRABAJADOR.ClaveCompania, mTRABAJADOR.Clave, mPERIODO.TipoNomina, mPERIODO.Clave, mCONCEPTOS.Item("PERC").Total, mpercep_55, mCONCEPTOS.Item("51A").Total, mCONCEPTOS.Item("52").Total, 0, 0, 0, 0, 0, 0, mCONCEPTOS.Item("NOGR").Total)
                         End If
                     End With
                 End With

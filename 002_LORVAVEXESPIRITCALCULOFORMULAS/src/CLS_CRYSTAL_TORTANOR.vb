@@ -451,7 +451,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR
 
                 ' CalculoCuartosExtras also receives the unit price and the form key, and
                 ' returns COSTO_TOTAL already priced.
-                dt_cuartosExtras = ESPIRIT.CALCULO.FORMULAS.CLS_CALCULO.CalculoCuartosExtras(miTrabajador.ClaveCompania.Trim,
+                dt_cuartosExtras = ESPIRIT.CALCULO.CLS_CALCULO.CalculoCuartosExtras(miTrabajador.ClaveCompania.Trim,
                                                                         miTrabajador.Clave.Trim,
                                                                         miPeriodo.FechaInicial,
                                                                         miPeriodo.FechaFinal, gPARAMS02.CuartosExtras,

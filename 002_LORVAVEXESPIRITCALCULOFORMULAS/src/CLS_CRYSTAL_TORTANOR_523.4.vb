@@ -788,8 +788,8 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
                         Else
                             mCONCEPTOS.Item("54").Total = mCONCEPTOS.Item("42").Total
                             mCONCEPTOS.Item("54A").Total = mCONCEPTOS.Item("42").Total
-                            If mSALDOS.TB_CONCEPTOs("54") IsNot Nothing Then mCONCEPTOS.Item("54").Saldo = mSALDOS.TB_CONCEPTOs("54").Saldo
-                            If mSALDOS.TB_CONCEPTOs("54A") IsNot Nothing Then mCONCEPTOS.Item("54A").Saldo = mSALDOS.TB_CONCEPTOs("54A").Saldo
+                            If mSALDOS("54") IsNot Nothing Then mCONCEPTOS.Item("54").Saldo = mSALDOS("54").Saldo
+                            If mSALDOS("54A") IsNot Nothing Then mCONCEPTOS.Item("54A").Saldo = mSALDOS("54A").Saldo
                         End If
                     End If
                 End With

@@ -391,7 +391,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
 	Public Function fnUltimoAniversario(ByVal FechaIngreso As Date) As Date
 		Dim Dias As Integer
 		Dim Mes As Integer = Month(FechaIngreso)
-		Dim Dia As Integer = Day(FechaIngreso)
+		Dim Dia As Integer = DateAndTime.Day(FechaIngreso)
 		Dim sFecha As String
 		Dim dFecha As Date
 

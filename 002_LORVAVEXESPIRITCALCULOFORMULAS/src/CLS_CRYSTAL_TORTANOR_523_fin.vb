@@ -173,7 +173,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
             mPERIODO = mPERIODO
             mCONCEPTOS = mCONCEPTOS
 
-            With mCONCEPTOS()
+            With mCONCEPTOS
                 ' Cap2 takes precedence over Cap1, and the Cap2 path skips the exclusions below.
                 If .Item(mCONCEPTO).Cap1 <> 0 Or .Item(mCONCEPTO).Cap2 <> 0 Or .Item(mCONCEPTO).Capturado = True Then
                     If .Item(mCONCEPTO).Cap2 <> 0 Then
@@ -250,7 +250,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
             Dim mVacProp As Integer
             Dim PaqueteDif As DataTable
             Dim Row As DataRow
-            With mCONCEPTOS()
+            With mCONCEPTOS
                 mTRABAJADOR = mTRABAJADOR
                 If .Item("20A").Capturado Then
                     '---BASADA EN LO CAPTURADO
@@ -348,7 +348,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
     Public Function p_20B_LiqSaldoVacaciones(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
         Try
 
-            With mCONCEPTOS()
+            With mCONCEPTOS
                 mTRABAJADOR = mTRABAJADOR
                 mPERIODO = mPERIODO
                 mFINIQUITO = mFINIQUITO
@@ -407,7 +407,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
     Public Function p_21_PRIMA_VACACIONAL_FIN_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mCONCEPTOSANUALES As CLS_COLLECTION_CONCEPTOS)
         Try
             Const mCONCEPTO As String = "21"
-            With mCONCEPTOS()
+            With mCONCEPTOS
                 mTRABAJADOR = mTRABAJADOR
                 mPERIODO = mPERIODO
                 mCONCEPTOS = mCONCEPTOS
@@ -435,7 +435,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO
             )
         Try
-            With mCONCEPTOS()
+            With mCONCEPTOS
                 '---BASADA EN LO CAPTURADO
                 mTRABAJADOR = mTRABAJADOR
                 mPERIODO = mPERIODO
@@ -702,7 +702,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
                                                     , ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION
             )
         Try
-            With mCONCEPTOS()
+            With mCONCEPTOS
                 mTRABAJADOR = mTRABAJADOR
 
 
@@ -723,7 +723,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
                                                         , ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION
         )
         Try
-            With mCONCEPTOS()
+            With mCONCEPTOS
                 mTRABAJADOR = mTRABAJADOR
 
 
@@ -751,7 +751,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
                                                         , ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION
         )
         Try
-            With mCONCEPTOS()
+            With mCONCEPTOS
                 mTRABAJADOR = mTRABAJADOR
 
 
@@ -855,7 +855,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
         Dim mValorTopeExento As Double
         Dim mValorExento As Double
         Try
-            With mCONCEPTOS()
+            With mCONCEPTOS
                 mTRABAJADOR = mTRABAJADOR
                 mPERIODO = mPERIODO
 
@@ -928,7 +928,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
 
         Try
 
-            With mCONCEPTOS()
+            With mCONCEPTOS
                 mTRABAJADOR = mTRABAJADOR
                 mPERIODO = mPERIODO
                 mANUALES = mANUALES
@@ -980,7 +980,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
 
     Public Function p_49Y_LiquidacionCajaAhorro(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION)
         Try
-            With mCONCEPTOS()
+            With mCONCEPTOS
                 Dim mCONCEPTO As CLS_CONCEPTO : mCONCEPTO = mCONCEPTOS.Item("49Y")
                 If mCONCEPTO.Capturado Then
                     mCONCEPTO.Total = mCONCEPTO.Cap1
@@ -996,7 +996,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
     End Function
     Public Function p_49Z_LiquidacionInteresesCaja(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION)
         Try
-            With mCONCEPTOS()
+            With mCONCEPTOS
                 Dim mCONCEPTO As CLS_CONCEPTO : mCONCEPTO = mCONCEPTOS.Item("49Z")
                 If mCONCEPTO.Capturado Then
                     mCONCEPTO.Total = mCONCEPTO.Cap1
@@ -1021,7 +1021,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
 
     Public Function d_53_VALES_DESPENSA_FIN(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
-            With mCONCEPTOS()
+            With mCONCEPTOS
 
 
                 If .Item("53").Capturado Then
@@ -1051,7 +1051,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
         Try
             Dim mPagosAnuales As Double = mANUALES.Item("54B").AcumuladoAnual
             Dim mCONCEPTO As CLS_CONCEPTO : mCONCEPTO = mCONCEPTOS.Item("54B")
-            With mCONCEPTOS()
+            With mCONCEPTOS
                 If mCONCEPTO.Capturado Then
                     If mCONCEPTO.Cap1 <> 0 Then
                         mCONCEPTO.Total = mCONCEPTO.Cap1
@@ -1078,7 +1078,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
 
     Public Function d_58_CUOTA_SINDICAL_FIN_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
         Try
-            With mCONCEPTOS()
+            With mCONCEPTOS
                 mPERIODO = mPERIODO
                 mTRABAJADOR = mTRABAJADOR
                 mANUALES = mANUALES
@@ -1132,7 +1132,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
     End Function
     Public Function d_58B_OTROS_DESCUENTOS_SINDICAL_FIN_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
         Try
-            With mCONCEPTOS()
+            With mCONCEPTOS
                 mANUALES = mANUALES
                 mPERIODO = mPERIODO
                 mTRABAJADOR = mTRABAJADOR
@@ -1160,7 +1160,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
 
     Public Function d_66_SEGURO_VIVIENDA_FIN_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
         Try
-            With mCONCEPTOS()
+            With mCONCEPTOS
                 mTRABAJADOR = mTRABAJADOR
                 mPERIODO = mPERIODO
 
@@ -1203,7 +1203,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
             Dim mDiasIncapAus As Integer = 0
             Dim AuxFecha1, AuxFecha2 As Date
 
-            With mCONCEPTOS()
+            With mCONCEPTOS
                 Dim wFaltas As Integer = 0
                 If .Item("DINCAP").Capturado Then
                     .Item("DINCAP").Total = .Item("DINCAP").Cap1

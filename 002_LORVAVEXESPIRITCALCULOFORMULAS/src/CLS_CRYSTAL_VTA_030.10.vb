@@ -36,10 +36,10 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
                             ' When FechaUltimoMov falls inside the window, counting starts at that
                             ' date instead, and earlier records are not counted. A date outside
                             ' the window leaves the window as it was.
-                            If (.FechaUltimoMov >= mdFechaCorteInicio And .FechaUltimoMov <= mdFechaCorteFin) Then
-                                mdFechaCorteInicio = .FechaUltimoMov
+                            If (mTRABAJADOR.FechaUltimoMov >= mdFechaCorteInicio And mTRABAJADOR.FechaUltimoMov <= mdFechaCorteFin) Then
+                                mdFechaCorteInicio = mTRABAJADOR.FechaUltimoMov
                             End If
-                            mWhere = "(CLAVE_TRABAJADOR='" & .Clave.Trim & "') and " &
+                            mWhere = "(CLAVE_TRABAJADOR='" & mTRABAJADOR.Clave.Trim & "') and " &
                                 "(FECHA>='" & Format(mdFechaCorteInicio, "dd/MM/yyyy") & "' and FECHA<='" & Format(mdFechaCorteFin, "dd/MM/yyyy") & "') and " &
                                 "(tipo ='I') and (clasificacion = 'T')"
                             ' Each matching row counts as one day, so two rows with the same date
@@ -50,7 +50,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
                             ' at 15 for a Q period when CategoriaFactor is C and PagoConfianza is
                             ' on. For example, 8 rows in an S period give 6.
                             If Mid(mPERIODO.Categoria, 1, 1) = "S" And mTotal > 6 Then mTotal = 6
-                            If Mid(mPERIODO.Categoria, 1, 1) = "Q" And .CategoriaFactor = "C" And gPARAMS02.PagoConfianza = True And mTotal > 15 Then mTotal = 15
+                            If Mid(mPERIODO.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza = True And mTotal > 15 Then mTotal = 15
                             .Item("DIAST").Cap1 = mTotal
                             .Item("DIAST").Total = mTotal
                         End If
@@ -88,17 +88,17 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
                                 mdFechaCorteInicio = mPERIODO.FechaInicial
                                 mdFechaCorteFin = mPERIODO.FechaFinal
                             End If
-                            If (.FechaUltimoMov >= mdFechaCorteInicio And .FechaUltimoMov <= mdFechaCorteFin) Then
-                                mdFechaCorteInicio = .FechaUltimoMov
+                            If (mTRABAJADOR.FechaUltimoMov >= mdFechaCorteInicio And mTRABAJADOR.FechaUltimoMov <= mdFechaCorteFin) Then
+                                mdFechaCorteInicio = mTRABAJADOR.FechaUltimoMov
                             End If
-                            mWhere = "(cve146='" & .Clave.Trim & "') and " &
+                            mWhere = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and " &
                                 "(fha194>='" & Format(mdFechaCorteInicio, "dd/MM/yyyy") & "' and fha194<='" & Format(mdFechaCorteFin, "dd/MM/yyyy") & "') and " &
                                 "(tipo ='O')"
                             rows = gdtFALTAS.Select(mWhere)
                             mTotal = rows.Length
                             ' Payroll type key 1 caps the count at 6 days. Any other payroll type
                             ' gets no cap.
-                            If .ClaveTipoNomina.Trim = "1" And mTotal > 6 Then mTotal = 6
+                            If mTRABAJADOR.ClaveTipoNomina.Trim = "1" And mTotal > 6 Then mTotal = 6
                             .Item("DIASO").Cap1 = mTotal
                             .Item("DIASO").Total = mTotal
                         End If
@@ -136,16 +136,16 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
                                 mdFechaCorteInicio = mPERIODO.FechaInicial
                                 mdFechaCorteFin = mPERIODO.FechaFinal
                             End If
-                            If (.FechaUltimoMov >= mdFechaCorteInicio And .FechaUltimoMov <= mdFechaCorteFin) Then
-                                mdFechaCorteInicio = .FechaUltimoMov
+                            If (mTRABAJADOR.FechaUltimoMov >= mdFechaCorteInicio And mTRABAJADOR.FechaUltimoMov <= mdFechaCorteFin) Then
+                                mdFechaCorteInicio = mTRABAJADOR.FechaUltimoMov
                             End If
-                            mWhere = "(cve146='" & .Clave.Trim & "') and " &
+                            mWhere = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and " &
                                 "(fha194>='" & Format(mdFechaCorteInicio, "dd/MM/yyyy") & "' and fha194<='" & Format(mdFechaCorteFin, "dd/MM/yyyy") & "') and " &
                                 "(tipo ='P')"
                             rows = gdtFALTAS.Select(mWhere)
                             mTotal = rows.Length
                             ' Payroll type key 1 caps the count at 6 days.
-                            If .ClaveTipoNomina.Trim = "1" And mTotal > 6 Then mTotal = 6
+                            If mTRABAJADOR.ClaveTipoNomina.Trim = "1" And mTotal > 6 Then mTotal = 6
                             .Item("DIASP").Cap1 = mTotal
                             .Item("DIASP").Total = mTotal
                         End If
@@ -183,16 +183,16 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
                                 mdFechaCorteInicio = mPERIODO.FechaInicial
                                 mdFechaCorteFin = mPERIODO.FechaFinal
                             End If
-                            If (.FechaUltimoMov >= mdFechaCorteInicio And .FechaUltimoMov <= mdFechaCorteFin) Then
-                                mdFechaCorteInicio = .FechaUltimoMov
+                            If (mTRABAJADOR.FechaUltimoMov >= mdFechaCorteInicio And mTRABAJADOR.FechaUltimoMov <= mdFechaCorteFin) Then
+                                mdFechaCorteInicio = mTRABAJADOR.FechaUltimoMov
                             End If
-                            mWhere = "(cve146='" & .Clave.Trim & "') and " &
+                            mWhere = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and " &
                                 "(fha194>='" & Format(mdFechaCorteInicio, "dd/MM/yyyy") & "' and fha194<='" & Format(mdFechaCorteFin, "dd/MM/yyyy") & "') and " &
                                 "(tipo ='R')"
                             rows = gdtFALTAS.Select(mWhere)
                             mTotal = rows.Length
                             ' Payroll type key 1 caps the count at 6 days.
-                            If .ClaveTipoNomina.Trim = "1" And mTotal > 6 Then mTotal = 6
+                            If mTRABAJADOR.ClaveTipoNomina.Trim = "1" And mTotal > 6 Then mTotal = 6
                             .Item("DIASR").Cap1 = mTotal
                             .Item("DIASR").Total = mTotal
                         End If
@@ -230,16 +230,16 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
                                 mdFechaCorteInicio = mPERIODO.FechaInicial
                                 mdFechaCorteFin = mPERIODO.FechaFinal
                             End If
-                            If (.FechaUltimoMov >= mdFechaCorteInicio And .FechaUltimoMov <= mdFechaCorteFin) Then
-                                mdFechaCorteInicio = .FechaUltimoMov
+                            If (mTRABAJADOR.FechaUltimoMov >= mdFechaCorteInicio And mTRABAJADOR.FechaUltimoMov <= mdFechaCorteFin) Then
+                                mdFechaCorteInicio = mTRABAJADOR.FechaUltimoMov
                             End If
-                            mWhere = "(cve146='" & .Clave.Trim & "') and " &
+                            mWhere = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and " &
                                 "(fha194>='" & Format(mdFechaCorteInicio, "dd/MM/yyyy") & "' and fha194<='" & Format(mdFechaCorteFin, "dd/MM/yyyy") & "') and " &
                                 "(tipo ='S')"
                             rows = gdtFALTAS.Select(mWhere)
                             mTotal = rows.Length
                             ' Payroll type key 1 caps the count at 6 days.
-                            If .ClaveTipoNomina.Trim = "1" And mTotal > 6 Then mTotal = 6
+                            If mTRABAJADOR.ClaveTipoNomina.Trim = "1" And mTotal > 6 Then mTotal = 6
                             .Item("DIASS").Cap1 = mTotal
                             .Item("DIASS").Total = mTotal
                         End If
@@ -274,8 +274,8 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
                             mdFechaCorteInicio = mPERIODO.FechaInicial
                             mdFechaCorteFin = mPERIODO.FechaFinal
                         End If
-                        If (.FechaUltimoMov >= mdFechaCorteInicio And .FechaUltimoMov <= mdFechaCorteFin) Then
-                            mdFechaCorteInicio = .FechaUltimoMov
+                        If (mTRABAJADOR.FechaUltimoMov >= mdFechaCorteInicio And mTRABAJADOR.FechaUltimoMov <= mdFechaCorteFin) Then
+                            mdFechaCorteInicio = mTRABAJADOR.FechaUltimoMov
                         End If
                         ' Cap1 and Total are summed separately. The counting methods write both
                         ' fields, so they must run before this one for the two sums to match. When
@@ -316,10 +316,10 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
                                 mdFechaCorteInicio = mPERIODO.FechaInicial
                                 mdFechaCorteFin = mPERIODO.FechaFinal
                             End If
-                            If (.FechaUltimoMov >= mdFechaCorteInicio And .FechaUltimoMov <= mdFechaCorteFin) Then
-                                mdFechaCorteInicio = .FechaUltimoMov
+                            If (mTRABAJADOR.FechaUltimoMov >= mdFechaCorteInicio And mTRABAJADOR.FechaUltimoMov <= mdFechaCorteFin) Then
+                                mdFechaCorteInicio = mTRABAJADOR.FechaUltimoMov
                             End If
-                            mWhere = "(cve146='" & .Clave.Trim & "') and " &
+                            mWhere = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and " &
                                 "(fha194>='" & Format(mdFechaCorteInicio, "dd/MM/yyyy") & "' and fha194<='" & Format(mdFechaCorteFin, "dd/MM/yyyy") & "') and " &
                                 "(tipo ='C')"
                             rows = gdtAUSENTISMOSc.Select(mWhere)
@@ -360,10 +360,10 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
                                 mdFechaCorteInicio = mPERIODO.FechaInicial
                                 mdFechaCorteFin = mPERIODO.FechaFinal
                             End If
-                            If (.FechaUltimoMov >= mdFechaCorteInicio And .FechaUltimoMov <= mdFechaCorteFin) Then
-                                mdFechaCorteInicio = .FechaUltimoMov
+                            If (mTRABAJADOR.FechaUltimoMov >= mdFechaCorteInicio And mTRABAJADOR.FechaUltimoMov <= mdFechaCorteFin) Then
+                                mdFechaCorteInicio = mTRABAJADOR.FechaUltimoMov
                             End If
-                            mWhere = "(cve146='" & .Clave.Trim & "') and " &
+                            mWhere = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and " &
                                 "(fha194>='" & Format(mdFechaCorteInicio, "dd/MM/yyyy") & "' and fha194<='" & Format(mdFechaCorteFin, "dd/MM/yyyy") & "') and " &
                                 "(tipo ='D')"
                             rows = gdtAUSENTISMOSc.Select(mWhere)
@@ -404,10 +404,10 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
                                 mdFechaCorteInicio = mPERIODO.FechaInicial
                                 mdFechaCorteFin = mPERIODO.FechaFinal
                             End If
-                            If (.FechaUltimoMov >= mdFechaCorteInicio And .FechaUltimoMov <= mdFechaCorteFin) Then
-                                mdFechaCorteInicio = .FechaUltimoMov
+                            If (mTRABAJADOR.FechaUltimoMov >= mdFechaCorteInicio And mTRABAJADOR.FechaUltimoMov <= mdFechaCorteFin) Then
+                                mdFechaCorteInicio = mTRABAJADOR.FechaUltimoMov
                             End If
-                            mWhere = "(cve146='" & .Clave.Trim & "') and " &
+                            mWhere = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and " &
                                 "(fha194>='" & Format(mdFechaCorteInicio, "dd/MM/yyyy") & "' and fha194<='" & Format(mdFechaCorteFin, "dd/MM/yyyy") & "') and " &
                                 "(tipo ='X')"
                             rows = gdtAUSENTISMOSc.Select(mWhere)
@@ -448,10 +448,10 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
                             mdFechaCorteInicio = mPERIODO.FechaInicial
                             mdFechaCorteFin = mPERIODO.FechaFinal
                         End If
-                        If (.FechaUltimoMov >= mdFechaCorteInicio And .FechaUltimoMov <= mdFechaCorteFin) Then
-                            mdFechaCorteInicio = .FechaUltimoMov
+                        If (mTRABAJADOR.FechaUltimoMov >= mdFechaCorteInicio And mTRABAJADOR.FechaUltimoMov <= mdFechaCorteFin) Then
+                            mdFechaCorteInicio = mTRABAJADOR.FechaUltimoMov
                         End If
-                        mWhere = "(CLAVE_TRABAJADOR='" & .Clave.Trim & "') and " &
+                        mWhere = "(CLAVE_TRABAJADOR='" & mTRABAJADOR.Clave.Trim & "') and " &
                             "(FECHA>='" & Format(mdFechaCorteInicio, "dd/MM/yyyy") & "' and FECHA<='" & Format(mdFechaCorteFin, "dd/MM/yyyy") & "') and " &
                             "(CLAVE_AUSENTISMO ='V')"
                         rows = gdtVACACIONES.Select(mWhere)

@@ -51,7 +51,7 @@ Public Class CLS_DALVOBEX_fin
                 End If
                 ' The +1 counts both the anniversary day and the leaving day. Example: from the
                 ' 10th to the 19th gives 9 + 1 = 10 days.
-                Dim mDiasProporcionales As Integer = DateDiff(DateInterval.Day, mAniversario, lmTRABAJADOR.FechaBaja, 1, 1) + 1
+                Dim mDiasProporcionales As Integer = DateDiff(DateInterval.Day, mAniversario, lmTRABAJADOR.FechaBaja, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
 
                 Dim mFactor As Double = lmTRABAJADOR.PrestacionVacaciones / 365
                 ' Example: 12 vacation days a year over 73 days gives 12 / 365 * 73 = 2.4 days,
@@ -222,7 +222,7 @@ Public Class CLS_DALVOBEX_fin
                 ' before the start. A leaving date earlier than the start gives 0, whatever the
                 ' absences. Example: from the 1st to the 31st of a month with 2 absences gives 30
                 ' - 2 + 1 = 29.
-                Dim mDiasProporcionales As Integer = DateDiff(DateInterval.Day, mFechaComparacion, lmTRABAJADOR.FechaBaja, 1, 1)
+                Dim mDiasProporcionales As Integer = DateDiff(DateInterval.Day, mFechaComparacion, lmTRABAJADOR.FechaBaja, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1)
                 mDiasProporcionales -= mDiasAusentismo
                 If lmTRABAJADOR.FechaBaja >= mFechaComparacion Then
                     mDiasProporcionales += 1

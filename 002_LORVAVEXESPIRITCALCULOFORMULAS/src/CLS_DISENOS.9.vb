@@ -400,15 +400,15 @@ Partial Public Class CLS_DISENOS
 	Protected Sub fnREGLAMENTO_IMPUESTOS(ByVal mCONCEPTO As CLS_CONCEPTO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 		Try
 			Select Case mCONCEPTO.Reglamento
-				Case "P"c
+				Case AscW("P"c)
 					With mCONCEPTOS("PGR1")
 						.Total += (mCONCEPTO.Total - mCONCEPTO.Exento)
 					End With
-				Case "V"c
+				Case AscW("V"c)
 					With mCONCEPTOS("PGR2")
 						.Total += (mCONCEPTO.Total - mCONCEPTO.Exento)
 					End With
-				Case "O"c
+				Case AscW("O"c)
 					With mCONCEPTOS("PGR3")
 						.Total += (mCONCEPTO.Total - mCONCEPTO.Exento)
 					End With

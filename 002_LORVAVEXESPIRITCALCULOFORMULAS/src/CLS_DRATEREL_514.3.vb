@@ -384,7 +384,7 @@ Partial Public Class CLS_DRATEREL_514
                         If mTRABAJADOR.ClaveCompania.Trim = "009" Then
                             ' Cap3 keeps the yearly prima spread over 365 days for company "009".
                             .Item("21").Cap3 = .Item("21").Total / 365
-                            cexpcalcpv = DateDiff(DateInterval.Day, "16/01/2014", CDate(dFechaGeneracion.Day.ToString & "/" & dFechaGeneracion.Month.ToString & "/" & DateTime.Now.Year)) And mPERIODO.FechaFinal >= CDate(dFechaGeneracion.Day.ToString & "/" & dFechaGeneracion.Month.ToString & "/" & DateTime.Now.Year)
+                            cexpcalcpv = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(dFechaGeneracion.Day.ToString & "/" & dFechaGeneracion.Month.ToString & "/" & DateTime.Now.Year)) And mPERIODO.FechaFinal >= CDate(dFechaGeneracion.Day.ToString & "/" & dFechaGeneracion.Month.ToString & "/" & DateTime.Now.Year)
                             .Item("21").Total = .Item("21").Cap3 * cexpcalcpv
                         End If
 

@@ -11,12 +11,12 @@ Public Class CLS_NOMINA_BASE_SQL
     Public Sub ProcesarCalculoNomina(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoNomina
         Try
 
-            Dim ConceptosCalculoDAL As New Espirit.BusinessLayer.CLS_ConceptosCalculoBAL
-            Dim mConceptosCalculo As New List(Of EntityObjects.CLS_ConceptosCalculoInfo)
+            Dim ConceptosCalculoDAL As New GarreVel.BusinessLayer.CLS_ConceptosCalculoBAL
+            Dim mConceptosCalculo As New List(Of GarreVel.EntityObjects.CLS_ConceptosCalculoInfo)
             ' Only the regular payroll entry point calls ResetCalculo before loading its
             ' concepts. The other entry points load their concepts without it.
             ConceptosCalculoDAL.ResetCalculo()
-            mConceptosCalculo = ConceptosCalculoDAL.GetConceptosCalculo(TIPO_NOMINA.EN_NOMINA)
+            mConceptosCalculo = ConceptosCalculoDAL.GetConceptosCalculo(EntityObjects.CLS_TipoCalculoInfo.eTipoCalculo.Nomina)
 
             ProcesarCalculo(mConceptosCalculo, mTRABAJADOR, mPERIODO, mCONCEPTOS, mSALDOS, mHORAsEXTRAS, mANUALES)
 
@@ -30,9 +30,9 @@ Public Class CLS_NOMINA_BASE_SQL
     Public Sub ProcesarCalculoAguinaldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoAguinaldo
         Try
 
-            Dim ConceptosCalculoDAL As New Espirit.BusinessLayer.CLS_ConceptosCalculoBAL
-            Dim mConceptosCalculo As New List(Of EntityObjects.CLS_ConceptosCalculoInfo)
-            mConceptosCalculo = ConceptosCalculoDAL.GetConceptosCalculo(TIPO_NOMINA.AGUINALDO)
+            Dim ConceptosCalculoDAL As New GarreVel.BusinessLayer.CLS_ConceptosCalculoBAL
+            Dim mConceptosCalculo As New List(Of GarreVel.EntityObjects.CLS_ConceptosCalculoInfo)
+            mConceptosCalculo = ConceptosCalculoDAL.GetConceptosCalculo(EntityObjects.CLS_TipoCalculoInfo.eTipoCalculo.Aguinaldo)
 
             ProcesarCalculo(mConceptosCalculo, mTRABAJADOR, mPERIODO, mCONCEPTOS, mSALDOS, mHORAsEXTRAS, mANUALES)
 
@@ -44,9 +44,9 @@ Public Class CLS_NOMINA_BASE_SQL
     Public Sub ProcesarCalculoFondoAhorro(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoFondoAhorro
         Try
 
-            Dim ConceptosCalculoDAL As New Espirit.BusinessLayer.CLS_ConceptosCalculoBAL
-            Dim mConceptosCalculo As New List(Of EntityObjects.CLS_ConceptosCalculoInfo)
-            mConceptosCalculo = ConceptosCalculoDAL.GetConceptosCalculo(TIPO_NOMINA.FONDO_AHORRO)
+            Dim ConceptosCalculoDAL As New GarreVel.BusinessLayer.CLS_ConceptosCalculoBAL
+            Dim mConceptosCalculo As New List(Of GarreVel.EntityObjects.CLS_ConceptosCalculoInfo)
+            mConceptosCalculo = ConceptosCalculoDAL.GetConceptosCalculo(EntityObjects.CLS_TipoCalculoInfo.eTipoCalculo.FondoDeAhorro)
 
             ProcesarCalculo(mConceptosCalculo, mTRABAJADOR, mPERIODO, mCONCEPTOS, mSALDOS, mHORAsEXTRAS, mANUALES)
 
@@ -58,9 +58,9 @@ Public Class CLS_NOMINA_BASE_SQL
     Public Sub ProcesarCalculoPeriodoEspecial(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoPeriodoEspecial
         Try
 
-            Dim ConceptosCalculoDAL As New Espirit.BusinessLayer.CLS_ConceptosCalculoBAL
-            Dim mConceptosCalculo As New List(Of EntityObjects.CLS_ConceptosCalculoInfo)
-            mConceptosCalculo = ConceptosCalculoDAL.GetConceptosCalculo(TIPO_NOMINA.PERIODO_ESPECIAL)
+            Dim ConceptosCalculoDAL As New GarreVel.BusinessLayer.CLS_ConceptosCalculoBAL
+            Dim mConceptosCalculo As New List(Of GarreVel.EntityObjects.CLS_ConceptosCalculoInfo)
+            mConceptosCalculo = ConceptosCalculoDAL.GetConceptosCalculo(EntityObjects.CLS_TipoCalculoInfo.eTipoCalculo.PeriodoEspecial)
 
             ProcesarCalculo(mConceptosCalculo, mTRABAJADOR, mPERIODO, mCONCEPTOS, mSALDOS, mHORAsEXTRAS, mANUALES)
 
@@ -72,9 +72,9 @@ Public Class CLS_NOMINA_BASE_SQL
     Public Sub ProcesarCalculoPTU(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) Implements I_FORMULARIO.ProcesarCalculoPTU
         Try
 
-            Dim ConceptosCalculoDAL As New Espirit.BusinessLayer.CLS_ConceptosCalculoBAL
-            Dim mConceptosCalculo As New List(Of EntityObjects.CLS_ConceptosCalculoInfo)
-            mConceptosCalculo = ConceptosCalculoDAL.GetConceptosCalculo(TIPO_NOMINA.PTU)
+            Dim ConceptosCalculoDAL As New GarreVel.BusinessLayer.CLS_ConceptosCalculoBAL
+            Dim mConceptosCalculo As New List(Of GarreVel.EntityObjects.CLS_ConceptosCalculoInfo)
+            mConceptosCalculo = ConceptosCalculoDAL.GetConceptosCalculo(EntityObjects.CLS_TipoCalculoInfo.eTipoCalculo.PTU)
 
             ProcesarCalculo(mConceptosCalculo, mTRABAJADOR, mPERIODO, mCONCEPTOS, mSALDOS, mHORAsEXTRAS, mANUALES)
 
@@ -88,13 +88,13 @@ Public Class CLS_NOMINA_BASE_SQL
     ''' incidence day counts and saves the record. Then it runs each concept's stored procedure
     ''' in list order, writing the results into mCONCEPTOS and saving them per concept.
     ''' </summary>
-    Public Sub ProcesarCalculo(ByVal ConceptosCalculoInfo As List(Of EntityObjects.CLS_ConceptosCalculoInfo), ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
+    Public Sub ProcesarCalculo(ByVal ConceptosCalculoInfo As List(Of GarreVel.EntityObjects.CLS_ConceptosCalculoInfo), ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
         ' Stays empty until the loop builds the first procedure name, so a failure before that
         ' shows no name in the message.
         Dim nameProcedure As String = ""
         Try
-            Dim TrabajadoresDAL As New Espirit.BusinessLayer.CLS_TrabajadoresCalculoBAL
-            Dim TrabajadorInfo As New EntityObjects.CLS_TrabajadoresCalculoInfo
+            Dim TrabajadoresDAL As New GarreVel.BusinessLayer.CLS_TrabajadoresCalculoBAL
+            Dim TrabajadorInfo As New GarreVel.EntityObjects.CLS_TrabajadoresCalculoInfo
             TrabajadorInfo = TrabajadoresDAL.GetEntityObject(mTRABAJADOR.Clave.Trim)
 
             TrabajadorInfo.Clave = mTRABAJADOR.Clave.Trim
@@ -207,11 +207,11 @@ Public Class CLS_NOMINA_BASE_SQL
             ' follows.
             TrabajadoresDAL.Save(TrabajadorInfo)
 
-            Dim ConceptosCalculoDAL As New Espirit.BusinessLayer.CLS_ConceptosCalculoBAL
+            Dim ConceptosCalculoDAL As New GarreVel.BusinessLayer.CLS_ConceptosCalculoBAL
 
             ' Each concept is saved as soon as its procedure returns. If one procedure fails,
             ' the concepts before it stay saved and the rest are not run.
-            For Each ConceptoCalculoInfo As EntityObjects.CLS_ConceptosCalculoInfo In ConceptosCalculoInfo
+            For Each ConceptoCalculoInfo As GarreVel.EntityObjects.CLS_ConceptosCalculoInfo In ConceptosCalculoInfo
 
                 Dim SP As New CONSOFT.CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ProceduresDbInfo
                 Dim ProceduresDAL As New CONSOFT.CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_ProceduresDbBAL

@@ -18,9 +18,9 @@ Partial Public Class CLS_NOMINA_BASE_fin_SQL
                                ByVal mHORAsEXTRAS As CLS_TIEMPoEXTRA_COLLECTION, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO, ByVal LiqPrestamos As Boolean)
         Try
 
-            Dim COL_CONCEPTOSCALCULO As New CLS_ConceptosCalculoBAL
+            Dim COL_CONCEPTOSCALCULO As New GarreVel.BusinessLayer.CLS_ConceptosCalculoBAL
 
-            Dim COLL As New List(Of ESPIRIT.EntityObjects.CLS_ConceptosCalculoInfo)
+            Dim COLL As New List(Of GarreVel.EntityObjects.CLS_ConceptosCalculoInfo)
             ' Only the concepts set up for payroll type 5 are used here, so the settlement
             ' runs just those calculation concepts.
             COLL = COL_CONCEPTOSCALCULO.GetConceptosCalculo(5) 'TIPO DE NÓMINA FINIQUITO

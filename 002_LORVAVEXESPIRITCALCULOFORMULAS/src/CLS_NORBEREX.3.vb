@@ -481,8 +481,8 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
                     End If
                 End If
             ElseIf mPERIODO.IsFondoAhorro Then
-                If Not mSALDOS.Actual("54") Is Nothing Then
-                    mCONCEPTOS.Item("44").Total = mSALDOS.Actual("54").Saldo
+                If Not mSALDOS("54") Is Nothing Then
+                    mCONCEPTOS.Item("44").Total = mSALDOS("54").Saldo
                 End If
             End If
             mCONCEPTOS.Item("44").Exento = mCONCEPTOS.Item("44").Total
@@ -513,8 +513,8 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
                     End If
                 End If
             ElseIf mPERIODO.IsFondoAhorro Then
-                If Not mSALDOS.Actual("54A") Is Nothing Then
-                    mCONCEPTOS.Item("44A").Total = mSALDOS.Actual("54A").Saldo
+                If Not mSALDOS("54A") Is Nothing Then
+                    mCONCEPTOS.Item("44A").Total = mSALDOS("54A").Saldo
                 End If
             End If
             mCONCEPTOS.Item("44A").Exento = mCONCEPTOS.Item("44A").Total

@@ -495,12 +495,12 @@ Partial Public Class CLS_OBMEVAN
                         Dim nExe As Double = CDbl(IIf(Mid(mPERIODO.Categoria, 1, 1) = "Q", 10, 5))
                         Dim TopeExento As Double = SalDiarioUMASemestral * nExe
 
-                        montoHrsExt(0) = ((.SueldoDiario / 8) * 2 * Horas)
+                        montoHrsExt(0) = ((mTRABAJADOR.SueldoDiario / 8) * 2 * Horas)
                         ' A worker at or below minimum wage has the whole amount exempt and
                         ' nothing taxable. Otherwise half is exempt up to the cap. For example,
                         ' SueldoDiario 400 and 9 hours give 900, split 450 exempt and 450 taxable
                         ' when the cap is 1000.
-                        If .SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
+                        If mTRABAJADOR.SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                             montoHrsExt(1) = montoHrsExt(0)
                             montoHrsExt(3) = montoHrsExt(0)
                         ElseIf montoHrsExt(0) / 2 <= TopeExento Then
@@ -555,8 +555,8 @@ Partial Public Class CLS_OBMEVAN
                         Dim TopeExento As Double = SalDiarioUMASemestral * nExe
 
 
-                        montoHrsExt(0) = (.SueldoDiario / 7) * 2 * Horas
-                        If .SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
+                        montoHrsExt(0) = (mTRABAJADOR.SueldoDiario / 7) * 2 * Horas
+                        If mTRABAJADOR.SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                             montoHrsExt(1) = montoHrsExt(0)
                             montoHrsExt(3) = montoHrsExt(0)
                         ElseIf montoHrsExt(0) / 2 <= TopeExento Then
@@ -598,9 +598,9 @@ Partial Public Class CLS_OBMEVAN
                         Dim SalDiarioUMASemestral As Double = CDbl(IIf(ExentoUMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf))
                         Dim TopeExento As Double = SalDiarioUMASemestral * 5 * nExentos
 
-                        montoD(0) = (.SueldoDiario * 2 * Dias)
+                        montoD(0) = (mTRABAJADOR.SueldoDiario * 2 * Dias)
 
-                        If .SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
+                        If mTRABAJADOR.SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                             montoD(1) = montoD(0)
                             montoD(3) = montoD(0)
                         ElseIf montoD(0) / 2 <= TopeExento Then

@@ -296,11 +296,11 @@ Partial Public Class CLS_PM_NF
 
                         ' The hourly rate is SueldoDiario over 8, paid double. For example, 400 /
                         ' 8 * 2 = 100 per hour, so 3 hours pay 300.
-                        mHEDOBLES(0) = (.SueldoDiario / 8 * 2) * Horas
+                        mHEDOBLES(0) = (mTRABAJADOR.SueldoDiario / 8 * 2) * Horas
 
                         ' At or below the minimum wage, the whole payment is exempt. Otherwise
                         ' half is exempt, up to the cap.
-                        If .SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
+                        If mTRABAJADOR.SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                             mHEDOBLES(1) = mHEDOBLES(0) 'Exento
                             mHEDOBLES(3) = mHEDOBLES(0)
                         Else
@@ -392,9 +392,9 @@ Partial Public Class CLS_PM_NF
 
                         ' Each day is paid at twice SueldoDiario. For example, 400 * 2 * 1.5 =
                         ' 1200.
-                        mFESTIVO(0) = (.SueldoDiario * 2) * Dias
+                        mFESTIVO(0) = (mTRABAJADOR.SueldoDiario * 2) * Dias
 
-                        If .SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
+                        If mTRABAJADOR.SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                             mFESTIVO(1) = mFESTIVO(0) 'Exento
                             mFESTIVO(3) = mFESTIVO(0)
                         Else
@@ -452,9 +452,9 @@ Partial Public Class CLS_PM_NF
                         ' The cap depends on the nExentos passed in, not on Dias.
                         mexento_pago = mexento * 5 * nExentos
 
-                        mDESCANSO(0) = (.SueldoDiario * 2) * Dias
+                        mDESCANSO(0) = (mTRABAJADOR.SueldoDiario * 2) * Dias
 
-                        If .SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
+                        If mTRABAJADOR.SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                             mDESCANSO(1) = mDESCANSO(0) 'Exento
                             mDESCANSO(3) = mDESCANSO(0)
                         Else
@@ -519,9 +519,9 @@ Partial Public Class CLS_PM_NF
 
                         mexento_pago = mexento * 5
 
-                        mHEDOBLES(0) = (.SueldoDiario / 7 * 2) * Horas
+                        mHEDOBLES(0) = (mTRABAJADOR.SueldoDiario / 7 * 2) * Horas
 
-                        If .SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
+                        If mTRABAJADOR.SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                             mHEDOBLES(1) = mHEDOBLES(0) 'Exento
                             mHEDOBLES(3) = mHEDOBLES(0)
                         Else
@@ -555,14 +555,14 @@ Partial Public Class CLS_PM_NF
 
             With mCONCEPTOS
                 With mTRABAJADOR
-                    If .Item("11A").Capturado Then
+                    If mCONCEPTOS.Item("11A").Capturado Then
                         ' Captured triple hours are SueldoDiario / 8 * 3 per hour. When the item
                         ' is not captured, Total is kept as it stands, and either way it is fully
                         ' taxable.
-                        .Item("11A").Total = (.SueldoDiario / 8 * 3) * .Item("11A").Cap1
+                        mCONCEPTOS.Item("11A").Total = (.SueldoDiario / 8 * 3) * mCONCEPTOS.Item("11A").Cap1
                     End If
-                    .Item("11A").Exento = 0
-                    .Item("11A").Gravado = .Item("11A").Total
+                    mCONCEPTOS.Item("11A").Exento = 0
+                    mCONCEPTOS.Item("11A").Gravado = mCONCEPTOS.Item("11A").Total
 
                 End With
             End With
@@ -637,38 +637,38 @@ Partial Public Class CLS_PM_NF
                     With mPERIODO
 
                         ' The reference is chosen by AplicaUma = "SI" here, not by Exento_UMA.
-                        Dim mexento As Double = IIf(.Item("17").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
+                        Dim mexento As Double = IIf(mCONCEPTOS.Item("17").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
                         ' Total is days at twice SueldoDiario plus Cap2 as an extra amount. It is
                         ' also added to PGR1.
-                        .Item("17").Total = .Item("17").Cap1 * .SueldoDiario * 2 + .Item("17").Cap2
+                        mCONCEPTOS.Item("17").Total = mCONCEPTOS.Item("17").Cap1 * mTRABAJADOR.SueldoDiario * 2 + mCONCEPTOS.Item("17").Cap2
 
-                        .Item("PGR1").Total += .Item("17").Total
+                        mCONCEPTOS.Item("PGR1").Total += mCONCEPTOS.Item("17").Total
 
-                        .Item("17").Exento = 0
+                        mCONCEPTOS.Item("17").Exento = 0
 
                         ' Under two days, half the total is exempt up to five daily reference
                         ' amounts; from two days on, up to ten. For example, with a reference of
                         ' 100 and one day at 400, the total is 800 and 400 is exempt, since 400 is
                         ' below 500.
-                        If .Item("17").Cap1 < 2 Then
-                            If (.Item("17").Total / 2) > (mexento * 5) Then
-                                .Item("17").Exento = (mexento * 5)
+                        If mCONCEPTOS.Item("17").Cap1 < 2 Then
+                            If (mCONCEPTOS.Item("17").Total / 2) > (mexento * 5) Then
+                                mCONCEPTOS.Item("17").Exento = (mexento * 5)
                             Else
-                                .Item("17").Exento = (.Item("17").Total / 2)
+                                mCONCEPTOS.Item("17").Exento = (mCONCEPTOS.Item("17").Total / 2)
                             End If
                         Else
-                            If (.Item("17").Total / 2) > (mexento * 10) Then
-                                .Item("17").Exento = (mexento * 10)
+                            If (mCONCEPTOS.Item("17").Total / 2) > (mexento * 10) Then
+                                mCONCEPTOS.Item("17").Exento = (mexento * 10)
                             Else
-                                .Item("17").Exento = (.Item("17").Total / 2)
+                                mCONCEPTOS.Item("17").Exento = (mCONCEPTOS.Item("17").Total / 2)
                             End If
                         End If
 
                         ' EX17 is overwritten, not added to, so it holds only this calculation.
-                        .Item("EX17").Total = .Item("17").Exento
+                        mCONCEPTOS.Item("EX17").Total = mCONCEPTOS.Item("17").Exento
 
-                        .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
+                        mCONCEPTOS.Item("17").Gravado = mCONCEPTOS.Item("17").Total - mCONCEPTOS.Item("17").Exento
 
                     End With
                 End With

@@ -536,7 +536,7 @@ Partial Public Class CLS_RENVOTIX
                         ' period, and the worker key is named in full. Cap1 is reloaded on
                         ' every run, so a value typed into Cap1 is replaced by the stored
                         ' overdraft.
-                        mCONCEPTOS.Item("99").Cap1 = GetSobreGiro(mTRABAJADOR.Clave.Trim, .SecuenciaActual, .Clave)
+                        mCONCEPTOS.Item("99").Cap1 = CLS_CONCEPTO.GetSobreGiro(mTRABAJADOR.Clave.Trim, .SecuenciaActual, .Clave)
                         mCONCEPTOS.Item("99").Total = mCONCEPTOS.Item("99").Cap1
                     End With
                 End With

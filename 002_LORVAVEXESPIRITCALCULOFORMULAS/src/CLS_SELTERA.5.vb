@@ -40,7 +40,7 @@ Partial Public Class CLS_SELTERA
 
             Dim DiasProyectap, DiasProyectac As Double
 
-            DiasProyectap = DiasProyecta
+            DiasProyectap = gPARAMS02.DiasProyecta
 
             ' Days paid in this period.
             N_SuelDiariocc = CONCEPTOS("DVIG").Total + CONCEPTOS("DVAC").Total + CONCEPTOS("DPEND").Total
@@ -115,7 +115,7 @@ Partial Public Class CLS_SELTERA
             CuotaFijaSub = TablaSubsidio114.CuotaFija 'Cuota fija subsidio
             Dim ExcedenteSub As Double = TablaSubsidio114.Excedente / 100 'Porcentaje excedente subsidio
 
-            subsidioMensual = (((ingresoMensual - LimiteSub) * ExcedenteImp * ExcedenteSub) + CuotaFijaSub) * FactorSubcidio
+            subsidioMensual = (((ingresoMensual - LimiteSub) * ExcedenteImp * ExcedenteSub) + CuotaFijaSub) * gPARAMS02.FactorSubcidio
 
             If PERIODO.IsMesInicio Then
                 CONCEPTOS("SUBS").Total = (subsidioMensual / DiasProyectap) * N_SuelDiariocc
@@ -296,7 +296,7 @@ Partial Public Class CLS_SELTERA
 
             Dim CreditoSueldoMensual As Double
 
-            DiasProyectap = DiasProyecta
+            DiasProyectap = gPARAMS02.DiasProyecta
 
             ' Days include DIASC and SEPD in addition to the days counted by the other
             ' methods.
@@ -864,7 +864,7 @@ Partial Public Class CLS_SELTERA
 
             Dim DiasProyectap As Double
 
-            DiasProyectap = DiasProyecta
+            DiasProyectap = gPARAMS02.DiasProyecta
             ' A fixed day count replaces DiasProyecta, so this variant always projects and
             ' prorates over the same month length.
             DiasProyectap = 30.4166
@@ -916,7 +916,7 @@ Partial Public Class CLS_SELTERA
 
             Dim subsidio1 As Double
 
-            subsidio1 = ((((ingresoMensual - LimiteSub) * ExcedenteImp * ExcedenteSub) + CuotaFijaSub)) * FactorSubcidio
+            subsidio1 = ((((ingresoMensual - LimiteSub) * ExcedenteImp * ExcedenteSub) + CuotaFijaSub)) * gPARAMS02.FactorSubcidio
             ' Here SUBS is kept, so unlike 119 it reduces Diferencia together with CRED.
             CONCEPTOS("SUBS").Total = (subsidio1 / DiasProyectap) * N_SuelDiariocc
             CONCEPTOS("SUBN").Total = (((((ingresoMensual - LimiteSub) * ExcedenteImp * ExcedenteSub) + CuotaFijaSub) - subsidio1) / DiasProyectap) * N_SuelDiariocc

@@ -119,7 +119,7 @@ Partial Public Class CLS_SOLTANEX
                             ' PERC, 51, 51A, 52 and NOGR totals. Those concepts must be computed
                             ' first.
                             mTRABAJADOR.LoadKardexBasico()
-                            mCONCEPTOS.Item("55").Total = CalculaPensionAlimenticia(mTRABAJADOR.ClaveCompania,
+                            mCONCEPTOS.Item("55").Total = CLS_CONCEPTO.CalculaPensionAlimenticia(mTRABAJADOR.ClaveCompania,
                                                                                     mTRABAJADOR.Clave,
                                                                                     .TipoNomina, .Clave,
                                                                                     mCONCEPTOS.Item("PERC").Total,

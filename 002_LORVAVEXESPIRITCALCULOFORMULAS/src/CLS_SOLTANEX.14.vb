@@ -29,7 +29,7 @@ Partial Public Class CLS_SOLTANEX
             ' If no integration row matches this worker type and seniority, PROVISION stays 0 and
             ' PVAC is overwritten with 0.
             If mCol_Tipos_Int.Length > 0 Then
-                mDIAS = mCol_Tipos_Int.Item(0).Item("dias_vacaciones")
+                mDIAS = mCol_Tipos_Int(0).Item("dias_vacaciones")
                 ' Example: 6 vacation days, DNOM 15, DPEND 0, SEPD 0, daily wage 500 gives 6 / 365
                 ' * 15 * 500 = 123.29.
                 PROVISION = (mDIAS / 365) * (mCollection.Item("DNOM").Total + mCollection.Item("DPEND").Total + mCollection.Item("SEPD").Total) * mTRABAJADOR.SueldoDiario
@@ -54,8 +54,8 @@ Partial Public Class CLS_SOLTANEX
             Dim mANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             mCol_Tipos_Int = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")
             If mCol_Tipos_Int.Length > 0 Then
-                mDIAS = mCol_Tipos_Int.Item(0).Item("dias_vacaciones")
-                Dim PORC_PRIMA As Double = mCol_Tipos_Int.Item(0).Item("porcentaje_prima")
+                mDIAS = mCol_Tipos_Int(0).Item("dias_vacaciones")
+                Dim PORC_PRIMA As Double = mCol_Tipos_Int(0).Item("porcentaje_prima")
                 ' This is the same base as PVAC, scaled by the row's bonus percentage. With the
                 ' PVAC example and 25%, 123.29 * 0.25 = 30.82.
                 PROVISION = (mDIAS / 365) * (mCollection.Item("DNOM").Total + mCollection.Item("DPEND").Total + mCollection.Item("SEPD").Total) * mTRABAJADOR.SueldoDiario * ((PORC_PRIMA) / 100)

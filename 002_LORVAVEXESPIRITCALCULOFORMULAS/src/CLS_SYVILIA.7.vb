@@ -20,11 +20,11 @@ Partial Public Class CLS_SYVILIA
 
             For Each mCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
                 Select Case mCONCEPTO.Reglamento
-                    Case "P"c
+                    Case AscW("P"c)
                         mTot_PGR1 += mCONCEPTO.Gravado
-                    Case "V"c
+                    Case AscW("V"c)
                         mTot_PGR2 += mCONCEPTO.Gravado
-                    Case "O"c
+                    Case AscW("O"c)
                         mTot_PGR3 += mCONCEPTO.Gravado
                 End Select
             Next
@@ -202,11 +202,11 @@ Partial Public Class CLS_SYVILIA
     Protected Sub fnREGLAMENTO_IMPUESTOS(ByVal mCONCEPTO As CLS_CONCEPTO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Select Case mCONCEPTO.Reglamento
-                Case "P"c
+                Case AscW("P"c)
                     mCONCEPTOS("PGR1").Total += (mCONCEPTO.Total - mCONCEPTO.Exento)
-                Case "V"c
+                Case AscW("V"c)
                     mCONCEPTOS("PGR2").Total += (mCONCEPTO.Total - mCONCEPTO.Exento)
-                Case "O"c
+                Case AscW("O"c)
                     mCONCEPTOS("PGR3").Total += (mCONCEPTO.Total - mCONCEPTO.Exento)
             End Select
 

@@ -765,9 +765,9 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
             Else
                 ' Without a 54 balance, Total is not reset, so the 42 contribution below is added
                 ' to whatever 44 held before.
-                If Not mSALDOS.Keys("54") Is Nothing Then
-                    mCONCEPTO.Total = mSALDOS.Keys("54").Saldo
-                    mCONCEPTO.Exento = mSALDOS.Keys("54").Saldo
+                If Not mSALDOS("54") Is Nothing Then
+                    mCONCEPTO.Total = mSALDOS("54").Saldo
+                    mCONCEPTO.Exento = mSALDOS("54").Saldo
                 End If
 
                 ' The current period's 42 contribution is paid out with the balance and is also
@@ -797,10 +797,10 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
                 ' This adds to the EX44 that p_44 assigned.
                 mCONCEPTOS.Item("EX44").Total += mCONCEPTO.Exento
             Else
-                If Not mSALDOS.Keys("54A") Is Nothing Then
+                If Not mSALDOS("54A") Is Nothing Then
 
-                    mCONCEPTO.Total = mSALDOS.Keys("54A").Saldo
-                    mCONCEPTO.Exento = mSALDOS.Keys("54A").Saldo
+                    mCONCEPTO.Total = mSALDOS("54A").Saldo
+                    mCONCEPTO.Exento = mSALDOS("54A").Saldo
                 End If
 
                 ' The same 42 amount is added again for the company side; d_54B counts 42 twice to
@@ -1004,8 +1004,8 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
             Else
                 ' The 49Y key only decides whether a balance is read; the amount comes from the
                 ' balance under key 64.
-                If Not mSALDOS.Keys("49Y") Is Nothing Then
-                    oConcepto.Total = mSALDOS.Keys("64").Saldo
+                If Not mSALDOS("49Y") Is Nothing Then
+                    oConcepto.Total = mSALDOS("64").Saldo
                 End If
             End If
         Catch ex As Exception
@@ -1089,9 +1089,9 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
                 ' The balance is worker balance 54, plus company balance 54A, plus the 42
                 ' contribution once for each side, less what 54B already returned this year.
                 ' Example: 5000 + 5000 + 2 * 200 - 1000 = 9400.
-                If Not mSALDOS.Keys("54") Is Nothing Then
+                If Not mSALDOS("54") Is Nothing Then
                     ' Saldo = Saldo de la CA + Lo de la emprea - Mi retiro de este mes
-                    mCONCEPTO.Total = mSALDOS.Keys("54").Saldo + mSALDOS.Keys("54A").Saldo + (ColConceptos.Item("42").Total * 2) - AcumuladoAnual
+                    mCONCEPTO.Total = mSALDOS("54").Saldo + mSALDOS("54A").Saldo + (ColConceptos.Item("42").Total * 2) - AcumuladoAnual
                 End If
             End If
         Catch ex As Exception

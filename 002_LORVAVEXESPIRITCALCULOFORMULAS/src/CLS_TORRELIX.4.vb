@@ -270,7 +270,7 @@ Partial Public Class CLS_TORRELIX
                     ' from it.
                     mCON("21").Cap3 = mCON("21").Total / 365
 
-                    Dim DiasLaborados As Integer = DateDiff(DateInterval.Day, "16/01/2014", FechaIngresoST.Day.ToString & "/" & FechaIngresoST.Month.ToString & "/" & Now.Year) And mPER.FechaFinal >= (FechaIngresoST.Day.ToString & "/" & FechaIngresoST.Month.ToString & "/" & Now.Year)
+                    Dim DiasLaborados As Integer = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(FechaIngresoST.Day.ToString & "/" & FechaIngresoST.Month.ToString & "/" & Now.Year)) And mPER.FechaFinal >= (FechaIngresoST.Day.ToString & "/" & FechaIngresoST.Month.ToString & "/" & Now.Year)
 
                     mCON("21").Total = mCON("21").Cap3 * DiasLaborados
                 End If

@@ -174,18 +174,18 @@ Partial Public Class CLS_TORVAVEX
     Protected Sub fnREGLAMENTO_IMPUESTOS(ByVal mCONCEPTO As CLS_CONCEPTO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Select Case mCONCEPTO.Reglamento
-                Case "P"c
+                Case AscW("P"c)
                     With mCONCEPTOS("PGR1")
                         ' This adds only the taxable part, Total minus Exento. Reglamento values
                         ' other than P, V or O are ignored, and the caller must reset PGR1 to
                         ' PGR3.
                         .Total = .Total + (mCONCEPTO.Total - mCONCEPTO.Exento)
                     End With
-                Case "V"c
+                Case AscW("V"c)
                     With mCONCEPTOS("PGR2")
                         .Total = .Total + (mCONCEPTO.Total - mCONCEPTO.Exento)
                     End With
-                Case "O"c
+                Case AscW("O"c)
                     With mCONCEPTOS("PGR3")
                         .Total = .Total + (mCONCEPTO.Total - mCONCEPTO.Exento)
                     End With

@@ -68,7 +68,7 @@ Partial Public Class CLS_VALVOVIA
                                                     mCONCEPTOS("PERC").Total, _
                                                     mCONCEPTOS("51").Total, _
                                                     mCONCEPTOS("51A").Total, _
-                                                    mCONCEPTOS("52").Total)
+                                                    mCONCEPTOS("52").Total, 0, 0, 0, 0, 0)
                     'Asignamos el valor de los descuentos
                     '----------------------------------------------------------
                     mCONCEPTOS("55").Total = pensionAlimenticia
@@ -112,7 +112,7 @@ Partial Public Class CLS_VALVOVIA
                                                     mCONCEPTOS("PERC").Total, _
                                                     mCONCEPTOS("51").Total, _
                                                     mCONCEPTOS("51A").Total, _
-                                                    mCONCEPTOS("52").Total)
+                                                    mCONCEPTOS("52").Total, 0, 0, 0, 0, 0)
                     'Asignamos el valor de los descuentos
                     '----------------------------------------------------------
                     mCONCEPTOS("55R").Total = pensionAlimenticia

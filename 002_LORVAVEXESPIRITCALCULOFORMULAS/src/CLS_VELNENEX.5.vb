@@ -335,11 +335,11 @@ Partial Public Class CLS_VELNENEX
             ' at the end replaces the old totals rather than adding to them.
             For Each mCON_NOM In mCONCEPTOS
                 Select Case mCON_NOM.Reglamento
-                    Case Is = CLS_CONCEPTO.ISR_REGLAMENTO.PGR1
+                    Case Is = ISR_REGLAMENTO.PGR1
                         gravado1 = gravado1 + mCON_NOM.Gravado
-                    Case Is = CLS_CONCEPTO.ISR_REGLAMENTO.NOGR1
+                    Case Is = ISR_REGLAMENTO.NOGR1
                         gravado2 = gravado2 + mCON_NOM.Gravado
-                    Case Is = CLS_CONCEPTO.ISR_REGLAMENTO.PGR1NG
+                    Case Is = ISR_REGLAMENTO.PGR1NG
                         gravado3 = gravado3 + mCON_NOM.Gravado
                 End Select
             Next

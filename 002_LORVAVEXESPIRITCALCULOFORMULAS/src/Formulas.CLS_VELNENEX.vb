@@ -352,7 +352,7 @@ Partial Public Class CLS_VELNENEX
                 ' The kardex is loaded before the calculation. PERC, 51, 51A and 52 must be
                 ' final, so concept 52 has to run before this one.
                 mT.LoadKardexBasico()
-                mC("55").Total = CalculaPensionAlimenticia(mT.ClaveCompania, mT.Clave, mP.TipoNomina, mP.Clave, mC("PERC").Total, mC("51").Total, mC("51A").Total, mC("52").Total, 0, 0, 0, 0, 0)
+                mC("55").Total = CLS_CONCEPTO.CalculaPensionAlimenticia(mT.ClaveCompania, mT.Clave, mP.TipoNomina, mP.Clave, mC("PERC").Total, mC("51").Total, mC("51A").Total, mC("52").Total, 0, 0, 0, 0, 0)
             End If
 
         Catch EX As Exception

@@ -18,17 +18,17 @@ Partial Class CTRL_PREFILTRO
 
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label
-    Friend WithEvents chklCompanias As System.Windows.Forms.CheckedListBox
-    Friend WithEvents chklSucursales As System.Windows.Forms.CheckedListBox
+    Public WithEvents chklCompanias As System.Windows.Forms.CheckedListBox
+    Public WithEvents chklSucursales As System.Windows.Forms.CheckedListBox
     Friend WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
     Friend WithEvents Label6 As System.Windows.Forms.Label
     Friend WithEvents btnSeleccion1 As System.Windows.Forms.Button
-    Friend WithEvents btnSeleccion2 As System.Windows.Forms.Button
-    Friend WithEvents Label3 As System.Windows.Forms.Label
-    Friend WithEvents chklDeptos As System.Windows.Forms.CheckedListBox
+    Public WithEvents btnSeleccion2 As System.Windows.Forms.Button
+    Public WithEvents Label3 As System.Windows.Forms.Label
+    Public WithEvents chklDeptos As System.Windows.Forms.CheckedListBox
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
-    Friend WithEvents Panel3 As System.Windows.Forms.Panel
+    Public WithEvents Panel3 As System.Windows.Forms.Panel
 
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  

@@ -49,6 +49,9 @@ Public Class CTRL_PREFILTRO
             depto = Value
         End Set
     End Property
+
+    ' Con True los departamentos entran al filtro, a la validación y a la carga por sucursal aunque Label3 esté deshabilitado (RC350010 de 052 y 068).
+    Public Property IsFiltroDepartamento As Boolean
   
     ''' <summary>
     ''' Index of the one company currently allowed to stay checked. Only one company can be checked
@@ -85,6 +88,8 @@ Public Class CTRL_PREFILTRO
         chklCompanias.DataSource = dtCOMPANIAS
         chklCompanias.DisplayMember = "nombre_compania" 'ccc en el combo se muestra
         chklCompanias.ValueMember = "CLAVE_COMPANIA" 'ccc se deben de agrupar en el query de SQL ccc
+        ' Como en .NET, la lista queda en su primer renglón (Mono la deja sin selección y CheckAllItems lee SelectedValue).
+        If chklCompanias.Items.Count > 0 Then chklCompanias.SelectedIndex = 0
 
         dtSUCURSALES = CLS_CATALOGOS.GetCatalogoSucursales()
         chklSucursales.DataSource = dtSUCURSALES
@@ -181,7 +186,7 @@ Public Class CTRL_PREFILTRO
             Cadena = Cadena & armaCadenaSQL(chklSucursales, sucursal, "[", "]")
             ' Label3.Enabled decides whether departments are part of the filter and of the
             ' validation.
-            If Label3.Enabled = True Then
+            If Label3.Enabled = True Or IsFiltroDepartamento Then
                 Cadena = Cadena & armaCadenaSQL(chklDeptos, depto, "[", "]")
             End If
             If Cadena <> "" Then
@@ -268,7 +273,7 @@ Public Class CTRL_PREFILTRO
         ElseIf elemenMarcados(chklSucursales, "la(s) Sucursal(es)") = True Then
             Return False
         Else
-            If Label3.Enabled = True Then
+            If Label3.Enabled = True Or IsFiltroDepartamento Then
                 If elemenMarcados(chklDeptos, "el(los) Departamento(s)") = True Then
                     Return False
                 End If
@@ -345,7 +350,7 @@ Public Class CTRL_PREFILTRO
 
         RaiseEvent clb_SelectedIndexChanged(sender, New System.EventArgs)
 
-        If Label3.Enabled = True Then
+        If Label3.Enabled = True Or IsFiltroDepartamento Then
             If info Then
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
                 chklSucursales.Enabled = False

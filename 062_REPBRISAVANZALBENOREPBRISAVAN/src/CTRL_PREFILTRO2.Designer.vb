@@ -14,27 +14,27 @@ Partial Class CTRL_PREFILTRO2
     End Sub
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label
-    Friend WithEvents chklCompanias As System.Windows.Forms.CheckedListBox
-    Friend WithEvents chklSucursales As System.Windows.Forms.CheckedListBox
+    Public WithEvents chklCompanias As System.Windows.Forms.CheckedListBox
+    Public WithEvents chklSucursales As System.Windows.Forms.CheckedListBox
     Friend WithEvents btnSeleccion1 As System.Windows.Forms.Button
-    Friend WithEvents btnSeleccion2 As System.Windows.Forms.Button
+    Public WithEvents btnSeleccion2 As System.Windows.Forms.Button
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
     Friend WithEvents Panel5 As System.Windows.Forms.Panel
-    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Public WithEvents Label7 As System.Windows.Forms.Label
     Friend WithEvents Label11 As System.Windows.Forms.Label
     Friend WithEvents Label12 As System.Windows.Forms.Label
-    Friend WithEvents cmbAgrupacion As System.Windows.Forms.ComboBox
+    Public WithEvents cmbAgrupacion As System.Windows.Forms.ComboBox
     Friend WithEvents Label10 As System.Windows.Forms.Label
-    Friend WithEvents chklTrabajadores As System.Windows.Forms.CheckedListBox
-    Friend WithEvents chklConceptos As System.Windows.Forms.CheckedListBox
-    Friend WithEvents btnSeleccion3 As System.Windows.Forms.Button
+    Public WithEvents chklTrabajadores As System.Windows.Forms.CheckedListBox
+    Public WithEvents chklConceptos As System.Windows.Forms.CheckedListBox
+    Public WithEvents btnSeleccion3 As System.Windows.Forms.Button
     Friend WithEvents pnlAgrupacion As System.Windows.Forms.Panel
     Friend WithEvents pnlCombos As System.Windows.Forms.Panel
-    Friend WithEvents Panel3 As System.Windows.Forms.Panel
+    Public WithEvents Panel3 As System.Windows.Forms.Panel
     Friend WithEvents Panel4 As System.Windows.Forms.Panel
-    Friend WithEvents cmbNivel As System.Windows.Forms.ComboBox
-    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Public WithEvents cmbNivel As System.Windows.Forms.ComboBox
+    Public WithEvents Label3 As System.Windows.Forms.Label
 
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer

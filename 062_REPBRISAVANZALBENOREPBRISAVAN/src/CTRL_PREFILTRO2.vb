@@ -471,6 +471,8 @@ Public Class CTRL_PREFILTRO2
         clb.DataSource = dt
         clb.DisplayMember = display
         clb.ValueMember = value
+        ' Como en .NET, la lista queda en su primer renglón (Mono la deja sin selección y CheckAllItems lee SelectedValue).
+        If clb.Items.Count > 0 Then clb.SelectedIndex = 0
         Return Nothing
     End Function
 

@@ -29,9 +29,9 @@ Public Class NR9C0011
     End Sub
 
     Private Sub NR9C0011_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        dtV = CLS_CATALOGOS.GetTrabajadoresActivos()
+        dtV = LORVAVEX.ESPIRIT.CLS_TRABAJADOR.GetTrabajadoresActivos()
         dtNV = CLS_CATALOGOS.GetTrabajadoresNoActivos()
-        dtT = CLS_CATALOGOS.GetTrabajadoresTodos()
+        dtT = LORVAVEX.ESPIRIT.CLS_TRABAJADOR.GetTrabajadoresTodos()
     End Sub
 
     ''' <summary>

@@ -101,9 +101,9 @@ Public Class NR9K0011
 
         ' The three lists are loaded once per form instance. Later changes in the data are not
         ' seen until the form is opened again.
-        dtV = CLS_CATALOGOS.GetTrabajadoresActivos()
+        dtV = LORVAVEX.ESPIRIT.CLS_TRABAJADOR.GetTrabajadoresActivos()
         dtNV = CLS_CATALOGOS.GetTrabajadoresNoActivos()
-        dtT = CLS_CATALOGOS.GetTrabajadoresTodos()
+        dtT = LORVAVEX.ESPIRIT.CLS_TRABAJADOR.GetTrabajadoresTodos()
 
     End Sub
 

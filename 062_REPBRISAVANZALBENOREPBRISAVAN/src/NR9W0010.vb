@@ -239,7 +239,7 @@ Public Class NR9W0010
     Function Ayuda()
         Dim strSql As String
         strSql = "select CLAVE_PERIODO from dbTRABNOMI_HIST GROUP BY CLAVE_PERIODO ORDER By CLAVE_PERIODO"
-        dt = ExecuteDatatable(strSql, CONN_STRING_BOOK)
+        dt = ExecuteDatatable(strSql, gCONFIG.CONN_STRING_BOOK)
         row = ayudaF4x_(dt, txtPeriodo.Text, "Ayuda de Períodos", "CLAVE_PERIODO", "Clave Período", "", "", "", "", "", "")
         If Not row Is Nothing Then
             txtPeriodo.Text = row.Item("CLAVE_PERIODO").TRIM
@@ -416,7 +416,7 @@ Public Class NR9W0010
 
         ' strComm starts as Nothing, which VB treats as an empty string when concatenating.
         strComm = strComm + "select CLAVE_PERIODO from dbTRABNOMI_HIST WHERE CLAVE_PERIODO=@periodo GROUP BY CLAVE_PERIODO"
-        Using cn As New SqlConnection(CONN_STRING_BOOK)
+        Using cn As New SqlConnection(gCONFIG.CONN_STRING_BOOK)
             Using cmd As New SqlCommand(strComm, cn)
                 cmd.Parameters.AddWithValue("@periodo", txtPeriodo.Text.Trim)
                 dt = New DataTable

@@ -46,7 +46,7 @@ Public Class NR9X0010
 
     Private Sub NR9K0010_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.lblTrabajador.Text = ""
-        Me.dt = CLS_CATALOGOS.GetTrabajadoresTodos
+        Me.dt = LORVAVEX.ESPIRIT.CLS_TRABAJADOR.GetTrabajadoresTodos
     End Sub
 
     ''' <summary>

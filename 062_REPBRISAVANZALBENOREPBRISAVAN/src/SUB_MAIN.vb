@@ -25,7 +25,7 @@ Module SUB_MAIN
                 Case "8Q"
                     lForma = New NR8Q0011
                 Case "9A"
-                    lForma = New NR9A0010
+                    ' NR9A0010 no está en ninguna parte: la clave no abre nada.
                 Case "9J"
                     lForma = New NR9J0011
                 Case "9K"

@@ -440,14 +440,14 @@ Public Class CTRL_PREFILTRO2EMP
         ' This reads CLAVE_COMPANIA from the row chosen in cmbEmpresa. Every catalog below is
         ' reloaded for it, replacing the earlier tables and any RowFilter set on them.
         FiltroEmpresa = cmbEmpresa.SelectedValue
-        dtCOMPANIAS = CLS_CATALOGOS.GetCatEmpresas(FiltroEmpresa.Trim())
+        dtCOMPANIAS = ZALBENO.REPORTES.CLS_CATALOGOS.GetCatEmpresas(FiltroEmpresa.Trim())
         infoLstconceptos(chklCompanias, dtCOMPANIAS, "txt204", "cve153")
         dtSUCURSALES = CLS_CATALOGOS.GetCatalogoSucursalesPfl(gUSUARIO.Login, FiltroEmpresa)
         infoLstconceptos(chklSucursales, dtSUCURSALES, "nombre_sucursal", "CLAVE_SUCURSAL")
         dtTIPOTRABAJADOR = CLS_CATALOGOS.GetCatalogoTiposFactoresPfl(gUSUARIO.Login, FiltroEmpresa)
         infoLstconceptos(chklTrabajadores, dtTIPOTRABAJADOR, "nombre_factor", "CLAVE_FACTOR")
         dtDEPARTAMENTOS = CLS_CATALOGOS.GetCatalogoDepartamentosPfl(gUSUARIO.Login, FiltroEmpresa)
-        dtCENTROCOSTO = CLS_CATALOGOS.GetCatCentroCosto(FiltroEmpresa.Trim(), "")
+        dtCENTROCOSTO = ZALBENO.REPORTES.CLS_CATALOGOS.GetCatCentroCosto(FiltroEmpresa.Trim(), "")
         dtPUESTO = CLS_CATALOGOS.GetCatalogoPuestosPfl(gUSUARIO.Login, FiltroEmpresa)
     End Sub
 

@@ -260,17 +260,17 @@ Public Class NR100010
 
         Dim dt As DataTable
 
-        dt = CLS_CATALOGOS.GetCatalogoConceptosCompleto()
+        dt = ZALBENO.REPORTES.CLS_CATALOGOS.GetCatalogoConceptosCompleto()
         clbhorasextras.DataSource = dt
         clbhorasextras.DisplayMember = "clave_nombre"
         clbhorasextras.ValueMember = "CLAVE_CONCEPTO"
 
-        dt = CLS_CATALOGOS.GetCatalogoConceptosCompleto()
+        dt = ZALBENO.REPORTES.CLS_CATALOGOS.GetCatalogoConceptosCompleto()
         clbdescansos.DataSource = dt
         clbdescansos.DisplayMember = "clave_nombre"
         clbdescansos.ValueMember = "CLAVE_CONCEPTO"
 
-        dt = CLS_CATALOGOS.GetCatalogoConceptosCompleto()
+        dt = ZALBENO.REPORTES.CLS_CATALOGOS.GetCatalogoConceptosCompleto()
         clbturnosdobles.DataSource = dt
         clbturnosdobles.DisplayMember = "clave_nombre"
         clbturnosdobles.ValueMember = "CLAVE_CONCEPTO"

@@ -129,7 +129,7 @@ Public Class NR130010
     Private Function SetCatalogosGenerales_()
 
         'call ala funcion 
-        Dim dt As DataTable = CLS_CATALOGOS.GetCatalogoConceptosCompleto()
+        Dim dt As DataTable = ZALBENO.REPORTES.CLS_CATALOGOS.GetCatalogoConceptosCompleto()
         ' The filter is on DefaultView, which the list binds to, so only concepts of type 'P' are
         ' offered.
         dt.DefaultView.RowFilter = "Tipo_Concepto = 'P'"

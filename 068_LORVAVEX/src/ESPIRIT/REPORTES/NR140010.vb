@@ -207,7 +207,7 @@ Public Class NR140010
     End Function
     Private Function SetCatalogosGenerales_()
 
-        Dim dtConceptos As DataTable = CLS_CATALOGOS.GetCatalogoConceptosCompleto()
+        Dim dtConceptos As DataTable = ZALBENO.REPORTES.CLS_CATALOGOS.GetCatalogoConceptosCompleto()
         ' The list binds through DefaultView, so only rows with Tipo_Concepto 'P' appear.
         dtConceptos.DefaultView.RowFilter = "Tipo_Concepto = 'P'"
         clbquincenas.DataSource = dtConceptos

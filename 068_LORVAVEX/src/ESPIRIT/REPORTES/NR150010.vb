@@ -176,7 +176,7 @@ Public Class NR150010
     End Function
 
     Private Function SetCatalogosGenerales_()
-        dtCONCEPTOS = CLS_CATALOGOS.GetCatalogoConceptosCompleto()
+        dtCONCEPTOS = ZALBENO.REPORTES.CLS_CATALOGOS.GetCatalogoConceptosCompleto()
         ' Starts on 'P' to match cmbconceptos index 0, which is set in Load.
         dtCONCEPTOS.DefaultView.RowFilter = "Tipo_Concepto = 'P'"
         clbquincenas.DataSource = dtCONCEPTOS
@@ -469,19 +469,19 @@ Public Class NR150010
     ''' </summary>
     Private Sub cmbconceptos_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbconceptos.SelectedIndexChanged
         If cmbconceptos.SelectedIndex = 0 Then
-            dtCONCEPTOS = CLS_CATALOGOS.GetCatalogoConceptosCompleto()
+            dtCONCEPTOS = ZALBENO.REPORTES.CLS_CATALOGOS.GetCatalogoConceptosCompleto()
             dtCONCEPTOS.DefaultView.RowFilter = "Tipo_Concepto = 'P'"
             clbquincenas.DataSource = dtCONCEPTOS
             clbquincenas.DisplayMember = "clave_nombre"
             clbquincenas.ValueMember = "CLAVE_CONCEPTO"
         ElseIf cmbconceptos.SelectedIndex = 1 Then
-            dtCONCEPTOS = CLS_CATALOGOS.GetCatalogoConceptosCompleto()
+            dtCONCEPTOS = ZALBENO.REPORTES.CLS_CATALOGOS.GetCatalogoConceptosCompleto()
             dtCONCEPTOS.DefaultView.RowFilter = "Tipo_Concepto = 'D'"
             clbquincenas.DataSource = dtCONCEPTOS
             clbquincenas.DisplayMember = "clave_nombre"
             clbquincenas.ValueMember = "CLAVE_CONCEPTO"
         ElseIf cmbconceptos.SelectedIndex = 2 Then
-            dtCONCEPTOS = CLS_CATALOGOS.GetCatalogoConceptosCompleto()
+            dtCONCEPTOS = ZALBENO.REPORTES.CLS_CATALOGOS.GetCatalogoConceptosCompleto()
             dtCONCEPTOS.DefaultView.RowFilter = "Tipo_Concepto = 'C'"
             clbquincenas.DataSource = dtCONCEPTOS
             clbquincenas.DisplayMember = "clave_nombre"

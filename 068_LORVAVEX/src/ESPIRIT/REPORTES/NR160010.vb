@@ -137,7 +137,7 @@ Public Class NR160010
 
 
     Private Function SetCatalogosGenerales_()
-        dtCAMPOS = CLS_CATALOGOS.GetCatalogoCamposTrabajador()
+        dtCAMPOS = ZALBENO.REPORTES.CLS_CATALOGOS.GetCatalogoCamposTrabajador()
         clbCampos.DataSource = dtCAMPOS
         clbCampos.DisplayMember = "CAMPO"
         clbCampos.ValueMember = "CAMPO"

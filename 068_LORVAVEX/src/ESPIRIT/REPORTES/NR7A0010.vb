@@ -12,7 +12,7 @@ Public Class NR7A0010
         cmbTipoNomina.SelectedIndex = 0
 
         '------Periodo actual
-        mPERIODO_ACT = CLS_PERIODO.GetPeriodoActualFromBook_()
+        mPERIODO_ACT = REP_BRISAVAN.ZALBENO.REP_BRISAVAN.CLS_PERIODO.GetPeriodoActualFromBook_()
         '------Catálogo de periodos cerrados
         SetCatalogoPeriodosCerrados_()
         '------Establecer periodo anterior
@@ -142,7 +142,7 @@ Public Class NR7A0010
 #Region "PROCEDIMIENTOS"
     Private Sub SetCatalogoPeriodosCerrados_()
         Try
-            Dim ldtCatalogo As DataTable = CLS_PERIODO.GetCatalogoPeriodosFromBook_()
+            Dim ldtCatalogo As DataTable = REP_BRISAVAN.ZALBENO.REP_BRISAVAN.CLS_PERIODO.GetCatalogoPeriodosFromBook_()
             ' Copy then Clear keeps the schema, so ImportRow can add the closed rows.
             dtPERIODOS = ldtCatalogo.Copy
             dtPERIODOS.Clear()
@@ -194,7 +194,7 @@ Public Class NR7A0010
     End Sub
     Private Sub SetPeriodoAnterior_(ByVal ClavePeriodo As String)
         Try
-            mPERIODO_ANT = CLS_PERIODO.GetPeriodoByClaveFromBook_(ClavePeriodo)
+            mPERIODO_ANT = REP_BRISAVAN.ZALBENO.REP_BRISAVAN.CLS_PERIODO.GetPeriodoByClaveFromBook_(ClavePeriodo)
             ' When no period matches, the labels keep their earlier text while mPERIODO_ANT is
             ' replaced.
             If Not mPERIODO_ANT Is Nothing Then
@@ -215,8 +215,8 @@ Public Class NR7A0010
 #Region "DECLARACIONES"
 
     Dim dtPERIODOS As DataTable
-    Dim mPERIODO_ANT As CLS_PERIODO
-    Dim mPERIODO_ACT As CLS_PERIODO
+    Dim mPERIODO_ANT As REP_BRISAVAN.ZALBENO.REP_BRISAVAN.CLS_PERIODO
+    Dim mPERIODO_ACT As REP_BRISAVAN.ZALBENO.REP_BRISAVAN.CLS_PERIODO
     Dim lContinua As Boolean = True
 
 #End Region

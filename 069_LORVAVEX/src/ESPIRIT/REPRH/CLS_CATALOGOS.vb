@@ -2,6 +2,8 @@ Imports LORVAVEX.PROCNASA.DataAccess
 
 Namespace ESPIRIT.REPRH
 Partial Public Class CLS_CATALOGOS
+    ' Los formularios de REPRH nombran aquí también los catálogos de 014 (…Pfl, GetCatalogoMeses, ...).
+    Inherits Global.LORVAVEX.ESPIRIT.CLS_CATALOGOS
 
     ''' <summary>
     ''' Every property here is a plain get and set over its own private field, with no validation,

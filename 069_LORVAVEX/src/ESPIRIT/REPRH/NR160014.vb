@@ -82,7 +82,7 @@ Public Class NR160014
         Dim _formato As String = IIf(chkFrmTxt.Checked, "SI", "NO")
 
         ' The order goes as the typed text, not through the Orden property.
-        Call ActualizaEsquemasPropiedadesCampos(Id, txtOrden.Text.Trim(), _ordenOriginal, txtAlias.Text.Trim(), _formato.Trim())
+        Call CLS_CATALOGOS.ActualizaEsquemasPropiedadesCampos(Id, txtOrden.Text.Trim(), _ordenOriginal, txtAlias.Text.Trim(), _formato.Trim())
     End Sub
 
     Private Sub txtOrden_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtOrden.KeyPress

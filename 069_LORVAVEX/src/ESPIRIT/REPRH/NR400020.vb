@@ -335,7 +335,7 @@ Public Class NR400020
         dtPUESTO = GetCatalogoPuestosPfl(gUSUARIO.Login, FiltroEmpresa)
 
         'Obtiene los Centros de Costos de la Empresa
-        dtCENTROCOSTO = GetCatCentroCosto(FiltroEmpresa.Trim, "")
+        dtCENTROCOSTO = CLS_CATALOGOS.GetCatCentroCosto(FiltroEmpresa.Trim, "")
 
         'Obtiene los registros patronales de la empresa
         dtRegPatronal = GetCatalogoRegistrosPatronalesPfl(gUSUARIO.Login, FiltroEmpresa)

@@ -88,7 +88,7 @@ Public Class NR9F0010
     Private Sub TomaCatalogo()
         ' Only companies allowed for the current login are listed. If there are none, every
         ' selector and Aceptar stay disabled, so no report can be run without a company.
-        dtCOMPANIAS = CLS_CATALOGOS.GetCatalogoCompaniasPfl(gUSUARIO.Login.Trim)
+        dtCOMPANIAS = LORVAVEX.ESPIRIT.CLS_CATALOGOS.GetCatalogoCompaniasPfl(gUSUARIO.Login.Trim)
 
         If Not dtCOMPANIAS Is Nothing AndAlso dtCOMPANIAS.Rows.Count > 0 Then
             cmbEmpresa.Enabled = True
@@ -138,7 +138,7 @@ Public Class NR9F0010
             ' Drops the last four characters, e.g. "NOMINA.exe" becomes "NOMINA", which is the key
             ' the video lookup uses.
             NombreExe = Mid(NombreExe.Trim, 1, Len(NombreExe.Trim) - 4)
-            urlVideo = CLS_CATALOGOS.GetLinkURLVideo(NombreExe.Trim, NombreForma.Trim, Secuencia)
+            urlVideo = LORVAVEX.ESPIRIT.CLS_CATALOGOS.GetLinkURLVideo(NombreExe.Trim, NombreForma.Trim, Secuencia)
 
             If urlVideo.Trim() <> String.Empty Then
                 Process.Start("Iexplore.exe", urlVideo.Trim)

@@ -2,7 +2,7 @@ Imports LORVAVEX.Comunes
 Imports LORVAVEX.Precompiladores
 
 Namespace ZALBENO.REPRH
-Partial Class NR9I0010
+Partial Public Class NR9I0010
     Inherits System.Windows.Forms.Form
 
     Public Sub New()

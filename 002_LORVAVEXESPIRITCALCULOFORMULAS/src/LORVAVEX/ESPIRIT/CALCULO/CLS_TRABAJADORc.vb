@@ -7,6 +7,15 @@ Imports LORVAVEX.PROCNASA.DataAccess
 Imports LORVAVEX.ESPIRIT
 Namespace Global.LORVAVEX.ESPIRIT.CALCULO
 Public NotInheritable Class CLS_TRABAJADORc : Inherits CLS_TRABAJADOR
+
+    ' Tipo de crédito INFONAVIT (TipoCredito) con el nombre que usan algunas fórmulas: 1 y 4 son porcentaje
+    ' del salario, 2 cuota fija y 3 veces el salario mínimo, como las fórmulas que lo comparan con literales.
+    Public Enum eTIPO_CREDITO_INFONAVIT
+        SOLO_UMA = 1
+        FIJO = 2
+        SUBSIDIO = 3
+        UMA = 4
+    End Enum
     Private _PERC_periodo_ant As Double
     Private _clave_periodo_ant As String
     Private _fecha_inicial_periodo_ant As Date

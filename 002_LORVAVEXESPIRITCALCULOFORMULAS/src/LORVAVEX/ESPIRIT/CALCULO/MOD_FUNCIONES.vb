@@ -775,6 +775,244 @@ Public Module MOD_FUNCIONES
 
     End Function
 
+    ' ---------------------------------------------------------------------------------------------
+    ' Reglas comunes que las fórmulas más recientes llaman aquí (MOD_FUNCIONES.X o X) en lugar de
+    ' llevarlas dentro de la clase; son las mismas que las demás fórmulas escriben en su propio
+    ' c_PGR1_PERCEPCION_GRAVADA_, d_51_ISPT_SegunTabla y c_EXENTOS_INDEMNIZACION_.
+    ' ---------------------------------------------------------------------------------------------
+
+    ''' <summary>
+    ''' Redondea un importe a centavos.
+    ''' </summary>
+    Public Function Redondea(ByVal Importe As Double) As Double
+        Return Math.Round(Importe, 2)
+    End Function
+
+    ''' <summary>
+    ''' Suma lo gravado de los conceptos por reglamento: 80 en PGR1, 86 en PGR2 y 79 en PGR3 (los
+    ''' tres totales se sobrescriben). Los conceptos de otro reglamento no suman.
+    ''' </summary>
+    Public Sub GENERA_PERCEPCION_GRAVADA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+        Try
+            Dim mGR1 As Double = 0, mGR2 As Double = 0, mGR3 As Double = 0
+            For Each mCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
+                Select Case mCONCEPTO.Reglamento
+                    Case 80
+                        mGR1 += mCONCEPTO.Gravado
+                    Case 86
+                        mGR2 += mCONCEPTO.Gravado
+                    Case 79
+                        mGR3 += mCONCEPTO.Gravado
+                End Select
+            Next
+            mCONCEPTOS("PGR1").Total = mGR1
+            mCONCEPTOS("PGR2").Total = mGR2
+            mCONCEPTOS("PGR3").Total = mGR3
+        Catch ex As Exception
+            MessageBox.Show("GENERA_PERCEPCION_GRAVADA_ : " & ex.Message)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' ISR de la nómina según la tabla del periodo (Tabla_Ispt) sobre lo gravado en PGR1: impuesto en
+    ''' IMP1, subsidio en CRED, la diferencia positiva en 51 y la negativa en 51A. Un 51 o 51A capturado
+    ''' manda sobre lo calculado (Cap1, si no Cap2, si no Cap3).
+    ''' </summary>
+    Public Sub CalculaISRNominaSegunTabla(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+        Try
+            With mCONCEPTOS
+                Dim mBASE As Double = .Item("PGR1").Total
+                Dim mImpuesto As Double = 0
+                Dim mSubsidio As Double = 0
+                If mBASE > 0 Then
+                    mImpuesto = CLS_IMPUESTOS.CalculoImpuestoSegunTabla(mPERIODO.Tabla_Ispt.Trim, mBASE)
+                    mSubsidio = CLS_IMPUESTOS.CalculoSubsidioSegunTabla(mPERIODO.Tabla_Ispt.Trim, mBASE)
+                End If
+
+                .Item("IMP1").Total = mImpuesto
+                .Item("CRED").Total = mSubsidio
+
+                Dim mIspt As Double = .Item("IMP1").Total - .Item("CRED").Total
+                If mIspt > 0 Then
+                    .Item("51").Total = mIspt
+                    .Item("51A").Total = 0
+                ElseIf mIspt < 0 Then
+                    .Item("51").Total = 0
+                    .Item("51A").Total = mIspt
+                End If
+
+                If .Item("51").Capturado Then
+                    .Item("51A").Total = 0
+                    If .Item("51").Cap1 <> 0 Then
+                        .Item("51").Total = .Item("51").Cap1
+                    ElseIf .Item("51").Cap2 <> 0 Then
+                        .Item("51").Total = .Item("51").Cap2
+                    ElseIf .Item("51").Cap3 <> 0 Then
+                        .Item("51").Total = .Item("51").Cap3
+                    End If
+                End If
+
+                If .Item("51A").Capturado Then
+                    .Item("51").Total = 0
+                    If .Item("51A").Cap1 <> 0 Then
+                        .Item("51A").Total = .Item("51A").Cap1
+                    ElseIf .Item("51A").Cap2 <> 0 Then
+                        .Item("51A").Total = .Item("51A").Cap2
+                    ElseIf .Item("51A").Cap3 <> 0 Then
+                        .Item("51A").Total = .Item("51A").Cap3
+                    End If
+                End If
+            End With
+        Catch ex As Exception
+            MessageBox.Show("CalculaISRNominaSegunTabla (" & mTRABAJADOR.Clave.Trim & "): " & ex.Message)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Exento de las indemnizaciones (32, 32A, 33): hasta 90 salarios mínimos por año de antigüedad,
+    ''' repartido en ese orden. Deja el exento en EX32, EX32A, EX32B y en el Exento de cada concepto, y
+    ''' el resto como gravado.
+    ''' </summary>
+    Public Sub EXENTOS_INDEMNIZACION_G_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+        Try
+            Dim Antig As Integer = Math.Round(mTRABAJADOR.Antiguedad, 0)
+            Dim LimExen As Double = GetSalarioMinimo_(mTRABAJADOR, mPERIODO) * 90 * Antig
+
+            Dim CT32 As Double = mCONCEPTOS.Item("32").Total
+            Dim CT32A As Double = mCONCEPTOS.Item("32A").Total
+            Dim CT33 As Double = mCONCEPTOS.Item("33").Total
+            Dim TotalIndemnizaciones As Double = CT32 + CT32A + CT33
+            Dim Exen32 As Double = 0, Exen32A As Double = 0, Exen33 As Double = 0
+
+            If TotalIndemnizaciones > 0 Then
+                If TotalIndemnizaciones <= LimExen Then
+                    Exen32 = CT32
+                    Exen32A = CT32A
+                    Exen33 = CT33
+                Else
+                    Exen32 = Math.Min(CT32, LimExen)
+                    Exen32A = Math.Min(CT32A, LimExen - Exen32)
+                    Exen33 = Math.Min(CT33, LimExen - Exen32 - Exen32A)
+                End If
+            End If
+
+            mCONCEPTOS.Item("EX32").Total = Exen32
+            mCONCEPTOS.Item("EX32A").Total = Exen32A
+            mCONCEPTOS.Item("EX32B").Total = Exen33
+            mCONCEPTOS.Item("32").Exento = Exen32
+            mCONCEPTOS.Item("32A").Exento = Exen32A
+            mCONCEPTOS.Item("33").Exento = Exen33
+            mCONCEPTOS.Item("32").Gravado = CT32 - Exen32
+            mCONCEPTOS.Item("32A").Gravado = CT32A - Exen32A
+            mCONCEPTOS.Item("33").Gravado = CT33 - Exen33
+        Catch ex As Exception
+            MessageBox.Show("EXENTOS_INDEMNIZACION_G_ : " & ex.Message)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' ISR del finiquito acumulado en el mes (la regla que las demás fórmulas _fin escriben en su
+    ''' d_51_ISPT_ProyectaSUBSMen_FIN): lo gravado del finiquito (PGR1, o su Cap1 si está capturado) más lo
+    ''' gravado ya pagado en el mes se busca en la tabla 113 (impuesto) y en la 115 (subsidio); a cada uno se
+    ''' le resta lo ya retenido o acreditado en el mes. La diferencia positiva va a 51; la negativa (subsidio a
+    ''' pagar) va a 51A proporcional a los días (DVIG + DVAC + SEPD + DPEND) de 30, y sólo si el finiquito
+    ''' aplica el pago del subsidio (AplicaPagoSubs). IMP1, CRED, 51 y 51A capturados mandan.
+    ''' </summary>
+    Public Sub CalculaISRFiniquitoIncisoC(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal AplicaPagoSubs As Boolean)
+        Try
+            Dim Dias As Double = mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("DVAC").Total + mCONCEPTOS.Item("SEPD").Total + mCONCEPTOS.Item("DPEND").Total
+            Dim Diferencia As Double = ISRMensualAcumulado(mCONCEPTOS, mANUALES)
+
+            If Diferencia > 0 Then
+                mCONCEPTOS.Item("51").Total = Diferencia
+                mCONCEPTOS.Item("51A").Total = 0
+            Else
+                mCONCEPTOS.Item("51").Total = 0
+                mCONCEPTOS.Item("51A").Total = IIf(AplicaPagoSubs, Diferencia / 30 * Dias, 0)
+            End If
+
+            AplicaCapturasISR(mCONCEPTOS)
+        Catch ex As Exception
+            MessageBox.Show("CalculaISRFiniquitoIncisoC (" & mTRABAJADOR.Clave.Trim & "): " & ex.Message)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' ISR de la nómina acumulado en el mes, con el subsidio restado del impuesto (la regla de
+    ''' d_51_ISPT_ProyectaSUBSMen de las demás fórmulas): misma base y tablas que CalculaISRFiniquitoIncisoC.
+    ''' Operacion "F" (finiquito) paga el subsidio negativo en 51A proporcional a los días, como el finiquito.
+    ''' En nómina el subsidio que excede al impuesto sólo se paga en 51A en el último periodo del mes
+    ''' (IsMesFin), proporcional a los días pagados en el mes; antes, el subsidio sólo cubre el impuesto
+    ''' (CRED = IMP1, 51 y 51A en 0). 51 y 51A capturados mandan.
+    ''' </summary>
+    Public Sub CalculaISRNominaIncisoCMixto(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal Operacion As String)
+        Try
+            Dim Dias As Double = mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("DVAC").Total + mCONCEPTOS.Item("SEPD").Total + mCONCEPTOS.Item("DPEND").Total
+            Dim Diferencia As Double = ISRMensualAcumulado(mCONCEPTOS, mANUALES)
+
+            If Diferencia > 0 Then
+                mCONCEPTOS.Item("51").Total = Diferencia
+                mCONCEPTOS.Item("51A").Total = 0
+            ElseIf Diferencia < 0 Then
+                mCONCEPTOS.Item("51").Total = 0
+                If Operacion = "F" Then
+                    mCONCEPTOS.Item("51A").Total = Diferencia / 30 * Dias
+                ElseIf mPERIODO.IsMesFin Then
+                    Dim DiasMes As Double = Dias + mANUALES.Item("DVIG").AcumuladoMensual + mANUALES.Item("DVAC").AcumuladoMensual + mANUALES.Item("SEPD").AcumuladoMensual
+                    mCONCEPTOS.Item("51A").Total = Diferencia / 30 * Math.Min(DiasMes, 30)
+                Else
+                    mCONCEPTOS.Item("51A").Total = 0
+                    mCONCEPTOS.Item("CRED").Total = mCONCEPTOS.Item("IMP1").Total
+                End If
+            End If
+
+            AplicaCapturasISR(mCONCEPTOS)
+        Catch ex As Exception
+            MessageBox.Show("CalculaISRNominaIncisoCMixto (" & mTRABAJADOR.Clave.Trim & "): " & ex.Message)
+        End Try
+    End Sub
+
+    ' IMP1 y CRED del mes (tablas 113 y 115 sobre lo gravado del periodo más lo gravado ya pagado en el mes,
+    ' menos lo ya retenido o acreditado en el mes); devuelve IMP1 - CRED.
+    Private Function ISRMensualAcumulado(ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS) As Double
+        Dim Base As Double
+        If mCONCEPTOS.Item("PGR1").Capturado Then
+            mCONCEPTOS.Item("PGR1").Total = mCONCEPTOS.Item("PGR1").Cap1
+            Base = mCONCEPTOS.Item("PGR1").Total
+        Else
+            Base = mCONCEPTOS.Item("PGR1").Total + mANUALES.Item("PGR1").AcumuladoMensual
+        End If
+
+        If mCONCEPTOS.Item("IMP1").Capturado Then
+            mCONCEPTOS.Item("IMP1").Total = mCONCEPTOS.Item("IMP1").Cap1
+        Else
+            Dim TablaISR As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(Base)
+            Dim Impuesto As Double = (Base - TablaISR.LimiteInferior) * (TablaISR.Excedente / 100) + TablaISR.CuotaFija
+            mCONCEPTOS.Item("IMP1").Total = Impuesto - mANUALES.Item("IMP1").AcumuladoMensual
+        End If
+
+        If mCONCEPTOS.Item("CRED").Capturado Then
+            mCONCEPTOS.Item("CRED").Total = mCONCEPTOS.Item("CRED").Cap1
+        Else
+            Dim TablaSubsidio As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos115(Base)
+            mCONCEPTOS.Item("CRED").Total = TablaSubsidio.CuotaFija - mANUALES.Item("CRED").AcumuladoMensual
+        End If
+
+        Return mCONCEPTOS.Item("IMP1").Total - mCONCEPTOS.Item("CRED").Total
+    End Function
+
+    ' Un 51 o 51A capturado (Cap1) reemplaza lo calculado y deja al otro en 0.
+    Private Sub AplicaCapturasISR(ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
+        If mCONCEPTOS.Item("51").Capturado Then
+            mCONCEPTOS.Item("51").Total = mCONCEPTOS.Item("51").Cap1
+            mCONCEPTOS.Item("51A").Total = 0
+        End If
+        If mCONCEPTOS.Item("51A").Capturado Then
+            mCONCEPTOS.Item("51A").Total = mCONCEPTOS.Item("51A").Cap1
+            mCONCEPTOS.Item("51").Total = 0
+        End If
+    End Sub
+
 End Module
 
 End Namespace

@@ -31,6 +31,25 @@ Module MOD_TABLAS
     Public gdtVACACIONES As DataTable
     Public gdtVACACIONESANTI As DataTable
     Public gdtVACACIONESPERANT As DataTable
+    ' Saldos de vacaciones por trabajador que leen las fórmulas de finiquito cuando el finiquito paga las
+    ' vacaciones (CLS_FINIQUITO.PagaVac = "SI"): columnas CLAVE_TRABAJADOR, SALDO, PRESTACION, DURACION.
+    ' Ninguna rutina del repositorio la llena; vacía, el Select no encuentra saldo y el 20B queda en 0.
+    Public gdtVACACIONESSALDOS As DataTable = NuevaTablaVacacionesSaldos()
+    ' Reglamento del concepto (CLS_CONCEPTO.Reglamento) que suma en PGR1, PGR2 y PGR3.
+    Public Enum REGLAMENTO_CONCEPTO
+        ALFA_I = 80
+        ALFA_V = 86
+        ALFA_S = 79
+    End Enum
+
+    Private Function NuevaTablaVacacionesSaldos() As DataTable
+        Dim dt As New DataTable
+        dt.Columns.Add("CLAVE_TRABAJADOR", GetType(String))
+        dt.Columns.Add("SALDO", GetType(Double))
+        dt.Columns.Add("PRESTACION", GetType(Double))
+        dt.Columns.Add("DURACION", GetType(Double))
+        Return dt
+    End Function
     ''' <summary>
     ''' Filled by SetHISTORICoSUCURSALES. This is a separate table from gdtREgPATRONALES, which
     ''' SetREGISTROsPATRONALES fills with a company-filtered join.

@@ -427,6 +427,17 @@ Public Class CLS_FINIQUITO
         End Set
     End Property
 
+    ' Lo fijan las pantallas de finiquito (026, casilla "Aplica subsidio") y lo leen las fórmulas
+    ' _fin al calcular el ISR del finiquito (d_51_ISPT_ProyectaSUBSMen_FIN).
+    Property AplicaPagoSubs() As Boolean
+
+    ' "SI" cuando el finiquito paga las vacaciones pendientes; las fórmulas _fin lo comparan con "SI".
+    Property PagaVac() As String
+
+    ' Posición de la categoría de pago y estado del cálculo que guardan las pantallas de finiquito (026).
+    Property Cat_Pago() As Integer
+    Property Estado_Calculo() As String
+
 #Region "INDEMNIZACION"
 
     Property IndeminizacionDias() As Double

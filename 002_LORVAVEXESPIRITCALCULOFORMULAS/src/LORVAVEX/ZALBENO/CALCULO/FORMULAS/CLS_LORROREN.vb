@@ -151,18 +151,18 @@ Partial Public Class CLS_LORROREN
         Try
             With mCONCEPTO
                 Select Case .Reglamento
-                    Case "P"c
+                    Case AscW("P"c)
                         With mCONCEPTOS("PGR1")
                             ' Only the taxable part is added, and it accumulates, so the same
                             ' concept passed twice is counted twice. Codes other than P, V and O
                             ' add nothing.
                             .Total = .Total + (mCONCEPTO.Total - mCONCEPTO.Exento)
                         End With
-                    Case "V"c
+                    Case AscW("V"c)
                         With mCONCEPTOS("PGR2")
                             .Total = .Total + (mCONCEPTO.Total - mCONCEPTO.Exento)
                         End With
-                    Case "O"c
+                    Case AscW("O"c)
 
                         With mCONCEPTOS("PGR3")
 

@@ -517,7 +517,7 @@ Partial Public Class CLS_LORVADEX : Implements I_FORMULARIO
                 Else
                     ' Loads the employee's basic record before the alimony calculation reads it.
                     mTRA.LoadKardexBasico()
-                    .Item("55").Total = CALCULO.CLS_CONCEPTO.CalculaPensionAlimenticia( _
+                    .Item("55").Total = CLS_CONCEPTO.CalculaPensionAlimenticia( _
                         mTRA.ClaveCompania, _
                         mTRA.Clave, _
                         mPER.TipoNomina, _
