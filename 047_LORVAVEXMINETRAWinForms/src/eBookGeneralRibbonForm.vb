@@ -12,6 +12,18 @@ Public Class eBookGeneralRibbonForm
     Protected Friend WithEvents RepositoryItemProgressBar1 As DevExpress.XtraEditors.Repository.RepositoryItemProgressBar
     Protected Friend WithEvents FormNameBarStaticItem As DevExpress.XtraBars.BarStaticItem
     Protected Friend WithEvents ProgramMessageBarStaticItem As DevExpress.XtraBars.BarStaticItem
+    ' Elementos de la cinta que las formas derivadas enlazan en su diseñador (Items / Toolbar).
+    Protected Friend WithEvents ExpandCollapseItem As DevExpress.XtraBars.BarButtonItem
+    Protected Friend WithEvents ShowMinimizedRibbonItem As DevExpress.XtraBars.BarButtonItem
+    Protected Friend WithEvents LoadDefaultsLayoutBarButtonItem As DevExpress.XtraBars.BarButtonItem
+    Protected Friend WithEvents FullScreenItemID As DevExpress.XtraBars.BarButtonItem
+    Protected Friend WithEvents minimizeRibbonBarButtonItem As DevExpress.XtraBars.BarButtonItem
+    ' Zonas de acoplamiento de barras y barra de estado de la cinta que los diseñadores dimensionan.
+    Protected Friend WithEvents barDockControlTop As DevExpress.XtraBars.BarDockControl
+    Protected Friend WithEvents barDockControlBottom As DevExpress.XtraBars.BarDockControl
+    Protected Friend WithEvents barDockControlLeft As DevExpress.XtraBars.BarDockControl
+    Protected Friend WithEvents barDockControlRight As DevExpress.XtraBars.BarDockControl
+    Protected Friend WithEvents RibbonStatusBar As DevExpress.XtraBars.Ribbon.RibbonStatusBar
 
     ''' <summary>La forma derivada atiende sus eventos sólo cuando es True.</summary>
     Public bEnableEvents As Boolean = True
@@ -30,6 +42,16 @@ Public Class eBookGeneralRibbonForm
         RepositoryItemProgressBar1 = New DevExpress.XtraEditors.Repository.RepositoryItemProgressBar
         FormNameBarStaticItem = New DevExpress.XtraBars.BarStaticItem
         ProgramMessageBarStaticItem = New DevExpress.XtraBars.BarStaticItem
+        ExpandCollapseItem = New DevExpress.XtraBars.BarButtonItem With {.Name = "ExpandCollapseItem"}
+        ShowMinimizedRibbonItem = New DevExpress.XtraBars.BarButtonItem With {.Name = "ShowMinimizedRibbonItem", .Caption = "Mostrar cinta"}
+        LoadDefaultsLayoutBarButtonItem = New DevExpress.XtraBars.BarButtonItem With {.Name = "LoadDefaultsLayoutBarButtonItem", .Caption = "Diseño original"}
+        FullScreenItemID = New DevExpress.XtraBars.BarButtonItem With {.Name = "FullScreenItemID", .Caption = "Pantalla completa"}
+        minimizeRibbonBarButtonItem = New DevExpress.XtraBars.BarButtonItem With {.Name = "minimizeRibbonBarButtonItem", .Caption = "Minimizar cinta"}
+        barDockControlTop = New DevExpress.XtraBars.BarDockControl
+        barDockControlBottom = New DevExpress.XtraBars.BarDockControl
+        barDockControlLeft = New DevExpress.XtraBars.BarDockControl
+        barDockControlRight = New DevExpress.XtraBars.BarDockControl
+        RibbonStatusBar = New DevExpress.XtraBars.Ribbon.RibbonStatusBar With {.Ribbon = RibbonControl}
         components.Add(GeneralSmallImageCollection)
         components.Add(RepositoryItemProgressBar1)
         components.Add(FormNameBarStaticItem)
@@ -44,12 +66,28 @@ Public Class eBookGeneralRibbonForm
         ResumeLayout(False)
     End Sub
 
+    ''' <summary>Borra el mensaje de la barra de estado.</summary>
+    Public Sub SetProgramMessage()
+        SetProgramMessage("")
+    End Sub
+
     ''' <summary>Muestra el mensaje en la barra de estado ("" lo borra).</summary>
     Public Sub SetProgramMessage(ByVal Message As String)
         ProgramMessageBarStaticItem.Caption = Message
         EtiquetaMensaje.Text = Message
         EtiquetaForma.Text = FormNameBarStaticItem.Caption
         BarraEstado.Refresh()
+    End Sub
+
+    ''' <summary>Pantalla completa: la forma sin borde ocupa la pantalla; otro clic la regresa.</summary>
+    Private Sub FullScreenItemID_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles FullScreenItemID.ItemClick
+        If FormBorderStyle = FormBorderStyle.None Then
+            FormBorderStyle = FormBorderStyle.Sizable
+            WindowState = FormWindowState.Normal
+        Else
+            FormBorderStyle = FormBorderStyle.None
+            WindowState = FormWindowState.Maximized
+        End If
     End Sub
 
     Protected Overrides Sub OnShown(ByVal e As EventArgs)

@@ -37,6 +37,11 @@ Public Class CLS_BitacoraImportacion_BAL
         Return New CLS_BitacoraImportacion_DAL().MonthsBitacora(Origen, Idproyecto)
     End Function
 
+    ''' <summary>Da de baja las cargas iniciales terminadas (la siguiente importación vuelve a ser carga inicial).</summary>
+    Public Sub ActiveCargaInit()
+        Call New CLS_BitacoraImportacion_DAL().ActiveCargaInit()
+    End Sub
+
     Public Function GetmonthsComprobante() As DataTable
         Return New CLS_BitacoraImportacion_DAL().MonthsComprobante()
     End Function

@@ -63,5 +63,49 @@ Public Class CLS_gMaestra_BAL
         End Try
     End Sub
 
+    ''' <summary>
+    ''' InitGetReceipt de la pantalla de carga (xINC120010) con sus filtros: sólo los recibos pagados el día Dia del mes
+    ''' ("0", "Todos" o vacío = todos) y de la versión de CFDI VersionCFDI ("Todos", vacío o Nothing = todas), leídos del
+    ''' XML de cada recibo (FechaPago del complemento de nómina, Version del comprobante). RowsPerPage es el tamaño de la
+    ''' página de la pantalla; GetRecibos escribe por su cuenta en lotes.
+    ''' </summary>
+    Public Sub InitGetReceipt(ByVal Anio As Integer, ByVal Meses As String, ByVal Dia As String, ByVal VersionCFDI As String, ByVal RowsPerPage As Integer)
+        Try
+            Dim Config As CLS_NorberiaConfig_INFO = New CLS_NorberiaConfig_BAL().GetConfig()
+            Dim Conexion As String = VerifySelectProject(Config.IdProject)
+            Dim Recibos As DataTable = m_EntityObjectDAL.GetReceipt(Anio, Meses, Config.Origin, Conexion, False)
+            Dim ConDia As Boolean = Not String.IsNullOrWhiteSpace(Dia) AndAlso Not Dia.Trim.Equals("0") AndAlso Not Dia.Trim.Equals("Todos", StringComparison.OrdinalIgnoreCase)
+            Dim ConVersion As Boolean = Not String.IsNullOrWhiteSpace(VersionCFDI) AndAlso Not VersionCFDI.Trim.Equals("Todos", StringComparison.OrdinalIgnoreCase)
+            If (ConDia OrElse ConVersion) AndAlso Recibos.Columns.Contains("XML") Then
+                Dim NumDia As Integer = If(ConDia, CInt(Dia.Trim), 0)
+                For i As Integer = Recibos.Rows.Count - 1 To 0 Step -1
+                    Dim Xml As String = If(IsDBNull(Recibos.Rows(i)("XML")), "", CStr(Recibos.Rows(i)("XML")))
+                    Dim Quitar As Boolean = False
+                    If ConVersion AndAlso Not Xml.Contains(String.Format("Version=""{0}""", VersionCFDI.Trim)) Then Quitar = True
+                    If ConDia AndAlso Not Quitar Then
+                        Dim Pago As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(Xml, ":Nomina[^>]*\sFechaPago=""(\d{4})-(\d{2})-(\d{2})""")
+                        Quitar = Not Pago.Success OrElse CInt(Pago.Groups(3).Value) <> NumDia
+                    End If
+                    If Quitar Then Recibos.Rows.RemoveAt(i)
+                Next
+            End If
+            Dim Importacion As New CLS_ImportNomiva_BAL
+            Importacion.CallBack = CallBack
+            Importacion.GetRecibos(Recibos)
+        Catch ex As Exception
+            CallBack?.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "ERROR", .MssgError = String.Format("InitGetReceipt:{0}", ex.Message)})
+        End Try
+    End Sub
+
+    ''' <summary>InitGetReceipt de la pantalla anterior de carga (xINC120010back): el periodo completo.</summary>
+    Public Sub InitGetReceiptBACK(ByVal Anio As Integer, ByVal Meses As String, ByVal Process As Boolean)
+        InitGetReceipt(Anio, Meses, Process)
+    End Sub
+
+    ''' <summary>InitGetReceipt del monitor de importación (xINC300011): el periodo completo de la bitácora.</summary>
+    Public Sub InitGetReceipt2(ByVal Anio As Integer, ByVal Meses As String, ByVal Process As Boolean)
+        InitGetReceipt(Anio, Meses, Process)
+    End Sub
+
 End Class
 End Namespace

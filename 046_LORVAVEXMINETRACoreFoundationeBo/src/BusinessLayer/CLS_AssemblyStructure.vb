@@ -9,6 +9,12 @@ Namespace BusinessLayer
         Private ReadOnly m_ProgressTable As DataTable = NuevaTablaAvance()
 
         ''' <summary>
+        ''' Avance de la verificación en por ciento (0 a 100): se avisa al empezar y después de
+        ''' cada book verificado (el CHK automático lo manda por su canal al programa que lo lanzó).
+        ''' </summary>
+        Public Event ProgressPercent(ByVal percent As Short)
+
+        ''' <summary>
         ''' Avance de la verificación, un renglón por book (Book, Descripcion, Estado); la forma de
         ''' avance (WinForms.xFrmProgress) la muestra mientras corre ExecuteAssemblyBookStructure.
         ''' </summary>
@@ -31,13 +37,19 @@ Namespace BusinessLayer
             Dim Libros As List(Of CLS_BookStructure) = GetDefaultBookStruct()
             Dim Cuantos As Integer = 0
             If Libros Is Nothing Then Return 0
+            Dim Total As Integer = Libros.Count
+            Dim Vistos As Integer = 0
+            RaiseEvent ProgressPercent(0)
             For Each Libro As CLS_BookStructure In Libros
+                Vistos += 1
                 If Libro Is Nothing Then Continue For
                 Dim Avance As DataRow = m_ProgressTable.Rows.Add(Libro.BookInfo.Name, Libro.Description, "Verificando")
                 Libro.Execute()
                 Avance("Estado") = "Listo"
                 Cuantos += 1
+                RaiseEvent ProgressPercent(CShort(Vistos * 100 \ Total))
             Next
+            If Total = 0 Then RaiseEvent ProgressPercent(100)
             Return Cuantos
         End Function
 

@@ -109,6 +109,29 @@ Namespace BusinessLayer
             End Using
         End Function
 
+        ''' <summary>Las preguntas (parámetros) del reporte en su orden.</summary>
+        Public Function GetQuestions(ByVal ReportId As Integer) As List(Of CLS_ReportQuestionInfo)
+            Dim dt As DataTable = CLS_Conexion.Tabla("SELECT ID, REPORT_ID, FILTER_NAME, FILTER_PROMPT, FIELD_TYPE, COMPARE_OPERATOR, DEFAULT_VALUE, OBLIGATORIO, HELP_ID " &
+                                                     "FROM dbREPORT_QUESTIONS WHERE REPORT_ID = @ID ORDER BY ORDEN", ConnectionString, "@ID", ReportId)
+            Dim Lista As New List(Of CLS_ReportQuestionInfo)
+            For Each dr As DataRow In dt.Rows
+                Lista.Add(New CLS_ReportQuestionInfo With {
+                    .Id = CInt(dr("ID")), .ReportId = CInt(dr("REPORT_ID")), .FilterName = CLS_Template.Texto(dr("FILTER_NAME")),
+                    .FilterPrompt = CLS_Template.Texto(dr("FILTER_PROMPT")), .FieldType = CLS_Template.Texto(dr("FIELD_TYPE")),
+                    .CompareOperator = CLS_Template.Texto(dr("COMPARE_OPERATOR")), .DefaultValue = CLS_Template.Texto(dr("DEFAULT_VALUE")),
+                    .Obligatorio = Not IsDBNull(dr("OBLIGATORIO")) AndAlso CInt(dr("OBLIGATORIO")) <> 0,
+                    .HelpId = If(IsDBNull(dr("HELP_ID")), 0, CInt(dr("HELP_ID")))})
+            Next
+            Return Lista
+        End Function
+
+        ''' <summary>El reporte por Id; Nothing si no existe.</summary>
+        Public Function GetReportById(ByVal ReportId As Integer) As CLS_ReportInfo
+            Dim dt As DataTable = CLS_Conexion.Tabla("SELECT NOMBRE FROM dbCONF_REPORTES WHERE ID = @ID", ConnectionString, "@ID", ReportId)
+            If dt.Rows.Count = 0 Then Return Nothing
+            Return GetReport(CLS_Template.Texto(dt.Rows(0)("NOMBRE")))
+        End Function
+
         ''' <summary>Lista de reportes para la ayuda (Id, Nombre, Descripcion).</summary>
         Public Function GetSimpleHelpTable() As DataTable
             Return CLS_Conexion.Tabla("SELECT ID AS Id, NOMBRE AS Nombre, DESCRIPCION AS Descripcion FROM dbCONF_REPORTES ORDER BY NOMBRE", ConnectionString)

@@ -30,6 +30,11 @@ Namespace Global.LORVAVEX.Zalbeno.BusinessLayer
             End Try
         End Function
 
+        ''' <summary>Los conceptos del catálogo SAT de percepciones y deducciones de un tipo ("" = todos), por clave.</summary>
+        Public Function GetConcetpOfType(ByVal Type As String) As DataTable
+            Return New GarreVel.DataLayer.CLS_dbPERCDEDUSATDAL().GetConcetpOfType(Type)
+        End Function
+
     End Class
 
 End Namespace
