@@ -9,7 +9,7 @@ Public Class NC450010
     Inherits System.Windows.Forms.Form
 
 #Region "Variables locales"
-    Private mPERIODO As ESP.CLS_CALENDARIOS
+    Private mPERIODO As CP.CLS_CALENDARIOS
 
     Private dsCATALOGOS As DataSet
     Private dtEXTRA As DataTable

@@ -410,9 +410,9 @@ Public Class NC430010
 
     '//// Obtener los catalogos generales
     Private Sub SetCatalogosGenerales_()
-        dtTRABAJADORES = LORVAVEX.ZALBENO.CLS_TRABAJADOR.GetTrabajadoresActivos
+        dtTRABAJADORES = LORVAVEX.ESPIRIT.CLS_TRABAJADOR.GetTrabajadoresActivos
         dtCONTRATOS = CLS_CONTRATOS.GetCatalogoDeContratos
-        dtDOCUMENTOS = LORVAVEX.ZALBENO.CLS_CATALOGOS.GetCatalogoTipoDocumentos
+        dtDOCUMENTOS = LORVAVEX.ESPIRIT.CLS_CATALOGOS.GetCatalogoTipoDocumentos
         ' This takes the document type from the second row of the catalog by position, not by
         ' key. A catalog with fewer than two rows throws here, and Load fails.
         Me.lblClaveTipoDoc.Text = dtDOCUMENTOS.Rows(1)("CLAVE_TIPO").trim

@@ -1,6 +1,6 @@
 Imports System.Runtime.InteropServices
 Namespace CAP_ALLETIX
-Module MOD_FUNCIONES
+Public Module MOD_FUNCIONES
     ''' <summary>
     ''' Excel is started by late-bound COM, so it must be installed. Headers and fields come from
     ''' the first table style, and DataSource must be a DataTable or CType throws.

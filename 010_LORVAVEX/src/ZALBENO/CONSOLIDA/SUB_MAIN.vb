@@ -72,13 +72,13 @@ Module SUB_MAIN
 	Private Function GetConfiguracionGeneral() As Boolean
 		Dim cnPRUEBA As System.Data.SqlClient.SqlConnection
 		Try
-			gCONFIG = New BusinessLayer.CLS_Config99("Lorvavex")
+			gCONFIG = New PROCNASA.BusinessLayer.CLS_Config99("Lorvavex")
 			gCONFIG.Read()
 
 			' The "Zalbeno" settings are read only when the "Lorvavex" ones give an empty Server.
 			If gCONFIG.Server = String.Empty Then
 
-				gCONFIG = New BusinessLayer.CLS_Config99("Zalbeno")
+				gCONFIG = New PROCNASA.BusinessLayer.CLS_Config99("Zalbeno")
 				gCONFIG.Read()
 
 			End If

@@ -81,7 +81,7 @@ Public Class BloqueoMasivoSupervisor
             Next
             qry = qry & "))"
 
-            CLS_CATALOGOS.BloqueaSupervisores(qry, "I")
+            ZALBENO.REPSUPERVISOR.CLS_CATALOGOS.BloqueaSupervisores(qry, "I")
             FiltraPorEmpresa()
             MessageBox.Show("Supervisores Bloqueados Exitosamente", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
             UnCheckListItems_(chkSupervisores)
@@ -107,7 +107,7 @@ Public Class BloqueoMasivoSupervisor
                     qry += ","
                 End If
             Next
-            CLS_CATALOGOS.DesbloqueaSupervisores(qry)
+            ZALBENO.REPSUPERVISOR.CLS_CATALOGOS.DesbloqueaSupervisores(qry)
             UnCheckListItems_(chkSupervisores)
             FiltraPorEmpresa()
             MessageBox.Show("Supervisores Desbloqueados Exitosamente", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -176,7 +176,7 @@ Public Class BloqueoMasivoSupervisor
         Next
     End Sub
     Private Sub GetSupervisoresBloqueados()
-        dtSUPERVISORES = CLS_CATALOGOS.BloqueaSupervisores("", "C")
+        dtSUPERVISORES = ZALBENO.REPSUPERVISOR.CLS_CATALOGOS.BloqueaSupervisores("", "C")
         If Not dtSUPERVISORES Is Nothing AndAlso dtSUPERVISORES.Rows.Count > 0 Then
             chkSupervisores.DataSource = dtSUPERVISORES
             chkSupervisores.DisplayMember = "Nombre"

@@ -34,7 +34,7 @@ Namespace ESPIRIT.REPSUPERVISOR
         End Sub
 
         Private Sub btnCatProductos_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCatProductos.Click
-            dtCATPRODUCTOS = CLS_CATALOGOS.GetCatalogoOpcionesMenu(gCONFIG.DbSystem, gCONFIG.DbPass, gCONFIG.DbEstuder)
+            dtCATPRODUCTOS = ZALBENO.REPSUPERVISOR.CLS_CATALOGOS.GetCatalogoOpcionesMenu(gCONFIG.DbSystem, gCONFIG.DbPass, gCONFIG.DbEstuder)
             ' Each click replaces the table. The new DefaultView starts unfiltered even if the
             ' login box still holds text.
             dtCATPRODUCTOS.DefaultView.AllowNew = False

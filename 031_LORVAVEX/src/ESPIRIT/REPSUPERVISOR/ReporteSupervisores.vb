@@ -95,7 +95,7 @@ Namespace ESPIRIT.REPSUPERVISOR
 
                 ' The filter is passed as a ready-made condition text. It is also reused as the
                 ' report parameter.
-                dtUSUARIOS = CLS_CATALOGOS.GetSupervisorUsuariosByEmpresa(_filtrocveempresa.ToUpper().Trim(), _cadenaSupervisores)
+                dtUSUARIOS = ZALBENO.REPSUPERVISOR.CLS_CATALOGOS.GetSupervisorUsuariosByEmpresa(_filtrocveempresa.ToUpper().Trim(), _cadenaSupervisores)
                 If dtUSUARIOS IsNot Nothing AndAlso dtUSUARIOS.Rows.Count > 0 Then
                     dgDatos.DataSource = dtUSUARIOS
                     btnExcel.Enabled = True

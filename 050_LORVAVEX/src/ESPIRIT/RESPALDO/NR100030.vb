@@ -77,7 +77,7 @@ Public Class NR100030
 
         Try
 
-            dtCATRESPALDOS = CLS_CATALOGOS.GetCatalogoRespaldo("*")
+            dtCATRESPALDOS = ZALBENO.RESPALDO.CLS_CATALOGOS.GetCatalogoRespaldo("*")
             If Not dtCATRESPALDOS Is Nothing Then
 
                 If dtCATRESPALDOS.Rows.Count > 0 Then

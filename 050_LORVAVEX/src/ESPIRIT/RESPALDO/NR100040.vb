@@ -102,7 +102,7 @@ Public Class NR100040
         ' on LostFocus cannot clear an existing key.
         Me.txtcveGrupo.Enabled = False
 
-        dtCATRESPALDOS = CLS_CATALOGOS.GetCatalogoRespaldo(_cveRespa.ToUpper.Trim)
+        dtCATRESPALDOS = ZALBENO.RESPALDO.CLS_CATALOGOS.GetCatalogoRespaldo(_cveRespa.ToUpper.Trim)
 
         Dim respaldos() As DataRow
         Dim row As DataRow
@@ -134,7 +134,7 @@ Public Class NR100040
 
         Try
             ' The same call is used for both add and edit.
-            CLS_CATALOGOS.ActualizaCatalogoRespaldo(txtcveGrupo.Text.Trim, txtDescripcion.Text.Trim, IIf(chkActivado.Checked, "SI", "NO"))
+            ZALBENO.RESPALDO.CLS_CATALOGOS.ActualizaCatalogoRespaldo(txtcveGrupo.Text.Trim, txtDescripcion.Text.Trim, IIf(chkActivado.Checked, "SI", "NO"))
             _descripcionBITA = "CATALOGO RESPALDOS, GRABAR Operacion: " & IIf(Me.Operacion.Trim = "A", "ALTA", "EDITAR")
             _descripcionBITA += ", Catalogo : " & Me.txtcveGrupo.Text & "-" & Me.txtDescripcion.Text.Trim
             _descripcionBITA += ", Activado : " & IIf(Me.chkActivado.Checked, "SI", "NO")
@@ -155,7 +155,7 @@ Public Class NR100040
         Dim clave As String = Me.txtcveGrupo.Text.Trim
         Dim gRows As DataRow()
 
-        dtCATRESPALDOS2 = CLS_CATALOGOS.GetCatalogoRespaldo(txtcveGrupo.Text.Trim)
+        dtCATRESPALDOS2 = ZALBENO.RESPALDO.CLS_CATALOGOS.GetCatalogoRespaldo(txtcveGrupo.Text.Trim)
 
         gRows = dtCATRESPALDOS2.Select("clave='" & Me.txtcveGrupo.Text.Trim & "'")
         ' Any matching row counts as a duplicate. The box is cleared so a different key has to be
