@@ -2,12 +2,7 @@ Namespace ESPIRIT.CAPTURAS
 Partial Class NC100010
     Inherits System.Windows.Forms.Form
 
-    Private WithEvents usrNOTAS As CTRL_NOTAS
     Private WithEvents usrAFILIATORIOS As CTRL_AFILIATORIOS
-    Private WithEvents usrAUSENTISMOS As CTRL_AUSENTISMOS
-    Private WithEvents usrINFONAVIT As CTRL_INFONAVIT
-    Private WithEvents usrRESGUARDOS As CTRL_RESGUARDOS
-    Private WithEvents usrPENSIONES As CTRL_PENSIONES
     Friend WithEvents txtSueldoMensual As System.Windows.Forms.TextBox
     Friend WithEvents Label104 As System.Windows.Forms.Label
     Friend WithEvents lblFecAntiguedad As System.Windows.Forms.Label

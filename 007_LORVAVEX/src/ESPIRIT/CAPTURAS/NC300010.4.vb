@@ -143,7 +143,7 @@ Partial Public Class NC300010
             'Proceso de ayuda de conceptos
             Dim drFilaConceptos As DataRow
             ' When nothing is picked, the result is Nothing and the typed key stays as it was.
-            drFilaConceptos = ayudaF4_(dtCATALOGO, txtClaveMensual.Text, "Ayuda de conpetos", "CLAVE_CONCEPTO", "Clave", "descripcion", "Descripción", , "")
+            drFilaConceptos = ayudaF4x_(dtCATALOGO, txtClaveMensual.Text, "Ayuda de conpetos", "CLAVE_CONCEPTO", "Clave", "descripcion", "Descripción", "", "", "", "")
             If Not drFilaConceptos Is Nothing Then
                 txtClaveMensual.Text = Trim(drFilaConceptos("CLAVE_CONCEPTO"))
             End If

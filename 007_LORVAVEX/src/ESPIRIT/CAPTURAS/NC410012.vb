@@ -1,4 +1,3 @@
-Imports CrystalDecisions
 Imports CrystalDecisions.Shared
 Imports CrystalDecisions.CrystalReports
 Imports CrystalDecisions.ReportSource

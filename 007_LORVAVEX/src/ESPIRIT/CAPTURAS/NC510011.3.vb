@@ -7,7 +7,6 @@ Namespace ESPIRIT.CAPTURAS
 Partial Public Class NC510011
     Inherits System.Windows.Forms.Form
 
-    Public Property Operacion As String
 
     Private Sub NC510011_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 

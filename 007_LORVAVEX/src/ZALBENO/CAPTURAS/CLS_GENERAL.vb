@@ -3,59 +3,19 @@ Imports System.Data.SqlClient
 Imports System.Text.StringBuilder
 Imports CrystalDecisions.Shared
 
-Namespace ZALBENO.CAPTURAS
+Namespace ESPIRIT.CAPTURAS
 Partial Public Class CLS_GENERAL
-    Dim _Usuario As String
 
     ''' <summary>
     ''' Every String field is trimmed before it is sent. Each field an Actualiza method reads must
     ''' therefore hold a non-Nothing value first. An unset field makes Trim throw, and the save
     ''' stops at the message box.
     ''' </summary>
-    Private _CveEmpresa As String
-    Private _CveRegPatronal As String
-    Private _CveSucursal As String
-    Private _CveCentroCosto As String
-    Private _CveMaterial As String
-    Private _CveDivision As String
-    Private _SubCveEmresa As String
 
-    Private _Descripcion As String
-    Private _Actividad As String
-    Private _Calle As String
-    Private _Colonia As String
-    Private _Poblacion As String
-    Private _Municipio As String
-    Private _Estado As String
-    Private _Cp As String
-    Private _Telefono1 As String
-    Private _Telefono2 As String
-    Private _Telefono3 As String
-    Private _Representante As String
-    Private _Ocupacion As String
-    Private _Representante2 As String
-    Private _Ocupacion2 As String
-    Private _Guia As String
-    Private _Zona As String
-    Private _Clase As String
-    Private _Riesgo As String
-    Private _Numero As String
-    Private _NomComercial As String
-    Private _Gerente As String
-    Private _Cuenta As String
 
-    Private _Costo As Double
 
-    Private _CveFideicomiso As String
-    Private _Serie_Timbrado As String
-    Private _IdProyRn As Double
-    Private _CveSTPS As String
-    Private _IdReciboNet As Integer
 
-    Private _IdAuditaNet As Integer
-    Private _IdGuardata As Integer
 
-    Private _ComMan As Double
 
     ''' <summary>
     ''' Saves the employer registration held in the instance fields through

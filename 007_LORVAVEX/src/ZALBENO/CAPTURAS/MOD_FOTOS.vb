@@ -249,7 +249,7 @@ Module MOD_FOTOS
         ' Returns Nothing when no encoder has this exact MIME type.
         Dim ftype As ImageCodecInfo = GetInfoCodificador("image/jpeg")
 
-        matrix.Param(0) = New EncoderParameter(Encoder.Quality, compresion)
+        matrix.Param(0) = New EncoderParameter(System.Drawing.Imaging.Encoder.Quality, compresion)
 
         Try
             imagen.Save(archivo, ftype, matrix)

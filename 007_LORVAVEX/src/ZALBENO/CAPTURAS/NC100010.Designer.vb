@@ -1,4 +1,4 @@
-Namespace ZALBENO.CAPTURAS
+Namespace ESPIRIT.CAPTURAS
 Partial Class NC100010
     Inherits System.Windows.Forms.Form
 

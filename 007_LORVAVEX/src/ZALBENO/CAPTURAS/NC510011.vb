@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 Imports LORVAVEX.ZALBENO.CAPTURAS.CLS_CONCEPTO
 Imports LORVAVEX.ZALBENO.CAPTURAS.CLS_PARAMETROS
-Namespace ZALBENO.CAPTURAS
+Namespace ESPIRIT.CAPTURAS
 Partial Public Class NC510011
     Inherits System.Windows.Forms.Form
 
@@ -9,75 +9,7 @@ Partial Public Class NC510011
     ''' Values derived from the combos at save time. They are kept in fields so that the concept
     ''' record and the audit text use exactly the same codes.
     ''' </summary>
-    Dim dtCONCEPTOS As DataTable
-    Dim dtREFERENCIASAT As DataTable
-    Dim mCONCEPTO As CLS_CONCEPTO
-    Dim Tipo_pdc, Vigente, Frecuencia, Finiquitos, Variabilidad, Saldos, Resta, Impresion, Totaliza As String
-    Dim AplicaPoliza As String
-    Dim Reglamento As Integer
-    Dim _descripcionBITA As String
-    Dim lcontinua As Boolean
 
-    Friend WithEvents cmbAplicaIETU As System.Windows.Forms.ComboBox
-    Friend WithEvents cmbReferenciaSAT As ComboBox
-    Friend WithEvents cmbAplicaFondoAhorro As System.Windows.Forms.ComboBox
-    Friend WithEvents cmbAplicaEspecial As System.Windows.Forms.ComboBox
-    Friend WithEvents cmbAplicaNomina As System.Windows.Forms.ComboBox
-    Friend WithEvents cmbAplicaPtu As System.Windows.Forms.ComboBox
-    Friend WithEvents cmbAplicaAguinaldo As System.Windows.Forms.ComboBox
-    Friend WithEvents txtEXsm As System.Windows.Forms.TextBox
-    Friend WithEvents txtEXpesos As System.Windows.Forms.TextBox
-    Friend WithEvents txtCriterio As System.Windows.Forms.TextBox
-    Friend WithEvents cmbRecSIN As System.Windows.Forms.ComboBox
-    Friend WithEvents cmbRecPA As System.Windows.Forms.ComboBox
-    Friend WithEvents cmbRecNom As System.Windows.Forms.ComboBox
-    Friend WithEvents cmbCategoria As System.Windows.Forms.ComboBox
-    Friend WithEvents chkAplicaDepto As System.Windows.Forms.CheckBox
-    Friend WithEvents txtAuxiliar2 As System.Windows.Forms.TextBox
-    Friend WithEvents txtAuxiliar1 As System.Windows.Forms.TextBox
-    Friend WithEvents chkDesglozar As System.Windows.Forms.CheckBox
-    Friend WithEvents cmbClase As System.Windows.Forms.ComboBox
-    Friend WithEvents cmbPSFiscal As ComboBox
-    Friend WithEvents cmbAplicaUMA As ComboBox
-    Friend WithEvents txtTopeCap1 As TextBox
-    Friend WithEvents txtTopeCap3 As TextBox
-    Friend WithEvents txtTopeCap2 As TextBox
-    Friend WithEvents cmbSegmento As ComboBox
-    Friend WithEvents cmbRefNeg As System.Windows.Forms.ComboBox
-    Friend WithEvents cmbExentoUma As ComboBox
-    Friend WithEvents cmbAplicaEspecial2 As ComboBox
-    Friend WithEvents cmbAplicaCont As System.Windows.Forms.ComboBox
-    Friend WithEvents cmbAtfin As ComboBox
-    Friend WithEvents cmbAtnom As ComboBox
-    Friend WithEvents chkAplicaPoliza As CheckBox
-    Property Operacion As String
-    Friend WithEvents txtDescripcion As System.Windows.Forms.TextBox
-    Friend WithEvents txtClave As System.Windows.Forms.TextBox
-    Friend WithEvents tcConceptos As System.Windows.Forms.TabControl
-    Friend WithEvents cmbVariabilidad As System.Windows.Forms.ComboBox
-    Friend WithEvents txtOrden As System.Windows.Forms.TextBox
-    Friend WithEvents cmbVigente As System.Windows.Forms.ComboBox
-    Friend WithEvents cmbFrecuencia As System.Windows.Forms.ComboBox
-    Friend WithEvents cmbCalculoISPT As System.Windows.Forms.ComboBox
-    Friend WithEvents cmbTipo As System.Windows.Forms.ComboBox
-    Friend WithEvents cmbFiniquitos As System.Windows.Forms.ComboBox
-    Friend WithEvents txtCap3 As System.Windows.Forms.TextBox
-    Friend WithEvents txtCap2 As System.Windows.Forms.TextBox
-    Friend WithEvents txtCap1 As System.Windows.Forms.TextBox
-    Friend WithEvents cmbAplicaFiniquito As System.Windows.Forms.ComboBox
-    Friend WithEvents cmbOperacion As System.Windows.Forms.ComboBox
-    Friend WithEvents cmbAplicaSaldos As System.Windows.Forms.ComboBox
-    Friend WithEvents txtCredito As System.Windows.Forms.TextBox
-    Friend WithEvents txtCargo As System.Windows.Forms.TextBox
-    Friend WithEvents cmbImpresion As System.Windows.Forms.ComboBox
-    Friend WithEvents cmbTotaliza As System.Windows.Forms.ComboBox
-    Friend WithEvents cmbSeccionMELRETIX As System.Windows.Forms.ComboBox
-    Friend WithEvents cmbRubro As System.Windows.Forms.ComboBox
-    Friend WithEvents cmbEGPGrupo As System.Windows.Forms.ComboBox
-    Friend WithEvents cmbGastosAuse As System.Windows.Forms.ComboBox
-    Friend WithEvents cmbAplicaPSN As System.Windows.Forms.ComboBox
-    Friend WithEvents txtRefCruzada As TextBox
-    Friend WithEvents cmbMostrarCapturas As ComboBox
 
     Private Sub btnAceptar_Click(sender As Object, e As EventArgs) Handles btnAceptar.Click
         If ValidaCapturas() Then
