@@ -300,7 +300,7 @@ Partial Public Class CLS_ALDEVIA
         Dim vPORCENTAJE As Double
         Dim vINFONAVIT As Double
         Dim vINFONAVIT_ As Double
-        Dim vImporteAplica As Double = System.Math.Round(mTRABAJADOR.FaltasN + (mTRABAJADOR.Incapacidades / 7), 2)
+        Dim vImporteAplica As Double = System.Math.Round(mTRABAJADOR.DiasAusentismo + (mTRABAJADOR.DiasIncapacidad / 7), 2)
         Dim cCONCEPTO As CLS_CONCEPTO
         Dim vINFONAVITByMonto As Double
         Dim vInfonavitCapturado As Double = 0
@@ -485,7 +485,7 @@ Partial Public Class CLS_ALDEVIA
         Dim vPORCENTAJE As Double
         Dim vINFONAVIT As Double
         Dim vINFONAVIT_ As Double
-        Dim vImporteAplica As Double = System.Math.Round(mTRABAJADOR.FaltasN + (mTRABAJADOR.Incapacidades / 7), 2)
+        Dim vImporteAplica As Double = System.Math.Round(mTRABAJADOR.DiasAusentismo + (mTRABAJADOR.DiasIncapacidad / 7), 2)
         Dim cCONCEPTO As CLS_CONCEPTO
         Dim vINFONAVITByMonto As Double
         Dim vInfonavitCapturado As Double = 0

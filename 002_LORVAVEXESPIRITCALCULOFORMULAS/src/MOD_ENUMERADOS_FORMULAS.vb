@@ -274,6 +274,72 @@ Public Module MOD_ENUMERADOS_FORMULAS
         Suspension = 1
     End Enum
 
+    ' --- Tipo de nómina del periodo (CLS_PERIODO.TipoNomina, la CLAVE_NOMINA). Las demás fórmulas lo comparan
+    '     como literal: 1 semanal y 2 quincenal (faltas: If TipoNomina = 1 Then -1, = 2 Then -2; el día 31 de
+    '     confianza con TipoNomina = 2 And IsMesFin), y 6 el tipo en que p_42_FondoAhorro / d_54_FONDO_AHORRO_
+    '     dejan 42/EX42 y 54/54A en 0 (51 y 45 clases escriben ahí "TipoNomina = 6"). Cada clase lo nombra a su modo.
+    Public Enum TiposNomina
+        Semanal = 1
+        Quincenal = 2
+    End Enum
+
+    Public Enum eTipoNomina
+        SemanaInglesa = 2
+    End Enum
+
+    Public Enum TIPO_NOMINA
+        EXTRAORDINARIA = 6
+        COMISION = 6
+        CHEQUE = 6
+    End Enum
+
+    Public Enum TiposdeNomina
+        NominaLote_6 = 6
+    End Enum
+
+    Public Enum eTipoPeriodoNomina
+        AGUINALDO = 6
+    End Enum
+
+    Public Enum enuTipoNomina
+        FINIQUITO = 6
+    End Enum
+
+    Public Enum gTipoNomina
+        SPre = 6
+    End Enum
+
+    Public Enum ENUM_TIPOSNOMINA
+        Extraordinarias = 6
+    End Enum
+
+    Public Enum ENM_TIPO_NOMINA
+        AGUINALDO = 6
+    End Enum
+
+    Public Enum enumTipoNomina
+        quincena_Complementaria = 6
+    End Enum
+
+    ' CLS_ZENRANOR (vales del 45): ninguna otra fórmula compara un tipo "finiquitos" en esa regla; 6 es el tipo
+    ' que CLS_CRYSTAL_DRANORO_027 llama FINIQUITO.
+    Public Enum TipoNomina
+        Finiquitos = 6
+    End Enum
+
+    ' --- Captura del 51D (Cap3): 1 toma el Cap1 del 51D como ISR de la parte del 30 (CLS_DISENOS, CLS_CRYSTAL, ...).
+    Public Enum EnumTipoAjusteAnual
+        DiferenciaPerceps = 1
+    End Enum
+
+    ' CLS_BRISAVAN: 1 y 4 porcentaje del SDI (tabla de descuentos), 2 cuota fija mensual, 3 veces el salario mínimo.
+    Public Enum enumTipoCreditoi
+        VSMrealPagoFijo = 1
+        CantidadFijaPeriodoActual = 2
+        CantidadFijaBimestreActual = 3
+        VSMPeriodoActual = 4
+    End Enum
+
 End Module
 
 ' Los mismos códigos de proyección del ISR, nombrados con un módulo delante.

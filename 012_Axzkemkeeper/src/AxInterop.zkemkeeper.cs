@@ -75,6 +75,8 @@ namespace Axzkemkeeper {
         /// </summary>
         public AxCZKEM() : 
                 base("00853a19-bd51-419b-9269-2dabe57eb61f") {
+            // Mono hosts no ActiveX control, so AttachInterfaces never runs: the interface comes from the class directly.
+            this.ocx = new zkemkeeper.CZKEM();
         }
 
         /// <summary>

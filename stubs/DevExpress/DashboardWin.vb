@@ -22,6 +22,13 @@ Namespace DevExpress.DashboardWin.Native
         Inherits Component
         Implements ISupportInitialize
 
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal container As IContainer)
+            container.Add(Me)
+        End Sub
+
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
 

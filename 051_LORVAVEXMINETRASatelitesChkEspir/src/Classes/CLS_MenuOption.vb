@@ -157,7 +157,7 @@ Namespace Classes
         End Sub
 
         Private Sub ConceptoEliminar(ByVal Id As Integer)
-            Dim myConceptoBAL As ESPIRIT.BusinessLayer.CLS_ConceptosCalculoBAL
+            Dim myConceptoBAL As CLS_ConceptosCalculoBAL
             Dim myResult As Integer
 
             Try
@@ -166,7 +166,7 @@ Namespace Classes
                     If MessageBox.Show(String.Format("Confirma que desea eliminar el registro {0}?", Id), "Informacion", _
                                         MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
 
-                        myConceptoBAL = New ESPIRIT.BusinessLayer.CLS_ConceptosCalculoBAL()
+                        myConceptoBAL = New CLS_ConceptosCalculoBAL()
                         myResult = myConceptoBAL.Delete(Id)
 
                         ' Success is reported only for a positive result; a result of zero shows
@@ -183,7 +183,7 @@ Namespace Classes
         End Sub
 
         Private Sub ConceptoExporta()
-            Dim myConceptoBAL As ESPIRIT.BusinessLayer.CLS_ConceptosCalculoBAL
+            Dim myConceptoBAL As CLS_ConceptosCalculoBAL
             Dim mySaveFileDialog As SaveFileDialog
 
             Try
@@ -194,7 +194,7 @@ Namespace Classes
 
                 ' Cancelling the dialog exports nothing.
                 If mySaveFileDialog.ShowDialog() = DialogResult.OK Then
-                    myConceptoBAL = New ESPIRIT.BusinessLayer.CLS_ConceptosCalculoBAL()
+                    myConceptoBAL = New CLS_ConceptosCalculoBAL()
                     myConceptoBAL.ExportaToXML(mySaveFileDialog.FileName)
                 End If
 
@@ -204,7 +204,7 @@ Namespace Classes
         End Sub
 
         Private Sub ConceptoImportar()
-            Dim myConceptoBAL As ESPIRIT.BusinessLayer.CLS_ConceptosCalculoBAL
+            Dim myConceptoBAL As CLS_ConceptosCalculoBAL
             Dim myFileDialog As OpenFileDialog
 
             Try
@@ -214,7 +214,7 @@ Namespace Classes
                 ' Cancelling the dialog imports nothing; file and format errors surface through
                 ' the Catch.
                 If myFileDialog.ShowDialog() = DialogResult.OK Then
-                    myConceptoBAL = New ESPIRIT.BusinessLayer.CLS_ConceptosCalculoBAL()
+                    myConceptoBAL = New CLS_ConceptosCalculoBAL()
 
                     myConceptoBAL.ImportaFromXML(myFileDialog.FileName)
                 End If

@@ -70,7 +70,7 @@ Namespace My
             Dim resultado As Integer
             Dim frm As Form = Nothing
             Try
-                Dim estructura As New LORVAVEX.ZALBENO.Layers.CLS_EstructuraBusinessObject()
+                Dim estructura As New LORVAVEX.ESPIRIT.Layers.CLS_EstructuraBusinessObject()
                 resultado = estructura.CheckRelojDataStructures()
                 If MOD_GLOBAL.AppParams IsNot Nothing AndAlso MOD_GLOBAL.AppParams.Trim() <> "" Then
                     ' The code is trimmed before matching. An unknown code shows a message and

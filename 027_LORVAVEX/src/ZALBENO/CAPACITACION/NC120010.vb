@@ -2,7 +2,7 @@ Imports lorvavex.ZALBENO.CAPACITACION.MOD_GLOBAL
 Imports System.Data
 Imports System.Data.SqlClient
 
-Namespace ZALBENO.CAPACITACION
+Namespace ESPIRIT.CAPACITACION
 Partial Public Class NC120010
     Inherits System.Windows.Forms.Form
 

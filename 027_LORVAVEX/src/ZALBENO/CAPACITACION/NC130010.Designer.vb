@@ -1,4 +1,4 @@
-Namespace ZALBENO.CAPACITACION
+Namespace ESPIRIT.CAPACITACION
 Partial Class NC130010
     Inherits System.Windows.Forms.Form
 

@@ -516,6 +516,8 @@ Partial Public Class CLS_CONTABILIDADb
         End Try
 
     End Sub
+    ' GetPolizaNominaDALVOBEX está dos veces con la misma firma; se compila la de CLS_CONTABILIDADb.4.vb.
+#If False Then
     ''' <summary>
     ''' On error this shows the message and returns Nothing.
     ''' </summary>
@@ -555,6 +557,7 @@ Partial Public Class CLS_CONTABILIDADb
             SqlConnection.Dispose()
         End Try
     End Function
+#End If
 #End Region
 
 End Class

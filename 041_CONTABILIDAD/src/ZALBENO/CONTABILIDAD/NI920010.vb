@@ -46,7 +46,7 @@ Public Class NI920010
 
         ' With no companies for the user, every filter and Aceptar stay disabled and lContinua
         ' stays false.
-        dtCOMPANIAS = LORVAVEX.ZALBENO.CLS_CATALOGOS.GetCatalogoCompaniasPfl(gUSUARIO.Login.Trim)
+        dtCOMPANIAS = LORVAVEX.ESPIRIT.CLS_CATALOGOS.GetCatalogoCompaniasPfl(gUSUARIO.Login.Trim)
         If Not (dtCOMPANIAS Is Nothing) AndAlso dtCOMPANIAS.Rows.Count > 0 Then
             cmbEmpresa.DataSource = dtCOMPANIAS
             cmbEmpresa.DisplayMember = "nombre_compania"
@@ -73,7 +73,7 @@ Public Class NI920010
         dtpFechaFin.Value = Now.Date
 
 
-        dtSUCURSALES = LORVAVEX.ZALBENO.CLS_CATALOGOS.GetCatalogoSucursalesPfl(gUSUARIO.Login.Trim, FiltroEmpresa.Trim)
+        dtSUCURSALES = LORVAVEX.ESPIRIT.CLS_CATALOGOS.GetCatalogoSucursalesPfl(gUSUARIO.Login.Trim, FiltroEmpresa.Trim)
         If Not (dtSUCURSALES Is Nothing) AndAlso dtSUCURSALES.Rows.Count > 0 Then
             chkSucursales.Enabled = True
             btnSeleccion2.Enabled = True
@@ -88,7 +88,7 @@ Public Class NI920010
             btnSeleccion2.Enabled = False
             btnAceptar.Enabled = False
         End If
-        cmbNomina.DataSource = LORVAVEX.ZALBENO.CLS_CATALOGOS.GetCatalogoTiposNominaFideicomisosPfl(gUSUARIO.Login.Trim, FiltroEmpresa.Trim)
+        cmbNomina.DataSource = LORVAVEX.ESPIRIT.CLS_CATALOGOS.GetCatalogoTiposNominaFideicomisosPfl(gUSUARIO.Login.Trim, FiltroEmpresa.Trim)
         cmbNomina.DisplayMember = "descripcion"
         cmbNomina.ValueMember = "CLAVE_NOMINA"
         ' Selecting the first payroll type raises SelectedIndexChanged, but FiltraPeriodos is also

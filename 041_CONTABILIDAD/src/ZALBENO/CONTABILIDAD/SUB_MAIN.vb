@@ -51,8 +51,9 @@ Module SUB_MAIN
                     frm = New NI920010
                 Case "93"
                     frm = New NI930010()
-                Case "94"
-                    frm = New NI930012
+                ' NI930012 no está en el repositorio: la clave 94 queda sin pantalla (frm Nothing).
+                'Case "94"
+                '    frm = New NI930012
             End Select
             frm.ShowDialog()
         Catch ex As Exception

@@ -9,6 +9,8 @@ Namespace ESPIRIT.REPNOM
 ''' or inline queries on the book database, and return DataTables or loaded CLS_PERIODO objects.
 ''' </summary>
 Public Class CLS_PERIODO
+    ' Lo que esta copia no tiene (GetPeriodoActual, GetPeriodoActualEmpresa, GetPeriodoByClaveEmpresa, ...) lo da la de 014.
+    Inherits Global.LORVAVEX.ESPIRIT.CLS_PERIODO
 	Private nID As Integer = 0
     Private cclave_periodo As String = ""
     Private _categoria As String

@@ -1,0 +1,111 @@
+Option Explicit On
+
+Imports LORVAVEX.PROCNASA.Classes
+Imports LORVAVEX.PROCNASA
+
+Namespace ZALBENO.CAPACITACION
+Module SUB_MAIN
+	''' <summary>
+	''' CAPACITACION.exe usuario password clave: 29 abre el Historial Laboral (NC290010). La clave MENU del menú nombra una forma de menú que no está en el repositorio.
+	''' </summary>
+	<STAThread>
+	Public Sub Main(aArrgs As String())
+
+		Dim x As Form
+		Dim nombreSistema As String = String.Empty
+
+		Try
+			If Not GetConfiguracionGeneral() Then End
+
+			System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("es-MX")
+
+			PROCNASA.[GLOBAL].CONFIG.CLAVE_SISTEMA = "ESTUDER"
+
+			If aArrgs.Length > 1 Then
+
+				Dim usr As String = aArrgs(0)
+				Dim pwd As String = aArrgs(1)
+				If aArrgs.Length > 2 Then
+					nombreSistema = aArrgs(2)
+				End If
+
+				If CLS_USUARIO.ExistUsuario_(usr, pwd) Then
+					gUSUARIO = CLS_USUARIO.GetUsuaurioByLogin_(usr)
+				Else
+					MessageBox.Show("Usuario NO registrado", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Error)
+					End
+				End If
+
+			Else
+				MessageBox.Show("Argumentos invalidos", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Error)
+				End
+			End If
+
+			Select Case nombreSistema.ToUpper.Trim
+				Case "29"
+					'--- Historial Laboral
+					x = New ESPIRIT.CAPACITACION.NC290010
+				Case Else
+					MessageBox.Show("Error en definicion de parametros", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Error)
+			End Select
+
+			If x IsNot Nothing Then x.ShowDialog()
+
+		Catch ex As Exception
+			MessageBox.Show("Main : " & ex.Message)
+		Finally
+			If Not x Is Nothing Then x.Dispose()
+		End Try
+
+	End Sub
+
+	''' <summary>
+	''' Lee la configuración, la comparte con PROCNASA y prueba las dos bases; False termina Main.
+	''' </summary>
+	Private Function GetConfiguracionGeneral() As Boolean
+		Dim cnPRUEBA As System.Data.SqlClient.SqlConnection
+		Try
+			gCONFIG = New PROCNASA.BusinessLayer.CLS_Config99("Lorvavex")
+			gCONFIG.Read()
+			If gCONFIG.Server = String.Empty Then
+				gCONFIG = New PROCNASA.BusinessLayer.CLS_Config99("Zalbeno")
+				gCONFIG.Read()
+			End If
+
+			gCONFIG.CONN_STRING_SIST = gCONFIG.SystemConnectionString
+			gCONFIG.CONN_STRING_PASS = gCONFIG.PassConnectionString
+			gCONFIG.CONN_STRING_BOOK = gCONFIG.SystemConnectionString
+
+			PROCNASA.[GLOBAL].CONFIG = gCONFIG
+
+			Try
+				cnPRUEBA = New System.Data.SqlClient.SqlConnection(gCONFIG.SystemConnectionString)
+				cnPRUEBA.Open()
+				cnPRUEBA.Close()
+			Catch ex As Exception
+				MessageBox.Show("No se encuentra disponible la Base de Datos del Sistema. Consulte con su administrador de sistemas", "Presione el boton para continuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+				Return False
+			Finally
+				cnPRUEBA.Dispose()
+			End Try
+
+			Try
+				cnPRUEBA = New System.Data.SqlClient.SqlConnection(gCONFIG.PassConnectionString)
+				cnPRUEBA.Open()
+				cnPRUEBA.Close()
+			Catch ex As Exception
+				MessageBox.Show("No se encuentra disponible la Base de Datos de Usuarios. Consulte con su administrador de sistemas", "Presione el boton para continuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+				Return False
+			Finally
+				cnPRUEBA.Close()
+			End Try
+
+			Return True
+		Catch ex As Exception
+			MessageBox.Show("GetConfiguracionGeneral : " & ex.Message)
+		End Try
+
+	End Function
+
+End Module
+End Namespace
