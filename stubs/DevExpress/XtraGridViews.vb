@@ -596,6 +596,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
     Public Class GridView
         Inherits Base.ColumnView
+        Public Property ActiveFilterEnabled As Boolean = True
 
         Public ReadOnly Property OptionsView As New GridOptionsView
         Public ReadOnly Property OptionsSelection As New GridOptionsSelection

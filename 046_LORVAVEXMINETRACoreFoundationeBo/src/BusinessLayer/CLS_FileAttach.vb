@@ -36,6 +36,9 @@ Namespace BusinessLayer
             Return Lista
         End Function
 
+        Public Function GetFileAttach(ByVal ProgramSec As String, ByVal IdSec As Integer, ByVal IncludeData As Boolean) As CLS_FileAttachInfo
+            Return FindBy(New CLS_FileAttachInfo With {.ProgramSec = ProgramSec, .IdSec = IdSec}, IncludeData).FirstOrDefault()
+        End Function
         Public Function Delete(ByVal Id As Integer) As Integer
             Return CLS_Conexion.Ejecutar("DELETE FROM dbFILESATTACH WHERE ID = @ID", "", "@ID", Id)
         End Function

@@ -51,7 +51,7 @@ Namespace BusinessLayer
         Public Property FieldName As String = ""
         Public Property Description As String = ""
         Public Property FieldType As String = "TEXTO"
-        Public Property SectionType As String = "E"
+        Public Property SectionType As Char = "E"c
         Public Property Length As Integer = 50
         Public Property Coord_X As Double
         Public Property Coord_Y As Double
@@ -130,7 +130,7 @@ Namespace BusinessLayer
             Dim Tipo As String = If(FieldType, "").Trim.ToUpperInvariant
             Select Case True
                 Case Tipo = "NUMERO", Tipo = "FLOAT", Tipo = "REAL" : Return "float"
-                Case Tipo = "CLAVE" : Return "numeric(18,0)"
+                Case Tipo = "CLAVE" : Return "citext"
                 Case Tipo = "FECHA", Tipo.StartsWith("DATE"), Tipo = "SMALLDATETIME" : Return "timestamp"
                 Case Tipo = "SINO", Tipo = "BIT" : Return "smallint"
                 Case Tipo.StartsWith("NUMERIC"), Tipo.StartsWith("DECIMAL"), Tipo = "INT", Tipo = "SMALLINT", Tipo = "BIGINT", Tipo = "MONEY" : Return FieldType.Trim.Replace("money", "numeric(19,4)").Replace("MONEY", "numeric(19,4)")

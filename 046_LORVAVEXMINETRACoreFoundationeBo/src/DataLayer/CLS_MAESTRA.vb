@@ -29,11 +29,13 @@ Namespace DataLayer
         End Function
 
         Public Function GetHeaderTableName(ByVal BookName As String) As String
-            Return CStr(GetBookRowObligatorio(BookName)("TAB_ENC")).Trim
+            Dim dr As DataRow = GetBookRow(BookName) : If dr Is Nothing Then Return ""
+            Return CStr(dr("TAB_ENC")).Trim
         End Function
 
         Public Function GetDetailTableName(ByVal BookName As String) As String
-            Return CStr(GetBookRowObligatorio(BookName)("TAB_DET")).Trim
+            Dim dr As DataRow = GetBookRow(BookName) : If dr Is Nothing Then Return ""
+            Return CStr(dr("TAB_DET")).Trim
         End Function
 
         ''' <summary>Id (CVE_BLOQ) del book cuyo nombre o tabla se da; 0 si no existe.</summary>

@@ -42,7 +42,7 @@ Namespace DataLayer
             [typevariedades] = Catalog
             [fld_dictionary] = Catalog
             [texttype] = Text
-            [varchar] = Text
+            VarChar = Text
             [etext] = Text
             [ftstring] = Text
             [ftnumeric] = Numeric

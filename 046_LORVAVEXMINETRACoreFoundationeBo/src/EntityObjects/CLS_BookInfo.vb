@@ -15,6 +15,14 @@ Namespace EntityObjects
         Public Property IsForModule As Boolean
         Public Property ModuleName As String = ""
         Public Property TemplateId As Integer
+        Public Enum eStatus
+ ACTIVO
+ Active
+ BETA
+ NORMAL
+ PROCESADO
+ End Enum
+ Public Property Status As eStatus
     End Class
 
 End Namespace

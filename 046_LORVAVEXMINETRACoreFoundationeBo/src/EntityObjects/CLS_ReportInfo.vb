@@ -9,6 +9,7 @@ Namespace EntityObjects
             StoredProcedure = 2
             Query = 3
             Excel = 4
+ CristalRPT = 5
         End Enum
 
         Public Property Id As Integer

@@ -1,6 +1,5 @@
 using IndexPDFCore.BussinesLayer;
 using IndexPDFCore.EntityObject;
-using IndexPDFCore.ProcessIndexPDF;
 using LORVAVEX.PROCNASA.BackgroundTask;
 using LORVAVEX.PROCNASA.Controls;
 using System;

@@ -164,7 +164,7 @@ namespace IndexPDFCore.BussinesLayer
         
                  // The last letter code in the parameters (BAA, CAA, DAA, CHK) is what tells the
                  // exe which screen to open; &USR and &PASS are left as literal tokens here.
-                 int option = CreateMenuOption(MenuBAL, Menus, itemId, "Configuración General", "", "EXE", String.Format("{0}", DefaultExe), "&USR &PASS BAA", LORVAVEX.EVRERA.BusinessLayer.CLS_Image.ConvertImageToByteArray(global::IndexPDFCore.Properties.Resources.Configuration_Wizard, System.Drawing.Imaging.ImageFormat.Png), "", AssemblyName);
+                 int option = CreateMenuOption(MenuBAL, Menus, itemId, "Configuración General", "", "EXE", String.Format("{0}", DefaultExe), "&USR &PASS BAA", LORVAVEX.PROCNASA.BusinessLayer.CLS_Image.ConvertImageToByteArray(global::IndexPDFCore.Properties.Resources.Configuration_Wizard, System.Drawing.Imaging.ImageFormat.Png), "", AssemblyName);
 
 
                     menu = CreateMenuItem(MenuBAL, Menus, parent, "Operación", "", AssemblyName);
@@ -176,12 +176,12 @@ namespace IndexPDFCore.BussinesLayer
                     // These captions must match the strings added to the ribbon group in
                     // verifyAuditaNETRibbon, letter for letter, including the spelling
                     // "Importacin".
-                    option = CreateMenuOption(MenuBAL, Menus, itemId, "Importacin de PDF", "", "EXE", DefaultExe, "&USR &PASS CAA", LORVAVEX.EVRERA.BusinessLayer.CLS_Image.ConvertImageToByteArray(global::IndexPDFCore.Properties.Resources.Folder_2_Down, System.Drawing.Imaging.ImageFormat.Png), "", AssemblyName);
-                    option = CreateMenuOption(MenuBAL, Menus, itemId, "Empleados importados", "", "EXE", DefaultExe, "&USR &PASS DAA", LORVAVEX.EVRERA.BusinessLayer.CLS_Image.ConvertImageToByteArray(global::IndexPDFCore.Properties.Resources.Company_icon2, System.Drawing.Imaging.ImageFormat.Png), "", AssemblyName);
+                    option = CreateMenuOption(MenuBAL, Menus, itemId, "Importacin de PDF", "", "EXE", DefaultExe, "&USR &PASS CAA", LORVAVEX.PROCNASA.BusinessLayer.CLS_Image.ConvertImageToByteArray(global::IndexPDFCore.Properties.Resources.Folder_2_Down, System.Drawing.Imaging.ImageFormat.Png), "", AssemblyName);
+                    option = CreateMenuOption(MenuBAL, Menus, itemId, "Empleados importados", "", "EXE", DefaultExe, "&USR &PASS DAA", LORVAVEX.PROCNASA.BusinessLayer.CLS_Image.ConvertImageToByteArray(global::IndexPDFCore.Properties.Resources.Company_icon2, System.Drawing.Imaging.ImageFormat.Png), "", AssemblyName);
                     
                     menu = CreateMenuItem(MenuBAL, Menus, parent, "Procesos", "", AssemblyName);
 
-                    option = CreateMenuOption(MenuBAL,Menus, menu, "Verificación de tablas", "", "EXE", DefaultExe, "&USR &PASS CHK", LORVAVEX.EVRERA.BusinessLayer.CLS_Image.ConvertImageToByteArray(global::IndexPDFCore.Properties.Resources.Tools_4, System.Drawing.Imaging.ImageFormat.Png), "", AssemblyName);
+                    option = CreateMenuOption(MenuBAL,Menus, menu, "Verificación de tablas", "", "EXE", DefaultExe, "&USR &PASS CHK", LORVAVEX.PROCNASA.BusinessLayer.CLS_Image.ConvertImageToByteArray(global::IndexPDFCore.Properties.Resources.Tools_4, System.Drawing.Imaging.ImageFormat.Png), "", AssemblyName);
                 }
             catch (Exception ex)
             {

@@ -51,7 +51,7 @@ namespace IndexPDFCore.BussinesLayer
                bookInfo.Name = BookName;
                bookInfo.HeaderTableName = BookName;
                bookInfo.Description = "Tablade credidos infonavit nomina";
-               bookInfo.Status = CLS_BookInfo.eStatus.Normal;
+               bookInfo.Status = CLS_BookInfo.eStatus.NORMAL;
 
                CLS_Template template = new CLS_Template();
                template.Version = TVersion;

@@ -4,7 +4,7 @@ using System.IO;
 using System.Linq;
 using System.Data;
 using System.Text;
-using LORVAVEX.EVRERA.BusinessLayer;
+using LORVAVEX.PROCNASA.BusinessLayer;
 using iTextSharp.text.pdf;
 using IndexPDFCore.EntityObject;
 using IndexPDFCore.BussinesLayer;
@@ -251,7 +251,7 @@ namespace IndexPDFCore.BussinesLayer
                 {
                     Directory.CreateDirectory(pathDirectory);
                 }
-                string newFullPath = $@"{pathDirectory}\{FileNamePDF}";
+                string newFullPath = $@"{pathDirectory}\{FileNamePDF.Name}";
                 // When a file with the same name is already in the month folder, the source stays
                 // where it is and no error is raised.
                 if (!File.Exists(newFullPath))

@@ -617,7 +617,7 @@ namespace IndexPDFCore.BussinesLayer
                     FileAttachInfo.AttachDate = DateTime.Now;
                     FileAttachInfo.FileName = "IDSEREPORT.rpt";
                     FileAttachInfo.FileData = Content;
-                    fileAttach.Save(FileAttachInfo);
+                    CLS_FileAttach.Save(FileAttachInfo);
                 }
                 return rID;
             }catch(Exception e)

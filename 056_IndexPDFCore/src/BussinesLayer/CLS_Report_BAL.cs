@@ -1,7 +1,7 @@
 using System;
 using System.Data;
 using System.Linq;
-using LORVAVEX.EVRERA.BackgroundTask;
+using LORVAVEX.PROCNASA.BackgroundTask;
 
 namespace IndexPDFCore.BussinesLayer
 {

@@ -1,6 +1,5 @@
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
-using LORVAVEX.CORESUITE.COMMON.CoreInfrastructure;
 using System;
 using System.Data;
 

@@ -1,7 +1,7 @@
 using IndexPDFCore.EntityObject;
 using LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer;
-using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
-using LORVAVEX.EVRERA.DataAccess;
+using LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer;
+using LORVAVEX.PROCNASA.DataAccess;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -23,21 +23,21 @@ namespace IndexPDFCore.DataLayer
         /// every query method returns null or 0, and DeteleFrom does nothing.
         /// </summary>
         private string HeaderTableName; private string DetailsTableName;
-        LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA maestraDAL;
+        LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.CLS_MAESTRA maestraDAL;
         //Constructor para tomar valores de la configuración global
         public CLS_EBA_DAL()
         {
             // The global connection string is taken only when set; otherwise ConnectionString
             // stays empty, and the master lookup below uses that empty value.
-            if (!string.IsNullOrEmpty(LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString))
+            if (!string.IsNullOrEmpty(LORVAVEX.PROCNASA.GLOBAL.MOD_CONFIG.CONFIG.SystemConnectionString))
             {
-                ConnectionString = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString;
+                ConnectionString = LORVAVEX.PROCNASA.GLOBAL.MOD_CONFIG.CONFIG.SystemConnectionString;
             }
             // HeaderTableName is still null inside the constructor, so this lookup always runs.
             // maestraDAL is created only here, and GetDate depends on it.
             if (string.IsNullOrEmpty(HeaderTableName))
             {
-                maestraDAL = new LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA() { ConnectionString = this.ConnectionString };
+                maestraDAL = new LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.CLS_MAESTRA() { ConnectionString = this.ConnectionString };
                 HeaderTableName = maestraDAL.GetHeaderTableName(CLS_EBA_DAL.BookName);
             }
         }

@@ -1,13 +1,13 @@
 using LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer;
-using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
-using LORVAVEX.EVRERA.DataAccess;
+using LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer;
+using LORVAVEX.PROCNASA.DataAccess;
 using IndexPDFCore.EntityObject;
 using System;
 using System.Collections.Generic;
 using System.Data;
 using System.Text;
-using static LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.ModEnums;
+using LORVAVEX.PROCNASA.GLOBAL;
 
 namespace IndexPDFCore.DataLayer
 {
@@ -25,8 +25,8 @@ namespace IndexPDFCore.DataLayer
         public CLS_EMA_DAL()
         {
             // The system connection string replaces the default only when one is configured.
-            if (!string.IsNullOrEmpty(LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString))
-                ConnectionString = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString;
+            if (!string.IsNullOrEmpty(LORVAVEX.PROCNASA.GLOBAL.MOD_CONFIG.CONFIG.SystemConnectionString))
+                ConnectionString = LORVAVEX.PROCNASA.GLOBAL.MOD_CONFIG.CONFIG.SystemConnectionString;
             // HeaderTableName is always empty at this point in the constructor, so this branch
             // always runs. It resolves the physical table behind the gEMA book and keeps
             // maestraDAL for later lookups such as GetDate. Without a configured connection

@@ -37,6 +37,7 @@ Namespace Controls
             Type_G
             bText
             determinate
+            Point
         End Enum
 
         Private ReadOnly mPadre As Control

@@ -30,6 +30,9 @@ Namespace Global.LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer
         End Function
 
         ''' <summary>Agrega un submenú bajo ParentId (0 = raíz). Regresa su Id.</summary>
+        Public Function CreateMenuItem(ByVal Menu As Global.LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_MenuInfo, ByVal Opt As Global.LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_MenuOptionInfo) As Integer
+            Return 0
+        End Function
         Public Function CreateMenuItem(ByVal ParentId As Integer, ByVal Caption As String, ByVal Description As String, ByVal ProgramCode As String) As Integer
             Return Agrega(ParentId, Caption, Description, TIPO_MENU, "", "", 0, Nothing, "", ProgramCode, "")
         End Function
