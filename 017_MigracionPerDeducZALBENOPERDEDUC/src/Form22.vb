@@ -116,22 +116,22 @@ Public Class Form22
 
             If TablaDestino.Trim = "dbCONFRONTA" Then
                 _scrip = "DELETE FROM dbCONFRONTA"
-                LORVAVEX.ZALBENO.CLS_CATALOGOS.AfectaCargaMPD(_scrip)
+                LORVAVEX.ESPIRIT.CLS_CATALOGOS.AfectaCargaMPD(_scrip)
             Else
                 If TablaDestino.Trim = "dtREVERSA_NOM" Then
                     _scrip = "DELETE FROM dtREVERSA_NOM WHERE (clave_empresa = '" & CveEmpresa.Trim & "') and (clave_periodo = '" & Periodo.Trim & "')"
-                    LORVAVEX.ZALBENO.CLS_CATALOGOS.AfectaCargaMPD(_scrip)
+                    LORVAVEX.ESPIRIT.CLS_CATALOGOS.AfectaCargaMPD(_scrip)
                 End If
             End If
 
-            dtTrabNomi = LORVAVEX.ZALBENO.CLS_CATALOGOS.GetTrabajadoresCargaMPD(TablaDestino.Trim, CveEmpresa.Trim, Periodo.Trim)
+            dtTrabNomi = LORVAVEX.ESPIRIT.CLS_CATALOGOS.GetTrabajadoresCargaMPD(TablaDestino.Trim, CveEmpresa.Trim, Periodo.Trim)
 
             _descripcion = "MIGRACION PERCDEDUC ** INICIO **  Archivo : " & ArchivoXLS.Trim
             CreaBitacora()
 
             For Each rowTrab In dtSubir.Rows
 
-                dtConFijos = LORVAVEX.ZALBENO.CLS_CATALOGOS.GetCatalogoConceptosFijosMPD()
+                dtConFijos = LORVAVEX.ESPIRIT.CLS_CATALOGOS.GetCatalogoConceptosFijosMPD()
 
                 rows = dtConceptos.Select("ClaveTrabajador = '" & rowTrab("Clave").ToString.Trim & "'")
 
@@ -168,11 +168,11 @@ Public Class Form22
 
                     End If
 
-                    LORVAVEX.ZALBENO.CLS_CATALOGOS.AfectaCargaMPD(_scrip.Trim)
+                    LORVAVEX.ESPIRIT.CLS_CATALOGOS.AfectaCargaMPD(_scrip.Trim)
 
                     If Me.Subir = 1 Then
                         If TablaDestino = "dbTRABNOMI_ACT" Then
-                            LORVAVEX.ZALBENO.CLS_PERIODO.percdeduc_creadt(CveEmpresa.Trim, Periodo.Trim, rowTrab("Clave").trim, row("ClaveConcepto").trim)
+                            LORVAVEX.ESPIRIT.CLS_PERIODO.percdeduc_creadt(CveEmpresa.Trim, Periodo.Trim, rowTrab("Clave").trim, row("ClaveConcepto").trim)
                         End If
                     End If
 
@@ -192,7 +192,7 @@ Public Class Form22
 
                     If rowsConFijos.Length > 0 Then
 
-                        dtTrabConFijos = LORVAVEX.ZALBENO.CLS_CATALOGOS.GetCapturasFijasMPD(CveEmpresa.Trim, row("ClaveConcepto").trim)
+                        dtTrabConFijos = LORVAVEX.ESPIRIT.CLS_CATALOGOS.GetCapturasFijasMPD(CveEmpresa.Trim, row("ClaveConcepto").trim)
                         rowsConFijos = dtTrabConFijos.Select("CLAVE_EMPRESA = '" & CveEmpresa.Trim & "' AND CLAVE_TRABAJADOR = '" & rowTrab("Clave").trim & "' AND " & _
                                                                                 " CLAVE_CONCEPTO = '" & row("ClaveConcepto") & "'")
 
@@ -205,7 +205,7 @@ Public Class Form22
                             _scrip = "INSERT INTO dbNOMCAPTURAS (CLAVE_EMPRESA, CLAVE_TRABAJADOR, CLAVE_CONCEPTO, cap1, cap2, cap3) " & _
                                       "VALUES ('" & CveEmpresa.Trim & "', '" & rowTrab("Clave").trim & "', '" & row("ClaveConcepto").trim & "', " & row("Cap1") & ", " & row("Cap2") & ", " & row("Cap3") & ")"
                         End If
-                        LORVAVEX.ZALBENO.CLS_CATALOGOS.AfectaCargaMPD(_scrip.Trim)
+                        LORVAVEX.ESPIRIT.CLS_CATALOGOS.AfectaCargaMPD(_scrip.Trim)
 
                         _descripcion += ", Empresa : " & CveEmpresa.Trim
                         _descripcion &= ", Trabajador : " & rowTrab("Clave").Trim
@@ -267,7 +267,7 @@ Public Class Form22
     Private Sub CreaBitacora()
 
         Try
-            Dim ClsParam As New LORVAVEX.ZALBENO.CLS_PARAMETROS
+            Dim ClsParam As New LORVAVEX.ESPIRIT.CLS_PARAMETROS
             _descripcion = Mid(_descripcion, 1, 2000)
             With ClsParam
                 .Bita_Fecha = Now().Date

@@ -29,7 +29,7 @@ Public Class frmPrincipal11
     Private _tiponomina As String
     Private lcontinua As Boolean = False
     Private _TablaDestino As String
-    Private mPERIODO As LORVAVEX.ZALBENO.CLS_PERIODO
+    Private mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO
     Private _TopeCap1 As Double
     Private _TopeCap2 As Double
     Private _TopeCap3 As Double
@@ -43,7 +43,7 @@ Public Class frmPrincipal11
     Private Sub btnAceptar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
         ' The period is read again at click time with GetPeriodoActualEmpresa. This replaces the
         ' one loaded by FiltraPeriodo2, and its two special flags decide the process type.
-        mPERIODO = LORVAVEX.ZALBENO.CLS_PERIODO.GetPeriodoActualEmpresa(cmbNomina.SelectedValue, FiltroEmpresa.Trim)
+        mPERIODO = LORVAVEX.ESPIRIT.CLS_PERIODO.GetPeriodoActualEmpresa(cmbNomina.SelectedValue, FiltroEmpresa.Trim)
         Dim tipoprocesonomina As String
 
         With mPERIODO
@@ -99,16 +99,16 @@ Public Class frmPrincipal11
                 dt.Clear()
                 dtE.Clear()
 
-                dtdbENC49 = LORVAVEX.ZALBENO.CLS_CATALOGOS.GetCatalogoConceptosMPD 'CATALOGO DE CONCEPTOS MPD
+                dtdbENC49 = LORVAVEX.ESPIRIT.CLS_CATALOGOS.GetCatalogoConceptosMPD 'CATALOGO DE CONCEPTOS MPD
                 If chkActivos.Checked = True Then
-                    dtdbENC77 = LORVAVEX.ZALBENO.CLS_CATALOGOS.GetCatalogoTrabajadoresMPD("A", FiltroEmpresa.Trim, _tiponomina.Trim)   '@1 CATALOGO DE TRABAJADORES
+                    dtdbENC77 = LORVAVEX.ESPIRIT.CLS_CATALOGOS.GetCatalogoTrabajadoresMPD("A", FiltroEmpresa.Trim, _tiponomina.Trim)   '@1 CATALOGO DE TRABAJADORES
                 Else
-                    dtdbENC77 = LORVAVEX.ZALBENO.CLS_CATALOGOS.GetCatalogoTrabajadoresMPD("T", FiltroEmpresa.Trim, _tiponomina.Trim)   '@1 CATALOGO DE TRABAJADORES
+                    dtdbENC77 = LORVAVEX.ESPIRIT.CLS_CATALOGOS.GetCatalogoTrabajadoresMPD("T", FiltroEmpresa.Trim, _tiponomina.Trim)   '@1 CATALOGO DE TRABAJADORES
                 End If
 
                 'agregado
                 If chkForzar.Checked = True Then
-                    dtdbENC77 = LORVAVEX.ZALBENO.CLS_CATALOGOS.GetCatalogoTrabajadoresMPD("F", FiltroEmpresa.Trim, _tiponomina.Trim)   '@1 CATALOGO DE TRABAJADORES
+                    dtdbENC77 = LORVAVEX.ESPIRIT.CLS_CATALOGOS.GetCatalogoTrabajadoresMPD("F", FiltroEmpresa.Trim, _tiponomina.Trim)   '@1 CATALOGO DE TRABAJADORES
                 End If
                 'hasta aqui
 
@@ -479,10 +479,10 @@ Public Class frmPrincipal11
         '''  Cargar los combos de Empresa y Nomina        ''''     
         '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
-        _CvePerfil = LORVAVEX.ZALBENO.CLS_PARAMETROS.GetClavePerfilUsuario(LORVAVEX.ZALBENO.MOD_GLOBAL.gUSUARIO.Login.Trim)
+        _CvePerfil = LORVAVEX.ESPIRIT.CLS_PARAMETROS.GetClavePerfilUsuario(LORVAVEX.ZALBENO.MOD_GLOBAL.gUSUARIO.Login.Trim)
         ' Company combos are filled only when the user has at least one company. Otherwise every
         ' input stays disabled.
-        dtCOMPANIAS = LORVAVEX.ZALBENO.CLS_CATALOGOS.GetCatalogoCompaniasPfl(LORVAVEX.ZALBENO.MOD_GLOBAL.gUSUARIO.Login.Trim)
+        dtCOMPANIAS = LORVAVEX.ESPIRIT.CLS_CATALOGOS.GetCatalogoCompaniasPfl(LORVAVEX.ZALBENO.MOD_GLOBAL.gUSUARIO.Login.Trim)
         If Not dtCOMPANIAS Is Nothing AndAlso dtCOMPANIAS.Rows.Count > 0 Then
             cmbEmpresa.DataSource = dtCOMPANIAS
             cmbEmpresa.DisplayMember = "nombre_compania"
@@ -585,7 +585,7 @@ Public Class frmPrincipal11
         ' Order matters here. The payroll types depend on the company, the period depends on the
         ' payroll type, and the lock is applied last so it overrides HabilitaDesa.
         FiltroEmpresa = cmbEmpresa.SelectedValue
-        dtTIPOSNOMINA = LORVAVEX.ZALBENO.CLS_CATALOGOS.GetCatalogoTiposNominaPfl(LORVAVEX.ZALBENO.MOD_GLOBAL.gUSUARIO.Login.Trim, FiltroEmpresa.Trim)
+        dtTIPOSNOMINA = LORVAVEX.ESPIRIT.CLS_CATALOGOS.GetCatalogoTiposNominaPfl(LORVAVEX.ZALBENO.MOD_GLOBAL.gUSUARIO.Login.Trim, FiltroEmpresa.Trim)
         cmbNomina.DataSource = dtTIPOSNOMINA
         cmbNomina.DisplayMember = "descripcion"
         cmbNomina.ValueMember = "CLAVE_NOMINA"
@@ -600,7 +600,7 @@ Public Class frmPrincipal11
     Private Sub FiltraPeriodo2()
 
         _tiponomina = cmbNomina.SelectedValue
-        mPERIODO = LORVAVEX.ZALBENO.CLS_PERIODO.GetPeriodoActualEmpresaByEspecial(_tiponomina.Trim, FiltroEmpresa.Trim)
+        mPERIODO = LORVAVEX.ESPIRIT.CLS_PERIODO.GetPeriodoActualEmpresaByEspecial(_tiponomina.Trim, FiltroEmpresa.Trim)
         lblperiodo.Text = mPERIODO.Clave.Trim
         lblfechaini.Text = mPERIODO.FechaInicial.ToShortDateString
         lblfechafin.Text = mPERIODO.FechaFinal.ToShortDateString
@@ -650,7 +650,7 @@ Public Class frmPrincipal11
 
         ' The lock is looked up per company for the "FORM1" screen key. cmbEmpresa is not
         ' included, so another company can still be chosen while locked.
-        Dim isBlock As Boolean = LORVAVEX.ZALBENO.CLS_CATALOGOS.GetBloqueoByPantalla(FiltroEmpresa.Trim, "FORM1")
+        Dim isBlock As Boolean = LORVAVEX.ESPIRIT.CLS_CATALOGOS.GetBloqueoByPantalla(FiltroEmpresa.Trim, "FORM1")
 
         Me.cmbNomina.Enabled = Not isBlock
         Me.cmbCargar.Enabled = Not isBlock

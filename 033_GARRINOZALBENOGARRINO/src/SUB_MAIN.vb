@@ -29,16 +29,16 @@ Module SUB_MAIN
                 Case "35" 'reporte de ingresos
                     MdiForm = New RC350010
                 Case "7B" 'Reporte de Versiones Publicas
-                    MdiForm = New NR7B0010
+                    ' NR7B0010 no está en ninguna parte: la clave no abre nada.
                 Case "9K" 'Reporte de Turnos
                     MdiForm = New NR9K0011
                 Case "85" 'Reporte de Agenda (Resumen de Agenda)
-                    MdiForm = New NR850010
+                    ' NR850010 no está en ninguna parte: la clave no abre nada.
                 Case "8D" 'Rponte de Turnero REQU01REPORTESTEXITOTURNERO
                     MdiForm = New NR8D0011
                 Case "98" 'Rponte de Turnero REQU01REPORTESTEXITOTURNERO por zona
                 Case "9P" 'Reporte de tiempo de atencion en UGC
-                    MdiForm = New NR9P0010
+                    ' NR9P0010 no está en ninguna parte: la clave no abre nada.
                 Case "9N" 'Reporte de Turnos
                     MdiForm = New NR9N0010
                 Case "9T" 'Reporte de Turnos

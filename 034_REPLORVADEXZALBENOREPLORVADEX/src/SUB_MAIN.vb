@@ -37,15 +37,15 @@ Module SUB_MAIN
                 Case "8D1"
                     fPrincipal = New NR8D0011
                 Case "8D2"
-                    fPrincipal = New NR8D0012
+                    ' NR8D0012 no está en ninguna parte: la clave no abre nada.
                 Case "8M"
                     fPrincipal = New NR8M0010
                 Case "9K"
                     fPrincipal = New NR9K0011
                 Case "15"
-                    fPrincipal = New NR850010
+                    ' NR850010 no está en ninguna parte: la clave no abre nada.
                 Case "16"
-                    fPrincipal = New NR860010
+                    ' NR860010 no está en ninguna parte: la clave no abre nada.
                 Case "NR15"
                     fPrincipal = New NR150010
             End Select

@@ -4,7 +4,7 @@ Imports System.Data.SqlClient
 Imports CrystalDecisions.CrystalReports.Engine
 Imports LORVAVEX.PROCNASA.DataAccess
 Imports LORVAVEX.ESPIRIT.MOD_GLOBAL
-Imports LORVAVEX.PROCNASA.frmAyudaF4x_
+' Imports LORVAVEX.PROCNASA.frmAyudaF4x_ : forma interna (Friend) de PROCNASA, que se llama por Funciones.ayudaF4x_.
 
 Public Class NR9K0011
     Inherits System.Windows.Forms.Form

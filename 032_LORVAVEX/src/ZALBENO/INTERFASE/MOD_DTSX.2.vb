@@ -12,7 +12,7 @@ Partial Module MOD_DTSX
     ''' name, and usuario becomes part of CreatorName. They must be set before CentroCostosDTSX is
     ''' called. Each is written into the XML as it stands, with no escaping.
     ''' </summary>
-    Dim servidor, base, usuario As String
+    Friend servidor, base, usuario As String
 #End Region
     ''' <summary>
     ''' Writes an SSIS package to C:\&lt;tabla&gt;.dtsx, opens it through the shell, waits until the

@@ -122,7 +122,7 @@ Module SUB_MAIN
                     ' LRF = New NR810010
 
                 Case "12"
-                    ' LRF = New NR820010
+                    LRF = New NR820010
 
                 Case "13"
                     ' LRF = New NR830010
@@ -229,7 +229,7 @@ Module SUB_MAIN
                     ' LRF = New NR8E0010
 
                 Case "8F"
-                    ' LRF = New NR8F0011
+                    LRF = New NR8F0011
 
                 Case "8G"
                     LRF = New NR8G0010
@@ -250,7 +250,7 @@ Module SUB_MAIN
                     ' LRF = New NR8L0010
 
                 Case "8M"
-                    ' LRF = New NR8M0010
+                    LRF = New NR8M0010
                 Case "8N"
                     ' LRF = New NR8N0010
                 Case "8N1"
@@ -364,7 +364,7 @@ Module SUB_MAIN
                     ' LRF = New NR9L0010
 
                 Case "9N"
-                    ' LRF = New NR9N0010
+                    LRF = New NR9N0010
 
                 Case "9O"
                     LRF = New NR9O0011
@@ -382,7 +382,7 @@ Module SUB_MAIN
                     ' LRF = New NR9S0010
 
                 Case "9T"
-                    ' LRF = New NR9T0010
+                    LRF = New NR9T0010
 
                 Case "9U"
                     ' LRF = New NR9U0010

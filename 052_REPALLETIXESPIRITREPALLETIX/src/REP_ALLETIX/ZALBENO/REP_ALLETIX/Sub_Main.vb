@@ -3,7 +3,7 @@ Imports System.Globalization
 Imports System.Threading
 Imports LORVAVEX.ZALBENO
 Imports LORVAVEX.ZALBENO.MOD_GLOBAL
-Namespace Global.REP_ALLETIX.ZALBENO.REP_ALLETIX
+Namespace Global.REP_ALLETIX.ESPIRIT.REP_ALLETIX
 Module SUB_MAIN
     Public Sub Main(ByVal aArrgs() As String)
         Dim lAppCurrent As Windows.Forms.Form
@@ -33,7 +33,7 @@ Module SUB_MAIN
 
                 Case "9A"
 
-                    lAppCurrent = New REP_ALLETIX.NR9A0010
+                    ' NR9A0010 no está en ninguna parte: la clave no abre nada.
 
                 Case "9K"
 
@@ -41,7 +41,7 @@ Module SUB_MAIN
 
                 Case "8D"
 
-                    lAppCurrent = New REP_ALLETIX.NR8D0011
+                    lAppCurrent = New REP_BRISAVAN.ZALBENO.REP_BRISAVAN.NR8D0011
 
                 Case "98"
 
@@ -49,7 +49,7 @@ Module SUB_MAIN
 
                 Case "9X"
 
-                    lAppCurrent = New REP_ALLETIX.NR9X0010
+                    lAppCurrent = New REP_BRISAVAN.ZALBENO.REP_BRISAVAN.NR9X0010
 
                 Case "9A11"
 

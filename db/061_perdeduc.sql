@@ -1,0 +1,53 @@
+-- Lo que lee de la base del sistema (esquema espirit) la carga de percepciones/deducciones MigracionPerDeduc (017,
+-- clave 01, frmPrincipal.btnAceptar) al validar la hoja [Hoja1$] con su SQL en línea:
+--   dbENC49  conceptos vigentes (cve95 = 'V'), con la clave de referencia cruzada y los topes de Cap1..Cap3
+--   dbENC77 t JOIN dbENC78 e ON t.num77 = e.NUM_DOC JOIN dbENC73 n ON t.num75 = n.NUM_DOC
+--            trabajadores de la empresa (t.cve340), activos (t.cve343 / e.cve121 = 'SI', e.omite_calculo = 0)
+--            y del tipo de nómina (n.cve116)
+-- dbENC49 es de db/031_capturas.sql, dbENC77 de db/030_espirit.sql y dbENC73 / dbENC77.num75 de db/060_reloj.sql:
+-- aquí sólo se agregan las columnas que faltan y dbENC78. Se numera 061 para cargarse después de esos archivos.
+-- Procedimientos de 014 que la pantalla llama al abrir y al cambiar de empresa:
+--   sp_GRL_GetClavePerfilUsuario_(@USUARIO) -> CLAVE_PERFIL  (CLS_PARAMETROS.GetClavePerfilUsuario; sin perfiles en la
+--       base no regresa renglón y el código toma "000": se revisan los topes de dbENC49)
+--   sp_GetBloqueoByPantalla_(@CVE_EMP, @CVE_PAN) -> BLOQUEO  (CLS_CATALOGOS.GetBloqueoByPantalla; sin renglón la
+--       pantalla no está bloqueada)
+-- Datos iniciales: los conceptos sembrados quedan vigentes, sin referencia cruzada ni tope (0 = sin tope); cada
+-- trabajador sembrado tiene su registro de nómina dbENC78 (activo si el trabajador lo está) y la nómina 1.
+SET search_path = espirit, compat, public;
+
+ALTER TABLE dbENC49 ADD COLUMN IF NOT EXISTS cve95 citext NULL;
+ALTER TABLE dbENC49 ADD COLUMN IF NOT EXISTS ref_cruzada citext NULL;
+ALTER TABLE dbENC49 ADD COLUMN IF NOT EXISTS TopeCap1 float NULL;
+ALTER TABLE dbENC49 ADD COLUMN IF NOT EXISTS TopeCap2 float NULL;
+ALTER TABLE dbENC49 ADD COLUMN IF NOT EXISTS TopeCap3 float NULL;
+
+ALTER TABLE dbENC77 ADD COLUMN IF NOT EXISTS num77 int NULL;
+
+CREATE TABLE IF NOT EXISTS dbENC78 (
+    NUM_DOC        int NOT NULL PRIMARY KEY,
+    cve121         citext NULL,
+    omite_calculo  int NOT NULL DEFAULT 0
+);
+
+UPDATE dbENC49 SET cve95 = 'V', TopeCap1 = 0, TopeCap2 = 0, TopeCap3 = 0 WHERE cve95 IS NULL;
+
+INSERT INTO dbENC78 (NUM_DOC, cve121, omite_calculo)
+SELECT t.NUM_DOC, t.cve343, 0 FROM dbENC77 t
+WHERE t.NUM_DOC IS NOT NULL AND NOT EXISTS (SELECT 1 FROM dbENC78 e WHERE e.NUM_DOC = t.NUM_DOC);
+UPDATE dbENC77 SET num77 = NUM_DOC WHERE num77 IS NULL;
+
+INSERT INTO dbENC73 (NUM_DOC, cve116)
+SELECT 1, '1' WHERE NOT EXISTS (SELECT 1 FROM dbENC73 WHERE NUM_DOC = 1);
+UPDATE dbENC77 SET num75 = 1 WHERE num75 IS NULL;
+
+CREATE OR REPLACE FUNCTION sp_GRL_GetClavePerfilUsuario_(usuario citext)
+RETURNS TABLE (clave_perfil citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT NULL::citext WHERE false
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_GetBloqueoByPantalla_(cve_emp citext, cve_pan citext)
+RETURNS TABLE (bloqueo citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT NULL::citext WHERE false
+$f$;
