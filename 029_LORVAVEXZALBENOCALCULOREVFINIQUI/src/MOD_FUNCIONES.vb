@@ -1,6 +1,6 @@
 Imports LORVAVEX.PROCNASA.DataAccess
 
-Module MOD_FUNCIONES
+Public Module MOD_FUNCIONES
 
     ''' <summary>
     ''' Returns the current folio of block IdBloque. After showing an error it returns Nothing

@@ -79,11 +79,11 @@ Module SUB_MAIN
     ''' </summary>
     Private Function GetConfiguracionGeneral() As Boolean
         Try
-            gCONFIG = New BusinessLayer.CLS_Config99("Lorvavex")
+            gCONFIG = New PROCNASA.BusinessLayer.CLS_Config99("Lorvavex")
             gCONFIG.Read()
 
             If gCONFIG.Server = String.Empty Then
-                gCONFIG = New BusinessLayer.CLS_Config99("Zalbeno")
+                gCONFIG = New PROCNASA.BusinessLayer.CLS_Config99("Zalbeno")
                 gCONFIG.Read()
             End If
 

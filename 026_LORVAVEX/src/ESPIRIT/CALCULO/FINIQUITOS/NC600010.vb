@@ -90,7 +90,7 @@ Namespace ESPIRIT.CALCULO.FINIQUITOS
     'Validar que el tipo de finiquito no este en uso...
     Query = "select clave_finiquito from dbFINIQUITOS where (clave_finiquito = @clave)"
 
-    cnnFiniquitos = New SqlClient.SqlConnection(MOD_GLOBAL.gCONFIG.CONN_STRING_SIST)
+    cnnFiniquitos = New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
     cnnFiniquitos.Open()
     cmdFiniquitos = New SqlClient.SqlCommand()
     cmdFiniquitos.Connection = cnnFiniquitos
@@ -118,7 +118,7 @@ Namespace ESPIRIT.CALCULO.FINIQUITOS
 
      Query = "delete from dbENC199 where (cve331 = @clave)"
 
-     cnnFiniquitos = New SqlClient.SqlConnection(MOD_GLOBAL.gCONFIG.CONN_STRING_SIST)
+     cnnFiniquitos = New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
      cnnFiniquitos.Open()
      cmdFiniquitos = New SqlClient.SqlCommand()
      cmdFiniquitos.Connection = cnnFiniquitos

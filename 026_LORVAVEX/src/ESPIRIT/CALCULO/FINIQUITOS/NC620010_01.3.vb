@@ -16,10 +16,10 @@ Namespace ESPIRIT.CALCULO.FINIQUITOS
 Partial Public Class NC620010_01
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents lblNombreDepto, lblNombrePuesto As System.Windows.Forms.Label
-    Friend WithEvents txtClaveTrabajador, txtClaveFiniquito As System.Windows.Forms.TextBox
-    Friend WithEvents lblSueldoDiario, lblPercepcion, lblRFC, lblISPT, lblClaveDepto, lblClavePuesto, lblNombreTrabajador As System.Windows.Forms.Label
-    Friend WithEvents lblDias, lblMeses, lblAnios As System.Windows.Forms.Label
+    Friend WithEvents lblNombreDepto As System.Windows.Forms.Label
+    Friend WithEvents txtClaveTrabajador As System.Windows.Forms.TextBox
+    Friend WithEvents lblSueldoDiario As System.Windows.Forms.Label
+    Friend WithEvents lblDias As System.Windows.Forms.Label
 
     Private Sub LoadTrabajador(ByVal ClaveTrabajador As String)
 

@@ -136,7 +136,7 @@ Partial Public Class NC620010_01
         Dim dataAdapter As SqlDataAdapter
         Dim dataTable As New DataTable
         Try
-            connection = New SqlConnection(CONN_STRING_BOOK)
+            connection = New SqlConnection(gCONFIG.CONN_STRING_BOOK)
             connection.Open()
             sqlCommand = New SqlCommand
             sqlCommand.Connection = connection

@@ -108,7 +108,7 @@ Partial Public Class NC620010_01
     Friend WithEvents txtCheque As System.Windows.Forms.TextBox
     Friend WithEvents dtpFiniquito As System.Windows.Forms.DateTimePicker
     Friend WithEvents lblPercepcion As System.Windows.Forms.Label
-    Private WithEvents usrAFILIATORIOS As LORVAVEX.ESPIRIT.CALCULO.FINIQUITOS.CTRL_AFILIATORIOS
+    Private WithEvents usrAFILIATORIOS As CTRL_AFILIATORIOS
     Private WithEvents usrAUSENTISMOS As LORVAVEX.ESPIRIT.CALCULO.FINIQUITOS.CTRL_AUSENTISMOS
     Friend WithEvents Button1 As System.Windows.Forms.Button
     Friend WithEvents Label36 As System.Windows.Forms.Label
