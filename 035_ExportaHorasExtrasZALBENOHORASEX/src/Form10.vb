@@ -125,7 +125,7 @@ Public Class Form10
 
 
         'LLENA COMBO COMPAÑIAS ----------------------------------------------------------->
-        dtCOMPANIAS = LORVAVEX.ZALBENO.CLS_CATALOGOS.GetCatalogoCompaniasPfl(LORVAVEX.ZALBENO.MOD_GLOBAL.gUSUARIO.Login.Trim)
+        dtCOMPANIAS = LORVAVEX.ESPIRIT.CLS_CATALOGOS.GetCatalogoCompaniasPfl(LORVAVEX.ZALBENO.MOD_GLOBAL.gUSUARIO.Login.Trim)
 
         ' With no companies for this user the controls stay disabled and lcontinua stays False, so
         ' FiltroEmpresa is never set.

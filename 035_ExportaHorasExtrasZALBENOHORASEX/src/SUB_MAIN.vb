@@ -50,7 +50,7 @@ Module SUB_MAIN
             ' opens Form1.
             Select Case mmClaveProceso.ToUpper.Trim
                 Case "01" : mmForm = New Form11
-                Case "02" : mmForm = New Form4
+                Case "02" ' Form4 no está en ninguna parte y no se sabe qué hace: la clave no abre nada.
                 Case "06" : mmForm = New Form6
                 Case "08" : mmForm = New Form12
                 Case Else : mmForm = New Form1

@@ -23,7 +23,7 @@ Module SUB_MAIN
             ' code leaves frmMenu as Nothing, and the program exits without showing a form.
             Select Case strNivelReporte.ToUpper().Trim()
                 Case "15"
-                    frmMenu = New NR850010()
+                    ' NR850010 no está en ninguna parte: la clave no abre nada.
                 Case "8B"
                     frmMenu = New NR8B0010()
                 Case "A1"

@@ -71,7 +71,8 @@ Public Class NC590011
         Dim contador As Integer
         Dim oDset As DataSet
         Dim myData As OleDb.OleDbDataAdapter
-        Dim CTASQLServer As New LORVAVEX.CLS_CapaDeDatos(Application.StartupPath & "\Config.xml")
+        ' CTASQLServer no se usa; CLS_CapaDeDatos (057) no es de este programa.
+        'Dim CTASQLServer As New LORVAVEX.CLS_CapaDeDatos(Application.StartupPath & "\Config.xml")
 
         TableStyle1.MappingName = dt.TableName
         TableStyle1.AlternatingBackColor = Color.GhostWhite

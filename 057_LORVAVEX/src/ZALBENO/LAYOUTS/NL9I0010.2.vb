@@ -8,7 +8,7 @@ Imports DevExpress.XtraGrid.Views.BandedGrid
 
 Imports LORVAVEX.ZALBENO.LAYOUTS.MOD_GLOBAL
 
-Namespace ZALBENO.LAYOUTS
+Namespace ESPIRIT.LAYOUTS
 Partial Public Class NL9I0010
     Inherits System.Windows.Forms.Form
 

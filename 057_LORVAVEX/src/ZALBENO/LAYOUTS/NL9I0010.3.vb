@@ -4,7 +4,7 @@ Imports System.Data.SqlClient
 Imports System.Runtime.InteropServices
 
 
-Namespace ZALBENO.LAYOUTS
+Namespace ESPIRIT.LAYOUTS
 Partial Public Class NL9I0010
     Inherits System.Windows.Forms.Form
 

@@ -38,7 +38,7 @@ Module SUB_MAIN
             ' NR8A10010.
             Select Case psServerName.ToUpper.Trim
                 Case "15"
-                    frm = New NR850010()
+                    ' NR850010 no está en ninguna parte: la clave no abre nada.
                 Case "85"
                     frm = New NR850015()
                 Case "87"
@@ -46,19 +46,19 @@ Module SUB_MAIN
                 Case "8D"
                     frm = New NR8D0011()
                 Case "8A1" 'reporte 887
-                    frm = New NR8A10010()
+                    ' NR8A10010 no está en ninguna parte: la clave no abre nada.
                 Case "8F"
                     frm = New NR8F0011()
                 Case "8M" 'reporte 933
                     frm = New NR8M0010()
                 Case "9A" 'reporte 969
-                    frm = New NR9A0010()
+                    ' NR9A0010 no está en ninguna parte: la clave no abre nada.
                 Case "9K"
                     frm = New NR9K0011()
                 Case "9P"
                     frm = New NR9P0011()
                 Case "9P2"
-                    frm = New NR9P0012()
+                    ' NR9P0012 no está en ninguna parte: la clave no abre nada.
                 Case "MP" 'reporte 824
                     frm = New NRMP0010()
                 Case "NR13"

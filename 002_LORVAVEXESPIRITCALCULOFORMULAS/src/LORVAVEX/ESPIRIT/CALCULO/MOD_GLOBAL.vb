@@ -3,7 +3,8 @@ Imports System.Windows.Forms
 
 Namespace Global.LORVAVEX.ESPIRIT.CALCULO
 Public Module MOD_GLOBAL
-    Public g_PERIODO_ACTUAL As String
+    ' g_PERIODO_ACTUAL: una sola variable, la de 014 (LORVAVEX.ESPIRIT.MOD_CALCULO_CONCEPTOS), que leen los conceptos.
+    'Public g_PERIODO_ACTUAL As String
     Public Sub SetVariablesDeEntorno(Periodo As CLS_PERIODO)
         Try
 

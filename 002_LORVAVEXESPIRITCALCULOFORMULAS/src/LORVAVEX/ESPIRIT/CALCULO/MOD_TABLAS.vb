@@ -60,9 +60,11 @@ Module MOD_TABLAS
     ''' SetSALARIOsMINIMOSBYCLASE (general and individual runs). The last call wins.
     ''' </summary>
     Public dbMINIMOS As DataTable
-    Public gdtPERcDEDUC As DataTable
+    ' gdtPERcDEDUC: una sola variable, la de 014 (LORVAVEX.ESPIRIT.MOD_CALCULO_CONCEPTOS), que leen los conceptos.
+    'Public gdtPERcDEDUC As DataTable
     Public gdtTIEMPoEXTRA As DataTable
-    Public gdtACUMULADOS As DataTable
+    ' gdtACUMULADOS: una sola variable, la de 014 (LORVAVEX.ESPIRIT.MOD_CALCULO_CONCEPTOS), que leen los conceptos.
+    'Public gdtACUMULADOS As DataTable
     Public gdtSALDOS As DataTable
     Public gdtPERcNOMINaANTERIOR As DataTable
     Public gdtFALTAsREINGRESO As DataTable
