@@ -5,6 +5,7 @@ Namespace Global.LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBook
     ''' <summary>Datos de la compañía emisora de los comprobantes.</summary>
     Public Class CLS_CompaniaInfo
         Public Property Rfc As String
+        Public Property RazonSocial As String
     End Class
 End Namespace
 
