@@ -15,47 +15,9 @@ Public Class CALCULO_Cliente_Tests
 
     Private Const PERIODO As String = "202684"
 
-    Private Shared ReadOnly Property Conexion As String
-        Get
-            Dim env As String = Environment.GetEnvironmentVariable("LORVAVEX_SQL")
-            If Not String.IsNullOrEmpty(env) Then Return env
-            Return "Data Source=127.0.0.1,1433;Initial Catalog=ESPIRIT;User ID=sa;Password=lorvavex;"
-        End Get
-    End Property
-
     Public Sub New()
-        gCONFIG.CONN_STRING_SIST = Conexion
-        gCONFIG.CONN_STRING_BOOK = Conexion
-        ' Las tablas de ISR (GarreVel CLS_TABLAS_IMPUESTOS) van por la configuración de PROCNASA, como en CALCULO.exe.
-        Dim cadena As New SqlConnectionStringBuilder(Conexion)
-        With LORVAVEX.PROCNASA.[GLOBAL].CONFIG
-            .Server = cadena.DataSource
-            .DbSystem = cadena.InitialCatalog
-            .Username = cadena.UserID
-            .Password = cadena.Password
-        End With
+        ConectaSistema()
     End Sub
-
-    ''' <summary>Corre la acción y regresa el texto de los MessageBox que mostró (cerrándolos).</summary>
-    Private Shared Function Avisos(ByVal accion As Action) As List(Of String)
-        Dim textos As New List(Of String)
-        Using reloj As New System.Windows.Forms.Timer With {.Interval = 100}
-            AddHandler reloj.Tick,
-                Sub()
-                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                        If f.Modal Then
-                            Dim campo As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
-                            textos.Add(If(campo IsNot Nothing, CStr(campo.GetValue(f)), f.Text))
-                            f.Close()
-                        End If
-                    Next
-                End Sub
-            reloj.Start()
-            accion()
-            reloj.Stop()
-        End Using
-        Return textos
-    End Function
 
     ''' <summary>Importe calculado de un concepto de un trabajador de la 003 en el periodo 202684 (dbTRABNOMI_ACT).</summary>
     Private Shared Function Importe(ByVal trabajador As String, ByVal concepto As String) As Double

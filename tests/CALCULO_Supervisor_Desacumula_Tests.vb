@@ -14,39 +14,9 @@ Imports LORVAVEX.ZALBENO.MOD_GLOBAL
 ''' </summary>
 Public Class CALCULO_Supervisor_Desacumula_Tests
 
-    Private Shared ReadOnly Property Conexion As String
-        Get
-            Dim env As String = Environment.GetEnvironmentVariable("LORVAVEX_SQL")
-            If Not String.IsNullOrEmpty(env) Then Return env
-            Return "Data Source=127.0.0.1,1433;Initial Catalog=ESPIRIT;User ID=sa;Password=lorvavex;"
-        End Get
-    End Property
-
     Public Sub New()
-        gCONFIG.CONN_STRING_SIST = Conexion
-        gCONFIG.CONN_STRING_BOOK = Conexion
+        ConectaSistema()
     End Sub
-
-    ''' <summary>Corre la acción y regresa el texto de los MessageBox que mostró (cerrándolos).</summary>
-    Private Shared Function Avisos(ByVal accion As Action) As List(Of String)
-        Dim textos As New List(Of String)
-        Using reloj As New System.Windows.Forms.Timer With {.Interval = 100}
-            AddHandler reloj.Tick,
-                Sub()
-                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                        If f.Modal Then
-                            Dim campo As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
-                            textos.Add(If(campo IsNot Nothing, CStr(campo.GetValue(f)), f.Text))
-                            f.Close()
-                        End If
-                    Next
-                End Sub
-            reloj.Start()
-            accion()
-            reloj.Stop()
-        End Using
-        Return textos
-    End Function
 
     Private Shared Function Ejecuta(ByVal sql As String, ParamArray valores() As Object) As Object
         Using cn As New SqlConnection(Conexion), cmd As New SqlCommand(sql, cn)

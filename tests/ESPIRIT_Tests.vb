@@ -11,41 +11,9 @@ Imports LORVAVEX.ESPIRIT
 ''' </summary>
 Public Class ESPIRIT_Tests
 
-    ''' <summary>Cadena a la base del sistema por el stand-in (LORVAVEX_SQL la reemplaza).</summary>
-    Private Shared ReadOnly Property Conexion As String
-        Get
-            Dim env As String = Environment.GetEnvironmentVariable("LORVAVEX_SQL")
-            If Not String.IsNullOrEmpty(env) Then Return env
-            Return "Data Source=127.0.0.1,1433;Initial Catalog=ESPIRIT;User ID=sa;Password=lorvavex;"
-        End Get
-    End Property
-
     Public Sub New()
-        Global.LORVAVEX.ZALBENO.MOD_GLOBAL.gCONFIG.CONN_STRING_SIST = Conexion
-        Global.LORVAVEX.ZALBENO.MOD_GLOBAL.gCONFIG.CONN_STRING_BOOK = Conexion
+        ConectaSistema()
     End Sub
-
-    ''' <summary>Corre la acción y regresa el texto de los MessageBox que mostró (cerrándolos).</summary>
-    Private Shared Function Avisos(ByVal accion As Action) As List(Of String)
-        Dim textos As New List(Of String)
-        Using reloj As New System.Windows.Forms.Timer With {.Interval = 100}
-            AddHandler reloj.Tick,
-                Sub()
-                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                        If f.Modal Then
-                            ' El MessageBox de Mono guarda su texto en msgbox_text.
-                            Dim campo As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
-                            textos.Add(If(campo IsNot Nothing, CStr(campo.GetValue(f)), f.Text))
-                            f.Close()
-                        End If
-                    Next
-                End Sub
-            reloj.Start()
-            accion()
-            reloj.Stop()
-        End Using
-        Return textos
-    End Function
 
     <Fact>
     Public Sub Periodo_ActualDeLaEmpresa_EsElPeriodoAbierto()

@@ -12,15 +12,6 @@ Public Class MINETRA_Tests
 
     Private Const BookName As String = "Pruebas MINETRA"
 
-    ''' <summary>Cadena a la base del sistema por el stand-in (LORVAVEX_SQL la reemplaza).</summary>
-    Private Shared ReadOnly Property Conexion As String
-        Get
-            Dim env As String = Environment.GetEnvironmentVariable("LORVAVEX_SQL")
-            If Not String.IsNullOrEmpty(env) Then Return env
-            Return "Data Source=127.0.0.1,1433;Initial Catalog=espirit;User ID=sa;Password=lorvavex;"
-        End Get
-    End Property
-
     ''' <summary>Un módulo de prueba que declara un book con encabezado y detalle.</summary>
     Private Class CLS_ModuloPrueba
         Inherits CLS_AssemblyStructure
