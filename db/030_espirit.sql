@@ -255,10 +255,10 @@ CREATE TYPE sp_CLS_PERIODO_GetPeriodoActualEmpresaByEspeciales_t AS (
                periodosbimestre int, incluye_bajas citext, tabla_ispt citext, mes_acumulacion citext,
                periodo_especial1 citext, periodo_especial2 citext, tipo_periodo citext);
 
-CREATE OR REPLACE FUNCTION sp_CLS_PERIODO_GetPeriodoActualEmpresa_(clave_nomina citext, cveempresa citext)
-RETURNS SETOF sp_CLS_PERIODO_GetPeriodoActualEmpresa_t
-LANGUAGE sql STABLE AS $f$
-    SELECT d.cve64, e.cve63, d.fha64, d.fha65, d.fha538, d.fha539, d.num48::int,
+-- Cada periodo de nómina (dbDET46) con su tipo de nómina (dbENC46) y sus parámetros (dbENC45), en la forma que
+-- leen los procedimientos de CLS_PERIODO; enc_doc, periodo_actual, clave_empresa y dias_bim sirven para filtrar.
+CREATE OR REPLACE VIEW vw_CLS_PERIODO_ AS
+    SELECT ROW(d.cve64, e.cve63, d.fha64, d.fha65, d.fha538, d.fha539, d.num48::int,
            upper(rtrim(p.cve65)) IN ('SI', 'S'), upper(rtrim(p.cve66)) IN ('SI', 'S'),
            upper(rtrim(p.cve69)) IN ('SI', 'S'), upper(rtrim(p.cve70)) IN ('SI', 'S'),
            upper(rtrim(p.cve67)) IN ('SI', 'S'), upper(rtrim(p.cve68)) IN ('SI', 'S'),
@@ -269,12 +269,19 @@ LANGUAGE sql STABLE AS $f$
              WHERE o.NUM_DOC = d.NUM_DOC
                AND coalesce(o.Ejercicio, extract(year FROM o.fha65)::int) = coalesce(d.Ejercicio, extract(year FROM d.fha65)::int)
                AND (extract(month FROM o.fha65)::int + 1) / 2 = (extract(month FROM d.fha65)::int + 1) / 2),
-           p.Incluye_Bajas, e.tabla_ispt, p.cve73
+           p.Incluye_Bajas, e.tabla_ispt, p.cve73)::sp_CLS_PERIODO_GetPeriodoActualEmpresa_t AS periodo,
+           e.NUM_DOC AS enc_doc, e.txt61 AS periodo_actual, e.clave_empresa, d.Dias_Bim AS dias_bim
       FROM dbENC46 e
-      JOIN dbDET46 d ON d.NUM_DOC = e.NUM_DOC AND d.cve64 = e.txt61
-      LEFT JOIN dbENC45 p ON p.NUM_DOC = d.num49
-     WHERE e.NUM_DOC > 0 AND e.cve63 = $1 AND e.clave_empresa = $2
-     ORDER BY e.NUM_DOC
+      JOIN dbDET46 d ON d.NUM_DOC = e.NUM_DOC
+      LEFT JOIN dbENC45 p ON p.NUM_DOC = d.num49;
+
+CREATE OR REPLACE FUNCTION sp_CLS_PERIODO_GetPeriodoActualEmpresa_(clave_nomina citext, cveempresa citext)
+RETURNS SETOF sp_CLS_PERIODO_GetPeriodoActualEmpresa_t
+LANGUAGE sql STABLE AS $f$
+    SELECT (v.periodo).* FROM vw_CLS_PERIODO_ v
+     WHERE v.enc_doc > 0 AND (v.periodo).clave_nomina = $1 AND v.clave_empresa = $2
+       AND (v.periodo).clave_periodo = v.periodo_actual
+     ORDER BY v.enc_doc
      LIMIT 1
 $f$;
 

@@ -66,23 +66,9 @@ $f$;
 CREATE OR REPLACE FUNCTION sp_CLS_PERIODO_GetPeriodoByClaveEmpresaTN_(tipo_nomina citext, clave_periodo citext, cveempresa citext)
 RETURNS SETOF sp_CLS_PERIODO_GetPeriodoActualEmpresa_t
 LANGUAGE sql STABLE AS $f$
-    SELECT d.cve64, e.cve63, d.fha64, d.fha65, d.fha538, d.fha539, d.num48::int,
-           upper(rtrim(p.cve65)) IN ('SI', 'S'), upper(rtrim(p.cve66)) IN ('SI', 'S'),
-           upper(rtrim(p.cve69)) IN ('SI', 'S'), upper(rtrim(p.cve70)) IN ('SI', 'S'),
-           upper(rtrim(p.cve67)) IN ('SI', 'S'), upper(rtrim(p.cve68)) IN ('SI', 'S'),
-           upper(rtrim(p.cve71)) IN ('SI', 'S'), upper(rtrim(p.cve72)) IN ('SI', 'S'),
-           d.num280::int, d.num281::int, coalesce(d.Ejercicio, extract(year FROM d.fha65)::int), e.CATEGORIA,
-           ((extract(month FROM d.fha65)::int + 1) / 2),
-           (SELECT count(*)::int FROM dbDET46 o
-             WHERE o.NUM_DOC = d.NUM_DOC
-               AND coalesce(o.Ejercicio, extract(year FROM o.fha65)::int) = coalesce(d.Ejercicio, extract(year FROM d.fha65)::int)
-               AND (extract(month FROM o.fha65)::int + 1) / 2 = (extract(month FROM d.fha65)::int + 1) / 2),
-           p.Incluye_Bajas, e.tabla_ispt, p.cve73
-      FROM dbENC46 e
-      JOIN dbDET46 d ON d.NUM_DOC = e.NUM_DOC
-      LEFT JOIN dbENC45 p ON p.NUM_DOC = d.num49
-     WHERE e.NUM_DOC > 0 AND e.cve63 = $1 AND d.cve64 = $2 AND e.clave_empresa = $3
-     ORDER BY e.NUM_DOC
+    SELECT (v.periodo).* FROM vw_CLS_PERIODO_ v
+     WHERE v.enc_doc > 0 AND (v.periodo).clave_nomina = $1 AND (v.periodo).clave_periodo = $2 AND v.clave_empresa = $3
+     ORDER BY v.enc_doc
      LIMIT 1
 $f$;
 

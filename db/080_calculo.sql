@@ -90,31 +90,18 @@ CREATE TYPE sp_CLS_PERIODO_GetPeriodoByClave2ByEspeciales_t AS (
 CREATE OR REPLACE FUNCTION sp_CLS_PERIODO_GetPeriodoByClave2ByEspeciales_(clave_periodo citext, cveempresa citext)
 RETURNS SETOF sp_CLS_PERIODO_GetPeriodoByClave2ByEspeciales_t
 LANGUAGE sql STABLE AS $f$
-    SELECT d.cve64, e.cve63, d.fha64, d.fha65, d.fha538, d.fha539, d.num48::int,
-           upper(rtrim(p.cve65)) IN ('SI', 'S'), upper(rtrim(p.cve66)) IN ('SI', 'S'),
-           upper(rtrim(p.cve69)) IN ('SI', 'S'), upper(rtrim(p.cve70)) IN ('SI', 'S'),
-           upper(rtrim(p.cve67)) IN ('SI', 'S'), upper(rtrim(p.cve68)) IN ('SI', 'S'),
-           upper(rtrim(p.cve71)) IN ('SI', 'S'), upper(rtrim(p.cve72)) IN ('SI', 'S'),
-           d.num280::int, d.num281::int, coalesce(d.Ejercicio, extract(year FROM d.fha65)::int), e.CATEGORIA,
-           ((extract(month FROM d.fha65)::int + 1) / 2),
-           (SELECT count(*)::int FROM dbDET46 o
-             WHERE o.NUM_DOC = d.NUM_DOC
-               AND coalesce(o.Ejercicio, extract(year FROM o.fha65)::int) = coalesce(d.Ejercicio, extract(year FROM d.fha65)::int)
-               AND (extract(month FROM o.fha65)::int + 1) / 2 = (extract(month FROM d.fha65)::int + 1) / 2),
-           p.Incluye_Bajas, e.tabla_ispt, p.cve73,
-           (CASE WHEN upper(rtrim(p.cve71)) IN ('SI', 'S') THEN 'SI' ELSE 'NO' END)::citext,
-           (CASE WHEN upper(rtrim(p.cve72)) IN ('SI', 'S') THEN 'SI' ELSE 'NO' END)::citext,
-           (CASE WHEN upper(rtrim(p.cve71)) IN ('SI', 'S') AND upper(rtrim(p.cve72)) IN ('SI', 'S') THEN 'PTU'
-                 WHEN upper(rtrim(p.cve71)) IN ('SI', 'S') THEN 'AGUINALDO'
-                 WHEN upper(rtrim(p.cve72)) IN ('SI', 'S') THEN 'FONDO DE AHORRO'
+    SELECT (v.periodo).*,
+           (CASE WHEN (v.periodo).especial1 THEN 'SI' ELSE 'NO' END)::citext,
+           (CASE WHEN (v.periodo).especial2 THEN 'SI' ELSE 'NO' END)::citext,
+           (CASE WHEN (v.periodo).especial1 AND (v.periodo).especial2 THEN 'PTU'
+                 WHEN (v.periodo).especial1 THEN 'AGUINALDO'
+                 WHEN (v.periodo).especial2 THEN 'FONDO DE AHORRO'
                  ELSE 'NOMINA' END)::citext,
-           (CASE WHEN extract(year FROM d.fha65)::int % 4 = 0 THEN 'SI' ELSE 'NO' END)::citext,
-           coalesce(d.Dias_Bim, 0), 30, 'NO'::citext, 0, 'SI'::citext
-      FROM dbENC46 e
-      JOIN dbDET46 d ON d.NUM_DOC = e.NUM_DOC
-      LEFT JOIN dbENC45 p ON p.NUM_DOC = d.num49
-     WHERE e.NUM_DOC > 0 AND d.cve64 = $1 AND ($2 IS NULL OR $2 = '' OR e.clave_empresa = $2)
-     ORDER BY e.NUM_DOC
+           (CASE WHEN extract(year FROM (v.periodo).fecha_final)::int % 4 = 0 THEN 'SI' ELSE 'NO' END)::citext,
+           coalesce(v.dias_bim, 0), 30, 'NO'::citext, 0, 'SI'::citext
+      FROM vw_CLS_PERIODO_ v
+     WHERE v.enc_doc > 0 AND (v.periodo).clave_periodo = $1 AND ($2 IS NULL OR $2 = '' OR v.clave_empresa = $2)
+     ORDER BY v.enc_doc
      LIMIT 1
 $f$;
 
