@@ -1,6 +1,4 @@
 Imports System.Data.SqlClient
-Imports System.IO
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports LORVAVEX.ESPIRIT
 Imports LORVAVEX.ZALBENO.MOD_GLOBAL
@@ -10,8 +8,6 @@ Imports LORVAVEX.ZALBENO.MOD_GLOBAL
 ''' hace NC620010: CLS_NETOS.AjusteAnual, CLS_IMPUESTOS.CalculoReglamento141AplicaCRED (tabla anual '177'),
 ''' CLS_NETOS.UpdateTrabajadorAjuste, UpdateTrabajadorAjusteEstatus_ y AfectaAjusteAnualEnNomina, contra db/
 ''' (082_ajusteanual.sql: acumulados 2026 del trabajador 0002 de la empresa 001, tarifa anual 2024 del art. 152 LISR).
-''' CLS_NETOS está en CALCULO.exe, que el proyecto de pruebas no referencia: se carga de bin/ y se llama en tiempo de
-''' ejecución.
 ''' </summary>
 Public Class CALCULO_AjusteAnual_Tests
 
@@ -20,9 +16,8 @@ Public Class CALCULO_AjusteAnual_Tests
     End Sub
 
     ''' <summary>Un CLS_NETOS de CALCULO.exe con los criterios que NC610010 pasa a NC620010 (empresa 001, nómina 1, 2026).</summary>
-    Private Shared Function NuevoAjuste() As Object
-        Dim exe As Assembly = Assembly.LoadFrom(Path.Combine(Path.GetDirectoryName(GetType(CALCULO_AjusteAnual_Tests).Assembly.Location), "CALCULO.exe"))
-        Dim netos As Object = Activator.CreateInstance(exe.GetType("LORVAVEX.ESPIRIT.CALCULO.CLS_NETOS", True))
+    Private Shared Function NuevoAjuste() As CALCULO.CLS_NETOS
+        Dim netos As New CALCULO.CLS_NETOS
         netos.Anio = 2026
         netos.DiasMayor = 360
         netos.IngresoMayor = 400000.0
@@ -70,7 +65,7 @@ Public Class CALCULO_AjusteAnual_Tests
     ''' </summary>
     <Fact>
     Public Sub AjusteAnual_DiferenciaEsTarifaAnualMenosRetenido_YSeAplicaALaNomina()
-        Dim netos As Object = NuevoAjuste()
+        Dim netos As CALCULO.CLS_NETOS = NuevoAjuste()
         Dim dt As DataTable = Nothing
         Dim isr As Double, diferencia As Double
         Try
@@ -100,7 +95,7 @@ Public Class CALCULO_AjusteAnual_Tests
     ''' <summary>Un renglón que el usuario pasa a ajuste NO (NC620010 Editar / Actualizar) no entra a la nómina.</summary>
     <Fact>
     Public Sub AjusteAnual_RenglonConAjusteNO_NoSeAplica()
-        Dim netos As Object = NuevoAjuste()
+        Dim netos As CALCULO.CLS_NETOS = NuevoAjuste()
         Try
             Dim mensajes As List(Of String) = Avisos(
                 Sub()

@@ -9,18 +9,8 @@ Imports LORVAVEX.ZALBENO.MOD_GLOBAL
 ''' través del stand-in de SQL Server: el concepto 50 que calcula NC600010 para llegar al neto capturado con
 ''' CLS_NETOS, y la carga masiva de NC590011 desde una hoja que escribe la prueba (leída por el stand-in de OleDb).
 ''' Empresa 001, nómina 1, periodo actual 202624 (segunda quincena, 16 días, tabla de ISR 55).
-''' Las formas y CLS_NETOS son de CALCULO.exe y la hoja se escribe con ClosedXML: los dos se cargan de bin/ (junto a
-''' esta prueba) y se llaman en tiempo de ejecución, sin referencias nuevas en el proyecto de pruebas.
 ''' </summary>
 Public Class CALCULO_Netos_Tests
-
-    Private Shared Function Tipo(ByVal ensamblado As String, ByVal nombre As String) As Type
-        Return Assembly.LoadFrom(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ensamblado)).GetType(nombre, True)
-    End Function
-
-    Private Shared Function Nuevo(ByVal nombre As String) As Object
-        Return Activator.CreateInstance(Tipo("CALCULO.exe", "LORVAVEX.ESPIRIT.CALCULO." & nombre))
-    End Function
 
     Public Sub New()
         ConectaSistema()
@@ -61,7 +51,7 @@ Public Class CALCULO_Netos_Tests
             Dim avisosCalculo As List(Of String) = Avisos(
                 Sub()
                     ' Captura (NC590010.btnGuardar) y catálogo que NC590010 pasa a NC600010.
-                    Dim netos As Object = Nuevo("CLS_NETOS")
+                    Dim netos As New CALCULO.CLS_NETOS
                     With netos
                         .ClaveTrabajador = "0001"
                         .SueldoMensualUSD = 15000
@@ -73,10 +63,10 @@ Public Class CALCULO_Netos_Tests
                     End With
                     Dim dt As DataTable = netos.GetCatalogoSueldosNetos("001", "1")
                     ' NC590010.btnCalcular: NC600010 calcula al cargarse y afecta la nómina con btnAfectar.
-                    Using frm As Form = Nuevo("NC600010")
-                        CObj(frm).DTSueldosNetos = dt
-                        CObj(frm).ClaveEmpresa = "001"
-                        CObj(frm).ClaveNomina = "1"
+                    Using frm As New CALCULO.NC600010
+                        frm.DTSueldosNetos = dt
+                        frm.ClaveEmpresa = "001"
+                        frm.ClaveNomina = "1"
                         frm.Show()
                         renglon = dt.Select("CLAVE_TRABAJADOR = '0001'")(0)
                         frm.GetType().GetMethod("SetConcepto50ToNomina", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(frm, Nothing)
@@ -121,21 +111,18 @@ Public Class CALCULO_Netos_Tests
                 renglones.Rows.Add("001", "0001", 9500, 250, 100)
                 renglones.Rows.Add("001", "0002", 12000, 0, 0)
                 renglones.Rows.Add(DBNull.Value, "0003", 7000, 0, 0)
-                Dim libro As Object = Activator.CreateInstance(Tipo("ClosedXML.dll", "ClosedXML.Excel.XLWorkbook"))
-                Try
+                Using libro As New ClosedXML.Excel.XLWorkbook
                     libro.AddWorksheet("Hoja1").Cell(1, 1).InsertData(renglones.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName).ToArray(), True)
                     libro.Worksheet("Hoja1").Cell(2, 1).InsertData(renglones)
                     libro.SaveAs(archivo)
-                Finally
-                    libro.Dispose()
-                End Try
+                End Using
             End Using
 
             Dim dt As DataTable = Nothing
             Dim avisosCarga As List(Of String) = Avisos(
                 Sub()
-                    Using frm As Form = Nuevo("NC590011")
-                        CObj(frm).CveEmpresa = "001"
+                    Using frm As New CALCULO.NC590011
+                        frm.CveEmpresa = "001"
                         frm.Show()
                         Dim miembro As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic
                         CType(frm.GetType().GetProperty("txtRutaArchivo", miembro).GetValue(frm), TextBox).Text = archivo
@@ -143,7 +130,7 @@ Public Class CALCULO_Netos_Tests
                         frm.GetType().GetMethod("BtnAfectar_Click", miembro).Invoke(frm, New Object() {Nothing, EventArgs.Empty})
                         frm.Close()
                     End Using
-                    dt = Nuevo("CLS_NETOS").GetCatalogoSueldosNetos("001", "1")
+                    dt = New CALCULO.CLS_NETOS().GetCatalogoSueldosNetos("001", "1")
                 End Sub)
             Assert.Equal(New String() {"Carga Terminada", "Afectacion Terminada"}, avisosCarga.ToArray())
             Dim r1 As DataRow = dt.Select("CLAVE_TRABAJADOR = '0001'")(0)

@@ -1,5 +1,4 @@
 Imports System.Data.SqlClient
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports LORVAVEX.ESPIRIT
 Imports LORVAVEX.ESPIRIT.CALCULO
