@@ -1,6 +1,5 @@
 ' Stand-in del satélite Facturak (LORVAVEX.MINETRA.Satelites.Facturak), que el primer commit no trae: sólo lo que
-' ReciboNETCore llama de él. Por su espacio de nombres iría con LORVAVEX.MINETRA (DESIGN.md); está aquí porque
-' ReciboNETCore es quien lo usa.
+' ReciboNETCore llama de él.
 Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak
     ''' <summary>
     ''' Un comprobante (CFDI) de Facturak: su número de documento en el libro de comprobantes y el libro
