@@ -298,7 +298,22 @@ CREATE TABLE IF NOT EXISTS dbENC128 (
     USUARIO    citext NULL,
     cve13      citext NULL,
     cve14      citext NULL,
-    num156     float NULL
+    num156     float NULL,
+    txt8       citext NULL,
+    txt9       citext NULL,
+    txt10      citext NULL,
+    txt11      citext NULL,
+    txt319     citext NULL,
+    txt320     citext NULL,
+    txt321     citext NULL,
+    txt322     citext NULL,
+    txt323     citext NULL,
+    txt324     citext NULL,
+    txt329     citext NULL,
+    txt330     citext NULL,
+    txt331     citext NULL,
+    txt332     citext NULL,
+    num154     float NULL
 );
 
 -- ---------------------------------------------------------------------------------------------------------

@@ -30,11 +30,26 @@ Module SUB_MAIN
             [GLOBAL].CONFIG.CONN_STRING_SIST = [GLOBAL].CONFIG.SystemConnectionString
             gCONFIG = [GLOBAL].CONFIG
 
-            Select Case If(aArrgs.Length > 2, aArrgs(2), "").ToUpper.Trim
+            ' Las pantallas de catálogo de las claves 51, 52, 56, 57, 58 y 59 son las de alta/edición que abría una
+            ' pantalla de lista que no está aquí: abren en alta; tras la clave, la empresa (52, 58, 59; si falta, la
+            ' primera del perfil del usuario) y la clave de un registro la abren en edición de ese registro.
+            Dim Arg As Func(Of Integer, String) = Function(i) If(aArrgs.Length > i, aArrgs(i).Trim, "")
+            Select Case Arg(2).ToUpper
                 Case "" : LRF = New NC100010
                 Case "30" : LRF = New NC300010
                 Case "P20" : LRF = New NP200011
-                    ' Las demás claves del menú (51, 52, 56, 57, 58, 59, ...) abren pantallas de lista que no están aquí.
+                Case "51" : LRF = New NC510011 With {.Operacion = If(Arg(3) = "", "A", "E"), .cve_concepto = Arg(3)}
+'TODO14                Case "52"
+'TODO14                    Dim Empresa As DataRow = EmpresaDelUsuario(Arg(3))
+'TODO14                    LRF = New NC520011 With {.Operacion = If(Arg(4) = "", "A", "E"), .TipoNomina = Arg(4), .usuario = gUSUARIO.Login,
+'TODO14                                             .CveEmpresa = Empresa("CLAVE_COMPANIA"), .DesEmpresa = Empresa("NOMBRE_COMPANIA")}
+'TODO14                Case "55" : LRF = New NC550010
+'TODO14                Case "56" : LRF = New NC560011 With {.Operacion = If(Arg(3) = "", "A", "E"), .CveEmpresa = Arg(3), .usuario = gUSUARIO.Login}
+                Case "57" : LRF = New NC570011 With {.Operacion = If(Arg(3) = "", "A", "E"), .CveRegPat = Arg(3), .usuario = gUSUARIO.Login}
+'TODO14                Case "58" : LRF = New NC580011 With {.Operacion = If(Arg(4) = "", "A", "E"), .CveSucursal = Arg(4), .usuario = gUSUARIO.Login,
+'TODO14                                                     .CveEmpresa = EmpresaDelUsuario(Arg(3))("CLAVE_COMPANIA")}
+'TODO14                Case "59" : LRF = New NC410012 With {.Operacion = If(Arg(4) = "", "A", "E"), .CveSucursal = Arg(4), .usuario = gUSUARIO.Login,
+'TODO14                                                     .CveEmpresa = EmpresaDelUsuario(Arg(3))("CLAVE_COMPANIA")}
             End Select
             If LRF IsNot Nothing Then LRF.ShowDialog()
         Catch ex As Exception
@@ -43,6 +58,16 @@ Module SUB_MAIN
             If LRF IsNot Nothing Then LRF.Dispose()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' La empresa de clave Clave entre las del perfil del usuario (CLAVE_COMPANIA, NOMBRE_COMPANIA); sin clave, la primera.
+    ''' </summary>
+    Private Function EmpresaDelUsuario(ByVal Clave As String) As DataRow
+        Dim Empresas As DataTable = CLS_CATALOGOS.GetCatalogoCompaniasPfl(gUSUARIO.Login.Trim)
+        Dim Filas() As DataRow = Empresas.Select(If(Clave = "", "", "CLAVE_COMPANIA = '" & Clave.Replace("'", "''") & "'"))
+        If Filas.Length = 0 Then Throw New ArgumentException("Empresa no registrada: " & Clave)
+        Return Filas(0)
+    End Function
 
     ''' <summary>
     ''' Lee la configuración y prueba las bases del sistema y de usuarios; False si alguna no responde.
