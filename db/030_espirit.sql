@@ -55,7 +55,29 @@ CREATE TABLE IF NOT EXISTS dbENC102 (
     USUARIO    citext NULL,
     cve153     citext NULL,
     txt204     citext NULL,
-    txt205     citext NULL
+    txt205     citext NULL,
+    -- Lo demás que captura la pantalla de empresas (CAPTURAS clave 56, NC560011; db/033_capturas_pantallas.sql):
+    txt206 citext NOT NULL DEFAULT '', txt207 citext NOT NULL DEFAULT '', txt208 citext NOT NULL DEFAULT '', txt209 citext NOT NULL DEFAULT '',
+    txt210 citext NOT NULL DEFAULT '', txt211 citext NOT NULL DEFAULT '', txt212 citext NOT NULL DEFAULT '', txt213 citext NOT NULL DEFAULT '',
+    txt214 citext NOT NULL DEFAULT '', txt215 citext NOT NULL DEFAULT '', txt216 citext NOT NULL DEFAULT '', txt217 citext NOT NULL DEFAULT '',
+    txt218 citext NOT NULL DEFAULT '', REPRESENTANTE citext NOT NULL DEFAULT '', OCUPACION citext NOT NULL DEFAULT '',
+    clave_perfil citext NOT NULL DEFAULT '999', banco citext NOT NULL DEFAULT '', clave_grupo citext NOT NULL DEFAULT '',
+    clave_banco citext NOT NULL DEFAULT '', clave_sucursal citext NOT NULL DEFAULT '', clave_gestora citext NOT NULL DEFAULT '',
+    clave_prod_vales citext NOT NULL DEFAULT '', sucursal_kit citext NOT NULL DEFAULT '', numero_contrato citext NOT NULL DEFAULT '',
+    numero_cliente citext NOT NULL DEFAULT '', cuenta_cargo citext NOT NULL DEFAULT '', clave_prod_nomina citext NOT NULL DEFAULT '',
+    preferencia citext NOT NULL DEFAULT 'NO', CUENTA_CONCENTRADORA citext NOT NULL DEFAULT '', CUENTA_IVA citext NOT NULL DEFAULT '',
+    IVA float NOT NULL DEFAULT 0, banco_fa citext NOT NULL DEFAULT '', contrato_fa citext NOT NULL DEFAULT '',
+    subcontrato_fa citext NOT NULL DEFAULT '', NOMBRE_CORTO citext NOT NULL DEFAULT '', PREFIJO citext NOT NULL DEFAULT '',
+    REPLICA_CAT citext NOT NULL DEFAULT 'NO', ORIGEN_RECURSO citext NOT NULL DEFAULT 'IP', REGIMEN_SAT citext NOT NULL DEFAULT '601',
+    CC_APLICA int NOT NULL DEFAULT 0, CC_APLICADIASIG int NOT NULL DEFAULT 0, CC_APLICAFINSEM int NOT NULL DEFAULT 0,
+    CC_LUN int NOT NULL DEFAULT 0, CC_MAR int NOT NULL DEFAULT 0, CC_MIE int NOT NULL DEFAULT 0, CC_JUE int NOT NULL DEFAULT 0,
+    CC_VIE int NOT NULL DEFAULT 0, CC_SAB int NOT NULL DEFAULT 0, CC_DOM int NOT NULL DEFAULT 0,
+    CC_HORAINI timestamp NOT NULL DEFAULT '1900-01-01 12:00', CC_HORAFIN timestamp NOT NULL DEFAULT '1900-01-01 12:00', CLAVE_AUTOMATICA int NOT NULL DEFAULT 1,
+    ACTIVIDAD citext NOT NULL DEFAULT '', APLICA_CRP citext NOT NULL DEFAULT 'NO', PS_FISCAL citext NOT NULL DEFAULT 'NO',
+    APLICA_UMA citext NOT NULL DEFAULT 'NO', APLICA_SEGMENTO citext NOT NULL DEFAULT 'NO', APLICA_EMPLEADOS citext NOT NULL DEFAULT 'NO',
+    APLICA_DEV_ISR citext NOT NULL DEFAULT 'NO', APLICA_COBRO_SUBS citext NOT NULL DEFAULT 'NO',
+    RESPETA_CVETRAB citext NOT NULL DEFAULT 'NO', CEROS_CVETRAB citext NOT NULL DEFAULT 'SI', DIGITOS_CVETRAB int NOT NULL DEFAULT 4,
+    BLQBAJA citext NOT NULL DEFAULT 'NO', COMMAN float NOT NULL DEFAULT 0
 );
 
 CREATE TABLE IF NOT EXISTS dbENC45 (

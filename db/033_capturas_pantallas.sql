@@ -62,3 +62,162 @@ BEGIN
     END IF;
 END
 $f$;
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Empresas (clave 56, NC560011; dbENC102 de 030 con las columnas que captura la pantalla) y los catálogos de sus
+-- combos: perfiles (dbPERFILES), grupos empresariales (dbGRUPOS), origen del recurso y régimen fiscal del SAT
+-- (dbORIGENRECURSOS, dbREGIMENFISCALSAT; los catálogos fijos que nombra el instalador de 014) y bancos
+-- (dbCAT_BANCOS, del ABC de trabajadores). Logos de empresa y sucursal (NC440011): dbCOMPANIA_LOGO.
+-- ---------------------------------------------------------------------------------------------------------
+CREATE TABLE IF NOT EXISTS dbPERFILES (
+    CLAVE       citext NOT NULL PRIMARY KEY,
+    DESCRIPCION citext NOT NULL DEFAULT ''
+);
+CREATE TABLE IF NOT EXISTS dbGRUPOS (
+    CLAVE  citext NOT NULL PRIMARY KEY,
+    NOMBRE citext NOT NULL DEFAULT ''
+);
+CREATE TABLE IF NOT EXISTS dbORIGENRECURSOS (
+    CLAVE       citext NOT NULL PRIMARY KEY,
+    DESCRIPCION citext NOT NULL DEFAULT ''
+);
+CREATE TABLE IF NOT EXISTS dbREGIMENFISCALSAT (
+    CLAVE       citext NOT NULL PRIMARY KEY,
+    DESCRIPCION citext NOT NULL DEFAULT ''
+);
+CREATE TABLE IF NOT EXISTS dbCOMPANIA_LOGO (
+    CLAVE_COMPANIA  citext NOT NULL,
+    nombre_compania citext NOT NULL DEFAULT '',
+    CLAVE_SUCURSAL  citext NOT NULL DEFAULT '',
+    nombre_sucursal citext NOT NULL DEFAULT '',
+    logo            bytea NULL,
+    PRIMARY KEY (CLAVE_COMPANIA, CLAVE_SUCURSAL)
+);
+
+CREATE OR REPLACE FUNCTION sp_CAT_GetPerfiles_(clave_perfil citext DEFAULT '')
+RETURNS TABLE (clave citext, descripcion citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT p.CLAVE, p.DESCRIPCION FROM dbPERFILES p WHERE COALESCE($1, '') = '' OR p.CLAVE = $1 ORDER BY p.CLAVE
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CAT_GetGrupos_(clave_grupo citext DEFAULT '')
+RETURNS TABLE (clave citext, nombre citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT g.CLAVE, g.NOMBRE FROM dbGRUPOS g WHERE COALESCE($1, '') = '' OR g.CLAVE = $1 ORDER BY g.CLAVE
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CAT_GetOrigenRecursos_()
+RETURNS TABLE (clave citext, descripcion citext)
+LANGUAGE sql STABLE AS $f$ SELECT o.CLAVE, o.DESCRIPCION FROM dbORIGENRECURSOS o ORDER BY o.CLAVE $f$;
+
+CREATE OR REPLACE FUNCTION sp_CAT_GetRegimenFiscalSAT_()
+RETURNS TABLE (clave citext, descripcion citext)
+LANGUAGE sql STABLE AS $f$ SELECT r.CLAVE, r.CLAVE || ' - ' || r.DESCRIPCION FROM dbREGIMENFISCALSAT r ORDER BY r.CLAVE $f$;
+
+CREATE OR REPLACE FUNCTION sp_CAT_GetCatalogoBancos_()
+RETURNS TABLE (clave citext, nombre citext)
+LANGUAGE sql STABLE AS $f$ SELECT b.clave, b.nombre FROM dbCAT_BANCOS b ORDER BY b.clave $f$;
+
+-- @CLAVE_COMPANIA vacía: todas (la validación de clave repetida busca en todas).
+CREATE OR REPLACE FUNCTION sp_CAT_GetEmpresas_(clave_compania citext DEFAULT '')
+RETURNS TABLE (cve153 citext, txt204 citext, txt205 citext, txt206 citext, txt207 citext, txt208 citext, txt209 citext,
+    txt210 citext, txt211 citext, txt212 citext, txt213 citext, txt214 citext, txt215 citext, txt216 citext, txt217 citext,
+    txt218 citext, representante citext, ocupacion citext, clave_perfil citext, banco citext, clave_grupo citext,
+    clave_banco citext, clave_sucursal citext, clave_gestora citext, clave_prod_vales citext, sucursal_kit citext,
+    numero_contrato citext, numero_cliente citext, cuenta_cargo citext, clave_prod_nomina citext, preferencia citext,
+    cuenta_concentradora citext, cuenta_iva citext, iva float, banco_fa citext, contrato_fa citext, subcontrato_fa citext,
+    nombre_corto citext, prefijo citext, replica_cat citext, origen_recurso citext, regimen_sat citext, cc_aplica int,
+    cc_aplicadiasig int, cc_aplicafinsem int, cc_lun int, cc_mar int, cc_mie int, cc_jue int, cc_vie int, cc_sab int,
+    cc_dom int, cc_horaini timestamp, cc_horafin timestamp, clave_automatica int, actividad citext, aplica_crp citext,
+    ps_fiscal citext, aplica_uma citext, aplica_segmento citext, aplica_empleados citext, aplica_dev_isr citext,
+    aplica_cobro_subs citext, respeta_cvetrab citext, ceros_cvetrab citext, digitos_cvetrab int, blqbaja citext,
+    comman float)
+LANGUAGE sql STABLE AS $f$
+    SELECT e.cve153, COALESCE(e.txt204, ''), COALESCE(e.txt205, ''), e.txt206, e.txt207, e.txt208, e.txt209, e.txt210,
+           e.txt211, e.txt212, e.txt213, e.txt214, e.txt215, e.txt216, e.txt217, e.txt218, e.REPRESENTANTE, e.OCUPACION,
+           e.clave_perfil, e.banco, e.clave_grupo, e.clave_banco, e.clave_sucursal, e.clave_gestora, e.clave_prod_vales,
+           e.sucursal_kit, e.numero_contrato, e.numero_cliente, e.cuenta_cargo, e.clave_prod_nomina, e.preferencia,
+           e.CUENTA_CONCENTRADORA, e.CUENTA_IVA, e.IVA, e.banco_fa, e.contrato_fa, e.subcontrato_fa, e.NOMBRE_CORTO,
+           e.PREFIJO, e.REPLICA_CAT, e.ORIGEN_RECURSO, e.REGIMEN_SAT, e.CC_APLICA, e.CC_APLICADIASIG, e.CC_APLICAFINSEM,
+           e.CC_LUN, e.CC_MAR, e.CC_MIE, e.CC_JUE, e.CC_VIE, e.CC_SAB, e.CC_DOM, e.CC_HORAINI, e.CC_HORAFIN,
+           e.CLAVE_AUTOMATICA, e.ACTIVIDAD, e.APLICA_CRP, e.PS_FISCAL, e.APLICA_UMA, e.APLICA_SEGMENTO, e.APLICA_EMPLEADOS,
+           e.APLICA_DEV_ISR, e.APLICA_COBRO_SUBS, e.RESPETA_CVETRAB, e.CEROS_CVETRAB, e.DIGITOS_CVETRAB, e.BLQBAJA, e.COMMAN
+      FROM dbENC102 e WHERE e.cve153 IS NOT NULL AND (COALESCE($1, '') = '' OR e.cve153 = $1) ORDER BY e.cve153
+$f$;
+
+-- Alta o cambio (por cve153). Las casillas (bit) se guardan como 0/1; las horas "HH:mm" del horario, como fecha y hora
+-- del 1900-01-01 (la pantalla las vuelve a poner en un DateTimePicker).
+CREATE OR REPLACE FUNCTION sp_CAT_ActualizaEmpresas_(clave_compania citext, descripcion citext, rfc citext, calle citext,
+    colonia citext, poblacion citext, municipio citext, estado citext, cp citext, telefono1 citext, telefono2 citext,
+    telefono3 citext, representante citext, ocupacion citext, regfonacot citext, reginfonavit citext, regsiem citext,
+    regestatal citext, cveperfil citext, usuario citext, cvebanco citext, clave_grupo citext, cvebancobanco citext,
+    cvesucursal citext, cveoficinagestora citext, cveprodvales citext, sucursalkit citext, numcontratobanco citext,
+    numclientebanco citext, numcuentabanco citext, cveprodnomina citext, darpreferencia citext, ctaconcentradora citext,
+    ctaiva citext, iva float, cvebancofa citext, contratofa citext, subcontratofa citext, nombrecorto citext,
+    prefijo citext, replicacat citext, aplicacc boolean, aplicadiasig boolean, aplicafinsem boolean, luncc boolean,
+    marcc boolean, miecc boolean, juecc boolean, viecc boolean, sabcc boolean, domcc boolean, horainicio citext,
+    horafinal citext, cveauto boolean, actividad citext, origenrecurso citext, regimenfiscal citext, aplicacrp citext,
+    aplicapsf citext, aplicauma citext, segmento citext, aplica_empleados citext, aplicadevisr citext, numdigitos int,
+    asigna citext, ceros citext, comman float, bloqbaja citext, aplicacobrosubs citext)
+RETURNS void
+LANGUAGE plpgsql AS $f$
+#variable_conflict use_variable
+DECLARE
+    enc int;
+BEGIN
+    SELECT e.CVE_ENC INTO enc FROM dbENC102 e WHERE e.cve153 = clave_compania;
+    IF enc IS NULL THEN
+        SELECT COALESCE(MAX(e.CVE_ENC), 0) + 1 INTO enc FROM dbENC102 e;
+        INSERT INTO dbENC102 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve153) VALUES (enc, enc, now(), usuario, clave_compania);
+    END IF;
+    UPDATE dbENC102 SET txt204 = descripcion, txt205 = rfc, txt206 = calle, txt207 = colonia, txt208 = poblacion,
+           txt209 = municipio, txt210 = estado, txt211 = cp, txt212 = telefono1, txt213 = telefono2, txt214 = telefono3,
+           REPRESENTANTE = representante, OCUPACION = ocupacion, txt215 = regfonacot, txt216 = reginfonavit,
+           txt217 = regsiem, txt218 = regestatal, clave_perfil = COALESCE(cveperfil, ''), banco = COALESCE(cvebanco, ''),
+           clave_grupo = COALESCE(clave_grupo, ''), clave_banco = cvebancobanco, clave_sucursal = cvesucursal,
+           clave_gestora = cveoficinagestora, clave_prod_vales = cveprodvales, sucursal_kit = sucursalkit,
+           numero_contrato = numcontratobanco, numero_cliente = numclientebanco, cuenta_cargo = numcuentabanco,
+           clave_prod_nomina = cveprodnomina, preferencia = darpreferencia, CUENTA_CONCENTRADORA = ctaconcentradora,
+           CUENTA_IVA = ctaiva, IVA = COALESCE(iva, 0), banco_fa = COALESCE(cvebancofa, ''), contrato_fa = contratofa,
+           subcontrato_fa = subcontratofa, NOMBRE_CORTO = nombrecorto, PREFIJO = prefijo, REPLICA_CAT = replicacat,
+           CC_APLICA = aplicacc::int, CC_APLICADIASIG = aplicadiasig::int, CC_APLICAFINSEM = aplicafinsem::int,
+           CC_LUN = luncc::int, CC_MAR = marcc::int, CC_MIE = miecc::int, CC_JUE = juecc::int, CC_VIE = viecc::int,
+           CC_SAB = sabcc::int, CC_DOM = domcc::int, CC_HORAINI = ('1900-01-01 ' || horainicio)::timestamp, CC_HORAFIN = ('1900-01-01 ' || horafinal)::timestamp,
+           CLAVE_AUTOMATICA = cveauto::int, ACTIVIDAD = actividad, ORIGEN_RECURSO = COALESCE(origenrecurso, 'IP'),
+           REGIMEN_SAT = COALESCE(regimenfiscal, '601'), APLICA_CRP = aplicacrp, PS_FISCAL = aplicapsf,
+           APLICA_UMA = aplicauma, APLICA_SEGMENTO = segmento, APLICA_EMPLEADOS = aplica_empleados,
+           APLICA_DEV_ISR = aplicadevisr, APLICA_COBRO_SUBS = aplicacobrosubs, RESPETA_CVETRAB = asigna,
+           CEROS_CVETRAB = ceros, DIGITOS_CVETRAB = numdigitos, BLQBAJA = bloqbaja, COMMAN = COALESCE(comman, 0),
+           FHA_CAMBIO = now(), USUARIO = usuario
+     WHERE CVE_ENC = enc;
+END
+$f$;
+
+-- Logo de la empresa (@CLAVE_SUCURSAL vacía) o de una sucursal.
+CREATE OR REPLACE FUNCTION sp_GRL_GetCompaniaLogoByClave_(clave_compania citext, clave_sucursal citext DEFAULT '')
+RETURNS TABLE (clave_compania citext, clave_sucursal citext, logo bytea)
+LANGUAGE sql STABLE AS $f$
+    SELECT l.CLAVE_COMPANIA, l.CLAVE_SUCURSAL, l.logo FROM dbCOMPANIA_LOGO l
+     WHERE l.CLAVE_COMPANIA = $1 AND l.CLAVE_SUCURSAL = COALESCE($2, '')
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CAP_InsertCompaniaLogo_(clave_compania citext, nombre_compania citext, clave_sucursal citext,
+    nombre_sucursal citext, logo bytea)
+RETURNS void
+LANGUAGE sql AS $f$
+    INSERT INTO dbCOMPANIA_LOGO (CLAVE_COMPANIA, nombre_compania, CLAVE_SUCURSAL, nombre_sucursal, logo)
+    VALUES ($1, COALESCE($2, ''), COALESCE($3, ''), COALESCE($4, ''), $5)
+    ON CONFLICT (CLAVE_COMPANIA, CLAVE_SUCURSAL) DO UPDATE SET nombre_compania = EXCLUDED.nombre_compania,
+        nombre_sucursal = EXCLUDED.nombre_sucursal, logo = EXCLUDED.logo
+$f$;
+
+-- Catálogos iniciales: el perfil 999 (todas las empresas) que la pantalla propone, un grupo, el origen del
+-- recurso y los regímenes fiscales de personas morales y físicas del catálogo c_RegimenFiscal del SAT.
+INSERT INTO dbPERFILES (CLAVE, DESCRIPCION) VALUES ('999', 'TODAS LAS EMPRESAS') ON CONFLICT DO NOTHING;
+INSERT INTO dbGRUPOS (CLAVE, NOMBRE) VALUES ('001', 'GRUPO EMPRESARIAL') ON CONFLICT DO NOTHING;
+INSERT INTO dbORIGENRECURSOS (CLAVE, DESCRIPCION) VALUES ('IP', 'INGRESOS PROPIOS'), ('IF', 'INGRESOS FEDERALES'),
+    ('IM', 'INGRESOS MIXTOS') ON CONFLICT DO NOTHING;
+INSERT INTO dbREGIMENFISCALSAT (CLAVE, DESCRIPCION) VALUES ('601', 'GENERAL DE LEY PERSONAS MORALES'),
+    ('603', 'PERSONAS MORALES CON FINES NO LUCRATIVOS'), ('605', 'SUELDOS Y SALARIOS E INGRESOS ASIMILADOS A SALARIOS'),
+    ('612', 'PERSONAS FISICAS CON ACTIVIDADES EMPRESARIALES Y PROFESIONALES'), ('626', 'REGIMEN SIMPLIFICADO DE CONFIANZA')
+ON CONFLICT DO NOTHING;

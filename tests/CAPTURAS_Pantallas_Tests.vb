@@ -70,4 +70,58 @@ Public Class CAPTURAS_Pantallas_Tests
         Assert.Equal(1, CInt(Valor("SELECT COUNT(*) FROM dbENC128 WHERE cve13 = @C", "@C", "T5700000001")))
     End Sub
 
+    ''' <summary>Empresas (clave 56): alta con los catálogos de sus combos, RFC faltante, clave repetida, edición y logo
+    ''' (NC440011 desde el botón Logo).</summary>
+    <Fact>
+    Public Sub Empresa_AltaValidacionesCambioYLogo()
+        Valor("DELETE FROM dbENC102 WHERE cve153 = @C", "@C", "T56")
+        Valor("DELETE FROM dbCOMPANIA_LOGO WHERE CLAVE_COMPANIA = @C", "@C", "T56")
+        Dim avisos1 As List(Of String) = Avisos(
+            Sub()
+                Using frm As New NC560011 With {.Operacion = "A", .usuario = "ADMIN", .CveEmpresa = ""}
+                    frm.Show()
+                    Ctl(Of TextBox)(frm, "txtCveEmpresa").Text = "T56"
+                    Ctl(Of TextBox)(frm, "txtDescripcion").Text = "EMPRESA DE PRUEBA 56"
+                    Ctl(Of Button)(frm, "btnAceptar").PerformClick()
+                    Assert.Null(Valor("SELECT cve153 FROM dbENC102 WHERE cve153 = @C", "@C", "T56"))
+                    Ctl(Of TextBox)(frm, "txtRfc").Text = "EPR560101AB1"
+                    Ctl(Of TextBox)(frm, "txtiva").Text = "16"
+                    Ctl(Of CheckBox)(frm, "chkAplicarCC").Checked = True
+                    Ctl(Of Button)(frm, "btnAceptar").PerformClick()
+                    Llama(frm, "ValidaExiste")
+                End Using
+            End Sub)
+        Assert.Contains("Debe capturar : RFC", avisos1)
+        Assert.Contains("Registro Actualizado", avisos1)
+        Assert.Contains("Clave de empresa ya Existe.", avisos1)
+        Assert.Equal("EMPRESA DE PRUEBA 56|EPR560101AB1|16|1|999", Valor("SELECT txt204 || '|' || txt205 || '|' || IVA || '|' || CC_APLICA || '|' || clave_perfil FROM dbENC102 WHERE cve153 = @C", "@C", "T56"))
+
+        Dim logo As String = IO.Path.Combine(IO.Path.GetTempPath(), "CAPTURAS_logo_prueba.bmp")
+        Using bmp As New Drawing.Bitmap(8, 4)
+            bmp.Save(logo, Drawing.Imaging.ImageFormat.Bmp)
+        End Using
+        Dim avisos2 As List(Of String) = Avisos(
+            Sub()
+                Using frm As New NC560011 With {.Operacion = "E", .usuario = "ADMIN", .CveEmpresa = "T56"}
+                    frm.Show()
+                    Assert.Equal("EPR560101AB1", Ctl(Of TextBox)(frm, "txtRfc").Text)
+                    Assert.True(Ctl(Of CheckBox)(frm, "chkAplicarCC").Checked)
+                    Ctl(Of TextBox)(frm, "txtCalle").Text = "AV JUAREZ 56"
+                    Ctl(Of Button)(frm, "btnAceptar").PerformClick()
+                End Using
+                Using frm As New NC440011 With {.CveEmpresa = "T56", .CveSucursal = "", .Operacion = "E"}
+                    frm.Show()
+                    frm.Archivo = logo
+                    Ctl(Of Button)(frm, "btnGrabar").PerformClick()
+                End Using
+                Using frm As New NC440011 With {.CveEmpresa = "T56", .CveSucursal = "", .Operacion = "E"}
+                    frm.Show()
+                    Assert.Equal(8, Ctl(Of PictureBox)(frm, "picLogo").Image.Width)
+                End Using
+            End Sub)
+        Assert.Equal({"Registro Actualizado", "Logo Actualizado"}, avisos2.Distinct().ToArray())
+        Assert.Equal("AV JUAREZ 56", Valor("SELECT txt206 FROM dbENC102 WHERE cve153 = @C", "@C", "T56"))
+        Assert.True(IO.File.Exists(logo))
+    End Sub
+
 End Class
