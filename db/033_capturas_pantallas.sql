@@ -221,3 +221,70 @@ INSERT INTO dbREGIMENFISCALSAT (CLAVE, DESCRIPCION) VALUES ('601', 'GENERAL DE L
     ('603', 'PERSONAS MORALES CON FINES NO LUCRATIVOS'), ('605', 'SUELDOS Y SALARIOS E INGRESOS ASIMILADOS A SALARIOS'),
     ('612', 'PERSONAS FISICAS CON ACTIVIDADES EMPRESARIALES Y PROFESIONALES'), ('626', 'REGIMEN SIMPLIFICADO DE CONFIANZA')
 ON CONFLICT DO NOTHING;
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Sucursales (clave 58, NC580011; dbENC7 de 068 con las columnas de GarreVel CLS_SucursalInfo que captura la
+-- pantalla; txt163 registro patronal lo agrega 080). Los satélites (ReciboNet R, AuditaNet A, Guardata G) que se
+-- asignan a la sucursal: dbSATELITES; la sucursal guarda la posición del satélite en su combo, la 0 es "ninguno".
+-- ---------------------------------------------------------------------------------------------------------
+CREATE TABLE IF NOT EXISTS dbSATELITES (
+    ID         int NOT NULL,
+    PRODUCTO   citext NOT NULL,
+    REFERENCIA citext NOT NULL DEFAULT '',
+    PRIMARY KEY (PRODUCTO, ID)
+);
+
+CREATE OR REPLACE FUNCTION sp_CAT_GetSatelitesByProductoId_(producto citext, id int DEFAULT 0)
+RETURNS TABLE (id int, referencia citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT s.ID, s.REFERENCIA FROM dbSATELITES s WHERE s.PRODUCTO = $1 AND (COALESCE($2, 0) = 0 OR s.ID = $2) ORDER BY s.ID
+$f$;
+
+-- @CLAVE_SUCURSAL vacía: todas las de la empresa.
+CREATE OR REPLACE FUNCTION sp_CAT_GetSucursales_(clave_empresa citext, clave_sucursal citext DEFAULT '')
+RETURNS TABLE (cve16 citext, txt12 citext, clave_empresa citext, txt163 citext, txt318 citext, txt389 citext,
+    txt317 citext, txt316 citext, txt315 citext, txt314 citext, num148 float, num149 float, num150 float, num151 float,
+    nomcomercial citext, txt13 citext, representante1 citext, ocupacion1 citext, representante2 citext,
+    ocupacion2 citext, num146 float, subclave citext, serie_timbrado citext, id_recibonet float, clave_stps citext,
+    recibonet int, auditanet int, guardata int, comman float)
+LANGUAGE sql STABLE AS $f$
+    SELECT s.cve16, COALESCE(s.txt12, ''), s.clave_empresa, COALESCE(s.txt163, ''), s.txt318, s.txt389, s.txt317,
+           s.txt316, s.txt315, s.txt314, s.num148, s.num149, s.num150, s.num151, s.NOMCOMERCIAL, s.txt13,
+           s.REPRESENTANTE1, s.OCUPACION1, s.REPRESENTANTE2, s.OCUPACION2, s.num146, s.subclave, s.SERIE_TIMBRADO,
+           s.ID_RECIBONET, s.CLAVE_STPS, s.RECIBONET, s.AUDITANET, s.GUARDATA, s.COMMAN
+      FROM dbENC7 s WHERE s.clave_empresa = $1 AND (COALESCE($2, '') = '' OR s.cve16 = $2) ORDER BY s.cve16
+$f$;
+
+-- Alta o cambio (por empresa y clave).
+CREATE OR REPLACE FUNCTION sp_CAT_ActualizaSucursales_(clave_compania citext, clave_sucursal citext, descripcion citext,
+    calle citext, colonia citext, poblacion citext, municipio citext, estado citext, cp citext, telefono1 citext,
+    telefono2 citext, telefono3 citext, representante citext, ocupacion citext, representante2 citext,
+    ocupacion2 citext, numero citext, nomcomercial citext, gerente citext, cuenta citext, regpat citext,
+    usuario citext, subclave citext, serietimbrado citext, idproyrn float, cvestps citext, idrecibonet int,
+    idauditanet int, guardata int, comman float)
+RETURNS void
+LANGUAGE plpgsql AS $f$
+#variable_conflict use_variable
+DECLARE
+    enc int;
+BEGIN
+    SELECT s.CVE_ENC INTO enc FROM dbENC7 s WHERE s.clave_empresa = clave_compania AND s.cve16 = clave_sucursal;
+    IF enc IS NULL THEN
+        SELECT COALESCE(MAX(s.CVE_ENC), 0) + 1 INTO enc FROM dbENC7 s;
+        INSERT INTO dbENC7 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve16, clave_empresa) VALUES (enc, enc, now(), usuario, clave_sucursal, clave_compania);
+    END IF;
+    UPDATE dbENC7 SET txt12 = descripcion, txt318 = calle, txt317 = colonia, txt316 = poblacion, txt315 = municipio,
+           txt314 = estado, num148 = COALESCE(NULLIF(cp, '')::float, 0), num149 = COALESCE(NULLIF(telefono1, '')::float, 0),
+           num150 = COALESCE(NULLIF(telefono2, '')::float, 0), num151 = COALESCE(NULLIF(telefono3, '')::float, 0),
+           REPRESENTANTE1 = representante, OCUPACION1 = ocupacion, REPRESENTANTE2 = representante2,
+           OCUPACION2 = ocupacion2, txt389 = numero, NOMCOMERCIAL = nomcomercial, txt13 = gerente,
+           num146 = COALESCE(NULLIF(cuenta, '')::float, 0), txt163 = regpat, subclave = subclave,
+           SERIE_TIMBRADO = serietimbrado, ID_RECIBONET = COALESCE(idproyrn, 0), CLAVE_STPS = cvestps,
+           RECIBONET = idrecibonet, AUDITANET = idauditanet, GUARDATA = guardata, COMMAN = COALESCE(comman, 0),
+           FHA_CAMBIO = now(), USUARIO = usuario
+     WHERE CVE_ENC = enc;
+END
+$f$;
+
+INSERT INTO dbSATELITES (ID, PRODUCTO, REFERENCIA) VALUES (0, 'R', 'NINGUNO'), (0, 'A', 'NINGUNO'), (0, 'G', 'NINGUNO')
+ON CONFLICT DO NOTHING;

@@ -32,7 +32,17 @@ CREATE TABLE IF NOT EXISTS dbENC7 (
     USUARIO       citext NULL,
     cve16         citext NULL,
     txt12         citext NULL,
-    clave_empresa citext NULL
+    clave_empresa citext NULL,
+    -- Lo demás que captura la pantalla de sucursales (CAPTURAS clave 58, NC580011; db/033_capturas_pantallas.sql):
+    txt318 citext NOT NULL DEFAULT '', txt389 citext NOT NULL DEFAULT '', txt317 citext NOT NULL DEFAULT '',
+    txt316 citext NOT NULL DEFAULT '', txt315 citext NOT NULL DEFAULT '', txt314 citext NOT NULL DEFAULT '',
+    num148 float NOT NULL DEFAULT 0, num149 float NOT NULL DEFAULT 0, num150 float NOT NULL DEFAULT 0,
+    num151 float NOT NULL DEFAULT 0, num146 float NOT NULL DEFAULT 0, txt13 citext NOT NULL DEFAULT '',
+    NOMCOMERCIAL citext NOT NULL DEFAULT '', REPRESENTANTE1 citext NOT NULL DEFAULT '', OCUPACION1 citext NOT NULL DEFAULT '',
+    REPRESENTANTE2 citext NOT NULL DEFAULT '', OCUPACION2 citext NOT NULL DEFAULT '', subclave citext NOT NULL DEFAULT '',
+    SERIE_TIMBRADO citext NOT NULL DEFAULT '', ID_RECIBONET float NOT NULL DEFAULT 0, CLAVE_STPS citext NOT NULL DEFAULT '',
+    RECIBONET int NOT NULL DEFAULT 0, AUDITANET int NOT NULL DEFAULT 0, GUARDATA int NOT NULL DEFAULT 0,
+    COMMAN float NOT NULL DEFAULT 0
 );
 
 CREATE TABLE IF NOT EXISTS dbENC2 (

@@ -124,4 +124,34 @@ Public Class CAPTURAS_Pantallas_Tests
         Assert.True(IO.File.Exists(logo))
     End Sub
 
+    ''' <summary>Sucursales (clave 58) de la empresa 001: alta con su registro patronal, clave repetida y edición.</summary>
+    <Fact>
+    Public Sub Sucursal_AltaRepetidoYCambio()
+        Valor("DELETE FROM dbENC7 WHERE cve16 = @C", "@C", "T58")
+        Valor("DELETE FROM dbENC128 WHERE CVE_ENC = 9058")
+        Valor("INSERT INTO dbENC128 (CVE_ENC, cve13, txt8) VALUES (9058, 'T5800000001', 'REGISTRO 58')")
+        Dim avisos1 As List(Of String) = Avisos(
+            Sub()
+                Using frm As New NC580011 With {.Operacion = "A", .usuario = "ADMIN", .CveEmpresa = "001", .CveSucursal = ""}
+                    frm.Show()
+                    Ctl(Of ComboBox)(frm, "cmbRegPatronal").SelectedValue = "T5800000001"
+                    Ctl(Of TextBox)(frm, "txtCveSucursal").Text = "T58"
+                    Ctl(Of TextBox)(frm, "txtDescripcion").Text = "SUCURSAL 58"
+                    Ctl(Of TextBox)(frm, "txtCp").Text = "78000"
+                    Ctl(Of Button)(frm, "btnAceptar").PerformClick()
+                    Llama(frm, "ValidaExiste")
+                    Assert.Equal("", Ctl(Of TextBox)(frm, "txtCveSucursal").Text)
+                End Using
+                Using frm As New NC580011 With {.Operacion = "E", .usuario = "ADMIN", .CveEmpresa = "001", .CveSucursal = "T58"}
+                    frm.Show()
+                    Assert.Equal("SUCURSAL 58", Ctl(Of TextBox)(frm, "txtDescripcion").Text)
+                    Assert.Equal("T5800000001", Ctl(Of ComboBox)(frm, "cmbRegPatronal").SelectedValue)
+                    Ctl(Of TextBox)(frm, "txtColonia").Text = "CENTRO"
+                    Ctl(Of Button)(frm, "btnAceptar").PerformClick()
+                End Using
+            End Sub)
+        Assert.Equal({"La sucursal ya Existe.", "Registro Actualizado"}, avisos1.Distinct().OrderBy(Function(a) a).ToArray())
+        Assert.Equal("001|SUCURSAL 58|T5800000001|78000|CENTRO", Valor("SELECT clave_empresa || '|' || txt12 || '|' || txt163 || '|' || num148 || '|' || txt317 FROM dbENC7 WHERE cve16 = @C", "@C", "T58"))
+    End Sub
+
 End Class
