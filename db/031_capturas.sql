@@ -49,7 +49,27 @@ CREATE TABLE IF NOT EXISTS dbENC49 (
     USUARIO    citext NULL,
     cve93      citext NULL,
     txt79      citext NULL,
-    cve94      citext NULL
+    cve94      citext NULL,
+    -- Lo demás que captura el catálogo de conceptos (CAPTURAS clave 51, NC510011; db/033_capturas_pantallas.sql), con
+    -- los FieldNames de GarreVel CLS_ConceptosInfo; cve95 vigente, ref_cruzada y TopeCap1..3 los agrega 061:
+    txt80 citext NOT NULL DEFAULT '', txt81 citext NOT NULL DEFAULT '', txt82 citext NOT NULL DEFAULT '',
+    cve97 citext NOT NULL DEFAULT 'A', cve98 citext NOT NULL DEFAULT 'SI', cve99 int NOT NULL DEFAULT 0,
+    cve100 citext NOT NULL DEFAULT '', cve101 citext NOT NULL DEFAULT '', num62 float NOT NULL DEFAULT 0,
+    num63 float NOT NULL DEFAULT 0, num64 int NOT NULL DEFAULT 0, txt509 citext NOT NULL DEFAULT 'SI',
+    cve338 citext NOT NULL DEFAULT 'SI', cve344 citext NOT NULL DEFAULT 'NO', cve345 citext NOT NULL DEFAULT 'SI',
+    cve350 citext NOT NULL DEFAULT 'SI', APLICA_FINIQUITO int NOT NULL DEFAULT 0, RENGLONDEM int NOT NULL DEFAULT 0,
+    RUBRODEM citext NOT NULL DEFAULT 'G', EGPGrupo int NOT NULL DEFAULT 0, GTOAUSE citext NOT NULL DEFAULT 'NO',
+    APLICA_PSN citext NOT NULL DEFAULT 'NO', CAPTURAS_CEROS citext NOT NULL DEFAULT 'NO', APLICA_IETU citext NOT NULL DEFAULT 'NO',
+    REFERENCIA_SAT citext NOT NULL DEFAULT '', APLICA_POLIZA citext NOT NULL DEFAULT 'NO', aplicar_nomina citext NOT NULL DEFAULT 'SI',
+    aplicar_ptu citext NOT NULL DEFAULT 'SI', aplicar_aguinaldo citext NOT NULL DEFAULT 'SI',
+    aplicar_fondoahorro citext NOT NULL DEFAULT 'SI', aplicar_especial citext NOT NULL DEFAULT 'SI',
+    criterio_calculo citext NOT NULL DEFAULT '', REC_NOM citext NOT NULL DEFAULT 'SI', REC_PA citext NOT NULL DEFAULT 'NO',
+    REC_SIN citext NOT NULL DEFAULT 'NO', CATEGORIA citext NOT NULL DEFAULT 'NORMAL', APLICA_DEPTO citext NOT NULL DEFAULT 'NO',
+    AUXILIAR1 citext NOT NULL DEFAULT '', AUXILIAR2 citext NOT NULL DEFAULT '', DESGLOZAR citext NOT NULL DEFAULT 'NO',
+    CLASE citext NOT NULL DEFAULT 'NORMAL', PS_FISCAL citext NOT NULL DEFAULT 'NO', APLICA_UMA citext NOT NULL DEFAULT 'NO',
+    EXENTO_UMA citext NOT NULL DEFAULT 'NO', SEGMENTO_FINIQUITO int NOT NULL DEFAULT 0, REF_NEG citext NOT NULL DEFAULT '',
+    APLICA_CONTINGENCIA citext NOT NULL DEFAULT 'NO', APLICA_ESPECIAL2 citext NOT NULL DEFAULT 'NO',
+    AT_NOM citext NOT NULL DEFAULT 'SI', AT_FIN citext NOT NULL DEFAULT 'SI'
 );
 ALTER TABLE dbENC49 ADD COLUMN IF NOT EXISTS cve93 citext, ADD COLUMN IF NOT EXISTS txt79 citext,
                     ADD COLUMN IF NOT EXISTS cve94 citext;

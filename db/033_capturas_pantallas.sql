@@ -288,3 +288,116 @@ $f$;
 
 INSERT INTO dbSATELITES (ID, PRODUCTO, REFERENCIA) VALUES (0, 'R', 'NINGUNO'), (0, 'A', 'NINGUNO'), (0, 'G', 'NINGUNO')
 ON CONFLICT DO NOTHING;
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Catálogo de conceptos (clave 51, NC510011; book dbENC49 de 031 con las columnas de GarreVel CLS_ConceptosInfo y
+-- las que lee la pantalla por nombre; cve95 vigente, ref_cruzada y TopeCap1..3 vienen de 061). Sus combos:
+-- renglones de la declaración anual MELRETIX (dbDEMRENGLON), referencias del SAT por tipo P percepción,
+-- D deducción, C concepto de cálculo (dbPERCDEDUSAT: Clave, Descripcion, Tipo, como GarreVel CLS_DbPercDeducSAT_INFO)
+-- y los conceptos a los que se ajusta un neto negativo (sp_GetConceptosAjustes_, por tipo).
+-- ---------------------------------------------------------------------------------------------------------
+CREATE TABLE IF NOT EXISTS dbDEMRENGLON (
+    renglon     int NOT NULL PRIMARY KEY,
+    descripcion citext NOT NULL DEFAULT ''
+);
+CREATE TABLE IF NOT EXISTS dbPERCDEDUSAT (
+    Tipo        citext NOT NULL,
+    Clave       citext NOT NULL,
+    Descripcion citext NOT NULL DEFAULT '',
+    PRIMARY KEY (Tipo, Clave)
+);
+
+CREATE OR REPLACE FUNCTION sp_CLS_DECLARACION_GetCatalogoRenglonesMELRETIX_()
+RETURNS TABLE (renglon int, descripcion citext)
+LANGUAGE sql STABLE AS $f$ SELECT r.renglon, r.descripcion FROM dbDEMRENGLON r ORDER BY r.renglon $f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCatalogoConceptosReferenciaSAT_(tipo citext)
+RETURNS TABLE (clave citext, descripcion citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT s.Clave, s.Clave || ' - ' || s.Descripcion FROM dbPERCDEDUSAT s WHERE s.Tipo = $1 ORDER BY s.Clave
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_GetConceptosAjustes_(tipo citext)
+RETURNS TABLE (cve_con citext, cve_des citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT c.cve93, c.cve93 || ' - ' || COALESCE(c.txt79, '') FROM dbENC49 c WHERE c.cve94 = $1 ORDER BY c.cve93
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCatalogoConceptosByConcepto_(clave_concepto citext)
+RETURNS TABLE (clave_concepto citext, descripcion citext, orden int, concepto_pdc citext, estado citext,
+    frecuencia citext, reglamento int, finiquito citext, variabilidad citext, texto_cap1 citext, texto_cap2 citext,
+    texto_cap3 citext, topecap1 float, topecap2 float, topecap3 float, saldos citext, resta citext, cta_cargo citext,
+    cta_abono citext, ex_pesos float, ex_sm float, impresion citext, totaliza citext, aplica_finiquito int,
+    egpgrupo int, aplica_psn citext, aplica_ietu citext, ref_cruzada citext, capturas_ceros citext,
+    aplica_poliza citext, aplica_depto citext, auxiliar1 citext, auxiliar2 citext, ref_neg citext,
+    referencia_sat citext, renglondem int, rubrodem citext, gtoause citext, aplicar_nomina citext, aplicar_ptu citext,
+    aplicar_aguinaldo citext, aplicar_fondoahorro citext, aplicar_especial citext, exento_uma citext,
+    aplica_contingencia citext, aplica_especial2 citext, rec_nom citext, rec_pa citext, rec_sin citext,
+    categoria citext, desglozar citext, criterio_calculo citext, clase citext, ps_fiscal citext, aplica_uma citext,
+    segmento_finiquito int, at_nom citext, at_fin citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT c.cve93, COALESCE(c.txt79, ''), c.num64, COALESCE(c.cve94, 'P'), COALESCE(c.cve95, 'V'), c.cve97, c.cve99,
+           c.cve338, c.txt509, c.txt80, c.txt81, c.txt82, COALESCE(c.TopeCap1, 0), COALESCE(c.TopeCap2, 0),
+           COALESCE(c.TopeCap3, 0), c.cve344, c.cve345, c.cve101, c.cve100, c.num62, c.num63, c.cve98, c.cve350,
+           c.APLICA_FINIQUITO, c.EGPGrupo, c.APLICA_PSN, c.APLICA_IETU, COALESCE(c.ref_cruzada, ''), c.CAPTURAS_CEROS,
+           c.APLICA_POLIZA, c.APLICA_DEPTO, c.AUXILIAR1, c.AUXILIAR2, c.REF_NEG, c.REFERENCIA_SAT, c.RENGLONDEM,
+           c.RUBRODEM, c.GTOAUSE, c.aplicar_nomina, c.aplicar_ptu, c.aplicar_aguinaldo, c.aplicar_fondoahorro,
+           c.aplicar_especial, c.EXENTO_UMA, c.APLICA_CONTINGENCIA, c.APLICA_ESPECIAL2, c.REC_NOM, c.REC_PA, c.REC_SIN,
+           c.CATEGORIA, c.DESGLOZAR, c.criterio_calculo, c.CLASE, c.PS_FISCAL, c.APLICA_UMA, c.SEGMENTO_FINIQUITO,
+           c.AT_NOM, c.AT_FIN
+      FROM dbENC49 c WHERE c.cve93 = $1
+$f$;
+
+-- Alta o cambio (por cve93); regresa el CVE_ENC del concepto.
+CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_InsertCatalogoConceptosByConcepto_(usuario citext, clave_concepto citext,
+    descripcion citext, cap1 citext, cap2 citext, cap3 citext, tipo citext, vigente citext, frecuencia citext,
+    impresion citext, calculoisr int, ctacredito citext, ctacargo citext, expesos float, exsm float, orden int,
+    variabilidad citext, finiquitos citext, saldos citext, resta citext, totalisa citext, aplicafiniquito int,
+    renglondem int, rubrodem citext, egpgrupo int, gtoause citext, aplicapsn citext, aplicaietu citext,
+    refcruzada citext, capturasceros citext, referencia_sat citext, aplicapoliza citext, aplicanomina citext,
+    aplicaptu citext, aplicaaguinaldo citext, aplicafondoahorro citext, aplicaespecial citext,
+    criteriocalculo citext, rec_nom citext, rec_pa citext, rec_sin citext, categoria citext, aplicadepto citext,
+    auxiliar1 citext, auxiliar2 citext, desglozar citext, clasecon citext, psfiscal citext, aplicauma citext,
+    topecap1 float, topecap2 float, topecap3 float, segmento_finiquito int, ref_neg citext, exentouma citext,
+    aplicacont citext, especial2 citext, atnom citext, atfin citext)
+RETURNS TABLE (id int)
+LANGUAGE plpgsql AS $f$
+#variable_conflict use_variable
+DECLARE
+    enc int;
+BEGIN
+    SELECT c.CVE_ENC INTO enc FROM dbENC49 c WHERE c.cve93 = clave_concepto;
+    IF enc IS NULL THEN
+        SELECT COALESCE(MAX(c.CVE_ENC), 0) + 1 INTO enc FROM dbENC49 c WHERE c.CVE_ENC < 8000;
+        INSERT INTO dbENC49 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve93) VALUES (enc, enc, now(), usuario, clave_concepto);
+    END IF;
+    UPDATE dbENC49 SET txt79 = descripcion, txt80 = COALESCE(cap1, ''), txt81 = COALESCE(cap2, ''), txt82 = COALESCE(cap3, ''),
+           cve94 = tipo, cve95 = vigente, cve97 = frecuencia, cve98 = impresion, cve99 = calculoisr,
+           cve100 = COALESCE(ctacredito, ''), cve101 = COALESCE(ctacargo, ''), num62 = COALESCE(expesos, 0),
+           num63 = COALESCE(exsm, 0), num64 = orden, txt509 = variabilidad, cve338 = finiquitos, cve344 = saldos,
+           cve345 = resta, cve350 = totalisa, APLICA_FINIQUITO = aplicafiniquito, RENGLONDEM = COALESCE(renglondem, 0),
+           RUBRODEM = rubrodem, EGPGrupo = egpgrupo, GTOAUSE = gtoause, APLICA_PSN = aplicapsn, APLICA_IETU = aplicaietu,
+           ref_cruzada = refcruzada, CAPTURAS_CEROS = capturasceros, REFERENCIA_SAT = COALESCE(referencia_sat, ''),
+           APLICA_POLIZA = aplicapoliza, aplicar_nomina = aplicanomina, aplicar_ptu = aplicaptu,
+           aplicar_aguinaldo = aplicaaguinaldo, aplicar_fondoahorro = aplicafondoahorro,
+           aplicar_especial = aplicaespecial, criterio_calculo = criteriocalculo, REC_NOM = rec_nom, REC_PA = rec_pa,
+           REC_SIN = rec_sin, CATEGORIA = categoria, APLICA_DEPTO = aplicadepto, AUXILIAR1 = auxiliar1,
+           AUXILIAR2 = auxiliar2, DESGLOZAR = desglozar, CLASE = clasecon, PS_FISCAL = psfiscal, APLICA_UMA = aplicauma,
+           TopeCap1 = topecap1, TopeCap2 = topecap2, TopeCap3 = topecap3, SEGMENTO_FINIQUITO = segmento_finiquito,
+           REF_NEG = COALESCE(ref_neg, ''), EXENTO_UMA = exentouma, APLICA_CONTINGENCIA = aplicacont,
+           APLICA_ESPECIAL2 = especial2, AT_NOM = atnom, AT_FIN = atfin, FHA_CAMBIO = now(), USUARIO = usuario
+     WHERE CVE_ENC = enc;
+    RETURN QUERY SELECT enc;
+END
+$f$;
+
+INSERT INTO dbDEMRENGLON (renglon, descripcion) VALUES (0, 'NO APLICA'), (1, 'SUELDOS, SALARIOS Y CONCEPTOS ASIMILADOS'),
+    (2, 'GRATIFICACION ANUAL'), (3, 'PRIMA VACACIONAL'), (4, 'OTROS INGRESOS POR SALARIOS')
+ON CONFLICT DO NOTHING;
+-- Claves de los catálogos c_TipoPercepcion y c_TipoDeduccion del SAT; "000" para lo que no se timbra.
+INSERT INTO dbPERCDEDUSAT (Tipo, Clave, Descripcion) VALUES
+    ('P', '000', 'NO APLICA'), ('P', '001', 'SUELDOS, SALARIOS RAYAS Y JORNALES'), ('P', '002', 'GRATIFICACION ANUAL (AGUINALDO)'),
+    ('P', '019', 'HORAS EXTRA'), ('P', '021', 'PRIMA VACACIONAL'), ('P', '038', 'OTROS INGRESOS POR SALARIOS'),
+    ('D', '000', 'NO APLICA'), ('D', '001', 'SEGURIDAD SOCIAL'), ('D', '002', 'ISR'), ('D', '004', 'OTROS'),
+    ('D', '010', 'PAGO POR CREDITO DE VIVIENDA'), ('C', '000', 'NO APLICA')
+ON CONFLICT DO NOTHING;

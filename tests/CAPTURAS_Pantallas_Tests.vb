@@ -154,4 +154,43 @@ Public Class CAPTURAS_Pantallas_Tests
         Assert.Equal("001|SUCURSAL 58|T5800000001|78000|CENTRO", Valor("SELECT clave_empresa || '|' || txt12 || '|' || txt163 || '|' || num148 || '|' || txt317 FROM dbENC7 WHERE cve16 = @C", "@C", "T58"))
     End Sub
 
+    ''' <summary>Catálogo de conceptos (clave 51): orden faltante, alta de una deducción con su referencia del SAT, clave
+    ''' repetida y edición.</summary>
+    <Fact>
+    Public Sub Concepto_AltaValidacionesYCambio()
+        Valor("DELETE FROM dbENC49 WHERE cve93 = @C", "@C", "T51")
+        Dim avisos1 As List(Of String) = Avisos(
+            Sub()
+                Using frm As New NC510011 With {.Operacion = "A"}
+                    frm.Show()
+                    Ctl(Of TextBox)(frm, "txtClave").Text = "T51"
+                    Ctl(Of TextBox)(frm, "txtDescripcion").Text = "CUOTA SINDICAL"
+                    Ctl(Of Button)(frm, "btnAceptar").PerformClick()
+                    Assert.Null(Valor("SELECT cve93 FROM dbENC49 WHERE cve93 = @C", "@C", "T51"))
+                    Ctl(Of TextBox)(frm, "txtOrden").Text = "51"
+                    Ctl(Of ComboBox)(frm, "cmbTipo").SelectedIndex = 1
+                    Ctl(Of ComboBox)(frm, "cmbReferenciaSAT").SelectedValue = "004"
+                    Ctl(Of Button)(frm, "btnAceptar").PerformClick()
+                    Llama(frm, "ValidaExiste")
+                End Using
+            End Sub)
+        Assert.Contains("Debe capturar : Orden", avisos1)
+        Assert.Contains("Registro Actualizado", avisos1)
+        Assert.Contains("Clave de Concepto ya Existe.", avisos1)
+        Assert.Equal("CUOTA SINDICAL|D|51|004|0|V", Valor("SELECT txt79 || '|' || cve94 || '|' || num64 || '|' || REFERENCIA_SAT || '|' || cve99 || '|' || cve95 FROM dbENC49 WHERE cve93 = @C", "@C", "T51"))
+
+        Dim avisos2 As List(Of String) = Avisos(
+            Sub()
+                Using frm As New NC510011 With {.Operacion = "E", .cve_concepto = "T51"}
+                    frm.Show()
+                    Assert.Equal("CUOTA SINDICAL", Ctl(Of TextBox)(frm, "txtDescripcion").Text)
+                    Assert.Equal("004", Ctl(Of ComboBox)(frm, "cmbReferenciaSAT").SelectedValue)
+                    Ctl(Of ComboBox)(frm, "cmbVigente").SelectedIndex = 0
+                    Ctl(Of Button)(frm, "btnAceptar").PerformClick()
+                End Using
+            End Sub)
+        Assert.Equal({"Registro Actualizado"}, avisos2.Distinct().ToArray())
+        Assert.Equal("B", Valor("SELECT cve95 FROM dbENC49 WHERE cve93 = @C", "@C", "T51"))
+    End Sub
+
 End Class
