@@ -116,7 +116,14 @@ CREATE TABLE IF NOT EXISTS dbENC46 (
     CATEGORIA     citext NULL,
     clave_empresa citext NULL,
     refunica      citext NULL,
-    tabla_ispt    citext NULL
+    tabla_ispt    citext NULL,
+    -- Lo demás que captura la pantalla de frecuencias de pago y su configuración de recibos (CAPTURAS clave 52,
+    -- NC520011 / NC520012; db/033_capturas_pantallas.sql):
+    BLOQUEACAL citext NOT NULL DEFAULT 'NO', BLOQUEATIPO citext NOT NULL DEFAULT 'P', BLOQUEAAANT citext NOT NULL DEFAULT 'NO',
+    APLICA_AVISO_AUSE citext NOT NULL DEFAULT 'NO', TOPE_AVISO_AUSE int NOT NULL DEFAULT 0, APLICA_SEPD citext NOT NULL DEFAULT 'SI',
+    APLICA_SUBS citext NOT NULL DEFAULT 'SI', APLICA_MES_NAT citext NOT NULL DEFAULT 'NO', APLICA_SD_AIA citext NOT NULL DEFAULT 'NO',
+    RECIBO_ORIGINAL citext NOT NULL DEFAULT '', RECIBO_COPIA citext NOT NULL DEFAULT '', RECIBOPEN_ORIGINAL citext NOT NULL DEFAULT '',
+    RECIBOPEN_COPIA citext NOT NULL DEFAULT '', PREFERENCIA_RECIBO citext NOT NULL DEFAULT 'NO'
 );
 
 CREATE TABLE IF NOT EXISTS dbDET46 (

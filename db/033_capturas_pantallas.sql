@@ -401,3 +401,223 @@ INSERT INTO dbPERCDEDUSAT (Tipo, Clave, Descripcion) VALUES
     ('D', '000', 'NO APLICA'), ('D', '001', 'SEGURIDAD SOCIAL'), ('D', '002', 'ISR'), ('D', '004', 'OTROS'),
     ('D', '010', 'PAGO POR CREDITO DE VIVIENDA'), ('C', '000', 'NO APLICA')
 ON CONFLICT DO NOTHING;
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Frecuencias de pago (clave 52, NC520011): los tipos de nómina de una empresa (dbENC46 de 030: cve63 clave, txt60
+-- descripción, txt61 periodo actual, CATEGORIA, tabla_ispt y las banderas que captura la pantalla) y sus
+-- periodos (dbDET46, unidos por NUM_DOC). El calendario que propone NC450011 (sp_CAP_GenerarCalendariosNomina_)
+-- queda por usuario y tipo de nómina en dbCALENDARIOS_TMP hasta que sp_CAP_InsertCalendariosNomina_ lo pasa a
+-- dbDET46 con los parámetros de cada periodo en dbENC45 (inicio/fin de mes, bimestre y año, mes de acumulación).
+-- Un periodo "tiene cálculo" si hay trabajadores calculados en dbEMPLEADOS_CALCULADOS (080); NC52A011 lo borra al
+-- cambiar el periodo actual. NC520012: los recibos de la nómina (columnas RECIBO_* de dbENC46), escogidos del
+-- catálogo de formatos de recibo dbRECIBOS (cve40 clave, txt29 descripción, txt30 archivo del reporte).
+-- ---------------------------------------------------------------------------------------------------------
+CREATE TABLE IF NOT EXISTS dbCALENDARIOS_TMP (
+    USUARIO         citext NOT NULL,
+    TIPO_NOMINA     int NOT NULL,
+    CVE_PERIODO     citext NOT NULL,
+    FECHA_INICIAL   timestamp NOT NULL,
+    FECHA_FINAL     timestamp NOT NULL,
+    DIAS            int NOT NULL,
+    EJERCICIO       int NOT NULL,
+    SECUENCIA       int NOT NULL DEFAULT 0,
+    PERIODOS_MES    int NOT NULL DEFAULT 0,
+    INICIO_MES      citext NOT NULL DEFAULT 'NO',
+    FIN_MES         citext NOT NULL DEFAULT 'NO',
+    INICIO_BIMESTRE citext NOT NULL DEFAULT 'NO',
+    FIN_BIMESTRE    citext NOT NULL DEFAULT 'NO',
+    INICIO_ANIO     citext NOT NULL DEFAULT 'NO',
+    FIN_ANIO        citext NOT NULL DEFAULT 'NO',
+    ESPECIAL1       citext NOT NULL DEFAULT 'NO',
+    ESPECIAL2       citext NOT NULL DEFAULT 'NO',
+    MES_ACUMULACION citext NOT NULL DEFAULT '',
+    PRIMARY KEY (USUARIO, TIPO_NOMINA, CVE_PERIODO)
+);
+CREATE TABLE IF NOT EXISTS dbRECIBOS (
+    cve40 citext NOT NULL PRIMARY KEY,
+    txt29 citext NOT NULL DEFAULT '',
+    txt30 citext NOT NULL DEFAULT ''
+);
+
+-- @TIPONOMINA vacío: todas las de la empresa (la validación de clave repetida busca la que se captura).
+CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetFrecuenciasPago_(clave_empresa citext, tiponomina citext DEFAULT '')
+RETURNS TABLE (frecuencia citext, descripcion citext, periodoactual citext, tabla_ispt citext, categoria citext,
+    bloqueacal citext, bloqueatipo citext, bloqueaaant citext, aplica_aviso_ause citext, tope_aviso_ause int,
+    aplica_sepd citext, aplica_subs citext, aplica_mes_nat citext, aplica_sd_aia citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT e.cve63, COALESCE(e.txt60, ''), COALESCE(e.txt61, ''), COALESCE(e.tabla_ispt, '99'), COALESCE(e.CATEGORIA, ''),
+           e.BLOQUEACAL, e.BLOQUEATIPO, e.BLOQUEAAANT, e.APLICA_AVISO_AUSE, e.TOPE_AVISO_AUSE, e.APLICA_SEPD,
+           e.APLICA_SUBS, e.APLICA_MES_NAT, e.APLICA_SD_AIA
+      FROM dbENC46 e WHERE e.clave_empresa = $1 AND (COALESCE($2, '') = '' OR e.cve63 = $2) ORDER BY e.cve63
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetFrecuenciasPagoPeriodos_(clave_empresa citext, tiponomina citext)
+RETURNS TABLE (periodo citext, fecha_inicial timestamp, fecha_final timestamp)
+LANGUAGE sql STABLE AS $f$
+    SELECT d.cve64, d.fha64, d.fha65 FROM dbENC46 e JOIN dbDET46 d ON d.NUM_DOC = e.NUM_DOC
+     WHERE e.clave_empresa = $1 AND e.cve63 = $2 ORDER BY d.cve64
+$f$;
+
+-- Alta o cambio (por empresa y clave); un @PERIODO vacío deja el periodo actual como estaba.
+CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_ActualizaFrecuenciasPago_(clave_empresa citext, tiponomina citext,
+    descripcion citext, periodo citext, categoria citext, tablaispt citext, usuario citext, blqcal citext,
+    blqtip citext, blqcalant citext, aplicatopeause citext, topeause int, aplicasepd citext, aplicasubs citext,
+    aplicadiasn citext, aplicasdaia citext)
+RETURNS void
+LANGUAGE plpgsql AS $f$
+#variable_conflict use_variable
+DECLARE
+    enc int;
+BEGIN
+    SELECT e.CVE_ENC INTO enc FROM dbENC46 e WHERE e.clave_empresa = clave_empresa AND e.cve63 = tiponomina;
+    IF enc IS NULL THEN
+        SELECT COALESCE(MAX(e.CVE_ENC), 0) + 1 INTO enc FROM dbENC46 e;
+        INSERT INTO dbENC46 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve63, clave_empresa, txt61)
+        VALUES (enc, enc, now(), usuario, tiponomina, clave_empresa, '');
+    END IF;
+    UPDATE dbENC46 SET txt60 = descripcion, txt61 = CASE WHEN COALESCE(periodo, '') = '' THEN txt61 ELSE periodo END,
+           CATEGORIA = categoria, tabla_ispt = tablaispt, BLOQUEACAL = blqcal, BLOQUEATIPO = COALESCE(blqtip, 'P'),
+           BLOQUEAAANT = blqcalant, APLICA_AVISO_AUSE = aplicatopeause, TOPE_AVISO_AUSE = COALESCE(topeause, 0),
+           APLICA_SEPD = aplicasepd, APLICA_SUBS = aplicasubs, APLICA_MES_NAT = aplicadiasn, APLICA_SD_AIA = aplicasdaia,
+           FHA_CAMBIO = now(), USUARIO = usuario
+     WHERE CVE_ENC = enc;
+END
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_ValidaCalculoPeriodo_(cveempresa citext, tiponomina citext, periodo citext)
+RETURNS TABLE (calculo citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT (CASE WHEN EXISTS (SELECT 1 FROM dbEMPLEADOS_CALCULADOS c WHERE c.CLAVE_EMPRESA = $1 AND c.TIPO_NOMINA = $2
+                                AND c.CLAVE_PERIODO = $3) THEN 'SI' ELSE 'NO' END)::citext
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_BorrarCalculoPeriodo_(cveempresa citext, tiponomina citext, periodo citext)
+RETURNS void
+LANGUAGE sql AS $f$
+    DELETE FROM dbEMPLEADOS_CALCULADOS c WHERE c.CLAVE_EMPRESA = $1 AND c.TIPO_NOMINA = $2 AND c.CLAVE_PERIODO = $3
+$f$;
+
+-- Propone los periodos que caben de @FechaInicial a @FechaFinal: quincenas del 1 al 15 y del 16 al fin de mes, meses
+-- naturales (30 días salvo @APLICAMESN 'SI'), o @DiasporPeriodo días seguidos (semanal, decenal, catorcenal).
+-- Clave = ejercicio y consecutivo a dos dígitos; el mes del periodo es el de su fecha final.
+CREATE OR REPLACE FUNCTION sp_CAP_GenerarCalendariosNomina_(tiponomina int, fechainicial timestamp,
+    fechafinal timestamp, diasporperiodo int, ejer int DEFAULT NULL, categoria citext DEFAULT '', usuario citext DEFAULT '',
+    bisiesto citext DEFAULT 'NO', especial1 citext DEFAULT 'NO', especial2 citext DEFAULT 'NO', aplicasepd citext DEFAULT 'NO',
+    aplicamesn citext DEFAULT 'NO')
+RETURNS TABLE (cve_periodoactual citext, fi_periodoactual timestamp, ff_periodoactual timestamp, dias_periodo int,
+    mes_nom citext, secuencia int, total_p_mes int, inicio_mes citext, fin_mes citext, inicio_bimestre citext,
+    fin_bimestre citext, inicio_anio citext, fin_anio citext)
+LANGUAGE plpgsql AS $f$
+#variable_conflict use_variable
+DECLARE
+    ini date := fechainicial::date;
+    fin date;
+    n int := 0;
+    anio int := COALESCE(ejer, extract(year FROM fechainicial)::int);
+    meses text[] := ARRAY['ENERO','FEBRERO','MARZO','ABRIL','MAYO','JUNIO','JULIO','AGOSTO','SEPTIEMBRE','OCTUBRE',
+                          'NOVIEMBRE','DICIEMBRE'];
+BEGIN
+    DELETE FROM dbCALENDARIOS_TMP t WHERE t.USUARIO = COALESCE(usuario, '') AND t.TIPO_NOMINA = tiponomina;
+    WHILE ini <= fechafinal::date LOOP
+        IF categoria = 'QUINCENAL' THEN
+            fin := CASE WHEN extract(day FROM ini) <= 15 THEN date_trunc('month', ini)::date + 14
+                        ELSE (date_trunc('month', ini) + interval '1 month - 1 day')::date END;
+        ELSIF categoria = 'MENSUAL' THEN
+            fin := (date_trunc('month', ini) + interval '1 month - 1 day')::date;
+        ELSE
+            fin := ini + GREATEST(COALESCE(diasporperiodo, 7), 1) - 1;
+        END IF;
+        EXIT WHEN fin > fechafinal::date;
+        n := n + 1;
+        INSERT INTO dbCALENDARIOS_TMP (USUARIO, TIPO_NOMINA, CVE_PERIODO, FECHA_INICIAL, FECHA_FINAL, DIAS, EJERCICIO,
+               MES_ACUMULACION, ESPECIAL1, ESPECIAL2)
+        VALUES (COALESCE(usuario, ''), tiponomina, anio::text || lpad(n::text, 2, '0'), ini, fin,
+                CASE WHEN categoria = 'MENSUAL' AND COALESCE(aplicamesn, 'NO') <> 'SI' THEN 30 ELSE fin - ini + 1 END,
+                anio, meses[extract(month FROM fin)::int], COALESCE(especial1, 'NO'), COALESCE(especial2, 'NO'));
+        ini := fin + 1;
+    END LOOP;
+    UPDATE dbCALENDARIOS_TMP t SET SECUENCIA = s.sec, PERIODOS_MES = s.tot,
+           INICIO_MES = CASE WHEN s.sec = 1 THEN 'SI' ELSE 'NO' END,
+           FIN_MES = CASE WHEN s.sec = s.tot THEN 'SI' ELSE 'NO' END,
+           INICIO_BIMESTRE = CASE WHEN s.sec = 1 AND s.mes % 2 = 1 THEN 'SI' ELSE 'NO' END,
+           FIN_BIMESTRE = CASE WHEN s.sec = s.tot AND s.mes % 2 = 0 THEN 'SI' ELSE 'NO' END,
+           INICIO_ANIO = CASE WHEN s.num = 1 THEN 'SI' ELSE 'NO' END,
+           FIN_ANIO = CASE WHEN s.num = s.todos THEN 'SI' ELSE 'NO' END
+      FROM (SELECT c.CVE_PERIODO, extract(month FROM c.FECHA_FINAL)::int AS mes,
+                   row_number() OVER (PARTITION BY extract(year FROM c.FECHA_FINAL), extract(month FROM c.FECHA_FINAL) ORDER BY c.FECHA_INICIAL)::int AS sec,
+                   count(*) OVER (PARTITION BY extract(year FROM c.FECHA_FINAL), extract(month FROM c.FECHA_FINAL))::int AS tot,
+                   row_number() OVER (ORDER BY c.FECHA_INICIAL)::int AS num, count(*) OVER ()::int AS todos
+              FROM dbCALENDARIOS_TMP c WHERE c.USUARIO = COALESCE(usuario, '') AND c.TIPO_NOMINA = tiponomina) s
+     WHERE t.USUARIO = COALESCE(usuario, '') AND t.TIPO_NOMINA = tiponomina AND t.CVE_PERIODO = s.CVE_PERIODO;
+    RETURN QUERY
+        SELECT t.CVE_PERIODO, t.FECHA_INICIAL, t.FECHA_FINAL, t.DIAS, t.MES_ACUMULACION, t.SECUENCIA, t.PERIODOS_MES,
+               t.INICIO_MES, t.FIN_MES, t.INICIO_BIMESTRE, t.FIN_BIMESTRE, t.INICIO_ANIO, t.FIN_ANIO
+          FROM dbCALENDARIOS_TMP t WHERE t.USUARIO = COALESCE(usuario, '') AND t.TIPO_NOMINA = tiponomina
+         ORDER BY t.CVE_PERIODO;
+END
+$f$;
+
+-- Pasa a la nómina de la empresa los periodos propuestos por el usuario (los que ya tenga no se repiten); si la
+-- nómina no tenía periodo actual, queda el primero.
+CREATE OR REPLACE FUNCTION sp_CAP_InsertCalendariosNomina_(clave_empresa citext, tiponomina int, usuario citext DEFAULT '')
+RETURNS void
+LANGUAGE plpgsql AS $f$
+#variable_conflict use_variable
+DECLARE
+    e dbENC46%ROWTYPE;
+    t record;
+    par int;
+    det int;
+BEGIN
+    SELECT * INTO e FROM dbENC46 n WHERE n.clave_empresa = clave_empresa AND n.cve63 = tiponomina::text;
+    IF e.CVE_ENC IS NULL THEN
+        RAISE EXCEPTION 'No existe la frecuencia de pago % de la empresa %', tiponomina, clave_empresa;
+    END IF;
+    FOR t IN SELECT * FROM dbCALENDARIOS_TMP c WHERE c.USUARIO = COALESCE(usuario, '') AND c.TIPO_NOMINA = tiponomina
+               AND NOT EXISTS (SELECT 1 FROM dbDET46 d WHERE d.NUM_DOC = e.NUM_DOC AND d.cve64 = c.CVE_PERIODO)
+             ORDER BY c.CVE_PERIODO LOOP
+        SELECT COALESCE(MAX(p.CVE_ENC), 0) + 1 INTO par FROM dbENC45 p;
+        INSERT INTO dbENC45 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve65, cve66, cve67, cve68, cve69, cve70, cve71, cve72,
+                             cve73, Incluye_Bajas)
+        VALUES (par, par, now(), usuario, t.INICIO_MES, t.FIN_MES, t.INICIO_ANIO, t.FIN_ANIO, t.INICIO_BIMESTRE,
+                t.FIN_BIMESTRE, t.ESPECIAL1, t.ESPECIAL2, t.MES_ACUMULACION, 'SI');
+        SELECT COALESCE(MAX(d.idDet), 0) + 1 INTO det FROM dbDET46 d;
+        INSERT INTO dbDET46 (idDet, CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve64, fha64, fha65, num48, num49, txt388, num280,
+                             num281, fha538, fha539, Ejercicio, Fecha_Pago)
+        VALUES (det, e.CVE_ENC, e.NUM_DOC, now(), usuario, t.CVE_PERIODO, t.FECHA_INICIAL, t.FECHA_FINAL, t.DIAS, par,
+                'ABIERTO', t.SECUENCIA, t.PERIODOS_MES, t.FECHA_INICIAL, t.FECHA_FINAL, t.EJERCICIO, t.FECHA_FINAL);
+    END LOOP;
+    UPDATE dbENC46 n SET txt61 = (SELECT MIN(c.CVE_PERIODO) FROM dbCALENDARIOS_TMP c
+                                   WHERE c.USUARIO = COALESCE(usuario, '') AND c.TIPO_NOMINA = tiponomina)
+     WHERE n.CVE_ENC = e.CVE_ENC AND COALESCE(n.txt61, '') = '';
+    DELETE FROM dbCALENDARIOS_TMP c WHERE c.USUARIO = COALESCE(usuario, '') AND c.TIPO_NOMINA = tiponomina;
+END
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCataloRecibosPago_(cverec citext DEFAULT '*')
+RETURNS TABLE (cve40 citext, txt29 citext, txt30 citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT r.cve40, r.txt29, r.txt30 FROM dbRECIBOS r WHERE COALESCE($1, '*') = '*' OR r.cve40 = $1 ORDER BY r.cve40
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_rpt_GetRecibosByTipoNomina_(clave_empresa citext, clave_nomina citext)
+RETURNS TABLE (recibo_original citext, recibo_copia citext, recibopen_original citext, recibopen_copia citext,
+    preferencia citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT e.RECIBO_ORIGINAL, e.RECIBO_COPIA, e.RECIBOPEN_ORIGINAL, e.RECIBOPEN_COPIA, e.PREFERENCIA_RECIBO
+      FROM dbENC46 e WHERE e.clave_empresa = $1 AND e.cve63 = $2
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_rpt_ActualizaRecibosByTipoNomina_(clave_empresa citext, clave_nomina citext,
+    recibo_original citext, recibo_copia citext, recibopen_original citext, recibopen_copia citext, preferencia citext)
+RETURNS void
+LANGUAGE sql AS $f$
+    UPDATE dbENC46 SET RECIBO_ORIGINAL = $3, RECIBO_COPIA = $4, RECIBOPEN_ORIGINAL = $5, RECIBOPEN_COPIA = $6,
+           PREFERENCIA_RECIBO = $7
+     WHERE clave_empresa = $1 AND cve63 = $2
+$f$;
+
+-- Formatos de recibo que se pueden escoger (el reporte de recibo por clave de trabajador de 014).
+INSERT INTO dbRECIBOS (cve40, txt29, txt30) VALUES ('001', 'RECIBO DE NOMINA', 'RPT_RECIBO_ClaveTrabajador.rpt'),
+    ('002', 'RECIBO DE PENSION ALIMENTICIA', 'RPT_RECIBO_ClaveTrabajador.rpt')
+ON CONFLICT DO NOTHING;

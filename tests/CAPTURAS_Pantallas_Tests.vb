@@ -193,4 +193,77 @@ Public Class CAPTURAS_Pantallas_Tests
         Assert.Equal("B", Valor("SELECT cve95 FROM dbENC49 WHERE cve93 = @C", "@C", "T51"))
     End Sub
 
+    ''' <summary>Frecuencias de pago (clave 52) de la empresa 001: alta de una nómina quincenal, su calendario 2027
+    ''' (NC450011: 24 quincenas con sus parámetros de mes y bimestre), clave repetida, cambio del periodo actual
+    ''' cuando el actual tiene cálculo (NC52A011 pide confirmar; con SI borra el cálculo) y sus recibos (NC520012).</summary>
+    <Fact>
+    Public Sub FrecuenciaPago_AltaCalendarioCambioDePeriodoYRecibos()
+        Valor("DELETE FROM dbENC45 WHERE NUM_DOC IN (SELECT d.num49 FROM dbDET46 d JOIN dbENC46 e ON e.NUM_DOC = d.NUM_DOC WHERE e.clave_empresa = '001' AND e.cve63 = '97')")
+        Valor("DELETE FROM dbDET46 WHERE NUM_DOC IN (SELECT e.NUM_DOC FROM dbENC46 e WHERE e.clave_empresa = '001' AND e.cve63 = '97')")
+        Valor("DELETE FROM dbENC46 WHERE clave_empresa = '001' AND cve63 = '97'")
+        Valor("DELETE FROM dbEMPLEADOS_CALCULADOS WHERE TIPO_NOMINA = '97'")
+        Dim avisos1 As List(Of String) = Avisos(
+            Sub()
+                Using frm As New NC520011 With {.Operacion = "A", .usuario = "ADMIN", .CveEmpresa = "001", .DesEmpresa = "EMPRESA", .TipoNomina = ""}
+                    frm.Show()
+                    Ctl(Of TextBox)(frm, "txtFrecuencia").Text = "97"
+                    Ctl(Of TextBox)(frm, "txtDescripcion").Text = "QUINCENAL DE PRUEBA"
+                    Ctl(Of ComboBox)(frm, "cmbCategoria").SelectedIndex = 3
+                    Ctl(Of Button)(frm, "btnAceptar").PerformClick()
+                    Assert.True(Ctl(Of Button)(frm, "btnGenerarCal").Visible)
+                    Llama(frm, "ValidaExiste")
+                End Using
+                Using frm As New NC450011 With {.TipoNomina = "97", .Descripcion = "QUINCENAL DE PRUEBA", .Categoria = "QUINCENAL", .usuario = "ADMIN", .CveEmpresa = "001"}
+                    frm.Show()
+                    Ctl(Of NumericUpDown)(frm, "nudEjercicio").Value = 2027
+                    Ctl(Of Button)(frm, "btnGenerar").PerformClick()
+                    Assert.Equal(24, Ctl(Of DataGridView)(frm, "dgCalendario").RowCount)
+                    Ctl(Of Button)(frm, "btnAplicar").PerformClick()
+                End Using
+            End Sub)
+        Assert.Contains("Registro Actualizado", avisos1)
+        Assert.Contains("Frecuencia de Pago ya Existe.", avisos1)
+        Assert.Contains("Calendarios de Nomina Guardados", avisos1)
+        Const Periodos As String = "FROM dbDET46 d JOIN dbENC46 e ON e.NUM_DOC = d.NUM_DOC JOIN dbENC45 p ON p.NUM_DOC = d.num49 WHERE e.clave_empresa = '001' AND e.cve63 = '97'"
+        Assert.Equal(24, CInt(Valor("SELECT COUNT(*) " & Periodos)))
+        Assert.Equal("2027-02-16|2027-02-28|13|NO|SI|SI|FEBRERO", Valor("SELECT to_char(d.fha64, 'YYYY-MM-DD') || '|' || to_char(d.fha65, 'YYYY-MM-DD') || '|' || d.num48 || '|' || p.cve65 || '|' || p.cve66 || '|' || p.cve70 || '|' || p.cve73 " & Periodos & " AND d.cve64 = '202704'"))
+        Assert.Equal("202701", Valor("SELECT txt61 FROM dbENC46 WHERE clave_empresa = '001' AND cve63 = '97'"))
+
+        ' El periodo actual ya se calculó: cambiarlo pide confirmación; sin ella el cálculo queda.
+        Valor("INSERT INTO dbEMPLEADOS_CALCULADOS (CLAVE_EMPRESA, TIPO_NOMINA, CLAVE_PERIODO, CLAVE_TRABAJADOR) VALUES ('001', '97', '202701', '0001')")
+        Dim avisos2 As List(Of String) = Avisos(
+            Sub()
+                Using frm As New NC520011 With {.Operacion = "E", .usuario = "ADMIN", .CveEmpresa = "001", .DesEmpresa = "EMPRESA", .TipoNomina = "97"}
+                    frm.Show()
+                    Assert.Equal("202701", Ctl(Of ComboBox)(frm, "cmbPeriodos").Text)
+                    Ctl(Of ComboBox)(frm, "cmbPeriodos").SelectedValue = "202702"
+                    Ctl(Of Button)(frm, "btnAceptar").PerformClick()
+                End Using
+            End Sub)
+        Assert.Contains("Cambio de Periodo Actual", avisos2)
+        Assert.Contains("Registro Actualizado", avisos2)
+        Assert.Equal("202702", Valor("SELECT txt61 FROM dbENC46 WHERE clave_empresa = '001' AND cve63 = '97'"))
+        Assert.Equal(1, CInt(Valor("SELECT COUNT(*) FROM dbEMPLEADOS_CALCULADOS WHERE TIPO_NOMINA = '97'")))
+        Dim avisos3 As List(Of String) = Avisos(
+            Sub()
+                Using frm As New NC52A011 With {.TipoNomina = "97", .CveEmpresa = "001", .PeriodoActual = "202701", .PeriodoNuevo = "202702"}
+                    frm.Show()
+                    Ctl(Of Button)(frm, "btnAceptar").PerformClick()
+                    Assert.Equal(1, CInt(Valor("SELECT COUNT(*) FROM dbEMPLEADOS_CALCULADOS WHERE TIPO_NOMINA = '97'")))
+                    Ctl(Of TextBox)(frm, "txtConfirmar").Text = "SI"
+                    Ctl(Of Button)(frm, "btnAceptar").PerformClick()
+                End Using
+                Using frm As New NC520012 With {.CveEmp = "001", .CveNom = "97"}
+                    frm.Show()
+                    Ctl(Of ComboBox)(frm, "cmbOriginal").SelectedIndex = 0
+                    Ctl(Of ComboBox)(frm, "cmbPenOriginal").SelectedIndex = 1
+                    Ctl(Of CheckBox)(frm, "chkPreferencia").Checked = True
+                    Ctl(Of Button)(frm, "btnAceptar").PerformClick()
+                End Using
+            End Sub)
+        Assert.Equal({"Debe escribir SI para confirmar", "Registro Actualizado"}, avisos3.Distinct().ToArray())
+        Assert.Equal(0, CInt(Valor("SELECT COUNT(*) FROM dbEMPLEADOS_CALCULADOS WHERE TIPO_NOMINA = '97'")))
+        Assert.Equal("RPT_RECIBO_ClaveTrabajador.rpt|RPT_RECIBO_ClaveTrabajador.rpt|SI", Valor("SELECT RECIBO_ORIGINAL || '|' || RECIBOPEN_ORIGINAL || '|' || PREFERENCIA_RECIBO FROM dbENC46 WHERE clave_empresa = '001' AND cve63 = '97'"))
+    End Sub
+
 End Class

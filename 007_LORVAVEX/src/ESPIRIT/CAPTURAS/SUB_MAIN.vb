@@ -39,10 +39,10 @@ Module SUB_MAIN
                 Case "30" : LRF = New NC300010
                 Case "P20" : LRF = New NP200011
                 Case "51" : LRF = New NC510011 With {.Operacion = If(Arg(3) = "", "A", "E"), .cve_concepto = Arg(3)}
-'TODO14                Case "52"
-'TODO14                    Dim Empresa As DataRow = EmpresaDelUsuario(Arg(3))
-'TODO14                    LRF = New NC520011 With {.Operacion = If(Arg(4) = "", "A", "E"), .TipoNomina = Arg(4), .usuario = gUSUARIO.Login,
-'TODO14                                             .CveEmpresa = Empresa("CLAVE_COMPANIA"), .DesEmpresa = Empresa("NOMBRE_COMPANIA")}
+                Case "52"
+                    Dim Empresa As DataRow = EmpresaDelUsuario(Arg(3))
+                    LRF = New NC520011 With {.Operacion = If(Arg(4) = "", "A", "E"), .TipoNomina = Arg(4), .usuario = gUSUARIO.Login,
+                                             .CveEmpresa = Empresa("CLAVE_COMPANIA"), .DesEmpresa = Empresa("NOMBRE_COMPANIA")}
 'TODO14                Case "55" : LRF = New NC550010
                 Case "56" : LRF = New NC560011 With {.Operacion = If(Arg(3) = "", "A", "E"), .CveEmpresa = Arg(3), .usuario = gUSUARIO.Login}
                 Case "57" : LRF = New NC570011 With {.Operacion = If(Arg(3) = "", "A", "E"), .CveRegPat = Arg(3), .usuario = gUSUARIO.Login}
