@@ -621,3 +621,108 @@ $f$;
 INSERT INTO dbRECIBOS (cve40, txt29, txt30) VALUES ('001', 'RECIBO DE NOMINA', 'RPT_RECIBO_ClaveTrabajador.rpt'),
     ('002', 'RECIBO DE PENSION ALIMENTICIA', 'RPT_RECIBO_ClaveTrabajador.rpt')
 ON CONFLICT DO NOTHING;
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Documentos varios (clave 55, NC550010, con la CLS_CONTRATOS de 007). El catálogo de documentos es el book
+-- "Catalogo Contratos" (dbENC23, GarreVel CLS_CatalogoContratosInfo: cve40 clave, txt29 descripción, txt30 archivo
+-- del reporte; IMP_DEFAULT / IMP_RUTA impresora y CLAVE_EMPRESA, que le agrega el instalador de 020); TIPO dice en
+-- qué lista sale: DV documento por empleado, DF formato de la empresa. Los trabajadores que se imprimen quedan
+-- por usuario en dbTRABAJADORES_CONTRATO, con sus datos de dbENC77 y lo que captura la pantalla; de ahí los lee el
+-- reporte. El tipo de contrato (Eventual/Permanente) del trabajador es el de sus datos de IMSS (dbENC70.txt110,
+-- por dbENC77.num74, del ABC de trabajadores).
+-- ---------------------------------------------------------------------------------------------------------
+CREATE TABLE IF NOT EXISTS dbENC23 (
+    CVE_ENC       int NOT NULL PRIMARY KEY,
+    CVE_BLOQ      int NULL,
+    NUM_DOC       int NULL,
+    FHA_ALTA      timestamp NULL,
+    FHA_CAMBIO    timestamp NULL,
+    USUARIO       citext NULL,
+    cve40         citext NOT NULL,
+    txt29         citext NOT NULL DEFAULT '',
+    txt30         citext NOT NULL DEFAULT '',
+    TIPO          citext NOT NULL DEFAULT 'DV',
+    CLAVE_EMPRESA citext NOT NULL DEFAULT '',
+    IMP_DEFAULT   citext NOT NULL DEFAULT 'SI',
+    IMP_RUTA      citext NOT NULL DEFAULT ''
+);
+CREATE TABLE IF NOT EXISTS dbTRABAJADORES_CONTRATO (
+    USUARIO          citext NOT NULL,
+    CLAVE_TRABAJADOR citext NOT NULL,
+    ID_CONTRATO      int NOT NULL DEFAULT 0,
+    TIPO_DOCUMENTO   citext NOT NULL,
+    NOMBRE           citext NOT NULL DEFAULT '',
+    CLAVE_EMPRESA    citext NOT NULL DEFAULT '',
+    CLAVE_SUCURSAL   citext NOT NULL DEFAULT '',
+    CLAVE_DEPTO      citext NOT NULL DEFAULT '',
+    CLAVE_PUESTO     citext NOT NULL DEFAULT '',
+    SUELDO_DIARIO    float NOT NULL DEFAULT 0,
+    FECHA_INGRESO    timestamp NULL,
+    HORARIO          citext NOT NULL DEFAULT '',
+    HORARIO_COMIDA   citext NOT NULL DEFAULT '',
+    DIAS_COMIDA      citext NOT NULL DEFAULT '',
+    DIAS_DESCANSO    citext NOT NULL DEFAULT '',
+    FECHA_BAJA       timestamp NULL,
+    FORZAR_FECHA     citext NOT NULL DEFAULT 'NO',
+    PRIMARY KEY (USUARIO, CLAVE_TRABAJADOR)
+);
+
+CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCatalogoDocumentosVarios_(tipo citext)
+RETURNS TABLE (clave citext, descripcion citext)
+LANGUAGE sql STABLE AS $f$ SELECT d.cve40, d.txt29 FROM dbENC23 d WHERE d.TIPO = $1 ORDER BY d.cve40 $f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetPropiedadesDocumento_(clave citext)
+RETURNS TABLE (clave citext, descripcion citext, archivo citext, imp_default citext, imp_ruta citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT d.cve40, d.txt29, d.txt30, d.IMP_DEFAULT, d.IMP_RUTA FROM dbENC23 d WHERE d.cve40 = $1
+$f$;
+
+-- Los filtros de sucursal, departamento y vigencia llegan ya armados por la pantalla sobre el alias T de dbENC77
+-- ("(T.cve111 in ('MTY'))", "AND (T.cve343 = 'SI')"); @TIPOCON TODOS no filtra por tipo de contrato.
+CREATE OR REPLACE FUNCTION sp_CON_GetEmpleadosDocsVarios_(cveempresa citext, filtrosuc citext, filtrodepto citext,
+    filtropersonal citext, tipocon citext)
+RETURNS TABLE (clave_trabajador citext, nombre citext)
+LANGUAGE plpgsql STABLE AS $f$
+BEGIN
+    RETURN QUERY EXECUTE
+        'SELECT T.cve107, (COALESCE(T.txt93, '''') || '' '' || COALESCE(T.txt91, '''') || '' '' || COALESCE(T.txt92, ''''))::citext
+           FROM dbENC77 T WHERE T.cve340 = $1 AND ' || filtrosuc || ' AND ' || filtrodepto || ' ' || COALESCE(filtropersonal, '') ||
+        CASE WHEN COALESCE(tipocon, 'TODOS') IN ('', 'TODOS') THEN ''
+             ELSE ' AND EXISTS (SELECT 1 FROM dbENC70 I WHERE I.NUM_DOC = T.num74 AND I.txt110 = $2)' END ||
+        ' ORDER BY T.cve107'
+        USING cveempresa, tipocon;
+END
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CON_CargaTrabajadoresContrato_(usuario citext, clave_trabajador citext, id_contrato int,
+    limpia citext, tipo_documento citext)
+RETURNS void
+LANGUAGE plpgsql AS $f$
+BEGIN
+    IF limpia = 'S' THEN
+        DELETE FROM dbTRABAJADORES_CONTRATO c WHERE c.USUARIO = $1;
+    END IF;
+    DELETE FROM dbTRABAJADORES_CONTRATO c WHERE c.USUARIO = $1 AND c.CLAVE_TRABAJADOR = $2;
+    INSERT INTO dbTRABAJADORES_CONTRATO (USUARIO, CLAVE_TRABAJADOR, ID_CONTRATO, TIPO_DOCUMENTO, NOMBRE, CLAVE_EMPRESA,
+           CLAVE_SUCURSAL, CLAVE_DEPTO, CLAVE_PUESTO, SUELDO_DIARIO, FECHA_INGRESO)
+    SELECT $1, t.cve107, COALESCE($3, 0), $5, TRIM(COALESCE(t.txt93, '') || ' ' || COALESCE(t.txt91, '') || ' ' || COALESCE(t.txt92, '')),
+           COALESCE(t.cve340, ''), COALESCE(t.cve111, ''), COALESCE(t.cve109, ''), COALESCE(t.cve110, ''), COALESCE(t.num65, 0), t.fha90
+      FROM dbENC77 t WHERE t.cve107 = $2
+     LIMIT 1;
+END
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CON_DocumentosActualizaPropiedades_(usuario citext, horario citext, horario_comida citext,
+    dias_comida citext, dias_descanso citext, fecha_baja timestamp, forzar_fecha citext)
+RETURNS void
+LANGUAGE sql AS $f$
+    UPDATE dbTRABAJADORES_CONTRATO SET HORARIO = $2, HORARIO_COMIDA = $3, DIAS_COMIDA = $4, DIAS_DESCANSO = $5,
+           FECHA_BAJA = $6, FORZAR_FECHA = $7
+     WHERE USUARIO = $1
+$f$;
+
+-- Un documento por empleado y un formato de empresa; sus reportes (en blanco) los copia 007 a bin/reportes/.
+INSERT INTO dbENC23 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve40, txt29, txt30, TIPO) VALUES
+    (1, 1, '2026-01-01', 'ADMIN', 'CL', 'CONSTANCIA LABORAL', 'reportes/DOC_CONSTANCIA_LABORAL.rpt', 'DV'),
+    (2, 2, '2026-01-01', 'ADMIN', 'SV', 'SOLICITUD DE VACACIONES', 'reportes/DOC_SOLICITUD_VACACIONES.rpt', 'DF')
+ON CONFLICT DO NOTHING;

@@ -266,4 +266,38 @@ Public Class CAPTURAS_Pantallas_Tests
         Assert.Equal("RPT_RECIBO_ClaveTrabajador.rpt|RPT_RECIBO_ClaveTrabajador.rpt|SI", Valor("SELECT RECIBO_ORIGINAL || '|' || RECIBOPEN_ORIGINAL || '|' || PREFERENCIA_RECIBO FROM dbENC46 WHERE clave_empresa = '001' AND cve63 = '97'"))
     End Sub
 
+    ''' <summary>Documentos varios (clave 55): la constancia de dos trabajadores de la 001 carga sus datos y los de la
+    ''' pantalla para el reporte, que se ve en CR_VISOR; un documento cuyo reporte no existe se avisa.</summary>
+    <Fact>
+    Public Sub DocumentosVarios_CargaTrabajadoresEImprime()
+        ' Las rutas del catálogo de documentos son relativas a la carpeta del programa (bin/).
+        IO.Directory.SetCurrentDirectory(AppDomain.CurrentDomain.BaseDirectory)
+        Valor("DELETE FROM dbTRABAJADORES_CONTRATO WHERE USUARIO = 'ADMIN'")
+        Valor("DELETE FROM dbENC23 WHERE cve40 = 'T55'")
+        Valor("INSERT INTO dbENC23 (CVE_ENC, cve40, txt29, txt30, TIPO) VALUES (9055, 'T55', 'FORMATO SIN REPORTE', 'reportes/NO_EXISTE_T55.rpt', 'DF')")
+        Dim avisos1 As List(Of String) = Avisos(
+            Sub()
+                Using frm As New NC550010
+                    frm.Show()
+                    Dim lista As DataTable = CType(Ctl(Of DataGrid)(frm, "dgTrabajadores1").DataSource, DataTable)
+                    Assert.Equal({"0001", "0002", "0003"}, lista.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("CLAVE_TRABAJADOR"))).ToArray())
+                    ' El renglón actual de la lista (0002, luego 0003) pasa a la selección.
+                    Dim renglon As BindingManagerBase = frm.BindingContext(lista)
+                    renglon.Position = 1
+                    Ctl(Of Button)(frm, "btnSelect").PerformClick()
+                    renglon.Position = 1
+                    Ctl(Of Button)(frm, "btnSelect").PerformClick()
+                    Ctl(Of TextBox)(frm, "txtHrTrabajador").Text = "09:00 A 18:00"
+                    Ctl(Of TextBox)(frm, "txtDiasDescanso").Text = "DOMINGO"
+                    Ctl(Of ComboBox)(frm, "cmbTipoDocumento").SelectedValue = "CL"
+                    Ctl(Of Button)(frm, "btnAceptar").PerformClick()
+                    Ctl(Of ComboBox)(frm, "cmbCategoria").SelectedIndex = 1
+                    Ctl(Of ComboBox)(frm, "cmbTipoDocumento").SelectedValue = "T55"
+                    Ctl(Of Button)(frm, "btnAceptar").PerformClick()
+                End Using
+            End Sub)
+        Assert.Equal({"CR_VISOR", "No existe documento : reportes/NO_EXISTE_T55.rpt"}, avisos1.Distinct().ToArray())
+        Assert.Equal("0002|MARIA GARCIA RUIZ|09:00 A 18:00|DOMINGO;0003|", Valor("SELECT string_agg(CLAVE_TRABAJADOR || '|' || CASE WHEN CLAVE_TRABAJADOR = '0002' THEN NOMBRE || '|' || HORARIO || '|' || DIAS_DESCANSO ELSE '' END, ';' ORDER BY CLAVE_TRABAJADOR) FROM dbTRABAJADORES_CONTRATO WHERE USUARIO = 'ADMIN' AND TIPO_DOCUMENTO = 'CL'"))
+    End Sub
+
 End Class

@@ -43,7 +43,7 @@ Module SUB_MAIN
                     Dim Empresa As DataRow = EmpresaDelUsuario(Arg(3))
                     LRF = New NC520011 With {.Operacion = If(Arg(4) = "", "A", "E"), .TipoNomina = Arg(4), .usuario = gUSUARIO.Login,
                                              .CveEmpresa = Empresa("CLAVE_COMPANIA"), .DesEmpresa = Empresa("NOMBRE_COMPANIA")}
-'TODO14                Case "55" : LRF = New NC550010
+                Case "55" : LRF = New NC550010
                 Case "56" : LRF = New NC560011 With {.Operacion = If(Arg(3) = "", "A", "E"), .CveEmpresa = Arg(3), .usuario = gUSUARIO.Login}
                 Case "57" : LRF = New NC570011 With {.Operacion = If(Arg(3) = "", "A", "E"), .CveRegPat = Arg(3), .usuario = gUSUARIO.Login}
                 Case "58" : LRF = New NC580011 With {.Operacion = If(Arg(4) = "", "A", "E"), .CveSucursal = Arg(4), .usuario = gUSUARIO.Login,
