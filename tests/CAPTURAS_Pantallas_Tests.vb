@@ -2,6 +2,7 @@ Imports System.Data.SqlClient
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports LORVAVEX.ESPIRIT.CAPTURAS
+Imports Requisicion = LORVAVEX.ESPIRIT.Layers.Entity.CLS_RequisicionTrabajadorInfo
 
 ''' <summary>
 ''' Pantallas de catálogo de CAPTURAS.exe (007) que abren las claves 51, 52, 55, 56, 57, 58 y 59 contra db/
@@ -14,6 +15,8 @@ Public Class CAPTURAS_Pantallas_Tests
     Public Sub New()
         ConectaSistema()
         Global.LORVAVEX.ZALBENO.MOD_GLOBAL.gUSUARIO = New Global.LORVAVEX.PROCNASA.Classes.CLS_USUARIO With {.Login = "ADMIN"}
+        ' Como el SUB_MAIN de CAPTURAS: la capa de 038 (requisiciones) lee la base del sistema de la configuración de PROCNASA.
+        Global.LORVAVEX.PROCNASA.[GLOBAL].CONFIG.CONN_STRING_SIST = Conexion
     End Sub
 
     Private Shared Function Ctl(Of T)(ByVal frm As Form, ByVal nombre As String) As T
@@ -298,6 +301,70 @@ Public Class CAPTURAS_Pantallas_Tests
             End Sub)
         Assert.Equal({"CR_VISOR", "No existe documento : reportes/NO_EXISTE_T55.rpt"}, avisos1.Distinct().ToArray())
         Assert.Equal("0002|MARIA GARCIA RUIZ|09:00 A 18:00|DOMINGO;0003|", Valor("SELECT string_agg(CLAVE_TRABAJADOR || '|' || CASE WHEN CLAVE_TRABAJADOR = '0002' THEN NOMBRE || '|' || HORARIO || '|' || DIAS_DESCANSO ELSE '' END, ';' ORDER BY CLAVE_TRABAJADOR) FROM dbTRABAJADORES_CONTRATO WHERE USUARIO = 'ADMIN' AND TIPO_DOCUMENTO = 'CL'"))
+    End Sub
+
+    ''' <summary>Requisiciones de personal (NC820010, sin clave de menú, con su captura NC810010): alta, se ve entre las
+    ''' activas y no entre las inactivas, cambio, borrado que no se confirma y borrado confirmado.</summary>
+    <Fact>
+    Public Sub Requisicion_AltaListaCambioYBorrado()
+        Valor("DELETE FROM dbREQTRABAJADOR WHERE Nombres = 'PRUEBA REQUISICION'")
+        Dim id As Integer
+        Dim avisos1 As List(Of String) = Avisos(
+            Sub()
+                Using frm As New NC810010
+                    frm.Show()
+                    Dim campos As Panel = Ctl(Of Panel)(frm, "pnlCampos")
+                    campos.Controls("txtNombres").Text = "PRUEBA REQUISICION"
+                    campos.Controls("txtcve_Puesto").Text = "AUX"
+                    campos.Controls("txtsalario_Diario").Text = "450.5"
+                    Ctl(Of Button)(frm, "btnAceptar").PerformClick()
+                    id = frm.RequisicionInfo.ID
+                End Using
+            End Sub)
+        Assert.Equal({"Registro Actualizado"}, avisos1.Distinct().ToArray())
+        Assert.Equal("AUX|450.5|true", Valor("SELECT cve_Puesto || '|' || salario_Diario || '|' || activo FROM dbREQTRABAJADOR WHERE ID = @I", "@I", id))
+        Dim avisos2 As List(Of String) = Avisos(
+            Sub()
+                Using frm As New NC820010
+                    frm.Show()
+                    Dim grid As DataGridView = Ctl(Of DataGridView)(frm, "DatosDataGridView")
+                    Assert.Contains(id, CType(grid.DataSource, List(Of Requisicion)).Select(Function(r) r.ID))
+                    Ctl(Of ComboBox)(frm, "TipoRequisicionComboBox").SelectedIndex = 1
+                    Assert.DoesNotContain(id, CType(grid.DataSource, List(Of Requisicion)).Select(Function(r) r.ID))
+                End Using
+                Using frm As New NC810010 With {.RequisicionInfo = New Global.LORVAVEX.ESPIRIT.Layers.Business.CLS_RequisicionTrabajadorBAL().GetEntityObjects(id)}
+                    frm.Show()
+                    Ctl(Of Panel)(frm, "pnlCampos").Controls("txtcve_Puesto").Text = "GER"
+                    Ctl(Of Button)(frm, "btnAceptar").PerformClick()
+                End Using
+            End Sub)
+        Assert.Equal("GER", Valor("SELECT cve_Puesto FROM dbREQTRABAJADOR WHERE ID = @I", "@I", id))
+        ' Eliminar pregunta: sin confirmar no borra; con Sí, sí.
+        For Each respuesta As String In {"", "Yes"}
+            Using frm As New NC820010
+                frm.Show()
+                Dim grid As DataGridView = Ctl(Of DataGridView)(frm, "DatosDataGridView")
+                grid.CurrentCell = grid.Rows.Cast(Of DataGridViewRow).First(Function(r) CInt(r.Cells(0).Value) = id).Cells(0)
+                Responde(respuesta, Sub() Ctl(Of Button)(frm, "deleteButton").PerformClick())
+            End Using
+            Assert.Equal(If(respuesta = "", 1, 0), CInt(Valor("SELECT COUNT(*) FROM dbREQTRABAJADOR WHERE ID = @I", "@I", id)))
+        Next
+    End Sub
+
+    ''' <summary>Corre la acción oprimiendo en cada MessageBox el botón de ese texto (vacío: lo cierra sin respuesta).</summary>
+    Private Shared Sub Responde(ByVal boton As String, ByVal accion As Action)
+        Using reloj As New Timer With {.Interval = 100}
+            AddHandler reloj.Tick,
+                Sub()
+                    For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList()
+                        Dim b As Button = f.Controls.OfType(Of Button).FirstOrDefault(Function(c) c.Text.Replace("&", "") = boton)
+                        If b IsNot Nothing Then b.PerformClick() Else f.Close()
+                    Next
+                End Sub
+            reloj.Start()
+            accion()
+            reloj.Stop()
+        End Using
     End Sub
 
 End Class
