@@ -747,3 +747,335 @@ CREATE TABLE IF NOT EXISTS dbREQTRABAJADOR (
     fecha_Nacimiento_1 timestamp, fecha_Nacimiento_2 timestamp, fecha_Nacimiento_3 timestamp, fecha_Nacimiento_4 timestamp,
     sueldo_Mensual float, salario_Diario float, salario_Diario_Integrado float
 );
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Parámetros del sistema por empresa y sucursal (clave 59, NC410012): los renglones de dbPARAMS02 (041, con las
+-- columnas que captura la pantalla) que lee el cálculo (calc_parametros_v de 080). Los parámetros de proyección de
+-- un ejercicio son otro juego completo, con los datos de la proyección, en dbPARAMS02_PROY. Combos: criterios de
+-- proyección del ISR (dbCRITERIOSISR) y modo de operación (dbMODOOPERACION: el cálculo lee la primera letra, A
+-- asalariados, C honorarios). En alta, las sucursales de la empresa que aún no tienen parámetros.
+-- ---------------------------------------------------------------------------------------------------------
+CREATE TABLE IF NOT EXISTS dbCRITERIOSISR (
+    CLAVE       citext NOT NULL PRIMARY KEY,
+    DESCRIPCION citext NOT NULL DEFAULT ''
+);
+CREATE TABLE IF NOT EXISTS dbMODOOPERACION (
+    CLAVE       citext NOT NULL PRIMARY KEY,
+    DESCRIPCION citext NOT NULL DEFAULT ''
+);
+CREATE TABLE IF NOT EXISTS dbPARAMS02_PROY (
+    CLAVE_COMPANIA citext NOT NULL, CLAVE_SUCURSAL citext NOT NULL, EJERCICIO int NOT NULL,
+    minimo_df float NOT NULL DEFAULT 0, SINDICALIZADOS citext NOT NULL DEFAULT '',
+    cuota_sindical_c float NOT NULL DEFAULT 0, cuota_sindical_p float NOT NULL DEFAULT 0,
+    inscripcion_sindical float NOT NULL DEFAULT 0, seguroVida_sindicato float NOT NULL DEFAULT 0,
+    seguroVida_confianza float NOT NULL DEFAULT 0, vales_despensa_Sp float NOT NULL DEFAULT 0,
+    vales_despensa_Sc float NOT NULL DEFAULT 0, vales_despensa_Cp float NOT NULL DEFAULT 0,
+    vales_despensa_Cc float NOT NULL DEFAULT 0, fondo_ahorro_Sp float NOT NULL DEFAULT 0,
+    fondo_ahorro_Sc float NOT NULL DEFAULT 0, fondo_ahorro_Cp float NOT NULL DEFAULT 0,
+    fondo_ahorro_Cc float NOT NULL DEFAULT 0, premio_puntual_Sp float NOT NULL DEFAULT 0,
+    premio_puntual_Sc float NOT NULL DEFAULT 0, premio_puntual_Cp float NOT NULL DEFAULT 0,
+    premio_puntual_Cc float NOT NULL DEFAULT 0, premio_asistencia_Sp float NOT NULL DEFAULT 0,
+    premio_asistencia_Sc float NOT NULL DEFAULT 0, premio_asistencia_Cp float NOT NULL DEFAULT 0,
+    premio_asistencia_Cc float NOT NULL DEFAULT 0, factor_subcidio float NOT NULL DEFAULT 0,
+    prima_dominical float NOT NULL DEFAULT 0, primaDom_automatica boolean NOT NULL DEFAULT false,
+    cuartos_extras float NOT NULL DEFAULT 0, descuento_comedor boolean NOT NULL DEFAULT false,
+    alimentos float NOT NULL DEFAULT 0, noPaga_fondo_Depto citext NOT NULL DEFAULT '',
+    noPaga_fondo_Puesto citext NOT NULL DEFAULT '', polizaSeguro_infonavit float NOT NULL DEFAULT 0,
+    valor_2pSn float NOT NULL DEFAULT 0, conceptos_prevision citext NOT NULL DEFAULT '',
+    pago_confianza boolean NOT NULL DEFAULT false, tipo_corte_aus citext NOT NULL DEFAULT '',
+    tipo_corte_vac citext NOT NULL DEFAULT '', tipo_corte_inca citext NOT NULL DEFAULT '',
+    CLAVE_FORMULARIO citext NOT NULL DEFAULT '', noPaga_primaDominical_Depto citext NOT NULL DEFAULT '',
+    noPaga_primaDominical_Puesto citext NOT NULL DEFAULT '', noPaga_primaDominical_TT citext NOT NULL DEFAULT '',
+    valor_IETU float NOT NULL DEFAULT 0, tipo_cambio float NOT NULL DEFAULT 0,
+    tipo_prima_vacacional citext NOT NULL DEFAULT '', dias_proyecta float NOT NULL DEFAULT 30.4166,
+    Dias_Aplica citext NOT NULL DEFAULT '', Tipo_Trabajador citext NOT NULL DEFAULT '',
+    pago_vigencia citext NOT NULL DEFAULT 'SI', ispt_proyecta float NOT NULL DEFAULT 0,
+    subsidio_incap int NOT NULL DEFAULT 0, UMA_DIARIO float NOT NULL DEFAULT 0,
+    UMA_MENSUAL float NOT NULL DEFAULT 0, UMA_ANUAL float NOT NULL DEFAULT 0, zona citext NOT NULL DEFAULT '',
+    APLICA_CONSN citext NOT NULL DEFAULT 'NO', conceptos_2pSn citext NOT NULL DEFAULT '',
+    pago_sindical boolean NOT NULL DEFAULT false, Paga_Complemento_PTU float NOT NULL DEFAULT 0,
+    Importe_Complemento_PTU float NOT NULL DEFAULT 0, trab_p_punt citext NOT NULL DEFAULT '',
+    trab_p_asis citext NOT NULL DEFAULT '', modo_operacion citext NOT NULL DEFAULT 'ASALARIADOS',
+    socio_activo citext NOT NULL DEFAULT '', socio_porcentaje float NOT NULL DEFAULT 0,
+    FRECUENCIA_PRIMA citext NOT NULL DEFAULT 'PA', aplica_vacaciones_c citext NOT NULL DEFAULT 'SI',
+    aplica_vacaciones_s citext NOT NULL DEFAULT 'SI', vales_despensa_fpago int NOT NULL DEFAULT 0,
+    aplica_integridad citext NOT NULL DEFAULT 'SI', FINI_BAJA citext NOT NULL DEFAULT 'SI',
+    SALARIO_MINIMO float NOT NULL DEFAULT 0, TIPO_PERSONAL citext NOT NULL DEFAULT '',
+    AUMENTO_SALARIO float NOT NULL DEFAULT 0, DIAS_PAGO int NOT NULL DEFAULT 1,
+    APLICA_STAFFING citext NOT NULL DEFAULT 'NO', VALOR_STAFFING int NOT NULL DEFAULT 0,
+    TIPO_NOMINA citext NOT NULL DEFAULT '', APLICA_UMA citext NOT NULL DEFAULT 'NO',
+    AUMENTO_UMA float NOT NULL DEFAULT 0, TIPO_CONTRATO citext NOT NULL DEFAULT 'Todos',
+    PRIMARY KEY (CLAVE_COMPANIA, CLAVE_SUCURSAL, EJERCICIO)
+);
+
+CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCatalogoCompanias_()
+RETURNS TABLE (clave_compania citext, nombre_compania citext, clave_nombre citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT e.cve153, e.txt204, e.cve153 || ' - ' || e.txt204 FROM dbENC102 e WHERE e.cve153 IS NOT NULL ORDER BY e.cve153
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCriteriosISR_()
+RETURNS TABLE (clave citext, descripcion citext)
+LANGUAGE sql STABLE AS $f$ SELECT c.CLAVE, c.DESCRIPCION FROM dbCRITERIOSISR c ORDER BY c.CLAVE $f$;
+
+CREATE OR REPLACE FUNCTION sp_CAT_GetModoOperacion_()
+RETURNS TABLE (clave citext, descripcion citext)
+LANGUAGE sql STABLE AS $f$ SELECT m.CLAVE, m.DESCRIPCION FROM dbMODOOPERACION m ORDER BY m.CLAVE $f$;
+
+-- @OPERACION A: las sucursales sin parámetros; otra: todas las de la empresa. La clave vacía son los parámetros de
+-- la empresa, que el cálculo toma para las sucursales que no tienen los suyos.
+CREATE OR REPLACE FUNCTION sp_CAT_GetSucursalesPrm_(clave_empresa citext, operacion citext)
+RETURNS TABLE (cve16 citext, txt12 citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT a.cve16, a.txt12 FROM (
+        SELECT ''::citext AS cve16, '(EMPRESA) TODAS LAS SUCURSALES'::citext AS txt12
+        UNION ALL
+        SELECT s.cve16, s.cve16 || ' - ' || COALESCE(s.txt12, '') FROM dbENC7 s WHERE s.clave_empresa = $1) a
+     WHERE CASE WHEN $2 = 'A' THEN NOT EXISTS (SELECT 1 FROM dbPARAMS02 p WHERE p.CLAVE_COMPANIA = $1 AND p.CLAVE_SUCURSAL = a.cve16)
+                ELSE a.cve16 <> '' OR EXISTS (SELECT 1 FROM dbPARAMS02 p WHERE p.CLAVE_COMPANIA = $1 AND p.CLAVE_SUCURSAL = '') END
+     ORDER BY a.cve16
+$f$;
+
+-- 'T': los ejercicios con proyección más el anterior, el actual y el siguiente.
+CREATE OR REPLACE FUNCTION sp_GetEjercicioParamsProy_(tipo citext, ejercicio int DEFAULT 0)
+RETURNS TABLE (ejercicio int)
+LANGUAGE sql STABLE AS $f$
+    SELECT e FROM (SELECT p.EJERCICIO AS e FROM dbPARAMS02_PROY p WHERE $1 = 'T' OR p.EJERCICIO = $2
+                   UNION SELECT extract(year FROM now())::int + g FROM generate_series(-1, 1) g) a ORDER BY e
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_PARAMETROS_GetParametros2_(clave_compania citext, clave_sucursal citext)
+RETURNS TABLE (clave_compania citext, clave_sucursal citext, minimo_df float, sindicalizados citext, cuota_sindical_c float,
+    cuota_sindical_p float, inscripcion_sindical float, segurovida_sindicato float, segurovida_confianza float,
+    vales_despensa_sp float, vales_despensa_sc float, vales_despensa_cp float, vales_despensa_cc float,
+    fondo_ahorro_sp float, fondo_ahorro_sc float, fondo_ahorro_cp float, fondo_ahorro_cc float,
+    premio_puntual_sp float, premio_puntual_sc float, premio_puntual_cp float, premio_puntual_cc float,
+    premio_asistencia_sp float, premio_asistencia_sc float, premio_asistencia_cp float,
+    premio_asistencia_cc float, factor_subcidio float, prima_dominical float, primadom_automatica boolean,
+    cuartos_extras float, descuento_comedor boolean, alimentos float, nopaga_fondo_depto citext,
+    nopaga_fondo_puesto citext, polizaseguro_infonavit float, valor_2psn float, conceptos_prevision citext,
+    pago_confianza boolean, tipo_corte_aus citext, tipo_corte_vac citext, tipo_corte_inca citext,
+    clave_formulario citext, nopaga_primadominical_depto citext, nopaga_primadominical_puesto citext,
+    nopaga_primadominical_tt citext, valor_ietu float, tipo_cambio float, tipo_prima_vacacional citext,
+    dias_proyecta float, dias_aplica citext, tipo_trabajador citext, pago_vigencia citext, ispt_proyecta float,
+    subsidio_incap int, uma_diario float, uma_mensual float, uma_anual float, zona citext, aplica_consn citext,
+    conceptos_2psn citext, pago_sindical boolean, paga_complemento_ptu float, importe_complemento_ptu float,
+    trab_p_punt citext, trab_p_asis citext, modo_operacion citext, socio_activo citext, socio_porcentaje float,
+    frecuencia_prima citext, aplica_vacaciones_c citext, aplica_vacaciones_s citext, vales_despensa_fpago int,
+    aplica_integridad citext, fini_baja citext, minimo_zona float)
+LANGUAGE sql STABLE AS $f$
+    SELECT v.CLAVE_COMPANIA, v.CLAVE_SUCURSAL, v.minimo_df, v.SINDICALIZADOS, v.cuota_sindical_c, v.cuota_sindical_p,
+           v.inscripcion_sindical, v.seguroVida_sindicato, v.seguroVida_confianza, v.vales_despensa_Sp,
+           v.vales_despensa_Sc, v.vales_despensa_Cp, v.vales_despensa_Cc, v.fondo_ahorro_Sp, v.fondo_ahorro_Sc,
+           v.fondo_ahorro_Cp, v.fondo_ahorro_Cc, v.premio_puntual_Sp, v.premio_puntual_Sc, v.premio_puntual_Cp,
+           v.premio_puntual_Cc, v.premio_asistencia_Sp, v.premio_asistencia_Sc, v.premio_asistencia_Cp,
+           v.premio_asistencia_Cc, v.factor_subcidio, v.prima_dominical, v.primaDom_automatica, v.cuartos_extras,
+           v.descuento_comedor, v.alimentos, v.noPaga_fondo_Depto, v.noPaga_fondo_Puesto, v.polizaSeguro_infonavit,
+           v.valor_2pSn, v.conceptos_prevision, v.pago_confianza, v.tipo_corte_aus, v.tipo_corte_vac, v.tipo_corte_inca,
+           v.CLAVE_FORMULARIO, v.noPaga_primaDominical_Depto, v.noPaga_primaDominical_Puesto,
+           v.noPaga_primaDominical_TT, v.valor_IETU, v.tipo_cambio, v.tipo_prima_vacacional, v.dias_proyecta,
+           v.Dias_Aplica, v.Tipo_Trabajador, v.pago_vigencia, v.ispt_proyecta, v.subsidio_incap, v.UMA_DIARIO,
+           v.UMA_MENSUAL, v.UMA_ANUAL, v.zona, v.APLICA_CONSN, v.conceptos_2pSn, v.pago_sindical,
+           v.Paga_Complemento_PTU, v.Importe_Complemento_PTU, v.trab_p_punt, v.trab_p_asis, v.modo_operacion,
+           v.socio_activo, v.socio_porcentaje, v.FRECUENCIA_PRIMA, v.aplica_vacaciones_c, v.aplica_vacaciones_s,
+           v.vales_despensa_fpago, v.aplica_integridad, v.FINI_BAJA, v.minimo_zona
+      FROM calc_parametros_v v WHERE v.CLAVE_COMPANIA = $1 AND v.CLAVE_SUCURSAL = $2 ORDER BY v.ID LIMIT 1
+$f$;
+
+-- La proyección del ejercicio; si no la hay, los parámetros de la sucursal con los datos de proyección en cero y la
+-- primera nómina de la empresa.
+CREATE OR REPLACE FUNCTION sp_CLS_PARAMETROS_GetParametrosProyeccion_(clave_compania citext, clave_sucursal citext, ejercicio int)
+RETURNS TABLE (clave_compania citext, clave_sucursal citext, minimo_df float, sindicalizados citext, cuota_sindical_c float,
+    cuota_sindical_p float, inscripcion_sindical float, segurovida_sindicato float, segurovida_confianza float,
+    vales_despensa_sp float, vales_despensa_sc float, vales_despensa_cp float, vales_despensa_cc float,
+    fondo_ahorro_sp float, fondo_ahorro_sc float, fondo_ahorro_cp float, fondo_ahorro_cc float,
+    premio_puntual_sp float, premio_puntual_sc float, premio_puntual_cp float, premio_puntual_cc float,
+    premio_asistencia_sp float, premio_asistencia_sc float, premio_asistencia_cp float,
+    premio_asistencia_cc float, factor_subcidio float, prima_dominical float, primadom_automatica boolean,
+    cuartos_extras float, descuento_comedor boolean, alimentos float, nopaga_fondo_depto citext,
+    nopaga_fondo_puesto citext, polizaseguro_infonavit float, valor_2psn float, conceptos_prevision citext,
+    pago_confianza boolean, tipo_corte_aus citext, tipo_corte_vac citext, tipo_corte_inca citext,
+    clave_formulario citext, nopaga_primadominical_depto citext, nopaga_primadominical_puesto citext,
+    nopaga_primadominical_tt citext, valor_ietu float, tipo_cambio float, tipo_prima_vacacional citext,
+    dias_proyecta float, dias_aplica citext, tipo_trabajador citext, pago_vigencia citext, ispt_proyecta float,
+    subsidio_incap int, uma_diario float, uma_mensual float, uma_anual float, zona citext, aplica_consn citext,
+    conceptos_2psn citext, pago_sindical boolean, paga_complemento_ptu float, importe_complemento_ptu float,
+    trab_p_punt citext, trab_p_asis citext, modo_operacion citext, socio_activo citext, socio_porcentaje float,
+    frecuencia_prima citext, aplica_vacaciones_c citext, aplica_vacaciones_s citext, vales_despensa_fpago int,
+    aplica_integridad citext, fini_baja citext, minimo_zona float, ejercicio int, salario_minimo float,
+    tipo_personal citext, aumento_salario float, dias_pago int, aplica_staffing citext, valor_staffing int,
+    tipo_nomina citext, aplica_uma citext, aumento_uma float, tipo_contrato citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT p.CLAVE_COMPANIA, p.CLAVE_SUCURSAL, p.minimo_df, p.SINDICALIZADOS, p.cuota_sindical_c, p.cuota_sindical_p,
+           p.inscripcion_sindical, p.seguroVida_sindicato, p.seguroVida_confianza, p.vales_despensa_Sp,
+           p.vales_despensa_Sc, p.vales_despensa_Cp, p.vales_despensa_Cc, p.fondo_ahorro_Sp, p.fondo_ahorro_Sc,
+           p.fondo_ahorro_Cp, p.fondo_ahorro_Cc, p.premio_puntual_Sp, p.premio_puntual_Sc, p.premio_puntual_Cp,
+           p.premio_puntual_Cc, p.premio_asistencia_Sp, p.premio_asistencia_Sc, p.premio_asistencia_Cp,
+           p.premio_asistencia_Cc, p.factor_subcidio, p.prima_dominical, p.primaDom_automatica, p.cuartos_extras,
+           p.descuento_comedor, p.alimentos, p.noPaga_fondo_Depto, p.noPaga_fondo_Puesto, p.polizaSeguro_infonavit,
+           p.valor_2pSn, p.conceptos_prevision, p.pago_confianza, p.tipo_corte_aus, p.tipo_corte_vac, p.tipo_corte_inca,
+           p.CLAVE_FORMULARIO, p.noPaga_primaDominical_Depto, p.noPaga_primaDominical_Puesto,
+           p.noPaga_primaDominical_TT, p.valor_IETU, p.tipo_cambio, p.tipo_prima_vacacional, p.dias_proyecta,
+           p.Dias_Aplica, p.Tipo_Trabajador, p.pago_vigencia, p.ispt_proyecta, p.subsidio_incap, p.UMA_DIARIO,
+           p.UMA_MENSUAL, p.UMA_ANUAL, p.zona, p.APLICA_CONSN, p.conceptos_2pSn, p.pago_sindical,
+           p.Paga_Complemento_PTU, p.Importe_Complemento_PTU, p.trab_p_punt, p.trab_p_asis, p.modo_operacion,
+           p.socio_activo, p.socio_porcentaje, p.FRECUENCIA_PRIMA, p.aplica_vacaciones_c, p.aplica_vacaciones_s,
+           p.vales_despensa_fpago, p.aplica_integridad, p.FINI_BAJA,
+           (SELECT z.minimo_zona FROM calc_parametros_v z LIMIT 1), p.EJERCICIO, p.SALARIO_MINIMO, p.TIPO_PERSONAL,
+           p.AUMENTO_SALARIO, p.DIAS_PAGO, p.APLICA_STAFFING, p.VALOR_STAFFING, p.TIPO_NOMINA, p.APLICA_UMA,
+           p.AUMENTO_UMA, p.TIPO_CONTRATO
+      FROM dbPARAMS02_PROY p WHERE p.CLAVE_COMPANIA = $1 AND p.CLAVE_SUCURSAL = $2 AND p.EJERCICIO = $3
+    UNION ALL
+    (SELECT v.CLAVE_COMPANIA, v.CLAVE_SUCURSAL, v.minimo_df, v.SINDICALIZADOS, v.cuota_sindical_c, v.cuota_sindical_p,
+               v.inscripcion_sindical, v.seguroVida_sindicato, v.seguroVida_confianza, v.vales_despensa_Sp,
+               v.vales_despensa_Sc, v.vales_despensa_Cp, v.vales_despensa_Cc, v.fondo_ahorro_Sp, v.fondo_ahorro_Sc,
+               v.fondo_ahorro_Cp, v.fondo_ahorro_Cc, v.premio_puntual_Sp, v.premio_puntual_Sc, v.premio_puntual_Cp,
+               v.premio_puntual_Cc, v.premio_asistencia_Sp, v.premio_asistencia_Sc, v.premio_asistencia_Cp,
+               v.premio_asistencia_Cc, v.factor_subcidio, v.prima_dominical, v.primaDom_automatica, v.cuartos_extras,
+               v.descuento_comedor, v.alimentos, v.noPaga_fondo_Depto, v.noPaga_fondo_Puesto, v.polizaSeguro_infonavit,
+               v.valor_2pSn, v.conceptos_prevision, v.pago_confianza, v.tipo_corte_aus, v.tipo_corte_vac, v.tipo_corte_inca,
+               v.CLAVE_FORMULARIO, v.noPaga_primaDominical_Depto, v.noPaga_primaDominical_Puesto,
+               v.noPaga_primaDominical_TT, v.valor_IETU, v.tipo_cambio, v.tipo_prima_vacacional, v.dias_proyecta,
+               v.Dias_Aplica, v.Tipo_Trabajador, v.pago_vigencia, v.ispt_proyecta, v.subsidio_incap, v.UMA_DIARIO,
+               v.UMA_MENSUAL, v.UMA_ANUAL, v.zona, v.APLICA_CONSN, v.conceptos_2pSn, v.pago_sindical,
+               v.Paga_Complemento_PTU, v.Importe_Complemento_PTU, v.trab_p_punt, v.trab_p_asis, v.modo_operacion,
+               v.socio_activo, v.socio_porcentaje, v.FRECUENCIA_PRIMA, v.aplica_vacaciones_c, v.aplica_vacaciones_s,
+               v.vales_despensa_fpago, v.aplica_integridad, v.FINI_BAJA, v.minimo_zona, $3, 0::float, ''::citext, 0::float,
+               1::int, 'NO'::citext, 0::int,
+               COALESCE((SELECT MIN(n.cve63) FROM dbENC46 n WHERE n.clave_empresa = $1), ''), 'NO'::citext, 0::float, 'Todos'::citext
+          FROM calc_parametros_v v WHERE v.CLAVE_COMPANIA = $1 AND v.CLAVE_SUCURSAL = $2
+           AND NOT EXISTS (SELECT 1 FROM dbPARAMS02_PROY q WHERE q.CLAVE_COMPANIA = $1 AND q.CLAVE_SUCURSAL = $2 AND q.EJERCICIO = $3)
+         ORDER BY v.ID LIMIT 1)
+$f$;
+
+-- Alta o cambio de los parámetros de la sucursal (un renglón por empresa y sucursal). Los conceptos de IETU se
+-- marcan en el catálogo de conceptos (dbENC49.APLICA_IETU), de donde los lee sp_CLS_CATALOGOS_GetConceptosAplicanIETU_.
+CREATE OR REPLACE FUNCTION sp_CLS_PARAMETROS_InsertParametros2_(clave_compania citext, clave_sucursal citext, sindicalizados citext, cuota_sindical_c float, cuota_sindical_p float,
+    inscripcion_sindical float, segurovida_sindicato float, segurovida_confianza float, vales_despensa_sp float,
+    vales_despensa_sc float, vales_despensa_cp float, vales_despensa_cc float, fondo_ahorro_sp float, fondo_ahorro_sc float,
+    fondo_ahorro_cp float, fondo_ahorro_cc float, premio_puntual_sp float, premio_puntual_sc float, premio_puntual_cp float,
+    premio_puntual_cc float, premio_asistencia_sp float, premio_asistencia_sc float, premio_asistencia_cp float,
+    premio_asistencia_cc float, factor_subcidio float, prima_dominical float, primadom_automatica boolean,
+    cuartos_extras float, descuento_comedor boolean, alimentos float, nopaga_fondo_depto citext, nopaga_fondo_puesto citext,
+    polizaseguro_infonavit float, conceptos_2psn citext, valor_2psn float, conceptos_prevision citext, usuario citext,
+    pago_confianza int, tipo_corte_ause citext, tipo_corte_vaca citext, tipo_corte_incap citext, clave_formulario citext,
+    nopaga_primadominical_depto citext, nopaga_primadominical_puesto citext, nopaga_primadominical_tt citext,
+    conceptos_ietu citext, valor_ietu float, tipo_cambio float, tipo_prima_vacacional citext, dias_proyecta float,
+    dias_aplica citext, tipo_trabajador citext, pago_vigencia citext, ispt_proyecta int, paga_complemento_ptu int,
+    importe_complemento_ptu float, trab_p_punt citext, trab_p_asis citext, modo_operacion citext, socio_activo citext,
+    socio_porcentaje float, pago_sindical boolean, aplica_vaca_c citext, aplica_vaca_s citext, valesformapago int,
+    aplica_integridad citext, subsidio_incap int, frecuencia_prima citext, aplica_consn citext, finibaja citext DEFAULT 'SI')
+RETURNS void
+LANGUAGE plpgsql AS $f$
+#variable_conflict use_variable
+DECLARE
+    id_par int;
+BEGIN
+    SELECT p.ID INTO id_par FROM dbPARAMS02 p WHERE p.CLAVE_COMPANIA = clave_compania AND p.CLAVE_SUCURSAL = clave_sucursal;
+    IF id_par IS NULL THEN
+        SELECT COALESCE(MAX(p.ID), 0) + 1 INTO id_par FROM dbPARAMS02 p;
+        INSERT INTO dbPARAMS02 (ID, CLAVE_COMPANIA, CLAVE_SUCURSAL) OVERRIDING SYSTEM VALUE VALUES (id_par, clave_compania, clave_sucursal);
+    END IF;
+    UPDATE dbPARAMS02 SET SINDICALIZADOS = sindicalizados, cuota_sindical_c = cuota_sindical_c, cuota_sindical_p = cuota_sindical_p,
+           inscripcion_sindical = inscripcion_sindical, seguroVida_sindicato = segurovida_sindicato,
+           seguroVida_confianza = segurovida_confianza, vales_despensa_Sp = vales_despensa_sp,
+           vales_despensa_Sc = vales_despensa_sc, vales_despensa_Cp = vales_despensa_cp,
+           vales_despensa_Cc = vales_despensa_cc, fondo_ahorro_Sp = fondo_ahorro_sp, fondo_ahorro_Sc = fondo_ahorro_sc,
+           fondo_ahorro_Cp = fondo_ahorro_cp, fondo_ahorro_Cc = fondo_ahorro_cc, premio_puntual_Sp = premio_puntual_sp,
+           premio_puntual_Sc = premio_puntual_sc, premio_puntual_Cp = premio_puntual_cp,
+           premio_puntual_Cc = premio_puntual_cc, premio_asistencia_Sp = premio_asistencia_sp,
+           premio_asistencia_Sc = premio_asistencia_sc, premio_asistencia_Cp = premio_asistencia_cp,
+           premio_asistencia_Cc = premio_asistencia_cc, factor_subcidio = factor_subcidio,
+           prima_dominical = prima_dominical, primaDom_automatica = primadom_automatica,
+           cuartos_extras = cuartos_extras, descuento_comedor = descuento_comedor, alimentos = alimentos,
+           noPaga_fondo_Depto = nopaga_fondo_depto, noPaga_fondo_Puesto = nopaga_fondo_puesto,
+           polizaSeguro_infonavit = polizaseguro_infonavit, valor_2pSn = valor_2psn,
+           conceptos_prevision = conceptos_prevision, pago_confianza = pago_confianza <> 0,
+           tipo_corte_aus = tipo_corte_ause, tipo_corte_vac = tipo_corte_vaca, tipo_corte_inca = tipo_corte_incap,
+           CLAVE_FORMULARIO = clave_formulario, noPaga_primaDominical_Depto = nopaga_primadominical_depto,
+           noPaga_primaDominical_Puesto = nopaga_primadominical_puesto,
+           noPaga_primaDominical_TT = nopaga_primadominical_tt, valor_IETU = valor_ietu, tipo_cambio = tipo_cambio,
+           tipo_prima_vacacional = tipo_prima_vacacional, dias_proyecta = dias_proyecta, Dias_Aplica = dias_aplica,
+           Tipo_Trabajador = tipo_trabajador, pago_vigencia = pago_vigencia, ispt_proyecta = ispt_proyecta,
+           subsidio_incap = subsidio_incap, APLICA_CONSN = aplica_consn, conceptos_2pSn = conceptos_2psn,
+           pago_sindical = pago_sindical, Paga_Complemento_PTU = paga_complemento_ptu,
+           Importe_Complemento_PTU = importe_complemento_ptu, trab_p_punt = trab_p_punt, trab_p_asis = trab_p_asis,
+           modo_operacion = modo_operacion, socio_activo = socio_activo, socio_porcentaje = socio_porcentaje,
+           FRECUENCIA_PRIMA = frecuencia_prima, aplica_vacaciones_c = aplica_vaca_c,
+           aplica_vacaciones_s = aplica_vaca_s, vales_despensa_fpago = valesformapago,
+           aplica_integridad = aplica_integridad, FINI_BAJA = finibaja
+     WHERE ID = id_par;
+    UPDATE dbENC49 c SET APLICA_IETU = CASE WHEN c.cve93 = ANY (regexp_split_to_array(trim(COALESCE(conceptos_ietu, '')), '[ ,;]+'))
+                                           THEN 'SI' ELSE 'NO' END;
+END
+$f$;
+
+-- La proyección del ejercicio: el juego completo de parámetros más los datos de la proyección.
+CREATE OR REPLACE FUNCTION sp_CLS_PARAMETROS_InsertParametrosProyeccion_(clave_compania citext, clave_sucursal citext, sindicalizados citext, cuota_sindical_c float, cuota_sindical_p float,
+    inscripcion_sindical float, segurovida_sindicato float, segurovida_confianza float, vales_despensa_sp float,
+    vales_despensa_sc float, vales_despensa_cp float, vales_despensa_cc float, fondo_ahorro_sp float, fondo_ahorro_sc float,
+    fondo_ahorro_cp float, fondo_ahorro_cc float, premio_puntual_sp float, premio_puntual_sc float, premio_puntual_cp float,
+    premio_puntual_cc float, premio_asistencia_sp float, premio_asistencia_sc float, premio_asistencia_cp float,
+    premio_asistencia_cc float, factor_subcidio float, prima_dominical float, primadom_automatica boolean,
+    cuartos_extras float, descuento_comedor boolean, alimentos float, nopaga_fondo_depto citext, nopaga_fondo_puesto citext,
+    polizaseguro_infonavit float, conceptos_2psn citext, valor_2psn float, conceptos_prevision citext, usuario citext,
+    pago_confianza int, tipo_corte_ause citext, tipo_corte_vaca citext, tipo_corte_incap citext, clave_formulario citext,
+    nopaga_primadominical_depto citext, nopaga_primadominical_puesto citext, nopaga_primadominical_tt citext,
+    conceptos_ietu citext, valor_ietu float, tipo_cambio float, tipo_prima_vacacional citext, dias_proyecta float,
+    dias_aplica citext, tipo_trabajador citext, pago_vigencia citext, ispt_proyecta int, paga_complemento_ptu int,
+    importe_complemento_ptu float, trab_p_punt citext, trab_p_asis citext, modo_operacion citext, socio_activo citext,
+    socio_porcentaje float, pago_sindical boolean, aplica_vaca_c citext, aplica_vaca_s citext, valesformapago int,
+    aplica_integridad citext, subsidio_incap int, frecuencia_prima citext, aplica_consn citext, ejercicio int, salmin float,
+    personal citext, aumento_sueldo float, dias_pago int, aplicastaffing citext, valorstaffing int, tiponomina citext,
+    aplicauma citext, aumento_uma float, tipo_contrato citext)
+RETURNS void
+LANGUAGE plpgsql AS $f$
+#variable_conflict use_variable
+BEGIN
+    INSERT INTO dbPARAMS02_PROY (CLAVE_COMPANIA, CLAVE_SUCURSAL, EJERCICIO) VALUES (clave_compania, clave_sucursal, ejercicio)
+    ON CONFLICT DO NOTHING;
+    UPDATE dbPARAMS02_PROY SET SINDICALIZADOS = sindicalizados, cuota_sindical_c = cuota_sindical_c, cuota_sindical_p = cuota_sindical_p,
+           inscripcion_sindical = inscripcion_sindical, seguroVida_sindicato = segurovida_sindicato,
+           seguroVida_confianza = segurovida_confianza, vales_despensa_Sp = vales_despensa_sp,
+           vales_despensa_Sc = vales_despensa_sc, vales_despensa_Cp = vales_despensa_cp,
+           vales_despensa_Cc = vales_despensa_cc, fondo_ahorro_Sp = fondo_ahorro_sp, fondo_ahorro_Sc = fondo_ahorro_sc,
+           fondo_ahorro_Cp = fondo_ahorro_cp, fondo_ahorro_Cc = fondo_ahorro_cc, premio_puntual_Sp = premio_puntual_sp,
+           premio_puntual_Sc = premio_puntual_sc, premio_puntual_Cp = premio_puntual_cp,
+           premio_puntual_Cc = premio_puntual_cc, premio_asistencia_Sp = premio_asistencia_sp,
+           premio_asistencia_Sc = premio_asistencia_sc, premio_asistencia_Cp = premio_asistencia_cp,
+           premio_asistencia_Cc = premio_asistencia_cc, factor_subcidio = factor_subcidio,
+           prima_dominical = prima_dominical, primaDom_automatica = primadom_automatica,
+           cuartos_extras = cuartos_extras, descuento_comedor = descuento_comedor, alimentos = alimentos,
+           noPaga_fondo_Depto = nopaga_fondo_depto, noPaga_fondo_Puesto = nopaga_fondo_puesto,
+           polizaSeguro_infonavit = polizaseguro_infonavit, valor_2pSn = valor_2psn,
+           conceptos_prevision = conceptos_prevision, pago_confianza = pago_confianza <> 0,
+           tipo_corte_aus = tipo_corte_ause, tipo_corte_vac = tipo_corte_vaca, tipo_corte_inca = tipo_corte_incap,
+           CLAVE_FORMULARIO = clave_formulario, noPaga_primaDominical_Depto = nopaga_primadominical_depto,
+           noPaga_primaDominical_Puesto = nopaga_primadominical_puesto,
+           noPaga_primaDominical_TT = nopaga_primadominical_tt, valor_IETU = valor_ietu, tipo_cambio = tipo_cambio,
+           tipo_prima_vacacional = tipo_prima_vacacional, dias_proyecta = dias_proyecta, Dias_Aplica = dias_aplica,
+           Tipo_Trabajador = tipo_trabajador, pago_vigencia = pago_vigencia, ispt_proyecta = ispt_proyecta,
+           subsidio_incap = subsidio_incap, APLICA_CONSN = aplica_consn, conceptos_2pSn = conceptos_2psn,
+           pago_sindical = pago_sindical, Paga_Complemento_PTU = paga_complemento_ptu,
+           Importe_Complemento_PTU = importe_complemento_ptu, trab_p_punt = trab_p_punt, trab_p_asis = trab_p_asis,
+           modo_operacion = modo_operacion, socio_activo = socio_activo, socio_porcentaje = socio_porcentaje,
+           FRECUENCIA_PRIMA = frecuencia_prima, aplica_vacaciones_c = aplica_vaca_c,
+           aplica_vacaciones_s = aplica_vaca_s, vales_despensa_fpago = valesformapago,
+           aplica_integridad = aplica_integridad, SALARIO_MINIMO = salmin, TIPO_PERSONAL = personal,
+           AUMENTO_SALARIO = aumento_sueldo, DIAS_PAGO = dias_pago, APLICA_STAFFING = aplicastaffing,
+           VALOR_STAFFING = valorstaffing, TIPO_NOMINA = tiponomina, APLICA_UMA = aplicauma, AUMENTO_UMA = aumento_uma,
+           TIPO_CONTRATO = tipo_contrato
+     WHERE CLAVE_COMPANIA = clave_compania AND CLAVE_SUCURSAL = clave_sucursal AND EJERCICIO = ejercicio;
+END
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_HELP_GetLinkURLVideo_(proyecto citext, pantalla citext, secuencia int)
+RETURNS TABLE (link_url citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT h.LINK_URL FROM dbHELP_VIDEOS h WHERE h.PROYECTO = $1 AND h.PANTALLA = $2 AND h.SECUENCIA = $3
+$f$;
+
+INSERT INTO dbCRITERIOSISR (CLAVE, DESCRIPCION) VALUES ('0', 'NO PROYECTA'), ('1', 'PROYECTA AL MES'), ('2', 'PROYECTA AL AÑO')
+ON CONFLICT DO NOTHING;
+INSERT INTO dbMODOOPERACION (CLAVE, DESCRIPCION) VALUES ('A', 'ASALARIADOS'), ('C', 'CONTRATO POR HONORARIOS')
+ON CONFLICT DO NOTHING;

@@ -394,11 +394,8 @@ SELECT 80, '001', 'MTY', 'NOMINABASE', 248.93, 30.4, '15', 108.57, 3300.53, 3960
  WHERE NOT EXISTS (SELECT 1 FROM dbPARAMS02 WHERE ID = 80);
 
 CREATE OR REPLACE VIEW calc_parametros_v AS
-    SELECT p.*, 248.93::float AS minimo_zona, 374.89::float AS minimo_fronterizo, 'NO'::citext AS APLICA_CONSN,
-           ''::citext AS conceptos_2pSn, false AS pago_sindical, 0::float AS Paga_Complemento_PTU,
-           0::float AS Importe_Complemento_PTU, ''::citext AS trab_p_punt, ''::citext AS trab_p_asis,
-           'A'::citext AS modo_operacion, ''::citext AS socio_activo, 0::float AS socio_porcentaje,
-           'PA'::citext AS FRECUENCIA_PRIMA, 2434.54::float AS PS_MENSUAL, 17041.78::float AS PS_ANUAL
+    SELECT p.*, 248.93::float AS minimo_zona, 374.89::float AS minimo_fronterizo,
+           2434.54::float AS PS_MENSUAL, 17041.78::float AS PS_ANUAL
       FROM dbPARAMS02 p;
 
 CREATE OR REPLACE FUNCTION sp_CLS_PARAMETROS_GetParametrosByTrabajador_(clave_trabajador citext, clave_empresa citext)

@@ -367,4 +367,50 @@ Public Class CAPTURAS_Pantallas_Tests
         End Using
     End Sub
 
+    ''' <summary>Parámetros (clave 59) de la empresa 001: alta de los parámetros de la empresa (sucursal vacía), días
+    ''' a aplicar fuera de rango, edición y el juego de parámetros de proyección del ejercicio.</summary>
+    <Fact>
+    Public Sub Parametros_AltaRangoCambioYProyeccion()
+        Valor("DELETE FROM dbPARAMS02 WHERE CLAVE_COMPANIA = '001' AND CLAVE_SUCURSAL = ''")
+        Valor("DELETE FROM dbPARAMS02_PROY WHERE CLAVE_COMPANIA = '001' AND CLAVE_SUCURSAL = ''")
+        Dim avisos1 As List(Of String) = Avisos(
+            Sub()
+                Using frm As New NC410012 With {.Operacion = "A", .usuario = "ADMIN", .CveEmpresa = "001", .CveSucursal = ""}
+                    frm.Show()
+                    Assert.Equal("", Ctl(Of ComboBox)(frm, "cmbSucursales").SelectedValue)
+                    Ctl(Of TextBox)(frm, "txtFormulario").Text = "NOMINABASE"
+                    Ctl(Of TextBox)(frm, "txtCuotaSindicalC").Text = "30"
+                    Ctl(Of TextBox)(frm, "txtTipoTrabajador").Text = "C"
+                    Ctl(Of TextBox)(frm, "txtDiasAplicar").Text = "20"
+                    Llama(frm, "ValidaValores")
+                    Assert.Equal("15", Ctl(Of TextBox)(frm, "txtDiasAplicar").Text)
+                    Ctl(Of ComboBox)(frm, "cmbModoOperacion").SelectedIndex = 1
+                    Ctl(Of Button)(frm, "btnGrabar").PerformClick()
+                End Using
+            End Sub)
+        Assert.Equal({"Dias Fuera de Rango (Maximo 16)", "La informaciòn se grabò correctamente"}, avisos1.Distinct().ToArray())
+        Assert.Equal("NOMINABASE|30|15|C|CONTRATO POR HONORARIOS", Valor("SELECT CLAVE_FORMULARIO || '|' || cuota_sindical_c || '|' || Dias_Aplica || '|' || Tipo_Trabajador || '|' || modo_operacion FROM dbPARAMS02 WHERE CLAVE_COMPANIA = '001' AND CLAVE_SUCURSAL = ''"))
+
+        Dim avisos2 As List(Of String) = Avisos(
+            Sub()
+                Using frm As New NC410012 With {.Operacion = "E", .usuario = "ADMIN", .CveEmpresa = "001", .CveSucursal = ""}
+                    frm.Show()
+                    Assert.Equal("30", Ctl(Of TextBox)(frm, "txtCuotaSindicalC").Text)
+                    Assert.Equal("CONTRATO POR HONORARIOS", Ctl(Of ComboBox)(frm, "cmbModoOperacion").Text)
+                    Ctl(Of TextBox)(frm, "txtCuotaSindicalC").Text = "35"
+                    Ctl(Of Button)(frm, "btnGrabar").PerformClick()
+                    ' Parámetros de proyección del ejercicio: parten de los de la empresa.
+                    Ctl(Of ComboBox)(frm, "cmbParametro").SelectedIndex = 1
+                    Assert.True(Ctl(Of TabControl)(frm, "TabControl1").TabPages.Contains(Ctl(Of TabPage)(frm, "TabPage4")))
+                    Assert.Equal("35", Ctl(Of TextBox)(frm, "txtCuotaSindicalC").Text)
+                    Ctl(Of TextBox)(frm, "txtSalMin").Text = "300"
+                    Ctl(Of TextBox)(frm, "txtAumento").Text = "5.5"
+                    Ctl(Of Button)(frm, "btnGrabar").PerformClick()
+                End Using
+            End Sub)
+        Assert.Equal({"La informaciòn se grabò correctamente"}, avisos2.Distinct().ToArray())
+        Assert.Equal(35.0, CDbl(Valor("SELECT cuota_sindical_c FROM dbPARAMS02 WHERE CLAVE_COMPANIA = '001' AND CLAVE_SUCURSAL = ''")))
+        Assert.Equal(Now.Year & "|35|300|5.5|NOMINABASE", Valor("SELECT EJERCICIO || '|' || cuota_sindical_c || '|' || SALARIO_MINIMO || '|' || AUMENTO_SALARIO || '|' || CLAVE_FORMULARIO FROM dbPARAMS02_PROY WHERE CLAVE_COMPANIA = '001' AND CLAVE_SUCURSAL = ''"))
+    End Sub
+
 End Class

@@ -48,8 +48,8 @@ Module SUB_MAIN
                 Case "57" : LRF = New NC570011 With {.Operacion = If(Arg(3) = "", "A", "E"), .CveRegPat = Arg(3), .usuario = gUSUARIO.Login}
                 Case "58" : LRF = New NC580011 With {.Operacion = If(Arg(4) = "", "A", "E"), .CveSucursal = Arg(4), .usuario = gUSUARIO.Login,
                                                      .CveEmpresa = EmpresaDelUsuario(Arg(3))("CLAVE_COMPANIA")}
-'TODO14                Case "59" : LRF = New NC410012 With {.Operacion = If(Arg(4) = "", "A", "E"), .CveSucursal = Arg(4), .usuario = gUSUARIO.Login,
-'TODO14                                                     .CveEmpresa = EmpresaDelUsuario(Arg(3))("CLAVE_COMPANIA")}
+                Case "59" : LRF = New NC410012 With {.Operacion = If(Arg(4) = "", "A", "E"), .CveSucursal = Arg(4), .usuario = gUSUARIO.Login,
+                                                     .CveEmpresa = EmpresaDelUsuario(Arg(3))("CLAVE_COMPANIA")}
             End Select
             If LRF IsNot Nothing Then LRF.ShowDialog()
         Catch ex As Exception
