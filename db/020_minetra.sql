@@ -192,6 +192,23 @@ CREATE TABLE IF NOT EXISTS dbINTEGRADOR_CONFIG (
     DESCRIPTION citext NULL
 );
 
+-- Licencia local que deja el asistente CONFIGURA (024 CLS_DbSTRUCTURE.InitDatosLicencia, CLS_LIC_LOCAL.SaveLicInfo).
+CREATE TABLE IF NOT EXISTS dbLIC_LOCAL (
+    IDLICENCIA              citext NOT NULL PRIMARY KEY,
+    IDCLIENTE               citext NULL,
+    TIPOCLIENTE             citext NULL,
+    IDPROYECTO              citext NULL,
+    NOMBREPROYECTO          citext NULL,
+    FECHACADUCIDAD          timestamp NULL,
+    MAXPROYECTOS            citext NULL,
+    MAXUSUARIOS             citext NULL,
+    ESTATUSLICENCIA         citext NULL,
+    FECHAULTIMAVERIFICACION timestamp NULL,
+    TIPOLICENCIA            citext NULL,
+    OBJECTID                citext NULL,
+    ISLIBRARY               citext NULL
+);
+
 SET search_path = estuder, compat, public;
 
 CREATE TABLE IF NOT EXISTS dbMENU (

@@ -88,6 +88,12 @@ Public Class TdsSession
         Dim r As New TdsReader(msg)
         Dim size = Math.Max(512, Math.Min(32767, BitConverter.ToInt32(msg, 8)))
         Dim db = r.LoginField(68)
+        ' SQL Server authentication: the login's password must be the PostgreSQL role's (any login name).
+        If r.LoginPassword() <> New NpgsqlConnectionStringBuilder(Program.PgConnString).Password Then
+            resp.Error("Login failed for user '" & r.LoginField(40) & "'.", 18456)
+            resp.Done(&HFD, TdsResponse.DoneError, 0, 0)
+            Return
+        End If
         schema = If(db = "" OrElse {"master", "tempdb", "model", "msdb"}.Contains(db.ToLowerInvariant()), "public", db.ToLowerInvariant())
         pg = New NpgsqlConnection(Program.PgConnString)
         pg.Open()

@@ -149,6 +149,19 @@ Public Class TdsReader
         Return Encoding.Unicode.GetString(b, off, len * 2)
     End Function
 
+    ''' <summary>The password of the LOGIN7 record (offset 44), without the protocol's nibble swap and XOR 0xA5.</summary>
+    Public Function LoginPassword() As String
+        Dim off = BitConverter.ToUInt16(b, 44)
+        Dim len = BitConverter.ToUInt16(b, 46)
+        If len = 0 OrElse off + len * 2 > b.Length Then Return ""
+        Dim p(len * 2 - 1) As Byte
+        For i = 0 To p.Length - 1
+            Dim x = b(off + i) Xor &HA5
+            p(i) = CByte(((x << 4) Or (x >> 4)) And &HFF)
+        Next
+        Return Encoding.Unicode.GetString(p)
+    End Function
+
     Public Function ReadTypeInfo() As TdsColumn
         Dim c As New TdsColumn With {.Type = ReadByte()}
         Select Case c.Type

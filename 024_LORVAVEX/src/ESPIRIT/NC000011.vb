@@ -187,6 +187,12 @@ Public Class NC000011
             gCONFIG.CONN_STRING_PASS = mCONFIG.PassConnectionString
             gCONFIG.CONN_STRING_SIST = mCONFIG.EstuderConnectionString
 
+            ' Las estructuras marcadas se comprueban al finalizar, como lo anuncia el resumen.
+            If chkSistema.Checked Or chkPass.Checked Or chkEstuder.Checked Then
+                pnlPantalla7.BringToFront()
+                UpdateDatabaseEstructure()
+            End If
+
             MessageBox.Show("Configuración actualizada", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         Catch ex As Exception
