@@ -4,6 +4,8 @@
 set -euo pipefail
 cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
+# Los programas escriben la bitácora con Environ("COMPUTERNAME"), que Linux no define (README).
+export COMPUTERNAME=${COMPUTERNAME:-$(hostname)}
 dotnet build LORVAVEX.sln -c Release -nologo -v q
 bash db/setup.sh --fresh
 if [ -f stubs/SqlServer/bin/SqlServer.pid ]; then kill "$(cat stubs/SqlServer/bin/SqlServer.pid)" 2>/dev/null || true; sleep 1; fi
