@@ -167,7 +167,8 @@ CREATE TABLE IF NOT EXISTS dbENC77 (
     REQUISICION      citext NULL,
     TIPO_FACTOR      citext NULL,
     APLICA_DEV_ISR   citext NULL,
-    Fecha_Antiguedad timestamp NULL
+    Fecha_Antiguedad timestamp NULL,
+    fha572 timestamp NULL, fha573 timestamp NULL, num336 int NULL, num337 float NULL, num338 int NULL, num339 int NULL
 );
 
 CREATE TABLE IF NOT EXISTS dbENC89 (

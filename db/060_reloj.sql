@@ -23,17 +23,24 @@ ALTER TABLE dbENC77 ADD COLUMN IF NOT EXISTS num76 int NULL;
 CREATE TABLE IF NOT EXISTS dbENC76 (
     NUM_DOC int NULL,
     fha146  timestamp NULL,
-    txt143  citext NULL
+    txt143  citext NULL,
+    txt134 citext, txt135 citext, txt136 citext, txt137 citext, txt138 citext, txt139 citext, txt140 citext, txt141 citext,
+    txt144 citext, txt145 citext, txt147 citext, txt148 citext, txt149 citext, num81 float, txt488 citext, txt586 citext,
+    localidad citext, cve_instituto citext, estadonivel int
 );
 CREATE TABLE IF NOT EXISTS dbENC70 (
     NUM_DOC int NULL,
-    txt110  citext NULL
+    txt110  citext NULL,
+    txt106 citext, txt107 citext, txt108 citext, txt109 citext, txt111 citext, txt113 citext, fha114 timestamp,
+    fha115 timestamp, txt116 int, num71 float, num72 float, num73 float, tipo_mov_inf int, JORNADA citext
 );
 CREATE TABLE IF NOT EXISTS dbENC73 (
     NUM_DOC int NULL,
     cve116  citext NULL,
     cve117  citext NULL,
-    txt123  citext NULL
+    txt123  citext NULL,
+    txt124 citext, txt125 citext, txt126 citext, txt130 citext, txt131 citext, cve118 citext, cve119 citext,
+    cve120 boolean, banco citext, numero_tarjeta citext, CLABE citext, REGIMEN_CONT int, TURNO_ACTUAL citext
 );
 
 CREATE TABLE IF NOT EXISTS dbRECONFIG (

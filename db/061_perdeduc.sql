@@ -26,7 +26,11 @@ ALTER TABLE dbENC77 ADD COLUMN IF NOT EXISTS num77 int NULL;
 CREATE TABLE IF NOT EXISTS dbENC78 (
     NUM_DOC        int NOT NULL PRIMARY KEY,
     cve121         citext NULL,
-    omite_calculo  int NOT NULL DEFAULT 0
+    omite_calculo  int NOT NULL DEFAULT 0,
+    fha153 timestamp, txt155 citext, txt156 citext, txt157 citext, fha535 timestamp, txt536 citext, txt537 citext,
+    tipo_sangre citext, puntuacion float, beneficiario1 citext, porcentaje1 float, beneficiario2 citext, porcentaje2 float,
+    beneficiario3 citext, porcentaje3 float, beneficiario4 citext, porcentaje4 float, vencimiento_fm2 timestamp,
+    desplazado int, vig_tarjeta citext, correo_electronico citext
 );
 
 UPDATE dbENC49 SET cve95 = 'V', TopeCap1 = 0, TopeCap2 = 0, TopeCap3 = 0 WHERE cve95 IS NULL;

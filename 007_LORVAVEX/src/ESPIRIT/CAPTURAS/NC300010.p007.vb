@@ -221,6 +221,36 @@ Partial Public Class NC300010
     End Sub
 
     ''' <summary>
+    ''' Ayuda de conceptos (F4 o doble clic) de la clave que se captura en Anual o Bimestral, como la de Mensual; la
+    ''' revisión de la clave queda para su LostFocus (lContinua en False mientras la ayuda está abierta).
+    ''' </summary>
+    Private Sub ayudaConceptos_(ByVal Clave As TextBox)
+        Try
+            Dim drFilaConceptos As DataRow = ayudaF4x_(dtCATALOGO, Clave.Text, "Ayuda de conpetos", "CLAVE_CONCEPTO", "Clave", "descripcion", "Descripción", "", "", "", "")
+            If Not drFilaConceptos Is Nothing Then Clave.Text = Trim(drFilaConceptos("CLAVE_CONCEPTO"))
+        Catch ex As Exception
+            MessageBox.Show("ayudaConceptos_ : " + ex.Message)
+        End Try
+    End Sub
+
+    Private Sub txtClaveAnualBimestre_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtEditarClave.DoubleClick, txtClaveBimestre.DoubleClick
+        lContinua = False
+        ayudaConceptos_(sender)
+        lContinua = True
+    End Sub
+
+    Private Sub txtClaveAnualBimestre_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtEditarClave.KeyDown, txtClaveBimestre.KeyDown
+        If e.KeyCode = Keys.F4 Then
+            lContinua = False
+            ayudaConceptos_(sender)
+            lContinua = True
+        End If
+    End Sub
+
+    Private Sub txtClaveAnualBimestre_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtEditarClave.GotFocus, txtClaveBimestre.GotFocus
+    End Sub
+
+    ''' <summary>
     ''' Renglón actual de una rejilla con datos; Nothing si no hay renglones.
     ''' </summary>
     Private Function FilaActual(ByVal Rejilla As DataGrid) As DataRow
