@@ -199,9 +199,20 @@ Public Class CAPTURAS_Trabajador_Tests
     <Fact>
     Public Sub Trabajador_DocumentoYFotografia_SeGrabanConElTrabajador()
         Dim imagen As String = IO.Path.Combine(IO.Path.GetTempPath(), "acta_" & Guid.NewGuid().ToString("N") & ".png")
+        Dim retrato As String = IO.Path.Combine(IO.Path.GetTempPath(), "foto_" & Guid.NewGuid().ToString("N") & ".png")
         Using bmp As New Bitmap(40, 30)
             bmp.SetPixel(3, 4, Color.Red)
             bmp.Save(imagen, Imaging.ImageFormat.Png)
+        End Using
+        ' Más de 15,000 bytes: MOD_FOTOS la reduce a 352 pixeles de alto en JPEG.
+        Dim azar As New Random(7)
+        Using bmp As New Bitmap(400, 500)
+            For x As Integer = 0 To 399
+                For y As Integer = 0 To 499
+                    bmp.SetPixel(x, y, Color.FromArgb(azar.Next(256), azar.Next(256), azar.Next(256)))
+                Next
+            Next
+            bmp.Save(retrato, Imaging.ImageFormat.Png)
         End Using
         Borra()
         Try
@@ -211,7 +222,7 @@ Public Class CAPTURAS_Trabajador_Tests
                     Using frm As NC100010 = Abre()
                         CapturaAlta(frm)
                         Llama(frm, "AgregaDocumento", 1, imagen)
-                        Llama(frm, "TomaFotografia", imagen)
+                        Llama(frm, "TomaFotografia", retrato)
                         Evento(frm, "btnGrabar_Click")
                     End Using
                     Using frm As NC100010 = Abre()
@@ -225,13 +236,15 @@ Public Class CAPTURAS_Trabajador_Tests
             Assert.Equal({"Documento agregado.", "Registro Agregado Exitosamente."}, mensajes.ToArray)
             Dim original As Byte() = IO.File.ReadAllBytes(imagen)
             Assert.Equal(original, CType(Escalar("SELECT img_acta FROM dbTRABREQUISITOS WHERE CLAVE_TRABAJADOR = @T"), Byte()))
-            Assert.Equal(original, CType(Escalar("SELECT foto FROM dbENC77 WHERE cve107 = @T"), Byte()))
             Assert.Equal(1, CInt(Escalar("SELECT doc_acta FROM dbTRABREQUISITOS WHERE CLAVE_TRABAJADOR = @T")))
+            Dim jpeg As Byte() = CType(Escalar("SELECT foto FROM dbENC77 WHERE cve107 = @T"), Byte())
+            Assert.Equal({&HFF, &HD8}, jpeg.Take(2).Select(Function(b) CInt(b)).ToArray)
             Assert.NotNull(foto)
-            Assert.Equal(40, foto.Width)
+            Assert.Equal(New Size(282, 352), foto.Size)
         Finally
             Borra()
             IO.File.Delete(imagen)
+            IO.File.Delete(retrato)
             IO.File.Delete(IO.Path.Combine(Application.StartupPath, "tmpDocs", "tmp_" & IO.Path.GetFileName(imagen)))
         End Try
     End Sub
@@ -243,17 +256,21 @@ Public Class CAPTURAS_Trabajador_Tests
     <Fact>
     Public Sub GenerarRfc_ReglasDelSat()
         Dim casos As New List(Of String)
-        Using frm As NC100010 = Abre()
-            For Each c As Object() In {New Object() {"GOMEZ", "DIAZ", "EMMA", New Date(1956, 12, 31)},
-                                       New Object() {"DE LA FUENTE", "ROJAS", "MARIA LUISA", New Date(1985, 3, 9)},
-                                       New Object() {"BUENO", "ESTRADA", "YOLANDA", New Date(1979, 7, 1)},
-                                       New Object() {"ORTIZ", "", "JOSE", New Date(2001, 1, 20)}}
-                Pon(frm, "txtPaterno", c(0)) : Pon(frm, "txtMaterno", c(1)) : Pon(frm, "txtNombre", c(2))
-                Ctl(Of DateTimePicker)(frm, "dtpFechaNacimiento").Value = c(3)
-                Evento(frm, "btnGenerarRfc_Click")
-                casos.Add(Txt(frm, "txtRFC"))
-            Next
-        End Using
+        Dim mensajes As List(Of String) = Avisos(
+            Sub()
+                Using frm As NC100010 = Abre()
+                    For Each c As Object() In {New Object() {"GOMEZ", "DIAZ", "EMMA", New Date(1956, 12, 31)},
+                                               New Object() {"DE LA FUENTE", "ROJAS", "MARIA LUISA", New Date(1985, 3, 9)},
+                                               New Object() {"BUENO", "ESTRADA", "YOLANDA", New Date(1979, 7, 1)},
+                                               New Object() {"ORTIZ", "", "JOSE", New Date(2001, 1, 20)}}
+                        Pon(frm, "txtPaterno", c(0)) : Pon(frm, "txtMaterno", c(1)) : Pon(frm, "txtNombre", c(2))
+                        Ctl(Of DateTimePicker)(frm, "dtpFechaNacimiento").Value = c(3)
+                        Evento(frm, "btnGenerarRfc_Click")
+                        casos.Add(Txt(frm, "txtRFC"))
+                    Next
+                End Using
+            End Sub)
+        Assert.Empty(mensajes)
         Assert.Equal("GODE561231GR8", casos(0))
         Assert.StartsWith("FURL850309", casos(1))
         Assert.StartsWith("BUEX790701", casos(2))
@@ -268,25 +285,29 @@ Public Class CAPTURAS_Trabajador_Tests
     ''' </summary>
     <Fact>
     Public Sub SalarioDiarioIntegrado_FactorPorAntiguedad()
-        Using frm As NC100010 = Abre()
-            Pon(frm, "txtDepto", "ADM")
-            Pon(frm, "txtPuesto", "AUX")
-            Evento(frm, "txtSucursalDeptoPuesto_LostFocus", "txtPuesto")
-            Pon(frm, "txtSueldoDiario", "500")
-            Pon(frm, "txtSueldoVariable", "10")
-            Pon(frm, "mskFechaAlta", Now.Date.AddDays(-400).ToString("dd/MM/yyyy"))
-            Evento(frm, "mskFechaAlta_LostFocus", "mskFechaAlta")
-            Assert.Equal("2", Txt(frm, "lblAntFactor"))
-            Assert.Equal("1.0507", Txt(frm, "lblFactor"))
-            Assert.Equal("535.35", Txt(frm, "txtSueldoIntegrado"))
-            Assert.Equal("535.35", Txt(frm, "txtSueldoInfonavit"))
-            Assert.Equal("15200.00", Txt(frm, "txtSueldoMensual"))
-            Pon(frm, "mskFechaIngreso", Now.Date.AddDays(-10).ToString("dd/MM/yyyy"))
-            Evento(frm, "mskFechaAlta_LostFocus", "mskFechaIngreso")
-            Assert.Equal("534.65", Txt(frm, "txtSueldoIntegrado"))
-            Ctl(Of CheckBox)(frm, "chkResAnt").Checked = True
-            Assert.Equal("535.35", Txt(frm, "txtSueldoIntegrado"))
-        End Using
+        Dim mensajes As List(Of String) = Avisos(
+            Sub()
+                Using frm As NC100010 = Abre()
+                    Pon(frm, "txtDepto", "ADM")
+                    Pon(frm, "txtPuesto", "AUX")
+                    Evento(frm, "txtSucursalDeptoPuesto_LostFocus", "txtPuesto")
+                    Pon(frm, "txtSueldoDiario", "500")
+                    Pon(frm, "txtSueldoVariable", "10")
+                    Pon(frm, "mskFechaAlta", Now.Date.AddDays(-400).ToString("dd/MM/yyyy"))
+                    Evento(frm, "mskFechaAlta_LostFocus", "mskFechaAlta")
+                    Assert.Equal("2", Txt(frm, "lblAntFactor"))
+                    Assert.Equal("1.0507", Txt(frm, "lblFactor"))
+                    Assert.Equal("535.35", Txt(frm, "txtSueldoIntegrado"))
+                    Assert.Equal("535.35", Txt(frm, "txtSueldoInfonavit"))
+                    Assert.Equal("15200.00", Txt(frm, "txtSueldoMensual"))
+                    Pon(frm, "mskFechaIngreso", Now.Date.AddDays(-10).ToString("dd/MM/yyyy"))
+                    Evento(frm, "mskFechaAlta_LostFocus", "mskFechaIngreso")
+                    Assert.Equal("534.65", Txt(frm, "txtSueldoIntegrado"))
+                    Ctl(Of CheckBox)(frm, "chkResAnt").Checked = True
+                    Assert.Equal("535.35", Txt(frm, "txtSueldoIntegrado"))
+                End Using
+            End Sub)
+        Assert.Empty(mensajes)
     End Sub
 
     ''' <summary>
@@ -295,7 +316,8 @@ Public Class CAPTURAS_Trabajador_Tests
     <Fact>
     Public Sub CuentasBancarias_SoloDigitosYNoRepetidas()
         Dim clabe As String = "012180000000000019"
-        Escalar("UPDATE dbENC73 SET CLABE = '" & clabe & "' WHERE NUM_DOC = (SELECT trabajador_libro_(@T, 'num75', 'dbenc73'))", "0002")
+        Escalar("SELECT trabajador_libro_(@T, 'num75', 'dbenc73')", "0002")
+        Escalar("UPDATE dbENC73 SET CLABE = '" & clabe & "' WHERE NUM_DOC = (SELECT num75 FROM dbENC77 WHERE cve107 = @T)", "0002")
         Try
             Dim letra As New KeyPressEventArgs("A"c), digito As New KeyPressEventArgs("7"c)
             Dim mensajes As List(Of String) = Avisos(

@@ -164,7 +164,10 @@ Public Class TdsSession
                 Dim ps As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
                 For Each a In args.Skip(2) : ps(a.Item1) = a.Item2 : Next
                 Program.Log("sp_executesql: " & CStr(args(0).Item2) & " | " & String.Join(", ", ps.Select(Function(p) p.Key & "=" & Convert.ToString(p.Value))))
+                ' As in SQL Server, SET FMTONLY / NO_BROWSETABLE inside sp_executesql last only for its batch.
+                Dim antes = (browse, fmtOnly)
                 failed = Not RunBatch(CStr(args(0).Item2), ps)
+                browse = antes.Item1 : fmtOnly = antes.Item2
                 outValues = ps
             Else
                 Program.Log("rpc: " & name & " " & String.Join(", ", args.Select(Function(p) p.Item1 & "=" & Convert.ToString(p.Item2))))

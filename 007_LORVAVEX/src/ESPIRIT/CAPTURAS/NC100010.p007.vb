@@ -164,7 +164,13 @@ Partial Public Class NC100010
     ''' </summary>
     Private Shared Sub LlenaCombo(ByVal Combo As ComboBox, ByVal dt As DataTable, ByVal Opcional As Boolean, Optional ByVal ColValor As Integer = 0, Optional ByVal ColTexto As Integer = 1)
         If dt Is Nothing OrElse dt.Columns.Count < 2 Then Exit Sub
-        If Opcional Then dt.Rows.InsertAt(dt.NewRow(), 0)
+        If Opcional Then
+            Dim Vacio As DataRow = dt.NewRow()
+            For Each Columna As DataColumn In dt.Columns
+                If Columna.DataType Is GetType(String) Then Vacio(Columna) = ""
+            Next
+            dt.Rows.InsertAt(Vacio, 0)
+        End If
         Combo.DataSource = dt
         Combo.DisplayMember = dt.Columns(ColTexto).ColumnName
         Combo.ValueMember = dt.Columns(ColValor).ColumnName
@@ -230,6 +236,8 @@ Partial Public Class NC100010
     Private Sub LimpiaCampos()
         Dim lAntes As Boolean = lContinua
         lContinua = False
+        lblCambioPuesto.Visible = False
+        cmbCambioPuesto.Visible = False
         LimpiaControles(pnlEncabezado)
         LimpiaControles(tabDatos)
         For Each Etiqueta As Label In {lblSucursal, lblDepto, lblPuesto, lblClaveFactor, lblDescTipoFactor, lblFactor, lblTipoTrabajador,
@@ -457,12 +465,16 @@ Partial Public Class NC100010
             Dim Entregados As Integer() = {.DocActa, .DocComprobante, .DocCredencial, .DocConstancia, .DocImss, .DocCurp, .DocRfc, .DocFotos,
                                            .DocRetencion, .DocLaborales, .DocInduccion, .DocPoliza, .DocTarjeta, .DocCroc, .DocAntecedentes,
                                            .DocCartilla, .DocLicencia, .DocNogravidez}
+            Dim Imagenes As Integer() = {.img_Acta, .img_Comprobante_dom, .img_Cred_elector, .img_Cons_estudios, .img_Imss, .img_Curp, .img_Rfc,
+                                         .img_fotos, .img_Retencion, .img_Laborales, .img_Induccion, .img_Poliza, .img_Tarjeta_salud, .img_Croc,
+                                         .img_Antecedentes, .img_Cartilla, .img_Licencia_manejo, .img_Nogravidez}
             Dim SiNo As Integer() = {.SINODocTarjeta, .SINODocCroc, .SINODocAntecedentes, .SINODocCartilla, .SINODocLicencia, .SINONogravidez}
             For i As Integer = 0 To 5
                 Requeridos()(i).SelectedIndex = IIf(SiNo(i) = 0, 1, 0)
             Next
+            ' Un documento con su imagen ya está entregado.
             For i As Integer = 0 To 17
-                Documentos()(i).Checked = (Entregados(i) <> 0)
+                Documentos()(i).Checked = (Entregados(i) <> 0 OrElse Imagenes(i) <> 0)
                 ActivaDocumento(Documentos()(i))
             Next
         End With
@@ -1052,12 +1064,13 @@ Partial Public Class NC100010
                 Forma.Controls.Add(Aceptar)
                 AddHandler Rejilla.DataBindingComplete,
                     Sub()
-                        For Each Columna As String In {"ID", "CLAVE_TRABAJADOR", "clave_empresa"}
-                            If Rejilla.Columns.Contains(Columna) Then Rejilla.Columns(Columna).Visible = False
+                        For Each Columna As DataGridViewColumn In Rejilla.Columns
+                            If {"ID", "CLAVE_TRABAJADOR", "CLAVE_EMPRESA"}.Contains(Columna.Name.ToUpper) Then Columna.Visible = False
                         Next
                     End Sub
                 If Forma.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
                     Rejilla.EndEdit()
+                    Rejilla.BindingContext(dtExtras).EndCurrentEdit()
                     Extras.SaveDatosExtras()
                 End If
             End Using

@@ -26,6 +26,11 @@ Public Class NC100011
         StartPosition = FormStartPosition.CenterParent
         MaximizeBox = False
         MinimizeBox = False
+        KeyPreview = True
+    End Sub
+
+    Private Sub NC100011_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+        If e.KeyCode = Keys.Escape Then Close()
     End Sub
 
 End Class

@@ -30,7 +30,7 @@ Module MOD_FOTOS
 
                 System.IO.Directory.CreateDirectory(Application.StartupPath & "\tmp")
 
-                Dim bmp As New Bitmap(FullFileName)
+                Dim bmp As New Bitmap(RutaNativa(FullFileName))
                 Dim bmp2 As New Bitmap(bmp.Width, bmp.Height)
                 ' ComprimirFoto reads only this field, so it must be set before that call. Drawing
                 ' into a new bitmap lets bmp be disposed, which frees the lock GDI+ keeps on the
@@ -80,7 +80,7 @@ Module MOD_FOTOS
                 If System.IO.Directory.Exists(Application.StartupPath & "\tmpDocs") = False Then _
                     System.IO.Directory.CreateDirectory(Application.StartupPath & "\tmpDocs")
 
-                Dim bmp As New Bitmap(FullFileName)
+                Dim bmp As New Bitmap(RutaNativa(FullFileName))
                 Dim bmp2 As New Bitmap(bmp.Width, bmp.Height)
                 SourceToImage = bmp2
                 Dim g As Graphics = System.Drawing.Graphics.FromImage(SourceToImage)
@@ -168,7 +168,7 @@ Module MOD_FOTOS
             ' not .jpg.
             SaveJPGComprimida(bmp, Application.StartupPath & "\tmp\" & FileName, 85)
 
-            bmp2 = New Bitmap(Application.StartupPath & "\tmp\" & FileName)
+            bmp2 = New Bitmap(RutaNativa(Application.StartupPath & "\tmp\" & FileName))
             bmp3 = New Bitmap(bmp2.Width, bmp2.Height)
             g2 = Graphics.FromImage(bmp3)
             g2.DrawImage(bmp2, 0, 0, bmp3.Width, bmp3.Height)
@@ -227,7 +227,7 @@ Module MOD_FOTOS
 
             SaveJPGComprimida(bmp, Application.StartupPath & "\tmpDocs\" & FileName, 85)
 
-            bmp2 = New Bitmap(Application.StartupPath & "\tmpDocs\" & FileName)
+            bmp2 = New Bitmap(RutaNativa(Application.StartupPath & "\tmpDocs\" & FileName))
             bmp3 = New Bitmap(bmp2.Width, bmp2.Height)
             g2 = Graphics.FromImage(bmp3)
             g2.DrawImage(bmp2, 0, 0, bmp3.Width, bmp3.Height)
@@ -252,13 +252,21 @@ Module MOD_FOTOS
         matrix.Param(0) = New EncoderParameter(System.Drawing.Imaging.Encoder.Quality, compresion)
 
         Try
-            imagen.Save(archivo, ftype, matrix)
+            imagen.Save(RutaNativa(archivo), ftype, matrix)
 
         Catch ex As Exception
             MessageBox.Show("SaveJPGComprimida : " & ex.Message)
         End Try
 
     End Function
+    ''' <summary>
+    ''' La ruta con el separador del sistema: GDI+ abre y guarda los archivos por su cuenta, sin la traducción de "\" que hace
+    ''' Mono (MONO_IOMAP) para System.IO.
+    ''' </summary>
+    Private Function RutaNativa(ByVal Ruta As String) As String
+        Return Ruta.Replace("\"c, IO.Path.DirectorySeparatorChar)
+    End Function
+
     Public Function GetInfoCodificador(ByVal mimeType As String) As ImageCodecInfo
         Dim j As Integer
         Dim encoders() As ImageCodecInfo
