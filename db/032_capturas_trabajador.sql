@@ -34,6 +34,7 @@
 --   dbENC133             turnos (book Turnos: cve24 clave, txt18 descripción)
 --   dbCAUSACAMBIOPUESTO  causas de cambio de puesto (CLS_CausaCambioPuesto: cve154, txt229, cve_empresa)
 --   dbTIPOSJORNADAS      tipos de jornada; dbCAT_CARRERAS carreras por nivel de estudios; dbCODIGOSPOSTALES
+--   dbCAT_BANCOS         bancos (clave SAT, nombre) del combo Banco; lo lee sp_CAT_GetCatalogoBancos_ (033)
 -- Validaciones (escalar o renglón EXISTE): verdadero = el valor ya es de otro trabajador.
 SET search_path = espirit, compat, public;
 SET check_function_bodies = off;
@@ -125,6 +126,11 @@ CREATE TABLE IF NOT EXISTS dbCAT_CARRERAS (
     CLAVE_CARRERA    citext NOT NULL PRIMARY KEY,
     NOMBRE_CARRERA   citext NULL,
     LIGA_ESCOLARIDAD citext NULL
+);
+
+CREATE TABLE IF NOT EXISTS dbCAT_BANCOS (
+    clave  citext NOT NULL PRIMARY KEY,
+    nombre citext NULL
 );
 
 CREATE TABLE IF NOT EXISTS dbCODIGOSPOSTALES (
@@ -709,6 +715,11 @@ INSERT INTO dbCAT_CARRERAS (CLAVE_CARRERA, NOMBRE_CARRERA, LIGA_ESCOLARIDAD) VAL
     ('0401', 'TECNICO EN CONTABILIDAD', '04'), ('0402', 'TECNICO EN INFORMATICA', '04'),
     ('0501', 'CONTADURIA PUBLICA', '05'), ('0502', 'ADMINISTRACION DE EMPRESAS', '05'), ('0503', 'DERECHO', '05'),
     ('0601', 'MAESTRIA EN ADMINISTRACION', '06')
+ON CONFLICT DO NOTHING;
+
+INSERT INTO dbCAT_BANCOS (clave, nombre) VALUES
+    ('002', 'BANAMEX'), ('012', 'BBVA MEXICO'), ('014', 'SANTANDER'), ('021', 'HSBC'), ('072', 'BANORTE'),
+    ('137', 'BANCOPPEL')
 ON CONFLICT DO NOTHING;
 
 INSERT INTO dbCODIGOSPOSTALES (codpos, CLAVE_ENTIDAD, desmun) VALUES
