@@ -4,7 +4,7 @@ Namespace ESPIRIT.CAPACITACION
 ''' <summary>
 ''' Lo que NC130010 llama y el primer commit no trae: los estilos de las rejillas de trabajadores, vigentes,
 ''' recursos y sesiones, la carga de recursos y sesiones del programa, y los eventos de la empresa, de las
-''' pestañas Recursos y Sesiones y de los costos, que ningún código manejaba.
+''' pestañas Recursos y Sesiones, de las horas de la sesión y de los costos, que ningún código manejaba.
 ''' </summary>
 Partial Public Class NC130010
     Inherits System.Windows.Forms.Form
@@ -17,29 +17,47 @@ Partial Public Class NC130010
         End If
     End Sub
 
-    Private Sub txtCostos_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtCostoInstructor.KeyPress, txtCostoGastos.KeyPress, txtRecursoCantidad.KeyPress, txtRecursoCosto.KeyPress
+    Private Sub txtCostos_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtCostoInstructor.KeyPress, txtCostoGastos.KeyPress, txtRecursoCantidad.KeyPress, txtRecursoCosto.KeyPress, txtCostoPxP.KeyPress
         Dim pkeyascii As Int16
         pkeyascii = NumerosMonto(CShort(Asc(e.KeyChar)), CType(sender, TextBox).Text)
         e.Handled = (pkeyascii = 0)
     End Sub
 
     ''' <summary>
-    ''' Costo total = instructor + recursos + gastos; costo por persona = total / inscritos (0 sin inscritos).
-    ''' btnActualizar2 guarda txtCostoPxP.
+    ''' Costo total = instructor + recursos + gastos.
     ''' </summary>
     Private Sub txtCostos_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtCostoInstructor.TextChanged, txtCostoRecurso.TextChanged, txtCostoGastos.TextChanged
         Dim total As Double = 0
-        Dim inscritos As Integer = 0
         For Each txt As TextBox In New TextBox() {txtCostoInstructor, txtCostoRecurso, txtCostoGastos}
             If IsNumeric(txt.Text.Trim) Then total += CDbl(txt.Text.Trim)
         Next
         txtCostoTotal.Text = Format(total, "###,##0.00")
+    End Sub
+
+    ''' <summary>
+    ''' Costo por persona = costo total / inscritos (0 sin inscritos). Sigue al total y a los inscritos, así la
+    ''' inscripción guarda el costo ya repartido (UpdateCatalogoProgramacionPxPByID_); btnActualizar2 también lo guarda.
+    ''' </summary>
+    Private Sub txtCostoTotal_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtCostoTotal.TextChanged, lblCostoInscritos.TextChanged
+        Dim total As Double = 0
+        Dim inscritos As Integer = 0
+        If IsNumeric(txtCostoTotal.Text.Trim) Then total = CDbl(txtCostoTotal.Text.Trim)
         If IsNumeric(lblCostoInscritos.Text.Trim) Then inscritos = CInt(lblCostoInscritos.Text.Trim)
         If inscritos > 0 Then
             txtCostoPxP.Text = Format(total / inscritos, "###,##0.00")
         Else
             txtCostoPxP.Text = "0.00"
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Mono: DataGrid.OnLeave termina la edición con ListManager.EndCurrentEdit aunque la rejilla no tenga DataSource
+    ''' (las cargas la dejan en Nothing cuando no hay renglones) y truena al salir de una rejilla vacía con el foco. El
+    ''' evento Leave se levanta antes: una tabla vacía le da a la rejilla un ListManager.
+    ''' </summary>
+    Private Sub dgs_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgDatos.Leave, dgTrabajadores.Leave, dgVigentes.Leave, dgRecursos.Leave, dgSesiones.Leave
+        Dim dg As DataGrid = CType(sender, DataGrid)
+        If dg.DataSource Is Nothing Then dg.DataSource = New DataTable
     End Sub
 #End Region
 
@@ -238,6 +256,18 @@ Partial Public Class NC130010
         Else
             btnBorrarSesion.Enabled = False
             dgSesiones.DataSource = Nothing
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Misma regla que las fechas del programa (dtps_ValueChanged): la hora inicial de la sesión no queda después de la
+    ''' final. Guardar pide además que la final sea mayor.
+    ''' </summary>
+    Private Sub dtpSesionHoras_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dtpSesionHoraInicial.ValueChanged, dtpSesionHoraFinal.ValueChanged
+        If sender Is Me.dtpSesionHoraInicial Then
+            If Me.dtpSesionHoraInicial.Value.TimeOfDay > Me.dtpSesionHoraFinal.Value.TimeOfDay Then Me.dtpSesionHoraFinal.Value = Me.dtpSesionHoraInicial.Value
+        Else
+            If Me.dtpSesionHoraFinal.Value.TimeOfDay < Me.dtpSesionHoraInicial.Value.TimeOfDay Then Me.dtpSesionHoraInicial.Value = Me.dtpSesionHoraFinal.Value
         End If
     End Sub
 

@@ -6,7 +6,7 @@ Imports LORVAVEX.PROCNASA
 Namespace ZALBENO.CAPACITACION
 Module SUB_MAIN
 	''' <summary>
-	''' CAPACITACION.exe usuario password clave: 29 abre el Historial Laboral (NC290010). La clave MENU del menú nombra una forma de menú que no está en el repositorio.
+	''' CAPACITACION.exe usuario password clave: MENU abre el menú del módulo (MENU_CAPACITACION), 29 el Historial Laboral (NC290010).
 	''' </summary>
 	<STAThread>
 	Public Sub Main(aArrgs As String())
@@ -42,6 +42,9 @@ Module SUB_MAIN
 			End If
 
 			Select Case nombreSistema.ToUpper.Trim
+				Case "MENU"
+					'--- Mod. Capacitacion
+					x = New MENU_CAPACITACION
 				Case "29"
 					'--- Historial Laboral
 					x = New ESPIRIT.CAPACITACION.NC290010
