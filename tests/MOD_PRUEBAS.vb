@@ -29,18 +29,20 @@ Friend Module MOD_PRUEBAS
         End With
     End Sub
 
-    ''' <summary>Corre la acción y regresa el texto de los MessageBox que mostró (cerrándolos).</summary>
-    Friend Function Avisos(ByVal accion As Action) As List(Of String)
+    ''' <summary>Corre la acción y regresa el texto de los MessageBox que mostró (cerrándolos, o contestándolos con
+    ''' respuesta); atiende, si se da, recibe antes cada forma modal y regresa True si ya la atendió.</summary>
+    Friend Function Avisos(ByVal accion As Action, Optional ByVal respuesta As DialogResult = DialogResult.None,
+                           Optional ByVal atiende As Func(Of Form, Boolean) = Nothing) As List(Of String)
         Dim textos As New List(Of String)
         Using reloj As New System.Windows.Forms.Timer With {.Interval = 100}
             AddHandler reloj.Tick,
                 Sub()
                     For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                        If f.Modal Then
+                        If f.Modal AndAlso Not (atiende IsNot Nothing AndAlso atiende(f)) Then
                             ' El MessageBox de Mono guarda su texto en msgbox_text.
                             Dim campo As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
                             textos.Add(If(campo IsNot Nothing, CStr(campo.GetValue(f)), f.Text))
-                            f.Close()
+                            If respuesta = DialogResult.None Then f.Close() Else f.DialogResult = respuesta
                         End If
                     Next
                 End Sub

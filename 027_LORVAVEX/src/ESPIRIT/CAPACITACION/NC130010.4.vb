@@ -49,16 +49,6 @@ Partial Public Class NC130010
             txtCostoPxP.Text = "0.00"
         End If
     End Sub
-
-    ''' <summary>
-    ''' Mono: DataGrid.OnLeave termina la edición con ListManager.EndCurrentEdit aunque la rejilla no tenga DataSource
-    ''' (las cargas la dejan en Nothing cuando no hay renglones) y truena al salir de una rejilla vacía con el foco. El
-    ''' evento Leave se levanta antes: una tabla vacía le da a la rejilla un ListManager.
-    ''' </summary>
-    Private Sub dgs_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgDatos.Leave, dgTrabajadores.Leave, dgVigentes.Leave, dgRecursos.Leave, dgSesiones.Leave
-        Dim dg As DataGrid = CType(sender, DataGrid)
-        If dg.DataSource Is Nothing Then dg.DataSource = New DataTable
-    End Sub
 #End Region
 
 #Region "ESTILOS DE REJILLAS"
