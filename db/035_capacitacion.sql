@@ -747,12 +747,13 @@ RETURNS void
 LANGUAGE sql AS $f$ DELETE FROM dbCPT_CURSOS_PUESTOS x WHERE x.ID = $1 $f$;
 
 -- ---------------------------------------------------------------------------------------------------------
--- Programación de cursos
+-- Programación de cursos (nombre de curso e instructor vacíos, no NULL: NC130010 los lee como texto; el instructor
+-- puede faltar)
 -- ---------------------------------------------------------------------------------------------------------
 CREATE OR REPLACE VIEW vw_CPT_PROGRAMACION AS
-    SELECT p.ID, p.estado, p.fecha_inicial, p.CLAVE_CURSO, c.nombre_curso,
+    SELECT p.ID, p.estado, p.fecha_inicial, p.CLAVE_CURSO, coalesce(c.nombre_curso, '')::citext AS nombre_curso,
            (SELECT count(*)::int FROM dbCPT_PROGRAMACION_TRABAJADORES t WHERE t.ID_PROGRA = p.ID) AS inscritos,
-           p.CLAVE_INSTRUCTOR, i.nombre_instructor, p.fecha_final, p.dias, p.horas, p.cupo_minimo, p.cupo_maximo,
+           p.CLAVE_INSTRUCTOR, coalesce(i.nombre_instructor, '')::citext AS nombre_instructor, p.fecha_final, p.dias, p.horas, p.cupo_minimo, p.cupo_maximo,
            p.costo_instructor, p.costo_xpersona, p.costo_recursos, p.lugar, p.costo_gastos, c.obligatorio,
            (p.CLAVE_CURSO || ' - ' || coalesce(c.nombre_curso, ''))::citext AS clave_descripcion, p.CLAVE_EMPRESA
       FROM dbCPT_PROGRAMACION p

@@ -220,6 +220,7 @@ Public Class CAPACITACION_Tests
         Assert.Contains("@ID_PROGRA=" & id, texto)
     End Sub
 
+    ''' <summary>Desde la lista de programas (btnEvaluar abre NC140010, como en el programa), sin instructor en el programa.</summary>
     <Fact>
     Public Sub Evaluacion_CalificaAUnInscrito()
         CreaCurso("prb06")
@@ -231,16 +232,32 @@ Public Class CAPACITACION_Tests
             .InsertCatalogoProgramacion()
             .InsertTrabajadoresVigentesByDeptosPuestosByEmpresa_("001")
         End With
-        Using frm As New NC140010 With {.IDCurso = programa.IDCurso, .EstatusCurso = "Impartiendose", .Clave = "prb06",
-                                        .Nombre = "CURSO prb06", .Fechainicio = Date.Today.ToShortDateString, .Instructor = "",
-                                        .Cveempresa = "001"}
+        Dim evaluacion As Form = Nothing
+        Dim textos As New List(Of String)
+        Using frm As New NC130010
             frm.Show()
-            Llama(frm, "btnEditar_Click")
-            Ctl(Of ComboBox)(frm, "cmbEstatus").SelectedItem = "Aprobado"
-            Ctl(Of TextBox)(frm, "txtCalificacion").Text = "9.5"
-            Ctl(Of TextBox)(frm, "txtNota").Text = "EXCELENTE"
-            Assert.Contains("¿Desea guardar la modificacion?", Dialogos(Sub() Llama(frm, "btnActualizar_Click")))
+            Dim dg As DataGrid = Ctl(Of DataGrid)(frm, "dgDatos")
+            dg.CurrentRowIndex = CType(dg.DataSource, DataTable).Rows.IndexOf(CType(dg.DataSource, DataTable).Select("ID = " & programa.IDCurso)(0))
+            textos = Avisos(Sub() Llama(frm, "btnEvaluar_Click"), DialogResult.Yes,
+                Function(f As Form)
+                    If Not TypeOf f Is NC140010 Then Return False
+                    If evaluacion Is Nothing Then
+                        evaluacion = f
+                        Llama(f, "btnEditar_Click")
+                        Ctl(Of ComboBox)(f, "cmbEstatus").SelectedItem = "Aprobado"
+                        Ctl(Of TextBox)(f, "txtCalificacion").Text = "9.5"
+                        Ctl(Of TextBox)(f, "txtNota").Text = "EXCELENTE"
+                        ' Guardar pregunta con un MessageBox: se llama fuera del Tick para que el siguiente lo conteste.
+                        f.BeginInvoke(New MethodInvoker(Sub()
+                                                            Llama(f, "btnActualizar_Click")
+                                                            f.Close()
+                                                        End Sub))
+                    End If
+                    Return True
+                End Function)
         End Using
+        Assert.NotNull(evaluacion)
+        Assert.Equal({"¿Desea guardar la modificacion?"}, textos.ToArray())
         Dim evaluado As DataRow = CLS_CAPACITACION.GetCatalogoProgramacionTrabajadoresByID(programa.IDCurso).Select("CLAVE_TRABAJADOR = '0001'")(0)
         Assert.Equal("Aprobado", CStr(evaluado("estatus")))
         Assert.Equal(9.5, CDbl(evaluado("calificacion")))
