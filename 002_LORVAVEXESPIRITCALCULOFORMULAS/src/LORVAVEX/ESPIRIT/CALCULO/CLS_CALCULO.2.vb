@@ -87,7 +87,7 @@ Partial Public Class CLS_CALCULO
                         Case "MELVIZO"
                             oCalcula_ = New FORMULAS.CLS_MELVIZO
                         Case "LORVEZA"
-                            'oCalcula_ = New FORMULAS.CLS_LORVEZA   ' clase incompleta en el primer commit (ver el .vbproj)
+                            oCalcula_ = New FORMULAS.CLS_LORVEZA
                         Case "LORVADEX"
                             oCalcula_ = New FORMULAS.CLS_LORVADEX
                         Case "GARDAZO"
@@ -97,11 +97,11 @@ Partial Public Class CLS_CALCULO
                         Case "RALMEDOR"
                             oCalcula_ = New FORMULAS.CLS_RALMEDOR
                         Case "PELDADOR"
-                            'oCalcula_ = New FORMULAS.CLS_PELDADOR   ' clase incompleta en el primer commit (ver el .vbproj)
+                            oCalcula_ = New FORMULAS.CLS_PELDADOR
                         Case "REEF"
                             oCalcula_ = New FORMULAS.CLS_REEF
                         Case "SOLVER"
-                            'oCalcula_ = New FORMULAS.CLS_SOLVER   ' clase incompleta en el primer commit (ver el .vbproj)
+                            oCalcula_ = New FORMULAS.CLS_SOLVER
                         Case "MELRIVAN"
                             oCalcula_ = New FORMULAS.CLS_MELRIVAN
                         Case "WELNOMEX"
@@ -115,9 +115,9 @@ Partial Public Class CLS_CALCULO
                         Case "IXBEFEN"
                             oCalcula_ = New FORMULAS.CLS_IXBEFEN
                         Case "VALMEVEL"
-                            'oCalcula_ = New FORMULAS.CLS_VALMEVEL   ' clase incompleta en el primer commit (ver el .vbproj)
+                            oCalcula_ = New FORMULAS.CLS_VALMEVEL
                         Case "WELMEDEX"
-                            'oCalcula_ = New FORMULAS.CLS_WELMEDEX   ' clase incompleta en el primer commit (ver el .vbproj)
+                            oCalcula_ = New FORMULAS.CLS_WELMEDEX
                         Case "DRYCLEAN"
                             oCalcula_ = New FORMULAS.CLS_DRYCLEAN
                         Case "VALRERO"
@@ -159,7 +159,7 @@ Partial Public Class CLS_CALCULO
                         Case "CRYSTAL_CIS"
                             oCalcula_ = New FORMULAS.CLS_CRYSTAL_CIS
                         Case "CALDENOR"
-                            'oCalcula_ = New FORMULAS.CLS_CALDENOR   ' clase incompleta en el primer commit (ver el .vbproj)
+                            oCalcula_ = New FORMULAS.CLS_CALDENOR
                         Case "RENBERO"
                             oCalcula_ = New FORMULAS.CLS_RENBERO
                         Case "CRYSTAL_MOS"
@@ -197,7 +197,7 @@ Partial Public Class CLS_CALCULO
                         Case "VALVOVIA"
                             oCalcula_ = New FORMULAS.CLS_VALVOVIA
                         Case "VELNOTRO"
-                            'oCalcula_ = New FORMULAS.CLS_VELNOTRO   ' clase incompleta en el primer commit (ver el .vbproj)
+                            oCalcula_ = New FORMULAS.CLS_VELNOTRO
                         Case "NOMINABASE"
                             oCalcula_ = New FORMULAS.CLS_NOMINA_BASE
                         Case "NOMINABASESQL"

@@ -82,8 +82,8 @@ Partial Public Class CLS_CALCULO
                         Dim obj As New FORMULAS.CLS_MELVIZO
                         o = obj
                     Case "LORVEZA"
-                        'Dim obj As New FORMULAS.CLS_LORVEZA   ' clase incompleta en el primer commit (ver el .vbproj)
-                        'o = obj
+                        Dim obj As New FORMULAS.CLS_LORVEZA
+                        o = obj
                     Case "LORVADEX"
                         Dim obj As New FORMULAS.CLS_LORVADEX
                         o = obj
@@ -97,14 +97,14 @@ Partial Public Class CLS_CALCULO
                         Dim obj As New FORMULAS.CLS_RALMEDOR
                         o = obj
                     Case "PELDADOR"
-                        'Dim obj As New FORMULAS.CLS_PELDADOR   ' clase incompleta en el primer commit (ver el .vbproj)
-                        'o = obj
+                        Dim obj As New FORMULAS.CLS_PELDADOR
+                        o = obj
                     Case "REEF"
                         Dim obj As New FORMULAS.CLS_REEF
                         o = obj
                     Case "SOLVER"
-                        'Dim obj As New FORMULAS.CLS_SOLVER   ' clase incompleta en el primer commit (ver el .vbproj)
-                        'o = obj
+                        Dim obj As New FORMULAS.CLS_SOLVER
+                        o = obj
                     Case "MELRIVAN"
                         Dim obj As New FORMULAS.CLS_MELRIVAN
                         o = obj
@@ -124,11 +124,11 @@ Partial Public Class CLS_CALCULO
                         Dim obj As New FORMULAS.CLS_IXBEFEN
                         o = obj
                     Case "VALMEVEL"
-                        'Dim obj As New FORMULAS.CLS_VALMEVEL   ' clase incompleta en el primer commit (ver el .vbproj)
-                        'o = obj
+                        Dim obj As New FORMULAS.CLS_VALMEVEL
+                        o = obj
                     Case "WELMEDEX"
-                        'Dim obj As New FORMULAS.CLS_WELMEDEX   ' clase incompleta en el primer commit (ver el .vbproj)
-                        'o = obj
+                        Dim obj As New FORMULAS.CLS_WELMEDEX
+                        o = obj
                     Case "DRYCLEAN"
                         Dim obj As New FORMULAS.CLS_DRYCLEAN
                         o = obj
@@ -194,8 +194,8 @@ Partial Public Class CLS_CALCULO
                         Dim obj As New FORMULAS.CLS_CRYSTAL_CIS
                         o = obj
                     Case "CALDENOR"
-                        'Dim obj As New FORMULAS.CLS_CALDENOR   ' clase incompleta en el primer commit (ver el .vbproj)
-                        'o = obj
+                        Dim obj As New FORMULAS.CLS_CALDENOR
+                        o = obj
                     Case "RENBERO"
                         Dim obj As New FORMULAS.CLS_RENBERO
                         o = obj
@@ -254,8 +254,8 @@ Partial Public Class CLS_CALCULO
                         o = obj
 
                     Case "VELNOTRO"
-                        'Dim obj As New FORMULAS.CLS_VELNOTRO   ' clase incompleta en el primer commit (ver el .vbproj)
-                        'o = obj
+                        Dim obj As New FORMULAS.CLS_VELNOTRO
+                        o = obj
                     Case "NOMINABASE"
                         Dim obj As New FORMULAS.CLS_NOMINA_BASE
                         o = obj

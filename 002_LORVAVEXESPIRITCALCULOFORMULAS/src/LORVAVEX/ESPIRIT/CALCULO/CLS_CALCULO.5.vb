@@ -81,7 +81,7 @@ Partial Public Class CLS_CALCULO
                     Case "MELVIZO"
                         CalculoNomina = New FORMULAS.CLS_MELVIZO
                     Case "LORVEZA"
-                        'CalculoNomina = New FORMULAS.CLS_LORVEZA   ' clase incompleta en el primer commit (ver el .vbproj)
+                        CalculoNomina = New FORMULAS.CLS_LORVEZA
                     Case "LORVADEX"
                         CalculoNomina = New FORMULAS.CLS_LORVADEX
                     Case "GARDAZO"
@@ -91,11 +91,11 @@ Partial Public Class CLS_CALCULO
                     Case "RALMEDOR"
                         CalculoNomina = New FORMULAS.CLS_RALMEDOR
                     Case "PELDADOR"
-                        'CalculoNomina = New FORMULAS.CLS_PELDADOR   ' clase incompleta en el primer commit (ver el .vbproj)
+                        CalculoNomina = New FORMULAS.CLS_PELDADOR
                     Case "REEF"
                         CalculoNomina = New FORMULAS.CLS_REEF
                     Case "SOLVER"
-                        'CalculoNomina = New FORMULAS.CLS_SOLVER   ' clase incompleta en el primer commit (ver el .vbproj)
+                        CalculoNomina = New FORMULAS.CLS_SOLVER
                     Case "MELRIVAN"
                         CalculoNomina = New FORMULAS.CLS_MELRIVAN
                     Case "WELNOMEX"
@@ -109,9 +109,9 @@ Partial Public Class CLS_CALCULO
                     Case "IXBEFEN"
                         CalculoNomina = New FORMULAS.CLS_IXBEFEN
                     Case "VALMEVEL"
-                        'CalculoNomina = New FORMULAS.CLS_VALMEVEL   ' clase incompleta en el primer commit (ver el .vbproj)
+                        CalculoNomina = New FORMULAS.CLS_VALMEVEL
                     Case "WELMEDEX"
-                        'CalculoNomina = New FORMULAS.CLS_WELMEDEX   ' clase incompleta en el primer commit (ver el .vbproj)
+                        CalculoNomina = New FORMULAS.CLS_WELMEDEX
                     Case "DRYCLEAN"
                         CalculoNomina = New FORMULAS.CLS_DRYCLEAN
                     Case "VALRERO"
@@ -153,7 +153,7 @@ Partial Public Class CLS_CALCULO
                     Case "CRYSTAL_CIS"
                         CalculoNomina = New FORMULAS.CLS_CRYSTAL_CIS
                     Case "CALDENOR"
-                        'CalculoNomina = New FORMULAS.CLS_CALDENOR   ' clase incompleta en el primer commit (ver el .vbproj)
+                        CalculoNomina = New FORMULAS.CLS_CALDENOR
                     Case "RENBERO"
                         CalculoNomina = New FORMULAS.CLS_RENBERO
                     Case "CRYSTAL_MOS"
@@ -191,7 +191,7 @@ Partial Public Class CLS_CALCULO
                     Case "VALVOVIA"
                         CalculoNomina = New FORMULAS.CLS_VALVOVIA
                     Case "VELNOTRO"
-                        'CalculoNomina = New FORMULAS.CLS_VELNOTRO   ' clase incompleta en el primer commit (ver el .vbproj)
+                        CalculoNomina = New FORMULAS.CLS_VELNOTRO
                     Case "NOMINABASE"
                         CalculoNomina = New FORMULAS.CLS_NOMINA_BASE
                     Case "NOMINABASESQL"

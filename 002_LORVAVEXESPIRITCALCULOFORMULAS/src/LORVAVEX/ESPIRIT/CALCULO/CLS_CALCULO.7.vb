@@ -125,7 +125,7 @@ Partial Public Class CLS_CALCULO
                             FormulaDeCalculo = New FORMULAS.CLS_MELVIZO
 
                         Case "LORVEZA"
-                            'FormulaDeCalculo = New FORMULAS.CLS_LORVEZA   ' clase incompleta en el primer commit (ver el .vbproj)
+                            FormulaDeCalculo = New FORMULAS.CLS_LORVEZA
 
                         Case "LORVADEX"
                             FormulaDeCalculo = New FORMULAS.CLS_LORVADEX
@@ -140,13 +140,13 @@ Partial Public Class CLS_CALCULO
                             FormulaDeCalculo = New FORMULAS.CLS_RALMEDOR
 
                         Case "PELDADOR"
-                            'FormulaDeCalculo = New FORMULAS.CLS_PELDADOR   ' clase incompleta en el primer commit (ver el .vbproj)
+                            FormulaDeCalculo = New FORMULAS.CLS_PELDADOR
 
                         Case "REEF"
                             FormulaDeCalculo = New FORMULAS.CLS_REEF
 
                         Case "SOLVER"
-                            'FormulaDeCalculo = New FORMULAS.CLS_SOLVER   ' clase incompleta en el primer commit (ver el .vbproj)
+                            FormulaDeCalculo = New FORMULAS.CLS_SOLVER
 
                         Case "MELRIVAN"
                             FormulaDeCalculo = New FORMULAS.CLS_MELRIVAN
@@ -167,10 +167,10 @@ Partial Public Class CLS_CALCULO
                             FormulaDeCalculo = New FORMULAS.CLS_IXBEFEN
 
                         Case "VALMEVEL"
-                            'FormulaDeCalculo = New FORMULAS.CLS_VALMEVEL   ' clase incompleta en el primer commit (ver el .vbproj)
+                            FormulaDeCalculo = New FORMULAS.CLS_VALMEVEL
 
                         Case "WELMEDEX"
-                            'FormulaDeCalculo = New FORMULAS.CLS_WELMEDEX   ' clase incompleta en el primer commit (ver el .vbproj)
+                            FormulaDeCalculo = New FORMULAS.CLS_WELMEDEX
 
                         Case "DRYCLEAN"
                             FormulaDeCalculo = New FORMULAS.CLS_DRYCLEAN
@@ -234,7 +234,7 @@ Partial Public Class CLS_CALCULO
                             FormulaDeCalculo = New FORMULAS.CLS_CRYSTAL_CIS
 
                         Case "CALDENOR"
-                            'FormulaDeCalculo = New FORMULAS.CLS_CALDENOR   ' clase incompleta en el primer commit (ver el .vbproj)
+                            FormulaDeCalculo = New FORMULAS.CLS_CALDENOR
 
                         Case "RENBERO"
                             FormulaDeCalculo = New FORMULAS.CLS_RENBERO
@@ -291,7 +291,7 @@ Partial Public Class CLS_CALCULO
                             FormulaDeCalculo = New FORMULAS.CLS_VALVOVIA
 
                         Case "VELNOTRO"
-                            'FormulaDeCalculo = New FORMULAS.CLS_VELNOTRO   ' clase incompleta en el primer commit (ver el .vbproj)
+                            FormulaDeCalculo = New FORMULAS.CLS_VELNOTRO
 
                         Case "NOMINABASE"
                             FormulaDeCalculo = New FORMULAS.CLS_NOMINA_BASE

@@ -1743,7 +1743,7 @@ Public Class CLS_FINIQUITO
                 Case "MELVIZO"
                     objGenericFiniquito = New CALCULO.FORMULAS.CLS_MELVIZO_fin()
                 Case "LORVEZA"
-                    'objGenericFiniquito = New CALCULO.FORMULAS.CLS_LORVEZA_fin()   ' clase incompleta en el primer commit (ver el .vbproj)
+                    objGenericFiniquito = New CALCULO.FORMULAS.CLS_LORVEZA_fin()
                 Case "LORVADEX"
                     objGenericFiniquito = New CALCULO.FORMULAS.CLS_LORVADEX_fin()
                 Case "GARDAZO"
@@ -1751,7 +1751,7 @@ Public Class CLS_FINIQUITO
                 Case "DELPHI"
                     objGenericFiniquito = New CALCULO.FORMULAS.CLS_NORBEREX_fin()
                 Case "PELDADOR"
-                    'objGenericFiniquito = New CALCULO.FORMULAS.CLS_PELDADOR_fin()   ' clase incompleta en el primer commit (ver el .vbproj)
+                    objGenericFiniquito = New CALCULO.FORMULAS.CLS_PELDADOR_fin()
                 Case "REEF"
                     objGenericFiniquito = New CALCULO.FORMULAS.CLS_REEF_fin()
                 Case "RALMEDOR"
@@ -1769,9 +1769,9 @@ Public Class CLS_FINIQUITO
                 Case "IXBEFEN"
                     objGenericFiniquito = New CALCULO.FORMULAS.CLS_IXBEFEN_fin()
                 Case "VALMEVEL"
-                    'objGenericFiniquito = New CALCULO.FORMULAS.CLS_VALMEVEL_fin()   ' clase incompleta en el primer commit (ver el .vbproj)
+                    objGenericFiniquito = New CALCULO.FORMULAS.CLS_VALMEVEL_fin()
                 Case "WELMEDEX"
-                    'objGenericFiniquito = New CALCULO.FORMULAS.CLS_WELMEDEX_fin()   ' clase incompleta en el primer commit (ver el .vbproj)
+                    objGenericFiniquito = New CALCULO.FORMULAS.CLS_WELMEDEX_fin()
                 Case "DRYCLEAN"
                     objGenericFiniquito = New CALCULO.FORMULAS.CLS_DRYCLEAN_fin()
                 Case "VALRERO"
@@ -1811,7 +1811,7 @@ Public Class CLS_FINIQUITO
                 Case "CRYSTAL_CIS"
                     objGenericFiniquito = New CALCULO.FORMULAS.CLS_CRYSTAL_CIS_fin()
                 Case "CALDENOR"
-                    'objGenericFiniquito = New CALCULO.FORMULAS.CLS_CALDENOR_fin()   ' clase incompleta en el primer commit (ver el .vbproj)
+                    objGenericFiniquito = New CALCULO.FORMULAS.CLS_CALDENOR_fin()
                 Case "RENBERO"
                     objGenericFiniquito = New CALCULO.FORMULAS.CLS_RENBERO_fin()
                 Case "CRYSTAL_MOS"
@@ -1849,7 +1849,7 @@ Public Class CLS_FINIQUITO
                 Case "VALVOVIA"
                     objGenericFiniquito = New CALCULO.FORMULAS.CLS_VALVOVIA_fin()
                 Case "VELNOTRO"
-                    'objGenericFiniquito = New CALCULO.FORMULAS.CLS_VELNOTRO_fin()   ' clase incompleta en el primer commit (ver el .vbproj)
+                    objGenericFiniquito = New CALCULO.FORMULAS.CLS_VELNOTRO_fin()
                 Case "NOMINABASE"
                     objGenericFiniquito = New CALCULO.FORMULAS.CLS_NOMINA_BASE_fin()
                 Case "NOMINABASESQL"
