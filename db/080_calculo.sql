@@ -160,10 +160,11 @@ LANGUAGE sql STABLE AS $f$
 $f$;
 
 -- Datos extras (GetDatosExtrasCalculo): calcular_nomina 'SI' para todos.
+DROP FUNCTION IF EXISTS sp_CLS_CALCULO_GetTrabajadoresDatosExtras_(citext, citext);
 CREATE OR REPLACE FUNCTION sp_CLS_CALCULO_GetTrabajadoresDatosExtras_(tiponomina citext, cveempresa citext)
-RETURNS TABLE (CLAVE_TRABAJADOR citext, calcular_nomina citext, referencia citext)
+RETURNS TABLE (CLAVE_TRABAJADOR citext, calcular_nomina citext, referencia citext, uso_comedor citext)
 LANGUAGE sql STABLE AS $f$
-    SELECT t.cve107, 'SI'::citext, ''::citext FROM dbENC77 t WHERE t.cve340 = $2
+    SELECT t.cve107, 'SI'::citext, ''::citext, ''::citext FROM dbENC77 t WHERE t.cve340 = $2
 $f$;
 
 -- Movimientos afiliatorios (dbENC89/dbDET89): fecha y mov_tipo (A alta, M modificación, B baja, R reingreso).
@@ -175,13 +176,16 @@ LANGUAGE sql STABLE AS $f$
      WHERE e.clave_empresa = $4
 $f$;
 
--- Capturas de la nómina actual de los trabajadores (gdtPERcDEDUC: conceptos capturados en dbTRABNOMI_ACT).
+-- Capturas de la nómina actual de los trabajadores (gdtPERcDEDUC: conceptos capturados en dbTRABNOMI_ACT). Los
+-- renglones de préstamos (ID_PRESTAMO) los escribe el cálculo desde los saldos (Cap1 = monto del préstamo): no son
+-- capturas.
 CREATE OR REPLACE FUNCTION sp_CAL_GetIncidenciasDeTrabajadores_(tiponomina citext, cveempresa citext)
 RETURNS TABLE (CLAVE_TRABAJADOR citext, CLAVE_CONCEPTO citext, cap1 float, cap2 float, cap3 float)
 LANGUAGE sql STABLE AS $f$
     SELECT n.CLAVE_TRABAJADOR, n.CLAVE_CONCEPTO, n.CAP1, n.CAP2, n.CAP3
       FROM dbTRABNOMI_ACT n
      WHERE n.clave_empresa = $2 AND n.CLAVE_NOMINA = $1 AND (n.CAP1 <> 0 OR n.CAP2 <> 0 OR n.CAP3 <> 0)
+       AND n.ID_PRESTAMO = 0
 $f$;
 
 -- Acumulados del ejercicio por trabajador y concepto: no hay acumulados del ejercicio en la base de prueba.
@@ -193,24 +197,34 @@ LANGUAGE sql STABLE AS $f$
 $f$;
 
 -- ---------------------------------------------------------------------------------------------------------
--- Cargadores que no tienen datos en la base de prueba (ausentismos, incapacidades, vacaciones, descansos, tiempo
--- extra, saldos, Infonavit, datos de periodos anteriores, festivos): regresan las columnas por las que el cálculo
--- filtra (DataTable.Select) y ningún renglón.
+-- Ausentismos de la empresa en el rango, un renglón por día, del libro dbENC97 / dbDET97 (vista calc_ausentismos_v
+-- de 086): sin goce F, O, P, R, S; con goce C, D, X, PP; descansos D; vacaciones V; incapacidades I, M, T. Los demás
+-- cargadores que no tienen datos en la base de prueba (anticipados, tiempo extra, Infonavit, datos de periodos
+-- anteriores, festivos) regresan las columnas por las que el cálculo filtra (DataTable.Select) y ningún renglón.
 -- ---------------------------------------------------------------------------------------------------------
 DROP FUNCTION IF EXISTS sp_CAL_GetAusentismosPorFaltas_(timestamp, timestamp, citext, citext);
 DROP FUNCTION IF EXISTS sp_CLS_CALCULO_GetAusentismosConGoceSueldo_(timestamp, timestamp, citext, citext);
 CREATE OR REPLACE FUNCTION sp_CAL_GetAusentismosPorFaltas_(fecha_i timestamp, fecha_f timestamp, tiponomina citext, cveempresa citext)
 RETURNS TABLE (CLAVE_TRABAJADOR citext, cve146 citext, tipo citext, fha194 timestamp, fecha timestamp, dias float)
-LANGUAGE sql STABLE AS $f$ SELECT NULL::citext, NULL::citext, NULL::citext, NULL::timestamp, NULL::timestamp, 0::float WHERE false $f$;
+LANGUAGE sql STABLE AS $f$
+    SELECT a.CLAVE_TRABAJADOR, a.CLAVE_TRABAJADOR, a.tipo, a.fecha, a.fecha, 1::float FROM calc_ausentismos_v a
+     WHERE a.clave_empresa = $4 AND a.fecha BETWEEN $1 AND $2 AND a.tipo IN ('F', 'O', 'P', 'R', 'S')
+$f$;
 
 CREATE OR REPLACE FUNCTION sp_CLS_CALCULO_GetAusentismosConGoceSueldo_(fecha_i timestamp, fecha_f timestamp, tiponomina citext, cveempresa citext)
 RETURNS TABLE (CLAVE_TRABAJADOR citext, cve146 citext, tipo citext, fha194 timestamp, fecha timestamp, dias float)
-LANGUAGE sql STABLE AS $f$ SELECT NULL::citext, NULL::citext, NULL::citext, NULL::timestamp, NULL::timestamp, 0::float WHERE false $f$;
+LANGUAGE sql STABLE AS $f$
+    SELECT a.CLAVE_TRABAJADOR, a.CLAVE_TRABAJADOR, a.tipo, a.fecha, a.fecha, 1::float FROM calc_ausentismos_v a
+     WHERE a.clave_empresa = $4 AND a.fecha BETWEEN $1 AND $2 AND a.tipo IN ('C', 'D', 'X', 'PP')
+$f$;
 
 DROP FUNCTION IF EXISTS sp_CAL_GetAusentismosPorDescanso_(timestamp, timestamp, citext, citext);
 CREATE OR REPLACE FUNCTION sp_CAL_GetAusentismosPorDescanso_(fecha_i timestamp, fecha_f timestamp, tiponomina citext, cveempresa citext)
 RETURNS TABLE (CLAVE_TRABAJADOR citext, CLAVE_AUSENTISMO citext, fecha timestamp, dias float)
-LANGUAGE sql STABLE AS $f$ SELECT NULL::citext, NULL::citext, NULL::timestamp, 0::float WHERE false $f$;
+LANGUAGE sql STABLE AS $f$
+    SELECT a.CLAVE_TRABAJADOR, a.tipo, a.fecha, 1::float FROM calc_ausentismos_v a
+     WHERE a.clave_empresa = $4 AND a.fecha BETWEEN $1 AND $2 AND a.tipo = 'D'
+$f$;
 
 DROP FUNCTION IF EXISTS sp_CAL_GetAusentismosPorDescansoANTI_(timestamp, timestamp, citext, citext);
 CREATE OR REPLACE FUNCTION sp_CAL_GetAusentismosPorDescansoANTI_(fecha_i timestamp, fecha_f timestamp, tiponomina citext, cveempresa citext)
@@ -220,12 +234,19 @@ LANGUAGE sql STABLE AS $f$ SELECT NULL::citext, NULL::citext, NULL::timestamp, 0
 DROP FUNCTION IF EXISTS sp_CAL_GetAusentismosPorDias_(timestamp, timestamp, citext, citext);
 CREATE OR REPLACE FUNCTION sp_CAL_GetAusentismosPorDias_(fecha_i timestamp, fecha_f timestamp, tiponomina citext, cveempresa citext)
 RETURNS TABLE (CLAVE_TRABAJADOR citext, CLAVE_AUSENTISMO citext, fecha timestamp, dias float)
-LANGUAGE sql STABLE AS $f$ SELECT NULL::citext, NULL::citext, NULL::timestamp, 0::float WHERE false $f$;
+LANGUAGE sql STABLE AS $f$
+    SELECT a.CLAVE_TRABAJADOR, a.tipo, a.fecha, 1::float FROM calc_ausentismos_v a
+     WHERE a.clave_empresa = $4 AND a.fecha BETWEEN $1 AND $2 AND a.tipo = 'V'
+$f$;
 
 DROP FUNCTION IF EXISTS sp_CAL_GetAusentismosPorIncapacidades_(timestamp, timestamp, citext, citext);
 CREATE OR REPLACE FUNCTION sp_CAL_GetAusentismosPorIncapacidades_(fecha_i timestamp, fecha_f timestamp, tiponomina citext, cveempresa citext)
-RETURNS TABLE (CLAVE_TRABAJADOR citext, CLAVE_AUSENTISMO citext, fecha timestamp, dias float)
-LANGUAGE sql STABLE AS $f$ SELECT NULL::citext, NULL::citext, NULL::timestamp, 0::float WHERE false $f$;
+RETURNS TABLE (CLAVE_TRABAJADOR citext, CLAVE_AUSENTISMO citext, tipo citext, clasificacion citext, fecha timestamp, dias float)
+LANGUAGE sql STABLE AS $f$
+    SELECT a.CLAVE_TRABAJADOR, a.tipo, a.tipo, (CASE a.tipo WHEN 'I' THEN 'E' ELSE a.tipo END)::citext, a.fecha, 1::float
+      FROM calc_ausentismos_v a
+     WHERE a.clave_empresa = $4 AND a.fecha BETWEEN $1 AND $2 AND a.tipo IN ('I', 'M', 'T')
+$f$;
 
 CREATE OR REPLACE FUNCTION sp_CAL_GetAusentismosPorIncapacidadesXTipo2_(fecha_i timestamp, fecha_f timestamp, tiponomina citext, cveempresa citext)
 RETURNS TABLE (CLAVE_TRABAJADOR citext, tipo citext, dias float)
@@ -247,9 +268,17 @@ CREATE OR REPLACE FUNCTION spTransferHorasExtra_(periodo citext, tiponomina cite
 RETURNS TABLE (CLAVE_TRABAJADOR citext, fecha timestamp, horas float)
 LANGUAGE sql STABLE AS $f$ SELECT NULL::citext, NULL::timestamp, 0::float WHERE false $f$;
 
+-- Saldos (préstamos) vivos de los trabajadores de la empresa (libro dbENC197 de 085), con las columnas que lee
+-- CLS_SALDOS.GetTrabajadorSaldosToCalculo; id es el préstamo (id_prestamo del concepto en el catálogo).
+DROP FUNCTION IF EXISTS sp_CAL_GetSaldosTrabajador_(citext, citext);
 CREATE OR REPLACE FUNCTION sp_CAL_GetSaldosTrabajador_(tiponomina citext, cveempresa citext)
-RETURNS TABLE (CLAVE_TRABAJADOR citext, CLAVE_CONCEPTO citext, saldo float)
-LANGUAGE sql STABLE AS $f$ SELECT NULL::citext, NULL::citext, 0::float WHERE false $f$;
+RETURNS TABLE (CLAVE_TRABAJADOR citext, CLAVE_CONCEPTO citext, importe float, descuento float, saldo float,
+               interes float, id int)
+LANGUAGE sql STABLE AS $f$
+    SELECT s.cve314, s.cve315, coalesce(s.num306, 0), coalesce(s.num305, 0), coalesce(s.num307, 0), 0::float, s.CVE_ENC
+      FROM dbENC197 s
+     WHERE s.clave_empresa = $2 AND coalesce(s.num307, 0) > 0 AND upper(coalesce(s.cve317, 'SI')) <> 'NO'
+$f$;
 
 CREATE OR REPLACE FUNCTION sp_CAL_GetDatosInfonavit_(tiponomina citext, cveempresa citext)
 RETURNS TABLE (CLAVE_TRABAJADOR citext, num_cred_info citext, fechaotorgainfo timestamp, fecha_i_cred timestamp,
@@ -464,7 +493,8 @@ ON CONFLICT DO NOTHING;
 -- fórmulas NOMINABASE (CLS_NOMINA_BASE) y el cálculo de 002; la descripción es el nombre de su fórmula.
 -- sp_CLS_CATALOGOS_GetCatalogoConceptosCalc_ (CLS_CONCEPTO.GetCatalogoConceptosToCalculo2) da todos, en orden de
 -- clave; sólo P y D se imprimen y totalizan. reglamento 80 (cReglamento.Art111 de 002): las percepciones gravan
--- con la tabla ordinaria de ISR (base PGR1).
+-- con la tabla ordinaria de ISR (base PGR1). Un concepto con préstamo vivo del trabajador (dbENC197 de 085) sale una
+-- vez por préstamo, con id_prestamo = el préstamo, maneja_saldo y Aplica_Finiquito 0 (el finiquito liquida el saldo).
 -- ---------------------------------------------------------------------------------------------------------
 DELETE FROM dbENC49 WHERE CVE_ENC BETWEEN 8001 AND 8999;
 INSERT INTO dbENC49 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve93, txt79, cve94) VALUES
@@ -610,10 +640,13 @@ RETURNS TABLE (CLAVE_CONCEPTO citext, descripcion citext, id_prestamo int, conce
                APLICA_PTU boolean, APLICA_AGUINALDO boolean, APLICA_FONDOAHORRO boolean, APLICA_ESPECIAL boolean,
                CLASE citext, PS_FISCAL citext, APLICA_UMA citext)
 LANGUAGE sql STABLE AS $f$
-    SELECT c.cve93, c.txt79, 0, c.cve94, (row_number() OVER (ORDER BY c.cve93))::int,
-           c.cve94 IN ('P', 'D'), c.cve94 IN ('P', 'D'), (CASE WHEN c.cve94 = 'P' THEN 80 ELSE 0 END), false, true,
-           3, false, true, true, true, true, true, true, c.cve94, 'NO'::citext, 'NO'::citext
+    SELECT c.cve93, c.txt79, coalesce(s.CVE_ENC, 0), c.cve94, (row_number() OVER (ORDER BY c.cve93))::int,
+           c.cve94 IN ('P', 'D'), c.cve94 IN ('P', 'D'), (CASE WHEN c.cve94 = 'P' THEN 80 ELSE 0 END),
+           s.CVE_ENC IS NOT NULL, true,
+           (CASE WHEN s.CVE_ENC IS NULL THEN 3 ELSE 0 END), false, true, true, true, true, true, true, c.cve94, 'NO'::citext, 'NO'::citext
       FROM dbENC49 c
+      LEFT JOIN dbENC197 s ON s.cve314 = $1 AND s.cve315 = c.cve93 AND coalesce(s.num307, 0) > 0
+                          AND upper(coalesce(s.cve317, 'SI')) <> 'NO'
      WHERE c.cve93 IS NOT NULL
      ORDER BY c.cve93
 $f$;

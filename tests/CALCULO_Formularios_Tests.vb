@@ -1,0 +1,159 @@
+Imports System.Data.SqlClient
+Imports System.Windows.Forms
+Imports LORVAVEX.ESPIRIT
+Imports LORVAVEX.ESPIRIT.CALCULO
+Imports LORVAVEX.ZALBENO.MOD_GLOBAL
+
+''' <summary>
+''' Cálculo general de nómina de CALCULO.exe (001 NC510011 -> 002 CLS_CALCULO.CalculoGeneral) con los formularios de
+''' cliente que 002 restituye: db/085_formularios_clientes.sql tiene una empresa por formulario (851 LORVEZA ... 857
+''' VELNOTRO), nómina 3 quincenal, periodo 2026NN del 1 al 15 de diciembre (15 días, tabla de ISR 55), y un trabajador
+''' 85N1 con dos faltas (3 y 4 de diciembre) y un préstamo del concepto 63 (abonos de 500, saldo 3,000). Cada prueba
+''' calcula su empresa y revisa la parte de la clase que el primer commit no traía.
+''' </summary>
+Public Class CALCULO_Formularios_Tests
+
+    Public Sub New()
+        ConectaSistema()
+    End Sub
+
+    ''' <summary>Calcula la nómina de la empresa como NC510011 (cultura es-MX como el SUB_MAIN de CALCULO.exe) y regresa
+    ''' los avisos que mostró.</summary>
+    Private Shared Function Calcula(ByVal empresa As String, ByVal periodo As String) As List(Of String)
+        Dim cultura As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("es-MX")
+            Return Avisos(
+                Sub()
+                    Using lbl As New Label, pbar As New ProgressBar
+                        g_PERIODO_ACTUAL = periodo
+                        Dim p As CLS_PERIODO = CLS_PERIODO.GetPeriodoByClaveEmpresaByEspeciales(periodo, empresa)
+                        gPARAMS02.LoadParametrosSistema()
+                        SetVariablesDeEntorno(p)
+                        CLS_CALCULO.CalculoGeneral(p, "CLAVE_COMPANIA in ('" & empresa & "')", "CLAVE_SUCURSAL in ('MTY')", "CLAVE_NOMINA in ('3')", lbl, pbar, "ADMIN", empresa, "NO")
+                    End Using
+                End Sub)
+        Finally
+            System.Threading.Thread.CurrentThread.CurrentCulture = cultura
+        End Try
+    End Function
+
+    ''' <summary>Deja la captura de un concepto del trabajador en la nómina actual (dbTRABNOMI_ACT).</summary>
+    Private Shared Sub Captura(ByVal trabajador As String, ByVal empresa As String, ByVal periodo As String, ByVal concepto As String, ByVal cap1 As Double, ByVal cap2 As Double)
+        Using cn As New SqlConnection(Conexion), cmd As New SqlCommand("DELETE FROM dbTRABNOMI_ACT WHERE CLAVE_TRABAJADOR = @T AND CLAVE_PERIODO = @P AND CLAVE_CONCEPTO = @C; " &
+                                                                        "INSERT INTO dbTRABNOMI_ACT (CLAVE_TRABAJADOR, clave_empresa, CLAVE_NOMINA, CLAVE_PERIODO, CLAVE_CONCEPTO, CAP1, CAP2, CAP3, TOTAL) VALUES (@T, @E, '3', @P, @C, @C1, @C2, 0, 0)", cn)
+            cmd.Parameters.AddWithValue("@T", trabajador)
+            cmd.Parameters.AddWithValue("@E", empresa)
+            cmd.Parameters.AddWithValue("@P", periodo)
+            cmd.Parameters.AddWithValue("@C", concepto)
+            cmd.Parameters.AddWithValue("@C1", cap1)
+            cmd.Parameters.AddWithValue("@C2", cap2)
+            cn.Open()
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    ''' <summary>Importe calculado (TOTAL, o SALDO) de un concepto del trabajador en el periodo.</summary>
+    Private Shared Function Importe(ByVal trabajador As String, ByVal periodo As String, ByVal concepto As String, Optional ByVal columna As String = "TOTAL") As Double
+        Using cn As New SqlConnection(Conexion), cmd As New SqlCommand("SELECT " & columna & " FROM dbTRABNOMI_ACT WHERE CLAVE_TRABAJADOR = @T AND CLAVE_CONCEPTO = @C AND CLAVE_PERIODO = @P", cn)
+            cmd.Parameters.AddWithValue("@T", trabajador)
+            cmd.Parameters.AddWithValue("@C", concepto)
+            cmd.Parameters.AddWithValue("@P", periodo)
+            cn.Open()
+            Dim v As Object = cmd.ExecuteScalar()
+            Return If(v Is Nothing OrElse IsDBNull(v), 0, CDbl(v))
+        End Using
+    End Function
+
+    ''' <summary>LORVEZA: las faltas dejan 13 días de sueldo; el préstamo abona 500 y deja 2,500 de saldo
+    ''' (fnAplicaSaldoSyDeducciones, operación N); d_61_ANTICIPO_DE_SUELDO_ cobra el día capturado al sueldo diario.</summary>
+    <Fact>
+    Public Sub Lorveza_SueldoConFaltas_AbonoDelPrestamo_AnticipoEnDias()
+        Captura("8511", "851", "202685", "61", 1, 0)
+        Dim avisos As List(Of String) = Calcula("851", "202685")
+        Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
+        Assert.Equal(13 * 500.0, Importe("8511", "202685", "01"), 2)
+        Assert.Equal(500.0, Importe("8511", "202685", "63"), 2)
+        Assert.Equal(2500.0, Importe("8511", "202685", "63", "SALDO"), 2)
+        Assert.Equal(500.0, Importe("8511", "202685", "61"), 2)
+    End Sub
+
+    ''' <summary>PELDADOR: paga los 15 días y descuenta las faltas como percepción negativa (06); d_52_Imss cobra
+    ''' prestaciones en dinero y gastos médicos del trabajador (0.25 % + 0.375 % del SDI 470.48) por los 15 días.</summary>
+    <Fact>
+    Public Sub Peldador_FaltasComoPercepcionNegativa_ImssDeLos15Dias()
+        Dim avisos As List(Of String) = Calcula("852", "202686")
+        Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
+        Assert.Equal(15 * 450.0, Importe("8521", "202686", "01"), 2)
+        Assert.Equal(-2 * 450.0, Importe("8521", "202686", "06"), 2)
+        Assert.Equal(5850.0, Importe("8521", "202686", "PGR1"), 2)
+        Assert.Equal(470.48 * (0.25 + 0.375) / 100 * 15, Importe("8521", "202686", "52"), 2)
+        Assert.Equal(500.0, Importe("8521", "202686", "63"), 2)
+    End Sub
+
+    ''' <summary>SOLVER: aplica los saldos con operación F, que liquida el préstamo completo (3,000);
+    ''' d_65C_DIAS_PAGADOS_EXE_ cobra el día pagado de más al sueldo diario.</summary>
+    <Fact>
+    Public Sub Solver_PrestamoLiquidadoCompleto_DiaPagadoDeMas()
+        Captura("8531", "853", "202687", "65C", 1, 0)
+        Dim avisos As List(Of String) = Calcula("853", "202687")
+        Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
+        Assert.Equal(13 * 600.0, Importe("8531", "202687", "01"), 2)
+        Assert.Equal(3000.0, Importe("8531", "202687", "63"), 2)
+        Assert.Equal(600.0, Importe("8531", "202687", "65C"), 2)
+    End Sub
+
+    ''' <summary>VALMEVEL: d_51D_AjusteAnualIspt pasa el ajuste anual capturado a favor (-150) al concepto 890Z, que
+    ''' suma a las percepciones, y deja 51D en cero.</summary>
+    <Fact>
+    Public Sub Valmevel_AjusteAnualAFavorPasaA890Z()
+        Captura("8541", "854", "202688", "51D", -150, 0)
+        Dim avisos As List(Of String) = Calcula("854", "202688")
+        Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
+        Assert.Equal(13 * 380.0, Importe("8541", "202688", "01"), 2)
+        Assert.Equal(150.0, Importe("8541", "202688", "890Z"), 2)
+        Assert.Equal(0.0, Importe("8541", "202688", "51D"), 2)
+        Assert.Equal(13 * 380.0 + 150, Importe("8541", "202688", "PERC"), 2)
+    End Sub
+
+    ''' <summary>WELMEDEX: d_53_VALES_DESPENSA_ copia los vales capturados (400) a la percepción 45; el ISR es el de la
+    ''' tabla 55 menos el subsidio sobre la percepción gravada de 13 días.</summary>
+    <Fact>
+    Public Sub Welmedex_ValesCapturadosEnPercepcion45_IsrDeLaTabla()
+        Captura("8551", "855", "202689", "53", 400, 0)
+        Dim isr As Double
+        Dim avisos As List(Of String) = Calcula("855", "202689")
+        isr = CLS_IMPUESTOS.CalculoImpuestoSegunTabla("55", 9100) - CLS_IMPUESTOS.CalculoSubsidioSegunTabla("55", 9100)
+        Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
+        Assert.Equal(13 * 700.0, Importe("8551", "202689", "PGR1"), 2)
+        Assert.Equal(400.0, Importe("8551", "202689", "53"), 2)
+        Assert.Equal(400.0, Importe("8551", "202689", "45"), 2)
+        Assert.Equal(isr, Importe("8551", "202689", "51"), 2)
+    End Sub
+
+    ''' <summary>CALDENOR: los contadores c_DVIG / c_DNOM dejan 13 días y c_PIMSP_PROVISION_IMSS_ provisiona la cuota
+    ''' fija (20.40 % del salario mínimo 248.93) y las cuotas patronales sobre el SDI 543.66 (0.70 + 1.05 + 1.75 + 1.00
+    ''' + 3.150 %) por los 15 días del periodo.</summary>
+    <Fact>
+    Public Sub Caldenor_DiasTrabajadosYProvisionImss()
+        Dim avisos As List(Of String) = Calcula("856", "202690")
+        Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
+        Assert.Equal(13.0, Importe("8561", "202690", "DVIG"), 2)
+        Assert.Equal(13.0, Importe("8561", "202690", "DNOM"), 2)
+        Assert.Equal(13 * 520.0, Importe("8561", "202690", "01"), 2)
+        Assert.Equal(248.93 * 15 * 0.204 + 543.66 * 15 * (0.7 + 1.05 + 1.75 + 1.0 + 3.15) / 100, Importe("8561", "202690", "PIMSP"), 2)
+    End Sub
+
+    ''' <summary>VELNOTRO: d_59_COMEDOREMPLEADOS_ cobra las comidas capturadas (Cap2 = 10) al precio de alimentos de
+    ''' los parámetros (35).</summary>
+    <Fact>
+    Public Sub Velnotro_ComedorPorComidas()
+        Captura("8571", "857", "202691", "59", 0, 10)
+        Dim avisos As List(Of String) = Calcula("857", "202691")
+        Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
+        Assert.Equal(13 * 410.0, Importe("8571", "202691", "01"), 2)
+        Assert.Equal(350.0, Importe("8571", "202691", "59"), 2)
+        Assert.Equal(500.0, Importe("8571", "202691", "63"), 2)
+    End Sub
+
+End Class
