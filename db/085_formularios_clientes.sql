@@ -110,18 +110,25 @@ SELECT 84 + n, empresa, 'MTY', formulario, 248.93, 30.4, '15', 108.57, 3300.53, 
  WHERE NOT EXISTS (SELECT 1 FROM dbPARAMS02 p WHERE p.ID = 84 + c.n);
 -- VELNOTRO cobra el comedor por comida (d_59_COMEDOREMPLEADOS_: Cap2 comidas x alimentos).
 UPDATE dbPARAMS02 SET alimentos = 35 WHERE ID = 91;
+-- CALDENOR: el ISR del finiquito es el de la proyección mensual (CLS_CALDENOR_fin, ISPTProyectaPeriodo 1).
+UPDATE dbPARAMS02 SET ispt_proyecta = 1 WHERE ID = 90;
 
 -- ---------------------------------------------------------------------------------------------------------
 -- Un trabajador por empresa, ingresado en 2025, con su alta afiliatoria, dos faltas y un préstamo
 -- ---------------------------------------------------------------------------------------------------------
 INSERT INTO dbENC77 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, fha90, txt91, txt92, txt93, cve107, cve109, cve110, cve111,
                      num65, num66, num67, num273, num316, txt123, cve329, cve340, cve342, cve343, fha569, fha578,
-                     ANTIGUEDAD, sueldo_mensual, REQUISICION, APLICA_DEV_ISR, Fecha_Antiguedad)
+                     ANTIGUEDAD, sueldo_mensual, REQUISICION, APLICA_DEV_ISR, Fecha_Antiguedad, num75)
 SELECT 8500 + n, 8500 + n, '2025-02-01', 'ADMIN', '2025-02-01', paterno, materno, nombre_t, trabajador, 'ADM', 'AUX', 'MTY',
        sd, 0, sdi, sdi, 1.0455, rfc_t, 'CONFIANZA', empresa, 'CC01', 'SI', '2025-02-01', NULL,
-       1, 0, 'NO', NULL, '2025-02-01'
+       1, 0, 'NO', NULL, '2025-02-01', 8500 + n
   FROM calc_clientes_t
 ON CONFLICT DO NOTHING;
+
+-- Datos de nómina del trabajador (book dbENC73 por dbENC77.num75): su tipo de nómina, 3 (lo lee el finiquito).
+INSERT INTO dbENC73 (NUM_DOC, cve116, cve117, txt123)
+SELECT 8500 + n, '3', '', rfc_t FROM calc_clientes_t c
+ WHERE NOT EXISTS (SELECT 1 FROM dbENC73 x WHERE x.NUM_DOC = 8500 + c.n);
 
 INSERT INTO dbENC89 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve139, txt170, txt230, txt231, clave_empresa)
 SELECT 8500 + n, 8500 + n, '2025-02-01', 'ADMIN', trabajador, nombre_t, paterno, materno, empresa FROM calc_clientes_t
