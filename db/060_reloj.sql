@@ -27,7 +27,8 @@ CREATE TABLE IF NOT EXISTS dbENC76 (
 );
 CREATE TABLE IF NOT EXISTS dbENC70 (
     NUM_DOC int NULL,
-    txt110  citext NULL
+    txt110  citext NULL,
+    txt113  citext NULL, fha114 timestamp NULL, fha115 timestamp NULL, txt116 citext NULL, num72 float NULL, num73 float NULL
 );
 CREATE TABLE IF NOT EXISTS dbENC73 (
     NUM_DOC int NULL,

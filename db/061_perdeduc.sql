@@ -26,7 +26,8 @@ ALTER TABLE dbENC77 ADD COLUMN IF NOT EXISTS num77 int NULL;
 CREATE TABLE IF NOT EXISTS dbENC78 (
     NUM_DOC        int NOT NULL PRIMARY KEY,
     cve121         citext NULL,
-    omite_calculo  int NOT NULL DEFAULT 0
+    omite_calculo  int NOT NULL DEFAULT 0,
+    tarjeta_salud timestamp NULL, vencimiento_fm3 timestamp NULL, induccion citext NULL
 );
 
 UPDATE dbENC49 SET cve95 = 'V', TopeCap1 = 0, TopeCap2 = 0, TopeCap3 = 0 WHERE cve95 IS NULL;

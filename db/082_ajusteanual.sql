@@ -80,9 +80,13 @@ LANGUAGE sql STABLE AS $f$
 $f$;
 
 -- Catálogos que NC610010 carga al cambiar de empresa (no los lee después): ausentismos por empresa y ramas IMSS.
+-- Los tipos de ausentismo de la empresa (dbTIPO_AUSENTISMO de 069); 069 NR000010 lee CLAVE_AUSENTISMO y CLAVE_DESCRIPCION.
+DROP FUNCTION IF EXISTS sp_CLS_CATALOGOS_GetCatalogoAusentismosEmpresa_(citext);
 CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCatalogoAusentismosEmpresa_(cveempresa citext)
-RETURNS TABLE (CLAVE citext, DESCRIPCION citext)
-LANGUAGE sql STABLE AS $f$ SELECT NULL::citext, NULL::citext WHERE false $f$;
+RETURNS TABLE (CLAVE citext, DESCRIPCION citext, CLAVE_AUSENTISMO citext, CLAVE_DESCRIPCION citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT a.cve18, a.txt14, a.cve18, a.cve18 || ' - ' || a.txt14 FROM dbTIPO_AUSENTISMO a WHERE a.cve_empresa = $1 ORDER BY a.cve18
+$f$;
 
 CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCatalogoRamasImss_()
 RETURNS TABLE (CLAVE citext, DESCRIPCION citext)

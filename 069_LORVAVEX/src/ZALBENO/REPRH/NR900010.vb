@@ -64,7 +64,7 @@ Public Class NR900010
     Private Sub TomaCatalogo()
         Try '
 
-            dtEMPRESA = LORVAVEX.ZALBENO.CLS_CATALOGOS.GetCatalogoCompaniasPfl(MOD_GLOBAL.gUSUARIO.Login.Trim)
+            dtEMPRESA = LORVAVEX.ESPIRIT.CLS_CATALOGOS.GetCatalogoCompaniasPfl(MOD_GLOBAL.gUSUARIO.Login.Trim)
             If Not dtEMPRESA Is Nothing AndAlso dtEMPRESA.Rows.Count > 0 Then
                 With cmbEmpresa
                     .DataSource = dtEMPRESA
@@ -94,7 +94,7 @@ Public Class NR900010
     ''' </summary>
     Private Sub FiltraSucursales()
         Try
-            dtSUCURSALES = LORVAVEX.ZALBENO.CLS_CATALOGOS.GetCatalogoSucursalesPfl(MOD_GLOBAL.gUSUARIO.Login.Trim, CveEmpresa.Trim)
+            dtSUCURSALES = LORVAVEX.ESPIRIT.CLS_CATALOGOS.GetCatalogoSucursalesPfl(MOD_GLOBAL.gUSUARIO.Login.Trim, CveEmpresa.Trim)
             If Not dtSUCURSALES Is Nothing AndAlso dtSUCURSALES.Rows.Count > 0 Then
                 With cmbSucursales
                     .DataSource = dtSUCURSALES
@@ -122,7 +122,7 @@ Public Class NR900010
     ''' </summary>
     Private Sub FiltraCostosHotel()
         Try
-            dtCOSTOSHOTEL = LORVAVEX.ZALBENO.CLS_CATALOGOS.GetCostosHotel(CveEmpresa.Trim, CveSucursal.Trim, "")
+            dtCOSTOSHOTEL = LORVAVEX.ESPIRIT.CLS_CATALOGOS.GetCostosHotel(CveEmpresa.Trim, CveSucursal.Trim, "")
             If Not dtCOSTOSHOTEL Is Nothing AndAlso dtCOSTOSHOTEL.Rows.Count > 0 Then
                 dgDatos.DataSource = dtCOSTOSHOTEL
                 dgDatos.Select(0)
