@@ -567,6 +567,32 @@ END
 $f$;
 
 -- ---------------------------------------------------------------------------------------------------------
+-- Cursos (clave 8G, NR8G0011): trabajadores con los cursos que terminaron entre las fechas (programas de CAPACITACION,
+-- 035: dbCPT_PROGRAMACION p, dbCPT_PROGRAMACION_TRABAJADORES d, dbCPT_CURSOS c), con los fragmentos de la pantalla
+-- (alias t y n; @FILTRO_APROBADO sobre d.estatus; @FILTRO_CURSO es la lista de claves de curso "('C1','C2')").
+-- ---------------------------------------------------------------------------------------------------------
+CREATE OR REPLACE FUNCTION sp_GRL_GetTrabajadoresSTPS_(clave_empresa citext, fechai timestamp, fechaf timestamp,
+    filtro_nomina text, filtro_activo text, filtro_sucursal text, filtro_tipotrab text, filtro_agrupar text,
+    filtro_aprobado text, filtro_curso text, operacion citext DEFAULT 'T')
+RETURNS TABLE (CLAVE_TRABAJADOR citext, NOMBRE citext, RFC citext, CLAVE_PUESTO citext, CLAVE_CURSO citext,
+               NOMBRE_CURSO citext, FECHA_INICIAL timestamp, FECHA_FINAL timestamp, HORAS int, ESTATUS citext,
+               CALIFICACION float)
+LANGUAGE plpgsql STABLE AS $f$
+BEGIN
+    RETURN QUERY EXECUTE 'SELECT t.cve107, rh_nombre(t), t.txt123, t.cve110, p.CLAVE_CURSO, c.nombre_curso, p.fecha_inicial,'
+        || ' p.fecha_final, coalesce(p.horas, c.HORAS), d.estatus, d.calificacion'
+        || ' FROM dbENC77 t LEFT JOIN dbENC73 n ON n.NUM_DOC = t.num75'
+        || ' JOIN dbCPT_PROGRAMACION_TRABAJADORES d ON d.CLAVE_TRABAJADOR = t.cve107'
+        || ' JOIN dbCPT_PROGRAMACION p ON p.ID = d.ID_PROGRA AND p.CLAVE_EMPRESA = t.cve340'
+        || ' LEFT JOIN dbCPT_CURSOS c ON c.CLAVE_CURSO = p.CLAVE_CURSO AND c.CLAVE_EMPRESA = p.CLAVE_EMPRESA'
+        || ' WHERE t.NUM_DOC > 0 AND t.cve340 = $1 AND p.fecha_final::date BETWEEN $2::date AND $3::date'
+        || coalesce(' AND ' || rh_une_filtros($4, $5, $6, $7, $8, $9), '')
+        || CASE WHEN btrim(coalesce($10, '')) <> '' THEN ' AND p.CLAVE_CURSO IN ' || $10 ELSE '' END
+        || ' ORDER BY t.cve107, p.fecha_final' USING $1, $2, $3;
+END
+$f$;
+
+-- ---------------------------------------------------------------------------------------------------------
 -- Costos de hotel por empresa y sucursal (ZALBENO NR900010 / NR900011). Sin @CLAVE_COSTO: todos los segmentos y al
 -- final el renglón TOTAL (sumas; los porcentajes sobre el total de habitaciones).
 -- ---------------------------------------------------------------------------------------------------------
@@ -728,6 +754,17 @@ ON CONFLICT DO NOTHING;
 -- Ejercicio con acumulados de la 002 (la lista de ejercicios de la clave 10).
 INSERT INTO dbTrabAcum_A (Num_Doc, CLAVE_TRABAJADOR, clave_empresa, ANIO, CLAVE_CONCEPTO, Anual, Aguinaldo, Tipo)
 OVERRIDING SYSTEM VALUE VALUES (6901, '1002', '002', 2026, '001', 142680, 0, 'P')
+ON CONFLICT DO NOTHING;
+
+-- Cursos de CAPACITACION (035): inducción de la 001 (noviembre de 2026) con 0001 aprobado y 0002 reprobado.
+INSERT INTO dbCPT_CURSOS (ID, CLAVE_CURSO, nombre_curso, tipo_curso, obligatorio, HORAS, CLAVE_EMPRESA)
+OVERRIDING SYSTEM VALUE VALUES (6901, 'IND', 'INDUCCION A LA EMPRESA', 'INTERNO', 'SI', 8, '001')
+ON CONFLICT DO NOTHING;
+INSERT INTO dbCPT_PROGRAMACION (ID, CLAVE_CURSO, lugar, estado, dias, horas, fecha_inicial, fecha_final, CLAVE_EMPRESA)
+OVERRIDING SYSTEM VALUE VALUES (6901, 'IND', 'SALA DE JUNTAS', 'Efectuado', 1, 8, '2026-11-10', '2026-11-10', '001')
+ON CONFLICT DO NOTHING;
+INSERT INTO dbCPT_PROGRAMACION_TRABAJADORES (ID, ID_PROGRA, CLAVE_TRABAJADOR, CLAVE_DEPTO, CLAVE_PUESTO, estatus, calificacion)
+OVERRIDING SYSTEM VALUE VALUES (6901, 6901, '0001', 'ADM', 'AUX', 'APROBADO', 9.5), (6902, 6901, '0002', 'ADM', 'GER', 'REPROBADO', 5)
 ON CONFLICT DO NOTHING;
 
 -- Segmentos de costo de la sucursal MTY de la 001.
