@@ -756,16 +756,22 @@ INSERT INTO dbTrabAcum_A (Num_Doc, CLAVE_TRABAJADOR, clave_empresa, ANIO, CLAVE_
 OVERRIDING SYSTEM VALUE VALUES (6901, '1002', '002', 2026, '001', 142680, 0, 'P')
 ON CONFLICT DO NOTHING;
 
--- Cursos de CAPACITACION (035): inducción de la 001 (noviembre de 2026) con 0001 aprobado y 0002 reprobado.
-INSERT INTO dbCPT_CURSOS (ID, CLAVE_CURSO, nombre_curso, tipo_curso, obligatorio, HORAS, CLAVE_EMPRESA)
-OVERRIDING SYSTEM VALUE VALUES (6901, 'IND', 'INDUCCION A LA EMPRESA', 'INTERNO', 'SI', 8, '001')
-ON CONFLICT DO NOTHING;
-INSERT INTO dbCPT_PROGRAMACION (ID, CLAVE_CURSO, lugar, estado, dias, horas, fecha_inicial, fecha_final, CLAVE_EMPRESA)
-OVERRIDING SYSTEM VALUE VALUES (6901, 'IND', 'SALA DE JUNTAS', 'Efectuado', 1, 8, '2026-11-10', '2026-11-10', '001')
-ON CONFLICT DO NOTHING;
-INSERT INTO dbCPT_PROGRAMACION_TRABAJADORES (ID, ID_PROGRA, CLAVE_TRABAJADOR, CLAVE_DEPTO, CLAVE_PUESTO, estatus, calificacion)
-OVERRIDING SYSTEM VALUE VALUES (6901, 6901, '0001', 'ADM', 'AUX', 'APROBADO', 9.5), (6902, 6901, '0002', 'ADM', 'GER', 'REPROBADO', 5)
-ON CONFLICT DO NOTHING;
+-- Cursos de CAPACITACION (035): inducción de la 001 (noviembre de 2026) con 0001 aprobado y 0002 reprobado. Las tablas son de 035: sin ellas no se siembra.
+DO $d$
+BEGIN
+    IF to_regclass('dbcpt_programacion_trabajadores') IS NOT NULL THEN
+        INSERT INTO dbCPT_CURSOS (ID, CLAVE_CURSO, nombre_curso, tipo_curso, obligatorio, HORAS, CLAVE_EMPRESA)
+        OVERRIDING SYSTEM VALUE VALUES (6901, 'IND', 'INDUCCION A LA EMPRESA', 'INTERNO', 'SI', 8, '001')
+        ON CONFLICT DO NOTHING;
+        INSERT INTO dbCPT_PROGRAMACION (ID, CLAVE_CURSO, lugar, estado, dias, horas, fecha_inicial, fecha_final, CLAVE_EMPRESA)
+        OVERRIDING SYSTEM VALUE VALUES (6901, 'IND', 'SALA DE JUNTAS', 'Efectuado', 1, 8, '2026-11-10', '2026-11-10', '001')
+        ON CONFLICT DO NOTHING;
+        INSERT INTO dbCPT_PROGRAMACION_TRABAJADORES (ID, ID_PROGRA, CLAVE_TRABAJADOR, CLAVE_DEPTO, CLAVE_PUESTO, estatus, calificacion)
+        OVERRIDING SYSTEM VALUE VALUES (6901, 6901, '0001', 'ADM', 'AUX', 'APROBADO', 9.5), (6902, 6901, '0002', 'ADM', 'GER', 'REPROBADO', 5)
+        ON CONFLICT DO NOTHING;
+    END IF;
+END
+$d$;
 
 -- Segmentos de costo de la sucursal MTY de la 001.
 INSERT INTO dbCOSTEOHOTEL VALUES
