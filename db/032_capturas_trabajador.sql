@@ -213,7 +213,8 @@ RETURNS TABLE (afiliacion citext, curp citext, afore citext, unidad_medica citex
                tipo_credito int, aportacion_adicional float, valor_credito float, valor_bimestral float,
                tipo_mov int, jornada citext)
 LANGUAGE sql STABLE AS $f$
-    SELECT i.txt106, i.txt107, i.txt108, i.txt109, i.txt110, i.txt111, i.txt113, i.fha114, i.fha115, i.txt116,
+    SELECT i.txt106, i.txt107, i.txt108, i.txt109, i.txt110, i.txt111, i.txt113, i.fha114, i.fha115,
+           CASE WHEN i.txt116 ~ '^[0-9]+$' THEN i.txt116::int ELSE 0 END,
            i.num71, i.num72, i.num73, i.tipo_mov_inf, i.JORNADA
       FROM dbENC77 t JOIN dbENC70 i ON i.NUM_DOC = t.num74
      WHERE t.NUM_DOC > 0 AND t.cve107 = $1

@@ -32,7 +32,7 @@ CREATE TABLE IF NOT EXISTS dbENC70 (
     NUM_DOC int NULL,
     txt110  citext NULL,
     txt106 citext, txt107 citext, txt108 citext, txt109 citext, txt111 citext, txt113 citext, fha114 timestamp,
-    fha115 timestamp, txt116 int, num71 float, num72 float, num73 float, tipo_mov_inf int, JORNADA citext
+    fha115 timestamp, txt116 citext, num71 float, num72 float, num73 float, tipo_mov_inf int, JORNADA citext
 );
 CREATE TABLE IF NOT EXISTS dbENC73 (
     NUM_DOC int NULL,
