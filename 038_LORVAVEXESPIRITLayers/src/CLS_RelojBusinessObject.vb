@@ -1,5 +1,5 @@
 ''' <summary>
-''' The clock's business object (the first commit lacks it; its callers are 060 RC400010/RC410010/RC120000, 030 and
+''' The clock's business object (the first commit lacks it; its callers are 060's screens, 030 and
 ''' HandPunchBusinessObject). Reads go straight to CLS_RelojDataObject. A punch becomes a check-in (Tipo 1) or a
 ''' check-out (Tipo 2) of the worker's last open check-in:
 ''' - the last punch recorded for the worker in his company (dbTBCHECA) is a check-in, and the new punch comes
@@ -59,6 +59,89 @@ Public Class CLS_RelojBusinessObject
     Public Function GetTrabajadorByClave(ByVal ClaveTrabajador As String) As CLS_TrabajadorInfo
         If m_Trabajadores Is Nothing OrElse ClaveTrabajador Is Nothing Then Return Nothing
         Return m_Trabajadores.Find(Function(t) t.Clave IsNot Nothing AndAlso t.Clave.Trim = ClaveTrabajador.Trim)
+    End Function
+
+    ''' <summary>Clock key stored as this station's clock (dtRELOJSEL), or "" when none.</summary>
+    Public Function GetRelojSeleccionado() As String
+        Dim dt As DataTable = m_RelojDAO.GetRelojSeleccionado()
+        If dt Is Nothing OrElse dt.Rows.Count = 0 OrElse IsDBNull(dt.Rows(0)("CLAVE")) Then Return ""
+        Return dt.Rows(0)("CLAVE").ToString.Trim
+    End Function
+
+    Public Function GrabaRelojSelActivo(ByVal CveRel As String, ByVal Valor As String, ByVal NombrePc As String) As DataTable
+        Return m_RelojDAO.GrabaRelojSelActivo(CveRel, Valor, NombrePc)
+    End Function
+
+    Public Function GetMovimientosDiaRelojChecador(ByVal ClaveReloj As String, ByVal MostrarRegistros As Integer) As DataTable
+        Return m_RelojDAO.GetMovimientosDiaRelojChecador(ClaveReloj, MostrarRegistros)
+    End Function
+
+    Public Function GetLastCheckInCkeckOut() As DataTable
+        Return m_RelojDAO.GetLastCheckInCkeckOut()
+    End Function
+
+    Public Function GetLastCheckInCkeckOutByTrabajador(ByVal TrabajadorInfo As CLS_TrabajadorInfo) As CLS_ChecadaInfo
+        Return m_RelojDAO.GetLastCheckInCkeckOutByTrabajador(TrabajadorInfo)
+    End Function
+
+    Public Function GetPersonalMessageByTrabajador(ByVal TrabajadorInfo As CLS_TrabajadorInfo) As String
+        Return m_RelojDAO.GetPersonalMessageByTrabajador(TrabajadorInfo)
+    End Function
+
+    Public Function GetLastContratosTable(ByVal CveTrab As String) As DataTable
+        Return m_RelojDAO.GetLastContratosTable(CveTrab)
+    End Function
+
+#End Region
+
+#Region "Configuracion"
+
+    Public Function GetConfiguracionesReloj() As DataTable
+        Return m_RelojDAO.GetConfiguracionesReloj()
+    End Function
+
+    Public Function GetEmpresasReloj() As DataTable
+        Return m_RelojDAO.GetEmpresasReloj()
+    End Function
+
+    Public Function GetConfiguracionRelojByEmpresa(ByVal Empresa As String, ByVal ClaveReloj As String) As CLS_RelojInfo
+        Return m_RelojDAO.GetConfiguracionRelojByEmpresa(Empresa, ClaveReloj)
+    End Function
+
+    Public Function GetExisteClave(ByVal Empresa As String, ByVal ClaveReloj As String) As Boolean
+        Return m_RelojDAO.GetExisteClave(Empresa, ClaveReloj)
+    End Function
+
+    Public Function GetSumaRegistros(ByVal RelojId As Integer) As Integer
+        Return m_RelojDAO.GetSumaRegistros(RelojId)
+    End Function
+
+    Public Function InsertConfiguracion(ByVal RelojInfo As CLS_RelojInfo) As Integer
+        Return m_RelojDAO.InsertConfiguracion(RelojInfo)
+    End Function
+
+    Public Function UpdateConfiguracion(ByVal RelojInfo As CLS_RelojInfo) As Integer
+        Return m_RelojDAO.UpdateConfiguracion(RelojInfo)
+    End Function
+
+    Public Function DeleteConfiguracionByEmpresa(ByVal Empresa As String, ByVal RelojId As Integer) As Integer
+        Return m_RelojDAO.DeleteConfiguracionByEmpresa(Empresa, RelojId)
+    End Function
+
+#End Region
+
+#Region "Mensajes personales"
+
+    Public Function GetMensajesPersonales(ByVal ClaveTrabajador As String) As DataTable
+        Return m_RelojDAO.GetMensajesPersonales(ClaveTrabajador)
+    End Function
+
+    Public Function InsertMensajePersonal(ByVal TrabajadorInfo As CLS_TrabajadorInfo, ByVal FechaInicial As Date, ByVal FechaFinal As Date, ByVal Asunto As String, ByVal Mensaje As String, ByVal Estatus As Boolean, ByVal Usuario As String) As Integer
+        Return m_RelojDAO.InsertMensajePersonal(TrabajadorInfo, FechaInicial, FechaFinal, Asunto, Mensaje, Estatus, Usuario)
+    End Function
+
+    Public Function DeleteMensajePersonal(ByVal IdMensaje As Integer) As Integer
+        Return m_RelojDAO.DeleteMensajePersonal(IdMensaje)
     End Function
 
 #End Region
