@@ -9,8 +9,8 @@ Namespace ZALBENO.RELOJ
 ''' "Checadas HandPunch" (clave 10.21): carga el archivo de checadas de las terminales HandPunch (PUNCH.DAT:
 ''' reloj,yyyyMMdd,HHmmss,secuencia,trabajador,tipo con * entrada y # salida) por HandPunchBusinessObject: cada checada
 ''' queda como entrada o salida del trabajador y el archivo pasa a la carpeta datos. Importar sólo carga el archivo
-''' que ya está; Descargar además arranca el programa de descarga de las terminales. La carpeta de inicio es la de
-''' checadas del servicio del reloj (clave 10.20). Abajo, la última checada de cada trabajador.
+''' que ya está; Descargar además arranca el programa de descarga de las terminales. La carpeta de inicio es Recursos
+''' junto al programa. Abajo, la última checada de cada trabajador.
 ''' </summary>
 Public Class RC100021
 
@@ -21,7 +21,7 @@ Public Class RC100021
     Private Sub RC100021_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             mConfiguracionInfo = New ConfiguracionEntityObject
-            mConfiguracionInfo.ClockStationOutputPath = New RelojServiceConfiguracionBusinessObject().LoadConfigurationService().AttendanceFileDirectory
+            mConfiguracionInfo.ClockStationOutputPath = IO.Path.Combine(Application.StartupPath, "Recursos")
             mConfiguracionInfo.ApplicationDirectory = Application.StartupPath
             If LORVAVEX.PROCNASA.[GLOBAL].gUsuario IsNot Nothing Then mConfiguracionInfo.Usuario = LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Login
             pgHandPunch.SelectedObject = mConfiguracionInfo

@@ -105,6 +105,8 @@ Public Class RC110011
         mRelojInfo.HorasCorteDia = 12
         mRelojInfo.IdLector = 1
         mRelojInfo.Reloj_Activo = "NO"
+        ' Sin horario nocturno: la fecha cero de SQL Server (la de CLS_RelojInfo no cabe en un datetime).
+        mRelojInfo.Horario_Nocturno = New Date(1900, 1, 1)
         cmbEmpresa.Enabled = True
         pgReloj.SelectedObject = mRelojInfo
         btnBorrar.Enabled = False
