@@ -29,7 +29,6 @@ Public Class RM500010
 
     Private Sub RM500010_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
-            Me.Text = String.Format("Time Control - {0}", My.Application.Info.Version.ToString)
             SetTableStyle()
             CargaReloj()
             tmrHora_Tick(Nothing, EventArgs.Empty)
@@ -261,6 +260,9 @@ Public Class RM500010
         Finally
             frm.Dispose()
         End Try
+        ' Las pantallas que se cierran con Dispose dentro de ShowDialog (RC120000, RC400010, RC410010) no regresan la
+        ' ventana principal a habilitada.
+        Me.Enabled = True
         CargaReloj()
     End Sub
 
@@ -285,6 +287,7 @@ Public Class RM500010
         Dim frm As New RC120000
         Try
             frm.ShowDialog(Me)
+            Me.Enabled = True
             If frm.RelojSeleccionado <> "" Then
                 If mRelojInfo IsNot Nothing Then mRelojBAL.GrabaRelojSelActivo(mRelojInfo.Clave, "NO", "")
                 mRelojBAL.GrabaRelojSeleccionado(frm.RelojSeleccionado)
