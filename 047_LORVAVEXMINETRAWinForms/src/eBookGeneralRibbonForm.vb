@@ -35,6 +35,22 @@ Public Class eBookGeneralRibbonForm
     Private ReadOnly EtiquetaForma As New ToolStripStatusLabel
     Private ReadOnly EtiquetaMensaje As New ToolStripStatusLabel With {.Spring = True, .TextAlign = ContentAlignment.MiddleLeft}
 
+    ''' <summary>Dirección de la documentación de la forma (la pone su diseñador).</summary>
+    Public Property UrlDocumentation As String = ""
+
+    Private m_AllowDisplayRibbon As Boolean = True
+
+    ''' <summary>False oculta la cinta de opciones (formas de sólo lista, como los avisos xPWR100010).</summary>
+    Public Property AllowDisplayRibbon As Boolean
+        Get
+            Return m_AllowDisplayRibbon
+        End Get
+        Set(value As Boolean)
+            m_AllowDisplayRibbon = value
+            RibbonControl.Visible = value
+        End Set
+    End Property
+
     Public Sub New()
         RibbonControl = New DevExpress.XtraBars.Ribbon.RibbonControl
         ClientPanel = New DevExpress.XtraEditors.PanelControl With {.Dock = DockStyle.Fill}

@@ -142,6 +142,7 @@ Namespace DevExpress.XtraGrid.Views.Base
             AddHandler g.DoubleClick, AddressOf RejillaDobleClick
             AddHandler g.Click, AddressOf RejillaClick
             AddHandler g.MouseDown, AddressOf RejillaMouseDown
+            AddHandler g.CellContentClick, AddressOf RejillaLigaClick
         End Sub
 
         Protected Overrides Sub Desenganchar(g As GridControl)
@@ -149,6 +150,7 @@ Namespace DevExpress.XtraGrid.Views.Base
             RemoveHandler g.DoubleClick, AddressOf RejillaDobleClick
             RemoveHandler g.Click, AddressOf RejillaClick
             RemoveHandler g.MouseDown, AddressOf RejillaMouseDown
+            RemoveHandler g.CellContentClick, AddressOf RejillaLigaClick
         End Sub
 
         Private Sub RejillaCeldaCambio(sender As Object, e As EventArgs)
@@ -171,6 +173,14 @@ Namespace DevExpress.XtraGrid.Views.Base
 
         Private Sub RejillaMouseDown(sender As Object, e As MouseEventArgs)
             RaiseEvent MouseDown(Me, e)
+        End Sub
+
+        ''' <summary>Clic en la liga de una columna con RepositoryItemHyperLinkEdit: su evento Click.</summary>
+        Private Sub RejillaLigaClick(sender As Object, e As DataGridViewCellEventArgs)
+            If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Return
+            Dim c = TryCast(CType(sender, DataGridView).Columns(e.ColumnIndex).Tag, GridColumn)
+            Dim liga = TryCast(c?.ColumnEdit, RepositoryItemHyperLinkEdit)
+            If liga IsNot Nothing Then liga.OnClick(Me, EventArgs.Empty)
         End Sub
 
         ' ---------------------------------------------------------------- columnas de la rejilla
@@ -205,6 +215,8 @@ Namespace DevExpress.XtraGrid.Views.Base
                     Dim dc As DataGridViewColumn
                     If tipo Is GetType(Boolean) OrElse TypeOf c.ColumnEdit Is RepositoryItemCheckEdit Then
                         dc = New DataGridViewCheckBoxColumn
+                    ElseIf TypeOf c.ColumnEdit Is RepositoryItemHyperLinkEdit Then
+                        dc = New DataGridViewLinkColumn
                     Else
                         dc = New DataGridViewTextBoxColumn
                     End If

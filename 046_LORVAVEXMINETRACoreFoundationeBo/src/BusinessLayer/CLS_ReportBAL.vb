@@ -27,6 +27,11 @@ Namespace BusinessLayer
                 .ActualizarPorChk = Not IsDBNull(dr("ACTUALIZAR_CHK")) AndAlso CInt(dr("ACTUALIZAR_CHK")) <> 0}
         End Function
 
+        ''' <summary>El reporte por Id (047 CTL_MailFilesAttached); Nothing si no existe.</summary>
+        Public Function GetReport(ByVal Id As Integer) As CLS_ReportInfo
+            Return GetReportById(Id)
+        End Function
+
         Public Function GetId(ByVal Name As String) As Integer
             Dim Info As CLS_ReportInfo = GetReport(Name)
             If Info Is Nothing Then Return 0
@@ -132,9 +137,9 @@ Namespace BusinessLayer
             Return GetReport(CLS_Template.Texto(dt.Rows(0)("NOMBRE")))
         End Function
 
-        ''' <summary>Lista de reportes para la ayuda (Id, Nombre, Descripcion).</summary>
+        ''' <summary>Lista de reportes para la ayuda (Id, Nombre, Descripcion, TipoReporte).</summary>
         Public Function GetSimpleHelpTable() As DataTable
-            Return CLS_Conexion.Tabla("SELECT ID AS Id, NOMBRE AS Nombre, DESCRIPCION AS Descripcion FROM dbCONF_REPORTES ORDER BY NOMBRE", ConnectionString)
+            Return CLS_Conexion.Tabla("SELECT ID AS Id, NOMBRE AS Nombre, DESCRIPCION AS Descripcion, TIPO AS TipoReporte FROM dbCONF_REPORTES ORDER BY NOMBRE", ConnectionString)
         End Function
 
     End Class
