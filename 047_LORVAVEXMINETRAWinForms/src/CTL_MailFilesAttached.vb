@@ -78,7 +78,7 @@ Public Class CTL_MailFilesAttached
             For Each File As String In FileDialog.FileNames
 
                 'if the file was nor already selected do nothing
-                If Not FilesName.Contains(File.Split("\").Last) Then
+                If Not FilesName.Contains(File.Split("\"c, "/"c).Last) Then
 
                     Dim info As FileInfo = New FileInfo(File)
 
@@ -94,7 +94,7 @@ Public Class CTL_MailFilesAttached
                             AddHandler ctl.Delete, AddressOf DelteElement
                             Me.Controls.Add(ctl)
                             m_FilesPath.Add(File)
-                            FilesName.Add(File.Split("\").Last)
+                            FilesName.Add(File.Split("\"c, "/"c).Last)
                         End If
 
                     End If
@@ -115,7 +115,7 @@ Public Class CTL_MailFilesAttached
             FilesName = New List(Of String)
         End If
         'if the file was nor already selected do nothing
-        If Not FilesName.Contains(FullFileName.Split("\").Last) Then
+        If Not FilesName.Contains(FullFileName.Split("\"c, "/"c).Last) Then
 
             Dim info As FileInfo = New FileInfo(FullFileName)
 
@@ -128,7 +128,7 @@ Public Class CTL_MailFilesAttached
                     AddHandler ctl.Delete, AddressOf DelteElement
                     Me.Controls.Add(ctl)
                     m_FilesPath.Add(FullFileName)
-                    FilesName.Add(FullFileName.Split("\").Last)
+                    FilesName.Add(FullFileName.Split("\"c, "/"c).Last)
                 End If
             End If
         End If
@@ -209,7 +209,7 @@ Public Class CTL_MailFilesAttached
             oBusinessFileAttach = New CLS_FileAttach
 
             FilterFileAttach = New CLS_FileAttachInfo
-            FilterFileAttach.FileName = FileName.Split("\").Last
+            FilterFileAttach.FileName = FileName.Split("\"c, "/"c).Last
             FilterFileAttach.ProgramSec = "MailAttach"
             ' Matching is by bare file name among "MailAttach" records, and only the first match
             ' is deleted.
@@ -226,7 +226,7 @@ Public Class CTL_MailFilesAttached
                 If m_FilesPath.Contains(FileName) Then
                     m_FilesPath.Remove(FileName)
                     If Not FilesName Is Nothing Then
-                        FilesName.Remove(FileName.Split("\").Last)
+                        FilesName.Remove(FileName.Split("\"c, "/"c).Last)
                     End If
                 End If
             End If

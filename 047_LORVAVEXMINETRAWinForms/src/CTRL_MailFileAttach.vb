@@ -19,7 +19,7 @@ Public Class CTRL_MailFileAttach
     Public Sub New(ByVal Name As String)
         InitializeComponent()
         m_FileName = Name
-        Name = Name.Split("\").Last
+        Name = Name.Split("\"c, "/"c).Last
         LabelControl1.ToolTip = Name
         If Name.Length >= 11 Then
             Name = Name.Substring(0, 10)
