@@ -159,12 +159,15 @@ $f$;
 -- ---------------------------------------------------------------------------------------------------------
 -- Trabajadores
 -- ---------------------------------------------------------------------------------------------------------
+-- tipo_nomina y CLAVE_COMPANIA los lee FINIQUITOS (NC620010_01.CalculaPercepcionesMes_): el primer tipo de nómina de la empresa.
+DROP FUNCTION IF EXISTS sp_GRL_GetTrabajadoresTodosEmpresa_Pfl_(citext, citext);
 CREATE OR REPLACE FUNCTION sp_GRL_GetTrabajadoresTodosEmpresa_Pfl_(usuario citext, cveempresa citext)
 RETURNS TABLE (clave_trabajador citext, nombre citext, paterno citext, materno citext, nombre_completo citext,
-               vigente citext)
+               vigente citext, tipo_nomina citext, clave_compania citext)
 LANGUAGE sql STABLE AS $f$
     SELECT t.cve107, t.txt93, t.txt91, t.txt92,
-           trim(coalesce(t.txt91, '') || ' ' || coalesce(t.txt92, '') || ' ' || coalesce(t.txt93, ''))::citext, t.cve343
+           trim(coalesce(t.txt91, '') || ' ' || coalesce(t.txt92, '') || ' ' || coalesce(t.txt93, ''))::citext, t.cve343,
+           (SELECT min(e.cve63) FROM dbENC46 e WHERE e.clave_empresa = t.cve340)::citext, t.cve340
       FROM dbENC77 t
      WHERE t.NUM_DOC > 0 AND t.cve340 = $2
      ORDER BY t.cve107

@@ -263,6 +263,16 @@ Public Class CLS_SALDOS_COLLECTION
         End Set
     End Property
 
+    ''' <summary>
+    ''' La misma búsqueda por clave de concepto: las fórmulas la llaman como Item("54"), que sin esta
+    ''' sobrecarga convertiría la clave en índice.
+    ''' </summary>
+    Public ReadOnly Property Item(ByVal ClaveConcepto As String) As CLS_SALDOS
+        Get
+            Return saldos(ClaveConcepto)
+        End Get
+    End Property
+
     Public Sub Remove(ByVal value As Object) Implements System.Collections.IList.Remove
         _ITEMS.Remove(value)
     End Sub

@@ -436,7 +436,7 @@ Public Class CLS_FINIQUITO
 
     ' Posición de la categoría de pago y estado del cálculo que guardan las pantallas de finiquito (026).
     Property Cat_Pago() As Integer
-    Property Estado_Calculo() As String
+    Property Estado_Calculo() As String = "Previo"
 
 #Region "INDEMNIZACION"
 
@@ -962,6 +962,11 @@ Public Class CLS_FINIQUITO
                     _historial_vig = IIf(Not IsDBNull(DATrow("historial_vig")), DATrow("historial_vig"), "NO")
                     _Categoria = IIf(Not IsDBNull(DATrow("categoria_con")), DATrow("categoria_con"), "NORMAL")
                     _Confijos = IIf(Not IsDBNull(DATrow("CON_FIJOS")), DATrow("CON_FIJOS"), 0)
+                    Fecha_Pago = IIf(Not IsDBNull(DATrow("FECHA_PAGO")), DATrow("FECHA_PAGO"), Date.Today)
+                    FolioUUID = IIf(Not IsDBNull(DATrow("UUID")), DATrow("UUID"), "")
+                    Fecha_Timbrado = IIf(Not IsDBNull(DATrow("FECHA_TIMBRADO")), DATrow("FECHA_TIMBRADO"), Nothing)
+                    Estado_Calculo = IIf(Not IsDBNull(DATrow("ESTADO_CALCULO")), DATrow("ESTADO_CALCULO"), "Previo")
+                    Cat_Pago = IIf(Not IsDBNull(DATrow("CAT_PAGO")), DATrow("CAT_PAGO"), 0)
 
                     ' The detail is read last because it uses the _ID and _CLAVE_TRABAJADOR set
                     ' above.
@@ -1230,6 +1235,9 @@ Public Class CLS_FINIQUITO
             SQLcmd.Parameters.Add("@cheque", _cheque)
             SQLcmd.Parameters.Add("@CATEGORIA", _Categoria.Trim)
             SQLcmd.Parameters.Add("@confijos", _Confijos)
+            SQLcmd.Parameters.Add("@FECHA_PAGO", Fecha_Pago)
+            SQLcmd.Parameters.Add("@ESTADO_CALCULO", Estado_Calculo)
+            SQLcmd.Parameters.Add("@CAT_PAGO", Cat_Pago)
 
             ' When no result row comes back, _ID is left at 0, because Nothing converts to 0.
             _ID = SQLcmd.ExecuteScalar
@@ -1283,6 +1291,9 @@ Public Class CLS_FINIQUITO
             SQLcmd.Parameters.Add("@cheque", _cheque)
             SQLcmd.Parameters.Add("@CATEGORIA", _Categoria.Trim)
             SQLcmd.Parameters.Add("@confijos", _Confijos)
+            SQLcmd.Parameters.Add("@FECHA_PAGO", Fecha_Pago)
+            SQLcmd.Parameters.Add("@ESTADO_CALCULO", Estado_Calculo)
+            SQLcmd.Parameters.Add("@CAT_PAGO", Cat_Pago)
 
             Dim rows As Integer = SQLcmd.ExecuteNonQuery
 
