@@ -37,15 +37,14 @@ Namespace ESPIRIT.CALCULO.FINIQUITOS
   Private Sub btnAceptar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
    Try
 
-    ' NC600010_01 (alta/cambio de tipo de finiquito) no existe en el repositorio y sus llamadas no muestran sus campos.
-    'Dim frmAgregar As New NC600010_01
+    Dim frmAgregar As New NC600010_01
 
     ' "A" with an empty key opens the dialog for a new kind. Editing passes "E" and the current
     ' key.
-    'frmAgregar.Operacion = "A"
-    'frmAgregar.CveTipo = ""
+    frmAgregar.Operacion = "A"
+    frmAgregar.CveTipo = ""
 
-    'frmAgregar.ShowDialog()
+    frmAgregar.ShowDialog()
 
     ' The catalog is reloaded whatever the dialog result, so the grid shows any change it made.
     TomaCatalogo()
@@ -62,13 +61,12 @@ Namespace ESPIRIT.CALCULO.FINIQUITOS
     ' the styles in SetTableStyle_ changes which value is read here and in btnBorrar_Click.
     Dim Clave As String = dgFiniquitos(dgFiniquitos.CurrentRowIndex, 1)
 
-    ' NC600010_01 (alta/cambio de tipo de finiquito) no existe en el repositorio y sus llamadas no muestran sus campos.
-    'Dim frmEditar As New NC600010_01
+    Dim frmEditar As New NC600010_01
 
     'Editar tipo de finiquito
-    'frmEditar.Operacion = "E"
-    'frmEditar.CveTipo = Clave.Trim
-    'frmEditar.ShowDialog()
+    frmEditar.Operacion = "E"
+    frmEditar.CveTipo = Clave.Trim
+    frmEditar.ShowDialog()
 
     TomaCatalogo()
    Catch ex As Exception

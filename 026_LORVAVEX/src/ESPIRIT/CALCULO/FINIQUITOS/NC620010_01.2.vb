@@ -535,12 +535,11 @@ Partial Public Class NC620010_01
             Dim Clave_concepto As String
             dt = CType(Me.dgDatos.DataSource, DataTable)
 
-            ' NC620010_03 (captura de conceptos del finiquito) no existe en el repositorio y esta llamada no muestra sus campos.
-            'Dim oForm As New NC620010_03
-            'oForm.Conceptos = dt
-            'oForm.IdFin = Me._ID_FINIQUITO
-            'oForm.ClaveTrab = Me.txtClaveTrabajador.Text.Trim
-            'oForm.ShowDialog()
+            Dim oForm As New NC620010_03
+            oForm.Conceptos = dt
+            oForm.IdFin = Me._ID_FINIQUITO
+            oForm.ClaveTrab = Me.txtClaveTrabajador.Text.Trim
+            oForm.ShowDialog()
 
 
             ' GetChanges returns Nothing when the dialog changed no rows. Only the first changed

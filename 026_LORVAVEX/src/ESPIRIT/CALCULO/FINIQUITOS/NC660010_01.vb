@@ -83,15 +83,14 @@ Public Class NC660010_01
         ' A request object exists only after a worker has been loaded or an existing request was
         ' passed in.
         If Not m_RequisicionFiniquitos Is Nothing Then
-            ' NC660010_03 (captura de conceptos de la requisición) no existe en el repositorio y esta llamada no muestra sus campos.
-            'Using frm As New NC660010_03
+            Using frm As New NC660010_03
                 ' The dialog works on the grid's own table. The grid is then rebound to whatever
                 ' table the dialog leaves in dtConceptos, however the dialog was closed.
-                'frm.dtConceptos = TryCast(dgDatos.DataSource, DataTable)
-                'frm.ShowDialog()
+                frm.dtConceptos = TryCast(dgDatos.DataSource, DataTable)
+                frm.ShowDialog()
 
-                'dgDatos.DataSource = frm.dtConceptos
-            'End Using
+                dgDatos.DataSource = frm.dtConceptos
+            End Using
         Else
             MessageBox.Show("Debe seleccionar un trabajador.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
