@@ -323,6 +323,7 @@ DECLARE
     v_anio int; v_mes int;
     col_m text; col_b text;
     n int := 0;
+    k int;
 BEGIN
     SELECT * INTO f FROM dbFINIQUITOS WHERE dbFINIQUITOS.ID = id_finiquito;
     IF NOT FOUND THEN RETURN 0; END IF;
@@ -336,7 +337,8 @@ BEGIN
         IF mensual THEN
             EXECUTE format('UPDATE dbTrabAcum_M SET %I = %I + $1 WHERE CLAVE_TRABAJADOR = $2 AND clave_empresa = $3 AND anio = $4 AND CLAVE_CONCEPTO = $5', col_m, col_m)
               USING signo * d.total, f.CLAVE_TRABAJADOR, f.CLAVE_COMPANIA, v_anio, d.CLAVE_CONCEPTO;
-            IF NOT FOUND THEN
+            GET DIAGNOSTICS k = ROW_COUNT;
+            IF k = 0 THEN
                 EXECUTE format('INSERT INTO dbTrabAcum_M (CLAVE_TRABAJADOR, clave_empresa, anio, CLAVE_CONCEPTO, %I) VALUES ($1, $2, $3, $4, $5)', col_m)
                   USING f.CLAVE_TRABAJADOR, f.CLAVE_COMPANIA, v_anio, d.CLAVE_CONCEPTO, signo * d.total;
             END IF;
@@ -344,7 +346,8 @@ BEGIN
         IF bimestral THEN
             EXECUTE format('UPDATE dbTrabAcum_B SET %I = %I + $1 WHERE CLAVE_TRABAJADOR = $2 AND clave_empresa = $3 AND ANIO = $4 AND CLAVE_CONCEPTO = $5', col_b, col_b)
               USING signo * d.total, f.CLAVE_TRABAJADOR, f.CLAVE_COMPANIA, v_anio, d.CLAVE_CONCEPTO;
-            IF NOT FOUND THEN
+            GET DIAGNOSTICS k = ROW_COUNT;
+            IF k = 0 THEN
                 EXECUTE format('INSERT INTO dbTrabAcum_B (CLAVE_TRABAJADOR, clave_empresa, ANIO, CLAVE_CONCEPTO, %I) VALUES ($1, $2, $3, $4, $5)', col_b)
                   USING f.CLAVE_TRABAJADOR, f.CLAVE_COMPANIA, v_anio, d.CLAVE_CONCEPTO, signo * d.total;
             END IF;
