@@ -623,10 +623,13 @@ $f$;
 -- trabajador.
 -- ---------------------------------------------------------------------------------------------------------
 -- Último movimiento afiliatorio del tipo pedido (A, M, R, B) hasta la fecha (CLS_TRABAJADOR.GetUltimoMovimiento).
+-- FINIQUITOS (NC620010_01 / NC660010_01 ValidaSalariosUltimoMovimientoBaja) lee salario_diario y salario_integrado.
+DROP FUNCTION IF EXISTS sp_GRL_GetTrabajadorUltimoMovimiento_(citext, timestamp, citext);
 CREATE OR REPLACE FUNCTION sp_GRL_GetTrabajadorUltimoMovimiento_(clave_trabajador citext, fecha_f timestamp, tipo citext)
-RETURNS TABLE (fecha_movimiento timestamp, tipo_movimiento citext, sd float, sdi float)
+RETURNS TABLE (fecha_movimiento timestamp, tipo_movimiento citext, sd float, sdi float, salario_diario float,
+               salario_integrado float)
 LANGUAGE sql STABLE AS $f$
-    SELECT d.fha188, d.cve144, d.num102, d.num104
+    SELECT d.fha188, d.cve144, d.num102, d.num104, d.num102, d.num104
       FROM dbENC89 e JOIN dbDET89 d ON d.CVE_ENC = e.CVE_ENC
      WHERE e.cve139 = $1 AND d.fha188 <= $2 AND d.cve144 = $3
      ORDER BY d.fha188 DESC

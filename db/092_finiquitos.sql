@@ -21,6 +21,7 @@
 --                              la empresa (NC650010); 'T' = todos
 --   dbFINIQUITOS_DET  conceptos del finiquito (CLS_FINIQUITO.UpdateFiniquitoDetalle / GetFiniquitoDetalle)
 --   dbFINIQUITOS_ENLINEA  finiquito abierto en pantalla por un usuario (CLS_TRABAJADOR.Get/ExitFiniquitoenLinea)
+--   dbREQFINIQUITOS / dbREQRESFINIQUITO  finiquitos de requisiciones de personal y sus conceptos (038)
 -- Ciclo de un finiquito: Insert (calculado 'NO', pendiente de cálculo) -> cálculo (002 CLS_FINIQUITO.CalculoFiniquito:
 -- conceptos capturados fijos de la nómina, detalle, MarcaFiniquito '') -> estado "Definitivo" (NC640010 lo lista) ->
 -- cierre (ACTIVO 0, TOTAL_PAGO = PERC - DEDU, el detalle se suma a los acumulados dbTrabAcum_M/_B/_A del mes y bimestre de
@@ -199,6 +200,53 @@ LANGUAGE sql STABLE AS $f$
     SELECT e.cve63, e.txt60, e.cve63 || ' - ' || e.txt60 FROM dbENC46 e
      WHERE e.NUM_DOC > 0 AND e.clave_empresa = $2 AND ($3 = 'T' OR e.cve63 = $3) ORDER BY e.cve63
 $f$;
+
+-- Requisición de personal (NC660010 / NC660010_01 por 038 CLS_RequisicionFiniquitoDAL / CLS_RequisicionResFiniquitoDAL):
+-- el finiquito que se prevé para el trabajador de una requisición y sus conceptos capturados.
+CREATE TABLE IF NOT EXISTS dbREQFINIQUITOS (
+    ID                 serial PRIMARY KEY,
+    CLAVE_TRABAJADOR   citext NOT NULL DEFAULT '',
+    nombre             citext NULL,
+    rfc                citext NULL,
+    CLAVE_COMPANIA     citext NULL,
+    CLAVE_SUCURSAL     citext NULL,
+    CLAVE_CENTRO       citext NULL,
+    CLAVE_DEPTO        citext NULL,
+    CLAVE_PUESTO       citext NULL,
+    tipo_factor        citext NULL,
+    factor_integracion float NULL,
+    salario_diario     float NULL,
+    salario_integrado  float NULL,
+    percepcion_mes     float NULL,
+    ispt_mes           float NULL,
+    fecha_ingreso      timestamp NULL,
+    fecha_baja         timestamp NULL,
+    fecha_aplicacion   timestamp NULL,
+    CLAVE_FINIQUITO    citext NULL,
+    CLAVE_CAUSA        citext NULL,
+    cheque             float NULL,
+    considera_nomina   boolean NULL,
+    activo             boolean NOT NULL DEFAULT true,
+    LIQUIDA_SALDOS     citext NULL,
+    CALCULADO          citext NULL,
+    historial_vig      citext NULL,
+    operacion          citext NULL,
+    MODO               citext NULL,
+    sueldo_var         float NULL
+);
+
+CREATE TABLE IF NOT EXISTS dbREQRESFINIQUITO (
+    ID               serial PRIMARY KEY,
+    ID_FINIQUITO     int NOT NULL,
+    CLAVE_CONCEPTO   citext NOT NULL,
+    CAP1             float NOT NULL DEFAULT 0,
+    CAP2             float NOT NULL DEFAULT 0,
+    CAP3             float NOT NULL DEFAULT 0,
+    TOTAL            float NOT NULL DEFAULT 0,
+    EXENTO           float NOT NULL DEFAULT 0,
+    CAPTURADO        boolean NOT NULL DEFAULT false,
+    ID_PRESTAMO      int NOT NULL DEFAULT 0
+);
 
 -- ---------------------------------------------------------------------------------------------------------
 -- Alta, cambio, detalle, marca, cierre y borrado (CLS_FINIQUITO de 002)

@@ -73,9 +73,6 @@ Namespace ESPIRIT.CALCULO.FINIQUITOS
                         .ValueMember = "CLAVE_CONCEPTO"
                     End With
                 End If
-                txtCap1.Text = "0"
-                txtCap2.Text = "0"
-                txtCap3.Text = "0"
             Catch ex As Exception
                 MessageBox.Show("NC620010_03_Load : " & ex.Message)
             End Try
@@ -92,9 +89,12 @@ Namespace ESPIRIT.CALCULO.FINIQUITOS
 
         Private Sub cmbConcepto_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbConcepto.SelectedIndexChanged
 
-            ' Un concepto que ya está en el finiquito muestra lo que tiene capturado.
+            ' Un concepto que ya está en el finiquito muestra lo que tiene capturado; uno nuevo parte de cero.
             If _Conceptos Is Nothing OrElse cmbConcepto.SelectedValue Is Nothing Then Exit Sub
             Dim dr() As DataRow = _Conceptos.Select("CLAVE_CONCEPTO='" & CStr(cmbConcepto.SelectedValue).Trim.Replace("'", "''") & "'")
+            txtCap1.Text = "0"
+            txtCap2.Text = "0"
+            txtCap3.Text = "0"
             If dr.Length > 0 Then
                 txtCap1.Text = CStr(IIf(IsDBNull(dr(0)("cap1")), 0, dr(0)("cap1")))
                 txtCap2.Text = CStr(IIf(IsDBNull(dr(0)("cap2")), 0, dr(0)("cap2")))
