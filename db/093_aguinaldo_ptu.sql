@@ -1,0 +1,147 @@
+-- Lo que piden a la base del sistema (esquema espirit) AGUINALDO (022, clave 10: NA100010 -> NA200010 -> NA210010) y
+-- PTU (036, clave 10) por sus clases CLS_AGUINALDO y CLS_PTU.
+--
+-- Aguinaldo (art. 87 LFT: los días de aguinaldo del tipo de integración en proporción a los días trabajados del año):
+--   dbAGUINALDO_CALC   el último cálculo por empresa, tipo de nómina y ejercicio (lo que muestra NA200010)
+--   sp_CLS_AGUINALDO_CalculoAguinaldo_(@CLAVES_AUSENTISMO, @CLAVE_INCAPACIDADES, @T_T_KARDEX, @T_T_AGUINALDO, @TIPONOMINA,
+--       @SUCURSALES, @CVEEMPRESA, @EJERCICIO, @APLICACORTE): los filtros son texto de SQL que arma NA100010
+--       (" AND (t.cve111 IN ('MTY'))", " AND (cve329 IN ('CONFIANZA'))", " AND (D.cve147 IN ('F'))"...): de cada uno se
+--       toma la lista de claves entre comillas (calc_claves_filtro de 080). Por trabajador vigente: desde su ingreso o el
+--       1 de enero hasta el 31 de diciembre (días transcurridos), menos los ausentismos de los tipos escogidos (libro
+--       dbENC97/dbDET97: cve147 tipo, cve356 rama de la incapacidad, num106 días; con corte administrativo sólo hasta
+--       la fecha de corte del periodo actual); días de aguinaldo del tipo de integración (dbENC4/dbDET4, el primer
+--       escalón mayor que los años cumplidos; sin él, los 15 de ley) x días trabajados / 365 x sueldo diario.
+--   sp_CLS_AGUINALDO_AfectaAguinaldoNomina_(@TIPONOMINA, @CVEEMPRESA): el concepto 30 (días en CAP1, importe en CAP2)
+--       de cada trabajador del último cálculo pasa a la nómina actual de ese tipo (dbTRABNOMI_ACT).
+--   sp_CLS_AGUINALDO_GetAusentismosAguinaldoByTrabajador_(@CLAVE_TRABAJADOR, @fecha_alta_reingreso): sus ausentismos
+--       del año por tipo (NA210010).
+SET search_path = espirit, compat, public;
+SET check_function_bodies = off;
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Aguinaldo
+-- ---------------------------------------------------------------------------------------------------------
+CREATE TABLE IF NOT EXISTS dbAGUINALDO_CALC (
+    ID                   serial PRIMARY KEY,
+    CLAVE_EMPRESA        citext NOT NULL,
+    TIPONOMINA           citext NOT NULL,
+    EJERCICIO            int NOT NULL,
+    CLAVE_TRABAJADOR     citext NOT NULL,
+    nombre_completo      citext NULL,
+    sucursal             citext NULL,
+    fecha_alta_reingreso timestamp NULL,
+    CLAVE_FACTOR         citext NULL,
+    antiguedad           int NOT NULL DEFAULT 0,
+    dias_aguinaldo       float NOT NULL DEFAULT 0,
+    dias_transcurridos   int NOT NULL DEFAULT 0,
+    ausentismos          float NOT NULL DEFAULT 0,
+    dias_trabajados      float NOT NULL DEFAULT 0,
+    dias_aguinaldo_real  float NOT NULL DEFAULT 0,
+    sueldo_diario        float NOT NULL DEFAULT 0,
+    aguinaldo            float NOT NULL DEFAULT 0
+);
+
+-- Días de ausentismo del trabajador entre dos fechas, de los tipos (o ramas de incapacidad) de las listas.
+CREATE OR REPLACE FUNCTION agui_ausentismos_(clave_trabajador citext, desde date, hasta date, tipos citext[], ramas citext[])
+RETURNS float
+LANGUAGE sql STABLE AS $f$
+    SELECT coalesce(sum(coalesce(d.num106, 1)), 0)::float
+      FROM dbENC97 a JOIN dbDET97 d ON d.NUM_DOC = a.NUM_DOC
+     WHERE a.cve146 = $1 AND d.fha194::date BETWEEN $2 AND $3
+       AND (d.cve147 = ANY ($4) OR d.cve356 = ANY ($5))
+$f$;
+
+-- Días de la prestación (num2 aguinaldo, num3 vacaciones, num4 prima) del tipo de integración para los años cumplidos.
+CREATE OR REPLACE FUNCTION agui_prestacion_(clave_empresa citext, clave_factor citext, anios int)
+RETURNS TABLE (dias_aguinaldo float, dias_vacaciones float, prima float)
+LANGUAGE sql STABLE AS $f$
+    SELECT d.num2, d.num3, d.num4 FROM dbENC4 e JOIN dbDET4 d ON d.NUM_DOC = e.NUM_DOC
+     WHERE e.clave_empresa = $1 AND e.cve6 = $2 AND d.cve9 > $3
+     ORDER BY d.cve9 LIMIT 1
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_AGUINALDO_CalculoAguinaldo_(claves_ausentismo citext, clave_incapacidades citext,
+    t_t_kardex citext, t_t_aguinaldo citext, tiponomina citext, sucursales citext, cveempresa citext, ejercicio citext,
+    aplicacorte citext DEFAULT 'NO')
+RETURNS TABLE (ID int, CLAVE_TRABAJADOR citext, nombre_completo citext, sucursal citext, fecha_alta_reingreso timestamp,
+               CLAVE_FACTOR citext, antiguedad int, dias_aguinaldo float, dias_transcurridos int, ausentismos float,
+               dias_trabajados float, dias_aguinaldo_real float, sueldo_diario float, aguinaldo float)
+LANGUAGE plpgsql AS $f$
+#variable_conflict use_variable
+DECLARE
+    v_anio int := coalesce(nullif(trim(ejercicio), ''), extract(year FROM now())::text)::int;
+    v_ini date := make_date(v_anio, 1, 1);
+    v_fin date := make_date(v_anio, 12, 31);
+    v_corte date := v_fin;
+BEGIN
+    IF upper(coalesce(aplicacorte, 'NO')) = 'SI' THEN
+        SELECT least(v_fin, coalesce(d.fha539, d.fha65)::date) INTO v_corte
+          FROM dbENC46 e JOIN dbDET46 d ON d.NUM_DOC = e.NUM_DOC AND d.cve64 = e.txt61
+         WHERE e.clave_empresa = cveempresa AND e.cve63 = tiponomina;
+        v_corte := coalesce(v_corte, v_fin);
+    END IF;
+    DELETE FROM dbAGUINALDO_CALC c WHERE c.CLAVE_EMPRESA = cveempresa AND c.TIPONOMINA = tiponomina AND c.EJERCICIO = v_anio;
+    INSERT INTO dbAGUINALDO_CALC (CLAVE_EMPRESA, TIPONOMINA, EJERCICIO, CLAVE_TRABAJADOR, nombre_completo, sucursal,
+           fecha_alta_reingreso, CLAVE_FACTOR, antiguedad, dias_aguinaldo, dias_transcurridos, ausentismos, dias_trabajados,
+           dias_aguinaldo_real, sueldo_diario, aguinaldo)
+    SELECT cveempresa, tiponomina, v_anio, x.cve107, x.nombre, x.cve111, x.alta, x.factor, x.anios, x.dias, x.transcurridos,
+           x.aus, greatest(x.transcurridos - x.aus, 0),
+           round((x.dias * greatest(x.transcurridos - x.aus, 0) / 365.0)::numeric, 4),
+           x.sd, round((x.dias * greatest(x.transcurridos - x.aus, 0) / 365.0 * x.sd)::numeric, 2)
+      FROM (SELECT t.cve107, trim(coalesce(t.txt91, '') || ' ' || coalesce(t.txt92, '') || ' ' || coalesce(t.txt93, '')) AS nombre,
+                   t.cve111, greatest(t.fha90::date, v_ini)::timestamp AS alta,
+                   coalesce(nullif(t.TIPO_FACTOR, ''), t.cve329) AS factor,
+                   (date_part('year', age(v_fin, t.fha90::date)))::int AS anios,
+                   coalesce((SELECT p.dias_aguinaldo FROM agui_prestacion_(t.cve340, coalesce(nullif(t.TIPO_FACTOR, ''), t.cve329),
+                             (date_part('year', age(v_fin, t.fha90::date)))::int) p), 15) AS dias,
+                   (v_fin - greatest(t.fha90::date, v_ini) + 1) AS transcurridos,
+                   agui_ausentismos_(t.cve107, greatest(t.fha90::date, v_ini), v_corte,
+                                     calc_claves_filtro(claves_ausentismo), calc_claves_filtro(clave_incapacidades)) AS aus,
+                   coalesce(t.num65, 0) AS sd
+              FROM dbENC77 t
+             WHERE t.NUM_DOC > 0 AND t.cve340 = cveempresa AND upper(coalesce(t.cve343, 'NO')) = 'SI'
+               AND t.fha90::date <= v_fin
+               AND (cardinality(calc_claves_filtro(sucursales)) = 0 OR t.cve111 = ANY (calc_claves_filtro(sucursales)))
+               AND (cardinality(calc_claves_filtro(t_t_kardex)) = 0 OR t.cve329 = ANY (calc_claves_filtro(t_t_kardex)))) x
+     WHERE cardinality(calc_claves_filtro(t_t_aguinaldo)) = 0 OR x.factor = ANY (calc_claves_filtro(t_t_aguinaldo))
+     ORDER BY x.cve107;
+    RETURN QUERY SELECT c.ID, c.CLAVE_TRABAJADOR, c.nombre_completo, c.sucursal, c.fecha_alta_reingreso, c.CLAVE_FACTOR,
+                        c.antiguedad, c.dias_aguinaldo, c.dias_transcurridos, c.ausentismos, c.dias_trabajados,
+                        c.dias_aguinaldo_real, c.sueldo_diario, c.aguinaldo
+                   FROM dbAGUINALDO_CALC c
+                  WHERE c.CLAVE_EMPRESA = cveempresa AND c.TIPONOMINA = tiponomina AND c.EJERCICIO = v_anio
+                  ORDER BY c.CLAVE_TRABAJADOR;
+END
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_AGUINALDO_AfectaAguinaldoNomina_(tiponomina citext, cveempresa citext)
+RETURNS TABLE (AFECTADOS int)
+LANGUAGE plpgsql AS $f$
+#variable_conflict use_variable
+DECLARE v_periodo citext; v_anio int; n int;
+BEGIN
+    SELECT e.txt61 INTO v_periodo FROM dbENC46 e WHERE e.clave_empresa = cveempresa AND e.cve63 = tiponomina;
+    SELECT max(c.EJERCICIO) INTO v_anio FROM dbAGUINALDO_CALC c WHERE c.CLAVE_EMPRESA = cveempresa AND c.TIPONOMINA = tiponomina;
+    DELETE FROM dbTRABNOMI_ACT m USING dbAGUINALDO_CALC c
+     WHERE c.CLAVE_EMPRESA = cveempresa AND c.TIPONOMINA = tiponomina AND c.EJERCICIO = v_anio
+       AND m.CLAVE_TRABAJADOR = c.CLAVE_TRABAJADOR AND m.clave_empresa = cveempresa AND m.CLAVE_PERIODO = v_periodo
+       AND m.CLAVE_CONCEPTO = '30';
+    INSERT INTO dbTRABNOMI_ACT (CLAVE_TRABAJADOR, clave_empresa, CLAVE_NOMINA, CLAVE_PERIODO, CLAVE_CONCEPTO, CAP1, CAP2)
+    SELECT c.CLAVE_TRABAJADOR, cveempresa, tiponomina, v_periodo, '30', c.dias_aguinaldo_real, c.aguinaldo
+      FROM dbAGUINALDO_CALC c
+     WHERE c.CLAVE_EMPRESA = cveempresa AND c.TIPONOMINA = tiponomina AND c.EJERCICIO = v_anio AND c.aguinaldo <> 0
+       AND v_periodo IS NOT NULL;
+    GET DIAGNOSTICS n = ROW_COUNT;
+    RETURN QUERY SELECT n;
+END
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_AGUINALDO_GetAusentismosAguinaldoByTrabajador_(clave_trabajador citext, fecha_alta_reingreso timestamp)
+RETURNS TABLE (CLAVE_AUSENTISMO citext, descripcion citext, CLAVE_RAMA citext, cantidad float)
+LANGUAGE sql STABLE AS $f$
+    SELECT d.cve147, max(d.txt195)::citext, coalesce(d.cve356, ''), sum(coalesce(d.num106, 1))::float
+      FROM dbENC97 a JOIN dbDET97 d ON d.NUM_DOC = a.NUM_DOC
+     WHERE a.cve146 = $1 AND d.fha194::date BETWEEN $2::date AND make_date(extract(year FROM $2)::int, 12, 31)
+     GROUP BY d.cve147, coalesce(d.cve356, '')
+     ORDER BY 1
+$f$;
