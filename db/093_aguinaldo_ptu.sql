@@ -51,11 +51,12 @@ LANGUAGE sql STABLE AS $f$
        AND (d.cve147 = ANY ($4) OR d.cve356 = ANY ($5))
 $f$;
 
--- Días de la prestación (num2 aguinaldo, num3 vacaciones, num4 prima) del tipo de integración para los años cumplidos.
+-- Días de la prestación (num2 aguinaldo, num3 vacaciones, num4 prima, num7 factor de integración) del tipo de
+-- integración para los años cumplidos (también la usa 091 para el factor del SDI).
 CREATE OR REPLACE FUNCTION agui_prestacion_(clave_empresa citext, clave_factor citext, anios int)
-RETURNS TABLE (dias_aguinaldo float, dias_vacaciones float, prima float)
+RETURNS TABLE (dias_aguinaldo float, dias_vacaciones float, prima float, factor float)
 LANGUAGE sql STABLE AS $f$
-    SELECT d.num2, d.num3, d.num4 FROM dbENC4 e JOIN dbDET4 d ON d.NUM_DOC = e.NUM_DOC
+    SELECT d.num2, d.num3, d.num4, d.num7 FROM dbENC4 e JOIN dbDET4 d ON d.NUM_DOC = e.NUM_DOC
      WHERE e.clave_empresa = $1 AND e.cve6 = $2 AND d.cve9 > $3
      ORDER BY d.cve9 LIMIT 1
 $f$;
