@@ -436,7 +436,7 @@ CREATE TABLE IF NOT EXISTS dbIMSS_AUMENTOS (
 CREATE OR REPLACE FUNCTION sp_CLS_IMSS_CalculaAumentoSueldos_(cveempresa citext, cadena citext, succadena citext,
     porcentaje float, monto float, fechaaplicacion timestamp)
 RETURNS TABLE (CLAVE_TRABAJADOR citext, nombre_completo citext, afiliacion citext, fecha_ingreso timestamp, Antiguedad int,
-               Zona citext, salario_diario float, Porcentaje float, Importe float, Incremento float, Nuevo_Salario_Diario float,
+               Zona citext, salario_diario float, "Porcentaje" float, Importe float, Incremento float, Nuevo_Salario_Diario float,
                factor citext, factor_integracion float, salario_variable float, variable float, salario_integrado float,
                Nuevo_Salario_Integrado float, Salario_Diario_Destopado float, Topado citext, salario_diario_infonavit float,
                Salario_Integrado_Infonavit float, ERROR int)
