@@ -31,8 +31,11 @@ $f$;
 -- (dbENC7.txt163); los catálogos de 014 que leen NC530010 y los prefiltros.
 -- ---------------------------------------------------------------------------------------------------------
 CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCatalogoRegistrosPatronales_()
-RETURNS TABLE (registro_patronal citext, descripcion_registro citext, zona citext)
-LANGUAGE sql STABLE AS $f$ SELECT r.cve13, r.cve13, r.cve14 FROM dbENC128 r WHERE r.cve13 IS NOT NULL ORDER BY r.cve13 $f$;
+RETURNS TABLE (CLAVE_REGISTRO citext, nombre_registro citext, "CLAVE_REGISTRO-nombre_registro" citext, zona citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT r.cve13, 'ZONA ' || coalesce(r.cve14, ''), r.cve13 || ' - ZONA ' || coalesce(r.cve14, ''), r.cve14
+      FROM dbENC128 r WHERE r.cve13 IS NOT NULL ORDER BY r.cve13
+$f$;
 
 -- Tipos de ausentismo de la empresa que se descuentan del salario variable (NC410011): clave y "clave - descripción";
 -- la incapacidad es el tipo I.
