@@ -15,6 +15,20 @@
 --       de cada trabajador del último cálculo pasa a la nómina actual de ese tipo (dbTRABNOMI_ACT).
 --   sp_CLS_AGUINALDO_GetAusentismosAguinaldoByTrabajador_(@CLAVE_TRABAJADOR, @fecha_alta_reingreso): sus ausentismos
 --       del año por tipo (NA210010).
+--
+-- PTU (arts. 117-131 LFT: el monto se divide en dos mitades, una por días trabajados en el año y otra en proporción al
+-- salario del año; el salario diario se topa con @sd_tope, el del trabajador de planta mejor pagado más 20 %, art. 127-II;
+-- participan quienes trabajaron al menos @Dias_Vig días, art. 127-VII):
+--   dbPTU_CALC   el último reparto por empresa (lo que muestra PT100010 y lo que pasa a la nómina)
+--   sp_CLS_PTU_CalculoDePtu_ / sp_CLS_PTU_CalculoDePtuSdoAcum_(@anio, @monto_repartir, @CLAVES_AUSENTISMO,
+--       @CLAVE_INCAPACIDADES, @tipo_calculo, @CLAVE_EMPRESA, @sd_tope, @aplica_ause, @Dias_Vig): las listas son claves entre
+--       comillas ('F','I'); el primero toma como salario del año el sueldo diario x días trabajados, el segundo lo
+--       acumulado en el año de los conceptos SUELDO y VACACIONES (dbTrabAcum_A). Con @aplica_ause = 1 se restan los
+--       ausentismos de esos tipos (o ramas de incapacidad); @tipo_calculo se recibe como lo manda CLS_PTU.
+--   sp_CLS_PTU_AfectaPtuNomina_(@CLAVE_COMPANIA): el concepto 31 (PTU PAGO, importe en CAP2) de cada trabajador del
+--       último reparto pasa a la nómina actual del primer tipo de nómina de la empresa.
+--   sp_CLS_PTU_GetAusentismosPtuByTrabajador_ / sp_CLS_PTU_GetMovimientosPtuByTrabajador_(@CLAVE_TRABAJADOR, @anio):
+--       ausentismos por tipo y movimientos de salario del año (PT210010).
 SET search_path = espirit, compat, public;
 SET check_function_bodies = off;
 
@@ -145,4 +159,126 @@ LANGUAGE sql STABLE AS $f$
      WHERE a.cve146 = $1 AND d.fha194::date BETWEEN $2::date AND make_date(extract(year FROM $2)::int, 12, 31)
      GROUP BY d.cve147, coalesce(d.cve356, '')
      ORDER BY 1
+$f$;
+
+-- ---------------------------------------------------------------------------------------------------------
+-- PTU
+-- ---------------------------------------------------------------------------------------------------------
+-- Tipos de ausentismo de la empresa que el reparto puede descontar (PT100010), como los de 091.
+CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCatalogoAusentismosEmpresaByPTU_(cveempresa citext)
+RETURNS TABLE (CLAVE_AUSENTISMO citext, descripcion citext, CLAVE_DESCRIPCION citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT a.cve18, a.txt14, (a.cve18 || ' - ' || coalesce(a.txt14, ''))::citext FROM dbTIPO_AUSENTISMO a
+     WHERE a.cve_empresa = $1 ORDER BY a.cve18
+$f$;
+
+CREATE TABLE IF NOT EXISTS dbPTU_CALC (
+    ID               serial PRIMARY KEY,
+    CLAVE_EMPRESA    citext NOT NULL,
+    ANIO             int NOT NULL,
+    CLAVE_TRABAJADOR citext NOT NULL,
+    Nombre           citext NULL,
+    CLAVE_DEPTO      citext NULL,
+    CLAVE_PUESTO     citext NULL,
+    fecha_alta       timestamp NULL,
+    fecha_baja       timestamp NULL,
+    Estatus          citext NULL,
+    Dias_Total       float NOT NULL DEFAULT 0,
+    Ausentismo       float NOT NULL DEFAULT 0,
+    Dias_Trabajados  float NOT NULL DEFAULT 0,
+    Sueldo_Diario    float NOT NULL DEFAULT 0,
+    Sueldo_Anual     float NOT NULL DEFAULT 0,
+    Ptu_Dias         float NOT NULL DEFAULT 0,
+    Ptu_Sueldo       float NOT NULL DEFAULT 0,
+    Total            float NOT NULL DEFAULT 0
+);
+
+CREATE OR REPLACE FUNCTION ptu_calculo_(anio int, monto_repartir float, claves_ausentismo citext, clave_incapacidades citext,
+    clave_empresa citext, sd_tope float, aplica_ause int, dias_vig int, acumulado boolean)
+RETURNS SETOF dbPTU_CALC
+LANGUAGE plpgsql AS $f$
+#variable_conflict use_variable
+DECLARE
+    v_ini date := make_date(anio, 1, 1);
+    v_fin date := make_date(anio, 12, 31);
+    v_dias float; v_sueldos float;
+BEGIN
+    DELETE FROM dbPTU_CALC c WHERE c.CLAVE_EMPRESA = clave_empresa;
+    INSERT INTO dbPTU_CALC (CLAVE_EMPRESA, ANIO, CLAVE_TRABAJADOR, Nombre, CLAVE_DEPTO, CLAVE_PUESTO, fecha_alta, fecha_baja,
+           Estatus, Dias_Total, Ausentismo, Dias_Trabajados, Sueldo_Diario, Sueldo_Anual)
+    SELECT clave_empresa, anio, x.cve107, x.nombre, x.cve109, x.cve110, x.fha90, x.fha578, x.cve343, x.dias, x.aus,
+           greatest(x.dias - x.aus, 0), x.sd,
+           round((CASE WHEN acumulado
+                       THEN (CASE WHEN coalesce(sd_tope, 0) > 0 THEN least(x.acum, sd_tope * greatest(x.dias - x.aus, 0)) ELSE x.acum END)
+                       ELSE x.sd * greatest(x.dias - x.aus, 0) END)::numeric, 2)
+      FROM (SELECT t.cve107, trim(coalesce(t.txt91, '') || ' ' || coalesce(t.txt92, '') || ' ' || coalesce(t.txt93, '')) AS nombre,
+                   t.cve109, t.cve110, t.fha90, t.fha578, t.cve343,
+                   (least(v_fin, coalesce(t.fha578::date, v_fin)) - greatest(v_ini, t.fha90::date) + 1)::float AS dias,
+                   (CASE WHEN aplica_ause = 1
+                         THEN agui_ausentismos_(t.cve107, greatest(v_ini, t.fha90::date), least(v_fin, coalesce(t.fha578::date, v_fin)),
+                                                calc_claves_filtro(claves_ausentismo), calc_claves_filtro(clave_incapacidades))
+                         ELSE 0 END) AS aus,
+                   (CASE WHEN coalesce(sd_tope, 0) > 0 THEN least(coalesce(t.num65, 0), sd_tope) ELSE coalesce(t.num65, 0) END) AS sd,
+                   coalesce((SELECT sum(a.Anual) FROM dbTrabAcum_A a JOIN dbENC49 c ON c.cve93 = a.CLAVE_CONCEPTO
+                              WHERE a.CLAVE_TRABAJADOR = t.cve107 AND a.clave_empresa = t.cve340 AND a.ANIO = anio
+                                AND c.txt79 IN ('SUELDO', 'VACACIONES')), 0) AS acum
+              FROM dbENC77 t
+             WHERE t.NUM_DOC > 0 AND t.cve340 = clave_empresa AND t.fha90::date <= v_fin
+               AND (t.fha578 IS NULL OR t.fha578::date >= v_ini)) x
+     WHERE x.dias - x.aus >= coalesce(dias_vig, 0) AND x.dias - x.aus > 0;
+    SELECT sum(c.Dias_Trabajados), sum(c.Sueldo_Anual) INTO v_dias, v_sueldos FROM dbPTU_CALC c WHERE c.CLAVE_EMPRESA = clave_empresa;
+    UPDATE dbPTU_CALC c
+       SET Ptu_Dias = round((monto_repartir / 2 * c.Dias_Trabajados / nullif(v_dias, 0))::numeric, 2),
+           Ptu_Sueldo = coalesce(round((monto_repartir / 2 * c.Sueldo_Anual / nullif(v_sueldos, 0))::numeric, 2), 0)
+     WHERE c.CLAVE_EMPRESA = clave_empresa;
+    UPDATE dbPTU_CALC c SET Total = round((c.Ptu_Dias + c.Ptu_Sueldo)::numeric, 2) WHERE c.CLAVE_EMPRESA = clave_empresa;
+    RETURN QUERY SELECT * FROM dbPTU_CALC c WHERE c.CLAVE_EMPRESA = clave_empresa ORDER BY c.CLAVE_TRABAJADOR;
+END
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_PTU_CalculoDePtu_(anio int, monto_repartir float, claves_ausentismo citext,
+    clave_incapacidades citext, tipo_calculo int, clave_empresa citext, sd_tope float, aplica_ause int, dias_vig int)
+RETURNS SETOF dbPTU_CALC
+LANGUAGE sql AS $f$ SELECT * FROM ptu_calculo_($1, $2, $3, $4, $6, $7, $8, $9, false) $f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_PTU_CalculoDePtuSdoAcum_(anio int, monto_repartir float, claves_ausentismo citext,
+    clave_incapacidades citext, tipo_calculo int, clave_empresa citext, sd_tope float, aplica_ause int, dias_vig int)
+RETURNS SETOF dbPTU_CALC
+LANGUAGE sql AS $f$ SELECT * FROM ptu_calculo_($1, $2, $3, $4, $6, $7, $8, $9, true) $f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_PTU_AfectaPtuNomina_(clave_compania citext)
+RETURNS TABLE (AFECTADOS int)
+LANGUAGE plpgsql AS $f$
+#variable_conflict use_variable
+DECLARE v_nomina citext; v_periodo citext; n int;
+BEGIN
+    SELECT e.cve63, e.txt61 INTO v_nomina, v_periodo FROM dbENC46 e WHERE e.clave_empresa = clave_compania ORDER BY e.cve63 LIMIT 1;
+    DELETE FROM dbTRABNOMI_ACT m USING dbPTU_CALC c
+     WHERE c.CLAVE_EMPRESA = clave_compania AND m.CLAVE_TRABAJADOR = c.CLAVE_TRABAJADOR AND m.clave_empresa = clave_compania
+       AND m.CLAVE_NOMINA = v_nomina AND m.CLAVE_PERIODO = v_periodo AND m.CLAVE_CONCEPTO = '31';
+    INSERT INTO dbTRABNOMI_ACT (CLAVE_TRABAJADOR, clave_empresa, CLAVE_NOMINA, CLAVE_PERIODO, CLAVE_CONCEPTO, CAP2)
+    SELECT c.CLAVE_TRABAJADOR, clave_compania, v_nomina, v_periodo, '31', c.Total
+      FROM dbPTU_CALC c WHERE c.CLAVE_EMPRESA = clave_compania AND c.Total <> 0 AND v_periodo IS NOT NULL;
+    GET DIAGNOSTICS n = ROW_COUNT;
+    RETURN QUERY SELECT n;
+END
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_PTU_GetAusentismosPtuByTrabajador_(clave_trabajador citext, anio int)
+RETURNS TABLE (CLAVE_AUSENTISMO citext, descripcion citext, CLAVE_RAMA citext, cantidad float)
+LANGUAGE sql STABLE AS $f$
+    SELECT d.cve147, max(d.txt195)::citext, coalesce(d.cve356, ''), sum(coalesce(d.num106, 1))::float
+      FROM dbENC97 a JOIN dbDET97 d ON d.NUM_DOC = a.NUM_DOC
+     WHERE a.cve146 = $1 AND extract(year FROM d.fha194) = $2
+     GROUP BY d.cve147, coalesce(d.cve356, '')
+     ORDER BY 1
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_PTU_GetMovimientosPtuByTrabajador_(clave_trabajador citext, anio int)
+RETURNS TABLE (fecha timestamp, TIPO_MOVIMIENTO citext, ORIGEN citext, salario_diario float, salario_integrado float)
+LANGUAGE sql STABLE AS $f$
+    SELECT d.fha188, d.cve144, d.cve145, d.num102, d.num104
+      FROM dbENC89 e JOIN dbDET89 d ON d.CVE_ENC = e.CVE_ENC
+     WHERE e.cve139 = $1 AND extract(year FROM d.fha188) = $2
+     ORDER BY d.fha188, d.IDDET
 $f$;
