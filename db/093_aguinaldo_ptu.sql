@@ -16,6 +16,23 @@
 --   sp_CLS_AGUINALDO_GetAusentismosAguinaldoByTrabajador_(@CLAVE_TRABAJADOR, @fecha_alta_reingreso): sus ausentismos
 --       del año por tipo (NA210010).
 --
+-- Ajuste anual de ISR con el aguinaldo (NA200010 Ajuste -> NA110010 -> NA220010): la forma calcula el impuesto anual
+-- (CLS_IMPUESTOS, tabla anual) y su diferencia con lo retenido; la base la arma el procedimiento:
+--   dbAJUSTE_AGUINALDO   el último cálculo (GetAjusteAnual_ no lleva parámetros), un renglón por trabajador
+--   sp_CLS_AGUINALDO_CalculoAjusteAnual_(@anio, @fecha_ingreso_mayor, @dias_mayor, @ingreso_mayor, @prevision_social,
+--       @proyeccion_dias, @aguinaldo, @CLAVES_AUSENTISMO, @CLAVE_INCAPACIDADES, @TIPONOMINA, @SUCURSALES, @CVEEMPRESA,
+--       @APLICACRED): trabajadores activos de la empresa (y sucursales). Acumulados del año (dbTrabAcum_A): ingreso =
+--       conceptos P, exento = EXEN, ISR retenido = conceptos D de nombre ISR o ISPT; con @aguinaldo se suma el aguinaldo
+--       del último cálculo (exento hasta 30 UMA, art. 93-XIV LISR); la proyección es el sueldo diario x @proyeccion_dias;
+--       con @prevision_social lo acumulado de fondo de ahorro, vales de despensa, gastos médicos y viáticos no grava.
+--       Ajuste 'NO' (art. 97 LISR) para quien ingresó después de @fecha_ingreso_mayor, trabajó menos de @dias_mayor días
+--       o pasa de @ingreso_mayor (si no es 0).
+--   sp_CLS_AGUINALDO_UpdateTrabajadorAjuste_ / UpdateTrabajadorAjusteEstatus_: la diferencia que calculó la forma y el
+--       ajuste SI/NO de un renglón; AfectaAjusteAnualNomina_(@TIPONOMINA, @INCLUYEAGUINALDO, @CVEEMPRESA): la diferencia
+--       de los renglones en 'SI' entra a la nómina actual como concepto 51D (y con @INCLUYEAGUINALDO también el
+--       aguinaldo, como AfectaAguinaldoNomina_); GetAusentismosAjusteByTrabajador_ sus ausentismos del año;
+--       GetNominaActual_ el periodo actual de cada tipo de nómina.
+--
 -- PTU (arts. 117-131 LFT: el monto se divide en dos mitades, una por días trabajados en el año y otra en proporción al
 -- salario del año; el salario diario se topa con @sd_tope, el del trabajador de planta mejor pagado más 20 %, art. 127-II;
 -- participan quienes trabajaron al menos @Dias_Vig días, art. 127-VII):
@@ -160,6 +177,165 @@ LANGUAGE sql STABLE AS $f$
      GROUP BY d.cve147, coalesce(d.cve356, '')
      ORDER BY 1
 $f$;
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Ajuste anual con aguinaldo
+-- ---------------------------------------------------------------------------------------------------------
+CREATE TABLE IF NOT EXISTS dbAJUSTE_AGUINALDO (
+    ID                    serial PRIMARY KEY,
+    CLAVE_EMPRESA         citext NOT NULL,
+    TIPONOMINA            citext NULL,
+    ANIO                  int NOT NULL,
+    CLAVE_TRABAJADOR      citext NOT NULL,
+    nombre_completo       citext NULL,
+    sucursal              citext NULL,
+    fecha_alta_reingreso  timestamp NULL,
+    CLAVE_FACTOR          citext NULL,
+    dias_transcurridos    float NOT NULL DEFAULT 0,
+    ausentismos           float NOT NULL DEFAULT 0,
+    dias_trabajados       float NOT NULL DEFAULT 0,
+    sueldo_diario         float NOT NULL DEFAULT 0,
+    devengado_manifestado float NOT NULL DEFAULT 0,
+    ingreso_anual         float NOT NULL DEFAULT 0,
+    exento_anual          float NOT NULL DEFAULT 0,
+    aguinaldo             float NOT NULL DEFAULT 0,
+    exento_aguinaldo      float NOT NULL DEFAULT 0,
+    total_exento          float NOT NULL DEFAULT 0,
+    proyeccion_dias       float NOT NULL DEFAULT 0,
+    proyeccion_isr        float NOT NULL DEFAULT 0,
+    gravado_anual         float NOT NULL DEFAULT 0,
+    fondo_ahorro          float NOT NULL DEFAULT 0,
+    vales_despensa        float NOT NULL DEFAULT 0,
+    prima_gastos_medicos  float NOT NULL DEFAULT 0,
+    viaticos              float NOT NULL DEFAULT 0,
+    total                 float NOT NULL DEFAULT 0,
+    isr_retenido          float NOT NULL DEFAULT 0,
+    isr_141               float NOT NULL DEFAULT 0,
+    subs                  float NOT NULL DEFAULT 0,
+    cred_anual            float NOT NULL DEFAULT 0,
+    diferencia            float NOT NULL DEFAULT 0,
+    ajuste                citext NOT NULL DEFAULT 'SI'
+);
+
+CREATE OR REPLACE FUNCTION sp_CLS_AGUINALDO_CalculoAjusteAnual_(anio int, fecha_ingreso_mayor timestamp, dias_mayor int,
+    ingreso_mayor float, prevision_social boolean, proyeccion_dias int, aguinaldo boolean, claves_ausentismo citext,
+    clave_incapacidades citext, tiponomina citext, sucursales citext, cveempresa citext, aplicacred citext)
+RETURNS SETOF dbAJUSTE_AGUINALDO
+LANGUAGE plpgsql AS $f$
+#variable_conflict use_variable
+DECLARE
+    v_ini date := make_date(anio, 1, 1);
+    v_fin date := make_date(anio, 12, 31);
+    v_uma float;
+BEGIN
+    SELECT coalesce(max(p.UMA_DIARIO), 108.57) INTO v_uma FROM dbPARAMS02 p WHERE p.CLAVE_COMPANIA = cveempresa;
+    DELETE FROM dbAJUSTE_AGUINALDO;
+    INSERT INTO dbAJUSTE_AGUINALDO (CLAVE_EMPRESA, TIPONOMINA, ANIO, CLAVE_TRABAJADOR, nombre_completo, sucursal,
+           fecha_alta_reingreso, CLAVE_FACTOR, dias_transcurridos, ausentismos, dias_trabajados, sueldo_diario,
+           devengado_manifestado, ingreso_anual, exento_anual, aguinaldo, exento_aguinaldo, total_exento, proyeccion_dias,
+           gravado_anual, fondo_ahorro, vales_despensa, prima_gastos_medicos, viaticos, total, isr_retenido, ajuste)
+    SELECT cveempresa, tiponomina, anio, x.cve107, x.nombre, x.cve111, x.alta, x.factor, x.dias, x.aus,
+           greatest(x.dias - x.aus, 0), x.sd, round((x.sd * greatest(x.dias - x.aus, 0))::numeric, 2), x.ingreso, x.exento,
+           x.agui, least(x.agui, round((30 * v_uma)::numeric, 2)), x.exento + least(x.agui, round((30 * v_uma)::numeric, 2)),
+           coalesce(proyeccion_dias, 0),
+           round((x.ingreso + x.agui + x.sd * coalesce(proyeccion_dias, 0) - x.exento - least(x.agui, round((30 * v_uma)::numeric, 2))
+                  - (CASE WHEN prevision_social THEN x.fondo + x.vales + x.gastos + x.viaticos ELSE 0 END))::numeric, 2),
+           x.fondo, x.vales, x.gastos, x.viaticos,
+           round((x.ingreso + x.agui + x.sd * coalesce(proyeccion_dias, 0))::numeric, 2), x.isr,
+           (CASE WHEN x.fha90 > fecha_ingreso_mayor::date OR x.dias - x.aus < coalesce(dias_mayor, 0)
+                      OR (coalesce(ingreso_mayor, 0) > 0 AND x.ingreso + x.agui > ingreso_mayor) THEN 'NO' ELSE 'SI' END)
+      FROM (SELECT t.cve107, trim(coalesce(t.txt91, '') || ' ' || coalesce(t.txt92, '') || ' ' || coalesce(t.txt93, '')) AS nombre,
+                   t.cve111, t.fha90::date AS fha90, greatest(t.fha90::date, v_ini)::timestamp AS alta,
+                   coalesce(nullif(t.TIPO_FACTOR, ''), t.cve329) AS factor, coalesce(t.num65, 0) AS sd,
+                   (v_fin - greatest(t.fha90::date, v_ini) + 1)::float AS dias,
+                   agui_ausentismos_(t.cve107, greatest(t.fha90::date, v_ini), v_fin,
+                                     calc_claves_filtro(claves_ausentismo), calc_claves_filtro(clave_incapacidades)) AS aus,
+                   (CASE WHEN aguinaldo THEN coalesce((SELECT c.aguinaldo FROM dbAGUINALDO_CALC c
+                                                        WHERE c.CLAVE_EMPRESA = cveempresa AND c.EJERCICIO = anio
+                                                          AND c.CLAVE_TRABAJADOR = t.cve107 ORDER BY c.ID DESC LIMIT 1), 0)
+                         ELSE 0 END) AS agui,
+                   a.*
+              FROM dbENC77 t
+              CROSS JOIN LATERAL (
+                    SELECT coalesce(sum(x.Anual) FILTER (WHERE c.cve94 = 'P'), 0) AS ingreso,
+                           coalesce(sum(x.Anual) FILTER (WHERE x.CLAVE_CONCEPTO = 'EXEN'), 0) AS exento,
+                           coalesce(sum(x.Anual) FILTER (WHERE c.cve94 = 'D' AND c.txt79 IN ('ISR', 'ISPT')), 0) AS isr,
+                           coalesce(sum(x.Anual) FILTER (WHERE c.txt79 LIKE 'FONDO%AHORRO%'), 0) AS fondo,
+                           coalesce(sum(x.Anual) FILTER (WHERE c.txt79 LIKE 'VALES%'), 0) AS vales,
+                           coalesce(sum(x.Anual) FILTER (WHERE c.txt79 LIKE '%GASTOS%MEDICOS%'), 0) AS gastos,
+                           coalesce(sum(x.Anual) FILTER (WHERE c.txt79 LIKE '%VIATICOS%'), 0) AS viaticos
+                      FROM dbTrabAcum_A x
+                      LEFT JOIN LATERAL (SELECT k.cve94, k.txt79 FROM dbENC49 k WHERE k.cve93 = x.CLAVE_CONCEPTO LIMIT 1) c ON true
+                     WHERE x.CLAVE_TRABAJADOR = t.cve107 AND x.clave_empresa = cveempresa AND x.ANIO = anio) a
+             WHERE t.NUM_DOC > 0 AND t.cve340 = cveempresa AND upper(coalesce(t.cve343, 'NO')) = 'SI' AND t.fha90::date <= v_fin
+               AND (cardinality(calc_claves_filtro(sucursales)) = 0 OR t.cve111 = ANY (calc_claves_filtro(sucursales)))) x
+     ORDER BY x.cve107;
+    RETURN QUERY SELECT * FROM dbAJUSTE_AGUINALDO j ORDER BY j.CLAVE_TRABAJADOR;
+END
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_AGUINALDO_GetAjusteAnual_()
+RETURNS SETOF dbAJUSTE_AGUINALDO
+LANGUAGE sql STABLE AS $f$ SELECT * FROM dbAJUSTE_AGUINALDO j ORDER BY j.CLAVE_TRABAJADOR $f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_AGUINALDO_UpdateTrabajadorAjusteEstatus_(id_trabajador int, ajuste citext)
+RETURNS TABLE (RESULTADO int)
+LANGUAGE plpgsql AS $f$
+BEGIN
+    UPDATE dbAJUSTE_AGUINALDO j SET ajuste = upper(trim($2)), diferencia = CASE WHEN upper(trim($2)) = 'SI' THEN j.diferencia ELSE 0 END
+     WHERE j.ID = $1;
+    RETURN QUERY SELECT 0;
+END
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_AGUINALDO_UpdateTrabajadorAjuste_(clave_trabajador citext, ajuste float)
+RETURNS TABLE (RESULTADO int)
+LANGUAGE plpgsql AS $f$
+BEGIN
+    UPDATE dbAJUSTE_AGUINALDO j SET diferencia = CASE WHEN j.ajuste = 'SI' THEN round($2::numeric, 2)::float ELSE 0 END
+     WHERE j.CLAVE_TRABAJADOR = $1;
+    RETURN QUERY SELECT 0;
+END
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_AGUINALDO_AfectaAjusteAnualNomina_(tiponomina citext, incluyeaguinaldo boolean, cveempresa citext)
+RETURNS TABLE (AFECTADOS int)
+LANGUAGE plpgsql AS $f$
+#variable_conflict use_variable
+DECLARE v_periodo citext; n int;
+BEGIN
+    SELECT e.txt61 INTO v_periodo FROM dbENC46 e WHERE e.clave_empresa = cveempresa AND e.cve63 = tiponomina;
+    IF v_periodo IS NULL THEN
+        RAISE EXCEPTION 'El tipo de nómina % de la empresa % no tiene periodo actual', tiponomina, cveempresa;
+    END IF;
+    DELETE FROM dbTRABNOMI_ACT m USING dbAJUSTE_AGUINALDO j
+     WHERE j.CLAVE_EMPRESA = cveempresa AND m.CLAVE_TRABAJADOR = j.CLAVE_TRABAJADOR AND m.clave_empresa = cveempresa
+       AND m.CLAVE_NOMINA = tiponomina AND m.CLAVE_PERIODO = v_periodo AND m.CLAVE_CONCEPTO = '51D';
+    INSERT INTO dbTRABNOMI_ACT (CLAVE_TRABAJADOR, clave_empresa, CLAVE_NOMINA, CLAVE_PERIODO, CLAVE_CONCEPTO, CAP1, TOTAL)
+    SELECT j.CLAVE_TRABAJADOR, cveempresa, tiponomina, v_periodo, '51D', j.diferencia, j.diferencia
+      FROM dbAJUSTE_AGUINALDO j WHERE j.CLAVE_EMPRESA = cveempresa AND j.ajuste = 'SI' AND j.diferencia <> 0;
+    GET DIAGNOSTICS n = ROW_COUNT;
+    IF incluyeaguinaldo THEN
+        PERFORM sp_CLS_AGUINALDO_AfectaAguinaldoNomina_(tiponomina, cveempresa);
+    END IF;
+    RETURN QUERY SELECT n;
+END
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_AGUINALDO_GetAusentismosAjusteByTrabajador_(clave_trabajador citext, fecha_alta_reingreso timestamp,
+    anio int)
+RETURNS TABLE (CLAVE_AUSENTISMO citext, descripcion citext, CLAVE_RAMA citext, cantidad float)
+LANGUAGE sql STABLE AS $f$
+    SELECT d.cve147, max(d.txt195)::citext, coalesce(d.cve356, ''), sum(coalesce(d.num106, 1))::float
+      FROM dbENC97 a JOIN dbDET97 d ON d.NUM_DOC = a.NUM_DOC
+     WHERE a.cve146 = $1 AND d.fha194::date BETWEEN greatest($2::date, make_date($3, 1, 1)) AND make_date($3, 12, 31)
+     GROUP BY d.cve147, coalesce(d.cve356, '')
+     ORDER BY 1
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_AGUINALDO_GetNominaActual_()
+RETURNS TABLE (CLAVE_EMPRESA citext, CLAVE_NOMINA citext, CLAVE_PERIODO citext)
+LANGUAGE sql STABLE AS $f$ SELECT e.clave_empresa, e.cve63, e.txt61 FROM dbENC46 e WHERE e.NUM_DOC > 0 ORDER BY 1, 2 $f$;
 
 -- ---------------------------------------------------------------------------------------------------------
 -- PTU

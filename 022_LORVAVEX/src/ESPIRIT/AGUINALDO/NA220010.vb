@@ -272,7 +272,7 @@ Public Class NA220010
         nID = CType(dgDatos.Item(dgDatos.CurrentRowIndex, 0), Integer)
         clave = CType(dgDatos.Item(dgDatos.CurrentRowIndex, 1), String)
         nombre = CType(dgDatos.Item(dgDatos.CurrentRowIndex, 2), String)
-        ajuste = CType(dgDatos.Item(dgDatos.CurrentRowIndex, 27), String)
+        ajuste = CType(dgDatos.Item(dgDatos.CurrentRowIndex, 28), String)
 
         ' UpdateTrabajadorAjusteEstatus_ in btnActualizar_Click relies on this ID to know which
         ' employee to change.
