@@ -224,18 +224,21 @@ Public Class FINIQUITOS_Anuales_Tests
         Dim baja As New Date(2026, 12, 20)
         Dim f As CLS_FINIQUITO = Nothing
         Try
-            Dim calcular As DataTable = CLS_TRABAJADOR.GetTrabajadoresFiniquitosMasivos("001", "t.cve111 in ('MTY')", "", 0, baja, baja, 0)
-            Assert.Equal(New String() {"0001", "0002"}, calcular.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("CLAVE_TRABAJADOR"))).ToArray())
+            Dim calcular As DataTable = Nothing, cerrar As DataTable = Nothing
             Dim textos As List(Of String) = Avisos(
                 Sub()
+                    calcular = CLS_TRABAJADOR.GetTrabajadoresFiniquitosMasivos("001", "t.cve111 in ('MTY')", "", 0, baja, baja, 0)
                     f = NuevoFiniquito("F01", baja, "MASIVO")
                     f.CalculoFiniquito(True, "001")
                 End Sub)
-            Assert.True(textos.Count = 0, String.Join(" | ", textos))
             Dim otro As New CLS_FINIQUITO With {.ClaveTrabajador = "0001", .ClaveCompania = "001", .FechaBaja = baja}
-            otro.GetExisteFiniquitoMasivo()
+            textos.AddRange(Avisos(Sub()
+                                       otro.GetExisteFiniquitoMasivo()
+                                       cerrar = CLS_TRABAJADOR.GetTrabajadoresFiniquitosMasivos("001", "t.cve111 in ('MTY')", "", 2, baja, baja, 0)
+                                   End Sub))
+            Assert.True(textos.Count = 0, String.Join(" | ", textos))
+            Assert.Equal(New String() {"0001", "0002"}, calcular.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("CLAVE_TRABAJADOR"))).ToArray())
             Assert.Equal(f.Id, otro.Id)
-            Dim cerrar As DataTable = CLS_TRABAJADOR.GetTrabajadoresFiniquitosMasivos("001", "t.cve111 in ('MTY')", "", 2, baja, baja, 0)
             Assert.Equal(New String() {"0001"}, cerrar.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("CLAVE_TRABAJADOR"))).ToArray())
         Finally
             If f IsNot Nothing Then Ejecuta("DELETE FROM dbFINIQUITOS_DET WHERE ID_FINIQUITO = @P0", f.Id) : Ejecuta("DELETE FROM dbFINIQUITOS WHERE ID = @P0", f.Id)
@@ -341,10 +344,12 @@ Public Class FINIQUITOS_Anuales_Tests
         Dim imss As New ZALBENO.CLS_IMSS With {.CveEmpresa = "001", .regpat = "", .Bimestre = 6, .Ejercicio = 2026,
             .FechaInicial = New Date(2026, 11, 1), .FechaFinal = New Date(2026, 12, 31), .FechaAplicacion = New Date(2027, 1, 1),
             .Baja = "NO", .AuseAPlica = "('F')", .IncaAPlica = "('I')", .BaseDias = 0}
-        Dim sueldos As Object() = Nothing
+        ' Afectar cambia los salarios de todos los trabajadores de la empresa: se guardan para dejarlos como estaban.
+        Dim sueldos As New DataTable
         Try
-            sueldos = {Numero("SELECT num66 FROM dbENC77 WHERE cve107 = '0001'"), Numero("SELECT num67 FROM dbENC77 WHERE cve107 = '0001'"),
-                       Numero("SELECT num316 FROM dbENC77 WHERE cve107 = '0001'"), Numero("SELECT num273 FROM dbENC77 WHERE cve107 = '0001'")}
+            Using da As New SqlDataAdapter("SELECT cve107, num65, num66, num67, num316, num273 FROM dbENC77 WHERE cve340 = '001'", Conexion)
+                da.Fill(sueldos)
+            End Using
             Ejecuta("INSERT INTO dbTrabAcum_B (CLAVE_TRABAJADOR, clave_empresa, ANIO, CLAVE_CONCEPTO, Bimestre_6, Tipo) VALUES ('0001', '001', 2026, '10', 3000, 'P')")
             Faltas("0001", New Date(2026, 11, 5), New Date(2026, 12, 2))
             imss.CalculoVariablesImss()
@@ -364,7 +369,9 @@ Public Class FINIQUITOS_Anuales_Tests
             Ejecuta("DELETE FROM dbTrabAcum_B WHERE CLAVE_TRABAJADOR = '0001' AND ANIO = 2026 AND CLAVE_CONCEPTO = '10'")
             Ejecuta("DELETE FROM dbIMSS_VARIABILIDAD WHERE CLAVE_EMPRESA = '001'")
             Ejecuta("DELETE FROM dbDET89 WHERE cve145 = 'CV' AND fha188 = '2027-01-01'")
-            If sueldos IsNot Nothing Then Ejecuta("UPDATE dbENC77 SET num65 = 500, num66 = @P0, num67 = @P1, num316 = @P2, num273 = @P3 WHERE cve107 = '0001'", sueldos)
+            For Each t As DataRow In sueldos.Rows
+                Ejecuta("UPDATE dbENC77 SET num65 = @P1, num66 = @P2, num67 = @P3, num316 = @P4, num273 = @P5 WHERE cve107 = @P0", t.ItemArray)
+            Next
         End Try
     End Sub
 
@@ -409,13 +416,18 @@ Public Class FINIQUITOS_Anuales_Tests
     ''' </summary>
     <Fact>
     Public Sub Indicadores_PlantillaBajasYRotacion()
-        Dim dt As DataTable = INDICADORES.CLS_INDICADORES.Get_INDI_DatosRecursosHumanos_("001", "", "", "Empresa", "", "", New Date(2026, 1, 1), New Date(2026, 12, 31))
+        Dim dt As DataTable = Nothing, porPuesto As DataTable = Nothing
+        Dim textos As List(Of String) = Avisos(
+            Sub()
+                dt = INDICADORES.CLS_INDICADORES.Get_INDI_DatosRecursosHumanos_("001", "", "", "Empresa", "", "", New Date(2026, 1, 1), New Date(2026, 12, 31))
+                porPuesto = INDICADORES.CLS_INDICADORES.Get_INDI_DatosRecursosHumanos_("001", "", "", "Puesto", "", "", New Date(2026, 1, 1), New Date(2026, 12, 31))
+            End Sub)
+        Assert.True(textos.Count = 0, String.Join(" | ", textos))
         Dim r As DataRow = dt.Rows(0)
         Assert.Equal(3, CInt(r("PLANTILLA_INICIAL")))
         Assert.Equal(1, CInt(r("BAJAS")))
         Assert.Equal(2, CInt(r("PLANTILLA_FINAL")))
         Assert.Equal(40.0, CDbl(r("ROTACION")), 2)
-        Dim porPuesto As DataTable = INDICADORES.CLS_INDICADORES.Get_INDI_DatosRecursosHumanos_("001", "", "", "Puesto", "", "", New Date(2026, 1, 1), New Date(2026, 12, 31))
         Assert.Equal(1, CInt(porPuesto.Select("AGRUPADOR = 'AUX'")(0)("BAJAS")))
         Assert.Equal(0, CInt(porPuesto.Select("AGRUPADOR = 'GER'")(0)("BAJAS")))
     End Sub
