@@ -367,7 +367,7 @@ LANGUAGE plpgsql AS $f$
 #variable_conflict use_variable
 DECLARE
     f dbFINIQUITOS%ROWTYPE;
-    d record;
+    d record; t record;
     v_anio int; v_mes int;
     col_m text; col_b text;
     n int := 0;
@@ -382,24 +382,18 @@ BEGIN
     col_b := 'bimestre_' || ((v_mes + 1) / 2);
     FOR d IN SELECT x.CLAVE_CONCEPTO, sum(x.total) AS total FROM dbFINIQUITOS_DET x
               WHERE x.ID_FINIQUITO = id_finiquito AND x.total <> 0 GROUP BY x.CLAVE_CONCEPTO LOOP
-        IF mensual THEN
-            EXECUTE format('UPDATE dbTrabAcum_M SET %I = %I + $1 WHERE CLAVE_TRABAJADOR = $2 AND clave_empresa = $3 AND anio = $4 AND CLAVE_CONCEPTO = $5', col_m, col_m)
+        -- Mes y bimestre: la columna del periodo en dbTrabAcum_M / dbTrabAcum_B (el renglón se crea si no está).
+        FOR t IN SELECT * FROM (VALUES ('dbtrabacum_m', col_m, mensual), ('dbtrabacum_b', col_b, bimestral)) v(tabla, col, aplica) LOOP
+            CONTINUE WHEN NOT t.aplica;
+            EXECUTE format('UPDATE %I SET %I = %I + $1 WHERE CLAVE_TRABAJADOR = $2 AND clave_empresa = $3 AND anio = $4 AND CLAVE_CONCEPTO = $5',
+                           t.tabla, t.col, t.col)
               USING signo * d.total, f.CLAVE_TRABAJADOR, f.CLAVE_COMPANIA, v_anio, d.CLAVE_CONCEPTO;
             GET DIAGNOSTICS k = ROW_COUNT;
             IF k = 0 THEN
-                EXECUTE format('INSERT INTO dbTrabAcum_M (CLAVE_TRABAJADOR, clave_empresa, anio, CLAVE_CONCEPTO, %I) VALUES ($1, $2, $3, $4, $5)', col_m)
+                EXECUTE format('INSERT INTO %I (CLAVE_TRABAJADOR, clave_empresa, anio, CLAVE_CONCEPTO, %I) VALUES ($1, $2, $3, $4, $5)', t.tabla, t.col)
                   USING f.CLAVE_TRABAJADOR, f.CLAVE_COMPANIA, v_anio, d.CLAVE_CONCEPTO, signo * d.total;
             END IF;
-        END IF;
-        IF bimestral THEN
-            EXECUTE format('UPDATE dbTrabAcum_B SET %I = %I + $1 WHERE CLAVE_TRABAJADOR = $2 AND clave_empresa = $3 AND ANIO = $4 AND CLAVE_CONCEPTO = $5', col_b, col_b)
-              USING signo * d.total, f.CLAVE_TRABAJADOR, f.CLAVE_COMPANIA, v_anio, d.CLAVE_CONCEPTO;
-            GET DIAGNOSTICS k = ROW_COUNT;
-            IF k = 0 THEN
-                EXECUTE format('INSERT INTO dbTrabAcum_B (CLAVE_TRABAJADOR, clave_empresa, ANIO, CLAVE_CONCEPTO, %I) VALUES ($1, $2, $3, $4, $5)', col_b)
-                  USING f.CLAVE_TRABAJADOR, f.CLAVE_COMPANIA, v_anio, d.CLAVE_CONCEPTO, signo * d.total;
-            END IF;
-        END IF;
+        END LOOP;
         IF anual THEN
             UPDATE dbTrabAcum_A a SET Anual = a.Anual + signo * d.total, Finiquito = a.Finiquito + signo * d.total
              WHERE a.CLAVE_TRABAJADOR = f.CLAVE_TRABAJADOR AND a.clave_empresa = f.CLAVE_COMPANIA AND a.ANIO = v_anio

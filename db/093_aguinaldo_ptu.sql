@@ -168,14 +168,21 @@ BEGIN
 END
 $f$;
 
-CREATE OR REPLACE FUNCTION sp_CLS_AGUINALDO_GetAusentismosAguinaldoByTrabajador_(clave_trabajador citext, fecha_alta_reingreso timestamp)
+-- Ausentismos del trabajador entre dos fechas por tipo y rama (el detalle de aguinaldo, ajuste y PTU).
+CREATE OR REPLACE FUNCTION agui_detalle_ausentismos_(clave_trabajador citext, desde date, hasta date)
 RETURNS TABLE (CLAVE_AUSENTISMO citext, descripcion citext, CLAVE_RAMA citext, cantidad float)
 LANGUAGE sql STABLE AS $f$
     SELECT d.cve147, max(d.txt195)::citext, coalesce(d.cve356, ''), sum(coalesce(d.num106, 1))::float
       FROM dbENC97 a JOIN dbDET97 d ON d.NUM_DOC = a.NUM_DOC
-     WHERE a.cve146 = $1 AND d.fha194::date BETWEEN $2::date AND make_date(extract(year FROM $2)::int, 12, 31)
+     WHERE a.cve146 = $1 AND d.fha194::date BETWEEN $2 AND $3
      GROUP BY d.cve147, coalesce(d.cve356, '')
      ORDER BY 1
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_AGUINALDO_GetAusentismosAguinaldoByTrabajador_(clave_trabajador citext, fecha_alta_reingreso timestamp)
+RETURNS TABLE (CLAVE_AUSENTISMO citext, descripcion citext, CLAVE_RAMA citext, cantidad float)
+LANGUAGE sql STABLE AS $f$
+    SELECT * FROM agui_detalle_ausentismos_($1, $2::date, make_date(extract(year FROM $2)::int, 12, 31))
 $f$;
 
 -- ---------------------------------------------------------------------------------------------------------
@@ -326,11 +333,7 @@ CREATE OR REPLACE FUNCTION sp_CLS_AGUINALDO_GetAusentismosAjusteByTrabajador_(cl
     anio int)
 RETURNS TABLE (CLAVE_AUSENTISMO citext, descripcion citext, CLAVE_RAMA citext, cantidad float)
 LANGUAGE sql STABLE AS $f$
-    SELECT d.cve147, max(d.txt195)::citext, coalesce(d.cve356, ''), sum(coalesce(d.num106, 1))::float
-      FROM dbENC97 a JOIN dbDET97 d ON d.NUM_DOC = a.NUM_DOC
-     WHERE a.cve146 = $1 AND d.fha194::date BETWEEN greatest($2::date, make_date($3, 1, 1)) AND make_date($3, 12, 31)
-     GROUP BY d.cve147, coalesce(d.cve356, '')
-     ORDER BY 1
+    SELECT * FROM agui_detalle_ausentismos_($1, greatest($2::date, make_date($3, 1, 1)), make_date($3, 12, 31))
 $f$;
 
 CREATE OR REPLACE FUNCTION sp_CLS_AGUINALDO_GetNominaActual_()
@@ -343,10 +346,7 @@ LANGUAGE sql STABLE AS $f$ SELECT e.clave_empresa, e.cve63, e.txt61 FROM dbENC46
 -- Tipos de ausentismo de la empresa que el reparto puede descontar (PT100010), como los de 091.
 CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCatalogoAusentismosEmpresaByPTU_(cveempresa citext)
 RETURNS TABLE (CLAVE_AUSENTISMO citext, descripcion citext, CLAVE_DESCRIPCION citext)
-LANGUAGE sql STABLE AS $f$
-    SELECT a.cve18, a.txt14, (a.cve18 || ' - ' || coalesce(a.txt14, ''))::citext FROM dbTIPO_AUSENTISMO a
-     WHERE a.cve_empresa = $1 ORDER BY a.cve18
-$f$;
+LANGUAGE sql STABLE AS $f$ SELECT * FROM sp_CLS_CATALOGOS_GetCatalogoAusentismosEmpresaByVariable_($1) $f$;
 
 CREATE TABLE IF NOT EXISTS dbPTU_CALC (
     ID               serial PRIMARY KEY,
@@ -442,13 +442,7 @@ $f$;
 
 CREATE OR REPLACE FUNCTION sp_CLS_PTU_GetAusentismosPtuByTrabajador_(clave_trabajador citext, anio int)
 RETURNS TABLE (CLAVE_AUSENTISMO citext, descripcion citext, CLAVE_RAMA citext, cantidad float)
-LANGUAGE sql STABLE AS $f$
-    SELECT d.cve147, max(d.txt195)::citext, coalesce(d.cve356, ''), sum(coalesce(d.num106, 1))::float
-      FROM dbENC97 a JOIN dbDET97 d ON d.NUM_DOC = a.NUM_DOC
-     WHERE a.cve146 = $1 AND extract(year FROM d.fha194) = $2
-     GROUP BY d.cve147, coalesce(d.cve356, '')
-     ORDER BY 1
-$f$;
+LANGUAGE sql STABLE AS $f$ SELECT * FROM agui_detalle_ausentismos_($1, make_date($2, 1, 1), make_date($2, 12, 31)) $f$;
 
 CREATE OR REPLACE FUNCTION sp_CLS_PTU_GetMovimientosPtuByTrabajador_(clave_trabajador citext, anio int)
 RETURNS TABLE (fecha timestamp, TIPO_MOVIMIENTO citext, ORIGEN citext, salario_diario float, salario_integrado float)
