@@ -88,7 +88,7 @@ SELECT 8500 + n, 8500 + n, '2026-01-01', 'ADMIN', empresa, nombre, rfc FROM calc
 ON CONFLICT DO NOTHING;
 
 INSERT INTO dbENC7 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve16, txt12, clave_empresa, txt163)
-SELECT 8500 + n, 8500 + n, '2026-01-01', 'ADMIN', 'MTY', 'MONTERREY', empresa, '' FROM calc_clientes_t
+SELECT 8500 + n, 8500 + n, '2026-01-01', 'ADMIN', 'CLI', 'CLIENTES', empresa, '' FROM calc_clientes_t
 ON CONFLICT DO NOTHING;
 
 INSERT INTO dbENC46 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, txt60, txt61, cve63, CATEGORIA, clave_empresa, tabla_ispt)
@@ -105,7 +105,7 @@ ON CONFLICT DO NOTHING;
 INSERT INTO dbPARAMS02 (ID, CLAVE_COMPANIA, CLAVE_SUCURSAL, CLAVE_FORMULARIO, minimo_df, dias_proyecta, Dias_Aplica,
                         UMA_DIARIO, UMA_MENSUAL, UMA_ANUAL)
 OVERRIDING SYSTEM VALUE
-SELECT 84 + n, empresa, 'MTY', formulario, 248.93, 30.4, '15', 108.57, 3300.53, 39606.36
+SELECT 84 + n, empresa, 'CLI', formulario, 248.93, 30.4, '15', 108.57, 3300.53, 39606.36
   FROM calc_clientes_t c
  WHERE NOT EXISTS (SELECT 1 FROM dbPARAMS02 p WHERE p.ID = 84 + c.n);
 -- VELNOTRO cobra el comedor por comida (d_59_COMEDOREMPLEADOS_: Cap2 comidas x alimentos).
@@ -119,7 +119,7 @@ UPDATE dbPARAMS02 SET ispt_proyecta = 1 WHERE ID = 90;
 INSERT INTO dbENC77 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, fha90, txt91, txt92, txt93, cve107, cve109, cve110, cve111,
                      num65, num66, num67, num273, num316, txt123, cve329, cve340, cve342, cve343, fha569, fha578,
                      ANTIGUEDAD, sueldo_mensual, REQUISICION, APLICA_DEV_ISR, Fecha_Antiguedad, num75)
-SELECT 8500 + n, 8500 + n, '2025-02-01', 'ADMIN', '2025-02-01', paterno, materno, nombre_t, trabajador, 'ADM', 'AUX', 'MTY',
+SELECT 8500 + n, 8500 + n, '2025-02-01', 'ADMIN', '2025-02-01', paterno, materno, nombre_t, trabajador, 'ADM', 'AUX', 'CLI',
        sd, 0, sdi, sdi, 1.0455, rfc_t, 'CONFIANZA', empresa, 'CC01', 'SI', '2025-02-01', NULL,
        1, 0, 'NO', NULL, '2025-02-01', 8500 + n
   FROM calc_clientes_t

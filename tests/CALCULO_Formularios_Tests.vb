@@ -30,7 +30,7 @@ Public Class CALCULO_Formularios_Tests
                         Dim p As CLS_PERIODO = CLS_PERIODO.GetPeriodoByClaveEmpresaByEspeciales(periodo, empresa)
                         gPARAMS02.LoadParametrosSistema()
                         SetVariablesDeEntorno(p)
-                        CLS_CALCULO.CalculoGeneral(p, "CLAVE_COMPANIA in ('" & empresa & "')", "CLAVE_SUCURSAL in ('MTY')", "CLAVE_NOMINA in ('3')", lbl, pbar, "ADMIN", empresa, "NO")
+                        CLS_CALCULO.CalculoGeneral(p, "CLAVE_COMPANIA in ('" & empresa & "')", "CLAVE_SUCURSAL in ('CLI')", "CLAVE_NOMINA in ('3')", lbl, pbar, "ADMIN", empresa, "NO")
                     End Using
                 End Sub)
         Finally

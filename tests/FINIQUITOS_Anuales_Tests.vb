@@ -40,11 +40,12 @@ Public Class FINIQUITOS_Anuales_Tests
         Return Numero("SELECT total FROM dbFINIQUITOS_DET WHERE ID_FINIQUITO = @P0 AND CLAVE_CONCEPTO = @P1", id, clave)
     End Function
 
-    ''' <summary>Faltas (tipo F, un día cada una) del trabajador en el libro de ausentismos dbENC97/dbDET97.</summary>
+    ''' <summary>Faltas de la prueba (tipo FA, un día cada una; ningún dato sembrado usa ese tipo) del trabajador en el libro de
+    ''' ausentismos dbENC97/dbDET97.</summary>
     Private Shared Sub Faltas(ByVal clave As String, ByVal ParamArray fechas() As Date)
         Ejecuta("INSERT INTO dbENC97 (CVE_ENC, NUM_DOC, cve146, clave_empresa) VALUES (9901, 9901, @P0, '001')", clave)
         For i As Integer = 0 To fechas.Length - 1
-            Ejecuta("INSERT INTO dbDET97 (idDet, CVE_ENC, NUM_DOC, fha194, cve147, txt195, num106) VALUES (@P0, 9901, 9901, @P1, 'F', 'FALTA', 1)",
+            Ejecuta("INSERT INTO dbDET97 (idDet, CVE_ENC, NUM_DOC, fha194, cve147, txt195, num106) VALUES (@P0, 9901, 9901, @P1, 'FA', 'FALTA', 1)",
                     990100 + i, fechas(i))
         Next
     End Sub
@@ -288,7 +289,7 @@ Public Class FINIQUITOS_Anuales_Tests
             Dim dt As DataTable = Nothing
             Dim textos As List(Of String) = Avisos(
                 Sub()
-                    dt = agui.CalculoDeAguinaldo(" AND (D.cve147 IN ('F'))", " ", " ", " ", "1", " AND (t.cve111 IN ('MTY'))", "001", "2026", "NO")
+                    dt = agui.CalculoDeAguinaldo(" AND (D.cve147 IN ('FA'))", " ", " ", " ", "1", " AND (t.cve111 IN ('MTY'))", "001", "2026", "NO")
                     agui.AfectaAguinaldoEnNomina("001")
                 End Sub)
             Assert.True(textos.Count = 0, String.Join(" | ", textos))
@@ -317,7 +318,7 @@ Public Class FINIQUITOS_Anuales_Tests
             Dim dt As DataTable = Nothing
             Dim textos As List(Of String) = Avisos(
                 Sub()
-                    dt = ajuste.AjusteAnual(2026, New Date(2026, 1, 1), 365, 400000, True, 0, False, " AND (D.cve147 IN ('F'))", " ", "1", " ", "001", "SI")
+                    dt = ajuste.AjusteAnual(2026, New Date(2026, 1, 1), 365, 400000, True, 0, False, " AND (D.cve147 IN ('FA'))", " ", "1", " ", "001", "SI")
                     AGUINALDO.CLS_AGUINALDO.UpdateTrabajadorAjuste("0001", 100)
                     AGUINALDO.CLS_AGUINALDO.UpdateTrabajadorAjuste("0002", -250)
                     ajuste.AfectaAjusteAnualEnNomina(False, "001")
@@ -343,7 +344,7 @@ Public Class FINIQUITOS_Anuales_Tests
     Public Sub Variabilidad_PromediaLoVariableDelBimestre_YAfectaElSDI()
         Dim imss As New ZALBENO.CLS_IMSS With {.CveEmpresa = "001", .regpat = "", .Bimestre = 6, .Ejercicio = 2026,
             .FechaInicial = New Date(2026, 11, 1), .FechaFinal = New Date(2026, 12, 31), .FechaAplicacion = New Date(2027, 1, 1),
-            .Baja = "NO", .AuseAPlica = "('F')", .IncaAPlica = "('I')", .BaseDias = 0}
+            .Baja = "NO", .AuseAPlica = "('FA')", .IncaAPlica = "('I')", .BaseDias = 0}
         ' Afectar cambia los salarios de todos los trabajadores de la empresa: se guardan para dejarlos como estaban.
         Dim sueldos As New DataTable
         Try
