@@ -84,11 +84,13 @@ CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCatalogoAusentismosEmpresa_(cveem
 RETURNS TABLE (CLAVE citext, DESCRIPCION citext)
 LANGUAGE sql STABLE AS $f$ SELECT NULL::citext, NULL::citext WHERE false $f$;
 
+-- PROPINAS (013) y AGUINALDO (022) leen CLAVE_RAMA y descripcion.
+DROP FUNCTION IF EXISTS sp_CLS_CATALOGOS_GetCatalogoRamasImss_();
 CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCatalogoRamasImss_()
-RETURNS TABLE (CLAVE citext, DESCRIPCION citext)
+RETURNS TABLE (CLAVE citext, DESCRIPCION citext, CLAVE_RAMA citext)
 LANGUAGE sql STABLE AS $f$
-    SELECT * FROM (VALUES ('EG'::citext, 'ENFERMEDAD GENERAL'::citext), ('RT', 'RIESGO DE TRABAJO'),
-                          ('MA', 'MATERNIDAD')) r
+    SELECT r.c, r.d, r.c FROM (VALUES ('EG'::citext, 'ENFERMEDAD GENERAL'::citext), ('RT', 'RIESGO DE TRABAJO'),
+                                      ('MA', 'MATERNIDAD')) r(c, d)
 $f$;
 
 -- Renglones del último cálculo (NC620010 los recarga tras cambiar el ajuste de un renglón).
