@@ -236,7 +236,7 @@ $f$;
 --   dbPOLIZA_ELECTRONICA_GPO    el grupo de UUID (eFact_GruposComprobantes de 072) de cada póliza electrónica
 -- La nómina de un periodo es la abierta (dbTRABNOMI_ACT, 067) más las cerradas (dbTRABNOMI_HIS, 083), con el
 -- trabajador (sucursal cve111, departamento cve109, puesto cve110, centro de costos cve342) y el concepto (dbENC49:
--- txt79 descripción, cve94 P/D/C) en la vista vw_POLIZA_NOMINA; los conceptos de cálculo (C) con cuenta son
+-- txt79 descripción, cve94 P/D/C) en poliza_nomina_() (función: esas tablas se cargan después de este archivo); los conceptos de cálculo (C) con cuenta son
 -- provisiones (origen 'NP'), los demás nómina ('N').
 -- =========================================================================================================
 CREATE TABLE IF NOT EXISTS dbCUENTAS_CONTABLES (
@@ -298,7 +298,12 @@ CREATE TABLE IF NOT EXISTS dbPOLIZA_ELECTRONICA_GPO (
     PRIMARY KEY (CLAVE_EMPRESA, TIPO_NOMINA, CLAVE_PERIODO, fecha_i, fecha_f, fecpol, AGRUPA)
 );
 
-CREATE OR REPLACE VIEW vw_POLIZA_NOMINA AS
+CREATE OR REPLACE FUNCTION poliza_nomina_()
+RETURNS TABLE (clave_empresa citext, CLAVE_NOMINA citext, CLAVE_PERIODO citext, CLAVE_TRABAJADOR citext, nombre citext,
+               CLAVE_SUCURSAL citext, CLAVE_DEPTO citext, CLAVE_PUESTO citext, CLAVE_CENTRO citext, CLAVE_CONCEPTO citext,
+               descripcion citext, tipo citext, aplica_poliza citext, total float, cuenta_cargo citext, cuenta_credito citext,
+               origen citext, fecha_inicial timestamp, fecha_final timestamp, fecha_pago timestamp)
+LANGUAGE sql STABLE AS $f$
     SELECT n.clave_empresa, n.CLAVE_NOMINA, n.CLAVE_PERIODO, n.CLAVE_TRABAJADOR,
            trim(coalesce(t.txt91, '') || ' ' || coalesce(t.txt92, '') || ' ' || coalesce(t.txt93, ''))::citext AS nombre,
            t.cve111 AS CLAVE_SUCURSAL, t.cve109 AS CLAVE_DEPTO, t.cve110 AS CLAVE_PUESTO,
@@ -320,7 +325,8 @@ CREATE OR REPLACE VIEW vw_POLIZA_NOMINA AS
                           ORDER BY x.CLAVE_CENTRO DESC LIMIT 1) c ON true
       LEFT JOIN dbENC46 p ON p.clave_empresa = n.clave_empresa AND p.cve63 = n.CLAVE_NOMINA AND p.NUM_DOC > 0
       LEFT JOIN dbDET46 d ON d.NUM_DOC = p.NUM_DOC AND d.cve64 = n.CLAVE_PERIODO
-     WHERE n.TOTAL <> 0;
+     WHERE n.TOTAL <> 0
+$f$;
 
 -- Renglones de póliza (uno por cuenta, centro y concepto): el cargo a cuenta_cargo y el abono a cuenta_credito.
 CREATE OR REPLACE FUNCTION poliza_renglones_(empresa citext, tiponomina citext, periodo citext, fecha_i timestamp, fecha_f timestamp)
@@ -328,7 +334,7 @@ RETURNS TABLE (fecha timestamp, cuenta citext, cargo numeric, credito numeric, C
                descripcion citext, origen citext, fecha_pago timestamp, CLAVE_PERIODO citext)
 LANGUAGE sql STABLE AS $f$
     WITH v AS (
-        SELECT * FROM vw_POLIZA_NOMINA v
+        SELECT * FROM poliza_nomina_() v
          WHERE (coalesce($1, '') = '' OR v.clave_empresa = $1) AND (coalesce($2, '') = '' OR v.CLAVE_NOMINA = $2)
            AND (CASE WHEN coalesce($3, '') <> '' THEN v.CLAVE_PERIODO = $3
                      ELSE v.fecha_final::date BETWEEN $4::date AND $5::date END)
@@ -350,10 +356,10 @@ CREATE OR REPLACE FUNCTION sp_CLS_CONTABILIDAD_GetValidaPeriodo_(tipopoliza int,
 RETURNS TABLE (existe citext)
 LANGUAGE sql STABLE AS $f$
     SELECT (CASE WHEN CASE $1
-                      WHEN 0 THEN EXISTS (SELECT 1 FROM vw_POLIZA_NOMINA v WHERE v.CLAVE_PERIODO = $2)
+                      WHEN 0 THEN EXISTS (SELECT 1 FROM poliza_nomina_() v WHERE v.CLAVE_PERIODO = $2)
                       WHEN 1 THEN EXISTS (SELECT 1 FROM dbFINIQUITOS f WHERE extract(year FROM f.FECHA_PAGO) = $6
                                              AND extract(month FROM f.FECHA_PAGO) = $5)
-                      ELSE EXISTS (SELECT 1 FROM vw_POLIZA_NOMINA v WHERE extract(year FROM v.fecha_final) = $6
+                      ELSE EXISTS (SELECT 1 FROM poliza_nomina_() v WHERE extract(year FROM v.fecha_final) = $6
                                       AND extract(month FROM v.fecha_final) = $5)
                       END
                  THEN 'SI' ELSE 'NO' END)::citext
@@ -364,7 +370,7 @@ $f$;
 CREATE OR REPLACE FUNCTION sp_CLS_CONTABILIDAD_GetCuentasConceptos_(tipopoliza int, cveper citext, fechai timestamp, fechaf timestamp)
 RETURNS TABLE (APLICA citext)
 LANGUAGE sql STABLE AS $f$
-    SELECT (CASE WHEN EXISTS (SELECT 1 FROM vw_POLIZA_NOMINA v
+    SELECT (CASE WHEN EXISTS (SELECT 1 FROM poliza_nomina_() v
                                WHERE v.aplica_poliza = 'SI' AND v.cuenta_cargo IS NULL
                                  AND (CASE WHEN $1 = 0 THEN v.CLAVE_PERIODO = $2
                                            ELSE v.fecha_final::date BETWEEN $3::date AND $4::date END))
@@ -393,7 +399,7 @@ LANGUAGE sql STABLE AS $f$
     SELECT v.CLAVE_TRABAJADOR, v.clave_empresa, v.CLAVE_SUCURSAL, v.CLAVE_DEPTO, v.CLAVE_PUESTO, v.CLAVE_CENTRO,
            v.CLAVE_CONCEPTO, round(v.total::numeric, 2), round(v.total::numeric, 2), round(v.total::numeric, 2),
            v.cuenta_cargo, v.cuenta_credito, v.fecha_final, 'NOMINA'::citext, v.descripcion, v.origen
-      FROM vw_POLIZA_NOMINA v
+      FROM poliza_nomina_() v
      WHERE v.CLAVE_PERIODO = $1
      ORDER BY v.clave_empresa, v.CLAVE_TRABAJADOR, v.CLAVE_CONCEPTO
 $f$;
@@ -424,7 +430,7 @@ LANGUAGE sql STABLE AS $f$
     WITH v AS (
         SELECT v.fecha_final AS fecha, v.cuenta_cargo, v.cuenta_credito, v.CLAVE_CENTRO, v.CLAVE_CONCEPTO, v.descripcion,
                v.total, v.tipo
-          FROM vw_POLIZA_NOMINA v
+          FROM poliza_nomina_() v
          WHERE coalesce($3, '') <> 'F' AND v.clave_empresa = $1 AND v.CLAVE_NOMINA = $3 AND v.CLAVE_PERIODO = $4
            AND v.CLAVE_SUCURSAL = ANY (calc_claves_filtro($2)) AND v.cuenta_cargo IS NOT NULL
         UNION ALL
@@ -491,7 +497,7 @@ BEGIN
         INSERT INTO pol_el_t
         SELECT v.CLAVE_TRABAJADOR, v.CLAVE_SUCURSAL, v.CLAVE_CENTRO, v.CLAVE_DEPTO, v.CLAVE_PUESTO, v.CLAVE_CONCEPTO,
                v.descripcion, v.tipo, v.total, v.cuenta_cargo, v.cuenta_credito
-          FROM vw_POLIZA_NOMINA v
+          FROM poliza_nomina_() v
          WHERE v.clave_empresa = $1 AND v.CLAVE_NOMINA = $2 AND v.CLAVE_PERIODO = $3
            AND v.CLAVE_SUCURSAL = ANY (calc_claves_filtro($4));
         INSERT INTO dbPOLIZA_ELECTRONICA_TRAB (CLAVE_TRABAJADOR, NOM_TRB, TOTAL_PAGADO, UUID, UUID_PAGADO, DIFERENCIA, ID_RECIBONET)
@@ -499,7 +505,7 @@ BEGIN
                n.pagado - coalesce(r.TOTAL, 0), coalesce(r.ID_RECIBONET, 0)
           FROM (SELECT p.CLAVE_TRABAJADOR, round(sum(CASE p.tipo WHEN 'P' THEN p.total WHEN 'D' THEN -p.total ELSE 0 END)::numeric, 2) AS pagado
                   FROM pol_el_t p GROUP BY p.CLAVE_TRABAJADOR) n
-          JOIN (SELECT DISTINCT v.CLAVE_TRABAJADOR, v.nombre FROM vw_POLIZA_NOMINA v WHERE v.clave_empresa = $1) t
+          JOIN (SELECT DISTINCT v.CLAVE_TRABAJADOR, v.nombre FROM poliza_nomina_() v WHERE v.clave_empresa = $1) t
             ON t.CLAVE_TRABAJADOR = n.CLAVE_TRABAJADOR
           LEFT JOIN dbRECIBOS_TIMBRADOS r ON r.CLAVE_EMPRESA = $1 AND r.TIPO_NOMINA = $2 AND r.CLAVE_PERIODO = $3
                                          AND r.CLAVE_TRABAJADOR = n.CLAVE_TRABAJADOR
