@@ -39,10 +39,14 @@ LANGUAGE sql STABLE AS $f$
      ORDER BY d.cve64
 $f$;
 
+-- Con el periodo actual del tipo de nómina y sus fechas (057 NL9I0010.MuestraPeriodo).
+DROP FUNCTION IF EXISTS sp_CLS_CATALOGOS_GetCatalogoTiposNomina_Pfl_(citext, citext);
 CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCatalogoTiposNomina_Pfl_(usuario citext, cveempresa citext)
-RETURNS TABLE (CLAVE_NOMINA citext, descripcion citext, clave_nombre citext)
+RETURNS TABLE (CLAVE_NOMINA citext, descripcion citext, clave_nombre citext, periodo_actual citext, fecha_inicial timestamp,
+               fecha_final timestamp)
 LANGUAGE sql STABLE AS $f$
-    SELECT e.cve63, e.txt60, e.cve63 || ' - ' || e.txt60 FROM dbENC46 e
+    SELECT e.cve63, e.txt60, e.cve63 || ' - ' || e.txt60, e.txt61, d.fha64, d.fha65 FROM dbENC46 e
+      LEFT JOIN dbDET46 d ON d.NUM_DOC = e.NUM_DOC AND d.cve64 = e.txt61
      WHERE e.NUM_DOC > 0 AND e.clave_empresa = $2 ORDER BY e.cve63
 $f$;
 

@@ -182,7 +182,9 @@ Public Class CR_VISOR
 
     Private Sub btnCerrar_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCerrar.Click
 
-        ' Disposing closes the form and releases its components, including the viewer.
+        ' Closing ends ShowDialog and gives the caller back its window (Mono leaves the owner disabled when a modal
+        ' form is only disposed); disposing then releases its components, including the viewer.
+        Me.Close()
         Me.Dispose(True)
     End Sub
 

@@ -43,9 +43,12 @@ Module SUB_MAIN
                 Case "9J"
                     '--- Concilia IDSE
                     lForma = New NL9J0010
-                Case "811", "84", "85", "86", "87", "871"
-                    ' Interfase IDSE y SUA (altas, movimientos, incapacidades, ausentismos, créditos Infonavit): sus
-                    ' pantallas no están en ninguna parte; la clave no abre nada.
+                Case "811"
+                    '--- Interfase IDSE
+                    lForma = New NL810010
+                Case "84", "85", "86", "87", "871"
+                    ' Interfase SUA (altas, movimientos, incapacidades, ausentismos, créditos Infonavit): sus pantallas no
+                    ' están en ninguna parte; la clave no abre nada.
                 Case Else
             End Select
             If lForma IsNot Nothing Then lForma.ShowDialog()
