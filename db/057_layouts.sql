@@ -9,6 +9,7 @@
 --   sp_LAY_GetCatFormaPagos_()                 formas de pago
 --   sp_LAY_GetCatBancosEmpresa_(@CVEEMPRESA)   bancos de la empresa (CLAVE, nombre y sus propiedades)
 SET search_path = espirit, compat, public;
+SET check_function_bodies = off;  -- lay_trabajador_() lee dbENC70 (060), que se carga después
 
 CREATE TABLE IF NOT EXISTS dbLAY_FORMAS_PAGO (
     forma citext NOT NULL PRIMARY KEY
