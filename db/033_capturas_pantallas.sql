@@ -558,8 +558,9 @@ END
 $f$;
 
 -- Pasa a la nómina de la empresa los periodos propuestos por el usuario (los que ya tenga no se repiten); si la
--- nómina no tenía periodo actual, queda el primero.
-CREATE OR REPLACE FUNCTION sp_CAP_InsertCalendariosNomina_(clave_empresa citext, tiponomina int, usuario citext DEFAULT '')
+-- nómina no tenía periodo actual, queda el primero. Sin empresa (ALVEVO, 006), la primera que tenga ese tipo.
+CREATE OR REPLACE FUNCTION sp_CAP_InsertCalendariosNomina_(clave_empresa citext DEFAULT NULL, tiponomina int DEFAULT NULL,
+    usuario citext DEFAULT '')
 RETURNS void
 LANGUAGE plpgsql AS $f$
 #variable_conflict use_variable
@@ -569,7 +570,8 @@ DECLARE
     par int;
     det int;
 BEGIN
-    SELECT * INTO e FROM dbENC46 n WHERE n.clave_empresa = clave_empresa AND n.cve63 = tiponomina::text;
+    SELECT * INTO e FROM dbENC46 n WHERE n.clave_empresa = COALESCE(clave_empresa, n.clave_empresa) AND n.cve63 = tiponomina::text
+     ORDER BY n.clave_empresa LIMIT 1;
     IF e.CVE_ENC IS NULL THEN
         RAISE EXCEPTION 'No existe la frecuencia de pago % de la empresa %', tiponomina, clave_empresa;
     END IF;

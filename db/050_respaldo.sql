@@ -6,6 +6,14 @@
 --                                                         parámetros con que se guardan
 --   sp_ActualizaPropiedadesRespaldo_(@RUTALOCAL, ..., @CLAVE, @APLICACIONWINRAR, @CARPETA_APLICACIONES)  alta o cambio
 --   sp_GetBitacoraRespaldo_()                             bitácora de respaldos, el más reciente primero
+-- y lo que CLS_CATALOGOS da para quien corre los respaldos (el primer commit no trae quien los corra):
+--   sp_GetRespaldosActivos_()                             respaldos activados con sus propiedades
+--   sp_ActualizaBitacoraRespaldo_(@FECHA, @HORA, @BASE, @RUTA_LOCAL, @RUTA_EXT1, @RUTA_EXT2, @USUARIO, @ESTATUS, @MODO)
+--                                                         registra un respaldo hecho en la bitácora
+--   sp_GetRespaldosDepura_(@DIAS)                         renglones de la bitácora de más de @DIAS días
+--   sp_DepuraRespaldosByID_(@ID)                          borra un renglón de la bitácora
+--   sp_ActualizaNotificaRespaldos_(@CVERESP, @NOMBRE, @CORREO)  alta o cambio de a quién avisar (por correo)
+--   sp_GetNotificarRespaldos_(@CVERESP, @OPCION)          a quién avisar de un respaldo (@OPCION 1) o de todos
 -- NR100030 borra con "delete from dbCATRESPALDOS where clave = @clave" y "delete from dbrespaldos where clave_respaldo = @clave".
 SET search_path = espirit, compat, public;
 SET check_function_bodies = off;
@@ -101,3 +109,68 @@ LANGUAGE sql STABLE AS $f$
     SELECT b.id, b.fecha, b.hora, b.base, b.estatus, b.modo, b.ruta_local, b.ruta_ext1, b.ruta_ext2, b.usuario
       FROM dbBITACORA_RESPALDOS b ORDER BY b.fecha DESC, b.id DESC
 $f$;
+
+CREATE TABLE IF NOT EXISTS dbNOTIFICARESPALDOS (
+    clave_respaldo  citext NOT NULL,
+    nombre          citext NOT NULL DEFAULT '',
+    correo          citext NOT NULL,
+    PRIMARY KEY (clave_respaldo, correo)
+);
+
+CREATE OR REPLACE FUNCTION sp_GetRespaldosActivos_()
+RETURNS TABLE ("CLAVE" citext, "DESCRIPCION" citext, "RUTALOCAL" citext, "RUTAEXT1" citext, "RUTAEXT2" citext,
+               "DEPURALOG" boolean, "RESPHIST" int, "TODOSDIAS" boolean, "LUN" boolean, "MAR" boolean, "MIE" boolean,
+               "JUE" boolean, "VIE" boolean, "SAB" boolean, "DOM" boolean, "HORA" timestamp, "COMPRIMEZIP" boolean,
+               "APLICACIONWINRAR" citext, "CARPETA_APLICACIONES" boolean)
+LANGUAGE sql STABLE AS $f$
+    SELECT c.clave, c.descripcion, r.rutalocal, r.rutaext1, r.rutaext2, r.depuralog, r.resphist, r.todosdias,
+           r.lun, r.mar, r.mie, r.jue, r.vie, r.sab, r.dom, r.hora, r.comprimezip, r.aplicacionwinrar,
+           r.carpeta_aplicaciones
+      FROM dbCATRESPALDOS c JOIN dbRESPALDOS r ON r.clave_respaldo = c.clave
+     WHERE c.activado = 'SI'
+     ORDER BY c.clave
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_ActualizaBitacoraRespaldo_(fecha timestamp, hora citext, base citext, ruta_local citext,
+    ruta_ext1 citext, ruta_ext2 citext, usuario citext, estatus citext, modo citext)
+RETURNS void
+LANGUAGE sql AS $f$
+    INSERT INTO dbBITACORA_RESPALDOS (fecha, hora, base, ruta_local, ruta_ext1, ruta_ext2, usuario, estatus, modo)
+    VALUES ($1, $2, $3, $4, $5, $6, $7, $8, $9)
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_GetRespaldosDepura_(dias int)
+RETURNS TABLE ("ID" int, "FECHA" timestamp, "BASE" citext, "RUTA_LOCAL" citext, "RUTA_EXT1" citext, "RUTA_EXT2" citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT b.id, b.fecha, b.base, b.ruta_local, b.ruta_ext1, b.ruta_ext2 FROM dbBITACORA_RESPALDOS b
+     WHERE b.fecha < current_date - $1 ORDER BY b.fecha, b.id
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_DepuraRespaldosByID_(id int)
+RETURNS void
+LANGUAGE sql AS $f$ DELETE FROM dbBITACORA_RESPALDOS b WHERE b.id = $1 $f$;
+
+CREATE OR REPLACE FUNCTION sp_ActualizaNotificaRespaldos_(cveresp citext, nombre citext, correo citext)
+RETURNS void
+LANGUAGE sql AS $f$
+    INSERT INTO dbNOTIFICARESPALDOS (clave_respaldo, nombre, correo) VALUES ($1, $2, $3)
+    ON CONFLICT (clave_respaldo, correo) DO UPDATE SET nombre = EXCLUDED.nombre
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_GetNotificarRespaldos_(cveresp citext, opcion int)
+RETURNS TABLE ("CLAVE" citext, "NOMBRE" citext, "CORREO" citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT n.clave_respaldo, n.nombre, n.correo FROM dbNOTIFICARESPALDOS n
+     WHERE $2 <> 1 OR n.clave_respaldo = $1 ORDER BY n.clave_respaldo, n.nombre
+$f$;
+
+-- Datos iniciales: el respaldo diario de la base del sistema (activado, lunes a viernes a las 23:00) y su último
+-- renglón de bitácora.
+INSERT INTO dbCATRESPALDOS (clave, descripcion, activado) VALUES ('ESPIRIT', 'RESPALDO DIARIO BASE DEL SISTEMA', 'SI')
+ON CONFLICT DO NOTHING;
+INSERT INTO dbRESPALDOS (clave_respaldo, rutalocal, resphist, lun, mar, mie, jue, vie, hora, comprimezip)
+VALUES ('ESPIRIT', '/tmp/respaldos', 30, true, true, true, true, true, '1900-01-01 23:00', true)
+ON CONFLICT DO NOTHING;
+INSERT INTO dbBITACORA_RESPALDOS (fecha, hora, base, ruta_local, usuario, estatus, modo)
+SELECT '2026-12-11', '23:00:05', 'ESPIRIT', '/tmp/respaldos/ESPIRIT_20261211.bak', 'ADMIN', 'OK', 'AUTOMATICO'
+WHERE NOT EXISTS (SELECT 1 FROM dbBITACORA_RESPALDOS);

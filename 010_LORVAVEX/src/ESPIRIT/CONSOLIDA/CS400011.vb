@@ -34,7 +34,8 @@ Partial Public Class CS400011
     End Sub
 
     Private Sub btnCerrar_Click(sender As System.Object, e As System.EventArgs) Handles btnCerrar.Click
-        Me.Dispose(True)
+        ' Close y no Dispose: en Mono, desechar el diálogo dentro de su ShowDialog deja deshabilitada la forma que lo abrió.
+        Me.Close()
     End Sub
 
     Private Sub SetCatalogosGenerales()

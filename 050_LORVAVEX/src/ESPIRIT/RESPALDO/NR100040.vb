@@ -81,7 +81,8 @@ Public Class NR100040
     End Sub
     Private Sub btnCerrar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCerrar.Click
 
-        Me.Dispose(True)
+        ' Close y no Dispose: en Mono, desechar el diálogo dentro de su ShowDialog deja deshabilitada la forma que lo abrió.
+        Me.Close()
 
     End Sub
 
