@@ -40,6 +40,15 @@ SELECT t.NUM_DOC, t.cve343, 0 FROM dbENC77 t
 WHERE t.NUM_DOC IS NOT NULL AND NOT EXISTS (SELECT 1 FROM dbENC78 e WHERE e.NUM_DOC = t.NUM_DOC);
 UPDATE dbENC77 SET num77 = NUM_DOC WHERE num77 IS NULL;
 
+-- Datos de RH (dbENC76, de db/060) de los trabajadores sembrados, que lee CLS_TRABAJADOR.GetTrabajadorDatosRh (el
+-- kárdex de TORVIRIO clave 33 muestra su domicilio).
+INSERT INTO dbENC76 (NUM_DOC, txt134, txt135, txt136, txt137, txt138, num81, txt143, fha146)
+SELECT t.NUM_DOC, x.calle, x.numero, 'CENTRO', 'MONTERREY', 'NUEVO LEON', 64000, x.sexo, x.nac::timestamp
+  FROM dbENC77 t JOIN (VALUES ('0001', 'MORELOS', '120', 'M', '1980-01-01'), ('0002', 'HIDALGO', '45', 'F', '1985-02-02'),
+                              ('0003', 'JUAREZ', '7', 'M', '1990-03-03')) x(clave, calle, numero, sexo, nac) ON x.clave = t.cve107
+ WHERE t.num76 IS NULL AND NOT EXISTS (SELECT 1 FROM dbENC76 r WHERE r.NUM_DOC = t.NUM_DOC);
+UPDATE dbENC77 t SET num76 = t.NUM_DOC WHERE t.num76 IS NULL AND EXISTS (SELECT 1 FROM dbENC76 r WHERE r.NUM_DOC = t.NUM_DOC);
+
 INSERT INTO dbENC73 (NUM_DOC, cve116)
 SELECT 1, '1' WHERE NOT EXISTS (SELECT 1 FROM dbENC73 WHERE NUM_DOC = 1);
 UPDATE dbENC77 SET num75 = 1 WHERE num75 IS NULL;

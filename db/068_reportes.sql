@@ -99,21 +99,21 @@ LANGUAGE sql STABLE AS $f$
 $f$;
 
 CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCatalogoDepartamentos_()
-RETURNS TABLE (clave_depto citext, descripcion citext, clave_compania citext, clave_nombre citext)
+RETURNS TABLE (clave_depto citext, descripcion citext, clave_compania citext, clave_nombre citext, nombre_depto citext)
 LANGUAGE sql STABLE AS $f$
-    SELECT d.cve3, d.txt2, d.clave_empresa, d.cve3 || ' - ' || d.txt2 FROM dbENC2 d ORDER BY d.cve3
+    SELECT d.cve3, d.txt2, d.clave_empresa, d.cve3 || ' - ' || d.txt2, d.txt2 FROM dbENC2 d ORDER BY d.cve3
 $f$;
 
 CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCatalogoCentrosCosto_()
-RETURNS TABLE (clave_centro citext, descripcion citext, clave_compania citext, clave_nombre citext)
+RETURNS TABLE (clave_centro citext, descripcion citext, clave_compania citext, clave_nombre citext, nombre_centro citext)
 LANGUAGE sql STABLE AS $f$
-    SELECT c.cve1, c.txt1, c.clave_empresa, c.cve1 || ' - ' || c.txt1 FROM dbENC1 c WHERE c.cve1 IS NOT NULL ORDER BY c.cve1
+    SELECT c.cve1, c.txt1, c.clave_empresa, c.cve1 || ' - ' || c.txt1, c.txt1 FROM dbENC1 c WHERE c.cve1 IS NOT NULL ORDER BY c.cve1
 $f$;
 
 CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCatalogoPuestos_()
-RETURNS TABLE (clave_puesto citext, descripcion citext, clave_compania citext, clave_nombre citext)
+RETURNS TABLE (clave_puesto citext, descripcion citext, clave_compania citext, clave_nombre citext, nombre_puesto citext)
 LANGUAGE sql STABLE AS $f$
-    SELECT p.cve10, p.txt6, p.clave_empresa, p.cve10 || ' - ' || p.txt6 FROM dbENC5 p ORDER BY p.cve10
+    SELECT p.cve10, p.txt6, p.clave_empresa, p.cve10 || ' - ' || p.txt6, p.txt6 FROM dbENC5 p ORDER BY p.cve10
 $f$;
 
 CREATE OR REPLACE FUNCTION sp_GRL_CatalogoTiposTrabajador_()

@@ -182,8 +182,8 @@ Public Class CR_VISOR
 
     Private Sub btnCerrar_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCerrar.Click
 
-        ' Disposing closes the form and releases its components, including the viewer.
-        Me.Dispose(True)
+        ' Close y no Dispose: en Mono, desechar el visor dentro de su ShowDialog deja deshabilitada la forma que lo abrió.
+        Me.Close()
     End Sub
 
     ''' <summary>
