@@ -335,7 +335,8 @@ Public Class Form2
             MessageBox.Show("Exportación Finalizada", "Aviso", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Asterisk)
             ' The form closes only after a full run. On an error it stays open, so the user can
             ' read the message and try again.
-            Me.Dispose()
+            ' Close y no Dispose: en Mono, desechar la forma dentro de su ShowDialog deja deshabilitada la que la abrió.
+            Me.Close()
 
         Catch ex As Exception
             MessageBox.Show("Error función btnexportar_Click: " & ex.Message, "Error", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Hand)
@@ -384,7 +385,7 @@ Public Class Form2
     End Sub
 
     Private Sub btnCancelar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancelar.Click
-        Me.Dispose()
+        Me.Close()
 
     End Sub
 

@@ -77,6 +77,7 @@ Public Class Form3
     ''' The form hides its title-bar close box, so this button is its visible way to close.
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Me.Dispose()
+        ' Close y no Dispose: en Mono, desechar la forma dentro de su ShowDialog deja deshabilitada la que la abrió.
+        Me.Close()
     End Sub
 End Class
