@@ -79,7 +79,9 @@ CREATE TABLE IF NOT EXISTS dbTRABEXTRA (
     F_BAJA_CONTRATO  timestamp NULL,
     HR_ENTRADA       citext NULL,
     HR_SALIDA        citext NULL,
-    SALIDA_COMER     citext NULL
+    SALIDA_COMER     citext NULL,
+    -- ExportaHorasExtras (035): maestros (Form6) y cuentas SIVALE (Form12).
+    MAESTRO int NOT NULL DEFAULT 0, cuenta_sivale citext NULL, tarjeta_sivale citext NULL
 );
 
 CREATE TABLE IF NOT EXISTS dbDEPTOPUESTO (

@@ -19,7 +19,7 @@
 --       pantalla no está bloqueada)
 -- Datos iniciales: los conceptos sembrados (y los que se agreguen sin decirlo) quedan vigentes, sin referencia cruzada
 -- ni tope (0 = sin tope); cada trabajador sembrado tiene su registro de nómina dbENC78 (activo si el trabajador lo está)
--- y la nómina 1.
+-- y su registro dbENC73 con la nómina 1.
 SET search_path = espirit, compat, public;
 
 ALTER TABLE dbENC49 ADD COLUMN IF NOT EXISTS cve95 citext NULL DEFAULT 'V';
@@ -57,8 +57,9 @@ SELECT t.NUM_DOC, x.calle, x.numero, 'CENTRO', 'MONTERREY', 'NUEVO LEON', 64000,
 UPDATE dbENC77 t SET num76 = t.NUM_DOC WHERE t.num76 IS NULL AND EXISTS (SELECT 1 FROM dbENC76 r WHERE r.NUM_DOC = t.NUM_DOC);
 
 INSERT INTO dbENC73 (NUM_DOC, cve116)
-SELECT 1, '1' WHERE NOT EXISTS (SELECT 1 FROM dbENC73 WHERE NUM_DOC = 1);
-UPDATE dbENC77 SET num75 = 1 WHERE num75 IS NULL;
+SELECT t.NUM_DOC, '1' FROM dbENC77 t
+ WHERE t.num75 IS NULL AND t.NUM_DOC IS NOT NULL AND NOT EXISTS (SELECT 1 FROM dbENC73 n WHERE n.NUM_DOC = t.NUM_DOC);
+UPDATE dbENC77 t SET num75 = t.NUM_DOC WHERE t.num75 IS NULL AND EXISTS (SELECT 1 FROM dbENC73 n WHERE n.NUM_DOC = t.NUM_DOC);
 
 CREATE OR REPLACE FUNCTION sp_GRL_GetClavePerfilUsuario_(usuario citext)
 RETURNS TABLE (clave_perfil citext)

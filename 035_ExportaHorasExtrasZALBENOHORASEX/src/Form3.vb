@@ -23,6 +23,8 @@ Public Class Form3
                 dgDatos.CaptionText = dtDatos.TableName
                 dgDatos.DataSource = dtDatos
             End If
+            ' Una rejilla vacía no toma el foco: el DataGrid de Mono falla al dejar una sin renglones.
+            dgDatos.Enabled = dtDatos IsNot Nothing AndAlso dtDatos.Rows.Count > 0
             Me.Controls.Add(dgDatos)
         Next
         Dim btnCerrar As New Button
