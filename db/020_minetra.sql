@@ -157,7 +157,8 @@ CREATE TABLE IF NOT EXISTS dbPROCEDURES (
     CODE            citext NULL,
     NAME            citext NULL,
     DESCRIPTION     citext NULL,
-    STOREDPROCEDURE text NULL
+    STOREDPROCEDURE text NULL,
+    NUM_DOC         int GENERATED ALWAYS AS (ID) STORED  -- el book interno "ProceduresDb" (GarreVel lo une por NUM_DOC)
 );
 
 CREATE TABLE IF NOT EXISTS dbPROGRAM_PARAMETERS (

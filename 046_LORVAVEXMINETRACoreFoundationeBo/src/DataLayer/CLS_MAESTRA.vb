@@ -28,8 +28,12 @@ Namespace DataLayer
             Return dr
         End Function
 
+        ''' <summary>Books internos del framework: sus tablas propias, sin registro en dbMAESTRA.</summary>
+        Private Shared ReadOnly LibrosInternos As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase) From {{"ProceduresDb", "dbPROCEDURES"}}
+
         Public Function GetHeaderTableName(ByVal BookName As String) As String
-            Dim dr As DataRow = GetBookRow(BookName) : If dr Is Nothing Then Return ""
+            Dim dr As DataRow = GetBookRow(BookName)
+            If dr Is Nothing Then Return If(LibrosInternos.ContainsKey(If(BookName, "").Trim), LibrosInternos(If(BookName, "").Trim), "")
             Return CStr(dr("TAB_ENC")).Trim
         End Function
 
