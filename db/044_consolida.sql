@@ -484,14 +484,15 @@ ON CONFLICT DO NOTHING;
 -- crea sus tablas).
 CREATE SCHEMA IF NOT EXISTS espirit_gdl;
 CREATE SCHEMA IF NOT EXISTS consolidada;
-CREATE TABLE IF NOT EXISTS espirit_gdl.dbENC102 (LIKE espirit.dbENC102 INCLUDING ALL);
-CREATE TABLE IF NOT EXISTS espirit_gdl.dbENC5 (LIKE espirit.dbENC5 INCLUDING ALL);
-CREATE TABLE IF NOT EXISTS espirit_gdl.dbENC45 (LIKE espirit.dbENC45 INCLUDING ALL);
-CREATE TABLE IF NOT EXISTS espirit_gdl.dbENC46 (LIKE espirit.dbENC46 INCLUDING ALL);
-CREATE TABLE IF NOT EXISTS espirit_gdl.dbDET46 (LIKE espirit.dbDET46 INCLUDING ALL);
-CREATE TABLE IF NOT EXISTS espirit_gdl.dbENC77 (LIKE espirit.dbENC77 INCLUDING ALL);
-CREATE TABLE IF NOT EXISTS espirit_gdl.dbENC89 (LIKE espirit.dbENC89 INCLUDING ALL);
-CREATE TABLE IF NOT EXISTS espirit_gdl.dbDET89 (LIKE espirit.dbDET89 INCLUDING ALL);
+-- Copias en el esquema espirit_gdl de las tablas de espirit que llena su semilla (las mismas columnas).
+DO $d$
+DECLARE t text;
+BEGIN
+    FOREACH t IN ARRAY ARRAY['dbenc102', 'dbenc5', 'dbenc45', 'dbenc46', 'dbdet46', 'dbenc77', 'dbenc89', 'dbdet89'] LOOP
+        EXECUTE format('CREATE TABLE IF NOT EXISTS espirit_gdl.%I (LIKE espirit.%I INCLUDING ALL)', t, t);
+    END LOOP;
+END
+$d$;
 INSERT INTO espirit_gdl.dbENC102 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve153, txt204)
 VALUES (1, 1, '2026-01-01', 'ADMIN', '005', 'COMERCIAL DE OCCIDENTE SA DE CV') ON CONFLICT DO NOTHING;
 INSERT INTO espirit_gdl.dbENC5 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve10, txt6, clave_empresa, clave_depto, CATEGORIA)

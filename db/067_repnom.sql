@@ -28,8 +28,8 @@ CREATE TABLE IF NOT EXISTS dbTRABNOMI_ACT (
     CAP2             float NOT NULL DEFAULT 0,
     CAP3             float NOT NULL DEFAULT 0,
     TOTAL            float NOT NULL DEFAULT 0,
-    CAPTURADO        int NOT NULL DEFAULT 0,
-    ESTATUS          citext NOT NULL DEFAULT ''
+    CAPTURADO        int NULL DEFAULT 0,
+    ESTATUS          citext NULL DEFAULT ''
 );
 -- MigracionPerDeduc (017) la carga sin tipo de nómina: lo pone trabnomi_act_nomina_ (db/061_perdeduc.sql).
 CREATE OR REPLACE TRIGGER trabnomi_act_nomina_ BEFORE INSERT ON dbTRABNOMI_ACT FOR EACH ROW EXECUTE FUNCTION trabnomi_act_nomina_();
