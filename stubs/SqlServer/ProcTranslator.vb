@@ -112,6 +112,8 @@ Public Class ProcTranslator
             Line("RETURN;")
         ElseIf s(0).Is("SELECT") Then
             Line(SelectStatement(s))
+        ElseIf s(0).Is("EXEC", "EXECUTE") AndAlso s.Count > 1 AndAlso s(1).Kind <> "v"c Then
+            Line(ExecStatement(s))
         ElseIf Not s(0).Is("END", "ELSE", "PRINT", "SET", "BEGIN", "COMMIT", "ROLLBACK", "GO") Then
             ' SET NOCOUNT and other options, BEGIN TRAN / COMMIT: the function runs in one transaction
             Line(Expr(s) & ";")
@@ -158,6 +160,32 @@ Public Class ProcTranslator
         Dim c = "rs$" & cursors
         decls.Append("  " & c & " refcursor;" & vbLf)
         Return c & " := NULL; OPEN " & c & " FOR " & q & "; RETURN NEXT " & c & ";"
+    End Function
+
+    ''' <summary>EXEC name [@p =] v, ..: calls the procedure's function; its result sets (refcursors) are this one's.</summary>
+    Private Function ExecStatement(s As List(Of Tok)) As String
+        Dim i = 1
+        Dim parts = ReadName(s, i)
+        Dim name = SqlTranslator.Ident(parts(parts.Count - 1))
+        Dim args As New List(Of String)
+        While i < s.Count
+            Dim e = i, depth = 0
+            While e < s.Count AndAlso Not (depth = 0 AndAlso s(e).IsOp(","))
+                If s(e).IsOp("(") Then depth += 1
+                If s(e).IsOp(")") Then depth -= 1
+                e += 1
+            End While
+            If s(i).Kind = "v"c AndAlso i + 1 < e AndAlso s(i + 1).IsOp("=") Then
+                args.Add(SqlTranslator.Ident(s(i).Text.TrimStart("@"c)) & " => " & Expr(s.GetRange(i + 2, e - i - 2)))
+            Else
+                args.Add(Expr(s.GetRange(i, e - i)))
+            End If
+            i = e + 1
+        End While
+        Dim fn = name & "(" & String.Join(", ", args) & ")"
+        cursors += 1
+        Return "IF (SELECT p.prorettype = 'refcursor'::regtype FROM pg_proc p WHERE p.proname = '" & name.Trim(""""c) & "' LIMIT 1) THEN " &
+               "RETURN QUERY SELECT * FROM " & fn & "; ELSE PERFORM " & fn & "; END IF;"
     End Function
 
     ''' <summary>DECLARE @a int, @b varchar(10) = 'x': declared in the block, assigned where the DECLARE stands.</summary>

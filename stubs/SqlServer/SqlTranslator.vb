@@ -219,6 +219,15 @@ Public Class SqlTranslator
 
     Public Function Translate(t As List(Of Tok)) As String
         t = JoinTarget(t)
+        ' ALTER TABLE x ALTER COLUMN c type [NOT] NULL  ->  ALTER TABLE x ALTER COLUMN c TYPE type
+        If t.Count > 6 AndAlso t(0).Is("ALTER") AndAlso t(1).Is("TABLE") AndAlso t(3).Is("ALTER") AndAlso t(4).Is("COLUMN") Then
+            t = New List(Of Tok)(t)
+            While t.Count > 6 AndAlso t(t.Count - 1).Is("NULL")
+                t.RemoveAt(t.Count - 1)
+                If t(t.Count - 1).Is("NOT") Then t.RemoveAt(t.Count - 1)
+            End While
+            t.Insert(6, New Tok With {.Kind = "w"c, .Text = "TYPE"})
+        End If
         Return Emit(t, 0, t.Count)
     End Function
 

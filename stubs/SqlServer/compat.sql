@@ -19,6 +19,33 @@ DO $$ BEGIN
 END $$;
 UPDATE pg_cast SET castcontext = 'a' WHERE castsource = 'integer'::regtype AND casttarget = 'boolean'::regtype;
 
+-- nvarchar compared with a number converts the text to the number's type (e.g. "IdReciboNomina = NUM_DOC",
+-- "Cancelado = 0" on text columns).
+CREATE OR REPLACE FUNCTION compat.txt_num(citext) RETURNS numeric LANGUAGE sql IMMUTABLE AS 'SELECT NULLIF(trim($1::text), '''')::numeric';
+-- ... and text stored into a number column is converted (UPDATE t SET n = CASE .. THEN '3' .. END).
+DO $$ DECLARE t text; BEGIN
+  FOREACH t IN ARRAY ARRAY['smallint', 'integer', 'bigint', 'numeric', 'double precision'] LOOP
+    IF NOT EXISTS (SELECT FROM pg_cast WHERE castsource = 'text'::regtype AND casttarget = t::regtype) THEN
+      EXECUTE format('CREATE CAST (text AS %s) WITH INOUT AS ASSIGNMENT', t);
+    END IF;
+  END LOOP;
+END $$;
+DO $$ DECLARE t text; o text; f text; BEGIN
+  FOREACH t IN ARRAY ARRAY['integer', 'bigint', 'numeric', 'double precision'] LOOP
+    FOREACH o IN ARRAY ARRAY['=', '<>', '<', '>', '<=', '>='] LOOP
+      f := CASE o WHEN '=' THEN 'eq' WHEN '<>' THEN 'ne' WHEN '<' THEN 'lt' WHEN '>' THEN 'gt' WHEN '<=' THEN 'le' ELSE 'ge' END;
+      EXECUTE format('CREATE OR REPLACE FUNCTION compat.txt_%s(citext, %s) RETURNS boolean LANGUAGE sql IMMUTABLE AS %L',
+                     f, t, 'SELECT compat.txt_num($1) ' || o || ' $2::numeric');
+      EXECUTE format('CREATE OR REPLACE FUNCTION compat.txt_%s(%s, citext) RETURNS boolean LANGUAGE sql IMMUTABLE AS %L',
+                     f, t, 'SELECT $1::numeric ' || o || ' compat.txt_num($2)');
+      IF NOT EXISTS (SELECT FROM pg_operator WHERE oprname = o AND oprleft = 'citext'::regtype AND oprright = t::regtype) THEN
+        EXECUTE format('CREATE OPERATOR compat.%s (LEFTARG = citext, RIGHTARG = %s, FUNCTION = compat.txt_%s)', o, t, f);
+        EXECUTE format('CREATE OPERATOR compat.%s (LEFTARG = %s, RIGHTARG = citext, FUNCTION = compat.txt_%s)', o, t, f);
+      END IF;
+    END LOOP;
+  END LOOP;
+END $$;
+
 -- string + string
 CREATE OR REPLACE FUNCTION compat.concat_op(text, text) RETURNS text LANGUAGE sql IMMUTABLE AS 'SELECT $1 || $2';
 CREATE OR REPLACE FUNCTION compat.concat_op(citext, citext) RETURNS citext LANGUAGE sql IMMUTABLE AS 'SELECT ($1::text || $2::text)::citext';

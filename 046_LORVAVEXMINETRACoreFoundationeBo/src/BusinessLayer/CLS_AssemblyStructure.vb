@@ -37,6 +37,10 @@ Namespace BusinessLayer
             Dim Libros As List(Of CLS_BookStructure) = GetDefaultBookStruct()
             Dim Cuantos As Integer = 0
             If Libros Is Nothing Then Return 0
+            ' Primero los books que nombran sus tablas (dbENC46, ReciboNomina, ...): las de los demás se nombran por su id
+            ' (dbENCnn) y así no toman el nombre que otro book declara.
+            Libros = Libros.Where(Function(l) l IsNot Nothing AndAlso Not String.IsNullOrEmpty(l.BookInfo.HeaderTableName)).
+                            Concat(Libros.Where(Function(l) l Is Nothing OrElse String.IsNullOrEmpty(l.BookInfo.HeaderTableName))).ToList()
             Dim Total As Integer = Libros.Count
             Dim Vistos As Integer = 0
             RaiseEvent ProgressPercent(0)

@@ -33,6 +33,12 @@ Namespace BusinessLayer
             Dim TemplateId As Integer
             If dr Is Nothing Then
                 BookId = CInt(CLS_Conexion.Escalar("SELECT COALESCE(MAX(CVE_BLOQ), 0) + 1 FROM dbCONF_BLOQ", ConnectionString))
+                ' Sin tablas propias, el book toma dbENCnn de su id: un id cuya tabla ya existe (la nombra otro book) se salta.
+                If String.IsNullOrEmpty(BookInfo.HeaderTableName) Then
+                    While CInt(CLS_Conexion.Escalar("SELECT COUNT(*) FROM INFORMATION_SCHEMA.TABLES WHERE LOWER(TABLE_NAME) = LOWER(@TABLA)", ConnectionString, "@TABLA", "dbENC" & BookId)) > 0
+                        BookId += 1
+                    End While
+                End If
                 TemplateId = CInt(CLS_Conexion.Escalar("SELECT COALESCE(MAX(CVE_DOC), 0) + 1 FROM dbCONF_DOC", ConnectionString))
                 Dim Enc As String = If(String.IsNullOrEmpty(BookInfo.HeaderTableName), "dbENC" & BookId, BookInfo.HeaderTableName.Trim)
                 Dim Det As String = If(String.IsNullOrEmpty(BookInfo.DetailTableName), "dbDET" & BookId, BookInfo.DetailTableName.Trim)
@@ -91,6 +97,10 @@ Namespace BusinessLayer
             Dim Columnas As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
             For Each dr As DataRow In dtColumnas.Rows
                 Columnas.Add(CStr(dr(0)).Trim)
+            Next
+            ' Columnas base de un book que falten a una tabla hecha por otro lado (CVE_BLOQ la mueve ChangeBookId).
+            For Each Base As String In New String() {"CVE_BLOQ int", "NUM_DOC int", "FHA_ALTA timestamp", "FHA_CAMBIO timestamp", "USUARIO citext"}
+                If Columnas.Add(Base.Split(" "c)(0)) Then CLS_Conexion.Ejecutar(String.Format("ALTER TABLE {0} ADD {1} NULL", Tabla, Base), ConnectionString)
             Next
             If Template.Fields Is Nothing Then Return
             For Each Campo As CLS_Template_Fields In Template.Fields

@@ -65,8 +65,29 @@ Namespace BusinessLayer
                                           "@OBLIGATORIO", If(Pregunta.Obligatorio, 1, 0), "@HELP_ID", Pregunta.HelpId)
                 Next
             End If
+            CreaProcedimiento(Info)
             Return Info.Id
         End Function
+
+        ''' <summary>
+        ''' Un reporte o consulta con sentencia SQL corre como el procedimiento usp_RPT_&lt;Nombre&gt; (lo llaman así
+        ''' GetTableFromStoredProcedure y GetReportTableFromStoredProcedure): se vuelve a crear con la sentencia como
+        ''' cuerpo y las preguntas del reporte como parámetros (TEXTO, NUMERO, FECHA).
+        ''' </summary>
+        Private Sub CreaProcedimiento(ByVal Info As CLS_ReportInfo)
+            If String.IsNullOrWhiteSpace(Info.SQLStatement) Then Return
+            If Info.ReportType <> CLS_ReportInfo.eReportType.Report AndAlso Info.ReportType <> CLS_ReportInfo.eReportType.StoredProcedure AndAlso
+               Info.ReportType <> CLS_ReportInfo.eReportType.Query Then Return
+            Dim Nombre As String = "usp_RPT_" & Info.Name.Trim
+            Dim Parametros As New List(Of String)
+            For Each Pregunta As CLS_ReportQuestionInfo In GetQuestions(Info.Id)
+                Dim Tipo As String = If(Pregunta.FieldType, "").Trim.ToUpperInvariant
+                Parametros.Add(String.Format("{0} {1} = NULL", Pregunta.FilterName.Trim,
+                                             If(Tipo.StartsWith("NUM"), "numeric(18,4)", If(Tipo.StartsWith("FECHA"), "datetime", "nvarchar(max)"))))
+            Next
+            CLS_Conexion.Ejecutar("DROP PROCEDURE IF EXISTS " & Nombre, ConnectionString)
+            CLS_Conexion.Ejecutar(String.Format("CREATE PROCEDURE {0} {1}{2}AS{2}{3}", Nombre, String.Join(", ", Parametros), vbCrLf, Info.SQLStatement), ConnectionString)
+        End Sub
 
         ''' <summary>
         ''' Escribe el .rpt guardado del reporte en Directorio y regresa su ruta; "" si el reporte

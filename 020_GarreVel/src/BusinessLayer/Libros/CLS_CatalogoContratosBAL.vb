@@ -9,7 +9,7 @@ Public Class CLS_CatalogoContratosBAL
     Public Const BookName As String = "Catalogo Contratos"
 
     Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
-        Return ModLibros.Estructura(AssemblyName, BookName, BookName, BookName & "Det", TemplateVersion, Campos)
+        Return ModLibros.Estructura(AssemblyName, BookName, "dbENC23", "dbDET23", TemplateVersion, Campos)
     End Function
 
     Private Shared ReadOnly Campos(,) As String = {

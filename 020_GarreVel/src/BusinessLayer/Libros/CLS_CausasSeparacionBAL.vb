@@ -9,7 +9,7 @@ Public Class CLS_CausasSeparacionBAL
     Public Const BookName As String = "Causas Separacion"
 
     Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
-        Return ModLibros.Estructura(AssemblyName, BookName, BookName, BookName & "Det", TemplateVersion, Campos)
+        Return ModLibros.Estructura(AssemblyName, BookName, "dbENC200", "dbDET200", TemplateVersion, Campos)
     End Function
 
     Private Shared ReadOnly Campos(,) As String = {

@@ -9,7 +9,7 @@ Public Class CLS_ClasificacionBajaBAL
     Public Const BookName As String = "Clasificacion Baja"
 
     Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
-        Return ModLibros.Estructura(AssemblyName, BookName, BookName, BookName & "Det", TemplateVersion, Campos)
+        Return ModLibros.Estructura(AssemblyName, BookName, "dbENC84", "dbDET84", TemplateVersion, Campos)
     End Function
 
     Private Shared ReadOnly Campos(,) As String = {

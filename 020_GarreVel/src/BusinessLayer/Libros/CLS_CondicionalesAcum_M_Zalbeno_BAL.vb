@@ -13,7 +13,7 @@ Public Class CLS_CondicionalesAcum_M_Zalbeno_BAL
     Public Const BookName As String = "Condicionales para consultar"
 
     Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
-        Return ModLibros.Estructura(AssemblyName, BookName, BookName, BookName & "Det", TemplateVersion, Campos)
+        Return ModLibros.Estructura(AssemblyName, BookName, GarreVel.DataLayer.CLS_CondicionalesAcum_M_Espirit_DAL.HeaderTableName, GarreVel.DataLayer.CLS_CondicionalesAcum_M_Espirit_DAL.DetailTableName, TemplateVersion, Campos)
     End Function
 
     ''' <summary>

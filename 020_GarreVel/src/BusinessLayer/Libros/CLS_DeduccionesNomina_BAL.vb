@@ -18,11 +18,11 @@ Public Class CLS_DeduccionesNomina_BAL
 
     Private Shared ReadOnly Campos(,) As String = {
         {"IdComplementoNomina", "TEXTO", "E"},
-        {"TotalImpuestosRetenidos", "TEXTO", "E"},
-        {"TotalOtrasDeducciones", "TEXTO", "E"},
+        {"TotalImpuestosRetenidos", "NUMERO", "E"},
+        {"TotalOtrasDeducciones", "NUMERO", "E"},
         {"TipoDeduccion", "TEXTO", "E"},
         {"Clave", "TEXTO", "E"},
         {"Concepto", "TEXTO", "E"},
-        {"Importe", "TEXTO", "E"}}
+        {"Importe", "NUMERO", "E"}}
 End Class
 End Namespace

@@ -9,7 +9,7 @@ Public Class CLS_HistTrabSucursalesBAL
     Public Const BookName As String = "Hist Trab Sucursales"
 
     Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
-        Return ModLibros.Estructura(AssemblyName, BookName, BookName, BookName & "Det", TemplateVersion, Campos)
+        Return ModLibros.Estructura(AssemblyName, BookName, "dbENC121", "dbDET121", TemplateVersion, Campos)
     End Function
 
     Private Shared ReadOnly Campos(,) As String = {

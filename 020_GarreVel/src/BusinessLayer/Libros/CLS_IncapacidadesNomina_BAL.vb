@@ -19,7 +19,7 @@ Public Class CLS_IncapacidadesNomina_BAL
     Private Shared ReadOnly Campos(,) As String = {
         {"IdComplementoNomina", "TEXTO", "E"},
         {"TipoIncapacidad", "TEXTO", "E"},
-        {"DiasIncapacidad", "TEXTO", "E"},
-        {"ImporteMonetario", "TEXTO", "E"}}
+        {"DiasIncapacidad", "NUMERO", "E"},
+        {"ImporteMonetario", "NUMERO", "E"}}
 End Class
 End Namespace

@@ -21,7 +21,7 @@ Public Class CLS_OtrosPagosNomina_BAL
         {"TipoOtroPago", "TEXTO", "E"},
         {"Clave", "TEXTO", "E"},
         {"Concepto", "TEXTO", "E"},
-        {"Importe", "TEXTO", "E"},
-        {"SubsidioCausado", "TEXTO", "E"}}
+        {"Importe", "NUMERO", "E"},
+        {"SubsidioCausado", "NUMERO", "E"}}
 End Class
 End Namespace

@@ -9,7 +9,7 @@ Public Class CLS_TablasArt113Y115BAL
     Public Const BookName As String = "Tablas Art113 Y115"
 
     Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
-        Return ModLibros.Estructura(AssemblyName, BookName, BookName, BookName & "Det", TemplateVersion, Campos)
+        Return ModLibros.Estructura(AssemblyName, BookName, "dbENC63", "dbDET63", TemplateVersion, Campos)
     End Function
 
     Private Shared ReadOnly Campos(,) As String = {

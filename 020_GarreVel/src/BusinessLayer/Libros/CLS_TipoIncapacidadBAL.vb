@@ -9,7 +9,7 @@ Public Class CLS_TipoIncapacidadBAL
     Public Const BookName As String = "Tipo Incapacidad"
 
     Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
-        Return ModLibros.Estructura(AssemblyName, BookName, BookName, BookName & "Det", TemplateVersion, Campos)
+        Return ModLibros.Estructura(AssemblyName, BookName, "dbENC96", "dbDET96", TemplateVersion, Campos)
     End Function
 
     Private Shared ReadOnly Campos(,) As String = {

@@ -9,7 +9,7 @@ Public Class CLS_TipoMovimientoBAL
     Public Const BookName As String = "Tipo Movimiento"
 
     Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
-        Return ModLibros.Estructura(AssemblyName, BookName, BookName, BookName & "Det", TemplateVersion, Campos)
+        Return ModLibros.Estructura(AssemblyName, BookName, "dbENC83", "dbDET83", TemplateVersion, Campos)
     End Function
 
     Private Shared ReadOnly Campos(,) As String = {

@@ -1,0 +1,2 @@
+-- sp_Create_Store_Procedures5: los procedimientos de Espirit y VeltaRix que usa la nómina están en db/ (db/setup.sh los carga);
+-- el instalador no tiene aquí nada más que crear ni borrar.
