@@ -328,7 +328,8 @@ Public Class TdsSession
                     Program.Log("skipped (functions and triggers are PostgreSQL's, in db/): " & first & " " & second.Text)
                     Return
                 End If
-                If first = "SELECT" AndAlso second.Kind = "v"c AndAlso s.Count > 2 AndAlso s(2).IsOp("=") Then
+                Dim listAt = If(second.Is("TOP") AndAlso s.Count > 3 AndAlso s(2).Kind = "n"c, 3, 1) ' SELECT TOP 1 @x = ..
+                If first = "SELECT" AndAlso s(listAt).Kind = "v"c AndAlso s.Count > listAt + 1 AndAlso s(listAt + 1).IsOp("=") Then
                     SelectInto(s)
                     Return
                 End If
@@ -380,7 +381,7 @@ Public Class TdsSession
         Dim t As New List(Of Tok) From {s(0)}
         Dim depth = 0
         For j = 1 To s.Count - 1
-            If depth = 0 AndAlso s(j).Kind = "v"c AndAlso j + 1 < s.Count AndAlso s(j + 1).IsOp("=") AndAlso (s(j - 1).Is("SELECT") OrElse s(j - 1).IsOp(",")) Then
+            If depth = 0 AndAlso s(j).Kind = "v"c AndAlso j + 1 < s.Count AndAlso s(j + 1).IsOp("=") AndAlso (s(j - 1).Is("SELECT") OrElse s(j - 1).IsOp(",") OrElse (j = 3 AndAlso s(1).Is("TOP"))) Then
                 names.Add(s(j).Text.TrimStart("@"c))
                 j += 1
                 Continue For
