@@ -7,6 +7,9 @@
 --   dbINVERTACUM_A / _B / _M   acumulados de nómina importados a VeltaRix (de un Excel o TXT), con la forma de los
 --                              acumulados de Espirit dbTrabAcum_A / _B / _M (db/031_capturas.sql); AddColumnTipo les
 --                              agrega TIPO si falta.
+--   dbPERFILES_USUARIO / dbPERFILES_DET   perfil de cada usuario y lo que el perfil deja ver (TipoDato E empresa,
+--                              S sucursal, D departamento; Clave_Dato la clave; permiso 1): los combos de empresa de VeltaRix
+--                              (CLS_ProfileUser_DAL). Semilla: ADMIN con el perfil ADMIN, que ve las empresas 001 y 002.
 --   utilfn_split(lista, sep)   la función de tabla que usan las consultas del visor (SELECT VALUE FROM DBO.UTILFN_SPLIT(..)).
 SET search_path = espirit, compat, public;
 
@@ -64,3 +67,23 @@ RETURNS TABLE (value citext)
 LANGUAGE sql IMMUTABLE AS $f$
     SELECT trim(v)::citext FROM unnest(string_to_array(COALESCE(lista, ''), separador)) AS v WHERE trim(v) <> ''
 $f$;
+
+CREATE TABLE IF NOT EXISTS dbPERFILES_USUARIO (
+    Clave_usuario citext NOT NULL,
+    Clave_Perfil  citext NOT NULL,
+    PRIMARY KEY (Clave_usuario, Clave_Perfil)
+);
+
+CREATE TABLE IF NOT EXISTS dbPERFILES_DET (
+    Clave_Perfil citext NOT NULL,
+    TipoDato     citext NOT NULL,
+    Clave_Dato   citext NOT NULL,
+    permiso      int NOT NULL DEFAULT 1,
+    PRIMARY KEY (Clave_Perfil, TipoDato, Clave_Dato)
+);
+
+INSERT INTO dbPERFILES_USUARIO (Clave_usuario, Clave_Perfil) VALUES ('ADMIN', 'ADMIN') ON CONFLICT DO NOTHING;
+INSERT INTO dbPERFILES_DET (Clave_Perfil, TipoDato, Clave_Dato, permiso) VALUES
+    ('ADMIN', 'E', '001', 1),
+    ('ADMIN', 'E', '002', 1)
+ON CONFLICT DO NOTHING;

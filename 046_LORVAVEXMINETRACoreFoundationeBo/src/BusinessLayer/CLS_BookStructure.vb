@@ -107,7 +107,11 @@ Namespace BusinessLayer
                 If String.IsNullOrEmpty(Campo.FieldName) Then Continue For
                 If String.Equals(Campo.SectionType, "D", StringComparison.OrdinalIgnoreCase) <> EsDetalle Then Continue For
                 If Columnas.Contains(Campo.FieldName.Trim) Then Continue For
-                CLS_Conexion.Ejecutar(String.Format("ALTER TABLE {0} ADD {1} {2} NULL", Tabla, Campo.FieldName.Trim, Campo.TipoColumna()), ConnectionString)
+                ' Un campo numérico o fecha de book nunca queda nulo: vale 0 (una fecha vacía, 1900-01-01 como en SQL Server)
+                ' mientras no se capture, también en los renglones que ya estaban.
+                Dim Tipo As String = Campo.TipoColumna()
+                CLS_Conexion.Ejecutar(String.Format("ALTER TABLE {0} ADD {1} {2} NULL{3}", Tabla, Campo.FieldName.Trim, Tipo,
+                                                    If(Tipo = "citext", "", If(Tipo = "timestamp", " DEFAULT '1900-01-01'", " DEFAULT 0"))), ConnectionString)
                 Columnas.Add(Campo.FieldName.Trim)
             Next
         End Sub
