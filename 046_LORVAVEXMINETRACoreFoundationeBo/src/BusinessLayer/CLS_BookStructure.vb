@@ -33,12 +33,11 @@ Namespace BusinessLayer
             Dim TemplateId As Integer
             If dr Is Nothing Then
                 BookId = CInt(CLS_Conexion.Escalar("SELECT COALESCE(MAX(CVE_BLOQ), 0) + 1 FROM dbCONF_BLOQ", ConnectionString))
-                ' Sin tablas propias, el book toma dbENCnn de su id: un id cuya tabla ya existe (la nombra otro book) se salta.
-                If String.IsNullOrEmpty(BookInfo.HeaderTableName) Then
-                    While CInt(CLS_Conexion.Escalar("SELECT COUNT(*) FROM INFORMATION_SCHEMA.TABLES WHERE LOWER(TABLE_NAME) = LOWER(@TABLA)", ConnectionString, "@TABLA", "dbENC" & BookId)) > 0
-                        BookId += 1
-                    End While
-                End If
+                ' Sin tablas propias, el book toma dbENCnn / dbDETnn de su id: un id cuya tabla ya existe (la nombra otro book) se salta.
+                While (String.IsNullOrEmpty(BookInfo.HeaderTableName) AndAlso ExisteTabla("dbENC" & BookId, ConnectionString)) OrElse
+                      (String.IsNullOrEmpty(BookInfo.DetailTableName) AndAlso ExisteTabla("dbDET" & BookId, ConnectionString))
+                    BookId += 1
+                End While
                 TemplateId = CInt(CLS_Conexion.Escalar("SELECT COALESCE(MAX(CVE_DOC), 0) + 1 FROM dbCONF_DOC", ConnectionString))
                 Dim Enc As String = If(String.IsNullOrEmpty(BookInfo.HeaderTableName), "dbENC" & BookId, BookInfo.HeaderTableName.Trim)
                 Dim Det As String = If(String.IsNullOrEmpty(BookInfo.DetailTableName), "dbDET" & BookId, BookInfo.DetailTableName.Trim)
@@ -79,6 +78,10 @@ Namespace BusinessLayer
             CreaTabla(BookInfo.HeaderTableName, False, ConnectionString)
             CreaTabla(BookInfo.DetailTableName, True, ConnectionString)
             Return BookId
+        End Function
+
+        Private Shared Function ExisteTabla(ByVal Tabla As String, ByVal ConnectionString As String) As Boolean
+            Return CInt(CLS_Conexion.Escalar("SELECT COUNT(*) FROM INFORMATION_SCHEMA.TABLES WHERE LOWER(TABLE_NAME) = LOWER(@TABLA)", ConnectionString, "@TABLA", Tabla)) > 0
         End Function
 
         ''' <summary>Crea la tabla si no existe y le agrega las columnas de los campos de su sección que le falten.</summary>
