@@ -1,3 +1,3 @@
--- Tabla fija dbCODIGOSPOSTALES (CLS_dbCODIGOSPOSTALESDAL.CreaEstructura): catálogo clave / descripción; sus renglones los carga SaveCatalogoFijo.
+-- Tabla fija dbCODIGOSPOSTALES (CLS_dbCODIGOSPOSTALESDAL.CreaEstructura); sus renglones los carga SaveCatalogoFijo.
 IF OBJECT_ID('dbCODIGOSPOSTALES') IS NULL
-    CREATE TABLE dbCODIGOSPOSTALES (CLAVE nvarchar(20) NOT NULL, DESCRIPCION nvarchar(250) NULL)
+    CREATE TABLE dbCODIGOSPOSTALES (codpos nvarchar(10) NOT NULL PRIMARY KEY, CLAVE_ENTIDAD int NOT NULL, desmun nvarchar(250) NULL)

@@ -1,3 +1,3 @@
--- Tabla fija dbDEMRENGLON (CLS_dbDEMRENGLONDAL.CreaEstructura): catálogo clave / descripción; sus renglones los carga SaveCatalogoFijo.
+-- Tabla fija dbDEMRENGLON (CLS_dbDEMRENGLONDAL.CreaEstructura); sus renglones los carga SaveCatalogoFijo.
 IF OBJECT_ID('dbDEMRENGLON') IS NULL
-    CREATE TABLE dbDEMRENGLON (CLAVE nvarchar(20) NOT NULL, DESCRIPCION nvarchar(250) NULL)
+    CREATE TABLE dbDEMRENGLON (renglon int NOT NULL PRIMARY KEY, descripcion nvarchar(250) NOT NULL DEFAULT '')

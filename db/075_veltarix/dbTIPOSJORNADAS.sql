@@ -1,3 +1,3 @@
--- Tabla fija dbTIPOSJORNADAS (CLS_dbTIPOSJORNADASDAL.CreaEstructura): catálogo clave / descripción; sus renglones los carga SaveCatalogoFijo.
+-- Tabla fija dbTIPOSJORNADAS (CLS_dbTIPOSJORNADASDAL.CreaEstructura); sus renglones los carga SaveCatalogoFijo.
 IF OBJECT_ID('dbTIPOSJORNADAS') IS NULL
-    CREATE TABLE dbTIPOSJORNADAS (CLAVE nvarchar(20) NOT NULL, DESCRIPCION nvarchar(250) NULL)
+    CREATE TABLE dbTIPOSJORNADAS (cve198 nvarchar(20) NOT NULL PRIMARY KEY, txt363 nvarchar(250) NULL)
