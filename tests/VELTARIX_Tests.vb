@@ -1,0 +1,157 @@
+Imports System.Data.SqlClient
+Imports System.Globalization
+Imports System.IO
+Imports System.Threading
+Imports GarreVel.BusinessLayer
+Imports GarreVel.EntityObjects
+Imports LORVAVEX.PROCNASA.BackgroundTask
+
+''' <summary>
+''' El instalador de VeltaRix (CHK_NORBERIA) una vez para la clase: crea los books de VeltaRix, sus catálogos y los
+''' procedimientos de importación y del visor SAT (db/075_veltarix). Los catálogos que recarga también los siembran
+''' 032/033/069 de otras partes (conceptos SAT, meses, ...).
+''' </summary>
+Public Class VeltaRixInstalado
+    Public ReadOnly Avisados As List(Of String)
+
+    Public Sub New()
+        ConectaSistema()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("es-MX")
+        LORVAVEX.PROCNASA.GLOBAL.gUsuario = LORVAVEX.PROCNASA.Classes.CLS_USUARIO.GetUsuaurioByLogin_("ADMIN")
+        Avisados = Avisos(Sub() Call New CLS_CHKVeltaRixBAL().ExecuteAssemblyBookStructure())
+    End Sub
+End Class
+
+''' <summary>
+''' VeltaRix (058) sobre GarreVel (020/054/042): importación de recibos de nómina CFDI 4.0 (dos XML de prueba en
+''' tests/data/veltarix, empresa EPR010101AB1, pago del 15/12/2026) a los books importados (_INV) y el lado de nómina
+''' del visor SAT que calcula CALCULAVISORNOMINA con las reglas de ReglasConceptosVisor.
+''' </summary>
+Public Class VELTARIX_Tests
+    Implements IClassFixture(Of VeltaRixInstalado)
+
+    Private Const RFC As String = "EPR010101AB1"
+    Private Shared ReadOnly Datos As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "tests", "data", "veltarix")
+
+    Public Sub New(ByVal instalado As VeltaRixInstalado)
+        ConectaSistema()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("es-MX")
+    End Sub
+
+    Private Shared Function Consulta(ByVal sql As String, ByVal ParamArray valores() As Object) As DataTable
+        Using cn As New SqlConnection(Conexion), da As New SqlDataAdapter(sql, cn)
+            For i As Integer = 0 To valores.Length - 1
+                da.SelectCommand.Parameters.AddWithValue("@P" & i, valores(i))
+            Next
+            Dim dt As New DataTable
+            da.Fill(dt)
+            Return dt
+        End Using
+    End Function
+
+    ''' <summary>Origen XML con la carpeta dada (pantalla xINC100010) y corre Preparar y Complemento + Importar de
+    ''' xINC120010; regresa los pasos que avisó el proceso.</summary>
+    Private Shared Function Importa(ByVal carpeta As String, Optional ByVal Migra As Boolean = True) As List(Of CLS_BackgroundResponseInfo)
+        Dim ConfigBAL As New CLS_NorberiaConfig_BAL
+        Dim Config As CLS_NorberiaConfig_INFO = ConfigBAL.GetConfig
+        Config.Origin = "XML"
+        Config.TypeImport = "DETALLE"
+        Config.InputPath = carpeta
+        Config.MoveFile = False
+        Config.ProcessAutomatic = False
+        Config.Id = ConfigBAL.Save(Config)
+        Dim Pasos As New List(Of CLS_BackgroundResponseInfo)
+        Dim CallBack As New CLS_BackgroundCallBack
+        AddHandler CallBack.GralCallBack, Sub(s, e) Pasos.Add(e.Response)
+        Dim Importacion As New CLS_ImportNomiva_BAL With {.CallBack = CallBack}
+        Importacion.ImportXMl()
+        If Not Migra Then Return Pasos
+        Importacion.ValidaReciboUNICO()
+        Importacion.ExectStoredMigration()
+        Return Pasos
+    End Function
+
+    Private Shared Function CarpetaCon(ByVal ParamArray archivos() As String) As String
+        Dim carpeta As String = Path.Combine(Path.GetTempPath(), "veltarix_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(carpeta)
+        For Each a As String In archivos
+            File.Copy(Path.Combine(Datos, a), Path.Combine(carpeta, a))
+        Next
+        Return carpeta
+    End Function
+
+    <Fact>
+    Public Sub VerificarTablas_CreaLosBooksYLosProcedimientosDeImportacion()
+        Dim libros As DataTable = Consulta("SELECT B.DES_BLOQ, M.TAB_ENC FROM dbCONF_BLOQ B JOIN dbMAESTRA M ON M.CVE_BLOQ = B.CVE_BLOQ " &
+                                          "WHERE B.DES_BLOQ IN ('ReciboNomina_INV', 'ComplementoNomina_INV', 'Meses', 'Tipos Nomina')")
+        Assert.Equal(4, libros.Rows.Count)
+        Assert.Equal("dbENC47", libros.Select("DES_BLOQ = 'Meses'")(0)("TAB_ENC").ToString, ignoreCase:=True)
+        Assert.Equal("dbENC46", libros.Select("DES_BLOQ = 'Tipos Nomina'")(0)("TAB_ENC").ToString, ignoreCase:=True)
+        Dim procedimientos As DataTable = Consulta("SELECT name FROM sys.procedures WHERE name IN ('usp_RPT_IMPORTNOMINAMAX', 'sp_processmigrate', 'usp_RPT_CALCULAVISORNOMINA')")
+        Assert.Equal(3, procedimientos.Rows.Count)
+        Assert.Equal(9, CInt(Consulta("SELECT COUNT(*) FROM ReglasConceptosVisor WHERE NUM_DOC > 0 AND NOT Condicion IS NULL").Rows(0)(0)))
+    End Sub
+
+    ''' <summary>Los dos recibos de nómina pasan a los books importados con sus totales, percepciones y deducciones.</summary>
+    <Fact>
+    Public Sub ImportacionXML_PasaLosRecibosALosBooksImportados()
+        Dim pasos As List(Of CLS_BackgroundResponseInfo) = Importa(CarpetaCon("recibo_0001.xml", "recibo_0002.xml"))
+        Assert.Contains(pasos, Function(p) p.StepCustom = "FINISHED")
+        Dim recibos As DataTable = Consulta("SELECT R.ReceptorRFC, R.Total, C.NumEmpleado, C.TotalPercepciones, C.TotalDeducciones, R.NUM_DOC, C.NUM_DOC AS COMPLEMENTO " &
+                                            "FROM ReciboNomina_INV R JOIN ComplementoNomina_INV C ON C.IdReciboNomina = R.NUM_DOC " &
+                                            "WHERE R.UUID IN (@P0, @P1) ORDER BY C.NumEmpleado", "6A1B2C3D-0001-4E5F-8A9B-000000000001", "6A1B2C3D-0002-4E5F-8A9B-000000000002")
+        Assert.Equal(2, recibos.Rows.Count)
+        Assert.Equal("PELJ800101AB1", recibos.Rows(0)("ReceptorRFC").ToString)
+        Assert.Equal(6595.47, CDbl(recibos.Rows(0)("Total")), 2)
+        Assert.Equal(12757.5, CDbl(recibos.Rows(1)("TotalPercepciones")), 2)
+        Assert.Equal(2014.07, CDbl(recibos.Rows(1)("TotalDeducciones")), 2)
+        Dim isr As DataTable = Consulta("SELECT Importe FROM DeduccionesNomina_INV WHERE IdComplementoNomina = @P0 AND TipoDeduccion = '002'", recibos.Rows(1)("COMPLEMENTO"))
+        Assert.Equal(1703.82, CDbl(isr.Rows(0)(0)), 2)
+        Assert.Equal(0, CInt(Consulta("SELECT COUNT(*) FROM ReciboNomina").Rows(0)(0)))
+    End Sub
+
+    ''' <summary>
+    ''' Un comprobante que no es de nómina y uno timbrado en modo de prueba (certificado del SAT que empieza en 2) no se
+    ''' preparan: quedan en la bitácora de errores con su causa (la que muestra Preparar, antes de importar).
+    ''' </summary>
+    <Fact>
+    Public Sub ImportacionXML_RechazaLoQueNoEsNominaYLoTimbradoEnPrueba()
+        Dim carpeta As String = CarpetaCon()
+        Dim nomina As String = File.ReadAllText(Path.Combine(Datos, "recibo_0001.xml"))
+        File.WriteAllText(Path.Combine(carpeta, "factura.xml"), nomina.Replace("TipoDeComprobante=""N""", "TipoDeComprobante=""I""").Replace("000000000001", "00000000F001"))
+        File.WriteAllText(Path.Combine(carpeta, "prueba.xml"), nomina.Replace("NoCertificadoSAT=""0000", "NoCertificadoSAT=""2000").Replace("000000000001", "00000000F002"))
+        Dim pasos As List(Of CLS_BackgroundResponseInfo) = Nothing
+        Avisos(Sub() pasos = Importa(carpeta, Migra:=False))
+        Dim causas As DataTable = Consulta("SELECT NombreArchivo, Causa FROM dbLogsErrorNomina WHERE NombreArchivo IN ('factura.xml', 'prueba.xml') ORDER BY NombreArchivo")
+        Assert.Equal("TipoComprobante", causas.Select("NombreArchivo = 'factura.xml'")(0)("Causa").ToString)
+        Assert.Equal("Recino modo Prueba", causas.Select("NombreArchivo = 'prueba.xml'")(0)("Causa").ToString)
+        Assert.Equal(0, CInt(Consulta("SELECT COUNT(*) FROM ReciboNomina WHERE UUID LIKE '%00000000F00%'").Rows(0)(0)))
+    End Sub
+
+    ''' <summary>
+    ''' El visor SAT (xINC190010 calcula, xINC200010 muestra) del año 2026: sueldos 7,500 + 12,757.50, ISR 724.03 +
+    ''' 1,703.82, seguridad social 180.50 + 310.25, todo en diciembre; los grupos suman sus conceptos.
+    ''' </summary>
+    <Fact>
+    Public Sub VisorSAT_CalculaConceptosYTotalesDeLosRecibosImportados()
+        Importa(CarpetaCon("recibo_0001.xml", "recibo_0002.xml"))
+        Dim pasos As New List(Of String)
+        Dim CallBack As New CLS_BackgroundCallBack
+        AddHandler CallBack.GralCallBack, Sub(s, e) pasos.Add(e.Response.StepCustom & ":" & e.Response.MssgDet)
+        Dim Visor As New CLS_VISORSATNOMINA_BAL With {.CallBack = CallBack}
+        Visor.LoadDetalleVisorNomina(RFC, 2026)
+        Assert.Contains("FIN:", pasos)
+        Dim datos As DataTable = Visor.GetData(RFC, 2026)
+        Dim total = Function(clave As Integer) CDbl(datos.Select("Clave = " & clave)(0)("Total"))
+        Assert.Equal(20257.5, total(11), 2)
+        Assert.Equal(20257.5, total(1), 2)
+        Assert.Equal(2427.85, total(5), 2)
+        Assert.Equal(490.75, total(21), 2)
+        Assert.Equal(2918.6, total(2), 2)
+        Assert.Equal(20257.5, total(51), 2)
+        Assert.Equal(0, total(52), 2)
+        Assert.Equal(2427.85, CDbl(datos.Select("Clave = 5")(0)("Diciembre")), 2)
+        Assert.Equal(0, CDbl(datos.Select("Clave = 5")(0)("Noviembre")), 2)
+    End Sub
+
+End Class
