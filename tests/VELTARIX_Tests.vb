@@ -154,4 +154,74 @@ Public Class VELTARIX_Tests
         Assert.Equal(0, CDbl(datos.Select("Clave = 5")(0)("Noviembre")), 2)
     End Sub
 
+    ''' <summary>Corre un paso de fondo de GarreVel y regresa los avisos que dio (su CallBack los recibe).</summary>
+    Private Shared Function Pasos(ByVal paso As Action(Of CLS_BackgroundCallBack)) As List(Of CLS_BackgroundResponseInfo)
+        Dim Avisados As New List(Of CLS_BackgroundResponseInfo)
+        Dim CallBack As New CLS_BackgroundCallBack
+        AddHandler CallBack.GralCallBack, Sub(s, e) Avisados.Add(e.Response)
+        paso(CallBack)
+        Return Avisados
+    End Function
+
+    ''' <summary>Sustituir Meses + Importar de xINC140010: la hoja ya preparada reemplaza esos meses.</summary>
+    Private Shared Function SustituyeMeses(ByVal ByRFC As Boolean) As List(Of CLS_BackgroundResponseInfo)
+        Return Pasos(Sub(cb)
+                         Dim Importa As New CLS_ImportCatalogoNomina_BAL With {.CallBack = cb}
+                         Assert.True(Importa.SustituirAcum())
+                         Importa.ExectStoredMigration(ByRFC, False)
+                     End Sub)
+    End Function
+
+    ''' <summary>
+    ''' Acumulados (VeltaRix AAE 0, AAG, AAH): la importación de los XML acumula lo timbrado por trabajador y concepto
+    ''' (Norberia); la hoja de acumulados de nómina de la empresa 001 (tests/data/veltarix/acumulados_2026.xlsx, trabajador
+    ''' 0002, diciembre) se prepara sin errores y sustituye ese mes; la confronta de diciembre da diferencia cero en
+    ''' 0002 y, en 0001 (sueldo de 15,200 en los acumulados de nómina sembrados), lo que falta por timbrar.
+    ''' </summary>
+    <Fact>
+    Public Sub Acumulados_ImportaLaHojaYConfrontaConLoTimbrado()
+        Importa(CarpetaCon("recibo_0001.xml", "recibo_0002.xml"))
+        Dim Norberia As DataTable = New CLS_AcumuladosMensualBAL().GetAcum("0002", "001", 2026, "NORBERIA")
+        Assert.Equal(1703.82, CDbl(Norberia.Select("CLAVE_CONCEPTO = '102'")(0)("Diciembre")), 2)
+        Dim Prepara = Pasos(Sub(cb) Call New CLS_ImportCatalogoNomina_BAL().Prepare(cb, Path.Combine(Datos, "acumulados_2026.xlsx"), False, Nothing))
+        Dim Preparada = Prepara.Find(Function(p) p.StepCustom = "FINISHED")
+        Assert.True(Preparada IsNot Nothing, String.Join("; ", Prepara.Select(Function(p) p.StepCustom & ":" & p.MssgError)))
+        Assert.Equal(0, Preparada.TableValue.Rows.Count)
+        Assert.Contains(SustituyeMeses(False), Function(p) p.StepCustom = "FINISHED")
+        Assert.Equal(12757.5, CDbl(Consulta("SELECT Anual FROM dbTrabAcum_A WHERE CLAVE_TRABAJADOR = '0002' AND clave_empresa = '001' AND anio = 2026 AND CLAVE_CONCEPTO = '001'").Rows(0)(0)), 2)
+        Dim Confronta As DataTable = New CLS_AcumuladosMensualBAL().ConfrontaInvertvsNomina("001", "2026", "Diciembre", New Dictionary(Of String, String) From {{"P", "'001'"}}, False)
+        Dim Renglon = Function(trabajador As String) Confronta.Select(String.Format("CLAVE_TRABAJADOR = '{0}'", trabajador))(0)
+        Assert.Equal(12757.5, CDbl(Renglon("0002")("NOMINA")), 2)
+        Assert.Equal(0, CDbl(Renglon("0002")("DIFERENCIA")), 2)
+        Assert.Equal(7500, CDbl(Renglon("0001")("NORBERIA")), 2)
+        Assert.Equal(-7700, CDbl(Renglon("0001")("DIFERENCIA")), 2)
+    End Sub
+
+    ''' <summary>
+    ''' Migración Espirit - VeltaRix (AAR, xINC260010 y su paso a xINC140010): con el proyecto Espirit 1 de Projects.xml
+    ''' (la misma base) trae los acumulados mensuales de noviembre y diciembre del trabajador 0001 de la empresa
+    ''' EPR010101AB1 y los importa (Forzar, Sustituir Meses) a los acumulados de nómina: quedan los mismos importes.
+    ''' </summary>
+    <Fact>
+    Public Sub MigracionEspirit_TraeLosAcumuladosDelProyectoYLosImporta()
+        Dim Proyectos As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Projects.xml")
+        If Not File.Exists(Proyectos) Then
+            File.WriteAllText(Proyectos, "<ArrayOfCLS_ProjectInfo><CLS_ProjectInfo><Id>1</Id><ConfigurationName>SISTEMA</ConfigurationName></CLS_ProjectInfo></ArrayOfCLS_ProjectInfo>")
+        End If
+        Dim ConfigBAL As New CLS_NorberiaConfig_BAL
+        Dim Config As CLS_NorberiaConfig_INFO = ConfigBAL.GetConfig
+        Config.IdProyectoEspirit = "1"
+        ConfigBAL.Save(Config)
+        Dim Antes As Double = CDbl(Consulta("SELECT Diciembre FROM dbTrabAcum_M WHERE CLAVE_TRABAJADOR = '0001' AND clave_empresa = '001' AND anio = 2026 AND CLAVE_CONCEPTO = '501'").Rows(0)(0))
+        Dim Hoja As DataTable = New MigrateEspirit_BAL().GetAcumuladosEmpresa(RFC, 2026, "0001", "Noviembre,Diciembre")
+        Dim Isr As DataRow = Hoja.Select("CLAVE_CONCEPTO = '501'")(0)
+        Assert.Equal("EPR010101AB1", Isr("EMPRESA").ToString)
+        Assert.Equal(Antes, CDbl(Isr("DICIEMBRE")), 2)
+        Assert.Equal(0, CDbl(Isr("ENERO")), 2)
+        Dim Prepara = Pasos(Sub(cb) Call New CLS_ImportCatalogoNomina_BAL().Prepare(cb, "", True, Hoja))
+        Assert.Contains(Prepara, Function(p) p.StepCustom = "FINISHED")
+        Assert.Contains(SustituyeMeses(True), Function(p) p.StepCustom = "FINISHED")
+        Assert.Equal(Antes, CDbl(Consulta("SELECT Diciembre FROM dbTrabAcum_M WHERE CLAVE_TRABAJADOR = '0001' AND clave_empresa = '001' AND anio = 2026 AND CLAVE_CONCEPTO = '501'").Rows(0)(0)), 2)
+    End Sub
+
 End Class

@@ -153,6 +153,13 @@ Public Class ProcTranslator
             If s(j).IsOp(")") Then depth -= 1
             t.Add(s(j))
         Next
+        ' SELECT .. INTO #t FROM ..: PL/pgSQL reads SELECT INTO as variables, so the table comes from CREATE TEMP TABLE AS
+        Dim into = t.FindIndex(Function(x) x.Is("INTO"))
+        If targets.Count = 0 AndAlso into > 0 AndAlso into + 1 < t.Count AndAlso t(into + 1).Kind = "t"c Then
+            Dim name = Expr(t.GetRange(into + 1, 1))
+            t.RemoveRange(into, 2)
+            Return "CREATE TEMP TABLE " & name & " AS " & Expr(t) & ";"
+        End If
         Dim q = Expr(t)
         If targets.Count > 0 Then Return q & " INTO " & String.Join(", ", targets) & ";"
         If hasOut Then Return "PERFORM " & q.Substring(6) & ";"

@@ -60,6 +60,9 @@ CREATE OR REPLACE FUNCTION compat.isnull(anycompatible, anycompatible) RETURNS a
   LANGUAGE sql IMMUTABLE AS 'SELECT COALESCE($1, $2)';
 CREATE OR REPLACE FUNCTION compat.isnull(boolean, integer) RETURNS boolean
   LANGUAGE sql IMMUTABLE AS 'SELECT COALESCE($1, $2 <> 0)';
+-- ISNULL(fecha, ''): SQL Server lee '' como 1900-01-01
+CREATE OR REPLACE FUNCTION compat.isnull(timestamp, text) RETURNS timestamp
+  LANGUAGE sql IMMUTABLE AS 'SELECT COALESCE($1, CASE WHEN trim($2) = '''' THEN timestamp ''1900-01-01'' ELSE $2::timestamp END)';
 CREATE OR REPLACE FUNCTION compat.getdate() RETURNS timestamp LANGUAGE sql STABLE AS 'SELECT localtimestamp(3)';
 CREATE OR REPLACE FUNCTION compat.len(text) RETURNS integer LANGUAGE sql IMMUTABLE AS 'SELECT length(rtrim($1))';
 CREATE OR REPLACE FUNCTION compat.len(numeric) RETURNS integer LANGUAGE sql IMMUTABLE AS 'SELECT length($1::text)';
