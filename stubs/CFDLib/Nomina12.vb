@@ -1,6 +1,7 @@
 ' Stand-in for CFDLib (outside CFDI library): the entities of the SAT payroll complement 1.2
 ' (http://www.sat.gob.mx/nomina12) as CFDLib.Entities.Complementos.Nomina12 names them. Only the members that the
-' suite's callers read or fill (054 CLS_ImportNomiva_BAL through Facturak's CLS_ReciboBAL.CreateNomina12Object3_3_List).
+' suite's callers read or fill (054 CLS_ImportNomiva_BAL through Facturak's CLS_ReciboBAL.CreateNomina12Object3_3_List;
+' ReciboNETCore's NominaBLL, which builds them from the receipts to stamp; CFD40, which writes them in the CFDI).
 Namespace CFDLib.Entities.Complementos.Nomina12
 
     ''' <summary>Nodo nomina12:Nomina de un comprobante.</summary>
@@ -14,6 +15,8 @@ Namespace CFDLib.Entities.Complementos.Nomina12
         Public Property TotalPercepciones As Decimal
         Public Property TotalDeducciones As Decimal
         Public Property TotalOtrosPagos As Decimal
+        ''' <summary>Neto del recibo (percepciones + otros pagos - deducciones); no es atributo del nodo.</summary>
+        Public Property Total As Decimal
         Public Property Emisor As EmisorEntity
         Public Property Receptor As ReceptorEntity
         Public Property Percepciones As PercepcionesEntity
@@ -24,7 +27,16 @@ Namespace CFDLib.Entities.Complementos.Nomina12
 
     ''' <summary>Nodo nomina12:Emisor.</summary>
     Public Class EmisorEntity
+        Public Property Curp As String
         Public Property RegistroPatronal As String
+        Public Property RfcPatronOrigen As String
+        Public Property EntidadSNCF As EntidadSNCFEntity
+    End Class
+
+    ''' <summary>Nodo nomina12:EntidadSNCF (entidades con recursos federales).</summary>
+    Public Class EntidadSNCFEntity
+        Public Property OrigenRecurso As String
+        Public Property MontoRecursoPropio As Decimal
     End Class
 
     ''' <summary>Nodo nomina12:Receptor (el trabajador).</summary>
@@ -48,6 +60,13 @@ Namespace CFDLib.Entities.Complementos.Nomina12
         Public Property SalarioBaseCotApor As Decimal
         Public Property SalarioDiarioIntegrado As Decimal
         Public Property ClaveEntFed As String
+        Public Property SubContrataciones As List(Of SubContratacionEntity)
+    End Class
+
+    ''' <summary>Nodo nomina12:SubContratacion.</summary>
+    Public Class SubContratacionEntity
+        Public Property RfcLabora As String
+        Public Property PorcentajeTiempo As Decimal
     End Class
 
     ''' <summary>Nodo nomina12:Percepciones con sus totales.</summary>
@@ -55,7 +74,29 @@ Namespace CFDLib.Entities.Complementos.Nomina12
         Public Property TotalSueldos As Decimal
         Public Property TotalGravado As Decimal
         Public Property TotalExento As Decimal
+        Public Property TotalSeparacionIndemnizacion As Decimal
+        Public Property TotalJubilacionPensionRetiro As Decimal
         Public Property Percepciones As List(Of PercepcionEntity)
+        Public Property JubilacionPensionRetiro As JubilacionPensionRetiroEntity
+        Public Property SeparacionIndemnizacion As SeparacionIndemnizacionEntity
+    End Class
+
+    ''' <summary>Nodo nomina12:JubilacionPensionRetiro.</summary>
+    Public Class JubilacionPensionRetiroEntity
+        Public Property TotalUnaExhibicion As Decimal
+        Public Property TotalParcialidad As Decimal
+        Public Property MontoDiario As Decimal
+        Public Property IngresoAcumulable As Decimal
+        Public Property IngresoNoAcumulable As Decimal
+    End Class
+
+    ''' <summary>Nodo nomina12:SeparacionIndemnizacion.</summary>
+    Public Class SeparacionIndemnizacionEntity
+        Public Property TotalPagado As Decimal
+        Public Property NumAñosServicio As Integer
+        Public Property UltimoSueldoMensOrd As Decimal
+        Public Property IngresoAcumulable As Decimal
+        Public Property IngresoNoAcumulable As Decimal
     End Class
 
     ''' <summary>Nodo nomina12:Percepcion.</summary>
@@ -65,6 +106,15 @@ Namespace CFDLib.Entities.Complementos.Nomina12
         Public Property Concepto As String
         Public Property ImporteGravado As Decimal
         Public Property ImporteExento As Decimal
+        Public Property HorasExtra As List(Of HorasExtraEntity)
+    End Class
+
+    ''' <summary>Nodo nomina12:HorasExtra.</summary>
+    Public Class HorasExtraEntity
+        Public Property Dias As Integer
+        Public Property TipoHoras As String
+        Public Property HorasExtra As Integer
+        Public Property ImportePagado As Decimal
     End Class
 
     ''' <summary>Nodo nomina12:Deducciones con sus totales.</summary>
@@ -90,6 +140,14 @@ Namespace CFDLib.Entities.Complementos.Nomina12
         Public Property Importe As Decimal
         ''' <summary>Nothing cuando el pago no trae nomina12:SubsidioAlEmpleo.</summary>
         Public Property SubsidioAlEmpleo As SubsidioAlEmpleoEntity
+        Public Property CompensacionSaldosAFavor As CompensacionSaldosAFavorEntity
+    End Class
+
+    ''' <summary>Nodo nomina12:CompensacionSaldosAFavor.</summary>
+    Public Class CompensacionSaldosAFavorEntity
+        Public Property SaldoAFavor As Decimal
+        Public Property Año As Integer
+        Public Property RemanenteSalFav As Decimal
     End Class
 
     ''' <summary>Nodo nomina12:SubsidioAlEmpleo.</summary>

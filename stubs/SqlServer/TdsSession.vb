@@ -54,6 +54,7 @@ Public Class TdsSession
                     Case 1 : Batch(msg)
                     Case 3 : Rpc(msg)
                     Case 7 : BulkLoad(msg)
+                    Case 14 : TransactionManager(msg)
                     Case 6 : resp.Done(&HFD, TdsResponse.DoneAttn, 0, 0)
                     Case Else : resp.Error("Unsupported TDS message type " & type, 50000) : resp.Done(&HFD, TdsResponse.DoneError, 0, 0)
                 End Select
@@ -115,6 +116,32 @@ Public Class TdsSession
     End Sub
 
     ' ---- requests ----
+    ''' <summary>Transaction manager request (SqlConnection.BeginTransaction, SqlTransaction.Commit / Rollback): the session's
+    ''' PostgreSQL transaction, as BEGIN TRAN / COMMIT / ROLLBACK in a batch; the client gets its transaction descriptor.</summary>
+    Private Sub TransactionManager(msg As Byte())
+        Dim r As New TdsReader(msg)
+        r.SkipAllHeaders()
+        Dim request = r.ReadUInt16()
+        Dim descriptor = BitConverter.GetBytes(1L)
+        Try
+            Select Case request
+                Case 5 ' TM_BEGIN_XACT
+                    If Not userTran Then PgExec("BEGIN")
+                    userTran = True
+                    resp.EnvChangeBinary(8, descriptor, New Byte() {})
+                Case 7, 8 ' TM_COMMIT_XACT, TM_ROLLBACK_XACT
+                    If userTran Then PgExec(If(request = 7, "COMMIT", "ROLLBACK"))
+                    userTran = False
+                    resp.EnvChangeBinary(CByte(If(request = 7, 9, 10)), New Byte() {}, descriptor)
+                Case Else
+                    Throw New ApplicationException("Unsupported transaction manager request " & request)
+            End Select
+            resp.Done(&HFD, 0, 0, -1)
+        Catch ex As Exception
+            SendError(ex)
+        End Try
+    End Sub
+
     Private Sub Batch(msg As Byte())
         Dim r As New TdsReader(msg)
         r.SkipAllHeaders()

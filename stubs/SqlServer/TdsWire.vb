@@ -319,6 +319,17 @@ Public Class TdsResponse
         BVarChar(oldValue)
     End Sub
 
+    ''' <summary>ENVCHANGE with binary values (transaction begin 8, commit 9, rollback 10).</summary>
+    Public Sub EnvChangeBinary(type As Byte, newValue As Byte(), oldValue As Byte())
+        w.Write(CByte(&HE3))
+        w.Write(CUShort(3 + newValue.Length + oldValue.Length))
+        w.Write(type)
+        w.Write(CByte(newValue.Length))
+        w.Write(newValue)
+        w.Write(CByte(oldValue.Length))
+        w.Write(oldValue)
+    End Sub
+
     ''' <summary>SQL_Latin1_General_CP1_CI_AS as the default collation (SqlClient needs one for string parameters).</summary>
     Public Sub CollationChange()
         w.Write(CByte(&HE3))

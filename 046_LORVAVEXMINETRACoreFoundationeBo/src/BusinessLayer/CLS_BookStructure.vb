@@ -25,6 +25,29 @@ Namespace BusinessLayer
             Me.Template = Template
         End Sub
 
+        ''' <summary>
+        ''' El book de un módulo desde su lista de campos {nombre, tipo (TEXTO, NUMERO, FECHA, SINO, ARCHIVO...), sección E/D},
+        ''' como arman a mano los BAL de libro: campos en orden, Y de 20 en 20 y TabIndex de 5 en 5. Tablas vacías: dbENCnn.
+        ''' </summary>
+        Public Shared Function Create(ByVal AssemblyName As String, ByVal BookName As String, ByVal HeaderTableName As String, ByVal DetailTableName As String,
+                                      ByVal TemplateVersion As String, ByVal Campos(,) As String) As CLS_BookStructure
+            Dim Info As New CLS_BookInfo With {.Description = BookName, .Name = BookName, .ModuleName = AssemblyName,
+                                               .HeaderTableName = HeaderTableName, .DetailTableName = DetailTableName}
+            Dim Plantilla As New CLS_Template With {.Description = BookName, .Fields = Fields(Campos), .Version = TemplateVersion}
+            Return New CLS_BookStructure(AssemblyName, Info, "Book para el registro de " & BookName, Plantilla)
+        End Function
+
+        ''' <summary>Los campos de la plantilla de Create.</summary>
+        Public Shared Function Fields(ByVal Campos(,) As String) As CLS_Template_Field_Collection
+            Dim Coleccion As New CLS_Template_Field_Collection
+            For i As Integer = 0 To Campos.GetUpperBound(0)
+                Coleccion.Add(New CLS_Template_Fields With {.Coord_X = 5, .Coord_Y = 20 + i * 20, .Description = Campos(i, 0), .FieldName = Campos(i, 0),
+                                                            .FieldType = Campos(i, 1), .Length = If(Campos(i, 1) = "TEXTO", 250, 20), .Read_Only = False,
+                                                            .SectionType = Campos(i, 2).Chars(0), .TabIndex = 5 + i * 5, .Width = 112})
+            Next
+            Return Coleccion
+        End Function
+
         ''' <summary>Crea o completa el book en la base. Regresa su id (CVE_BLOQ).</summary>
         Public Function Execute(Optional ByVal ConnectionString As String = "") As Integer
             Dim Maestra As New CLS_MAESTRA With {.ConnectionString = ConnectionString}

@@ -111,7 +111,8 @@ Namespace BusinessLayer
         Public Function GetReportTableFromStoredProcedure(ByVal Report As CLS_ReportInfo, ByVal Parameters As Hashtable) As DataTable
             Using cn As New SqlConnection(CLS_Conexion.Cadena(ConnectionString))
                 cn.Open()
-                Using cmd As New SqlCommand(Report.StoredProcedure.Trim, cn)
+                ' Sin procedimiento propio, el reporte corre como usp_RPT_<Nombre> (CreaProcedimiento).
+                Using cmd As New SqlCommand(If(String.IsNullOrWhiteSpace(Report.StoredProcedure), "usp_RPT_" & Report.Name.Trim, Report.StoredProcedure.Trim), cn)
                     cmd.CommandType = CommandType.StoredProcedure
                     cmd.CommandTimeout = 30000
                     If Parameters IsNot Nothing Then

@@ -7,6 +7,8 @@ Namespace EntityObjects
             Report = 0
             Administrador = 1
             StoredProcedure = 2
+            ''' <summary>El mismo tipo con el nombre que le dan los instaladores de los satélites.</summary>
+            StoreProcedure = 2
             Query = 3
             Excel = 4
  CristalRPT = 5
@@ -18,8 +20,8 @@ Namespace EntityObjects
         Public Property ReportType As eReportType = eReportType.Report
         Public Property SQLStatement As String = ""
         Public Property StoredProcedure As String = ""
-        ''' <summary>El verificador de estructuras (CHK) puede reescribir el reporte.</summary>
-        Public Property ActualizarPorChk As Boolean
+        ''' <summary>El verificador de estructuras (CHK) puede reescribir el reporte (un reporte nuevo, sí).</summary>
+        Public Property ActualizarPorChk As Boolean = True
 
     End Class
 

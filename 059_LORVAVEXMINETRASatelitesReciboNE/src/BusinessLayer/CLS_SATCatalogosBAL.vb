@@ -1,5 +1,6 @@
 ' Clases de ReciboNETCore que faltan en el primer commit: los catálogos del SAT con los que los importadores de layouts
-' (Interfaces) validan cada valor (ExisteEnCatalogo), escritas a partir de lo que éstos llaman.
+' (Interfaces) validan cada valor (ExisteEnCatalogo), su libro y la carga de sus datos (GetData, que CLS_CatalogosSAT_BAL
+' guarda), escritas a partir de lo que éstos llaman.
 Imports LORVAVEX.MINETRA.Satelites.ReciboNETCore.DataLayer.Catalog
 
 Namespace BusinessLayer
@@ -12,11 +13,38 @@ Namespace BusinessLayer
 
         Private m_Claves As HashSet(Of String)
 
-        Private ReadOnly BookName As String
+        Protected ReadOnly BookName As String
 
         Protected Sub New(ByVal BookName As String)
             Me.BookName = BookName
         End Sub
+
+        ''' <summary>El libro del catálogo (tabla con su nombre): clave y descripción.</summary>
+        Public Function GetBookStructure(ByVal AssemblyName As String) As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
+            Return LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure.Create(AssemblyName, BookName, BookName, "", "1.0.0.0",
+                                                                                                 New String(,) {{"Clave", "TEXTO", "E"}, {"Descripcion", "TEXTO", "E"}})
+        End Function
+
+        ''' <summary>
+        ''' Los renglones del catálogo (columnas Clave y Descripcion): la hoja con el nombre del libro del libro de catálogos
+        ''' CatalogosSAT.xlsx junto a los programas si existe (el que se actualiza con las publicaciones del SAT), o el que
+        ''' viaja con el módulo.
+        ''' </summary>
+        Public Function GetData() As DataTable
+            Dim Archivo As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CatalogosSAT.xlsx")
+            Dim Temporal As Boolean = Not IO.File.Exists(Archivo)
+            If Temporal Then
+                Archivo = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".xlsx")
+                IO.File.WriteAllBytes(Archivo, My.Resources.CatalogosSAT)
+            End If
+            Try
+                Dim Hojas As DataSet = LORVAVEX.PROCNASA.BusinessLayer.CLS_Excel.GetExcelData(Archivo)
+                If Not Hojas.Tables.Contains(BookName) Then Throw New Exception(String.Format("El libro de catálogos no trae la hoja {0}.", BookName))
+                Return Hojas.Tables(BookName)
+            Finally
+                If Temporal Then IO.File.Delete(Archivo)
+            End Try
+        End Function
 
         Public Function ExisteEnCatalogo(ByVal Clave As Object) As Boolean
             If Clave Is Nothing OrElse IsDBNull(Clave) Then Return False
@@ -141,6 +169,14 @@ Namespace BusinessLayer
         Inherits CLS_SATCatalogoBAL
         Public Sub New()
             MyBase.New("SATTipoRegimen")
+        End Sub
+    End Class
+
+    ''' <summary>Catálogo del SAT de regímenes fiscales (libro SATRegimenFiscal).</summary>
+    Public Class CLS_SATRegimenFiscalBAL
+        Inherits CLS_SATCatalogoBAL
+        Public Sub New()
+            MyBase.New("SATRegimenFiscal")
         End Sub
     End Class
 End Namespace

@@ -124,9 +124,9 @@ Namespace DataLayer
             Try
                 Dim Id As Integer = GetNextId()
                 Dim Sql As New Text.StringBuilder
-                Sql.AppendFormat("INSERT INTO {0} ({1}, {2}, {3}, {4}, {5}, {6}, {7}, {8}, {9}, {10}) ", TableName(), Campo.Id, Campo.NombreArchivo, Campo.FechaImportacion, Campo.FechaGeneracion,
+                Sql.AppendFormat("INSERT INTO {0} (CVE_ENC, {1}, {2}, {3}, {4}, {5}, {6}, {7}, {8}, {9}, {10}) ", TableName(), Campo.Id, Campo.NombreArchivo, Campo.FechaImportacion, Campo.FechaGeneracion,
                                  Campo.NumRegistros, Campo.NumRecibos, Campo.NumRecinosGenerados, Campo.Completo, Campo.Descripcion, Campo.HasError)
-                Sql.Append("VALUES (@Id, @NombreArchivo, @FechaImportacion, @FechaGeneracion, @NumRegistros, @NumRecibos, @NumRecinosGenerados, @Completo, @Descripcion, @HasError); ")
+                Sql.Append("VALUES (@Id, @Id, @NombreArchivo, @FechaImportacion, @FechaGeneracion, @NumRegistros, @NumRecibos, @NumRecinosGenerados, @Completo, @Descripcion, @HasError); ")
                 Sql.Append("UPDATE dbCONF_BLOQ SET fol_act = @Id + 1 WHERE des_bloq = @Libro")
                 Using Conexion As New SqlConnection(ConnectionString)
                     Using Comando As New SqlCommand(Sql.ToString, Conexion)

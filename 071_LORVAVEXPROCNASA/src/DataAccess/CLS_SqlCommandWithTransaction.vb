@@ -32,6 +32,11 @@ Namespace Global.LORVAVEX.PROCNASA.DataAccess
             End Using
         End Function
 
+        ''' <summary>Un comando en la conexión y la transacción (para sentencias con parámetros).</summary>
+        Public Function CreateCommand(ByVal Sql As String) As SqlCommand
+            Return New SqlCommand(Sql, m_Connection, m_Transaction) With {.CommandTimeout = 0}
+        End Function
+
         Public Sub CommitTransaction()
             If m_Transaction IsNot Nothing Then
                 m_Transaction.Commit()
@@ -57,5 +62,41 @@ Namespace Global.LORVAVEX.PROCNASA.DataAccess
             End If
         End Sub
 
+    End Class
+End Namespace
+
+Namespace Global.LORVAVEX.PROCNASA.DataAccess
+    ''' <summary>
+    ''' La conexión y la transacción de una verificación de tablas (CLS_ReciboNet.ExecuteAssemblyBookStructure): se abren
+    ''' al empezar, SqlHelper.CHKConnections las tiene mientras dura, y al final se confirman o se deshacen. Las sentencias
+    ''' de MINETRA y de SqlHelper van en sus propias conexiones.
+    ''' </summary>
+    Public Class CLS_CHKConnections
+        Public Property SystemConnection As SqlConnection
+        Public Property SystemTransaction As SqlTransaction
+
+        Public Sub StartConnectionsAndTransactions()
+            SystemConnection = New SqlConnection([GLOBAL].CONFIG.SystemConnectionString)
+            SystemConnection.Open()
+            SystemTransaction = SystemConnection.BeginTransaction()
+        End Sub
+
+        Public Sub CloseWithCommit()
+            Cierra(True)
+        End Sub
+
+        Public Sub CloseWithRollBack()
+            Cierra(False)
+        End Sub
+
+        Private Sub Cierra(ByVal Confirma As Boolean)
+            If SystemTransaction IsNot Nothing Then
+                If Confirma Then SystemTransaction.Commit() Else SystemTransaction.Rollback()
+                SystemTransaction = Nothing
+            End If
+            If SystemConnection IsNot Nothing Then SystemConnection.Dispose()
+            SystemConnection = Nothing
+            SqlHelper.CHKConnections = Nothing
+        End Sub
     End Class
 End Namespace

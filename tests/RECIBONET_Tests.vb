@@ -1,0 +1,169 @@
+Imports System.Data.SqlClient
+Imports System.Globalization
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Security.Cryptography
+Imports System.Security.Cryptography.X509Certificates
+Imports System.Threading
+Imports System.Xml
+Imports LORVAVEX.MINETRA.Satelites.ReciboNETCore.BusinessLayer
+
+''' <summary>
+''' ReciboNET instalado (RECIBONET_CHK: CLS_ReciboNet) y configurado como lo dejan sus pantallas de configuración, que
+''' no están: la empresa EPR010101AB1, su sucursal 1 (CP 64000), su certificado de sello de prueba
+''' (tests/data/recibonet, autofirmado), la serie R de recibos, CFDI 4.0 con el PAC Solución Factible en pruebas y 100
+''' folios; y el stand-in del PAC (stubs/PAC) escuchando en un puerto libre (LORVAVEX_PAC).
+''' </summary>
+Public Class ReciboNetInstalado
+    Implements IDisposable
+
+    Public ReadOnly Avisados As List(Of String)
+    Private ReadOnly Pac As Process
+
+    Public Sub New()
+        ConectaSistema()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("es-MX")
+        LORVAVEX.PROCNASA.GLOBAL.gUsuario = LORVAVEX.PROCNASA.Classes.CLS_USUARIO.GetUsuaurioByLogin_("ADMIN")
+        Avisados = Avisos(Sub() Call New CLS_ReciboNet().ExecuteAssemblyBookStructure())
+        Dim Datos As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "tests", "data", "recibonet")
+        Alta("CompanyInfo", "Rfc", "EPR010101AB1", "RazonSocial", "EMPRESA DE PRUEBAS SA DE CV", "CodigoPostal", "64000")
+        Alta("eFact_Sucursales", "Nombre", "MATRIZ", "Serie", "R", "CodigoPostal", "64000", "Estado", "NLE", "Pais", "MEX")
+        Alta("eFact_Certificados", "SerialNumber", "30001000000500003416", "Certificado", Convert.ToBase64String(File.ReadAllBytes(Path.Combine(Datos, "csd_EPR010101AB1.cer"))),
+             "Llave", Convert.ToBase64String(File.ReadAllBytes(Path.Combine(Datos, "csd_EPR010101AB1.pfx"))), "ValidFrom", New Date(2026, 1, 1), "ValidTo", New Date(2036, 12, 1),
+             "Active", 1, "PrivateKeyLength", 2048)
+        Dim TipoR As Object = Valor(String.Format("SELECT NUM_DOC FROM {0} WHERE TypeKey = 'R' AND NUM_DOC > 0", TablaDe("eFact_OperType")))
+        Alta("eFact_Series", "Serie", "R", "Rfc", "EPR010101AB1", "OperationType", TipoR, "FirstFolio", 1, "LastFolio", 0, "NextFolio", 1, "Sucursal", 1)
+        Alta("eFact_GeneralConfig", "CFDVersion", 4, "PSECFDI", 3, "CFDIEnProduccion", 0, "NoDecimalesCFD", 2, "RegimenFiscal", "601")
+        Alta("eFact_FoliosControl", "FoliosComprados", 100, "FolioConsumidos", 0)
+        Valor(String.Format("UPDATE {0} SET Cuenta = 'EPR010101AB1', Password = 'YmFleg==' WHERE PSECFDI = 3", TablaDe("eFact_ConfiguracionPac")))
+        LORVAVEX.MINETRA.Satelites.Facturak.MOD_General.gGeneralConfig = Nothing
+        Dim Puerto As Integer
+        Dim Escucha As New TcpListener(IPAddress.Loopback, 0)
+        Escucha.Start()
+        Puerto = CType(Escucha.LocalEndpoint, IPEndPoint).Port
+        Escucha.Stop()
+        Pac = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" {1}", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PACStandIn.exe"), Puerto)) With {
+                                .UseShellExecute = False, .RedirectStandardOutput = True})
+        Pac.StandardOutput.ReadLine()
+        Environment.SetEnvironmentVariable("LORVAVEX_PAC", String.Format("http://127.0.0.1:{0}/", Puerto))
+    End Sub
+
+    Public Shared Function TablaDe(ByVal Libro As String) As String
+        Return CStr(Valor("SELECT M.TAB_ENC FROM dbMAESTRA M JOIN dbCONF_BLOQ B ON B.CVE_BLOQ = M.CVE_BLOQ WHERE B.DES_BLOQ = @P0", Libro))
+    End Function
+
+    Public Shared Function Valor(ByVal Sql As String, ByVal ParamArray Valores() As Object) As Object
+        Using cn As New SqlConnection(Conexion), cmd As New SqlCommand(Sql, cn)
+            For i As Integer = 0 To Valores.Length - 1
+                cmd.Parameters.AddWithValue("@P" & i, Valores(i))
+            Next
+            cn.Open()
+            Return cmd.ExecuteScalar()
+        End Using
+    End Function
+
+    ''' <summary>Deja en el libro un solo renglón con los valores dados (columna, valor, ...).</summary>
+    Private Shared Sub Alta(ByVal Libro As String, ByVal ParamArray Pares() As Object)
+        Dim Tabla As String = TablaDe(Libro)
+        Dim Columnas As New List(Of String) From {"CVE_ENC", "CVE_BLOQ", "NUM_DOC", "FHA_ALTA"}
+        Dim Parametros As New List(Of Object) From {1, Valor("SELECT CVE_BLOQ FROM dbMAESTRA WHERE TAB_ENC = @P0", Tabla), 1, Date.Now}
+        For i As Integer = 0 To Pares.Length - 1 Step 2
+            Columnas.Add(CStr(Pares(i)))
+            Parametros.Add(Pares(i + 1))
+        Next
+        Valor(String.Format("DELETE FROM {0}; INSERT INTO {0} ({1}) VALUES ({2}); UPDATE dbCONF_BLOQ SET FOL_ACT = 1 WHERE DES_BLOQ = '{3}'", Tabla, String.Join(", ", Columnas),
+                            String.Join(", ", Columnas.Select(Function(c, i) "@P" & i)), Libro), Parametros.ToArray())
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not Pac.HasExited Then Pac.Kill()
+    End Sub
+End Class
+
+''' <summary>
+''' ReciboNETCore (016/018/059) con Facturak (072), CFDLib (stubs) y el PAC de stubs/PAC: la verificación de tablas,
+''' la importación del layout de texto 1.2 de un periodo de nómina (tests/data/recibonet, dos trabajadores pagados el
+''' 15/12/2026) y la generación de sus recibos CFDI 4.0 con nómina 1.2, sellados y timbrados.
+''' </summary>
+Public Class RECIBONET_Tests
+    Implements IClassFixture(Of ReciboNetInstalado)
+
+    Private Shared ReadOnly Datos As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "tests", "data", "recibonet")
+
+    Public Sub New(ByVal instalado As ReciboNetInstalado)
+        ConectaSistema()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("es-MX")
+    End Sub
+
+    Private Shared Function Consulta(ByVal sql As String, ByVal ParamArray valores() As Object) As DataTable
+        Using cn As New SqlConnection(Conexion), da As New SqlDataAdapter(sql, cn)
+            For i As Integer = 0 To valores.Length - 1
+                da.SelectCommand.Parameters.AddWithValue("@P" & i, valores(i))
+            Next
+            Dim dt As New DataTable
+            da.Fill(dt)
+            Return dt
+        End Using
+    End Function
+
+    ''' <summary>Los libros de ReciboNET y de Facturak, los catálogos del SAT, el tipo de comprobante R y los procedimientos de sus reportes.</summary>
+    <Fact>
+    Public Sub VerificarTablas_InstalaLibrosCatalogosYReportes()
+        For Each Libro As String In {"eRecibos", "Bitacora", "GeneralConfig", "eFact_Series", "eFact_Certificados", "eFact_Cfds_R", "SATTipoPercepcion", "MotivoCancelacion"}
+            Assert.False(String.IsNullOrEmpty(ReciboNetInstalado.TablaDe(Libro)), Libro)
+        Next
+        Assert.Equal("Sueldos, Salarios Rayas y Jornales", CStr(ReciboNetInstalado.Valor("SELECT Descripcion FROM SATTipoPercepcion WHERE Clave = '001' AND NUM_DOC > 0")))
+        Assert.Equal(4, CInt(ReciboNetInstalado.Valor("SELECT COUNT(*) FROM MotivoCancelacion WHERE NUM_DOC > 0")))
+        Assert.Equal("RECIBOS DE NOMINA", CStr(ReciboNetInstalado.Valor(String.Format("SELECT TypeDescription FROM {0} WHERE TypeKey = 'R'", ReciboNetInstalado.TablaDe("eFact_OperType")))))
+        Assert.Equal(3, Consulta("SELECT name FROM sys.procedures WHERE name IN ('USP_RPT_GetDeducciones', 'RPT_USP_GetPercepciones', 'usp_RPT_GetRecibosTimbrados')").Rows.Count)
+    End Sub
+
+    ''' <summary>
+    ''' El periodo del 1 al 15 de diciembre de 2026: el layout se importa a eRecibos, NominaBLL genera un CFDI por
+    ''' trabajador, CFDLib lo sella con el certificado de la empresa, el PAC stand-in lo timbra y Facturak lo guarda en
+    ''' su libro de comprobantes: folios R1 y R2, UUID del PAC, XML con el complemento de nómina y el sello verificable.
+    ''' </summary>
+    <Fact>
+    Public Sub GeneraRecibos_SellaTimbraYGuardaElXmlDeCadaTrabajador()
+        ' Lo timbrado antes para el mismo periodo se cancela (Recibos Cancelados) para volver a generar.
+        For Each Previo As DataRow In Consulta("SELECT DISTINCT ComprobanteId, ComprobanteBookId, RFC FROM eRecibos WHERE Procesado = 1 AND ISNULL(IsCanceled, 0) = 0 AND RFC IN ('PELJ800101AB1', 'GARM850202CD3')").Rows
+            Call New CLS_ReciboBAL().SetCancelledRecibo(CInt(Previo(0)), CInt(Previo(1)), CStr(Previo(2)))
+        Next
+        Dim Layout As New LORVAVEX.MINETRA.Satelites.ReciboNETCore.Interfaces.CLS_InterfaceTxt_12
+        Dim Recibos As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset = Nothing
+        Layout.ImportDocument(Path.Combine(Datos, "nomina_2026_12_15.txt"), Recibos)
+        Assert.True(String.IsNullOrEmpty(Layout.ErroMessage), Layout.ErroMessage)
+        Layout.Save(Recibos)
+        Assert.Equal(6, Recibos.HeaderTable.Rows.Count)
+        Dim Generados As Integer = New Nomina.NominaBLL().GenerarReciboNomina12(Nothing, Recibos, False)
+        Assert.Equal(1, Generados)
+        Dim Filas As DataTable = Consulta("SELECT NumEmpleado, Procesado, ErrorMessage, Series_Folios, ComprobanteId, ComprobanteBookId FROM eRecibos WHERE IdBitacora = @P0 ORDER BY NUM_DOC", Recibos.HeaderTable.Rows(0)("IdBitacora"))
+        For Each Fila As DataRow In Filas.Rows
+            Assert.Equal("OK", CStr(Fila("ErrorMessage")))
+        Next
+        Dim Folios = Filas.Rows.Cast(Of DataRow).Select(Function(f) CStr(f("Series_Folios"))).Distinct().ToList()
+        Assert.Equal(2, Folios.Count)
+        Dim Comprobante As DataRow = Consulta(String.Format("SELECT UUID, CFDXML, Total, ReceptorRfc FROM {0} WHERE NUM_DOC = @P0", ReciboNetInstalado.TablaDe("eFact_Cfds_R")), Filas.Rows(0)("ComprobanteId")).Rows(0)
+        Assert.Equal(36, CStr(Comprobante("UUID")).Length)
+        Assert.Equal(6595.47, CDbl(Comprobante("Total")), 2)
+        Dim Xml As New XmlDocument
+        Xml.LoadXml(CStr(Comprobante("CFDXML")))
+        Dim Espacios As New XmlNamespaceManager(Xml.NameTable)
+        Espacios.AddNamespace("cfdi", "http://www.sat.gob.mx/cfd/4")
+        Espacios.AddNamespace("nomina12", "http://www.sat.gob.mx/nomina12")
+        Espacios.AddNamespace("tfd", "http://www.sat.gob.mx/TimbreFiscalDigital")
+        Assert.Equal(CStr(Comprobante("UUID")), Xml.SelectSingleNode("//tfd:TimbreFiscalDigital/@UUID", Espacios).Value)
+        Assert.Equal("7500.00", Xml.SelectSingleNode("//nomina12:Nomina/@TotalPercepciones", Espacios).Value)
+        Assert.Equal("904.53", Xml.SelectSingleNode("//nomina12:Nomina/@TotalDeducciones", Espacios).Value)
+        Assert.Equal("PELJ800101AB1", Xml.SelectSingleNode("/cfdi:Comprobante/cfdi:Receptor/@Rfc", Espacios).Value)
+        ' El sello es el de la cadena original del comprobante (sin el timbre) con la llave del certificado de la empresa.
+        Dim Raiz As XmlElement = Xml.DocumentElement
+        Dim Sello As Byte() = Convert.FromBase64String(Raiz.GetAttribute("Sello"))
+        Raiz.SelectSingleNode("cfdi:Complemento", Espacios).RemoveChild(Xml.SelectSingleNode("//tfd:TimbreFiscalDigital", Espacios))
+        Using Certificado As New X509Certificate2(Convert.FromBase64String(Raiz.GetAttribute("Certificado")))
+            Assert.True(Certificado.GetRSAPublicKey().VerifyData(Text.Encoding.UTF8.GetBytes(CFDLib.CFD40.CadenaOriginal(Raiz)), Sello, HashAlgorithmName.SHA256, RSASignaturePadding.Pkcs1))
+        End Using
+    End Sub
+
+End Class
