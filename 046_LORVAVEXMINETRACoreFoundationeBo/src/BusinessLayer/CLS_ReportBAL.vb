@@ -76,8 +76,8 @@ Namespace BusinessLayer
         ''' </summary>
         Private Sub CreaProcedimiento(ByVal Info As CLS_ReportInfo)
             If String.IsNullOrWhiteSpace(Info.SQLStatement) Then Return
-            If Info.ReportType <> CLS_ReportInfo.eReportType.Report AndAlso Info.ReportType <> CLS_ReportInfo.eReportType.StoredProcedure AndAlso
-               Info.ReportType <> CLS_ReportInfo.eReportType.Query Then Return
+            ' Los de Excel y Crystal guardan un archivo, no una sentencia.
+            If Info.ReportType = CLS_ReportInfo.eReportType.Excel OrElse Info.ReportType = CLS_ReportInfo.eReportType.CristalRPT Then Return
             Dim Nombre As String = "usp_RPT_" & Info.Name.Trim
             Dim Parametros As New List(Of String)
             For Each Pregunta As CLS_ReportQuestionInfo In GetQuestions(Info.Id)
