@@ -174,6 +174,12 @@ Namespace BusinessLayer
             Try
 
                 Dim TABLA_SQL As String = BookName
+                ' La llave del encabezado (CVE_ENC) que el catálogo no trae es su NUM_DOC.
+                If dt.Columns.Contains("CVE_ENC") AndAlso dt.Columns.Contains("NUM_DOC") Then
+                    For Each Fila As DataRow In dt.Rows
+                        If IsDBNull(Fila("CVE_ENC")) Then Fila("CVE_ENC") = Fila("NUM_DOC")
+                    Next
+                End If
                 Using bc As Data.SqlClient.SqlBulkCopy = New Data.SqlClient.SqlBulkCopy(LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                     bc.DestinationTableName = TABLA_SQL
                     bc.WriteToServer(dt)

@@ -14,7 +14,7 @@ Namespace BusinessLayer
         ''' <summary>El número que tendrá la siguiente fila de la bitácora.</summary>
         ''' <summary>El libro Bitacora: un renglón por archivo importado a eRecibos y lo que se generó de él.</summary>
         Public Function GetBookStructure(ByVal AssemblyName As String) As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
-            Return LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure.Create(AssemblyName, CLS_BitacoraDAL.BookName, "", "", "1.0.0.0", New String(,) {
+            Return LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure.Create(AssemblyName, CLS_BitacoraDAL.BookName, CLS_BitacoraDAL.BookName, CLS_BitacoraDAL.BookName & "_DET", "1.0.0.0", New String(,) {
                 {CLS_BitacoraInfo.DataBaseFieldName.NombreArchivo, "TEXTO", "E"}, {CLS_BitacoraInfo.DataBaseFieldName.FechaImportacion, "FECHA", "E"},
                 {CLS_BitacoraInfo.DataBaseFieldName.FechaGeneracion, "FECHA", "E"}, {CLS_BitacoraInfo.DataBaseFieldName.NumRegistros, "NUMERO", "E"},
                 {CLS_BitacoraInfo.DataBaseFieldName.NumRecibos, "NUMERO", "E"}, {CLS_BitacoraInfo.DataBaseFieldName.NumRecinosGenerados, "NUMERO", "E"},

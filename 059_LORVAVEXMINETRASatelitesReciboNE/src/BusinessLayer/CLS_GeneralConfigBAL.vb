@@ -14,7 +14,7 @@ Namespace BusinessLayer
         Public Shadows Const BookName As String = "GeneralConfig"
 
         Public Shadows Function GetBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
-            Return CLS_BookStructure.Create(AssemblyName, BookName, "RECIBOGENERALCONFIG", "", "1.0.0.2", New String(,) {
+            Return CLS_BookStructure.Create(AssemblyName, BookName, "RECIBOGENERALCONFIG", "RECIBOGENERALCONFIG_DET", "1.0.0.2", New String(,) {
                 {CLS_GeneralConfigInfo.DataBaseFieldName.Version, "NUMERO", "E"}, {CLS_GeneralConfigInfo.DataBaseFieldName.TipoInterfaz, "NUMERO", "E"},
                 {CLS_GeneralConfigInfo.DataBaseFieldName.IdGuardataProject, "NUMERO", "E"}, {CLS_GeneralConfigInfo.DataBaseFieldName.IsAutomaticSending2Guardata, "SINO", "E"},
                 {CLS_GeneralConfigInfo.DataBaseFieldName.PrintOrderPrincipal, "TEXTO", "E"}, {CLS_GeneralConfigInfo.DataBaseFieldName.PrintOrderSecondary, "TEXTO", "E"}})

@@ -21,7 +21,7 @@ Namespace BusinessLayer
 
         ''' <summary>El libro del catálogo (tabla con su nombre): clave y descripción.</summary>
         Public Function GetBookStructure(ByVal AssemblyName As String) As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
-            Return LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure.Create(AssemblyName, BookName, BookName, "", "1.0.0.0",
+            Return LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure.Create(AssemblyName, BookName, BookName, BookName & "_DET", "1.0.0.0",
                                                                                                  New String(,) {{"Clave", "TEXTO", "E"}, {"Descripcion", "TEXTO", "E"}})
         End Function
 

@@ -52,11 +52,11 @@ Namespace BusinessLayer
             {"DetExtraNumerico7", "NUMERO", "E"}, {"DetExtraNumerico8", "NUMERO", "E"}, {"DetExtraNumerico9", "NUMERO", "E"}, {"DetExtraNumerico10", "NUMERO", "E"}}
 
         Public Function GetBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
-            Return CLS_BookStructure.Create(AssemblyName, BookName, BookName, "", "2.0.0.0", Campos)
+            Return CLS_BookStructure.Create(AssemblyName, BookName, BookName, BookName & "_DET", "2.0.0.0", Campos)
         End Function
 
         Public Function GetBookStructureTMP(ByVal AssemblyName As String) As CLS_BookStructure
-            Return CLS_BookStructure.Create(AssemblyName, BookNameTMP, BookNameTMP, "", "2.0.0.0", Campos)
+            Return CLS_BookStructure.Create(AssemblyName, BookNameTMP, BookNameTMP, BookNameTMP & "_DET", "2.0.0.0", Campos)
         End Function
     End Class
 
@@ -65,7 +65,7 @@ Namespace BusinessLayer
         Public Const BookName As String = "TipoNomina"
 
         Public Function GetBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
-            Return CLS_BookStructure.Create(AssemblyName, BookName, "", "", "1.0.0.0", New String(,) {{"Clave", "TEXTO", "E"}, {"Descripcion", "TEXTO", "E"}})
+            Return CLS_BookStructure.Create(AssemblyName, BookName, BookName, BookName & "_DET", "1.0.0.0", New String(,) {{"Clave", "TEXTO", "E"}, {"Descripcion", "TEXTO", "E"}})
         End Function
 
         Public Shared Sub InsertDefaultValues()

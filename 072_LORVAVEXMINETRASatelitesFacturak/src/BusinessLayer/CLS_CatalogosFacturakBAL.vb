@@ -15,7 +15,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak
         Public Property ConnectionString As String = ""
 
         Public Function GetTipoOperacionBookStructure() As CLS_BookStructure
-            Return CLS_BookStructure.Create("Facturak", BookName, "", "", "1.0.0.1", New String(,) {
+            Return CLS_BookStructure.Create("Facturak", BookName, BookName, BookName & "_DET", "1.0.0.1", New String(,) {
                 {"TypeKey", "TEXTO", "E"}, {"TypeDescription", "TEXTO", "E"}, {"CfdType", "TEXTO", "E"}, {"ComprobanteBookId", "NUMERO", "E"}, {"ReportName", "TEXTO", "E"}})
         End Function
 
@@ -36,6 +36,12 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak
         Public Sub VerifyReciboNEtCFDTypes()
             Dim Libro As New CLS_LibroFacturak(BookName, ConnectionString)
             Dim LibroCfds As Integer = BusinessLayer.CLS_ComprobanteBAL.GetBookStructure("eFact_Cfds_R", "ReciboNET").Execute(ConnectionString)
+            ' Los libros de comprobantes (tablas DBENC<clave>) van en las claves desde 5000: las bajas son de los catálogos
+            ' que los instaladores de la nómina fijan con ChangeBookId.
+            If LibroCfds < 5000 Then
+                Call New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = ConnectionString}.ChangeBookId("eFact_Cfds_R", 5001)
+                LibroCfds = 5001
+            End If
             Dim Tipo As CLS_TipoComprobanteInfo = GetTipoComprobanteByClave("R")
             Dim Valores As New Dictionary(Of String, Object) From {{"TypeKey", "R"}, {"TypeDescription", ReciboNomina}, {"CfdType", "N"}, {"ComprobanteBookId", LibroCfds}}
             If Tipo Is Nothing Then
@@ -59,7 +65,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak
         Public Property ConnectionString As String = ""
 
         Public Function GetTipoOperacionBookStructure() As CLS_BookStructure
-            Return CLS_BookStructure.Create("Facturak", BookName, "", "", "1.0.0.0", New String(,) {{"Clave", "TEXTO", "E"}, {"Descripcion", "TEXTO", "E"}})
+            Return CLS_BookStructure.Create("Facturak", BookName, BookName, BookName & "_DET", "1.0.0.0", New String(,) {{"Clave", "TEXTO", "E"}, {"Descripcion", "TEXTO", "E"}})
         End Function
 
         Public Sub VerifyDefaultCFDTypes()
@@ -81,7 +87,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak
         Public Property TempPath As String = ""
 
         Public Function GetCertificateBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
-            Return CLS_BookStructure.Create(AssemblyName, BookName, "", "", "1.0.0.1", New String(,) {
+            Return CLS_BookStructure.Create(AssemblyName, BookName, BookName, BookName & "_DET", "1.0.0.1", New String(,) {
                 {"SerialNumber", "TEXTO", "E"}, {"Certificado", "ARCHIVO", "E"}, {"Llave", "ARCHIVO", "E"}, {"ValidFrom", "FECHA", "E"},
                 {"ValidTo", "FECHA", "E"}, {"Active", "SINO", "E"}, {"PrivateKeyLength", "NUMERO", "E"}})
         End Function
@@ -124,7 +130,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak
         Public Const BookName As String = "eFact_PrintTemplates"
 
         Public Function GetPrintTemplatesBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
-            Return CLS_BookStructure.Create(AssemblyName, BookName, "", "", "1.0.0.1", New String(,) {
+            Return CLS_BookStructure.Create(AssemblyName, BookName, BookName, BookName & "_DET", "1.0.0.1", New String(,) {
                 {"OperationType", "NUMERO", "E"}, {"Name", "TEXTO", "E"}, {"FileName", "TEXTO", "E"}, {"Template", "ARCHIVO", "E"}})
         End Function
 
@@ -137,7 +143,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak
     ''' <summary>Qué formato se imprime para cada serie (libro eFact_PrintRules).</summary>
     Public Class CLS_PrintRuleBAL
         Public Function GetPrintRulesBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
-            Return CLS_BookStructure.Create(AssemblyName, "eFact_PrintRules", "", "", "1.0.0.0", New String(,) {
+            Return CLS_BookStructure.Create(AssemblyName, "eFact_PrintRules", "eFact_PrintRules", "eFact_PrintRules_DET", "1.0.0.0", New String(,) {
                 {"Serie", "TEXTO", "E"}, {"PrintTemplate", "NUMERO", "E"}, {"Copias", "NUMERO", "E"}})
         End Function
     End Class

@@ -24,7 +24,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
         Public Const BookName As String = "eFact_MailTemplates"
 
         Public Function GetEmailBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
-            Return CLS_BookStructure.Create(AssemblyName, BookName, "", "", "1.0.0.0", New String(,) {
+            Return CLS_BookStructure.Create(AssemblyName, BookName, BookName, BookName & "_DET", "1.0.0.0", New String(,) {
                 {"OperationType", "NUMERO", "E"}, {"DisplayName", "TEXTO", "E"}, {"Subject", "TEXTO", "E"}, {"Body", "TEXTO", "E"}})
         End Function
 
@@ -60,7 +60,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
     ''' <summary>A quién se copian los correos de cada serie (libro eFact_EmailRules).</summary>
     Public Class CLS_EmailRulerBAL
         Public Function GetBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
-            Return CLS_BookStructure.Create(AssemblyName, "eFact_EmailRules", "", "", "1.0.0.0", New String(,) {{"Serie", "TEXTO", "E"}, {"Email", "TEXTO", "E"}, {"CopiaOculta", "SINO", "E"}})
+            Return CLS_BookStructure.Create(AssemblyName, "eFact_EmailRules", "eFact_EmailRules", "eFact_EmailRules_DET", "1.0.0.0", New String(,) {{"Serie", "TEXTO", "E"}, {"Email", "TEXTO", "E"}, {"CopiaOculta", "SINO", "E"}})
         End Function
     End Class
 
@@ -69,7 +69,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
         Public Const BookName As String = "eFact_Addenda"
 
         Public Function GetBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
-            Return CLS_BookStructure.Create(AssemblyName, BookName, "", "", "1.0.0.1", New String(,) {
+            Return CLS_BookStructure.Create(AssemblyName, BookName, BookName, BookName & "_DET", "1.0.0.1", New String(,) {
                 {"Rfc", "TEXTO", "E"}, {"AddendaType", "NUMERO", "E"}, {"Contenido", "TEXTO", "E"}, {"Activa", "SINO", "E"}})
         End Function
 
@@ -84,7 +84,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
         Public Const BookName As String = "eFact_AddendaType"
 
         Public Function GetBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
-            Return CLS_BookStructure.Create(AssemblyName, BookName, "", "", "1.0.0.0", New String(,) {{"Clave", "TEXTO", "E"}, {"Descripcion", "TEXTO", "E"}})
+            Return CLS_BookStructure.Create(AssemblyName, BookName, BookName, BookName & "_DET", "1.0.0.0", New String(,) {{"Clave", "TEXTO", "E"}, {"Descripcion", "TEXTO", "E"}})
         End Function
 
         ''' <summary>El tipo "sin addenda" si el libro está vacío.</summary>
@@ -99,7 +99,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
         Public Const BookName As String = "eFact_QRCode"
 
         Public Function GetBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
-            Return CLS_BookStructure.Create(AssemblyName, BookName, "", "", "1.0.0.1", New String(,) {
+            Return CLS_BookStructure.Create(AssemblyName, BookName, BookName, BookName & "_DET", "1.0.0.1", New String(,) {
                 {"ComprobanteId", "NUMERO", "E"}, {"ComprobanteBookId", "NUMERO", "E"}, {"UUID", "TEXTO", "E"}, {"QRCode", "ARCHIVO", "E"}})
         End Function
 
@@ -121,7 +121,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
         Public Const BookName As String = "eFact_FacturasCancelacion"
 
         Public Function GetBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
-            Return CLS_BookStructure.Create(AssemblyName, BookName, "", "", "1.0.0.1", New String(,) {
+            Return CLS_BookStructure.Create(AssemblyName, BookName, BookName, BookName & "_DET", "1.0.0.1", New String(,) {
                 {"UUID", "TEXTO", "E"}, {"Serie", "TEXTO", "E"}, {"Folio", "NUMERO", "E"}, {"Motivo", "TEXTO", "E"}, {"FolioSustitucion", "TEXTO", "E"},
                 {"FechaSolicitud", "FECHA", "E"}, {"Estatus", "TEXTO", "E"}, {"Acuse", "TEXTO", "E"}})
         End Function
@@ -148,7 +148,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
     ''' <summary>Folios consumidos por mes (libro eFact_FoliosConsumidos).</summary>
     Public Class CLS_FoliosConsumidos_BAL
         Public Function GetBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
-            Return CLS_BookStructure.Create(AssemblyName, "eFact_FoliosConsumidos", "", "", "1.0.0.0", New String(,) {{"Anio", "NUMERO", "E"}, {"Mes", "NUMERO", "E"}, {"Consumidos", "NUMERO", "E"}})
+            Return CLS_BookStructure.Create(AssemblyName, "eFact_FoliosConsumidos", "eFact_FoliosConsumidos", "eFact_FoliosConsumidos_DET", "1.0.0.0", New String(,) {{"Anio", "NUMERO", "E"}, {"Mes", "NUMERO", "E"}, {"Consumidos", "NUMERO", "E"}})
         End Function
     End Class
 
@@ -173,7 +173,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak.Business
     ''' <summary>Catálogo del SAT de motivos de cancelación (c_MotivoCancelacion, libro MotivoCancelacion).</summary>
     Public Class CLS_CFDIMotivoCancelacionBAL
         Public Function GetBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
-            Return CLS_BookStructure.Create(AssemblyName, "MotivoCancelacion", "MotivoCancelacion", "", "1.0.0.0", New String(,) {{"Clave", "TEXTO", "E"}, {"Descripcion", "TEXTO", "E"}})
+            Return CLS_BookStructure.Create(AssemblyName, "MotivoCancelacion", "MotivoCancelacion", "MotivoCancelacion_DET", "1.0.0.0", New String(,) {{"Clave", "TEXTO", "E"}, {"Descripcion", "TEXTO", "E"}})
         End Function
 
         ''' <summary>Los cuatro motivos del catálogo del SAT (Anexo 20, CFDI 4.0).</summary>
@@ -198,7 +198,7 @@ Namespace Global.LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.Facturak
         Public Const BookName As String = "eFact_CuentaPago"
 
         Public Function GetBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
-            Return CLS_BookStructure.Create(AssemblyName, BookName, "", "", "1.0.0.0", New String(,) {{"Clave", "TEXTO", "E"}, {"Descripcion", "TEXTO", "E"}})
+            Return CLS_BookStructure.Create(AssemblyName, BookName, BookName, BookName & "_DET", "1.0.0.0", New String(,) {{"Clave", "TEXTO", "E"}, {"Descripcion", "TEXTO", "E"}})
         End Function
 
         ''' <summary>Las formas de pago que usa la nómina (99 por definir, 03 transferencia, 01 efectivo) si no están.</summary>

@@ -13,7 +13,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
         Public Property ConnectionString As String = ""
 
         Public Function GetBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
-            Return CLS_BookStructure.Create(AssemblyName, BookName, "", "", "1.0.0.1", New String(,) {
+            Return CLS_BookStructure.Create(AssemblyName, BookName, BookName, BookName & "_DET", "1.0.0.1", New String(,) {
                 {"CFDVersion", "NUMERO", "E"}, {"PSECFDI", "NUMERO", "E"}, {"CFDIEnProduccion", "SINO", "E"}, {"NoDecimalesCFD", "NUMERO", "E"},
                 {"HideExchangeRateXML", "SINO", "E"}, {"RegimenFiscal", "TEXTO", "E"}, {"IdIntegrador", "TEXTO", "E"}, {"Konesh_token", "TEXTO", "E"},
                 {"Konesh_cuenta", "TEXTO", "E"}, {"Konesh_usuario", "TEXTO", "E"}, {"Konesh_password", "TEXTO", "E"}})
@@ -42,7 +42,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
         Public Property ConnectionString As String = ""
 
         Public Function GetSeriesBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
-            Return CLS_BookStructure.Create(AssemblyName, BookName, "", "", "1.0.0.1", New String(,) {
+            Return CLS_BookStructure.Create(AssemblyName, BookName, BookName, BookName & "_DET", "1.0.0.1", New String(,) {
                 {"Serie", "TEXTO", "E"}, {"Rfc", "TEXTO", "E"}, {"OperationType", "NUMERO", "E"}, {"FirstFolio", "NUMERO", "E"}, {"LastFolio", "NUMERO", "E"},
                 {"NextFolio", "NUMERO", "E"}, {"ApprovalNumber", "NUMERO", "E"}, {"ApprovalYear", "NUMERO", "E"}, {"SerialKey", "TEXTO", "E"}, {"Sucursal", "NUMERO", "E"}})
         End Function
@@ -98,7 +98,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
         Public Property ConnectionString As String = ""
 
         Public Function GetSucursalesBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
-            Return CLS_BookStructure.Create(AssemblyName, BookName, "", "", "1.0.0.0", New String(,) {
+            Return CLS_BookStructure.Create(AssemblyName, BookName, BookName, BookName & "_DET", "1.0.0.0", New String(,) {
                 {"Nombre", "TEXTO", "E"}, {"Serie", "TEXTO", "E"}, {"Calle", "TEXTO", "E"}, {"NoExterior", "TEXTO", "E"}, {"Colonia", "TEXTO", "E"},
                 {"Municipio", "TEXTO", "E"}, {"Estado", "TEXTO", "E"}, {"Pais", "TEXTO", "E"}, {"CodigoPostal", "TEXTO", "E"}})
         End Function
@@ -124,7 +124,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
         Public Property ConnectionString As String = ""
 
         Public Function GetBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
-            Return CLS_BookStructure.Create(AssemblyName, BookName, "", "", "1.0.0.0", New String(,) {{"FoliosComprados", "NUMERO", "E"}, {"FolioConsumidos", "NUMERO", "E"}})
+            Return CLS_BookStructure.Create(AssemblyName, BookName, BookName, BookName & "_DET", "1.0.0.0", New String(,) {{"FoliosComprados", "NUMERO", "E"}, {"FolioConsumidos", "NUMERO", "E"}})
         End Function
 
         ''' <summary>Consume un folio y regresa el control ya con él; Nothing si no hay renglón de control.</summary>
@@ -153,7 +153,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
         Public Const BookName As String = "eFact_ConfiguracionPac"
 
         Public Shared Function GetBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
-            Return CLS_BookStructure.Create(AssemblyName, BookName, "", "", "1.0.0.0", New String(,) {{"PSECFDI", "NUMERO", "E"}, {"Nombre", "TEXTO", "E"}, {"Cuenta", "TEXTO", "E"}, {"Password", "TEXTO", "E"}})
+            Return CLS_BookStructure.Create(AssemblyName, BookName, BookName, BookName & "_DET", "1.0.0.0", New String(,) {{"PSECFDI", "NUMERO", "E"}, {"Nombre", "TEXTO", "E"}, {"Cuenta", "TEXTO", "E"}, {"Password", "TEXTO", "E"}})
         End Function
 
         ''' <summary>Un renglón (sin cuenta) por cada PAC que no lo tenga.</summary>

@@ -19,7 +19,7 @@ Namespace Global.LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBook
 
         ''' <summary>El libro CompanyInfo (lo instalan los módulos que emiten comprobantes, como ReciboNET).</summary>
         Public Function GetCompanyInfoBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
-            Return CLS_BookStructure.Create(AssemblyName, BookName, "", "", "1.0.0.0", New String(,) {
+            Return CLS_BookStructure.Create(AssemblyName, BookName, BookName, BookName & "_DET", "1.0.0.0", New String(,) {
                 {"Rfc", "TEXTO", "E"}, {"RazonSocial", "TEXTO", "E"}, {"NombreComercial", "TEXTO", "E"}, {"Calle", "TEXTO", "E"},
                 {"NoExterior", "TEXTO", "E"}, {"NoInterior", "TEXTO", "E"}, {"Colonia", "TEXTO", "E"}, {"Municipio", "TEXTO", "E"},
                 {"Estado", "TEXTO", "E"}, {"Pais", "TEXTO", "E"}, {"CodigoPostal", "TEXTO", "E"}, {"Email", "TEXTO", "E"}, {"Telefono", "TEXTO", "E"}})
@@ -47,7 +47,7 @@ Namespace Global.LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBook
         Public Const BookName As String = "Currency"
 
         Public Function GetBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
-            Return CLS_BookStructure.Create(AssemblyName, BookName, "", "", "1.0.0.0", New String(,) {{"Clave", "TEXTO", "E"}, {"Descripcion", "TEXTO", "E"}, {"Decimales", "NUMERO", "E"}})
+            Return CLS_BookStructure.Create(AssemblyName, BookName, BookName, BookName & "_DET", "1.0.0.0", New String(,) {{"Clave", "TEXTO", "E"}, {"Descripcion", "TEXTO", "E"}, {"Decimales", "NUMERO", "E"}})
         End Function
 
         ''' <summary>Deja en el libro las monedas con que se factura (MXN y USD) si no están.</summary>
