@@ -54,6 +54,7 @@ Public Class TdsSession
                     Case 1 : Batch(msg)
                     Case 3 : Rpc(msg)
                     Case 7 : BulkLoad(msg)
+                    Case 14 : TransactionManager(msg)
                     Case 6 : resp.Done(&HFD, TdsResponse.DoneAttn, 0, 0)
                     Case Else : resp.Error("Unsupported TDS message type " & type, 50000) : resp.Done(&HFD, TdsResponse.DoneError, 0, 0)
                 End Select
@@ -121,6 +122,32 @@ Public Class TdsSession
     End Sub
 
     ' ---- requests ----
+    ''' <summary>Transaction manager request (SqlConnection.BeginTransaction, SqlTransaction.Commit / Rollback): the session's
+    ''' PostgreSQL transaction, as BEGIN TRAN / COMMIT / ROLLBACK in a batch; the client gets its transaction descriptor.</summary>
+    Private Sub TransactionManager(msg As Byte())
+        Dim r As New TdsReader(msg)
+        r.SkipAllHeaders()
+        Dim request = r.ReadUInt16()
+        Dim descriptor = BitConverter.GetBytes(1L)
+        Try
+            Select Case request
+                Case 5 ' TM_BEGIN_XACT
+                    If Not userTran Then PgExec("BEGIN")
+                    userTran = True
+                    resp.EnvChangeBinary(8, descriptor, New Byte() {})
+                Case 7, 8 ' TM_COMMIT_XACT, TM_ROLLBACK_XACT
+                    If userTran Then PgExec(If(request = 7, "COMMIT", "ROLLBACK"))
+                    userTran = False
+                    resp.EnvChangeBinary(CByte(If(request = 7, 9, 10)), New Byte() {}, descriptor)
+                Case Else
+                    Throw New ApplicationException("Unsupported transaction manager request " & request)
+            End Select
+            resp.Done(&HFD, 0, 0, -1)
+        Catch ex As Exception
+            SendError(ex)
+        End Try
+    End Sub
+
     Private Sub Batch(msg As Byte())
         Dim r As New TdsReader(msg)
         r.SkipAllHeaders()
@@ -337,7 +364,8 @@ Public Class TdsSession
                     Program.Log("skipped (functions and triggers are PostgreSQL's, in db/): " & first & " " & second.Text)
                     Return
                 End If
-                If first = "SELECT" AndAlso second.Kind = "v"c AndAlso s.Count > 2 AndAlso s(2).IsOp("=") Then
+                Dim listAt = If(second.Is("TOP") AndAlso s.Count > 3 AndAlso s(2).Kind = "n"c, 3, 1) ' SELECT TOP 1 @x = ..
+                If first = "SELECT" AndAlso s(listAt).Kind = "v"c AndAlso s.Count > listAt + 1 AndAlso s(listAt + 1).IsOp("=") Then
                     SelectInto(s)
                     Return
                 End If
@@ -389,7 +417,7 @@ Public Class TdsSession
         Dim t As New List(Of Tok) From {s(0)}
         Dim depth = 0
         For j = 1 To s.Count - 1
-            If depth = 0 AndAlso s(j).Kind = "v"c AndAlso j + 1 < s.Count AndAlso s(j + 1).IsOp("=") AndAlso (s(j - 1).Is("SELECT") OrElse s(j - 1).IsOp(",")) Then
+            If depth = 0 AndAlso s(j).Kind = "v"c AndAlso j + 1 < s.Count AndAlso s(j + 1).IsOp("=") AndAlso (s(j - 1).Is("SELECT") OrElse s(j - 1).IsOp(",") OrElse (j = 3 AndAlso s(1).Is("TOP"))) Then
                 names.Add(s(j).Text.TrimStart("@"c))
                 j += 1
                 Continue For

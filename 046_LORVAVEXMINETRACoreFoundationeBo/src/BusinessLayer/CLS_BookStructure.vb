@@ -25,6 +25,29 @@ Namespace BusinessLayer
             Me.Template = Template
         End Sub
 
+        ''' <summary>
+        ''' El book de un módulo desde su lista de campos {nombre, tipo (TEXTO, NUMERO, FECHA, SINO, ARCHIVO...), sección E/D},
+        ''' como arman a mano los BAL de libro: campos en orden, Y de 20 en 20 y TabIndex de 5 en 5. Tablas vacías: dbENCnn.
+        ''' </summary>
+        Public Shared Function Create(ByVal AssemblyName As String, ByVal BookName As String, ByVal HeaderTableName As String, ByVal DetailTableName As String,
+                                      ByVal TemplateVersion As String, ByVal Campos(,) As String) As CLS_BookStructure
+            Dim Info As New CLS_BookInfo With {.Description = BookName, .Name = BookName, .ModuleName = AssemblyName,
+                                               .HeaderTableName = HeaderTableName, .DetailTableName = DetailTableName}
+            Dim Plantilla As New CLS_Template With {.Description = BookName, .Fields = Fields(Campos), .Version = TemplateVersion}
+            Return New CLS_BookStructure(AssemblyName, Info, "Book para el registro de " & BookName, Plantilla)
+        End Function
+
+        ''' <summary>Los campos de la plantilla de Create.</summary>
+        Public Shared Function Fields(ByVal Campos(,) As String) As CLS_Template_Field_Collection
+            Dim Coleccion As New CLS_Template_Field_Collection
+            For i As Integer = 0 To Campos.GetUpperBound(0)
+                Coleccion.Add(New CLS_Template_Fields With {.Coord_X = 5, .Coord_Y = 20 + i * 20, .Description = Campos(i, 0), .FieldName = Campos(i, 0),
+                                                            .FieldType = Campos(i, 1), .Length = If(Campos(i, 1) = "TEXTO", 250, 20), .Read_Only = False,
+                                                            .SectionType = Campos(i, 2).Chars(0), .TabIndex = 5 + i * 5, .Width = 112})
+            Next
+            Return Coleccion
+        End Function
+
         ''' <summary>Crea o completa el book en la base. Regresa su id (CVE_BLOQ).</summary>
         Public Function Execute(Optional ByVal ConnectionString As String = "") As Integer
             Dim Maestra As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
@@ -33,6 +56,11 @@ Namespace BusinessLayer
             Dim TemplateId As Integer
             If dr Is Nothing Then
                 BookId = CInt(CLS_Conexion.Escalar("SELECT COALESCE(MAX(CVE_BLOQ), 0) + 1 FROM dbCONF_BLOQ", ConnectionString))
+                ' Sin tablas propias, el book toma dbENCnn / dbDETnn de su id: un id cuya tabla ya existe (la nombra otro book) se salta.
+                While (String.IsNullOrEmpty(BookInfo.HeaderTableName) AndAlso ExisteTabla("dbENC" & BookId, ConnectionString)) OrElse
+                      (String.IsNullOrEmpty(BookInfo.DetailTableName) AndAlso ExisteTabla("dbDET" & BookId, ConnectionString))
+                    BookId += 1
+                End While
                 TemplateId = CInt(CLS_Conexion.Escalar("SELECT COALESCE(MAX(CVE_DOC), 0) + 1 FROM dbCONF_DOC", ConnectionString))
                 Dim Enc As String = If(String.IsNullOrEmpty(BookInfo.HeaderTableName), "dbENC" & BookId, BookInfo.HeaderTableName.Trim)
                 Dim Det As String = If(String.IsNullOrEmpty(BookInfo.DetailTableName), "dbDET" & BookId, BookInfo.DetailTableName.Trim)
@@ -75,6 +103,10 @@ Namespace BusinessLayer
             Return BookId
         End Function
 
+        Private Shared Function ExisteTabla(ByVal Tabla As String, ByVal ConnectionString As String) As Boolean
+            Return CInt(CLS_Conexion.Escalar("SELECT COUNT(*) FROM INFORMATION_SCHEMA.TABLES WHERE LOWER(TABLE_NAME) = LOWER(@TABLA)", ConnectionString, "@TABLA", Tabla)) > 0
+        End Function
+
         ''' <summary>Crea la tabla si no existe y le agrega las columnas de los campos de su sección que le falten.</summary>
         Private Sub CreaTabla(ByVal Tabla As String, ByVal EsDetalle As Boolean, ByVal ConnectionString As String)
             Dim Existe As Boolean = CInt(CLS_Conexion.Escalar("SELECT COUNT(*) FROM INFORMATION_SCHEMA.TABLES WHERE LOWER(TABLE_NAME) = LOWER(@TABLA)", ConnectionString, "@TABLA", Tabla)) > 0
@@ -92,12 +124,20 @@ Namespace BusinessLayer
             For Each dr As DataRow In dtColumnas.Rows
                 Columnas.Add(CStr(dr(0)).Trim)
             Next
+            ' Columnas base de un book que falten a una tabla hecha por otro lado (CVE_BLOQ la mueve ChangeBookId).
+            For Each Base As String In New String() {"CVE_BLOQ int", "NUM_DOC int", "FHA_ALTA timestamp", "FHA_CAMBIO timestamp", "USUARIO citext"}
+                If Columnas.Add(Base.Split(" "c)(0)) Then CLS_Conexion.Ejecutar(String.Format("ALTER TABLE {0} ADD {1} NULL", Tabla, Base), ConnectionString)
+            Next
             If Template.Fields Is Nothing Then Return
             For Each Campo As CLS_Template_Fields In Template.Fields
                 If String.IsNullOrEmpty(Campo.FieldName) Then Continue For
                 If String.Equals(Campo.SectionType, "D", StringComparison.OrdinalIgnoreCase) <> EsDetalle Then Continue For
                 If Columnas.Contains(Campo.FieldName.Trim) Then Continue For
-                CLS_Conexion.Ejecutar(String.Format("ALTER TABLE {0} ADD {1} {2} NULL", Tabla, Campo.FieldName.Trim, Campo.TipoColumna()), ConnectionString)
+                ' Un campo numérico o fecha de book nunca queda nulo: vale 0 (una fecha vacía, 1900-01-01 como en SQL Server)
+                ' mientras no se capture, también en los renglones que ya estaban.
+                Dim Tipo As String = Campo.TipoColumna()
+                CLS_Conexion.Ejecutar(String.Format("ALTER TABLE {0} ADD {1} {2} NULL{3}", Tabla, Campo.FieldName.Trim, Tipo,
+                                                    If(Tipo = "citext", "", If(Tipo = "timestamp", " DEFAULT '1900-01-01'", " DEFAULT 0"))), ConnectionString)
                 Columnas.Add(Campo.FieldName.Trim)
             Next
         End Sub
