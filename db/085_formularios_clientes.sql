@@ -118,11 +118,23 @@ UPDATE dbPARAMS02 SET ispt_proyecta = 1 WHERE ID = 90;
 -- ---------------------------------------------------------------------------------------------------------
 INSERT INTO dbENC77 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, fha90, txt91, txt92, txt93, cve107, cve109, cve110, cve111,
                      num65, num66, num67, num273, num316, txt123, cve329, cve340, cve342, cve343, fha569, fha578,
-                     ANTIGUEDAD, sueldo_mensual, REQUISICION, APLICA_DEV_ISR, Fecha_Antiguedad, num75)
+                     ANTIGUEDAD, sueldo_mensual, REQUISICION, APLICA_DEV_ISR, Fecha_Antiguedad, num75, TIPO_FACTOR)
 SELECT 8500 + n, 8500 + n, '2025-02-01', 'ADMIN', '2025-02-01', paterno, materno, nombre_t, trabajador, 'ADM', 'AUX', 'CLI',
        sd, 0, sdi, sdi, 1.0455, rfc_t, 'CONFIANZA', empresa, 'CC01', 'SI', '2025-02-01', NULL,
-       1, 0, 'NO', NULL, '2025-02-01', 8500 + n
+       1, 0, 'NO', NULL, '2025-02-01', 8500 + n, 'CONFIANZA'
   FROM calc_clientes_t
+ON CONFLICT DO NOTHING;
+
+-- Su tipo de integración CONFIANZA en la empresa (el finiquito, NC620010_01, lee de él los días de aguinaldo,
+-- vacaciones y prima por años de antigüedad): las mismas prestaciones que el de la 001 (dbDET4 NUM_DOC 1, de 032).
+INSERT INTO dbENC4 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve6, txt4, clave_empresa)
+SELECT 8500 + n, 8500 + n, '2026-01-01', 'ADMIN', 'CONFIANZA', 'PERSONAL DE CONFIANZA', empresa FROM calc_clientes_t
+ON CONFLICT DO NOTHING;
+
+INSERT INTO dbDET4 (idDet, NUM_DOC, cve9, num2, num3, num4, num7)
+SELECT (8500 + c.n) * 100 + d.cve9, 8500 + c.n, d.cve9, d.num2, d.num3, d.num4, d.num7
+  FROM calc_clientes_t c CROSS JOIN dbDET4 d
+ WHERE d.NUM_DOC = 1
 ON CONFLICT DO NOTHING;
 
 -- Datos de nómina del trabajador (book dbENC73 por dbENC77.num75): su tipo de nómina, 3 (lo lee el finiquito).

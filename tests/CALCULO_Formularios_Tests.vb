@@ -2,6 +2,7 @@ Imports System.Data.SqlClient
 Imports System.Windows.Forms
 Imports LORVAVEX.ESPIRIT
 Imports LORVAVEX.ESPIRIT.CALCULO
+Imports LORVAVEX.ESPIRIT.CALCULO.FINIQUITOS
 Imports LORVAVEX.ZALBENO.MOD_GLOBAL
 
 ''' <summary>
@@ -142,6 +143,42 @@ Public Class CALCULO_Formularios_Tests
         Assert.Equal(13.0, Importe("8561", "202690", "DNOM"), 2)
         Assert.Equal(13 * 520.0, Importe("8561", "202690", "01"), 2)
         Assert.Equal(248.93 * 15 * 0.204 + 543.66 * 15 * (0.7 + 1.05 + 1.75 + 1.0 + 3.15) / 100, Importe("8561", "202690", "PIMSP"), 2)
+    End Sub
+
+    ''' <summary>
+    ''' Finiquito de la empresa CALDENOR (FINIQUITOS.exe 02: NC620010_01 lo graba y calcula; 002 CLS_FINIQUITO lo pasa a
+    ''' CLS_CALDENOR_fin): despido (F03) de 8561 con baja el 15/12/2026, 683 días (1.87 años). La prima de antigüedad de
+    ''' CALDENOR redondea los años (2; la de NOMINABASE toma 1.87): 12 días por 2 años al doble del salario mínimo, menor
+    ''' que el sueldo de 520. El préstamo del concepto 63 (saldo 3,000) se liquida completo.
+    ''' </summary>
+    <Fact>
+    Public Sub Caldenor_FiniquitoRedondeaLosAniosDeLaPrima_YLiquidaElPrestamo()
+        Dim cultura As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
+        Dim f As New CLS_FINIQUITO
+        Try
+            System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("es-MX")
+            With f
+                .ClaveTrabajador = "8561" : .Nombre = "CALDERA NORIEGA ELENA" : .RFC = "CANE850606AB6"
+                .ClaveCompania = "856" : .ClaveSucursal = "CLI" : .ClaveDepartamento = "ADM" : .ClavePuesto = "AUX"
+                .TipoFactor = "CONFIANZA" : .FactorIntegracion = 1.0455 : .SalarioDiario = 520 : .SalarioIntegrado = 543.66
+                .FechaIngreso = New Date(2025, 2, 1) : .FechaBaja = New Date(2026, 12, 15)
+                .ClaveFiniquito = "F03" : .ClaveCausa = "DI" : .ConsideraNomina = False
+                .FechaAplicacion = .FechaBaja : .Fecha_Pago = .FechaBaja : .LiquidaSaldos = "SI" : .Historial_Vig = "NO"
+                .Cheque = 0 : .operacion = "N" : .modo = "MANUAL" : .Categoria = "NORMAL"
+                .DiasAguinaldo = 15 : .DiasVacaciones = 14 : .PorcentajePrima = 25
+            End With
+            Dim textos As List(Of String) = Avisos(Sub()
+                                                       f.Insert()
+                                                       f.CalculoFiniquito(True, "856")
+                                                   End Sub)
+            Assert.True(textos.Count = 0, String.Join(" | ", textos))
+            Assert.Equal(90 * 520.0, FINIQUITOS_Anuales_Tests.Concepto(f.Id, "32"), 2)
+            Assert.Equal(12 * 2 * 2 * 248.93, FINIQUITOS_Anuales_Tests.Concepto(f.Id, "33"), 2)
+            Assert.Equal(3000.0, FINIQUITOS_Anuales_Tests.Concepto(f.Id, "63"), 2)
+        Finally
+            System.Threading.Thread.CurrentThread.CurrentCulture = cultura
+            FINIQUITOS_Anuales_Tests.Ejecuta("DELETE FROM dbFINIQUITOS_DET WHERE ID_FINIQUITO = @P0; DELETE FROM dbFINIQUITOS WHERE ID = @P0", f.Id)
+        End Try
     End Sub
 
     ''' <summary>VELNOTRO: d_59_COMEDOREMPLEADOS_ cobra las comidas capturadas (Cap2 = 10) al precio de alimentos de

@@ -20,7 +20,7 @@ Public Class FINIQUITOS_Anuales_Tests
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("es-MX")
     End Sub
 
-    Private Shared Function Ejecuta(ByVal sql As String, ParamArray valores() As Object) As Object
+    Friend Shared Function Ejecuta(ByVal sql As String, ParamArray valores() As Object) As Object
         Using cn As New SqlConnection(Conexion), cmd As New SqlCommand(sql, cn)
             For i As Integer = 0 To valores.Length - 1
                 cmd.Parameters.AddWithValue("@P" & i, valores(i))
@@ -36,7 +36,7 @@ Public Class FINIQUITOS_Anuales_Tests
     End Function
 
     ''' <summary>Total de un concepto en el detalle del finiquito.</summary>
-    Private Shared Function Concepto(ByVal id As Integer, ByVal clave As String) As Double
+    Friend Shared Function Concepto(ByVal id As Integer, ByVal clave As String) As Double
         Return Numero("SELECT total FROM dbFINIQUITOS_DET WHERE ID_FINIQUITO = @P0 AND CLAVE_CONCEPTO = @P1", id, clave)
     End Function
 

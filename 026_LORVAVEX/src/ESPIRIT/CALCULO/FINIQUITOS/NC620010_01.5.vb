@@ -511,10 +511,13 @@ Partial Public Class NC620010_01
             End If
         End If
         ' Runs on every path: closed, already closed, missing TOTAL A PAGAR, or integrity errors.
-        ' The form always goes away after a confirmed close attempt.
+        ' The form always goes away after a confirmed close attempt. Closing first ends ShowDialog and gives the
+        ' caller (NC640010) back its window: Mono leaves the owner disabled when a modal form is only disposed.
+        Me.Close()
         Me.Dispose(True)
     End Sub
     Private Sub btnCancelar3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancelar3.Click
+        Me.Close()
         Me.Dispose(True)
     End Sub
 #End Region

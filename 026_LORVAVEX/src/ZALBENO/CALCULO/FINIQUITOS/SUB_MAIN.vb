@@ -93,6 +93,7 @@ Module SUB_MAIN
                     a_FORMA_ACYF650 = New NC620010
             End Select
             '----------------------------------------------
+            AddHandler Application.Idle, AddressOf ESPIRIT.MOD_REJILLAS.RevisaRejillas
             a_FORMA_ACYF650.ShowDialog()
 
         Catch a_Ex As Exception
