@@ -332,3 +332,25 @@ Public Class NR9Z0010_R
         End Set
     End Property
 End Class
+
+Public Class NR7A0010_R
+    Inherits CrystalDecisions.CrystalReports.Engine.ReportClass
+
+    Public Overrides Property ResourceName() As String
+        Get
+            Return "NR7A0010_R.rpt"
+        End Get
+        Set(ByVal value As String)
+            ' Do nothing
+        End Set
+    End Property
+
+    Public Overrides Property FullResourceName() As String
+        Get
+            Return "LORVAVEX.NR7A0010_R.rpt"
+        End Get
+        Set(ByVal value As String)
+            ' Do nothing
+        End Set
+    End Property
+End Class

@@ -80,26 +80,26 @@ Module SUB_MAIN
 
             ' Codes are compared after uppercasing and trimming, so " 9j1 " selects the "9J1"
             ' case. Each case matches the whole string, so "8N1" never falls into "8N".
-            ' Las líneas comentadas nombran formas que no existen en ninguna parte o que están en partes que refieren a este programa (067 REPNOM) o que aún no compilan (033, 043, 048, 052, 064, 065): esas claves no abren nada.
+            ' Las líneas comentadas nombran formas que no existen en ninguna parte (README, "Left out of the build"): esas claves no abren nada.
             Select Case REPORTE.ToUpper.Trim
 
                 ' "00" is accepted but opens nothing, the same as any unknown code.
                 Case "00"
 
                 Case "01"
-                    ' LRF = New NR710010
+                    LRF = New NR710010
 
                 Case "02"
-                    ' LRF = New NR720010
+                    LRF = New NR720010
 
                 Case "03"
-                    ' LRF = New NR730010
+                    LRF = New NR730010
 
                 Case "04"
                     LRF = New NR740010
 
                 Case "05"
-                    ' LRF = New NR750010
+                    LRF = New NR750010
 
                 Case "06" 'VEHICULOS
                     ' LRF = New NR760010
@@ -113,7 +113,7 @@ Module SUB_MAIN
 
                 Case "09"
 
-                    ' LRF = New NR790011
+                    LRF = New NR790011
 
                 Case "10"
                     LRF = New NR800010
@@ -129,7 +129,7 @@ Module SUB_MAIN
 
                 Case "14"
 
-                    ' LRF = New NR840010
+                    LRF = New NR840010
 
                 Case "15"
                     ' LRF = New NR850010
@@ -193,10 +193,10 @@ Module SUB_MAIN
                     ' LRF = New NR7R0010
 
                 Case "85" ' ORDEN Y FACTURAS
-                    ' LRF = New NR850015
+                    LRF = New NR850015
 
                 Case "87"
-                    ' LRF = New NR870010
+                    LRF = New NR870010
 
                 Case "871"
                     ' LRF = New NR870011
@@ -204,20 +204,20 @@ Module SUB_MAIN
                 Case "87.12"
                     ' LRF = New NR870012
                 Case "873"
-                    ' LRF = New NR870013
+                    LRF = New NR870013
 
 
                 Case "88"
-                    ' LRF = New NR880010
+                    LRF = New NR880010
 
                 Case "89"
-                    ' LRF = New NR890010
+                    LRF = New NR890010
 
                 Case "8A"
                     ' LRF = New NR8A0010
 
                 Case "8B"
-                    ' LRF = New NR8B0010
+                    LRF = New NR8B0010
 
                 Case "8C"
                     ' LRF = New NR8C0010
@@ -286,38 +286,38 @@ Module SUB_MAIN
                     ' LRF = New NR8Z0010
 
                 Case "90"
-                    ' LRF = New NR900010
+                    LRF = New NR900010
 
                 Case "91"
                     LRF = New NR910010
 
                 Case "92"
-                    ' LRF = New NR920010
+                    LRF = New NR920010
 
 
                 Case "93"
-                    ' LRF = New NR930010
+                    LRF = New NR930010
 
                 Case "94"
-                    ' LRF = New NR940010
+                    LRF = New NR940010
 
                 Case "95"
-                    ' LRF = New NR950010
+                    LRF = New NR950010
 
 
                 Case "96"
-                    ' LRF = New NR960010
+                    LRF = New NR960010
 
                 Case "97"
-                    ' LRF = New NR970010
+                    LRF = New NR970010
                 Case "971"
                     ' LRF = New NR971010
 
                 Case "98"
-                    ' LRF = New NR980010
+                    LRF = New NR980010
 
                 Case "99"
-                    ' LRF = New NR990010
+                    LRF = New NR990010
 
                 Case "9A"
                     ' LRF = New NR9A0010
@@ -353,7 +353,7 @@ Module SUB_MAIN
                 Case "9J1"
                     LRF = New NR9J0011
                 Case "9J2"
-                    ' LRF = New NR9J0012
+                    LRF = New NR9J0012
                 Case "9J4"
                     ' LRF = New NR9J0014
 
@@ -373,13 +373,13 @@ Module SUB_MAIN
                     ' LRF = New NR9P0010
 
                 Case "9Q"
-                    ' LRF = New NR9Q0010
+                    LRF = New NR9Q0010
 
                 Case "9R"
                     ' LRF = New NR9R0010
 
                 Case "9S"
-                    ' LRF = New NR9S0010
+                    LRF = New NR9S0010
 
                 Case "9T"
                     LRF = New NR9T0010
@@ -388,7 +388,7 @@ Module SUB_MAIN
                     ' LRF = New NR9U0010
 
                 Case "9V"
-                    ' LRF = New NR9V0010
+                    LRF = New NR9V0010
                 Case "9V1"
                     ' LRF = New NR9V0011
                 Case "9V2"
@@ -396,7 +396,7 @@ Module SUB_MAIN
 
 
                 Case "9W"
-                    ' LRF = New NR9W0011
+                    LRF = New NR9W0011
 
                 Case "9X"
                     LRF = New NR9X0010
@@ -405,7 +405,7 @@ Module SUB_MAIN
                     ' LRF = New NR9Y0010
 
                 Case "9Z"
-                    ' LRF = New NR9Z0010
+                    LRF = New NR9Z0010
 
                 Case "8A1"
                     ' LRF = New NR8A10010
@@ -428,7 +428,7 @@ Module SUB_MAIN
 
 
                 Case "9A11"
-                    ' LRF = New NR9A0011
+                    LRF = New NR9A0011
 
                 Case "9A2"
                     ' LRF = New NR9A0012
@@ -444,7 +444,7 @@ Module SUB_MAIN
                     LRF = New ESPIRIT.REPORTES.NR100010
 
                 Case "NR11"
-                    ' LRF = New NR110010
+                    LRF = New NR110010
 
                 Case "NR12"
                     LRF = New NR120010
@@ -465,7 +465,7 @@ Module SUB_MAIN
                     LRF = New NR160010
 
                 Case "9V0" ' NUMERO LLAMADAS
-                    ' LRF = New NR9V1010
+                    LRF = New NR9V1010
 
             End Select
 
