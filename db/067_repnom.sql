@@ -72,4 +72,13 @@ INSERT INTO dbTRABNOMI_ACT (id, CLAVE_TRABAJADOR, clave_empresa, CLAVE_NOMINA, C
     (2, '0002', '001', '1', '202624', '501', 0, 250, 0, 0),
     (3, '0001', '001', '1', '202624', '501', 1, 0, 0, 1120.50)
 ON CONFLICT DO NOTHING;
+
+-- La nómina abierta 202647 de la empresa 004 (065_reportes_nomina.sql), ya calculada para 4001 y 4002: SUELDO (16
+-- días), ISR, IMSS y el neto TOTA.
+INSERT INTO dbTRABNOMI_ACT (id, CLAVE_TRABAJADOR, clave_empresa, CLAVE_NOMINA, CLAVE_PERIODO, CLAVE_CONCEPTO, CAP1, TOTAL) VALUES
+    (6501, '4001', '004', '4', '202647', '001', 16, 6400.00), (6502, '4001', '004', '4', '202647', '501', 0, 586.48),
+    (6503, '4001', '004', '4', '202647', '502', 0, 158.91), (6504, '4001', '004', '4', '202647', 'TOTA', 0, 5654.61),
+    (6505, '4002', '004', '4', '202647', '001', 16, 10400.00), (6506, '4002', '004', '4', '202647', '501', 0, 1398.38),
+    (6507, '4002', '004', '4', '202647', '502', 0, 258.24), (6508, '4002', '004', '4', '202647', 'TOTA', 0, 8743.38)
+ON CONFLICT DO NOTHING;
 SELECT setval(pg_get_serial_sequence('dbTRABNOMI_ACT', 'id'), GREATEST((SELECT max(id) FROM dbTRABNOMI_ACT), 1));

@@ -113,14 +113,17 @@ LANGUAGE sql STABLE AS $f$
 $f$;
 
 -- Datos iniciales: los catálogos que nombran los trabajadores de 030 (sucursal MTY, depto ADM, centro CC01,
--- tipo CONFIANZA) de la empresa 001, y una sucursal de la 002.
+-- tipo CONFIANZA) de la empresa 001, una sucursal de la 002 y los de la 004 de 065_reportes_nomina.sql (TRC, VTA,
+-- CC40, SINDICALIZADO).
 INSERT INTO dbENC7 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve16, txt12, clave_empresa) VALUES
     (1, 1, '2026-01-01', 'ADMIN', 'MTY', 'MONTERREY', '001'),
-    (2, 2, '2026-01-01', 'ADMIN', 'GDL', 'GUADALAJARA', '002')
+    (2, 2, '2026-01-01', 'ADMIN', 'GDL', 'GUADALAJARA', '002'),
+    (6501, 6501, '2026-01-01', 'ADMIN', 'TRC', 'TORREON', '004')
 ON CONFLICT DO NOTHING;
 
 INSERT INTO dbENC2 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve3, txt2, clave_empresa) VALUES
-    (1, 1, '2026-01-01', 'ADMIN', 'ADM', 'ADMINISTRACION', '001')
+    (1, 1, '2026-01-01', 'ADMIN', 'ADM', 'ADMINISTRACION', '001'),
+    (6501, 6501, '2026-01-01', 'ADMIN', 'VTA', 'VENTAS', '004')
 ON CONFLICT DO NOTHING;
 
 -- dbENC1 puede traer ya renglones de otro book con el mismo número: el centro va con el siguiente CVE_ENC libre.
@@ -128,9 +131,14 @@ INSERT INTO dbENC1 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve1, txt1, clave_empre
 SELECT COALESCE(MAX(CVE_ENC), 0) + 1, COALESCE(MAX(CVE_ENC), 0) + 1, '2026-01-01', 'ADMIN', 'CC01', 'OFICINAS GENERALES', '001'
   FROM dbENC1
 HAVING NOT EXISTS (SELECT 1 FROM dbENC1 WHERE cve1 = 'CC01');
+INSERT INTO dbENC1 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve1, txt1, clave_empresa)
+SELECT COALESCE(MAX(CVE_ENC), 0) + 1, COALESCE(MAX(CVE_ENC), 0) + 1, '2026-01-01', 'ADMIN', 'CC40', 'PISO DE VENTAS', '004'
+  FROM dbENC1
+HAVING NOT EXISTS (SELECT 1 FROM dbENC1 WHERE cve1 = 'CC40');
 
 INSERT INTO dbENC4 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve6, txt4, clave_empresa) VALUES
-    (1, 1, '2026-01-01', 'ADMIN', 'CONFIANZA', 'PERSONAL DE CONFIANZA', '001')
+    (1, 1, '2026-01-01', 'ADMIN', 'CONFIANZA', 'PERSONAL DE CONFIANZA', '001'),
+    (6501, 6501, '2026-01-01', 'ADMIN', 'SINDICALIZADO', 'PERSONAL SINDICALIZADO', '004')
 ON CONFLICT DO NOTHING;
 
 CREATE OR REPLACE FUNCTION sp_GRL_GetTrabajadoresTodos_()

@@ -1,6 +1,6 @@
 ' Stands in for Crystal Reports for .NET: CrystalDecisions.CrystalReports.Engine (ReportDocument, the typed
 ' reports' base ReportClass, database tables and log-on, layout sections and parameter fields, print options).
-' A report keeps its file, data source, parameters, selection formula and log-on; exporting writes them as
+' A report keeps its file (never read), data source, parameters, selection formula and log-on; exporting writes them as
 ' plain text (report name, parameters name=value, selection formula, then the rows of each data-source table,
 ' tab-separated) into the file asked for; printing prints nothing.
 Imports System.Globalization
@@ -31,10 +31,10 @@ Namespace CrystalDecisions.CrystalReports.Engine
             Load(filename, OpenReportMethod.OpenReportByDefault)
         End Sub
 
+        ' The report's path is its name, as a typed report's is its resource: the layout is never read, so the file
+        ' need not exist here (a fixed C:\ path loads as well).
         Public Sub Load(ByVal filename As String, ByVal openMethod As OpenReportMethod)
-            If String.IsNullOrEmpty(filename) OrElse Not File.Exists(filename) Then
-                Throw New FileNotFoundException("Load report failed: " & filename, filename)
-            End If
+            If String.IsNullOrEmpty(filename) Then Throw New ArgumentException("Load report failed: no file name.")
             _archivo = filename
         End Sub
 

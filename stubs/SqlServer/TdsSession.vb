@@ -548,6 +548,7 @@ Public Class TdsSession
         Return sigs.Count
     End Function
 
+    ' PostgreSQL keeps the first 63 characters of a name: a longer procedure name is found by them.
     Private Function FindProc(hint As String, name As String) As ProcInfo
         Dim generation = Threading.Volatile.Read(procGeneration)
         If generation <> seenGeneration Then procs.Clear() : seenGeneration = generation
@@ -560,7 +561,7 @@ Public Class TdsSession
             "array(SELECT format_type(u.t, NULL) FROM unnest(p.proargtypes::oid[]) WITH ORDINALITY u(t, o) ORDER BY u.o), " &
             "coalesce(NOT p.proretset AND p.proargmodes::text[] && array['o', 'b'], false) " &
             "FROM pg_proc p JOIN pg_namespace n ON n.oid = p.pronamespace " &
-            "WHERE lower(p.proname) = lower($1) AND p.prokind = 'f' AND n.nspname NOT IN ('pg_catalog', 'information_schema') " &
+            "WHERE lower(p.proname) = lower(left($1, 63)) AND p.prokind = 'f' AND n.nspname NOT IN ('pg_catalog', 'information_schema') " &
             "ORDER BY n.nspname = $2 DESC, n.nspname = 'public' DESC, n.nspname LIMIT 1"
         Dim info As ProcInfo = Nothing
         Using cmd As New NpgsqlCommand(sql, pg)

@@ -16,7 +16,7 @@ Public Class NR9W0012
     ''' Blocks cmbNomina_SelectedValueChanged until the load has finished binding the catalogues.
     ''' </summary>
     Dim lContinua As Boolean
-    Dim mPERIODO As CLS_PERIODO
+    Dim mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO
 
 
     Private Sub NR9W0012_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
