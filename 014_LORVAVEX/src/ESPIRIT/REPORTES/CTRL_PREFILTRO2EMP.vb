@@ -181,12 +181,22 @@ Public Class CTRL_PREFILTRO2EMP
         Next
     End Sub
 
-    Public Sub CheckAllItems()
+    ' Marca la empresa, sus sucursales y los tipos de trabajador, como CheckAllItems de CTRL_PREFILTRO2; si el control aún
+    ' no carga sus catálogos (la pantalla lo llama en su Load), los marca FiltraPorEmpresa al cargarlos.
+    Private mMarcarTodo As Boolean = False
 
+    Public Sub CheckAllItems()
+        mMarcarTodo = True
+        CheckListItems_(chklCompanias)
+        CheckListItems_(chklSucursales)
+        If chklTrabajadores.Visible And chklTrabajadores.Enabled Then CheckListItems_(chklTrabajadores)
     End Sub
 
     Public Sub UnCheckAllItems()
-
+        mMarcarTodo = False
+        UnCheckListItems_(chklCompanias)
+        UnCheckListItems_(chklSucursales)
+        UnCheckListItems_(chklTrabajadores)
     End Sub
 
     Private Sub btns_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSeleccion1.Click, btnSeleccion2.Click, btnSeleccion3.Click
@@ -449,6 +459,7 @@ Public Class CTRL_PREFILTRO2EMP
         dtDEPARTAMENTOS = CLS_CATALOGOS.GetCatalogoDepartamentosPfl(gUSUARIO.Login, FiltroEmpresa)
         dtCENTROCOSTO = ZALBENO.REPORTES.CLS_CATALOGOS.GetCatCentroCosto(FiltroEmpresa.Trim(), "")
         dtPUESTO = CLS_CATALOGOS.GetCatalogoPuestosPfl(gUSUARIO.Login, FiltroEmpresa)
+        If mMarcarTodo Then CheckAllItems()
     End Sub
 
     Private Sub cmbEmpresa_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbEmpresa.SelectedIndexChanged

@@ -59,7 +59,7 @@ Public Class CTRL_PREFILTRO2EMP_TN
         pnlNomina.Controls.Clear()
         pnlNomina.Controls.AddRange(New Control() {New Label With {.Text = "Tipo de nómina", .AutoSize = True}, cmbTipoNomina,
                                                    New Label With {.Text = "Periodo", .AutoSize = True}, cmbPeriodos, cmbImportes})
-        AddHandler cmbEmpresa.SelectedIndexChanged, AddressOf CargaTiposNomina_
+        AddHandler cmbEmpresa.SelectedValueChanged, AddressOf CargaTiposNomina_
     End Sub
 
     Public ReadOnly Property campoPeriodo As String
@@ -93,12 +93,20 @@ Public Class CTRL_PREFILTRO2EMP_TN
         End Get
     End Property
 
+    ' La empresa queda elegida al cargar el control (CTRL_PREFILTRO2EMP), sin que cambie su índice: sus tipos de nómina
+    ' se cargan entonces.
+    Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+        MyBase.OnLoad(e)
+        CargaTiposNomina_(Me, e)
+    End Sub
+
     Private Sub CargaTiposNomina_(ByVal sender As Object, ByVal e As EventArgs)
         Try
             If cmbEmpresa.SelectedValue Is Nothing OrElse TypeOf cmbEmpresa.SelectedValue Is DataRowView Then Exit Sub
             cmbTipoNomina.DataSource = CLS_CATALOGOS.GetCatalogoTiposNominaPfl(gUSUARIO.Login, CStr(cmbEmpresa.SelectedValue))
             cmbTipoNomina.DisplayMember = "descripcion"
             cmbTipoNomina.ValueMember = "CLAVE_NOMINA"
+            cmbTipoNomina_SelectedIndexChanged(cmbTipoNomina, e)
         Catch ex As Exception
             MessageBox.Show("CargaTiposNomina_ : " & ex.Message)
         End Try
@@ -188,6 +196,8 @@ Public Class CTRL_PREFILTRO2EMP_TN3
     Public cmbNivel As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 140}
     Public cmbOrden As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 120}
     Public ckbVerCapturas As New CheckBox With {.Text = "Ver capturas", .AutoSize = True}
+    ''' <summary>Los conceptos de nómina del reporte (todos marcados al cargar).</summary>
+    Public chklConceptosNomina As New CheckedListBox With {.Width = 260, .Height = 56, .CheckOnClick = True}
 
     ''' <summary>Campo de la clave de concepto para FiltroConceptos.</summary>
     Public Property campoConceptos As String = ""
@@ -199,9 +209,18 @@ Public Class CTRL_PREFILTRO2EMP_TN3
         cmbOrden.Items.AddRange(New Object() {"Clave", "Nombre"})
         cmbOrden.SelectedIndex = 0
         pnlNomina.Controls.AddRange(New Control() {New Label With {.Text = "Nivel", .AutoSize = True}, cmbNivel,
-                                                   New Label With {.Text = "Orden", .AutoSize = True}, cmbOrden, ckbVerCapturas})
-        pnlNomina.Height = 60
-        Me.Height += 30
+                                                   New Label With {.Text = "Orden", .AutoSize = True}, cmbOrden, ckbVerCapturas,
+                                                   New Label With {.Text = "Conceptos", .AutoSize = True}, chklConceptosNomina})
+        pnlNomina.Height = 120
+        Me.Height += 90
+    End Sub
+
+    Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+        MyBase.OnLoad(e)
+        chklConceptosNomina.DataSource = CLS_CATALOGOS.GetCatalogoConceptosPDC("", "", "")
+        chklConceptosNomina.DisplayMember = "clave_nombre"
+        chklConceptosNomina.ValueMember = "CLAVE_CONCEPTO"
+        CheckListItems_(chklConceptosNomina)
     End Sub
 
     ''' <summary>
@@ -209,7 +228,7 @@ Public Class CTRL_PREFILTRO2EMP_TN3
     ''' </summary>
     Public ReadOnly Property FiltroConceptos As String
         Get
-            Return armaCadenaSQL(chklConceptos, campoConceptos, "[", "]")
+            Return armaCadenaSQL(chklConceptosNomina, campoConceptos, "[", "]")
         End Get
     End Property
 End Class
