@@ -150,10 +150,12 @@ LANGUAGE sql STABLE AS $f$
      WHERE p.clave_empresa = $2 ORDER BY p.cve10
 $f$;
 
+-- clave_nombre: la lista de movimientos de REPNOM NR9Z0010 lo muestra.
 CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCatalogoConceptos_()
-RETURNS TABLE (clave_concepto citext, descripcion citext, tipo citext)
+RETURNS TABLE (clave_concepto citext, descripcion citext, tipo citext, clave_nombre citext)
 LANGUAGE sql STABLE AS $f$
-    SELECT c.cve93, c.txt79, c.cve94 FROM dbENC49 c WHERE c.cve93 IS NOT NULL ORDER BY c.cve93
+    SELECT c.cve93, c.txt79, c.cve94, (c.cve93 || ' - ' || coalesce(c.txt79, ''))::citext FROM dbENC49 c
+     WHERE c.cve93 IS NOT NULL ORDER BY c.cve93
 $f$;
 
 -- ---------------------------------------------------------------------------------------------------------

@@ -191,27 +191,28 @@ $f$;
 
 -- 014 CLS_CATALOGOS.GetCatalogoGrupo(@todos): grupos de empresas (dbGRUPOS de CAPTURAS, si ya está) y, con
 -- @todos = 'S', primero el renglón "TODOS".
+-- dbGRUPOS (CLAVE, NOMBRE) es el catálogo de grupos de CAPTURAS; mientras no esté, no hay grupos.
 CREATE OR REPLACE FUNCTION sp_CLS_GetGrupos_(todos citext DEFAULT 'N')
-RETURNS TABLE (clave_grupo citext, descripcion citext, clave_nombre citext)
+RETURNS TABLE (clave citext, descripcion citext, clave_nombre citext)
 LANGUAGE plpgsql STABLE AS $f$
 BEGIN
     IF $1 = 'S' THEN
         RETURN QUERY SELECT '*'::citext, 'TODOS'::citext, '* - TODOS'::citext;
     END IF;
     IF to_regclass('dbGRUPOS') IS NOT NULL THEN
-        RETURN QUERY EXECUTE 'SELECT clave_grupo::citext, descripcion::citext, (clave_grupo || '' - '' || descripcion)::citext FROM dbGRUPOS ORDER BY 1';
+        RETURN QUERY EXECUTE 'SELECT CLAVE::citext, NOMBRE::citext, (CLAVE || '' - '' || NOMBRE)::citext FROM dbGRUPOS ORDER BY 1';
     END IF;
 END
 $f$;
 
 -- 014 ZALBENO.REPORTES / 069 CLS_CATALOGOS.GetCatalogoConceptosPDC(@TIPO): conceptos de percepción (P), deducción
--- (D) o todos ('' o PD).
+-- (D), de cálculo (C) o, con cualquier otro valor ('', 'PD', '1' de NR890010), todos.
 CREATE OR REPLACE FUNCTION sp_R_CatalogoConceptosPDC_(tipo citext DEFAULT '')
 RETURNS TABLE (clave_concepto citext, descripcion citext, tipo_concepto citext, clave_nombre citext)
 LANGUAGE sql STABLE AS $f$
     SELECT c.cve93, c.txt79, c.cve94, (c.cve93 || ' - ' || coalesce(c.txt79, ''))::citext
       FROM dbENC49 c
-     WHERE c.cve93 IS NOT NULL AND (coalesce($1, '') IN ('', 'PD', 'T') OR c.cve94 = $1)
+     WHERE c.cve93 IS NOT NULL AND (upper(coalesce($1, '')) NOT IN ('P', 'D', 'C') OR c.cve94 = $1)
      ORDER BY c.cve93
 $f$;
 
@@ -537,6 +538,7 @@ $f$;
 -- ---------------------------------------------------------------------------------------------------------
 -- El grupo empresarial de la empresa (dbENC102.CLAVE_GRUPO, que captura CAPTURAS): @GRUPO '*' o vacío, todas.
 ALTER TABLE dbENC102 ADD COLUMN IF NOT EXISTS CLAVE_GRUPO citext;
+UPDATE dbENC102 SET CLAVE_GRUPO = '001' WHERE cve153 IN ('001', '004') AND CLAVE_GRUPO IS NULL;
 
 CREATE OR REPLACE FUNCTION rpt_en_grupo_(cveempresa citext, grupo citext)
 RETURNS boolean
@@ -626,12 +628,12 @@ LANGUAGE sql STABLE AS $f$
      ORDER BY e.cve63
 $f$;
 
--- Registros patronales por grupo (la de empresa, _Pfl_, es de CAPACITACION): dbENC128 (080) cve13 registro, txt8
--- nombre, con su empresa.
+-- Registros patronales por grupo (la de empresa, _Pfl_, es de CAPACITACION): dbENC128 (080) cve13 registro, de las
+-- sucursales de la empresa (dbENC7.txt163).
 CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCatalogoRegistrosPatronalesByGrupo_Pfl_(usuario citext, cveempresa citext, grupo citext)
 RETURNS TABLE (clave_regpat citext, descripcion citext, clave_nombre citext)
 LANGUAGE sql STABLE AS $f$
-    SELECT DISTINCT r.cve13, r.txt8, (r.cve13 || ' - ' || coalesce(r.txt8, ''))::citext FROM dbENC128 r
+    SELECT DISTINCT r.cve13, r.cve13, r.cve13 FROM dbENC128 r
      WHERE r.cve13 IS NOT NULL
        AND (coalesce($2, '') IN ('', '*') OR EXISTS (SELECT 1 FROM dbENC7 s WHERE s.txt163 = r.cve13 AND s.clave_empresa = $2))
      ORDER BY 1
@@ -754,4 +756,247 @@ $f$;
 
 -- Divisiones y fideicomisos de la empresa 004.
 INSERT INTO dbDIVISIONES VALUES ('N', 'NORTE', '004'), ('C', 'CENTRO', '004') ON CONFLICT DO NOTHING;
-INSERT INTO dbFIDEICOMISOS VALUES ('F01', 'FIDEICOMISO DE PREVISION SOCIAL', '004', 'CC40', '4') ON CONFLICT DO NOTHING;
+INSERT INTO dbFIDEICOMISOS VALUES ('F01', 'FIDEICOMISO DE PREVISION SOCIAL', '004', 'CC40', '4'),
+    ('F01', 'FIDEICOMISO DE AHORRO', '001', 'CC01', '1') ON CONFLICT DO NOTHING;
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Nómina de un periodo: la abierta (dbTRABNOMI_ACT) y las cerradas (dbTRABNOMI_HIST, sin los recibos cancelados),
+-- con el tipo de concepto (dbENC49.cve94: P percepción, D deducción, C cálculo como TOTA el neto).
+-- ---------------------------------------------------------------------------------------------------------
+-- (La vista vw_RPT_NOMINA_ está en 067_repnom.sql, después de dbTRABNOMI_ACT.)
+
+-- Carátula de la nómina (067 NR740010) y manifiesto (NR730010): @OPCION 'D' un renglón por trabajador, 'R' el resumen
+-- por concepto (DESCRIPCION, IMPORTE), 'E' los títulos del encabezado (TITULO). Un solo tipo de renglón con las
+-- columnas de las tres rejillas. Sueldo = concepto de SUELDO, días = su CAP1; lo demás de percepciones y deducciones.
+CREATE OR REPLACE FUNCTION sp_CLS_CALCULO_GetCaratulaNominaDetalle_(cvegrupo citext, cveempresa citext, tiponomina citext,
+    cveperiodo citext, opcion citext)
+RETURNS TABLE (clave_trabajador citext, nombre_trabajador citext, curp citext, rfc citext, puesto_descripcion citext,
+    depto_descripcion citext, nss citext, registro citext, dias_laborados float, salario_diario float,
+    salario_base_cotizacion float, sueldo float, total_percepciones float, infonavit float, descuentos_casa_blanca float,
+    credito_fonacot float, descuentos_gtos_medicos float, porc_5 float, caja_ahorro float, pension_alimenticia float,
+    total_retenciones float, total_pagar float, total_pagar_irrv float, total_pagar_rt float, marketing float,
+    banco citext, cuenta citext, clabe citext, tarjeta citext, descripcion citext, importe float, titulo citext)
+LANGUAGE sql STABLE AS $f$
+    WITH n AS (SELECT * FROM vw_RPT_NOMINA_ v
+                WHERE v.clave_empresa = $2 AND v.CLAVE_NOMINA = $3 AND v.CLAVE_PERIODO = $4 AND rpt_en_grupo_(v.clave_empresa, $1)),
+         t AS (SELECT n.CLAVE_TRABAJADOR,
+                      sum(CASE WHEN n.DESCRIPCION = 'SUELDO' THEN n.CAP1 ELSE 0 END) AS dias,
+                      round(sum(CASE WHEN n.DESCRIPCION = 'SUELDO' THEN n.TOTAL ELSE 0 END)::numeric, 2)::float AS sueldo,
+                      round(sum(CASE WHEN n.TIPO = 'P' THEN n.TOTAL ELSE 0 END)::numeric, 2)::float AS perc,
+                      round(sum(CASE WHEN n.TIPO = 'D' THEN n.TOTAL ELSE 0 END)::numeric, 2)::float AS dedu
+                 FROM n GROUP BY n.CLAVE_TRABAJADOR)
+    SELECT t.CLAVE_TRABAJADOR, w.NOMBRE, ''::citext, w.txt123, p.txt6, d.txt2, ''::citext, e.txt205, t.dias, w.num65,
+           w.num67, t.sueldo, t.perc, 0::float, 0::float, 0::float, 0::float, 0::float, 0::float, 0::float, t.dedu,
+           round((t.perc - t.dedu)::numeric, 2)::float, 0::float, 0::float, 0::float, ''::citext, ''::citext, ''::citext, ''::citext,
+           NULL::citext, NULL::float, NULL::citext
+      FROM t JOIN vw_RPT_TRABAJADORES_ w ON w.CLAVE_TRABAJADOR = t.CLAVE_TRABAJADOR
+      LEFT JOIN dbENC5 p ON p.cve10 = w.cve110 AND p.clave_empresa = w.cve340
+      LEFT JOIN dbENC2 d ON d.cve3 = w.cve109 AND d.clave_empresa = w.cve340
+      LEFT JOIN dbENC102 e ON e.cve153 = w.cve340
+     WHERE $5 = 'D'
+    UNION ALL
+    SELECT NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL,
+           NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL,
+           (n.CLAVE_CONCEPTO || ' ' || coalesce(n.DESCRIPCION, ''))::citext, round(sum(n.TOTAL)::numeric, 2)::float, NULL
+      FROM n WHERE $5 = 'R' AND n.TIPO IN ('P', 'D') GROUP BY n.CLAVE_CONCEPTO, n.DESCRIPCION
+    UNION ALL
+    SELECT NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL,
+           NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, x.titulo
+      FROM (SELECT (e.txt204 || ' - ' || e.txt205)::citext AS titulo, 1 AS o FROM dbENC102 e WHERE e.cve153 = $2
+            UNION ALL
+            SELECT ('NOMINA ' || tn.txt60 || ' PERIODO ' || dp.cve64 || ' DEL ' || to_char(dp.fha64, 'DD/MM/YYYY') || ' AL '
+                    || to_char(dp.fha65, 'DD/MM/YYYY'))::citext, 2
+              FROM dbENC46 tn JOIN dbDET46 dp ON dp.NUM_DOC = tn.NUM_DOC
+             WHERE tn.clave_empresa = $2 AND tn.cve63 = $3 AND dp.cve64 = $4) x
+     WHERE $5 = 'E'
+     ORDER BY 1, 30
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_CALCULO_GetManifiestoDetalle_(cvegrupo citext, cveempresa citext, tiponomina citext,
+    cveperiodo citext, opcion citext)
+RETURNS TABLE (clave_trabajador citext, depto_descripcion citext, nombre_trabajador citext, rfc citext, curp citext,
+    costo_social float, sueldo float, vacaciones float, prima_vacacional float, guardia float, bonos float,
+    apoyo_camiones float, comisiones float, ausentismos float, prima_dominical float, deducciones float, neto float,
+    banco citext, cuenta citext, tarjeta citext, descripcion citext, importe float, titulo citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT c.clave_trabajador, c.depto_descripcion, c.nombre_trabajador, c.rfc, c.curp, 0::float, c.sueldo, 0::float,
+           0::float, 0::float, c.total_percepciones - c.sueldo, 0::float, 0::float, 0::float, 0::float,
+           c.total_retenciones, c.total_pagar, c.banco, c.cuenta, c.tarjeta, c.descripcion, c.importe, c.titulo
+      FROM sp_CLS_CALCULO_GetCaratulaNominaDetalle_($1, $2, $3, $4, $5) c
+$f$;
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Detalle de nómina por trabajador (067 NR870013, REPORTES 873): sp_rpt_ReciboCreaDatosGeneralesP1_ (080) con
+-- @tipo_periodo llena dbTMP_VIGENTES (trabajadores) y dbTMP_RECIBONOMINA (sus conceptos); la pantalla marca genera
+-- 'S'/'N' por empresa, sucursal y agrupación y borra los 'N'; P2 deja los renglones listos para el reporte
+-- (PreNomina_Unico) y P3 vacía las dos tablas al cerrar.
+-- ---------------------------------------------------------------------------------------------------------
+CREATE TABLE IF NOT EXISTS dbTMP_VIGENTES (
+    CLAVE_TRABAJADOR citext NOT NULL,
+    NOMBRE           citext NULL,
+    CLAVE_COMPANIA   citext NULL,
+    CLAVE_SUCURSAL   citext NULL,
+    CLAVE_DEPTO      citext NULL,
+    CLAVE_CENTRO     citext NULL,
+    CLAVE_PUESTO     citext NULL,
+    CLAVE_FACTOR     citext NULL,
+    genera           citext NOT NULL DEFAULT 'S'
+);
+
+CREATE TABLE IF NOT EXISTS dbTMP_RECIBONOMINA (
+    CLAVE_TRABAJADOR citext NOT NULL,
+    CLAVE_PERIODO    citext NULL,
+    CLAVE_CONCEPTO   citext NOT NULL,
+    DESCRIPCION      citext NULL,
+    TIPO             citext NULL,
+    CAP1             float NULL,
+    IMPORTE          float NULL,
+    genera           citext NOT NULL DEFAULT 'S'
+);
+
+-- @nomcalc Calculada / Cancelada / Ambas (sólo los periodos cerrados tienen cancelados); @tipo_pago TODOS o el de
+-- dbENC73.cve118; @empactivo "Activo" sólo los vigentes.
+CREATE OR REPLACE FUNCTION rpt_tmp_recibonomina_(periodo text, tipo_periodo text, delemp text, alemp text, tipo_pago text,
+    nomcalc text, empactivo text)
+RETURNS void
+LANGUAGE plpgsql AS $f$
+BEGIN
+    DELETE FROM dbTMP_RECIBONOMINA;
+    DELETE FROM dbTMP_VIGENTES;
+    INSERT INTO dbTMP_RECIBONOMINA (CLAVE_TRABAJADOR, CLAVE_PERIODO, CLAVE_CONCEPTO, DESCRIPCION, TIPO, CAP1, IMPORTE)
+    SELECT n.CLAVE_TRABAJADOR, n.CLAVE_PERIODO, n.CLAVE_CONCEPTO, c.txt79, coalesce(c.cve94, 'C'), n.CAP1, n.TOTAL
+      FROM (SELECT a.CLAVE_TRABAJADOR, a.CLAVE_PERIODO, a.CLAVE_CONCEPTO, a.CAP1, a.TOTAL, ''::citext AS estatus
+              FROM dbTRABNOMI_ACT a WHERE upper($2) = 'ACTUAL'
+            UNION ALL
+            SELECT h.CLAVE_TRABAJADOR, h.CLAVE_PERIODO, h.CLAVE_CONCEPTO, h.CAP1, h.TOTAL, h.estatus
+              FROM dbTRABNOMI_HIST h WHERE upper($2) <> 'ACTUAL') n
+      JOIN vw_RPT_TRABAJADORES_ t ON t.CLAVE_TRABAJADOR = n.CLAVE_TRABAJADOR
+      LEFT JOIN dbENC49 c ON c.cve93 = n.CLAVE_CONCEPTO
+     WHERE n.CLAVE_PERIODO = $1
+       AND (coalesce($3, '') = '' OR n.CLAVE_TRABAJADOR >= $3) AND (coalesce($4, '') = '' OR n.CLAVE_TRABAJADOR <= $4)
+       AND (coalesce($5, '') IN ('', 'TODOS') OR t.TIPO_PAGO = $5)
+       AND (upper(coalesce($7, '')) <> 'ACTIVO' OR t.ACTIVO = 'SI')
+       AND CASE upper(coalesce($6, '')) WHEN 'CANCELADA' THEN n.estatus = 'C' WHEN 'AMBAS' THEN true ELSE n.estatus = '' END;
+    INSERT INTO dbTMP_VIGENTES (CLAVE_TRABAJADOR, NOMBRE, CLAVE_COMPANIA, CLAVE_SUCURSAL, CLAVE_DEPTO, CLAVE_CENTRO,
+                                CLAVE_PUESTO, CLAVE_FACTOR)
+    SELECT t.CLAVE_TRABAJADOR, t.NOMBRE, t.CLAVE_EMPRESA, t.CLAVE_SUCURSAL, t.CLAVE_DEPTO, t.CLAVE_CENTRO, t.CLAVE_PUESTO,
+           t.CLAVE_FACTOR
+      FROM vw_RPT_TRABAJADORES_ t WHERE t.CLAVE_TRABAJADOR IN (SELECT r.CLAVE_TRABAJADOR FROM dbTMP_RECIBONOMINA r);
+END
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_rpt_ReciboCreaDatosGeneralesP2_()
+RETURNS void
+LANGUAGE sql AS $f$
+    DELETE FROM dbTMP_RECIBONOMINA r WHERE NOT EXISTS (SELECT 1 FROM dbTMP_VIGENTES v WHERE v.CLAVE_TRABAJADOR = r.CLAVE_TRABAJADOR)
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_rpt_ReciboCreaDatosGeneralesP3_()
+RETURNS void
+LANGUAGE sql AS $f$
+    DELETE FROM dbTMP_RECIBONOMINA;
+    DELETE FROM dbTMP_VIGENTES;
+$f$;
+
+-- Por grupo de empresas (067 NR87A013, detalle de nómina o finiquito): los mismos trabajadores y la misma validación.
+CREATE OR REPLACE FUNCTION sp_GetTrabajadoresByPeriodoByGrupo_(periodo citext, filtro text, filtro2 text, operacion citext DEFAULT 'N',
+    estado int DEFAULT 0, feci timestamp DEFAULT NULL, fecf timestamp DEFAULT NULL, cveempresa citext DEFAULT '',
+    tiponomina citext DEFAULT '', informacion citext DEFAULT 'N', cvegrupo citext DEFAULT '', tipofecha int DEFAULT 0)
+RETURNS TABLE (clave_trabajador citext, nombre citext, importe float, cancelada citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT * FROM sp_GetTrabajadoresByPeriodo_($1, $2, $3, $4, $5, $6, $7, $8, $9, $10) WHERE rpt_en_grupo_($8, $11)
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_GetCalculoPendienteByPeriodoByGrupo_(tiponomina citext, periodo citext, cveempresa citext DEFAULT '',
+    cvegrupo citext DEFAULT '')
+RETURNS TABLE (procede int)
+LANGUAGE sql STABLE AS $f$
+    SELECT * FROM sp_GRL_GetCalculoPendienteByPeriodo_($1, $2, $3)
+$f$;
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Formatos de recibo de la nómina (067 NR850016..19: GetRecibos / ActualizaRecibos, los .rpt del recibo original y la
+-- copia, y los de pensión alimenticia) en las columnas RECIBO_* del tipo de nómina (dbENC46, que captura CAPTURAS
+-- NC520012). ActualizaRecibos los pone en todos los tipos de nómina.
+-- ---------------------------------------------------------------------------------------------------------
+ALTER TABLE dbENC46 ADD COLUMN IF NOT EXISTS RECIBO_ORIGINAL citext NOT NULL DEFAULT '',
+                    ADD COLUMN IF NOT EXISTS RECIBO_COPIA citext NOT NULL DEFAULT '',
+                    ADD COLUMN IF NOT EXISTS RECIBOPEN_ORIGINAL citext NOT NULL DEFAULT '',
+                    ADD COLUMN IF NOT EXISTS RECIBOPEN_COPIA citext NOT NULL DEFAULT '';
+UPDATE dbENC46 SET RECIBO_ORIGINAL = 'RPT_RECIBO_ClaveTrabajador.rpt', RECIBO_COPIA = 'RPT_RECIBO_ClaveTrabajador.rpt'
+ WHERE cve63 IN ('1', '4') AND RECIBO_ORIGINAL = '';
+
+CREATE OR REPLACE FUNCTION sp_rpt_GetRecibos_()
+RETURNS TABLE (clave_nomina citext, clave_empresa citext, recibo_original citext, recibo_copia citext,
+               recibopen_original citext, recibopen_copia citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT e.cve63, e.clave_empresa, e.RECIBO_ORIGINAL, e.RECIBO_COPIA, e.RECIBOPEN_ORIGINAL, e.RECIBOPEN_COPIA
+      FROM dbENC46 e WHERE e.NUM_DOC > 0 ORDER BY e.clave_empresa, e.cve63
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_rpt_ActualizaRecibos_(recibo_original citext, recibo_copia citext,
+    recibopen_original citext DEFAULT NULL, recibopen_copia citext DEFAULT NULL)
+RETURNS TABLE (clave_nomina citext, clave_empresa citext, recibo_original citext, recibo_copia citext,
+               recibopen_original citext, recibopen_copia citext)
+LANGUAGE sql AS $f$
+    UPDATE dbENC46 SET RECIBO_ORIGINAL = $1, RECIBO_COPIA = $2,
+           RECIBOPEN_ORIGINAL = coalesce($3, RECIBOPEN_ORIGINAL), RECIBOPEN_COPIA = coalesce($4, RECIBOPEN_COPIA)
+     WHERE NUM_DOC > 0;
+    SELECT * FROM sp_rpt_GetRecibos_();
+$f$;
+
+-- Conceptos que cuentan para la previsión social (dbENC49.aplica_psn 'SI'; 067 NR9W0011/NR9W0013, Nomiexcel).
+ALTER TABLE dbENC49 ADD COLUMN IF NOT EXISTS aplica_psn citext DEFAULT 'NO';
+
+-- Resumen de egresos (067 NR9J0012): los trabajadores del periodo con sus percepciones, deducciones y neto (importe)
+-- quedan en dbRPT_EGRESOS_TRAB, que lee el reporte NR9J0013_R. El filtro de la pantalla va sobre COMPANIA, SUCURSAL,
+-- DEPARTAMENTO, CCOSTO, PUESTO, TIPO (tipo de trabajador), NOMINA e importe.
+CREATE TABLE IF NOT EXISTS dbRPT_EGRESOS_TRAB (
+    USUARIO          citext NOT NULL,
+    CLAVE_EMPRESA    citext NOT NULL,
+    CLAVE_PERIODO    citext NOT NULL,
+    CLAVE_TRABAJADOR citext NOT NULL,
+    PERCEPCIONES     float NOT NULL DEFAULT 0,
+    DEDUCCIONES      float NOT NULL DEFAULT 0,
+    NETO             float NOT NULL DEFAULT 0
+);
+
+CREATE OR REPLACE FUNCTION sp_R_CreaTrabEgresos_(periodo citext, filtro text, cveempresa citext)
+RETURNS void
+LANGUAGE plpgsql AS $f$
+BEGIN
+    DELETE FROM dbRPT_EGRESOS_TRAB r WHERE r.USUARIO = session_user;
+    EXECUTE format(
+        'INSERT INTO dbRPT_EGRESOS_TRAB
+         SELECT session_user, X.COMPANIA, $1, X.CLAVE_TRABAJADOR, X.PERCEPCIONES, X.DEDUCCIONES, X.importe FROM (
+             SELECT n.CLAVE_TRABAJADOR, T.CLAVE_EMPRESA AS COMPANIA, T.CLAVE_SUCURSAL AS SUCURSAL, T.CLAVE_DEPTO AS DEPARTAMENTO,
+                    T.CLAVE_CENTRO AS CCOSTO, T.CLAVE_PUESTO AS PUESTO, T.CLAVE_FACTOR AS TIPO, n.CLAVE_NOMINA AS NOMINA,
+                    sum(CASE WHEN n.TIPO = ''P'' THEN n.TOTAL ELSE 0 END) AS PERCEPCIONES,
+                    sum(CASE WHEN n.TIPO = ''D'' THEN n.TOTAL ELSE 0 END) AS DEDUCCIONES,
+                    sum(CASE WHEN n.TIPO = ''P'' THEN n.TOTAL WHEN n.TIPO = ''D'' THEN -n.TOTAL ELSE 0 END) AS importe
+               FROM vw_RPT_NOMINA_ n JOIN vw_RPT_TRABAJADORES_ T ON T.CLAVE_TRABAJADOR = n.CLAVE_TRABAJADOR
+              WHERE n.CLAVE_PERIODO = $1 AND n.clave_empresa = $2
+              GROUP BY n.CLAVE_TRABAJADOR, T.CLAVE_EMPRESA, T.CLAVE_SUCURSAL, T.CLAVE_DEPTO, T.CLAVE_CENTRO, T.CLAVE_PUESTO,
+                       T.CLAVE_FACTOR, n.CLAVE_NOMINA) X
+          WHERE %s', rpt_filtro_($2))
+    USING $1, $3;
+END
+$f$;
+
+-- Horas extra por trabajador y periodo (book 196, GarreVel CLS_HorasExtraInfo: cve312 trabajador, cve313 periodo,
+-- clave_empresa; lo llena ExportaHorasExtras 035): 067 NR9Q0010 valida el periodo contra él.
+CREATE TABLE IF NOT EXISTS dbENC196 (
+    CVE_ENC       int GENERATED BY DEFAULT AS IDENTITY PRIMARY KEY,
+    CVE_BLOQ      int NULL,
+    NUM_DOC       int NULL,
+    FHA_ALTA      timestamp NULL,
+    FHA_CAMBIO    timestamp NULL,
+    USUARIO       citext NULL,
+    cve312        citext NULL,
+    cve313        citext NULL,
+    clave_empresa citext NULL,
+    cont_enc      int NULL DEFAULT 0
+);
+INSERT INTO dbENC196 (CVE_ENC, CVE_BLOQ, NUM_DOC, FHA_ALTA, USUARIO, cve312, cve313, clave_empresa)
+OVERRIDING SYSTEM VALUE VALUES (1, 196, 1, '2026-12-10', 'ADMIN', '0001', '202623', '001') ON CONFLICT DO NOTHING;
+SELECT setval(pg_get_serial_sequence('dbenc196', 'cve_enc'), GREATEST((SELECT max(CVE_ENC) FROM dbENC196), 1));

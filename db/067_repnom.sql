@@ -30,6 +30,19 @@ CREATE TABLE IF NOT EXISTS dbTRABNOMI_ACT (
     TOTAL            float NOT NULL DEFAULT 0
 );
 
+-- La nómina de un periodo para los reportes de 065_reportes_nomina.sql: la abierta (dbTRABNOMI_ACT) y las cerradas
+-- (dbTRABNOMI_HIST de 065, sin los recibos cancelados), con el tipo de concepto (dbENC49.cve94: P percepción,
+-- D deducción, C cálculo como TOTA el neto).
+CREATE OR REPLACE VIEW vw_RPT_NOMINA_ AS
+    SELECT n.clave_empresa, n.CLAVE_NOMINA, n.CLAVE_PERIODO, n.CLAVE_TRABAJADOR, n.CLAVE_CONCEPTO, n.CAP1, n.TOTAL,
+           c.txt79 AS DESCRIPCION, coalesce(c.cve94, 'C') AS TIPO
+      FROM (SELECT a.clave_empresa, a.CLAVE_NOMINA, a.CLAVE_PERIODO, a.CLAVE_TRABAJADOR, a.CLAVE_CONCEPTO, a.CAP1, a.TOTAL
+              FROM dbTRABNOMI_ACT a
+            UNION ALL
+            SELECT h.clave_empresa, h.CLAVE_NOMINA, h.CLAVE_PERIODO, h.CLAVE_TRABAJADOR, h.CLAVE_CONCEPTO, h.CAP1, h.TOTAL
+              FROM dbTRABNOMI_HIST h WHERE h.estatus = '' AND h.OPERACION = 'N') n
+      LEFT JOIN dbENC49 c ON c.cve93 = n.CLAVE_CONCEPTO;
+
 -- ---------------------------------------------------------------------------------------------------------
 -- Procedimientos
 -- ---------------------------------------------------------------------------------------------------------

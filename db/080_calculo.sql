@@ -803,7 +803,7 @@ CREATE TABLE IF NOT EXISTS dbRPT_RECIBO_DATOS (
     IMPORTE          float NULL
 );
 
-CREATE OR REPLACE FUNCTION sp_rpt_ReciboCreaDatosGeneralesP0_(operacion citext, clave_trabajador citext, usuario citext)
+CREATE OR REPLACE FUNCTION sp_rpt_ReciboCreaDatosGeneralesP0_(operacion citext, clave_trabajador citext, usuario citext DEFAULT session_user)
 RETURNS TABLE (RESULTADO int)
 LANGUAGE plpgsql AS $f$
 BEGIN
@@ -816,23 +816,40 @@ BEGIN
 END
 $f$;
 
-CREATE OR REPLACE FUNCTION sp_rpt_ReciboCreaDatosGeneralesP1_(periodo citext, tipreporte citext, fechapago timestamp,
-    nominacan citext, versaldos citext, valesespecie citext, agrupacion citext, formato citext,
-    operacion_origen citext, fin_activo int, fecha_i timestamp, fecha_f timestamp, verempsuc citext,
-    filtrort citext, cveempresa citext, verimportes citext, tiponomina citext, tipoinformacion citext,
-    usuario citext, cvegrupo citext)
+CREATE OR REPLACE FUNCTION sp_rpt_ReciboCreaDatosGeneralesP1_(periodo citext, tipreporte citext DEFAULT 'NOMINA',
+    fechapago timestamp DEFAULT NULL, nominacan citext DEFAULT '', versaldos citext DEFAULT '', valesespecie citext DEFAULT '',
+    agrupacion citext DEFAULT '', formato citext DEFAULT '', operacion_origen citext DEFAULT 'N', fin_activo int DEFAULT 0,
+    fecha_i timestamp DEFAULT NULL, fecha_f timestamp DEFAULT NULL, verempsuc citext DEFAULT '', filtrort citext DEFAULT '',
+    cveempresa citext DEFAULT '', verimportes citext DEFAULT '', tiponomina citext DEFAULT '',
+    tipoinformacion citext DEFAULT '', usuario citext DEFAULT session_user, cvegrupo citext DEFAULT '',
+    tipo_periodo citext DEFAULT NULL, delemp citext DEFAULT '', alemp citext DEFAULT '', tipo_pago citext DEFAULT '',
+    recibo_ceros citext DEFAULT 'N', nomcalc citext DEFAULT '', empactivo citext DEFAULT '')
 RETURNS TABLE (RESULTADO int)
 LANGUAGE plpgsql AS $f$
 BEGIN
+    -- El detalle de nómina de REPNOM NR870013 manda otros parámetros (tipo_periodo 'Actual'/'Anterior', rango de
+    -- trabajadores, tipo de pago, nómina calculada/cancelada/ambas): llena dbTMP_VIGENTES / dbTMP_RECIBONOMINA (065).
+    IF $21 IS NOT NULL THEN
+        PERFORM rpt_tmp_recibonomina_($1, $21, $22, $23, $24, $26, $27);
+        RETURN QUERY SELECT 0;
+        RETURN;
+    END IF;
+    -- El periodo abierto está en dbTRABNOMI_ACT; uno cerrado, en dbTRABNOMI_HIST (065), sin los recibos cancelados.
+    -- Empresa y tipo de nómina vacíos (los recibos de REPNOM NR850015 no los mandan): todas.
     DELETE FROM dbRPT_RECIBO_DATOS d WHERE d.USUARIO = $19;
     INSERT INTO dbRPT_RECIBO_DATOS
     SELECT $19, n.clave_empresa, n.CLAVE_PERIODO, n.CLAVE_TRABAJADOR, (t.txt93 || ' ' || t.txt91 || ' ' || t.txt92)::citext,
            n.CLAVE_CONCEPTO, c.txt79, c.cve94, n.CAP1, n.TOTAL
-      FROM dbTRABNOMI_ACT n
+      FROM (SELECT a.clave_empresa, a.CLAVE_NOMINA, a.CLAVE_PERIODO, a.CLAVE_TRABAJADOR, a.CLAVE_CONCEPTO, a.CAP1, a.TOTAL
+              FROM dbTRABNOMI_ACT a
+            UNION ALL
+            SELECT h.clave_empresa, h.CLAVE_NOMINA, h.CLAVE_PERIODO, h.CLAVE_TRABAJADOR, h.CLAVE_CONCEPTO, h.CAP1, h.TOTAL
+              FROM dbTRABNOMI_HIST h WHERE h.estatus = '') n
       JOIN dbRPT_RECIBO_TRAB r ON r.USUARIO = $19 AND r.CLAVE_TRABAJADOR = n.CLAVE_TRABAJADOR
       JOIN dbENC77 t ON t.cve107 = n.CLAVE_TRABAJADOR
       LEFT JOIN dbENC49 c ON c.cve93 = n.CLAVE_CONCEPTO
-     WHERE n.CLAVE_PERIODO = $1 AND n.clave_empresa = $15 AND n.CLAVE_NOMINA = $17 AND coalesce(c.cve94, 'C') IN ('P', 'D');
+     WHERE n.CLAVE_PERIODO = $1 AND ($15 = '' OR n.clave_empresa = $15) AND ($17 = '' OR n.CLAVE_NOMINA = $17)
+       AND coalesce(c.cve94, 'C') IN ('P', 'D');
     RETURN QUERY SELECT 0;
 END
 $f$;
