@@ -1000,3 +1000,89 @@ CREATE TABLE IF NOT EXISTS dbENC196 (
 INSERT INTO dbENC196 (CVE_ENC, CVE_BLOQ, NUM_DOC, FHA_ALTA, USUARIO, cve312, cve313, clave_empresa)
 OVERRIDING SYSTEM VALUE VALUES (1, 196, 1, '2026-12-10', 'ADMIN', '0001', '202623', '001') ON CONFLICT DO NOTHING;
 SELECT setval(pg_get_serial_sequence('dbenc196', 'cve_enc'), GREATEST((SELECT max(CVE_ENC) FROM dbENC196), 1));
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Catálogo de ausentismos (068 RC350010 lista de asistencia, 014/069 GetCatalogoTipoAusentismos): los de la nómina.
+-- ---------------------------------------------------------------------------------------------------------
+CREATE OR REPLACE FUNCTION sp_GRL_CatalogoAusentismos_()
+RETURNS TABLE (clave_ausentismo citext, descripcion citext, clave_nombre citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT * FROM (VALUES ('F'::citext, 'FALTA INJUSTIFICADA'::citext, 'F - FALTA INJUSTIFICADA'::citext),
+                          ('I', 'INCAPACIDAD', 'I - INCAPACIDAD'), ('P', 'PERMISO', 'P - PERMISO'),
+                          ('V', 'VACACIONES', 'V - VACACIONES')) v
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCatalogoAusentismos_()
+RETURNS TABLE (clave_ausentismo citext, descripcion citext, clave_nombre citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT * FROM sp_GRL_CatalogoAusentismos_()
+$f$;
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Datos generales del trabajador con los campos que elige el usuario (068 NR160010, REPORTES NR16): el catálogo de
+-- campos y el reporte. Sólo se toman los campos del catálogo; @ESTATUS Activos / Inactivos / Ambos.
+-- ---------------------------------------------------------------------------------------------------------
+CREATE OR REPLACE FUNCTION sp_RPT_CatalogoCamposTrabajador_()
+RETURNS TABLE (campo citext, descripcion citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT * FROM (VALUES ('NOMBRE'::citext, 'NOMBRE COMPLETO'::citext), ('RFC', 'RFC'), ('CLAVE_SUCURSAL', 'SUCURSAL'),
+                          ('CLAVE_DEPTO', 'DEPARTAMENTO'), ('CLAVE_PUESTO', 'PUESTO'), ('CLAVE_CENTRO', 'CENTRO DE COSTO'),
+                          ('CLAVE_FACTOR', 'TIPO DE TRABAJADOR'), ('SUELDO_DIARIO', 'SUELDO DIARIO'),
+                          ('SUELDO_INTEGRADO', 'SUELDO INTEGRADO'), ('FECHA_ALTA', 'FECHA DE ALTA'),
+                          ('FECHA_BAJA', 'FECHA DE BAJA'), ('ACTIVO', 'ACTIVO')) v
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_RPT_CamposReporte_(campos text, estatus citext, tiporeporte citext DEFAULT '', cveempresa citext DEFAULT '')
+RETURNS SETOF refcursor
+LANGUAGE plpgsql AS $f$
+DECLARE
+    lista text;
+    c refcursor := 'campos';
+BEGIN
+    SELECT string_agg(k.campo::text, ', ' ORDER BY k.o) INTO lista
+      FROM (SELECT c2.campo, min(x.o) AS o
+              FROM unnest(string_to_array(coalesce($1, ''), ',')) WITH ORDINALITY x(nombre, o)
+              JOIN sp_RPT_CatalogoCamposTrabajador_() c2 ON c2.campo = trim(x.nombre)
+             GROUP BY c2.campo) k;
+    OPEN c FOR EXECUTE format(
+        'SELECT CLAVE_TRABAJADOR%s FROM (SELECT t.CLAVE_TRABAJADOR, t.NOMBRE, t.txt123 AS RFC, t.CLAVE_SUCURSAL, t.CLAVE_DEPTO,
+                t.CLAVE_PUESTO, t.CLAVE_CENTRO, t.CLAVE_FACTOR, t.num65::float AS SUELDO_DIARIO, t.num67::float AS SUELDO_INTEGRADO,
+                t.fha569 AS FECHA_ALTA, t.fha578 AS FECHA_BAJA, t.ACTIVO, t.CLAVE_EMPRESA
+           FROM vw_RPT_TRABAJADORES_ t) x
+          WHERE ($1 = '''' OR x.CLAVE_EMPRESA = $1)
+            AND CASE upper($2) WHEN ''ACTIVOS'' THEN x.ACTIVO = ''SI'' WHEN ''INACTIVOS'' THEN x.ACTIVO <> ''SI'' ELSE true END
+          ORDER BY 1', coalesce(', ' || lista, ''))
+    USING coalesce($4, ''), coalesce($2, '');
+    RETURN NEXT c;
+END
+$f$;
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Conceptos por puesto o departamento de una sucursal (068/034 NR150010, clave NR15): importes de la nómina del
+-- periodo (@Agrupa Nomina) o de los finiquitos entre fechas, por @Corte (Puesto o Departamento). @quincenas filtra los
+-- renglones de nómina (alias E); @deptos_puestos excluye puestos o departamentos; @Sucursal la clave de la sucursal
+-- (las pantallas la fijan a 03/04: si no existe, todas).
+-- ---------------------------------------------------------------------------------------------------------
+CREATE OR REPLACE FUNCTION sp_RPT_Conceptos_DEPTOSyPUESTOS_(p_quincena1 citext, quincenas text, conceptos text, sucursal citext,
+    agrupa citext, deptos_puestos text, corte citext, finiquitos text DEFAULT '', fechai_finiquito timestamp DEFAULT NULL,
+    fechaf_finiquito timestamp DEFAULT NULL)
+RETURNS TABLE (clave citext, descripcion citext, clave_concepto citext, concepto citext, importe float)
+LANGUAGE plpgsql STABLE AS $f$
+BEGIN
+    RETURN QUERY EXECUTE format(
+        'SELECT X.CLAVE, X.DESCRIPCION, X.CLAVE_CONCEPTO, X.CONCEPTO, X.IMPORTE FROM (
+            SELECT CASE WHEN upper($4) LIKE ''PUESTO%%'' THEN T.CLAVE_PUESTO ELSE T.CLAVE_DEPTO END AS CLAVE,
+                   CASE WHEN upper($4) LIKE ''PUESTO%%'' THEN p.txt6 ELSE d.txt2 END AS DESCRIPCION,
+                   T.CLAVE_PUESTO, T.CLAVE_DEPTO, E.CLAVE_CONCEPTO, E.DESCRIPCION AS CONCEPTO, sum(E.TOTAL)::float AS IMPORTE
+              FROM (SELECT h.CLAVE_TRABAJADOR, h.CLAVE_PERIODO, h.CLAVE_CONCEPTO, h.TOTAL, h.OPERACION, c.txt79 AS DESCRIPCION
+                      FROM dbTRABNOMI_HIST h LEFT JOIN dbENC49 c ON c.cve93 = h.CLAVE_CONCEPTO WHERE h.estatus = '''') E
+              JOIN vw_RPT_TRABAJADORES_ T ON T.CLAVE_TRABAJADOR = E.CLAVE_TRABAJADOR
+              LEFT JOIN dbENC5 p ON p.cve10 = T.CLAVE_PUESTO AND p.clave_empresa = T.CLAVE_EMPRESA
+              LEFT JOIN dbENC2 d ON d.cve3 = T.CLAVE_DEPTO AND d.clave_empresa = T.CLAVE_EMPRESA
+             WHERE E.CLAVE_PERIODO = $1 AND E.OPERACION = CASE WHEN upper($3) LIKE ''FIN%%'' THEN ''F'' ELSE ''N'' END
+               AND (NOT EXISTS (SELECT 1 FROM dbENC7 s WHERE s.cve16 = $2) OR T.CLAVE_SUCURSAL = $2) %s
+             GROUP BY 1, 2, T.CLAVE_PUESTO, T.CLAVE_DEPTO, E.CLAVE_CONCEPTO, E.DESCRIPCION) X
+          WHERE %s ORDER BY 1, 3', coalesce($2, ''), rpt_filtro_($6))
+    USING $1, coalesce($4, ''), coalesce($5, ''), coalesce($7, '');
+END
+$f$;

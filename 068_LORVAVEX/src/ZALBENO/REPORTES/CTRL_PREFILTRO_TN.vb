@@ -158,6 +158,8 @@ Public Class CTRL_PREFILTRO_TN
         ' Checks only the first company, so the list must not be empty. The branches are filtered
         ' by that company's key before everything else is checked.
         chklCompanias.SetItemChecked(0, True)
+        ' Bajo Mono la lista ligada aún no tiene renglón elegido (SelectedValue Nothing) cuando la pantalla la marca en su Load.
+        If chklCompanias.SelectedIndex < 0 Then chklCompanias.SelectedIndex = 0
         chklcompapun = 0
         dtSUCURSALES.DefaultView.RowFilter = "CLAVE_COMPANIA LIKE '" + chklCompanias.SelectedValue.ToString().Trim + "*'"
 
