@@ -1086,3 +1086,37 @@ BEGIN
     USING $1, coalesce($4, ''), coalesce($5, ''), coalesce($7, '');
 END
 $f$;
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Cuadro de mandos (064 NRA20010, TALBELOR A1): los trabajadores vigentes en algún día entre @fecha_i y @fecha_f, con
+-- lo que les pagó la nómina de los periodos que terminan en ese rango (coste = percepciones; jornadas = días de
+-- SUELDO). Las columnas son las que muestra la rejilla; las de conceptos que el catálogo no tiene van en cero.
+-- ---------------------------------------------------------------------------------------------------------
+CREATE OR REPLACE FUNCTION sp_GRL_GetTrabajadoresVigentesByFecha3_(fecha_i timestamp, fecha_f timestamp)
+RETURNS TABLE ("año" int, mes int, codigo_empresa citext, codigo_cuenta_cotizacion citext, centro_trabajo citext,
+    codigo_trabajador citext, fecha_alta timestamp, fecha_baja timestamp, fecha_fin_contrato timestamp, fecha_alta_it timestamp,
+    codigo_banco citext, nombre_banco citext, codigo_departamento citext, descripcion_departamento citext,
+    codigo_categoria citext, descripcion_categoria citext, "DNI" citext, nombre_trabajador citext, codigo_contrato citext,
+    subcodigo_contrato citext, descricpion_contrato citext, dias_baja int, jornadas_trabajadas float, coste float,
+    comisiones float, gratificacion float, incentivo float, manutencion float, diferencia_salarios float,
+    plus_extrasalarial float, suplidos float, dietas float, plus_transporte float, anticipos float, rendimientos_exentos float)
+LANGUAGE sql STABLE AS $f$
+    SELECT extract(year FROM $2)::int, extract(month FROM $2)::int, t.CLAVE_EMPRESA, s.txt163, t.CLAVE_SUCURSAL,
+           t.CLAVE_TRABAJADOR, t.fha569, t.fha578, NULL::timestamp, NULL::timestamp, ''::citext, ''::citext,
+           t.CLAVE_DEPTO, d.txt2, t.CLAVE_PUESTO, p.txt6, t.txt123, t.NOMBRE, t.CLAVE_FACTOR, ''::citext, f.txt4,
+           CASE WHEN t.fha578 BETWEEN $1 AND $2 THEN (($2::date - t.fha578::date))::int ELSE 0 END,
+           coalesce(n.jornadas, 0), coalesce(n.coste, 0), 0::float, 0::float, 0::float, 0::float, 0::float, 0::float,
+           0::float, 0::float, 0::float, 0::float, 0::float
+      FROM vw_RPT_TRABAJADORES_ t
+      LEFT JOIN dbENC7 s ON s.cve16 = t.CLAVE_SUCURSAL AND s.clave_empresa = t.CLAVE_EMPRESA
+      LEFT JOIN dbENC2 d ON d.cve3 = t.CLAVE_DEPTO AND d.clave_empresa = t.CLAVE_EMPRESA
+      LEFT JOIN dbENC5 p ON p.cve10 = t.CLAVE_PUESTO AND p.clave_empresa = t.CLAVE_EMPRESA
+      LEFT JOIN dbENC4 f ON f.cve6 = t.CLAVE_FACTOR
+      LEFT JOIN (SELECT v.CLAVE_TRABAJADOR, sum(CASE WHEN v.DESCRIPCION = 'SUELDO' THEN v.CAP1 ELSE 0 END) AS jornadas,
+                        sum(CASE WHEN v.TIPO = 'P' THEN v.TOTAL ELSE 0 END) AS coste
+                   FROM vw_RPT_NOMINA_ v
+                  WHERE EXISTS (SELECT 1 FROM dbDET46 dp WHERE dp.cve64 = v.CLAVE_PERIODO AND dp.fha65 BETWEEN $1 AND $2)
+                  GROUP BY v.CLAVE_TRABAJADOR) n ON n.CLAVE_TRABAJADOR = t.CLAVE_TRABAJADOR
+     WHERE t.fha569 <= $2 AND (t.fha578 IS NULL OR t.fha578 >= $1)
+     ORDER BY t.CLAVE_EMPRESA, t.CLAVE_TRABAJADOR
+$f$;
