@@ -124,18 +124,24 @@ OVERRIDING SYSTEM VALUE VALUES
     (12, '4003', '004', 'TRC', '4', '202646', 'VTA', 'VEN', 'CC40', 'SINDICALIZADO', 300, 313.64, 'C')
 ON CONFLICT DO NOTHING;
 
--- Sueldo = sueldo diario x 15; ISR de la tabla quincenal 55 (030); IMSS obrero 2.375% del integrado x 15; TOTA el neto.
+-- Sueldo = sueldo diario x 15; ISR de la tabla quincenal 55 (030); IMSS obrero 2.375% del integrado x 15; 0001 aporta
+-- al fondo de ahorro (530) el 5% del sueldo; TOTA el neto.
 INSERT INTO dbTRABNOMI_HIST (id, CLAVE_TRABAJADOR, clave_empresa, CLAVE_NOMINA, CLAVE_PERIODO, CLAVE_CONCEPTO, CAP1, TOTAL, estatus)
 OVERRIDING SYSTEM VALUE
-SELECT row_number() OVER () , w.t, w.e, w.n, p.p, c.c, CASE WHEN c.c = '001' THEN 15 ELSE 0 END,
-       CASE c.c WHEN '001' THEN w.sueldo WHEN '501' THEN w.isr WHEN '502' THEN w.imss ELSE w.sueldo - w.isr - w.imss END,
+SELECT row_number() OVER (), w.t, w.e, w.n, p.p, c.c, CASE WHEN c.c = '001' THEN 15 ELSE 0 END,
+       CASE c.c WHEN '001' THEN w.sueldo WHEN '501' THEN w.isr WHEN '502' THEN w.imss WHEN '530' THEN w.fa
+                ELSE w.sueldo - w.isr - w.imss - w.fa END,
        CASE WHEN w.t = '4003' AND p.p = '202646' THEN 'C' ELSE '' END
-  FROM (VALUES ('0001', '001', '1', 7500.00, 783.85, 186.23), ('0002', '001', '1', 12757.50, 1901.94, 316.77),
-               ('4001', '004', '4', 6000.00, 522.48, 148.98), ('4002', '004', '4', 9750.00, 1259.54, 242.10),
-               ('4003', '004', '4', 4500.00, 333.12, 111.73)) AS w(t, e, n, sueldo, isr, imss)
+  FROM (VALUES ('0001', '001', '1', 7500.00, 783.85, 186.23, 375.00), ('0002', '001', '1', 12757.50, 1901.94, 316.77, 0),
+               ('4001', '004', '4', 6000.00, 522.48, 148.98, 0), ('4002', '004', '4', 9750.00, 1259.54, 242.10, 0),
+               ('4003', '004', '4', 4500.00, 333.12, 111.73, 0)) AS w(t, e, n, sueldo, isr, imss, fa)
   JOIN (VALUES ('1', '202621'), ('1', '202622'), ('1', '202623'), ('4', '202645'), ('4', '202646')) AS p(n, p) ON p.n = w.n
- CROSS JOIN (VALUES ('001'), ('501'), ('502'), ('TOTA')) AS c(c)
- WHERE NOT EXISTS (SELECT 1 FROM dbTRABNOMI_HIST);
+ CROSS JOIN (VALUES ('001'), ('501'), ('502'), ('530'), ('TOTA')) AS c(c)
+ WHERE (c.c <> '530' OR w.fa <> 0) AND NOT EXISTS (SELECT 1 FROM dbTRABNOMI_HIST);
+-- Lo acumulado del fondo de ahorro de 0001 en el ejercicio (dos quincenas: la del 202623 aún no se acumula).
+INSERT INTO dbTrabAcum_A (CLAVE_TRABAJADOR, clave_empresa, ANIO, CLAVE_CONCEPTO, Anual, Tipo)
+SELECT '0001', '001', 2026, '530', 750, 'D'
+ WHERE NOT EXISTS (SELECT 1 FROM dbTrabAcum_A WHERE CLAVE_TRABAJADOR = '0001' AND CLAVE_CONCEPTO = '530');
 SELECT setval(pg_get_serial_sequence('dbtrabnomi_hist', 'id'), GREATEST((SELECT max(id) FROM dbTRABNOMI_HIST), 1));
 SELECT setval(pg_get_serial_sequence('dbtrabajad_hist', 'id'), GREATEST((SELECT max(id) FROM dbTRABAJAD_HIST), 1));
 
@@ -477,19 +483,22 @@ LANGUAGE sql STABLE AS $f$
     SELECT * FROM sp_GetTrabajadoresByPeriodo_($1, $2, '', $3, $4, $5, $6, $7, '', 'N')
 $f$;
 
--- Conciliación del fondo de ahorro (067 NR940010 -> NR940011): P0 'C'/'I' los trabajadores (de la sesión), P1 por
--- cada uno lo acumulado en el ejercicio del periodo (dbTrabAcum_A.FondoAhorro) contra lo descontado en la nómina hasta
--- ese periodo (conceptos de fondo de ahorro: descripción con "FONDO" y "AHORRO"); GetConciliacionDetalle lo lee.
+-- Conciliación del fondo de ahorro (067 NR940010 -> NR940011): P0 'C'/'I' los trabajadores (de la sesión); P1 deja por
+-- cada uno y cada concepto de fondo de ahorro (descripción con "FONDO" y "AHORRO") lo descontado antes del periodo
+-- (SALDO_ANT), en el periodo (ABONO) y la suma (SALDO_NOMINA) contra el acumulado del ejercicio (dbTrabAcum_A.Anual,
+-- SALDO_PRESTAMOS); GetConciliacionDetalle los da todos (@Ver 0) o sólo los que difieren (1).
 CREATE TABLE IF NOT EXISTS dbRPT_CONCILIA_FA (
     USUARIO          citext NOT NULL,
     CLAVE_TRABAJADOR citext NOT NULL,
-    CLAVE_PERIODO    citext NULL,
     NOMBRE           citext NULL,
-    ACUMULADO        float NOT NULL DEFAULT 0,
-    DESCONTADO       float NOT NULL DEFAULT 0,
+    CLAVE_CONCEPTO   citext NOT NULL DEFAULT '',
+    DESCRIPCION      citext NULL,
+    SALDO_ANT        float NOT NULL DEFAULT 0,
+    ABONO            float NOT NULL DEFAULT 0,
+    SALDO_NOMINA     float NOT NULL DEFAULT 0,
+    SALDO_PRESTAMOS  float NOT NULL DEFAULT 0,
     DIFERENCIA       float NOT NULL DEFAULT 0,
-    SELECCIONADO     boolean NOT NULL DEFAULT false,
-    PRIMARY KEY (USUARIO, CLAVE_TRABAJADOR)
+    REFERENCIA       citext NULL
 );
 
 CREATE OR REPLACE FUNCTION sp_rpt_ConciliaFondoAhorroP0_(operacion citext, clave_trabajador citext)
@@ -499,8 +508,7 @@ BEGIN
     IF upper($1) = 'C' THEN
         DELETE FROM dbRPT_CONCILIA_FA r WHERE r.USUARIO = session_user;
     ELSE
-        INSERT INTO dbRPT_CONCILIA_FA (USUARIO, CLAVE_TRABAJADOR, SELECCIONADO) VALUES (session_user, $2, true)
-        ON CONFLICT (USUARIO, CLAVE_TRABAJADOR) DO UPDATE SET SELECCIONADO = true;
+        INSERT INTO dbRPT_CONCILIA_FA (USUARIO, CLAVE_TRABAJADOR) VALUES (session_user, $2);
     END IF;
 END
 $f$;
@@ -510,18 +518,88 @@ CREATE OR REPLACE FUNCTION sp_rpt_ConciliaFondoAhorroP1_(periodo citext, tiprepo
     tiponomina citext)
 RETURNS void
 LANGUAGE sql AS $f$
-    UPDATE dbRPT_CONCILIA_FA r SET
-           CLAVE_PERIODO = $1,
-           NOMBRE = (SELECT T.NOMBRE FROM vw_RPT_TRABAJADORES_ T WHERE T.CLAVE_TRABAJADOR = r.CLAVE_TRABAJADOR),
-           ACUMULADO = coalesce((SELECT sum(a.FondoAhorro) FROM dbTrabAcum_A a
-                                  WHERE a.CLAVE_TRABAJADOR = r.CLAVE_TRABAJADOR AND a.clave_empresa = $9
-                                    AND a.ANIO = (SELECT d.Ejercicio FROM dbDET46 d WHERE d.cve64 = $1 LIMIT 1)), 0),
-           DESCONTADO = coalesce((SELECT sum(h.TOTAL) FROM dbTRABNOMI_HIST h JOIN dbENC49 c ON c.cve93 = h.CLAVE_CONCEPTO
-                                   WHERE h.CLAVE_TRABAJADOR = r.CLAVE_TRABAJADOR AND h.clave_empresa = $9 AND h.CLAVE_NOMINA = $10
-                                     AND h.CLAVE_PERIODO <= $1 AND left(h.CLAVE_PERIODO, 4) = left($1, 4) AND h.estatus = ''
-                                     AND c.txt79 LIKE '%FONDO%' AND c.txt79 LIKE '%AHORRO%'), 0)
-     WHERE r.USUARIO = session_user AND r.SELECCIONADO;
-    UPDATE dbRPT_CONCILIA_FA r SET DIFERENCIA = r.ACUMULADO - r.DESCONTADO WHERE r.USUARIO = session_user;
+    WITH t AS (DELETE FROM dbRPT_CONCILIA_FA r WHERE r.USUARIO = session_user AND r.CLAVE_CONCEPTO = '' RETURNING r.CLAVE_TRABAJADOR)
+    INSERT INTO dbRPT_CONCILIA_FA (USUARIO, CLAVE_TRABAJADOR, NOMBRE, CLAVE_CONCEPTO, DESCRIPCION, SALDO_ANT, ABONO,
+                                   SALDO_NOMINA, SALDO_PRESTAMOS, DIFERENCIA, REFERENCIA)
+    SELECT session_user, w.CLAVE_TRABAJADOR, w.NOMBRE, c.cve93, c.txt79, x.ant, x.abono, x.ant + x.abono, coalesce(a.Anual, 0),
+           x.ant + x.abono - coalesce(a.Anual, 0), $1
+      FROM t
+      JOIN vw_RPT_TRABAJADORES_ w ON w.CLAVE_TRABAJADOR = t.CLAVE_TRABAJADOR
+      CROSS JOIN dbENC49 c
+      CROSS JOIN LATERAL (SELECT coalesce(sum(h.TOTAL) FILTER (WHERE h.CLAVE_PERIODO < $1), 0)::float AS ant,
+                                 coalesce(sum(h.TOTAL) FILTER (WHERE h.CLAVE_PERIODO = $1), 0)::float AS abono
+                            FROM vw_RPT_NOMINA_ h
+                           WHERE h.CLAVE_TRABAJADOR = t.CLAVE_TRABAJADOR AND h.clave_empresa = $9 AND h.CLAVE_NOMINA = $10
+                             AND h.CLAVE_CONCEPTO = c.cve93 AND left(h.CLAVE_PERIODO, 4) = left($1, 4)) x
+      LEFT JOIN dbTrabAcum_A a ON a.CLAVE_TRABAJADOR = t.CLAVE_TRABAJADOR AND a.clave_empresa = $9 AND a.CLAVE_CONCEPTO = c.cve93
+                              AND a.ANIO = left($1, 4)::int
+     WHERE c.txt79 LIKE '%FONDO%' AND c.txt79 LIKE '%AHORRO%'
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_GetConciliacionDetalle_(ver int DEFAULT 0)
+RETURNS TABLE (clave_trabajador citext, nombre citext, clave_concepto citext, descripcion citext, saldo_ant float, abono float,
+               saldo_nomina float, saldo_prestamos float, diferencia float, referencia citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT r.CLAVE_TRABAJADOR, r.NOMBRE, r.CLAVE_CONCEPTO, r.DESCRIPCION, r.SALDO_ANT, r.ABONO, r.SALDO_NOMINA,
+           r.SALDO_PRESTAMOS, r.DIFERENCIA, r.REFERENCIA
+      FROM dbRPT_CONCILIA_FA r
+     WHERE r.USUARIO = session_user AND r.CLAVE_CONCEPTO <> '' AND (coalesce($1, 0) = 0 OR r.DIFERENCIA <> 0)
+     ORDER BY 1, 3
+$f$;
+
+-- Conciliación mensual de acumulados (067 NR960010): por trabajador y concepto, lo de la nómina (N) y los finiquitos
+-- (F) de los periodos del mes contra el acumulado mensual (dbTrabAcum_M); @VerDife 'S' sólo las diferencias. Los
+-- movimientos quedan en dbRPT_CONCILIA_ACUM para GetConciliacionMensual('N'/'F').
+CREATE TABLE IF NOT EXISTS dbRPT_CONCILIA_ACUM (
+    USUARIO          citext NOT NULL,
+    OPERACION        citext NOT NULL,
+    CLAVE_TRABAJADOR citext NOT NULL,
+    NOMBRE           citext NULL,
+    PERIODO          citext NULL,
+    ID               int NULL,
+    CLAVE_CONCEPTO   citext NOT NULL,
+    DESCRIPCION      citext NULL,
+    IMPORTE          float NOT NULL DEFAULT 0
+);
+
+CREATE OR REPLACE FUNCTION sp_CONCILIACION_AcumuladosDetalles_(cveempresa citext, ejercicio int, letmes citext, nummes int,
+    tiponom citext, verdife citext, operacion int DEFAULT 0)
+RETURNS TABLE (clave_trabajador citext, nombre citext, clave_concepto citext, descripcion citext, nomina float,
+               finiquito float, suma float, acumulado float, diferencia float)
+LANGUAGE plpgsql AS $f$
+BEGIN
+    DELETE FROM dbRPT_CONCILIA_ACUM r WHERE r.USUARIO = session_user;
+    INSERT INTO dbRPT_CONCILIA_ACUM
+    SELECT session_user, h.OPERACION, h.CLAVE_TRABAJADOR, w.NOMBRE, h.CLAVE_PERIODO, h.id, h.CLAVE_CONCEPTO, c.txt79, h.TOTAL
+      FROM dbTRABNOMI_HIST h
+      JOIN dbDET46 d ON d.cve64 = h.CLAVE_PERIODO
+      JOIN vw_RPT_TRABAJADORES_ w ON w.CLAVE_TRABAJADOR = h.CLAVE_TRABAJADOR
+      LEFT JOIN dbENC49 c ON c.cve93 = h.CLAVE_CONCEPTO
+     WHERE h.clave_empresa = $1 AND h.estatus = '' AND coalesce(c.cve94, 'C') IN ('P', 'D')
+       AND (coalesce($5, '') IN ('', '*') OR h.CLAVE_NOMINA = $5)
+       AND d.Ejercicio = $2 AND extract(month FROM d.fha65) = $4;
+    RETURN QUERY
+    SELECT k.CLAVE_TRABAJADOR, k.NOMBRE, k.CLAVE_CONCEPTO, k.DESCRIPCION, k.nom, k.fin, k.nom + k.fin, k.acum, k.nom + k.fin - k.acum
+      FROM (SELECT r.CLAVE_TRABAJADOR, r.NOMBRE, r.CLAVE_CONCEPTO, r.DESCRIPCION,
+                   coalesce(sum(r.IMPORTE) FILTER (WHERE r.OPERACION = 'N'), 0)::float AS nom,
+                   coalesce(sum(r.IMPORTE) FILTER (WHERE r.OPERACION = 'F'), 0)::float AS fin,
+                   coalesce((SELECT CASE $4 WHEN 1 THEN m.Enero WHEN 2 THEN m.Febrero WHEN 3 THEN m.Marzo WHEN 4 THEN m.Abril
+                                          WHEN 5 THEN m.Mayo WHEN 6 THEN m.Junio WHEN 7 THEN m.Julio WHEN 8 THEN m.Agosto
+                                          WHEN 9 THEN m.Septiembre WHEN 10 THEN m.Octubre WHEN 11 THEN m.Noviembre ELSE m.Diciembre END
+                               FROM dbTrabAcum_M m WHERE m.CLAVE_TRABAJADOR = r.CLAVE_TRABAJADOR AND m.clave_empresa = $1
+                                AND m.anio = $2 AND m.CLAVE_CONCEPTO = r.CLAVE_CONCEPTO LIMIT 1), 0)::float AS acum
+              FROM dbRPT_CONCILIA_ACUM r WHERE r.USUARIO = session_user
+             GROUP BY r.CLAVE_TRABAJADOR, r.NOMBRE, r.CLAVE_CONCEPTO, r.DESCRIPCION) k
+     WHERE upper(coalesce($6, 'N')) <> 'S' OR round((k.nom + k.fin - k.acum)::numeric, 2) <> 0
+     ORDER BY 1, 3;
+END
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_GetCONCILIACION_Acumulados_(clave citext)
+RETURNS TABLE (clave_trabajador citext, nombre citext, periodo citext, id int, clave_concepto citext, descripcion citext, importe float)
+LANGUAGE sql STABLE AS $f$
+    SELECT r.CLAVE_TRABAJADOR, r.NOMBRE, r.PERIODO, r.ID, r.CLAVE_CONCEPTO, r.DESCRIPCION, r.IMPORTE
+      FROM dbRPT_CONCILIA_ACUM r WHERE r.USUARIO = session_user AND r.OPERACION = $1 ORDER BY 1, 3, 5
 $f$;
 
 -- Conceptos de préstamo (014 CLS_CONCEPTO.GetCatalogoConceptosPrestamosTabla; 067 NR9S0010 saldos): deducciones cuya
