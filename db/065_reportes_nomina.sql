@@ -143,6 +143,15 @@ INSERT INTO dbTrabAcum_A (CLAVE_TRABAJADOR, clave_empresa, ANIO, CLAVE_CONCEPTO,
 SELECT '0001', '001', 2026, '530', 750, 'D'
  WHERE NOT EXISTS (SELECT 1 FROM dbTrabAcum_A WHERE CLAVE_TRABAJADOR = '0001' AND CLAVE_CONCEPTO = '530');
 SELECT setval(pg_get_serial_sequence('dbtrabnomi_hist', 'id'), GREATEST((SELECT max(id) FROM dbTRABNOMI_HIST), 1));
+-- La nómina de cada periodo cerrado también se lee como tabla dt<periodo>NOMI (067 NR9W0012 comprueba así que el periodo
+-- se calculó): una vista por periodo sobre dbTRABNOMI_HIST.
+DO $d$
+DECLARE p text;
+BEGIN
+    FOR p IN SELECT DISTINCT CLAVE_PERIODO FROM dbTRABNOMI_HIST LOOP
+        EXECUTE format('CREATE OR REPLACE VIEW %I AS SELECT * FROM dbTRABNOMI_HIST WHERE CLAVE_PERIODO = %L', 'dt' || p || 'nomi', p);
+    END LOOP;
+END $d$;
 SELECT setval(pg_get_serial_sequence('dbtrabajad_hist', 'id'), GREATEST((SELECT max(id) FROM dbTRABAJAD_HIST), 1));
 
 -- Acumulados del ejercicio 2026 de la 004 (los de 0001 están en 031): lo pagado en los dos periodos cerrados.
@@ -1197,4 +1206,102 @@ LANGUAGE sql STABLE AS $f$
                   GROUP BY v.CLAVE_TRABAJADOR) n ON n.CLAVE_TRABAJADOR = t.CLAVE_TRABAJADOR
      WHERE t.fha569 <= $2 AND (t.fha578 IS NULL OR t.fha578 >= $1)
      ORDER BY t.CLAVE_EMPRESA, t.CLAVE_TRABAJADOR
+$f$;
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Nomiexcel (067 NR9W0011/NR9W0012/NR9W0013): una columna por concepto y un renglón por trabajador, más el renglón
+-- TOTAL. Las pantallas mandan los filtros armados: conceptos sobre C (dbENC49: " AND (C.cve93 IN (...))") y
+-- sucursales sobre t (el trabajador: " AND (t.cve111 IN (...))"). rpt_pivote_ arma el cruce de una consulta base
+-- (CLAVE_TRABAJADOR, NOMBRE, CLAVE_CONCEPTO, IMPORTE).
+-- ---------------------------------------------------------------------------------------------------------
+CREATE OR REPLACE FUNCTION rpt_pivote_(base text)
+RETURNS refcursor
+LANGUAGE plpgsql AS $f$
+DECLARE
+    claves text[];
+    columnas text := '';
+    totales text := '';
+    c refcursor := 'acumulados';
+    k text;
+BEGIN
+    EXECUTE format('SELECT array_agg(DISTINCT b.CLAVE_CONCEPTO::text ORDER BY b.CLAVE_CONCEPTO::text) FROM (%s) b', base) INTO claves;
+    FOREACH k IN ARRAY coalesce(claves, ARRAY[]::text[]) LOOP
+        columnas := columnas || format(', round(sum(CASE WHEN b.CLAVE_CONCEPTO = %L THEN b.IMPORTE ELSE 0 END)::numeric, 2)::float AS %I', k, k);
+    END LOOP;
+    OPEN c FOR EXECUTE format(
+        'SELECT * FROM (SELECT b.CLAVE_TRABAJADOR::citext AS CLAVE_TRABAJADOR, b.NOMBRE::citext AS NOMBRE%1$s FROM (%2$s) b
+                         GROUP BY b.CLAVE_TRABAJADOR, b.NOMBRE ORDER BY 1) d
+          UNION ALL
+         SELECT ''TOTAL''::citext, ''''::citext%1$s FROM (%2$s) b', columnas, base);
+    RETURN c;
+END
+$f$;
+
+-- Conceptos de un periodo (tipo_rpt P), de la nómina abierta o de la historia.
+CREATE OR REPLACE FUNCTION sp_RPT_AcumuladosxConcepto(tipo_rpt citext, anio int, mes int, bimestre int, periodo citext,
+    conceptos text, tiponomina citext, sucursales text)
+RETURNS SETOF refcursor
+LANGUAGE plpgsql AS $f$
+BEGIN
+    RETURN NEXT rpt_pivote_(format(
+        'SELECT t.CLAVE_TRABAJADOR, t.NOMBRE, n.CLAVE_CONCEPTO, n.TOTAL AS IMPORTE
+           FROM vw_RPT_NOMINA_ n JOIN vw_RPT_TRABAJADORES_ t ON t.CLAVE_TRABAJADOR = n.CLAVE_TRABAJADOR
+           JOIN dbENC49 C ON C.cve93 = n.CLAVE_CONCEPTO
+          WHERE n.CLAVE_PERIODO = %L AND n.CLAVE_NOMINA = %L %s %s', $5, $7, coalesce($6, ''), coalesce($8, '')));
+END
+$f$;
+
+-- Resumen del periodo (tipo_rpt RP): un renglón por concepto.
+CREATE OR REPLACE FUNCTION sp_RPT_AcumuladosxConceptoResPeriodo(tipo_rpt citext, periodo citext, conceptos text, tiponomina citext,
+    sucursales text)
+RETURNS SETOF refcursor
+LANGUAGE plpgsql AS $f$
+DECLARE
+    c refcursor := 'resumen';
+BEGIN
+    OPEN c FOR EXECUTE format(
+        'SELECT n.CLAVE_CONCEPTO, C.txt79 AS DESCRIPCION, C.cve94 AS TIPO, count(DISTINCT n.CLAVE_TRABAJADOR)::int AS TRABAJADORES,
+                round(sum(n.TOTAL)::numeric, 2)::float AS IMPORTE
+           FROM vw_RPT_NOMINA_ n JOIN vw_RPT_TRABAJADORES_ t ON t.CLAVE_TRABAJADOR = n.CLAVE_TRABAJADOR
+           JOIN dbENC49 C ON C.cve93 = n.CLAVE_CONCEPTO
+          WHERE n.CLAVE_PERIODO = %L AND n.CLAVE_NOMINA = %L %s %s
+          GROUP BY n.CLAVE_CONCEPTO, C.txt79, C.cve94 ORDER BY 1', $2, $4, coalesce($3, ''), coalesce($5, ''));
+    RETURN NEXT c;
+END
+$f$;
+
+-- Acumulados del ejercicio (tipo_rpt M mes, B bimestre, A anual; @seleccion el número de mes o bimestre).
+CREATE OR REPLACE FUNCTION sp_RPT_AcumuladosxMesBimAnio(tipo_rpt citext, anio int, seleccion int, conceptos text,
+    tiponomina citext, sucursales text, cveempresa citext DEFAULT '', operacion int DEFAULT 0, tipoconcepto citext DEFAULT '',
+    agrupar text DEFAULT '')
+RETURNS SETOF refcursor
+LANGUAGE plpgsql AS $f$
+DECLARE
+    columna text;
+BEGIN
+    columna := CASE upper($1)
+        WHEN 'M' THEN (ARRAY['Enero','Febrero','Marzo','Abril','Mayo','Junio','Julio','Agosto','Septiembre','Octubre','Noviembre','Diciembre'])[greatest(least($3, 12), 1)]
+        WHEN 'B' THEN 'Bimestre_' || greatest(least($3, 6), 1)
+        ELSE 'Anual' END;
+    RETURN NEXT rpt_pivote_(format(
+        'SELECT t.CLAVE_TRABAJADOR, t.NOMBRE, a.CLAVE_CONCEPTO, a.%I AS IMPORTE
+           FROM %s a JOIN vw_RPT_TRABAJADORES_ t ON t.CLAVE_TRABAJADOR = a.CLAVE_TRABAJADOR
+           JOIN dbENC49 C ON C.cve93 = a.CLAVE_CONCEPTO
+          WHERE a.%s = %s AND (%L = '''' OR a.clave_empresa = %L) AND (%L IN (''*'', ''T'', '''') OR t.CLAVE_NOMINA = %L) %s %s',
+        columna, rpt_tabla_acumulados_($1), CASE WHEN upper($1) = 'M' THEN 'anio' ELSE 'ANIO' END, $2, coalesce($7, ''), $7,
+        coalesce($5, ''), $5, coalesce($4, ''), coalesce($6, '')));
+END
+$f$;
+
+-- Acumulado anual para la declaración (MELRETIX), por trabajador y concepto.
+CREATE OR REPLACE FUNCTION sp_RPT_AcumuladosMELRETIX_(anio int, tiponomina citext, sucursales text, cveempresa citext)
+RETURNS SETOF refcursor
+LANGUAGE plpgsql AS $f$
+BEGIN
+    RETURN NEXT rpt_pivote_(format(
+        'SELECT t.CLAVE_TRABAJADOR, t.NOMBRE, a.CLAVE_CONCEPTO, a.Anual AS IMPORTE
+           FROM dbTrabAcum_A a JOIN vw_RPT_TRABAJADORES_ t ON t.CLAVE_TRABAJADOR = a.CLAVE_TRABAJADOR
+          WHERE a.ANIO = %s AND a.clave_empresa = %L AND (%L IN (''*'', ''T'', '''') OR t.CLAVE_NOMINA = %L) %s',
+        $1, $4, coalesce($2, ''), $2, coalesce($3, '')));
+END
 $f$;
