@@ -19,8 +19,8 @@
 -- 202622 y 202623; el 202624 sigue abierto) de los trabajadores 0001 y 0002; y una segunda empresa con nóminas, la
 -- 004 (COMERCIALIZADORA DEL NORTE, sucursal TRC), con su nómina quincenal 4 (periodos cerrados 202645 y 202646, abierto
 -- el 202647) y tres trabajadores: 4001 y 4002 activos y 4003 dado de baja el 2026-12-05, cuyo recibo del 202646 quedó
--- cancelado. Conceptos: 001 SUELDO, 501 ISR (031) y 502 IMSS, TOTA NETO A PAGAR, 520 PRESTAMO PERSONAL y 530 FONDO
--- DE AHORRO TRABAJADOR (aquí). La sucursal, el depto, el
+-- cancelado. Conceptos: 001 SUELDO, 501 ISR (031), TOTA el neto (080) y 502 IMSS, 520 PRESTAMO PERSONAL y 530
+-- FONDO DE AHORRO TRABAJADOR (aquí). La sucursal, el depto, el
 -- centro de costo y el tipo de trabajador de la 004 van en 068_reportes.sql, con sus tablas; la nómina abierta 202647
 -- de la 004 (ya calculada para 4001 y 4002), en 067_repnom.sql con dbTRABNOMI_ACT.
 SET search_path = espirit, compat, public;
@@ -73,7 +73,6 @@ ON CONFLICT DO NOTHING;
 
 INSERT INTO dbENC49 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve93, txt79, cve94) VALUES
     (6501, 6501, '2026-01-01', 'ADMIN', '502', 'IMSS', 'D'),
-    (6502, 6502, '2026-01-01', 'ADMIN', 'TOTA', 'NETO A PAGAR', 'C'),
     (6503, 6503, '2026-01-01', 'ADMIN', '520', 'PRESTAMO PERSONAL', 'D'),
     (6504, 6504, '2026-01-01', 'ADMIN', '530', 'FONDO DE AHORRO TRABAJADOR', 'D')
 ON CONFLICT DO NOTHING;
@@ -1032,8 +1031,8 @@ LANGUAGE sql AS $f$
     SELECT * FROM sp_rpt_GetRecibos_();
 $f$;
 
--- Conceptos que cuentan para la previsión social (dbENC49.aplica_psn 'SI'; 067 NR9W0011/NR9W0013, Nomiexcel).
-ALTER TABLE dbENC49 ADD COLUMN IF NOT EXISTS aplica_psn citext DEFAULT 'NO';
+-- Conceptos que cuentan para la previsión social y el IETU (dbENC49.aplica_psn / aplica_ietu 'SI'; 067 NR9W0011/NR9W0013).
+ALTER TABLE dbENC49 ADD COLUMN IF NOT EXISTS aplica_psn citext DEFAULT 'NO', ADD COLUMN IF NOT EXISTS aplica_ietu citext DEFAULT 'NO';
 
 -- Resumen de egresos (067 NR9J0012): los trabajadores del periodo con sus percepciones, deducciones y neto (importe)
 -- quedan en dbRPT_EGRESOS_TRAB, que lee el reporte NR9J0013_R. El filtro de la pantalla va sobre COMPANIA, SUCURSAL,
@@ -1214,6 +1213,13 @@ $f$;
 -- sucursales sobre t (el trabajador: " AND (t.cve111 IN (...))"). rpt_pivote_ arma el cruce de una consulta base
 -- (CLAVE_TRABAJADOR, NOMBRE, CLAVE_CONCEPTO, IMPORTE).
 -- ---------------------------------------------------------------------------------------------------------
+-- Los conceptos llegan como condición (" AND (C.cve93 IN (...))", NR9W0012) o como lista ("('001','501')", NR9W0011/13).
+CREATE OR REPLACE FUNCTION rpt_conceptos_(conceptos text)
+RETURNS text
+LANGUAGE sql IMMUTABLE AS $f$
+    SELECT CASE WHEN left(trim(coalesce($1, '')), 1) = '(' THEN ' AND C.cve93 IN ' || trim($1) ELSE coalesce($1, '') END
+$f$;
+
 CREATE OR REPLACE FUNCTION rpt_pivote_(base text)
 RETURNS refcursor
 LANGUAGE plpgsql AS $f$
@@ -1238,8 +1244,8 @@ END
 $f$;
 
 -- Conceptos de un periodo (tipo_rpt P), de la nómina abierta o de la historia.
-CREATE OR REPLACE FUNCTION sp_RPT_AcumuladosxConcepto(tipo_rpt citext, anio int, mes int, bimestre int, periodo citext,
-    conceptos text, tiponomina citext, sucursales text)
+CREATE OR REPLACE FUNCTION sp_RPT_AcumuladosxConcepto(tipo_rpt citext, anio int, mes citext, bimestre citext, periodo citext,
+    conceptos text, tiponomina citext, sucursales text, estadofin int DEFAULT 0, cveempresa citext DEFAULT '')
 RETURNS SETOF refcursor
 LANGUAGE plpgsql AS $f$
 BEGIN
@@ -1247,13 +1253,14 @@ BEGIN
         'SELECT t.CLAVE_TRABAJADOR, t.NOMBRE, n.CLAVE_CONCEPTO, n.TOTAL AS IMPORTE
            FROM vw_RPT_NOMINA_ n JOIN vw_RPT_TRABAJADORES_ t ON t.CLAVE_TRABAJADOR = n.CLAVE_TRABAJADOR
            JOIN dbENC49 C ON C.cve93 = n.CLAVE_CONCEPTO
-          WHERE n.CLAVE_PERIODO = %L AND n.CLAVE_NOMINA = %L %s %s', $5, $7, coalesce($6, ''), coalesce($8, '')));
+          WHERE n.CLAVE_PERIODO = %L AND n.CLAVE_NOMINA = %L AND (%L = '''' OR n.clave_empresa = %L) %s %s',
+        $5, $7, coalesce($10, ''), $10, rpt_conceptos_($6), coalesce($8, '')));
 END
 $f$;
 
 -- Resumen del periodo (tipo_rpt RP): un renglón por concepto.
 CREATE OR REPLACE FUNCTION sp_RPT_AcumuladosxConceptoResPeriodo(tipo_rpt citext, periodo citext, conceptos text, tiponomina citext,
-    sucursales text)
+    sucursales text, cveempresa citext DEFAULT '', tipoconcepto citext DEFAULT '', agrupar text DEFAULT '')
 RETURNS SETOF refcursor
 LANGUAGE plpgsql AS $f$
 DECLARE
@@ -1265,23 +1272,26 @@ BEGIN
            FROM vw_RPT_NOMINA_ n JOIN vw_RPT_TRABAJADORES_ t ON t.CLAVE_TRABAJADOR = n.CLAVE_TRABAJADOR
            JOIN dbENC49 C ON C.cve93 = n.CLAVE_CONCEPTO
           WHERE n.CLAVE_PERIODO = %L AND n.CLAVE_NOMINA = %L %s %s
-          GROUP BY n.CLAVE_CONCEPTO, C.txt79, C.cve94 ORDER BY 1', $2, $4, coalesce($3, ''), coalesce($5, ''));
+          GROUP BY n.CLAVE_CONCEPTO, C.txt79, C.cve94 ORDER BY 1', $2, $4, rpt_conceptos_($3), coalesce($5, ''));
     RETURN NEXT c;
 END
 $f$;
 
--- Acumulados del ejercicio (tipo_rpt M mes, B bimestre, A anual; @seleccion el número de mes o bimestre).
-CREATE OR REPLACE FUNCTION sp_RPT_AcumuladosxMesBimAnio(tipo_rpt citext, anio int, seleccion int, conceptos text,
-    tiponomina citext, sucursales text, cveempresa citext DEFAULT '', operacion int DEFAULT 0, tipoconcepto citext DEFAULT '',
+-- Acumulados del ejercicio (tipo_rpt M mes, B bimestre, A anual; @seleccion el número o el nombre del mes, o el número
+-- de bimestre).
+CREATE OR REPLACE FUNCTION sp_RPT_AcumuladosxMesBimAnio(tipo_rpt citext, anio int, seleccion citext, conceptos text,
+    tiponomina citext, sucursales text, cveempresa citext DEFAULT '', origen int DEFAULT 0, tipoconcepto citext DEFAULT '',
     agrupar text DEFAULT '')
 RETURNS SETOF refcursor
 LANGUAGE plpgsql AS $f$
 DECLARE
+    meses text[] := ARRAY['ENERO','FEBRERO','MARZO','ABRIL','MAYO','JUNIO','JULIO','AGOSTO','SEPTIEMBRE','OCTUBRE','NOVIEMBRE','DICIEMBRE'];
+    n int := coalesce(nullif(regexp_replace(coalesce($3, ''), '[^0-9]', '', 'g'), '')::int, array_position(meses, upper(trim($3::text))), 1);
     columna text;
 BEGIN
     columna := CASE upper($1)
-        WHEN 'M' THEN (ARRAY['Enero','Febrero','Marzo','Abril','Mayo','Junio','Julio','Agosto','Septiembre','Octubre','Noviembre','Diciembre'])[greatest(least($3, 12), 1)]
-        WHEN 'B' THEN 'Bimestre_' || greatest(least($3, 6), 1)
+        WHEN 'M' THEN initcap(meses[greatest(least(n, 12), 1)])
+        WHEN 'B' THEN 'Bimestre_' || greatest(least(n, 6), 1)
         ELSE 'Anual' END;
     RETURN NEXT rpt_pivote_(format(
         'SELECT t.CLAVE_TRABAJADOR, t.NOMBRE, a.CLAVE_CONCEPTO, a.%I AS IMPORTE
@@ -1289,7 +1299,7 @@ BEGIN
            JOIN dbENC49 C ON C.cve93 = a.CLAVE_CONCEPTO
           WHERE a.%s = %s AND (%L = '''' OR a.clave_empresa = %L) AND (%L IN (''*'', ''T'', '''') OR t.CLAVE_NOMINA = %L) %s %s',
         columna, rpt_tabla_acumulados_($1), CASE WHEN upper($1) = 'M' THEN 'anio' ELSE 'ANIO' END, $2, coalesce($7, ''), $7,
-        coalesce($5, ''), $5, coalesce($4, ''), coalesce($6, '')));
+        coalesce($5, ''), $5, rpt_conceptos_($4), coalesce($6, '')));
 END
 $f$;
 

@@ -41,7 +41,7 @@ CREATE OR REPLACE VIEW vw_RPT_NOMINA_ AS
             UNION ALL
             SELECT h.clave_empresa, h.CLAVE_NOMINA, h.CLAVE_PERIODO, h.CLAVE_TRABAJADOR, h.CLAVE_CONCEPTO, h.CAP1, h.TOTAL
               FROM dbTRABNOMI_HIST h WHERE h.estatus = '' AND h.OPERACION = 'N') n
-      LEFT JOIN dbENC49 c ON c.cve93 = n.CLAVE_CONCEPTO;
+      LEFT JOIN LATERAL (SELECT c1.txt79, c1.cve94 FROM dbENC49 c1 WHERE c1.cve93 = n.CLAVE_CONCEPTO ORDER BY c1.CVE_ENC LIMIT 1) c ON true;
 
 -- ---------------------------------------------------------------------------------------------------------
 -- Procedimientos
