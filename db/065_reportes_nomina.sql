@@ -1315,3 +1315,85 @@ BEGIN
         $1, $4, coalesce($2, ''), $2, coalesce($3, '')));
 END
 $f$;
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Recibos de nómina timbrados (CFDI) por empresa, periodo y trabajador (UUID, serie, fecha de timbrado, total), para
+-- la revisión anual del timbrado (067 NR990017 -> NR990018): por mes (la fecha de pago del periodo), el detalle y la
+-- confronta del total timbrado contra el neto calculado (TOTA), y los timbrados de trabajadores que no existen.
+-- Datos iniciales: los recibos de la 001 de los periodos cerrados; el de 0002 del 202623 se timbró por 10,500.00
+-- (difiere del neto) y uno de noviembre es de un trabajador que ya no está en el catálogo (9001).
+-- ---------------------------------------------------------------------------------------------------------
+INSERT INTO dbRECIBOS_TIMBRADOS (CLAVE_EMPRESA, TIPO_NOMINA, CLAVE_PERIODO, CLAVE_TRABAJADOR, UUID, TOTAL, FECHA_TIMBRADO)
+SELECT h.clave_empresa, h.CLAVE_NOMINA, h.CLAVE_PERIODO, h.CLAVE_TRABAJADOR,
+       upper(md5(h.CLAVE_PERIODO || h.CLAVE_TRABAJADOR)::uuid::text), 
+       CASE WHEN h.CLAVE_TRABAJADOR = '0002' AND h.CLAVE_PERIODO = '202623' THEN 10500 ELSE h.TOTAL END, d.Fecha_Pago
+  FROM dbTRABNOMI_HIST h JOIN dbDET46 d ON d.cve64 = h.CLAVE_PERIODO
+ WHERE h.clave_empresa = '001' AND h.CLAVE_CONCEPTO = 'TOTA'
+UNION ALL
+SELECT '001', '1', '202622', '9001', 'A7B0C1D2-0000-4000-8000-000000009001', 4200, '2026-11-30'
+ON CONFLICT DO NOTHING;
+
+CREATE OR REPLACE FUNCTION rpt_mes_(fecha timestamp)
+RETURNS citext
+LANGUAGE sql IMMUTABLE AS $f$
+    SELECT (ARRAY['ENERO','FEBRERO','MARZO','ABRIL','MAYO','JUNIO','JULIO','AGOSTO','SEPTIEMBRE','OCTUBRE','NOVIEMBRE',
+                  'DICIEMBRE'])[extract(month FROM $1)::int]::citext
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_GetEjerciciosAcumuladosTimbrados_(cveempresa citext)
+RETURNS TABLE (ejercicio int)
+LANGUAGE sql STABLE AS $f$
+    SELECT DISTINCT extract(year FROM r.FECHA_TIMBRADO)::int FROM dbRECIBOS_TIMBRADOS r WHERE r.CLAVE_EMPRESA = $1 ORDER BY 1 DESC
+$f$;
+
+-- Un renglón por mes (EMPLEADOS timbrados e IMPORTE) y el renglón ANUAL.
+CREATE OR REPLACE FUNCTION sp_XML_ConsultaTimbradoAnual_(clave_empresa citext, ejercicio int)
+RETURNS TABLE (mes citext, empleados int, importe float)
+LANGUAGE sql STABLE AS $f$
+    SELECT m.mes, m.empleados, m.importe FROM (
+        SELECT rpt_mes_(r.FECHA_TIMBRADO) AS mes, extract(month FROM r.FECHA_TIMBRADO)::int AS o,
+               count(DISTINCT r.CLAVE_TRABAJADOR)::int AS empleados, round(sum(r.TOTAL)::numeric, 2)::float AS importe
+          FROM dbRECIBOS_TIMBRADOS r WHERE r.CLAVE_EMPRESA = $1 AND extract(year FROM r.FECHA_TIMBRADO) = $2
+         GROUP BY 1, 2
+        UNION ALL
+        SELECT 'ANUAL', 13, count(DISTINCT r.CLAVE_TRABAJADOR)::int, round(sum(r.TOTAL)::numeric, 2)::float
+          FROM dbRECIBOS_TIMBRADOS r WHERE r.CLAVE_EMPRESA = $1 AND extract(year FROM r.FECHA_TIMBRADO) = $2) m
+     ORDER BY m.o
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_XML_ConsultaTrabajadoresNoExisten_()
+RETURNS TABLE (clave_trabajador citext, uuid citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT r.CLAVE_TRABAJADOR, r.UUID FROM dbRECIBOS_TIMBRADOS r
+     WHERE NOT EXISTS (SELECT 1 FROM dbENC77 t WHERE t.cve107 = r.CLAVE_TRABAJADOR) ORDER BY 1
+$f$;
+
+-- El monto pagado va en la columna 11 (NR990018 la suma por posición).
+CREATE OR REPLACE FUNCTION sp_XML_ConsultaTimbradoDetalle_(clave_empresa citext, ejercicio int, mes citext)
+RETURNS TABLE (clave_empresa citext, tipo_nomina citext, clave_periodo citext, fecha_pago timestamp, clave_trabajador citext,
+               nombre citext, rfc citext, uuid citext, serie citext, fecha_timbrado timestamp, pagado float)
+LANGUAGE sql STABLE AS $f$
+    SELECT r.CLAVE_EMPRESA, r.TIPO_NOMINA, r.CLAVE_PERIODO, d.Fecha_Pago, r.CLAVE_TRABAJADOR, coalesce(t.NOMBRE, ''),
+           coalesce(w.txt123, ''), r.UUID, 'N'::citext, r.FECHA_TIMBRADO, r.TOTAL::float
+      FROM dbRECIBOS_TIMBRADOS r LEFT JOIN vw_RPT_TRABAJADORES_ t ON t.CLAVE_TRABAJADOR = r.CLAVE_TRABAJADOR
+      LEFT JOIN dbENC77 w ON w.cve107 = r.CLAVE_TRABAJADOR
+      LEFT JOIN dbDET46 d ON d.cve64 = r.CLAVE_PERIODO
+     WHERE r.CLAVE_EMPRESA = $1 AND extract(year FROM r.FECHA_TIMBRADO) = $2 AND rpt_mes_(r.FECHA_TIMBRADO) = upper($3)
+     ORDER BY 3, 5
+$f$;
+
+-- Total timbrado contra el neto calculado del mismo periodo (TOTA de la nómina); TRABAJADOR va vacío cuando el
+-- recibo no tiene nómina con qué confrontarse (NR990018 cuenta esos como "Sin Confrontar").
+CREATE OR REPLACE FUNCTION sp_XML_ConsultaTimbradoConfronta_(clave_empresa citext, ejercicio int, mes citext)
+RETURNS TABLE (serie citext, fecha_timbrado timestamp, rfc_emisor citext, razon_social citext, uuid citext, trabajador citext,
+               total float, calculado float, diferencia float)
+LANGUAGE sql STABLE AS $f$
+    SELECT 'N'::citext, r.FECHA_TIMBRADO, e.txt205, e.txt204, r.UUID, coalesce(n.CLAVE_TRABAJADOR, ''), r.TOTAL::float, coalesce(n.TOTAL, 0)::float,
+           round((r.TOTAL - coalesce(n.TOTAL, 0))::numeric, 2)::float
+      FROM dbRECIBOS_TIMBRADOS r
+      JOIN dbENC102 e ON e.cve153 = r.CLAVE_EMPRESA
+      LEFT JOIN vw_RPT_NOMINA_ n ON n.CLAVE_TRABAJADOR = r.CLAVE_TRABAJADOR AND n.CLAVE_PERIODO = r.CLAVE_PERIODO
+                                AND n.clave_empresa = r.CLAVE_EMPRESA AND n.CLAVE_CONCEPTO = 'TOTA'
+     WHERE r.CLAVE_EMPRESA = $1 AND extract(year FROM r.FECHA_TIMBRADO) = $2 AND rpt_mes_(r.FECHA_TIMBRADO) = upper($3)
+     ORDER BY 2, r.CLAVE_TRABAJADOR
+$f$;
