@@ -1200,7 +1200,7 @@ Namespace ESPIRIT.REPNOM
             Dim dtgTrab As DataTable
             Dim i As Integer = 0
             Dim AplicaCorreo As Boolean
-            Dim Periodo As CLS_PERIODO
+            Dim Periodo As LORVAVEX.ESPIRIT.CLS_PERIODO
             Dim lOK As Boolean = True
 
             ruta_Archivo = txtRuta.Text.Trim
@@ -1218,7 +1218,7 @@ Namespace ESPIRIT.REPNOM
                     ' walks.
                     pbarPDF.Maximum = dtgTrab.Rows.Count
 
-                    Periodo = New CLS_PERIODO
+                    Periodo = New LORVAVEX.ESPIRIT.CLS_PERIODO
                     Periodo = CLS_PERIODO.GetPeriodoByClaveEmpresa(cmbPeriodos.Text.Trim, FiltroEmpresa.Trim)
 
                     ' Email settings are loaded only for "Enviar PDF a Correo"; for "Individual en
