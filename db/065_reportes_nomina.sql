@@ -810,12 +810,19 @@ LANGUAGE sql STABLE AS $f$
      WHERE f.CLAVE_EMPRESA = $1 AND (coalesce($2, '*') IN ('', '*') OR f.CLAVE = $2) ORDER BY f.CLAVE
 $f$;
 
+-- Centros de costo de los fideicomisos marcados (@FILTROCC: lista "('F01','F02')"; vacía: todos), cve1/txt1 como dbENC1.
+DROP FUNCTION IF EXISTS sp_CAT_GetCentroCostoFideicomisos_(citext, text);
 CREATE OR REPLACE FUNCTION sp_CAT_GetCentroCostoFideicomisos_(clave_empresa citext, filtrocc text DEFAULT '')
-RETURNS TABLE (clave_centro citext, descripcion citext, clave_nombre citext)
-LANGUAGE sql STABLE AS $f$
-    SELECT DISTINCT c.cve1, c.txt1, (c.cve1 || ' - ' || c.txt1)::citext
-      FROM dbFIDEICOMISOS f JOIN dbENC1 c ON c.cve1 = f.CLAVE_CENTRO
-     WHERE f.CLAVE_EMPRESA = $1 ORDER BY 1
+RETURNS TABLE (cve1 citext, txt1 citext, clave_nombre citext)
+LANGUAGE plpgsql STABLE AS $f$
+BEGIN
+    RETURN QUERY EXECUTE format(
+        'SELECT DISTINCT c.cve1, c.txt1, (c.cve1 || '' - '' || c.txt1)::citext
+           FROM dbFIDEICOMISOS f JOIN dbENC1 c ON c.cve1 = f.CLAVE_CENTRO
+          WHERE f.CLAVE_EMPRESA = $1 AND %s ORDER BY 1',
+        CASE WHEN coalesce(trim($2), '') = '' THEN 'true' ELSE 'f.CLAVE IN ' || $2 END)
+    USING $1;
+END
 $f$;
 
 CREATE OR REPLACE FUNCTION sp_CLS_GetCatalogoTiposNominaFideicomiso_Pfl_(usuario citext, cveempresa citext)
@@ -1459,4 +1466,106 @@ CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCataloRecibosPago_(cverec citext 
 RETURNS TABLE (cve40 citext, txt29 citext, txt30 citext, informacion citext)
 LANGUAGE sql STABLE AS $f$
     SELECT r.cve40, r.txt29, r.txt30, r.INFORMACION FROM dbRECIBOS r WHERE COALESCE($1, '*') = '*' OR r.cve40 = $1 ORDER BY r.cve40
+$f$;
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Flujos de los fideicomisos (067 NR990013 -> NR990014, REPNOM 993). Un fideicomiso cubre a los trabajadores de su
+-- centro de costo (dbFIDEICOMISOS.CLAVE_CENTRO = dbENC77.cve342) y cobra una comisión (PCT_COMISION % de lo que se le
+-- fondea) más IVA (16 %) sobre la comisión. Por fideicomiso y sucursal del periodo (nómina abierta o cerrada, sin recibos
+-- cancelados; @Nominas 'F' los finiquitos: no se fondean por fideicomiso, sin renglones):
+--   FlujoNomina    TOT_PERCEPCIONES (conceptos P) y TOT_EFECTIVO (el neto TOTA que se paga a los trabajadores)
+--   FlujoRelativos IMSS (la cuota obrera retenida, 502/52) y las provisiones patronales del periodo PIMSP, PINFP, SAR,
+--                  AGUI (conceptos de cálculo) y su TOTAL
+--   Fusionados     ambos flujos y su suma
+-- @Sucursales, @Fideicomisos y @CentrosCosto son listas "('a','b')" de las claves marcadas.
+-- Datos iniciales: la 004 fondea al F01 (CC40) con 2.5 % de comisión; la historia de la 004 trae sus provisiones.
+-- ---------------------------------------------------------------------------------------------------------
+ALTER TABLE dbFIDEICOMISOS ADD COLUMN IF NOT EXISTS PCT_COMISION float NOT NULL DEFAULT 0;
+UPDATE dbFIDEICOMISOS SET PCT_COMISION = 2.5 WHERE CLAVE_EMPRESA = '004' AND CLAVE = 'F01' AND PCT_COMISION = 0;
+
+INSERT INTO dbTRABNOMI_HIST (CLAVE_TRABAJADOR, clave_empresa, CLAVE_NOMINA, CLAVE_PERIODO, CLAVE_CONCEPTO, CAP1, TOTAL, estatus)
+SELECT h.CLAVE_TRABAJADOR, h.clave_empresa, h.CLAVE_NOMINA, h.CLAVE_PERIODO, c.c, 0,
+       round((CASE c.c WHEN 'PIMSP' THEN h.TOTAL * 0.12 WHEN 'PINFP' THEN t.num67 * 15 * 0.05
+                       WHEN 'SAR' THEN t.num67 * 15 * 0.02 ELSE h.TOTAL * 15 / 365 END)::numeric, 2)::float, h.estatus
+  FROM dbTRABNOMI_HIST h JOIN dbENC77 t ON t.cve107 = h.CLAVE_TRABAJADOR
+ CROSS JOIN (VALUES ('PIMSP'), ('PINFP'), ('SAR'), ('AGUI')) AS c(c)
+ WHERE h.clave_empresa = '004' AND h.CLAVE_CONCEPTO = '001'
+   AND NOT EXISTS (SELECT 1 FROM dbTRABNOMI_HIST x WHERE x.clave_empresa = '004' AND x.CLAVE_CONCEPTO = 'PIMSP');
+
+CREATE OR REPLACE FUNCTION rpt_r2_(valor float)
+RETURNS float
+LANGUAGE sql IMMUTABLE AS $f$ SELECT round($1::numeric, 2)::float $f$;
+
+CREATE OR REPLACE FUNCTION rpt_fideicomiso_base_(cveempresa citext, sucursales text, fideicomisos text, centroscosto text,
+    nominas citext, periodo citext)
+RETURNS TABLE (clave_fideicomiso citext, des_sucursal citext, pct_comision float, clave_trabajador citext,
+               clave_concepto citext, tipo citext, total float)
+LANGUAGE plpgsql STABLE AS $f$
+BEGIN
+    IF coalesce($5, '') = 'F' THEN RETURN; END IF;
+    RETURN QUERY EXECUTE format(
+        'SELECT f.CLAVE, coalesce(s.txt12, t.cve111), f.PCT_COMISION, n.CLAVE_TRABAJADOR, n.CLAVE_CONCEPTO, n.tipo, n.TOTAL
+           FROM vw_RPT_NOMINA_ n
+           JOIN dbENC77 t ON t.cve107 = n.CLAVE_TRABAJADOR
+           JOIN dbFIDEICOMISOS f ON f.CLAVE_EMPRESA = n.clave_empresa AND f.CLAVE_CENTRO = t.cve342
+           LEFT JOIN dbENC7 s ON s.cve16 = t.cve111 AND s.clave_empresa = t.cve340
+          WHERE n.clave_empresa = $1 AND n.CLAVE_PERIODO = $2 AND ($3 IN ('''', ''*'') OR n.CLAVE_NOMINA = $3)
+            AND t.cve111 IN %s AND f.CLAVE IN %s AND f.CLAVE_CENTRO IN %s',
+        coalesce(nullif($2, ''), '('''')'), coalesce(nullif($3, ''), '('''')'), coalesce(nullif($4, ''), '('''')'))
+    USING $1, $6, coalesce($5, '');
+END
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_GetCalculoFideicomisoFlujoNomina_(cveempresa citext, sucursales text, fideicomisos text,
+    centroscosto text, nominas citext, periodo citext, estado int DEFAULT 0, feci timestamp DEFAULT NULL,
+    fecf timestamp DEFAULT NULL)
+RETURNS TABLE (clave_fideicomiso citext, des_sucursal citext, tot_empleados int, tot_percepciones float,
+               tot_comision float, sub_total float, total_iva float, tot_general float, tot_efectivo float)
+LANGUAGE sql STABLE AS $f$
+    SELECT x.clave_fideicomiso, x.des_sucursal, x.emp, rpt_r2_(x.perc), x.com, round((x.perc + x.com)::numeric, 2)::float,
+           round((x.com * 0.16)::numeric, 2)::float, round((x.perc + x.com * 1.16)::numeric, 2)::float, rpt_r2_(x.efectivo)
+      FROM (SELECT b.clave_fideicomiso, b.des_sucursal, count(DISTINCT b.clave_trabajador)::int AS emp,
+                   sum(CASE WHEN b.tipo = 'P' THEN b.total ELSE 0 END) AS perc,
+                   round((sum(CASE WHEN b.tipo = 'P' THEN b.total ELSE 0 END) * max(b.pct_comision) / 100)::numeric, 2)::float AS com,
+                   sum(CASE WHEN b.clave_concepto = 'TOTA' THEN b.total ELSE 0 END) AS efectivo
+              FROM rpt_fideicomiso_base_($1, $2, $3, $4, $5, $6) b
+             GROUP BY 1, 2) x
+     ORDER BY 1, 2
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_GetCalculoFideicomisoFlujoRelativos_(cveempresa citext, sucursales text, fideicomisos text,
+    centroscosto text, nominas citext, periodo citext, estado int DEFAULT 0, feci timestamp DEFAULT NULL,
+    fecf timestamp DEFAULT NULL)
+RETURNS TABLE (clave_fideicomiso citext, des_sucursal citext, tot_empleados int, imss float, pimsp float, pinfp float,
+               sar float, agui float, total float, tot_comision float, sub_total float, total_iva float, tot_general float)
+LANGUAGE sql STABLE AS $f$
+    SELECT x.clave_fideicomiso, x.des_sucursal, x.emp, rpt_r2_(x.imss), rpt_r2_(x.pimsp), rpt_r2_(x.pinfp), rpt_r2_(x.sar),
+           rpt_r2_(x.agui), rpt_r2_(x.tot), x.com,
+           round((x.tot + x.com)::numeric, 2)::float, round((x.com * 0.16)::numeric, 2)::float, round((x.tot + x.com * 1.16)::numeric, 2)::float
+      FROM (SELECT y.*, round((y.tot * y.pct / 100)::numeric, 2)::float AS com
+              FROM (SELECT b.clave_fideicomiso, b.des_sucursal, count(DISTINCT b.clave_trabajador)::int AS emp,
+                           sum(CASE WHEN b.clave_concepto IN ('502', '52') THEN b.total ELSE 0 END) AS imss,
+                           sum(CASE WHEN b.clave_concepto = 'PIMSP' THEN b.total ELSE 0 END) AS pimsp,
+                           sum(CASE WHEN b.clave_concepto = 'PINFP' THEN b.total ELSE 0 END) AS pinfp,
+                           sum(CASE WHEN b.clave_concepto = 'SAR' THEN b.total ELSE 0 END) AS sar,
+                           sum(CASE WHEN b.clave_concepto = 'AGUI' THEN b.total ELSE 0 END) AS agui,
+                           sum(CASE WHEN b.clave_concepto IN ('502', '52', 'PIMSP', 'PINFP', 'SAR', 'AGUI') THEN b.total ELSE 0 END) AS tot,
+                           max(b.pct_comision) AS pct
+                      FROM rpt_fideicomiso_base_($1, $2, $3, $4, $5, $6) b
+                     GROUP BY 1, 2) y) x
+     ORDER BY 1, 2
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_GetCalculoFideicomisoFusionados_(cveempresa citext, sucursales text, fideicomisos text,
+    centroscosto text, nominas citext, periodo citext, estado int DEFAULT 0, feci timestamp DEFAULT NULL,
+    fecf timestamp DEFAULT NULL)
+RETURNS TABLE (clave_fideicomiso citext, des_sucursal citext, tot_empleados int, flujo_nomina float,
+               flujo_relativos float, tot_general float)
+LANGUAGE sql STABLE AS $f$
+    SELECT n.clave_fideicomiso, n.des_sucursal, n.tot_empleados, n.tot_general, coalesce(r.tot_general, 0),
+           round((n.tot_general + coalesce(r.tot_general, 0))::numeric, 2)::float
+      FROM sp_GetCalculoFideicomisoFlujoNomina_($1, $2, $3, $4, $5, $6, $7, $8, $9) n
+      LEFT JOIN sp_GetCalculoFideicomisoFlujoRelativos_($1, $2, $3, $4, $5, $6, $7, $8, $9) r
+             ON r.clave_fideicomiso = n.clave_fideicomiso AND r.des_sucursal = n.des_sucursal
+     ORDER BY 1, 2
 $f$;

@@ -291,4 +291,20 @@ Public Class REPORTES_Tests
         End Try
     End Sub
 
+    ''' <summary>Flujos del fideicomiso (REPNOM 993): lo fondeado por nómina (percepciones más 2.5 % de comisión e IVA sobre ella) y
+    ''' por relativos (cuota obrera y provisiones patronales), sin el recibo cancelado del 202646.</summary>
+    <Fact>
+    Public Sub Fideicomiso_FlujosDelPeriodo()
+        Dim nomina As DataTable = Global.LORVAVEX.ESPIRIT.REPNOM.CLS_CATALOGOS.GetCalculoFideicomisoFlujoNomina("004", "('TRC')", "('F01')", "('CC40')", "4", "202646", 0, Now, Now)
+        Dim relativos As DataTable = Global.LORVAVEX.ESPIRIT.REPNOM.CLS_CATALOGOS.GetCalculoFideicomisoFlujoRelativos("004", "('TRC')", "('F01')", "('CC40')", "4", "202646", 0, Now, Now)
+        Assert.Equal(1, nomina.Rows.Count)
+        Assert.Equal(2, CInt(nomina.Rows(0)("TOT_EMPLEADOS")))
+        Assert.Equal(15750.0, CDbl(nomina.Rows(0)("TOT_PERCEPCIONES")), 2)
+        Assert.Equal(393.75, CDbl(nomina.Rows(0)("TOT_COMISION")), 2)
+        Assert.Equal(16206.75, CDbl(nomina.Rows(0)("TOT_GENERAL")), 2)
+        Assert.Equal(4081.0, CDbl(relativos.Rows(0)("TOTAL")), 2)
+        ' Sin fideicomisos marcados no hay flujo.
+        Assert.Equal(0, Global.LORVAVEX.ESPIRIT.REPNOM.CLS_CATALOGOS.GetCalculoFideicomisoFlujoNomina("004", "('TRC')", "('')", "('CC40')", "4", "202646", 0, Now, Now).Rows.Count)
+    End Sub
+
 End Class
