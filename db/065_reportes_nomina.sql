@@ -455,7 +455,8 @@ $f$;
 
 -- Trabajadores con nómina en el periodo (abierto: dbTRABNOMI_ACT; cerrado: dbTRABNOMI_HIST), para los recibos
 -- (067 NR850015/NR850016..19 y NR87A013, GetTrabajadoresByPeriodo). @Filtro sobre T (trabajador) y N (nómina del
--- trabajador: N.cve118 tipo de pago); @Filtro2 sobre importe (el neto TOTA) y cancelada ('SI'/'NO').
+-- trabajador: N.cve118 tipo de pago; los finiquitos filtran sobre F: F.CLAVE_COMPANIA/_SUCURSAL/_DEPTO/_CENTRO/_PUESTO,
+-- F.TIPO_FACTOR, F.TIPO_PAGO del trabajador); @Filtro2 sobre importe (el neto TOTA) y cancelada ('SI'/'NO').
 -- @Operacion 'N' nómina, 'F' finiquitos (@Estado, @FecI/@FecF); @CveEmpresa y @TipoNomina vacíos: todas.
 CREATE OR REPLACE FUNCTION sp_GetTrabajadoresByPeriodo_(periodo citext, filtro text, filtro2 text, operacion citext DEFAULT 'N',
     estado int DEFAULT 0, feci timestamp DEFAULT NULL, fecf timestamp DEFAULT NULL, cveempresa citext DEFAULT '',
@@ -468,13 +469,17 @@ BEGIN
             SELECT T.CLAVE_TRABAJADOR, T.NOMBRE, sum(CASE WHEN h.CLAVE_CONCEPTO = ''TOTA'' THEN h.TOTAL ELSE 0 END)::float AS importe,
                    (CASE WHEN bool_or(h.estatus = ''C'') THEN ''SI'' ELSE ''NO'' END)::citext AS cancelada
               FROM (SELECT CLAVE_TRABAJADOR, clave_empresa, CLAVE_NOMINA, CLAVE_CONCEPTO, TOTAL, ''''::citext AS estatus
-                      FROM dbTRABNOMI_ACT WHERE CLAVE_PERIODO = $1
+                      FROM dbTRABNOMI_ACT WHERE CLAVE_PERIODO = $1 AND coalesce(nullif($2, ''''), ''N'') = ''N''
                     UNION ALL
                     SELECT CLAVE_TRABAJADOR, clave_empresa, CLAVE_NOMINA, CLAVE_CONCEPTO, TOTAL, estatus
                       FROM dbTRABNOMI_HIST WHERE CLAVE_PERIODO = $1 AND OPERACION = coalesce(nullif($2, ''''), ''N'')) h
               JOIN vw_RPT_TRABAJADORES_ T ON T.CLAVE_TRABAJADOR = h.CLAVE_TRABAJADOR
               LEFT JOIN (SELECT t2.cve107, coalesce(n2.cve118, '''')::citext AS cve118 FROM dbENC77 t2
                            LEFT JOIN dbENC73 n2 ON n2.NUM_DOC = t2.num75) N ON N.cve107 = T.CLAVE_TRABAJADOR
+              LEFT JOIN (SELECT t3.cve107, t3.cve340 AS CLAVE_COMPANIA, t3.cve111 AS CLAVE_SUCURSAL, t3.cve329 AS TIPO_FACTOR,
+                                t3.cve109 AS CLAVE_DEPTO, t3.cve342 AS CLAVE_CENTRO, ''''::citext AS CLAVE_DIVISION,
+                                t3.cve110 AS CLAVE_PUESTO, ''''::citext AS REG_PATRONAL, coalesce(n3.cve118, '''')::citext AS TIPO_PAGO
+                           FROM dbENC77 t3 LEFT JOIN dbENC73 n3 ON n3.NUM_DOC = t3.num75) F ON F.cve107 = T.CLAVE_TRABAJADOR
              WHERE ($3 = '''' OR h.clave_empresa = $3) AND ($4 = '''' OR h.CLAVE_NOMINA = $4) AND (%s)
              GROUP BY T.CLAVE_TRABAJADOR, T.NOMBRE) X
           WHERE (%s) ORDER BY 1',
@@ -661,12 +666,14 @@ LANGUAGE sql STABLE AS $f$
      ORDER BY e.cve153
 $f$;
 
+-- nombre_compania (NR730010/NR740010) y descripcion_compania (NR87A013) son el mismo nombre.
+DROP FUNCTION IF EXISTS sp_CLS_CATALOGOS_GetCatalogoCompaniasByGrupo_Pfl_(citext, citext, citext);
 CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCatalogoCompaniasByGrupo_Pfl_(usuario citext, cvegpo citext, todos citext DEFAULT 'N')
-RETURNS TABLE (clave_compania citext, nombre_compania citext, clave_nombre citext)
+RETURNS TABLE (clave_compania citext, nombre_compania citext, clave_nombre citext, descripcion_compania citext)
 LANGUAGE sql STABLE AS $f$
-    SELECT '*'::citext, 'TODAS'::citext, '* - TODAS'::citext WHERE $3 = 'S'
+    SELECT '*'::citext, 'TODAS'::citext, '* - TODAS'::citext, 'TODAS'::citext WHERE $3 = 'S'
     UNION ALL
-    SELECT x.clave_compania, x.nombre_compania, x.clave_nombre FROM sp_CAT_GetEmpresasByGrupo_('*', $2, $1) x
+    SELECT x.clave_compania, x.nombre_compania, x.clave_nombre, x.nombre_compania FROM sp_CAT_GetEmpresasByGrupo_('*', $2, $1) x
 $f$;
 
 CREATE OR REPLACE FUNCTION sp_CAT_GetCentroCostoByGrupo_(clave_empresa citext, clave_ccosto citext, grupo citext)
@@ -699,10 +706,11 @@ LANGUAGE sql STABLE AS $f$
      WHERE (coalesce($2, '') IN ('', '*') OR p.clave_empresa = $2) AND rpt_en_grupo_(p.clave_empresa, $3) ORDER BY p.cve10
 $f$;
 
+DROP FUNCTION IF EXISTS sp_CLS_CATALOGOS_GetCatalogoTiposFactoresByGrupo_Pfl_(citext, citext, citext);
 CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCatalogoTiposFactoresByGrupo_Pfl_(usuario citext, cveempresa citext, grupo citext)
-RETURNS TABLE (clave_factor citext, descripcion citext, clave_compania citext, clave_nombre citext)
+RETURNS TABLE (clave_factor citext, descripcion citext, clave_compania citext, clave_nombre citext, nombre_factor citext)
 LANGUAGE sql STABLE AS $f$
-    SELECT f.cve6, f.txt4, f.clave_empresa, (f.cve6 || ' - ' || f.txt4)::citext FROM dbENC4 f
+    SELECT f.cve6, f.txt4, f.clave_empresa, (f.cve6 || ' - ' || f.txt4)::citext, f.txt4 FROM dbENC4 f
      WHERE (coalesce($2, '') IN ('', '*') OR f.clave_empresa = $2) AND rpt_en_grupo_(f.clave_empresa, $3) ORDER BY f.cve6
 $f$;
 
