@@ -1577,3 +1577,24 @@ LANGUAGE sql STABLE AS $f$
              ON r.clave_fideicomiso = n.clave_fideicomiso AND r.des_sucursal = n.des_sucursal
      ORDER BY 1, 2
 $f$;
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Aviso de vencimiento de contratos (REPORTES 8M, 043 NR8M0010): los trabajadores de las empresas y sucursales marcadas
+-- (listas "('001','004')") con un contrato vigente (dbCONTRATOS de los contratos, ESTATUS) que termina entre las fechas.
+-- ---------------------------------------------------------------------------------------------------------
+CREATE OR REPLACE FUNCTION sp_GRL_GetTrabajadoresConAvisoVencimiento_(clave_empresa text, clave_sucursales text,
+    fecha_i timestamp, fecha_f timestamp)
+RETURNS TABLE (clave_trabajador citext, nombre_completo citext, id_contrato int, fecha_final timestamp)
+LANGUAGE plpgsql STABLE AS $f$
+BEGIN
+    RETURN QUERY EXECUTE format(
+        'SELECT t.CLAVE_TRABAJADOR, t.NOMBRE, c.ID, c.FECHA_FINAL
+           FROM dbCONTRATOS c JOIN vw_RPT_TRABAJADORES_ t ON t.CLAVE_TRABAJADOR = c.CLAVE_TRABAJADOR
+          WHERE c.ESTATUS AND c.FECHA_FINAL::date BETWEEN $1::date AND $2::date
+            AND t.CLAVE_EMPRESA IN %s AND t.CLAVE_SUCURSAL IN %s
+          ORDER BY 1, c.FECHA_FINAL',
+        CASE WHEN left(trim(coalesce($1, '')), 1) = '(' THEN $1 ELSE quote_literal(coalesce($1, '')) END,
+        CASE WHEN left(trim(coalesce($2, '')), 1) = '(' THEN $2 ELSE quote_literal(coalesce($2, '')) END)
+    USING $3, $4;
+END
+$f$;
