@@ -34,6 +34,19 @@ CREATE TABLE IF NOT EXISTS dbTRABNOMI_ACT (
 -- MigracionPerDeduc (017) la carga sin tipo de nómina: lo pone trabnomi_act_nomina_ (db/061_perdeduc.sql).
 CREATE OR REPLACE TRIGGER trabnomi_act_nomina_ BEFORE INSERT ON dbTRABNOMI_ACT FOR EACH ROW EXECUTE FUNCTION trabnomi_act_nomina_();
 
+-- La nómina de un periodo para los reportes de 065_reportes_nomina.sql: la abierta (dbTRABNOMI_ACT) y las cerradas
+-- (dbTRABNOMI_HIST de 065, sin los recibos cancelados), con el tipo de concepto (dbENC49.cve94: P percepción,
+-- D deducción, C cálculo como TOTA el neto).
+CREATE OR REPLACE VIEW vw_RPT_NOMINA_ AS
+    SELECT n.clave_empresa, n.CLAVE_NOMINA, n.CLAVE_PERIODO, n.CLAVE_TRABAJADOR, n.CLAVE_CONCEPTO, n.CAP1, n.TOTAL,
+           c.txt79 AS DESCRIPCION, coalesce(c.cve94, 'C') AS TIPO
+      FROM (SELECT a.clave_empresa, a.CLAVE_NOMINA, a.CLAVE_PERIODO, a.CLAVE_TRABAJADOR, a.CLAVE_CONCEPTO, a.CAP1, a.TOTAL
+              FROM dbTRABNOMI_ACT a
+            UNION ALL
+            SELECT h.clave_empresa, h.CLAVE_NOMINA, h.CLAVE_PERIODO, h.CLAVE_TRABAJADOR, h.CLAVE_CONCEPTO, h.CAP1, h.TOTAL
+              FROM dbTRABNOMI_HIST h WHERE h.estatus = '' AND h.OPERACION = 'N') n
+      LEFT JOIN LATERAL (SELECT c1.txt79, c1.cve94 FROM dbENC49 c1 WHERE c1.cve93 = n.CLAVE_CONCEPTO ORDER BY c1.CVE_ENC LIMIT 1) c ON true;
+
 -- ---------------------------------------------------------------------------------------------------------
 -- Procedimientos
 -- ---------------------------------------------------------------------------------------------------------
@@ -75,5 +88,14 @@ INSERT INTO dbTRABNOMI_ACT (id, CLAVE_TRABAJADOR, clave_empresa, CLAVE_NOMINA, C
     (1, '0001', '001', '1', '202624', '001', 15, 0, 0, 0),
     (2, '0002', '001', '1', '202624', '501', 0, 250, 0, 0),
     (3, '0001', '001', '1', '202624', '501', 1, 0, 0, 1120.50)
+ON CONFLICT DO NOTHING;
+
+-- La nómina abierta 202647 de la empresa 004 (065_reportes_nomina.sql), ya calculada para 4001 y 4002: SUELDO (16
+-- días), ISR, IMSS y el neto TOTA.
+INSERT INTO dbTRABNOMI_ACT (id, CLAVE_TRABAJADOR, clave_empresa, CLAVE_NOMINA, CLAVE_PERIODO, CLAVE_CONCEPTO, CAP1, TOTAL) VALUES
+    (6501, '4001', '004', '4', '202647', '001', 16, 6400.00), (6502, '4001', '004', '4', '202647', '501', 0, 586.48),
+    (6503, '4001', '004', '4', '202647', '502', 0, 158.91), (6504, '4001', '004', '4', '202647', 'TOTA', 0, 5654.61),
+    (6505, '4002', '004', '4', '202647', '001', 16, 10400.00), (6506, '4002', '004', '4', '202647', '501', 0, 1398.38),
+    (6507, '4002', '004', '4', '202647', '502', 0, 258.24), (6508, '4002', '004', '4', '202647', 'TOTA', 0, 8743.38)
 ON CONFLICT DO NOTHING;
 SELECT setval(pg_get_serial_sequence('dbTRABNOMI_ACT', 'id'), GREATEST((SELECT max(id) FROM dbTRABNOMI_ACT), 1));
