@@ -261,10 +261,13 @@ CREATE TABLE IF NOT EXISTS dbRECIBOS_TIMBRADOS (
     ID_RECIBONET     int NOT NULL DEFAULT 1,
     PRIMARY KEY (CLAVE_EMPRESA, TIPO_NOMINA, CLAVE_PERIODO, CLAVE_TRABAJADOR)
 );
+-- Es la tabla de encabezado del book GeneralConfig de ReciboNET (059 CLS_GeneralConfigBAL), cuyo instalador le
+-- pone su renglón; sin él, GetRecibosIdGuardata lee 0.
 CREATE TABLE IF NOT EXISTS RECIBOGENERALCONFIG (
-    idGuardataProject int NOT NULL DEFAULT 0
+    CVE_ENC int NOT NULL PRIMARY KEY, CVE_BLOQ int NULL, NUM_DOC int NULL, FHA_ALTA timestamp NULL, FHA_CAMBIO timestamp NULL,
+    USUARIO citext NULL, Version int NULL, TipoInterfaz int NULL, idGuardataProject int NOT NULL DEFAULT 0,
+    IsAutomaticSending2Guardata smallint NULL, PrintOrderPrincipal citext NULL, PrintOrderSecundary citext NULL
 );
-INSERT INTO RECIBOGENERALCONFIG (idGuardataProject) SELECT 0 WHERE NOT EXISTS (SELECT 1 FROM RECIBOGENERALCONFIG);
 CREATE TABLE IF NOT EXISTS dbPOLIZA_ELECTRONICA_TRAB (
     CLAVE_TRABAJADOR citext NOT NULL,
     NOM_TRB          citext NULL,

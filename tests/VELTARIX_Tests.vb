@@ -28,14 +28,51 @@ End Class
 ''' del visor SAT que calcula CALCULAVISORNOMINA con las reglas de ReglasConceptosVisor.
 ''' </summary>
 Public Class VELTARIX_Tests
-    Implements IClassFixture(Of VeltaRixInstalado)
+    Implements IClassFixture(Of VeltaRixInstalado), IDisposable
 
     Private Const RFC As String = "EPR010101AB1"
     Private Shared ReadOnly Datos As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "tests", "data", "veltarix")
 
+    ''' <summary>
+    ''' Lo que escriben las importaciones y cada prueba deja como lo encontró: de lo sembrado (030/031), los acumulados
+    ''' de nómina de la empresa 001 en 2026 y los conceptos de los recibos de prueba (001 sueldo, 101 seguridad social,
+    ''' 102 ISR), que la migración da de alta o liga a su clave SAT; de VeltaRix, los recibos importados y lo que
+    ''' acumularon, para que cada importación empiece de cero y vuelva a migrar.
+    ''' </summary>
+    Private Shared ReadOnly Sembrado(,) As String = {
+        {"dbTrabAcum_M", "clave_empresa = '001' AND anio = 2026"}, {"dbTrabAcum_B", "clave_empresa = '001' AND anio = 2026"},
+        {"dbTrabAcum_A", "clave_empresa = '001' AND anio = 2026"}, {"dbENC49", "cve93 IN ('001', '101', '102')"},
+        {"ReciboNomina_INV", "1 = 1"}, {"ComplementoNomina_INV", "1 = 1"}, {"PercepcionesNomina_INV", "1 = 1"}, {"DeduccionesNomina_INV", "1 = 1"},
+        {"NominaXml_INV", "1 = 1"}, {"dbNorberiaAcum_M", "1 = 1"}, {"dbNorberiaAcum_B", "1 = 1"}, {"dbNorberiaAcum_A", "1 = 1"}, {"dbINVERTACUM_M", "1 = 1"}}
+    Private ReadOnly Guardado As New List(Of DataTable)
+
     Public Sub New(ByVal instalado As VeltaRixInstalado)
         ConectaSistema()
         Thread.CurrentThread.CurrentCulture = New CultureInfo("es-MX")
+        For i As Integer = 0 To Sembrado.GetUpperBound(0)
+            Guardado.Add(Consulta(String.Format("SELECT * FROM {0} WHERE {1}", Sembrado(i, 0), Sembrado(i, 1))))
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Using cn As New SqlConnection(Conexion)
+            cn.Open()
+            For i As Integer = 0 To Sembrado.GetUpperBound(0)
+                Using borra As New SqlCommand(String.Format("DELETE FROM {0} WHERE {1}", Sembrado(i, 0), Sembrado(i, 1)), cn)
+                    borra.ExecuteNonQuery()
+                End Using
+                Dim Columnas As List(Of DataColumn) = Guardado(i).Columns.Cast(Of DataColumn).ToList()
+                For Each Renglon As DataRow In Guardado(i).Rows
+                    Using alta As New SqlCommand(String.Format("INSERT INTO {0} ({1}) VALUES ({2})", Sembrado(i, 0), String.Join(", ", Columnas.Select(Function(c) c.ColumnName)),
+                                                               String.Join(", ", Columnas.Select(Function(c) "@P" & c.Ordinal))), cn)
+                        For Each c As DataColumn In Columnas
+                            alta.Parameters.AddWithValue("@P" & c.Ordinal, Renglon(c))
+                        Next
+                        alta.ExecuteNonQuery()
+                    End Using
+                Next
+            Next
+        End Using
     End Sub
 
     Private Shared Function Consulta(ByVal sql As String, ByVal ParamArray valores() As Object) As DataTable

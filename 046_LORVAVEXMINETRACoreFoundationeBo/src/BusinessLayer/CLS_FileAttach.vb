@@ -6,10 +6,14 @@ Namespace BusinessLayer
     ''' <summary>Archivos adjuntos (dbFILESATTACH).</summary>
     Public Class CLS_FileAttach
 
-        ''' <summary>Guarda el adjunto como registro nuevo. Regresa su Id.</summary>
+        ''' <summary>Guarda el adjunto: con Id (uno leído de la base) lo sobrescribe, sin él es registro nuevo. Regresa su Id.</summary>
         Public Shared Function Save(ByVal Info As CLS_FileAttachInfo) As Integer
-            Info.Id = CInt(CLS_Conexion.Escalar("SELECT COALESCE(MAX(ID), 0) + 1 FROM dbFILESATTACH", ""))
             Dim Datos As Byte() = If(Info.FileData, New Byte() {})
+            If Info.Id > 0 AndAlso CLS_Conexion.Ejecutar("UPDATE dbFILESATTACH SET FILENAME = @FILENAME, SILESIZE = @SIZE, FILEDATA = @FILEDATA, ATTACHDATE = @FECHA, " &
+                                                         "CONTENTTYPE = @CONTENTTYPE, PROGRAMSEC = @PROGRAMSEC, IDSEC = @IDSEC WHERE ID = @ID", "",
+                                                         "@ID", Info.Id, "@FILENAME", Info.FileName, "@SIZE", Datos.Length, "@FILEDATA", Datos, "@FECHA", Info.AttachDate,
+                                                         "@CONTENTTYPE", If(Info.ContentType, ""), "@PROGRAMSEC", Info.ProgramSec, "@IDSEC", Info.IdSec) > 0 Then Return Info.Id
+            Info.Id = CInt(CLS_Conexion.Escalar("SELECT COALESCE(MAX(ID), 0) + 1 FROM dbFILESATTACH", ""))
             CLS_Conexion.Ejecutar("INSERT INTO dbFILESATTACH (ID, FILENAME, SILESIZE, FILEDATA, ATTACHDATE, CONTENTTYPE, PROGRAMSEC, IDSEC) " &
                                   "VALUES (@ID, @FILENAME, @SIZE, @FILEDATA, @FECHA, @CONTENTTYPE, @PROGRAMSEC, @IDSEC)", "",
                                   "@ID", Info.Id, "@FILENAME", Info.FileName, "@SIZE", Datos.Length, "@FILEDATA", Datos, "@FECHA", Info.AttachDate,

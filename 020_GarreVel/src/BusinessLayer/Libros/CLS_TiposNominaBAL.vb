@@ -3,7 +3,7 @@ Imports LORVAVEX.MINETRA
 Namespace BusinessLayer
 ''' <summary>
 ''' Libro "Tipos Nomina" para los instaladores (GetDefaultBookStruct de CLS_CHKVeltaRixBAL y CLS_CHKEspiritBAL):
-''' sus campos son los de CLS_TiposNominaInfo.FieldNames.</summary>
+''' sus campos son los de CLS_TiposNominaInfo.FieldNames: desde cve64, los del periodo (detalle dbDET46).</summary>
 Public Class CLS_TiposNominaBAL
     Public Const TemplateVersion As String = "1.0.0.1"
     Public Const BookName As String = "Tipos Nomina"
@@ -25,20 +25,20 @@ Public Class CLS_TiposNominaBAL
         {"BLOQUEACAL", "TEXTO", "E"},
         {"BLOQUEATIPO", "TEXTO", "E"},
         {"BLOQUEAAANT", "TEXTO", "E"},
-        {"cve64", "TEXTO", "E"},
-        {"fha64", "TEXTO", "E"},
-        {"fha65", "TEXTO", "E"},
-        {"num48", "TEXTO", "E"},
-        {"num49", "TEXTO", "E"},
-        {"txt388", "TEXTO", "E"},
-        {"num280", "TEXTO", "E"},
-        {"num281", "TEXTO", "E"},
-        {"fha538", "TEXTO", "E"},
-        {"fha539", "TEXTO", "E"},
-        {"Ejercicio", "TEXTO", "E"},
-        {"Bisiesto", "TEXTO", "E"},
-        {"Dias_Bim", "TEXTO", "E"},
-        {"Cerrado_Omitir", "TEXTO", "E"},
-        {"Fecha_Pago", "TEXTO", "E"}}
+        {"cve64", "TEXTO", "D"},
+        {"fha64", "TEXTO", "D"},
+        {"fha65", "TEXTO", "D"},
+        {"num48", "TEXTO", "D"},
+        {"num49", "TEXTO", "D"},
+        {"txt388", "TEXTO", "D"},
+        {"num280", "TEXTO", "D"},
+        {"num281", "TEXTO", "D"},
+        {"fha538", "TEXTO", "D"},
+        {"fha539", "TEXTO", "D"},
+        {"Ejercicio", "TEXTO", "D"},
+        {"Bisiesto", "TEXTO", "D"},
+        {"Dias_Bim", "TEXTO", "D"},
+        {"Cerrado_Omitir", "TEXTO", "D"},
+        {"Fecha_Pago", "TEXTO", "D"}}
 End Class
 End Namespace

@@ -60,6 +60,10 @@ Namespace Global.LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer
         Private Function Agrega(ByVal ParentId As Integer, ByVal Caption As String, ByVal Description As String, ByVal OptionType As String,
                                 ByVal AssemblyPath As String, ByVal Parameters As String, ByVal OptionId As Integer, ByVal Icon As Byte(),
                                 ByVal Url As String, ByVal ProgramCode As String, ByVal ShortCut As String) As Integer
+            ' Los verificadores corren en cada arranque: el renglón que ya está (mismo padre, texto, tipo y programa) se actualiza.
+            Dim Previo As Object = CLS_Conexion.Escalar("SELECT MIN(ID) FROM dbMENU WHERE PARENT_ID = @PARENT_ID AND OPCION = @OPCION AND TIPO = @TIPO AND PROGRAMCODE = @PROGRAMCODE",
+                                                       CLS_Conexion.Estuder, "@PARENT_ID", ParentId, "@OPCION", If(Caption, "").Trim,
+                                                       "@TIPO", If(OptionType, "").Trim.ToUpperInvariant, "@PROGRAMCODE", If(ProgramCode, "").Trim)
             Dim Orden As Object = CLS_Conexion.Escalar("SELECT COALESCE(MAX(ORDEN), 0) + 1 FROM dbMENU WHERE PARENT_ID = @PARENT_ID", CLS_Conexion.Estuder, "@PARENT_ID", ParentId)
             ' Sin icono la columna queda en NULL (un parámetro nulo no dice su tipo binario).
             Dim Parametros As New List(Of Object) From {
@@ -67,6 +71,12 @@ Namespace Global.LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer
                 "@TIPO", If(OptionType, "").Trim.ToUpperInvariant, "@EJECUTABLE", If(AssemblyPath, ""), "@PARAMETROS", If(Parameters, ""),
                 "@ID_OPCION", OptionId, "@URL", If(Url, ""), "@PROGRAMCODE", If(ProgramCode, "").Trim, "@ATAJO", If(ShortCut, ""), "@ORDEN", CInt(Orden)}
             If Icon IsNot Nothing Then Parametros.AddRange({"@ICONO", Icon})
+            If Previo IsNot Nothing AndAlso Not IsDBNull(Previo) Then
+                Parametros.AddRange({"@ID", CInt(Previo)})
+                CLS_Conexion.Ejecutar("UPDATE dbMENU SET DESCRIPCION = @DESCRIPCION, EJECUTABLE = @EJECUTABLE, PARAMETROS = @PARAMETROS, ID_OPCION = @ID_OPCION, ICONO = " &
+                                      If(Icon Is Nothing, "NULL", "@ICONO") & ", URL = @URL, ATAJO = @ATAJO WHERE ID = @ID", CLS_Conexion.Estuder, Parametros.ToArray())
+                Return CInt(Previo)
+            End If
             Dim Id As Object = CLS_Conexion.Escalar("INSERT INTO dbMENU (PARENT_ID, OPCION, DESCRIPCION, TIPO, EJECUTABLE, PARAMETROS, ID_OPCION, ICONO, URL, PROGRAMCODE, ATAJO, ORDEN) " &
                                                     "VALUES (@PARENT_ID, @OPCION, @DESCRIPCION, @TIPO, @EJECUTABLE, @PARAMETROS, @ID_OPCION, " & If(Icon Is Nothing, "NULL", "@ICONO") &
                                                     ", @URL, @PROGRAMCODE, @ATAJO, @ORDEN); SELECT CAST(SCOPE_IDENTITY() AS int)", CLS_Conexion.Estuder, Parametros.ToArray())
