@@ -596,10 +596,14 @@ BEGIN
 END
 $f$;
 
+-- Qué información lleva cada recibo del catálogo: 0 nómina, 1 pensión alimenticia, 2 ambas; NR850019 (REPNOM) la lee
+-- de GetCatalogoRecibos (columna INFORMACION) y la pasa como N/P/S.
+ALTER TABLE dbRECIBOS ADD COLUMN IF NOT EXISTS INFORMACION citext NOT NULL DEFAULT '0';
+DROP FUNCTION IF EXISTS sp_CLS_CATALOGOS_GetCataloRecibosPago_(citext);
 CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCataloRecibosPago_(cverec citext DEFAULT '*')
-RETURNS TABLE (cve40 citext, txt29 citext, txt30 citext)
+RETURNS TABLE (cve40 citext, txt29 citext, txt30 citext, informacion citext)
 LANGUAGE sql STABLE AS $f$
-    SELECT r.cve40, r.txt29, r.txt30 FROM dbRECIBOS r WHERE COALESCE($1, '*') = '*' OR r.cve40 = $1 ORDER BY r.cve40
+    SELECT r.cve40, r.txt29, r.txt30, r.INFORMACION FROM dbRECIBOS r WHERE COALESCE($1, '*') = '*' OR r.cve40 = $1 ORDER BY r.cve40
 $f$;
 
 CREATE OR REPLACE FUNCTION sp_rpt_GetRecibosByTipoNomina_(clave_empresa citext, clave_nomina citext)
@@ -620,8 +624,8 @@ LANGUAGE sql AS $f$
 $f$;
 
 -- Formatos de recibo que se pueden escoger (el reporte de recibo por clave de trabajador de 014).
-INSERT INTO dbRECIBOS (cve40, txt29, txt30) VALUES ('001', 'RECIBO DE NOMINA', 'RPT_RECIBO_ClaveTrabajador.rpt'),
-    ('002', 'RECIBO DE PENSION ALIMENTICIA', 'RPT_RECIBO_ClaveTrabajador.rpt')
+INSERT INTO dbRECIBOS (cve40, txt29, txt30, INFORMACION) VALUES ('001', 'RECIBO DE NOMINA', 'RPT_RECIBO_ClaveTrabajador.rpt', '0'),
+    ('002', 'RECIBO DE PENSION ALIMENTICIA', 'RPT_RECIBO_ClaveTrabajador.rpt', '1')
 ON CONFLICT DO NOTHING;
 
 -- ---------------------------------------------------------------------------------------------------------

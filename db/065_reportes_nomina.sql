@@ -629,7 +629,7 @@ $f$;
 -- ---------------------------------------------------------------------------------------------------------
 -- El grupo empresarial de la empresa (dbENC102.CLAVE_GRUPO, que captura CAPTURAS): @GRUPO '*' o vacío, todas.
 ALTER TABLE dbENC102 ADD COLUMN IF NOT EXISTS CLAVE_GRUPO citext;
-UPDATE dbENC102 SET CLAVE_GRUPO = '001' WHERE cve153 IN ('001', '004') AND CLAVE_GRUPO IS NULL;
+UPDATE dbENC102 SET CLAVE_GRUPO = '001' WHERE cve153 IN ('001', '004') AND COALESCE(CLAVE_GRUPO, '') = '';
 
 CREATE OR REPLACE FUNCTION rpt_en_grupo_(cveempresa citext, grupo citext)
 RETURNS boolean
@@ -1464,17 +1464,6 @@ SELECT 'LORVAVEX', 'MONTERREY', 'EMPRESA DE PRUEBAS SA DE CV', '127.0.0.1', '252
        'nomina@empresa.local'
  WHERE NOT EXISTS (SELECT 1 FROM dbCONFIG99);
 SET search_path = espirit, compat, public;
-
--- Qué información lleva cada recibo del catálogo (dbRECIBOS, de los datos de captura): 0 nómina, 1 pensión
--- alimenticia, 2 ambas; NR850019 la lee de GetCatalogoRecibos (columna INFORMACION) y la pasa como N/P/S.
-ALTER TABLE dbRECIBOS ADD COLUMN IF NOT EXISTS INFORMACION citext NOT NULL DEFAULT '0';
-UPDATE dbRECIBOS SET INFORMACION = '1' WHERE INFORMACION = '0' AND txt29 LIKE '%PENSION%';
-DROP FUNCTION IF EXISTS sp_CLS_CATALOGOS_GetCataloRecibosPago_(citext);
-CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCataloRecibosPago_(cverec citext DEFAULT '*')
-RETURNS TABLE (cve40 citext, txt29 citext, txt30 citext, informacion citext)
-LANGUAGE sql STABLE AS $f$
-    SELECT r.cve40, r.txt29, r.txt30, r.INFORMACION FROM dbRECIBOS r WHERE COALESCE($1, '*') = '*' OR r.cve40 = $1 ORDER BY r.cve40
-$f$;
 
 -- ---------------------------------------------------------------------------------------------------------
 -- Flujos de los fideicomisos (067 NR990013 -> NR990014, REPNOM 993). Un fideicomiso cubre a los trabajadores de su

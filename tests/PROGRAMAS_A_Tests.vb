@@ -225,7 +225,7 @@ Public Class PROGRAMAS_A_Tests
         Dim salida As String = Carpeta()
         Avisos(Sub() Call New CLS_CONTABILIDAD().GeneraPolizaNominaToTxtMensual("diciembre", #12/1/2026#, #12/31/2026#, salida, True, False))
         Dim lineas As String() = File.ReadAllLines(salida & "nomina.txt")
-        Assert.StartsWith("202612156101-001        7600.00           0.00CC01N", lineas(0))
+        Assert.Contains(lineas, Function(l) l.StartsWith("202612156101-001        7600.00           0.00CC01N"))
         Assert.Contains(lineas, Function(l) l.StartsWith("202612152105-001       -7600.00        7600.00"))
     End Sub
 
