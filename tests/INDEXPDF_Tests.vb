@@ -3,6 +3,7 @@ Imports System.Globalization
 Imports System.IO
 Imports System.Text
 Imports System.Threading
+Imports ClosedXML.Excel
 Imports IndexPDFCore.BussinesLayer
 Imports IndexPDFCore.EntityObject
 Imports LORVAVEX.PROCNASA.BackgroundTask
@@ -10,7 +11,8 @@ Imports LORVAVEX.PROCNASA.BackgroundTask
 ''' <summary>
 ''' IndexPDF (055/056): la verificación de sus books (clave CHK), la configuración de un registro patronal (BAA) y la
 ''' importación de los acuses IDSE en PDF de su carpeta de entrada (CAA) con el PDF de prueba de tests/data/indexpdf
-''' (registro Y1234567890, dos movimientos de reingreso).
+''' (registro Y1234567890, dos movimientos de reingreso); la consulta de los acuses importados (DAA), la importación de
+''' la EMA y del SUA mensual de hojas que arma la prueba (GAA) y su confronta (HAA).
 ''' </summary>
 Public Class INDEXPDF_Tests
 
@@ -21,7 +23,11 @@ Public Class INDEXPDF_Tests
         ConectaSistema()
         Thread.CurrentThread.CurrentCulture = New CultureInfo("es-MX")
         LORVAVEX.PROCNASA.GLOBAL.gUsuario = LORVAVEX.PROCNASA.Classes.CLS_USUARIO.GetUsuaurioByLogin_("ADMIN")
+        LORVAVEX.PROCNASA.GLOBAL.CONFIG.CONN_STRING_BOOK = LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString
         Call New CHK_BAL().ExecuteAssemblyBookStructure()
+        ' CLS_BULK_BAL.GetFolio toma FOL_ACT como el siguiente folio (GarreVel lo deja en 1 al vaciar un book); 046 da de
+        ' alta los books con 0, y el primer renglón de la primera importación quedaría con NUM_DOC 0 (README).
+        Consulta("UPDATE dbCONF_BLOQ SET FOL_ACT = 1 WHERE DES_BLOQ IN ('gEMA', 'gEBA', 'gSUAM', 'gSUAB', 'gCIN') AND FOL_ACT = 0; SELECT 1")
     End Sub
 
     Private Shared Function Consulta(ByVal sql As String, ByVal ParamArray valores() As Object) As DataTable
@@ -96,6 +102,151 @@ Public Class INDEXPDF_Tests
         Configura()
         Assert.Equal("", Importa.ImportPDF(New FileInfo(CopiaConFolio(carpetas(0), folio))))
         Assert.Equal("Registro ya se tiene en la base de datos", Importa.ImportPDF(New FileInfo(CopiaConFolio(carpetas(0), folio))))
+    End Sub
+
+    ''' <summary>Los empleados importados (DAA): los acuses del registro por fecha de lote y, del elegido, sus movimientos
+    ''' como origen del reporte IDSEPDF (TMPI\data.xml).</summary>
+    <Fact>
+    Public Sub EmpleadosImportados_AcusesPorFechaYMovimientosDelReporte()
+        Dim carpetas As String() = Configura()
+        Dim folio As String = (1000000 + New Random().Next(8999999)).ToString
+        Assert.Equal("", New CLS_Import_BAL().ImportPDF(New FileInfo(CopiaConFolio(carpetas(0), folio))))
+        Dim acuses As DataTable = New CLS_IndexPDF_BAL().GetImportOfDate(New DateTime(2026, 12, 15), New DateTime(2026, 12, 15), Registro)
+        Dim acuse As DataRow = acuses.Select(String.Format("NumeroDeFolio = '{0}'", folio)).Single
+        Assert.Empty(New CLS_IndexPDF_BAL().GetImportOfDate(New DateTime(2026, 12, 16), New DateTime(2026, 12, 31), Registro).Rows)
+        Dim reporte As DataSet = New LoadCrystal().GetReportDataSource(CInt(acuse("CVE_ENC")))
+        Assert.Equal("BookHeader", reporte.Tables(0).TableName)
+        Assert.Equal({"12345678901", "12345678902"}, reporte.Tables(0).AsEnumerable.Select(Function(r) r("NSS").ToString).OrderBy(Function(n) n).ToArray)
+        Assert.Contains(folio, File.ReadAllText(Path.Combine("TMPI", "data.xml")))
+    End Sub
+
+    ''' <summary>EMA de diciembre de 2022 del registro dado: la portada (periodo y registro en la segunda columna) y los
+    ''' movimientos con sus cuotas; Juan con alta y una modificación (tipo 7) que suman 31 días, Ana y Luis (sólo en la EMA).</summary>
+    Private Shared Function LibroEMA(ByVal carpeta As String, ByVal registroHoja As String) As String
+        Dim archivo As String = Path.Combine(carpeta, "EMA_202212.xls")
+        Using libro As New XLWorkbook
+            Dim portada As IXLWorksheet = libro.Worksheets.Add("Portada")
+            Dim textos As String() = {"EMISION MENSUAL ANTICIPADA", "Instituto", "Empresa", "Emision", "Periodo", "Registro"}
+            For i As Integer = 0 To textos.Length - 1
+                portada.Cell(i + 1, 1).Value = textos(i)
+            Next
+            portada.Cell(5, 2).Value = "12/2022"
+            portada.Cell(6, 2).Value = registroHoja
+            Renglones(libro.Worksheets.Add("Movimientos"), "Movimientos del periodo",
+                      {"NSS", "Nombre", "Origen del Movimiento", "Tipo del Movimiento", "Fecha del Movimiento", "Dias", "Salario Diario", "Cuota Fija", "Excedente Patronal", "Excedente Obrero",
+                       "Prestaciones en Dinero Patronal", "Prestaciones en Dinero Obrero", "Gastos Medicos y Pensionados Patronal", "Gastos Medicos y Pensionados Obrero", "Riesgos de Trabajo",
+                       "Invalidez y Vida Patronal", "Invalidez y Vida Obrero", "Guarderias y Prestaciones Sociales", "Total"},
+                      {"12345678901", "PEREZ LOPEZ JUAN", 1, 7, "16/DIC/2022", 16, 500, 50, 5, 2.5, 3.5, 1.5, 4, 1, 2, 3, 2, 2.5, 77},
+                      {"12345678901", "PEREZ LOPEZ JUAN", 1, 1, "01/DIC/2022", 15, 450, 50, 5, 2.5, 3.5, 1.5, 4, 1, 2, 3, 2, 2.5, 77},
+                      {"23456789012", "GARCIA RUIZ ANA", 1, 1, "01/DIC/2022", 31, 400, 80, 8, 4, 5, 3, 6, 2, 3, 5, 3, 4, 123},
+                      {"34567890123", "SOTO DIAZ LUIS", 1, 1, "10/DIC/2022", 22, 300, 40, 0, 0, 2, 1, 3, 1, 1, 2, 1, 2, 53})
+            Using hoja As FileStream = File.Create(archivo)
+                libro.SaveAs(hoja)
+            End Using
+        End Using
+        Return archivo
+    End Function
+
+    ''' <summary>SUA mensual de diciembre de 2022: movimientos, trabajadores (encabezados en su segundo renglón) y datos
+    ''' del registro; Juan cuadra con la EMA, Ana tiene otro salario y Marta sólo está en el SUA.</summary>
+    Private Shared Function LibroSUA(ByVal carpeta As String) As String
+        Dim archivo As String = Path.Combine(carpeta, "SUA_202212.xls")
+        Using libro As New XLWorkbook
+            libro.Worksheets.Add("Portada").Cell(1, 1).Value = "SISTEMA UNICO DE AUTODETERMINACION"
+            libro.Worksheets.Add("Resumen").Cell(1, 1).Value = "Resumen"
+            Renglones(libro.Worksheets.Add("Movimientos"), "Movimientos", {"NSS", "Fecha de movimiento"}, {"12345678901", "12/16/2022"})
+            Renglones(libro.Worksheets.Add("Trabajadores"), "Trabajadores",
+                      {"Numero de Afiliacion", "Nombre Trabajador", "Numero de Movimientos", "Ultimo salario", "Dias Mes", "Dias Incapacidad Mes", "Dias Ausentismo Mes", "Cuota Fija",
+                       "Cuota Excedente", "Prestaciones en Dinero", "Gastos Medicos Pensionados", "Riesgos de Trabajo", "Invalidez y Vida", "Guarderias y Prestaciones Sociales"},
+                      {"12345678901", "PEREZ$LOPEZ$JUAN", 2, 500, 31, 0, 0, 100, 15, 10, 10, 4, 10, 5},
+                      {"23456789012", "GARCIA$RUIZ$ANA", 1, 410, 31, 0, 0, 80, 12, 8, 8, 3, 8, 4},
+                      {"45678901234", "LUNA$ROJAS$MARTA", 1, 350, 31, 0, 0, 60, 0, 5, 5, 2, 5, 3})
+            Renglones(libro.Worksheets.Add("Datos"), "", {"Registro Patronal", "Periodo"}, {Registro, "202212"})
+            Using hoja As FileStream = File.Create(archivo)
+                libro.SaveAs(hoja)
+            End Using
+        End Using
+        Return archivo
+    End Function
+
+    ''' <summary>Una hoja: el título en A1 y los encabezados en el renglón 2 (sin título, en el 1), luego los renglones;
+    ''' el texto va como texto (números de seguridad social, fechas) y lo demás como número.</summary>
+    Private Shared Sub Renglones(ByVal hoja As IXLWorksheet, ByVal titulo As String, ByVal encabezados As String(), ByVal ParamArray filas()() As Object)
+        Dim renglon As Integer = 1
+        If titulo <> "" Then
+            hoja.Cell(1, 1).Value = titulo
+            renglon = 2
+        End If
+        For i As Integer = 0 To encabezados.Length - 1
+            hoja.Cell(renglon, i + 1).Value = encabezados(i)
+        Next
+        For Each fila As Object() In filas
+            renglon += 1
+            For i As Integer = 0 To fila.Length - 1
+                If TypeOf fila(i) Is String Then hoja.Cell(renglon, i + 1).Value = CStr(fila(i)) Else hoja.Cell(renglon, i + 1).Value = CDbl(fila(i))
+            Next
+        Next
+    End Sub
+
+    ''' <summary>Importa una hoja como la pantalla GAA (registro, año, mes, archivo y tipo) y regresa los pasos del proceso.</summary>
+    Private Shared Function ImportaHoja(ByVal archivo As String, ByVal tipo As PARAMSFILE_INFO.TypesImport) As List(Of String)
+        Dim pasos As New List(Of String)
+        Dim CallBack As New CLS_BackgroundCallBack
+        AddHandler CallBack.GralCallBack, Sub(s, e) pasos.Add(e.Response.StepCustom & ":" & e.Response.StrValue)
+        Call New CLS_Process_BAL().ProcessDataEMAEBAV2(CallBack, New PARAMSFILE_INFO With {.EmployerRegistry = Registro, .YearProcess = "2022", .MonthProcess = "12", .NameFile = archivo, .TypeImport = tipo})
+        Return pasos
+    End Function
+
+    ''' <summary>Importa una hoja; sin FINIMPORT la prueba falla con los pasos del proceso.</summary>
+    Private Shared Sub Importa(ByVal archivo As String, ByVal tipo As PARAMSFILE_INFO.TypesImport)
+        Dim pasos As List(Of String) = ImportaHoja(archivo, tipo)
+        Assert.True(pasos.Contains("FINIMPORT:"), String.Join(" | ", pasos))
+    End Sub
+
+    ''' <summary>La EMA y el SUA mensual (GAA) quedan en sus books con el registro y el periodo; una EMA de otro registro
+    ''' no se importa.</summary>
+    <Fact>
+    Public Sub ImportacionEMAySUA_LlenaSusBooks()
+        Dim carpeta As String = Configura()(0)
+        Dim pasos As List(Of String) = ImportaHoja(LibroEMA(carpeta, "Z9999999990"), PARAMSFILE_INFO.TypesImport.EMA)
+        Assert.Contains("ERROR:Registro patronal no es correcto.", pasos)
+        Assert.DoesNotContain(pasos, Function(p) p.StartsWith("FINIMPORT"))
+        Importa(LibroEMA(carpeta, Registro), PARAMSFILE_INFO.TypesImport.EMA)
+        Dim ema As DataTable = Consulta("SELECT NSS, tipoDelMovimiento, fechaDelMovimiento, dias, salarioDiario, Total, registroPatronal, anioproceso, mesproceso FROM gEMA WHERE NUM_DOC > 0 ORDER BY NSS, fechaDelMovimiento")
+        Assert.Equal(4, ema.Rows.Count)
+        Assert.Equal(New DateTime(2022, 12, 16), CDate(ema.Rows(1)("fechaDelMovimiento")))
+        Assert.Equal(500, CDbl(ema.Rows(1)("salarioDiario")))
+        Assert.Equal(Registro, ema.Rows(0)("registroPatronal").ToString)
+        Assert.Equal(12, CInt(ema.Rows(3)("mesproceso")))
+        Importa(LibroSUA(carpeta), PARAMSFILE_INFO.TypesImport.SUAM)
+        Dim sua As DataTable = Consulta("SELECT NumerodeAfiliacion, nombreTrabajador, ultimosalario, diasMes, cuotaExcedente FROM gSUAM WHERE NUM_DOC > 0 ORDER BY NumerodeAfiliacion")
+        Assert.Equal({"12345678901", "23456789012", "45678901234"}, sua.AsEnumerable.Select(Function(r) r(0).ToString).ToArray)
+        Assert.Equal(410, CDbl(sua.Rows(1)("ultimosalario")))
+    End Sub
+
+    ''' <summary>La confronta mensual (HAA): Juan cuadra (los días y las cuotas de sus dos movimientos suman lo del SUA),
+    ''' Ana difiere en el salario, Luis sólo está en la EMA y Marta sólo en el SUA.</summary>
+    <Fact>
+    Public Sub ConfrontaMensual_EMAContraSUA()
+        Dim carpeta As String = Configura()(0)
+        Importa(LibroEMA(carpeta, Registro), PARAMSFILE_INFO.TypesImport.EMA)
+        Importa(LibroSUA(carpeta), PARAMSFILE_INFO.TypesImport.SUAM)
+        Dim resultado As DataTable = Nothing
+        Dim CallBack As New CLS_BackgroundCallBack
+        AddHandler CallBack.GralCallBack, Sub(s, e)
+                                              If e.Response.StepCustom = "LOADONGRIDMONTHLY" Then resultado = e.Response.TableValue
+                                          End Sub
+        Call New CLS_Report_BAL().GetDataMonthly(CallBack)
+        Dim Renglon As Func(Of String, DataRow) = Function(nss) resultado.Select(String.Format("NSS = '{0}'", nss)).Single
+        Assert.True(CBool(Renglon("12345678901")("CORRECTO")))
+        Assert.Equal("31", Renglon("12345678901")("DiasIMSS").ToString)
+        Assert.Equal("CORRECTOS", Renglon("12345678901")("TOTAL").ToString)
+        Assert.False(CBool(Renglon("23456789012")("CORRECTO")))
+        Assert.True(CBool(Renglon("23456789012")("DifSalario")))
+        Assert.False(CBool(Renglon("23456789012")("DifDays")))
+        Assert.False(CBool(Renglon("34567890123")("SUA")))
+        Assert.True(CBool(Renglon("45678901234")("SUA")))
+        Assert.False(CBool(Renglon("45678901234")("IMSS")))
     End Sub
 
 End Class
