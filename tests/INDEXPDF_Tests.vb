@@ -12,7 +12,7 @@ Imports LORVAVEX.PROCNASA.BackgroundTask
 ''' IndexPDF (055/056): la verificación de sus books (clave CHK), la configuración de un registro patronal (BAA) y la
 ''' importación de los acuses IDSE en PDF de su carpeta de entrada (CAA) con el PDF de prueba de tests/data/indexpdf
 ''' (registro Y1234567890, dos movimientos de reingreso); la consulta de los acuses importados (DAA), la importación de
-''' la EMA y del SUA mensual de hojas que arma la prueba (GAA) y su confronta (HAA).
+''' las hojas del IMSS que arma la prueba (GAA: EMA, EBA, SUA mensual y bimestral, créditos Infonavit) y sus confrontas (HAA).
 ''' </summary>
 Public Class INDEXPDF_Tests
 
@@ -120,54 +120,97 @@ Public Class INDEXPDF_Tests
         Assert.Contains(folio, File.ReadAllText(Path.Combine("TMPI", "data.xml")))
     End Sub
 
-    ''' <summary>EMA de diciembre de 2022 del registro dado: la portada (periodo y registro en la segunda columna) y los
-    ''' movimientos con sus cuotas; Juan con alta y una modificación (tipo 7) que suman 31 días, Ana y Luis (sólo en la EMA).</summary>
-    Private Shared Function LibroEMA(ByVal carpeta As String, ByVal registroHoja As String) As String
-        Dim archivo As String = Path.Combine(carpeta, "EMA_202212.xls")
+    ''' <summary>EMA (movimientos en la segunda hoja) o EBA (en la tercera) de diciembre de 2022 del registro dado: la
+    ''' portada lleva el periodo y el registro en la segunda columna.</summary>
+    Private Shared Function LibroIMSS(ByVal carpeta As String, ByVal registroHoja As String, ByVal hojaDetalle As Integer, ByVal encabezados As String(), ByVal ParamArray filas()() As Object) As String
+        Dim archivo As String = Path.Combine(carpeta, String.Format("IMSS{0}_202212.xls", hojaDetalle))
         Using libro As New XLWorkbook
             Dim portada As IXLWorksheet = libro.Worksheets.Add("Portada")
-            Dim textos As String() = {"EMISION MENSUAL ANTICIPADA", "Instituto", "Empresa", "Emision", "Periodo", "Registro"}
+            Dim textos As String() = {"EMISION DEL IMSS", "Instituto", "Empresa", "Emision", "Periodo", "Registro"}
             For i As Integer = 0 To textos.Length - 1
                 portada.Cell(i + 1, 1).Value = textos(i)
             Next
             portada.Cell(5, 2).Value = "12/2022"
             portada.Cell(6, 2).Value = registroHoja
-            Renglones(libro.Worksheets.Add("Movimientos"), "Movimientos del periodo",
-                      {"NSS", "Nombre", "Origen del Movimiento", "Tipo del Movimiento", "Fecha del Movimiento", "Dias", "Salario Diario", "Cuota Fija", "Excedente Patronal", "Excedente Obrero",
-                       "Prestaciones en Dinero Patronal", "Prestaciones en Dinero Obrero", "Gastos Medicos y Pensionados Patronal", "Gastos Medicos y Pensionados Obrero", "Riesgos de Trabajo",
-                       "Invalidez y Vida Patronal", "Invalidez y Vida Obrero", "Guarderias y Prestaciones Sociales", "Total"},
-                      {"12345678901", "PEREZ LOPEZ JUAN", 1, 7, "16/DIC/2022", 16, 500, 50, 5, 2.5, 3.5, 1.5, 4, 1, 2, 3, 2, 2.5, 77},
-                      {"12345678901", "PEREZ LOPEZ JUAN", 1, 1, "01/DIC/2022", 15, 450, 50, 5, 2.5, 3.5, 1.5, 4, 1, 2, 3, 2, 2.5, 77},
-                      {"23456789012", "GARCIA RUIZ ANA", 1, 1, "01/DIC/2022", 31, 400, 80, 8, 4, 5, 3, 6, 2, 3, 5, 3, 4, 123},
-                      {"34567890123", "SOTO DIAZ LUIS", 1, 1, "10/DIC/2022", 22, 300, 40, 0, 0, 2, 1, 3, 1, 1, 2, 1, 2, 53})
-            Using hoja As FileStream = File.Create(archivo)
-                libro.SaveAs(hoja)
-            End Using
+            If hojaDetalle = 2 Then libro.Worksheets.Add("Resumen").Cell(1, 1).Value = "Resumen"
+            Renglones(libro.Worksheets.Add("Movimientos"), "Movimientos del periodo", encabezados, filas)
+            Guarda(libro, archivo)
         End Using
         Return archivo
     End Function
 
-    ''' <summary>SUA mensual de diciembre de 2022: movimientos, trabajadores (encabezados en su segundo renglón) y datos
-    ''' del registro; Juan cuadra con la EMA, Ana tiene otro salario y Marta sólo está en el SUA.</summary>
-    Private Shared Function LibroSUA(ByVal carpeta As String) As String
-        Dim archivo As String = Path.Combine(carpeta, "SUA_202212.xls")
+    ''' <summary>EMA: Juan con alta y una modificación (tipo 7) que suman 31 días, Ana y Luis (sólo en la EMA).</summary>
+    Private Shared Function LibroEMA(ByVal carpeta As String, ByVal registroHoja As String) As String
+        Return LibroIMSS(carpeta, registroHoja, 1,
+                  {"NSS", "Nombre", "Origen del Movimiento", "Tipo del Movimiento", "Fecha del Movimiento", "Dias", "Salario Diario", "Cuota Fija", "Excedente Patronal", "Excedente Obrero",
+                   "Prestaciones en Dinero Patronal", "Prestaciones en Dinero Obrero", "Gastos Medicos y Pensionados Patronal", "Gastos Medicos y Pensionados Obrero", "Riesgos de Trabajo",
+                   "Invalidez y Vida Patronal", "Invalidez y Vida Obrero", "Guarderias y Prestaciones Sociales", "Total"},
+                  {"12345678901", "PEREZ LOPEZ JUAN", 1, 7, "16/DIC/2022", 16, 500, 50, 5, 2.5, 3.5, 1.5, 4, 1, 2, 3, 2, 2.5, 77},
+                  {"12345678901", "PEREZ LOPEZ JUAN", 1, 1, "01/DIC/2022", 15, 450, 50, 5, 2.5, 3.5, 1.5, 4, 1, 2, 3, 2, 2.5, 77},
+                  {"23456789012", "GARCIA RUIZ ANA", 1, 1, "01/DIC/2022", 31, 400, 80, 8, 4, 5, 3, 6, 2, 3, 5, 3, 4, 123},
+                  {"34567890123", "SOTO DIAZ LUIS", 1, 1, "10/DIC/2022", 22, 300, 40, 0, 0, 2, 1, 3, 1, 1, 2, 1, 2, 53})
+    End Function
+
+    ''' <summary>EBA: Juan con su crédito Infonavit (10 dígitos) y su amortización, Ana y Luis (sólo en la EBA).</summary>
+    Private Shared Function LibroEBA(ByVal carpeta As String) As String
+        Return LibroIMSS(carpeta, Registro, 2,
+                  {"NSS", "Nombre", "Origen del Movimiento", "Tipo del Movimiento", "Fecha del Movimiento", "Dias", "Salario Diario", "Retiro", "Cesantia en Edad Avanzada y Vejez Patronal",
+                   "Cesantia en Edad Avanzada y Vejez Obrero", "Subtotal RCV", "Aportacion Patronal", "Tipo de Descuento", "Valor de Descuento", "Numero de Credito", "Amortizacion", "Subtotal Infonavit", "Total"},
+                  {"12345678901", "PEREZ LOPEZ JUAN", 1, 1, "01/DIC/2022", 61, 500, 20, 30, 10, 60, 25, "1", 40, "1234567890", 40, 65, 125},
+                  {"23456789012", "GARCIA RUIZ ANA", 1, 1, "01/DIC/2022", 61, 400, 16, 24, 8, 48, 20, "", 0, "", 0, 20, 68},
+                  {"34567890123", "SOTO DIAZ LUIS", 1, 1, "10/DIC/2022", 22, 300, 6, 9, 3, 18, 7, "", 0, "", 0, 7, 25})
+    End Function
+
+    ''' <summary>SUA de diciembre de 2022: movimientos, trabajadores (encabezados en su segundo renglón) y datos del
+    ''' registro.</summary>
+    Private Shared Function LibroSUA(ByVal carpeta As String, ByVal encabezados As String(), ByVal ParamArray filas()() As Object) As String
+        Dim archivo As String = Path.Combine(carpeta, String.Format("SUA{0}_202212.xls", encabezados.Length))
         Using libro As New XLWorkbook
             libro.Worksheets.Add("Portada").Cell(1, 1).Value = "SISTEMA UNICO DE AUTODETERMINACION"
             libro.Worksheets.Add("Resumen").Cell(1, 1).Value = "Resumen"
             Renglones(libro.Worksheets.Add("Movimientos"), "Movimientos", {"NSS", "Fecha de movimiento"}, {"12345678901", "12/16/2022"})
-            Renglones(libro.Worksheets.Add("Trabajadores"), "Trabajadores",
-                      {"Numero de Afiliacion", "Nombre Trabajador", "Numero de Movimientos", "Ultimo salario", "Dias Mes", "Dias Incapacidad Mes", "Dias Ausentismo Mes", "Cuota Fija",
-                       "Cuota Excedente", "Prestaciones en Dinero", "Gastos Medicos Pensionados", "Riesgos de Trabajo", "Invalidez y Vida", "Guarderias y Prestaciones Sociales"},
-                      {"12345678901", "PEREZ$LOPEZ$JUAN", 2, 500, 31, 0, 0, 100, 15, 10, 10, 4, 10, 5},
-                      {"23456789012", "GARCIA$RUIZ$ANA", 1, 410, 31, 0, 0, 80, 12, 8, 8, 3, 8, 4},
-                      {"45678901234", "LUNA$ROJAS$MARTA", 1, 350, 31, 0, 0, 60, 0, 5, 5, 2, 5, 3})
+            Renglones(libro.Worksheets.Add("Trabajadores"), "Trabajadores", encabezados, filas)
             Renglones(libro.Worksheets.Add("Datos"), "", {"Registro Patronal", "Periodo"}, {Registro, "202212"})
-            Using hoja As FileStream = File.Create(archivo)
-                libro.SaveAs(hoja)
-            End Using
+            Guarda(libro, archivo)
         End Using
         Return archivo
     End Function
+
+    ''' <summary>SUA mensual: Juan cuadra con la EMA, Ana tiene otro salario y Marta sólo está en el SUA.</summary>
+    Private Shared Function LibroSUAM(ByVal carpeta As String) As String
+        Return LibroSUA(carpeta, {"Numero de Afiliacion", "Nombre Trabajador", "Numero de Movimientos", "Ultimo salario", "Dias Mes", "Dias Incapacidad Mes", "Dias Ausentismo Mes", "Cuota Fija",
+                                  "Cuota Excedente", "Prestaciones en Dinero", "Gastos Medicos Pensionados", "Riesgos de Trabajo", "Invalidez y Vida", "Guarderias y Prestaciones Sociales"},
+                        {"12345678901", "PEREZ$LOPEZ$JUAN", 2, 500, 31, 0, 0, 100, 15, 10, 10, 4, 10, 5},
+                        {"23456789012", "GARCIA$RUIZ$ANA", 1, 410, 31, 0, 0, 80, 12, 8, 8, 3, 8, 4},
+                        {"45678901234", "LUNA$ROJAS$MARTA", 1, 350, 31, 0, 0, 60, 0, 5, 5, 2, 5, 3})
+    End Function
+
+    ''' <summary>SUA bimestral: Juan cuadra con la EBA (crédito en 11 dígitos), Ana tiene otro salario y Marta sólo está
+    ''' en el SUA.</summary>
+    Private Shared Function LibroSUAB(ByVal carpeta As String) As String
+        Return LibroSUA(carpeta, {"Numero de Afiliacion", "Nombre Trabajador", "Numero de Movimientos", "Numero de Credito", "Ultimo salario", "Dias Bimestre", "Dias Incapacidad Bimestre",
+                                  "Dias Ausentismo Bimestre", "Retiro", "Cesantia y Vejez Patronal", "Cesantia y Vejez Obrera", "Aportacion Patronal", "Amortizacion"},
+                        {"12345678901", "PEREZ$LOPEZ$JUAN", 1, "01234567890", 500, 61, 0, 0, 20, 30, 10, 25, 40},
+                        {"23456789012", "GARCIA$RUIZ$ANA", 1, "", 410, 61, 0, 0, 16, 24, 8, 20, 0},
+                        {"45678901234", "LUNA$ROJAS$MARTA", 1, "", 350, 61, 0, 0, 14, 21, 7, 17, 0})
+    End Function
+
+    ''' <summary>Créditos Infonavit de la nómina: el de Juan con lo que se le descontó en el bimestre.</summary>
+    Private Shared Function LibroCIN(ByVal carpeta As String) As String
+        Dim archivo As String = Path.Combine(carpeta, "CIN_202212.xls")
+        Using libro As New XLWorkbook
+            Renglones(libro.Worksheets.Add("Creditos"), "", {"NSS", "NUM INFO", "Total"}, {"12345678901", "01234567890", 40})
+            Guarda(libro, archivo)
+        End Using
+        Return archivo
+    End Function
+
+    ''' <summary>Los libros van como .xlsx con el nombre .xls que pide la pantalla (el lector los distingue por su contenido).</summary>
+    Private Shared Sub Guarda(ByVal libro As XLWorkbook, ByVal archivo As String)
+        Using hoja As FileStream = File.Create(archivo)
+            libro.SaveAs(hoja)
+        End Using
+    End Sub
 
     ''' <summary>Una hoja: el título en A1 y los encabezados en el renglón 2 (sin título, en el 1), luego los renglones;
     ''' el texto va como texto (números de seguridad social, fechas) y lo demás como número.</summary>
@@ -218,10 +261,16 @@ Public Class INDEXPDF_Tests
         Assert.Equal(500, CDbl(ema.Rows(1)("salarioDiario")))
         Assert.Equal(Registro, ema.Rows(0)("registroPatronal").ToString)
         Assert.Equal(12, CInt(ema.Rows(3)("mesproceso")))
-        Importa(LibroSUA(carpeta), PARAMSFILE_INFO.TypesImport.SUAM)
+        Importa(LibroSUAM(carpeta), PARAMSFILE_INFO.TypesImport.SUAM)
         Dim sua As DataTable = Consulta("SELECT NumerodeAfiliacion, nombreTrabajador, ultimosalario, diasMes, cuotaExcedente FROM gSUAM WHERE NUM_DOC > 0 ORDER BY NumerodeAfiliacion")
         Assert.Equal({"12345678901", "23456789012", "45678901234"}, sua.AsEnumerable.Select(Function(r) r(0).ToString).ToArray)
         Assert.Equal(410, CDbl(sua.Rows(1)("ultimosalario")))
+        Importa(LibroEBA(carpeta), PARAMSFILE_INFO.TypesImport.EBA)
+        Assert.Equal(3, CInt(Consulta("SELECT COUNT(*) FROM gEBA WHERE NUM_DOC > 0 AND registroPatronal = @P0", Registro).Rows(0)(0)))
+        Importa(LibroSUAB(carpeta), PARAMSFILE_INFO.TypesImport.SUAB)
+        Assert.Equal(61, CInt(Consulta("SELECT diasBimestre FROM gSUAB WHERE NUM_DOC > 0 AND NumerodeAfiliacion = '12345678901'").Rows(0)(0)))
+        Importa(LibroCIN(carpeta), PARAMSFILE_INFO.TypesImport.CIN)
+        Assert.Equal(40, CDbl(Consulta("SELECT Total FROM gCIN WHERE NUM_DOC > 0 AND NSS = '12345678901'").Rows(0)(0)))
     End Sub
 
     ''' <summary>La confronta mensual (HAA): Juan cuadra (los días y las cuotas de sus dos movimientos suman lo del SUA),
@@ -230,7 +279,7 @@ Public Class INDEXPDF_Tests
     Public Sub ConfrontaMensual_EMAContraSUA()
         Dim carpeta As String = Configura()(0)
         Importa(LibroEMA(carpeta, Registro), PARAMSFILE_INFO.TypesImport.EMA)
-        Importa(LibroSUA(carpeta), PARAMSFILE_INFO.TypesImport.SUAM)
+        Importa(LibroSUAM(carpeta), PARAMSFILE_INFO.TypesImport.SUAM)
         Dim resultado As DataTable = Nothing
         Dim CallBack As New CLS_BackgroundCallBack
         AddHandler CallBack.GralCallBack, Sub(s, e)
@@ -246,6 +295,30 @@ Public Class INDEXPDF_Tests
         Assert.False(CBool(Renglon("23456789012")("DifDays")))
         Assert.False(CBool(Renglon("34567890123")("SUA")))
         Assert.True(CBool(Renglon("45678901234")("SUA")))
+        Assert.False(CBool(Renglon("45678901234")("IMSS")))
+    End Sub
+
+    ''' <summary>La confronta bimestral (HAA): Juan cuadra con la EBA (su crédito de 10 dígitos es el de 11 del SUA y lo
+    ''' descontado en la nómina es su amortización), Ana difiere en el salario, Luis sólo está en la EBA y Marta sólo en el SUA.</summary>
+    <Fact>
+    Public Sub ConfrontaBimestral_EBAContraSUAYCreditos()
+        Dim carpeta As String = Configura()(0)
+        Importa(LibroEBA(carpeta), PARAMSFILE_INFO.TypesImport.EBA)
+        Importa(LibroSUAB(carpeta), PARAMSFILE_INFO.TypesImport.SUAB)
+        Importa(LibroCIN(carpeta), PARAMSFILE_INFO.TypesImport.CIN)
+        Dim resultado As DataTable = Nothing
+        Dim CallBack As New CLS_BackgroundCallBack
+        AddHandler CallBack.GralCallBack, Sub(s, e)
+                                              If e.Response.StepCustom = "LOADONGRIDBIMONTHLY" Then resultado = e.Response.TableValue
+                                          End Sub
+        Call New CLS_Report_BAL().GetDataBiMonthly(CallBack)
+        Dim Renglon As Func(Of String, DataRow) = Function(nss) resultado.Select(String.Format("NSS = '{0}'", nss)).Single
+        Assert.True(CBool(Renglon("12345678901")("CORRECTO")))
+        Assert.False(CBool(Renglon("12345678901")("DifNC")))
+        Assert.Equal("0", Renglon("12345678901")("DifTotalCIN").ToString)
+        Assert.False(CBool(Renglon("23456789012")("CORRECTO")))
+        Assert.Equal("True", Renglon("23456789012")("DifSalario").ToString)
+        Assert.False(CBool(Renglon("34567890123")("SUA")))
         Assert.False(CBool(Renglon("45678901234")("IMSS")))
     End Sub
 
