@@ -273,6 +273,17 @@ Public Class INDEXPDF_Tests
         Assert.Equal(40, CDbl(Consulta("SELECT Total FROM gCIN WHERE NUM_DOC > 0 AND NSS = '12345678901'").Rows(0)(0)))
     End Sub
 
+    ''' <summary>Corre la confronta como el botón de HAA y regresa el renglón de cada NSS de la rejilla.</summary>
+    Private Shared Function Confronta(ByVal paso As String, ByVal corre As Action(Of CLS_Report_BAL, CLS_BackgroundCallBack)) As Func(Of String, DataRow)
+        Dim resultado As DataTable = Nothing
+        Dim CallBack As New CLS_BackgroundCallBack
+        AddHandler CallBack.GralCallBack, Sub(s, e)
+                                              If e.Response.StepCustom = paso Then resultado = e.Response.TableValue
+                                          End Sub
+        corre(New CLS_Report_BAL(), CallBack)
+        Return Function(nss) resultado.Select(String.Format("NSS = '{0}'", nss)).Single
+    End Function
+
     ''' <summary>La confronta mensual (HAA): Juan cuadra (los días y las cuotas de sus dos movimientos suman lo del SUA),
     ''' Ana difiere en el salario, Luis sólo está en la EMA y Marta sólo en el SUA.</summary>
     <Fact>
@@ -280,13 +291,7 @@ Public Class INDEXPDF_Tests
         Dim carpeta As String = Configura()(0)
         Importa(LibroEMA(carpeta, Registro), PARAMSFILE_INFO.TypesImport.EMA)
         Importa(LibroSUAM(carpeta), PARAMSFILE_INFO.TypesImport.SUAM)
-        Dim resultado As DataTable = Nothing
-        Dim CallBack As New CLS_BackgroundCallBack
-        AddHandler CallBack.GralCallBack, Sub(s, e)
-                                              If e.Response.StepCustom = "LOADONGRIDMONTHLY" Then resultado = e.Response.TableValue
-                                          End Sub
-        Call New CLS_Report_BAL().GetDataMonthly(CallBack)
-        Dim Renglon As Func(Of String, DataRow) = Function(nss) resultado.Select(String.Format("NSS = '{0}'", nss)).Single
+        Dim Renglon As Func(Of String, DataRow) = Confronta("LOADONGRIDMONTHLY", Sub(r, c) r.GetDataMonthly(c))
         Assert.True(CBool(Renglon("12345678901")("CORRECTO")))
         Assert.Equal("31", Renglon("12345678901")("DiasIMSS").ToString)
         Assert.Equal("CORRECTOS", Renglon("12345678901")("TOTAL").ToString)
@@ -306,13 +311,7 @@ Public Class INDEXPDF_Tests
         Importa(LibroEBA(carpeta), PARAMSFILE_INFO.TypesImport.EBA)
         Importa(LibroSUAB(carpeta), PARAMSFILE_INFO.TypesImport.SUAB)
         Importa(LibroCIN(carpeta), PARAMSFILE_INFO.TypesImport.CIN)
-        Dim resultado As DataTable = Nothing
-        Dim CallBack As New CLS_BackgroundCallBack
-        AddHandler CallBack.GralCallBack, Sub(s, e)
-                                              If e.Response.StepCustom = "LOADONGRIDBIMONTHLY" Then resultado = e.Response.TableValue
-                                          End Sub
-        Call New CLS_Report_BAL().GetDataBiMonthly(CallBack)
-        Dim Renglon As Func(Of String, DataRow) = Function(nss) resultado.Select(String.Format("NSS = '{0}'", nss)).Single
+        Dim Renglon As Func(Of String, DataRow) = Confronta("LOADONGRIDBIMONTHLY", Sub(r, c) r.GetDataBiMonthly(c))
         Assert.True(CBool(Renglon("12345678901")("CORRECTO")))
         Assert.False(CBool(Renglon("12345678901")("DifNC")))
         Assert.Equal("0", Renglon("12345678901")("DifTotalCIN").ToString)
