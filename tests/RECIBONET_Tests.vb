@@ -164,6 +164,11 @@ Public Class RECIBONET_Tests
         Using Certificado As New X509Certificate2(Convert.FromBase64String(Raiz.GetAttribute("Certificado")))
             Assert.True(Certificado.GetRSAPublicKey().VerifyData(Text.Encoding.UTF8.GetBytes(CFDLib.CFD40.CadenaOriginal(Raiz)), Sello, HashAlgorithmName.SHA256, RSASignaturePadding.Pkcs1))
         End Using
+        ' VeltaRix (GarreVel, origen RECIBONET) lee de eRecibos y del libro de comprobantes los recibos timbrados del mes.
+        Dim Timbrados As DataTable = New GarreVel.DataLayer.CLS_gMaestra_DAL().GetReceipt(2026, "12", "RECIBONET", Conexion)
+        Dim Uuid As DataRow = Timbrados.Select(String.Format("NAME = '{0}'", Comprobante("UUID"))).Single
+        Assert.Equal(CStr(Comprobante("CFDXML")), CStr(Uuid("XML")))
+        Assert.Equal(0, CInt(Uuid("CANCELADO")))
     End Sub
 
 End Class

@@ -12,7 +12,8 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
 
         Public Property ConnectionString As String = LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString
 
-        ''' <summary>Un libro de comprobantes (sus tablas son DBENC&lt;clave&gt;): los datos del CFDI emitido y su XML timbrado.</summary>
+        ''' <summary>Un libro de comprobantes (sus tablas son DBENC&lt;clave&gt;): los datos del CFDI emitido y su XML timbrado, y su
+        ''' estado ante el SAT (cancelado, cuándo y la última consulta) que leen GarreVel y los reportes de ReciboNET.</summary>
         Public Shared Function GetBookStructure(ByVal BookName As String, ByVal AssemblyName As String) As CLS_BookStructure
             Return CLS_BookStructure.Create(AssemblyName, BookName, "", "", "1.0.0.0", New String(,) {
                 {"Version", "TEXTO", "E"}, {"FolioSeries", "TEXTO", "E"}, {"FolioNumber", "NUMERO", "E"}, {"InvoiceDate", "FECHA", "E"}, {"UUID", "TEXTO", "E"},
@@ -21,7 +22,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
                 {"ReceptorName", "TEXTO", "E"}, {"Email", "TEXTO", "E"}, {"SubTotal", "NUMERO", "E"}, {"Iva", "NUMERO", "E"}, {"Total", "NUMERO", "E"}, {"Moneda", "TEXTO", "E"},
                 {"Paridad", "NUMERO", "E"}, {"IsCancelled", "SINO", "E"}, {"IsSent", "SINO", "E"}, {"IsPaid", "SINO", "E"}, {"IsEspecial", "SINO", "E"}, {"Impresiones", "NUMERO", "E"},
                 {"OperationType", "NUMERO", "E"}, {"OperationId", "NUMERO", "E"}, {"SerieId", "NUMERO", "E"}, {"NumeroControl", "TEXTO", "E"}, {"NumeroOrden", "TEXTO", "E"},
-                {"NumeroRemision", "TEXTO", "E"}})
+                {"NumeroRemision", "TEXTO", "E"}, {"IsCancelledSAT", "SINO", "E"}, {"CancelledOnSAT", "FECHA", "E"}, {"FechaActualizacionSAT", "FECHA", "E"}})
         End Function
 
         ''' <summary>
@@ -40,7 +41,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
                         {"ReceptorRfc", .ReceptorRfc}, {"ReceptorName", .ReceptorName}, {"Email", .Email}, {"SubTotal", .SubTotal}, {"Iva", .Iva}, {"Total", .Total},
                         {"Moneda", .Moneda}, {"Paridad", .Paridad}, {"IsCancelled", If(.IsCancelled, 1, 0)}, {"IsSent", If(.IsSent, 1, 0)}, {"IsPaid", If(.IsPaid, 1, 0)},
                         {"IsEspecial", If(.IsEspecial, 1, 0)}, {"Impresiones", .Impresiones}, {"OperationType", .OperationType}, {"OperationId", .OperationId}, {"SerieId", .SerieId},
-                        {"NumeroControl", .NumeroControl}, {"NumeroOrden", .NumeroOrden}, {"NumeroRemision", .NumeroRemision}})
+                        {"NumeroControl", .NumeroControl}, {"NumeroOrden", .NumeroOrden}, {"NumeroRemision", .NumeroRemision}, {"IsCancelledSAT", 0}})
                     .ComprobanteBookId = .OperationBookId
                     Return .Id
                 End With
