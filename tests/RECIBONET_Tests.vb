@@ -124,9 +124,9 @@ Public Class RECIBONET_Tests
     ''' trabajador, CFDLib lo sella con el certificado de la empresa, el PAC stand-in lo timbra y Facturak lo guarda en
     ''' su libro de comprobantes: folios R1 y R2, UUID del PAC, XML con el complemento de nómina y el sello verificable.
     ''' </summary>
-    <Fact>
-    Public Sub GeneraRecibos_SellaTimbraYGuardaElXmlDeCadaTrabajador()
-        ' Lo timbrado antes para el mismo periodo se cancela (Recibos Cancelados) para volver a generar.
+    ''' <summary>Importa el layout del periodo y genera y timbra sus recibos (lo timbrado antes para esos trabajadores se
+    ''' cancela, como en Recibos Cancelados); regresa los renglones de eRecibos de la importación.</summary>
+    Private Shared Function Timbra() As DataTable
         For Each Previo As DataRow In Consulta("SELECT DISTINCT ComprobanteId, ComprobanteBookId, RFC FROM eRecibos WHERE Procesado = 1 AND ISNULL(IsCanceled, 0) = 0 AND RFC IN ('PELJ800101AB1', 'GARM850202CD3')").Rows
             Call New CLS_ReciboBAL().SetCancelledRecibo(CInt(Previo(0)), CInt(Previo(1)), CStr(Previo(2)))
         Next
@@ -136,9 +136,13 @@ Public Class RECIBONET_Tests
         Assert.True(String.IsNullOrEmpty(Layout.ErroMessage), Layout.ErroMessage)
         Layout.Save(Recibos)
         Assert.Equal(6, Recibos.HeaderTable.Rows.Count)
-        Dim Generados As Integer = New Nomina.NominaBLL().GenerarReciboNomina12(Nothing, Recibos, False)
-        Assert.Equal(1, Generados)
-        Dim Filas As DataTable = Consulta("SELECT NumEmpleado, Procesado, ErrorMessage, Series_Folios, ComprobanteId, ComprobanteBookId FROM eRecibos WHERE IdBitacora = @P0 ORDER BY NUM_DOC", Recibos.HeaderTable.Rows(0)("IdBitacora"))
+        Assert.Equal(1, New Nomina.NominaBLL().GenerarReciboNomina12(Nothing, Recibos, False))
+        Return Consulta("SELECT NumEmpleado, Procesado, ErrorMessage, Series_Folios, ComprobanteId, ComprobanteBookId FROM eRecibos WHERE IdBitacora = @P0 ORDER BY NUM_DOC", Recibos.HeaderTable.Rows(0)("IdBitacora"))
+    End Function
+
+    <Fact>
+    Public Sub GeneraRecibos_SellaTimbraYGuardaElXmlDeCadaTrabajador()
+        Dim Filas As DataTable = Timbra()
         For Each Fila As DataRow In Filas.Rows
             Assert.Equal("OK", CStr(Fila("ErrorMessage")))
         Next
@@ -164,11 +168,40 @@ Public Class RECIBONET_Tests
         Using Certificado As New X509Certificate2(Convert.FromBase64String(Raiz.GetAttribute("Certificado")))
             Assert.True(Certificado.GetRSAPublicKey().VerifyData(Text.Encoding.UTF8.GetBytes(CFDLib.CFD40.CadenaOriginal(Raiz)), Sello, HashAlgorithmName.SHA256, RSASignaturePadding.Pkcs1))
         End Using
-        ' VeltaRix (GarreVel, origen RECIBONET) lee de eRecibos y del libro de comprobantes los recibos timbrados del mes.
-        Dim Timbrados As DataTable = New GarreVel.DataLayer.CLS_gMaestra_DAL().GetReceipt(2026, "12", "RECIBONET", Conexion)
-        Dim Uuid As DataRow = Timbrados.Select(String.Format("NAME = '{0}'", Comprobante("UUID"))).Single
-        Assert.Equal(CStr(Comprobante("CFDXML")), CStr(Uuid("XML")))
-        Assert.Equal(0, CInt(Uuid("CANCELADO")))
+    End Sub
+
+    ''' <summary>
+    ''' VeltaRix con origen RECIBONET y el proyecto 1 de Projects.xml (esta base), como lo carga xINC120010 (AAB): lee de
+    ''' eRecibos y del libro de comprobantes los recibos timbrados del mes y los pasa a sus books de paso con su UUID.
+    ''' </summary>
+    <Fact>
+    Public Sub VeltaRixOrigenRecibonet_CargaLosRecibosTimbradosDelMes()
+        Dim Filas As DataTable = Timbra()
+        Dim Uuids As List(Of String) = Filas.Rows.Cast(Of DataRow).Select(Function(f) CStr(ReciboNetInstalado.Valor(String.Format("SELECT UUID FROM DBENC{0} WHERE NUM_DOC = @P0", f("ComprobanteBookId")), f("ComprobanteId")))).Distinct().ToList()
+        Assert.Equal(2, Uuids.Count)
+        Avisos(Sub() Call New GarreVel.BusinessLayer.CLS_CHKVeltaRixBAL().ExecuteAssemblyBookStructure())
+        Dim ConfigBAL As New GarreVel.BusinessLayer.CLS_NorberiaConfig_BAL
+        Dim Config As GarreVel.EntityObjects.CLS_NorberiaConfig_INFO = ConfigBAL.GetConfig
+        Dim Origen As String = Config.Origin
+        Dim Proyecto As Integer = Config.IdProject
+        Config.Origin = "RECIBONET"
+        Config.IdProject = 1
+        Config.Id = ConfigBAL.Save(Config)
+        Try
+            Dim Pasos As New List(Of LORVAVEX.PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo)
+            Dim CallBack As New LORVAVEX.PROCNASA.BackgroundTask.CLS_BackgroundCallBack
+            AddHandler CallBack.GralCallBack, Sub(s, e) Pasos.Add(e.Response)
+            Call New GarreVel.BusinessLayer.CLS_gMaestra_BAL With {.CallBack = CallBack}.InitGetReceipt(2026, "12", "0", "Todos", 1500)
+            Assert.DoesNotContain(Pasos, Function(p) p.StepCustom = "ERROR")
+            Dim Cargados As DataTable = Consulta(String.Format("SELECT UUID, ReceptorRFC FROM {0} WHERE NUM_DOC > 0", ReciboNetInstalado.TablaDe("ReciboNomina")))
+            For Each Uuid As String In Uuids
+                Assert.Single(Cargados.Select(String.Format("UUID = '{0}'", Uuid)))
+            Next
+        Finally
+            Config.Origin = Origen
+            Config.IdProject = Proyecto
+            ConfigBAL.Save(Config)
+        End Try
     End Sub
 
 End Class
