@@ -770,13 +770,13 @@ Public Class TdsSession
                 Next
                 If rows.Count = 0 Then scale = If(schemaCols(k).NumericScale, 4)
                 c.Scale = CByte(Math.Min(scale, 28 - intDigits))
-            ElseIf type Is GetType(DateTime) OrElse type Is GetType(DateTimeOffset) Then
-                c.Type = If(typeName = "date", CByte(&H28), CByte(&H6F)) : c.MaxLen = 8
-                If type Is GetType(DateTimeOffset) Then
-                    For Each row In rows
-                        If TypeOf row(k) Is DateTimeOffset Then row(k) = CType(row(k), DateTimeOffset).LocalDateTime
-                    Next
-                End If
+            ElseIf type Is GetType(DateTime) OrElse type Is GetType(DateTimeOffset) OrElse type Is GetType(DateOnly) Then
+                ' PostgreSQL date (CAST(... AS DATE)) comes as DateOnly and goes as SQL Server DATE, a DateTime to the client.
+                c.Type = If(typeName = "date" OrElse type Is GetType(DateOnly), CByte(&H28), CByte(&H6F)) : c.MaxLen = 8
+                For Each row In rows
+                    If TypeOf row(k) Is DateTimeOffset Then row(k) = CType(row(k), DateTimeOffset).LocalDateTime
+                    If TypeOf row(k) Is DateOnly Then row(k) = CType(row(k), DateOnly).ToDateTime(TimeOnly.MinValue)
+                Next
             ElseIf type Is GetType(Guid) Then
                 c.Type = &H24 : c.MaxLen = 16
             ElseIf type Is GetType(Byte()) Then
