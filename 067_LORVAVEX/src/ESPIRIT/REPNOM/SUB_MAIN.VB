@@ -51,6 +51,7 @@ Module SUB_MAIN
 
             'Asignar programas de acuerdo a las clave de operación
             Dim nOPERACION As String = ND.ToUpper.Trim
+            AddHandler Application.Idle, AddressOf Global.LORVAVEX.ESPIRIT.MOD_REJILLAS.RevisaRejillas
             Select Case nOPERACION
                 Case "01" : Dim objND1 As New NR710010 : objND1.ShowDialog() : objND1.Dispose()
                 Case "05" : Dim objND2 As New NR750010 : objND2.Operacion_Origen = "N" : objND2.ShowDialog() : objND2.Dispose()

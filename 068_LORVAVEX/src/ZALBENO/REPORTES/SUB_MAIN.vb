@@ -470,6 +470,7 @@ Module SUB_MAIN
             End Select
 
             If LRF IsNot Nothing Then
+                AddHandler Application.Idle, AddressOf Global.LORVAVEX.ESPIRIT.MOD_REJILLAS.RevisaRejillas
                 ' ShowDialog runs its own message loop and blocks until the form closes. Main then
                 ' ends and the process exits.
                 LRF.ShowDialog()
