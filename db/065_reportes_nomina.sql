@@ -629,7 +629,7 @@ $f$;
 -- ---------------------------------------------------------------------------------------------------------
 -- El grupo empresarial de la empresa (dbENC102.CLAVE_GRUPO, que captura CAPTURAS): @GRUPO '*' o vacío, todas.
 ALTER TABLE dbENC102 ADD COLUMN IF NOT EXISTS CLAVE_GRUPO citext;
-UPDATE dbENC102 SET CLAVE_GRUPO = '001' WHERE cve153 IN ('001', '004') AND CLAVE_GRUPO IS NULL;
+UPDATE dbENC102 SET CLAVE_GRUPO = '001' WHERE cve153 IN ('001', '004') AND coalesce(CLAVE_GRUPO, '') = '';
 
 CREATE OR REPLACE FUNCTION rpt_en_grupo_(cveempresa citext, grupo citext)
 RETURNS boolean

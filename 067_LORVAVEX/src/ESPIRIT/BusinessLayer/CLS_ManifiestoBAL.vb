@@ -52,10 +52,23 @@ Public Class CLS_SucursalBAL
     Inherits GarreVel.BusinessLayer.CLS_SucursalBAL
 
     ''' <summary>
-    ''' Todas las sucursales de la empresa (el catálogo de GarreVel.DataLayer.CLS_SucursalDAL).
+    ''' Todas las sucursales de la empresa ('*' todas), con la clave "empresa|sucursal" que el manifiesto parte en '|'.
     ''' </summary>
     Public Function GetCatalogoSucursalTodoByEmpresa(ByVal CveEmpresa As String) As DataTable
-        Return New GarreVel.DataLayer.CLS_SucursalDAL().GetCatalogoSucursal(CveEmpresa)
+        Dim Tabla As New DataTable
+        Try
+            Using cn As New SqlConnection(MOD_GLOBAL.gCONFIG.CONN_STRING_SIST), cms As New SqlCommand("sp_CLS_CATALOGOS_GetCatalogoSucursalTodoByEmpresa_", cn)
+                cms.CommandType = CommandType.StoredProcedure
+                cms.Parameters.AddWithValue("@CveEmpresa", CveEmpresa)
+                Using dta As New SqlDataAdapter(cms)
+                    dta.Fill(Tabla)
+                End Using
+            End Using
+            Return Tabla
+        Catch ex As Exception
+            MessageBox.Show("GetCatalogoSucursalTodoByEmpresa : " & ex.Message)
+            Return Nothing
+        End Try
     End Function
 End Class
 End Namespace
