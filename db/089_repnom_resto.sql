@@ -115,3 +115,208 @@ BEGIN
     RETURN NEXT c;
 END
 $f$;
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Costo de la nómina (REPNOM 92: NR920010 arma los filtros, NR920011 llama a sp_Calculo_Costos_ y lee las cuatro
+-- pestañas). Los filtros llegan como condiciones sobre t (dbENC77 el trabajador) y n (dbENC73 sus datos de
+-- nómina): "(t.cve111 in ('MTY'))", "(n.cve116 = '1')", "(t.cve343 = 'SI')". Cuotas IMSS de @DiasCosto días con los
+-- porcentajes de dbENC14 vigentes en @Ejercicio (080) sobre el sueldo integrado (tope 25 UMA), la UMA de la empresa
+-- (dbPARAMS02, más @IncSalMin %), el sueldo más @IncSueldo %, la prima de riesgo del registro patronal de la sucursal
+-- (dbENC128.num156). Mensuales: cuota fija, excedente de 3 UMA, prestaciones en dinero, gastos médicos de
+-- pensionados, invalidez y vida, guarderías y riesgo de trabajo; bimestrales: retiro, cesantía y vejez e Infonavit.
+-- Costeo: sueldo, aguinaldo (15 días al año), vacaciones (12 días), prima vacacional (25 %) y el 2 % sobre nómina;
+-- fondo, vales y premios no tienen de dónde leerse y van en cero. Promedios: por empresa, sucursal, departamento y
+-- puesto, TRABAJADORES y STAFFING (los trabajadores al @Staffing % si @AplicaStaffing es SI); los importes son el
+-- promedio por trabajador por STAFFING.
+-- ---------------------------------------------------------------------------------------------------------
+CREATE TABLE IF NOT EXISTS dbTMP_COSTOS (
+    CLAVE_TRABAJADOR citext, NOMBRE_TRABAJADOR citext, NOMBRE_COMPANIA citext, NOMBRE_SUCURSAL citext, NOMBRE_DEPTO citext,
+    NOMBRE_PUESTO citext, CLAVE_FACTOR citext, SUELDO_DIARIO numeric, SUELDO_INTEGRADO numeric, CUOTA_FIJA numeric,
+    EXC_P numeric, EXC_T numeric, PD_P numeric, PD_T numeric, GM_P numeric, GM_T numeric, IV_P numeric, IV_T numeric,
+    CV_P numeric, CV_T numeric, RETIRO numeric, INFONAVIT numeric, GUARDERIA numeric, RIESGO numeric,
+    COSTEO_SUELDO numeric, COSTEO_AGUINALDO numeric, COSTEO_VACACIONES numeric, COSTEO_PVACA numeric,
+    STAFFING_PCT numeric
+);
+
+CREATE OR REPLACE FUNCTION sp_Calculo_Costos_(cveempresa citext, nominas text, activo text, sucursales text,
+    tipostrabajador text, agrupado text, ejercicio citext, diascosto float, staffing citext, incsalmin float,
+    incsueldo float, aplicastaffing citext)
+RETURNS void
+LANGUAGE plpgsql AS $f$
+DECLARE
+    r dbENC14%ROWTYPE;
+    uma numeric;
+    d numeric := coalesce(diascosto, 0);
+BEGIN
+    SELECT * INTO r FROM dbENC14 ORDER BY (extract(year FROM fha20) <= coalesce(nullif(ejercicio, '')::int, 9999)) DESC, fha20 DESC LIMIT 1;
+    SELECT coalesce(max(p.UMA_DIARIO), 0) * (1 + coalesce(incsalmin, 0) / 100) INTO uma FROM dbPARAMS02 p WHERE p.CLAVE_COMPANIA = cveempresa;
+    DELETE FROM dbTMP_COSTOS;
+    EXECUTE format(
+        'INSERT INTO dbTMP_COSTOS
+         SELECT t.cve107, trim(coalesce(t.txt91, '''') || '' '' || coalesce(t.txt92, '''') || '' '' || coalesce(t.txt93, '''')),
+                e.txt204, s.txt12, dp.txt2, p.txt6, t.cve329, x.sd, x.sdi, %1$s * %2$s * %3$s / 100,
+                greatest(x.sdi - 3 * %2$s, 0) * %1$s * %4$s / 100, greatest(x.sdi - 3 * %2$s, 0) * %1$s * %5$s / 100,
+                x.sdi * %1$s * %6$s / 100, x.sdi * %1$s * %7$s / 100, x.sdi * %1$s * %8$s / 100, x.sdi * %1$s * %9$s / 100,
+                x.sdi * %1$s * %10$s / 100, x.sdi * %1$s * %11$s / 100, x.sdi * %1$s * %12$s / 100, x.sdi * %1$s * %13$s / 100,
+                x.sdi * %1$s * %14$s / 100, x.sdi * %1$s * %15$s / 100, x.sdi * %1$s * %16$s / 100,
+                x.sdi * %1$s * coalesce(nullif(rp.num156, 0), 0.54355) / 100,
+                x.sd * %1$s, x.sd * 15 * %1$s / 365, x.sd * 12 * %1$s / 365, x.sd * 12 * %1$s / 365 * 0.25, %17$s
+           FROM dbENC77 t
+           LEFT JOIN dbENC73 n ON n.NUM_DOC = t.num75
+           LEFT JOIN dbENC102 e ON e.cve153 = t.cve340
+           LEFT JOIN dbENC7 s ON s.cve16 = t.cve111 AND s.clave_empresa = t.cve340
+           LEFT JOIN dbENC128 rp ON rp.cve13 = s.txt163
+           LEFT JOIN dbENC2 dp ON dp.cve3 = t.cve109 AND dp.clave_empresa = t.cve340
+           LEFT JOIN dbENC5 p ON p.cve10 = t.cve110 AND p.clave_empresa = t.cve340
+           CROSS JOIN LATERAL (SELECT round((coalesce(t.num65, 0) * (1 + %18$s / 100))::numeric, 2) AS sd,
+                                      least(round((coalesce(nullif(t.num67, 0), t.num65, 0) * (1 + %18$s / 100))::numeric, 2), 25 * %2$s) AS sdi) x
+          WHERE t.NUM_DOC > 0 AND t.cve340 = %19$L AND %20$s AND %21$s AND %22$s AND %23$s AND %24$s',
+        d, uma, r.num26, r.num27, r.num28, r.num29, r.num30, r.num31, r.num32, r.num33, r.num34, r.num38, r.num39,
+        r.num37, r.num335, r.num36,
+        CASE WHEN aplicastaffing = 'SI' THEN coalesce(nullif(staffing, '')::numeric, 100) ELSE 100 END,
+        coalesce(incsueldo, 0), cveempresa, coalesce(nullif(nominas, ''), 'true'), coalesce(nullif(activo, ''), 'true'),
+        coalesce(nullif(sucursales, ''), 'true'), coalesce(nullif(tipostrabajador, ''), 'true'), coalesce(nullif(agrupado, ''), 'true'));
+END
+$f$;
+
+-- Un renglón por trabajador con sus importes calculados (base de las cuatro pestañas).
+CREATE OR REPLACE VIEW vw_RPT_COSTOS_ AS
+    SELECT c.CLAVE_TRABAJADOR, c.NOMBRE_TRABAJADOR, c.NOMBRE_COMPANIA, c.NOMBRE_SUCURSAL, c.NOMBRE_DEPTO, c.NOMBRE_PUESTO,
+           c.CLAVE_FACTOR, c.SUELDO_DIARIO, c.SUELDO_INTEGRADO, c.CUOTA_FIJA, c.CUOTA_FIJA AS TOTAL_CUOTA_FIJA,
+           c.GM_P AS GASTOS_MEDICOS_PATRON, c.GM_T AS GASTOS_MEDICOS_TRABAJADOR, c.GM_P + c.GM_T AS TOTAL_GASTOS_MEDICOS,
+           c.IV_P AS INVALIDEZ_VIDA_PATRON, c.IV_T AS INVALIDEZ_VIDA_TRABAJADOR, c.IV_P + c.IV_T AS TOTAL_INVALIDEZ_VIDA,
+           c.CV_P AS CESENTIA_VEJEZ_PATRON, c.CV_T AS CESENTIA_VEJEZ_TRABAJADOR, c.CV_P + c.CV_T AS TOTAL_CESENTIA_VEJEZ,
+           c.EXC_P AS EXCEDENTE_3SMDF_PATRON, c.EXC_T AS EXCEDENTE_3SMDF_TRABAJADOR, c.EXC_P + c.EXC_T AS TOTAL_EXCEDENTE_3SMDF,
+           c.PD_P AS PREST_DINERO_PATRON, c.PD_T AS PREST_DINERO_TRABAJADOR, c.PD_P + c.PD_T AS TOTAL_PREST_DINERO,
+           c.RETIRO, c.RETIRO AS TOTAL_RETIRO, c.INFONAVIT, c.INFONAVIT AS TOTAL_INFONAVIT, c.GUARDERIA,
+           c.GUARDERIA AS TOTAL_GUARDERIA, c.RIESGO AS RIESGO_T_PATRON, c.RIESGO AS TOTAL_RIESGO_T,
+           c.CUOTA_FIJA + c.EXC_P + c.PD_P + c.GM_P + c.IV_P + c.GUARDERIA + c.RIESGO AS TOTAL_RAMAS_PATRONALES,
+           c.EXC_T + c.PD_T + c.GM_T + c.IV_T AS TOTAL_RAMAS_TRABAJADOR,
+           c.CUOTA_FIJA + c.EXC_P + c.PD_P + c.GM_P + c.IV_P + c.GUARDERIA + c.RIESGO + c.EXC_T + c.PD_T + c.GM_T + c.IV_T AS TOTAL_RAMAS_MENSUAL,
+           c.RETIRO + c.CV_P + c.INFONAVIT AS TOTAL_BIMESTRAL_PATRONALES, c.CV_T AS TOTAL_BIMESTRAL_TRABAJADOR,
+           c.RETIRO + c.CV_P + c.INFONAVIT + c.CV_T AS TOTAL_BIMESTRAL,
+           c.COSTEO_SUELDO, c.COSTEO_AGUINALDO, c.COSTEO_VACACIONES, c.COSTEO_PVACA, 0::numeric AS COSTEO_FONDO,
+           0::numeric AS COSTEO_VALES, 0::numeric AS COSTEO_PREMIO_P, 0::numeric AS COSTEO_PREMIO_A,
+           (c.COSTEO_SUELDO + c.COSTEO_AGUINALDO + c.COSTEO_VACACIONES + c.COSTEO_PVACA) * 0.02 AS COSTEO_2PSN, c.STAFFING_PCT
+      FROM dbTMP_COSTOS c;
+
+CREATE OR REPLACE FUNCTION sp_GetCostosDetalle_()
+RETURNS TABLE (clave_trabajador citext, nombre_trabajador citext, nombre_compania citext, nombre_sucursal citext,
+    nombre_depto citext, nombre_puesto citext, clave_factor citext, sueldo_diario numeric, sueldo_integrado numeric,
+    cuota_fija numeric, total_cuota_fija numeric, gastos_medicos_patron numeric, gastos_medicos_trabajador numeric,
+    total_gastos_medicos numeric, invalidez_vida_patron numeric, invalidez_vida_trabajador numeric, total_invalidez_vida numeric,
+    cesentia_vejez_patron numeric, cesentia_vejez_trabajador numeric, total_cesentia_vejez numeric,
+    excedente_3smdf_patron numeric, excedente_3smdf_trabajador numeric, total_excedente_3smdf numeric,
+    prest_dinero_patron numeric, prest_dinero_trabajador numeric, total_prest_dinero numeric, retiro numeric,
+    total_retiro numeric, infonavit numeric, total_infonavit numeric, guarderia numeric, total_guarderia numeric,
+    riesgo_t_patron numeric, total_riesgo_t numeric, total_ramas_patronales numeric, total_ramas_trabajador numeric,
+    total_ramas_mensual numeric, total_bimestral_patronales numeric, total_bimestral_trabajador numeric,
+    total_bimestral numeric, costeo_sueldo numeric, costeo_aguinaldo numeric, costeo_vacaciones numeric,
+    costeo_pvaca numeric, costeo_fondo numeric, costeo_vales numeric, costeo_premio_p numeric, costeo_premio_a numeric,
+    costeo_2psn numeric)
+LANGUAGE sql STABLE AS $f$
+    SELECT * FROM (
+        SELECT v.CLAVE_TRABAJADOR, v.NOMBRE_TRABAJADOR, v.NOMBRE_COMPANIA, v.NOMBRE_SUCURSAL, v.NOMBRE_DEPTO, v.NOMBRE_PUESTO,
+               v.CLAVE_FACTOR, round(v.SUELDO_DIARIO, 2), round(v.SUELDO_INTEGRADO, 2), round(v.CUOTA_FIJA, 2), round(v.TOTAL_CUOTA_FIJA, 2),
+               round(v.GASTOS_MEDICOS_PATRON, 2), round(v.GASTOS_MEDICOS_TRABAJADOR, 2), round(v.TOTAL_GASTOS_MEDICOS, 2),
+               round(v.INVALIDEZ_VIDA_PATRON, 2), round(v.INVALIDEZ_VIDA_TRABAJADOR, 2), round(v.TOTAL_INVALIDEZ_VIDA, 2),
+               round(v.CESENTIA_VEJEZ_PATRON, 2), round(v.CESENTIA_VEJEZ_TRABAJADOR, 2), round(v.TOTAL_CESENTIA_VEJEZ, 2),
+               round(v.EXCEDENTE_3SMDF_PATRON, 2), round(v.EXCEDENTE_3SMDF_TRABAJADOR, 2), round(v.TOTAL_EXCEDENTE_3SMDF, 2),
+               round(v.PREST_DINERO_PATRON, 2), round(v.PREST_DINERO_TRABAJADOR, 2), round(v.TOTAL_PREST_DINERO, 2),
+               round(v.RETIRO, 2), round(v.TOTAL_RETIRO, 2), round(v.INFONAVIT, 2), round(v.TOTAL_INFONAVIT, 2),
+               round(v.GUARDERIA, 2), round(v.TOTAL_GUARDERIA, 2), round(v.RIESGO_T_PATRON, 2), round(v.TOTAL_RIESGO_T, 2),
+               round(v.TOTAL_RAMAS_PATRONALES, 2), round(v.TOTAL_RAMAS_TRABAJADOR, 2), round(v.TOTAL_RAMAS_MENSUAL, 2),
+               round(v.TOTAL_BIMESTRAL_PATRONALES, 2), round(v.TOTAL_BIMESTRAL_TRABAJADOR, 2), round(v.TOTAL_BIMESTRAL, 2),
+               round(v.COSTEO_SUELDO, 2), round(v.COSTEO_AGUINALDO, 2), round(v.COSTEO_VACACIONES, 2), round(v.COSTEO_PVACA, 2),
+               v.COSTEO_FONDO, v.COSTEO_VALES, v.COSTEO_PREMIO_P, v.COSTEO_PREMIO_A, round(v.COSTEO_2PSN, 2)
+          FROM vw_RPT_COSTOS_ v ORDER BY v.CLAVE_TRABAJADOR) d
+    UNION ALL
+    SELECT 'TOTAL', NULL, NULL, NULL, NULL, NULL, NULL, round(sum(v.SUELDO_DIARIO), 2), round(sum(v.SUELDO_INTEGRADO), 2),
+           round(sum(v.CUOTA_FIJA), 2), round(sum(v.TOTAL_CUOTA_FIJA), 2), round(sum(v.GASTOS_MEDICOS_PATRON), 2),
+           round(sum(v.GASTOS_MEDICOS_TRABAJADOR), 2), round(sum(v.TOTAL_GASTOS_MEDICOS), 2), round(sum(v.INVALIDEZ_VIDA_PATRON), 2),
+           round(sum(v.INVALIDEZ_VIDA_TRABAJADOR), 2), round(sum(v.TOTAL_INVALIDEZ_VIDA), 2), round(sum(v.CESENTIA_VEJEZ_PATRON), 2),
+           round(sum(v.CESENTIA_VEJEZ_TRABAJADOR), 2), round(sum(v.TOTAL_CESENTIA_VEJEZ), 2), round(sum(v.EXCEDENTE_3SMDF_PATRON), 2),
+           round(sum(v.EXCEDENTE_3SMDF_TRABAJADOR), 2), round(sum(v.TOTAL_EXCEDENTE_3SMDF), 2), round(sum(v.PREST_DINERO_PATRON), 2),
+           round(sum(v.PREST_DINERO_TRABAJADOR), 2), round(sum(v.TOTAL_PREST_DINERO), 2), round(sum(v.RETIRO), 2),
+           round(sum(v.TOTAL_RETIRO), 2), round(sum(v.INFONAVIT), 2), round(sum(v.TOTAL_INFONAVIT), 2), round(sum(v.GUARDERIA), 2),
+           round(sum(v.TOTAL_GUARDERIA), 2), round(sum(v.RIESGO_T_PATRON), 2), round(sum(v.TOTAL_RIESGO_T), 2),
+           round(sum(v.TOTAL_RAMAS_PATRONALES), 2), round(sum(v.TOTAL_RAMAS_TRABAJADOR), 2), round(sum(v.TOTAL_RAMAS_MENSUAL), 2),
+           round(sum(v.TOTAL_BIMESTRAL_PATRONALES), 2), round(sum(v.TOTAL_BIMESTRAL_TRABAJADOR), 2), round(sum(v.TOTAL_BIMESTRAL), 2),
+           round(sum(v.COSTEO_SUELDO), 2), round(sum(v.COSTEO_AGUINALDO), 2), round(sum(v.COSTEO_VACACIONES), 2),
+           round(sum(v.COSTEO_PVACA), 2), sum(v.COSTEO_FONDO), sum(v.COSTEO_VALES), sum(v.COSTEO_PREMIO_P), sum(v.COSTEO_PREMIO_A),
+           round(sum(v.COSTEO_2PSN), 2)
+      FROM vw_RPT_COSTOS_ v HAVING count(*) > 0
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_GetCostosResumen_()
+RETURNS TABLE (clave_trabajador citext, nombre_trabajador citext, nombre_compania citext, nombre_sucursal citext,
+    nombre_depto citext, nombre_puesto citext, clave_factor citext, sueldo_diario numeric, sueldo_integrado numeric,
+    total_mensual_patronales numeric, total_bimestral_patronales numeric, costeo_sueldo numeric, costeo_aguinaldo numeric,
+    costeo_vacaciones numeric, costeo_pvaca numeric, costeo_fondo numeric, costeo_vales numeric, costeo_premio_p numeric,
+    costeo_premio_a numeric, costeo_2psn numeric, costeo_total numeric)
+LANGUAGE sql STABLE AS $f$
+    SELECT d.clave_trabajador, d.nombre_trabajador, d.nombre_compania, d.nombre_sucursal, d.nombre_depto, d.nombre_puesto,
+           d.clave_factor, d.sueldo_diario, d.sueldo_integrado, d.total_ramas_patronales, d.total_bimestral_patronales,
+           d.costeo_sueldo, d.costeo_aguinaldo, d.costeo_vacaciones, d.costeo_pvaca, d.costeo_fondo, d.costeo_vales,
+           d.costeo_premio_p, d.costeo_premio_a, d.costeo_2psn,
+           d.total_ramas_patronales + d.total_bimestral_patronales + d.costeo_sueldo + d.costeo_aguinaldo + d.costeo_vacaciones
+           + d.costeo_pvaca + d.costeo_fondo + d.costeo_vales + d.costeo_premio_p + d.costeo_premio_a + d.costeo_2psn
+      FROM sp_GetCostosDetalle_() d
+$f$;
+
+-- Promedios por empresa, sucursal, departamento y puesto: una columna de importe es el promedio por STAFFING.
+CREATE OR REPLACE FUNCTION sp_GetCostosTotales_()
+RETURNS TABLE (nombre_compania citext, nombre_sucursal citext, nombre_depto citext, nombre_puesto citext,
+    trabajadores int, staffing numeric, sueldo_diario numeric, sueldo_integrado numeric, cuota_fija numeric,
+    total_cuota_fija numeric, gastos_medicos_patron numeric, gastos_medicos_trabajador numeric, total_gastos_medicos numeric,
+    invalidez_vida_patron numeric, invalidez_vida_trabajador numeric, total_invalidez_vida numeric,
+    cesentia_vejez_patron numeric, cesentia_vejez_trabajador numeric, total_cesentia_vejez numeric,
+    excedente_3smdf_patron numeric, excedente_3smdf_trabajador numeric, total_excedente_3smdf numeric,
+    prest_dinero_patron numeric, prest_dinero_trabajador numeric, total_prest_dinero numeric, retiro numeric,
+    total_retiro numeric, infonavit numeric, total_infonavit numeric, guarderia numeric, total_guarderia numeric,
+    riesgo_t_patron numeric, total_riesgo_t numeric, total_ramas_patronales numeric, total_ramas_trabajador numeric,
+    total_ramas_mensual numeric, total_bimestral_patronales numeric, total_bimestral_trabajador numeric,
+    total_bimestral numeric, costeo_sueldo numeric, costeo_aguinaldo numeric, costeo_vacaciones numeric,
+    costeo_pvaca numeric, costeo_fondo numeric, costeo_vales numeric, costeo_premio_p numeric, costeo_premio_a numeric,
+    costeo_2psn numeric)
+LANGUAGE sql STABLE AS $f$
+    SELECT g.NOMBRE_COMPANIA, g.NOMBRE_SUCURSAL, g.NOMBRE_DEPTO, g.NOMBRE_PUESTO, g.n, g.s,
+           round(g.a[1], 2), round(g.a[2], 2), round(g.a[3] * g.s, 2), round(g.a[4] * g.s, 2), round(g.a[5] * g.s, 2),
+           round(g.a[6] * g.s, 2), round(g.a[7] * g.s, 2), round(g.a[8] * g.s, 2), round(g.a[9] * g.s, 2), round(g.a[10] * g.s, 2),
+           round(g.a[11] * g.s, 2), round(g.a[12] * g.s, 2), round(g.a[13] * g.s, 2), round(g.a[14] * g.s, 2), round(g.a[15] * g.s, 2),
+           round(g.a[16] * g.s, 2), round(g.a[17] * g.s, 2), round(g.a[18] * g.s, 2), round(g.a[19] * g.s, 2), round(g.a[20] * g.s, 2),
+           round(g.a[21] * g.s, 2), round(g.a[22] * g.s, 2), round(g.a[23] * g.s, 2), round(g.a[24] * g.s, 2), round(g.a[25] * g.s, 2),
+           round(g.a[26] * g.s, 2), round(g.a[27] * g.s, 2), round(g.a[28] * g.s, 2), round(g.a[29] * g.s, 2), round(g.a[30] * g.s, 2),
+           round(g.a[31] * g.s, 2), round(g.a[32] * g.s, 2), round(g.a[33] * g.s, 2), round(g.a[34] * g.s, 2), round(g.a[35] * g.s, 2),
+           round(g.a[36] * g.s, 2), round(g.a[37] * g.s, 2), round(g.a[38] * g.s, 2), round(g.a[39] * g.s, 2), round(g.a[40] * g.s, 2),
+           round(g.a[41] * g.s, 2), round(g.a[42] * g.s, 2)
+      FROM (SELECT v.NOMBRE_COMPANIA, v.NOMBRE_SUCURSAL, v.NOMBRE_DEPTO, v.NOMBRE_PUESTO, count(*)::int AS n,
+                   ceil(count(*) * max(v.STAFFING_PCT) / 100) AS s,
+                   ARRAY[avg(v.SUELDO_DIARIO), avg(v.SUELDO_INTEGRADO), avg(v.CUOTA_FIJA), avg(v.TOTAL_CUOTA_FIJA),
+                         avg(v.GASTOS_MEDICOS_PATRON), avg(v.GASTOS_MEDICOS_TRABAJADOR), avg(v.TOTAL_GASTOS_MEDICOS),
+                         avg(v.INVALIDEZ_VIDA_PATRON), avg(v.INVALIDEZ_VIDA_TRABAJADOR), avg(v.TOTAL_INVALIDEZ_VIDA),
+                         avg(v.CESENTIA_VEJEZ_PATRON), avg(v.CESENTIA_VEJEZ_TRABAJADOR), avg(v.TOTAL_CESENTIA_VEJEZ),
+                         avg(v.EXCEDENTE_3SMDF_PATRON), avg(v.EXCEDENTE_3SMDF_TRABAJADOR), avg(v.TOTAL_EXCEDENTE_3SMDF),
+                         avg(v.PREST_DINERO_PATRON), avg(v.PREST_DINERO_TRABAJADOR), avg(v.TOTAL_PREST_DINERO),
+                         avg(v.RETIRO), avg(v.TOTAL_RETIRO), avg(v.INFONAVIT), avg(v.TOTAL_INFONAVIT), avg(v.GUARDERIA),
+                         avg(v.TOTAL_GUARDERIA), avg(v.RIESGO_T_PATRON), avg(v.TOTAL_RIESGO_T), avg(v.TOTAL_RAMAS_PATRONALES),
+                         avg(v.TOTAL_RAMAS_TRABAJADOR), avg(v.TOTAL_RAMAS_MENSUAL), avg(v.TOTAL_BIMESTRAL_PATRONALES),
+                         avg(v.TOTAL_BIMESTRAL_TRABAJADOR), avg(v.TOTAL_BIMESTRAL), avg(v.COSTEO_SUELDO), avg(v.COSTEO_AGUINALDO),
+                         avg(v.COSTEO_VACACIONES), avg(v.COSTEO_PVACA), avg(v.COSTEO_FONDO), avg(v.COSTEO_VALES),
+                         avg(v.COSTEO_PREMIO_P), avg(v.COSTEO_PREMIO_A), avg(v.COSTEO_2PSN)] AS a
+              FROM vw_RPT_COSTOS_ v GROUP BY v.NOMBRE_COMPANIA, v.NOMBRE_SUCURSAL, v.NOMBRE_DEPTO, v.NOMBRE_PUESTO) g
+     ORDER BY 1, 2, 3, 4
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_GetCostosTotalesRes_()
+RETURNS TABLE (nombre_compania citext, nombre_sucursal citext, nombre_depto citext, nombre_puesto citext,
+    trabajadores int, staffing numeric, sueldo_diario numeric, sueldo_integrado numeric, total_ramas_mensual numeric,
+    total_bimestral numeric, costeo_sueldo numeric, costeo_aguinaldo numeric, costeo_vacaciones numeric,
+    costeo_pvaca numeric, costeo_fondo numeric, costeo_vales numeric, costeo_premio_p numeric, costeo_premio_a numeric,
+    costeo_2psn numeric)
+LANGUAGE sql STABLE AS $f$
+    SELECT t.nombre_compania, t.nombre_sucursal, t.nombre_depto, t.nombre_puesto, t.trabajadores, t.staffing, t.sueldo_diario,
+           t.sueldo_integrado, t.total_ramas_mensual, t.total_bimestral, t.costeo_sueldo, t.costeo_aguinaldo,
+           t.costeo_vacaciones, t.costeo_pvaca, t.costeo_fondo, t.costeo_vales, t.costeo_premio_p, t.costeo_premio_a, t.costeo_2psn
+      FROM sp_GetCostosTotales_() t
+$f$;
