@@ -168,8 +168,8 @@ BEGIN
            LEFT JOIN dbENC128 rp ON rp.cve13 = s.txt163
            LEFT JOIN dbENC2 dp ON dp.cve3 = t.cve109 AND dp.clave_empresa = t.cve340
            LEFT JOIN dbENC5 p ON p.cve10 = t.cve110 AND p.clave_empresa = t.cve340
-           CROSS JOIN LATERAL (SELECT round((coalesce(t.num65, 0) * (1 + %18$s / 100))::numeric, 2) AS sd,
-                                      least(round((coalesce(nullif(t.num67, 0), t.num65, 0) * (1 + %18$s / 100))::numeric, 2), 25 * %2$s) AS sdi) x
+           CROSS JOIN LATERAL (SELECT round((coalesce(t.num65, 0) * (1 + %18$s::numeric / 100))::numeric, 2) AS sd,
+                                      least(round((coalesce(nullif(t.num67, 0), t.num65, 0) * (1 + %18$s::numeric / 100))::numeric, 2), 25 * %2$s) AS sdi) x
           WHERE t.NUM_DOC > 0 AND t.cve340 = %19$L AND %20$s AND %21$s AND %22$s AND %23$s AND %24$s',
         d, uma, r.num26, r.num27, r.num28, r.num29, r.num30, r.num31, r.num32, r.num33, r.num34, r.num38, r.num39,
         r.num37, r.num335, r.num36,
@@ -320,3 +320,211 @@ LANGUAGE sql STABLE AS $f$
            t.costeo_vacaciones, t.costeo_pvaca, t.costeo_fondo, t.costeo_vales, t.costeo_premio_p, t.costeo_premio_a, t.costeo_2psn
       FROM sp_GetCostosTotales_() t
 $f$;
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Proyección de sueldos y costos (REPNOM 922: NR920012 guarda los trabajadores elegidos con sp_PROY_CreaTrabajadores_
+-- (@operacion 'C' borra los del usuario, 'I' agrega uno); NR920013 llama a sp_Calculo_Proyeccion_ y lee detalle,
+-- promedios y el resumen general). Los parámetros de proyección del ejercicio proyectado (dbPARAMS02_PROY de la
+-- empresa) dan el aumento de sueldo (AUMENTO_SALARIO %), la UMA, los porcentajes de fondo, vales y premios para
+-- sindicalizados S (tipos de trabajador de SINDICALIZADOS) y confianza C, y el % sobre nómina (2 si no hay); la UMA
+-- actual, los del ejercicio actual o dbPARAMS02. Cuotas y costeo del año proyectado como en la clave 92, por los días del año. Resumen general: lo acumulado
+-- (dbTRABNOMI_HIST) de los elegidos en el ejercicio y el mes, bimestre o año de @Acumulado (0-11 meses, 12-17
+-- bimestres, 18 el año) contra la parte proporcional de la proyección.
+-- ---------------------------------------------------------------------------------------------------------
+CREATE TABLE IF NOT EXISTS dbTMP_PROYECCION (
+    USUARIO          citext NOT NULL,
+    CLAVE_TRABAJADOR citext NOT NULL
+);
+
+CREATE OR REPLACE FUNCTION sp_PROY_CreaTrabajadores_(operacion citext, clave_trabajador citext, usuario citext)
+RETURNS void
+LANGUAGE plpgsql AS $f$
+BEGIN
+    IF operacion = 'C' THEN
+        DELETE FROM dbTMP_PROYECCION p WHERE p.USUARIO = $3;
+    ELSIF operacion = 'I' THEN
+        INSERT INTO dbTMP_PROYECCION (USUARIO, CLAVE_TRABAJADOR) VALUES ($3, $2);
+    END IF;
+END
+$f$;
+
+CREATE TABLE IF NOT EXISTS dbTMP_PROYECCION_DET (
+    EJERCICIO_ORIGEN int, EJERCICIO_PROYECTADO int, CLAVE_TRABAJADOR citext, NOMBRE citext, EMPRESA citext, SUCURSAL citext,
+    CENTRO_COSTO citext, DEPARTAMENTO citext, PUESTO citext, ESTATUS citext, ANTIGUEDAD numeric, FACTOR citext,
+    SUELDO_DIARIO numeric, SUELDO_INTEGRADO numeric, PORCENTAJE numeric, IMPORTE numeric, INCREMENTO numeric,
+    NUEVO_SUELDO_DIARIO numeric, NUEVO_SUELDO_INTEGRADO numeric, DIAS_PROYECCION numeric, SUELDO_BASE_PROYECTADO numeric,
+    CUOTA_FIJA numeric, GASTOS_MEDICOS_PAT numeric, INVALIDEZ_VIDA_PAT numeric, CESENTIA_VEJEZ_PAT numeric,
+    EXCEDENTE_3SMDF_PAT numeric, PRESTACIONES_DINERO_PAT numeric, RETIRO numeric, INFONAVIT numeric, GUARDERIA numeric,
+    RIESGO_TRABAJO numeric, GM_T numeric, IV_T numeric, CV_T numeric, EXC_T numeric, PD_T numeric,
+    COSTEO_SUELDO numeric, COSTEO_AGUINALDO numeric, COSTEO_VACACIONES numeric, COSTEO_PRIMA_VAC numeric,
+    COSTEO_FONDO_AHORRO numeric, COSTEO_VALES_DESPENSA numeric, COSTEO_PREMIO_PUNTUALIDAD numeric,
+    COSTEO_PREMIO_ASISTENCIA numeric, COSTEO_2PSN numeric, ACUMULADO int, EJERCICIO_ACUMULADO int
+);
+
+CREATE OR REPLACE FUNCTION sp_Calculo_Proyeccion_(cveempresa citext, ejercicioactual int, ejercicioproyecta int,
+    sucursales text, tipostrabajador text, agrupado text, ejercicioacumulado int, acumulado int)
+RETURNS void
+LANGUAGE plpgsql AS $f$
+DECLARE
+    r dbENC14%ROWTYPE;
+    a record;
+    p record;
+    dias numeric := make_date(coalesce(ejercicioproyecta, 2000) + 1, 1, 1) - make_date(coalesce(ejercicioproyecta, 2000), 1, 1);
+BEGIN
+    SELECT * INTO r FROM dbENC14 ORDER BY (extract(year FROM fha20) <= ejercicioproyecta) DESC, fha20 DESC LIMIT 1;
+    SELECT x.UMA_DIARIO INTO a FROM (
+        SELECT q.UMA_DIARIO, 0 AS o FROM dbPARAMS02_PROY q WHERE q.CLAVE_COMPANIA = cveempresa AND q.EJERCICIO = ejercicioactual
+        UNION ALL SELECT q.UMA_DIARIO, 1 FROM dbPARAMS02 q WHERE q.CLAVE_COMPANIA = cveempresa) x ORDER BY x.o LIMIT 1;
+    SELECT q.* INTO p FROM dbPARAMS02_PROY q WHERE q.CLAVE_COMPANIA = cveempresa AND q.EJERCICIO = ejercicioproyecta LIMIT 1;
+    DELETE FROM dbTMP_PROYECCION_DET;
+    EXECUTE format(
+        'INSERT INTO dbTMP_PROYECCION_DET
+         SELECT %1$s, %2$s, t.cve107, trim(coalesce(t.txt91, '''') || '' '' || coalesce(t.txt92, '''') || '' '' || coalesce(t.txt93, '''')),
+                e.txt204, s.txt12, cc.txt1, dp.txt2, pu.txt6, t.cve343,
+                round((extract(epoch FROM (make_date(%2$s, 1, 1) - coalesce(t.fha569, make_date(%2$s, 1, 1)))) / 86400 / 365.25)::numeric, 2),
+                t.cve329, x.sd, x.sdi, %3$s, round(x.sd * %3$s / 100, 2), round(x.sd * %3$s / 100, 2), x.nsd, x.nsdi, %4$s, x.nsd * %4$s,
+                %5$s * %4$s * %6$s / 100, x.nsdi * %4$s * %8$s / 100, x.nsdi * %4$s * %9$s / 100, x.nsdi * %4$s * %10$s / 100,
+                greatest(x.nsdi - 3 * %5$s, 0) * %4$s * %7$s / 100, x.nsdi * %4$s * %11$s / 100, x.nsdi * %4$s * %12$s / 100,
+                x.nsdi * %4$s * %13$s / 100, x.nsdi * %4$s * %14$s / 100,
+                x.nsdi * %4$s * coalesce(nullif(rp.num156, 0), 0.54355) / 100,
+                x.nsdi * %4$s * %15$s / 100, x.nsdi * %4$s * %16$s / 100, x.nsdi * %4$s * %17$s / 100,
+                greatest(x.nsdi - 3 * %5$s, 0) * %4$s * %18$s / 100, x.nsdi * %4$s * %19$s / 100,
+                x.nsd * %4$s, x.nsd * 15, x.nsd * 12, x.nsd * 12 * 0.25,
+                x.nsd * %4$s * CASE WHEN x.sind THEN %20$s ELSE %21$s END / 100,
+                x.nsd * %4$s * CASE WHEN x.sind THEN %22$s ELSE %23$s END / 100,
+                x.nsd * %4$s * CASE WHEN x.sind THEN %24$s ELSE %25$s END / 100,
+                x.nsd * %4$s * CASE WHEN x.sind THEN %26$s ELSE %27$s END / 100,
+                (x.nsd * %4$s + x.nsd * 27 + x.nsd * 3) * %28$s / 100, %29$s, %30$s
+           FROM dbENC77 t
+           LEFT JOIN dbENC102 e ON e.cve153 = t.cve340
+           LEFT JOIN dbENC7 s ON s.cve16 = t.cve111 AND s.clave_empresa = t.cve340
+           LEFT JOIN dbENC128 rp ON rp.cve13 = s.txt163
+           LEFT JOIN dbENC1 cc ON cc.cve1 = t.cve342 AND cc.clave_empresa = t.cve340
+           LEFT JOIN dbENC2 dp ON dp.cve3 = t.cve109 AND dp.clave_empresa = t.cve340
+           LEFT JOIN dbENC5 pu ON pu.cve10 = t.cve110 AND pu.clave_empresa = t.cve340
+           CROSS JOIN LATERAL (SELECT round(coalesce(t.num65, 0)::numeric, 2) AS sd, round(coalesce(nullif(t.num67, 0), t.num65, 0)::numeric, 2) AS sdi,
+                                      round((coalesce(t.num65, 0) * (1 + %3$s::numeric / 100))::numeric, 2) AS nsd,
+                                      least(round((coalesce(nullif(t.num67, 0), t.num65, 0) * (1 + %3$s::numeric / 100))::numeric, 2), 25 * %5$s) AS nsdi,
+                                      t.cve329::text = ANY (string_to_array(replace(%31$L, '' '', ''''), '','')) AS sind) x
+          WHERE t.NUM_DOC > 0 AND t.cve340 = %32$L AND t.cve107 IN (SELECT q.CLAVE_TRABAJADOR FROM dbTMP_PROYECCION q)
+            AND %33$s AND %34$s AND %35$s',
+        ejercicioactual, ejercicioproyecta,
+        coalesce(p.AUMENTO_SALARIO, 0),
+        dias, coalesce(nullif(p.UMA_DIARIO, 0), a.UMA_DIARIO, 0), r.num26, r.num27, r.num31, r.num33, r.num38, r.num29, r.num37,
+        r.num335, r.num36, r.num32, r.num34, r.num39, r.num28, r.num30,
+        coalesce(p.fondo_ahorro_Sp, 0), coalesce(p.fondo_ahorro_Cp, 0), coalesce(p.vales_despensa_Sp, 0), coalesce(p.vales_despensa_Cp, 0),
+        coalesce(p.premio_puntual_Sp, 0), coalesce(p.premio_puntual_Cp, 0), coalesce(p.premio_asistencia_Sp, 0), coalesce(p.premio_asistencia_Cp, 0),
+        coalesce(nullif(p.valor_2pSn, 0), 2), acumulado, ejercicioacumulado, coalesce(p.SINDICALIZADOS, ''), cveempresa,
+        rpt_filtro_(sucursales), rpt_filtro_(tipostrabajador), rpt_filtro_(agrupado));
+END
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_GetCalculoProyeccionDet_()
+RETURNS TABLE (ejercicio_origen int, ejercicio_proyectado int, clave_trabajador citext, nombre citext, empresa citext,
+    sucursal citext, centro_costo citext, departamento citext, puesto citext, estatus citext, antiguedad numeric,
+    factor citext, sueldo_diario numeric, sueldo_integrado numeric, porcentaje numeric, importe numeric, incremento numeric,
+    nuevo_sueldo_diario numeric, nuevo_sueldo_integrado numeric, dias_proyeccion numeric, sueldo_base_proyectado numeric,
+    cuota_fija numeric, total_cuota_fija numeric, gastos_medicos_pat numeric, total_gastos_medicos numeric,
+    invalidez_vida_pat numeric, total_invalidez_vida numeric, cesentia_vejez_pat numeric, total_cesentia_vejez numeric,
+    excedente_3smdf_pat numeric, total_excedente_3smdf numeric, prestaciones_dinero_pat numeric,
+    total_prestaciones_dinero numeric, retiro numeric, total_retiro numeric, infonavit numeric, total_infonavit numeric,
+    guarderia numeric, total_guarderia numeric, riesgo_trabajo numeric, total_riesgo_trabajo numeric, total_ramas_pat numeric,
+    total_ramas_mensual numeric, total_bimestral_pat numeric, costeo_sueldo numeric, costeo_aguinaldo numeric,
+    costeo_vacaciones numeric, costeo_prima_vac numeric, costeo_fondo_ahorro numeric, costeo_vales_despensa numeric,
+    costeo_premio_puntualidad numeric, costeo_premio_asistencia numeric, costeo_2psn numeric, total_gratificacion numeric,
+    costeo_total numeric)
+LANGUAGE sql STABLE AS $f$
+    SELECT d.EJERCICIO_ORIGEN, d.EJERCICIO_PROYECTADO, d.CLAVE_TRABAJADOR, d.NOMBRE, d.EMPRESA, d.SUCURSAL, d.CENTRO_COSTO,
+           d.DEPARTAMENTO, d.PUESTO, d.ESTATUS, d.ANTIGUEDAD, d.FACTOR, d.SUELDO_DIARIO, d.SUELDO_INTEGRADO, d.PORCENTAJE,
+           d.IMPORTE, d.INCREMENTO, d.NUEVO_SUELDO_DIARIO, d.NUEVO_SUELDO_INTEGRADO, d.DIAS_PROYECCION,
+           round(d.SUELDO_BASE_PROYECTADO, 2), round(d.CUOTA_FIJA, 2), round(d.CUOTA_FIJA, 2), round(d.GASTOS_MEDICOS_PAT, 2),
+           round(d.GASTOS_MEDICOS_PAT + d.GM_T, 2), round(d.INVALIDEZ_VIDA_PAT, 2), round(d.INVALIDEZ_VIDA_PAT + d.IV_T, 2),
+           round(d.CESENTIA_VEJEZ_PAT, 2), round(d.CESENTIA_VEJEZ_PAT + d.CV_T, 2), round(d.EXCEDENTE_3SMDF_PAT, 2),
+           round(d.EXCEDENTE_3SMDF_PAT + d.EXC_T, 2), round(d.PRESTACIONES_DINERO_PAT, 2), round(d.PRESTACIONES_DINERO_PAT + d.PD_T, 2),
+           round(d.RETIRO, 2), round(d.RETIRO, 2), round(d.INFONAVIT, 2), round(d.INFONAVIT, 2), round(d.GUARDERIA, 2),
+           round(d.GUARDERIA, 2), round(d.RIESGO_TRABAJO, 2), round(d.RIESGO_TRABAJO, 2), round(m.pat, 2), round(m.pat + m.tra, 2),
+           round(d.RETIRO + d.CESENTIA_VEJEZ_PAT + d.INFONAVIT, 2), round(d.COSTEO_SUELDO, 2), round(d.COSTEO_AGUINALDO, 2),
+           round(d.COSTEO_VACACIONES, 2), round(d.COSTEO_PRIMA_VAC, 2), round(d.COSTEO_FONDO_AHORRO, 2),
+           round(d.COSTEO_VALES_DESPENSA, 2), round(d.COSTEO_PREMIO_PUNTUALIDAD, 2), round(d.COSTEO_PREMIO_ASISTENCIA, 2),
+           round(d.COSTEO_2PSN, 2), round(d.COSTEO_AGUINALDO, 2),
+           round(m.pat + d.RETIRO + d.CESENTIA_VEJEZ_PAT + d.INFONAVIT + d.COSTEO_SUELDO + d.COSTEO_AGUINALDO + d.COSTEO_VACACIONES
+                 + d.COSTEO_PRIMA_VAC + d.COSTEO_FONDO_AHORRO + d.COSTEO_VALES_DESPENSA + d.COSTEO_PREMIO_PUNTUALIDAD
+                 + d.COSTEO_PREMIO_ASISTENCIA + d.COSTEO_2PSN, 2)
+      FROM dbTMP_PROYECCION_DET d
+      CROSS JOIN LATERAL (SELECT d.CUOTA_FIJA + d.GASTOS_MEDICOS_PAT + d.INVALIDEZ_VIDA_PAT + d.EXCEDENTE_3SMDF_PAT
+                                 + d.PRESTACIONES_DINERO_PAT + d.GUARDERIA + d.RIESGO_TRABAJO AS pat,
+                                 d.GM_T + d.IV_T + d.EXC_T + d.PD_T AS tra) m
+     ORDER BY d.CLAVE_TRABAJADOR
+$f$;
+
+-- Promedios por empresa, sucursal, centro de costo, departamento y puesto (NUM_TRABAJADORES = STAFFING).
+CREATE OR REPLACE FUNCTION sp_GetCalculoProyeccionStaff_()
+RETURNS TABLE (ejercicio_origen int, ejercicio_proyectado int, empresa citext, sucursal citext, centro_costo citext,
+    departamento citext, puesto citext, num_trabajadores int, staffing int, sueldo_diario numeric, sueldo_integrado numeric,
+    cuota_fija numeric, total_cuota_fija numeric, gastos_medicos_pat numeric, total_gastos_medicos numeric,
+    invalidez_vida_pat numeric, total_invalidez_vida numeric, cesentia_vejez_pat numeric, total_cesentia_vejez numeric,
+    excedente_3smdf_pat numeric, total_excedente_3smdf numeric, prestaciones_dinero_pat numeric,
+    total_prestaciones_dinero numeric, retiro numeric, total_retiro numeric, infonavit numeric, total_infonavit numeric,
+    guarderia numeric, total_guarderia numeric, riesgo_trabajo numeric, total_riesgo_trabajo numeric, total_ramas_pat numeric,
+    total_ramas_mensual numeric, total_bimestral_pat numeric, costeo_sueldo numeric, costeo_aguinaldo numeric,
+    costeo_vacaciones numeric, costeo_prima_vac numeric, costeo_fondo_ahorro numeric, costeo_vales_despensa numeric,
+    costeo_premio_puntualidad numeric, costeo_premio_asistencia numeric, costeo_2psn numeric, total_gratificacion numeric,
+    costeo_total numeric)
+LANGUAGE sql STABLE AS $f$
+    SELECT d.ejercicio_origen, d.ejercicio_proyectado, d.empresa, d.sucursal, d.centro_costo, d.departamento, d.puesto,
+           count(*)::int, count(*)::int, round(avg(d.nuevo_sueldo_diario), 2), round(avg(d.nuevo_sueldo_integrado), 2),
+           round(avg(d.cuota_fija), 2), round(avg(d.total_cuota_fija), 2), round(avg(d.gastos_medicos_pat), 2),
+           round(avg(d.total_gastos_medicos), 2), round(avg(d.invalidez_vida_pat), 2), round(avg(d.total_invalidez_vida), 2),
+           round(avg(d.cesentia_vejez_pat), 2), round(avg(d.total_cesentia_vejez), 2), round(avg(d.excedente_3smdf_pat), 2),
+           round(avg(d.total_excedente_3smdf), 2), round(avg(d.prestaciones_dinero_pat), 2), round(avg(d.total_prestaciones_dinero), 2),
+           round(avg(d.retiro), 2), round(avg(d.total_retiro), 2), round(avg(d.infonavit), 2), round(avg(d.total_infonavit), 2),
+           round(avg(d.guarderia), 2), round(avg(d.total_guarderia), 2), round(avg(d.riesgo_trabajo), 2),
+           round(avg(d.total_riesgo_trabajo), 2), round(avg(d.total_ramas_pat), 2), round(avg(d.total_ramas_mensual), 2),
+           round(avg(d.total_bimestral_pat), 2), round(avg(d.costeo_sueldo), 2), round(avg(d.costeo_aguinaldo), 2),
+           round(avg(d.costeo_vacaciones), 2), round(avg(d.costeo_prima_vac), 2), round(avg(d.costeo_fondo_ahorro), 2),
+           round(avg(d.costeo_vales_despensa), 2), round(avg(d.costeo_premio_puntualidad), 2),
+           round(avg(d.costeo_premio_asistencia), 2), round(avg(d.costeo_2psn), 2), round(avg(d.total_gratificacion), 2),
+           round(avg(d.costeo_total), 2)
+      FROM sp_GetCalculoProyeccionDet_() d
+     GROUP BY d.ejercicio_origen, d.ejercicio_proyectado, d.empresa, d.sucursal, d.centro_costo, d.departamento, d.puesto
+     ORDER BY 3, 4, 5, 6, 7
+$f$;
+
+-- Resumen general: acumulado del periodo elegido contra la proyección proporcional (1, 2 o 12 meses del año).
+CREATE OR REPLACE FUNCTION sp_GetCalculoProyeccionResGral_()
+RETURNS TABLE (descripcion citext, importe_acum numeric, importe_proy numeric, diferencia numeric)
+LANGUAGE sql STABLE AS $f$
+    WITH s AS (SELECT max(d.ACUMULADO) AS acu, max(d.EJERCICIO_ACUMULADO) AS eje FROM dbTMP_PROYECCION_DET d),
+         r AS (SELECT s.eje, CASE WHEN s.acu < 12 THEN s.acu + 1 WHEN s.acu < 18 THEN (s.acu - 12) * 2 + 1 ELSE 1 END AS m1,
+                      CASE WHEN s.acu < 12 THEN s.acu + 1 WHEN s.acu < 18 THEN (s.acu - 12) * 2 + 2 ELSE 12 END AS m2 FROM s),
+         h AS (SELECT c.txt79 AS descripcion, h.TOTAL
+                 FROM dbTRABNOMI_HIST h
+                 JOIN dbENC46 tn ON tn.clave_empresa = h.clave_empresa AND tn.cve63 = h.CLAVE_NOMINA
+                 JOIN dbDET46 dp ON dp.NUM_DOC = tn.NUM_DOC AND dp.cve64 = h.CLAVE_PERIODO
+                 JOIN dbENC49 c ON c.cve93 = h.CLAVE_CONCEPTO, r
+                WHERE h.estatus = '' AND h.CLAVE_TRABAJADOR IN (SELECT d.CLAVE_TRABAJADOR FROM dbTMP_PROYECCION_DET d)
+                  AND extract(year FROM dp.fha65) = r.eje AND extract(month FROM dp.fha65) BETWEEN r.m1 AND r.m2),
+         p AS (SELECT sum(d.costeo_sueldo) AS sueldo, sum(d.costeo_aguinaldo) AS aguinaldo, sum(d.costeo_vacaciones) AS vac,
+                      sum(d.costeo_prima_vac) AS prima, sum(d.costeo_fondo_ahorro) AS fondo, sum(d.costeo_vales_despensa) AS vales,
+                      sum(d.costeo_premio_puntualidad + d.costeo_premio_asistencia) AS premios,
+                      sum(d.total_ramas_pat + d.total_bimestral_pat) AS imss, sum(d.costeo_2psn) AS psn
+                 FROM sp_GetCalculoProyeccionDet_() d),
+         l AS (SELECT * FROM (VALUES (1, 'SUELDO', 'SUELDO'), (2, 'AGUINALDO', '%AGUINALDO%'), (3, 'VACACIONES', 'VACACIONES%'),
+                                     (4, 'PRIMA VACACIONAL', 'PRIMA VAC%'), (5, 'FONDO DE AHORRO', 'FONDO DE AHORRO%'),
+                                     (6, 'VALES DE DESPENSA', '%VALES%'), (7, 'PREMIOS', 'PREMIO%'), (8, 'CUOTAS IMSS', ''),
+                                     (9, '2% SOBRE NOMINA', '')) v(o, d, patron))
+    SELECT l.d::citext, a.acum, round(x.proy * (r.m2 - r.m1 + 1) / 12, 2), round(x.proy * (r.m2 - r.m1 + 1) / 12, 2) - a.acum
+      FROM l CROSS JOIN r CROSS JOIN p
+      CROSS JOIN LATERAL (SELECT round(coalesce(sum(h.TOTAL), 0)::numeric, 2) AS acum FROM h WHERE l.patron <> '' AND h.descripcion ILIKE l.patron) a
+      CROSS JOIN LATERAL (SELECT coalesce(CASE l.o WHEN 1 THEN p.sueldo WHEN 2 THEN p.aguinaldo WHEN 3 THEN p.vac WHEN 4 THEN p.prima
+                                                   WHEN 5 THEN p.fondo WHEN 6 THEN p.vales WHEN 7 THEN p.premios WHEN 8 THEN p.imss
+                                                   ELSE p.psn END, 0) AS proy) x
+     WHERE EXISTS (SELECT 1 FROM dbTMP_PROYECCION_DET)
+     ORDER BY l.o
+$f$;
+
+-- Parámetros de proyección del ejercicio 2027 de la empresa 001 (entrada de prueba de la clave 922): aumento de 6 %,
+-- UMA 117.31, fondo de ahorro 5 % y vales 10 % para confianza, 3 % sobre nómina.
+INSERT INTO dbPARAMS02_PROY (CLAVE_COMPANIA, CLAVE_SUCURSAL, EJERCICIO, minimo_df, UMA_DIARIO, fondo_ahorro_Cp, vales_despensa_Cp, valor_2pSn, AUMENTO_SALARIO)
+SELECT '001', 'MTY', 2027, 278.80, 117.31, 5, 10, 3, 6
+ WHERE NOT EXISTS (SELECT 1 FROM dbPARAMS02_PROY WHERE CLAVE_COMPANIA = '001' AND EJERCICIO = 2027);
