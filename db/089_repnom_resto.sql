@@ -528,3 +528,204 @@ $f$;
 INSERT INTO dbPARAMS02_PROY (CLAVE_COMPANIA, CLAVE_SUCURSAL, EJERCICIO, minimo_df, UMA_DIARIO, fondo_ahorro_Cp, vales_despensa_Cp, valor_2pSn, AUMENTO_SALARIO)
 SELECT '001', 'MTY', 2027, 278.80, 117.31, 5, 10, 3, 6
  WHERE NOT EXISTS (SELECT 1 FROM dbPARAMS02_PROY WHERE CLAVE_COMPANIA = '001' AND EJERCICIO = 2027);
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Recibos fiscales (REPNOM 99: NR990010 lista los trabajadores de la nómina y periodo o los finiquitos del rango de
+-- fechas, guarda los elegidos con sp_CreaTrabajadoresRecibosFiscales_ (@Opcion 'C' borra los del usuario, 'I'
+-- agrega uno) y NR99A011 pide el detalle de la versión (40 CFDI 4.0, 12C 1.3, 12A 1.2, 11 1.1: los mismos renglones),
+-- un renglón por trabajador y concepto con los datos del comprobante, y su resumen (empleados, total pagado y ERROR
+-- SI cuando un recibo no tiene RFC o su neto es negativo, que lista sp_GetErroresRecibosFiscales_). @Filtro es la
+-- condición de sucursales sobre T (dbENC77); @RegContrata el régimen de contratación (02 sueldos si el trabajador no
+-- tiene). Finiquitos (@TipoRecibo 1): la historia con operación F cuyo periodo termina entre @FecI y @FecF.
+-- ---------------------------------------------------------------------------------------------------------
+CREATE TABLE IF NOT EXISTS dbTMP_RECIBOSFISCALES (
+    USUARIO          citext NOT NULL,
+    CLAVE_EMPRESA    citext NOT NULL,
+    CLAVE_TRABAJADOR citext NOT NULL
+);
+
+CREATE TABLE IF NOT EXISTS dbTMP_RECIBOSFISCALES_DET (
+    USUARIO citext, NUMEMPLEADO citext, RFC citext, TOTAL numeric, ERROR citext
+);
+
+CREATE OR REPLACE FUNCTION sp_CreaTrabajadoresRecibosFiscales_(cveempresa citext, opcion citext, usuario citext, cvetrabajador citext)
+RETURNS void
+LANGUAGE plpgsql AS $f$
+BEGIN
+    IF opcion = 'C' THEN
+        DELETE FROM dbTMP_RECIBOSFISCALES r WHERE r.USUARIO = $3;
+    ELSIF opcion = 'I' THEN
+        INSERT INTO dbTMP_RECIBOSFISCALES (USUARIO, CLAVE_EMPRESA, CLAVE_TRABAJADOR) VALUES ($3, $1, $4);
+    END IF;
+END
+$f$;
+
+-- Los conceptos de nómina (P y D) de los recibos: la nómina del periodo o los finiquitos del rango.
+CREATE OR REPLACE FUNCTION rpt_recibos_fiscales_(cveempresa citext, tiporecibo int, tiponomina citext, periodo citext,
+    feci timestamp, fecf timestamp)
+RETURNS TABLE (clave_trabajador citext, clave_periodo citext, clave_nomina citext, clave_concepto citext, descripcion citext,
+               tipo citext, cap1 float, total float, fecha_inicio timestamp, fecha_fin timestamp)
+LANGUAGE sql STABLE AS $f$
+    SELECT n.CLAVE_TRABAJADOR, n.CLAVE_PERIODO, n.CLAVE_NOMINA, n.CLAVE_CONCEPTO, n.DESCRIPCION, n.TIPO, n.CAP1, n.TOTAL,
+           dp.fha64, dp.fha65
+      FROM vw_RPT_NOMINA_ n
+      LEFT JOIN dbENC46 tn ON tn.clave_empresa = n.clave_empresa AND tn.cve63 = n.CLAVE_NOMINA
+      LEFT JOIN dbDET46 dp ON dp.NUM_DOC = tn.NUM_DOC AND dp.cve64 = n.CLAVE_PERIODO
+     WHERE $2 = 0 AND n.clave_empresa = $1 AND n.CLAVE_NOMINA = $3 AND n.CLAVE_PERIODO = $4 AND n.TIPO IN ('P', 'D')
+    UNION ALL
+    SELECT h.CLAVE_TRABAJADOR, h.CLAVE_PERIODO, h.CLAVE_NOMINA, h.CLAVE_CONCEPTO, c.txt79, c.cve94, h.CAP1, h.TOTAL, dp.fha64, dp.fha65
+      FROM dbTRABNOMI_HIST h
+      JOIN dbENC49 c ON c.cve93 = h.CLAVE_CONCEPTO
+      LEFT JOIN dbENC46 tn ON tn.clave_empresa = h.clave_empresa AND tn.cve63 = h.CLAVE_NOMINA
+      LEFT JOIN dbDET46 dp ON dp.NUM_DOC = tn.NUM_DOC AND dp.cve64 = h.CLAVE_PERIODO
+     WHERE $2 = 1 AND h.clave_empresa = $1 AND h.operacion = 'F' AND h.estatus = '' AND c.cve94 IN ('P', 'D')
+       AND dp.fha65::date BETWEEN $5::date AND $6::date
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_GetTrabajadoresRecibosFiscales_(cveempresa citext, tiporecibo int, tiponomina citext,
+    periodo citext, estado int, feci timestamp, fecf timestamp, filtro text, regcontrata citext)
+RETURNS TABLE (clave_trabajador citext, nombre citext)
+LANGUAGE plpgsql STABLE AS $f$
+BEGIN
+    RETURN QUERY EXECUTE format(
+        'SELECT DISTINCT T.cve107, trim(coalesce(T.txt91, '''') || '' '' || coalesce(T.txt92, '''') || '' '' || coalesce(T.txt93, ''''))::citext
+           FROM dbENC77 T LEFT JOIN dbENC73 N ON N.NUM_DOC = T.num75
+          WHERE T.NUM_DOC > 0 AND T.cve340 = $1 AND (%s)
+            AND lpad(coalesce(nullif(N.REGIMEN_CONT::text, ''''), ''2''), 2, ''0'') = lpad(coalesce(nullif($8, ''''), ''2''), 2, ''0'')
+            AND T.cve107 IN (SELECT r.clave_trabajador FROM rpt_recibos_fiscales_($1, $2, $3, $4, $5, $6) r)
+            AND ($7 = 2 OR $2 = 0 OR T.cve343 = CASE $7 WHEN 1 THEN ''SI'' ELSE ''NO'' END)
+          ORDER BY 1', rpt_filtro_(filtro))
+    USING cveempresa, tiporecibo, tiponomina, periodo, feci, fecf, estado, regcontrata;
+END
+$f$;
+
+CREATE OR REPLACE FUNCTION rpt_detalle_recibos_fiscales_(p_empresa citext, p_tiporecibo int, p_tiponomina citext,
+    p_periodo citext, p_estado int, p_feci timestamp, p_fecf timestamp, p_usuario citext, p_valneg citext)
+RETURNS TABLE (serie citext, sucursal citext, moneda citext, tipodecambio citext, nocontrol citext, metododepago citext,
+    condicionesdepago citext, formadepago citext, rfc citext, razonsocial citext, calle citext, noexterior citext,
+    nointerior citext, referencia citext, colonia citext, localidad citext, municipio citext, estado citext, pais citext,
+    codigopostal citext, email citext, subtotal numeric, ivaimporte numeric, total numeric, numempleado citext, curp citext,
+    tiporegimen citext, numseguridadsocial citext, fechapago citext, fechainicialpago citext, fechafinalpago citext,
+    numdiaspagados numeric, departamento citext, clabe citext, banco citext, cuentabancaria citext, fechainiciorellaboral citext,
+    antiguedad citext, puesto citext, tipocontrato citext, tipojornada citext, periodicidadpago citext,
+    salariobasecotapor numeric, riesgopuesto citext, salariodiariointegrado numeric, registropatronal citext,
+    sindicalizado citext, claveentfed citext, tiponomina citext, origenrecurso citext, montorecursopropio numeric,
+    rfcpatronorigen citext, subrfclabora citext, subporcentajetiempo numeric, tipomovimiento citext,
+    tipopercepcion_deduccion citext, clave citext, concepto citext, importegravado numeric, importeexento numeric,
+    conceptopago citext, diasincapacidad numeric, tipoincapacidad citext, descuentoincapacidad numeric,
+    diashorasextra numeric, tipohorasextra citext, horasextra numeric, importepagadohorasextra numeric,
+    tipootropago citext, otropagoclave citext, otropagoconcepto citext, otropagoimporte numeric,
+    otropagosubsidiocausado numeric, compensacionsaldoafavor numeric, compensacionanio citext,
+    compensasionremanentesalfav numeric, accionvalormercado numeric, accionprecioalotorgarse numeric,
+    jubtotalpagado numeric, jubtotalparcialidad numeric, jubmontodiario numeric, jubingresoacumulable numeric,
+    jubingresonoacumulable numeric, septotalpagado numeric, sepnumaniosservicio numeric, sepultimosueldomensord numeric,
+    espirit_empresa citext, espirit_sucursal citext, espirit_periodo citext, espirit_tiponomina citext)
+LANGUAGE plpgsql AS $f$
+#variable_conflict use_column
+BEGIN
+    DELETE FROM dbTMP_RECIBOSFISCALES_DET d WHERE d.USUARIO = $8;
+    RETURN QUERY
+    WITH n AS (SELECT r.* FROM rpt_recibos_fiscales_($1, $2, $3, $4, $6, $7) r
+                WHERE r.clave_trabajador IN (SELECT s.CLAVE_TRABAJADOR FROM dbTMP_RECIBOSFISCALES s WHERE s.USUARIO = $8 AND s.CLAVE_EMPRESA = $1)
+                  AND r.total <> 0),
+         t AS (SELECT n.clave_trabajador, round(sum(CASE WHEN n.tipo = 'P' THEN n.total ELSE 0 END)::numeric, 2) AS perc,
+                      round(sum(CASE WHEN n.tipo = 'D' THEN n.total ELSE 0 END)::numeric, 2) AS dedu,
+                      max(n.cap1) FILTER (WHERE n.descripcion = 'SUELDO') AS dias
+                 FROM n GROUP BY n.clave_trabajador),
+         d AS (
+    SELECT CASE WHEN $2 = 1 THEN 'F' ELSE 'N' END::citext AS serie, s.txt12::citext AS sucursal, 'MXN'::citext AS moneda,
+           '1'::citext AS tipodecambio, (n.clave_trabajador || '-' || n.clave_periodo)::citext AS nocontrol,
+           'PUE'::citext AS metododepago, ''::citext AS condicionesdepago, '99'::citext AS formadepago, w.txt123::citext AS rfc,
+           trim(coalesce(w.txt91, '') || ' ' || coalesce(w.txt92, '') || ' ' || coalesce(w.txt93, ''))::citext AS razonsocial,
+           ''::citext AS calle, ''::citext AS noexterior, ''::citext AS nointerior, ''::citext AS referencia, ''::citext AS colonia,
+           ''::citext AS localidad, ''::citext AS municipio, ''::citext AS estado, 'MEXICO'::citext AS pais,
+           ''::citext AS codigopostal, ''::citext AS email, t.perc AS subtotal, 0::numeric AS ivaimporte,
+           t.perc - t.dedu AS total, n.clave_trabajador AS numempleado, ''::citext AS curp,
+           lpad(coalesce(nullif(m.REGIMEN_CONT::text, ''), '2'), 2, '0')::citext AS tiporegimen, ''::citext AS numseguridadsocial,
+           to_char(n.fecha_fin, 'YYYY-MM-DD')::citext AS fechapago, to_char(n.fecha_inicio, 'YYYY-MM-DD')::citext AS fechainicialpago,
+           to_char(n.fecha_fin, 'YYYY-MM-DD')::citext AS fechafinalpago,
+           coalesce(t.dias, (n.fecha_fin::date - n.fecha_inicio::date + 1))::numeric AS numdiaspagados, dp.txt2::citext AS departamento,
+           coalesce(m.CLABE, '')::citext AS clabe, coalesce(m.banco, '')::citext AS banco, coalesce(m.txt125, '')::citext AS cuentabancaria,
+           to_char(w.fha569, 'YYYY-MM-DD')::citext AS fechainiciorellaboral,
+           ('P' || greatest((n.fecha_fin::date - w.fha569::date) / 7, 0) || 'W')::citext AS antiguedad, p.txt6::citext AS puesto,
+           '01'::citext AS tipocontrato, '01'::citext AS tipojornada, '04'::citext AS periodicidadpago,
+           round(coalesce(w.num67, w.num65, 0)::numeric, 2) AS salariobasecotapor, '1'::citext AS riesgopuesto,
+           round(coalesce(w.num67, w.num65, 0)::numeric, 2) AS salariodiariointegrado, coalesce(s.txt163, '')::citext AS registropatronal,
+           'No'::citext AS sindicalizado, ''::citext AS claveentfed, CASE WHEN $2 = 1 THEN 'E' ELSE 'O' END::citext AS tiponomina,
+           ''::citext AS origenrecurso, 0::numeric AS montorecursopropio, ''::citext AS rfcpatronorigen, ''::citext AS subrfclabora,
+           0::numeric AS subporcentajetiempo, n.tipo AS tipomovimiento,
+           CASE n.tipo WHEN 'P' THEN '001' ELSE '004' END::citext AS tipopercepcion_deduccion, n.clave_concepto AS clave,
+           n.descripcion AS concepto, round(n.total::numeric, 2) AS importegravado, 0::numeric AS importeexento,
+           n.descripcion AS conceptopago, 0::numeric AS diasincapacidad, ''::citext AS tipoincapacidad, 0::numeric AS descuentoincapacidad,
+           0::numeric AS diashorasextra, ''::citext AS tipohorasextra, 0::numeric AS horasextra, 0::numeric AS importepagadohorasextra,
+           ''::citext AS tipootropago, ''::citext AS otropagoclave, ''::citext AS otropagoconcepto, 0::numeric AS otropagoimporte,
+           0::numeric AS otropagosubsidiocausado, 0::numeric AS compensacionsaldoafavor, ''::citext AS compensacionanio,
+           0::numeric AS compensasionremanentesalfav, 0::numeric AS accionvalormercado, 0::numeric AS accionprecioalotorgarse,
+           0::numeric AS jubtotalpagado, 0::numeric AS jubtotalparcialidad, 0::numeric AS jubmontodiario,
+           0::numeric AS jubingresoacumulable, 0::numeric AS jubingresonoacumulable, 0::numeric AS septotalpagado,
+           0::numeric AS sepnumaniosservicio, 0::numeric AS sepultimosueldomensord, $1 AS espirit_empresa,
+           w.cve111::citext AS espirit_sucursal, n.clave_periodo AS espirit_periodo, n.clave_nomina AS espirit_tiponomina
+      FROM n JOIN t ON t.clave_trabajador = n.clave_trabajador
+      JOIN dbENC77 w ON w.cve107 = n.clave_trabajador AND w.NUM_DOC > 0
+      LEFT JOIN dbENC73 m ON m.NUM_DOC = w.num75
+      LEFT JOIN dbENC7 s ON s.cve16 = w.cve111 AND s.clave_empresa = w.cve340
+      LEFT JOIN dbENC2 dp ON dp.cve3 = w.cve109 AND dp.clave_empresa = w.cve340
+      LEFT JOIN dbENC5 p ON p.cve10 = w.cve110 AND p.clave_empresa = w.cve340),
+         g AS (INSERT INTO dbTMP_RECIBOSFISCALES_DET (USUARIO, NUMEMPLEADO, RFC, TOTAL, ERROR)
+               SELECT DISTINCT $8, d.numempleado, d.rfc, d.total,
+                      CASE WHEN coalesce(d.rfc, '') = '' OR (d.total < 0 AND $9 <> 'SI') THEN 'SI' ELSE 'NO' END FROM d)
+    SELECT d.* FROM d ORDER BY d.numempleado, d.tipomovimiento DESC, d.clave;
+END
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_GetDetallesRecibosFiscales40_(cveempresa citext, tiporecibo int, tiponomina citext,
+    periodo citext, estado int, feci timestamp, fecf timestamp, usuario citext, segmento int DEFAULT 0,
+    valneg citext DEFAULT 'NO', empaus citext DEFAULT 'NO', regcont int DEFAULT 0)
+RETURNS SETOF refcursor
+LANGUAGE plpgsql AS $f$
+DECLARE
+    c refcursor := 'recibos';
+BEGIN
+    OPEN c FOR SELECT * FROM rpt_detalle_recibos_fiscales_($1, $2, $3, $4, $5, $6, $7, $8, $10);
+    RETURN NEXT c;
+END
+$f$;
+
+-- Las versiones 1.3, 1.2 y 1.1 dan los mismos renglones.
+CREATE OR REPLACE FUNCTION sp_GetDetallesRecibosFiscales12C_(cveempresa citext, tiporecibo int, tiponomina citext,
+    periodo citext, estado int, feci timestamp, fecf timestamp, usuario citext, segmento int DEFAULT 0,
+    valneg citext DEFAULT 'NO', empaus citext DEFAULT 'NO', regcont int DEFAULT 0)
+RETURNS SETOF refcursor
+LANGUAGE plpgsql AS $f$
+DECLARE
+    c refcursor := 'recibos';
+BEGIN
+    OPEN c FOR SELECT * FROM rpt_detalle_recibos_fiscales_($1, $2, $3, $4, $5, $6, $7, $8, $10);
+    RETURN NEXT c;
+END
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_GetDetallesRecibosFiscales12A_(cveempresa citext, tiporecibo int, tiponomina citext,
+    periodo citext, estado int, feci timestamp, fecf timestamp, usuario citext, segmento int DEFAULT 0)
+RETURNS SETOF refcursor
+LANGUAGE sql AS $f$ SELECT sp_GetDetallesRecibosFiscales12C_($1, $2, $3, $4, $5, $6, $7, $8, $9) $f$;
+
+CREATE OR REPLACE FUNCTION sp_GetDetallesRecibosFiscales11_(cveempresa citext, tiporecibo int, tiponomina citext,
+    periodo citext, estado int, feci timestamp, fecf timestamp, usuario citext)
+RETURNS SETOF refcursor
+LANGUAGE sql AS $f$ SELECT sp_GetDetallesRecibosFiscales12C_($1, $2, $3, $4, $5, $6, $7, $8) $f$;
+
+CREATE OR REPLACE FUNCTION sp_GetResumenFiscales12A_()
+RETURNS TABLE (total_empleados int, total_pagado numeric, error citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT count(*)::int, coalesce(sum(d.TOTAL), 0), CASE WHEN bool_or(d.ERROR = 'SI') THEN 'SI' ELSE 'NO' END::citext
+      FROM dbTMP_RECIBOSFISCALES_DET d
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_GetErroresRecibosFiscales_(usuario citext)
+RETURNS TABLE (clave_trabajador citext, rfc citext, total numeric, error citext)
+LANGUAGE sql STABLE AS $f$
+    SELECT d.NUMEMPLEADO, d.RFC, d.TOTAL,
+           CASE WHEN coalesce(d.RFC, '') = '' THEN 'SIN RFC' ELSE 'NETO NEGATIVO' END::citext
+      FROM dbTMP_RECIBOSFISCALES_DET d WHERE d.USUARIO = $1 AND d.ERROR = 'SI' ORDER BY 1
+$f$;
