@@ -729,3 +729,62 @@ LANGUAGE sql STABLE AS $f$
            CASE WHEN coalesce(d.RFC, '') = '' THEN 'SIN RFC' ELSE 'NETO NEGATIVO' END::citext
       FROM dbTMP_RECIBOSFISCALES_DET d WHERE d.USUARIO = $1 AND d.ERROR = 'SI' ORDER BY 1
 $f$;
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Relación de UUID (REPNOM 995, NR990015, operación Consultar): el neto de cada recibo de la nómina y periodo (o de
+-- los finiquitos de @Fecha_I a @Fecha_F) de las sucursales de @Sucursal ("('MTY','TRC')") contra su timbre
+-- (dbRECIBOS_TIMBRADOS). @Consulta: 0 todos, 1 con UUID, 2 sin UUID, 3 con diferencia entre lo pagado y lo timbrado,
+-- 4 neto en cero o negativo, 5 sólo recibos cancelados. SUMA_* son los totales que NR990016 lee del primer renglón.
+-- Las operaciones Sincronizar traen los UUID de la base de ReciboNET (CLS_ReciboBAL) y no se escriben aquí.
+-- ---------------------------------------------------------------------------------------------------------
+CREATE OR REPLACE FUNCTION rpt_consulta_uuid_(p_consulta int, p_tipo citext, p_empresa citext, p_sucursal text,
+    p_tiponomina citext, p_periodo citext, p_fecha_i timestamp, p_fecha_f timestamp)
+RETURNS TABLE (empresa citext, sucursal citext, nomina citext, periodo citext, fecha_aplicacion timestamp,
+    empleado citext, pagado numeric, liq_fa numeric, subtotal numeric, uuid citext, importe numeric, diferencia numeric,
+    cancelada boolean, fechatimbrado timestamp, fechacancelado timestamp, suma_total numeric, suma_importe numeric,
+    suma_diferencia numeric)
+LANGUAGE sql STABLE AS $f$
+    WITH h AS (SELECT n.clave_empresa, n.CLAVE_NOMINA, n.CLAVE_PERIODO, n.CLAVE_TRABAJADOR, n.TOTAL, n.estatus, c.cve94 AS tipo
+                 FROM dbTRABNOMI_HIST n JOIN dbENC49 c ON c.cve93 = n.CLAVE_CONCEPTO
+                WHERE n.clave_empresa = $3 AND n.operacion = $2
+                  AND CASE WHEN $2 = 'F' THEN true ELSE n.CLAVE_NOMINA = $5 AND n.CLAVE_PERIODO = $6 END),
+         r AS (SELECT h.clave_empresa, h.CLAVE_NOMINA, h.CLAVE_PERIODO, h.CLAVE_TRABAJADOR, bool_or(h.estatus = 'C') AS cancelada,
+                      round(sum(CASE h.tipo WHEN 'P' THEN h.TOTAL ELSE 0 END)::numeric, 2) AS perc,
+                      round(sum(CASE h.tipo WHEN 'P' THEN h.TOTAL WHEN 'D' THEN -h.TOTAL ELSE 0 END)::numeric, 2) AS neto
+                 FROM h GROUP BY 1, 2, 3, 4),
+         x AS (SELECT e.txt204 AS empresa_, s.txt12 AS sucursal_, tn.txt60 AS nomina, r.CLAVE_PERIODO AS periodo_, dp.fha65 AS fecha_aplicacion,
+                      (r.CLAVE_TRABAJADOR || ' - ' || trim(coalesce(w.txt91, '') || ' ' || coalesce(w.txt92, '') || ' ' || coalesce(w.txt93, ''))) AS empleado,
+                      r.neto AS pagado, CASE WHEN $2 = 'F' THEN r.neto ELSE 0 END AS liq_fa, r.perc AS subtotal, t.UUID, coalesce(t.TOTAL, 0) AS importe,
+                      r.neto - coalesce(t.TOTAL, 0) AS diferencia, r.cancelada, t.FECHA_TIMBRADO,
+                      CASE WHEN r.cancelada THEN dp.fha65 END AS fechacancelado
+                 FROM r
+                 JOIN dbENC77 w ON w.cve107 = r.CLAVE_TRABAJADOR AND w.NUM_DOC > 0
+                 LEFT JOIN dbENC102 e ON e.cve153 = r.clave_empresa
+                 LEFT JOIN dbENC7 s ON s.cve16 = w.cve111 AND s.clave_empresa = w.cve340
+                 LEFT JOIN dbENC46 tn ON tn.clave_empresa = r.clave_empresa AND tn.cve63 = r.CLAVE_NOMINA
+                 LEFT JOIN dbDET46 dp ON dp.NUM_DOC = tn.NUM_DOC AND dp.cve64 = r.CLAVE_PERIODO
+                 LEFT JOIN dbRECIBOS_TIMBRADOS t ON t.CLAVE_EMPRESA = r.clave_empresa AND t.TIPO_NOMINA = r.CLAVE_NOMINA
+                                                AND t.CLAVE_PERIODO = r.CLAVE_PERIODO AND t.CLAVE_TRABAJADOR = r.CLAVE_TRABAJADOR
+                WHERE w.cve111::text = ANY (string_to_array(translate(coalesce($4, ''), '()'' ', ''), ','))
+                  AND ($2 <> 'F' OR dp.fha65::date BETWEEN $7::date AND $8::date)),
+         y AS (SELECT * FROM x
+                WHERE CASE $1 WHEN 1 THEN x.UUID IS NOT NULL AND NOT x.cancelada WHEN 2 THEN x.UUID IS NULL AND NOT x.cancelada
+                              WHEN 3 THEN x.diferencia <> 0 AND NOT x.cancelada WHEN 4 THEN x.pagado <= 0
+                              WHEN 5 THEN x.cancelada ELSE true END)
+    SELECT y.empresa_::citext, y.sucursal_::citext, y.nomina::citext, y.periodo_, y.fecha_aplicacion, y.empleado::citext, y.pagado,
+           y.liq_fa, y.subtotal, y.UUID, y.importe, y.diferencia, y.cancelada, y.FECHA_TIMBRADO, y.fechacancelado,
+           sum(y.pagado) OVER (), sum(y.importe) OVER (), sum(y.diferencia) OVER ()
+      FROM y ORDER BY y.empleado
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_ConsultaUUID_(consulta int, tipo citext, empresa citext, sucursal text, tiponomina citext,
+    periodo citext, fecha_i timestamp, fecha_f timestamp)
+RETURNS SETOF refcursor
+LANGUAGE plpgsql AS $f$
+DECLARE
+    c refcursor := 'uuid';
+BEGIN
+    OPEN c FOR SELECT * FROM rpt_consulta_uuid_($1, $2, $3, $4, $5, $6, $7, $8);
+    RETURN NEXT c;
+END
+$f$;
