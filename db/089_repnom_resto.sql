@@ -788,3 +788,99 @@ BEGIN
     RETURN NEXT c;
 END
 $f$;
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Conceptos para variabilidad (REP_BRISAVAN 9W, NR9W0010; 014 CLS_CATALOGOS.GetConceptosPeriodoActual /
+-- GetConceptosByPeriodo / GetConceptosVariabilidad): un renglón por trabajador con el importe de cada clave de concepto
+-- que el archivo de texto imprime, PRESTA (deducciones de préstamo), PERC y DEDU (percepciones y deducciones),
+-- IMPUESTO (ISR/ISPT), ODEDUC (las deducciones sin columna propia), NETO, DIAS (días del sueldo) y DVIG (días de los
+-- periodos). La nómina abierta, un periodo cerrado, o los periodos cerrados cuyo fin cae en el bimestre del año.
+-- ---------------------------------------------------------------------------------------------------------
+CREATE OR REPLACE FUNCTION rpt_variabilidad_(modo int, p_periodo citext, p_anio int, p_bimestre int)
+RETURNS TABLE (clave_trabajador citext, nombre citext, "01" numeric, "03" numeric, "04" numeric, "05" numeric,
+    "10" numeric, "11" numeric, "12" numeric, "15" numeric, "16" numeric, "17" numeric, "18" numeric, "19" numeric,
+    "20" numeric, "21" numeric, "22" numeric, "27" numeric, "29" numeric, "30" numeric, "40" numeric, "41" numeric,
+    "42" numeric, "45" numeric, "52" numeric, "54" numeric, "61" numeric, "64" numeric, "65" numeric, "67" numeric,
+    "67A" numeric, "68" numeric, "70" numeric, presta numeric, perc numeric, impuesto numeric, odeduc numeric,
+    dedu numeric, neto numeric, dias numeric, dvig numeric)
+LANGUAGE sql STABLE AS $f$
+    WITH n AS (SELECT a.CLAVE_TRABAJADOR, a.clave_empresa, a.CLAVE_NOMINA, a.CLAVE_PERIODO, a.CLAVE_CONCEPTO, a.CAP1, a.TOTAL
+                 FROM dbTRABNOMI_ACT a WHERE $1 = 0
+               UNION ALL
+               SELECT h.CLAVE_TRABAJADOR, h.clave_empresa, h.CLAVE_NOMINA, h.CLAVE_PERIODO, h.CLAVE_CONCEPTO, h.CAP1, h.TOTAL
+                 FROM dbTRABNOMI_HIST h
+                 LEFT JOIN dbENC46 tn ON tn.clave_empresa = h.clave_empresa AND tn.cve63 = h.CLAVE_NOMINA
+                 LEFT JOIN dbDET46 dp ON dp.NUM_DOC = tn.NUM_DOC AND dp.cve64 = h.CLAVE_PERIODO
+                WHERE h.estatus = '' AND (($1 = 1 AND h.CLAVE_PERIODO = $2)
+                   OR ($1 = 2 AND extract(year FROM dp.fha65) = $3 AND (extract(month FROM dp.fha65)::int + 1) / 2 = $4))),
+         c AS (SELECT n.*, k.txt79 AS descripcion, k.cve94 AS tipo FROM n JOIN dbENC49 k ON k.cve93 = n.CLAVE_CONCEPTO
+                WHERE k.CVE_ENC = (SELECT min(k2.CVE_ENC) FROM dbENC49 k2 WHERE k2.cve93 = n.CLAVE_CONCEPTO)),
+         v AS (SELECT c.CLAVE_TRABAJADOR, sum(dp.fha65::date - dp.fha64::date + 1) AS dvig
+                 FROM (SELECT DISTINCT c.CLAVE_TRABAJADOR, c.clave_empresa, c.CLAVE_NOMINA, c.CLAVE_PERIODO FROM c) c
+                 JOIN dbENC46 tn ON tn.clave_empresa = c.clave_empresa AND tn.cve63 = c.CLAVE_NOMINA
+                 JOIN dbDET46 dp ON dp.NUM_DOC = tn.NUM_DOC AND dp.cve64 = c.CLAVE_PERIODO
+                GROUP BY c.CLAVE_TRABAJADOR),
+         t AS (SELECT c.CLAVE_TRABAJADOR,
+                      jsonb_object_agg(c.CLAVE_CONCEPTO, c.s) AS k,
+                      sum(CASE WHEN c.tipo = 'P' THEN c.s ELSE 0 END) AS perc,
+                      sum(CASE WHEN c.tipo = 'D' THEN c.s ELSE 0 END) AS dedu,
+                      sum(CASE WHEN c.tipo = 'D' AND (c.descripcion ILIKE 'ISR%' OR c.descripcion ILIKE 'ISPT%') THEN c.s ELSE 0 END) AS impuesto,
+                      sum(CASE WHEN c.tipo = 'D' AND c.descripcion ILIKE 'PRESTAMO%' THEN c.s ELSE 0 END) AS presta,
+                      sum(CASE WHEN c.tipo = 'D' AND c.CLAVE_CONCEPTO IN ('52', '54', '61', '64', '65', '67', '67A', '68', '70') THEN c.s ELSE 0 END) AS listadas,
+                      sum(c.dias) AS dias
+                 FROM (SELECT c.CLAVE_TRABAJADOR, c.CLAVE_CONCEPTO, max(c.tipo) AS tipo, max(c.descripcion) AS descripcion,
+                              round(sum(c.TOTAL)::numeric, 2) AS s,
+                              sum(CASE WHEN c.descripcion = 'SUELDO' THEN c.CAP1 ELSE 0 END)::numeric AS dias
+                         FROM c GROUP BY c.CLAVE_TRABAJADOR, c.CLAVE_CONCEPTO) c
+                GROUP BY c.CLAVE_TRABAJADOR)
+    SELECT t.CLAVE_TRABAJADOR, trim(coalesce(w.txt91, '') || ' ' || coalesce(w.txt92, '') || ' ' || coalesce(w.txt93, ''))::citext,
+           coalesce((t.k->>'01')::numeric, 0), coalesce((t.k->>'03')::numeric, 0), coalesce((t.k->>'04')::numeric, 0),
+           coalesce((t.k->>'05')::numeric, 0), coalesce((t.k->>'10')::numeric, 0), coalesce((t.k->>'11')::numeric, 0),
+           coalesce((t.k->>'12')::numeric, 0), coalesce((t.k->>'15')::numeric, 0), coalesce((t.k->>'16')::numeric, 0),
+           coalesce((t.k->>'17')::numeric, 0), coalesce((t.k->>'18')::numeric, 0), coalesce((t.k->>'19')::numeric, 0),
+           coalesce((t.k->>'20')::numeric, 0), coalesce((t.k->>'21')::numeric, 0), coalesce((t.k->>'22')::numeric, 0),
+           coalesce((t.k->>'27')::numeric, 0), coalesce((t.k->>'29')::numeric, 0), coalesce((t.k->>'30')::numeric, 0),
+           coalesce((t.k->>'40')::numeric, 0), coalesce((t.k->>'41')::numeric, 0), coalesce((t.k->>'42')::numeric, 0),
+           coalesce((t.k->>'45')::numeric, 0), coalesce((t.k->>'52')::numeric, 0), coalesce((t.k->>'54')::numeric, 0),
+           coalesce((t.k->>'61')::numeric, 0), coalesce((t.k->>'64')::numeric, 0), coalesce((t.k->>'65')::numeric, 0),
+           coalesce((t.k->>'67')::numeric, 0), coalesce((t.k->>'67A')::numeric, 0), coalesce((t.k->>'68')::numeric, 0),
+           coalesce((t.k->>'70')::numeric, 0), t.presta, t.perc, t.impuesto, t.dedu - t.impuesto - t.presta - t.listadas,
+           t.dedu, t.perc - t.dedu, t.dias, coalesce(v.dvig, 0)
+      FROM t JOIN dbENC77 w ON w.cve107 = t.CLAVE_TRABAJADOR AND w.NUM_DOC > 0
+      LEFT JOIN v ON v.CLAVE_TRABAJADOR = t.CLAVE_TRABAJADOR
+     ORDER BY 1
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_VAR_ReporteVariabilidadPeriodoAct_()
+RETURNS SETOF refcursor
+LANGUAGE plpgsql AS $f$
+DECLARE
+    c refcursor := 'variabilidad';
+BEGIN
+    OPEN c FOR SELECT * FROM rpt_variabilidad_(0, NULL, NULL, NULL);
+    RETURN NEXT c;
+END
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_VAR_ReporteVariabilidadPeriodoAnt_(clave_periodo citext)
+RETURNS SETOF refcursor
+LANGUAGE plpgsql AS $f$
+DECLARE
+    c refcursor := 'variabilidad';
+BEGIN
+    OPEN c FOR SELECT * FROM rpt_variabilidad_(1, $1, NULL, NULL);
+    RETURN NEXT c;
+END
+$f$;
+
+-- @fecha_aplica (el corte del bimestre) no cambia los periodos: cuentan los que terminan en el bimestre.
+CREATE OR REPLACE FUNCTION sp_VAR_ReporteVariabilidadBimestral_(anio int, bimestre int, fecha_aplica timestamp)
+RETURNS SETOF refcursor
+LANGUAGE plpgsql AS $f$
+DECLARE
+    c refcursor := 'variabilidad';
+BEGIN
+    OPEN c FOR SELECT * FROM rpt_variabilidad_(2, NULL, $1, $2);
+    RETURN NEXT c;
+END
+$f$;

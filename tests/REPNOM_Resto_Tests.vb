@@ -1,4 +1,5 @@
 Imports System.Data.SqlClient
+Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
 
@@ -188,6 +189,50 @@ Public Class REPNOM_Resto_Tests
             Assert.Equal("Total Nomina : 16,693.71", total)
             Assert.Equal("Timbrado : 17,189.57", timbrado)
             Assert.Equal("Diferencia : -495.86", diferencia)
+        End Using
+    End Sub
+
+    ''' <summary>Conceptos para variabilidad de REP_BRISAVAN (9W) de un periodo cerrado: el archivo de texto con un
+    ''' renglón por trabajador, sus días y su neto (db/089, sp_VAR_ReporteVariabilidadPeriodoAnt_).</summary>
+    <Fact>
+    Public Sub REP_BRISAVAN_Variabilidad_ArchivoDelPeriodo()
+        Dim archivo As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".txt")
+        Try
+            Using forma As New Global.REP_BRISAVAN.ZALBENO.REP_BRISAVAN.NR9W0010
+                Dim avisos1 As List(Of String) = Avisos(
+                    Sub()
+                        forma.Show()
+                        Application.DoEvents()
+                        Control(Of TextBox)(forma, "txtPath").Text = archivo
+                        Control(Of RadioButton)(forma, "rbAnteriores").Checked = True
+                        Control(Of TextBox)(forma, "txtPeriodo").Text = "202623"
+                        Control(Of Button)(forma, "btnAceptar").PerformClick()
+                    End Sub)
+                Assert.Contains("Se ha generado el Reporte", avisos1)
+            End Using
+            Dim maria As String = File.ReadAllLines(archivo).First(Function(l) l.StartsWith(" 0002"))
+            Assert.Contains("GARCIA RUIZ MARIA", maria)
+            Assert.Equal("10538.79", maria.Split({" "c}, StringSplitOptions.RemoveEmptyEntries).Last())
+        Finally
+            File.Delete(archivo)
+        End Try
+    End Sub
+
+    ''' <summary>Movimientos de personal de REP_BRISAVAN (MP): el trabajador activo se encuentra aunque el SQL de la
+    ''' pantalla compare UPPER(cve343) con 'Si' (compat.sql: UPPER de un citext sigue sin distinguir mayúsculas) y
+    ''' sin movimiento marcado se rehúsa.</summary>
+    <Fact>
+    Public Sub REP_BRISAVAN_MovimientosPersonal_ValidaTrabajador()
+        Using forma As New Global.REP_BRISAVAN.ZALBENO.REP_BRISAVAN.NRMP0010
+            Dim avisos1 As List(Of String) = Avisos(
+                Sub()
+                    forma.Show()
+                    Application.DoEvents()
+                    Control(Of TextBox)(forma, "txtTrabajador").Text = "0001"
+                    Control(Of TextBox)(forma, "txttrabajador2").Text = "0002"
+                    Control(Of Button)(forma, "btnAceptar").PerformClick()
+                End Sub)
+            Assert.Equal({"Seleccione Algun Movimiento"}, avisos1.ToArray())
         End Using
     End Sub
 

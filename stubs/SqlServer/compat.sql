@@ -48,6 +48,10 @@ END $$;
 
 -- string + string
 CREATE OR REPLACE FUNCTION compat.concat_op(text, text) RETURNS text LANGUAGE sql IMMUTABLE AS 'SELECT $1 || $2';
+-- UPPER/LOWER of a case-insensitive value stay case-insensitive, as under SQL Server's collation
+-- ("UPPER(cve343) = 'Si'").
+CREATE OR REPLACE FUNCTION compat.upper(citext) RETURNS citext LANGUAGE sql IMMUTABLE AS 'SELECT pg_catalog.upper($1::text)::citext';
+CREATE OR REPLACE FUNCTION compat.lower(citext) RETURNS citext LANGUAGE sql IMMUTABLE AS 'SELECT pg_catalog.lower($1::text)::citext';
 CREATE OR REPLACE FUNCTION compat.concat_op(citext, citext) RETURNS citext LANGUAGE sql IMMUTABLE AS 'SELECT ($1::text || $2::text)::citext';
 DO $$ BEGIN
   IF NOT EXISTS (SELECT FROM pg_operator WHERE oprname = '+' AND oprleft = 'text'::regtype AND oprright = 'text'::regtype) THEN
