@@ -180,7 +180,7 @@ Public Class REPNOM_Resto_Tests
                        Control(Of ComboBox)(forma, "cmbUUID").SelectedIndex = 0
                    End Sub)
             Assert.Equal("202623", Control(Of ComboBox)(forma, "cmbPeriodos").Text)
-            Corre(Of Global.LORVAVEX.ZALBENO.REPNOM.NR990016)(forma, Function(r) True,
+            Corre(Of Global.LORVAVEX.ZALBENO.REPNOM.NR990016)(forma, Function(r) Control(Of Label)(r, "lblTotal").Text.StartsWith("Total"),
                 Sub(r)
                     total = Control(Of Label)(r, "lblTotal").Text
                     timbrado = Control(Of Label)(r, "lblTimbrado").Text
@@ -233,6 +233,22 @@ Public Class REPNOM_Resto_Tests
                     Control(Of Button)(forma, "btnAceptar").PerformClick()
                 End Sub)
             Assert.Equal({"Seleccione Algun Movimiento"}, avisos1.ToArray())
+        End Using
+    End Sub
+
+    ''' <summary>Etiquetas de REP_ALLETIX (98): con RevisaRejillas de 014 (que su SUB_MAIN pone en Application.Idle), el
+    ''' DateTimePicker de Mono levanta TextChanged al cambiar la fecha y la lista recarga a los contratados en el rango.</summary>
+    <Fact>
+    Public Sub REP_ALLETIX_Etiquetas_LaFechaRecargaLosTrabajadores()
+        Using forma As New Global.REP_ALLETIX.ESPIRIT.REP_ALLETIX.NR980010
+            Avisos(Sub()
+                       forma.Show()
+                       Application.DoEvents()
+                       Global.LORVAVEX.ESPIRIT.MOD_REJILLAS.RevisaRejillas(Nothing, EventArgs.Empty)
+                       Control(Of DateTimePicker)(forma, "dtpFechaIni").Value = #2/14/2025#
+                   End Sub)
+            Dim lista As CheckedListBox = Control(Of CheckedListBox)(forma, "lstEmpleados")
+            Assert.Equal({"0002"}, CType(lista.DataSource, DataTable).AsEnumerable().Select(Function(f) CStr(f("CLAVE_TRABAJADOR"))).ToArray())
         End Using
     End Sub
 

@@ -64,6 +64,7 @@ Module SUB_MAIN
                     lAppCurrent = New REP_ALLETIX.RC350010
 
             End Select
+            AddHandler Application.Idle, AddressOf Global.LORVAVEX.ESPIRIT.MOD_REJILLAS.RevisaRejillas
             ' This is modal, so Main returns only after the user closes the form.
             lAppCurrent.ShowDialog()
 
