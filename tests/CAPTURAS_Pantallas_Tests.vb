@@ -125,6 +125,7 @@ Public Class CAPTURAS_Pantallas_Tests
         Assert.Equal({"Registro Actualizado", "Logo Actualizado"}, avisos2.Distinct().ToArray())
         Assert.Equal("AV JUAREZ 56", Valor("SELECT txt206 FROM dbENC102 WHERE cve153 = @C", "@C", "T56"))
         Assert.True(IO.File.Exists(logo))
+        Valor("DELETE FROM dbENC102 WHERE cve153 = @C", "@C", "T56")
     End Sub
 
     ''' <summary>Sucursales (clave 58) de la empresa 001: alta con su registro patronal, clave repetida y edición.</summary>
@@ -155,6 +156,8 @@ Public Class CAPTURAS_Pantallas_Tests
             End Sub)
         Assert.Equal({"La sucursal ya Existe.", "Registro Actualizado"}, avisos1.Distinct().OrderBy(Function(a) a).ToArray())
         Assert.Equal("001|SUCURSAL 58|T5800000001|78000|CENTRO", Valor("SELECT clave_empresa || '|' || txt12 || '|' || txt163 || '|' || num148 || '|' || txt317 FROM dbENC7 WHERE cve16 = @C", "@C", "T58"))
+        ' La sucursal de prueba no se queda en la 001: los prefiltros de los reportes marcan todas sus sucursales.
+        Valor("DELETE FROM dbENC7 WHERE cve16 = @C", "@C", "T58")
     End Sub
 
     ''' <summary>Catálogo de conceptos (clave 51): orden faltante, alta de una deducción con su referencia del SAT, clave

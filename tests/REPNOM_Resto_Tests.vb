@@ -114,6 +114,11 @@ Public Class REPNOM_Resto_Tests
     ''' resumen general pone el sueldo acumulado de 2026 contra el proyectado.</summary>
     <Fact>
     Public Sub Proyeccion_AumentoDeParametrosYResumen()
+        ' El aumento del renglón de 089 (otras pruebas guardan parámetros de proyección de la 001).
+        Using cn As New SqlConnection(Conexion), cmd As New SqlCommand("UPDATE dbPARAMS02_PROY SET AUMENTO_SALARIO = 6 WHERE CLAVE_COMPANIA = '001' AND CLAVE_SUCURSAL = 'MTY' AND EJERCICIO = 2027", cn)
+            cn.Open()
+            cmd.ExecuteNonQuery()
+        End Using
         Using forma As New Global.LORVAVEX.ESPIRIT.REPNOM.NR920012
             Dim detalle As DataTable = Nothing, resumen As DataTable = Nothing
             Avisos(Sub()
