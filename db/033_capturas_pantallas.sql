@@ -1040,7 +1040,7 @@ LANGUAGE plpgsql AS $f$
 BEGIN
     INSERT INTO dbPARAMS02_PROY (CLAVE_COMPANIA, CLAVE_SUCURSAL, EJERCICIO) VALUES (clave_compania, clave_sucursal, ejercicio)
     ON CONFLICT DO NOTHING;
-    UPDATE dbPARAMS02_PROY SET SINDICALIZADOS = sindicalizados, cuota_sindical_c = cuota_sindical_c, cuota_sindical_p = cuota_sindical_p,
+    UPDATE dbPARAMS02_PROY p SET SINDICALIZADOS = sindicalizados, cuota_sindical_c = cuota_sindical_c, cuota_sindical_p = cuota_sindical_p,
            inscripcion_sindical = inscripcion_sindical, seguroVida_sindicato = segurovida_sindicato,
            seguroVida_confianza = segurovida_confianza, vales_despensa_Sp = vales_despensa_sp,
            vales_despensa_Sc = vales_despensa_sc, vales_despensa_Cp = vales_despensa_cp,
@@ -1071,7 +1071,7 @@ BEGIN
            AUMENTO_SALARIO = aumento_sueldo, DIAS_PAGO = dias_pago, APLICA_STAFFING = aplicastaffing,
            VALOR_STAFFING = valorstaffing, TIPO_NOMINA = tiponomina, APLICA_UMA = aplicauma, AUMENTO_UMA = aumento_uma,
            TIPO_CONTRATO = tipo_contrato
-     WHERE CLAVE_COMPANIA = clave_compania AND CLAVE_SUCURSAL = clave_sucursal AND EJERCICIO = ejercicio;
+     WHERE p.CLAVE_COMPANIA = clave_compania AND p.CLAVE_SUCURSAL = clave_sucursal AND p.EJERCICIO = ejercicio;
 END
 $f$;
 
