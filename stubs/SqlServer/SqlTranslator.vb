@@ -218,7 +218,7 @@ Public Class SqlTranslator
     End Function
 
     Public Function Translate(t As List(Of Tok)) As String
-        t = JoinTarget(t)
+        t = QualifyGroupBy(JoinTarget(t))
         ' ALTER TABLE x ALTER COLUMN c type [NOT] NULL  ->  ALTER TABLE x ALTER COLUMN c TYPE type
         If t.Count > 6 AndAlso t(0).Is("ALTER") AndAlso t(1).Is("TABLE") AndAlso t(3).Is("ALTER") AndAlso t(4).Is("COLUMN") Then
             t = New List(Of Tok)(t)
@@ -239,6 +239,32 @@ Public Class SqlTranslator
             If d = 0 AndAlso t(i).Is(words) Then Return i
         Next
         Return t.Count
+    End Function
+
+    ''' <summary>SELECT f(C.x) .. GROUP BY f(x): T-SQL matches the grouped expression whatever the qualifier of a column
+    ''' that only one table of the query has; PostgreSQL wants the same text, so x takes the qualifier the select list gives it.</summary>
+    Private Shared Function QualifyGroupBy(s As List(Of Tok)) As List(Of Tok)
+        If s.Count = 0 OrElse Not s(0).Is("SELECT") Then Return s
+        Dim fromAt = TopLevel(s, 1, "FROM"), groupAt = TopLevel(s, 1, "GROUP")
+        If groupAt >= s.Count OrElse TopLevel(s, 1, "UNION") < groupAt Then Return s
+        Dim owner As New Dictionary(Of String, String)
+        For i = 1 To fromAt - 3
+            If s(i).Kind = "w"c AndAlso s(i + 1).IsOp(".") AndAlso s(i + 2).Kind = "w"c Then
+                Dim col = s(i + 2).Up
+                owner(col) = If(owner.ContainsKey(col) AndAlso owner(col) <> s(i).Text, "", s(i).Text)
+            End If
+        Next
+        Dim r As New List(Of Tok)(s)
+        Dim k = groupAt + 2
+        While k < r.Count AndAlso Not r(k).Is("HAVING", "ORDER", "UNION")
+            If r(k).Kind = "w"c AndAlso owner.ContainsKey(r(k).Up) AndAlso owner(r(k).Up) <> "" AndAlso Not r(k - 1).IsOp(".") AndAlso
+               Not (k + 1 < r.Count AndAlso (r(k + 1).IsOp(".") OrElse r(k + 1).IsOp("("))) Then
+                r.InsertRange(k, {New Tok With {.Kind = "w"c, .Text = owner(r(k).Up)}, New Tok With {.Kind = "o"c, .Text = "."}})
+                k += 2
+            End If
+            k += 1
+        End While
+        Return r
     End Function
 
     ''' <summary>UPDATE a SET a.x = .. FROM T1 x JOIN T2 a ON c WHERE w  ->  UPDATE T2 AS a SET x = .. FROM T1 x WHERE (c) AND (w);
@@ -438,7 +464,7 @@ Public Class SqlTranslator
                     ElseIf (u = "DATEADD" OrElse u = "DATEDIFF" OrElse u = "DATEPART" OrElse u = "DATENAME") AndAlso nx.IsOp("(") Then
                         Dim c = FindClose(t, i + 1)
                         Dim a = Args(t, i + 1, c)
-                        Dim parts As New List(Of String) From {"'" & t(a(0).Item1).Text.Trim("'"c) & "'"}
+                        Dim parts As New List(Of String) From {"'" & t(a(0).Item1).Text.Trim("'"c).ToUpperInvariant() & "'"}
                         For Each r In a.Skip(1)
                             Dim e = Emit(t, r.Item1, r.Item2)
                             parts.Add(If(u = "DATEADD" AndAlso parts.Count = 1, e, "(" & e & ")::text"))
@@ -447,7 +473,8 @@ Public Class SqlTranslator
                         i = c + 1 : Continue While
                     ElseIf (u = "YEAR" OrElse u = "MONTH" OrElse u = "DAY") AndAlso nx.IsOp("(") Then
                         Dim c = FindClose(t, i + 1)
-                        add(u.ToLowerInvariant() & "((" & Emit(t, i + 2, c) & ")::text)")
+                        ' as DATEPART(u, x), the same expression for a GROUP BY that names one and a select list the other
+                        add("datepart('" & u & "', (" & Emit(t, i + 2, c) & ")::text)")
                         i = c + 1 : Continue While
                     ElseIf u = "COUNT" AndAlso nx.IsOp("(") Then
                         Dim c = FindClose(t, i + 1)
