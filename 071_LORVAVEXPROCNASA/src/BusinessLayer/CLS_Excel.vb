@@ -66,7 +66,8 @@ Namespace BusinessLayer
             Return lista
         End Function
 
-        ''' <summary>Las hojas del libro (.xls o .xlsx) como tablas; el primer renglón da los nombres de columna.</summary>
+        ''' <summary>Las hojas del libro (.xls o .xlsx) como tablas; el primer renglón da los nombres de columna (una celda
+        ''' vacía da Column_<índice>, el nombre con que el visor SAT de GarreVel lee su hoja).</summary>
         Public Shared Function GetExcelData(ByVal cARCHIVO As String) As DataSet
             Using fs As FileStream = File.Open(cARCHIVO, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                 Using lector As IExcelDataReader = ExcelReaderFactory.CreateReader(fs)
@@ -78,7 +79,7 @@ Namespace BusinessLayer
                             If encabezado Then
                                 For i As Integer = 0 To lector.FieldCount - 1
                                     Dim nombre As String = If(lector.GetValue(i) Is Nothing, "", lector.GetValue(i).ToString.Trim)
-                                    If nombre = "" OrElse dt.Columns.Contains(nombre) Then nombre = "Column" & i
+                                    If nombre = "" OrElse dt.Columns.Contains(nombre) Then nombre = "Column_" & i
                                     dt.Columns.Add(nombre, GetType(Object))
                                 Next
                                 encabezado = False
