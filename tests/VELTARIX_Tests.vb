@@ -37,13 +37,15 @@ Public Class VELTARIX_Tests
     ''' Lo que escriben las importaciones y cada prueba deja como lo encontró: de lo sembrado (030/031), los acumulados
     ''' de nómina de la empresa 001 en 2026 y los conceptos de los recibos de prueba (001 sueldo, 101 seguridad social,
     ''' 102 ISR), que la migración da de alta o liga a su clave SAT; de VeltaRix, los recibos importados y lo que
-    ''' acumularon, para que cada importación empiece de cero y vuelva a migrar.
+    ''' acumularon, para que cada importación empiece de cero y vuelva a migrar, la bitácora de importación, los
+    ''' subsidios al empleo y la hoja del visor SAT cargada.
     ''' </summary>
     Private Shared ReadOnly Sembrado(,) As String = {
         {"dbTrabAcum_M", "clave_empresa = '001' AND anio = 2026"}, {"dbTrabAcum_B", "clave_empresa = '001' AND anio = 2026"},
         {"dbTrabAcum_A", "clave_empresa = '001' AND anio = 2026"}, {"dbENC49", "cve93 IN ('001', '101', '102')"},
         {"ReciboNomina_INV", "1 = 1"}, {"ComplementoNomina_INV", "1 = 1"}, {"PercepcionesNomina_INV", "1 = 1"}, {"DeduccionesNomina_INV", "1 = 1"},
-        {"NominaXml_INV", "1 = 1"}, {"dbNorberiaAcum_M", "1 = 1"}, {"dbNorberiaAcum_B", "1 = 1"}, {"dbNorberiaAcum_A", "1 = 1"}, {"dbINVERTACUM_M", "1 = 1"}}
+        {"NominaXml_INV", "1 = 1"}, {"dbNorberiaAcum_M", "1 = 1"}, {"dbNorberiaAcum_B", "1 = 1"}, {"dbNorberiaAcum_A", "1 = 1"}, {"dbINVERTACUM_M", "1 = 1"},
+        {"EmpleadosSubsidio", "1 = 1"}, {"BitacoraImportacion", "1 = 1"}, {"DetalleVisorSATNomina", "1 = 1"}, {"ConceptosVisorSat", "1 = 1"}}
     Private ReadOnly Guardado As New List(Of DataTable)
 
     Public Sub New(ByVal instalado As VeltaRixInstalado)
@@ -108,6 +110,13 @@ Public Class VELTARIX_Tests
         Return Pasos
     End Function
 
+    '''<summary>Una copia de un recibo de prueba con otro UUID (terminación dada) y, si se da, otro régimen.</summary>
+    Private Shared Sub Variante(ByVal carpeta As String, ByVal recibo As String, ByVal terminacion As String, Optional ByVal regimen As String = "02")
+        Dim xml As String = File.ReadAllText(Path.Combine(Datos, recibo))
+        xml = System.Text.RegularExpressions.Regex.Replace(xml, "6A1B2C3D-000\d-4E5F-8A9B-00000000000\d", "6A1B2C3D-" & terminacion & "-4E5F-8A9B-00000000" & terminacion)
+        File.WriteAllText(Path.Combine(carpeta, "v" & terminacion & ".xml"), xml.Replace("TipoRegimen=""02""", "TipoRegimen=""" & regimen & """"))
+    End Sub
+
     Private Shared Function CarpetaCon(ByVal ParamArray archivos() As String) As String
         Dim carpeta As String = Path.Combine(Path.GetTempPath(), "veltarix_" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(carpeta)
@@ -126,7 +135,7 @@ Public Class VELTARIX_Tests
         Assert.Equal("dbENC46", libros.Select("DES_BLOQ = 'Tipos Nomina'")(0)("TAB_ENC").ToString, ignoreCase:=True)
         Dim procedimientos As DataTable = Consulta("SELECT name FROM sys.procedures WHERE name IN ('usp_RPT_IMPORTNOMINAMAX', 'sp_processmigrate', 'usp_RPT_CALCULAVISORNOMINA')")
         Assert.Equal(3, procedimientos.Rows.Count)
-        Assert.Equal(9, CInt(Consulta("SELECT COUNT(*) FROM ReglasConceptosVisor WHERE NUM_DOC > 0 AND NOT Condicion IS NULL").Rows(0)(0)))
+        Assert.Equal(10, CInt(Consulta("SELECT COUNT(*) FROM ReglasConceptosVisor WHERE NUM_DOC > 0 AND NOT Condicion IS NULL").Rows(0)(0)))
     End Sub
 
     ''' <summary>Los dos recibos de nómina pasan a los books importados con sus totales, percepciones y deducciones.</summary>
@@ -259,6 +268,155 @@ Public Class VELTARIX_Tests
         Assert.Contains(Prepara, Function(p) p.StepCustom = "FINISHED")
         Assert.Contains(SustituyeMeses(True), Function(p) p.StepCustom = "FINISHED")
         Assert.Equal(Antes, CDbl(Consulta("SELECT Diciembre FROM dbTrabAcum_M WHERE CLAVE_TRABAJADOR = '0001' AND clave_empresa = '001' AND anio = 2026 AND CLAVE_CONCEPTO = '501'").Rows(0)(0)), 2)
+    End Sub
+
+    ''' <summary>Consulta anual (AAM, xINC210010) del 2026: dos trabajadores; nómina = percepciones de la regla 51 menos
+    ''' el ISR de la regla 5 (20,257.50 - 2,427.85).</summary>
+    <Fact>
+    Public Sub ConsultaAnual_TrabajadoresNominaEISR()
+        Importa(CarpetaCon("recibo_0001.xml", "recibo_0002.xml"))
+        Dim Visor As New CLS_VISORSATNOMINA_BAL
+        Assert.Equal(2, Visor.GetNumTrab(RFC, 2026))
+        Assert.Equal(17829.65D, Visor.GetTotalNomina(RFC, 2026))
+        Assert.Equal(2427.85D, Visor.GetISR(RFC, 2026))
+    End Sub
+
+    ''' <summary>Consulta mensual (AAN, xINC220010): doce meses, lo de diciembre en diciembre (usa las reglas 5 y 8).</summary>
+    <Fact>
+    Public Sub ConsultaMensual_TotalesPorMes()
+        Importa(CarpetaCon("recibo_0001.xml", "recibo_0002.xml"))
+        Dim Avisados = Pasos(Sub(cb) Call New CLS_VISORSATNOMINA_BAL().GetTotalNominaMesual(cb, RFC, 2026))
+        Dim Meses As DataTable = CType(Avisados.Find(Function(p) p.StepCustom = "LOADDATA").Obj, DataTable)
+        Assert.Equal(12, Meses.Rows.Count)
+        Assert.Equal(17829.65, CDbl(Meses.Rows(11)("TotalNomina")), 2)
+        Assert.Equal(2427.85, CDbl(Meses.Rows(11)("TotalISR")), 2)
+        Assert.Equal(0, CDbl(Meses.Rows(10)("TotalNomina")), 2)
+    End Sub
+
+    ''' <summary>Recibos mal timbrados (AAO, xINC230010): un recibo de asimilados (régimen 09) con sueldo y seguridad social,
+    ''' que el catálogo RegimenDeduPerc sólo admite en los regímenes 02 y 13; los de régimen 02 pasan.</summary>
+    <Fact>
+    Public Sub RecibosMalTimbrados_ConceptoQueElRegimenNoAdmite()
+        Dim carpeta As String = CarpetaCon("recibo_0001.xml")
+        Variante(carpeta, "recibo_0001.xml", "0009", "09")
+        Importa(carpeta)
+        Dim Avisados = Pasos(Sub(cb) Call New CLS_RegimenDeduPerc_BAL().GetValidaXML(cb, RFC, 2026))
+        Dim Malos As DataTable = Avisados.Find(Function(p) p.StepCustom = "LOADDATA").TableValue
+        Assert.Equal(2, Malos.Rows.Count)
+        Assert.All(Malos.Rows.Cast(Of DataRow), Sub(r) Assert.Equal("09", r("Regimen").ToString))
+        Assert.Equal("6A1B2C3D-0009-4E5F-8A9B-000000000009", Malos.Rows(0)("UUID").ToString)
+        Assert.Equal("0001", Malos.Rows(0)("NUMTRAB").ToString)
+    End Sub
+
+    ''' <summary>Totales por clave SAT (AAP, xINC250010) e impuestos por mes (AAS, xINC290010) del 2026.</summary>
+    <Fact>
+    Public Sub TotalesCatalogoSatEImpuestos_DeLosRecibosImportados()
+        Importa(CarpetaCon("recibo_0001.xml", "recibo_0002.xml"))
+        Dim Reporte As New CLS_ReporteNominaBAL
+        Dim Catalogo As DataTable = Pasos(Sub(cb) Reporte.GetImportCatalog(cb, RFC, 2026)).Find(Function(p) p.StepCustom = "LOADDATA").TableValue
+        Assert.Equal(20257.5, CDbl(Catalogo.Select("Tipo = 'P' AND ClaveSat = '001'")(0)("TotalImporte")), 2)
+        Assert.Equal(2427.85, CDbl(Catalogo.Select("Tipo = 'D' AND ClaveSat = '002'")(0)("TotalImporte")), 2)
+        Dim Impuestos As DataTable = Pasos(Sub(cb) Reporte.GetImpuestos(cb, RFC, 2026, False)).Find(Function(p) p.StepCustom = "LOADDATA").TableValue
+        Assert.Equal("DICIEMBRE", Impuestos.Rows(0)("MES").ToString)
+        Assert.Equal(20257.5, CDbl(Impuestos.Rows(0)("PERC")), 2)
+        Assert.Equal(2427.85, CDbl(Impuestos.Rows(0)("IMP1")), 2)
+    End Sub
+
+    ''' <summary>Subsidio al empleo por trabajador (AAQ, xINC270010): el subsidio del SAT de diciembre del trabajador 0001
+    ''' junto a su recibo, con la descripción del régimen 02 (TipoRegimenDeduPerc).</summary>
+    <Fact>
+    Public Sub SubsidioEmpleado_JuntoASuRecibo()
+        Importa(CarpetaCon("recibo_0001.xml", "recibo_0002.xml"))
+        LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook("EmpleadosSubsidio", New List(Of LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues) From {
+            New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("RFCEmisor", RFC), New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("RFCReceptor", "PELJ800101AB1"),
+            New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("Ejercicio", "2026"), New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("Periodo", "12"),
+            New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("MontosPe", "250.00")}, Nothing, Conexion)
+        Dim Subsidios As DataTable = Pasos(Sub(cb) Call New CLS_EmpleadosSubsidio_BAL().GetImportSubsidio(cb, RFC, 2026)).Find(Function(p) p.StepCustom = "LOADDATA").TableValue
+        Assert.Equal(1, Subsidios.Rows.Count)
+        Assert.Equal("0001", Subsidios.Rows(0)("NumEmpleado").ToString)
+        Assert.StartsWith("Sueldos", Subsidios.Rows(0)("Descripcion").ToString)
+    End Sub
+
+    ''' <summary>Reporte de conceptos por catálogo de nómina (AAU, xINC310010) de diciembre: un renglón por concepto y recibo.</summary>
+    <Fact>
+    Public Sub ReporteCatalogoNomina_ConceptosDelPeriodo()
+        Importa(CarpetaCon("recibo_0001.xml", "recibo_0002.xml"))
+        Dim Avisados = Pasos(Sub(cb) Call New CLS_ReporteNominaBAL().GetCatalogoSatORCatalogoN(cb, RFC, New Date(2026, 12, 1), New Date(2026, 12, 31), 0))
+        Dim Conceptos As DataTable = Avisados.Find(Function(p) p.StepCustom = "LOADDATA").TableValue
+        Assert.Equal(6, Conceptos.Rows.Count)
+        Assert.Equal(1703.82, CDbl(Conceptos.Select("numempleado = '0002' AND clave = '102'")(0)("importe")), 2)
+    End Sub
+
+    ''' <summary>Reglas del visor (AEC con la hoja, AEA las lista): la hoja reemplaza las reglas; la 8 (ajuste de ISR) está.</summary>
+    <Fact>
+    Public Sub ReglasVisor_LaHojaReemplazaLasReglas()
+        Dim Hoja As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "020_GarreVel", "src", "Resources", "CatConceptosVisorSat.xlsx")
+        Dim Reglas As New ReglasConceptosVisor_BAL
+        Reglas.UpDateCatConceptVisorSAt(Hoja)
+        Dim Todas As DataTable = Reglas.All()
+        Assert.Equal(14, Todas.Rows.Count)
+        Assert.Equal("101", Reglas.GetEntity("8").Condicion)
+    End Sub
+
+    ''' <summary>Recibos duplicados (AEB, xINC340010): otro UUID del mismo trabajador, tipo de nómina y periodo.</summary>
+    <Fact>
+    Public Sub RecibosDuplicados_MismoTrabajadorYPeriodo()
+        Dim carpeta As String = CarpetaCon("recibo_0001.xml", "recibo_0002.xml")
+        Variante(carpeta, "recibo_0001.xml", "0005")
+        Importa(carpeta)
+        Dim Recibos As New CLS_ReciboNomina_BAL
+        Dim Duplicados As DataTable = Pasos(Sub(cb)
+                                               Recibos.CallBack = cb
+                                               Recibos.GetRecibosDuplicados(2026, RFC, False)
+                                           End Sub).Find(Function(p) p.StepCustom = "FINISHED").TableValue
+        Assert.Equal(2, Duplicados.Rows.Count)
+        Assert.All(Duplicados.Rows.Cast(Of DataRow), Sub(r) Assert.Equal("0001", r("NumEmpleado").ToString))
+    End Sub
+
+    ''' <summary>Sólo impuestos (AED, xINC350010) de diciembre: ISR por recibo.</summary>
+    <Fact>
+    Public Sub SoloImpuestos_IsrPorRecibo()
+        Importa(CarpetaCon("recibo_0001.xml", "recibo_0002.xml"))
+        Dim Recibos As New CLS_ReciboNomina_BAL
+        Dim Impuestos As DataTable = Pasos(Sub(cb)
+                                              Recibos.CallBack = cb
+                                              Recibos.GetOnlyImpuestos(2026, 12, RFC)
+                                          End Sub).Find(Function(p) p.StepCustom = "LOADDATA").TableValue
+        Assert.Equal(2, Impuestos.Rows.Count)
+        Assert.Equal(1703.82, CDbl(Impuestos.Select("NumEmpleado = '0002'")(0)("ISR")), 2)
+    End Sub
+
+    ''' <summary>Importación por lotes (AEE, xINC360010): tras una carga inicial terminada, los XML de la carpeta pasan en
+    ''' un lote a los books importados (carga ordinaria) y la bitácora lo registra.</summary>
+    <Fact>
+    Public Sub ImportacionPorLotes_PasaLaCarpetaALosBooksImportados()
+        Importa(CarpetaCon("recibo_0001.xml"))
+        Dim Bitacora As New CLS_BitacoraImportacion_BAL
+        Bitacora.Save(New CLS_BitacoraImportacion_INFO With {.UsuarioLogin = "ADMIN", .Origen = "XML", .Fecha = Date.Now, .Proceso = "Manual", .TipoImportacion = "CI", .Estatus = "OK", .Anio = 2026, .Meses = "12"})
+        Dim ConfigBAL As New CLS_NorberiaConfig_BAL
+        Dim Config As CLS_NorberiaConfig_INFO = ConfigBAL.GetConfig
+        Config.OutputPath = CarpetaCon()
+        ConfigBAL.Save(Config)
+        Dim Lotes = Pasos(Sub(cb)
+                              Dim Lote As New ImportacionM With {.CallBack = cb}
+                              Lote.ImportXML(CarpetaCon("recibo_0002.xml"), Guid.NewGuid.ToString)
+                          End Sub)
+        Assert.Contains(Lotes, Function(p) p.StepCustom = "END")
+        Assert.Equal(1, CInt(Consulta("SELECT COUNT(*) FROM ReciboNomina_INV WHERE UUID = @P0", "6A1B2C3D-0002-4E5F-8A9B-000000000002").Rows(0)(0)))
+        Assert.Equal(1, CInt(Consulta("SELECT COUNT(*) FROM BitacoraImportacion WHERE TipoImportacion = 'CO'").Rows(0)(0)))
+    End Sub
+
+    ''' <summary>Carga Excel Visor SAT (AAJ, xINC180010): la hoja del visor del SAT (tests/data/veltarix/visor_sat_2026.xlsx)
+    ''' queda en el visor junto al cálculo de la nómina, sin diferencia en sueldos de diciembre.</summary>
+    <Fact>
+    Public Sub CargaExcelVisorSat_QuedaJuntoALaNomina()
+        Importa(CarpetaCon("recibo_0001.xml", "recibo_0002.xml"))
+        Dim Visor As New CLS_VISORSATNOMINA_BAL With {.CallBack = New CLS_BackgroundCallBack}
+        Visor.LoadDetalleVisorNomina(RFC, 2026)
+        Visor.GetDataExcel(Path.Combine(Datos, "visor_sat_2026.xlsx"))
+        Dim Sueldos As DataRow = Visor.GetData(RFC, 2026).Select("Clave = 11")(0)
+        Assert.Equal(20257.5, CDbl(Sueldos("Diciembre_SAT")), 2)
+        Assert.Equal(0, CDbl(Sueldos("Diciembre_DIF")), 2)
     End Sub
 
 End Class
