@@ -218,7 +218,7 @@ Public Class SqlTranslator
     End Function
 
     Public Function Translate(t As List(Of Tok)) As String
-        t = QualifyGroupBy(JoinTarget(t))
+        t = JoinTarget(t)
         ' ALTER TABLE x ALTER COLUMN c type [NOT] NULL  ->  ALTER TABLE x ALTER COLUMN c TYPE type
         If t.Count > 6 AndAlso t(0).Is("ALTER") AndAlso t(1).Is("TABLE") AndAlso t(3).Is("ALTER") AndAlso t(4).Is("COLUMN") Then
             t = New List(Of Tok)(t)
@@ -239,32 +239,6 @@ Public Class SqlTranslator
             If d = 0 AndAlso t(i).Is(words) Then Return i
         Next
         Return t.Count
-    End Function
-
-    ''' <summary>SELECT f(C.x) .. GROUP BY f(x): T-SQL matches the grouped expression whatever the qualifier of a column
-    ''' that only one table of the query has; PostgreSQL wants the same text, so x takes the qualifier the select list gives it.</summary>
-    Private Shared Function QualifyGroupBy(s As List(Of Tok)) As List(Of Tok)
-        If s.Count = 0 OrElse Not s(0).Is("SELECT") Then Return s
-        Dim fromAt = TopLevel(s, 1, "FROM"), groupAt = TopLevel(s, 1, "GROUP")
-        If groupAt >= s.Count OrElse TopLevel(s, 1, "UNION") < groupAt Then Return s
-        Dim owner As New Dictionary(Of String, String)
-        For i = 1 To fromAt - 3
-            If s(i).Kind = "w"c AndAlso s(i + 1).IsOp(".") AndAlso s(i + 2).Kind = "w"c Then
-                Dim col = s(i + 2).Up
-                owner(col) = If(owner.ContainsKey(col) AndAlso owner(col) <> s(i).Text, "", s(i).Text)
-            End If
-        Next
-        Dim r As New List(Of Tok)(s)
-        Dim k = groupAt + 2
-        While k < r.Count AndAlso Not r(k).Is("HAVING", "ORDER", "UNION")
-            If r(k).Kind = "w"c AndAlso owner.ContainsKey(r(k).Up) AndAlso owner(r(k).Up) <> "" AndAlso Not r(k - 1).IsOp(".") AndAlso
-               Not (k + 1 < r.Count AndAlso (r(k + 1).IsOp(".") OrElse r(k + 1).IsOp("("))) Then
-                r.InsertRange(k, {New Tok With {.Kind = "w"c, .Text = owner(r(k).Up)}, New Tok With {.Kind = "o"c, .Text = "."}})
-                k += 2
-            End If
-            k += 1
-        End While
-        Return r
     End Function
 
     ''' <summary>UPDATE a SET a.x = .. FROM T1 x JOIN T2 a ON c WHERE w  ->  UPDATE T2 AS a SET x = .. FROM T1 x WHERE (c) AND (w);
