@@ -438,7 +438,7 @@ Public Class SqlTranslator
                     ElseIf (u = "DATEADD" OrElse u = "DATEDIFF" OrElse u = "DATEPART" OrElse u = "DATENAME") AndAlso nx.IsOp("(") Then
                         Dim c = FindClose(t, i + 1)
                         Dim a = Args(t, i + 1, c)
-                        Dim parts As New List(Of String) From {"'" & t(a(0).Item1).Text.Trim("'"c) & "'"}
+                        Dim parts As New List(Of String) From {"'" & t(a(0).Item1).Text.Trim("'"c).ToUpperInvariant() & "'"}
                         For Each r In a.Skip(1)
                             Dim e = Emit(t, r.Item1, r.Item2)
                             parts.Add(If(u = "DATEADD" AndAlso parts.Count = 1, e, "(" & e & ")::text"))
@@ -447,7 +447,8 @@ Public Class SqlTranslator
                         i = c + 1 : Continue While
                     ElseIf (u = "YEAR" OrElse u = "MONTH" OrElse u = "DAY") AndAlso nx.IsOp("(") Then
                         Dim c = FindClose(t, i + 1)
-                        add(u.ToLowerInvariant() & "((" & Emit(t, i + 2, c) & ")::text)")
+                        ' as DATEPART(u, x), the same expression for a GROUP BY that names one and a select list the other
+                        add("datepart('" & u & "', (" & Emit(t, i + 2, c) & ")::text)")
                         i = c + 1 : Continue While
                     ElseIf u = "COUNT" AndAlso nx.IsOp("(") Then
                         Dim c = FindClose(t, i + 1)
