@@ -67,7 +67,7 @@ Namespace BusinessLayer
         End Function
 
         ''' <summary>Las hojas del libro (.xls o .xlsx) como tablas; el primer renglón da los nombres de columna (una celda
-        ''' vacía da Column_<índice>, el nombre con que el visor SAT de GarreVel lee su hoja).</summary>
+        ''' vacía da Column<índice>, el nombre con que IndexPDF lee la portada).</summary>
         Public Shared Function GetExcelData(ByVal cARCHIVO As String) As DataSet
             Using fs As FileStream = File.Open(cARCHIVO, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                 Using lector As IExcelDataReader = ExcelReaderFactory.CreateReader(fs)
@@ -79,7 +79,7 @@ Namespace BusinessLayer
                             If encabezado Then
                                 For i As Integer = 0 To lector.FieldCount - 1
                                     Dim nombre As String = If(lector.GetValue(i) Is Nothing, "", lector.GetValue(i).ToString.Trim)
-                                    If nombre = "" OrElse dt.Columns.Contains(nombre) Then nombre = "Column_" & i
+                                    If nombre = "" OrElse dt.Columns.Contains(nombre) Then nombre = "Column" & i
                                     dt.Columns.Add(nombre, GetType(Object))
                                 Next
                                 encabezado = False
@@ -97,8 +97,16 @@ Namespace BusinessLayer
             End Using
         End Function
 
+        ''' <summary>Como GetExcelData, pero una celda vacía del encabezado da Column_<índice>, el nombre con que el visor SAT
+        ''' de GarreVel lee su hoja.</summary>
         Public Shared Function GetDataOfExcel(ByVal cARCHIVO As String) As DataSet
-            Return GetExcelData(cARCHIVO)
+            Dim ds As DataSet = GetExcelData(cARCHIVO)
+            For Each dt As DataTable In ds.Tables
+                For i As Integer = 0 To dt.Columns.Count - 1
+                    If dt.Columns(i).ColumnName = "Column" & i Then dt.Columns(i).ColumnName = "Column_" & i
+                Next
+            Next
+            Return ds
         End Function
 
         Public Shared Function GetExcelDataXLSX(ByVal cARCHIVO As String) As DataSet
