@@ -69,6 +69,17 @@ Namespace BusinessLayer
         ''' <summary>Las hojas del libro (.xls o .xlsx) como tablas; el primer renglón da los nombres de columna (una celda
         ''' vacía da Column<índice>, el nombre con que IndexPDF lee la portada).</summary>
         Public Shared Function GetExcelData(ByVal cARCHIVO As String) As DataSet
+            Return LeeHojas(cARCHIVO, "Column")
+        End Function
+
+        ''' <summary>Como GetExcelData, pero una celda vacía del encabezado da Column_<índice>, el nombre con que el visor SAT
+        ''' de GarreVel lee su hoja.</summary>
+        Public Shared Function GetDataOfExcel(ByVal cARCHIVO As String) As DataSet
+            Return LeeHojas(cARCHIVO, "Column_")
+        End Function
+
+        ''' <summary>Las hojas como tablas; una celda vacía o repetida del encabezado se llama Prefijo y su índice.</summary>
+        Private Shared Function LeeHojas(ByVal cARCHIVO As String, ByVal Prefijo As String) As DataSet
             Using fs As FileStream = File.Open(cARCHIVO, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                 Using lector As IExcelDataReader = ExcelReaderFactory.CreateReader(fs)
                     Dim ds As New DataSet
@@ -79,7 +90,7 @@ Namespace BusinessLayer
                             If encabezado Then
                                 For i As Integer = 0 To lector.FieldCount - 1
                                     Dim nombre As String = If(lector.GetValue(i) Is Nothing, "", lector.GetValue(i).ToString.Trim)
-                                    If nombre = "" OrElse dt.Columns.Contains(nombre) Then nombre = "Column" & i
+                                    If nombre = "" OrElse dt.Columns.Contains(nombre) Then nombre = Prefijo & i
                                     dt.Columns.Add(nombre, GetType(Object))
                                 Next
                                 encabezado = False
@@ -95,18 +106,6 @@ Namespace BusinessLayer
                     Return ds
                 End Using
             End Using
-        End Function
-
-        ''' <summary>Como GetExcelData, pero una celda vacía del encabezado da Column_<índice>, el nombre con que el visor SAT
-        ''' de GarreVel lee su hoja.</summary>
-        Public Shared Function GetDataOfExcel(ByVal cARCHIVO As String) As DataSet
-            Dim ds As DataSet = GetExcelData(cARCHIVO)
-            For Each dt As DataTable In ds.Tables
-                For i As Integer = 0 To dt.Columns.Count - 1
-                    If dt.Columns(i).ColumnName = "Column" & i Then dt.Columns(i).ColumnName = "Column_" & i
-                Next
-            Next
-            Return ds
         End Function
 
         Public Shared Function GetExcelDataXLSX(ByVal cARCHIVO As String) As DataSet
