@@ -42,13 +42,7 @@ Public Class REPORTES_Tests
                 Sub()
                     For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
                         Dim v As Global.LORVAVEX.CR_VISOR = TryCast(f, Global.LORVAVEX.CR_VISOR)
-                        If v IsNot Nothing AndAlso v.Visible Then
-                            Dim archivo As String = Path.GetTempFileName()
-                            CType(v.crvVisor.ReportSource, ReportDocument).ExportToDisk(ExportFormatType.Excel, archivo)
-                            r.Reporte = File.ReadAllText(archivo)
-                            File.Delete(archivo)
-                            v.Close()
-                        End If
+                        If v IsNot Nothing AndAlso v.Visible Then r.Reporte = Lee(v)
                     Next
                 End Sub
             visor.Start()
@@ -62,6 +56,48 @@ Public Class REPORTES_Tests
         forma.Close()
         forma.Dispose()
         Return r
+    End Function
+
+    ''' <summary>Corre REPORTES.exe por su propio SUB_MAIN (ADMIN ADMIN clave); a la forma que abre la clave le aplica la
+    ''' acción y la cierra. Regresa el reporte que llegó al visor y los MessageBox. La configuración, la cultura y el
+    ''' Application.Idle que el SUB_MAIN cambia vuelven a como estaban.</summary>
+    Private Shared Function CorreClave(Of F As Form)(ByVal clave As String, ByVal accion As Action(Of F)) As Resultado
+        Dim r As New Resultado
+        Dim hecha As Boolean = False
+        Dim config = Global.LORVAVEX.ZALBENO.MOD_GLOBAL.gCONFIG, configPROCNASA = Global.LORVAVEX.PROCNASA.[GLOBAL].CONFIG
+        Dim cultura = System.Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            r.Avisos = Avisos(Sub() GetType(Global.LORVAVEX.ZALBENO.REPORTES.NR740010).Assembly.EntryPoint.Invoke(Nothing, {New String() {"ADMIN", "ADMIN", clave}}),
+                atiende:=Function(modal)
+                             Dim v As Global.LORVAVEX.CR_VISOR = TryCast(modal, Global.LORVAVEX.CR_VISOR)
+                             If v IsNot Nothing AndAlso v.Visible Then r.Reporte = Lee(v)
+                             Dim forma As F = TryCast(modal, F)
+                             If forma IsNot Nothing AndAlso forma.Visible AndAlso Not hecha Then
+                                 hecha = True
+                                 forma.BeginInvoke(Sub()
+                                                       accion(forma)
+                                                       forma.Close()
+                                                   End Sub)
+                             End If
+                             Return v IsNot Nothing OrElse forma IsNot Nothing
+                         End Function)
+        Finally
+            Global.LORVAVEX.ZALBENO.MOD_GLOBAL.gCONFIG = config
+            Global.LORVAVEX.PROCNASA.[GLOBAL].CONFIG = configPROCNASA
+            System.Threading.Thread.CurrentThread.CurrentCulture = cultura
+            RemoveHandler Application.Idle, AddressOf Global.LORVAVEX.ESPIRIT.MOD_REJILLAS.RevisaRejillas
+        End Try
+        Assert.True(hecha, "La clave " & clave & " no abrió " & GetType(F).Name)
+        Return r
+    End Function
+
+    ''' <summary>El texto del reporte que tiene el visor, que se cierra.</summary>
+    Private Shared Function Lee(ByVal v As Global.LORVAVEX.CR_VISOR) As String
+        Dim archivo As String = Path.GetTempFileName()
+        CType(v.crvVisor.ReportSource, ReportDocument).ExportToDisk(ExportFormatType.Excel, archivo)
+        Lee = File.ReadAllText(archivo)
+        File.Delete(archivo)
+        v.Close()
     End Function
 
     Private Shared Sub Oprime(ByVal forma As Form, ByVal boton As String)
@@ -87,15 +123,15 @@ Public Class REPORTES_Tests
     ' Un trabajo por programa: de la pantalla (prefiltro) a los parámetros del reporte
     ' ---------------------------------------------------------------------------------------------------------
 
-    ''' <summary>REPNOM 05: el prefiltro por empresa (014 CTRL_PREFILTRO2EMP con la nómina de 067) marca la empresa 001,
-    ''' su sucursal y su tipo de trabajador, toma la nómina 1 y su periodo más reciente; el reporte de netos lleva los
-    ''' filtros en su fórmula.</summary>
+    ''' <summary>REPORTES 05 (como REPNOM 05, la NR750010 de 067 para la nómina): el prefiltro por empresa (014
+    ''' CTRL_PREFILTRO2EMP con la nómina de 067) marca la empresa 001, su sucursal y su tipo de trabajador, toma la nómina 1
+    ''' y su periodo más reciente; el reporte de netos lleva los filtros en su fórmula.</summary>
     <Fact>
     Public Sub REPNOM_NetosAPagar_ElPrefiltroLlegaAlReporte()
-        Dim forma As New Global.LORVAVEX.ESPIRIT.REPNOM.NR750010 With {.Operacion_Origen = "N"}
-        Dim r As Resultado = Corre(forma, Sub() Oprime(forma, "btnAceptar"))
+        Dim r As Resultado = CorreClave(Of Global.LORVAVEX.ESPIRIT.REPNOM.NR750010)("05", Sub(forma) Oprime(forma, "btnAceptar"))
         Assert.True(r.Avisos.Count = 0, String.Join(" | ", r.Avisos))
         Assert.Contains("Reporte: NR750010_R.rpt", r.Reporte)
+        Assert.Contains("@OPERACION=N", r.Reporte)
         Assert.Contains("@PERIODO=202624", r.Reporte)
         Assert.Contains("@TIPONOMINA=1", r.Reporte)
         Assert.Contains("{spNetosPagar;1.CLAVE_COMPANIA} in ['001'] And {spNetosPagar;1.CLAVE_SUCURSAL} in ['MTY']", r.Reporte)
@@ -207,9 +243,8 @@ Public Class REPORTES_Tests
     ''' <summary>Sin sucursales marcadas el prefiltro por empresa rehúsa y no abre el reporte.</summary>
     <Fact>
     Public Sub Prefiltro_SinSucursales_Rehusa()
-        Dim forma As New Global.LORVAVEX.ESPIRIT.REPNOM.NR750010 With {.Operacion_Origen = "N"}
-        Dim r As Resultado = Corre(forma,
-            Sub()
+        Dim r As Resultado = CorreClave(Of Global.LORVAVEX.ESPIRIT.REPNOM.NR750010)("05",
+            Sub(forma)
                 Dim sucursales As CheckedListBox = Control(Of CheckedListBox)(forma, "chklSucursales")
                 For i As Integer = 0 To sucursales.Items.Count - 1
                     sucursales.SetItemChecked(i, False)

@@ -99,7 +99,7 @@ Module SUB_MAIN
                     LRF = New NR740010
 
                 Case "05"
-                    LRF = New NR750010
+                    LRF = New NR750010 With {.Operacion_Origen = "N"}
 
                 Case "06" 'VEHICULOS
                     ' LRF = New NR760010
