@@ -28,6 +28,7 @@
 --   22 semanal, 33 decenal, 44 catorcenal, 55 quincenal, 66 mensual.
 --
 -- Procedimientos (los escribe lo que mandan y leen 014 CLS_PERIODO / CLS_TRABAJADOR / CLS_IMPUESTOS):
+--   sp_CLS_PERIODO_GetPeriodoActual_(@CLAVE_NOMINA)
 --   sp_CLS_PERIODO_GetPeriodoActualEmpresa_(@CLAVE_NOMINA, @CVEEMPRESA)
 --   sp_CLS_PERIODO_GetPeriodoActualEmpresaByEspeciales_(@CLAVE_NOMINA, @CVEEMPRESA)
 --   sp_GRL_GetTrabajadorDatosGeneral_(@CLAVE_TRABAJADOR)
@@ -310,6 +311,18 @@ RETURNS SETOF sp_CLS_PERIODO_GetPeriodoActualEmpresa_t
 LANGUAGE sql STABLE AS $f$
     SELECT (v.periodo).* FROM vw_CLS_PERIODO_ v
      WHERE v.enc_doc > 0 AND (v.periodo).clave_nomina = $1 AND v.clave_empresa = $2
+       AND (v.periodo).clave_periodo = v.periodo_actual
+     ORDER BY v.enc_doc
+     LIMIT 1
+$f$;
+
+-- El periodo actual de un tipo de nómina sin empresa (GetPeriodoActual; 067 NR9W0012): el del primer tipo de nómina
+-- con esa clave.
+CREATE OR REPLACE FUNCTION sp_CLS_PERIODO_GetPeriodoActual_(clave_nomina citext)
+RETURNS SETOF sp_CLS_PERIODO_GetPeriodoActualEmpresa_t
+LANGUAGE sql STABLE AS $f$
+    SELECT (v.periodo).* FROM vw_CLS_PERIODO_ v
+     WHERE v.enc_doc > 0 AND (v.periodo).clave_nomina = $1
        AND (v.periodo).clave_periodo = v.periodo_actual
      ORDER BY v.enc_doc
      LIMIT 1

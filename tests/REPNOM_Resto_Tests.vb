@@ -197,6 +197,28 @@ Public Class REPNOM_Resto_Tests
         End Using
     End Sub
 
+    ''' <summary>Acumulados dinámicos (9W2, NR9W0012): el periodo actual de la nómina 1 (sp_CLS_PERIODO_GetPeriodoActual_)
+    ''' da el tipo de nómina del reporte; el abierto 202624 avisa conceptos sin calcular y el cerrado 202623 da una
+    ''' columna por concepto y el renglón TOTAL.</summary>
+    <Fact>
+    Public Sub AcumuladosDinamicos_ConceptosDelPeriodo()
+        Using forma As New Global.LORVAVEX.ESPIRIT.REPNOM.NR9W0012
+            Dim avisos1 As List(Of String) = Avisos(
+                Sub()
+                    forma.Show()
+                    Application.DoEvents()
+                    Dim periodos As ComboBox = Control(Of ComboBox)(forma, "cmbPeriodos")
+                    periodos.SelectedIndex = periodos.FindStringExact("202623")
+                    Control(Of Button)(forma, "btnReporte").PerformClick()
+                End Sub)
+            Assert.Equal({"En este periodo existen conceptos sin calcular" & vbCrLf & "debe realizar un calculo general o individual"}, avisos1.ToArray())
+            Dim datos As DataTable = CType(Control(Of DataGrid)(forma, "dgDatos").DataSource, DataTable)
+            Assert.Equal({"0001", "0002", "TOTAL"}, datos.AsEnumerable().Select(Function(f) CStr(f("CLAVE_TRABAJADOR"))).ToArray())
+            Assert.Equal(7500D, CDec(datos.Rows(0)("001")))
+            Assert.Equal(16693.71D, CDec(datos.Rows(2)("TOTA")))
+        End Using
+    End Sub
+
     ''' <summary>Conceptos para variabilidad de REP_BRISAVAN (9W) de un periodo cerrado: el archivo de texto con un
     ''' renglón por trabajador, sus días y su neto (db/089, sp_VAR_ReporteVariabilidadPeriodoAnt_).</summary>
     <Fact>
