@@ -25,9 +25,6 @@ Public Class INDEXPDF_Tests
         LORVAVEX.PROCNASA.GLOBAL.gUsuario = LORVAVEX.PROCNASA.Classes.CLS_USUARIO.GetUsuaurioByLogin_("ADMIN")
         LORVAVEX.PROCNASA.GLOBAL.CONFIG.CONN_STRING_BOOK = LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString
         Call New CHK_BAL().ExecuteAssemblyBookStructure()
-        ' CLS_BULK_BAL.GetFolio toma FOL_ACT como el siguiente folio (GarreVel lo deja en 1 al vaciar un book); 046 da de
-        ' alta los books con 0, y el primer renglón de la primera importación quedaría con NUM_DOC 0 (README).
-        Consulta("UPDATE dbCONF_BLOQ SET FOL_ACT = 1 WHERE DES_BLOQ IN ('gEMA', 'gEBA', 'gSUAM', 'gSUAB', 'gCIN') AND FOL_ACT = 0; SELECT 1")
     End Sub
 
     Private Shared Function Consulta(ByVal sql As String, ByVal ParamArray valores() As Object) As DataTable
@@ -285,7 +282,8 @@ Public Class INDEXPDF_Tests
     End Function
 
     ''' <summary>La confronta mensual (HAA): Juan cuadra (los días y las cuotas de sus dos movimientos suman lo del SUA),
-    ''' Ana difiere en el salario, Luis sólo está en la EMA y Marta sólo en el SUA.</summary>
+    ''' Ana difiere en el salario, Luis sólo está en la EMA y Marta sólo en el SUA. Juan es el primer renglón de la EMA y
+    ''' del SUA: en los books recién creados por CHK también aparece (FOL_ACT empieza en 1).</summary>
     <Fact>
     Public Sub ConfrontaMensual_EMAContraSUA()
         Dim carpeta As String = Configura()(0)

@@ -65,7 +65,7 @@ Namespace BusinessLayer
                 Dim Enc As String = If(String.IsNullOrEmpty(BookInfo.HeaderTableName), "dbENC" & BookId, BookInfo.HeaderTableName.Trim)
                 Dim Det As String = If(String.IsNullOrEmpty(BookInfo.DetailTableName), "dbDET" & BookId, BookInfo.DetailTableName.Trim)
                 CLS_Conexion.Ejecutar("INSERT INTO dbCONF_BLOQ (CVE_BLOQ, DES_BLOQ, DESCRIPCION, MODULO, CVE_DOC, FHA_CREA, FOL_INIT, FOL_ACT, ESTATUS) " &
-                                      "VALUES (@ID, @NOMBRE, @DESCRIPCION, @MODULO, @CVE_DOC, @FHA, 0, 0, 'A')", ConnectionString,
+                                      "VALUES (@ID, @NOMBRE, @DESCRIPCION, @MODULO, @CVE_DOC, @FHA, 0, 1, 'A')", ConnectionString,
                                       "@ID", BookId, "@NOMBRE", BookInfo.Name, "@DESCRIPCION", If(BookInfo.Description, Description),
                                       "@MODULO", If(BookInfo.IsForModule, BookInfo.ModuleName, AssemblyName), "@CVE_DOC", TemplateId, "@FHA", Now)
                 CLS_Conexion.Ejecutar("INSERT INTO dbMAESTRA (CVE_BLOQ, ID_DOC, TAB_ENC, TAB_DET) VALUES (@ID, @CVE_DOC, @ENC, @DET)", ConnectionString,

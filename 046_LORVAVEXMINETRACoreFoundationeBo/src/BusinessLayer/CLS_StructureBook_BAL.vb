@@ -22,12 +22,12 @@ Namespace BusinessLayer
         Public Sub New()
         End Sub
 
-        ''' <summary>Lote vacío para la sección del book; su primer folio es el siguiente al actual del book.</summary>
+        ''' <summary>Lote vacío para la sección del book; su primer folio es el actual del book (FOL_ACT).</summary>
         Public Sub New(ByVal BookName As String, ByVal Section As Integer)
             Me.BookName = BookName
             Me.Section = Section
             Data = m_DAL.GetStructure(BookName, Section)
-            Fol_Act = m_DAL.GetFolio(BookName, m_BookId) + 1
+            Fol_Act = m_DAL.GetFolio(BookName, m_BookId)
         End Sub
 
         ''' <summary>
@@ -44,7 +44,7 @@ Namespace BusinessLayer
             Data.Rows.Add(Row)
         End Sub
 
-        ''' <summary>Guarda cada lote en la tabla de su book y deja el folio del book en el último usado.</summary>
+        ''' <summary>Guarda cada lote en la tabla de su book y deja el folio del book en el siguiente al último usado.</summary>
         Public Sub InsertBook(ByVal Books As List(Of CLS_StructureBook_BAL))
             If Books Is Nothing Then Return
             For Each Libro As CLS_StructureBook_BAL In Books

@@ -2,7 +2,7 @@ Namespace DataLayer
 
     ''' <summary>
     ''' Registro maestro de books: dbCONF_BLOQ (CVE_BLOQ = id del book, DES_BLOQ = nombre,
-    ''' FOL_ACT = último folio) y dbMAESTRA (TAB_ENC / TAB_DET = tablas de encabezado y detalle).
+    ''' FOL_ACT = siguiente folio) y dbMAESTRA (TAB_ENC / TAB_DET = tablas de encabezado y detalle).
     ''' </summary>
     Public Class CLS_MAESTRA
 

@@ -63,7 +63,7 @@ Namespace DataLayer
 
         ''' <summary>
         ''' Al cargar renglones en la tabla de encabezado de un book, su folio actual (FOL_ACT) pasa a
-        ''' ser el mayor NUM_DOC de la tabla. Regresa el folio. Con la tabla de detalle no cambia nada.
+        ''' ser uno más que el mayor NUM_DOC de la tabla. Regresa ese mayor. Con la tabla de detalle no cambia nada.
         ''' </summary>
         Public Function UpdateFolAct(ByVal TableName As String, ByVal Rows As Integer) As Integer
             Dim dt As DataTable = CLS_Conexion.Tabla("SELECT CVE_BLOQ FROM dbMAESTRA WHERE TAB_ENC = @TABLA", ConnectionString, "@TABLA", If(TableName, "").Trim)
@@ -71,7 +71,7 @@ Namespace DataLayer
             Dim BookId As Integer = CInt(dt.Rows(0)("CVE_BLOQ"))
             Dim Maximo As Object = CLS_Conexion.Escalar(String.Format("SELECT MAX(ABS(NUM_DOC)) FROM {0}", TableName), ConnectionString)
             Dim Folio As Integer = If(Maximo Is Nothing OrElse IsDBNull(Maximo), 0, CInt(Maximo))
-            CLS_Conexion.Ejecutar("UPDATE dbCONF_BLOQ SET FOL_ACT = @FOLIO WHERE CVE_BLOQ = @CVE_BLOQ", ConnectionString, "@FOLIO", Folio, "@CVE_BLOQ", BookId)
+            CLS_Conexion.Ejecutar("UPDATE dbCONF_BLOQ SET FOL_ACT = @FOLIO WHERE CVE_BLOQ = @CVE_BLOQ", ConnectionString, "@FOLIO", Folio + 1, "@CVE_BLOQ", BookId)
             Return Folio
         End Function
 

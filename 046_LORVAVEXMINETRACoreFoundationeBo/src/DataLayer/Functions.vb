@@ -7,7 +7,7 @@ Namespace DataLayer
     ''' documento como una fila de su tabla de encabezado (dbENCnn: CVE_ENC, CVE_BLOQ, NUM_DOC,
     ''' FHA_ALTA, FHA_CAMBIO + los campos de su plantilla) y sus renglones en la tabla de detalle
     ''' (dbDETnn: idDet, CVE_BLOQ, CVE_ENC, NUM_DOC, FHA_ALTA, FHA_CAMBIO + campos). NUM_DOC es el
-    ''' folio del documento dentro del book (dbCONF_BLOQ.FOL_ACT guarda el último); un NUM_DOC
+    ''' folio del documento dentro del book (dbCONF_BLOQ.FOL_ACT guarda el siguiente); un NUM_DOC
     ''' negativo es un documento borrado.
     ''' </summary>
     Public Module Functions
@@ -88,13 +88,13 @@ Namespace DataLayer
             Return Filas
         End Function
 
-        ''' <summary>Siguiente folio del book: uno más que el mayor de FOL_ACT y los NUM_DOC ya usados.</summary>
+        ''' <summary>Siguiente folio del book: el mayor de FOL_ACT y uno más que los NUM_DOC ya usados; FOL_ACT pasa al que le sigue.</summary>
         Private Function SiguienteFolio(ByVal BookId As Integer, ByVal Enc As String, ByVal ConnectionString As String) As Integer
             Dim FolAct As Object = CLS_Conexion.Escalar("SELECT FOL_ACT FROM dbCONF_BLOQ WHERE CVE_BLOQ = @CVE_BLOQ", ConnectionString, "@CVE_BLOQ", BookId)
             Dim MaxDoc As Object = CLS_Conexion.Escalar(String.Format("SELECT MAX(ABS(NUM_DOC)) FROM {0}", Enc), ConnectionString)
             Dim Folio As Integer = Math.Max(If(IsDBNull(FolAct) OrElse FolAct Is Nothing, 0, CInt(FolAct)),
-                                            If(IsDBNull(MaxDoc) OrElse MaxDoc Is Nothing, 0, CInt(MaxDoc))) + 1
-            CLS_Conexion.Ejecutar("UPDATE dbCONF_BLOQ SET FOL_ACT = @FOLIO WHERE CVE_BLOQ = @CVE_BLOQ", ConnectionString, "@FOLIO", Folio, "@CVE_BLOQ", BookId)
+                                            If(IsDBNull(MaxDoc) OrElse MaxDoc Is Nothing, 0, CInt(MaxDoc)) + 1)
+            CLS_Conexion.Ejecutar("UPDATE dbCONF_BLOQ SET FOL_ACT = @FOLIO WHERE CVE_BLOQ = @CVE_BLOQ", ConnectionString, "@FOLIO", Folio + 1, "@CVE_BLOQ", BookId)
             Return Folio
         End Function
 
