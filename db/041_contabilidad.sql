@@ -50,10 +50,13 @@ LANGUAGE sql STABLE AS $f$
      WHERE e.NUM_DOC > 0 AND e.clave_empresa = $2 ORDER BY e.cve63
 $f$;
 
+-- DES_SUCURSAL e ID_RECIBONET (el proyecto de ReciboNET de Projects.xml) los leen REPNOM 995 (NR990015) y 99 (NR99A011).
+DROP FUNCTION IF EXISTS sp_CLS_CATALOGOS_GetCatalogoSucursalesUUID_(citext, citext);
 CREATE OR REPLACE FUNCTION sp_CLS_CATALOGOS_GetCatalogoSucursalesUUID_(usuario citext, cveempresa citext)
-RETURNS TABLE (clave_sucursal citext, nombre_sucursal citext, clave_compania citext, clave_nombre citext)
+RETURNS TABLE (clave_sucursal citext, nombre_sucursal citext, clave_compania citext, clave_nombre citext, des_sucursal citext,
+               id_recibonet int)
 LANGUAGE sql STABLE AS $f$
-    SELECT s.cve16, s.txt12, s.clave_empresa, s.cve16 || ' - ' || s.txt12 FROM dbENC7 s
+    SELECT s.cve16, s.txt12, s.clave_empresa, s.cve16 || ' - ' || s.txt12, s.txt12, s.ID_RECIBONET::int FROM dbENC7 s
      WHERE s.clave_empresa = $2 ORDER BY s.cve16
 $f$;
 

@@ -124,11 +124,11 @@ $f$;
 
 -- Datos iniciales: los catálogos que nombran los trabajadores de 030 (sucursal MTY, depto ADM, centro CC01,
 -- tipo CONFIANZA) de la empresa 001, una sucursal de la 002 y los de la 004 de 065_reportes_nomina.sql (TRC, VTA,
--- CC40, SINDICALIZADO).
-INSERT INTO dbENC7 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve16, txt12, clave_empresa) VALUES
-    (1, 1, '2026-01-01', 'ADMIN', 'MTY', 'MONTERREY', '001'),
-    (2, 2, '2026-01-01', 'ADMIN', 'GDL', 'GUADALAJARA', '002'),
-    (6501, 6501, '2026-01-01', 'ADMIN', 'TRC', 'TORREON', '004')
+-- CC40, SINDICALIZADO). MTY timbra con el proyecto 1 de ReciboNET (bin/Projects.xml: esta instalación).
+INSERT INTO dbENC7 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve16, txt12, clave_empresa, ID_RECIBONET) VALUES
+    (1, 1, '2026-01-01', 'ADMIN', 'MTY', 'MONTERREY', '001', 1),
+    (2, 2, '2026-01-01', 'ADMIN', 'GDL', 'GUADALAJARA', '002', 0),
+    (6501, 6501, '2026-01-01', 'ADMIN', 'TRC', 'TORREON', '004', 0)
 ON CONFLICT DO NOTHING;
 
 INSERT INTO dbENC2 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve3, txt2, clave_empresa) VALUES

@@ -600,6 +600,9 @@ BEGIN
 END
 $f$;
 
+-- El formato "Interface ReciboNET" (abajo) busca con SUCURSAL, la clave de la sucursal, su ID_RECIBONET, lee también
+-- EMISORCURP .. SUELDO_DIARIO y toma COMPENSACIONANIO como número (nulo: vacío en los de texto).
+DROP FUNCTION IF EXISTS rpt_detalle_recibos_fiscales_(citext, int, citext, citext, int, timestamp, timestamp, citext, citext);
 CREATE OR REPLACE FUNCTION rpt_detalle_recibos_fiscales_(p_empresa citext, p_tiporecibo int, p_tiponomina citext,
     p_periodo citext, p_estado int, p_feci timestamp, p_fecf timestamp, p_usuario citext, p_valneg citext)
 RETURNS TABLE (serie citext, sucursal citext, moneda citext, tipodecambio citext, nocontrol citext, metododepago citext,
@@ -616,11 +619,13 @@ RETURNS TABLE (serie citext, sucursal citext, moneda citext, tipodecambio citext
     conceptopago citext, diasincapacidad numeric, tipoincapacidad citext, descuentoincapacidad numeric,
     diashorasextra numeric, tipohorasextra citext, horasextra numeric, importepagadohorasextra numeric,
     tipootropago citext, otropagoclave citext, otropagoconcepto citext, otropagoimporte numeric,
-    otropagosubsidiocausado numeric, compensacionsaldoafavor numeric, compensacionanio citext,
+    otropagosubsidiocausado numeric, compensacionsaldoafavor numeric, compensacionanio int,
     compensasionremanentesalfav numeric, accionvalormercado numeric, accionprecioalotorgarse numeric,
     jubtotalpagado numeric, jubtotalparcialidad numeric, jubmontodiario numeric, jubingresoacumulable numeric,
     jubingresonoacumulable numeric, septotalpagado numeric, sepnumaniosservicio numeric, sepultimosueldomensord numeric,
-    espirit_empresa citext, espirit_sucursal citext, espirit_periodo citext, espirit_tiponomina citext)
+    espirit_empresa citext, espirit_sucursal citext, espirit_periodo citext, espirit_tiponomina citext,
+    emisorcurp citext, emisorrfc citext, sepingresoacumulable numeric, sepingresonoacumulable numeric, tiporelacion citext,
+    uuid citext, sueldo_diario numeric)
 LANGUAGE plpgsql AS $f$
 #variable_conflict use_column
 BEGIN
@@ -634,7 +639,7 @@ BEGIN
                       max(n.cap1) FILTER (WHERE n.descripcion = 'SUELDO') AS dias
                  FROM n GROUP BY n.clave_trabajador),
          d AS (
-    SELECT CASE WHEN $2 = 1 THEN 'F' ELSE 'N' END::citext AS serie, s.txt12::citext AS sucursal, 'MXN'::citext AS moneda,
+    SELECT CASE WHEN $2 = 1 THEN 'F' ELSE 'N' END::citext AS serie, w.cve111::citext AS sucursal, 'MXN'::citext AS moneda,
            '1'::citext AS tipodecambio, (n.clave_trabajador || '-' || n.clave_periodo)::citext AS nocontrol,
            'PUE'::citext AS metododepago, ''::citext AS condicionesdepago, '99'::citext AS formadepago, w.txt123::citext AS rfc,
            trim(coalesce(w.txt91, '') || ' ' || coalesce(w.txt92, '') || ' ' || coalesce(w.txt93, ''))::citext AS razonsocial,
@@ -660,13 +665,17 @@ BEGIN
            n.descripcion AS conceptopago, 0::numeric AS diasincapacidad, ''::citext AS tipoincapacidad, 0::numeric AS descuentoincapacidad,
            0::numeric AS diashorasextra, ''::citext AS tipohorasextra, 0::numeric AS horasextra, 0::numeric AS importepagadohorasextra,
            ''::citext AS tipootropago, ''::citext AS otropagoclave, ''::citext AS otropagoconcepto, 0::numeric AS otropagoimporte,
-           0::numeric AS otropagosubsidiocausado, 0::numeric AS compensacionsaldoafavor, ''::citext AS compensacionanio,
+           0::numeric AS otropagosubsidiocausado, 0::numeric AS compensacionsaldoafavor, NULL::int AS compensacionanio,
            0::numeric AS compensasionremanentesalfav, 0::numeric AS accionvalormercado, 0::numeric AS accionprecioalotorgarse,
            0::numeric AS jubtotalpagado, 0::numeric AS jubtotalparcialidad, 0::numeric AS jubmontodiario,
            0::numeric AS jubingresoacumulable, 0::numeric AS jubingresonoacumulable, 0::numeric AS septotalpagado,
            0::numeric AS sepnumaniosservicio, 0::numeric AS sepultimosueldomensord, $1 AS espirit_empresa,
-           w.cve111::citext AS espirit_sucursal, n.clave_periodo AS espirit_periodo, n.clave_nomina AS espirit_tiponomina
+           w.cve111::citext AS espirit_sucursal, n.clave_periodo AS espirit_periodo, n.clave_nomina AS espirit_tiponomina,
+           ''::citext AS emisorcurp, e.txt205::citext AS emisorrfc, 0::numeric AS sepingresoacumulable,
+           0::numeric AS sepingresonoacumulable, ''::citext AS tiporelacion, ''::citext AS uuid,
+           round(coalesce(w.num65, 0)::numeric, 2) AS sueldo_diario
       FROM n JOIN t ON t.clave_trabajador = n.clave_trabajador
+      LEFT JOIN dbENC102 e ON e.cve153 = $1
       JOIN dbENC77 w ON w.cve107 = n.clave_trabajador AND w.NUM_DOC > 0
       LEFT JOIN dbENC73 m ON m.NUM_DOC = w.num75
       LEFT JOIN dbENC7 s ON s.cve16 = w.cve111 AND s.clave_empresa = w.cve340
@@ -732,11 +741,91 @@ LANGUAGE sql STABLE AS $f$
 $f$;
 
 -- ---------------------------------------------------------------------------------------------------------
+-- Formato "Interface ReciboNET" de los recibos fiscales (NR99A011.DetallesPorSucursal, CLS_PERIODO): en la base del
+-- proyecto de ReciboNET de cada sucursal (su ID_RECIBONET en bin/Projects.xml) sp_CreaTablaInterfaceReciboNet_ crea,
+-- si no está, la tabla de interfaz InterfaceReciboNet, y sp_AfectaTablaInterfaceReciboNet_ le agrega un renglón por
+-- trabajador y concepto; sus columnas son los parámetros. Los renglones quedan ahí para ReciboNET: una segunda
+-- exportación del mismo periodo los agrega otra vez.
+-- ---------------------------------------------------------------------------------------------------------
+CREATE OR REPLACE FUNCTION sp_CreaTablaInterfaceReciboNet_()
+RETURNS void
+LANGUAGE plpgsql AS $f$
+BEGIN
+    CREATE TABLE IF NOT EXISTS InterfaceReciboNet (
+    SERIE citext, SUCURSAL citext, MONEDA citext, TIPODECAMBIO float, NOCONTROL citext, METODODEPAGO citext,
+    CONDICIONESDEPAGO citext, FORMADEPAGO citext, EMISORCURP citext, EMISORRFC citext, RFC citext, RAZONSOCIAL citext,
+    CALLE citext, NOEXTERIOR citext, NOINTERIOR citext, REFERENCIA citext, COLONIA citext, LOCALIDAD citext, MUNICIPIO citext,
+    CLAVEENTFED citext, ESTADO citext, PAIS citext, CODIGOPOSTAL citext, EMAIL citext, SUBTOTAL float, IVAIMPORTE float,
+    TOTAL float, CONCEPTOPAGO citext, TIPONOMINA citext, REGISTROPATRONAL citext, RFCPATRONORIGEN citext, ORIGENRECURSO citext,
+    MONTORECURSOPROPIO float, NUMEMPLEADO citext, CURP citext, TIPOREGIMEN citext, NUMSEGURIDADSOCIAL citext,
+    FECHAPAGO timestamp, FECHAINICIALPAGO timestamp, FECHAFINALPAGO timestamp, NUMDIASPAGADOS float, DEPARTAMENTO citext,
+    CUENTABANCARIA citext, CLABE citext, BANCO citext, FECHAINICIORELLABORAL timestamp, ANTIGUEDAD citext, PUESTO citext,
+    TIPOCONTRATO citext, SINDICALIZADO citext, TIPOJORNADA citext, PERIODICIDADPAGO citext, SALARIOBASECOTAPOR float,
+    RIESGOPUESTO int, SALARIODIARIOINTEGRADO float, SUBRFCLABORA citext, SUBPORCENTAJETIEMPO float, TIPOMOVIMIENTO citext,
+    TIPOPERCEPCION_DEDUCCION citext, CLAVE citext, CONCEPTO citext, IMPORTEGRAVADO float, IMPORTEEXENTO float,
+    ACCIONVALORMERCADO float, ACCIONPRECIOALOTORGARSE float, DIASINCAPACIDAD int, TIPOINCAPACIDAD citext,
+    DESCUENTOINCAPACIDAD float, DIASHORASEXTRA int, TIPOHORASEXTRA citext, HORASEXTRA int, IMPORTEPAGADOHORASEXTRA float,
+    JUBTOTALPAGADO float, JUBTOTALPARCIALIDAD float, JUBMONTODIARIO float, JUBINGRESOACUMULABLE float,
+    JUBINGRESONOACUMULABLE float, SEPTOTALPAGADO float, SEPNUMANIOSSERVICIO float, SEPULTIMOSUELDOMENSORD float,
+    SEPINGRESOACUMULABLE float, SEPINGRESONOACUMULABLE float, TIPOOTROPAGO citext, OTROPAGOCLAVE citext,
+    OTROPAGOCONCEPTO citext, OTROPAGOIMPORTE float, OTROPAGOSUBSIDIOCAUSADO float, COMPENSACIONSALDOAFAVOR float,
+    COMPENSACIONANIO int, COMPENSASIONREMANENTESALFAV float, TIPORELACION citext, UUID citext, ESPIRIT_EMPRESA citext,
+    ESPIRIT_SUCURSAL citext, ESPIRIT_PERIODO citext, ESPIRIT_TIPONOMINA citext, SUELDO_DIARIO float
+    );
+END
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_AfectaTablaInterfaceReciboNet_(
+    serie citext, sucursal citext, moneda citext, tipodecambio float, nocontrol citext, metododepago citext,
+    condicionesdepago citext, formadepago citext, emisorcurp citext, emisorrfc citext, rfc citext, razonsocial citext,
+    calle citext, noexterior citext, nointerior citext, referencia citext, colonia citext, localidad citext, municipio citext,
+    claveentfed citext, estado citext, pais citext, codigopostal citext, email citext, subtotal float, ivaimporte float,
+    total float, conceptopago citext, tiponomina citext, registropatronal citext, rfcpatronorigen citext, origenrecurso citext,
+    montorecursopropio float, numempleado citext, curp citext, tiporegimen citext, numseguridadsocial citext,
+    fechapago timestamp, fechainicialpago timestamp, fechafinalpago timestamp, numdiaspagados float, departamento citext,
+    cuentabancaria citext, clabe citext, banco citext, fechainiciorellaboral timestamp, antiguedad citext, puesto citext,
+    tipocontrato citext, sindicalizado citext, tipojornada citext, periodicidadpago citext, salariobasecotapor float,
+    riesgopuesto int, salariodiariointegrado float, subrfclabora citext, subporcentajetiempo float, tipomovimiento citext,
+    tipopercepcion_deduccion citext, clave citext, concepto citext, importegravado float, importeexento float,
+    accionvalormercado float, accionprecioalotorgarse float, diasincapacidad int, tipoincapacidad citext,
+    descuentoincapacidad float, diashorasextra int, tipohorasextra citext, horasextra int, importepagadohorasextra float,
+    jubtotalpagado float, jubtotalparcialidad float, jubmontodiario float, jubingresoacumulable float,
+    jubingresonoacumulable float, septotalpagado float, sepnumaniosservicio float, sepultimosueldomensord float,
+    sepingresoacumulable float, sepingresonoacumulable float, tipootropago citext, otropagoclave citext,
+    otropagoconcepto citext, otropagoimporte float, otropagosubsidiocausado float, compensacionsaldoafavor float,
+    compensacionanio int, compensasionremanentesalfav float, tiporelacion citext, uuid citext, espirit_empresa citext,
+    espirit_sucursal citext, espirit_periodo citext, espirit_tiponomina citext, sueldo_diario float)
+RETURNS void
+LANGUAGE sql AS $f$
+    INSERT INTO InterfaceReciboNet (
+    SERIE, SUCURSAL, MONEDA, TIPODECAMBIO, NOCONTROL, METODODEPAGO, CONDICIONESDEPAGO, FORMADEPAGO, EMISORCURP,
+    EMISORRFC, RFC, RAZONSOCIAL, CALLE, NOEXTERIOR, NOINTERIOR, REFERENCIA, COLONIA, LOCALIDAD, MUNICIPIO,
+    CLAVEENTFED, ESTADO, PAIS, CODIGOPOSTAL, EMAIL, SUBTOTAL, IVAIMPORTE, TOTAL, CONCEPTOPAGO, TIPONOMINA,
+    REGISTROPATRONAL, RFCPATRONORIGEN, ORIGENRECURSO, MONTORECURSOPROPIO, NUMEMPLEADO, CURP, TIPOREGIMEN,
+    NUMSEGURIDADSOCIAL, FECHAPAGO, FECHAINICIALPAGO, FECHAFINALPAGO, NUMDIASPAGADOS, DEPARTAMENTO, CUENTABANCARIA,
+    CLABE, BANCO, FECHAINICIORELLABORAL, ANTIGUEDAD, PUESTO, TIPOCONTRATO, SINDICALIZADO, TIPOJORNADA,
+    PERIODICIDADPAGO, SALARIOBASECOTAPOR, RIESGOPUESTO, SALARIODIARIOINTEGRADO, SUBRFCLABORA, SUBPORCENTAJETIEMPO,
+    TIPOMOVIMIENTO, TIPOPERCEPCION_DEDUCCION, CLAVE, CONCEPTO, IMPORTEGRAVADO, IMPORTEEXENTO, ACCIONVALORMERCADO,
+    ACCIONPRECIOALOTORGARSE, DIASINCAPACIDAD, TIPOINCAPACIDAD, DESCUENTOINCAPACIDAD, DIASHORASEXTRA, TIPOHORASEXTRA,
+    HORASEXTRA, IMPORTEPAGADOHORASEXTRA, JUBTOTALPAGADO, JUBTOTALPARCIALIDAD, JUBMONTODIARIO, JUBINGRESOACUMULABLE,
+    JUBINGRESONOACUMULABLE, SEPTOTALPAGADO, SEPNUMANIOSSERVICIO, SEPULTIMOSUELDOMENSORD, SEPINGRESOACUMULABLE,
+    SEPINGRESONOACUMULABLE, TIPOOTROPAGO, OTROPAGOCLAVE, OTROPAGOCONCEPTO, OTROPAGOIMPORTE, OTROPAGOSUBSIDIOCAUSADO,
+    COMPENSACIONSALDOAFAVOR, COMPENSACIONANIO, COMPENSASIONREMANENTESALFAV, TIPORELACION, UUID, ESPIRIT_EMPRESA,
+    ESPIRIT_SUCURSAL, ESPIRIT_PERIODO, ESPIRIT_TIPONOMINA, SUELDO_DIARIO)
+    VALUES (
+    $1, $2, $3, $4, $5, $6, $7, $8, $9, $10, $11, $12, $13, $14, $15, $16, $17, $18, $19, $20, $21, $22, $23, $24,
+    $25, $26, $27, $28, $29, $30, $31, $32, $33, $34, $35, $36, $37, $38, $39, $40, $41, $42, $43, $44, $45, $46, $47,
+    $48, $49, $50, $51, $52, $53, $54, $55, $56, $57, $58, $59, $60, $61, $62, $63, $64, $65, $66, $67, $68, $69, $70,
+    $71, $72, $73, $74, $75, $76, $77, $78, $79, $80, $81, $82, $83, $84, $85, $86, $87, $88, $89, $90, $91, $92, $93,
+    $94, $95, $96, $97)
+$f$;
+
+-- ---------------------------------------------------------------------------------------------------------
 -- Relación de UUID (REPNOM 995, NR990015, operación Consultar): el neto de cada recibo de la nómina y periodo (o de
 -- los finiquitos de @Fecha_I a @Fecha_F) de las sucursales de @Sucursal ("('MTY','TRC')") contra su timbre
 -- (dbRECIBOS_TIMBRADOS). @Consulta: 0 todos, 1 con UUID, 2 sin UUID, 3 con diferencia entre lo pagado y lo timbrado,
 -- 4 neto en cero o negativo, 5 sólo recibos cancelados. SUMA_* son los totales que NR990016 lee del primer renglón.
--- Las operaciones Sincronizar traen los UUID de la base de ReciboNET (CLS_ReciboBAL) y no se escriben aquí.
+-- Las operaciones Sincronizar, abajo.
 -- ---------------------------------------------------------------------------------------------------------
 CREATE OR REPLACE FUNCTION rpt_consulta_uuid_(p_consulta int, p_tipo citext, p_empresa citext, p_sucursal text,
     p_tiponomina citext, p_periodo citext, p_fecha_i timestamp, p_fecha_f timestamp)
@@ -787,6 +876,65 @@ DECLARE
 BEGIN
     OPEN c FOR SELECT * FROM rpt_consulta_uuid_($1, $2, $3, $4, $5, $6, $7, $8);
     RETURN NEXT c;
+END
+$f$;
+
+-- Operaciones Sincronizar (TIMBRADOS) y CANCELADOS de la 995: por cada sucursal con proyecto de ReciboNET, NR990015 lee
+-- los recibos del proyecto (CLS_ReciboBAL.GetRecibosTimbrados, el informe GetRecibosTimbrados de 059) y los carga uno a
+-- uno en la relación temporal dbTMP_RELACION_UUID (sp_CargaTmpRelacionUUID_: @Operacion 'B' la vacía, 'C' agrega el
+-- recibo); NR990016 la lista (sp_GetTmpRelacionUUID_: las columnas de su rejilla y SUMA_TOTAL, la suma de TOTAL).
+CREATE TABLE IF NOT EXISTS dbTMP_RELACION_UUID (
+    TIPO           citext,
+    EMPRESA        citext,
+    SUCURSAL       citext,
+    TIPONOMINA     citext,
+    PERIODO        citext,
+    EMPLEADO       citext,
+    UUID           citext,
+    SUBTOTAL       numeric(18,2),
+    FECHA          timestamp,
+    FECHATIMBRADO  timestamp,
+    FECHACANCELADO timestamp
+);
+
+CREATE OR REPLACE FUNCTION sp_CargaTmpRelacionUUID_(operacion citext, tipo citext, empresa citext, sucursal citext,
+    tiponomina citext, periodo citext, empleado citext, uuid citext, subtotal numeric, fecha timestamp,
+    fechatimbrado timestamp, fechacancelado timestamp)
+RETURNS void
+LANGUAGE plpgsql AS $f$
+BEGIN
+    IF $1 = 'B' THEN
+        DELETE FROM dbTMP_RELACION_UUID;
+    ELSIF $1 = 'C' THEN
+        INSERT INTO dbTMP_RELACION_UUID (TIPO, EMPRESA, SUCURSAL, TIPONOMINA, PERIODO, EMPLEADO, UUID, SUBTOTAL, FECHA,
+                                         FECHATIMBRADO, FECHACANCELADO)
+        VALUES ($2, $3, $4, $5, $6, $7, $8, $9, $10, $11, $12);
+    END IF;
+END
+$f$;
+
+CREATE OR REPLACE FUNCTION sp_GetTmpRelacionUUID_()
+RETURNS TABLE (empresa citext, sucursal citext, nomina citext, clave_periodo citext, empleado citext, fecha timestamp,
+    folio_uuid citext, total numeric, suma_total numeric)
+LANGUAGE sql STABLE AS $f$
+    SELECT r.EMPRESA, r.SUCURSAL, r.TIPONOMINA, r.PERIODO, r.EMPLEADO, r.FECHA, r.UUID, r.SUBTOTAL, sum(r.SUBTOTAL) OVER ()
+      FROM dbTMP_RELACION_UUID r ORDER BY r.EMPLEADO, r.UUID
+$f$;
+
+-- Los comprobantes de los libros de comprobantes de Facturak (eFact_Cfds..., tablas DBENC<clave del libro>) que el
+-- informe GetRecibosTimbrados junta con eRecibos por libro y Id: su UUID, fecha de timbrado y cancelación ante el SAT.
+-- (En SQL Server el informe llegaría a esas tablas con SQL dinámico, que el stand-in no traduce.)
+CREATE OR REPLACE FUNCTION recibonet_comprobantes_()
+RETURNS TABLE (comprobantebookid int, comprobanteid int, uuid citext, fechatimbrado timestamp, cancelledonsat timestamp)
+LANGUAGE plpgsql STABLE AS $f$
+DECLARE
+    l record;
+BEGIN
+    FOR l IN SELECT m.CVE_BLOQ, m.TAB_ENC FROM dbMAESTRA m JOIN dbCONF_BLOQ b ON b.CVE_BLOQ = m.CVE_BLOQ
+              WHERE b.DES_BLOQ LIKE 'eFact_Cfds%' LOOP
+        RETURN QUERY EXECUTE format('SELECT $1, NUM_DOC, UUID::citext, FechaTimbrado, CancelledOnSAT FROM %I WHERE NUM_DOC > 0',
+                                    lower(l.TAB_ENC)) USING l.CVE_BLOQ::int;
+    END LOOP;
 END
 $f$;
 

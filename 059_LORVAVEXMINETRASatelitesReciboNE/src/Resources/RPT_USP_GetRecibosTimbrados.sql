@@ -1,16 +1,17 @@
 -- GetRecibosTimbrados (reporte del eBook; CLS_ReciboDAL.GetRecibosTimbrados, 067 NR990015): un renglón por recibo
--- timbrado (@ORIGEN TIMBRADOS) o cancelado (CANCELADAS) de la empresa, sucursal, tipo de nómina y periodo de Espirit
--- (vacío = todos) pagado entre @FechaInicio y @FechaFinal (yyyy/MM/dd), con su folio, trabajador y neto.
-SELECT Series_Folios, MAX(Serie) AS Serie, MAX(Folio) AS Folio, RFC, MAX(RazonSocial) AS RazonSocial, MAX(NumEmpleado) AS NumEmpleado,
-       MAX(FechaPago) AS FechaPago, MAX(Total) AS Total, MAX(ComprobanteId) AS ComprobanteId, MAX(ComprobanteBookId) AS ComprobanteBookId,
-       MAX(espirit_empresa) AS Empresa, MAX(espirit_sucursal) AS Sucursal, MAX(espirit_tiponomina) AS TipoNomina, MAX(espirit_periodo) AS Periodo
-  FROM eRecibos
- WHERE NUM_DOC > 0 AND Procesado = 1
-   AND (@ORIGEN = 'CANCELADAS' AND ISNULL(IsCanceled, 0) = 1 OR @ORIGEN <> 'CANCELADAS' AND ISNULL(IsCanceled, 0) = 0)
-   AND (ISNULL(@Empresa, '') = '' OR espirit_empresa = @Empresa)
-   AND (ISNULL(@Sucursal, '') = '' OR espirit_sucursal = @Sucursal)
-   AND (ISNULL(@TipoNomina, '') = '' OR espirit_tiponomina = @TipoNomina)
-   AND (ISNULL(@Periodo, '') = '' OR espirit_periodo = @Periodo)
-   AND FechaPago >= CAST(@FechaInicio AS datetime) AND FechaPago < DATEADD(dd, 1, CAST(@FechaFinal AS datetime))
- GROUP BY Series_Folios, RFC
- ORDER BY Series_Folios
+-- timbrado (@ORIGEN TIMBRADOS) o cancelado (CANCELADAS) de la empresa y sucursal de Espirit: de nómina (@Tipo N) del
+-- tipo de nómina y periodo, de finiquito los pagados entre @FechaInicio y @FechaFinal (yyyy-MM-dd); con lo que
+-- NR990015 carga en la relación de UUID: el trabajador, el UUID y las fechas del comprobante (recibonet_comprobantes_
+-- de db/089 lee los libros de comprobantes) y el total del recibo.
+SELECT MAX(R.espirit_empresa) AS EMPRESA, MAX(R.espirit_sucursal) AS SUCURSAL, MAX(R.espirit_tiponomina) AS TIPONOMINA,
+       MAX(R.espirit_periodo) AS PERIODO, MAX(R.NumEmpleado) AS EMPLEADO, C.UUID, MAX(R.Total) AS SUBTOTAL,
+       MAX(R.FechaPago) AS FECHA, MAX(C.FechaTimbrado) AS FECHATIMBRADO, MAX(C.CancelledOnSAT) AS FECHACANCELADO
+  FROM eRecibos R
+  JOIN dbo.recibonet_comprobantes_() C ON C.ComprobanteBookId = R.ComprobanteBookId AND C.ComprobanteId = R.ComprobanteId
+ WHERE R.NUM_DOC > 0 AND R.Procesado = 1
+   AND (@ORIGEN = 'CANCELADAS' AND ISNULL(R.IsCanceled, 0) = 1 OR @ORIGEN <> 'CANCELADAS' AND ISNULL(R.IsCanceled, 0) = 0)
+   AND R.espirit_empresa = @Empresa AND R.espirit_sucursal = @Sucursal
+   AND (@Tipo = 'N' AND R.espirit_tiponomina = @TipoNomina AND R.espirit_periodo = @Periodo
+        OR @Tipo <> 'N' AND R.FechaPago >= CAST(@FechaInicio AS datetime) AND R.FechaPago < DATEADD(dd, 1, CAST(@FechaFinal AS datetime)))
+ GROUP BY C.UUID
+ ORDER BY EMPLEADO
