@@ -124,15 +124,15 @@ Public Class RECIBONET_Tests
     ''' trabajador, CFDLib lo sella con el certificado de la empresa, el PAC stand-in lo timbra y Facturak lo guarda en
     ''' su libro de comprobantes: folios R1 y R2, UUID del PAC, XML con el complemento de nómina y el sello verificable.
     ''' </summary>
-    ''' <summary>Importa el layout del periodo y genera y timbra sus recibos (lo timbrado antes para esos trabajadores se
-    ''' cancela, como en Recibos Cancelados); regresa los renglones de eRecibos de la importación.</summary>
-    Private Shared Function Timbra() As DataTable
+    ''' <summary>Importa el layout del periodo (otro archivo si se da) y genera y timbra sus recibos (lo timbrado antes para
+    ''' esos trabajadores se cancela, como en Recibos Cancelados); regresa los renglones de eRecibos de la importación.</summary>
+    Private Shared Function Timbra(Optional ByVal Archivo As String = Nothing) As DataTable
         For Each Previo As DataRow In Consulta("SELECT DISTINCT ComprobanteId, ComprobanteBookId, RFC FROM eRecibos WHERE Procesado = 1 AND ISNULL(IsCanceled, 0) = 0 AND RFC IN ('PELJ800101AB1', 'GARM850202CD3')").Rows
             Call New CLS_ReciboBAL().SetCancelledRecibo(CInt(Previo(0)), CInt(Previo(1)), CStr(Previo(2)))
         Next
         Dim Layout As New LORVAVEX.MINETRA.Satelites.ReciboNETCore.Interfaces.CLS_InterfaceTxt_12
         Dim Recibos As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset = Nothing
-        Layout.ImportDocument(Path.Combine(Datos, "nomina_2026_12_15.txt"), Recibos)
+        Layout.ImportDocument(If(Archivo, Path.Combine(Datos, "nomina_2026_12_15.txt")), Recibos)
         Assert.True(String.IsNullOrEmpty(Layout.ErroMessage), Layout.ErroMessage)
         Layout.Save(Recibos)
         Assert.Equal(6, Recibos.HeaderTable.Rows.Count)
@@ -203,5 +203,58 @@ Public Class RECIBONET_Tests
             ConfigBAL.Save(Config)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' REPNOM 995 (NR990015), Sincronizar y Sincronizar Cancelaciones: el periodo cerrado 202623 de la nómina 1 de la
+    ''' empresa 001, sucursal MTY (proyecto 1 de Projects.xml), timbrado dos veces por ReciboNETCore (el layout con su
+    ''' registro XX de Espirit); el segundo timbrado cancela el primero. NR990016 lista los UUID vivos y, entre los
+    ''' cancelados (también los de corridas anteriores), los del primero.
+    ''' </summary>
+    <Fact>
+    Public Sub RelacionUUID_SincronizaLosTimbradosYLosCancelados()
+        Dim Layout As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".txt")
+        File.WriteAllText(Layout, File.ReadAllText(Path.Combine(Datos, "nomina_2026_12_15.txt")) & "XX|001|MTY|202623|1" & vbLf)
+        Try
+            Dim Cancelados As List(Of String) = Uuids(Timbra(Layout))
+            Dim Timbrados As List(Of String) = Uuids(Timbra(Layout))
+            Assert.Equal(Timbrados, Sincroniza(0))
+            Dim Lista As List(Of String) = Sincroniza(2)
+            Assert.Subset(Lista.ToHashSet(), Cancelados.ToHashSet())
+            Assert.Empty(Lista.Intersect(Timbrados))
+        Finally
+            File.Delete(Layout)
+        End Try
+    End Sub
+
+    ''' <summary>Los UUID de los comprobantes de los renglones de eRecibos, en orden.</summary>
+    Private Shared Function Uuids(ByVal Filas As DataTable) As List(Of String)
+        Return Filas.Rows.Cast(Of DataRow).Select(Function(f) CStr(ReciboNetInstalado.Valor(String.Format("SELECT UUID FROM DBENC{0} WHERE NUM_DOC = @P0", f("ComprobanteBookId")), f("ComprobanteId")))).Distinct().OrderBy(Function(u) u).ToList()
+    End Function
+
+    ''' <summary>Abre la 995 con sus valores iniciales, corre la operación y regresa, en orden, los UUID que lista NR990016.</summary>
+    Private Shared Function Sincroniza(ByVal Operacion As Integer) As List(Of String)
+        Global.LORVAVEX.ZALBENO.MOD_GLOBAL.gUSUARIO = New Global.LORVAVEX.PROCNASA.Classes.CLS_USUARIO With {.Login = "ADMIN"}
+        Dim Lista As New List(Of String)
+        Using Forma As New Global.LORVAVEX.ESPIRIT.REPNOM.NR990015
+            Dim Mensajes As List(Of String) = Avisos(
+                Sub()
+                    Forma.Show()
+                    Windows.Forms.Application.DoEvents()
+                    CObj(Forma.Controls.Find("cmbOperacion", True)(0)).SelectedIndex = Operacion
+                    CObj(Forma.Controls.Find("btnAceptar", True)(0)).PerformClick()
+                End Sub,
+                atiende:=Function(f)
+                             Dim Relacion = TryCast(f, Global.LORVAVEX.ZALBENO.REPNOM.NR990016)
+                             If Relacion Is Nothing Then Return False
+                             If Relacion.Visible AndAlso Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).Last() Is Relacion Then
+                                 Lista = CType(CObj(Relacion.Controls.Find("GridControl1", True)(0)).DataSource, DataTable).AsEnumerable().Select(Function(r) CStr(r("FOLIO_UUID"))).OrderBy(Function(u) u).ToList()
+                                 Relacion.Close()
+                             End If
+                             Return True
+                         End Function)
+            Assert.Empty(Mensajes)
+        End Using
+        Return Lista
+    End Function
 
 End Class

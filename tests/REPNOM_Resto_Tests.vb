@@ -173,6 +173,42 @@ Public Class REPNOM_Resto_Tests
         End Using
     End Sub
 
+    ''' <summary>Recibos fiscales (99), formato "Interface ReciboNET": la sucursal MTY tiene el proyecto 1 de Projects.xml
+    ''' (esta base), y su tabla de interfaz recibe un renglón por trabajador y concepto del periodo cerrado 202623.</summary>
+    <Fact>
+    Public Sub RecibosFiscales_InterfaceReciboNET_UnRenglonPorTrabajadorYConcepto()
+        Using forma As New Global.LORVAVEX.ESPIRIT.REPNOM.NR990010
+            Dim avisos1 As New List(Of String), hecho As Boolean = False
+            Avisos(Sub()
+                       forma.Show()
+                       Application.DoEvents()
+                       Control(Of Button)(forma, "btnSeleccion2").PerformClick()
+                       Control(Of Button)(forma, "btnSeleccion2").PerformClick()
+                   End Sub)
+            Try
+                Avisos(Sub() Control(Of Button)(forma, "btnAceptar").PerformClick(),
+                       atiende:=Function(f)
+                                    Dim recibos = TryCast(f, Global.LORVAVEX.ESPIRIT.REPNOM.NR99A011)
+                                    If recibos Is Nothing Then Return False
+                                    If Not hecho AndAlso recibos.Visible AndAlso Application.OpenForms.Cast(Of Form).Last() Is recibos Then
+                                        hecho = True
+                                        avisos1 = Avisos(Sub()
+                                                             Control(Of ComboBox)(recibos, "cmbFormato").SelectedIndex = 2
+                                                             Control(Of Button)(recibos, "btnExportar").PerformClick()
+                                                         End Sub, atiende:=Function(g) g Is recibos)
+                                        recibos.Close()
+                                    End If
+                                    Return True
+                                End Function)
+                Assert.Equal({"Interface ReciboNET Terminada."}, avisos1.ToArray())
+                Assert.Equal(7, CInt(ReciboNetInstalado.Valor("SELECT COUNT(*) FROM InterfaceReciboNet WHERE ESPIRIT_EMPRESA = '001' AND ESPIRIT_PERIODO = '202623'")))
+                Assert.Equal(12757.5, CDbl(ReciboNetInstalado.Valor("SELECT IMPORTEGRAVADO FROM InterfaceReciboNet WHERE ESPIRIT_PERIODO = '202623' AND NUMEMPLEADO = '0002' AND CLAVE = '001'")), 2)
+            Finally
+                ReciboNetInstalado.Valor("DELETE FROM InterfaceReciboNet WHERE ESPIRIT_EMPRESA = '001' AND ESPIRIT_PERIODO = '202623'")
+            End Try
+        End Using
+    End Sub
+
     ''' <summary>Relación de UUID (995, Consultar): neto de la nómina contra lo timbrado y la diferencia.</summary>
     <Fact>
     Public Sub RelacionUUID_ConsultaNominaContraTimbrado()
