@@ -1,0 +1,2 @@
+-- Drop_Varios: los procedimientos inactivos que borra el instalador de Espirit (CLS_CHKEspiritBAL); los procedimientos
+-- de Espirit que usa la nómina están en db/ (db/setup.sh los carga): no hay aquí nada que borrar.
