@@ -38,6 +38,49 @@ Public Class ConsoftMainMenuRibbonMDIForm
         ResumeLayout(False)
     End Sub
 
+    ''' <summary>
+    ''' Al abrir, agrega a la cinta la de los módulos que escriben sus verificadores en dbRIBBON (p. ej. Espirit1.exe CHK):
+    ''' una página por grupo, un grupo por menú y un botón por opción, que abre el programa de su opción de menú (dbMENU)
+    ''' con "&amp;USR &amp;PASS" del usuario firmado. Las opciones sin programa (books) no llevan botón.
+    ''' </summary>
+    Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+        If Not DesignMode Then AgregaCintaModulos()
+        MyBase.OnLoad(e)
+    End Sub
+
+    Private Sub AgregaCintaModulos()
+        Try
+            Dim Cinta As DataTable = New LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer.CLS_RibbonConfiguration().GetRibbonMenu()
+            For Each Grupo As DataRow In Cinta.Select("ParentId = 0")
+                Dim Pagina As New DevExpress.XtraBars.Ribbon.RibbonPage(CStr(Grupo("Description")))
+                For Each Submenu As DataRow In Cinta.Select("ParentId = " & CInt(Grupo("Id")))
+                    Dim GrupoPagina As New DevExpress.XtraBars.Ribbon.RibbonPageGroup(CStr(Submenu("Description")))
+                    For Each Opcion As DataRow In Cinta.Select("ParentId = " & CInt(Submenu("Id")))
+                        Dim Programa As String = If(IsDBNull(Opcion("Ejecutable")), "", CStr(Opcion("Ejecutable")).Trim)
+                        Dim Argumentos As String = If(IsDBNull(Opcion("Parametros")), "", CStr(Opcion("Parametros")))
+                        If Programa = "" Then Continue For
+                        Dim Boton As New DevExpress.XtraBars.BarButtonItem With {.Caption = CStr(Opcion("Description"))}
+                        AddHandler Boton.ItemClick, Sub(s, a) AbreOpcion(Programa, Argumentos)
+                        GrupoPagina.ItemLinks.Add(Boton)
+                    Next
+                    Pagina.Groups.Add(GrupoPagina)
+                Next
+                RibbonControl.Pages.Add(Pagina)
+            Next
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Menú principal", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End Try
+    End Sub
+
+    Private Sub AbreOpcion(ByVal Programa As String, ByVal Argumentos As String)
+        Try
+            Dim Usuario = LORVAVEX.PROCNASA.GLOBAL.gUsuario
+            Process.Start(Programa, Argumentos.Replace("&USR", Usuario.Login).Replace("&PASS", Usuario.Password))
+        Catch ex As Exception
+            MessageBox.Show(String.Format("{0}: {1}", Programa, ex.Message), "Menú principal", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End Try
+    End Sub
+
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         If disposing Then components.Dispose()
         MyBase.Dispose(disposing)

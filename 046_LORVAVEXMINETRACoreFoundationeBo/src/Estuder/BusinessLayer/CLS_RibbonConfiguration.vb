@@ -25,6 +25,16 @@ Namespace Global.LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer
                                       "WHERE TIPO <> @TIPO ORDER BY ID", CLS_Conexion.Estuder, "@TIPO", "MENU")
         End Function
 
+        ''' <summary>
+        ''' Los elementos con el programa y los argumentos de la opción de menú que abre cada opción:
+        ''' Id, ParentId, Description, ItemType, Ejecutable, Parametros. Lo lee el menú principal.
+        ''' </summary>
+        Public Function GetRibbonMenu() As DataTable
+            Return CLS_Conexion.Tabla("SELECT R.ID AS Id, R.PARENT_ID AS ParentId, R.DESCRIPCION AS Description, R.ITEM_TYPE AS ItemType, " &
+                                      "M.EJECUTABLE AS Ejecutable, M.PARAMETROS AS Parametros FROM dbRIBBON R LEFT JOIN dbMENU M ON M.ID = R.MENU_OPTION_ID " &
+                                      "ORDER BY R.ORDEN, R.ID", CLS_Conexion.Estuder)
+        End Function
+
         ''' <summary>Agrega un grupo (ParentId 0) o un menú. Regresa su Id, padre de lo que va debajo.</summary>
         Public Function InsertParent(ByVal Info As CLS_RibbonConfigurationInfo) As Integer
             Return Agrega(Info)
