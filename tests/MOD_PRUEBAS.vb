@@ -29,6 +29,18 @@ Friend Module MOD_PRUEBAS
         End With
     End Sub
 
+    ''' <summary>Corre la acción con bin/ como carpeta actual, desde donde se inician los programas (README): lo que escriben
+    ''' en ella (p. ej. el fondo Fondo_EspiritJPG.jpg del instalador de Espirit) queda junto a ellos.</summary>
+    Friend Sub DesdeBin(ByVal accion As Action)
+        Dim actual As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
+        Try
+            accion()
+        Finally
+            Environment.CurrentDirectory = actual
+        End Try
+    End Sub
+
     ''' <summary>Corre la acción y regresa el texto de los MessageBox que mostró (cerrándolos, o contestándolos con
     ''' respuesta); atiende, si se da, recibe antes cada forma modal y regresa True si ya la atendió.</summary>
     Friend Function Avisos(ByVal accion As Action, Optional ByVal respuesta As DialogResult = DialogResult.None,

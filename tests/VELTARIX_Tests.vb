@@ -2,6 +2,7 @@ Imports System.Data.SqlClient
 Imports System.Globalization
 Imports System.IO
 Imports System.Threading
+Imports System.Windows.Forms
 Imports GarreVel.BusinessLayer
 Imports GarreVel.EntityObjects
 Imports LORVAVEX.PROCNASA.BackgroundTask
@@ -9,7 +10,8 @@ Imports LORVAVEX.PROCNASA.BackgroundTask
 ''' <summary>
 ''' El instalador de VeltaRix (CHK_NORBERIA) una vez para la clase: crea los books de VeltaRix, sus catálogos y los
 ''' procedimientos de importación y del visor SAT (db/075_veltarix). Los catálogos que recarga también los siembran
-''' 032/033/069 de otras partes (conceptos SAT, meses, ...).
+''' 032/033/069 de otras partes (conceptos SAT, meses, ...). Antes corre el de Espirit (Espirit1.exe CHK), como dice el
+''' README: la cinta de VeltaRix toma las opciones del menú que escribe. Cualquier aviso de los dos es una falla.
 ''' </summary>
 Public Class VeltaRixInstalado
     Public ReadOnly Avisados As List(Of String)
@@ -18,7 +20,9 @@ Public Class VeltaRixInstalado
         ConectaSistema()
         Thread.CurrentThread.CurrentCulture = New CultureInfo("es-MX")
         LORVAVEX.PROCNASA.GLOBAL.gUsuario = LORVAVEX.PROCNASA.Classes.CLS_USUARIO.GetUsuaurioByLogin_("ADMIN")
-        Avisados = Avisos(Sub() Call New CLS_CHKVeltaRixBAL().ExecuteAssemblyBookStructure())
+        Avisados = Avisos(Sub() DesdeBin(Sub() Call New LORVAVEX.ESPIRIT.Layers.BAL.CLS_CHKEspiritBAL().ExecuteAssemblyBookStructure()))
+        Avisados.AddRange(Avisos(Sub() Call New CLS_CHKVeltaRixBAL().ExecuteAssemblyBookStructure()))
+        Assert.True(Avisados.Count = 0, String.Join(" | ", Avisados))
     End Sub
 End Class
 
@@ -404,6 +408,25 @@ Public Class VELTARIX_Tests
         Assert.Contains(Lotes, Function(p) p.StepCustom = "END")
         Assert.Equal(1, CInt(Consulta("SELECT COUNT(*) FROM ReciboNomina_INV WHERE UUID = @P0", "6A1B2C3D-0002-4E5F-8A9B-000000000002").Rows(0)(0)))
         Assert.Equal(1, CInt(Consulta("SELECT COUNT(*) FROM BitacoraImportacion WHERE TipoImportacion = 'CO'").Rows(0)(0)))
+    End Sub
+
+    ''' <summary>El menú principal (VeltaRix.exe sin clave, xINM100010) muestra, tras sus páginas, la cinta de Espirit que
+    ''' escribió su instalador: sus páginas y un botón por opción del menú que abre un programa.</summary>
+    <Fact>
+    Public Sub MenuPrincipal_MuestraLaCintaDeEspirit()
+        Dim Textos As New List(Of String)
+        Dim Mensajes As List(Of String) = Avisos(Sub()
+                                                     Using frm As New VeltaRix.Forms.xINM100010
+                                                         frm.Show()
+                                                         Dim Cinta As ToolStrip = frm.Controls.OfType(Of DevExpress.XtraBars.Ribbon.RibbonControl)().Single()
+                                                         Textos.AddRange(Cinta.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text))
+                                                         frm.Close()
+                                                     End Using
+                                                 End Sub)
+        Assert.True(Mensajes.Count = 0, String.Join(" | ", Mensajes))
+        Assert.Contains("Recursos Humanos", Textos)
+        Assert.Contains("ABC de Trabajadores", Textos)
+        Assert.True(Textos.IndexOf("Otros") < Textos.IndexOf("Recursos Humanos"), String.Join(" | ", Textos))
     End Sub
 
     ''' <summary>Carga Excel Visor SAT (AAJ, xINC180010): la hoja del visor del SAT (tests/data/veltarix/visor_sat_2026.xlsx)
