@@ -410,23 +410,30 @@ Public Class VELTARIX_Tests
         Assert.Equal(1, CInt(Consulta("SELECT COUNT(*) FROM BitacoraImportacion WHERE TipoImportacion = 'CO'").Rows(0)(0)))
     End Sub
 
-    ''' <summary>El menú principal (VeltaRix.exe sin clave, xINM100010) muestra, tras sus páginas, la cinta de Espirit que
-    ''' escribió su instalador: sus páginas y un botón por opción del menú que abre un programa.</summary>
+    ''' <summary>El menú principal (VeltaRix.exe sin clave, xINM100010) muestra, tras sus páginas, la cinta que los
+    ''' verificadores escriben en dbRIBBON (la de Espirit, p. ej.): una página por grupo y un botón por opción del menú que
+    ''' abre un programa. La prueba da de alta su página con una opción de CAPTURAS con las clases de los verificadores.</summary>
     <Fact>
-    Public Sub MenuPrincipal_MuestraLaCintaDeEspirit()
-        Dim Textos As New List(Of String)
-        Dim Mensajes As List(Of String) = Avisos(Sub()
-                                                     Using frm As New VeltaRix.Forms.xINM100010
-                                                         frm.Show()
-                                                         Dim Cinta As ToolStrip = frm.Controls.OfType(Of DevExpress.XtraBars.Ribbon.RibbonControl)().Single()
-                                                         Textos.AddRange(Cinta.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text))
-                                                         frm.Close()
-                                                     End Using
-                                                 End Sub)
-        Assert.True(Mensajes.Count = 0, String.Join(" | ", Mensajes))
-        Assert.Contains("Recursos Humanos", Textos)
-        Assert.Contains("ABC de Trabajadores", Textos)
-        Assert.True(Textos.IndexOf("Otros") < Textos.IndexOf("Recursos Humanos"), String.Join(" | ", Textos))
+    Public Sub MenuPrincipal_MuestraLaCintaDeLosModulos()
+        Dim Cinta As New LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer.CLS_RibbonConfiguration
+        Try
+            Call New LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer.CLS_MENU().CreateMenuOption(0, "PRUEBA OPCION", "PRUEBA OPCION", "EXE", "CAPTURAS.exe", "&USR &PASS 30", Nothing, "", "PRUEBA")
+            Cinta.RibbonAddItems(Cinta.RibbonAddGroup(Cinta.RibbonAddPage("PRUEBA CINTA", "PRUEBA"), 0, "PRUEBA GRUPO", "PRUEBA"), New List(Of String) From {"PRUEBA OPCION"}, "PRUEBA")
+            Dim Textos As New List(Of String)
+            Dim Mensajes As List(Of String) = Avisos(Sub()
+                                                         Using frm As New VeltaRix.Forms.xINM100010
+                                                             frm.Show()
+                                                             Dim Barra As ToolStrip = frm.Controls.OfType(Of DevExpress.XtraBars.Ribbon.RibbonControl)().Single()
+                                                             Textos.AddRange(Barra.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text))
+                                                             frm.Close()
+                                                         End Using
+                                                     End Sub)
+            Assert.True(Mensajes.Count = 0, String.Join(" | ", Mensajes))
+            Assert.Contains("PRUEBA OPCION", Textos)
+            Assert.True(Textos.IndexOf("Otros") < Textos.IndexOf("PRUEBA CINTA") AndAlso Textos.IndexOf("PRUEBA CINTA") < Textos.IndexOf("PRUEBA OPCION"), String.Join(" | ", Textos))
+        Finally
+            Consulta("DELETE FROM estuder.dbRIBBON WHERE PROGRAMCODE = 'PRUEBA'; DELETE FROM estuder.dbMENU WHERE PROGRAMCODE = 'PRUEBA'; SELECT 1")
+        End Try
     End Sub
 
     ''' <summary>Carga Excel Visor SAT (AAJ, xINC180010): la hoja del visor del SAT (tests/data/veltarix/visor_sat_2026.xlsx)
