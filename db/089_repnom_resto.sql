@@ -921,6 +921,31 @@ LANGUAGE sql STABLE AS $f$
       FROM dbTMP_RELACION_UUID r ORDER BY r.EMPLEADO, r.UUID
 $f$;
 
+-- Afectar de NR990016 (CLS_CATALOGOS.AfectaTmpRelacionUUID): la relación del @Tipo (N nómina, F finiquitos, con la
+-- nómina y el periodo que trae) pasa a dbRECIBOS_TIMBRADOS, con las llaves con que la lee rpt_consulta_uuid_.
+-- @Operacion 0 (timbrados): un renglón por empresa, nómina, periodo y trabajador con el último timbrado, que reemplaza
+-- al anterior; el proyecto de ReciboNET es el de la sucursal. 2 (cancelados): quita los UUID cancelados.
+CREATE OR REPLACE FUNCTION sp_AfectaTmpRelacionUUID_(tipo citext, operacion int)
+RETURNS void
+LANGUAGE plpgsql AS $f$
+BEGIN
+    IF $2 = 0 THEN
+        INSERT INTO dbRECIBOS_TIMBRADOS (CLAVE_EMPRESA, TIPO_NOMINA, CLAVE_PERIODO, CLAVE_TRABAJADOR, UUID, TOTAL,
+                                         FECHA_TIMBRADO, ID_RECIBONET)
+        SELECT DISTINCT ON (r.EMPRESA, r.TIPONOMINA, r.PERIODO, r.EMPLEADO) r.EMPRESA, r.TIPONOMINA, r.PERIODO, r.EMPLEADO,
+               r.UUID, r.SUBTOTAL, r.FECHATIMBRADO, coalesce(s.ID_RECIBONET::int, 1)
+          FROM dbTMP_RELACION_UUID r LEFT JOIN dbENC7 s ON s.clave_empresa = r.EMPRESA AND s.cve16 = r.SUCURSAL
+         WHERE r.TIPO = $1
+         ORDER BY r.EMPRESA, r.TIPONOMINA, r.PERIODO, r.EMPLEADO, r.FECHATIMBRADO DESC
+        ON CONFLICT (CLAVE_EMPRESA, TIPO_NOMINA, CLAVE_PERIODO, CLAVE_TRABAJADOR) DO UPDATE
+           SET UUID = EXCLUDED.UUID, TOTAL = EXCLUDED.TOTAL, FECHA_TIMBRADO = EXCLUDED.FECHA_TIMBRADO,
+               ID_RECIBONET = EXCLUDED.ID_RECIBONET;
+    ELSIF $2 = 2 THEN
+        DELETE FROM dbRECIBOS_TIMBRADOS t USING dbTMP_RELACION_UUID r WHERE r.TIPO = $1 AND t.UUID = r.UUID;
+    END IF;
+END
+$f$;
+
 -- Los comprobantes de los libros de comprobantes de Facturak (eFact_Cfds..., tablas DBENC<clave del libro>) que el
 -- informe GetRecibosTimbrados junta con eRecibos por libro y Id: su UUID, fecha de timbrado y cancelación ante el SAT.
 -- (En SQL Server el informe llegaría a esas tablas con SQL dinámico, que el stand-in no traduce.)
