@@ -226,6 +226,37 @@ Public Class RECIBONET_Tests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Afectar de NR990016: el periodo 202623 de la nómina 1 de la empresa 001 (MTY) timbrado por ReciboNETCore con el
+    ''' neto de su nómina cerrada (0001: 6,154.92; 0002: 10,538.79). Sincronizar y Afectar dejan en dbRECIBOS_TIMBRADOS el
+    ''' UUID de cada trabajador, que Consultar lista sin diferencia; timbrado otra vez, Sincronizar Cancelaciones y Afectar
+    ''' quitan los UUID cancelados. Los timbres del periodo se reponen al final.
+    ''' </summary>
+    <Fact>
+    Public Sub RelacionUUID_AfectarGuardaLosTimbradosYQuitaLosCancelados()
+        Dim Previos As DataTable = Consulta("SELECT CLAVE_EMPRESA, TIPO_NOMINA, CLAVE_PERIODO, CLAVE_TRABAJADOR, UUID, TOTAL, FECHA_TIMBRADO, ID_RECIBONET FROM dbRECIBOS_TIMBRADOS WHERE CLAVE_PERIODO = '202623'")
+        Dim Layout As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".txt")
+        File.WriteAllText(Layout, File.ReadAllText(Path.Combine(Datos, "nomina_2026_12_15.txt")).Replace("|6595.47", "|6154.92").Replace("ISR|724.03", "ISR|1164.58") _
+                          .Replace("|10743.43", "|10538.79").Replace("ISR|1703.82", "ISR|1908.46") & "XX|001|MTY|202623|1" & vbLf)
+        Try
+            Dim Timbrados As List(Of String) = Uuids(Timbra(Layout))
+            Opera(0, Afecta:=True)
+            Dim Consultados As DataTable = Opera(1)
+            Assert.Equal(Timbrados, Consultados.AsEnumerable().Select(Function(r) CStr(r("UUID"))).OrderBy(Function(u) u).ToList())
+            Assert.All(Consultados.AsEnumerable(), Sub(r) Assert.Equal(0D, CDec(r("DIFERENCIA"))))
+            Timbra(Layout)
+            Opera(2, Afecta:=True)
+            Assert.Equal(0, CInt(ReciboNetInstalado.Valor(String.Format("SELECT COUNT(*) FROM dbRECIBOS_TIMBRADOS WHERE UUID IN ('{0}')", String.Join("', '", Timbrados)))))
+        Finally
+            File.Delete(Layout)
+            ReciboNetInstalado.Valor("DELETE FROM dbRECIBOS_TIMBRADOS WHERE CLAVE_PERIODO = '202623'")
+            For Each Previo As DataRow In Previos.Rows
+                ReciboNetInstalado.Valor("INSERT INTO dbRECIBOS_TIMBRADOS (CLAVE_EMPRESA, TIPO_NOMINA, CLAVE_PERIODO, CLAVE_TRABAJADOR, UUID, TOTAL, FECHA_TIMBRADO, ID_RECIBONET) " &
+                                         "VALUES (@P0, @P1, @P2, @P3, @P4, @P5, @P6, @P7)", Previo.ItemArray)
+            Next
+        End Try
+    End Sub
+
     ''' <summary>Los UUID de los comprobantes de los renglones de eRecibos, en orden.</summary>
     Private Shared Function Uuids(ByVal Filas As DataTable) As List(Of String)
         Return Filas.Rows.Cast(Of DataRow).Select(Function(f) CStr(ReciboNetInstalado.Valor(String.Format("SELECT UUID FROM DBENC{0} WHERE NUM_DOC = @P0", f("ComprobanteBookId")), f("ComprobanteId")))).Distinct().OrderBy(Function(u) u).ToList()
@@ -233,8 +264,14 @@ Public Class RECIBONET_Tests
 
     ''' <summary>Abre la 995 con sus valores iniciales, corre la operación y regresa, en orden, los UUID que lista NR990016.</summary>
     Private Shared Function Sincroniza(ByVal Operacion As Integer) As List(Of String)
+        Return Opera(Operacion).AsEnumerable().Select(Function(r) CStr(r("FOLIO_UUID"))).OrderBy(Function(u) u).ToList()
+    End Function
+
+    ''' <summary>Abre la 995 con sus valores iniciales, corre la operación (con Afecta, oprime después Afectar de NR990016,
+    ''' cuyo único aviso debe ser el de terminado) y regresa lo que lista NR990016.</summary>
+    Private Shared Function Opera(ByVal Operacion As Integer, Optional ByVal Afecta As Boolean = False) As DataTable
         Global.LORVAVEX.ZALBENO.MOD_GLOBAL.gUSUARIO = New Global.LORVAVEX.PROCNASA.Classes.CLS_USUARIO With {.Login = "ADMIN"}
-        Dim Lista As New List(Of String)
+        Dim Tabla As DataTable = Nothing
         Using Forma As New Global.LORVAVEX.ESPIRIT.REPNOM.NR990015
             Dim Mensajes As List(Of String) = Avisos(
                 Sub()
@@ -247,14 +284,19 @@ Public Class RECIBONET_Tests
                              Dim Relacion = TryCast(f, Global.LORVAVEX.ZALBENO.REPNOM.NR990016)
                              If Relacion Is Nothing Then Return False
                              If Relacion.Visible AndAlso Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).Last() Is Relacion Then
-                                 Lista = CType(CObj(Relacion.Controls.Find("GridControl1", True)(0)).DataSource, DataTable).AsEnumerable().Select(Function(r) CStr(r("FOLIO_UUID"))).OrderBy(Function(u) u).ToList()
-                                 Relacion.Close()
+                                 Dim Afectar As Windows.Forms.Button = CObj(Relacion.Controls.Find("btnAfectar", True)(0))
+                                 If Afecta AndAlso Afectar.Enabled Then
+                                     Relacion.BeginInvoke(Sub() Afectar.PerformClick())
+                                 Else
+                                     Tabla = CType(CObj(Relacion.Controls.Find("GridControl1", True)(0)).DataSource, DataTable)
+                                     Relacion.Close()
+                                 End If
                              End If
                              Return True
                          End Function)
-            Assert.Empty(Mensajes)
+            Assert.Equal(If(Afecta, {"Afectacion de UUID Terminada."}, New String() {}), Mensajes)
         End Using
-        Return Lista
+        Return Tabla
     End Function
 
 End Class
