@@ -1,13 +1,11 @@
-Imports System.Data.SqlClient
 Imports System.Globalization
 Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
 Imports System.Security.Cryptography
 Imports System.Security.Cryptography.X509Certificates
 Imports System.Threading
 Imports System.Xml
 Imports LORVAVEX.MINETRA.Satelites.ReciboNETCore.BusinessLayer
+Imports Ejemplo = ReciboNETEjemplo.SUB_MAIN
 
 ''' <summary>
 ''' ReciboNET instalado (RECIBONET_CHK: CLS_ReciboNet) y configurado como lo dejan sus pantallas de configuración, que
@@ -21,60 +19,22 @@ Public Class ReciboNetInstalado
     Public ReadOnly Avisados As List(Of String)
     Private ReadOnly Pac As Process
 
+    ''' <summary>Los pasos del ejemplo ReciboNETEjemplo.exe (073): instalación y configuración, y el PAC.</summary>
     Public Sub New()
         ConectaSistema()
         Thread.CurrentThread.CurrentCulture = New CultureInfo("es-MX")
         LORVAVEX.PROCNASA.GLOBAL.gUsuario = LORVAVEX.PROCNASA.Classes.CLS_USUARIO.GetUsuaurioByLogin_("ADMIN")
-        Avisados = Avisos(Sub() Call New CLS_ReciboNet().ExecuteAssemblyBookStructure())
-        Dim Datos As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "tests", "data", "recibonet")
-        Alta("CompanyInfo", "Rfc", "EPR010101AB1", "RazonSocial", "EMPRESA DE PRUEBAS SA DE CV", "CodigoPostal", "64000")
-        Alta("eFact_Sucursales", "Nombre", "MATRIZ", "Serie", "R", "CodigoPostal", "64000", "Estado", "NLE", "Pais", "MEX")
-        Alta("eFact_Certificados", "SerialNumber", "30001000000500003416", "Certificado", Convert.ToBase64String(File.ReadAllBytes(Path.Combine(Datos, "csd_EPR010101AB1.cer"))),
-             "Llave", Convert.ToBase64String(File.ReadAllBytes(Path.Combine(Datos, "csd_EPR010101AB1.pfx"))), "ValidFrom", New Date(2026, 1, 1), "ValidTo", New Date(2036, 12, 1),
-             "Active", 1, "PrivateKeyLength", 2048)
-        Dim TipoR As Object = Valor(String.Format("SELECT NUM_DOC FROM {0} WHERE TypeKey = 'R' AND NUM_DOC > 0", TablaDe("eFact_OperType")))
-        Alta("eFact_Series", "Serie", "R", "Rfc", "EPR010101AB1", "OperationType", TipoR, "FirstFolio", 1, "LastFolio", 0, "NextFolio", 1, "Sucursal", 1)
-        Alta("eFact_GeneralConfig", "CFDVersion", 4, "PSECFDI", 3, "CFDIEnProduccion", 0, "NoDecimalesCFD", 2, "RegimenFiscal", "601")
-        Alta("eFact_FoliosControl", "FoliosComprados", 100, "FolioConsumidos", 0)
-        Valor(String.Format("UPDATE {0} SET Cuenta = 'EPR010101AB1', Password = 'YmFleg==' WHERE PSECFDI = 3", TablaDe("eFact_ConfiguracionPac")))
-        LORVAVEX.MINETRA.Satelites.Facturak.MOD_General.gGeneralConfig = Nothing
-        Dim Puerto As Integer
-        Dim Escucha As New TcpListener(IPAddress.Loopback, 0)
-        Escucha.Start()
-        Puerto = CType(Escucha.LocalEndpoint, IPEndPoint).Port
-        Escucha.Stop()
-        Pac = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" {1}", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PACStandIn.exe"), Puerto)) With {
-                                .UseShellExecute = False, .RedirectStandardOutput = True})
-        Pac.StandardOutput.ReadLine()
-        Environment.SetEnvironmentVariable("LORVAVEX_PAC", String.Format("http://127.0.0.1:{0}/", Puerto))
+        Avisados = Avisos(Sub() Ejemplo.Instala(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "tests", "data", "recibonet")))
+        Pac = Ejemplo.IniciaPac()
     End Sub
 
     Public Shared Function TablaDe(ByVal Libro As String) As String
-        Return CStr(Valor("SELECT M.TAB_ENC FROM dbMAESTRA M JOIN dbCONF_BLOQ B ON B.CVE_BLOQ = M.CVE_BLOQ WHERE B.DES_BLOQ = @P0", Libro))
+        Return Ejemplo.TablaDe(Libro)
     End Function
 
     Public Shared Function Valor(ByVal Sql As String, ByVal ParamArray Valores() As Object) As Object
-        Using cn As New SqlConnection(Conexion), cmd As New SqlCommand(Sql, cn)
-            For i As Integer = 0 To Valores.Length - 1
-                cmd.Parameters.AddWithValue("@P" & i, Valores(i))
-            Next
-            cn.Open()
-            Return cmd.ExecuteScalar()
-        End Using
+        Return Ejemplo.Valor(Sql, Valores)
     End Function
-
-    ''' <summary>Deja en el libro un solo renglón con los valores dados (columna, valor, ...).</summary>
-    Private Shared Sub Alta(ByVal Libro As String, ByVal ParamArray Pares() As Object)
-        Dim Tabla As String = TablaDe(Libro)
-        Dim Columnas As New List(Of String) From {"CVE_ENC", "CVE_BLOQ", "NUM_DOC", "FHA_ALTA"}
-        Dim Parametros As New List(Of Object) From {1, Valor("SELECT CVE_BLOQ FROM dbMAESTRA WHERE TAB_ENC = @P0", Tabla), 1, Date.Now}
-        For i As Integer = 0 To Pares.Length - 1 Step 2
-            Columnas.Add(CStr(Pares(i)))
-            Parametros.Add(Pares(i + 1))
-        Next
-        Valor(String.Format("DELETE FROM {0}; INSERT INTO {0} ({1}) VALUES ({2}); UPDATE dbCONF_BLOQ SET FOL_ACT = 1 WHERE DES_BLOQ = '{3}'", Tabla, String.Join(", ", Columnas),
-                            String.Join(", ", Columnas.Select(Function(c, i) "@P" & i)), Libro), Parametros.ToArray())
-    End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not Pac.HasExited Then Pac.Kill()
@@ -97,14 +57,7 @@ Public Class RECIBONET_Tests
     End Sub
 
     Private Shared Function Consulta(ByVal sql As String, ByVal ParamArray valores() As Object) As DataTable
-        Using cn As New SqlConnection(Conexion), da As New SqlDataAdapter(sql, cn)
-            For i As Integer = 0 To valores.Length - 1
-                da.SelectCommand.Parameters.AddWithValue("@P" & i, valores(i))
-            Next
-            Dim dt As New DataTable
-            da.Fill(dt)
-            Return dt
-        End Using
+        Return Ejemplo.Consulta(sql, valores)
     End Function
 
     ''' <summary>Los libros de ReciboNET y de Facturak, los catálogos del SAT, el tipo de comprobante R y los procedimientos de sus reportes.</summary>
@@ -127,17 +80,13 @@ Public Class RECIBONET_Tests
     ''' <summary>Importa el layout del periodo (otro archivo si se da) y genera y timbra sus recibos (lo timbrado antes para
     ''' esos trabajadores se cancela, como en Recibos Cancelados); regresa los renglones de eRecibos de la importación.</summary>
     Private Shared Function Timbra(Optional ByVal Archivo As String = Nothing) As DataTable
-        For Each Previo As DataRow In Consulta("SELECT DISTINCT ComprobanteId, ComprobanteBookId, RFC FROM eRecibos WHERE Procesado = 1 AND ISNULL(IsCanceled, 0) = 0 AND RFC IN ('PELJ800101AB1', 'GARM850202CD3')").Rows
-            Call New CLS_ReciboBAL().SetCancelledRecibo(CInt(Previo(0)), CInt(Previo(1)), CStr(Previo(2)))
-        Next
-        Dim Layout As New LORVAVEX.MINETRA.Satelites.ReciboNETCore.Interfaces.CLS_InterfaceTxt_12
         Dim Recibos As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset = Nothing
-        Layout.ImportDocument(If(Archivo, Path.Combine(Datos, "nomina_2026_12_15.txt")), Recibos)
-        Assert.True(String.IsNullOrEmpty(Layout.ErroMessage), Layout.ErroMessage)
-        Layout.Save(Recibos)
+        Dim Errores As String = Ejemplo.Importa(If(Archivo, Path.Combine(Datos, "nomina_2026_12_15.txt")), Recibos)
+        Assert.True(String.IsNullOrEmpty(Errores), Errores)
+        Ejemplo.Cancela(Recibos)
         Assert.Equal(6, Recibos.HeaderTable.Rows.Count)
         Assert.Equal(1, New Nomina.NominaBLL().GenerarReciboNomina12(Nothing, Recibos, False))
-        Return Consulta("SELECT NumEmpleado, Procesado, ErrorMessage, Series_Folios, ComprobanteId, ComprobanteBookId FROM eRecibos WHERE IdBitacora = @P0 ORDER BY NUM_DOC", Recibos.HeaderTable.Rows(0)("IdBitacora"))
+        Return Ejemplo.Timbrados(Recibos)
     End Function
 
     <Fact>
