@@ -75,7 +75,10 @@ Public Class ConsoftMainMenuRibbonMDIForm
     Private Sub AbreOpcion(ByVal Programa As String, ByVal Argumentos As String)
         Try
             Dim Usuario = LORVAVEX.PROCNASA.GLOBAL.gUsuario
-            Process.Start(Programa, Argumentos.Replace("&USR", Usuario.Login).Replace("&PASS", Usuario.Password))
+            ' El programa se busca en la carpeta de los programas sin distinguir mayúsculas, como en Windows (los renglones
+            ' del menú lo escriben RepNom.exe, REPNOM.EXE, ...); si no está ahí, se inicia como lo escribe el renglón.
+            Dim Archivo As String = IO.Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory).FirstOrDefault(Function(f) String.Equals(IO.Path.GetFileName(f), Programa, StringComparison.OrdinalIgnoreCase))
+            Process.Start(If(Archivo, Programa), Argumentos.Replace("&USR", Usuario.Login).Replace("&PASS", Usuario.Password))
         Catch ex As Exception
             MessageBox.Show(String.Format("{0}: {1}", Programa, ex.Message), "Menú principal", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
