@@ -412,12 +412,13 @@ Public Class VELTARIX_Tests
 
     ''' <summary>El menú principal (VeltaRix.exe sin clave, xINM100010) muestra, tras sus páginas, la cinta que los
     ''' verificadores escriben en dbRIBBON (la de Espirit, p. ej.): una página por grupo y un botón por opción del menú que
-    ''' abre un programa. La prueba da de alta su página con una opción de CAPTURAS con las clases de los verificadores.</summary>
+    ''' abre un programa. La prueba da de alta su página con una opción de CAPTURAS con las clases de los verificadores; el
+    ''' renglón escribe el programa en otras mayúsculas (capturas.EXE) y su botón inicia bin/CAPTURAS.exe, que se cierra aquí.</summary>
     <Fact>
     Public Sub MenuPrincipal_MuestraLaCintaDeLosModulos()
         Dim Cinta As New LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer.CLS_RibbonConfiguration
         Try
-            Call New LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer.CLS_MENU().CreateMenuOption(0, "PRUEBA OPCION", "PRUEBA OPCION", "EXE", "CAPTURAS.exe", "&USR &PASS 30", Nothing, "", "PRUEBA")
+            Call New LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer.CLS_MENU().CreateMenuOption(0, "PRUEBA OPCION", "PRUEBA OPCION", "EXE", "capturas.EXE", "&USR &PASS 30", Nothing, "", "PRUEBA")
             Cinta.RibbonAddItems(Cinta.RibbonAddGroup(Cinta.RibbonAddPage("PRUEBA CINTA", "PRUEBA"), 0, "PRUEBA GRUPO", "PRUEBA"), New List(Of String) From {"PRUEBA OPCION"}, "PRUEBA")
             Dim Textos As New List(Of String)
             Dim Mensajes As List(Of String) = Avisos(Sub()
@@ -425,16 +426,30 @@ Public Class VELTARIX_Tests
                                                              frm.Show()
                                                              Dim Barra As ToolStrip = frm.Controls.OfType(Of DevExpress.XtraBars.Ribbon.RibbonControl)().Single()
                                                              Textos.AddRange(Barra.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text))
+                                                             Barra.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = "PRUEBA OPCION").PerformClick()
                                                              frm.Close()
                                                          End Using
                                                      End Sub)
+            Dim Capturas As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CAPTURAS.exe") & vbNullChar
+            Dim Iniciado As Process = Process.GetProcesses().FirstOrDefault(Function(p) LineaDeOrden(p.Id).Contains(Capturas))
+            If Iniciado IsNot Nothing Then Iniciado.Kill()
             Assert.True(Mensajes.Count = 0, String.Join(" | ", Mensajes))
+            Assert.NotNull(Iniciado)
             Assert.Contains("PRUEBA OPCION", Textos)
             Assert.True(Textos.IndexOf("Otros") < Textos.IndexOf("PRUEBA CINTA") AndAlso Textos.IndexOf("PRUEBA CINTA") < Textos.IndexOf("PRUEBA OPCION"), String.Join(" | ", Textos))
         Finally
             Consulta("DELETE FROM estuder.dbRIBBON WHERE PROGRAMCODE = 'PRUEBA'; DELETE FROM estuder.dbMENU WHERE PROGRAMCODE = 'PRUEBA'; SELECT 1")
         End Try
     End Sub
+
+    ''' <summary>La línea de orden de un proceso (/proc, argumentos separados por NUL); vacía si ya terminó.</summary>
+    Private Shared Function LineaDeOrden(ByVal Id As Integer) As String
+        Try
+            Return File.ReadAllText("/proc/" & Id & "/cmdline")
+        Catch ex As Exception
+            Return ""
+        End Try
+    End Function
 
     ''' <summary>Carga Excel Visor SAT (AAJ, xINC180010): la hoja del visor del SAT (tests/data/veltarix/visor_sat_2026.xlsx)
     ''' queda en el visor junto al cálculo de la nómina, sin diferencia en sueldos de diciembre.</summary>
