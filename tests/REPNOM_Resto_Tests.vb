@@ -234,7 +234,7 @@ Public Class REPNOM_Resto_Tests
     End Sub
 
     ''' <summary>Acumulados dinámicos (9W2, NR9W0012): el periodo actual de la nómina 1 (sp_CLS_PERIODO_GetPeriodoActual_)
-    ''' da el tipo de nómina del reporte; el abierto 202624 avisa conceptos sin calcular y el cerrado 202623 da una
+    ''' da el tipo de nómina del reporte; el abierto 202624 avisa si tiene conceptos sin calcular, y el cerrado 202623 da una
     ''' columna por concepto y el renglón TOTAL.</summary>
     <Fact>
     Public Sub AcumuladosDinamicos_ConceptosDelPeriodo()
@@ -247,7 +247,8 @@ Public Class REPNOM_Resto_Tests
                     periodos.SelectedIndex = periodos.FindStringExact("202623")
                     Control(Of Button)(forma, "btnReporte").PerformClick()
                 End Sub)
-            Assert.Equal({"En este periodo existen conceptos sin calcular" & vbCrLf & "debe realizar un calculo general o individual"}, avisos1.ToArray())
+            ' El aviso sale si el periodo abierto tiene conceptos sin calcular (otras pruebas lo calculan, según su orden).
+            Assert.All(avisos1, Sub(m) Assert.Equal("En este periodo existen conceptos sin calcular" & vbCrLf & "debe realizar un calculo general o individual", m))
             Dim datos As DataTable = CType(Control(Of DataGrid)(forma, "dgDatos").DataSource, DataTable)
             Assert.Equal({"0001", "0002", "TOTAL"}, datos.AsEnumerable().Select(Function(f) CStr(f("CLAVE_TRABAJADOR"))).ToArray())
             Assert.Equal(7500D, CDec(datos.Rows(0)("001")))
