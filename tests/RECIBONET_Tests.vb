@@ -126,8 +126,8 @@ Public Class RECIBONET_Tests
     <Fact>
     Public Sub VeltaRixOrigenRecibonet_CargaLosRecibosTimbradosDelMes()
         Dim Filas As DataTable = Timbra()
-        Dim Uuids As List(Of String) = Filas.Rows.Cast(Of DataRow).Select(Function(f) CStr(ReciboNetInstalado.Valor(String.Format("SELECT UUID FROM DBENC{0} WHERE NUM_DOC = @P0", f("ComprobanteBookId")), f("ComprobanteId")))).Distinct().ToList()
-        Assert.Equal(2, Uuids.Count)
+        Dim Timbrados As List(Of String) = Uuids(Filas)
+        Assert.Equal(2, Timbrados.Count)
         Avisos(Sub() Call New GarreVel.BusinessLayer.CLS_CHKVeltaRixBAL().ExecuteAssemblyBookStructure())
         Dim ConfigBAL As New GarreVel.BusinessLayer.CLS_NorberiaConfig_BAL
         Dim Config As GarreVel.EntityObjects.CLS_NorberiaConfig_INFO = ConfigBAL.GetConfig
@@ -143,7 +143,7 @@ Public Class RECIBONET_Tests
             Call New GarreVel.BusinessLayer.CLS_gMaestra_BAL With {.CallBack = CallBack}.InitGetReceipt(2026, "12", "0", "Todos", 1500)
             Assert.DoesNotContain(Pasos, Function(p) p.StepCustom = "ERROR")
             Dim Cargados As DataTable = Consulta(String.Format("SELECT UUID, ReceptorRFC FROM {0} WHERE NUM_DOC > 0", ReciboNetInstalado.TablaDe("ReciboNomina")))
-            For Each Uuid As String In Uuids
+            For Each Uuid As String In Timbrados
                 Assert.Single(Cargados.Select(String.Format("UUID = '{0}'", Uuid)))
             Next
         Finally
@@ -206,9 +206,9 @@ Public Class RECIBONET_Tests
         End Try
     End Sub
 
-    ''' <summary>Los UUID de los comprobantes de los renglones de eRecibos, en orden.</summary>
+    ''' <summary>Los UUID de los comprobantes de los renglones de eRecibos (su columna UUID), en orden.</summary>
     Private Shared Function Uuids(ByVal Filas As DataTable) As List(Of String)
-        Return Filas.Rows.Cast(Of DataRow).Select(Function(f) CStr(ReciboNetInstalado.Valor(String.Format("SELECT UUID FROM DBENC{0} WHERE NUM_DOC = @P0", f("ComprobanteBookId")), f("ComprobanteId")))).Distinct().OrderBy(Function(u) u).ToList()
+        Return Filas.Rows.Cast(Of DataRow).Select(Function(f) CStr(f("UUID"))).Distinct().OrderBy(Function(u) u).ToList()
     End Function
 
     ''' <summary>Abre la 995 con sus valores iniciales, corre la operación y regresa, en orden, los UUID que lista NR990016.</summary>
