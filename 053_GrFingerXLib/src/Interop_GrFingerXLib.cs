@@ -101,6 +101,7 @@ namespace GrFingerXLib {
             {
                 // The count is read once before the loop. This holds because the loop breaks right
                 // after RemoveAt and never reads past the removed slot.
+                if (m_aEventSinkHelpers == null) return;
                 int aCount = m_aEventSinkHelpers.Count;
                 for (int j = 0; j < aCount; j++)
                 {
@@ -151,6 +152,7 @@ namespace GrFingerXLib {
         {
             lock (this)
             {
+                if (m_aEventSinkHelpers == null) return;
                 int aCount = m_aEventSinkHelpers.Count;
                 for (int j = 0; j < aCount; j++)
                 {
@@ -197,6 +199,7 @@ namespace GrFingerXLib {
         {
             lock (this)
             {
+                if (m_aEventSinkHelpers == null) return;
                 int aCount = m_aEventSinkHelpers.Count;
                 for (int j = 0; j < aCount; j++)
                 {
@@ -243,6 +246,7 @@ namespace GrFingerXLib {
         {
             lock (this)
             {
+                if (m_aEventSinkHelpers == null) return;
                 int aCount = m_aEventSinkHelpers.Count;
                 for (int j = 0; j < aCount; j++)
                 {
@@ -289,6 +293,7 @@ namespace GrFingerXLib {
         {
             lock (this)
             {
+                if (m_aEventSinkHelpers == null) return;
                 int aCount = m_aEventSinkHelpers.Count;
                 for (int j = 0; j < aCount; j++)
                 {
