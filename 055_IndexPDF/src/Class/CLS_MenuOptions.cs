@@ -104,10 +104,10 @@ namespace IndexPDF.Class
             try
             {
 
-                // With Ext, Application.Run gives the form its own message loop on this thread and
-                // returns only when that form closes. Without it, the form opens as a modal
-                // dialog.
-                if (Ext)
+                // With Ext, and no message loop yet on this thread, Application.Run gives the form
+                // its own message loop and returns only when that form closes. Otherwise, the form
+                // opens as a modal dialog.
+                if (Ext && !Application.MessageLoop)
                     Application.Run(new xINIM100012 { RumImport = Run  });
                 else
                 {
