@@ -316,9 +316,10 @@ namespace IndexPDF.Forms
             try
             {
                 // Index 0 in both period lists is the "Seleccione" placeholder with value "0", so
-                // index 0 means nothing was chosen. Each check focuses the offending control and
-                // throws, so the catch below shows one message and returns false.
-                if (comboBoxPeriodoanio.SelectedIndex == 0)
+                // index 0 means nothing was chosen; so does -1, where SelectAnio found no row for the
+                // current year. Each check focuses the offending control and throws, so the catch
+                // below shows one message and returns false.
+                if (comboBoxPeriodoanio.SelectedIndex <= 0)
                 {
                     comboBoxPeriodoanio.Focus();
                     throw new Exception(string.Format("Campo requerido: {0}", "Año"));
