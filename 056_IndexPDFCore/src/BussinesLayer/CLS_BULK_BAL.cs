@@ -1638,6 +1638,7 @@ namespace IndexPDFCore.BussinesLayer
                         case "ENE":
                             Month = "01";
                             break;
+                        case "FEB":
                         case "FER":
                             Month = "02";
                             break;
@@ -1665,6 +1666,7 @@ namespace IndexPDFCore.BussinesLayer
                         case "OCT":
                             Month = "10";
                             break;
+                        case "NOV":
                         case "NOB":
                             Month = "11";
                             break;
