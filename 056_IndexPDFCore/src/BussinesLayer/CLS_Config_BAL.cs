@@ -161,6 +161,7 @@ namespace IndexPDFCore.BussinesLayer
                 CLS_Config_INFO ConfigInfo = new CLS_Config_INFO();
                 if (Row != null)
                 {
+                    ConfigInfo.Id = Row["NUM_DOC"] != DBNull.Value ? Convert.ToInt32(Row["NUM_DOC"]) : 0;
                     ConfigInfo.EmployerRegistry = Row["RegistroPatronal"] != DBNull.Value ? Row["RegistroPatronal"].ToString() : string.Empty;
                     ConfigInfo.DirectoryIn = Row["directorioEntrada"] != DBNull.Value ? Row["directorioEntrada"].ToString() : string.Empty;
                     ConfigInfo.DirectoryOut = Row["directorioSalida"] != DBNull.Value ? Row["directorioSalida"].ToString() : string.Empty;
