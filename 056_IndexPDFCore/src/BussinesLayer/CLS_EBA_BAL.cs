@@ -221,15 +221,14 @@ namespace IndexPDFCore.BussinesLayer
                 FieldParameter.Length = 250;
                 tp.Add(FieldParameter);
 
-                // AportacionPatronal has the same coordinates (500, 50) and description as
-                // subtotalRCV, so the two fields overlap on the form.
+                // AportacionPatronal is placed at (500, 225), below the other right-column fields.
                 FieldParameter = new CLS_Template_Fields();
                 FieldParameter.SectionType = "E".ToCharArray()[0];
                 FieldParameter.FieldName = "AportacionPatronal";
                 FieldParameter.FieldType = "NUMERO";
-                FieldParameter.Description = "RCV Subtotal";
+                FieldParameter.Description = "Aportacion Patronal";
                 FieldParameter.Coord_X = 500;
-                FieldParameter.Coord_Y = 50;
+                FieldParameter.Coord_Y = 225;
                 FieldParameter.Width = 200;
                 FieldParameter.TabIndex = 0;
                 FieldParameter.Length = 250;
@@ -295,20 +294,20 @@ namespace IndexPDFCore.BussinesLayer
                 FieldParameter.Length = 250;
                 tp.Add(FieldParameter);
 
-                // Total is placed at (20, 200), the same spot as retiro.
+                // Total is placed at (500, 200), after subtotalInfonavit in the right column.
                 FieldParameter = new CLS_Template_Fields();
                 FieldParameter.SectionType = "E".ToCharArray()[0];
                 FieldParameter.FieldName = "Total";
                 FieldParameter.FieldType = "NUMERO";
                 FieldParameter.Description = "Total";
-                FieldParameter.Coord_X = 20;
+                FieldParameter.Coord_X = 500;
                 FieldParameter.Coord_Y = 200;
                 FieldParameter.Width = 200;
                 FieldParameter.TabIndex = 4;
                 FieldParameter.Length = 250;
                 tp.Add(FieldParameter);
 
-                // anioproceso and mesproceso both sit at (20, 250) and also overlap.
+                // anioproceso and mesproceso both sit at (20, 250) and overlap.
                 FieldParameter = new CLS_Template_Fields();
                 FieldParameter.SectionType = "E".ToCharArray()[0];
                 FieldParameter.FieldName = "anioproceso";
