@@ -52,12 +52,12 @@ namespace IndexPDFCore.BussinesLayer
                 DataRow[] information = data.Select("Text  in ( 'Información General','En términos del Artículo 6 del Reglamento de la Ley del Seguro Social en Materia de Afiliación, Clasificación de Empresas, Recaudación y' )");
                 if (information.Length > 1)
                 {
-                    var rowFirts = information[1];
-                    var rowSecond = information[0];
+                    var rowFirts = information[0];
+                    var rowSecond = information[1];
                     string razonSocial = "";
-                    // Rows from both markers run up to the one before the first marker, so the
+                    // Rows from the first marker run up to the one before the second marker, so the
                     // business name is whatever text lies between them; Id is one-based, so it is
-                    // the position of the row after the second marker.
+                    // the position of the row after the first marker.
                     for (int i = Convert.ToInt32(rowFirts[0].ToString()); i < Convert.ToInt32(rowSecond[0].ToString()) - 1; i++)
                     {
                         razonSocial += data.Rows[i]["Text"].ToString().Trim();
