@@ -325,19 +325,6 @@ namespace IndexPDFCore.BussinesLayer
                 Fields.Add(Field);
 
                 Field = new CLS_Template_Fields();
-                Field.SectionType = 'E';
-                Field.FieldName = "totalope";
-                Field.FieldType = "NUMERO";
-                Field.Description = "Total";
-                Field.Coord_X = 450;
-                Field.Coord_Y = 325;
-                Field.Width = 200;
-                Field.TabIndex = 60;
-                Field.Length = 50;
-
-                Fields.Add(Field);
-
-                Field = new CLS_Template_Fields();
                 Field.SectionType = 'D';
                 Field.FieldName = "TipoMovimiento";
                 Field.FieldType = "TEXTO";
