@@ -304,13 +304,13 @@ namespace IndexPDFCore.BussinesLayer
                             // table empty.
                             BulkBal.DeclareEMA();
 
-                            if(ds.Tables.Count>1)CallBack.FireEvent(new CLS_BackgroundResponseInfo()
+                            if(ds.Tables.Count<2)CallBack.FireEvent(new CLS_BackgroundResponseInfo()
                             {
                                 StepCustom = "ERROR",
                                 IntValue = CountN,
                                 StrValue = "Archivo no tiene estructura EBA"
                             });
-                            if(ds.Tables[1].Rows.Count>0)
+                            else if(ds.Tables[1].Rows.Count>0)
                             {
                                 CallBack.FireEvent(new CLS_BackgroundResponseInfo()
                                 {
@@ -353,13 +353,13 @@ namespace IndexPDFCore.BussinesLayer
                             EBABal.DeleteFrom();
                             BulkBal.DeclareEBA();
 
-                            if (ds.Tables.Count > 2) CallBack.FireEvent(new CLS_BackgroundResponseInfo()
+                            if (ds.Tables.Count < 3) CallBack.FireEvent(new CLS_BackgroundResponseInfo()
                             {
                                 StepCustom = "ERROR",
                                 IntValue = CountN,
                                 StrValue = "Archivo no tiene estructura EBA"
                             });
-                            if (ds.Tables[2].Rows.Count > 0)
+                            else if (ds.Tables[2].Rows.Count > 0)
                             {
                     
                                 int I = 1;
@@ -397,13 +397,13 @@ namespace IndexPDFCore.BussinesLayer
                             SUAMBal.DeleteFrom();
                             BulkBal.DeclareSUAM();
 
-                            if (ds.Tables.Count > 2) CallBack.FireEvent(new CLS_BackgroundResponseInfo()
+                            if (ds.Tables.Count < 4) CallBack.FireEvent(new CLS_BackgroundResponseInfo()
                             {
                                 StepCustom = "ERROR",
                                 IntValue = CountN,
                                 StrValue = "Archivo no tiene estructura EBA"
                             });
-                            if (ds.Tables[2].Rows.Count > 0)
+                            else if (ds.Tables[2].Rows.Count > 0)
                             {
 
                                 int I = 1;
@@ -442,13 +442,13 @@ namespace IndexPDFCore.BussinesLayer
                             SUABBal.DeleteFrom();
                             BulkBal.DeclareSUAB();
 
-                            if (ds.Tables.Count > 2) CallBack.FireEvent(new CLS_BackgroundResponseInfo()
+                            if (ds.Tables.Count < 4) CallBack.FireEvent(new CLS_BackgroundResponseInfo()
                             {
                                 StepCustom = "ERROR",
                                 IntValue = CountN,
                                 StrValue = "Archivo no tiene estructura EBA"
                             });
-                            if (ds.Tables[2].Rows.Count > 0)
+                            else if (ds.Tables[2].Rows.Count > 0)
                             {
 
                                 int I = 1;
