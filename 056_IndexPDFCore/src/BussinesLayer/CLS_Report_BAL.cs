@@ -743,9 +743,9 @@ namespace IndexPDFCore.BussinesLayer
                                 RNew["NombreIMSS"] = item["nombre"].ToString().Replace("#", "Ñ").Trim();
                                 RNew["NombreSUA"] = ItemSUA["nombreTrabajador"].ToString().Replace("$", " ").Replace("/", "Ñ").Trim();
 
-                                // The bimonthly day sum does not filter by movement type, unlike
-                                // every amount sum below.
-                                object valor = DtFilterEBA.Compute(string.Format("sum({0})", "dias"), string.Format("{0} = '{1}'", "NSS", item["NSS"].ToString()));
+                                // The bimonthly day sum filters by movement type 1, 7, 8 and 9,
+                                // like every amount sum below.
+                                object valor = DtFilterEBA.Compute(string.Format("sum({0})", "dias"), string.Format("{0} = '{1}' AND {2} IN (1,7,8,9)", "NSS", item["NSS"].ToString(), "tipoDelMovimiento"));
 
                                 RNew["DiasIMSS"] = 0;
                                 if (valor != null && valor != DBNull.Value)
