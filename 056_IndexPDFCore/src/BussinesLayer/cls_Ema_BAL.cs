@@ -364,8 +364,8 @@ namespace IndexPDFCore.BussinesLayer
 
                 tempField = new CLS_Template_Fields();
                 tempField.SectionType = 'E';
-                tempField.FieldName = "Total";
-                tempField.FieldType = "NUMERO";
+                tempField.FieldName = "ARCHIVO";
+                tempField.FieldType = "TEXTO";
                 tempField.Description = "ARCHIVO";
                 tempField.Coord_X = 20;
                 tempField.Coord_Y = 250;
