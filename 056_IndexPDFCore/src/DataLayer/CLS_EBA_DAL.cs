@@ -345,7 +345,7 @@ namespace IndexPDFCore.DataLayer
                     // NumerodeAfiliacion. Under SQL NOT IN rules, a single NULL NumerodeAfiliacion
                     // in that subquery makes the condition unknown for every row, and nothing is
                     // returned.
-                    sb_Query.AppendFormat("not {0} in (select {1} from {2} where {3} > 0) ","NSS", "NumerodeAfiliacion", "gSUAB", "NUM_DOC");
+                    sb_Query.AppendFormat("not {0} in (select {1} from {2} where {3} > 0) ","NSS", "NumerodeAfiliacion", maestraDAL.GetHeaderTableName("gSUAB"), "NUM_DOC");
                     sb_Query.AppendLine(" AND ");
                     // Only these movement types count, matching the set used by GetAllOnly.
                     sb_Query.AppendFormat("{0} IN (1,7,8,9)", "tipoDelMovimiento");
