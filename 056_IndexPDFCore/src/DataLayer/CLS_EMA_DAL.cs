@@ -407,9 +407,10 @@ namespace IndexPDFCore.DataLayer
                     sqlEntity.AppendFormat(" FROM {0}", HeaderTableName);
                     sqlEntity.AppendLine(" WHERE ");
                     sqlEntity.AppendFormat("{0}>0", "NUM_DOC");
-                    // This starts a second SELECT in the same batch, on the gSUAM book's header
-                    // table, so one round trip carries both books' processing year and month. TOP
+                    // UNION ALL appends a second SELECT on the gSUAM book's header table, so one
+                    // table carries both books' processing year and month. TOP
                     // 1 has no ORDER BY, so either statement may return any active row.
+                    sqlEntity.AppendLine(" UNION ALL ");
                     sqlEntity.AppendLine("SELECT ");
                     sqlEntity.AppendLine(" Top 1  ");
                     sqlEntity.AppendFormat(" {0}, ", "anioproceso");
