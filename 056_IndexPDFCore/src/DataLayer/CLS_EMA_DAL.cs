@@ -355,10 +355,9 @@ namespace IndexPDFCore.DataLayer
                     sqlEntity.AppendFormat(" FROM {0}", HeaderTableName);
                     sqlEntity.AppendLine(" WHERE ");
                     // Keeps only workers whose NSS has no active row (NUM_DOC>0) in the gSUAM
-                    // book, matched against its NumerodeAfiliacion column. The table is named
-                    // literally here, while GetDate resolves the gSUAM table name through
-                    // maestraDAL.
-                    sqlEntity.AppendFormat("not {0} in (select {1} from {2} where {3} > 0) ", "NSS", "NumerodeAfiliacion", "gSUAM", "NUM_DOC");
+                    // book, matched against its NumerodeAfiliacion column. The table name is
+                    // resolved through maestraDAL, as in GetDate.
+                    sqlEntity.AppendFormat("not {0} in (select {1} from {2} where {3} > 0) ", "NSS", "NumerodeAfiliacion", maestraDAL.GetHeaderTableName("gSUAM"), "NUM_DOC");
                     sqlEntity.AppendLine(" AND ");
                     sqlEntity.AppendFormat("{0}>0", "NUM_DOC");
                     return SqlHelper.ExecuteDatatable(sqlEntity.ToString(), ConnectionString);
