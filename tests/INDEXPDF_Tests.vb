@@ -1,8 +1,10 @@
 Imports System.Data.SqlClient
 Imports System.Globalization
 Imports System.IO
+Imports System.Reflection
 Imports System.Text
 Imports System.Threading
+Imports System.Windows.Forms
 Imports ClosedXML.Excel
 Imports IndexPDFCore.BussinesLayer
 Imports IndexPDFCore.EntityObject
@@ -58,8 +60,8 @@ Public Class INDEXPDF_Tests
         Return {entrada, salida}
     End Function
 
-    ''' <summary>El acuse queda en el book IndexPDF con su encabezado y sus dos movimientos, y el PDF pasa a
-    ''' Procesados\202612 de la carpeta de salida.</summary>
+    ''' <summary>El acuse queda en el book IndexPDF con su encabezado (la razón social, entre sus dos marcas) y sus dos
+    ''' movimientos, y el PDF pasa a Procesados\202612 de la carpeta de salida.</summary>
     <Fact>
     Public Sub ImportacionPDF_IndexaElAcuseIDSEYMueveElArchivo()
         Dim carpetas As String() = Configura()
@@ -70,9 +72,10 @@ Public Class INDEXPDF_Tests
         AddHandler CallBack.GralCallBack, Sub(s, e) pasos.Add(e.Response.StepCustom & ":" & e.Response.StrValue)
         Call New CLS_Process_BAL().ProcessDataIDSE(CallBack, Nothing)
         Assert.Contains("FINISHED:", pasos)
-        Dim acuse As DataTable = Consulta("SELECT CVE_ENC, NumeroDeLote, RFCPatron, RegistroPatrona, FechaLote, TotalIMSS FROM gIndexPDF WHERE NumeroDeFolio = @P0", folio)
+        Dim acuse As DataTable = Consulta("SELECT CVE_ENC, NumeroDeLote, RFCPatron, RegistroPatrona, FechaLote, TotalIMSS, Razonsocial FROM gIndexPDF WHERE NumeroDeFolio = @P0", folio)
         Assert.Equal(1, acuse.Rows.Count)
         Assert.Equal("EPR010101AB1", acuse.Rows(0)("RFCPatron").ToString)
+        Assert.Equal("EMPRESA DE PRUEBAS SA DE CV", acuse.Rows(0)("Razonsocial").ToString)
         Assert.Equal(New DateTime(2026, 12, 15), CDate(acuse.Rows(0)("FechaLote")))
         Assert.Equal(2, CDbl(acuse.Rows(0)("TotalIMSS")))
         Dim movimientos As DataTable = Consulta("SELECT NSS, SalarioBase, TipoMovimiento FROM gIndexPDFdet WHERE CVE_ENC = @P0 ORDER BY NSS", acuse.Rows(0)("CVE_ENC"))
@@ -148,14 +151,16 @@ Public Class INDEXPDF_Tests
                   {"34567890123", "SOTO DIAZ LUIS", 1, 1, "10/DIC/2022", 22, 300, 40, 0, 0, 2, 1, 3, 1, 1, 2, 1, 2, 53})
     End Function
 
-    ''' <summary>EBA: Juan con su crédito Infonavit (10 dígitos) y su amortización, Ana y Luis (sólo en la EBA).</summary>
-    Private Shared Function LibroEBA(ByVal carpeta As String) As String
+    ''' <summary>EBA: Juan con su crédito Infonavit (10 dígitos) y su amortización, Ana y Luis (sólo en la EBA), y los
+    ''' movimientos que se pidan además.</summary>
+    Private Shared Function LibroEBA(ByVal carpeta As String, ByVal ParamArray otros()() As Object) As String
         Return LibroIMSS(carpeta, Registro, 2,
                   {"NSS", "Nombre", "Origen del Movimiento", "Tipo del Movimiento", "Fecha del Movimiento", "Dias", "Salario Diario", "Retiro", "Cesantia en Edad Avanzada y Vejez Patronal",
                    "Cesantia en Edad Avanzada y Vejez Obrero", "Subtotal RCV", "Aportacion Patronal", "Tipo de Descuento", "Valor de Descuento", "Numero de Credito", "Amortizacion", "Subtotal Infonavit", "Total"},
-                  {"12345678901", "PEREZ LOPEZ JUAN", 1, 1, "01/DIC/2022", 61, 500, 20, 30, 10, 60, 25, "1", 40, "1234567890", 40, 65, 125},
-                  {"23456789012", "GARCIA RUIZ ANA", 1, 1, "01/DIC/2022", 61, 400, 16, 24, 8, 48, 20, "", 0, "", 0, 20, 68},
-                  {"34567890123", "SOTO DIAZ LUIS", 1, 1, "10/DIC/2022", 22, 300, 6, 9, 3, 18, 7, "", 0, "", 0, 7, 25})
+                  New Object()() {
+                  New Object() {"12345678901", "PEREZ LOPEZ JUAN", 1, 1, "01/DIC/2022", 61, 500, 20, 30, 10, 60, 25, "1", 40, "1234567890", 40, 65, 125},
+                  New Object() {"23456789012", "GARCIA RUIZ ANA", 1, 1, "01/DIC/2022", 61, 400, 16, 24, 8, 48, 20, "", 0, "", 0, 20, 68},
+                  New Object() {"34567890123", "SOTO DIAZ LUIS", 1, 1, "10/DIC/2022", 22, 300, 6, 9, 3, 18, 7, "", 0, "", 0, 7, 25}}.Concat(otros).ToArray)
     End Function
 
     ''' <summary>SUA de diciembre de 2022: movimientos, trabajadores (encabezados en su segundo renglón) y datos del
@@ -237,10 +242,10 @@ Public Class INDEXPDF_Tests
         Return pasos
     End Function
 
-    ''' <summary>Importa una hoja; sin FINIMPORT la prueba falla con los pasos del proceso.</summary>
+    ''' <summary>Importa una hoja; sin FINIMPORT, o con un paso ERROR, la prueba falla con los pasos del proceso.</summary>
     Private Shared Sub Importa(ByVal archivo As String, ByVal tipo As PARAMSFILE_INFO.TypesImport)
         Dim pasos As List(Of String) = ImportaHoja(archivo, tipo)
-        Assert.True(pasos.Contains("FINIMPORT:"), String.Join(" | ", pasos))
+        Assert.True(pasos.Contains("FINIMPORT:") AndAlso Not pasos.Any(Function(p) p.StartsWith("ERROR:")), String.Join(" | ", pasos))
     End Sub
 
     ''' <summary>La EMA y el SUA mensual (GAA) quedan en sus books con el registro y el periodo; una EMA de otro registro
@@ -268,6 +273,20 @@ Public Class INDEXPDF_Tests
         Assert.Equal(61, CInt(Consulta("SELECT diasBimestre FROM gSUAB WHERE NUM_DOC > 0 AND NumerodeAfiliacion = '12345678901'").Rows(0)(0)))
         Importa(LibroCIN(carpeta), PARAMSFILE_INFO.TypesImport.CIN)
         Assert.Equal(40, CDbl(Consulta("SELECT Total FROM gCIN WHERE NUM_DOC > 0 AND NSS = '12345678901'").Rows(0)(0)))
+    End Sub
+
+    ''' <summary>La importación de hojas (GAA) abierta en un año que su lista no tiene (2019 a 2022) queda sin año: con el
+    ''' archivo elegido, Iniciar pide el año y el botón sigue habilitado.</summary>
+    <Fact>
+    Public Sub ImportacionHojas_SinAnioPideElAnio()
+        Dim archivo As String = LibroEMA(Configura()(0), Registro)
+        Using frm As New IndexPDF.Forms.xINEM100010
+            Assert.Empty(Avisos(Sub() frm.Show()))
+            Dim Campo As Func(Of String, Object) = Function(nombre) GetType(IndexPDF.Forms.xINEM100010).GetField(nombre, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(frm)
+            CType(Campo("buttonEditFile"), Control).Text = archivo
+            Assert.Equal({"Campo requerido: Año"}, Avisos(Sub() GetType(IndexPDF.Forms.xINEM100010).GetMethod("barButtonItem1_ItemClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(frm, {Nothing, Nothing})))
+            Assert.True(CType(Campo("barButtonItem1"), DevExpress.XtraBars.BarItem).Enabled)
+        End Using
     End Sub
 
     ''' <summary>Corre la confronta como el botón de HAA y regresa el renglón de cada NSS de la rejilla.</summary>
@@ -301,16 +320,18 @@ Public Class INDEXPDF_Tests
         Assert.False(CBool(Renglon("45678901234")("IMSS")))
     End Sub
 
-    ''' <summary>La confronta bimestral (HAA): Juan cuadra con la EBA (su crédito de 10 dígitos es el de 11 del SUA y lo
-    ''' descontado en la nómina es su amortización), Ana difiere en el salario, Luis sólo está en la EBA y Marta sólo en el SUA.</summary>
+    ''' <summary>La confronta bimestral (HAA): Juan cuadra con la EBA (su crédito de 10 dígitos es el de 11 del SUA, lo
+    ''' descontado en la nómina es su amortización y los días de su baja, tipo 2, no cuentan, como en la mensual), Ana
+    ''' difiere en el salario, Luis sólo está en la EBA y Marta sólo en el SUA.</summary>
     <Fact>
     Public Sub ConfrontaBimestral_EBAContraSUAYCreditos()
         Dim carpeta As String = Configura()(0)
-        Importa(LibroEBA(carpeta), PARAMSFILE_INFO.TypesImport.EBA)
+        Importa(LibroEBA(carpeta, New Object() {"12345678901", "PEREZ LOPEZ JUAN", 1, 2, "31/DIC/2022", 5, 500, 0, 0, 0, 0, 0, "", 0, "", 0, 0, 0}), PARAMSFILE_INFO.TypesImport.EBA)
         Importa(LibroSUAB(carpeta), PARAMSFILE_INFO.TypesImport.SUAB)
         Importa(LibroCIN(carpeta), PARAMSFILE_INFO.TypesImport.CIN)
         Dim Renglon As Func(Of String, DataRow) = Confronta("LOADONGRIDBIMONTHLY", Sub(r, c) r.GetDataBiMonthly(c))
         Assert.True(CBool(Renglon("12345678901")("CORRECTO")))
+        Assert.Equal("61", Renglon("12345678901")("DiasIMSS").ToString)
         Assert.False(CBool(Renglon("12345678901")("DifNC")))
         Assert.Equal("0", Renglon("12345678901")("DifTotalCIN").ToString)
         Assert.False(CBool(Renglon("23456789012")("CORRECTO")))
