@@ -4,11 +4,11 @@ Imports System.Reflection
 Imports System.Windows.Forms
 
 ''' <summary>
-''' Programas chicos del issue 22 (parte b) contra db/ por el stand-in, cada uno por sus propias clases: calendarios de
+''' Programas chicos contra db/ por el stand-in, cada uno por sus propias clases: calendarios de
 ''' ALVEVO (006), respaldos de RESPALDO (050), interfaz .DAT de INTDAT (049), etiquetas de MIBEMEX (061), contratos que
 ''' usa TORVIRIO (021, CLS_CONTRATOS de 005), consolidación de CONSOLIDA (010), horas extra de ExportaHorasExtras (035)
 ''' y carga de percepciones de MigracionPerDeduc (017). Los controles y procedimientos privados de las formas se
-''' alcanzan por reflexión. La prueba de ExportaHorasExtras escribe en dbENC196 (db/065 de otro issue).
+''' alcanzan por reflexión. La prueba de ExportaHorasExtras escribe en dbENC196 (db/065).
 ''' </summary>
 Public Class PROGRAMAS_B_Tests
 
