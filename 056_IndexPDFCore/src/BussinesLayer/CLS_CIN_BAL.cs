@@ -82,7 +82,7 @@ namespace IndexPDFCore.BussinesLayer
 
 
                varField = new CLS_Template_Fields();
-               varField.SectionType = "E".ToCharArray()[0];
+               varField.SectionType = 'E';
                varField.FieldName = "NSS";
                varField.FieldType = "TEXTO";
                varField.Description = "NSS";
@@ -97,7 +97,7 @@ namespace IndexPDFCore.BussinesLayer
 
                
                varField = new CLS_Template_Fields();
-               varField.SectionType = "E".ToCharArray()[0];
+               varField.SectionType = 'E';
                varField.FieldName = "NUMINFO";
                varField.FieldType = "TEXTO";
                varField.Description = "NUMINFO";
@@ -111,7 +111,7 @@ namespace IndexPDFCore.BussinesLayer
 
                
                varField = new CLS_Template_Fields();
-               varField.SectionType = "E".ToCharArray()[0];
+               varField.SectionType = 'E';
                // Field names cannot start with a digit because of Excel, so the "56" prefix is
                // removed; "56CREDITOINFONAVIT" becomes "CREDITOINFONAVIT", while the description
                // keeps the original code.
@@ -127,7 +127,7 @@ namespace IndexPDFCore.BussinesLayer
 
                
                varField = new CLS_Template_Fields();
-               varField.SectionType = "E".ToCharArray()[0];
+               varField.SectionType = 'E';
                // "56AAJUSTEINFONAVIT" becomes "AAJUSTEINFONAVIT"; only the "56" is removed, and
                // the leading "A" stays.
                varField.FieldName = "56AAJUSTEINFONAVIT".Replace("56", "");
@@ -142,7 +142,7 @@ namespace IndexPDFCore.BussinesLayer
 
                 
                varField = new CLS_Template_Fields();
-               varField.SectionType = "E".ToCharArray()[0];
+               varField.SectionType = 'E';
                varField.FieldName = "Total";
                varField.FieldType = "NUMERO";
                varField.Description = "total";

@@ -71,8 +71,8 @@ namespace IndexPDFCore.BussinesLayer
                 CLS_Template_Field_Collection tp = new CLS_Template_Field_Collection();
 
                 CLS_Template_Fields FieldParameter = new CLS_Template_Fields();
-                // Takes the first character of "E", so every field here is in section 'E'.
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                // Every field here is in section 'E'.
+                FieldParameter.SectionType = 'E';
                 FieldParameter.FieldName = "RegistroPatronal";
                 FieldParameter.FieldType = "CLAVE";
                 FieldParameter.Description = "Registro Patronal";
@@ -87,7 +87,7 @@ namespace IndexPDFCore.BussinesLayer
                 tp.Add(FieldParameter);
 
                 FieldParameter = new CLS_Template_Fields();
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                FieldParameter.SectionType = 'E';
                 FieldParameter.FieldName = "directorioEntrada";
                 FieldParameter.FieldType = "TEXTO";
                 FieldParameter.Description = "Directorio de Entrada"; 
@@ -99,7 +99,7 @@ namespace IndexPDFCore.BussinesLayer
                 tp.Add(FieldParameter);
 
                 FieldParameter = new CLS_Template_Fields();
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                FieldParameter.SectionType = 'E';
                 FieldParameter.FieldName = "directorioSalida";
                 FieldParameter.FieldType = "TEXTO";
                 FieldParameter.Description = "Directorio de Salida";
@@ -111,7 +111,7 @@ namespace IndexPDFCore.BussinesLayer
                 tp.Add(FieldParameter);
 
                 FieldParameter = new CLS_Template_Fields();
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                FieldParameter.SectionType = 'E';
                 // importacionAutomatica is defined in the template but is not copied into
                 // CLS_Config_INFO when a row is read back.
                 FieldParameter.FieldName = "importacionAutomatica";

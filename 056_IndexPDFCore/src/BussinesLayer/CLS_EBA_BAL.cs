@@ -71,8 +71,8 @@ namespace IndexPDFCore.BussinesLayer
                 CLS_Template_Field_Collection tp = new CLS_Template_Field_Collection();
 
                 CLS_Template_Fields FieldParameter = new CLS_Template_Fields();
-                // Every field is in section 'E', the first character of "E".
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                // Every field is in section 'E'.
+                FieldParameter.SectionType = 'E';
                 FieldParameter.FieldName = "nombre";
                 FieldParameter.FieldType = "TEXTO";
                 FieldParameter.Description = "NOMBRE";
@@ -85,7 +85,7 @@ namespace IndexPDFCore.BussinesLayer
                 tp.Add(FieldParameter);
 
                 FieldParameter = new CLS_Template_Fields();
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                FieldParameter.SectionType = 'E';
                 // The lowercase "registroPatronal" differs from "RegistroPatronal" in the settings
                 // book. Anything that joins the two books must use each book's own spelling.
                 FieldParameter.FieldName = "registroPatronal";
@@ -100,7 +100,7 @@ namespace IndexPDFCore.BussinesLayer
                 tp.Add(FieldParameter);
 
                 FieldParameter = new CLS_Template_Fields();
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                FieldParameter.SectionType = 'E';
                 FieldParameter.FieldName = "NSS";
                 FieldParameter.FieldType = "TEXTO";
                 FieldParameter.Description = "Numero de seguro social";
@@ -112,7 +112,7 @@ namespace IndexPDFCore.BussinesLayer
                 tp.Add(FieldParameter);
 
                 FieldParameter = new CLS_Template_Fields();
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                FieldParameter.SectionType = 'E';
                 FieldParameter.FieldName = "origenDelMovimiento";
                 FieldParameter.FieldType = "NUMERO";
                 FieldParameter.Description = "Origen Movimiento";
@@ -124,7 +124,7 @@ namespace IndexPDFCore.BussinesLayer
                 tp.Add(FieldParameter);
 
                 FieldParameter = new CLS_Template_Fields();
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                FieldParameter.SectionType = 'E';
                 FieldParameter.FieldName = "tipoDelMovimiento";
                 FieldParameter.FieldType = "NUMERO";
                 FieldParameter.Description = "tipo Movimiento";
@@ -136,7 +136,7 @@ namespace IndexPDFCore.BussinesLayer
                 tp.Add(FieldParameter);
 
                 FieldParameter = new CLS_Template_Fields();
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                FieldParameter.SectionType = 'E';
                 FieldParameter.FieldName = "fechaDelMovimiento";
                 FieldParameter.FieldType = "FECHA";
                 FieldParameter.Description = "Fecha Movimiento";
@@ -148,7 +148,7 @@ namespace IndexPDFCore.BussinesLayer
                 tp.Add(FieldParameter);
 
                 FieldParameter = new CLS_Template_Fields();
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                FieldParameter.SectionType = 'E';
                 FieldParameter.FieldName = "dias";
                 FieldParameter.FieldType = "NUMERO";
                 FieldParameter.Description = "Dias";
@@ -160,7 +160,7 @@ namespace IndexPDFCore.BussinesLayer
                 tp.Add(FieldParameter);
 
                 FieldParameter = new CLS_Template_Fields();
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                FieldParameter.SectionType = 'E';
                 FieldParameter.FieldName = "salarioDiario";
                 FieldParameter.FieldType = "NUMERO";
                 FieldParameter.Description = "Salario Base";
@@ -172,7 +172,7 @@ namespace IndexPDFCore.BussinesLayer
                 tp.Add(FieldParameter);
 
                 FieldParameter = new CLS_Template_Fields();
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                FieldParameter.SectionType = 'E';
                 FieldParameter.FieldName = "retiro";
                 FieldParameter.FieldType = "NUMERO";
                 FieldParameter.Description = "Retiro";
@@ -184,7 +184,7 @@ namespace IndexPDFCore.BussinesLayer
                 tp.Add(FieldParameter);
 
                 FieldParameter = new CLS_Template_Fields();
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                FieldParameter.SectionType = 'E';
                 FieldParameter.FieldName = "cesantiaenEdadAvanzadayVejezPatronal";
                 FieldParameter.FieldType = "NUMERO";
                 FieldParameter.Description = "Cesantia en Edad Avanzada y Vejez Patronal";
@@ -196,7 +196,7 @@ namespace IndexPDFCore.BussinesLayer
                 tp.Add(FieldParameter);
 
                 FieldParameter = new CLS_Template_Fields();
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                FieldParameter.SectionType = 'E';
                 FieldParameter.FieldName = "cesantiaenEdadAvanzadayVejezObrero";
                 FieldParameter.FieldType = "NUMERO";
                 FieldParameter.Description = "Cesantia en Edad Avanzada y Vejez Obrero";
@@ -210,7 +210,7 @@ namespace IndexPDFCore.BussinesLayer
                 tp.Add(FieldParameter);
 
                 FieldParameter = new CLS_Template_Fields();
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                FieldParameter.SectionType = 'E';
                 FieldParameter.FieldName = "subtotalRCV";
                 FieldParameter.FieldType = "NUMERO";
                 FieldParameter.Description = "RCV Subtotal";
@@ -223,7 +223,7 @@ namespace IndexPDFCore.BussinesLayer
 
                 // AportacionPatronal is placed at (500, 225), below the other right-column fields.
                 FieldParameter = new CLS_Template_Fields();
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                FieldParameter.SectionType = 'E';
                 FieldParameter.FieldName = "AportacionPatronal";
                 FieldParameter.FieldType = "NUMERO";
                 FieldParameter.Description = "Aportacion Patronal";
@@ -235,7 +235,7 @@ namespace IndexPDFCore.BussinesLayer
                 tp.Add(FieldParameter);
 
                 FieldParameter = new CLS_Template_Fields();
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                FieldParameter.SectionType = 'E';
                 FieldParameter.FieldName = "tipodeDescuento";
                 FieldParameter.FieldType = "TEXTO";
                 FieldParameter.Description = "Tipo de descuento";
@@ -247,7 +247,7 @@ namespace IndexPDFCore.BussinesLayer
                 tp.Add(FieldParameter);
 
                 FieldParameter = new CLS_Template_Fields();
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                FieldParameter.SectionType = 'E';
                 FieldParameter.FieldName = "valordeDescuento";
                 FieldParameter.FieldType = "NUMERO";
                 FieldParameter.Description = "Valor Descuento ";
@@ -259,7 +259,7 @@ namespace IndexPDFCore.BussinesLayer
                 tp.Add(FieldParameter);
 
                 FieldParameter = new CLS_Template_Fields();
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                FieldParameter.SectionType = 'E';
                 FieldParameter.FieldName = "numerodeCredito";
                 FieldParameter.FieldType = "TEXTO";
                 FieldParameter.Description = "Numero de credito";
@@ -271,7 +271,7 @@ namespace IndexPDFCore.BussinesLayer
                 tp.Add(FieldParameter);
 
                 FieldParameter = new CLS_Template_Fields();
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                FieldParameter.SectionType = 'E';
                 FieldParameter.FieldName = "amortizacion";
                 FieldParameter.FieldType = "NUMERO";
                 FieldParameter.Description = "Amortization";
@@ -283,7 +283,7 @@ namespace IndexPDFCore.BussinesLayer
                 tp.Add(FieldParameter);
 
                 FieldParameter = new CLS_Template_Fields();
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                FieldParameter.SectionType = 'E';
                 FieldParameter.FieldName = "subtotalInfonavit";
                 FieldParameter.FieldType = "NUMERO";
                 FieldParameter.Description = "Infonavit Subtotal";
@@ -296,7 +296,7 @@ namespace IndexPDFCore.BussinesLayer
 
                 // Total is placed at (500, 200), after subtotalInfonavit in the right column.
                 FieldParameter = new CLS_Template_Fields();
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                FieldParameter.SectionType = 'E';
                 FieldParameter.FieldName = "Total";
                 FieldParameter.FieldType = "NUMERO";
                 FieldParameter.Description = "Total";
@@ -309,7 +309,7 @@ namespace IndexPDFCore.BussinesLayer
 
                 // anioproceso and mesproceso both sit at (20, 250) and overlap.
                 FieldParameter = new CLS_Template_Fields();
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                FieldParameter.SectionType = 'E';
                 FieldParameter.FieldName = "anioproceso";
                 FieldParameter.FieldType = "NUMERO";
                 FieldParameter.Description = "año proceso";
@@ -321,7 +321,7 @@ namespace IndexPDFCore.BussinesLayer
                 tp.Add(FieldParameter);
 
                 FieldParameter = new CLS_Template_Fields();
-                FieldParameter.SectionType = "E".ToCharArray()[0];
+                FieldParameter.SectionType = 'E';
                 FieldParameter.FieldName = "mesproceso";
                 FieldParameter.FieldType = "NUMERO";
                 FieldParameter.Description = "mes Fin";

@@ -97,8 +97,8 @@ namespace IndexPDFCore.BussinesLayer
                 // required.
                 CLS_Template_Fields tTFS = new CLS_Template_Fields();
 
-                // Takes the first character of "E", so every field gets section type 'E'.
-                tTFS.SectionType = "E".ToCharArray()[0];
+                // Every field gets section type 'E'.
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "registroPatronal";
                 // Field types used in this template are "TEXTO", "FECHA" and "NUMERO".
                 tTFS.FieldType = "TEXTO";
@@ -117,7 +117,7 @@ namespace IndexPDFCore.BussinesLayer
 
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "NumerodeAfiliacion";
                 tTFS.FieldType = "TEXTO";
                 tTFS.Description = "NumerodeAfiliacion";
@@ -130,7 +130,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "rFCTrabajador";
                 tTFS.FieldType = "TEXTO";
                 tTFS.Description = "rFCTrabajador";
@@ -142,7 +142,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "CURP";
                 tTFS.FieldType = "TEXTO";
                 tTFS.Description = "CURP";
@@ -154,7 +154,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "numerodeCredito";
                 tTFS.FieldType = "TEXTO";
                 tTFS.Description = "numerodeCredito";
@@ -166,7 +166,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "fechadeInicioCredito";
                 // This is the only date field in the template.
                 tTFS.FieldType = "FECHA";
@@ -179,7 +179,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "numerodeMovimientos";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "numerodeMovimientos";
@@ -191,7 +191,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "nombreTrabajador";
                 tTFS.FieldType = "TEXTO";
                 tTFS.Description = "nombreTrabajador";
@@ -203,7 +203,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "ultimosalario";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "ultimosalario";
@@ -215,7 +215,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "tipodeTrabajador";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "tipodeTrabajador";
@@ -227,7 +227,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "JORSEM";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "JORSEM";
@@ -240,7 +240,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "diasMes";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "diasMes";
@@ -252,7 +252,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "diasIncapacidadMes";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "diasIncapacidadMes";
@@ -264,7 +264,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "diasAusentismoMes";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "diasAusentismoMes";
@@ -276,7 +276,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "cuotaFija";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "cuotaFija";
@@ -288,7 +288,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "cuotaExcedente";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "cuotaExcedente";
@@ -300,7 +300,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "prestacionesenDinero";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "prestacionesenDinero";
@@ -312,7 +312,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "gastosMedicosPensionados";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "gastosMedicosPensionados";
@@ -324,7 +324,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "RiesgosdeTrabajo";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "RiesgosdeTrabajo";
@@ -336,7 +336,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "invalidezyVida";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "invalidezyVida";
@@ -348,7 +348,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "guarderiasyPrestacionesSociales";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "guarderiasyPrestacionesSociales";
@@ -361,7 +361,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "actualizacionyRecargosIMSS";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "actualizacionyRecargosIMSS";
@@ -374,7 +374,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "diasBimestre";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "diasBimestre";
@@ -386,7 +386,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "diasIncapacidadBimestre";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "diasIncapacidadBimestre";
@@ -398,7 +398,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "diasAusentismoBimestre";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "diasAusentismoBimestre";
@@ -410,7 +410,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "retiro";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "retiro";
@@ -422,7 +422,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "actualizacionyRecargosRetiro";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "actualizacionyRecargosRetiro";
@@ -434,7 +434,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "cesantiayVejezPatronal";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "cesantiayVejezPatronal";
@@ -446,7 +446,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "cesantiayVejezObrero";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "cesantiayVejezObrero";
@@ -458,7 +458,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "actualizacionyRecargosCyV";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "actualizacionyRecargosCyV";
@@ -471,7 +471,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "aportacionVoluntaria";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "aportacionVoluntaria";
@@ -483,7 +483,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "aportacionPatronal";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "aportacionPatronal";
@@ -495,7 +495,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "amortizacion";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "amortizacion";
@@ -507,7 +507,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "cuotaExcedenteObrera";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "cuotaExcedenteObrera";
@@ -519,7 +519,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "prestacionesenDineroObrera";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "prestacionesenDineroObrera";
@@ -531,7 +531,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "gastosMedicosPensionadosObrera";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "gastosMedicosPensionadosObrera";
@@ -543,7 +543,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "invalidezyVidaObrera";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "invalidezyVidaObrera";
@@ -555,7 +555,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "cesantiayVejezObrera";
                 tTFS.FieldType = "NUMERO";
                 tTFS.Description = "cesantiayVejezObrera";
@@ -567,7 +567,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "municipio";
                 tTFS.FieldType = "TEXTO";
                 tTFS.Description = "municipio";
@@ -579,7 +579,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "anioproceso";
                 tTFS.FieldType = "NUMERO";
                 // Here the Description differs from the FieldName. Any text shown from Description
@@ -593,7 +593,7 @@ namespace IndexPDFCore.BussinesLayer
                 tTFC.Add(tTFS);
 
                 tTFS = new CLS_Template_Fields();
-                tTFS.SectionType = "E".ToCharArray()[0];
+                tTFS.SectionType = 'E';
                 tTFS.FieldName = "mesproceso";
                 tTFS.FieldType = "NUMERO";
                 // As above, the Description "mes Fin" is the displayed text, while the stored name

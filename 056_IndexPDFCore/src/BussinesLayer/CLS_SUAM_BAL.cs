@@ -83,9 +83,8 @@ namespace IndexPDFCore.BussinesLayer
 
                 //Primer columna
                 CLS_Template_Fields MyTemplFld = new CLS_Template_Fields();
-                // Takes the first character of "E", which gives the char 'E' that SectionType
-                // expects, marking the field as part of the header section.
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                // 'E' marks the field as part of the header section.
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "registroPatronal";
                 MyTemplFld.FieldType = "TEXTO";
                 MyTemplFld.Description = "registroPatronal";
@@ -106,7 +105,7 @@ namespace IndexPDFCore.BussinesLayer
                 // A new field object is created before each field is filled in, so the entries
                 // already added are not overwritten when the variable is reused.
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "NumerodeAfiliacion";
                 MyTemplFld.FieldType = "TEXTO";
                 MyTemplFld.Description = "NumerodeAfiliacion";
@@ -119,7 +118,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "rFCTrabajador";
                 MyTemplFld.FieldType = "TEXTO";
                 MyTemplFld.Description = "rFCTrabajador";
@@ -131,7 +130,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "CURP";
                 MyTemplFld.FieldType = "TEXTO";
                 MyTemplFld.Description = "CURP";
@@ -143,7 +142,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "numerodeCredito";
                 MyTemplFld.FieldType = "TEXTO";
                 MyTemplFld.Description = "numerodeCredito";
@@ -155,7 +154,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "fechadeInicioCredito";
                 // This is the only FECHA field in the list. Every other field is either TEXTO or
                 // NUMERO.
@@ -169,7 +168,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "numerodeMovimientos";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "numerodeMovimientos";
@@ -181,7 +180,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "nombreTrabajador";
                 MyTemplFld.FieldType = "TEXTO";
                 MyTemplFld.Description = "nombreTrabajador";
@@ -193,7 +192,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "ultimosalario";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "ultimosalario";
@@ -205,7 +204,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "tipodeTrabajador";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "tipodeTrabajador";
@@ -217,7 +216,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 // Mandatory, like registroPatronal, NumerodeAfiliacion,
                 // guarderiasyPrestacionesSociales and actualizacionyRecargosCyV.
                 MyTemplFld.FieldName = "JORSEM";
@@ -232,7 +231,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "diasMes";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "diasMes";
@@ -244,7 +243,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "diasIncapacidadMes";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "diasIncapacidadMes";
@@ -256,7 +255,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "diasAusentismoMes";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "diasAusentismoMes";
@@ -268,7 +267,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "cuotaFija";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "cuotaFija";
@@ -280,7 +279,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "cuotaExcedente";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "cuotaExcedente";
@@ -292,7 +291,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "prestacionesenDinero";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "prestacionesenDinero";
@@ -304,7 +303,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "gastosMedicosPensionados";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "gastosMedicosPensionados";
@@ -316,7 +315,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "RiesgosdeTrabajo";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "RiesgosdeTrabajo";
@@ -328,7 +327,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "invalidezyVida";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "invalidezyVida";
@@ -340,7 +339,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "guarderiasyPrestacionesSociales";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "guarderiasyPrestacionesSociales";
@@ -354,7 +353,7 @@ namespace IndexPDFCore.BussinesLayer
 
                 //Segunda Columna
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "actualizacionyRecargosIMSS";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "actualizacionyRecargosIMSS";
@@ -366,7 +365,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "diasBimestre";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "diasBimestre";
@@ -378,7 +377,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "diasIncapacidadBimestre";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "diasIncapacidadBimestre";
@@ -390,7 +389,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "diasAusentismoBimestre";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "diasAusentismoBimestre";
@@ -402,7 +401,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "retiro";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "retiro";
@@ -414,7 +413,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "actualizacionyRecargosRetiro";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "actualizacionyRecargosRetiro";
@@ -426,7 +425,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "cesantiayVejezPatronal";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "cesantiayVejezPatronal";
@@ -438,7 +437,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "cesantiayVejezObrero";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "cesantiayVejezObrero";
@@ -450,7 +449,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "actualizacionyRecargosCyV";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "actualizacionyRecargosCyV";
@@ -463,7 +462,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "aportacionVoluntaria";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "aportacionVoluntaria";
@@ -475,7 +474,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "aportacionPatronal";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "aportacionPatronal";
@@ -487,7 +486,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "amortizacion";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "amortizacion";
@@ -499,7 +498,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "cuotaExcedenteObrera";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "cuotaExcedenteObrera";
@@ -511,7 +510,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "prestacionesenDineroObrera";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "prestacionesenDineroObrera";
@@ -523,7 +522,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "gastosMedicosPensionadosObrera";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "gastosMedicosPensionadosObrera";
@@ -535,7 +534,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "invalidezyVidaObrera";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "invalidezyVidaObrera";
@@ -547,7 +546,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "cesantiayVejezObrera";
                 MyTemplFld.FieldType = "NUMERO";
                 MyTemplFld.Description = "cesantiayVejezObrera";
@@ -559,7 +558,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 MyTemplFld.FieldName = "municipio";
                 MyTemplFld.FieldType = "TEXTO";
                 MyTemplFld.Description = "municipio";
@@ -571,7 +570,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 // The Description text differs from FieldName here, so anything showing
                 // Description will display "año Inicio" rather than the field name.
                 MyTemplFld.FieldName = "anioproceso";
@@ -585,7 +584,7 @@ namespace IndexPDFCore.BussinesLayer
                 MyResponse.Add(MyTemplFld);
 
                 MyTemplFld = new CLS_Template_Fields();
-                MyTemplFld.SectionType = "E".ToCharArray()[0]; // Encabezado
+                MyTemplFld.SectionType = 'E'; // Encabezado
                 // As with anioproceso, the shown Description is "mes Fin", not the field name.
                 MyTemplFld.FieldName = "mesproceso";
                 MyTemplFld.FieldType = "NUMERO";
