@@ -62,7 +62,7 @@ namespace IndexPDFCore.BussinesLayer
                     {
                         razonSocial += data.Rows[i]["Text"].ToString().Trim();
                     }
-                    ip.BussinesName = razonSocial.ToString();
+                    ip.BussinesName = razonSocial;
                 }
                 var dtSeries = data.Select("Text = 'Bajas Modif. Total'");
                 if (dtSeries.Length > 0)
@@ -535,7 +535,7 @@ namespace IndexPDFCore.BussinesLayer
                             break;
                     }
                     DateTime date = DateTime.MinValue;
-                    if (DateTime.TryParse(string.Format("{0}-{1}-{2}", newFormat[0].ToString(), Mont, newFormat[2].ToString()), out date))
+                    if (DateTime.TryParse(string.Format("{0}-{1}-{2}", newFormat[0], Mont, newFormat[2]), out date))
                             return date;
                     
                 }
