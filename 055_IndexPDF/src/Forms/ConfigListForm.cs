@@ -64,7 +64,7 @@ namespace IndexPDF.Forms
         {
             if (Grid.CurrentRow == null || !(Grid.CurrentRow.DataBoundItem is DataRowView Renglon)) return;
             CLS_Config_INFO Info = ConfigBAL.GetEntityObject(Renglon.Row);
-            IdActual = Convert.ToInt32(Renglon["NUM_DOC"]);
+            IdActual = Info.Id;
             txtRegistro.Text = Info.EmployerRegistry;
             txtEntrada.Text = Info.DirectoryIn;
             txtSalida.Text = Info.DirectoryOut;
