@@ -306,10 +306,10 @@ Public Class CLS_NETOS
         Finally
 
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _dt.Dispose()
 
-            _da.Dispose()
+            If _da IsNot Nothing Then _da.Dispose()
             _cnx.Dispose()
 
         End Try
@@ -355,9 +355,9 @@ Public Class CLS_NETOS
         Finally
 
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _dt.Dispose()
-            _da.Dispose()
+            If _da IsNot Nothing Then _da.Dispose()
             _cnx.Dispose()
 
         End Try
@@ -410,10 +410,10 @@ Public Class CLS_NETOS
         Finally
 
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _cnx.Dispose()
 
-            _da.Dispose()
+            If _da IsNot Nothing Then _da.Dispose()
             _cnx.Dispose()
 
         End Try
@@ -463,10 +463,10 @@ Public Class CLS_NETOS
         Finally
 
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _cnx.Dispose()
 
-            _da.Dispose()
+            If _da IsNot Nothing Then _da.Dispose()
             _cnx.Dispose()
 
         End Try
@@ -535,9 +535,9 @@ Public Class CLS_NETOS
         Finally
 
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _dt.Dispose()
-            _da.Dispose()
+            If _da IsNot Nothing Then _da.Dispose()
             _cnx.Dispose()
 
         End Try
@@ -607,9 +607,9 @@ Public Class CLS_NETOS
         Finally
 
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _dt.Dispose()
-            _da.Dispose()
+            If _da IsNot Nothing Then _da.Dispose()
             _cnx.Dispose()
 
         End Try
@@ -659,9 +659,9 @@ Public Class CLS_NETOS
         Finally
 
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _dt.Dispose()
-            _da.Dispose()
+            If _da IsNot Nothing Then _da.Dispose()
             _cnx.Dispose()
 
         End Try
@@ -711,9 +711,9 @@ Public Class CLS_NETOS
         Finally
 
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _dt.Dispose()
-            _da.Dispose()
+            If _da IsNot Nothing Then _da.Dispose()
             _cnx.Dispose()
 
         End Try
@@ -758,9 +758,9 @@ Public Class CLS_NETOS
         Finally
 
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _dt.Dispose()
-            _da.Dispose()
+            If _da IsNot Nothing Then _da.Dispose()
             _cnx.Dispose()
 
         End Try
@@ -804,9 +804,9 @@ Public Class CLS_NETOS
         Finally
 
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _dt.Dispose()
-            _da.Dispose()
+            If _da IsNot Nothing Then _da.Dispose()
             _cnx.Dispose()
 
         End Try
@@ -850,9 +850,9 @@ Public Class CLS_NETOS
         Finally
 
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _dt.Dispose()
-            _da.Dispose()
+            If _da IsNot Nothing Then _da.Dispose()
             _cnx.Dispose()
 
         End Try
@@ -909,7 +909,7 @@ Public Class CLS_NETOS
         Finally
 
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _cnx.Dispose()
 
         End Try
@@ -963,7 +963,7 @@ Public Class CLS_NETOS
         Finally
 
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _cnx.Dispose()
 
         End Try
@@ -1020,7 +1020,7 @@ Public Class CLS_NETOS
         Finally
 
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _cnx.Dispose()
 
         End Try
@@ -1089,7 +1089,7 @@ Public Class CLS_NETOS
         Finally
 
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _cnx.Dispose()
 
         End Try
@@ -1139,7 +1139,7 @@ Public Class CLS_NETOS
         Finally
 
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _cnx.Dispose()
 
         End Try
@@ -1178,7 +1178,7 @@ Public Class CLS_NETOS
         Finally
 
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _cnx.Dispose()
 
         End Try
@@ -1216,7 +1216,7 @@ Public Class CLS_NETOS
         Finally
 
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _cnx.Dispose()
 
         End Try
@@ -1264,9 +1264,9 @@ Public Class CLS_NETOS
         Finally
 
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _dt.Dispose()
-            _da.Dispose()
+            If _da IsNot Nothing Then _da.Dispose()
             _cnx.Dispose()
 
         End Try
@@ -1309,9 +1309,9 @@ Public Class CLS_NETOS
         Finally
 
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _dt.Dispose()
-            _da.Dispose()
+            If _da IsNot Nothing Then _da.Dispose()
             _cnx.Dispose()
 
         End Try
@@ -1345,7 +1345,7 @@ Public Class CLS_NETOS
             MessageBox.Show("UpdateTrabajadorAjuste : " & ex.Message)
         Finally
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _cnx.Dispose()
             _cnx.Dispose()
 
@@ -1378,7 +1378,7 @@ Public Class CLS_NETOS
             MessageBox.Show("UpdateTrabajadorAjusteGeneral : " & ex.Message)
         Finally
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _cnx.Dispose()
             _cnx.Dispose()
 
@@ -1434,7 +1434,7 @@ Public Class CLS_NETOS
         Finally
 
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _cnx.Dispose()
 
         End Try
@@ -1486,7 +1486,7 @@ Public Class CLS_NETOS
         Finally
 
             _cnx.Close()
-            _command.Dispose()
+            If _command IsNot Nothing Then _command.Dispose()
             _cnx.Dispose()
 
         End Try
