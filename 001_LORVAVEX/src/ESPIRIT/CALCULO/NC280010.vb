@@ -93,9 +93,13 @@ Public Class NC280010
 
         cmbPeriodos.ValueMember = "CLAVE_PERIODO"
 
-        cmbPeriodos.SelectedIndex = 0
+        If cmbPeriodos.Items.Count > 0 Then
+            cmbPeriodos.SelectedIndex = 0
 
-        FiltroPeriodo = cmbPeriodos.SelectedValue
+            FiltroPeriodo = cmbPeriodos.SelectedValue
+        Else
+            FiltroPeriodo = ""
+        End If
 
         Call FiltraCapturas()
 
@@ -271,7 +275,7 @@ Public Class NC280010
 
         If lContinua Then
 
-            FiltroPeriodo = cmbPeriodos.SelectedValue
+            FiltroPeriodo = cmbPeriodos.SelectedValue & ""
 
             Call FiltraCapturas()
 
