@@ -168,7 +168,7 @@ Public Class NC510011
                             Application.DoEvents()
                             Dim dtERR As DataTable = ExecutaValidaIntegridad_(Me.filtroEmpresa2.Trim, Me.cmbNomina.SelectedValue.ToString.Trim, Me.lblPeriodo.Text.Trim, "G", "")
                             ' The review opens only when two or more rows come back.
-                            If dtERR.Rows.Count - 1 > 0 Then
+                            If dtERR IsNot Nothing AndAlso dtERR.Rows.Count - 1 > 0 Then
                                 ' Cerrar is enabled again so the user can leave after seeing the
                                 ' errors.
                                 btnCancelar.Enabled = True
@@ -462,7 +462,7 @@ Public Class NC510011
     ''' The steps are P0 "C", then P0 "I" once per calculated worker, then P1.
     ''' </summary>
     Private Sub ImprimirReporteDetalleNomina()
-        Dim rpt As LORVAVEX.PreNomina_Unico
+        Dim rpt As LORVAVEX.PreNomina_Unico = Nothing
         Dim oConexion As SqlConnection = Nothing
         Dim oComando As SqlCommand = Nothing
         Try
@@ -536,6 +536,7 @@ Public Class NC510011
             vs.ReporteLogon(rpt)
             vs.crvVisor.ReportSource = rpt
             vs.ShowDialog()
+            vs.Dispose()
         Catch ex As Exception
             MessageBox.Show("ImprimirReporteDetalleNomina  : " & ex.Message)
         Finally
@@ -543,9 +544,10 @@ Public Class NC510011
             Cursor.Current = System.Windows.Forms.Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
-            oConexion.Close()
-            oComando.Dispose()
-            oConexion.Dispose()
+            If rpt IsNot Nothing Then rpt.Dispose()
+            If oConexion IsNot Nothing Then oConexion.Close()
+            If oComando IsNot Nothing Then oComando.Dispose()
+            If oConexion IsNot Nothing Then oConexion.Dispose()
         End Try
     End Sub
     Private Sub HabilitaDesa(ByVal Valor As Boolean)
@@ -590,9 +592,9 @@ Public Class NC510011
         Catch ex As Exception
             MessageBox.Show("ExecutaValidaIntegridad_ : " & ex.Message)
         Finally
-            oConexion.Close()
-            oComando.Dispose()
-            oConexion.Dispose()
+            If oConexion IsNot Nothing Then oConexion.Close()
+            If oComando IsNot Nothing Then oComando.Dispose()
+            If oConexion IsNot Nothing Then oConexion.Dispose()
         End Try
     End Function
 End Class
