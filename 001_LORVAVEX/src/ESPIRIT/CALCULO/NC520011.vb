@@ -164,7 +164,7 @@ Public Class NC520011
                         ' The error dialog opens only when the result has at least two rows. One
                         ' row gives 1 - 1 = 0, which is not greater than zero, so a single
                         ' returned row is passed over without a message.
-                        If dtIntegridad.Rows.Count - 1 > 0 Then
+                        If Not dtIntegridad Is Nothing AndAlso dtIntegridad.Rows.Count - 1 > 0 Then
                             btnCancelar.Enabled = True
                             MessageBox.Show("ERRORES DE INTEGRIDAD", "Presiona el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Error)
                             Dim fm As New NC560012
@@ -178,6 +178,9 @@ Public Class NC520011
                             fm.Dispose()
                         End If
                     End If
+                        ' The company is taken again as FiltraDatos does, so a further run on this screen is
+                        ' locked too; closing the form or changing the company releases it.
+                        CLS_TRABAJADORc.BloqueaOperacion("B", "CR", filtroEmpresa2.Trim)
                         ' Aceptar stays disabled after a run. Moving a worker into the selected
                         ' list or reloading a NOMINA period enables it again.
                         btnAceptar.Enabled = False
@@ -310,7 +313,7 @@ Public Class NC520011
                 ' detaches it from dt1.
                 dt2.ImportRow(dr)
                 dt1.Rows.Remove(dr)
-                Me.btnAceptar.Enabled = CType(IIf(Not dt2 Is Nothing AndAlso dt2.Rows.Count > 0, True, False), Boolean)
+                Me.btnAceptar.Enabled = CType(IIf(Not dt2 Is Nothing AndAlso dt2.Rows.Count > 0 AndAlso Not Me.Label17.Visible, True, False), Boolean)
                 Me.txtClave.Text = ""
                 ' Clearing the filter shows all remaining workers again after a match was moved.
                 dt1.DefaultView.RowFilter = ""
@@ -331,7 +334,7 @@ Public Class NC520011
 
                 dt1.ImportRow(dr)
                 dt2.Rows.Remove(dr)
-                Me.btnAceptar.Enabled = CType(IIf(Not dt2 Is Nothing AndAlso dt2.Rows.Count > 0, True, False), Boolean)
+                Me.btnAceptar.Enabled = CType(IIf(Not dt2 Is Nothing AndAlso dt2.Rows.Count > 0 AndAlso Not Me.Label17.Visible, True, False), Boolean)
             End If
         Catch ex As Exception
             MessageBox.Show("btnBack_Click : " + ex.Message)
@@ -440,9 +443,9 @@ Public Class NC520011
                     ' listed leaves ndiasEsp at 0, so any cut exceeds it and Aceptar ends
                     ' disabled.
                     ndiasCorte = CInt(DateDiff(DateInterval.Day, mPERIODO.FechaCorteInicial, mPERIODO.FechaCorteFinal) + 1)
-                    ' Aceptar is enabled here only on the NOMINA path. For other period types this
-                    ' method leaves its state as it was.
-                    btnAceptar.Enabled = True
+                    ' Aceptar is enabled here only on the NOMINA path, and not while the closing block
+                    ' (Label17) is shown. For other period types this method leaves its state as it was.
+                    btnAceptar.Enabled = Not Me.Label17.Visible
                     If ndiasCorte > ndiasEsp Then
                         MessageBox.Show("Dias de Periodo Administrativo Supera los Dias de Periodo de Pago", "Presione el botón para continuar", _
                        MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -563,6 +566,7 @@ Public Class NC520011
         Try
             Dim dt As DataTable
             filtroEmpresa2 = Me.cmbEmpresa.SelectedValue.ToString.Trim
+            Me.Label17.Visible = False
             ' When the company changes, the "D" call goes out for the previous company before the
             ' new one is loaded. This keeps the B/D calls following the company shown in the
             ' combo.
@@ -746,9 +750,13 @@ Public Class NC520011
         Finally
             Cursor.Current = Cursors.Default
             btnCancelar.Enabled = True
-            cn.Close()
-            cmd.Dispose()
-            cn.Dispose()
+            If Not objVisor Is Nothing Then objVisor.Dispose()
+            If Not objRptNomina Is Nothing Then objRptNomina.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
+            If Not cn Is Nothing Then
+                cn.Close()
+                cn.Dispose()
+            End If
         End Try
     End Sub
     ''' <summary>
@@ -799,9 +807,11 @@ Public Class NC520011
         Catch ex As Exception
             MessageBox.Show("ExecutaValidaIntegridad_ : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            cn.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
+            If Not cn Is Nothing Then
+                cn.Close()
+                cn.Dispose()
+            End If
         End Try
     End Function
 End Class
