@@ -72,6 +72,8 @@ Public Class NC590010
                 .ValueMember = "CLAVE_NOMINA"
                 .SelectedIndex = 0
             End With
+        Else
+            cmbNomina.DataSource = Nothing
         End If
 
         GetCatalogoSueldosNetos()
@@ -79,6 +81,13 @@ Public Class NC590010
 
     Public Sub GetCatalogoSueldosNetos()
         _filtroNomina = cmbNomina.SelectedValue
+        If _filtroNomina Is Nothing Then
+            btnCalcular.Enabled = False
+            btnEditar.Enabled = False
+            btnBorrar.Enabled = False
+            dgDatos.DataSource = Nothing
+            Return
+        End If
         dtNETOS = mNETOS.GetCatalogoSueldosNetos(_filtroempresa.Trim, _filtroNomina.Trim)
         ' Calculate, Edit and Delete read the current row, so they are enabled only when rows
         ' exist.
@@ -290,6 +299,7 @@ Public Class NC590010
             pnlCaptura.Visible = False
 
             dgDatos.Focus()
+            LimpiaCampos()
             GetCatalogoSueldosNetos()
         End If
 
@@ -606,10 +616,12 @@ Public Class NC590010
     End Sub
 
     Private Sub btnCarga_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCarga.Click
+        Dim frm As NC590011 = Nothing
+
         Try
             Me.Enabled = False
 
-            Dim frm As NC590011 = New NC590011
+            frm = New NC590011
             frm.CveEmpresa = _filtroempresa.Trim
             frm.ShowDialog()
 
@@ -620,6 +632,9 @@ Public Class NC590010
             MessageBox.Show("btnCarga_Click : " & ex.Message)
         Finally
             Me.Enabled = True
+            If frm IsNot Nothing Then
+                frm.Dispose()
+            End If
         End Try
     End Sub
 End Class
