@@ -2,7 +2,7 @@
 ' CreateObject("Excel.Application") and driven late-bound. Mono has no COM; its Visual Basic
 ' run-time finds this class by its ProgId among the assemblies beside the program (bin/).
 ' Only the members the suite calls: SheetsInNewWorkbook, Workbooks, ActiveWorkbook,
-' Worksheets, Cells, Visible and Quit. The workbooks are ClosedXML workbooks (Workbook.vb).
+' Worksheets, Cells, Visible, DisplayAlerts and Quit. The workbooks are ClosedXML workbooks (Workbook.vb).
 ' A workbook that is shown (Visible = True) and never saved with SaveAs is written to
 ' <temp>/LORVAVEX-Excel/LibroN_yyyyMMdd_HHmmss_PID.xlsx, as the user would have had it on screen.
 Imports System.Runtime.InteropServices
@@ -63,6 +63,9 @@ Public Class Application
             If value Then GuardarVisibles()
         End Set
     End Property
+
+    ' Real Excel asks nothing while this is False (e.g. Quit on an unsaved workbook); the stand-in never asks.
+    Public Property DisplayAlerts As Boolean = True
 
     Public Sub Quit()
         If _Visible Then GuardarVisibles()

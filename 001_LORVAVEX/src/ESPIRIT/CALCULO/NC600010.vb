@@ -116,8 +116,8 @@ Public Class NC600010
         Dim dblBase, dblDif As Double
         Dim strClaveTrabajador As String
 
-        Try
-            For Each dtrNeto In dt.Rows
+        For Each dtrNeto In dt.Rows
+            Try
                 strClaveTrabajador = dtrNeto.Item("CLAVE_TRABAJADOR")
                 ' Parameters are loaded per worker before that worker's tax is computed.
                 Call gPARAMS02.LoadParametrosByTrabajador(strClaveTrabajador.Trim, _ClaveEmpresa.Trim)
@@ -159,10 +159,10 @@ Public Class NC600010
                     dblDif = CalculaImpuestoPercConcepto50(dtrNeto)
                 Loop
 
-            Next
-        Catch ex As Exception
-            MessageBox.Show("CalculaImpuesto1Qna : " & ex.Message)
-        End Try
+            Catch ex As Exception
+                MessageBox.Show("CalculaImpuesto1Qna : " & ex.Message)
+            End Try
+        Next
 
     End Sub
 
@@ -174,8 +174,8 @@ Public Class NC600010
         Dim strClaveTrabajador As String
         Dim dblNetoDiasMN As Double
 
-        Try
-            For Each dtrNeto In dt.Rows
+        For Each dtrNeto In dt.Rows
+            Try
 
                 ' _difNetos is a form field shared with the adjustment loops. It must be reset for
                 ' every worker so no value carries over from the previous row.
@@ -217,7 +217,7 @@ Public Class NC600010
                     dtrNeto.Item("impuesto_perc_quincenal") = d_51_ISPT_SegunTabla(dblBase)
                 End If
 
-                dtrNeto.Item("impuesto_perc_quincenal") = dtrNeto.Item("impuesto_perc_quincenal")
+                dtrNeto.Item("impuesto_perc_quincenal") = dtrNeto.Item("impuesto_perc_quincenal") - dblC51
                 dtrNeto.Item("concepto_50") = dtrNeto.Item("percepciones_quincenal") - dtrNeto.Item("impuesto_perc_quincenal") - dtrNeto.Item("otras_deducciones")
 
                 _difNetos = dtrNeto.Item("concepto_50")
@@ -251,10 +251,10 @@ Public Class NC600010
                 ' tracked in _difNetos.
                 dtrNeto.Item("concepto_50") = _difNetos
 
-            Next
-        Catch ex As Exception
-            MessageBox.Show("CalculaImpuestoSueldoMN : " & ex.Message)
-        End Try
+            Catch ex As Exception
+                MessageBox.Show("CalculaImpuestoSueldoMN : " & ex.Message)
+            End Try
+        Next
     End Sub
 
     Private Sub CalculaImpuestoMensual(ByVal dt As DataTable)
@@ -263,8 +263,8 @@ Public Class NC600010
         Dim dblBase, dblDif, dblNetoDiasMN As Double
         Dim strClaveTrabajador As String
 
-        Try
-            For Each dtrNeto In dt.Rows
+        For Each dtrNeto In dt.Rows
+            Try
 
                 _difNetos = 0
                 strClaveTrabajador = dtrNeto.Item("CLAVE_TRABAJADOR")
@@ -318,10 +318,10 @@ Public Class NC600010
 
                 dtrNeto.Item("concepto_50") = _difNetos
 
-            Next
-        Catch ex As Exception
-            MessageBox.Show("CalculaImpuestoMensual : " & ex.Message)
-        End Try
+            Catch ex As Exception
+                MessageBox.Show("CalculaImpuestoMensual : " & ex.Message)
+            End Try
+        Next
 
     End Sub
 
@@ -455,7 +455,7 @@ Public Class NC600010
                 Next
             End If
         Catch ex As Exception
-            MessageBox.Show("SetConcepto50ToNomina : " & ex.Message)
+            Throw New Exception("SetConcepto50ToNomina : " & ex.Message, ex)
         End Try
     End Sub
 
@@ -466,9 +466,10 @@ Public Class NC600010
         If txtClave.Text.Trim = "" Then
             pequis = ""
         Else
-            ' Prefix match on the worker key, with single quotes doubled so the filter expression
-            ' stays valid. It changes only the view; posting and export read the whole table.
-            pequis = "CLAVE_TRABAJADOR LIKE '" & txtClave.Text.Trim.Replace("'", "''") & "%'"
+            ' Prefix match on the worker key, with single quotes doubled and wildcard characters
+            ' bracketed so the filter expression stays valid. It changes only the view; posting
+            ' and export read the whole table.
+            pequis = "CLAVE_TRABAJADOR LIKE '" & EscapaLike(txtClave.Text.Trim) & "%'"
         End If
 
         dtNETOS.DefaultView.RowFilter = pequis
@@ -478,12 +479,27 @@ Public Class NC600010
         End If
     End Sub
 
+    Private Function EscapaLike(ByVal s As String) As String
+        Dim sb As New System.Text.StringBuilder
+        For Each ch As Char In s
+            Select Case ch
+                Case "["c, "]"c, "*"c, "%"c
+                    sb.Append("[").Append(ch).Append("]")
+                Case "'"c
+                    sb.Append("''")
+                Case Else
+                    sb.Append(ch)
+            End Select
+        Next
+        Return sb.ToString()
+    End Function
+
     Private Sub btnAfectar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAfectar.Click
         Try
             If MessageBox.Show("Desea Aplicar el Concepto 50 en la Nómina?", "Seleccione una opción", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                 ' The form is disabled while posting and re-enabled in Finally.
-                ' SetConcepto50ToNomina catches its own errors, so the success message follows it
-                ' in either case.
+                ' SetConcepto50ToNomina passes its errors on, so the success message is shown
+                ' only when posting completes.
                 Enabled = False
                 Call SetConcepto50ToNomina()
                 MessageBox.Show("Concepto 50 aplicado con exito.", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -799,6 +815,10 @@ Public Class NC600010
             End With
 
         Catch ex As Exception
+            If hoja IsNot Nothing Then
+                hoja.DisplayAlerts = False
+                hoja.Quit()
+            End If
             MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
         Finally
             If hoja IsNot Nothing Then
