@@ -19,6 +19,7 @@ Public Class NC600011
 	Private _difNetos As Double
 
 	Private _TablaISR As String
+	Private _CalculoCompleto As Boolean
 
 	Public Property DTSueldosNetos() As DataTable
 		Get
@@ -61,7 +62,7 @@ Public Class NC600011
 		If dtNETOS.Rows.Count > 0 Then
 			CalculaImpuestoG(dtNETOS)
 			dgDatos.DataSource = dtNETOS
-			btnAfectar.Enabled = True
+			btnAfectar.Enabled = _CalculoCompleto
 			btnExportar.Enabled = True
 			' Select(0) is only reached when there is at least one row.
 			dgDatos.Select(0)
@@ -82,6 +83,7 @@ Public Class NC600011
 		Dim impuesto As Double
 		Dim difnetos As Double = 0
 
+		_CalculoCompleto = False
 		Try
 			For Each row In dt.Rows
 				clave = row("CLAVE_TRABAJADOR")
@@ -92,16 +94,16 @@ Public Class NC600011
 				sueldo_neto = row("sueldo_neto")
 				bgclc = sueldo_neto
 
+				Select Case Mid(mPERIODO.Categoria.Trim, 1, 1)
+					' _TablaISR is a field, so a category whose first letter is not listed
+					' keeps the table chosen for an earlier row.
+					Case "S" : _TablaISR = "22"
+					Case "D" : _TablaISR = "33"
+					Case "C" : _TablaISR = "44"
+					Case "Q" : _TablaISR = "55"
+					Case "M" : _TablaISR = "66"
+				End Select
 				If bgclc > 0 Then
-					Select Case Mid(mPERIODO.Categoria.Trim, 1, 1)
-						' _TablaISR is a field, so a category whose first letter is not listed
-						' keeps the table chosen for an earlier row.
-						Case "S" : _TablaISR = "22"
-						Case "D" : _TablaISR = "33"
-						Case "C" : _TablaISR = "44"
-						Case "Q" : _TablaISR = "55"
-						Case "M" : _TablaISR = "66"
-					End Select
 					Dim newimp As Double = LORVAVEX.ESPIRIT.CLS_IMPUESTOS.CalculoImpuestoSegunTabla(_TablaISR.Trim, bgclc)
 					Dim sub_empleo As Double = LORVAVEX.ESPIRIT.CLS_IMPUESTOS.CalculoSubsidioSegunTabla(_TablaISR.Trim, bgclc)
 					impuesto = newimp - sub_empleo
@@ -132,9 +134,10 @@ Public Class NC600011
 				row("impuesto") = impuesto
 				difnetos = sueldo_neto - (impuesto + row("deducciones"))
 
-				' Each pass adds the current tax plus deductions again to both concepto_50 and the
-				' base. The loop ends once tax plus deductions reaches sueldo_neto or falls to
-				' zero or below. The local sueldo_neto never changes here.
+				' Each pass adds the gap between the current tax plus deductions and concepto_50
+				' to both concepto_50 and the base. The loop ends once that gap is under a cent,
+				' or tax plus deductions reaches sueldo_neto or falls to zero or below. The local
+				' sueldo_neto never changes here.
 				While difnetos > 0 And difnetos < row("sueldo_neto")
 					'Impuesto
 					newimp2 = LORVAVEX.ESPIRIT.CLS_IMPUESTOS.CalculoImpuestoSegunTabla(_TablaISR.Trim, bgclc)
@@ -145,11 +148,14 @@ Public Class NC600011
 
 					difnetos = sueldo_neto - (impuesto + row("deducciones"))
 					If difnetos > 0 And difnetos < row("sueldo_neto") Then
-						row("concepto_50") += row("sueldo_neto") - difnetos
-						bgclc += row("sueldo_neto") - difnetos
+						Dim faltante As Double = (row("sueldo_neto") - difnetos) - row("concepto_50")
+						If Math.Round(faltante, 2) <= 0 Then Exit While
+						row("concepto_50") += faltante
+						bgclc += faltante
 					End If
 				End While
 			Next
+			_CalculoCompleto = True
 		Catch ex As Exception
 			MessageBox.Show("CalculaImpuestoG : " & ex.Message)
 		End Try
@@ -429,7 +435,7 @@ Public Class NC600011
 				Next
 			End If
 		Catch ex As Exception
-			MessageBox.Show("SetConcepto50ToNomina : " & ex.Message)
+			Throw New Exception("SetConcepto50ToNomina : " & ex.Message, ex)
 		End Try
 	End Sub
 
@@ -438,8 +444,9 @@ Public Class NC600011
 		If txtClave.Text.Trim = "" Then
 			filtro = ""
 		Else
-			' This is a prefix match on the key, with quotes doubled. It filters only DefaultView.
-			filtro = "CLAVE_TRABAJADOR LIKE '" & txtClave.Text.Trim.Replace("'", "''") & "%'"
+			' This is a prefix match on the key, with quotes doubled and wildcard characters
+			' bracketed so the filter stays valid. It filters only DefaultView.
+			filtro = "CLAVE_TRABAJADOR LIKE '" & System.Text.RegularExpressions.Regex.Replace(txtClave.Text.Trim, "[\[\]*%]", "[$0]").Replace("'", "''") & "%'"
 		End If
 		dtNETOS.DefaultView.RowFilter = filtro
 		If dtNETOS.DefaultView.Count > 0 Then
@@ -694,11 +701,15 @@ Public Class NC600011
 
 
 			MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
+			If objApp IsNot Nothing Then
+				objApp.DisplayAlerts = False
+				objApp.Quit()
+			End If
 
 		Finally
 
 			If objApp IsNot Nothing Then
-				' Only this reference is released. The Excel window stays open for the user.
+				' Only this reference is released. On success the Excel window stays open for the user.
 				System.Runtime.InteropServices.Marshal.ReleaseComObject(objApp)
 			End If
 
