@@ -45,7 +45,7 @@ Public Class NC610010
 
 
         ' The allowed digits depend on how many characters are already typed, so only years
-        ' 1970-1999 and 2000-2019 can be entered. When the text is full or unexpected, Validos
+        ' 1970-1999 and 2000-2099 can be entered. When the text is full or unexpected, Validos
         ' stays Nothing, InStr returns 0 and every key except backspace is rejected.
         Select Case txtAnio.Text.Length
             Case 0
@@ -61,7 +61,7 @@ Public Class NC610010
                     Validos = "789"
                 Else
                     If txtAnio.Text.Length = 2 And txtAnio.Text = "20" Then
-                        Validos = "10"
+                        Validos = "1234567890"
                     End If
                 End If
             Case 3
