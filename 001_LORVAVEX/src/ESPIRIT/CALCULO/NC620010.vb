@@ -811,6 +811,7 @@ Public Class NC620010
             End If
         Catch ex As Exception
             MessageBox.Show("ActualizaAjusteImpuestos : " & ex.Message)
+            Throw
         End Try
     End Sub
 

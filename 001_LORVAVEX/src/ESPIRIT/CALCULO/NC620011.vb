@@ -1129,6 +1129,7 @@ Public Class NC620011
             End If
         Catch ex As Exception
             MessageBox.Show("ActualizaAjusteImpuestos : " & ex.Message)
+            Throw
         End Try
     End Sub
 
