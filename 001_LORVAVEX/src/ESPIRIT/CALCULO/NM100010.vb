@@ -34,7 +34,10 @@ Public Class NM100010
 
     Private Sub NM100010_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
-            getConfig_()
+            If Not getConfig_() OrElse Me.IsDisposed Then
+                Me.Dispose()
+                Return
+            End If
             ' Blank user and password mean the login dialog is shown; otherwise the credentials
             ' given to the constructor are checked against the user table.
             If cUSR.Trim() = "" And cPASS.Trim = "" Then
@@ -72,6 +75,7 @@ Public Class NM100010
         Catch ex As Exception
             MessageBox.Show("NM100010_Load: " & ex.Message)
             Funciones.push_error_(gUSUARIO, ex)
+            Me.Dispose()
         End Try
     End Sub
 
@@ -199,6 +203,7 @@ Public Class NM100010
             MessageBox.Show("toolHerramientas_ButtonClick: " & ex.Message)
         Finally
             If Not frmTOOL Is Nothing Then
+                frmTOOL.Dispose()
                 frmTOOL = Nothing
             End If
         End Try
