@@ -4,11 +4,13 @@ Public Class NR100010
     Public ClaveIni As String
     Public ClaveFin As String
     Public Reporte As String
+    Private rptReporte As LORVAVEX.RPT_RECIBO_ClaveTrabajador
 
     Private Sub NR100010_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
 
             Dim na_rpt_reportes As New LORVAVEX.RPT_RECIBO_ClaveTrabajador
+            rptReporte = na_rpt_reportes
 
             na_rpt_reportes.SetDatabaseLogon("<DB_USER>", "<DB_PASSWORD>")
             ' Nothing compares equal to an empty string here, so a missing bound on either side
@@ -35,6 +37,14 @@ Public Class NR100010
 
     Private Sub btnRegresar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRegresar.Click
         Me.Dispose(True)
+    End Sub
+
+    Private Sub NR100010_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If rptReporte IsNot Nothing Then
+            rptReporte.Close()
+            rptReporte.Dispose()
+            rptReporte = Nothing
+        End If
     End Sub
 End Class
 End Namespace
