@@ -167,12 +167,15 @@ Public Class NC560011
                     ix += 1
                 Next
 
-                ' Excel is shown only after every cell is written, and it stays open for the user.
+                ' Excel is shown once every cell is written, and it stays open for the user.
                 oXL.Visible = True
 
             End With
 
         Catch ex As Exception
+            If oXL IsNot Nothing Then
+                oXL.Visible = True
+            End If
             MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
         Finally
             ' Releasing the COM reference does not close the Excel window the user is looking at.
