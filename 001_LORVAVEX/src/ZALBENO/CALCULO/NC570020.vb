@@ -293,7 +293,6 @@ Public Class NC570020
 
     Private Sub ThreadTask()
         Dim LoopIncr As Integer
-        Dim newValue As Integer
 
         Dim Randomize As System.Random = New Random
 
@@ -301,21 +300,29 @@ Public Class NC570020
             LoopIncr = 1
             ' Advances one step per second, so with Maximum 120 the first full bar takes 120
             ' seconds.
-            newValue = proBar.Value + LoopIncr
-
-            If newValue > proBar.Maximum Then
-                ' Wraps back, e.g. 120 + 1 = 121 > 120 gives 90. The bar then cycles between 90
-                ' and 120 until loading ends.
-                newValue = proBar.Maximum - 30
-            End If
-
-            proBar.Value = newValue
+            Me.Invoke(New Action(Of Integer)(AddressOf AvanzaProgreso), LoopIncr)
 
             Application.DoEvents()
 
             Threading.Thread.Sleep(1000)
         Loop
 
+    End Sub
+
+    Private Sub AvanzaProgreso(ByVal LoopIncr As Integer)
+        Dim newValue As Integer = proBar.Value + LoopIncr
+
+        If newValue > proBar.Maximum Then
+            ' Wraps back, e.g. 120 + 1 = 121 > 120 gives 90. The bar then cycles between 90
+            ' and 120 until loading ends.
+            newValue = proBar.Maximum - 30
+        End If
+
+        proBar.Value = newValue
+    End Sub
+
+    Private Sub LlenaProgreso()
+        proBar.Value = proBar.Maximum
     End Sub
 
     Private Sub TimerProgragessFake(ByVal State As Object)
@@ -347,12 +354,13 @@ Public Class NC570020
             Me.BeginInvoke(CallDataBindToDataGrid)
             ' Stops the cycling thread first so it cannot overwrite the full bar set next.
             trdProgress.Abort()
-            proBar.Value = proBar.Maximum
+            trdProgress.Join()
+            Me.Invoke(New MethodInvoker(AddressOf LlenaProgreso))
             Application.DoEvents()
             ' Leaves the full bar on screen briefly before the panel is hidden.
             Threading.Thread.Sleep(300)
             ' pnlTimer and dgDatos share Panel2, so sending the panel back uncovers the grid.
-            pnlTimer.SendToBack()
+            Me.Invoke(New MethodInvoker(AddressOf pnlTimer.SendToBack))
 
         Catch ex As Exception
             MessageBox.Show("DesacumulaPagos : " & ex.Message)
