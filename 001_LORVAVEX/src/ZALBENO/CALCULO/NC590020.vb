@@ -175,7 +175,7 @@ Public Class NC590020
                         LoadTrabajador(txtClaveTrabajador.Text.Trim)
                         lblNombre.Text = Trim(drTRABAJADOR(0).Item("nombre_completo"))
                         Sueldos = CLS_TRABAJADOR.GetConceptosTrab(_filtroempresa.Trim, CType(cmbNomina.SelectedValue, String), txtClaveTrabajador.Text.Trim, lblPeriodo.Text.Trim)
-                        If Not Sueldos Is Nothing And Sueldos.Rows.Count > 0 Then
+                        If Not Sueldos Is Nothing AndAlso Sueldos.Rows.Count > 0 Then
                             dTOTAL_PERCEP = Sueldos.Rows(0)("TotalPERC")
                             dTOTAL_DEDU = Sueldos.Rows(0)("TotalDEDU")
                             dSUELDO_MENSUAL = Sueldos.Rows(0)("SueldoMensual")
@@ -245,6 +245,7 @@ Public Class NC590020
     Private Sub btnNuevo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNuevo.Click
         pnlCaptura.Visible = True
         pnlCaptura.BringToFront()
+        LimpiaCampos()
         txtClaveTrabajador.Focus()
         operacion = "N"
     End Sub
@@ -299,28 +300,32 @@ Public Class NC590020
 
     Private Sub btnGuardar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGuardar.Click
         If ValidaCampos() Then
-            ' mNETOS is reused for every save. Each field is reassigned here, so no values carry
-            ' over from a previous record.
-            With mNETOS
-                .ClaveTrabajador = txtClaveTrabajador.Text.Trim
-                .SueldoMensualUSD = CType(txtSueldoMensual.Text.Trim, Double)
-                .OtrasPercepciones = CType(txtOtrasPercepciones.Text.Trim, Double)
-                .OtrasDeducciones = CType(txtOtrasDeducciones.Text.Trim, Double)
-                .ImporteNeto = CType(txtImporteNeto.Text.Trim, Double)
-                .CveEmpresa = _filtroempresa.Trim
-                ' Any operacion other than "N" is saved as an update.
-                If operacion = "N" Then
-                    .InsertSueldoNetoG()
-                Else
-                    .UpdateSueldoNetoG()
-                End If
-            End With
-            pnlCaptura.SendToBack()
-            pnlCaptura.Visible = False
-            dgDatos.Focus()
-            ' The grid is reloaded after every save, so it reflects the stored data rather than
-            ' what was typed.
-            GetCatalogoSueldosNetos()
+            Try
+                ' mNETOS is reused for every save. Each field is reassigned here, so no values carry
+                ' over from a previous record.
+                With mNETOS
+                    .ClaveTrabajador = txtClaveTrabajador.Text.Trim
+                    .SueldoMensualUSD = CType(txtSueldoMensual.Text.Trim, Double)
+                    .OtrasPercepciones = CType(txtOtrasPercepciones.Text.Trim, Double)
+                    .OtrasDeducciones = CType(txtOtrasDeducciones.Text.Trim, Double)
+                    .ImporteNeto = CType(txtImporteNeto.Text.Trim, Double)
+                    .CveEmpresa = _filtroempresa.Trim
+                    ' Any operacion other than "N" is saved as an update.
+                    If operacion = "N" Then
+                        .InsertSueldoNetoG()
+                    Else
+                        .UpdateSueldoNetoG()
+                    End If
+                End With
+                pnlCaptura.SendToBack()
+                pnlCaptura.Visible = False
+                dgDatos.Focus()
+                ' The grid is reloaded after every save, so it reflects the stored data rather than
+                ' what was typed.
+                GetCatalogoSueldosNetos()
+            Catch ex As Exception
+                MessageBox.Show("btnGuardar_Click : " & ex.Message)
+            End Try
         End If
     End Sub
 
@@ -772,6 +777,7 @@ Public Class NC590020
             MessageBox.Show("btnCarga_Click : " & ex.Message)
         Finally
             Me.Enabled = True
+            If Not FrmNC590011 Is Nothing Then FrmNC590011.Dispose()
         End Try
     End Sub
 End Class
