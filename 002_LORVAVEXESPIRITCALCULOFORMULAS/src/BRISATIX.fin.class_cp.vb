@@ -287,11 +287,10 @@ Public Class CLS_BRISATIX_fin : Inherits CLS_BRISATIX
 
         Try
             '
-            Dim FechaBusqueda As Date = CDate("01/01/" & Date.Now.Year.ToString)
+            Dim FechaBusqueda As Date = CDate("01/01/" & mFINIQUITO.FechaBaja.Year.ToString)
 
-            ' The absence window starts on 1 January of the clock's current year, not of the
-            ' leaving date's year. When the hire date is later, the window starts on the hire
-            ' date.
+            ' The absence window starts on 1 January of the leaving date's year. When the hire
+            ' date is later, the window starts on the hire date.
             If Not mFINIQUITO.FechaIngreso < FechaBusqueda Then
                 FechaBusqueda = mFINIQUITO.FechaIngreso
             End If
@@ -408,7 +407,7 @@ Public Class CLS_BRISATIX_fin : Inherits CLS_BRISATIX
                                 .Item("21").Total = .Item("21").Cap1 * jTRABAJADOR.SueldoDiario * (jTRABAJADOR.f_pvaca / 100)
                                 .Item("21").Cap2 = jTRABAJADOR.f_pvaca
                             ElseIf Not .Item("21").Cap2 = 0 Then
-                                .Item("21").Total = .Item("21").Cap1 * jTRABAJADOR.SueldoDiario * (.Item("21").Cap2 / 100)
+                                .Item("21").Total = .Item("20A").Total * (.Item("21").Cap2 / 100)
                             ElseIf Not .Item("21").Cap3 = 0 Then
                                 .Item("21").Total = .Item("21").Cap3
                             End If
@@ -574,7 +573,7 @@ Public Class CLS_BRISATIX_fin : Inherits CLS_BRISATIX
                                 .Item("21").Total = .Item("21").Cap1 * jTRABAJADOR.SueldoDiario * (jTRABAJADOR.f_pvaca / 100)
                                 .Item("21").Cap2 = jTRABAJADOR.f_pvaca
                             ElseIf Not .Item("21").Cap2 = 0 Then
-                                .Item("21").Total = .Item("21").Cap1 * jTRABAJADOR.SueldoDiario * (.Item("21").Cap2 / 100)
+                                .Item("21").Total = (.Item("20").Total + .Item("20A").Total) * (.Item("21").Cap2 / 100)
                             End If
                         End If
                     End If
@@ -778,9 +777,9 @@ Public Class CLS_BRISATIX_fin : Inherits CLS_BRISATIX
                         '
                         '....DECLARACION DE CONCEPTOS
                         '
-                        Dim FechaBusqueda As Date = CDate("01/01/" & Date.Now.Year.ToString)
+                        Dim FechaBusqueda As Date = CDate("01/01/" & mFINIQUITO.FechaBaja.Year.ToString)
 
-                        ' The window again starts on 1 January of the clock's current year, or on
+                        ' The window starts on 1 January of the leaving date's year, or on
                         ' the hire date when that is later.
                         If Not mFINIQUITO.FechaIngreso < FechaBusqueda Then
                             FechaBusqueda = mFINIQUITO.FechaIngreso
@@ -846,7 +845,7 @@ Public Class CLS_BRISATIX_fin : Inherits CLS_BRISATIX
                     .Item("30").Exento = Uma
                     .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
                 Else
-                    If .Item("30").Total < Uma And Uma > 0 Then
+                    If .Item("30").Total <= Uma And Uma > 0 Then
                         .Item("EX30").Total = .Item("30").Total
                         .Item("30").Exento = .Item("30").Total
                         .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
@@ -903,8 +902,8 @@ Public Class CLS_BRISATIX_fin : Inherits CLS_BRISATIX
                             .Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             ' Example: 90 indemnity days × 400 = 36000.
@@ -920,8 +919,8 @@ Public Class CLS_BRISATIX_fin : Inherits CLS_BRISATIX
                             .Cap1 = mFINIQUITO.AntiguedadMonto / .Cap3
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * .Cap3
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * .Cap3
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * .Cap3
@@ -1451,8 +1450,7 @@ Public Class CLS_BRISATIX_fin : Inherits CLS_BRISATIX
                 '
 
 
-                If .Item("45").Capturado Or _
-                    Not (.Item("45").Cap1 = 0) Or .Item("45").Cap1 = 0 Then
+                If .Item("45").Capturado Then
                     '
                     .Item("45").Total = .Item("45").Cap1
 
@@ -1539,7 +1537,7 @@ Public Class CLS_BRISATIX_fin : Inherits CLS_BRISATIX
                         End If
                     End If
                 Else
-                    If mSALDOS.Item("49Y") IsNot Nothing Then
+                    If mSALDOS.Item("64") IsNot Nothing Then
                         .Total = mSALDOS.Item("64").Saldo
                     End If
                 End If
@@ -2099,7 +2097,8 @@ Public Class CLS_BRISATIX_fin : Inherits CLS_BRISATIX
                         ' Refund = worker balance 54 + company balance 54A + twice the 42 amount −
                         ' 54B already refunded this year. Example: 5000 + 4800 + 400 − 1000 =
                         ' 9200.
-                        .Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + mCONCEPTOS.Item("42").Total * 2 - Ahorro
+                        .Total = mSALDOS.Item("54").Saldo + mCONCEPTOS.Item("42").Total * 2 - Ahorro
+                        If mSALDOS.Item("54A") IsNot Nothing Then .Total += mSALDOS.Item("54A").Saldo
                     End If
                     '
                 End If
@@ -2319,6 +2318,7 @@ Public Class CLS_BRISATIX_fin : Inherits CLS_BRISATIX
                     Rango2 -= mCONCEPTOS.Item("DINCAP").Total + mCONCEPTOS.Item("DFXV").Total + _
                                 mCONCEPTOS.Item("DIASM").Total + mCONCEPTOS.Item("DIAST").Total
 
+                    If Rango2 < 0 Then Rango2 = 0
                     .Item("59").Cap2 = Rango2
 
                     Dim AlimentoTra As String = ""
