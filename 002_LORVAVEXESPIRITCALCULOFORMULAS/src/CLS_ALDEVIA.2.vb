@@ -201,7 +201,7 @@ Partial Public Class CLS_ALDEVIA
                 If .Item("DVAC").Total > 0 Then
                     .Item("02").Cap1 = .Item("02").Cap1 + (.Item("DVAC").Total / 6)
                     .Item("02").Total = .Item("02").Total + (mTRABAJADOR.SueldoDiario * .Item("02").Cap1)
-                    .Item("SEPD").Total = .Item("SEPD").Total + .Item("02").Cap1
+                    .Item("SEPD").Total = .Item("SEPD").Total + (.Item("DVAC").Total / 6)
                 End If
                 .Item("PGR1").Total = .Item("PGR1").Total + .Item("20").Total
                 .Item("20").Exento = 0
@@ -363,7 +363,9 @@ Partial Public Class CLS_ALDEVIA
             With mCONCEPTOS
                 dblSalarioMinimoVecesDiasFaltas = GetSalarioMinimo_(mTRABAJADOR, mPERIODO) * 15
                 dtFechaIngreso = IIf(mTRABAJADOR.FechaIngreso = Nothing, mTRABAJADOR.FechaAlta, mTRABAJADOR.FechaIngreso)
-                If dtFechaIngreso < mPERIODO.FechaInicial And mPERIODO.FechaInicial <= CDate(dtFechaIngreso.Day.ToString() & "/" & dtFechaIngreso.Month.ToString() & "/" & Now.Year) And mPERIODO.FechaFinal >= CDate(dtFechaIngreso.Day.ToString() & "/" & dtFechaIngreso.Month.ToString() & "/" & Now.Year) Then
+                Dim dtAniversario As Date = dtFechaIngreso.Date.AddYears(mPERIODO.FechaInicial.Year - dtFechaIngreso.Year)
+                If dtAniversario < mPERIODO.FechaInicial Then dtAniversario = dtFechaIngreso.Date.AddYears(mPERIODO.FechaFinal.Year - dtFechaIngreso.Year)
+                If dtFechaIngreso < mPERIODO.FechaInicial And mPERIODO.FechaInicial <= dtAniversario And mPERIODO.FechaFinal >= dtAniversario Then
 
                     ' Seniority counts days from hire to two months before the period start,
                     ' truncates to whole years, then adds one. For example, 1,800 days gives 4.93,
