@@ -412,13 +412,13 @@ Public Overridable Function d_51_ISPT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
         '' Si el concepto de percepciones esta capturado 
         If CONCEPTOS.Item("PGR1").Cap1 <> 0 Then
             CONCEPTOS.Item("PGR1").Total = CONCEPTOS.Item("PGR1").Cap1
-            PgrActual = (CONCEPTOS.Item("PGR1").Total / DiasPagados) * 30.4166
+            PgrActual = IIf(DiasPagados > 0, (CONCEPTOS.Item("PGR1").Total / DiasPagados) * 30.4166, 0)
         ElseIf CONCEPTOS.Item("PGR1").Cap2 <> 0 Then
             CONCEPTOS.Item("PGR1").Total = CONCEPTOS.Item("PGR1").Cap2
-            PgrActual = (CONCEPTOS.Item("PGR1").Total / DiasPagados) * 30.4166
+            PgrActual = IIf(DiasPagados > 0, (CONCEPTOS.Item("PGR1").Total / DiasPagados) * 30.4166, 0)
         ElseIf CONCEPTOS.Item("PGR1").Cap3 <> 0 Then
             CONCEPTOS.Item("PGR1").Total = CONCEPTOS.Item("PGR1").Cap3
-            PgrActual = (CONCEPTOS.Item("PGR1").Total / DiasPagados) * 30.4166
+            PgrActual = IIf(DiasPagados > 0, (CONCEPTOS.Item("PGR1").Total / DiasPagados) * 30.4166, 0)
         End If
 
         '** calcular el impuesto
