@@ -469,10 +469,10 @@ Partial Public Class CLS_ALDEVIA
                     mSueLimiteSup25 = mSMG * 25
                     mSueLimiteSup3 = mSMG * 3
 
-                    ' Takes the newest rate row dated on or before the current clock, not the
-                    ' period dates, so recalculating a past period uses today's rates. With no row
+                    ' Takes the newest rate row dated on or before the period's final date, so
+                    ' recalculating a past period uses the rates valid then. With no row
                     ' every rate stays 0 and every contribution comes out 0.
-                    mRT = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    mRT = dbPORCIMSS.Select("FECHA<='" & mPERIODO.FechaFinal & "'", "FECHA DESC")
                     If mRT.Length > 0 Then
                         mTASA = mRT(0)
                         mIMSS_CF = mTASA("cfp")
@@ -581,13 +581,12 @@ Partial Public Class CLS_ALDEVIA
             Dim mDIAGU As Integer
             Dim mIMPAGUI As Double
 
-            ' Seniority is DateDiff in years plus 1, which counts calendar-year changes, not full
-            ' years. A worker hired in the current calendar year looks up 1, and one hired on the
-            ' last day of a year looks up 2 the next day. With no matching row the amount stays 0
+            ' Seniority is completed years of service plus 1, so a worker with less than a full
+            ' year looks up 1. With no matching row the amount stays 0
             ' and PROAG is still overwritten with it.
             With mCONCEPTOS
                 'Aquí obtienen los diast de aguinaldos segun el tipo de trabajador que sea y la antiguedad que tenga para pasarle ese valor 
-                Dim Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim Antiguedad As Integer = AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 '(Esta funcionalidad ya se encuentra actulizada con todos los tipos de trabajadores, salvo si existieran nuevos)
                 Dim mROW = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
@@ -618,7 +617,7 @@ Partial Public Class CLS_ALDEVIA
             ' amounts for the same inputs.
             With mCONCEPTOS
                 'Aquí obtienen los diast de aguinaldos segun el tipo de trabajador que sea y la antiguedad que tenga para pasarle ese valor 
-                Dim Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim Antiguedad As Integer = AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 '(Esta funcionalidad ya se encuentra actulizada con todos los tipos de trabajadores, salvo si existieran nuevos)
                 Dim mROW = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
@@ -650,7 +649,7 @@ Partial Public Class CLS_ALDEVIA
             'PROVISION DE VACACIONES
             With mCONCEPTOS
                 'Aquí obtienen los dias de vacaciones segun el tipo de trabajador que sea y la antiguedad que tenga para pasarle ese valor 
-                mANTG = (DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)) + 1
+                mANTG = (AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)) + 1
 
                 '(Esta funcionalidad ya se encuentra actulizada con todos los tipos de trabajadores, salvo si existieran nuevos)
                 Dim mROW = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTG & "'")
@@ -668,6 +667,12 @@ Partial Public Class CLS_ALDEVIA
             MessageBox.Show("c_PVAC_PROVISION_VACACIONES_() : " + ex.Message)
         End Try
 
+    End Function
+
+    Private Function AniosCumplidos(ByVal mDesde As Date, ByVal mHasta As Date) As Integer
+        Dim mAnios As Integer = DateDiff(DateInterval.Year, mDesde, mHasta)
+        If mHasta < DateAdd(DateInterval.Year, mAnios, mDesde) Then mAnios -= 1
+        Return mAnios
     End Function
 
     'Fin de las reglas de negocio
