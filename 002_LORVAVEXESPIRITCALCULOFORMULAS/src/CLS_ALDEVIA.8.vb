@@ -23,10 +23,11 @@ Partial Public Class CLS_ALDEVIA
 
             Dim mCOL_CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim lantiguedad As Integer
-            ' DateDiff by Year counts calendar-year boundaries crossed, not completed years. The
-            ' +1 makes the first year 1. Hired on the last day of one year with the period ending
-            ' the next day gives 2.
+            ' DateDiff by Year counts calendar-year boundaries crossed, so one is taken off when the
+            ' anniversary is not yet reached. The +1 makes the first year 1. Hired on the last day
+            ' of one year with the period ending the next day gives 1.
             lantiguedad = DateDiff(Microsoft.VisualBasic.DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            If DateAdd(Microsoft.VisualBasic.DateInterval.Year, lantiguedad - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then lantiguedad -= 1
 
             'Vemos la formula de la tabla
             Dim lfilas() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & lantiguedad & "'")
@@ -421,7 +422,6 @@ Partial Public Class CLS_ALDEVIA
                         End If
 
                         If mCOL_CONCEPTOS("50").Cap1 <> 0.0# Then
-                            mCOL_CONCEPTOS("50").Cap1 -= mCOL_CONCEPTOS("CHEQ").Total
                             mCOL_CONCEPTOS("50").Total = mCOL_CONCEPTOS("50").Cap1
                             mCOL_CONCEPTOS("50").Capturado = True
                             mCOL_CONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
