@@ -348,7 +348,7 @@ Partial Public Class CLS_ALDEVIA
                         ' A captured "11" Cap1 replaces the computed excess as the triple hours.
                         If mCONCEPTOS("11").Cap1 <> 0 Then mHExtraDobles = mCONCEPTOS("11").Cap1
                         nExtras = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, mHExtraDobles)
-                        mCONCEPTOS("11").Cap1 += mHExtraDobles
+                        mCONCEPTOS("11").Cap1 = mHExtraDobles
                         mCONCEPTOS("11").Total += nExtras(0)
                         .Item("PGR1").Total += nExtras(2)
                         .Item("11").Exento = 0
@@ -370,7 +370,7 @@ Partial Public Class CLS_ALDEVIA
                         If .Item("11").Cap1 <> 0 Then
                             mHExtraDobles = mCONCEPTOS("11").Cap1
                             nExtras = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, mHExtraDobles)
-                            mCONCEPTOS("11").Cap1 += mHExtraDobles
+                            mCONCEPTOS("11").Cap1 = mHExtraDobles
                             mCONCEPTOS("11").Total += nExtras(0)
                             .Item("PGR1").Total += nExtras(2)
                             .Item("11").Exento = 0
@@ -449,6 +449,11 @@ Partial Public Class CLS_ALDEVIA
                         Dim nSumatoria_Truncadas As Double = nExtras(0)
                         Dim nNormales As Double = nExtras(1)
                         Dim nExentos As Double = nExtras(2)
+                        mCONCEPTOS("11").Cap1 = mHExtraDobles
+                        mCONCEPTOS("11").Total += nSumatoria_Truncadas
+                        .Item("PGR1").Total += nExentos
+                        .Item("11").Exento = 0
+                        .Item("11").Gravado = .Item("11").Total - .Item("11").Exento
 
 
                     Else
