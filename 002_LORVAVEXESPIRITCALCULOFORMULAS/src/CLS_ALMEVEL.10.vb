@@ -282,7 +282,7 @@ Partial Public Class CLS_ALMEVEL
                 lCONCEPTOS.Item("DIASX").Total = IIf(lCONCEPTOS.Item("DIASX").Total >= 1, lCONCEPTOS.Item("DIASX").Total * 1.1666, 0)
                 lCONCEPTOS.Item("DVAC").Total = IIf(lCONCEPTOS.Item("DVAC").Total >= 1, lCONCEPTOS.Item("DVAC").Total * 1.1666, 0)
                 lCONCEPTOS.Item("DAUS").Total = lCONCEPTOS.Item("DIASF").Total + lCONCEPTOS.Item("DINCAP").Total + lCONCEPTOS.Item("DIASM").Total + lCONCEPTOS.Item("DIAST").Total + lCONCEPTOS.Item("DIASO").Total + lCONCEPTOS.Item("DIASP").Total + lCONCEPTOS.Item("DIASR").Total + lCONCEPTOS.Item("DIASS").Total
-            Else
+            ElseIf gPARAMS02.PagoVigencia = "NO" Then
                 ' When this branch is taken, DAUS is forced to 7. The IMSS and INFONAVIT
                 ' provisions then subtract 7 days from the period.
                 lCONCEPTOS.Item("DAUS").Total = 7
@@ -540,9 +540,12 @@ Partial Public Class CLS_ALMEVEL
 
         Try
             lCONCEPTOS = mCONCEPTOS
-            ' DateDiff counts calendar-year boundaries crossed, not full years. For example, hired
-            ' in December with the period ending the next January gives 1 + 1 = 2.
-            lAntig = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' DateDiff counts calendar-year boundaries crossed, so one is taken off while the
+            ' anniversary is not yet reached. For example, hired in December with the period
+            ' ending the next January gives 0 + 1 = 1.
+            lAntig = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
+            If DateAdd(DateInterval.Year, lAntig, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then lAntig -= 1
+            lAntig += 1
 
             lProvisionAguinaldo = 0
             ' Only an exact seniority match finds a row. With no match, the provision is 0.
