@@ -266,6 +266,7 @@ Partial Public Class CLS_ALMEVEL
                     ' remaining budget is counted as exempt and the budget drops to zero.
                     If mRetHoras(1) >= ExtrasActuales Then
                         Conceptos("EX10").Total += ExtrasActuales
+                        Conceptos("PGR1").Total += mRetHoras(2) + (mRetHoras(1) - ExtrasActuales)
                         Conceptos("10").Exento += ExtrasActuales
                         Conceptos("10").Gravado = Conceptos("10").Total - Conceptos("10").Exento
                         ExtrasActuales = 0
@@ -316,6 +317,7 @@ Partial Public Class CLS_ALMEVEL
 
                     If mRetFestivos(1) >= ExtrasActuales Then
                         Conceptos("EX17").Total += ExtrasActuales
+                        Conceptos("PGR1").Total += mRetFestivos(2) + (mRetFestivos(1) - ExtrasActuales)
                         Conceptos("17").Exento += ExtrasActuales
                         Conceptos("17").Gravado = Conceptos("17").Total - Conceptos("17").Exento
                         ExtrasActuales = 0
@@ -349,6 +351,7 @@ Partial Public Class CLS_ALMEVEL
 
                     If mRetDescansos(1) >= ExtrasActuales Then
                         Conceptos("EX18").Total += ExtrasActuales
+                        Conceptos("PGR1").Total += mRetDescansos(2) + (mRetDescansos(1) - ExtrasActuales)
                         Conceptos("18").Exento += ExtrasActuales
                         Conceptos("18").Gravado = Conceptos("18").Total - Conceptos("18").Exento
                         ExtrasActuales = 0
@@ -478,10 +481,12 @@ Partial Public Class CLS_ALMEVEL
                 ' accumulated total including AcumEx rather than only this call's share.
                 If (AcumEx + mResult(3)) > ExenMaximoTrab Then
 
+                    mResult(2) += mResult(1)
                     mResult(1) = ExenMaximoTrab - AcumEx
                     If (mResult(1) < 0) Then
                         mResult(1) = 0
                     End If
+                    mResult(2) -= mResult(1)
                     mResult(3) = ExenMaximoTrab
                 Else
                     mResult(3) = AcumEx + mResult(3)
@@ -538,10 +543,12 @@ Partial Public Class CLS_ALMEVEL
                 ' with a floor of zero.
                 If (AcumEx + mResult(3)) > ExenMaximoTrab Then
 
+                    mResult(2) += mResult(1)
                     mResult(1) = ExenMaximoTrab - AcumEx
                     If (mResult(1) < 0) Then
                         mResult(1) = 0
                     End If
+                    mResult(2) -= mResult(1)
                     mResult(3) = ExenMaximoTrab
                 Else
                     mResult(3) = AcumEx + mResult(3)
@@ -601,10 +608,12 @@ Partial Public Class CLS_ALMEVEL
                 ' floor of zero.
                 If (AcumEx + mResult(3)) > ExenMaximoTrab Then
 
+                    mResult(2) += mResult(1)
                     mResult(1) = ExenMaximoTrab - AcumEx
                     If (mResult(1) < 0) Then
                         mResult(1) = 0
                     End If
+                    mResult(2) -= mResult(1)
                     mResult(3) = ExenMaximoTrab
                 Else
                     mResult(3) = AcumEx + mResult(3)
@@ -661,10 +670,12 @@ Partial Public Class CLS_ALMEVEL
 
                 ' Exempt is capped against the accumulated exempt, with a floor of zero.
                 If (AcumEx + mResult(3)) > ExenMaximoTrab Then
+                    mResult(2) += mResult(1)
                     mResult(1) = ExenMaximoTrab - AcumEx
                     If (mResult(1) < 0) Then
                         mResult(1) = 0
                     End If
+                    mResult(2) -= mResult(1)
                     mResult(3) = ExenMaximoTrab
                 Else
                     mResult(3) = AcumEx + mResult(3)
