@@ -241,12 +241,12 @@ Partial Public Class CLS_ALMEVEL
         Dim Trabajador As CLS_TRABAJADORc : Dim Conceptos As CLS_COLLECTION_CONCEPTOS : Dim ConceptosAnuales As CLS_COLLECTION_CONCEPTOS : Dim Periodo As CLS_PERIODO
         Try
             Conceptos = mCONCEPTOS : Trabajador = mTRABAJADOR : Periodo = mPERIODO : ConceptosAnuales = mCONCEPTOSANUALES
-            ' A captured 21 returns here with the whole amount in EX21. Exento, Gravado, PGR1 and
-            ' EXEN are not touched, and the sub-functions below never see Capturado = True when
-            ' reached through this dispatcher.
+            ' A captured 21 is priced by the proportional function, with the yearly exemption cap,
+            ' whatever TipoPrimaVacacional says, and returns here; the aniversario and capturada
+            ' functions never see Capturado = True when reached through this dispatcher.
             If Conceptos("21").Capturado Then
                 Conceptos("21").Total = Conceptos("21").Cap1 * Trabajador.SueldoDiario * (Trabajador.f_pvaca / 100)
-                Conceptos("EX21").Total = Conceptos("21").Total
+                p_21_PRIMA_VACACIONAL_PROPORCIONAL_(Trabajador, Periodo, Conceptos, ConceptosAnuales)
                 Exit Function
             End If
 
@@ -364,11 +364,12 @@ Partial Public Class CLS_ALMEVEL
             ' Stored in an Integer, so a fractional percentage is rounded to a whole number.
             PorPrimaVacacional = Trabajador.f_pvaca
 
-            ' The anniversary is built as a "day/month/year" string in the current calendar year
-            ' (from the clock, not from the period), so CDate must parse day-first. A hire date of
-            ' 29 February fails to parse in a non-leap year, and the catch then shows a message
-            ' with nothing computed.
-            If FechaIngreso < Periodo.FechaInicial And Periodo.FechaInicial <= CDate(FechaIngreso.Day.ToString & "/" & FechaIngreso.Month.ToString & "/" & Date.Now.Year) And Periodo.FechaFinal >= CDate(FechaIngreso.Day.ToString & "/" & FechaIngreso.Month.ToString & "/" & Date.Now.Year) Then
+            ' The anniversary is built with DateSerial in the year of the period start, or of the
+            ' period end when the period runs into a new year. A hire date of 29 February rolls to
+            ' 1 March in a non-leap year.
+            Dim FechaAniversario As Date = DateSerial(Periodo.FechaInicial.Year, FechaIngreso.Month, FechaIngreso.Day)
+            If FechaAniversario < Periodo.FechaInicial Then FechaAniversario = DateSerial(Periodo.FechaFinal.Year, FechaIngreso.Month, FechaIngreso.Day)
+            If FechaIngreso < Periodo.FechaInicial And Periodo.FechaInicial <= FechaAniversario And Periodo.FechaFinal >= FechaAniversario Then
 
                 aniosAntiguedad = DateDiff(DateInterval.Day, FechaIngreso, Periodo.FechaInicial.AddMonths(-2)) / 365
 
