@@ -174,8 +174,8 @@ Partial Public Class CLS_ALMEVEL
                 ' functions read it.
                 .Item("EXEN").Total += .Item("EX49").Total
                 .Item("PGR1").Total += .Item("45").Total - .Item("EX49").Total
-                .Item("49").Exento = mValesDespensaDiariaExento
-                .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                .Item("45").Exento = mValesDespensaDiariaExento
+                .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
 
             End With
 
