@@ -319,9 +319,9 @@ Public Class CLS_ALMEVEL_fin
                     End If
                 Else
                     If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
-                        ' The year start comes from the machine clock, not from the period.
+                        ' The year start comes from the year of the leave date, not from the period.
                         ' The start moves to the hire date when hiring was this year.
-                        vFechaAguinaldo = "01/01/" & Date.Now.Year.ToString
+                        vFechaAguinaldo = "01/01/" & WkTrabajador.FechaBaja.Year.ToString
                         'c:Buscamos la fecha de inicio de trabajo para saber si existe en el
                         'aReGlo 30 de retiro pues del aguinaldo proporcional
                         If WkTrabajador.FechaIngreso >= vFechaAguinaldo Then
@@ -437,8 +437,8 @@ Public Class CLS_ALMEVEL_fin
                         .Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
                         ' Months are converted at 30 days each.
-                        .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        .Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                        .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        .Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         .Cap1 = mFINIQUITO.IndeminizacionDias
                         .Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -452,8 +452,8 @@ Public Class CLS_ALMEVEL_fin
                         .Cap1 = mFINIQUITO.AntiguedadMonto / .Cap3
                         .Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        .Total = mFINIQUITO.AntiguedadMeses * 30 * .Cap3
+                        .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        .Total = mFINIQUITO.IndemnizacionMeses * 30 * .Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         .Cap1 = mFINIQUITO.IndeminizacionDias
                         .Total = mFINIQUITO.IndeminizacionDias * .Cap3
@@ -645,7 +645,7 @@ Public Class CLS_ALMEVEL_fin
 
                     'El sado será el importe ya sea que se haya calculado o capturado
                     .Exento = .Total
-                    mCONCEPTOS.Item("EX44").Total = .Exento
+                    mCONCEPTOS.Item("EX44").Total = mCONCEPTOS.Item("EX44").Total + .Exento
                 Else
                     '     Saldo Aportacion BopGrupo 021 , Concepto 04 DescTrabReal 0 
                     If mSALDOS.Item("54A") IsNot Nothing Then
@@ -656,8 +656,7 @@ Public Class CLS_ALMEVEL_fin
                     .Total = .Total + mCONCEPTOS.Item("42").Total
                     .Exento = .Exento + mCONCEPTOS.Item("42").Total
                     ' This adds to EX44, so 44 must run first because it assigns EX44. The
-                    ' captured branch above assigns instead of adding, which replaces the
-                    ' amount 44 wrote.
+                    ' captured branch above adds in the same way.
                     mCONCEPTOS.Item("EX44").Total = mCONCEPTOS.Item("EX44").Total + .Exento
 
                 End If
@@ -754,12 +753,12 @@ Public Class CLS_ALMEVEL_fin
                     ' Cred is already capped at the whole-peso WkMaxD before rounding, so
                     ' WkTope always equals the total and the PGR1 increment below is zero.
                     WkTope = IIf(.Item("45").Total <= WkMaxD, .Item("45").Total, WkMaxD)
-                    ' The exempt part is recorded under EX49 and on item 49, not on 45.
+                    ' The exempt part is recorded under EX49 and on item 45.
                     .Item("EX49").Total = WkTope
                     .Item("EXEN").Total = .Item("EXEN").Total + .Item("EX49").Total
                     .Item("PGR1").Total = .Item("PGR1").Total + (.Item("45").Total - .Item("EX49").Total)
-                    .Item("49").Exento = WkTope
-                    .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                    .Item("45").Exento = WkTope
+                    .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
                 End If
 
             End With
@@ -787,7 +786,7 @@ Public Class CLS_ALMEVEL_fin
                         .Total = 0
                     End If
                 Else
-                    If mSALDOS.Item("49Y") IsNot Nothing Then
+                    If mSALDOS.Item("64") IsNot Nothing Then
                         .Total = mSALDOS.Item("64").Saldo
                     End If
 
@@ -940,10 +939,9 @@ Public Class CLS_ALMEVEL_fin
                 'c:Debido a que hubo compensación a favor.
 
                 If .Item("51A").Total <> 0 Then
-                    ' Any nonzero 51A clears both concepts. After this only a positive net
-                    ' survives, as 51, and a negative net leaves both at zero.
+                    ' Any nonzero 51A clears 51 and keeps 51A. After this a positive net
+                    ' survives as 51 and a negative net as 51A.
                     .Item("51").Total = 0
-                    .Item("51A").Total = 0
                 End If
 
 
