@@ -112,7 +112,7 @@ Partial Public Class CLS_BAHIA
                     ' week to week. Each helper compares its own exempt amount against this
                     ' running figure. So the order of the calls (doubles, then holidays, then rest
                     ' days) decides which concept reaches the cap first.
-                    mAcumExentosDobles += mDatos_He(3)
+                    mAcumExentosDobles = Max(mAcumExentosDobles, mDatos_He(3))
 
 
                     Dim mDatos_HeT() As Double = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, mTiempoExtra.HorasExtraTriples)
@@ -137,7 +137,7 @@ Partial Public Class CLS_BAHIA
                         .Exento += mDatosfe(1)
                     End With
                     mCON("17").Gravado = mCON("17").Total - mCON("17").Exento
-                    mAcumExentosDobles += mDatosfe(3)
+                    mAcumExentosDobles = Max(mAcumExentosDobles, mDatosfe(3))
 
                     '*********** DESCANSOSS *************
                     Dim mDatost() As Double = SUB_DESCANSO_(mTRABAJADOR, mPERIODO, mTiempoExtra.DescansoActuales, 0, mMaxExentos, mAcumExentosDobles)
@@ -152,7 +152,7 @@ Partial Public Class CLS_BAHIA
                         .Exento += mDatost(1)
                     End With
                     mCON("18").Gravado = mCON("18").Total - mCON("18").Exento
-                    mAcumExentosDobles += mDatost(3)
+                    mAcumExentosDobles = Max(mAcumExentosDobles, mDatost(3))
 
                 End If
             Next
