@@ -22,7 +22,7 @@ Partial Public Class CLS_BAHIA : Implements I_FORMULARIO
 					' The captured days are copied to DVAC.Cap1 for later concepts.
 					.Item("DVAC").Cap1 = .Item("20").Cap1
 				ElseIf .Item("20").Cap2 <> 0 Then 'Importe
-					.Item("20").Total = .Item("20").Cap2 * mTRABAJADOR.SueldoDiario
+					.Item("20").Total = .Item("20").Cap2
 				ElseIf .Item("20").Cap3 <> 0 Then  'Porcentaje
 					.Item("20").Total = .Item("20").Cap3 * mTRABAJADOR.SueldoDiario
 				' With nothing captured, the days come from DVAC.Total, and Cap1 is set so the
@@ -174,14 +174,16 @@ Partial Public Class CLS_BAHIA : Implements I_FORMULARIO
 					ElseIf TOPE_EXENTO_PER > 0 Then  'EXENTO MENOR AL TOPE
 						.Item("EX21").Total = TOPE_EXENTO_PER
 						mINC = .Item("PGR1")
-						' The taxable excess is also added to PGR1 in this branch only.
+						' The taxable excess is also added to PGR1.
 						mINC.Total += (.Item("21").Total - TOPE_EXENTO_PER)
 						.Item("21").Exento = TOPE_EXENTO_PER
 						.Item("21").Gravado = .Item("21").Total - .Item("21").Exento
 					Else 'EXENTO NULO
 						.Item("EX21").Total = 0.01
+						mINC = .Item("PGR1")
+						mINC.Total += (.Item("21").Total - .Item("EX21").Total)
 						.Item("21").Exento = 0.01
-						.Item("21").Gravado = .Item("21").Total
+						.Item("21").Gravado = .Item("21").Total - .Item("21").Exento
 					End If
 				Else
 					' Without annual totals, only the full annual limit caps the exempt part.
@@ -368,7 +370,7 @@ Partial Public Class CLS_BAHIA : Implements I_FORMULARIO
 					If .Item("21").Total <> 0 Then
 						If TOPE_EXENTO_ANUAL > .Item("21").Total Then
 							.Item("EX21").Total = .Item("21").Total
-							.Item("21").Exento = TOPE_EXENTO_ANUAL
+							.Item("21").Exento = .Item("21").Total
 							.Item("21").Gravado = .Item("21").Total - .Item("21").Exento
 						Else
 							.Item("EX21").Total = TOPE_EXENTO_ANUAL
@@ -377,8 +379,10 @@ Partial Public Class CLS_BAHIA : Implements I_FORMULARIO
 						End If
 					End If
 				End If
-				.Item("21").Exento = 0.0R
-				.Item("21").Gravado = .Item("21").Total - .Item("21").Exento
+				If Not .Item("21").Capturado OrElse .Item("21").Total = 0 Then
+					.Item("21").Exento = 0.0R
+					.Item("21").Gravado = .Item("21").Total - .Item("21").Exento
+				End If
 			End With
 		Catch ex As Exception
 			MessageBox.Show("p_21_PRIMA_VACACIONAL_CAPTURADA_: " & ex.Message)
