@@ -225,7 +225,7 @@ Partial Public Class CLS_BAHIA
             ' Five day concepts count as paid this period.
             ldTotalDiasPagados = lc_Conceptos("DVIG").Total + lc_Conceptos("DPEND").Total + lc_Conceptos("DVAC").Total + lc_Conceptos("DIASC").Total + lc_Conceptos("SEPD").Total
             ' Only DVIG, DPEND and DVAC are taken from the month accumulation. This sum is used
-            ' only to prorate 51A at month end.
+            ' to project the base mid-month and to prorate 51A at month end.
             ldTotalIncapacidades = lc_Conceptos_Acum("DVIG").AcumuladoMensual + lc_Conceptos_Acum("DPEND").AcumuladoMensual + lc_Conceptos_Acum("DVAC").AcumuladoMensual
             ldDiasPagadosAcumulados = ldTotalDiasPagados + ldTotalIncapacidades
             'Calculo ISPT
@@ -237,7 +237,7 @@ Partial Public Class CLS_BAHIA
                 Else
                     ' Example: accumulated 0, current 5000, 15 days paid, DiasProyecta 30 gives
                     ' 10000.
-                    ldBaseGrabada = IIf((ldTotalDiasPagados > 0), ((lc_Conceptos_Acum("PGR1").AcumuladoMensual + lc_Conceptos("PGR1").Total) / ldTotalDiasPagados * ldDiasMes), 0)
+                    ldBaseGrabada = IIf((ldTotalDiasPagados > 0), ((lc_Conceptos_Acum("PGR1").AcumuladoMensual + lc_Conceptos("PGR1").Total) / ldDiasPagadosAcumulados * ldDiasMes), 0)
                 End If
                 ' Any nonzero Cap replaces both PGR1 and the base, unprojected, with no check of
                 ' Capturado.
