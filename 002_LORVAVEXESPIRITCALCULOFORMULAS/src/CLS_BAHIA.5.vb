@@ -148,9 +148,8 @@ Partial Public Class CLS_BAHIA
 
             lIsr1.CalculoReglamento113_(lIngresosPeriodo)
 
-            ' Average tax rate on the month's salary. A zero daily salary makes this NaN or
-            ' Infinity, not an exception.
-            lDiaIsr = lIsr1.ISPT / lIngresosPeriodo
+            ' Average tax rate on the month's salary. A zero daily salary leaves the rate at 0.
+            If lIngresosPeriodo <> 0 Then lDiaIsr = lIsr1.ISPT / lIngresosPeriodo
             lPgr51 = mCONCEPTOS.Item("PGR3").Total
             ' Example: ISPT 900 on 9000 income gives a rate of 0.10, so a PGR3 of 2000 yields 200.
             lValor = lPgr51 * lDiaIsr
@@ -343,9 +342,9 @@ Partial Public Class CLS_BAHIA
                         Dim lPrimaVac As Double = (.Item("DVAC").Total * .Item("21").Total + .Item("30").Total) / 365
                         Dim lProporcionalPrima_Bono As Double = (.Item("10").Total + .Item("19").Total + .Item("18").Total + .Item("17").Total + .Item("45").Total) / lDIAS_AUSENTISMO_SIEM
                         lSUELDO_TOPADO = mTRABAJADOR.SueldoIntegrado
-                        ' Takes the newest rate row dated up to the current clock. The period
-                        ' dates play no part. With no row, every rate stays 0 and the total is 0.
-                        lDataRowsPorcImss = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                        ' Takes the newest rate row dated up to the period's start date. With no
+                        ' row, every rate stays 0 and the total is 0.
+                        lDataRowsPorcImss = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & mPERIODO.FechaInicial & "'", "FECHA DESC")
                         If lDataRowsPorcImss.Length > 0 Then
                             lDataRowPorcImss = lDataRowsPorcImss(0)
                             ' DBNull columns count as 0.
