@@ -339,7 +339,7 @@ Partial Public Class CLS_BAHIA
 			Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 			Dim PERIODO As CLS_PERIODO = mPERIODO
 
-			MessageBox.Show("FechaInicial : " & PERIODO.FechaInicial & "   FechaFinal : " & PERIODO.FechaFinal)
+			System.Diagnostics.Debug.WriteLine("FechaInicial : " & PERIODO.FechaInicial & "   FechaFinal : " & PERIODO.FechaFinal)
 
 			dbtAusentismos = TRABAJADOR.GetAusentismos()
 			' With no absence table, DPE gets 0.
@@ -351,7 +351,7 @@ Partial Public Class CLS_BAHIA
 				intDias = drRows.Length
 			End If
 
-			MessageBox.Show("FechaInicial : " & PERIODO.FechaInicial & "   FechaFinal : " & PERIODO.FechaFinal & "  total: " & intDias)
+			System.Diagnostics.Debug.WriteLine("FechaInicial : " & PERIODO.FechaInicial & "   FechaFinal : " & PERIODO.FechaFinal & "  total: " & intDias)
 			CONCEPTOS.Item("DPE").Total = intDias
 		Catch ex As Exception
 			MessageBox.Show("c_DPE_DiasPermisoEspecial: " & ex.Message)
@@ -425,9 +425,9 @@ Partial Public Class CLS_BAHIA
 			SMDFC3 = SMDF * 3
 
 			' Rows are sorted newest first, so the rates come from the latest FECHA not after
-			' now. If there is no row, every rate stays 0 and only the RIESGO_TRABAJO part can
-			' be nonzero.
-			dr = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+			' the period's start date. If there is no row, every rate stays 0 and only the
+			' RIESGO_TRABAJO part can be nonzero.
+			dr = dbPORCIMSS.Select("FECHA<='" & mPERIODO.FechaInicial & "'", "FECHA DESC")
 
 			If dr.Length > 0 Then
 				row = dr(0)
