@@ -624,8 +624,8 @@ Partial Public Class CLS_BAHIA : Implements I_FORMULARIO
                             MontoExento = IIf(.Item("45").Total <= smm1, .Item("45").Total, smm1)
                             .Item("EX49").Total = MontoExento
                             .Item("EXEN").Total += .Item("EX49").Total
-                            .Item("49").Exento = MontoExento
-                            .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                            .Item("45").Exento = MontoExento
+                            .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
 
                         Else
 
@@ -676,8 +676,8 @@ Partial Public Class CLS_BAHIA : Implements I_FORMULARIO
                                 ' After the cap and rounding, Total never exceeds smm1, so the
                                 ' whole Total is exempt here.
                                 MontoExento = IIf(.Item("45").Total <= smm1, .Item("45").Total, smm1)
-                                ' The exemption goes to EX49 and concept 49, not to 45. Concept
-                                ' 49's Gravado uses 49's own Total.
+                                ' The exemption total goes to EX49. Concept
+                                ' 45's Gravado uses 45's own Total.
                                 .Item("EX49").Total = MontoExento
 
                                 ' EXEN is added to, not assigned, so each call raises it again.
@@ -685,8 +685,8 @@ Partial Public Class CLS_BAHIA : Implements I_FORMULARIO
                                 ' twice.
                                 .Item("EXEN").Total += .Item("EX49").Total
 
-                                .Item("49").Exento = MontoExento
-                                .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                                .Item("45").Exento = MontoExento
+                                .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
 
                             End If
                         End If
