@@ -251,9 +251,9 @@ Public Class CLS_BAHIA_fin : Inherits CLS_BAHIA
                         End If
                     End If
                 Else
-                    ' The year comes from the system clock, not from the period or the termination
-                    ' date. "01/01" reads the same in day-first and month-first cultures.
-                    ULTIMOANIVERSARIO = "01/01/" & DateTime.Now.Year.ToString
+                    ' The year comes from the termination date, not from the period or the system
+                    ' clock. "01/01" reads the same in day-first and month-first cultures.
+                    ULTIMOANIVERSARIO = "01/01/" & cTRABAJADOR.FechaBaja.Year.ToString
                     If (cTRABAJADOR.FechaIngreso >= ULTIMOANIVERSARIO) Then
                         ULTIMOANIVERSARIO = cTRABAJADOR.FechaIngreso
                     End If
@@ -338,8 +338,8 @@ Public Class CLS_BAHIA_fin : Inherits CLS_BAHIA
                         conIND.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf (mFINIQUITO.IndemnizacionMeses <> 0) Then
                         '// el dato de indemnizacion esta en meses
-                        conIND.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        conIND.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                        conIND.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        conIND.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                     ElseIf (mFINIQUITO.IndeminizacionDias <> 0) Then
                         '// el dato de antiguedad o indemnizacion esta en dias
                         conIND.Cap1 = mFINIQUITO.IndeminizacionDias
@@ -357,8 +357,8 @@ Public Class CLS_BAHIA_fin : Inherits CLS_BAHIA
                         conIND.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf (mFINIQUITO.IndemnizacionMeses <> 0) Then
                         '// el dato de indemnizacion esta en meses
-                        conIND.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        conIND.Total = mFINIQUITO.AntiguedadMeses * 30 * conIND.Cap3
+                        conIND.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        conIND.Total = mFINIQUITO.IndemnizacionMeses * 30 * conIND.Cap3
                     ElseIf (mFINIQUITO.IndeminizacionDias <> 0) Then
                         '// el dato de antiguedad o indemnizacion esta en dias
                         conIND.Cap1 = mFINIQUITO.IndeminizacionDias
@@ -532,7 +532,7 @@ Public Class CLS_BAHIA_fin : Inherits CLS_BAHIA
                     End If
                     CON.Total = CON.Total + mCONCEPTOS.Item("42").Total
                     CON.Exento = CON.Exento + mCONCEPTOS.Item("42").Total
-                    mCONCEPTOS.Item("EX44").Total = CON.Exento
+                    mCONCEPTOS.Item("EX44").Total = mCONCEPTOS.Item("EX44").Total + CON.Exento
                 End If
             End With
         Catch ex As Exception
@@ -612,8 +612,8 @@ Public Class CLS_BAHIA_fin : Inherits CLS_BAHIA
                     .Item("EXEN").Total = .Item("EXEN").Total + .Item("EX49").Total
                     .Item("PGR1").Total = .Item("PGR1").Total + (.Item("45").Total - .Item("EX49").Total)
 
-                    .Item("49").Exento = ValDespGravColumna125
-                    .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                    .Item("45").Exento = ValDespGravColumna125
+                    .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
                 End If
             End With
 
@@ -645,7 +645,7 @@ Public Class CLS_BAHIA_fin : Inherits CLS_BAHIA
                     End If
                 Else
                     '//////Cargar el valor de CAJA AHORRO x LIQUIDACION
-                    If (mSALDOS.Item("49Y") IsNot Nothing) Then
+                    If (mSALDOS.Item("64") IsNot Nothing) Then
                         con.Total = mSALDOS.Item("64").Saldo
                     End If
                 End If
@@ -845,7 +845,10 @@ Public Class CLS_BAHIA_fin : Inherits CLS_BAHIA
                     If (mSALDOS.Item("54") IsNot Nothing) Then
                         ' The current 42 is counted twice, and what 54B has already returned this
                         ' year is subtracted.
-                        con.Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + .Item("42").Total * 2 - AcumuladoAnual
+                        con.Total = mSALDOS.Item("54").Saldo + .Item("42").Total * 2 - AcumuladoAnual
+                        If (mSALDOS.Item("54A") IsNot Nothing) Then
+                            con.Total = con.Total + mSALDOS.Item("54A").Saldo
+                        End If
                     End If
                 End If
             End With
