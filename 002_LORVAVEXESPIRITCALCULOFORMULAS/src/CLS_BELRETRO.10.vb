@@ -156,7 +156,7 @@ Partial Public Class CLS_BELRETRO
                                    "and (fha194>='" & Format(lInicial, "dd/MM/yyyy") & "' and fha194<='" & Format(lFinal, "dd/MM/yyyy") & "') " & _
                                    "and (tipo ='R')"
                     mRegistros = gdtFALTAS.Select(sCriterio)
-                    lCantidad = 0
+                    lCantidad = mRegistros.Length
                     If lTRABAJADOR.ClaveTipoNomina.Trim = "1" And lCantidad > 6 Then lCantidad = 6
                     lCONCEPTOS.Item("DIASR").Cap1 = lCantidad
                     lCONCEPTOS.Item("DIASR").Total = lCantidad
