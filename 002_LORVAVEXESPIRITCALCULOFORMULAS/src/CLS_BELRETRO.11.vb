@@ -18,11 +18,11 @@ Partial Public Class CLS_BELRETRO : Implements I_FORMULARIO
             _TopeRangoS = Decimal.Truncate(_TopeRangoS)
 
             For Each itemc As CLS_CONCEPTO In mCONCEPTOS
-                ' The trailing comma makes the key match only an entry in the comma-terminated
-                ' list. InStr returns 0 when the key is absent, and And with True (-1) keeps any
-                ' position nonzero.
-                Dim _Capacidad As String = itemc.Clave.Trim & ","
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, _Capacidad) And itemc.TipoConcepto.Trim = "P" Then
+                ' The commas on both sides make the key match only a whole entry in the
+                ' comma-terminated list, which is given a leading comma as well. InStr returns 0
+                ' when the key is absent, and And with True (-1) keeps any position nonzero.
+                Dim _Capacidad As String = "," & itemc.Clave.Trim & ","
+                If InStr("," & gPARAMS02.ConceptosPrevisionSocial, _Capacidad) And itemc.TipoConcepto.Trim = "P" Then
                     ' Adds onto whatever "49" already holds; nothing here resets it first.
                     mCONC("49").Total += itemc.Total
                 End If
@@ -317,7 +317,7 @@ Partial Public Class CLS_BELRETRO : Implements I_FORMULARIO
             '-------------------------------------------------------------------------------------------------------------------
             '' Porcentajes
             '-----------------------------------------------------------------------------------------------------------------
-            dt = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            dt = dbPORCIMSS.Select("FECHA<='" & mPERIODO.FechaInicial & "'", "FECHA DESC")
             If dt.Length > 0 Then
                 Dim mrow As DataRow = dt(0)
                 _CFI = mrow.Item("cfp")
@@ -437,9 +437,10 @@ Partial Public Class CLS_BELRETRO : Implements I_FORMULARIO
             Dim _DiasAguinaldo As Integer
             Dim _Aguinaldo As Double
 
-            ' DateDiff by year counts calendar-year boundaries, not anniversaries. Someone hired
-            ' late in one year reaches 2 at the start of the next. The +1 makes the first year 1.
-            Dim _Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years of service up to FechaFinal, plus 1, so the first year is 1.
+            Dim _AntigAnios As Long = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
+            If DateAdd(DateInterval.Year, _AntigAnios, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then _AntigAnios -= 1
+            Dim _Antiguedad As Integer = _AntigAnios + 1
             Dim row() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & _Antiguedad & "'")
 
             ' With no factor row for this type and seniority, the total is 0.
@@ -480,7 +481,9 @@ Partial Public Class CLS_BELRETRO : Implements I_FORMULARIO
             End If
             '------------------------------------------
 
-            Dim _Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim _AntigAnios As Long = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
+            If DateAdd(DateInterval.Year, _AntigAnios, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then _AntigAnios -= 1
+            Dim _Antiguedad As Integer = _AntigAnios + 1
             Dim row() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & _Antiguedad & "'")
 
             If row.Length > 0 Then
@@ -521,7 +524,9 @@ Partial Public Class CLS_BELRETRO : Implements I_FORMULARIO
                 _Q31A_Cargar = 1
             End If
 
-            Dim _Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim _AntigAnios As Long = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
+            If DateAdd(DateInterval.Year, _AntigAnios, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then _AntigAnios -= 1
+            Dim _Antiguedad As Integer = _AntigAnios + 1
             Dim row() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & _Antiguedad & "'")
 
             If row.Length > 0 Then
