@@ -217,12 +217,13 @@ Partial Public Class CLS_BELRETRO : Implements I_FORMULARIO
                                 .Item("10").Cap1 += TiempoExtraObj.HorasExtraDobles
                                 .Item("10").Total += HED(0)
 
-                                TotalExcentos += HED(3)
+                                TotalExcentos = Math.Max(TotalExcentos, HED(3))
 
                                 ExentoConcepto = HED(1)
                                 If ExentoConcepto >= MontoExcento Then
                                     .Item("EX10").Total += MontoExcento
                                     .Item("10").Exento += MontoExcento
+                                    .Item("PGR1").Total += HED(0) - MontoExcento
                                     .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                                     MontoExcento = 0
                                 Else
@@ -254,7 +255,7 @@ Partial Public Class CLS_BELRETRO : Implements I_FORMULARIO
 
                                 .Item("17").Cap1 += TiempoExtraObj.FestivoActual
                                 .Item("17").Total += F1(0)
-                                TotalExcentos += F1(3)
+                                TotalExcentos = Math.Max(TotalExcentos, F1(3))
 
                                 ExentoConcepto = F1(1)
                                 If ExentoConcepto >= MontoExcento Then
@@ -298,7 +299,7 @@ Partial Public Class CLS_BELRETRO : Implements I_FORMULARIO
 
                                 .Item("18").Cap1 += TiempoExtraObj.DescansoActuales
                                 .Item("18").Total += D1(0)
-                                TotalExcentos += D1(3)
+                                TotalExcentos = Math.Max(TotalExcentos, D1(3))
 
                                 ExentoConcepto = D1(1)
                                 If ExentoConcepto >= MontoExcento Then
