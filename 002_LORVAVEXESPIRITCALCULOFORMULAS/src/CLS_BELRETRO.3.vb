@@ -61,6 +61,7 @@ Partial Public Class CLS_BELRETRO
                         If AcumEx + dato(3) > pExento Then
                             dato(1) = pExento - AcumEx
                             If dato(1) < 0 Then dato(1) = 0
+                            dato(2) = dato(0) - dato(1)
                             dato(3) = pExento
                         Else
                             dato(3) = AcumEx + dato(3)
@@ -141,7 +142,8 @@ Partial Public Class CLS_BELRETRO
                                     'AJUSTE EXENTO IMSS
                                     Dim xExento As Double = mCONCEPTOS("10").Exento + mCONCEPTOS("17").Exento + mCONCEPTOS("18").Exento
                                     If xExento > pExento Then
-                                        mCONCEPTOS("10C").Exento = pExento - xExento
+                                        mCONCEPTOS("10C").Exento = Math.Max(0, pExento - xExento)
+                                        mCONCEPTOS("10C").Gravado = mCONCEPTOS("10C").Total - mCONCEPTOS("10C").Exento
                                     End If
                                 End If
                                 ' Exempt amounts reach EX10 and EXEN only when the total is
@@ -617,11 +619,12 @@ Partial Public Class CLS_BELRETRO
                         End If
 
 
-                        ' DateDiff with DateInterval.Year counts calendar-year boundaries
-                        ' crossed, not completed years. A December hire and a January period
-                        ' end count as 1, plus 1 gives 2. The lookup row therefore depends on
-                        ' this count.
-                        Dim mAntigDias As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                        ' Completed years of service up to FechaFinal, plus 1. A December hire
+                        ' and a January period end count as 0 completed years, plus 1 gives 1.
+                        ' The lookup row therefore depends on this count.
+                        Dim mAntigAnios As Long = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
+                        If DateAdd(DateInterval.Year, mAntigAnios, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then mAntigAnios -= 1
+                        Dim mAntigDias As Integer = mAntigAnios + 1
 
                         ' Single quotes are doubled so the worker type cannot break the
                         ' DataTable.Select filter. Seniority is compared as text.
