@@ -141,10 +141,12 @@ Partial Public Class CLS_BELRETRO
 
                     'Calculo antiguedad
                     YearAg = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    If mPERIODO.FechaFinal < DateAdd(DateInterval.Year, YearAg - 1, mTRABAJADOR.FechaIngreso) Then
+                        YearAg -= 1
+                    End If
                     Dim dr As DataRow(), DiasCalcular As Double
-                    ' DateDiff with DateInterval.Year counts calendar-year boundaries crossed, not
-                    ' completed years. Adding 1 means a worker whose entry and period end fall in
-                    ' the same calendar year looks up antiguedad 1.
+                    ' YearAg is the number of completed years of service plus 1. Adding 1 means
+                    ' a worker still in the first year of service looks up antiguedad 1.
                     dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & YearAg & "'")
                     ' When no row matches the worker type and seniority, DiasCalcular stays 0, so
                     ' Total, Exento and EX30 all become 0 without any error.
@@ -320,7 +322,7 @@ Partial Public Class CLS_BELRETRO
                                 ' Worker categories other than "S" and "C" keep any Total already
                                 ' present, which is then only capped.
                                 If mTRABAJADOR.CategoriaFactor.Trim = "S" Or mTRABAJADOR.CategoriaFactor.Trim = "C" Then
-                                    Dim BaseFija As Double = IIf(mTRABAJADOR.CategoriaFactor = "S", gPARAMS02.PremioPuntualidadSp, gPARAMS02.PremioPuntualidadCp)
+                                    Dim BaseFija As Double = IIf(mTRABAJADOR.CategoriaFactor.Trim = "S", gPARAMS02.PremioPuntualidadSp, gPARAMS02.PremioPuntualidadCp)
                                     If mTRABAJADOR.AltaEnPeriodo Then
                                         ' Example for a worker hired in the period: BaseFija 0.1,
                                         ' wage 300, a weekly period (7) and 5 days gives 0.1 × 300
@@ -426,7 +428,7 @@ Partial Public Class CLS_BELRETRO
                                 End If
                                 If mTRABAJADOR.CategoriaFactor.Trim = "S" Or mTRABAJADOR.CategoriaFactor.Trim = "C" Then
 
-                                    Dim BaseFija As Double = IIf(mTRABAJADOR.CategoriaFactor = "S", gPARAMS02.PremioPuntualidadSp, gPARAMS02.PremioPuntualidadCp)
+                                    Dim BaseFija As Double = IIf(mTRABAJADOR.CategoriaFactor.Trim = "S", gPARAMS02.PremioPuntualidadSp, gPARAMS02.PremioPuntualidadCp)
 
                                     If mTRABAJADOR.AltaEnPeriodo Then
                                         .Total = ((BaseFija * mTRABAJADOR.SueldoDiario) / DiasPeriodo) * BaseDias
