@@ -142,6 +142,7 @@ Partial Public Class CLS_BELRETRO
             ' Payroll type 6 pays no savings fund; the concept is zeroed after the amounts were
             ' computed.
             If gActual.TipoNomina = 6 Then
+                gCONCEPTOS.Item("EXEN").Total -= gCONCEPTOS.Item("EX42").Total
                 gCONCEPTOS.Item("42").Total = 0
                 gCONCEPTOS.Item("EX42").Total = 0
                 gCONCEPTOS.Item("42").Exento = 0
