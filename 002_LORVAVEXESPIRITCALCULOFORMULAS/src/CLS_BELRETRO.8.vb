@@ -31,10 +31,10 @@ Partial Public Class CLS_BELRETRO
             If mCTO.Item("51E").Cap1 <> 0 Then
                 mCTO.Item("51E").Total = mCTO.Item("51E").Cap1
 
-            ElseIf mCTO.Item("56C").Cap2 <> 0 Then
+            ElseIf mCTO.Item("51E").Cap2 <> 0 Then
                 mCTO.Item("51E").Total = mCTO.Item("51E").Cap2
 
-            ElseIf mCTO.Item("56C").Cap3 <> 0 Then
+            ElseIf mCTO.Item("51E").Cap3 <> 0 Then
                 mCTO.Item("51E").Total = mCTO.Item("51E").Cap3
 
             End If
@@ -449,9 +449,9 @@ Partial Public Class CLS_BELRETRO
 
                     mSUELDOINTEGRADO = TRABAJADOR.SueldoIntegrado
 
-                    ' The row used is the latest one dated on or before the current clock time,
-                    ' not the period dates, so recalculating an old period uses today's rates.
-                    dr = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    ' The row used is the latest one dated on or before the period's start date,
+                    ' so recalculating an old period uses the rates in force for that period.
+                    dr = dbPORCIMSS.Select("FECHA<='" & mPERIODO.FechaInicial & "'", "FECHA DESC")
 
                     ' If no row is found or a column is DBNull, that rate stays 0 and its quota
                     ' comes out 0. MCVST and MIVST are Integer, so a fractional multiple from the
