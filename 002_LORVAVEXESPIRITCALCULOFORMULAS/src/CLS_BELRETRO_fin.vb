@@ -320,7 +320,7 @@ SiguienteConcepto:
                     ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
 
                         Dim MesesCumplidos As Integer = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        MesesCumplidos = (MesesCumplidos / 365)
+                        MesesCumplidos = MesesCumplidos \ 365
                         MesesCumplidos = Math.Truncate(MesesCumplidos)
                         ' Less than one counted year is raised to 1, so the factor lookup always
                         ' gets at least 1.
@@ -428,9 +428,9 @@ SiguienteConcepto:
                     '************************************************************************************************************
                     If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
 
-                        ' The year comes from the system clock, not from FechaBaja. A hire date
+                        ' The year comes from FechaBaja. A hire date
                         ' later in that year moves the start to the hire date.
-                        Dim FechaVal As Date = "01/01/" & Date.Now.Year.ToString
+                        Dim FechaVal As Date = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                         If (mFINIQUITO.FechaIngreso >= FechaVal) Then FechaVal = mFINIQUITO.FechaIngreso
 
 
@@ -454,7 +454,7 @@ SiguienteConcepto:
                         '--------------------------------------------------
 
                         'Proporcional Desde el 1º de Enero a Fecha de Baja del Trabajador
-                        Dim MesesCumplidos As Integer = DateDiff(DateInterval.Day, FechaVal, mFINIQUITO.FechaBaja) + 1
+                        Dim MesesCumplidos As Integer = DateDiff(DateInterval.Day, FechaVal, mFINIQUITO.FechaBaja)
                         MesesCumplidos -= AusentismosF
 
                         ' A leave date before the start gives zero days.
@@ -478,7 +478,7 @@ SiguienteConcepto:
                     ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
 
                         Dim MesesCumplidos As Integer = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        MesesCumplidos = (MesesCumplidos / 365)
+                        MesesCumplidos = MesesCumplidos \ 365
                         MesesCumplidos = Math.Truncate(MesesCumplidos)
                         MesesCumplidos = IIf(MesesCumplidos <= 0, 1, MesesCumplidos)
 
@@ -557,8 +557,8 @@ SiguienteConcepto:
                         concepto.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         concepto.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0.0 Then
-                        concepto.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        concepto.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                        concepto.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        concepto.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0.0 Then
                         concepto.Cap1 = mFINIQUITO.IndeminizacionDias
                         concepto.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -573,8 +573,8 @@ SiguienteConcepto:
                         concepto.Cap1 = mFINIQUITO.AntiguedadMonto / concepto.Cap3
                         concepto.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0.0 Then
-                        concepto.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        concepto.Total = mFINIQUITO.AntiguedadMeses * 30 * concepto.Cap3
+                        concepto.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        concepto.Total = mFINIQUITO.IndemnizacionMeses * 30 * concepto.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0.0 Then
                         concepto.Cap1 = mFINIQUITO.IndeminizacionDias
                         concepto.Total = mFINIQUITO.IndeminizacionDias * concepto.Cap3
@@ -984,7 +984,7 @@ SiguienteConcepto:
                 WMonto = mCONCEPTOS.Item("45").Cap1
 
                 'Validado por la Variable Cap2 
-                WMonto = mCONCEPTOS.Item("45").Cap2
+                If mCONCEPTOS.Item("45").Cap2 <> 0.0 Then WMonto = mCONCEPTOS.Item("45").Cap2
             Else
                 'calculo Descuento
                 If (Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "S") Then
@@ -995,8 +995,8 @@ SiguienteConcepto:
                 ' TipoTrabajador starts with S.
                 WMonto = mTRABAJADOR.SueldoDiario * WDias * WPorcentaje
             End If
-            ' Total is stored before the cap and rounding below. The exempt split at the end reads
-            ' this stored Total, not WMonto.
+            ' Total is stored here and again after the cap and rounding below. The exempt split at
+            ' the end reads that final Total.
             mCONCEPTOS.Item("45").Total = WMonto
 
             'VALE DE DESPENSA
@@ -1024,6 +1024,7 @@ SiguienteConcepto:
                     WMonto = Decimal.Truncate(WMonto) + 1
                 Else : WMonto = Decimal.Truncate(WMonto)
                 End If
+                mCONCEPTOS.Item("45").Total = WMonto
 
 
                 ' The exempt part is the whole Total if it fits with the month's accumulation,
@@ -1158,7 +1159,7 @@ SiguienteConcepto:
                     Else : .Total = 0.0
                     End If
                 Else
-                    If mSALDOS.Item("49Y") IsNot Nothing Then .Total = mSALDOS.Item("64").Saldo
+                    If mSALDOS.Item("64") IsNot Nothing Then .Total = mSALDOS.Item("64").Saldo
                 End If
 
             End With
@@ -1366,9 +1367,10 @@ SiguienteConcepto:
 
                         ' The refund is both balances plus 42 once for each fund part, as in p_44
                         ' and p_44A, less what 54B already accumulated in the year. Example: 5000
-                        ' + 5000 + 2 × 200 − 1000 = 9400. Only the presence of saldo 54 is
-                        ' checked.
-                        .Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + mCONCEPTOS.Item("42").Total * 2 - AcumuladoAnual
+                        ' + 5000 + 2 × 200 − 1000 = 9400. Saldo 54A is added only when
+                        ' present.
+                        .Total = mSALDOS.Item("54").Saldo + mCONCEPTOS.Item("42").Total * 2 - AcumuladoAnual
+                        If mSALDOS.Item("54A") IsNot Nothing Then .Total += mSALDOS.Item("54A").Saldo
                     End If
 
                 End If
@@ -2051,7 +2053,7 @@ SiguienteConcepto:
                         '--------------------------------------------------
                         Dim Expresion As String
                         Dim dtDatosF() As DataRow
-                        Expresion = "(cve146='" & MyTrabajador.Clave.Trim & "')"
+                        Expresion = "(cve146='" & MyTrabajador.Clave.Trim & "') and (fha194>='" & Format(WFechaCorteInicial, "dd/MM/yyyy") & "' and fha194<='" & Format(WFechaCorteFinal, "dd/MM/yyyy") & "') and (tipo ='F')"
 
                         dtDatosF = MOD_TABLAS.gdtFALTAS.Select(Expresion)
                         WDiasFaltasI = dtDatosF.Length
