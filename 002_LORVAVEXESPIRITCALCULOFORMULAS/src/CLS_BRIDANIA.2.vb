@@ -21,10 +21,12 @@ Partial Public Class CLS_BRIDANIA
             Dim mCONCEPTOSX As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim mTRABAJADORc As CLS_TRABAJADORc = mTRABAJADOR
             Dim xSem As Integer ' SEMANA
-            ' Only these three totals are reset. Cap1 of 10, 11, 17 and 18, and Total of 17
+            ' Only these totals are reset. Cap1 of 10, 11, 17 and 18, and Total of 17
             ' and 18, are added onto whatever they already hold.
             mCONCEPTOSX("10").Total = 0
             mCONCEPTOSX("EX10").Total = 0
+            mCONCEPTOSX("EX17").Total = 0
+            mCONCEPTOSX("EX18").Total = 0
             mCONCEPTOSX("11").Total = 0
 
             ' Running exempt amount for the current week. Each call to the helpers receives
@@ -126,10 +128,11 @@ Partial Public Class CLS_BRIDANIA
                     mCONCEPTOSX("10").Cap1 += nTimeExtra.HorasExtraDobles
                     mCONCEPTOSX("10").Total += HORAS_EXTRAS_DOBLES_P(0)
                     ' Index 3 of every helper result is the week's exempt amount so far, or
-                    ' the cap once it is reached. It is added to the accumulator before the
-                    ' next helper runs, so the helper order (doubles, holidays, rest days)
-                    ' decides which one uses up the weekly cap first.
-                    Descanso_Anterior += HORAS_EXTRAS_DOBLES_P(3)
+                    ' the cap once it is reached. It becomes the accumulator, unless smaller,
+                    ' before the next helper runs, so the helper order (doubles, holidays, rest
+                    ' days) decides which one uses up the weekly cap first.
+                    Descanso_Anterior = Max(Descanso_Anterior, HORAS_EXTRAS_DOBLES_P(3))
+                    mCONCEPTOSX("EX10").Total += HORAS_EXTRAS_DOBLES_P(1)
 
                     nExentos = HORAS_EXTRAS_DOBLES_P(1)
                     ' Whatever is exempted reduces the remaining allowance, which never goes
@@ -153,7 +156,8 @@ Partial Public Class CLS_BRIDANIA
                     FESTIVO_P = SUB_FESTIVO_(mTRABAJADOR, mPERIODO, nTimeExtra.FestivoActual, 0, nTimeExtraEnt, Descanso_Anterior)
                     mCONCEPTOSX("17").Cap1 += nTimeExtra.FestivoActual
                     mCONCEPTOSX("17").Total += FESTIVO_P(0)
-                    Descanso_Anterior += FESTIVO_P(3)
+                    Descanso_Anterior = Max(Descanso_Anterior, FESTIVO_P(3))
+                    mCONCEPTOSX("EX17").Total += FESTIVO_P(1)
 
                     nExentos = FESTIVO_P(1)
                     If nExentos >= SalarioMerito Then
@@ -174,7 +178,8 @@ Partial Public Class CLS_BRIDANIA
                     DESCANSO_P = SUB_DESCANSO_(mTRABAJADOR, mPERIODO, nTimeExtra.DescansoActuales, 0, nTimeExtraEnt, Descanso_Anterior)
                     mCONCEPTOSX("18").Cap1 += nTimeExtra.DescansoActuales
                     mCONCEPTOSX("18").Total += DESCANSO_P(0)
-                    Descanso_Anterior += DESCANSO_P(3)
+                    Descanso_Anterior = Max(Descanso_Anterior, DESCANSO_P(3))
+                    mCONCEPTOSX("EX18").Total += DESCANSO_P(1)
 
                     nExentos = DESCANSO_P(1)
                     If nExentos >= SalarioMerito Then
@@ -188,7 +193,7 @@ Partial Public Class CLS_BRIDANIA
                 End If
             Next
 
-            ' EX10, EX17 and EX18 are summed into EXEN after all weeks are done. Only EX10 was
+            ' EX10, EX17 and EX18 are summed into EXEN after all weeks are done. All three were
             ' reset at the start.
             mCONCEPTOSX("EXEN").Total += mCONCEPTOSX("EX10").Total
             mCONCEPTOSX("EXEN").Total += mCONCEPTOSX("EX17").Total
@@ -367,9 +372,10 @@ Partial Public Class CLS_BRIDANIA
             If Dias > 0 Then
                 nSueldoMinimo = GetSalarioMinimo_(mTRABAJADOR, mPERIODO)
 
-                ' Unlike the holiday helper, the cap scales with the nExentos passed in.
-                ' p_10_HORAS_EXTRAS_ passes the number of entries it read. Example: a minimum
-                ' wage of 100 and 3 entries give a cap of 1500.
+                ' As in the holiday helper, the nExentos argument is replaced by the days
+                ' rounded up, so the cap is 5 minimum wages per started day. Example: a
+                ' minimum wage of 100 and 3 days give a cap of 1500.
+                nExentos = Ceiling(Dias)
                 nValorBasicoDescansoTrabajado = nSueldoMinimo * 5 * nExentos
 
                 'Exento sueldo minimo * 10'XXXXX = SueldoMerito / Diasaplicado * 2 * Horas
@@ -505,7 +511,8 @@ Partial Public Class CLS_BRIDANIA
                         Dim YaExento As Double = mCONCEPTOSX("10").Exento + mCONCEPTOSX("17").Exento + mCONCEPTOSX("18").Exento
 
                         If YaExento > nValorMaximoHorasExtrasFijas Then
-                            mCONCEPTOSX("10C").Exento = nValorMaximoHorasExtrasFijas - YaExento
+                            mCONCEPTOSX("10C").Exento = Max(0, nValorMaximoHorasExtrasFijas - YaExento)
+                            mCONCEPTOSX("10C").Gravado = mCONCEPTOSX("10C").Total - mCONCEPTOSX("10C").Exento
                         End If
 
                     End If
