@@ -99,6 +99,9 @@ Partial Public Class CLS_BRIDANIA
                     If vExentoPeriodo < 0 Then
                         vExentoPeriodo = 0
                     End If 'Exento este periodo
+                    .Item("21").Exento = Math.Min(.Item("21").Total, vExentoPeriodo)
+                    .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
+                    .Item("EX21").Total = .Item("21").Exento
                 End If
 
             End With
@@ -207,6 +210,9 @@ Partial Public Class CLS_BRIDANIA
                         If vExentoPeriodo < 0 Then
                             vExentoPeriodo = 0
                         End If 'Exento este periodo
+                        .Item("21").Exento = Math.Min(.Item("21").Total, vExentoPeriodo)
+                        .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
+                        .Item("EX21").Total = .Item("21").Exento
                     End If
 
                 End If
@@ -261,6 +267,9 @@ Partial Public Class CLS_BRIDANIA
                     If vExentoPeriodo < 0 Then
                         vExentoPeriodo = 0
                     End If 'Exento este periodo
+                    .Item("21").Exento = Math.Min(.Item("21").Total, vExentoPeriodo)
+                    .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
+                    .Item("EX21").Total = .Item("21").Exento
                 End If
                 Dim concepto As CLS_CONCEPTO = .Item("EXEN")
                 concepto.Total += .Item("EX21").Total
@@ -358,6 +367,9 @@ Partial Public Class CLS_BRIDANIA
                     vExento = 0.01
 
                 End If
+                .Item("30").Exento = Math.Min(.Item("30").Total, vExento)
+                .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
+                .Item("EX30").Total = .Item("30").Exento
 
 
             End With
