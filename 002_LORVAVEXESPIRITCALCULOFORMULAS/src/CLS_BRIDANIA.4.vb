@@ -601,9 +601,9 @@ Partial Public Class CLS_BRIDANIA
 
                     SDI = mTRABAJADOR.SueldoIntegrado
 
-                    ' Rates are chosen by the current clock, not the period dates, taking the
-                    ' newest row. With no row, every rate stays 0 and so does every contribution.
-                    drFilter = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    ' Rates are chosen by the period's start date, taking the newest row in force
+                    ' then. With no row, every rate stays 0 and so does every contribution.
+                    drFilter = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & mPERIODO.FechaInicial & "'", "FECHA DESC")
                     If drFilter.Length > 0 Then
                         dr_Primas_Riesgo = drFilter(0)
                         Prima_Riesg_Trabaj = IIf(IsDBNull(dr_Primas_Riesgo.Item("cpt")) = False, dr_Primas_Riesgo.Item("cpt"), 0)
