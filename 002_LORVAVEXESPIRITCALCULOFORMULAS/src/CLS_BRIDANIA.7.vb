@@ -337,12 +337,12 @@ Partial Public Class CLS_BRIDANIA
 
             For Each mCONC In mCONCEPTOS
 
-                cCLAVES = mCONC.Clave.Trim & ","
+                cCLAVES = "," & mCONC.Clave.Trim & ","
 
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, cCLAVES) And mCONC.TipoConcepto.Trim = "P" Then
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", cCLAVES) And mCONC.TipoConcepto.Trim = "P" Then
 
                     ' Adds onto whatever 49 already holds, so 49 must start the period at zero. A
-                    ' concept matches when its key followed by a comma appears anywhere in
+                    ' concept matches when its key appears as a whole entry in
                     ' ConceptosPrevisionSocial.
                     mCREG("49").Total += mCONC.Total
 
@@ -350,8 +350,12 @@ Partial Public Class CLS_BRIDANIA
 
             Next
 
-            ' EX49 mirrors the 49 total in full.
-            mCREG("EX49").Total = mCREG("49").Total
+            ' EX49 takes the 49 total up to the minimum wage times payroll days.
+            If mCREG("49").Total > dFIN Then
+                mCREG("EX49").Total = dFIN
+            Else
+                mCREG("EX49").Total = mCREG("49").Total
+            End If
 
         Catch ex As Exception
             MessageBox.Show("c_49_PREVISION_SOCIAL_ : " + ex.Message)
@@ -470,10 +474,10 @@ Partial Public Class CLS_BRIDANIA
             iDIASMES = Date.DaysInMonth(Year(mCPER.FechaInicial), Month(mCPER.FechaInicial))
             iDIASPRO = 0
             'Recupera porcentajes
-            Dim drPorcImss As DataRow() = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            Dim drPorcImss As DataRow() = dbPORCIMSS.Select("FECHA<='" & mCPER.FechaInicial & "'", "FECHA DESC")
 
-            ' Uses the newest rate row dated no later than now. With no row, every rate stays 0
-            ' and so does every contribution.
+            ' Uses the newest rate row in force at the period's start date. With no row, every
+            ' rate stays 0 and so does every contribution.
             If drPorcImss.Length > 0 Then
                 With drPorcImss(0)
                     cPIEP = .Item("cfp")
@@ -608,9 +612,10 @@ Partial Public Class CLS_BRIDANIA
             If nDIASMES = 31 And Mid(mCPER.Categoria, 1, 1) = "Q" And mCPER.IsMesFin And Mid(mCTRA.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then iDIASPRO = 1
 
 
-            ' DateDiff by year counts calendar-year changes, not full years, so a hire in December
-            ' with a period ending the next January gives 2.
+            ' DateDiff by year counts calendar-year changes, not full years, so one year is taken
+            ' back when the anniversary has not been reached by the period end.
             Dim dANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            If DateAdd(DateInterval.Year, dANTIGUEDAD - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then dANTIGUEDAD -= 1
 
             Dim dsDiasAgui As DataRow() = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & dANTIGUEDAD & "'")
 
