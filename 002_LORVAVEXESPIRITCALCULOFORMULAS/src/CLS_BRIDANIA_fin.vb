@@ -350,11 +350,10 @@ Public Class CLS_BRIDANIA_fin
 
                     'Obtener Ultimo aniversario
                     vAniversario = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    ' vAniversario is an Integer, so assigning the division result rounds it to
-                    ' the nearest whole number instead of truncating it. 1001 days gives 2.74 and
-                    ' becomes 3 years, while 801 days gives 2.19 and becomes 2. The
-                    ' Decimal.Truncate below therefore always receives a whole number.
-                    vAniversario = vAniversario / 365
+                    ' Integer division truncates the years, so 1001 days gives 2 years and 801
+                    ' days gives 2. The Decimal.Truncate below therefore always receives a whole
+                    ' number.
+                    vAniversario = vAniversario \ 365
                     vAniversario = System.Convert.ToInt32(Decimal.Truncate(vAniversario))
                     ' Service shorter than one year still uses the first-year row.
                     vAniversario = IIf(vAniversario <= 0, 1, vAniversario)
@@ -458,10 +457,10 @@ Public Class CLS_BRIDANIA_fin
                     Dim vFactorDiarios As Double
                     Dim vTotal As Double
 
-                    ' The year comes from the machine clock, not from the period. The string
+                    ' The year comes from the termination date, not from the machine clock. The string
                     ' parses to 1 January in both day-first and month-first cultures because day
                     ' and month are both 01.
-                    vFechaInicialCalculo = "01/01/" & Now.Year.ToString
+                    vFechaInicialCalculo = "01/01/" & mFINIQUITO.FechaBaja.Year.ToString
 
                     ' Someone hired this year accrues the bonus from the hire date instead of from
                     ' 1 January.
@@ -514,10 +513,10 @@ Public Class CLS_BRIDANIA_fin
                     Dim vDias As Integer
 
                     vAniversario = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    ' The same Integer assignment rounds the years here too: 1001 days / 365 =
-                    ' 2.74 becomes 3 before Truncate runs. Vacations and bonus therefore look up
-                    ' the same years row for the same dates.
-                    vAniversario = vAniversario / 365
+                    ' The same Integer division truncates the years here too: 1001 days gives 2
+                    ' before Truncate runs. Vacations and bonus therefore look up the same years
+                    ' row for the same dates.
+                    vAniversario = vAniversario \ 365
                     vAniversario = System.Convert.ToInt32(Decimal.Truncate(vAniversario))
                     vAniversario = IIf(vAniversario <= 0, 1, vAniversario)
 
@@ -597,8 +596,8 @@ Public Class CLS_BRIDANIA_fin
                         WC.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         WC.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        WC.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        WC.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                        WC.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        WC.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         WC.Cap1 = mFINIQUITO.IndeminizacionDias
                         WC.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -612,8 +611,8 @@ Public Class CLS_BRIDANIA_fin
                         WC.Cap1 = mFINIQUITO.AntiguedadMonto / WC.Cap3
                         WC.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        WC.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        WC.Total = mFINIQUITO.AntiguedadMeses * 30 * WC.Cap3
+                        WC.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        WC.Total = mFINIQUITO.IndemnizacionMeses * 30 * WC.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         WC.Cap1 = mFINIQUITO.IndeminizacionDias
                         WC.Total = mFINIQUITO.IndeminizacionDias * WC.Cap3
@@ -932,7 +931,7 @@ Public Class CLS_BRIDANIA_fin
                         .Total = 0
                     End If
                     .Exento = .Total
-                    mCONCEPTOS.Item("EX44").Total = .Exento
+                    mCONCEPTOS.Item("EX44").Total += .Exento
                 Else
 
                     If Not mSALDOS.Item("54A") Is Nothing Then
@@ -1166,7 +1165,7 @@ Public Class CLS_BRIDANIA_fin
                     WC.Total = 0
                 End If
             Else
-                If Not mSALDOS.Item("49Y") Is Nothing Then
+                If Not mSALDOS.Item("64") Is Nothing Then
                     WC.Total = mSALDOS.Item("64").Saldo
                 End If
             End If
