@@ -255,10 +255,9 @@ ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
                         mCONCEPTOS.Item("06").Total = mCONCEPTOS.Item("06").Cap1
                     Else
                         If .TipoFactor.Trim = "SA" Then
-                            ' InStr does a substring match against the whole list. A
-                            ' ClavePuesto that is only part of a listed code, or that spans a
-                            ' comma, also matches.
-                            If InStr("00203, 00204, 00205, 00402, 00403, 00404, 01306, 01307, 01308, 02812, 02813, 02814, 03101, 03102, 03103, 04510, 04511, 04512, 06002, 06003, 06004, 06301, 06302, 06303, 06602, 06614, 06905, 06906, 06907, 07607, 07608, 07609, 07706, 07707, 07708, 14201, 14202, 14203, 14801, 14802, 14803, 01865, 01864, 01863,01866,01867,01868,01869,018610,018611,06641,2010,2011,2012,20203,20206,20207,01306,01307,01308,01401,01402,01403", .ClavePuesto.Trim) <> 0 Then
+                            ' InStr matches the comma-delimited ClavePuesto against the
+                            ' comma-delimited list, so only a whole listed code matches.
+                            If InStr("," & "00203, 00204, 00205, 00402, 00403, 00404, 01306, 01307, 01308, 02812, 02813, 02814, 03101, 03102, 03103, 04510, 04511, 04512, 06002, 06003, 06004, 06301, 06302, 06303, 06602, 06614, 06905, 06906, 06907, 07607, 07608, 07609, 07706, 07707, 07708, 14201, 14202, 14203, 14801, 14802, 14803, 01865, 01864, 01863,01866,01867,01868,01869,018610,018611,06641,2010,2011,2012,20203,20206,20207,01306,01307,01308,01401,01402,01403".Replace(" ", "") & ",", "," & .ClavePuesto.Trim & ",") <> 0 Then
                                 ' The bonus is 10% of the wage for the counted days. For
                                 ' example, 300 × 15 = 4500, giving 450.
                                 Importe = .SueldoDiario * TDIAS
@@ -299,9 +298,9 @@ ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
                             mCONCEPTOS.Item("07").Total = mCONCEPTOS.Item("07").Cap1
                         Else
                             If mTRABAJADOR.TipoFactor.Trim = "SA" Then
-                                ' InStr does a substring match against the whole list, so
-                                ' partial codes also match.
-                                If InStr("00203,00204,00205,00402,00403,00404,00602,01306,01307,01308,02812,02813,02814,03101,03102,03103,04509,04510,04511,04512,06002,06003,06004,06301,06302,06303,06602,06614,06905,06906,06907,07607,07608,07609,07706,07707,07708,14201,14202,14203,14801,14802,14803,01865,01864,01863,01866,01867,01868,01869,018610,018611,06641,2010,2011,2012,20203,20206,20207,01306,01307,01308,01401,01402,01403", mTRABAJADOR.ClavePuesto.Trim) <> 0 Then
+                                ' InStr matches the comma-delimited code against the
+                                ' comma-delimited list, so only whole codes match.
+                                If InStr(",00203,00204,00205,00402,00403,00404,00602,01306,01307,01308,02812,02813,02814,03101,03102,03103,04509,04510,04511,04512,06002,06003,06004,06301,06302,06303,06602,06614,06905,06906,06907,07607,07608,07609,07706,07707,07708,14201,14202,14203,14801,14802,14803,01865,01864,01863,01866,01867,01868,01869,018610,018611,06641,2010,2011,2012,20203,20206,20207,01306,01307,01308,01401,01402,01403,", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                                     ' The fixed 133 is spread over the period's days and paid
                                     ' per counted day. With Dias = 15 and 10 counted days,
                                     ' this gives 133 / 15 × 10 ≈ 88.67.
@@ -358,7 +357,7 @@ ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
                             ' This variant depends on the department and two position codes,
                             ' not on TipoFactor.
                             If mTRABAJADOR.ClaveDepartamento.Trim = "045" Then
-                                If InStr("04509,04521", mTRABAJADOR.ClavePuesto.Trim) <> 0 Then
+                                If InStr(",04509,04521,", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                                     Importe = (133 / .Dias)
                                     Importe = Importe * TDIAS
                                     mCONCEPTOS.Item("07B").Total = Importe
