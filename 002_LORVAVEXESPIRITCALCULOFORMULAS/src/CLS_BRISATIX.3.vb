@@ -216,11 +216,11 @@ Partial Public Class CLS_BRISATIX
                             UMAExentoAcumulado = UMAExentoAcumulado - aFIJAS(1)
                             UMAExentoAcumulado = IIf(UMAExentoAcumulado <= 0, 0, UMAExentoAcumulado)
                         Else
-                            ' Once the allowance is at 0, the fixed-hour exempt half is added in
-                            ' full to EX10 and 10C.Exento, with no limit from the allowance.
+                            ' Once the allowance is at 0, the fixed-hour exempt half adds nothing
+                            ' more to EX10 and 10C.Exento, so it stays within the allowance.
                             If mCONCEPTOS("10C").Total <> 0 And ImportesExentosHrsDbls >= 0 Then
-                                With mCONCEPTOS("EX10") : .Total += ImportesExentosHrsDbls : End With
-                                With mCONCEPTOS("10C") : .Exento += ImportesExentosHrsDbls : End With
+                                With mCONCEPTOS("EX10") : .Total += Min(ImportesExentosHrsDbls, UMAExentoAcumulado) : End With
+                                With mCONCEPTOS("10C") : .Exento += Min(ImportesExentosHrsDbls, UMAExentoAcumulado) : End With
                                 mCONCEPTOS("10C").Gravado = mCONCEPTOS("10C").Total - mCONCEPTOS("10C").Exento
                                 UMAExentoAcumulado = 0
                             End If
