@@ -80,7 +80,7 @@ Partial Public Class CLS_BRISATIX
                                     ' prorated by paid days. For example, in a 15-day period, 14
                                     ' paid days give 138.6. Any other position leaves XDIAS at 0,
                                     ' so Total becomes 0.
-                                    If InStr("00203,00204,00205,00402,00403,00404,00405,00406,00410,01306,01307,01308,02812,02813,02814,03101,03102,03103,04510,04511,04512,06002,06003,06004,06301,06302,06303,06614,06905,06906,06907,07607,07608,07609,07706,07707,07708,14201,14202,14203,14204,14801,14802,14803,01865,01864,01863,01866,01867,01868,01869,018610,018611,06641,2010,2011,2012,20203,20206,20207,01306,01307,01308,01401,01402,01403", mTRABAJADOR.ClavePuesto.Trim) Then
+                                    If InStr(",00203,00204,00205,00402,00403,00404,00405,00406,00410,01306,01307,01308,02812,02813,02814,03101,03102,03103,04510,04511,04512,06002,06003,06004,06301,06302,06303,06614,06905,06906,06907,07607,07608,07609,07706,07707,07708,14201,14202,14203,14204,14801,14802,14803,01865,01864,01863,01866,01867,01868,01869,018610,018611,06641,2010,2011,2012,20203,20206,20207,01306,01307,01308,01401,01402,01403,", "," & mTRABAJADOR.ClavePuesto.Trim & ",") Then
                                         XDIAS = (148.5 / mPERIODO.Dias)
                                         XDIAS *= DIAS_PAGO
                                     End If
@@ -176,34 +176,34 @@ Partial Public Class CLS_BRISATIX
                             DIAS_PAGO = IIf(DIAS_PAGO > DIAS_PERIODO, DIAS_PERIODO, DIAS_PAGO)
                             DIAS_PAGO += mCONCEPTOS.Item("DPEND").Total
                             DIAS_PAGO = IIf(DIAS_PAGO < 0, 0, DIAS_PAGO)
-                            ' A comma is appended to the position key so that it matches a whole
-                            ' entry in lists where every entry ends with a comma.
-                            Dim PF = mTRABAJADOR.ClavePuesto.Trim & ","
+                            ' The position key is wrapped in commas so that it matches a whole
+                            ' entry in lists where every entry begins and ends with a comma.
+                            Dim PF = "," & mTRABAJADOR.ClavePuesto.Trim & ","
                             ' These checks are independent Ifs, so a position that appears in
                             ' several lists takes the amount of the last one that matches. The
                             ' amount is prorated by paid days. For example, 500 over a 15-day
                             ' period with 10 paid days gives 333.33.
-                            If InStr("00205,20207,00602,04509,00207,01308,01403,", PF.Trim) > 0 Then
+                            If InStr(",00205,20207,00602,04509,00207,01308,01403,", PF.Trim) > 0 Then
                                 INGRESOS_PROMEDIO_TOTALES = (250 / mPERIODO.Dias)
                                 INGRESOS_PROMEDIO_TOTALES *= DIAS_PAGO
                             End If
-                            If InStr("01308,02814,06907,07609,07708,00205,00404,03103,04512,06004,06303,14203,14208,14803,01866,018611,2012,", PF.Trim) > 0 Then
+                            If InStr(",01308,02814,06907,07609,07708,00205,00404,03103,04512,06004,06303,14203,14208,14803,01866,018611,2012,", PF.Trim) > 0 Then
                                 INGRESOS_PROMEDIO_TOTALES = (250 / mPERIODO.Dias)
                                 INGRESOS_PROMEDIO_TOTALES *= DIAS_PAGO
                             End If
-                            If InStr("00204,20206,00604,02211,10101,01307,01402,", PF.Trim) > 0 Then
+                            If InStr(",00204,20206,00604,02211,10101,01307,01402,", PF.Trim) > 0 Then
                                 INGRESOS_PROMEDIO_TOTALES = (500 / mPERIODO.Dias)
                                 INGRESOS_PROMEDIO_TOTALES *= DIAS_PAGO
                             End If
-                            If InStr("01307,02813,02212,06906,07608,07707,00204,00403,03102,04511,06003,06302,14202,14207,14802,01867,018610,10105,", PF.Trim) > 0 Then
+                            If InStr(",01307,02813,02212,06906,07608,07707,00204,00403,03102,04511,06003,06302,14202,14207,14802,01867,018610,10105,", PF.Trim) > 0 Then
                                 INGRESOS_PROMEDIO_TOTALES = (500 / mPERIODO.Dias)
                                 INGRESOS_PROMEDIO_TOTALES *= DIAS_PAGO
                             End If
-                            If InStr("20203,00206,00203,14314,01306,02812,06905,07607,07706,00203,00402,00406,00411,03101,04510,06002,06301,14201,14801,14204,01868,01869,06641,2010,01501,01502,01503,04701,19803,06701,06702,018614,018615,018616,018617,01501,01502,01503,01505,01506,01306,01401,", PF.Trim) > 0 Then
+                            If InStr(",20203,00206,00203,14314,01306,02812,06905,07607,07706,00203,00402,00406,00411,03101,04510,06002,06301,14201,14801,14204,01868,01869,06641,2010,01501,01502,01503,04701,19803,06701,06702,018614,018615,018616,018617,01501,01502,01503,01505,01506,01306,01401,", PF.Trim) > 0 Then
                                 INGRESOS_PROMEDIO_TOTALES = (750 / mPERIODO.Dias)
                                 INGRESOS_PROMEDIO_TOTALES *= DIAS_PAGO
                             End If
-                            If InStr("14218,", PF.Trim) > 0 Then
+                            If InStr(",14218,", PF.Trim) > 0 Then
                                 INGRESOS_PROMEDIO_TOTALES = (1000 / mPERIODO.Dias)
                                 INGRESOS_PROMEDIO_TOTALES *= DIAS_PAGO
                             End If
