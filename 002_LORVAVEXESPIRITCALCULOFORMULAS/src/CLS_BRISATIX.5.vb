@@ -285,6 +285,7 @@ Partial Public Class CLS_BRISATIX : Implements I_FORMULARIO
                                 oCONCEPTOS.ITEM("21").Gravado = oCONCEPTOS.ITEM("21").Total - oCONCEPTOS.ITEM("21").Exento
                             Else
                                 oCONCEPTOS.ITEM("EX21").Total = 0
+                                oCONCEPTOS.ITEM("PGR1").Total += oCONCEPTOS.ITEM("21").Total
                                 oCONCEPTOS.ITEM("21").Exento = 0
                                 oCONCEPTOS.ITEM("21").Gravado = oCONCEPTOS.ITEM("21").Total - oCONCEPTOS.ITEM("21").Exento
                             End If
@@ -419,7 +420,7 @@ Partial Public Class CLS_BRISATIX : Implements I_FORMULARIO
                     End If
                 End If
             Else
-                If vValor > oCONCEPTOS.ITEM("21").Total And oCONCEPTOS.ITEM("21").Total > 0 Then
+                If oCONCEPTOS.ITEM("21").Total > vValor And oCONCEPTOS.ITEM("21").Total > 0 Then
                     oCONCEPTOS.ITEM("EX21").Total = vValor
                     oCONCEPTOS.ITEM("21").Exento = vValor
                     oCONCEPTOS.ITEM("21").Gravado = oCONCEPTOS.ITEM("21").Total - oCONCEPTOS.ITEM("21").Exento
@@ -571,7 +572,7 @@ Partial Public Class CLS_BRISATIX : Implements I_FORMULARIO
                         End If
                     End If
                 Else
-                    If vValor > oCONCEPTOS.ITEM("21").Total And oCONCEPTOS.ITEM("21").Total > 0 Then
+                    If oCONCEPTOS.ITEM("21").Total > vValor And oCONCEPTOS.ITEM("21").Total > 0 Then
                         oCONCEPTOS.ITEM("EX21").Total = vValor
                         oCONCEPTOS.ITEM("PGR1").Total += (oCONCEPTOS.ITEM("21").Total - vValor)
 
@@ -639,7 +640,7 @@ Partial Public Class CLS_BRISATIX : Implements I_FORMULARIO
                     oCONCEPTOS.ITEM("21").Gravado = oCONCEPTOS.ITEM("21").Total - oCONCEPTOS.ITEM("21").Exento
                 End If
             Else
-                If vValor > oCONCEPTOS.ITEM("21").Total And oCONCEPTOS.ITEM("21").Total > 0 Then
+                If oCONCEPTOS.ITEM("21").Total > vValor And oCONCEPTOS.ITEM("21").Total > 0 Then
                     oCONCEPTOS.ITEM("EX21").Total = vValor
                     oCONCEPTOS.ITEM("21").Exento = vValor
                     oCONCEPTOS.ITEM("21").Gravado = oCONCEPTOS.ITEM("21").Total - oCONCEPTOS.ITEM("21").Exento
