@@ -384,8 +384,8 @@ Partial Public Class CLS_BRISATIX
                                 End If
                             End If
                             ' InStr returns the match position, and any nonzero position counts as
-                            ' True. For example, "CD" is found at 4.
-                            If InStr("CB,CC,CD,CE,SA", .TipoFactor.Trim) Then
+                            ' True. For example, ",CD," is found at 7.
+                            If InStr(",CB,CC,CD,CE,SA,", "," & .TipoFactor.Trim & ",") Then
                                 'INCAPACIDADES EXENTAS
                                 If tipo.Trim = "EG" Then
                                     ' With this factor group, EG pay uses the daily salary and is
