@@ -555,7 +555,11 @@ Partial Public Class CLS_BRISATIX
                     Else
                         ' Payroll type 6 scales the credit by worked days less DAUS, e.g. -200
                         ' over 10 days with 1 DAUS gives -180.
-                        mt_CONCEPTOS.Item("51A").Total = (isrSaldoporPagar / DiasTrabajados) * (DiasTrabajados - mt_CONCEPTOS.Item("DAUS").Total)
+                        If DiasTrabajados <> 0 Then
+                            mt_CONCEPTOS.Item("51A").Total = (isrSaldoporPagar / DiasTrabajados) * (DiasTrabajados - mt_CONCEPTOS.Item("DAUS").Total)
+                        Else
+                            mt_CONCEPTOS.Item("51A").Total = 0
+                        End If
                     End If
                 Else
                     mt_CONCEPTOS.Item("51A").Total = (isrSaldoporPagar / DiasMes) * (DiasPagados - mt_CONCEPTOS.Item("DAUS").Total)
