@@ -46,15 +46,15 @@ Partial Public Class CLS_BRISATIX
             Dim DiasVacAntes As Integer
             Dim DiasVacAnterior As Integer
 
-            ' Counts the current sequence too, so SecuenciasMes 2 and SecuenciaActual 1 give 2. A
-            ' current sequence past the month's count is clamped to 1 below.
-            DiasNominaPosteriores = Periodo.SecuenciasMes - Periodo.SecuenciaActual + 1
+            ' Counts only the sequences after the current one, so SecuenciasMes 2 and SecuenciaActual 1 give 1. A
+            ' current sequence past the month's count is clamped to 0 below.
+            DiasNominaPosteriores = Periodo.SecuenciasMes - Periodo.SecuenciaActual
             Dim DiasNominaCalculo As Integer
             DiasNominaCalculo = Conc("DVIG").Total + Conc("SEPD").Total + Conc("DVAC").Total
             Dim DiasNomina As Integer
             DiasNomina = DiasNominaCalculo + Luc("DVIG").AcumuladoMensual + Luc("SEPD").AcumuladoMensual + Luc("DVAC").AcumuladoMensual
             DiasVacAntes = Luc("DVIG").AcumuladoMensual + Luc("SEPD").AcumuladoMensual + Luc("DVAC").AcumuladoMensual
-            If DiasNominaPosteriores <= 0 Then DiasNominaPosteriores = 1
+            If DiasNominaPosteriores < 0 Then DiasNominaPosteriores = 0
             ' Any category other than "SEMANAL" counts 15 days per sequence. A fortnightly month
             ' is 2 × 15 = 30 days; a weekly one of 4 sequences is 4 × 7 = 28.
             DiasXSecuencia = IIf(Periodo.Categoria = "SEMANAL", 7, 15)
@@ -291,6 +291,8 @@ Partial Public Class CLS_BRISATIX
                 Conc("PGR1").Total = Conc("PGR1").Cap3
                 PgrProyecta = (Conc("PGR1").Total / DiasNomina) * DiasProyecta
             End If
+            ' With no payroll days there is nothing to project.
+            If DiasNomina = 0 Then PgrProyecta = 0
 
             Dim Tabla113 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(PgrProyecta)
             Dim Tabla114 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(PgrProyecta)
