@@ -46,6 +46,7 @@ Partial Public Class CLS_BRISAVAN
             Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
             SumaDias = CONCEPTOS("DVIG").Total + CONCEPTOS("DIAS").Total
+            DiasMes = PERIODO.Dias
 
             '-Tabla de Salarios Minimos
             dblSalarioMinimoMensual = CDbl(MOD_FUNCIONES.GetSalarioMinimo_(TRABAJADOR, PERIODO))
@@ -171,7 +172,7 @@ calcs:
             If CONCEPTOS("45").Total <= dblSalarioMinimoMensualExento Then
                 dblExento = CONCEPTOS("45").Total
             Else
-                dblExento = CONCEPTOS("45").Total
+                dblExento = dblSalarioMinimoMensualExento
             End If
             CONCEPTOS("EX49").Total = dblExento
 
@@ -415,7 +416,11 @@ calcs:
 
                     ' A captured PGR1 always uses the 30-day projection, even outside the month
                     ' start.
-                    PgrAux = CONCEPTOS("PGR1").Total / DiasVig * 30
+                    If DiasVig > 0.0 Then
+                        PgrAux = CONCEPTOS("PGR1").Total / DiasVig * 30
+                    Else
+                        PgrAux = 0.0
+                    End If
                 End If
 
                 'Tabla de Impuestos
