@@ -116,11 +116,10 @@ Partial Public Class CLS_BRISAVAN : Implements I_FORMULARIO
 
                 lvSBC = lvTRABAJADOR.SueldoIntegrado
 
-                ' The rate row chosen is the newest one dated on or before the current clock,
-                ' not the period dates, so recalculating a past period uses today's rates.
-                ' With no matching row every rate stays 0, so every part below is 0 and the
-                ' total is 0.
-                dRows1 = dbPORCIMSS.Select("FECHA <='" & Now & "'", "FECHA DESC")
+                ' The rate row chosen is the newest one dated on or before the period's final
+                ' date. With no matching row every rate stays 0, so every part below is 0 and
+                ' the total is 0.
+                dRows1 = dbPORCIMSS.Select("FECHA <='" & mPERIODO.FechaFinal & "'", "FECHA DESC")
                 If dRows1.Length > 0 Then
                     DrPORCIMSS = dRows1(0)
                     ' A DBNull rate column counts as a 0 rate, which drops that part from the
@@ -487,6 +486,7 @@ Partial Public Class CLS_BRISAVAN : Implements I_FORMULARIO
                 ' add the balances twice. With mSALDOS Nothing, or no row keyed "60", the
                 ' deduction is 0.
                 mCONCEPTOS("60").Total = 0
+                mCONCEPTOS("60").Saldo = 0
 
                 If mSALDOS IsNot Nothing Then
 
@@ -501,12 +501,10 @@ Partial Public Class CLS_BRISAVAN : Implements I_FORMULARIO
                             ' installment 500 deducts 500 and leaves 500.
                             lvPrestamo = lvSaldo.Saldo - lvSaldo.Descuento
 
-                            ' Total adds up every matching balance row, but Saldo is
-                            ' overwritten each time, so only the last matching row's remainder
-                            ' is kept.
+                            ' Total and Saldo both add up every matching balance row.
                             mCONCEPTOS("60").Total += IIf(lvPrestamo > 0, lvSaldo.Descuento, lvSaldo.Saldo)
 
-                            mCONCEPTOS("60").Saldo = IIf(lvPrestamo > 0, lvPrestamo, 0)
+                            mCONCEPTOS("60").Saldo += IIf(lvPrestamo > 0, lvPrestamo, 0)
 
                         End If
 
