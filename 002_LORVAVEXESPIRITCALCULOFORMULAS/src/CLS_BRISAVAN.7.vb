@@ -185,13 +185,14 @@ Partial Public Class CLS_BRISAVAN
 
             '<<<<<< Sumar totales de percepciones >>>>>>
             For Each CONCEPTO In mCONCEPTOS
-                ' The key gets a trailing comma because Conceptos2pSn is searched as a
-                ' comma-terminated list. For example, "5," does not match inside "51,".
-                mBuscar = (CONCEPTO.Clave.Trim & ",")
+                ' The key is wrapped in commas and a comma is put before Conceptos2pSn (blanks
+                ' removed), which is searched as a comma-terminated list. For example, ",1," does
+                ' not match inside ",51,".
+                mBuscar = ("," & CONCEPTO.Clave.Trim & ",")
                 ' InStr returns a position, and any non-zero position counts as found. The rate is
                 ' used as a plain multiplier, not divided by 100 as the IMSS rates are: Total 1000
                 ' at 0.02 adds 20.
-                If InStr(gPARAMS02.Conceptos2pSn, mBuscar) And CONCEPTO.TipoConcepto.Trim = "P" And CONCEPTO.Total <> 0 And CONCEPTO.Totaliza Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", ""), mBuscar) And CONCEPTO.TipoConcepto.Trim = "P" And CONCEPTO.Total <> 0 And CONCEPTO.Totaliza Then
                     mCONCEPTOS.Item("2%SN").Total += CONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
                 End If
             Next
@@ -237,10 +238,10 @@ Partial Public Class CLS_BRISAVAN
                 '<<<<<< Inicializa el ahorro en caso de que tenga asignado >>>>>>
                 If .Item("01A").Cap1 <> 0 Or .Item("01A").Cap2 <> 0 Or .Item("01A").Cap3 <> 0 Then
 
-                    ' With both Cap1 and Cap2 set, Cap1 is converted at TipoCambio (Cap1 100 at 20
-                    ' gives 2000). Otherwise Cap3 is taken as is. In either case half of the
-                    ' result becomes mUSD, 1000 in that example.
-                    If .Item("01A").Cap1 <> 0 AndAlso .Item("01A").Cap2 <> 0 Then
+                    ' With Cap1 set together with Cap2, or without Cap3, Cap1 is converted at
+                    ' TipoCambio (Cap1 100 at 20 gives 2000). Otherwise Cap3 is taken as is. In
+                    ' either case half of the result becomes mUSD, 1000 in that example.
+                    If .Item("01A").Cap1 <> 0 AndAlso (.Item("01A").Cap2 <> 0 OrElse .Item("01A").Cap3 = 0) Then
 
                         .Item("01A").Total = (.Item("01A").Cap1 * gPARAMS02.TipoCambio)
                         mUSD = .Item("01A").Total / 2
@@ -263,9 +264,8 @@ Partial Public Class CLS_BRISAVAN
                             If .Item("61").Cap3 <> 0 Then
                                 .Item("61").Total = .Item("61").Cap3
                             Else
-                                ' Example: mUSD 1000 and 65A 150 give 61 = 850. If 01A had Cap1 or
-                                ' Cap2 alone and no Cap3, mUSD is still 0 here and 61 becomes
-                                ' minus 65A.
+                                ' Example: mUSD 1000 and 65A 150 give 61 = 850. If 01A had Cap2
+                                ' alone, mUSD is still 0 here and 61 becomes minus 65A.
                                 .Item("61").Total = mUSD - .Item("65A").Total
                                 ' Storing the derived value as a captured Cap1 and recording an
                                 ' incidence makes later runs take the Cap1 branch and keep it.
@@ -276,11 +276,10 @@ Partial Public Class CLS_BRISAVAN
                         End If
                     End If
 
-                    ' CHEQ must already be computed. Cap1 is overwritten with the reduced value,
-                    ' so each run of this formula subtracts CHEQ from it again.
+                    ' CHEQ must already be computed. Cap1 keeps the captured amount and each run
+                    ' subtracts CHEQ from it into Total.
                     If .Item("50").Cap1 <> 0 Then
-                        .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                        .Item("50").Total = .Item("50").Cap1 : .Item("50").Capturado = True
+                        .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total : .Item("50").Capturado = True
                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                     Else
                         If .Item("50").Cap2 <> 0 Then
@@ -291,8 +290,8 @@ Partial Public Class CLS_BRISAVAN
                             Else
                                 ' Relies on 61 being set just above. Example: 61 = 850 and CHEQ =
                                 ' 800 give 50 = 50.
-                                .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1 : .Item("50").Capturado = True
+                                .Item("50").Cap1 = .Item("61").Total
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total : .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
                         End If
@@ -338,10 +337,10 @@ Partial Public Class CLS_BRISAVAN
                 mDiasIMSS = mPERIODO.Dias
 
 
-                ' Takes rows dated up to the current clock time, newest first, so row 0 is the
-                ' rate set in force now, not at the period dates. With no rows, every rate stays
+                ' Takes rows dated up to the period's final date, newest first, so row 0 is the
+                ' rate set in force for the period. With no rows, every rate stays
                 ' 0.
-                mRowConceptos = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                mRowConceptos = dbPORCIMSS.Select("FECHA<='" & mPERIODO.FechaFinal & "'", "FECHA DESC")
                 If mRowConceptos.Length > 0 Then
 
                     mRowConcepto = mRowConceptos(0)
@@ -473,7 +472,7 @@ Partial Public Class CLS_BRISAVAN
         Try
             With mCONCEPTOS
                 '<<<<<<<<<<<< Obtenemos los días de aguinaldo >>>>>>>>>>>
-                mAntiguedad = (DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)) + 1
+                mAntiguedad = fnANIOS_COMPLETOS(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 ' Seniority is matched as a quoted value. With no matching row, mPrAg stays 0 and
                 ' PROAG is overwritten with 0.
                 mRowConceptos = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mAntiguedad & "'")
@@ -500,7 +499,7 @@ Partial Public Class CLS_BRISAVAN
             With mCONCEPTOS
                 '<<<<<<<<<<<< Obtenemos los días de vacaciones y la prima >>>>>>>>>>>
 
-                mAntiguedad = (DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)) + 1
+                mAntiguedad = fnANIOS_COMPLETOS(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 mRowConceptos = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mAntiguedad & "'")
                 If mRowConceptos.Length > 0 Then
 
@@ -527,7 +526,7 @@ Partial Public Class CLS_BRISAVAN
         Try
             With mCONCEPTOS
                 '<<<<<<<<<<<< Obtenemos los días de vacaciones >>>>>>>>>>>
-                mAntiguedad = (DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)) + 1
+                mAntiguedad = fnANIOS_COMPLETOS(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 mRowConceptos = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mAntiguedad & "'")
                 If mRowConceptos.Length > 0 Then
                     mDiasVac = mRowConceptos(0)("dias_vacaciones")
@@ -544,6 +543,11 @@ Partial Public Class CLS_BRISAVAN
     End Function
 
 #Region "FUNCIONES PRIVADAS (AYUDA PARA CALCULAR) "
+    Private Function fnANIOS_COMPLETOS(ByVal mDesde As Date, ByVal mHasta As Date) As Integer
+        Dim mAnios As Integer = CInt(DateDiff(DateInterval.Year, mDesde, mHasta))
+        If mAnios > 0 AndAlso mDesde.AddYears(mAnios) > mHasta Then mAnios -= 1
+        Return mAnios
+    End Function
     Protected Sub fnREGLAMENTO_IMPUESTOS(ByVal mCONCEPTO As CLS_CONCEPTO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
