@@ -195,7 +195,7 @@ Partial Public Class CLS_BRISAVAN
 
                 ' When the rows span more than one week, the exempt cap used by the helpers is
                 ' doubled (multiplier 2 instead of 1).
-                mExentos = IIf(mTIEMPOEXTRA.Total > 0, 2, 1)
+                mExentos = IIf(mTIEMPOEXTRA.Total > 1, 2, 1)
                 ' Clear the counter so Total does not carry into anything later.
                 mTIEMPOEXTRA.Total = 0
 
@@ -223,7 +223,7 @@ Partial Public Class CLS_BRISAVAN
                         If .Item("11").Cap1 = 0 = False Then mIndexHrsEX = .Item("11").Cap1
                         mMontos = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, mIndexHrsEX)
                         With .Item("11")
-                            .Cap1 += mIndexHrsEX
+                            .Cap1 = mIndexHrsEX
                             .Total += mMontos(0)
                         End With
                         .Item("PGR1").Total += mMontos(2)
@@ -250,7 +250,7 @@ Partial Public Class CLS_BRISAVAN
                             mIndexHrsEX = .Item("11").Cap1
                             mMontos = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, mIndexHrsEX)
                             With .Item("11")
-                                .Cap1 += mIndexHrsEX
+                                .Cap1 = mIndexHrsEX
                                 .Total += mMontos(0)
                             End With
                             .Item("PGR1").Total += mMontos(2)
@@ -302,11 +302,22 @@ Partial Public Class CLS_BRISAVAN
                         .Item("EX10").Total += mHrsEx(1)
                         .Item("PGR1").Total += mHrsEx(2)
 
+                        .Item("10").Exento += mHrsEx(1)
+                        .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
+
                         mIndexHrsEXANT = mTIEMPOEXTRA.HorasExtraAnteriores - nExentos
                         mMontos = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, mIndexHrsEXANT)
                         mMontoAnt = mMontos(0)
                         mMin = mMontos(1)
                         mSalMinExe = mMontos(2)
+                        With .Item("11")
+                            .Cap1 = mIndexHrsEXANT
+                            .Total += mMontos(0)
+                        End With
+                        .Item("PGR1").Total += mMontos(2)
+
+                        .Item("11").Exento = 0
+                        .Item("11").Gravado = .Item("11").Total - .Item("11").Exento
 
                     Else
                         mIndexHrsEXANT = mTIEMPOEXTRA.HorasExtraAnteriores
@@ -321,6 +332,9 @@ Partial Public Class CLS_BRISAVAN
                         End With
                         .Item("EX10").Total += mHrsEx(1)
                         .Item("PGR1").Total += mHrsEx(2)
+
+                        .Item("10").Exento += mHrsEx(1)
+                        .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                     End If
 
                     ''Festivo trunca
@@ -337,6 +351,9 @@ Partial Public Class CLS_BRISAVAN
                     .Item("EX17").Total += mFestivo(1)
                     .Item("PGR1").Total += mFestivo(2)
 
+                    .Item("17").Exento += mFestivo(1)
+                    .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
+
                     ''Descanso trunca
                     mIndexDescANT = mTIEMPOEXTRA.DescansoAnteriores
                     mDescanso = SUB_DESCANSO_(mTRABAJADOR, mPERIODO, mIndexDescANT, mHrsEx(1) + mFestivo(1), mExentos)
@@ -350,6 +367,9 @@ Partial Public Class CLS_BRISAVAN
                     End With
                     .Item("EX18").Total += mDescanso(1)
                     .Item("PGR1").Total += mDescanso(2)
+
+                    .Item("18").Exento += mDescanso(1)
+                    .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
 
 
                 End If
@@ -476,16 +496,20 @@ Partial Public Class CLS_BRISAVAN
                         ' FechaModificacion is paid at SalarioAnterior.
                         If mTRABAJADOR.MovimientoEnPeriodoActual(mTRABAJADOR, mPERIODO.FechaInicial, mPERIODO.FechaFinal) Then
                             If gdtFESTIVOS IsNot Nothing AndAlso gdtFESTIVOS.Rows.Count > 0 Then
-                                ' Matches holidays from the start cut day to the end of its month,
+                                ' When both cuts fall in one month, matches the days between them.
+                                ' Otherwise matches holidays from the start cut day to the end of its month,
                                 ' or from the start of the end cut's month up to the end cut day.
-                                mCriterio = "(mes = " & mPERIODO.FechaCorteInicial.Month & " AND dia >= " & mPERIODO.FechaCorteInicial.Day & ") OR (mes = " & mPERIODO.FechaCorteFinal.Month & " AND dia <= " & mPERIODO.FechaCorteFinal.Day & ")"
+                                If mPERIODO.FechaCorteInicial.Month = mPERIODO.FechaCorteFinal.Month Then
+                                    mCriterio = "mes = " & mPERIODO.FechaCorteInicial.Month & " AND dia >= " & mPERIODO.FechaCorteInicial.Day & " AND dia <= " & mPERIODO.FechaCorteFinal.Day
+                                Else
+                                    mCriterio = "(mes = " & mPERIODO.FechaCorteInicial.Month & " AND dia >= " & mPERIODO.FechaCorteInicial.Day & ") OR (mes = " & mPERIODO.FechaCorteFinal.Month & " AND dia <= " & mPERIODO.FechaCorteFinal.Day & ")"
+                                End If
                                 mDatos = gdtFESTIVOS.Select(mCriterio)
                                 If mDatos.Length > 0 Then
-                                    ' Only the first matching holiday is checked. The year always
-                                    ' comes from the start cut. CDate parses this day/month/year
-                                    ' text using the current culture.
-                                    mCriterio = mDatos(0)("dia").ToString & "/" & mDatos(0)("mes").ToString & "/" & mPERIODO.FechaCorteInicial.Year
-                                    mFecha = CDate(mCriterio)
+                                    ' Only the first matching holiday is checked. The year comes
+                                    ' from the cut date whose month matches the holiday.
+                                    Dim mMes As Integer = CInt(mDatos(0)("mes"))
+                                    mFecha = New DateTime(If(mMes = mPERIODO.FechaCorteInicial.Month, mPERIODO.FechaCorteInicial.Year, mPERIODO.FechaCorteFinal.Year), mMes, CInt(mDatos(0)("dia")))
                                     If mFecha <= mTRABAJADOR.FechaModificacion Then
                                         mPercDia = mTRABAJADOR.SalarioAnterior
                                     End If
