@@ -242,7 +242,7 @@ Public Class CLS_BRISAVAN_fin
             ' Seniority is the days from entry (or FechaAlta when FechaIngreso is unset) to the
             ' day before the period starts, divided by that year's length, plus one. It is the
             ' antiguedad key for the lookup.
-            Dim Antiguedad As Integer = DateDiff(DateInterval.Day, dFechaIngreso, mPERIODOx.FechaInicial.AddDays(-1)) / PeriodoAnual
+            Dim Antiguedad As Integer = DateDiff(DateInterval.Day, dFechaIngreso, mPERIODOx.FechaInicial.AddDays(-1)) \ PeriodoAnual
             Antiguedad = Decimal.Truncate(Antiguedad)
             Antiguedad += 1
 
@@ -306,7 +306,7 @@ Public Class CLS_BRISAVAN_fin
                     mCONCEPTOSx("21").Gravado = mCONCEPTOSx("21").Total - mCONCEPTOSx("21").Exento
                 End If
             Else
-                If Tope > mCONCEPTOSx("21").Total And mCONCEPTOSx("21").Total > 0 Then
+                If mCONCEPTOSx("21").Total > Tope And mCONCEPTOSx("21").Total > 0 Then
                     mCONCEPTOSx("EX21").Total = Tope
                     mCONCEPTOSx("PGR1").Total += mCONCEPTOSx("21").Total - Tope
                     mCONCEPTOSx("21").Exento = Tope
@@ -533,6 +533,9 @@ Public Class CLS_BRISAVAN_fin
             '' ----- INICIO CALCULO DE ANTIGUEDAD
 
             Dim FechaAniv As Date = fnUltimoAniversario(mTRABAJADOR.FechaIngreso)
+            If mFINIQUITO.FechaBaja.Date < FechaAniv.Date Then
+                FechaAniv = DateAdd(DateInterval.Year, -1, FechaAniv)
+            End If
 
             Dim FechaIngreso As Date = mTRABAJADOR.FechaIngreso
             ' The fraction counts from the last anniversary when entry is before it; otherwise it
@@ -1082,7 +1085,7 @@ Public Class CLS_BRISAVAN_fin
                 If mCONCEPTOSx("05").Total >= 0 Then
                     ValesDespensaTotal = mCONCEPTOSx("05").Total * ValesDespensaPorcentaje
                     If ValesDespensaTotal > TopeExento Then
-                        ValesDespensaTotal = TopeExento / DiasDelMesVD * (mCONCEPTOSx("05").Total / mTRABAJADOR.SueldoDiario)
+                        ValesDespensaTotal = TopeExento / mPERIODOx.Dias * (mCONCEPTOSx("05").Total / mTRABAJADOR.SueldoDiario)
                     End If
                 End If
 
