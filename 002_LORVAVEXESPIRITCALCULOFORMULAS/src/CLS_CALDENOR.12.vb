@@ -41,10 +41,10 @@ Partial Public Class CLS_CALDENOR
     Public Function c_PROAG_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                ' DateDiff by year counts calendar-year boundaries crossed, not completed years.
-                ' Someone hired in December with a period ending the next January gets 1 + 1 = 2,
-                ' which is the seniority key used in the table lookup.
+                ' Completed years plus one, the seniority key used in the table lookup; someone
+                ' hired in December with a period ending the next January gets 1.
                 Dim antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
+                If DateAdd(DateInterval.Year, antiguedad - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then antiguedad -= 1
                 Dim dias_aguinaldo As Integer
                 Dim aguinaldo As Double
                 Dim DT As Data.DataTable
@@ -78,6 +78,7 @@ Partial Public Class CLS_CALDENOR
                             adicional = 1
                         End If
                         Dim antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
+                        If DateAdd(DateInterval.Year, antiguedad - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then antiguedad -= 1
                         Dim dias_aguinaldo As Integer
                         Dim aguinaldo As Double
                         Dim DT As Data.DataTable
@@ -111,6 +112,7 @@ Partial Public Class CLS_CALDENOR
                             adicional = 1
                         End If
                         Dim antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
+                        If DateAdd(DateInterval.Year, antiguedad - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then antiguedad -= 1
                         Dim dias_vacaciones As Integer
                         Dim vacaciones As Double
                         Dim DT As Data.DataTable
@@ -133,6 +135,7 @@ Partial Public Class CLS_CALDENOR
         Try
             With mCONCEPTOS
                 Dim antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
+                If DateAdd(DateInterval.Year, antiguedad - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then antiguedad -= 1
                 Dim dias_vacaciones As Integer
                 Dim porcentaje_prima As Double
                 Dim pantorial As Double
@@ -383,10 +386,10 @@ Partial Public Class CLS_CALDENOR
             mCONCEPTOS.Item("BIETU").Total = 0
             For Each rCPT As CLS_CONCEPTO In mCONCEPTOS
                 rC = rCPT.Clave.Trim & ","
-                ' InStr returns a position, and any nonzero position counts as True. The trailing
-                ' comma stops a key from matching only the start of a longer key in the list, so
-                ' "1," is not found in "15,".
-                If InStr(gPARAMS02.Conceptos2pSn, rC) And (rCPT.TipoConcepto.Trim = "P") And (rCPT.Total <> 0) And (rCPT.Totaliza) Then
+                ' InStr returns a position, and any nonzero position counts as True. The key and
+                ' the list are both comma-wrapped (blanks removed), so "1," is found neither in
+                ' "15," nor in "51,".
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", ""), "," & rC) And (rCPT.TipoConcepto.Trim = "P") And (rCPT.Total <> 0) And (rCPT.Totaliza) Then
                     ' The parameter is multiplied directly, so it is a fraction. With 0.02, a
                     ' total of 1000 adds 20.
                     mCONCEPTOS.Item("2%SN").Total += (rCPT.Total * gPARAMS02._2PorcientoSobreNomina)
@@ -394,7 +397,7 @@ Partial Public Class CLS_CALDENOR
                 End If
                 ' Unlike 2%SN, this takes every concept whose key appears in the list, whatever
                 ' its type, total or Totaliza flag.
-                If InStr(gPARAMS02.ConceptosIETU, rCPT.Clave.Trim) Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & rCPT.Clave.Trim & ",") Then
                     mCONCEPTOS.Item("BIETU").Total += rCPT.Total
                 End If
             Next
