@@ -82,9 +82,10 @@ Partial Public Class CLS_CALDENOR
                         .ITEM("61").InsertIncidencia(mTRABAJADOR.Clave)
                     End If
 
+                    ' CHEQ must already be computed. Cap1 keeps the gross amount and each run
+                    ' subtracts CHEQ from it into Total.
                     If .ITEM("50").Cap1 <> 0 Then
-                        .ITEM("50").Cap1 = .ITEM("50").Cap1 - .ITEM("CHEQ").Total
-                        .ITEM("50").Total = .ITEM("50").Cap1
+                        .ITEM("50").Total = .ITEM("50").Cap1 - .ITEM("CHEQ").Total
                         .ITEM("50").Capturado = True
                         .ITEM("50").InsertIncidencia(mTRABAJADOR.Clave)
                     ElseIf .ITEM("50").Cap2 <> 0 Then
@@ -93,8 +94,8 @@ Partial Public Class CLS_CALDENOR
                         .ITEM("50").Total = .ITEM("50").Cap3
                     Else
                         ' Net of CHEQ. With 61 at 800 and CHEQ at 300, 50 becomes 500.
-                        .ITEM("50").Cap1 = .ITEM("61").Total - .ITEM("CHEQ").Total
-                        .ITEM("50").Total = .ITEM("50").Cap1
+                        .ITEM("50").Cap1 = .ITEM("61").Total
+                        .ITEM("50").Total = .ITEM("50").Cap1 - .ITEM("CHEQ").Total
                         .ITEM("50").Capturado = True
                         .ITEM("50").InsertIncidencia(mTRABAJADOR.Clave)
                     End If
