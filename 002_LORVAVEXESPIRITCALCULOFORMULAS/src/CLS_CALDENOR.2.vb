@@ -241,6 +241,7 @@ Partial Public Class CLS_CALDENOR
                                     ' If the exempt part reaches the remaining budget, only
                                     ' the budget is exempt and the budget is used up.
                                     If Montos1 >= EX_TMP Then
+                                        .Item("PGR1").Total += Exd(0) - EX_TMP
                                         .Item("EX10").Total += EX_TMP
                                         .Item("10").Exento += EX_TMP
                                         .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
@@ -268,6 +269,7 @@ Partial Public Class CLS_CALDENOR
                                     .Item("17").Total += Fes(0)
                                     AcumEx += Fes(3)
                                     Montos1 = Fes(1)
+                                    Dim ExAnt As Double = .Item("17").Exento
 
                                     ' When the weekly budget is already zero but the holiday
                                     ' pays something, 0.01 is booked as exempt and Gravado
@@ -299,6 +301,8 @@ Partial Public Class CLS_CALDENOR
                                         End If
                                     End If
 
+                                    .Item("PGR1").Total += Fes(0) - (.Item("17").Exento - ExAnt)
+
                                     Desc = SUB_DESCANSO_(mTRABAJADOR, mPERIODO, te.DescansoActuales, 0, nRegistros, AcumEx)
                                     .Item("18").Cap1 += te.DescansoActuales
                                     .Item("18").Total += Desc(0)
@@ -306,6 +310,7 @@ Partial Public Class CLS_CALDENOR
                                     Montos1 = Desc(1)
 
                                     If Montos1 >= EX_TMP Then
+                                        .Item("PGR1").Total += Desc(0) - EX_TMP
                                         .Item("EX18").Total += EX_TMP
                                         .Item("18").Exento += EX_TMP
                                         .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
@@ -414,6 +419,7 @@ Partial Public Class CLS_CALDENOR
                     If AcumEx + montos(3) > exentoSec Then
                         montos(1) = exentoSec - AcumEx
                         If montos(1) < 0 Then montos(1) = 0
+                        montos(2) = montos(0) - montos(1)
                         montos(3) = exentoSec
                     Else
                         montos(3) = AcumEx + montos(3)
