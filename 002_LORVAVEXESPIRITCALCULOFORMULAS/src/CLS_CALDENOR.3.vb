@@ -55,7 +55,8 @@ Partial Public Class CLS_CALDENOR
                             ' run after those concepts are computed for the period.
                             Dim sHrsFijas As Double = mCONC("10").Exento + mCONC("17").Exento + mCONC("18").Exento
                             If (sHrsFijas > mTopeExencionSin) Then
-                                mCONC("10C").Exento = (mTopeExencionSin - sHrsFijas)
+                                mCONC("10C").Exento = 0
+                                mCONC("10C").Gravado = mCONC("10C").Total
                             End If
                         End If
                         ' Added with +=, so running this more than once for the same period counts
@@ -147,12 +148,14 @@ Partial Public Class CLS_CALDENOR
                         End If
                         If m13Ejecutivo Then
 
-                            ' Plain substring search with no delimiters, unlike the comma-wrapped
-                            ' checks in p_19. Leaving here skips the Exento and Gravado
-                            ' assignments below, with Total already zero.
-                            If InStr(gPARAMS02.NoPagaFondoDepto, mTRABAJADOR.ClaveDepartamento.Trim) <> 0 Then Exit Function
+                            ' Whole comma-separated entries are matched, as in p_19. Exento and
+                            ' Gravado are cleared first, since leaving here skips the assignments
+                            ' below, with Total already zero.
+                            mCONC("13").Exento = 0
+                            mCONC("13").Gravado = 0
+                            If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & gPARAMS02.NoPagaFondoDepto & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
 
-                            If InStr(gPARAMS02.NoPagaFondoPuesto, mTRABAJADOR.ClavePuesto.Trim) <> 0 Then Exit Function
+                            If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & gPARAMS02.NoPagaFondoPuesto & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then Exit Function
 
 
                             Dim mDiasTrabajadosCE, DiasIncapacidad, DiasAusencia As Double
@@ -222,9 +225,8 @@ Partial Public Class CLS_CALDENOR
             Dim mTRAB As CLS_TRABAJADORc = mTRABAJADOR
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
-            ' Option Strict Off turns Cap1 into a Boolean here, so Total is replaced whenever Cap1
-            ' is nonzero, whatever Capturado says.
-            If (mCONC("14").Cap1) Then mCONC("14").Total = mCONC("14").Cap1
+            ' Not captured keeps the existing Total. This concept is fully taxable.
+            If (mCONC("14").Capturado) Then mCONC("14").Total = mCONC("14").Cap1
 
             mCONC("PGR1").Total += mCONC("14").Total
             mCONC("14").Exento = 0
@@ -536,9 +538,9 @@ Partial Public Class CLS_CALDENOR
                 mBono = 1
             End If
 
-            ' DateDiff by year counts calendar-year boundaries, not completed years. One is added,
-            ' so a first-year employee is looked up with 1.
-            Dim mANTIGUEDAD As Integer = (DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            ' Completed years are counted and one is added, so a first-year employee is looked up
+            ' with 1.
+            Dim mANTIGUEDAD As Integer = (DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1))
 
             Dim vFactorIntegracion() As DataRow
             ' Seniority is compared as a quoted string. The worker type has its quotes doubled so
