@@ -44,12 +44,12 @@ Partial Public Class CLS_CALDENOR
                         ' gives 1500 exempt and 500 taxable.
                         If mMINIMO > mCONCEPTOS1("21").Total Then
                             mCONCEPTOS1("EX21").Total = mCONCEPTOS1("21").Total
-                            mCONCEPTOS1("PGR1").Total += mCONCEPTOS1("21").Total - mMINIMO
                             mCONCEPTOS1("21").Exento = mCONCEPTOS1("21").Total
                             mCONCEPTOS1("21").Gravado = mCONCEPTOS1("21").Total - mCONCEPTOS1("21").Exento
 
                         Else
                             mCONCEPTOS1("EX21").Total = mMINIMO
+                            mCONCEPTOS1("PGR1").Total += Math.Max(mCONCEPTOS1("21").Total - mMINIMO, 0)
                             mCONCEPTOS1("21").Exento = mMINIMO
                             mCONCEPTOS1("21").Gravado = mCONCEPTOS1("21").Total - mCONCEPTOS1("21").Exento
                         End If
@@ -169,16 +169,17 @@ Partial Public Class CLS_CALDENOR
                             mCONCEPTOS1("EX21").Total = 0.01
                             mCONCEPTOS1("21").Exento = 0.01
                             mCONCEPTOS1("21").Gravado = mCONCEPTOS1("21").Total
+                            mCONCEPTOS1("PGR1").Total += mCONCEPTOS1("21").Total
                         End If
                     End If
                 Else
                     If mMINIMO > mCONCEPTOS1("21").Total And mCONCEPTOS1("21").Total > 0 Then
                         mCONCEPTOS1("EX21").Total = mCONCEPTOS1("21").Total
-                        mCONCEPTOS1("PGR1").Total += mCONCEPTOS1("21").Total - mMINIMO
                         mCONCEPTOS1("21").Exento = mCONCEPTOS1("21").Total
                         mCONCEPTOS1("21").Gravado = mCONCEPTOS1("21").Total - mCONCEPTOS1("21").Exento
                     Else
                         mCONCEPTOS1("EX21").Total = mMINIMO
+                        mCONCEPTOS1("PGR1").Total += Math.Max(mCONCEPTOS1("21").Total - mMINIMO, 0)
                         mCONCEPTOS1("21").Exento = mMINIMO
                         mCONCEPTOS1("21").Gravado = mCONCEPTOS1("21").Total - mCONCEPTOS1("21").Exento
                     End If
@@ -310,6 +311,7 @@ Partial Public Class CLS_CALDENOR
                             Else
                                 If mEXENTOAPLICADO > 0 Then
                                     mCONCEPTOS1("EX21").Total = mEXENTOAPLICADO
+                                    mCONCEPTOS1("PGR1").Total += mCONCEPTOS1("21").Total - mEXENTOAPLICADO
                                     mCONCEPTOS1("21").Exento = mEXENTOAPLICADO
                                     mCONCEPTOS1("21").Gravado = mCONCEPTOS1("21").Total - mCONCEPTOS1("21").Exento
                                 Else
@@ -318,11 +320,12 @@ Partial Public Class CLS_CALDENOR
                                         mCONCEPTOS1("EX21").Total = 0.01
                                         mCONCEPTOS1("21").Exento = 0.01
                                         mCONCEPTOS1("21").Gravado = mCONCEPTOS1("21").Total - mCONCEPTOS1("21").Exento
+                                        mCONCEPTOS1("PGR1").Total += mCONCEPTOS1("21").Gravado
                                     End If
                                 End If
                             End If
                         Else
-                            If mMINIMO > mCONCEPTOS1("21").Total And mCONCEPTOS1("21").Total > 0 Then
+                            If mCONCEPTOS1("21").Total > mMINIMO And mCONCEPTOS1("21").Total > 0 Then
                                 mCONCEPTOS1("EX21").Total = mMINIMO
                                 mCONCEPTOS1("PGR1").Total += mCONCEPTOS1("21").Total - mMINIMO
                                 mCONCEPTOS1("21").Exento = mMINIMO
@@ -402,11 +405,11 @@ Partial Public Class CLS_CALDENOR
                 Else
                     If mMINIMO > mCONCEPTOS1("21").Total And mCONCEPTOS1("21").Total > 0 Then
                         mCONCEPTOS1("EX21").Total = mCONCEPTOS1("21").Total
-                        mCONCEPTOS1("PGR1").Total += mCONCEPTOS1("21").Total - mMINIMO
                         mCONCEPTOS1("21").Exento = mCONCEPTOS1("21").Total
                         mCONCEPTOS1("21").Gravado = mCONCEPTOS1("21").Total - mCONCEPTOS1("21").Exento
                     Else
                         mCONCEPTOS1("EX21").Total = mMINIMO
+                        mCONCEPTOS1("PGR1").Total += Math.Max(mCONCEPTOS1("21").Total - mMINIMO, 0)
                         mCONCEPTOS1("21").Exento = mMINIMO
                         mCONCEPTOS1("21").Gravado = mCONCEPTOS1("21").Total - mCONCEPTOS1("21").Exento
                     End If
