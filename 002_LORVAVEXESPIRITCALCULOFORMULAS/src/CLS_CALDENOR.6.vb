@@ -237,6 +237,7 @@ Partial Public Class CLS_CALDENOR
                         ' been set.
                         If mPERIODO.TipoNomina = 6 Then ' Si es aguinaldo no pagado fondo de ahorro 
                             .Item("42").Total = 0
+                            .Item("EXEN").Total -= .Item("EX42").Total
                             .Item("EX42").Total = 0
                             .Item("42").Exento = 0
                             .Item("42").Gravado = 0
