@@ -241,9 +241,9 @@ Partial Public Class CLS_CALDENOR
                             If lDias + lDiasRestantes = 0 Then
                                 lConceptos("IMP1").Total = 0
                             Else
-                                ' Daily share of the monthly tax times the days paid now. Example:
-                                ' 900 monthly tax, 30 days left, 15 paid: 450.
-                                lConceptos("IMP1").Total = LIsptMensual / lPeriodosTrabajados * lDiasRestantes
+                                ' Daily share of the monthly tax still owed times the days paid now.
+                                ' Example: 900 monthly tax, none withheld, 30 days left, 15 paid: 450.
+                                lConceptos("IMP1").Total = ((LIsptMensual - lAnuales("IMP1").AcumuladoMensual) / lPeriodosTrabajados) * lDiasRestantes
                             End If
                         End If
                     End If
@@ -281,7 +281,7 @@ Partial Public Class CLS_CALDENOR
                                 If lDias + lDiasRestantes = 0 Then
                                     lConceptos("CRED").Total = 0
                                 Else
-                                    lConceptos("CRED").Total = LCreditoMensual / lPeriodosTrabajados * lDiasRestantes
+                                    lConceptos("CRED").Total = ((LCreditoMensual - lAnuales("CRED").AcumuladoMensual) / lPeriodosTrabajados) * lDiasRestantes
                                 End If
                             End If
                         End If
@@ -407,6 +407,7 @@ Partial Public Class CLS_CALDENOR
                 lConceptos("PGR1").Total = lConceptos("PGR1").Cap3
                 LBase = lConceptos("PGR1").Total / LDiasPeriodo * LDiasPeriodoProyecta
             End If
+            If LDiasPeriodo = 0 Then LBase = 0
 
             '-- IMPUESTOS
             lTablaImpuestos = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(LBase)
