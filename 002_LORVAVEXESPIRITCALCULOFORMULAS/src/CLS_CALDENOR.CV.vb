@@ -261,6 +261,7 @@ Partial Public Class CLS_CALDENOR_CV
                                 ' the remainder is exempt and the budget is closed.
                                 If mEXENTO >= mMONTOMAXIMOEXTRA Then 'Ya no hay monto de exento
                                     .Item("EX10").Total += mMONTOMAXIMOEXTRA 'Las horas extras dobles
+                                    .Item("PGR1").Total += mHoras(0) - mMONTOMAXIMOEXTRA 'Las horas extras dobles gravadas
                                     .Item("10").Exento += mMONTOMAXIMOEXTRA 'Las horas extras dobles exentas
                                     .Item("10").Gravado = .Item("10").Total - .Item("10").Exento 'Las dobles gravadas
                                     mMONTOMAXIMOEXTRA = 0
@@ -465,6 +466,7 @@ Partial Public Class CLS_CALDENOR_CV
                         If AcumEx + mPAGO(3) > mTOPE Then
                             mPAGO(1) = mTOPE - AcumEx
                             mPAGO(1) = IIf(mPAGO(1) < 0, 0, mPAGO(1))
+                            mPAGO(2) = mPAGO(0) - mPAGO(1) 'No Exento
                             mPAGO(3) = mTOPE 'Actualizacion de los exentos
                         Else
                             mPAGO(3) = AcumEx + mPAGO(3) ' Si no llego al monto maximo se actualiza el monto
