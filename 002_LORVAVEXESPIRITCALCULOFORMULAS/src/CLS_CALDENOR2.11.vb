@@ -174,7 +174,7 @@ Partial Public Class CLS_CALDENOR2
                     mCONCEPTOS.Item("2%SN").Total += xCLS_CONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
                     mCONCEPTOS("B2%N").Total += xCLS_CONCEPTO.Total
                 End If
-                If InStr(gPARAMS02.ConceptosIETU, xCLS_CONCEPTO.Clave.Trim) Then
+                If InStr("," & gPARAMS02.ConceptosIETU.Replace(" ", "") & ",", "," & xCLS_CONCEPTO.Clave.Trim & ",") Then
                     mCONCEPTOS("BIETU").Total += xCLS_CONCEPTO.Total
                 End If
             Next
@@ -385,9 +385,9 @@ Partial Public Class CLS_CALDENOR2
                 sAniver = Dia & "/" & Mes & "/" & Date.Now.Year.ToString
             End If
         End With
-        ' The string is built as day/month/year and Convert.ToDateTime reads it with the current
-        ' culture, so the result relies on a day-first date format.
-        Aniver = Convert.ToDateTime(sAniver)
+        ' The string is built as day/month/year and is parsed with that exact pattern, so the
+        ' result does not depend on the current culture.
+        Aniver = Date.ParseExact(sAniver, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         ' DateDiff counts day boundaries, so an anniversary falling today gives 0 and the previous
         ' year's date is returned. Hired 15/3/2010: on 10/6 this returns 15/3 of this year, and on
         ' 1/2 it returns 15/3 of last year.
@@ -410,7 +410,7 @@ Partial Public Class CLS_CALDENOR2
                     sAniver = Dia & "/" & Mes & "/" & Date.Now.Year - 1
                 End If
             End With
-            Aniver = Convert.ToDateTime(sAniver)
+            Aniver = Date.ParseExact(sAniver, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
             Return Aniver
         End If
 
