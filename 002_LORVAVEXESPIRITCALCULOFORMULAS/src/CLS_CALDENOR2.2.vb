@@ -39,10 +39,11 @@ Partial Public Class CLS_CALDENOR2
                 End If
                 ' AcumEx is the exempt amount earlier items already used. Slot 1 shrinks to the
                 ' room left under the cap, never below 0, and slot 3 stops at the cap. Slot 2 is
-                ' not raised by the amount removed from slot 1.
+                ' raised by the amount removed from slot 1.
                 If AcumEx + DESCANSO(3) > exento Then
                     DESCANSO(1) = exento - AcumEx
                     If DESCANSO(1) < 0 Then DESCANSO(1) = 0
+                    DESCANSO(2) = DESCANSO(0) - DESCANSO(1)
                     DESCANSO(3) = exento
                 Else
                     DESCANSO(3) = AcumEx + DESCANSO(3)
@@ -87,6 +88,7 @@ Partial Public Class CLS_CALDENOR2
                 If AcumEx + FESTIVO(3) > exento Then
                     FESTIVO(1) = exento - AcumEx
                     If FESTIVO(1) < 0 Then FESTIVO(1) = 0
+                    FESTIVO(2) = FESTIVO(0) - FESTIVO(1)
                     FESTIVO(3) = exento
                 Else
                     FESTIVO(3) = AcumEx + FESTIVO(3)
@@ -145,6 +147,8 @@ Partial Public Class CLS_CALDENOR2
                             End If
                             EXE = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
                             If EXE > EXEME Then .Item("10C").Exento = EXEME - EXE
+                            If .Item("10C").Exento < 0 Then .Item("10C").Exento = 0
+                            .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
                         End If
                         ' These accumulators are only fed when Total is nonzero. 10C is never
                         ' added to PGR1.
