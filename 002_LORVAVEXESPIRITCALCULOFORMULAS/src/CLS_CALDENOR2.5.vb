@@ -476,10 +476,10 @@ Partial Public Class CLS_CALDENOR2
                     tObteAcum = IIf(diasTotales > 0, cAcumulados("PGR1").AcumuladoMensual + cConceptos("PGR1").Total + cAcumulados("PSGR").AcumuladoMensual + cConceptos("PSGR").Total, 0)
                 Else
                     ' Outside the month's last period the month's taxable income so far
-                    ' (accumulated PGR1 and PSGR plus this period's) is divided by this period's
-                    ' days and multiplied by DiasProyecta to get a monthly base. With diasTotales
-                    ' at zero the base is 0, which also avoids dividing by zero.
-                    tObteAcum = IIf(diasTotales > 0, (cAcumulados("PGR1").AcumuladoMensual + cConceptos("PGR1").Total + cAcumulados("PSGR").AcumuladoMensual + cConceptos("PSGR").Total) / diasTotales * tISRUnDia, 0)
+                    ' (accumulated PGR1 and PSGR plus this period's) is divided by the month's
+                    ' days so far and multiplied by DiasProyecta to get a monthly base. With no
+                    ' days the base is 0.
+                    tObteAcum = IIf(diasTotales > 0 And diasTotalesProyecta > 0, (cAcumulados("PGR1").AcumuladoMensual + cConceptos("PGR1").Total + cAcumulados("PSGR").AcumuladoMensual + cConceptos("PSGR").Total) / diasTotalesProyecta * tISRUnDia, 0)
                 End If
 
                 tActual = tObteAcum
