@@ -419,7 +419,7 @@ Partial Public Class CLS_CALDENOR2
 				'se deberá considerar el día 31 extra ya que no es considerado como dia nominal, en el calculo del credito infonavit
 				Dim conciderarDia31Extra As Integer = 0
 				' Unlike d_52_Imss, this check does not look at the operation type.
-				If dias = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And trabajador.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then conciderarDia31Extra = 1
+				If DateTime.DaysInMonth(.FechaInicial.Year, .FechaInicial.Month) = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And trabajador.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then conciderarDia31Extra = 1
 
 				concepto = mCONCEPTOS("56")
 
