@@ -94,10 +94,10 @@ Partial Public Class CLS_ALDEVIA
 
                     vSBC = mTrab.SueldoIntegrado
 
-                    ' The rate table is filtered to rows dated up to now and sorted newest first,
-                    ' so only the latest rates in force are used. If no row matches, every rate
-                    ' stays 0 and the whole contribution comes out as 0.
-                    vdats = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    ' The rate table is filtered to rows dated up to the period's final date and
+                    ' sorted newest first, so the rates in force then are used. If no row matches,
+                    ' every rate stays 0 and the whole contribution comes out as 0.
+                    vdats = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & mPERIODO.FechaFinal & "'", "FECHA DESC")
                     If vdats.Length > 0 Then
                         vdat = vdats(0)
                         vcpt = IIf(Not IsDBNull(vdat("cpt")), vdat("cpt"), 0)
