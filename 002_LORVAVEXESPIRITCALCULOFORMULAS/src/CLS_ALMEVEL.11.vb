@@ -30,9 +30,12 @@ Partial Public Class CLS_ALMEVEL
         Dim total As Double
         Try
             g_CONCEPTOS = mCONCEPTOS
-            ' DateDiff by year counts calendar-year boundaries crossed, not full years worked. A
-            ' hire in December and a period ending in January of the next year give 2 here.
-            _antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' DateDiff by year counts calendar-year boundaries crossed, so one is taken off while the
+            ' anniversary is not yet reached. A hire in December and a period ending in January of
+            ' the next year give 0 + 1 = 1 here.
+            _antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
+            If DateAdd(DateInterval.Year, _antiguedad, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then _antiguedad -= 1
+            _antiguedad += 1
             dre_diasAguinaldo = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & _antiguedad & "'")
             If dre_diasAguinaldo.Length > 0 Then
                 diasAguinaldo = dre_diasAguinaldo(0)("dias_aguinaldo")
@@ -59,7 +62,9 @@ Partial Public Class CLS_ALMEVEL
         Dim total As Double
         Try
             g_CONCEPTOS = mCONCEPTOS
-            _antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            _antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
+            If DateAdd(DateInterval.Year, _antiguedad, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then _antiguedad -= 1
+            _antiguedad += 1
             dre_diasVacaciones = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & _antiguedad & "'")
             If dre_diasVacaciones.Length > 0 Then
                 diasVacaciones = dre_diasVacaciones(0)("dias_vacaciones")
@@ -81,7 +86,9 @@ Partial Public Class CLS_ALMEVEL
         Dim primavacaciones As Double
         Try
             g_CONCEPTOS = mCONCEPTOS
-            _antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            _antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
+            If DateAdd(DateInterval.Year, _antiguedad, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then _antiguedad -= 1
+            _antiguedad += 1
             dre_diasVacaciones = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & _antiguedad & "'")
             If dre_diasVacaciones.Length > 0 Then
                 diasVacaciones = dre_diasVacaciones(0)("dias_vacaciones")
