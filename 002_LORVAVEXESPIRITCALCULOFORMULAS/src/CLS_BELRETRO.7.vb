@@ -106,9 +106,9 @@ Public Overridable Function d_51_ISPT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByV
                 vRTOT = IIf(vDT > 0.0, oANUALES("PGR1").AcumuladoMensual + oCONCEPTOS("PGR1").Total, 0.0)
             Else
                 ' Outside month end, the month's income so far is turned into a daily rate
-                ' over this period's days and projected to DiasProyecta. For example, (0 +
-                ' 4500) / 15 × 30.4 = 9120.
-                vRTOT = IIf(vDT > 0.0, ((oANUALES("PGR1").AcumuladoMensual + oCONCEPTOS("PGR1").Total) / (vDT) * vDiasDeProyeccion), 0.0)
+                ' over the month's paid days so far and projected to DiasProyecta. For
+                ' example, (0 + 4500) / 15 × 30.4 = 9120.
+                vRTOT = IIf(vDT > 0.0, ((oANUALES("PGR1").AcumuladoMensual + oCONCEPTOS("PGR1").Total) / (vFS) * vDiasDeProyeccion), 0.0)
             End If
 
             ' A captured PGR1 becomes the monthly base as is, without projection. This applies
