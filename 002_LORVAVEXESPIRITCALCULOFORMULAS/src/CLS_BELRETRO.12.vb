@@ -23,11 +23,11 @@ Partial Public Class CLS_BELRETRO
                 ' The "S" day is computed but this provision never uses it; only
                 ' c_SAR_PROVISION_SAR_ adds it to the day count.
                 MeasAntigueda = IIf(Mid(mPERIODO.Categoria, 1, 1) = "S", 1, 0)
-                ' DateDiff by year counts calendar-year boundaries crossed, not completed years. A
-                ' December hire with a period ending the next January gives 1, so Antiguedad
-                ' becomes 2.
-                Dim Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, _
-                                                     mPERIODO.FechaFinal) + 1
+                ' Completed years of service up to FechaFinal, plus 1.
+                Dim AntigAnios As Long = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, _
+                                                  mPERIODO.FechaFinal)
+                If DateAdd(DateInterval.Year, AntigAnios, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then AntigAnios -= 1
+                Dim Antiguedad As Integer = AntigAnios + 1
                 ' Antiguedad is matched as a quoted string against the table. When no row exists
                 ' for this worker type and seniority, nPrima stays 0.
                 rows = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim _
