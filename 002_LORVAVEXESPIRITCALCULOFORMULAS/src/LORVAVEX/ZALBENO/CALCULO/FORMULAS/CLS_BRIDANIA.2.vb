@@ -47,9 +47,10 @@ Partial Public Class CLS_BRIDANIA
 
             End If
 
-            ' DateDiff by year counts calendar-year boundaries crossed, not completed years. A
-            ' December hire therefore reaches antiguedad 2 on the first of January.
+            ' DateDiff by year counts calendar-year changes, not full years, so one year is taken
+            ' back when the anniversary has not been reached by the period end.
             lAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            If DateAdd(DateInterval.Year, lAntiguedad - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then lAntiguedad -= 1
             ' Apostrophes in the worker type are doubled so they stay inside the quoted literal of
             ' the DataTable.Select filter.
             DR = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim().Replace("'", "''") & "' AND antiguedad = '" & lAntiguedad & "'")
@@ -128,6 +129,7 @@ Graba:
 
             lFac = IIf(Mid(mPERIODO.Categoria, 1, 1) = "S", 1, 0)
             lAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            If DateAdd(DateInterval.Year, lAntiguedad - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then lAntiguedad -= 1
             DR = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim().Replace("'", "''") & "' AND antiguedad = '" & lAntiguedad & "'")
 
 BuscaDias:
