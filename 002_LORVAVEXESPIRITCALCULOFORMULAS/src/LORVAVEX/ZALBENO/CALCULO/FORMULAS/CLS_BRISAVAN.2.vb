@@ -53,12 +53,12 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
                                 With mCONCEPTOS("63")
                                     ' Total accumulates over every balance row of concept 63.
-                                    ' Saldo is overwritten each time, so it keeps the last
-                                    ' matching row's remainder.
+                                    ' Saldo adds up every matching row's remainder, from the 0
+                                    ' the concept loaders set.
                                     .Total += IIf(mSALDO_DEPOSITO > 0, mSALDO_CAJA_AHORRO.Descuento, mSALDO_CAJA_AHORRO.Saldo)
                                 End With
 
-                                mCONCEPTOS("63").Saldo = IIf(mSALDO_DEPOSITO > 0, mSALDO_DEPOSITO, 0)
+                                mCONCEPTOS("63").Saldo += IIf(mSALDO_DEPOSITO > 0, mSALDO_DEPOSITO, 0)
 
                             End If
 
@@ -124,7 +124,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                                         .Total += IIf(mSALDO_DEPOSITO > 0, mSALDO_CAJA_AHORRO.Descuento, mSALDO_CAJA_AHORRO.Saldo)
                                     End With
 
-                                    .Item("64").Saldo = IIf(mSALDO_DEPOSITO > 0, mSALDO_DEPOSITO, 0)
+                                    .Item("64").Saldo += IIf(mSALDO_DEPOSITO > 0, mSALDO_DEPOSITO, 0)
 
                                 End If
 
