@@ -329,10 +329,9 @@ Partial Public Class CLS_BRISAVAN
                         ' An unset FechaIngreso equals CDate(Nothing), the Date default, and then
                         ' FechaAlta is used as the start of service.
                         mFechaAlta = IIf(mTRABAJADOR.FechaIngreso = CDate(Nothing), mTRABAJADOR.FechaAlta, mTRABAJADOR.FechaIngreso)
-                        ' DateDiff by year counts calendar-year boundaries crossed, not completed
-                        ' anniversaries; the +1 makes the result the service year in progress at
-                        ' the day before the period starts.
-                        mAntiguedad = DateDiff(DateInterval.Year, mFechaAlta, mPERIODO.FechaInicial.AddDays(-1)) + 1
+                        ' Completed years plus one: the service year in progress at the day
+                        ' before the period starts.
+                        mAntiguedad = fnANIOS_COMPLETOS(mFechaAlta, mPERIODO.FechaInicial.AddDays(-1)) + 1
                         ' Apostrophes in the worker type are doubled so the DataTable.Select
                         ' filter stays valid. When no row matches, the days and the percentage
                         ' stay 0 and the computed premium is 0.
@@ -388,7 +387,7 @@ Partial Public Class CLS_BRISAVAN
                                 .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                             End If
                         Else
-                            If (mSalMinGeneralXManiana > .Item("21").Total And .Item("21").Total > 0) Then
+                            If (.Item("21").Total > mSalMinGeneralXManiana And .Item("21").Total > 0) Then
                                 .Item("EX21").Total = mSalMinGeneralXManiana
                                 .Item("PGR1").Total = .Item("PGR1").Total + (.Item("21").Total - (mSalMinGeneralXManiana))
                                 .Item("21").Exento = mSalMinGeneralXManiana
@@ -480,7 +479,7 @@ Partial Public Class CLS_BRISAVAN
                                         mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
                                     End If
                                 Else
-                                    If (mSalMinGeneralXManiana > mCONCEPTOS.Item("21").Total And mCONCEPTOS.Item("21").Total > 0) Then
+                                    If (mCONCEPTOS.Item("21").Total > mSalMinGeneralXManiana And mCONCEPTOS.Item("21").Total > 0) Then
                                         mCONCEPTOS.Item("EX21").Total = mSalMinGeneralXManiana
                                         mCONCEPTOS.Item("PGR1").Total = mCONCEPTOS.Item("PGR1").Total + (mCONCEPTOS.Item("21").Total - (mSalMinGeneralXManiana))
                                         mCONCEPTOS.Item("21").Exento = mSalMinGeneralXManiana
@@ -550,7 +549,7 @@ Partial Public Class CLS_BRISAVAN
                                     mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
                                 End If
                             Else
-                                If (mSalMinGeneralXManiana > mCONCEPTOS.Item("21").Total And mCONCEPTOS.Item("21").Total > 0) Then
+                                If (mCONCEPTOS.Item("21").Total > mSalMinGeneralXManiana And mCONCEPTOS.Item("21").Total > 0) Then
                                     mCONCEPTOS.Item("EX21").Total = mSalMinGeneralXManiana
                                     mCONCEPTOS.Item("PGR1").Total = mCONCEPTOS.Item("PGR1").Total + (mCONCEPTOS.Item("21").Total - (mSalMinGeneralXManiana))
                                     mCONCEPTOS.Item("21").Exento = mSalMinGeneralXManiana
