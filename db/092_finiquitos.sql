@@ -672,8 +672,9 @@ LANGUAGE sql STABLE AS $f$
 $f$;
 
 -- Días de vacaciones pendientes del trabajador: la base no lleva saldo de vacaciones (cero).
-CREATE OR REPLACE FUNCTION sp_CLS_FINIQUITO_GetSaldoDiasVacaciones_(clave_trabajador citext)
-RETURNS TABLE (SALDO float)
+DROP FUNCTION IF EXISTS sp_CLS_FINIQUITO_GetSaldoDiasVacaciones_(citext);
+CREATE FUNCTION sp_CLS_FINIQUITO_GetSaldoDiasVacaciones_(clave_trabajador citext)
+RETURNS TABLE (SALDO_DIAS float)
 LANGUAGE sql STABLE AS $f$ SELECT 0::float $f$;
 
 -- ---------------------------------------------------------------------------------------------------------
