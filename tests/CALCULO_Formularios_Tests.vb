@@ -193,4 +193,63 @@ Public Class CALCULO_Formularios_Tests
         Assert.Equal(500.0, Importe("8571", "202691", "63"), 2)
     End Sub
 
+    ''' <summary>BAHIA: la vacación capturada por importe (20, Cap2 = 1,000) paga ese importe, no importe por sueldo
+    ''' diario, y los vales capturados (45, 1,000, menos de 30 salarios mínimos) quedan exentos en el propio 45.</summary>
+    <Fact>
+    Public Sub Bahia_VacacionesPorImporte_YValesExentosEn45()
+        Captura("8581", "858", "202692", "20", 0, 1000)
+        Captura("8581", "858", "202692", "45", 1000, 0)
+        Dim avisos As List(Of String) = Calcula("858", "202692")
+        Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
+        Assert.Equal(1000.0, Importe("8581", "202692", "20"), 2)
+        Assert.Equal(1000.0, Importe("8581", "202692", "45", "EXENTO"), 2)
+    End Sub
+
+    ''' <summary>BRISAVAN: las 4 horas triples capturadas (11, Cap1) se pagan igual al calcular otra vez: la captura
+    ''' no se duplica al guardarse.</summary>
+    <Fact>
+    Public Sub Brisavan_TriplesCapturadasNoSeDuplicanAlRecalcular()
+        Captura("8591", "859", "202693", "11", 4, 0)
+        Dim avisos As List(Of String) = Calcula("859", "202693")
+        Dim primera As Double = Importe("8591", "202693", "11")
+        avisos.AddRange(Calcula("859", "202693"))
+        Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
+        Assert.True(primera > 0)
+        Assert.Equal(4.0, Importe("8591", "202693", "11", "CAP1"), 2)
+        Assert.Equal(primera, Importe("8591", "202693", "11"), 2)
+    End Sub
+
+    ''' <summary>
+    ''' Finiquito de la empresa BAHIA (CLS_BAHIA_fin) con baja el 15/12/2025, aplicado en el periodo de diciembre de 2026:
+    ''' el aguinaldo proporcional cuenta desde el ingreso (1/2/2025) hasta la baja, 318 días de los 15 de aguinaldo al
+    ''' sueldo de 480.
+    ''' </summary>
+    <Fact>
+    Public Sub Bahia_FiniquitoDeUnAnioAnterior_PagaElAguinaldoDeEseAnio()
+        Dim cultura As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
+        Dim f As New CLS_FINIQUITO
+        Try
+            System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("es-MX")
+            With f
+                .ClaveTrabajador = "8581" : .Nombre = "BAEZ HIDALGO ANA" : .RFC = "BAHA870808AB8"
+                .ClaveCompania = "858" : .ClaveSucursal = "CLI" : .ClaveDepartamento = "ADM" : .ClavePuesto = "AUX"
+                .TipoFactor = "CONFIANZA" : .FactorIntegracion = 1.0455 : .SalarioDiario = 480 : .SalarioIntegrado = 501.84
+                .FechaIngreso = New Date(2025, 2, 1) : .FechaBaja = New Date(2025, 12, 15)
+                .ClaveFiniquito = "F01" : .ClaveCausa = "RV" : .ConsideraNomina = False
+                .FechaAplicacion = New Date(2026, 12, 15) : .Fecha_Pago = .FechaAplicacion : .LiquidaSaldos = "NO" : .Historial_Vig = "NO"
+                .Cheque = 0 : .operacion = "N" : .modo = "MANUAL" : .Categoria = "NORMAL"
+                .DiasAguinaldo = 15 : .DiasVacaciones = 14 : .PorcentajePrima = 25
+            End With
+            Dim textos As List(Of String) = Avisos(Sub()
+                                                       f.Insert()
+                                                       f.CalculoFiniquito(True, "858")
+                                                   End Sub)
+            Assert.True(textos.Count = 0, String.Join(" | ", textos))
+            Assert.Equal(15 / 365 * 318 * 480, FINIQUITOS_Anuales_Tests.Concepto(f.Id, "30"), 2)
+        Finally
+            System.Threading.Thread.CurrentThread.CurrentCulture = cultura
+            FINIQUITOS_Anuales_Tests.Ejecuta("DELETE FROM dbFINIQUITOS_DET WHERE ID_FINIQUITO = @P0; DELETE FROM dbFINIQUITOS WHERE ID = @P0", f.Id)
+        End Try
+    End Sub
+
 End Class
