@@ -469,7 +469,7 @@ Public Class NC600010
             ' Prefix match on the worker key, with single quotes doubled and wildcard characters
             ' bracketed so the filter expression stays valid. It changes only the view; posting
             ' and export read the whole table.
-            pequis = "CLAVE_TRABAJADOR LIKE '" & EscapaLike(txtClave.Text.Trim) & "%'"
+            pequis = "CLAVE_TRABAJADOR LIKE '" & System.Text.RegularExpressions.Regex.Replace(txtClave.Text.Trim, "[\[\]*%]", "[$0]").Replace("'", "''") & "%'"
         End If
 
         dtNETOS.DefaultView.RowFilter = pequis
@@ -478,21 +478,6 @@ Public Class NC600010
             dgDatos.Select(0)
         End If
     End Sub
-
-    Private Function EscapaLike(ByVal s As String) As String
-        Dim sb As New System.Text.StringBuilder
-        For Each ch As Char In s
-            Select Case ch
-                Case "["c, "]"c, "*"c, "%"c
-                    sb.Append("[").Append(ch).Append("]")
-                Case "'"c
-                    sb.Append("''")
-                Case Else
-                    sb.Append(ch)
-            End Select
-        Next
-        Return sb.ToString()
-    End Function
 
     Private Sub btnAfectar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAfectar.Click
         Try
