@@ -32,7 +32,7 @@ Partial Public Class CLS_PELBENEX
                 ' A captured value of zero also clears DVAC, so concepts that read DVAC afterwards
                 ' see no vacation days.
                 If v_concep.Item("20").Cap1 = 0 Then
-                    v_concep.Item("20").Total = 0
+                    v_concep.Item("20").Total = v_concep.Item("20").Cap2
                     v_concep.Item("DVAC").Cap1 = 0
                     v_concep.Item("DVAC").Total = 0
                 ElseIf v_concep.Item("20").Cap1 <> 0 Then
@@ -173,7 +173,7 @@ Partial Public Class CLS_PELBENEX
 
             If v_concep.Item("21").Capturado = True Then
                 If v_concep.Item("21").Cap1 = 0 Then
-                    v_concep.Item("21").Total = 0
+                    v_concep.Item("21").Total = v_concep.Item("21").Cap3
                 ElseIf v_concep.Item("21").Cap1 <> 0 Then
                     ' The captured days are multiplied by the worker's premium percentage. For
                     ' example, 10 days × 300 × 25 / 100 = 750.
@@ -228,6 +228,7 @@ Partial Public Class CLS_PELBENEX
                                 v_concep.Item("21").Gravado = v_concep.Item("21").Total - v_concep.Item("21").Exento
                             Else
                                 v_concep.Item("EX21").Total = 0
+                                v_concep.Item("PGR1").Total += v_concep.Item("21").Total
                                 v_concep.Item("21").Exento = 0
                                 v_concep.Item("21").Gravado = v_concep.Item("21").Total - v_concep.Item("21").Exento
                             End If
