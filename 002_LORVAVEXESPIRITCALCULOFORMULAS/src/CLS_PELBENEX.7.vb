@@ -433,9 +433,9 @@ Partial Public Class CLS_PELBENEX
                         End If
 
                         ' InStr returns a position, and any nonzero value counts as True. A factor
-                        ' that is a substring of the list also matches, including an empty
-                        ' TipoFactor, for which InStr returns 1.
-                        If InStr("CB,CC,CD,CE,SA", mvTRABAJADOR.TipoFactor.Trim) Then
+                        ' that is a substring of the list also matches. An empty TipoFactor, for
+                        ' which InStr returns 1, is not treated as part of the list.
+                        If mvTRABAJADOR.TipoFactor.Trim <> "" AndAlso InStr("CB,CC,CD,CE,SA", mvTRABAJADOR.TipoFactor.Trim) Then
                             If mvTIPO_INCAPACIDAD.Trim = "EG" Then
                                 ' For example, a daily salary of 500 and 10 days give 2,000 at 40%
                                 ' and 3,000 at 60%. Type codes not named in these branches leave
