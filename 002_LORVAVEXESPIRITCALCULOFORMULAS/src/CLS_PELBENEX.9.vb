@@ -54,7 +54,7 @@ Partial Public Class CLS_PELBENEX
             End If
             mDiasSeman = IIf(mP.Categoria = "SEMANAL", 7, 15)
             ' At month end nothing is projected, so only income actually paid is taxed.
-            mDIASPAGO = IIf(mP.IsMesFin = True, 0, mSECUENCIAS_PENDIENTES * mDiasSeman)
+            mDIASPAGO = IIf(mP.IsMesFin = True, 0, (mSECUENCIAS_PENDIENTES - 1) * mDiasSeman)
             ' These are the days in a full month of sequences, for example 4 weekly sequences =
             ' 28. SecuenciasMes must be positive, since this becomes a divisor.
             mDiasPendielntesT1 = mP.SecuenciasMes * mDiasSeman
