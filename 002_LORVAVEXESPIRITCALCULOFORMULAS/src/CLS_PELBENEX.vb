@@ -464,8 +464,8 @@ Partial Public Class CLS_PELBENEX
             Dim mCPTO As CLS_CONCEPTO = mCONCEPTOS("02L")
             If mCPTO.Capturado Then 'Si el dia fue capturado
                 If mCPTO.Cap1 <> 0 Then
-                    mCONCEPTOS("DIASL").Total = mCPTO.Cap1
-                    ' Captured days are written to DIASL, but the uncaptured branch reads DIASJ.
+                    mCONCEPTOS("DIASJ").Total = mCPTO.Cap1
+                    ' Captured days are written to DIASJ, which the uncaptured branch reads.
                     mCPTO.Total = mCPTO.Cap1 * mTRABAJADOR.SueldoDiario * -1
                 ElseIf mCPTO.Cap2 <> 0 Then
                     mCPTO.Total = mCPTO.Cap2
