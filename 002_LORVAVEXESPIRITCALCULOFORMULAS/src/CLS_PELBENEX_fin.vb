@@ -275,10 +275,9 @@ Public Class CLS_PELBENEX_fin
                 Dim intAusTotales As Integer
                 Dim intAusInc As Integer
 
-                ' January 1 of the machine's current year, not of the FechaBaja year. Day and
-                ' month are both 01, so the string converts the same way under either day/month
-                ' order.
-                Dim mFechaAntIni As Date = "01" + "/" + "01" + "/" + DateTime.Now.Year.ToString
+                ' January 1 of the FechaBaja year. Day and month are both 01, so the string
+                ' converts the same way under either day/month order.
+                Dim mFechaAntIni As Date = "01" + "/" + "01" + "/" + mFINIQUITO.FechaBaja.Year.ToString
 
                 ' Absences are counted from the later of January 1 and the hire date.
                 If mFINIQUITO.FechaIngreso >= mFechaAntIni Then
@@ -414,7 +413,7 @@ Public Class CLS_PELBENEX_fin
                                 mCONCEPTOS("21").Cap2 = mTRABAJADOR.f_pvaca
                             Else
                                 If Not mCONCEPTOS("21").Cap2 = 0 Then
-                                    mCONCEPTOS("21").Total = mCONCEPTOS("21").Cap1 * mTRABAJADOR.SueldoDiario * (mCONCEPTOS("21").Cap2 / 100)
+                                    mCONCEPTOS("21").Total = lproporcional * mTRABAJADOR.SueldoDiario * (mCONCEPTOS("21").Cap2 / 100)
                                 Else
                                     If Not mCONCEPTOS("21").Cap3 = 0 Then
                                         mCONCEPTOS("21").Total = mCONCEPTOS("21").Cap3
@@ -586,7 +585,7 @@ Public Class CLS_PELBENEX_fin
                     mCONCEPTOS("21").Total = mCONCEPTOS("21").Cap1 * mTRABAJADOR.SueldoDiario * (mTRABAJADOR.f_pvaca / 100)
                     mCONCEPTOS("21").Cap2 = mTRABAJADOR.f_pvaca
                 ElseIf Not mCONCEPTOS("21").Cap2 = 0 Then
-                    mCONCEPTOS("21").Total = mCONCEPTOS("21").Cap1 * mTRABAJADOR.SueldoDiario * (mCONCEPTOS("21").Cap2 / 100)
+                    mCONCEPTOS("21").Total = (mCONCEPTOS("20").Total + mCONCEPTOS("20A").Total) * (mCONCEPTOS("21").Cap2 / 100)
                 End If
 
                 Dim dblLimiteExento As Double
@@ -700,7 +699,7 @@ Public Class CLS_PELBENEX_fin
 
             Else
 
-                If iLimiteExentoAgui > mCONCEPTOS("21").Total And mCONCEPTOS("21").Total > 0 Then
+                If mCONCEPTOS("21").Total > iLimiteExentoAgui And mCONCEPTOS("21").Total > 0 Then
                     mCONCEPTOS("EX21").Total = iLimiteExentoAgui
                     mCONCEPTOS("21").Exento = iLimiteExentoAgui
                     mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
@@ -747,9 +746,9 @@ Public Class CLS_PELBENEX_fin
                 Else
                     If mFINIQUITO.ClaveFiniquito.Trim <> "EXTRA" Then
 
-                        ' January 1 of the machine's current year; the 01/01 form reads the same
+                        ' January 1 of the termination year; the 01/01 form reads the same
                         ' under either day/month order.
-                        Dim mFechaAntIni As Date = "01" + "/" + "01" + "/" + DateTime.Now.Year.ToString
+                        Dim mFechaAntIni As Date = "01" + "/" + "01" + "/" + mFINIQUITO.FechaBaja.Year.ToString
 
                         If mFINIQUITO.FechaIngreso < mFechaAntIni Then
                         Else
@@ -902,8 +901,8 @@ Public Class CLS_PELBENEX_fin
                         ElseIf Not mFINIQUITO.IndemnizacionMeses = 0 Then
                             ' Months are converted at 30 days each. For example, 3 months at 400
                             ' gives 90 days and 36000.
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                         ElseIf Not mFINIQUITO.IndeminizacionDias = 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -918,8 +917,8 @@ Public Class CLS_PELBENEX_fin
                             .Cap1 = mFINIQUITO.AntiguedadMonto / .Cap3
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf Not mFINIQUITO.IndemnizacionMeses = 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * .Cap3
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * .Cap3
                         ElseIf Not mFINIQUITO.IndeminizacionDias = 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * .Cap3
@@ -1403,7 +1402,7 @@ Public Class CLS_PELBENEX_fin
                         dblTopreDesp = Decimal.Truncate(dblTopreDesp)
                     End If
 
-                    If mCONCEPTOS("45").Capturado Or Not mCONCEPTOS("45").Cap1 = 0 Or mCONCEPTOS("45").Cap1 = 0 Then
+                    If mCONCEPTOS("45").Capturado Or Not mCONCEPTOS("45").Cap1 = 0 Then
 
                         ' Cap1 is taken as the voucher amount. The exempt part is the amount up to
                         ' the prorated cap, and the rest is taxable.
@@ -1494,7 +1493,7 @@ Public Class CLS_PELBENEX_fin
                     End If
 
                 Else
-                    If Not mSALDOS("49Y") Is Nothing Then
+                    If Not mSALDOS("64") Is Nothing Then
                         .Total = mSALDOS("64").Saldo
                     End If
                 End If
