@@ -129,7 +129,7 @@ Partial Public Class CLS_PELDADOR
 
                 Else
 
-                    If mTopeExento > mCollectionCONCEPTOS.Item("21").Total And mCollectionCONCEPTOS.Item("21").Total > 0 Then
+                    If mCollectionCONCEPTOS.Item("21").Total > mTopeExento And mCollectionCONCEPTOS.Item("21").Total > 0 Then
 
                         mCollectionCONCEPTOS.Item("EX21").Total = mTopeExento
 
@@ -427,10 +427,10 @@ Partial Public Class CLS_PELDADOR
             Else
                 Dim mFecha01EnIngreso As Date
 
-                ' Counting starts on 1 January of the machine clock's year, or on the hire date if
+                ' Counting starts on 1 January of the leave date's year, or on the hire date if
                 ' that is later. The 01/01 string parses the same whichever date order the culture
                 ' uses.
-                mFecha01EnIngreso = CDate("01/01/" & Date.Now.Year.ToString)
+                mFecha01EnIngreso = CDate("01/01/" & mTRABAJADOR_.FechaBaja.Year.ToString)
 
                 If mTRABAJADOR_.FechaIngreso >= mFecha01EnIngreso Then
 
@@ -661,12 +661,12 @@ Partial Public Class CLS_PELDADOR
 
                     ' When no settlement field is nonzero, Total and Cap1 are left as they were.
                     If mFINIQUITO.AntiguedadMonto <> 0 Then
-                        .Cap1 = mFINIQUITO.AntiguedadMonto / .Cap3
+                        .Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         .Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
                         ' Months are converted to days at 30 days each.
-                        .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        .Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                        .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        .Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         .Cap1 = mFINIQUITO.IndeminizacionDias
                         .Total = (mFINIQUITO.IndeminizacionDias) * mTRABAJADOR.SueldoDiario
