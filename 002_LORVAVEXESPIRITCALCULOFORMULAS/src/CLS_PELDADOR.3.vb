@@ -187,9 +187,10 @@ Partial Public Class CLS_PELDADOR
                             End If
                         End If '-----> TIPO DE TRABAJADOR
 
-                        If gPARAMS02.PremioPuntualidadSc <> 0 Or gPARAMS02.PremioPuntualidadCc <> 0 Then
-                            ' When either fixed amount is configured, the total is multiplied by
-                            ' DNETO. For example, 50 * 15 = 750.
+                        If ((mTRA.TipoTrabajador.Trim = "SA" Or mTRA.TipoTrabajador.Trim = "SB") And gPARAMS02.PremioPuntualidadSc <> 0) _
+                           Or (Not (mTRA.TipoTrabajador.Trim = "SA" Or mTRA.TipoTrabajador.Trim = "SB") And gPARAMS02.PremioPuntualidadCc <> 0) Then
+                            ' When the fixed amount for the worker's type is used, the total is
+                            ' multiplied by DNETO. For example, 50 * 15 = 750.
                             .Total = .Total * mCON("DNETO").Total
                         End If
                     End If
@@ -279,8 +280,9 @@ Siguiente_1:
                             End If
                         End If '-----> TIPO DE TRABAJADOR
 
-                        If gPARAMS02.PremioAsistenciaSc <> 0 Or gPARAMS02.PremioAsistenciaCc <> 0 Then
-                            .Total = mCON("40").Total
+                        If ((mTRA.TipoTrabajador.Trim = "SA" Or mTRA.TipoTrabajador.Trim = "SB") And gPARAMS02.PremioAsistenciaSc <> 0) _
+                           Or (Not (mTRA.TipoTrabajador.Trim = "SA" Or mTRA.TipoTrabajador.Trim = "SB") And gPARAMS02.PremioAsistenciaCc <> 0) Then
+                            .Total = .Total * mCON("DNETO").Total
                         End If
                     End If
                 End If
@@ -649,8 +651,8 @@ Siguiente_1:
                 ' carry over the previous exempt amount.
                 mCON.Item("EX49").Total = 0
 
-                mCON.Item("49").Exento = 0
-                mCON.Item("49").Gravado = 0
+                mCON.Item("45").Exento = 0
+                mCON.Item("45").Gravado = 0
 
                 If mCON.Item("45").Total > 0 Then
                     'Determinando el Monto Exento
@@ -661,8 +663,8 @@ Siguiente_1:
 
 
                     'Determinando el Exento y el Gravado 
-                    mCON.Item("49").Exento = nExento
-                    mCON.Item("49").Gravado = mCON.Item("49").Total - mCON.Item("49").Exento
+                    mCON.Item("45").Exento = nExento
+                    mCON.Item("45").Gravado = mCON.Item("45").Total - mCON.Item("45").Exento
                 End If
             End With
         Catch ex As Exception
