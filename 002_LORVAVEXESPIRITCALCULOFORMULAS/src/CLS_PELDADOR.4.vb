@@ -98,7 +98,7 @@ Partial Public Class CLS_PELDADOR 'PLUGS Y FORMULAS CALCULOS "F"
                     End If
                     ' A captured PGR1 replaces the computed base in every period, scaled by
                     ' DiasIMssTotal as in the start-of-month case.
-                    dSubsidio = pCONCEPTOS("PGR1").Total / DiasIMssTotal * 30.4166
+                    dSubsidio = If(DiasIMssTotal > 0, pCONCEPTOS("PGR1").Total / DiasIMssTotal * 30.4166, 0)
                 End If
                 oTablaS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(dSubsidio)
                 oTablaSUB = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(dSubsidio)
@@ -292,10 +292,10 @@ Partial Public Class CLS_PELDADOR 'PLUGS Y FORMULAS CALCULOS "F"
                     dSubsidio = IIf(DiasAcumMesDVAC > 0, pMANUALES("PGR1").AcumuladoMensual + pCONCEPTOS("PGR1").Total, 0)
                 Else
                     ' IIf evaluates both branches, so the division runs even when DiasAcumMesDVAC
-                    ' is 0. With Double this yields Infinity or NaN instead of an error, and the 0
+                    ' is 0. With Double a zero divisor yields Infinity or NaN instead of an error, and the 0
                     ' branch is the one returned. Outside month end the month-to-date pay is
                     ' scaled to diasPeriodo days, e.g. 4000 over 15 days scaled to 30 gives 8000.
-                    dSubsidio = IIf(DiasAcumMesDVAC > 0, (pMANUALES("PGR1").AcumuladoMensual + pCONCEPTOS("PGR1").Total) / DiasAcumMesDVAC * diasPeriodo, 0)
+                    dSubsidio = IIf(DiasAcumMesDVAC > 0, (pMANUALES("PGR1").AcumuladoMensual + pCONCEPTOS("PGR1").Total) / DiasAcumDvac * diasPeriodo, 0)
                 End If
 
                 'SI EXISTE CAPTURADO TOMA EL PRIORI
