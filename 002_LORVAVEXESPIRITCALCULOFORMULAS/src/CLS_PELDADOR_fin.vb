@@ -107,7 +107,7 @@ Public Class CLS_PELDADOR_fin
                                 ElseIf Month(mPERIODO.FechaInicial) = 5 Or Month(mPERIODO.FechaInicial) = 7 Or Month(mPERIODO.FechaInicial) = 10 Or Month(mPERIODO.FechaInicial) = 12 Then
                                     Percent_Puesto = (500 / 30)
                                 ElseIf Month(mPERIODO.FechaInicial) = 3 Then
-                                    If Year(mPERIODO.FechaInicial) = 2012 Or Year(mPERIODO.FechaInicial) = 2016 Or Year(mPERIODO.FechaInicial) = 2020 Then
+                                    If Date.IsLeapYear(Year(mPERIODO.FechaInicial)) Then
                                         Percent_Puesto = (500 / 29)
                                     Else
                                         Percent_Puesto = (500 / 28)
@@ -119,7 +119,7 @@ Public Class CLS_PELDADOR_fin
                                 ElseIf Month(mPERIODO.FechaInicial) = 4 Or Month(mPERIODO.FechaInicial) = 6 Or Month(mPERIODO.FechaInicial) = 9 Or Month(mPERIODO.FechaInicial) = 11 Then
                                     Percent_Puesto = (500 / 30)
                                 ElseIf Month(mPERIODO.FechaInicial) = 2 Then
-                                    If Year(mPERIODO.FechaInicial) = 2012 Or Year(mPERIODO.FechaInicial) = 2016 Or Year(mPERIODO.FechaInicial) = 2020 Then
+                                    If Date.IsLeapYear(Year(mPERIODO.FechaInicial)) Then
                                         Percent_Puesto = (500 / 29)
                                     Else
                                         Percent_Puesto = (500 / 28)
@@ -332,9 +332,9 @@ Public Class CLS_PELDADOR_fin
                     End If
                     .Total += mCONCEPTOS.Item("42").Total
                     .Exento += mCONCEPTOS.Item("42").Total
-                    ' Writes the same EX44 key as p_44. Because it runs afterwards, EX44 ends
-                    ' holding this concept's exempt amount.
-                    mCONCEPTOS.Item("EX44").Total = .Exento
+                    ' Adds to the same EX44 key as p_44, so EX44 holds both payouts' exempt
+                    ' amounts.
+                    mCONCEPTOS.Item("EX44").Total += .Exento
                 End If
             End With
 
@@ -473,12 +473,10 @@ Public Class CLS_PELDADOR_fin
 
 
                     End If
-                    ' EX17 and EX18 are added here, but p_17 and p_18 run after this method in
-                    ' ProcesarCalculoFiniquito.
+                    ' EX17 and EX18 are added to EXEN by p_17 and p_18, which run after this
+                    ' method in ProcesarCalculoFiniquito.
                     With .Item("EXEN")
                         .Total += mCONCEPTOS.Item("EX10").Total
-                        .Total += mCONCEPTOS.Item("EX17").Total
-                        .Total += mCONCEPTOS.Item("EX18").Total
                     End With
 
                 End With
@@ -571,7 +569,11 @@ Public Class CLS_PELDADOR_fin
                 If .MovimientoEnPeriodoActual(mTRABAJADOR, mPERIODO.FechaInicial, mPERIODO.FechaFinal) Then
                     Dim [SELECT] As String
                     If Not gdtFESTIVOS Is Nothing AndAlso gdtFESTIVOS.Rows.Count > 0 Then
-                        [SELECT] = "(mes = " & mPERIODO.FechaCorteInicial.Month & " AND dia >= " & mPERIODO.FechaCorteInicial.Day & ") OR (mes = " & mPERIODO.FechaCorteFinal.Month & " AND dia <= " & mPERIODO.FechaCorteFinal.Day & ")"
+                        If mPERIODO.FechaCorteInicial.Month = mPERIODO.FechaCorteFinal.Month Then
+                            [SELECT] = "(mes = " & mPERIODO.FechaCorteInicial.Month & " AND dia >= " & mPERIODO.FechaCorteInicial.Day & " AND dia <= " & mPERIODO.FechaCorteFinal.Day & ")"
+                        Else
+                            [SELECT] = "(mes = " & mPERIODO.FechaCorteInicial.Month & " AND dia >= " & mPERIODO.FechaCorteInicial.Day & ") OR (mes = " & mPERIODO.FechaCorteFinal.Month & " AND dia <= " & mPERIODO.FechaCorteFinal.Day & ")"
+                        End If
 
                         row = MOD_TABLAS.gdtFESTIVOS.Select([SELECT])
                         If row.Length > 0 Then
@@ -686,6 +688,7 @@ Public Class CLS_PELDADOR_fin
                     End If
                 End With
                 mCONCEPTOS.Item("EX17").Total = mCONCEPTOS.Item("17").Exento
+                mCONCEPTOS.Item("EXEN").Total += mCONCEPTOS.Item("EX17").Total
             End With
 
 
@@ -733,6 +736,7 @@ Public Class CLS_PELDADOR_fin
                     End If
                 End With
                 mCONCEPTOS.Item("EX18").Total = mCONCEPTOS.Item("18").Exento
+                mCONCEPTOS.Item("EXEN").Total += mCONCEPTOS.Item("EX18").Total
             End With
 
 
@@ -912,7 +916,11 @@ Public Class CLS_PELDADOR_fin
                             ElseIf mCONCEPTOS.Item("PGR1").Cap3 <> 0 Then
                                 mCONCEPTOS.Item("PGR1").Total = mCONCEPTOS.Item("PGR1").Cap3
                             End If
-                            BasePeriodoActual = (mCONCEPTOS.Item("PGR1").Total / DVIG) * (30.4166)
+                            If DVIG > 0 Then
+                                BasePeriodoActual = (mCONCEPTOS.Item("PGR1").Total / DVIG) * (30.4166)
+                            Else
+                                BasePeriodoActual = 0
+                            End If
                         End If  'Fin del Ajuste Capturado 20100708
                         '******ASIGNA A MENSUALIZAR LA BASE LA CUALES IN TABLA MENSUAL(113)
                         Dim ISR_Table As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(BasePeriodoActual)
