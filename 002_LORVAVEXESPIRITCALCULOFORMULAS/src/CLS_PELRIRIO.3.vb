@@ -286,9 +286,9 @@ Partial Public Class CLS_PELRIRIO
                     End If
 
                 Else
-                    If mExentoPorPrimaVac > .item("21").Total And .item("21").Total > 0 Then
+                    If mExentoPorPrimaVac > .item("21").Total Then
                         .item("EX21").Total = .item("21").Total
-                        .item("PGR1").Total = .item("PGR1").Total + (.item("21").Total - mExentoPorPrimaVac)
+                        .item("PGR1").Total = .item("PGR1").Total + (.item("21").Total - .item("EX21").Total)
                         .item("21").Exento = .item("21").Total
                         .item("21").Gravado = .item("21").Total - .item("21").Exento
                     Else
@@ -406,7 +406,7 @@ Partial Public Class CLS_PELRIRIO
                             End If
                         End If
                     Else
-                        If mExentoPorPrimaVac > .item("21").Total And .item("21").Total > 0 Then
+                        If .item("21").Total > mExentoPorPrimaVac Then
                             .item("EX21").Total = mExentoPorPrimaVac
                             .item("PGR1").Total = .item("PGR1").Total + (.item("21").Total - mExentoPorPrimaVac)
                             .item("21").Exento = mExentoPorPrimaVac
@@ -470,7 +470,7 @@ Partial Public Class CLS_PELRIRIO
                         .item("21").Gravado = .item("21").Total - .item("21").Exento
                     End If
                 Else
-                    If mExentoPorPrimaVac > .item("21").Total And .item("21").Total > 0 Then
+                    If mExentoPorPrimaVac > .item("21").Total Then
                         .item("EX21").Total = .item("21").Total
                         .item("21").Exento = .item("21").Total
                         .item("21").Gravado = .item("21").Total - .item("21").Exento
