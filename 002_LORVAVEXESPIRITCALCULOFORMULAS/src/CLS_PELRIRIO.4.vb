@@ -604,15 +604,15 @@ Exento:
                     mMontoVD = oMONTO_EXENTO
                 End If
 
-                MTO_VD = IIf(gCON("45").Total <= oMONTO_EXENTO, gCON("45").Total, oMONTO_EXENTO)
+                MTO_VD = IIf(mMontoVD <= oMONTO_EXENTO, mMontoVD, oMONTO_EXENTO)
 
             End If
 
             gCON("45").Total = mMontoVD
             ' Concept 49 receives the exempt voucher amount.
             gCON("49").Total = MTO_VD
-            gCON("45").Gravado = gCON("45").Total - gCON("49").Exento
             gCON("45").Exento = MTO_VD
+            gCON("45").Gravado = gCON("45").Total - gCON("45").Exento
 
             Exit Function
 
