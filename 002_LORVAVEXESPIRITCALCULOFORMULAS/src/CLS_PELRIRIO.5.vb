@@ -62,7 +62,9 @@ Partial Public Class CLS_PELRIRIO
 								Else
 									' Projects the period's amount to DIASPROYECTA days, e.g. 1500
 									' / 15 days * 30.4 = 3040.
-									PERCEPCION_PERIODO = .Item("PGR1").Total / PERCEPCION_PERIODOS_TOTALES * DIASPROYECTA
+									If PERCEPCION_PERIODOS_LABORADOS <> 0 Then
+										PERCEPCION_PERIODO = .Item("PGR1").Total / PERCEPCION_PERIODOS_LABORADOS * DIASPROYECTA
+									End If
 								End If
 
 								' A captured PGR1 replaces the projected base. It is only reached
