@@ -456,13 +456,13 @@ Partial Public Class CLS_PELRIRIO
             Dim D As CLS_CONCEPTO
             Dim x As String
             For Each D In mCONCEPTOS
-                ' The trailing comma is what the key is matched with in
-                ' ConceptosPrevisionSocial, so every entry in that list, the last one
+                ' The key is matched between commas in ConceptosPrevisionSocial, so every
+                ' entry in that list, the last one
                 ' included, must end with a comma.
-                x = D.Clave.Trim & ","
+                x = "," & D.Clave.Trim & ","
                 ' InStr gives a position, and any nonzero position together with the "P" test
                 ' counts as a match.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, x) And D.TipoConcepto.Trim() = "P" Then
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", ""), x) And D.TipoConcepto.Trim() = "P" Then
                     ' This adds onto the existing total of 49 without clearing it, so 49 must
                     ' hold zero before this runs or the sum is counted twice.
                     C("49").Total += D.Total
