@@ -43,9 +43,9 @@ Partial Public Class CLS_PELRIRIO
 
             Dim mAyer As Integer = Date.DaysInMonth(Year(mPER.FechaInicial), Month(mPER.FechaInicial))
             Dim mDiasMes = 0
-            ' Rates come from the newest row dated on or before the current clock, not the period
-            ' dates. With no row every rate stays 0, so every component comes out 0.
-            Dim drows As DataRow() = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' Rates come from the newest row dated on or before the period's final date. With no
+            ' row every rate stays 0, so every component comes out 0.
+            Dim drows As DataRow() = dbPORCIMSS.Select("FECHA<='" & mPER.FechaFinal & "'", "FECHA DESC")
             If drows.Length > 0 Then
                 With drows(0)
                     mPatron_Enf = .Item("cfp")
@@ -176,10 +176,9 @@ Partial Public Class CLS_PELRIRIO
             End If
 
             Dim mANT As Integer
-            ' DateDiff by year counts calendar-year boundaries, not completed years, and one is
-            ' added to get the seniority key of the integration table. Example: hired in December
-            ' 2020, period ending January 2022 gives 3.
-            mANT = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years of service, plus one, give the seniority key of the integration
+            ' table. Example: hired in December 2020, period ending January 2022 gives 2.
+            mANT = fnAniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Dim mImporte As Double
             Dim mDias As Integer
@@ -215,7 +214,7 @@ Partial Public Class CLS_PELRIRIO
             End If
 
             Dim mANT As Integer
-            mANT = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            mANT = fnAniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Dim mImporte As Double
             Dim mDias As Integer
@@ -268,7 +267,7 @@ Partial Public Class CLS_PELRIRIO
             Dim mDiaHabil As Integer = IIf(Strings.Mid(mPERIODO.Categoria, 1, 1) = "S", 1, 0)
             Dim mANT As Integer
             Dim mPorcSAR As Double
-            mANT = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            mANT = fnAniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             drow = dbTIPOSINTEGRACION.Select(String.Format("CLAVE_FACTOR = '{0}' AND antiguedad = '{1}'", mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''"), mANT))
             If drow.Length > 0 Then
                 mDias = drow(0).Item("dias_vacaciones")
@@ -310,9 +309,9 @@ Partial Public Class CLS_PELRIRIO
                     mCONCEPTOS("B2%N").Total += mcon.Total
                 End If
 
-                ' Unlike the 2% test, no comma is appended, and the type, zero and Totaliza
-                ' filters do not apply.
-                If InStr(gPARAMS02.ConceptosIETU, mcon.Clave.Trim) Then
+                ' As in the 2% test, the key is matched with its trailing comma, but the type,
+                ' zero and Totaliza filters do not apply.
+                If InStr(gPARAMS02.ConceptosIETU & ",", mClave) Then
                     mCONCEPTOS("BIETU").Total += mcon.Total
                 End If
             Next
@@ -467,5 +466,11 @@ Partial Public Class CLS_PELRIRIO
         End Try
 
     End Sub
+
+    Private Function fnAniosCumplidos(ByVal mIngreso As Date, ByVal mFecha As Date) As Integer
+        Dim mAnios As Integer = DateDiff(DateInterval.Year, mIngreso, mFecha)
+        If DateAdd(DateInterval.Year, mAnios, mIngreso) > mFecha Then mAnios -= 1
+        Return mAnios
+    End Function
 
 End Class
