@@ -67,7 +67,7 @@ Partial Public Class CLS_PM_BAQ
                             CkHOrasExtra.ClavePeriodo = concepto.ClavePeriodo
                             CkHOrasExtra.Semana = concepto.Semana
 
-                            CEhora.Add(CkHOrasExtra)
+                            If concepto.Semana <> SemanaActual% Then CEhora.Add(CkHOrasExtra)
                             SemanaActual% = concepto.Semana
                         Next
 
@@ -89,10 +89,10 @@ Partial Public Class CLS_PM_BAQ
                             ' AcumEx restarts whenever the week changes, so the running exempt sum
                             ' handed to the helpers covers one week only.
                             If mTIEMPoEXTRA.Semana <> SemanaActual Then AcumEx = 0
-                            ' This is the count of all input records, not of weeks. It reaches the
+                            ' This is the week's rest days, rounded up to whole days. It reaches the
                             ' helpers as nExentos, and only the rest-day helper uses it, as a
                             ' multiplier on its cap.
-                            nAnteriores = i% ' 2.2.4.15
+                            nAnteriores = Math.Ceiling(CDbl(mTIEMPoEXTRA.DescansoActuales)) ' 2.2.4.15
                             ' The first 18 hours of a week are paid double and the rest triple.
                             ' For example, 21 hours gives 18 double and 3 triple.
                             Dim exentos% = 18
@@ -237,10 +237,9 @@ Partial Public Class CLS_PM_BAQ
                                         nTopeExento -= DESCANSO_01(1)
                                         nTopeExento = CDbl(IIf(nTopeExento <= 0, 0, nTopeExento))
                                     Else
-                                        ' Besides leaving the amount fully taxable, this branch
-                                        ' zeroes the cap, so captured fixed overtime later in the
-                                        ' same week gets no exemption.
-                                        If .Item("18").Total <> 0 And nTemporalEx >= 0 Then
+                                        ' Reached only once the week's cap is spent, so the
+                                        ' whole amount stays taxable.
+                                        If .Item("18").Total <> 0 And nTemporalEx > 0 Then
                                             .Item("EX18").Total += 0
                                             .Item("18").Exento += 0
                                             .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
