@@ -541,7 +541,7 @@ Partial Public Class CLS_PM_BAQ
                     CONCEPTOS.Item("EX21").Total = CONCEPTOS.Item("21").Total
 
 
-                    CONCEPTOS.Item("PGR1").Total += CONCEPTOS.Item("21").Total - LIMITE
+                    CONCEPTOS.Item("PGR1").Total += CONCEPTOS.Item("21").Total - CONCEPTOS.Item("EX21").Total
 
                     CONCEPTOS.Item("21").Exento = CONCEPTOS.Item("21").Total
 
@@ -549,9 +549,9 @@ Partial Public Class CLS_PM_BAQ
 
                 Else
 
-                    CONCEPTOS.Item("EX21").Total = LIMITE
+                    CONCEPTOS.Item("EX21").Total = Min(LIMITE, CONCEPTOS.Item("21").Total)
 
-                    CONCEPTOS.Item("21").Exento = LIMITE
+                    CONCEPTOS.Item("21").Exento = CONCEPTOS.Item("EX21").Total
 
                     CONCEPTOS.Item("21").Gravado = CONCEPTOS.Item("21").Total - CONCEPTOS.Item("21").Exento
 
@@ -712,19 +712,19 @@ Partial Public Class CLS_PM_BAQ
                     'CAMBIO 5/nov/2018
                     If LIMITE > CONCEPTOS.Item("21").Total And CONCEPTOS.Item("21").Total > 0 Then
 
-                        CONCEPTOS.Item("EX21").Total = LIMITE
+                        CONCEPTOS.Item("EX21").Total = CONCEPTOS.Item("21").Total
 
-                        CONCEPTOS.Item("PGR1").Total += CONCEPTOS.Item("21").Total - LIMITE
+                        CONCEPTOS.Item("PGR1").Total += CONCEPTOS.Item("21").Total - CONCEPTOS.Item("EX21").Total
 
-                        CONCEPTOS.Item("21").Exento = LIMITE
+                        CONCEPTOS.Item("21").Exento = CONCEPTOS.Item("21").Total
 
                         CONCEPTOS.Item("21").Gravado = CONCEPTOS.Item("21").Total - CONCEPTOS.Item("21").Exento
 
                     Else
 
-                        CONCEPTOS.Item("EX21").Total = CONCEPTOS.Item("21").Total
+                        CONCEPTOS.Item("EX21").Total = Min(LIMITE, CONCEPTOS.Item("21").Total)
 
-                        CONCEPTOS.Item("21").Exento = CONCEPTOS.Item("21").Total
+                        CONCEPTOS.Item("21").Exento = CONCEPTOS.Item("EX21").Total
 
                         CONCEPTOS.Item("21").Gravado = CONCEPTOS.Item("21").Total - CONCEPTOS.Item("21").Exento
                     End If
@@ -829,9 +829,9 @@ Partial Public Class CLS_PM_BAQ
 
                 Else
 
-                    CONCEPTOS.Item("EX21").Total = LIMITE
+                    CONCEPTOS.Item("EX21").Total = Min(LIMITE, CONCEPTOS.Item("21").Total)
 
-                    CONCEPTOS.Item("21").Exento = LIMITE
+                    CONCEPTOS.Item("21").Exento = CONCEPTOS.Item("EX21").Total
 
                     CONCEPTOS.Item("21").Gravado = CONCEPTOS.Item("21").Total - CONCEPTOS.Item("21").Exento
 
