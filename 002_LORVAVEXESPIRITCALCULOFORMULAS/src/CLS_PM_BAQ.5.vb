@@ -137,7 +137,7 @@ Partial Public Class CLS_PM_BAQ
                                 If mCONCEPTOS("01").Total > 0 And mTRABAJADOR.SueldoMensual > 0 Then
                                     mCONCEPTOS("45P").Total = (mTRABAJADOR.SueldoMensual / 2) - mCONCEPTOS("01").Total
                                     If mCONCEPTOS("45P").Total > mMONTOEXCREDENCIAI Then
-                                        mCONCEPTOS("45P").Exento = mCONCEPTOS("45P").Total - mMONTOEXCREDENCIAI
+                                        mCONCEPTOS("45P").Exento = mMONTOEXCREDENCIAI
                                     Else
                                         mCONCEPTOS("45P").Exento = mCONCEPTOS("45P").Total
                                     End If
@@ -295,13 +295,13 @@ Partial Public Class CLS_PM_BAQ
                                 If mPERIODO.IsMesFin Then
                                     mISR = .Item("PGR1").AcumuladoMensual + mCONCEPTOS("PGR1").Total + .Item("PSGR").AcumuladoMensual + mCONCEPTOS("PSGR").Total
                                 Else
-                                    ' Scales this payroll's taxable income up to mDiasProyecta
+                                    ' Scales the month's taxable income so far up to mDiasProyecta
                                     ' days. Example: 5000 over a base of 15 days with 30.4
-                                    ' projected days gives 10133.33. The divisor includes days
-                                    ' accumulated earlier in the month, but the numerator holds
-                                    ' only this payroll's income. A zero mDias_Base gives an
+                                    ' projected days gives 10133.33. Both the divisor and the
+                                    ' numerator include what was accumulated earlier in the
+                                    ' month. A zero mDias_Base gives an
                                     ' infinite Double, not an exception.
-                                    mISR = (mCONCEPTOS("PGR1").Total + mCONCEPTOS("PSGR").Total) / mDias_Base * mDiasProyecta
+                                    mISR = (.Item("PGR1").AcumuladoMensual + mCONCEPTOS("PGR1").Total + .Item("PSGR").AcumuladoMensual + mCONCEPTOS("PSGR").Total) / mDias_Base * mDiasProyecta
                                 End If
 
                                 If mCONCEPTOS("PGR1").Capturado Then
@@ -327,7 +327,7 @@ Partial Public Class CLS_PM_BAQ
                                     ' withheld this month is taken off.
                                     mISPT = mISPT - .Item("IMP1").AcumuladoMensual
                                 Else
-                                    mISPT = mISPT / mDiasProyecta * mDias_Base
+                                    mISPT = mISPT / mDiasProyecta * mDias_Base - .Item("IMP1").AcumuladoMensual
                                 End If
 
                                 mCONCEPTOS("IMP1").Total = mISPT
@@ -339,7 +339,7 @@ Partial Public Class CLS_PM_BAQ
                                     mCreditoVigente = mCreditoVigente - .Item("CRED").AcumuladoMensual
                                     mCreditoVigente = (mCreditoVigente / mPERIODO.Dias) * mDias_Base
                                 Else
-                                    mCreditoVigente = mCreditoVigente / mDiasProyecta * mDias_Base
+                                    mCreditoVigente = mCreditoVigente / mDiasProyecta * mDias_Base - .Item("CRED").AcumuladoMensual
                                 End If
 
                                 mCONCEPTOS("CRED").Total = mCreditoVigente
