@@ -136,9 +136,9 @@ Partial Public Class CLS_PM_BAQ
                 Rt2 = (oCC.Item("10").Total + oCC.Item("19").Total + oCC.Item("18").Total + oCC.Item("17").Total + oCC.Item("45").Total) / dblVM10
                 Rt5 = oTR.SueldoIntegrado
 
-                ' The rate row is chosen by the current clock, not by the period dates. The latest
-                ' FECHA on or before now wins, so recalculating an old period uses today's rates.
-                sWhere = "FECHA<='" & Now & "'"
+                ' The rate row is chosen by the period end date. The latest FECHA on or before
+                ' that date wins, so recalculating an old period uses that period's rates.
+                sWhere = "FECHA<=#" & oPER.FechaFinal.ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) & "#"
                 drs = dbPORCIMSS.Select(sWhere, "FECHA DESC")
                 ' With no matching row every rate stays 0, and every component below comes out 0.
                 If drs.Length > 0 Then
