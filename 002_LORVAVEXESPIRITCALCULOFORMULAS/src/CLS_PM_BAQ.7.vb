@@ -205,7 +205,7 @@ Termina:
                     Impuesto113.CalculoReglamento113_(Sueldo113)
                     ' Effective rate is the whole tax over the whole monthly salary, e.g. 840 /
                     ' 8400 = 0.10. That rate is then applied to the PGR3 total.
-                    TasaIVA = Impuesto113.ISPT / Sueldo113
+                    If Sueldo113 <> 0 Then TasaIVA = Impuesto113.ISPT / Sueldo113
 
                     PTU111 = .Item("PGR3").Total
                     PTU117 = (PTU111 * TasaIVA)
