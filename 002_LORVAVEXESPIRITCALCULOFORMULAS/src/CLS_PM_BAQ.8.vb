@@ -71,9 +71,9 @@ Partial Public Class CLS_PM_BAQ
             AgregaConfianza = 0
 
             '
-            FilasP = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
-            ' The rate row is the newest one dated up to the current clock, not the period
-            ' date, so recalculating an old period uses today's rates. With no row, every rate
+            FilasP = dbPORCIMSS.Select("FECHA<='" & Periodo.FechaFinal & "'", "FECHA DESC")
+            ' The rate row is the newest one dated up to the period's end date, so
+            ' recalculating an old period uses the rates then in force. With no row, every rate
             ' stays zero and so does every quota.
             If FilasP.Length > 0 Then
                 dr = FilasP(0)
@@ -255,7 +255,9 @@ Partial Public Class CLS_PM_BAQ
                 AgregaConfianza = 1
             End If
             '
-            Antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
+            If DateAdd(DateInterval.Year, Antiguedad, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then Antiguedad -= 1
+            Antiguedad += 1
 
 
             ' Seniority is matched as text. When there is no row for the type and year, the
@@ -311,7 +313,9 @@ Partial Public Class CLS_PM_BAQ
                 AgregaConfianza = 1
             End If
             '
-            Antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
+            If DateAdd(DateInterval.Year, Antiguedad, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then Antiguedad -= 1
+            Antiguedad += 1
 
             dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & CStr(Antiguedad) & "'")
             If dr.Length > 0 Then
@@ -456,7 +460,9 @@ Partial Public Class CLS_PM_BAQ
             '----------------------------------------------------------------
 
             AplicaSubsidio = IIf(Mid(mPERIODO.Categoria, 1, 1) = "S", 1, 0)
-            Antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
+            If DateAdd(DateInterval.Year, Antiguedad, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then Antiguedad -= 1
+            Antiguedad += 1
             '
             ' PROVISION DE PRIMA VACACIONAL.
             '
@@ -518,9 +524,9 @@ Partial Public Class CLS_PM_BAQ
 
                 ' BASE IETU
                 '---------------------------------------------------
-                If InStr(gPARAMS02.ConceptosIETU, c.Clave.Trim) Then
-                    ' The IETU list is matched without the comma, so any key found inside the
-                    ' list text counts. Type, sign and Totaliza are not checked.
+                If InStr("," & gPARAMS02.ConceptosIETU & ",", "," & c.Clave.Trim & ",") Then
+                    ' The IETU list is matched as whole comma-separated keys. Type, sign and
+                    ' Totaliza are not checked.
                     mCONCEPTOS("BIETU").Total += c.Total
                 End If
 
