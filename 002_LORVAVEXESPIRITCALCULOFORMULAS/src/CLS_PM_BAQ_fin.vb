@@ -426,7 +426,7 @@ Public Class CLS_PM_BAQ_fin : Inherits CLS_PM_BAQ
                     ' For F09, the whole years of service, at least 1, select a row from the
                     ' differing-factors table.
                     dCantidadDiasAniv = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    dCantidadDiasAniv = dCantidadDiasAniv / 365
+                    dCantidadDiasAniv = dCantidadDiasAniv \ 365
                     dCantidadDiasAniv = Convert.ToInt32(Decimal.Truncate(dCantidadDiasAniv))
                     dCantidadDiasAniv = IIf(dCantidadDiasAniv <= 0, 1, dCantidadDiasAniv)
                     dCantVacDiasProp = 0
@@ -604,9 +604,8 @@ Public Class CLS_PM_BAQ_fin : Inherits CLS_PM_BAQ
 
             Else
 
-                ' The bonus accrues from Jan 1 of the current year on the system clock, not
-                ' the year of the leave date.
-                dFechaInicio = "01/01/" & DateTime.Now.Year.ToString
+                ' The bonus accrues from Jan 1 of the year of the leave date.
+                dFechaInicio = "01/01/" & mFINIQUITO.FechaBaja.Year.ToString
                 ' A hire date later in the year moves the start to that date.
                 If mFINIQUITO.FechaIngreso >= dFechaInicio Then
                     dFechaInicio = mFINIQUITO.FechaIngreso
@@ -682,7 +681,7 @@ Public Class CLS_PM_BAQ_fin : Inherits CLS_PM_BAQ
                 C.Item("30").Gravado = C.Item("30").Total - C.Item("30").Exento
 
 
-            ElseIf C.Item("30").Total < dNodeducible And dNodeducible > 0 Then
+            ElseIf C.Item("30").Total <= dNodeducible And dNodeducible > 0 Then
                 C.Item("EX30").Total = C.Item("30").Total
                 C.Item("30").Exento = C.Item("30").Total
                 C.Item("30").Gravado = C.Item("30").Total - C.Item("30").Exento
@@ -1302,7 +1301,7 @@ Public Class CLS_PM_BAQ_fin : Inherits CLS_PM_BAQ
                     .Total = .Cap1
 
                 Else
-                    If Not mSALDOS.Item("49Y") Is Nothing Then
+                    If Not mSALDOS.Item("64") Is Nothing Then
                         .Total = mSALDOS.Item("64").Saldo
                     End If
                 End If
@@ -1419,7 +1418,7 @@ Public Class CLS_PM_BAQ_fin : Inherits CLS_PM_BAQ
                         ' Both fund balances are added, plus the concept 42 contribution
                         ' twice, once for each side, minus what was already returned. Example:
                         ' 10000 + 10000 + 2 × 500 − 3000 = 18000.
-                        .Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + _
+                        .Total = mSALDOS.Item("54").Saldo + If(mSALDOS.Item("54A") Is Nothing, 0, mSALDOS.Item("54A").Saldo) + _
                         mCONCEPTOS.Item("42").Total * 2 - DevFondoAhorroTrabacumulado
                     End If
                 End If
