@@ -229,7 +229,7 @@ Partial Public Class CLS_PM_NF
                                     .Item("EX10").Total += mHrsFijas(1)
                                     .Item("10C").Exento += mHrsFijas(1)
                                     .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
-                                    Isr_pendiente -= mDescanso(1)
+                                    Isr_pendiente -= mHrsFijas(1)
                                     Isr_pendiente = IIf(Isr_pendiente <= 0, 0, Isr_pendiente)
                                 Else
                                     If (.Item("10C").Total <> 0) And (totexento >= 0) Then
