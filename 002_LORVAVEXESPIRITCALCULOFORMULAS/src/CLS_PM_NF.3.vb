@@ -311,9 +311,9 @@ Partial Public Class CLS_PM_NF
                 Else
                     If EXENTO_ > .Item("21").Total And .Item("21").Total > 0 Then
                         .Item("EX21").Total = .Item("21").Total
-                        .Item("PGR1").Total += (.Item("21").Total - EXENTO_)
                         .Item("21").Exento = .Item("21").Total
                         .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
+                        .Item("PGR1").Total += .Item("21").Gravado
 
                     Else
                         .Item("EX21").Total = EXENTO_
@@ -434,10 +434,10 @@ Partial Public Class CLS_PM_NF
                         End If
                     Else
                         If EXENTO_ > mCONCEPTOS.Item("21").Total And .Item("21").Total > 0 Then
-                            mCONCEPTOS.Item("EX21").Total = EXENTO_
-                            mCONCEPTOS.Item("PGR1").Total += (.Item("21").Total - EXENTO_)
-                            mCONCEPTOS.Item("21").Exento = EXENTO_
+                            mCONCEPTOS.Item("EX21").Total = mCONCEPTOS.Item("21").Total
+                            mCONCEPTOS.Item("21").Exento = mCONCEPTOS.Item("21").Total
                             mCONCEPTOS.Item("21").Gravado = .Item("21").Total - .Item("21").Exento
+                            mCONCEPTOS.Item("PGR1").Total += .Item("21").Gravado
                         Else
 
                             mCONCEPTOS.Item("EX21").Total = mCONCEPTOS.Item("21").Total
