@@ -306,6 +306,7 @@ Partial Public Class CLS_PM_NF
                                 mCONCEPTOS("42").Total = mFA
                                 mCONCEPTOS("42").Capturado = False
                             End If
+                            mCP = mFA
                             If mFA > mTOPEEX42 Then
                                 .Item("42").Exento = mTOPEEX42
                             Else
@@ -341,9 +342,9 @@ Partial Public Class CLS_PM_NF
                                 End If
                             Else
                                 If gPARAMS02.FondoAhorroCp > 0 And gPARAMS02.FondoAhorroCc = 0 Then
-                                    mCP = mDASC * gPARAMS02.FondoAhorroSp
+                                    mCP = mDASC * gPARAMS02.FondoAhorroCp
                                 ElseIf gPARAMS02.FondoAhorroCp = 0 And gPARAMS02.FondoAhorroCc > 0 Then
-                                    mCP = gPARAMS02.FondoAhorroSc / mDiasMes * mX
+                                    mCP = gPARAMS02.FondoAhorroCc / mDiasMes * mX
                                 End If
                             End If
                             ' Cap1 stores the day count used, not an amount.
@@ -435,7 +436,7 @@ Partial Public Class CLS_PM_NF
                         .Total = 0
                     End If
                     .Exento = .Total
-                    mCONCEPTOS("EX44").Total = .Exento
+                    mCONCEPTOS("EX44").Total += .Exento
                 Else
                     'hay que tomar en cuenta todo lo que ha descontado
 
