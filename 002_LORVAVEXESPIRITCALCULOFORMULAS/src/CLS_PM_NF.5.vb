@@ -165,7 +165,7 @@ Partial Public Class CLS_PM_NF
                     gCONCEPTOS("45P").Total = (TRABAJADOR.SueldoMensual / 2) - gCONCEPTOS("01").Total
 
                     If gCONCEPTOS("45P").Total > UMAX Then
-                        gCONCEPTOS("45P").Exento = gCONCEPTOS("45P").Total - UMAX
+                        gCONCEPTOS("45P").Exento = UMAX
                     Else
                         gCONCEPTOS("45P").Exento = gCONCEPTOS("45P").Total
                     End If
