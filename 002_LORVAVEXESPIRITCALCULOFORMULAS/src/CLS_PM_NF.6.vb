@@ -1,4 +1,5 @@
 Imports System.Math
+Imports System.Globalization
 Imports System.Windows.Forms
 Imports LORVAVEX.ESPIRIT.CONCEPTO
 Imports LORVAVEX.ESPIRIT.CLS_CONCEPTO
@@ -118,10 +119,10 @@ Partial Public Class CLS_PM_NF
                 Dim CAPITAL_CONST_CUOTAFIJA As Integer
                 Dim INV_VIDA_CUOTAFIJA_SBC As Integer
 
-                ' The rate row is the newest one dated on or before the current clock, not the
-                ' period dates. Now is turned into text for the filter. If no row matches,
-                ' every rate stays 0 and the computed total is 0.
-                RowsIMSS = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                ' The rate row is the newest one dated on or before the period's final date.
+                ' That date is written as an invariant date literal for the filter. If no row
+                ' matches, every rate stays 0 and the computed total is 0.
+                RowsIMSS = dbPORCIMSS.Select("FECHA<=#" & Periodo.FechaFinal.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                 If RowsIMSS.Length > 0 Then
                     RowImss = RowsIMSS(0)
