@@ -137,7 +137,7 @@ Partial Public Class CLS_PM_NF
                     SueldoMasPrima = sdo + D08D365
                     cImpAux1.CalculoReglamento113SinSubsEmp_(SueldoMasPrima)
                     DifISPT = cImpAux1.ISPT - cImpAuxBase.ISPT
-                    If D08D365 <> 0 Then
+                    If D08D365 > 0 Then
                         Dim tasa As Double = DifISPT / D08D365
                         ' 31 and 31A accumulate into X31ISPT, while 08A stays in ISPT_REG. Both
                         ' are summed into 51B.
@@ -207,7 +207,7 @@ ByVal mSALDOS As CLS_SALDOS_COLLECTION)
                 cImpAux.CalculoReglamento113_(sdo)
                 ' This is an average rate, not a marginal one. Example: ISPT 1550 on 15500 gives
                 ' 0.10, so a PGR3 of 2000 yields 200. 51C is not floored at zero.
-                tasaISPT = cImpAux.ISPT / sdo
+                If sdo <> 0 Then tasaISPT = cImpAux.ISPT / sdo
                 PGR3 = mCONCEPTOS.Item("PGR3").Total
                 PGR3_ISPT = PGR3 * tasaISPT
 
