@@ -534,11 +534,11 @@ Partial Public Class CLS_PM_NF : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS.I_
             For Each oC In mCONCEPTOS
                 ' ConceptosPrevisionSocial is read as a comma-separated list in which every key,
                 ' including the last, is followed by a comma. The key is matched together with its
-                ' trailing comma.
-                lC = oC.Clave.Trim + ","
+                ' leading and trailing commas.
+                lC = "," + oC.Clave.Trim + ","
                 ' InStr returns a position. Any nonzero position is taken as True under Option
                 ' Strict Off. Only perception concepts ("P") are added.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, lC) And oC.TipoConcepto.Trim = "P" Then
+                If InStr("," + gPARAMS02.ConceptosPrevisionSocial, lC) And oC.TipoConcepto.Trim = "P" Then
                     ' This adds onto the current 49 total, which this method does not zero first.
                     ccNOM("49").Total += oC.Total
                 End If
