@@ -125,10 +125,10 @@ Partial Public Class CLS_PM_NF
         fecha = Convert.ToDateTime(sFecha)
         lngDia = DateDiff(DateInterval.Day, fecha, Date.Now)
 
-        ' Only a positive day count from this year's date to now keeps that date; zero or
-        ' negative returns the previous year's. For example, if hired on 15 March, on 20 June
+        ' A zero or positive day count from this year's date to now keeps that date; a
+        ' negative one returns the previous year's. For example, if hired on 15 March, on 20 June
         ' this gives 15 March of this year, and on 10 February it gives 15 March of last year.
-        If lngDia > 0 Then
+        If lngDia >= 0 Then
             'El aniversario es el actual
             Return fecha
         Else
