@@ -473,10 +473,8 @@ Partial Public Class CLS_PM_NF_fin
 
                 Else
 
-                    ' The start is January 1 of the system clock's year, not the year of
-                    ' FechaBaja. Day and month are both 1, so the string parses the same in either
-                    ' date order.
-                    Fecha = "01/01/" & Date.Now.Year.ToString
+                    ' The start is January 1 of the year of FechaBaja.
+                    Fecha = DateSerial(mFINIQUITO.FechaBaja.Year, 1, 1)
                     ' Someone hired during the year accrues from the hire date instead.
                     If mFINIQUITO.FechaIngreso >= Fecha Then
                         Fecha = mFINIQUITO.FechaIngreso
@@ -1062,7 +1060,7 @@ Partial Public Class CLS_PM_NF_fin
                 If orecCONCEPTO.Capturado Then
                     orecCONCEPTO.Total = (orecCONCEPTO.Cap1)
                 Else
-                    If Not mSALDOS.Item("49Y") Is Nothing Then
+                    If Not mSALDOS.Item("64") Is Nothing Then
                         orecCONCEPTO.Total = (mSALDOS.Item("64").Saldo)
                     End If
 
