@@ -334,9 +334,9 @@ Partial Public Class CLS_PM_PELRIRIO : Implements I_FORMULARIO
 								End If
 							End If
 						Else
-							If UMARef > .Item("21").Total And .Item("21").Total > 0 Then
+							If UMARef > .Item("21").Total Then
 								.Item("EX21").Total = .Item("21").Total
-								.Item("PGR1").Total += (.Item("21").Total - UMARef)
+								.Item("PGR1").Total += Math.Max(.Item("21").Total - UMARef, 0)
 								.Item("21").Exento = .Item("21").Total
 								.Item("21").Gravado = .Item("21").Total - .Item("21").Exento
 							Else
@@ -467,7 +467,7 @@ Partial Public Class CLS_PM_PELRIRIO : Implements I_FORMULARIO
 									.Item("21").Gravado = .Item("21").Total - .Item("21").Exento
 								End If
 							Else
-								If UMA > .Item("21").Total And .Item("21").Total > 0 Then
+								If .Item("21").Total > UMA Then
 									.Item("EX21").Total = UMA
 									.Item("PGR1").Total += (.Item("21").Total - UMA)
 									.Item("21").Exento = UMA
@@ -532,7 +532,7 @@ Partial Public Class CLS_PM_PELRIRIO : Implements I_FORMULARIO
 								.Item("21").Gravado = .Item("21").Total - .Item("21").Exento
 							End If
 						Else
-							If UMA > .Item("21").Total And .Item("21").Total > 0 Then
+							If UMA > .Item("21").Total Then
 								.Item("EX21").Total = .Item("21").Total
 								.Item("21").Exento = .Item("21").Total
 								.Item("21").Gravado = .Item("21").Total - .Item("21").Exento
