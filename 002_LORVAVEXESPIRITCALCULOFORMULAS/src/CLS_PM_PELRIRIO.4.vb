@@ -619,7 +619,7 @@ Partial Public Class CLS_PM_PELRIRIO
                         End If
                         .Exento = .Total
 
-                        mCONCEPTOS("EX44").Total = .Exento
+                        mCONCEPTOS("EX44").Total += .Exento
                     Else
 
                         'Se calcula sobre saldo
