@@ -137,7 +137,8 @@ Partial Public Class CLS_PM_PELRIRIO
                     Else
                         If .Item("01").Total > 0 And t.SueldoMensual > 0 Then
                             .Item("45P").Total = t.SueldoMensual - .Item("01").Total
-                            .Item("45P").Exento = IIf(.Item("45P").Total > mExentoMensual, .Item("45P").Total - mExentoMensual, .Item("45P").Total)
+                            .Item("45P").Exento = IIf(.Item("45P").Total > mExentoMensual, mExentoMensual, .Item("45P").Total)
+                            .Item("45P").Gravado = .Item("45P").Total - .Item("45P").Exento
                         End If
                     End If
                 End With
@@ -282,8 +283,8 @@ Partial Public Class CLS_PM_PELRIRIO
                     ' 10133.33.
                     If mPERIODO.IsMesFin Then
                         mBG = mANUALES.Item("PGR1").AcumuladoMensual + .Item("PGR1").Total + .Item("PSGR").Total + mANUALES.Item("PSGR").AcumuladoMensual
-                    Else
-                        mBG = (.Item("PGR1").Total + .Item("PSGR").Total) / mTDS_ASDMA * mDiasBase
+                    ElseIf mDiasSueldoMA <> 0 Then
+                        mBG = (.Item("PGR1").Total + .Item("PSGR").Total) / mDiasSueldoMA * mDiasBase
                     End If
                     ' A captured PGR1 replaces both the total and the base, whatever the
                     ' month-end rule above produced.
