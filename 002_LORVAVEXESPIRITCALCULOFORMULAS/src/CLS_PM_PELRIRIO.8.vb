@@ -747,15 +747,15 @@ Partial Public Class CLS_PM_PELRIRIO
             With mCONCEPTOS
                 For Each mCON1 As CLS_CONCEPTO In mCONCEPTOS
 
-                    ' The key plus a comma is searched for in the list, so every listed key, the
-                    ' last one included, must be followed by a comma.
+                    ' The key between commas is searched for in the list with a comma put in
+                    ' front, so every listed key, the last one included, must be followed by a comma.
                     mCONCEPTOS_PREVISON = mCON1.Clave.Trim + ","
 
                     ' InStr gives the match position, 0 when absent. And with a Boolean uses True
                     ' = -1 (all bits) and False = 0. So the result is the position only when the
                     ' key is listed and the type is "P", and 0 otherwise. For example position 4
                     ' And True gives 4, and 4 And False gives 0.
-                    mCONCEPTOS_PREVISON_ENCONTRADO = InStr(gPARAMS02.ConceptosPrevisionSocial, mCONCEPTOS_PREVISON) And (mCON1.TipoConcepto.Trim = "P")
+                    mCONCEPTOS_PREVISON_ENCONTRADO = InStr("," & gPARAMS02.ConceptosPrevisionSocial.Replace(" ", ""), "," & mCONCEPTOS_PREVISON) And (mCON1.TipoConcepto.Trim = "P")
 
                     If mCONCEPTOS_PREVISON_ENCONTRADO Then
                         ' The sum is added to the current 49 total, which is not cleared here. 49
