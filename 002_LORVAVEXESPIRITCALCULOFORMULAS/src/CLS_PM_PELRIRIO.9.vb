@@ -31,7 +31,7 @@ Dim mTrab  = mTRABAJADOR
             Dim FIMSSb As Integer = 0
 
             'buscar el ultimo porcentaje que se actualizo
-            mDRs = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            mDRs = dbPORCIMSS.Select("FECHA<='" & mPTR.FechaFinal & "'", "FECHA DESC")
             Dim ENFEMA As Double = 0.0      'enfermedad maternidad
             Dim ENFMEXC As Double = 0.0      'enfermedad maternidad excendente
             Dim PRENDIN As Double = 0.0     'prestaciones en dinero
@@ -42,7 +42,7 @@ Dim mTrab  = mTRABAJADOR
             Dim RETIRO As Double = 0.0
             Dim CESVEJ As Double = 0.0
             Dim AFINFON As Double = 0.0
-            ' With no rate row dated up to now, every rate stays 0 and the provision comes out 0.
+            ' With no rate row dated up to the period's end, every rate stays 0 and the provision comes out 0.
             If mDRs.Length > 0 Then
                 mDR = mDRs(0)
                 ENFEMA = mDR("cfp")          'enfermedad
@@ -175,9 +175,9 @@ Dim mTrab  = mTRABAJADOR
 
 
             Dim mDRs() As DataRow
-            ' DateDiff by year counts year boundaries crossed, not completed anniversaries. A hire
-            ' in December with a period ending the next January gives 2.
-            Dim mANTI As Integer = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            ' Seniority counts completed anniversaries plus one. A hire in December with a period
+            ' ending the next January gives 1.
+            Dim mANTI As Integer = fnANTIGUEDAD(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
             ' Seniority is compared as text. When no row matches, the amount stays 0 and the
             ' concept is set to 0.
             mDRs = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTI & "'")
@@ -209,7 +209,7 @@ Dim mTrab  = mTRABAJADOR
             If mDMe = 31 And Mid(mPTR.Categoria, 1, 1) = "Q" And mPTR.IsMesFin = True And Mid(mTRAB.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then mAproxConf = 1
 
             Dim mDRs() As DataRow
-            Dim mANTI As Integer = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            Dim mANTI As Integer = fnANTIGUEDAD(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
             mDRs = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTI & "'")
             Dim mDiasV As Integer
             Dim mMonto As Double
@@ -288,7 +288,7 @@ Dim mTrab  = mTRABAJADOR
             Dim mCR01 As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim SMid As Integer = IIf(Mid(mPERIODO.Categoria, 1, 1) = "S", 1, 0)
             Dim mDRs() As DataRow
-            Dim mANTI As Integer = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            Dim mANTI As Integer = fnANTIGUEDAD(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
             mDRs = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTI & "'")
             Dim mDiasV As Integer
             Dim mMonto As Double
@@ -331,9 +331,9 @@ Dim mTrab  = mTRABAJADOR
                 End If
 
                 'BASE IETU
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
-                    ' The IETU base matches the key without the trailing comma and adds concepts
-                    ' of any type.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCON_STR) Then
+                    ' The IETU base matches the whole key in the comma-separated list and adds
+                    ' concepts of any type.
                     mCR01("BIETU").Total += mCONCEPTO.Total
                 End If
             Next
@@ -480,6 +480,12 @@ Dim mTrab  = mTRABAJADOR
         End Try
 
     End Sub
+
+    Private Function fnANTIGUEDAD(ByVal mIngreso As Date, ByVal mFinal As Date) As Integer
+        Dim mAnios As Integer = CInt(DateDiff(DateInterval.Year, mIngreso, mFinal))
+        If DateAdd(DateInterval.Year, mAnios, mIngreso) > mFinal Then mAnios -= 1
+        Return mAnios + 1
+    End Function
 
 
 #End Region
