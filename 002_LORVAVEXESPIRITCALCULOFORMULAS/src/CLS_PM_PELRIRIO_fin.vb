@@ -435,9 +435,9 @@ Public Class CLS_PM_PELRIRIO_fin
                     mConcepto("30").Total = 0
                 End If
             Else
-                ' The year comes from the clock at run time, not from FechaBaja. "01/01" reads the
+                ' The year comes from FechaBaja. "01/01" reads the
                 ' same in day-first and month-first cultures.
-                FECHA = CDate("01/01/" & DateTime.Now.Year.ToString)
+                FECHA = CDate("01/01/" & mFINIQUITO.FechaBaja.Year.ToString)
                 If mFINIQUITO.FechaIngreso >= FECHA Then
                     FECHA = mFINIQUITO.FechaIngreso
                 End If
@@ -485,7 +485,7 @@ Public Class CLS_PM_PELRIRIO_fin
                 mConcepto("EX30").Total = ExentoMonto
                 mConcepto("30").Exento = ExentoMonto
                 mConcepto("30").Gravado = mConcepto("30").Total - mConcepto("30").Exento
-            ElseIf mConcepto("30").Total < ExentoMonto And ExentoMonto > 0 Then
+            ElseIf mConcepto("30").Total <= ExentoMonto And ExentoMonto > 0 Then
                 mConcepto("EX30").Total = mConcepto("30").Total
                 mConcepto("30").Exento = mConcepto("30").Total
                 mConcepto("30").Gravado = mConcepto("30").Total - mConcepto("30").Exento
@@ -904,8 +904,8 @@ Public Class CLS_PM_PELRIRIO_fin
                 mConcepto("EX49").Total = EX49
                 mConcepto("EXEN").Total += mConcepto("EX49").Total
                 mConcepto("PGR1").Total += (mConcepto("45").Total - mConcepto("EX49").Total)
-                mConcepto("49").Exento = EX49
-                mConcepto("49").Gravado = mConcepto("49").Total - mConcepto("49").Exento
+                mConcepto("45").Exento = EX49
+                mConcepto("45").Gravado = mConcepto("45").Total - mConcepto("45").Exento
             End If
         Catch ex As Exception
             MessageBox.Show("p_45_ValesDespensa_FIN " & mTRABAJADOR.Clave.Trim & "): " & ex.Message)
@@ -1000,9 +1000,8 @@ Public Class CLS_PM_PELRIRIO_fin
             If mConcepto.Capturado Then
                 mConcepto.Total = mConcepto.Cap1
             Else
-                If mSALDOS("49Y") IsNot Nothing Then
-                    ' The test looks at the 49Y balance, but the amount is read from the 64
-                    ' balance.
+                If mSALDOS("64") IsNot Nothing Then
+                    ' The amount is read from the 64 (savings box) balance.
                     mConcepto.Total = mSALDOS("64").Saldo
                 End If
             End If
