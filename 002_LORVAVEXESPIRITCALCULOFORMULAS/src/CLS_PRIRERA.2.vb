@@ -37,6 +37,10 @@ Partial Public Class CLS_PRIRERA
                 ElseIf X("21").Cap2 <> 0 Then
                     X("21").Total = X("21").Cap2
                     Exit Function
+                ElseIf X("21").Cap3 <> 0 AndAlso gPARAMS02.TipoPrimaVacacional = "P" Then
+                    p_21_PRIMA_VACACIONAL_PROPORCIONAL_(T, P, X, A)
+                ElseIf X("21").Cap3 <> 0 AndAlso gPARAMS02.TipoPrimaVacacional = "C" Then
+                    p_21_PRIMA_VACACIONAL_CAPTURADA_(T, P, X, A)
                 Else
                     X("21").Total = 0
                 End If
@@ -201,7 +205,7 @@ Partial Public Class CLS_PRIRERA
                 If T.ClaveCompania.Trim = "009" Then
                     X("21").Cap3 = X("21").Total / 365
                     Dim iDiasPago As Integer
-                    iDiasPago = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(Fecha.Day.ToString & "/" & Fecha.Month.ToString & "/" & Now.Year)) And (P.FechaFinal >= CDate(Fecha.Day.ToString & "/" & Fecha.Month.ToString & "/" & Now.Year))
+                    iDiasPago = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(sFechaBase)) And (P.FechaFinal >= CDate(sFechaBase))
 
                     X("21").Total = X("21").Cap3 * iDiasPago
                 End If
