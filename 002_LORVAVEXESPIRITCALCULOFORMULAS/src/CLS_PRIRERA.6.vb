@@ -36,9 +36,10 @@ Partial Public Class CLS_PRIRERA
             End If
 
             Dim años As Integer
-            ' DateDiff by year counts calendar-year boundaries, not full years, so a hire in
-            ' December and a period ending the next January gives 1 + 1 = 2.
-            años = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' DateDiff by year counts calendar-year boundaries, not full years, so the boundary of
+            ' a final year whose anniversary is not yet reached is not counted: a hire in
+            ' December and a period ending the next January gives 0 + 1 = 1.
+            años = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(mTRABAJADOR.FechaIngreso.AddYears(CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal))) > mPERIODO.FechaFinal, 0, 1)
 
             ' The lookup needs a row whose CLAVE_FACTOR is the trimmed worker type and whose
             ' antiguedad is the year count as text. Apostrophes are doubled so they stay inside
@@ -98,7 +99,7 @@ Partial Public Class CLS_PRIRERA
             Dim AplicaQuincenaFeb28 As Integer = IIf(Mid$(mPERIODO.Categoria, 1, 1) = "S", 1, 0)
 
             Dim años As Integer
-            años = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            años = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(mTRABAJADOR.FechaIngreso.AddYears(CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal))) > mPERIODO.FechaFinal, 0, 1)
             ' This is the same seniority lookup as the vacation provision, so both use one year
             ' count.
             Dim rows() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" + mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") + "' AND antiguedad = '" + (años).ToString + "'")
@@ -129,18 +130,18 @@ Partial Public Class CLS_PRIRERA
             Dim CALC_2_SN As String
 
             For Each mcocepto As CLS_CONCEPTO In mCONCEPTOS
-                ' The trailing comma makes the key match an entry of the comma-separated list
-                ' Conceptos2pSn.
+                ' With the trailing comma, and a leading one on both sides, the key matches only
+                ' a whole entry of the comma-separated lists, blanks removed.
                 CALC_2_SN = mcocepto.Clave.Trim + ","
 
                 ' Only perceptions that are totalled and non-zero count toward the payroll-tax
                 ' base.
-                If ((InStr(gPARAMS02.Conceptos2pSn, CALC_2_SN) <> 0) And (mcocepto.TipoConcepto.Trim = "P") And (mcocepto.Total <> 0) And (mcocepto.Totaliza = True)) Then
+                If ((InStr("," + Replace(gPARAMS02.Conceptos2pSn, " ", ""), "," + CALC_2_SN) <> 0) And (mcocepto.TipoConcepto.Trim = "P") And (mcocepto.Total <> 0) And (mcocepto.Totaliza = True)) Then
                     mCONCEPTOS("2%SN").Total += mcocepto.Total * gPARAMS02._2PorcientoSobreNomina
                     mCONCEPTOS("B2%N").Total += mcocepto.Total
                 End If
 
-                If InStr(gPARAMS02.ConceptosIETU, mcocepto.Clave.Trim) <> 0 Then
+                If InStr("," + Replace(gPARAMS02.ConceptosIETU, " ", "") + ",", "," + CALC_2_SN) <> 0 Then
                     mCONCEPTOS("BIETU").Total += mcocepto.Total
                 End If
             Next mcocepto
@@ -331,13 +332,13 @@ Partial Public Class CLS_PRIRERA
         Else
             fecha = Convert.ToDateTime(dia & "/" & mes & "/" & Date.Now.Year.ToString)
         End If
-        ' DateDiff counts day boundaries, so an anniversary falling today gives 0 and the previous
-        ' year's date is returned.
+        ' DateDiff counts day boundaries, so an anniversary falling today gives 0 and today's
+        ' date is returned.
         Dim dias As Integer = DateDiff(DateInterval.Day, fecha, Date.Now)
 
         ' Example: hired 15/03 and today 10/03, so this year's date is still ahead and last year's
         ' 15/03 is returned.
-        If dias > 0 Then
+        If dias >= 0 Then
             Return fecha
         Else
             If mes = 2 And dia = 29 AndAlso DateTime.IsLeapYear(DateTime.Now.Year - 1) = False Then esb = 1 Else esb = 0
