@@ -25,6 +25,7 @@ Partial Public Class CLS_PRIRERA
                         ' Only 10, EX10 and 11 are reset. The Cap1 and Total of 17 and 18 are
                         ' added to below without a reset, so they keep any earlier value.
                         mCONCEPTOS.Item("10").Total = 0
+                        mCONCEPTOS.Item("10").Exento = 0
                         mCONCEPTOS.Item("EX10").Total = 0
                         mCONCEPTOS.Item("11").Total = 0
                         Dim AcumEx As Double = 0
@@ -91,11 +92,11 @@ Partial Public Class CLS_PRIRERA
                                 ' restart on the next one.
                                 AcumEx = 0
                             End If
-                            ' MontoA holds the count of raw overtime records, not a money amount.
+                            ' MontoA holds the week's rest days rounded up, not a money amount.
                             ' It reaches the helpers as their nExentos argument, and only
                             ' SUB_DESCANSO_ reads it, so the rest-day exempt ceiling there grows
-                            ' with this count.
-                            MontoA = i
+                            ' with these days.
+                            MontoA = Ceiling(mTiempo.DescansoActuales)
                             nHorasExentas = IIf(Mid(mPERIODO.Categoria, 1, 1) = "Q", 18, 9)
                             nHorasDobles = 9
                             With mTiempo
@@ -116,7 +117,9 @@ Partial Public Class CLS_PRIRERA
                                 With mCONCEPTOS.Item("10")
                                     .Cap1 += mTiempo.HorasExtraDobles
                                     .Total += resultado(0)
+                                    .Exento += resultado(1)
                                 End With
+                                mCONCEPTOS.Item("EX10").Total += resultado(1)
 
                                 AcumEx += resultado(3)
 
@@ -189,8 +192,8 @@ Partial Public Class CLS_PRIRERA
                             End If
                         Next
 
-                        ' Inside this function EX10 is only ever set to zero, so the EXEN increase
-                        ' comes from EX17 and EX18 as set elsewhere. EXEN is added to, not reset.
+                        ' EX10 holds the double-time exempt parts summed above, while EX17 and EX18
+                        ' are set elsewhere. EXEN is added to, not reset.
                         With mCONCEPTOS.Item("EXEN") 'esto va a doble y triple
                             .Total += mCONCEPTOS.Item("EX10").Total
                             .Total += mCONCEPTOS.Item("EX17").Total
@@ -468,7 +471,8 @@ Partial Public Class CLS_PRIRERA
                                     Exenta = mCONCEPTOS.Item("10").Exento + mCONCEPTOS.Item("17").Exento + mCONCEPTOS.Item("18").Exento
 
                                     If Exenta > ExentaFija Then
-                                        mCONCEPTOS.Item("10C").Exento = ExentaFija - Exenta
+                                        mCONCEPTOS.Item("10C").Exento = Max(0, ExentaFija - Exenta)
+                                        mCONCEPTOS.Item("10C").Gravado = mCONCEPTOS.Item("10C").Total - mCONCEPTOS.Item("10C").Exento
                                     End If
                                 End If
                                 ' The 10C exempt part goes into both EX10 and EXEN directly.
