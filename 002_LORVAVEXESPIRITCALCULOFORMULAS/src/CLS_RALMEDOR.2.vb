@@ -352,7 +352,7 @@ Partial Public Class CLS_RALMEDOR
                     pC.Item("21").Gravado = pC.Item("21").Total - pC.Item("21").Exento
                 End If
             Else
-                If mSMG > pC.Item("21").Total And pC.Item("21").Total > 0 Then
+                If mSMG < pC.Item("21").Total And pC.Item("21").Total > 0 Then
                     pC.Item("EX21").Total = mSMG
                     pC.Item("PGR1").Total += (pC.Item("21").Total - mSMG)
                     pC.Item("21").Exento = mSMG
@@ -383,9 +383,11 @@ Partial Public Class CLS_RALMEDOR
             Dim fechaIngreso As Date = IIf(pMP.FechaIngreso = Nothing, pMP.FechaAlta, pMP.FechaIngreso)
 
             ' Pays only when the worker joined before the period starts and the period spans
-            ' this year's hire-date anniversary, built from the day and month of fechaIngreso
-            ' and Date.Now.Year. In any other period concept 21 is left as it was.
-            If fechaIngreso < pP.FechaInicial And pP.FechaInicial <= CDate(fechaIngreso.Day.ToString & "/" & fechaIngreso.Month.ToString & "/" & Date.Now.Year) And pP.FechaFinal >= CDate(fechaIngreso.Day.ToString & "/" & fechaIngreso.Month.ToString & "/" & Date.Now.Year) Then
+            ' the hire-date anniversary, built from fechaIngreso in the year of the period.
+            ' In any other period concept 21 is left as it was.
+            Dim fechaAniversario As Date = fechaIngreso.AddYears(pP.FechaFinal.Year - fechaIngreso.Year)
+            If fechaAniversario > pP.FechaFinal Then fechaAniversario = fechaIngreso.AddYears(pP.FechaInicial.Year - fechaIngreso.Year)
+            If fechaIngreso < pP.FechaInicial And pP.FechaInicial <= fechaAniversario And pP.FechaFinal >= fechaAniversario Then
                 ' Counts days of service up to two months before the period start, in 365-day
                 ' years, truncated, plus one. For example, 1,500 days gives 4.1, which becomes
                 ' 4 and then 5.
@@ -426,7 +428,7 @@ Partial Public Class CLS_RALMEDOR
                         pC.Item("21").Gravado = pC.Item("21").Total - pC.Item("21").Exento
                     End If
                 Else
-                    If mSMG > pC.Item("21").Total And pC.Item("21").Total > 0 Then
+                    If mSMG < pC.Item("21").Total And pC.Item("21").Total > 0 Then
                         pC.Item("EX21").Total = mSMG
                         pC.Item("PGR1").Total += (pC.Item("21").Total - mSMG)
                         pC.Item("21").Exento = mSMG
