@@ -189,8 +189,8 @@ Partial Public Class CLS_RALMEDOR : Implements I_FORMULARIO
                     End If
                 Else ' FALSE CAPTURA DEL PERIODO ANTERIOR O DE LA BASE DE DATOS PERIODO ANTERIOR
 
-                    primer_dia = "01/01/" & Date.Now.Year.ToString
-                    ' A hire date inside the current year moves the start forward.
+                    primer_dia = "01/01/" & mTRABAJADOR.FechaBaja.Year.ToString
+                    ' A hire date inside the termination year moves the start forward.
                     If mTRABAJADOR.FechaIngreso >= primer_dia Then
                         primer_dia = mTRABAJADOR.FechaIngreso
                     End If
@@ -524,7 +524,7 @@ Partial Public Class CLS_RALMEDOR : Implements I_FORMULARIO
          ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         With mCONCEPTOS
             Try
-                Dim HDIAS_VAC_TOMADOS As Integer
+                Dim HDIAS_VAC_TOMADOS As Double
                 Dim DIAS_PROPORCION As Integer
 
                 Dim HSALARIO_MINIMO As Double
@@ -552,7 +552,7 @@ Partial Public Class CLS_RALMEDOR : Implements I_FORMULARIO
 
                     'SUMANDO LOS DIAS DE VACACIONES
                     'CONSULTANDO LOS PERIODOS
-                    HDIAS_VAC_TOMADOS = .Item("DVIG").Total + .Item("DVAC").Total + .Item("02").Total
+                    HDIAS_VAC_TOMADOS = .Item("DVIG").Total + .Item("DVAC").Total
 
                     ' The test here is on "S", the reverse of the premiums. An empty or other
                     ' type takes the Cp percentage in this fund but the Sp rate in the
