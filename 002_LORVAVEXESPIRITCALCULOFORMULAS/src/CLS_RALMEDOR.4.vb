@@ -20,7 +20,7 @@ Partial Public Class CLS_RALMEDOR
 
 
         Dim mCONCEPTO As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS
-        Dim mD As Integer
+        Dim mD As Double
         Dim md15y26x15sm As Double
         Dim mValesAutomaticos As Double
         Dim mSueldoDiario As Double
@@ -42,9 +42,9 @@ Partial Public Class CLS_RALMEDOR
             mTRABAJADOR_ = mTRABAJADOR
             mCONCEPTO = mCONCEPTOS
 
-            ' Voucher days are DVIG plus DVAC plus concept 02. The same count drives the
-            ' automatic amount and the exempt limit below.
-            mD = (mCONCEPTO("DVIG").Total + mCONCEPTO("DVAC").Total + mCONCEPTO("02").Total)
+            ' Voucher days are DVIG plus DVAC. The same count drives the automatic amount
+            ' and the exempt limit below.
+            mD = (mCONCEPTO("DVIG").Total + mCONCEPTO("DVAC").Total)
 
             mSM = GetSalarioMinimo_( _
                                 mTRABAJADOR_, _
@@ -118,8 +118,8 @@ Partial Public Class CLS_RALMEDOR
             ' this must run before them.
             mCONCEPTO("PGR1").Total += mCONCEPTO("45").Total - mCONCEPTO("EX49").Total
 
-            mCONCEPTO("49").Exento = mEXENTO
-            mCONCEPTO("49").Gravado = mCONCEPTO("49").Total - mCONCEPTO("49").Exento
+            mCONCEPTO("45").Exento = mEXENTO
+            mCONCEPTO("45").Gravado = mCONCEPTO("45").Total - mCONCEPTO("45").Exento
 
 
 
@@ -485,17 +485,17 @@ Partial Public Class CLS_RALMEDOR
                 mCONCEPTO("PGR1").Total = mCONCEPTO("PGR1").Cap1
                 ' A captured PGR1 replaces the period Total and projects from this period's
                 ' days only, discarding the accumulated average above.
-                mGRAVADO = (mCONCEPTO("PGR1").Total / mDiasTrabajados) * 30.4166
+                mGRAVADO = If(mDiasTrabajados > 0, (mCONCEPTO("PGR1").Total / mDiasTrabajados) * 30.4166, 0)
 
             ElseIf mCONCEPTO("PGR1").Cap2 <> 0 Then
 
                 mCONCEPTO("PGR1").Total = mCONCEPTO("PGR1").Cap2
-                mGRAVADO = (mCONCEPTO("PGR1").Total / mDiasTrabajados) * 30.4166
+                mGRAVADO = If(mDiasTrabajados > 0, (mCONCEPTO("PGR1").Total / mDiasTrabajados) * 30.4166, 0)
 
             ElseIf mCONCEPTO("PGR1").Cap3 <> 0 Then
 
                 mCONCEPTO("PGR1").Total = mCONCEPTO("PGR1").Cap3
-                mGRAVADO = (mCONCEPTO("PGR1").Total / mDiasTrabajados) * 30.4166
+                mGRAVADO = If(mDiasTrabajados > 0, (mCONCEPTO("PGR1").Total / mDiasTrabajados) * 30.4166, 0)
 
             End If
 
@@ -1017,10 +1017,10 @@ Partial Public Class CLS_RALMEDOR
                     mSDIVDx = mTRABAJADOR_.SueldoIntegrado
 
                     '' OBTENER DATOS 
-                    mROWS = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    mROWS = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
-                    ' Rates come from the newest dbPORCIMSS row dated on or before now. With
-                    ' no such row, every rate stays zero and the contribution totals zero.
+                    ' Rates come from the newest dbPORCIMSS row dated on or before the period's
+                    ' start. With no such row, every rate stays zero and the contribution totals zero.
                     If mROWS.Length > 0 Then
                         D = mROWS(0)
 
