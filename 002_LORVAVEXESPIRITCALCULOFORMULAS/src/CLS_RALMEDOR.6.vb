@@ -350,14 +350,13 @@ Partial Public Class CLS_RALMEDOR
                         CPSs = gPARAMS02.ConceptosPrevisionSocial
 
 
-                        ' Iterating a String yields its characters, so each single character of
-                        ' gPARAMS02.ConceptosPrevisionSocial is looked up as its own concept key,
-                        ' and a key longer than one character is never looked up whole.
-                        For Each concept In CPSs
+                        ' Each key of gPARAMS02.ConceptosPrevisionSocial, separated by commas,
+                        ' semicolons, bars or spaces, is looked up whole as its own concept key.
+                        For Each concept In CPSs.Split(New Char() {","c, ";"c, "|"c, " "c}, StringSplitOptions.RemoveEmptyEntries)
                             ' This adds onto whatever 49 already holds, so a captured amount stays
                             ' in, and a second call for the same worker adds the concepts again.
                             ' EXEN and PGR1 accumulate the same way.
-                            .Item("49").Total += .Item(concept).Total
+                            .Item("49").Total += .Item(CStr(concept).Trim).Total
                         Next
 
                         ' The exempt part is the smaller of the 49 total and the cap, and the rest
