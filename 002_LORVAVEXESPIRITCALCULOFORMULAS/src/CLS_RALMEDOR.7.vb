@@ -30,9 +30,9 @@ Partial Public Class CLS_RALMEDOR : Implements I_FORMULARIO
             ' With a minimum wage of 100, the cap is 2500 and the excess threshold is 300.
             qSMLGDF = qSM * 25
             qSMDGDF = qSM * 3
-            ' Takes the newest rate row dated on or before the current clock time. If there is
+            ' Takes the newest rate row dated on or before the period's start. If there is
             ' no row, every rate stays 0 and the IMSS provision comes out 0.
-            Dim dr As System.Data.DataRow() = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            Dim dr As System.Data.DataRow() = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             Dim drw As System.Data.DataRow
             Dim qCFP As Double = 0, qCPP As Double = 0, qPDP As Double = 0, qCRPP As Double = 0, qIVP As Double = 0, qGUARD As Double = 0, qIVST As Double = 0, qRET As Double = 0
             If dr.Length > 0 Then
@@ -114,10 +114,10 @@ Partial Public Class CLS_RALMEDOR : Implements I_FORMULARIO
         Dim qCONCEPTOS As CLS_COLLECTION_CONCEPTOS, qDiasAguinaldos As Integer, qTotalAguinaldos As Double, qDiasFactor As Integer
         Try
             qCONCEPTOS = mCONCEPTOS
-            ' DateDiff by year counts calendar-year boundaries crossed, not completed years.
-            ' Someone hired in December whose period ends the next January gets 1, so the
-            ' seniority factor is 2.
-            qDiasFactor = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' DateDiff by year counts calendar-year boundaries crossed; the +1 is dropped when the
+            ' anniversary in the final year falls after the period end, giving completed years + 1.
+            ' Someone hired in December whose period ends the next January gets a factor of 1.
+            qDiasFactor = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
             Dim dr As System.Data.DataRow()
             ' antiguedad is compared as a quoted string. With no matching row the total stays
             ' 0, and 0 is still written to the concept.
@@ -141,7 +141,7 @@ Partial Public Class CLS_RALMEDOR : Implements I_FORMULARIO
         Dim qCONCEPTOS As CLS_COLLECTION_CONCEPTOS, qDiasAguinaldos As Integer, qTotalAguinaldos As Double, qDiasFactor As Integer
         Try
             qCONCEPTOS = mCONCEPTOS
-            qDiasFactor = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            qDiasFactor = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
             Dim dr As System.Data.DataRow()
             dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & qDiasFactor & "'")
             If dr.Length > 0 Then
@@ -158,7 +158,7 @@ Partial Public Class CLS_RALMEDOR : Implements I_FORMULARIO
         Dim qCONCEPTOS As CLS_COLLECTION_CONCEPTOS, qDiasVacaciones As Integer, qTotalVacaciones As Double, qDiasFactor As Integer
         Try
             qCONCEPTOS = mCONCEPTOS
-            qDiasFactor = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            qDiasFactor = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
             Dim dr As System.Data.DataRow()
             dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & qDiasFactor & "'")
             If dr.Length > 0 Then
@@ -175,7 +175,7 @@ Partial Public Class CLS_RALMEDOR : Implements I_FORMULARIO
         Dim qCONCEPTOS As CLS_COLLECTION_CONCEPTOS, qDiasVacaciones As Integer, qPorcentajePrima As Double, qTotalPrima As Double, qDiasFactor As Integer
         Try
             qCONCEPTOS = mCONCEPTOS
-            qDiasFactor = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            qDiasFactor = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
             Dim dr As System.Data.DataRow()
             dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & qDiasFactor & "'")
             If dr.Length > 0 Then
@@ -342,10 +342,10 @@ Partial Public Class CLS_RALMEDOR : Implements I_FORMULARIO
         Try
             mCONCEPTOS("2%SN").Total = 0
             For Each c In mCONCEPTOS
-                ' The key plus a comma is searched for inside the comma-separated
-                ' Conceptos2pSn list. A nonzero InStr position counts as true.
-                sConceptos = c.Clave.Trim & ","
-                If InStr(gPARAMS02.Conceptos2pSn, sConceptos) And c.TipoConcepto.Trim = "P" And c.Total <> 0 And c.Totaliza = True Then
+                ' The key wrapped in commas is searched for inside the comma-separated
+                ' Conceptos2pSn list, also wrapped in commas. A nonzero InStr position counts as true.
+                sConceptos = "," & c.Clave.Trim & ","
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", sConceptos) And c.TipoConcepto.Trim = "P" And c.Total <> 0 And c.Totaliza = True Then
                     ' The parameter is used as a fraction, not divided by 100. A value of 0.02
                     ' on 10000 adds 200.
                     mCONCEPTOS("2%SN").Total += c.Total * gPARAMS02._2PorcientoSobreNomina
