@@ -83,10 +83,9 @@ Partial Public Class CLS_RALMEDOR
 
                     ''Si hay cheq elec Extrangero
 
-                    Con.Item("50").Cap1 = Con.Item("50").Cap1 - Con.Item("CHEQ").Total
-                    ' Cap1 now holds the captured amount minus the CHEQ total. Saving it below
-                    ' as an incident keeps that reduced figure as the stored capture.
-                    Con.Item("50").Total = Con.Item("50").Cap1
+                    Con.Item("50").Total = Con.Item("50").Cap1 - Con.Item("CHEQ").Total
+                    ' Total holds the captured amount minus the CHEQ total. Cap1 keeps the
+                    ' captured amount, which is saved below as the stored capture.
 
                     Con.Item("50").Capturado = True
                     Con.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
@@ -102,11 +101,11 @@ Partial Public Class CLS_RALMEDOR
 
                     ''Si hay cheq elec Extrangero
 
-                    Con.Item("50").Cap1 = Con.Item("61").Total - Con.Item("CHEQ").Total
+                    Con.Item("50").Cap1 = Con.Item("61").Total
                     ' Uncaptured cash pay is the voucher payment in 61 less the electronic
-                    ' check, so 850 in 61 and 300 in CHEQ leave 550. It is stored in Cap1 and
-                    ' saved like a capture.
-                    Con.Item("50").Total = Con.Item("50").Cap1
+                    ' check, so 850 in 61 and 300 in CHEQ leave 550. The voucher payment is
+                    ' stored in Cap1 and saved like a capture.
+                    Con.Item("50").Total = Con.Item("50").Cap1 - Con.Item("CHEQ").Total
 
                     Con.Item("50").Capturado = True
                     Con.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
