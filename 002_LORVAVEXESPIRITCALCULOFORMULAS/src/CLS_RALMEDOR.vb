@@ -78,6 +78,7 @@ Partial Public Class CLS_RALMEDOR
                 mCONCEPTOS.Item("02").Exento = 0
                 mCONCEPTOS.Item("02").Gravado = mCONCEPTOS.Item("02").Total - _
                                                 mCONCEPTOS.Item("02").Exento
+                mCONCEPTOS.Item("PGR1").Total += mCONCEPTOS.Item("02").Total
             End With
 
         Catch ex As Exception
@@ -246,8 +247,8 @@ Partial Public Class CLS_RALMEDOR
         Try
 
             With mCONCEPTOS
-                ' Only these Totals are cleared; Cap1 and Exento of 10, 11, 17 and 18 are
-                ' added to below, so they keep whatever they held on entry.
+                ' Only these Totals are cleared; Cap1 and Exento of 10, 17 and 18 are
+                ' added to below, so they keep whatever they held on entry; 11 is assigned.
                 .Item("10").Total = 0
                 .Item("EX10").Total = 0
                 .Item("11").Total = 0
@@ -255,9 +256,9 @@ Partial Public Class CLS_RALMEDOR
 
                 Dim lTiempos As New CLS_TIEMPoEXTRA
                 ' Folds every weekly record into one aggregate. Total counts how often Semana
-                ' differs from the previous record's, the first record counting when its
-                ' Semana differs from a fresh object's. ClavePeriodo and Semana end as the
-                ' last record's values.
+                ' differs from the previous record's; the first record is not counted.
+                ' ClavePeriodo and Semana end as the last record's values.
+                Dim lPrimero As Boolean = True
                 For Each lConcepto As CLS_TIEMPoEXTRA In mCONCEPTOSHrs
                     With lConcepto
                         lTiempos.DescansoActuales += .DescansoActuales
@@ -270,8 +271,9 @@ Partial Public Class CLS_RALMEDOR
                         lTiempos.HorasExtraAnteriores += .HorasExtraAnteriores
                         lTiempos.HorasExtraTotales += .HorasExtraTotales
                         lTiempos.ClavePeriodo = .ClavePeriodo
-                        lTiempos.Total += IIf(lTiempos.Semana = .Semana, 0, 1)
+                        lTiempos.Total += IIf(lPrimero OrElse lTiempos.Semana = .Semana, 0, 1)
                         lTiempos.Semana = .Semana
+                        lPrimero = False
                     End With
                 Next
                 Dim mHorasExtraAnteriores As Double = 0  ' Variable que guarda la hora extra anterior para cambiar los exentos
@@ -326,7 +328,7 @@ Partial Public Class CLS_RALMEDOR
                             SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, mHorasCalculo)
 
                         With mCONCEPTOS
-                            .Item("11").Cap1 += mHorasCalculo
+                            .Item("11").Cap1 = mHorasCalculo
                             .Item("11").Total += lHorasExtraTriple(0)
 
                             .Item("PGR1").Total += lHorasExtraTriple(2)
@@ -356,7 +358,7 @@ Partial Public Class CLS_RALMEDOR
                             lHorasExtraTriple =
                                 SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, mHorasCalculo)
                             With mCONCEPTOS
-                                .Item("11").Cap1 += mHorasCalculo
+                                .Item("11").Cap1 = mHorasCalculo
                                 .Item("11").Total += lHorasExtraTriple(0)
 
                                 .Item("PGR1").Total += lHorasExtraTriple(2)
@@ -380,7 +382,7 @@ Partial Public Class CLS_RALMEDOR
                         .Item("17").Total = .Item("17").Cap2
                         .Item("EX17").Total += lFestivo(1)
 
-                        .Item("PGR1").Total += lFestivo(2)
+                        .Item("PGR1").Total += .Item("17").Cap2 - lFestivo(1)
 
                         .Item("17").Exento += lFestivo(1)
                         .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
@@ -591,7 +593,7 @@ Partial Public Class CLS_RALMEDOR
             With mTRABAJADOR
                 If Dias > 0 Then
                     Dim mSalarioMinimo As Double = GetSalarioMinimo_(mTRABAJADOR, mPERIODO)
-                    Dim mMontoMaximoExentos As Double = mSalarioMinimo * 5 * nExentos
+                    Dim mMontoMaximoExentos As Double = Math.Max(0.0, mSalarioMinimo * 5 * nExentos - MontoAnterior)
 
                     ' Rest-day pay is counted in days at twice the daily salary; the exempt
                     ' split then follows the same rules as double hours.
@@ -627,7 +629,7 @@ Partial Public Class CLS_RALMEDOR
                     ' ceiling of 15 minimum wages, while 2 days stay at 2.
                     nExentos = IIf((Dias - CDbl(Math.Truncate(CDec(Dias)))) > 0,
                                    Math.Truncate(CDec(Dias)) + 1, Math.Truncate(CDec(Dias)))
-                    Dim mMontoMaximoExentos As Double = mSalarioMinimo * 5 * nExentos
+                    Dim mMontoMaximoExentos As Double = Math.Max(0.0, mSalarioMinimo * 5 * nExentos - MontoAnterior)
 
                     ' Holiday pay is counted in days, not hours, at twice the daily salary:
                     ' 400 and 1.5 days give 1200.
