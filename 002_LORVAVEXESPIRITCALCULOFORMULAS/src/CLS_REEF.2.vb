@@ -135,16 +135,20 @@ Partial Public Class CLS_REEF
             tmCONCEPTOS.Item("PGR1").Total += tmCONCEPTOS.Item("17").Total
             tmCONCEPTOS.Item("17").Exento = 0
             ' The exempt cap is 5 minimum wages below 2 days and 10 minimum wages from 2 days up.
-            ' Exento is set only when half the total exceeds that cap. For example, with 1 day, a
+            ' Half the total is exempt, limited to that cap. For example, with 1 day, a
             ' wage of 1200 and a minimum wage of 100: total 2400, half 1200 > 500, so 500 is
             ' exempt and 1900 is taxable.
             If tmCONCEPTOS.Item("17").Cap1 < 2 Then
                 If tmCONCEPTOS.Item("17").Total / 2 > xSalarioMinimo * 5 Then
                     tmCONCEPTOS.Item("17").Exento = xSalarioMinimo * 5
+                Else
+                    tmCONCEPTOS.Item("17").Exento = tmCONCEPTOS.Item("17").Total / 2
                 End If
             Else
                 If tmCONCEPTOS.Item("17").Total / 2 > xSalarioMinimo * 10 Then
                     tmCONCEPTOS.Item("17").Exento = xSalarioMinimo * 10
+                Else
+                    tmCONCEPTOS.Item("17").Exento = tmCONCEPTOS.Item("17").Total / 2
                 End If
             End If
 
