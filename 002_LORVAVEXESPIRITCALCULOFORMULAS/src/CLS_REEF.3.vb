@@ -574,9 +574,9 @@ Partial Public Class CLS_REEF
                                 total = 0
                             End If
                         Else
-                            Dim dias_trabajados As Integer
-                            ' The day counts are Doubles, but the sum is stored in an Integer,
-                            ' so fractional day totals are rounded to a whole number.
+                            Dim dias_trabajados As Double
+                            ' The day counts are Doubles, and the sum is stored in a Double,
+                            ' so fractional day totals are kept as they are.
                             dias_trabajados = mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("DVAC").Total + mCONCEPTOS.Item("DPEND").Total
 
                             Dim bono As Double
