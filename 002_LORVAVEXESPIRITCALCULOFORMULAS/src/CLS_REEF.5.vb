@@ -130,9 +130,10 @@ Partial Public Class CLS_REEF
                 If oPERIODO.IsMesFin Then
                     F_CREDITO_ = F_CREDITO_ - oANUALES.Item("CRED").AcumuladoMensual
                 Else
-                    ' Outside month end the credit is scaled to elapsed days, and accumulated CRED
-                    ' is not subtracted.
+                    ' Outside month end the credit is scaled to elapsed days before subtracting
+                    ' accumulated CRED.
                     F_CREDITO_ = F_CREDITO_ / F_DIAS_PROYECTA_ * F_DIASA_
+                    F_CREDITO_ = F_CREDITO_ - oANUALES.Item("CRED").AcumuladoMensual
                 End If
                 oCONCEPTOS.Item("CRED").Total = F_CREDITO_
                 If oCONCEPTOS.Item("CRED").Cap1 <> 0 Then
@@ -609,8 +610,7 @@ Partial Public Class CLS_REEF
             ' Every projection below uses this fixed value, not gPARAMS02.DiasProyecta.
             F_DIAS_PROYECTA_ = 30.4166
 
-            ' F_DIAS_ is a Double divisor below, so zero days yield Infinity or NaN rather than an
-            ' exception.
+            ' F_DIAS_ is a Double divisor below; with zero days the base is set to zero.
             F_DIAS_ = oCONCEPTOS.Item("DVIG").Total + _
                         oCONCEPTOS.Item("DVAC").Total + _
                         oCONCEPTOS.Item("DPEND").Total
@@ -629,6 +629,7 @@ Partial Public Class CLS_REEF
                 oCONCEPTOS.Item("PGR1").Total = oCONCEPTOS.Item("PGR1").Cap3
                 F_PERCEPCION_DIARIA_ = oCONCEPTOS.Item("PGR1").Total / F_DIAS_ * F_DIAS_PROYECTA_
             End If
+            If F_DIAS_ = 0 Then F_PERCEPCION_DIARIA_ = 0
             ' The base is the period's PGR1 scaled to a month, e.g. 1,500 / 15 * 30.4166 ≈
             ' 3,041.66. The amounts found on it are scaled back by F_DIAS_ / F_DIAS_PROYECTA_.
             oTABLA_ISR_DIARIO_ = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(F_PERCEPCION_DIARIA_)
