@@ -32,10 +32,10 @@ Partial Public Class CLS_REEF
                                 ' capped at what is still owed: Saldo 500 with Descuento 200 adds
                                 ' 200, while Saldo 150 with Descuento 200 adds only 150.
                                 .Total = .Total + IIf(mTotal > 0, mDescuento.Descuento, mDescuento.Saldo)
-                                ' Assigned on every matching row, so with several 51C rows only
-                                ' the last row's remainder stays here. A remainder of exactly zero
-                                ' also lands on the Saldo branch above and is stored as 0.
-                                mCONCEPTOS.Item("51C").Saldo = IIf(mTotal > 0, mTotal, 0)
+                                ' Added on every matching row, so with several 51C rows this
+                                ' holds the sum of their remainders. A remainder of exactly zero
+                                ' also lands on the Saldo branch above and adds 0.
+                                mCONCEPTOS.Item("51C").Saldo = mCONCEPTOS.Item("51C").Saldo + IIf(mTotal > 0, mTotal, 0)
                             End With
                         End If
                     Next
@@ -112,10 +112,10 @@ Partial Public Class CLS_REEF
                                                         + mCONCEPTOS.Item("45").Total) / .DiasTrabajados
                                 mSUELDO_COTIZA = .SueldoIntegrado
 
-                                ' Takes the newest rate row effective as of the current clock
-                                ' date, not the period's dates. If no row qualifies, every rate
-                                ' stays 0 and the dues come out 0.
-                                vIMSS = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                                ' Takes the newest rate row effective as of the period's start
+                                ' date. If no row qualifies, every rate stays 0 and the dues
+                                ' come out 0.
+                                vIMSS = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                                 If vIMSS.Length > 0 Then
                                     vIMSS_ = vIMSS(0)
                                     ' Rates are stored as percentages and divided by 100 below.
