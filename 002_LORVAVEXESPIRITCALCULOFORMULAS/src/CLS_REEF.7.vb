@@ -470,8 +470,13 @@ Partial Public Class CLS_REEF
                     ' amount moved out of net pay. Running this twice in one calculation would
                     ' add it to DEDU twice.
                     .Item("DEDU").Total += .Item("AJUS").Total
+                ElseIf UCase(mTRABAJADOR.TipoPago.Trim) = "TARJETA" Then
+                    Dim TOTAL As Integer = CInt(Decimal.Truncate(CDec(.Item("TARJ").Total + mTRABAJADOR.AJUSTE_anterior)))
+                    .Item("AJUS").Total = (.Item("TARJ").Total + mTRABAJADOR.AJUSTE_anterior) - TOTAL
+                    .Item("TARJ").Total = TOTAL
+                    .Item("DEDU").Total += .Item("AJUS").Total
                 Else
-                    ' Every payment type other than EFECTIVO, card included, adjusts CHEQ
+                    ' Every payment type other than EFECTIVO and TARJETA adjusts CHEQ
                     ' here. CInt throws OverflowException past the Integer range, and the
                     ' catch then leaves AJUS, CHEQ and DEDU unchanged.
                     Dim TOTAL As Integer = CInt(Decimal.Truncate(CDec(.Item("CHEQ").Total + mTRABAJADOR.AJUSTE_anterior)))
