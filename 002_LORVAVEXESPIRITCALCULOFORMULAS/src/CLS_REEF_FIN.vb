@@ -264,9 +264,9 @@ Partial Public Class CLS_REEF_fin
                     mc("30").Total = 0
                 End If
             Else
-                ' The year comes from the system clock, not from the period. Day and month are
+                ' The year comes from the termination date, not from the period. Day and month are
                 ' both 01, so the parse does not depend on the culture's date order.
-                FechaIni = CDate("01/01/" & Date.Now.Year.ToString)
+                FechaIni = CDate("01/01/" & trab.FechaBaja.Year.ToString)
                 If trab.FechaIngreso >= FechaIni Then
                     FechaIni = trab.FechaIngreso
                 End If
@@ -507,9 +507,9 @@ Partial Public Class CLS_REEF_fin
                     End If
                 End If
                 c.Exento = c.Total
-                ' In the captured branch EX44 is assigned, so it replaces what p_44 left
+                ' In the captured branch EX44 is added to, so it keeps what p_44 left
                 ' there.
-                mCONCEPTOS("EX44").Total = c.Exento
+                mCONCEPTOS("EX44").Total += c.Exento
             Else
                 If Not mSALDOS("54A") Is Nothing Then
                     c.Total = mSALDOS("54A").Saldo
@@ -647,7 +647,7 @@ Partial Public Class CLS_REEF_fin
                     End If
                 End If
             Else
-                If Not mSALDOS("49Y") Is Nothing Then
+                If Not mSALDOS("64") Is Nothing Then
                     cpto49Y.Total = mSALDOS("64").Saldo
                 End If
             End If
@@ -1186,9 +1186,9 @@ Partial Public Class CLS_REEF_fin
             SD3SMDF = SalarioMinimoDf * 25
             CSYSFM3 = SalarioMinimoDf * 3
 
-            ' Takes the most recent rate row not later than now. If there is none, every rate
-            ' stays 0.
-            porcentajes_pimss = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' Takes the most recent rate row not later than the period's start. If there is none,
+            ' every rate stays 0.
+            porcentajes_pimss = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If porcentajes_pimss.Length > 0 Then
                 dj = porcentajes_pimss(0)
                 prc1 = dj("cfp")
@@ -1368,7 +1368,7 @@ Partial Public Class CLS_REEF_fin
             ' fund payout.
             rv.p_42_FondoAhorro(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS)
             rv.p_44_LiquidacionFondoAhorroTrabajador(mTRABAJADOR, mPERIODO, mCONCEPTOS, mSALDOS)
-            ' p_44A must follow p_44. Its uncaptured branch adds to EX44 instead of assigning
+            ' p_44A must follow p_44. Both its branches add to EX44 instead of assigning
             ' it, so it relies on p_44 having set EX44 first.
             rv.p_44A_LiquidacionFondoAhorroEmpresa(mTRABAJADOR, mPERIODO, mCONCEPTOS, mSALDOS)
             rv.p_45_ValesDespensa_FIN(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS)
