@@ -307,17 +307,26 @@ Partial Public Class CLS_RENBERO
                 ' Keys are matched with a trailing comma. ConceptosPrevisionSocial must end every
                 ' key with a comma, the last one included, or that key is never added.
                 lClave = Concepto.Clave.Trim & ","
-                ' InStr returns a 1-based position or 0. And with True (-1) keeps a non-zero
-                ' position, which counts as True, so a match at any position passes.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, lClave) And (Concepto.TipoConcepto.Trim = "P") Then
+                ' Only a whole key from the list passes; a key that is just the tail of a longer
+                ' key does not.
+                If EnListaPrevisionSocial(lClave) And (Concepto.TipoConcepto.Trim = "P") Then
                     CONCEPTOS("49").Total = CONCEPTOS("49").Total + Concepto.Total
                 End If
             Next
-            CONCEPTOS("EX49").Total = CONCEPTOS("EX49").Total + CONCEPTOS("49").Total
+            CONCEPTOS("EX49").Total = CONCEPTOS("EX49").Total + Math.Min(CONCEPTOS("49").Total, DPrevision49)
         Catch ex As Exception
             MessageBox.Show("c_49_PREVISION_SOCIAL_ : " & ex.Message)
 
         End Try
+    End Function
+
+    Private Function EnListaPrevisionSocial(ByVal lClave As String) As Boolean
+        If String.IsNullOrEmpty(gPARAMS02.ConceptosPrevisionSocial) Then Return False
+        Dim partes() As String = gPARAMS02.ConceptosPrevisionSocial.Split(","c)
+        For j As Integer = 0 To partes.Length - 2
+            If partes(j).TrimStart() & "," = lClave Then Return True
+        Next
+        Return False
     End Function
 
     ''' <summary>
@@ -635,8 +644,8 @@ Partial Public Class CLS_RENBERO
             Dias = 0
 
             'Se obtienen los Objetos Tabla Porcentajes IMSS
-            Drows = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
-            ' This takes the rate row with the latest FECHA not after now. If there is none, every
+            Drows = dbPORCIMSS.Select("FECHA<=#" & PERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
+            ' This takes the rate row with the latest FECHA not after the period start. If there is none, every
             ' rate stays 0 and PIMSP reduces to the riesgo de trabajo component.
             If (Drows.Length > 0) Then
                 Drow = Drows(0)
