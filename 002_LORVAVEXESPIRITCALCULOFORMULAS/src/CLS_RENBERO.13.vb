@@ -43,10 +43,10 @@ Partial Public Class CLS_RENBERO
     Public Function c_PROAG_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                ' DateDiff by year counts calendar-year boundaries crossed, not completed years,
-                ' and the +1 makes the first year 1. Someone hired in December whose period ends
-                ' the next January gets 2.
-                Dim ANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' DateDiff by year counts calendar-year boundaries; the +1 is dropped while this
+                ' year's anniversary is after the period end, so someone hired in December whose
+                ' period ends the next January gets 1.
+                Dim ANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
                 Dim DIAS_AGUINALDO As Integer
                 Dim IMPORTE As Double
                 Dim ROW As DataRow()
@@ -85,7 +85,7 @@ Partial Public Class CLS_RENBERO
                             diaadinsional = 1
                         End If
 
-                        ANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                        ANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
                         ROW = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & ANTIGUEDAD & "'")
                         If ROW.Length > 0 Then
                             DIAS_AGUINALDO = ROW(0)("dias_aguinaldo")
@@ -119,7 +119,7 @@ Partial Public Class CLS_RENBERO
                             diaadinsional = 1
                         End If
 
-                        ANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                        ANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
                         ROW = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & ANTIGUEDAD & "'")
                         If ROW.Length > 0 Then
                             DIAS_VACACIONES = ROW(0)("dias_vacaciones")
@@ -139,7 +139,7 @@ Partial Public Class CLS_RENBERO
 
         Try
             With mCONCEPTOS
-                Dim ANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim ANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
                 Dim DIAS_VACACIONES As Integer
                 Dim PORCENTAJE_PRIMA As Double
                 Dim IMPORTE As Double
@@ -440,14 +440,11 @@ Partial Public Class CLS_RENBERO
             mCONCEPTOS("2%SN").Total = 0
             mCONCEPTOS("B2%N").Total = 0
             mCONCEPTOS("BIETU").Total = 0
-            Dim CLAVE As String
             Dim S As CLS_CONCEPTO
             For Each S In mCONCEPTOS
-                ' The trailing comma lets the key match an entry in a comma-separated list held in
-                ' Conceptos2pSn. InStr returns a position, and any nonzero position counts as
-                ' found.
-                CLAVE = S.Clave.Trim & ","
-                If InStr(gPARAMS02.Conceptos2pSn, CLAVE) And S.TipoConcepto.Trim = "P" And S.Total <> 0 And S.Totaliza Then
+                ' The key must equal a whole entry of the comma-separated list held in
+                ' Conceptos2pSn.
+                If EstaEnLista(gPARAMS02.Conceptos2pSn, S.Clave.Trim) And S.TipoConcepto.Trim = "P" And S.Total <> 0 And S.Totaliza Then
                     With mCONCEPTOS("2%SN")
                         ' The rate is applied as stored, without dividing by 100. For example, a
                         ' base of 10000 with a rate of 0.02 gives 200.
@@ -458,9 +455,9 @@ Partial Public Class CLS_RENBERO
                         .Total = .Total + S.Total
                     End With
                 End If
-                ' The IETU base matches the key without a trailing comma. It applies no type,
-                ' nonzero or Totaliza filter.
-                If InStr(gPARAMS02.ConceptosIETU, S.Clave.Trim) Then
+                ' The IETU base also matches whole entries only. It applies no type, nonzero or
+                ' Totaliza filter.
+                If EstaEnLista(gPARAMS02.ConceptosIETU, S.Clave.Trim) Then
                     With mCONCEPTOS("BIETU")
                         .Total = .Total + S.Total
                     End With
@@ -469,5 +466,13 @@ Partial Public Class CLS_RENBERO
         Catch exc As Exception
             MessageBox.Show("c_DOS_POR_CIENTO_SN_ : " + exc.Message)
         End Try
+    End Function
+
+    Private Function EstaEnLista(ByVal lista As String, ByVal clave As String) As Boolean
+        If lista Is Nothing Then Return False
+        For Each elemento As String In lista.Split(","c)
+            If elemento.Trim = clave Then Return True
+        Next
+        Return False
     End Function
 End Class
