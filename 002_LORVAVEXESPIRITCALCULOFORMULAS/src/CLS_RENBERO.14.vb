@@ -39,7 +39,7 @@ Partial Public Class CLS_RENBERO
             Dim dblTOTAL01A As Double
             intDIAS_DEL_MES = Date.DaysInMonth(Year(mD.FechaInicial), Month(mD.FechaInicial))
             dblTOTAL01A = mC.Item("50").Total
-            If mC.Item("01A").Cap1 <> 0 Or mC.Item("01A").Cap2 <> 0 Or mC.Item("01A").Cap3 <> 0 Then
+            If mC.Item("01A").Cap1 <> 0 Or mC.Item("01A").Cap3 <> 0 Then
                 If mC.Item("01A").Cap1 <> 0 Then
                     ' Cap1 is a foreign amount converted at the exchange rate. For example, 1000
                     ' at a rate of 20 gives 20000, and half of that, 10000, is the normal salary.
@@ -69,8 +69,7 @@ Partial Public Class CLS_RENBERO
 
                 End If
                 If mC.Item("50").Cap1 <> 0 Then
-                    mC.Item("50").Cap1 = mC.Item("50").Cap1 - mC.Item("CHEQ").Total
-                    mC.Item("50").Total = mC.Item("50").Cap1
+                    mC.Item("50").Total = mC.Item("50").Cap1 - mC.Item("CHEQ").Total
                     mC.Item("50").Capturado = True
 
                     Call mC.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
@@ -82,8 +81,8 @@ Partial Public Class CLS_RENBERO
                 Else
                     ' This uses the total of 61 set just above, so 61 must be resolved before 50.
                     ' CHEQ is taken as already set for this run.
-                    mC.Item("50").Cap1 = CDbl(mC.Item("61").Total - mC.Item("CHEQ").Total)
-                    mC.Item("50").Total = mC.Item("50").Cap1
+                    mC.Item("50").Cap1 = CDbl(mC.Item("61").Total)
+                    mC.Item("50").Total = mC.Item("50").Cap1 - mC.Item("CHEQ").Total
                     mC.Item("50").Capturado = True
 
                     Call mC.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
@@ -230,11 +229,11 @@ Partial Public Class CLS_RENBERO
         End If
 
         'Verifica si la fecha es futura
-        MyDate20 = Convert.ToDateTime(MyStrFecha)
-        ' DateDiff counts midnight crossings, so an anniversary falling today gives 0 and the
-        ' previous year's date is returned instead.
+        MyDate20 = Date.ParseExact(MyStrFecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
+        ' DateDiff counts midnight crossings, so an anniversary falling today gives 0 and
+        ' today's date is returned.
         MyDif20 = DateDiff(DateInterval.Day, MyDate20, Now)
-        If MyDif20 > 0 Then
+        If MyDif20 >= 0 Then
 
             Return MyDate20
         End If
@@ -258,7 +257,7 @@ Partial Public Class CLS_RENBERO
             MyStrFecha = MyDia & "/" & MyMes & "/" & CStr(Now.Year - 1)
         End If
 
-        MyDate20 = Convert.ToDateTime(MyStrFecha)
+        MyDate20 = Date.ParseExact(MyStrFecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
         Return MyDate20
 
