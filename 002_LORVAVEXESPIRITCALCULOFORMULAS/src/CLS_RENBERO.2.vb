@@ -268,6 +268,7 @@ Partial Public Class CLS_RENBERO
                             mRESULTADO = mDP(1)
                             If mRESULTADO >= mTopeExentosActuales Then
                                 .Item("EX10").Total += mTopeExentosActuales
+                                .Item("PGR1").Total += mDP(2)
                                 .Item("10").Exento += mTopeExentosActuales
                                 .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                                 mTopeExentosActuales = 0
@@ -297,6 +298,7 @@ Partial Public Class CLS_RENBERO
 
                             .Item("17").Cap1 += mEXTRA_.FestivoActual
                             .Item("17").Total += mDS(0)
+                            .Item("PGR1").Total += mDS(2)
 
                             mACUMULADO += mDS(3)
 
@@ -452,8 +454,10 @@ Partial Public Class CLS_RENBERO
                         ' The exempt share is trimmed so the week's running exempt total never
                         ' passes the cap, and it is never negative.
                         If AcumEx + ArrByte(3) > mTopeEx Then
+                            ArrByte(2) += ArrByte(1)
                             ArrByte(1) = mTopeEx - AcumEx
                             If ArrByte(1) < 0 Then ArrByte(1) = 0
+                            ArrByte(2) -= ArrByte(1)
                             ArrByte(3) = mTopeEx
                         Else
                             ArrByte(3) = AcumEx + ArrByte(3)
@@ -506,10 +510,12 @@ Partial Public Class CLS_RENBERO
                             End If
                         End If
                         If AcumEx + ArrByte(3) > mTopeEx Then
+                            ArrByte(2) += ArrByte(1)
                             ArrByte(1) = mTopeEx - AcumEx
                             If ArrByte(1) < 0 Then
                                 ArrByte(1) = 0
                             End If
+                            ArrByte(2) -= ArrByte(1)
                             ArrByte(3) = mTopeEx
                         Else
                             ArrByte(3) = AcumEx + ArrByte(3)
