@@ -34,11 +34,11 @@ Partial Public Class CLS_RENBERO
                     If .Item("21").Total <> 0.0 Then
                         If SalarioMinimo15 > .Item("21").Total Then
                             .Item("EX21").Total = .Item("21").Total
-                            .Item("PGR1").Total += .Item("21").Total - SalarioMinimo15
                             .Item("21").Exento = .Item("21").Total
                             .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                         Else
                             .Item("EX21").Total = SalarioMinimo15
+                            .Item("PGR1").Total += .Item("21").Total - SalarioMinimo15
                             .Item("21").Exento = SalarioMinimo15
                             .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                         End If
@@ -128,23 +128,23 @@ Partial Public Class CLS_RENBERO
                             .Item("21").Exento = SalMin
                             .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                         Else
-                            ' With no cap left, 0.01 is still recorded as exempt while Gravado
-                            ' keeps the full total, so Exento plus Gravado come to Total plus
-                            ' 0.01.
+                            ' With no cap left, 0.01 is still recorded as exempt and Gravado
+                            ' takes the rest of the total.
                             .Item("EX21").Total = 0.01
                             .Item("21").Exento = 0.01
-                            .Item("21").Gravado = .Item("21").Total
+                            .Item("21").Gravado = Math.Max(0, .Item("21").Total - .Item("21").Exento)
+                            .Item("PGR1").Total += .Item("21").Gravado
                         End If
                     End If
 
                 Else
                     If SalarioMinimo15 > .Item("21").Total And .Item("21").Total > 0 Then
                         .Item("EX21").Total = .Item("21").Total
-                        .Item("PGR1").Total += .Item("21").Total - SalarioMinimo15
                         .Item("21").Exento = .Item("21").Total
                         .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                     Else
                         .Item("EX21").Total = SalarioMinimo15
+                        If .Item("21").Total > SalarioMinimo15 Then .Item("PGR1").Total += .Item("21").Total - SalarioMinimo15
                         .Item("21").Exento = SalarioMinimo15
                         .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                     End If
@@ -161,7 +161,7 @@ Partial Public Class CLS_RENBERO
         Dim mPRIMA_ANIVERSARIO As Integer = 0
         Dim mFechaFinAcumula As Date
         Dim mFechaFechaIni As Date
-        Dim mAnioActual As String
+        Dim mAnioActual As Date
         Dim mPeriodosTranscurridos As Double
         Dim mAnios As Integer = 0
         Dim vAgrega_Periodo_De_Mas As Integer = 0
@@ -178,14 +178,13 @@ Partial Public Class CLS_RENBERO
                     Dim FechaIniAux As Date = IIf(mTRABAJADOR.FechaIngreso = Nothing, mTRABAJADOR.FechaAlta, mTRABAJADOR.FechaIngreso)
 
                     ' A 29 February hire date becomes 28 February in a non-leap period year, so
-                    ' the anniversary string for that year still forms a valid date.
+                    ' the anniversary for that year still forms a valid date.
                     If mPERIODO.IsBisiesto = False And FechaIniAux.Day.ToString = "29" And FechaIniAux.Month.ToString = "2" Then
                         FechaIniAux = FechaIniAux.AddDays(-1)
                     End If
-                    ' Anniversary built as a d/M/yyyy string and later compared with dates by
-                    ' implicit conversion, so it only parses as intended under a day-first
-                    ' culture.
-                    mAnioActual = FechaIniAux.Day.ToString & "/" & FechaIniAux.Month.ToString & "/" & CStr(mPERIODO.Ejercicio.ToString.Trim)
+                    ' Anniversary in the fiscal year, built from its parts so it does not depend
+                    ' on the culture.
+                    mAnioActual = New Date(CInt(mPERIODO.Ejercicio.ToString.Trim), FechaIniAux.Month, FechaIniAux.Day)
 
                     ' "PA" tests every period against its own dates; "IM" and "FM" test the
                     ' accumulation month, only in its first or last period respectively.
@@ -195,8 +194,8 @@ Partial Public Class CLS_RENBERO
                         vFlagFechaAniv = True
                     End If
                     If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
-                        mFechaFechaIni = "1/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio
-                        mFechaFinAcumula = mPERIODO.Dias_Mes & "/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio
+                        mFechaFechaIni = New Date(CInt(mPERIODO.Ejercicio.ToString.Trim), CInt(mPERIODO.MesAcumula), 1)
+                        mFechaFinAcumula = New Date(CInt(mPERIODO.Ejercicio.ToString.Trim), CInt(mPERIODO.MesAcumula), CInt(mPERIODO.Dias_Mes))
                         If mPERIODO.IsMesInicio = True And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then vFlagFechaAniv = True
                         If mPERIODO.IsMesFin = True And gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then vFlagFechaAniv = True
                     End If
@@ -222,7 +221,7 @@ Partial Public Class CLS_RENBERO
                         If mTRABAJADOR.ClaveCompania.Trim = "009" Then
                             ' Cap3 keeps the yearly premium spread per calendar day.
                             .Item("21").Cap3 = .Item("21").Total / 365
-                            vAgrega_Periodo_De_Mas = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(FechaIniAux.Day.ToString & "/" & FechaIniAux.Month.ToString & "/" & CStr(Date.Now.Year))) And mPERIODO.FechaFinal >= CDate(FechaIniAux.Day.ToString & "/" & FechaIniAux.Month.ToString & "/" & CStr(Date.Now.Year))
+                            vAgrega_Periodo_De_Mas = DateDiff(DateInterval.Day, New Date(2014, 1, 16), mAnioActual) And mPERIODO.FechaFinal >= mAnioActual
                             .Item("21").Total = .Item("21").Cap3 * vAgrega_Periodo_De_Mas
                         End If
 
@@ -246,6 +245,7 @@ Partial Public Class CLS_RENBERO
                             Else
                                 If vSueldoMinDiferencia > 0 Then
                                     .Item("EX21").Total = vSueldoMinDiferencia
+                                    .Item("PGR1").Total += .Item("21").Total - vSueldoMinDiferencia
                                     .Item("21").Exento = vSueldoMinDiferencia
                                     .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                                 Else
@@ -255,11 +255,12 @@ Partial Public Class CLS_RENBERO
                                         .Item("EX21").Total = 0.01
                                         .Item("21").Exento = 0.01
                                         .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
+                                        .Item("PGR1").Total += .Item("21").Gravado
                                     End If
                                 End If
                             End If
                         Else
-                            If SalarioMinimo15 > .Item("21").Total And .Item("21").Total > 0 Then
+                            If .Item("21").Total > SalarioMinimo15 Then
                                 .Item("EX21").Total = SalarioMinimo15
                                 .Item("PGR1").Total += .Item("21").Total - SalarioMinimo15
                                 .Item("21").Exento = SalarioMinimo15
@@ -328,11 +329,11 @@ Partial Public Class CLS_RENBERO
 
                     If SalarioMinimo15 > .Item("21").Total And .Item("21").Total > 0 Then
                         .Item("EX21").Total = .Item("21").Total
-                        .Item("PGR1").Total += .Item("21").Total - SalarioMinimo15
                         .Item("21").Exento = .Item("21").Total
                         .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                     Else
                         .Item("EX21").Total = SalarioMinimo15
+                        If .Item("21").Total > SalarioMinimo15 Then .Item("PGR1").Total += .Item("21").Total - SalarioMinimo15
                         .Item("21").Exento = SalarioMinimo15
                         .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                     End If
