@@ -222,10 +222,11 @@ Partial Public Class CLS_RENBERO
                         Dim DIAS_DEL_MES As Integer
                         Dim MyRow() As DataRow
                         Dim SalarioMinimoZona As Double = gPARAMS02.SalarioMinimoZona
-                        ' Unlike p_30_AGUINALDO_, this exempt cap of 30 zone minimum wages is
-                        ' not reduced by the annual exempt already accumulated. This method
+                        ' As in p_30_AGUINALDO_, this exempt cap of 30 zone minimum wages is
+                        ' reduced by the annual exempt already accumulated, down to 0. This method
                         ' also never adds the taxable part to PGR2.
-                        Dim ADO_Aguinaldo As Double = (SalarioMinimoZona * 30)
+                        Dim ADO_Aguinaldo As Double = (SalarioMinimoZona * 30) - mANUALES.Item("EX30").AcumuladoAnual
+                        If ADO_Aguinaldo < 0 Then ADO_Aguinaldo = 0
 
                         ' Month length comes from FechaInicial and is used only to decide the
                         ' extra day below.
