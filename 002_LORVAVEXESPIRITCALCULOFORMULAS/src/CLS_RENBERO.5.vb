@@ -318,8 +318,9 @@ Public Function p_42_FondoAhorro(ByVal mTRABAJADOR As CLS_TRABAJADORc _
                     'EN CASO DE SER FINIQUITO o LIQUIDACION(6), NO DEBE APARECER
                     'EN NOMINAS NORMALES
                     If mPERIODO.TipoNomina = 6 Then
-                        ' Payroll type 6 zeroes concept 42 and EX42 after the exempt total has
-                        ' already been accumulated above.
+                        ' Payroll type 6 takes the fund amount back out of the exempt total
+                        ' and then zeroes concept 42 and EX42.
+                        .Item("EXEN").Total -= .Item("EX42").Total
                         .Item("42").Total = 0
                         .Item("EX42").Total = 0
                         .Item("42").Exento = 0
@@ -540,9 +541,9 @@ Public Function p_43A_LiquidacionFondoAhorroEmpresa(ByVal mTRABAJADOR As CLS_TRA
                 End If
             Else                                    'Lo toma como Calculado
 
-                ' The company part also starts from concept 54's annual accumulation, the same as
-                ' the worker part.
-                .Total = mCONCEPTOS.Item("54").AcumuladoAnual - (mCONCEPTOS.Item("71").Total / 2)
+                ' The company part starts from concept 54A's annual accumulation, the company
+                ' counterpart of the worker part.
+                .Total = mCONCEPTOS.Item("54A").AcumuladoAnual - (mCONCEPTOS.Item("71").Total / 2)
 
             End If
         End With
