@@ -86,7 +86,7 @@ Partial Public Class CLS_RENBERO
                         W = gPARAMS02.ValesDespensaCp
                         ' Daily salary times paid days, including DIASO, times the voucher rate
                         ' parameter.
-                        Monto = mTRABAJADOR.SueldoDiario * (DiasLaborados + .Item("DIASO").Total) * W
+                        Monto = mTRABAJADOR.SueldoDiario * DiasLaborados * W
                     End If
 
                 End If
@@ -607,7 +607,6 @@ Partial Public Class CLS_RENBERO
                     CuotaFija = TabISPT3.CuotaFija
                     If mPERIODO.IsMesFin = True Then
                         CuotaFija = CuotaFija - mANUALES.Item("CRED").AcumuladoMensual
-                        CuotaFija = CuotaFija / mPERIODO.Dias * DiasLaborados
                     Else
                         CuotaFija = CuotaFija / DiasProyecta * DiasLaborados
                     End If
