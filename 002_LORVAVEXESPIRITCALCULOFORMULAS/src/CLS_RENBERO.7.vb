@@ -300,6 +300,7 @@ Partial Public Class CLS_RENBERO
                 conceptos("PGR1").Total = conceptos("PGR1").Cap3
                 mLSR10 = conceptos("PGR1").Total / acumulado * mDiasSemana_Mensual
             End If
+            If (acumulado = 0) Then mLSR10 = 0
 
 
             tTabla = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(mLSR10)
