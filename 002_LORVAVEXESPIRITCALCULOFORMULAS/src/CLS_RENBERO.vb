@@ -658,11 +658,11 @@ Partial Public Class CLS_RENBERO
             CONCEPTO = mCONCEPTOS.ITEM("02I")
 
             If CONCEPTO.Capturado Then
-                ' A captured Cap1 is a day count stored in DIASC and priced at SueldoDiario as a
-                ' negative amount. Cap2 and Cap3 are used as keyed.
+                ' A captured Cap1 is a day count stored in DIASC and priced at SueldoDiario, like
+                ' the uncaptured days. Cap2 and Cap3 are used as keyed.
                 If CONCEPTO.Cap1 <> 0 Then
                     mCONCEPTOS.ITEM("DIASC").Total = CONCEPTO.Cap1
-                    CONCEPTO.Total = CONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario * -1
+                    CONCEPTO.Total = CONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario
 
                 ElseIf CONCEPTO.Cap2 <> 0 Then
                     CONCEPTO.Total = CONCEPTO.Cap2
