@@ -636,22 +636,23 @@ Partial Public Class CLS_RENBERO_031
 
             Dim mIMSS As String
             For Each reg As CLS_CONCEPTO In mCONCEPTOS
-                ' The trailing comma means a key matches only where the configured list holds that
-                ' key text directly followed by a comma, so "4" does not match "49,".
-                mIMSS = reg.Clave.Trim & ","
+                ' The surrounding commas mean a key matches only where the configured list holds
+                ' that key text as a whole entry, so "4" matches neither "49," nor "14,". Blanks
+                ' in the list are dropped first.
+                mIMSS = "," & reg.Clave.Trim & ","
                 ' VB's True is -1, so the bitwise And keeps InStr's position only when the concept
                 ' type is "P" and gives 0 otherwise. Both conditions must hold for the total to be
                 ' added.
-                If (InStr(gPARAMS02.ConceptosPrevisionSocial, mIMSS) And reg.TipoConcepto.Trim = "P") <> 0 Then
+                If (InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", ""), mIMSS) And reg.TipoConcepto.Trim = "P") <> 0 Then
                     ' The 49 total is added to and not reset here, so it ends as its prior value
                     ' plus every matching perception total.
                     CONCEPTOS.Item("49").Total += reg.Total
                 End If
             Next
 
-            ' EX49 likewise accumulates: it gains the full 49 total, including any amount 49 held
-            ' before this call.
-            CONCEPTOS.Item("EX49").Total += CONCEPTOS.Item("49").Total
+            ' EX49 likewise accumulates: it gains the 49 total, including any amount 49 held
+            ' before this call, up to the UMA times payroll days limit.
+            CONCEPTOS.Item("EX49").Total += If(CONCEPTOS.Item("49").Total > mMinimoPrevision, mMinimoPrevision, CONCEPTOS.Item("49").Total)
 
         Catch ex As Exception
             MessageBox.Show("c_49_PREVISION_SOCIAL_ : " & ex.Message)
