@@ -172,9 +172,9 @@ Partial Public Class CLS_RENBERO_031 : Implements I_FORMULARIO
                     mCONCEPTOS.Item("2%SN").Total = mCONCEPTOS.Item("2%SN").Total + (mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina)
                     mCONCEPTOS.Item("B2%N").Total = mCONCEPTOS.Item("B2%N").Total + mCONCEPTO.Total
                 End If
-                ' No comma is appended here, so the key may match anywhere in the ConceptosIETU
-                ' text. BIETU adds concepts of any type, including those with a zero total.
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim()) Then
+                ' The key must match a whole comma-separated entry in the ConceptosIETU text,
+                ' blanks dropped. BIETU adds concepts of any type, including those with a zero total.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim() & ",") Then
                     mCONCEPTOS("BIETU").Total = mCONCEPTOS("BIETU").Total + mCONCEPTO.Total
                 End If
 
@@ -243,11 +243,10 @@ Partial Public Class CLS_RENBERO_031 : Implements I_FORMULARIO
                             End If
 
                             If .item("50").Cap1 <> 0 Then
-                                ' Cap1 is overwritten with the reduced amount, so running this
-                                ' formula again subtracts CHEQ a second time. CHEQ must already
+                                ' Cap1 keeps the amount before CHEQ is taken off, so running this
+                                ' formula again gives the same result. CHEQ must already
                                 ' hold its value for this period.
-                                .item("50").Cap1 = .item("50").Cap1 - .item("CHEQ").Total
-                                .item("50").Total = .item("50").Cap1
+                                .item("50").Total = .item("50").Cap1 - .item("CHEQ").Total
                                 .item("50").Capturado = True
                                 .item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             ElseIf .item("50").Cap2 <> 0 Then
@@ -257,8 +256,8 @@ Partial Public Class CLS_RENBERO_031 : Implements I_FORMULARIO
                             Else
                                 ' This uses 61.Total, so 61 has to be settled above before 50 is
                                 ' worked out.
-                                .item("50").Cap1 = .item("61").Total - .item("CHEQ").Total
-                                .item("50").Total = .item("50").Cap1
+                                .item("50").Cap1 = .item("61").Total
+                                .item("50").Total = .item("50").Cap1 - .item("CHEQ").Total
                                 .item("50").Capturado = True
                                 .item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
@@ -394,9 +393,8 @@ Partial Public Class CLS_RENBERO_031 : Implements I_FORMULARIO
             CadenaFecha = DiaIngreso & "/" & MesIngreso & "/" & Date.Now.Year.ToString
         End If
 
-        ' Convert.ToDateTime reads the text with the current culture, so the day/month/year string
-        ' only gives the intended date under a day-first culture.
-        Dim FechaReferencia As Date = Convert.ToDateTime(CadenaFecha)
+        ' The day/month/year string is read with an explicit format, whatever the current culture.
+        Dim FechaReferencia As Date = DateTime.ParseExact(CadenaFecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         Dim Dias As Integer
 
         Dias = DateDiff(DateInterval.Day, FechaReferencia, Date.Now)
@@ -418,7 +416,7 @@ Partial Public Class CLS_RENBERO_031 : Implements I_FORMULARIO
                 CadenaFecha = DiaIngreso & "/" & MesIngreso & "/" & (Date.Now.Year - 1)
             End If
 
-            Return Convert.ToDateTime(CadenaFecha)
+            Return DateTime.ParseExact(CadenaFecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
     End Function
 
