@@ -136,6 +136,7 @@ Partial Public Class CLS_RENBERO_031
                     ' Concept 31 must already be calculated. If it is zero, 08A stays zero.
                     If .Item("31").Total <> 0 Then
                         .Item("08A").Total = pisoEsperado - .Item("31").Total
+                        If .Item("08A").Total < 0.0 Then .Item("08A").Total = 0.0
                     End If
                 End If
 
@@ -285,6 +286,7 @@ Partial Public Class CLS_RENBERO_031
                                     .Item("EX10").Total += ExentoAcumulado
                                     .Item("10").Exento += ExentoAcumulado
                                     .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
+                                    .Item("PGR1").Total += mON1(0) - ExentoAcumulado
                                     ExentoAcumulado = 0.0
                                 Else
                                     .Item("EX10").Total += mON1(1)
@@ -542,6 +544,7 @@ Partial Public Class CLS_RENBERO_031
                         If (AcumEx + mDatos(3)) > SALARIO_EX_10 Then
                             mDatos(1) = SALARIO_EX_10 - AcumEx
                             If mDatos(1) < 0.0 Then mDatos(1) = 0.0
+                            mDatos(2) = mDatos(0) - mDatos(1)
                             mDatos(3) = SALARIO_EX_10
                         Else
                             mDatos(3) = (AcumEx + mDatos(3))
