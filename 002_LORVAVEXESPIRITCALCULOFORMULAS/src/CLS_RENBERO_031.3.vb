@@ -56,6 +56,7 @@ Partial Public Class CLS_RENBERO_031
                 If AcumEx + mVALOR(3) > mexento Then
                     mVALOR(1) = mexento - AcumEx
                     If mVALOR(1) < 0 Then mVALOR(1) = 0
+                    mVALOR(2) = mVALOR(0) - mVALOR(1)
                     mVALOR(3) = mexento
                 Else
                     mVALOR(3) = AcumEx + mVALOR(3)
@@ -109,6 +110,7 @@ Partial Public Class CLS_RENBERO_031
                 If AcumEx + mVALOR(3) > mexento Then
                     mVALOR(1) = mexento - AcumEx
                     If mVALOR(1) < 0 Then mVALOR(1) = 0
+                    mVALOR(2) = mVALOR(0) - mVALOR(1)
                     mVALOR(3) = mexento
                 Else
                     mVALOR(3) = AcumEx + mVALOR(3)
@@ -181,7 +183,8 @@ Partial Public Class CLS_RENBERO_031
                             ' Reads the Exento of 10, 17 and 18, so those concepts must be
                             ' computed before this call for CV to include them.
                             Dim CV As Double = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
-                            If CV > mexento_ Then .Item("10C").Exento = mexento_ - CV
+                            If CV > mexento_ Then .Item("10C").Exento = Max(mexento_ - CV, 0)
+                            .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
 
                         End If
                         ' Only the exempt part is accumulated, and 10C adds nothing to PGR1. EX10
