@@ -89,10 +89,10 @@ Public Function p_20A_VacacionesProporcionNom(ByVal mTRABAJADOR As CLS_TRABAJADO
         End If
 
         Dim AniosAntiguedadActual As Integer
-        ' DateDiff by year counts calendar-year boundaries, not completed anniversaries. The
-        ' +1 gives the service year used to look up the factor table. Example: a December hire
-        ' with a January period end gives 1 + 1 = 2.
-        AniosAntiguedadActual = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+        ' Completed anniversaries up to the period end, plus 1, give the service year used to
+        ' look up the factor table. Example: a December hire with a January period end gives 0 + 1 = 1.
+        AniosAntiguedadActual = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
+        AniosAntiguedadActual += IIf(mTRABAJADOR.FechaIngreso.AddYears(AniosAntiguedadActual) > mPERIODO.FechaFinal, 0, 1)
         ' Single quotes are doubled so the worker type cannot break the DataTable filter
         ' expression. Antiguedad is matched as a quoted value.
         DiasFaltaAuxiliar = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & AniosAntiguedadActual & "'")
@@ -159,11 +159,11 @@ Public Function p_21_PRIMA_VACACIONAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByV
             If tCONCEPTOS.Item("21").Total <> 0 Then
                 If tExcento > tCONCEPTOS.Item("21").Total Then
                     tCONCEPTOS.Item("EX21").Total = tCONCEPTOS.Item("21").Total
-                    tCONCEPTOS.Item("PGR1").Total += tCONCEPTOS.Item("21").Total - tExcento
                     tCONCEPTOS.Item("21").Exento = tCONCEPTOS.Item("21").Total
                     tCONCEPTOS.Item("21").Gravado = tCONCEPTOS.Item("21").Total - tCONCEPTOS.Item("21").Exento
                 Else
                     tCONCEPTOS.Item("EX21").Total = tExcento
+                    tCONCEPTOS.Item("PGR1").Total += tCONCEPTOS.Item("21").Total - tExcento
                     tCONCEPTOS.Item("21").Exento = tExcento
                     tCONCEPTOS.Item("21").Gravado = tCONCEPTOS.Item("21").Total - tCONCEPTOS.Item("21").Exento
                 End If
@@ -286,11 +286,11 @@ Public Function p_21_PRIMA_VACACIONAL_PROPORCIONAL_(ByVal mTRABAJADOR As CLS_TRA
             '----------------------------------------------------------------------------------
             If tExcento > tCONCEPTOS.Item("21").Total And tCONCEPTOS.Item("21").Total > 0 Then
                 tCONCEPTOS.Item("EX21").Total = tCONCEPTOS.Item("21").Total
-                tCONCEPTOS.Item("PGR1").Total += tCONCEPTOS.Item("21").Total - tExcento
                 tCONCEPTOS.Item("21").Exento = tCONCEPTOS.Item("21").Total
                 tCONCEPTOS.Item("21").Gravado = tCONCEPTOS.Item("21").Total - tCONCEPTOS.Item("21").Exento
             Else
                 tCONCEPTOS.Item("EX21").Total = tExcento
+                tCONCEPTOS.Item("PGR1").Total += tCONCEPTOS.Item("21").Total - tExcento
                 tCONCEPTOS.Item("21").Exento = tExcento
                 tCONCEPTOS.Item("21").Gravado = tCONCEPTOS.Item("21").Total - tCONCEPTOS.Item("21").Exento
 
@@ -345,8 +345,8 @@ Public Function p_21_PRIMA_VACACIONAL_ANIVERSARIO_(ByVal mTRABAJADOR As CLS_TRAB
             FechaIngresoAuxiliar = FechaIngresoAuxiliar.AddDays(-1)
         End If
 
-        ' The anniversary is built as day/month/year text. CDate reads it using the current
-        ' culture's date order, so the comparisons below depend on a day-first culture.
+        ' The anniversary is built as day/month/year text and read below with that explicit
+        ' format, whatever the current culture.
         AnioAniversarioAmas = FechaIngresoAuxiliar.Day.ToString & "/" & FechaIngresoAuxiliar.Month.ToString & "/" & tPERIODO.Ejercicio.ToString.Trim
 
 
@@ -359,9 +359,9 @@ Public Function p_21_PRIMA_VACACIONAL_ANIVERSARIO_(ByVal mTRABAJADOR As CLS_TRAB
         ' IM and FM use the whole accumulation month as the window. IM applies only in the
         ' month's first period, and FM only in its last.
         If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
-            FechaIniVaca = "1" & "/" & tPERIODO.MesAcumula & "/" & tPERIODO.Ejercicio
+            FechaIniVaca = Date.ParseExact("1" & "/" & tPERIODO.MesAcumula & "/" & tPERIODO.Ejercicio, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
             ' Dias_Mes supplies the last day of the accumulation month.
-            FechaFinVaca = tPERIODO.Dias_Mes & "/" & tPERIODO.MesAcumula & "/" & tPERIODO.Ejercicio
+            FechaFinVaca = Date.ParseExact(tPERIODO.Dias_Mes & "/" & tPERIODO.MesAcumula & "/" & tPERIODO.Ejercicio, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
             If tPERIODO.IsMesInicio = True And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then
                 VacacionesPA = True
             End If
@@ -377,7 +377,7 @@ Public Function p_21_PRIMA_VACACIONAL_ANIVERSARIO_(ByVal mTRABAJADOR As CLS_TRAB
 
         ' The premium is paid only when the anniversary falls inside the window and the hire
         ' date is before the window starts. Otherwise concept 21 is left as it was.
-        If VacacionesPA = True And FechaIngresoAuxiliar < FechaIniVaca And FechaIniVaca <= CDate(AnioAniversarioAmas) And FechaFinVaca >= CDate(AnioAniversarioAmas) Then 'Si la fecha de ingreso del Trabajador es menor al inicio de vacaciones calendario
+        If VacacionesPA = True And FechaIngresoAuxiliar < FechaIniVaca And FechaIniVaca <= Date.ParseExact(AnioAniversarioAmas, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture) And FechaFinVaca >= Date.ParseExact(AnioAniversarioAmas, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture) Then 'Si la fecha de ingreso del Trabajador es menor al inicio de vacaciones calendario
             AniosSerTrab = (DateDiff(DateInterval.Day, FechaIngresoAuxiliar, tPERIODO.FechaInicial.AddMonths(-2)) / 365)
             AniosSerTrab = Decimal.Truncate(AniosSerTrab)
             AniosSerTrab = AniosSerTrab + 1
@@ -387,7 +387,7 @@ Public Function p_21_PRIMA_VACACIONAL_ANIVERSARIO_(ByVal mTRABAJADOR As CLS_TRAB
 
             If tTRABAJADOR.ClaveCompania.Trim = "009" Then
                 tCONCEPTOS.Item("21").Cap3 = tCONCEPTOS.Item("21").Total / 365
-                DiasAniversario = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(FechaIngresoAuxiliar.Day.ToString & "/" & FechaIngresoAuxiliar.Month.ToString & "/" & Date.Now.Year), FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) And tPERIODO.FechaFinal >= CDate(FechaIngresoAuxiliar.Day.ToString & "/" & FechaIngresoAuxiliar.Month.ToString & "/" & Date.Now.Year)
+                DiasAniversario = DateDiff(DateInterval.Day, Date.ParseExact("16/01/2014", "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture), Date.ParseExact(FechaIngresoAuxiliar.Day.ToString & "/" & FechaIngresoAuxiliar.Month.ToString & "/" & Date.Now.Year, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture), FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) And tPERIODO.FechaFinal >= Date.ParseExact(FechaIngresoAuxiliar.Day.ToString & "/" & FechaIngresoAuxiliar.Month.ToString & "/" & Date.Now.Year, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
                 tCONCEPTOS.Item("21").Total = tCONCEPTOS.Item("21").Cap3 * DiasAniversario
             End If
 
@@ -431,7 +431,7 @@ Public Function p_21_PRIMA_VACACIONAL_ANIVERSARIO_(ByVal mTRABAJADOR As CLS_TRAB
 
             Else
                 '----------------------------------------------------------------------------------
-                If PrimaVacacional_Exenta > tCONCEPTOS.Item("21").Total And tCONCEPTOS.Item("21").Total > 0 Then
+                If tCONCEPTOS.Item("21").Total > PrimaVacacional_Exenta And tCONCEPTOS.Item("21").Total > 0 Then
                     tCONCEPTOS.Item("EX21").Total = PrimaVacacional_Exenta
                     tCONCEPTOS.Item("PGR1").Total += tCONCEPTOS.Item("21").Total - PrimaVacacional_Exenta
                     tCONCEPTOS.Item("21").Exento = PrimaVacacional_Exenta
@@ -520,11 +520,11 @@ Public Function p_21_PRIMA_VACACIONAL_CAPTURADA_(ByVal mTRABAJADOR As CLS_TRABAJ
             '----------------------------------------------------------------------------------
             If tExcento > tCONCEPTOS.Item("21").Total And tCONCEPTOS.Item("21").Total > 0 Then
                 tCONCEPTOS.Item("EX21").Total = tCONCEPTOS.Item("21").Total
-                tCONCEPTOS.Item("PGR1").Total += tCONCEPTOS.Item("21").Total - tExcento
                 tCONCEPTOS.Item("21").Exento = tCONCEPTOS.Item("21").Total
                 tCONCEPTOS.Item("21").Gravado = tCONCEPTOS.Item("21").Total - tCONCEPTOS.Item("21").Exento
             Else
                 tCONCEPTOS.Item("EX21").Total = tExcento
+                tCONCEPTOS.Item("PGR1").Total += tCONCEPTOS.Item("21").Total - tExcento
                 tCONCEPTOS.Item("21").Exento = tExcento
                 tCONCEPTOS.Item("21").Gravado = tCONCEPTOS.Item("21").Total - tCONCEPTOS.Item("21").Exento
 
