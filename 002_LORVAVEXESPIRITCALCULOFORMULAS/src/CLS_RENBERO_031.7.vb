@@ -37,8 +37,8 @@ Partial Public Class CLS_RENBERO_031
             'DIAS DEL PERIODO + PENDIENTE
             TotalDias = oCONCEPTOS("DNOM").Total + oCONCEPTOS("DPEND").Total
             ' Example: a PGR1 of 5,000 over 15 days gives 5,000 / 15 * 30.4166 = 10,138.87 a
-            ' month. With zero days the Double division yields Infinity or NaN instead of raising,
-            ' so the Catch block does not fire.
+            ' month. With zero days the Double division would yield Infinity or NaN instead of
+            ' raising, so the projection is taken as zero in that case.
             SueldoMensual = (oCONCEPTOS("PGR1").Total / TotalDias) * DiasProyecta
             ' The first nonzero of Cap1, Cap2, Cap3 replaces PGR1.Total and the projection is
             ' redone, so a hand-entered amount drives every table lookup below. There is no
@@ -53,6 +53,7 @@ Partial Public Class CLS_RENBERO_031
                 oCONCEPTOS("PGR1").Total = oCONCEPTOS("PGR1").Cap3
                 SueldoMensual = (oCONCEPTOS("PGR1").Total / TotalDias) * DiasProyecta
             End If
+            If TotalDias = 0 Then SueldoMensual = 0
 
             Dim oIMPUESTOS113 As CLS_TABLAS_IMPUESTOS
             Dim oIMPUESTOS114 As CLS_TABLAS_IMPUESTOS
