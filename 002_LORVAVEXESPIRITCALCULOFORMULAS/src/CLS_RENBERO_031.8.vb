@@ -118,6 +118,8 @@ Partial Public Class CLS_RENBERO_031
                             ' the full 69 when nothing was accumulated.
                             If mPERIODO.IsMesFin And mANUALES.Item("58A").AcumuladoMensual < 69 Then
                                 .Item("58A").Total = 69 - mANUALES.Item("58A").AcumuladoMensual
+                            ElseIf mPERIODO.IsMesFin Then
+                                .Item("58A").Total = 0
                             Else
                                 .Item("58A").Total = 69 / 2
                             End If
@@ -142,6 +144,8 @@ Partial Public Class CLS_RENBERO_031
                             ' period, with the remainder up to 5 charged at month end.
                             If mPERIODO.IsMesFin And mANUALES.Item("58B").AcumuladoMensual < 5 Then
                                 .Item("58B").Total = 5 - mANUALES.Item("58B").AcumuladoMensual
+                            ElseIf mPERIODO.IsMesFin Then
+                                .Item("58B").Total = 0
                             Else
                                 .Item("58B").Total = 5 / 2
                             End If
