@@ -382,7 +382,7 @@ Partial Public Class CLS_RENBERO_031
                         ' The captured days are kept in DIASC, and the uncaptured path reads them
                         ' back from there.
                         mCONCEPTOS.Item("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2
                     ElseIf .Cap3 <> 0 Then
