@@ -294,10 +294,9 @@ Public Class CLS_RENBERO_031_fin
                         .Item("21").Cap1 = 0
                         .Item("21").Capturado = False
                         Dim intaños As Integer = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja, FirstDayOfWeek.Sunday) + 1
-                        ' Assigning the Double quotient back to an Integer rounds to the
-                        ' nearest whole number, with halves going to even, before Truncate
-                        ' runs. So 547 days gives 1 year and 548 days gives 2.
-                        intaños = intaños / 365
+                        ' Integer division drops the fraction before Truncate runs. So 547
+                        ' days and 548 days both give 1 year.
+                        intaños = intaños \ 365
                         intaños = Convert.ToInt32(Decimal.Truncate(intaños))
                         intaños = IIf(intaños <= 0, 1, intaños)
                         dblACTUVacaciones = 0
@@ -452,9 +451,9 @@ Public Class CLS_RENBERO_031_fin
                 Else
                     '*******inicio proporcional finiquito***************
                     If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
-                        ' The start is January 1 of the year on the machine clock, not of
-                        ' FechaBaja. A day-first or month-first reading gives the same date.
-                        datINI = CDate("01/01/" & Date.Now.Year.ToString)
+                        ' The start is January 1 of the year of FechaBaja. A day-first or
+                        ' month-first reading gives the same date.
+                        datINI = CDate("01/01/" & mFINIQUITO.FechaBaja.Year.ToString)
 
                         ' Someone hired this year accrues only from the hire date.
                         If mFINIQUITO.FechaIngreso >= datINI Then datINI = mFINIQUITO.FechaIngreso
@@ -488,7 +487,7 @@ Public Class CLS_RENBERO_031_fin
                         .Item("30").Total = dblAguinaldo
                     ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                         Dim intanos As Integer = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja, FirstDayOfWeek.Sunday) + 1
-                        intanos = intanos / 365
+                        intanos = intanos \ 365
                         intanos = Convert.ToInt32(Decimal.Truncate(intanos))
                         ' At least one year is used, so very short service still finds a
                         ' factor row.
@@ -523,7 +522,7 @@ Public Class CLS_RENBERO_031_fin
                     .Item("EX30").Total = dblAguinaldo
                     .Item("30").Exento = dblAguinaldo
                     .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
-                ElseIf .Item("30").Total < dblAguinaldo And dblAguinaldo > 0 Then
+                ElseIf .Item("30").Total <= dblAguinaldo And dblAguinaldo > 0 Then
                     .Item("EX30").Total = .Item("30").Total
                     .Item("30").Exento = .Item("30").Total
                     .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
@@ -571,8 +570,8 @@ Public Class CLS_RENBERO_031_fin
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
                             ' A month counts as 30 days.
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -586,8 +585,8 @@ Public Class CLS_RENBERO_031_fin
                             .Cap1 = mFINIQUITO.AntiguedadMonto / .Cap3
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = (mFINIQUITO.AntiguedadMeses * 30) * .Cap3
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = (mFINIQUITO.IndemnizacionMeses * 30) * .Cap3
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * .Cap3
@@ -1091,8 +1090,7 @@ Public Class CLS_RENBERO_031_fin
                         selCAJA.Total = 0
                     End If
                 Else
-                    ' The payout comes from balance "64" once a "49Y" balance exists.
-                    If mSALDOS.Item("49Y") IsNot Nothing Then
+                    If mSALDOS.Item("64") IsNot Nothing Then
                         selCAJA.Total = mSALDOS.Item("64").Saldo
                     End If
                 End If
@@ -1253,7 +1251,7 @@ Public Class CLS_RENBERO_031_fin
                                 .Item("58").Total = mTRABAJADOR.SueldoDiario * 0.03 * .Item("DNOM").Total
                             End If
                             If mTRABAJADOR.ClaveCompania.Trim = "009" And .Item("DNOM").Total > 0 Then
-                                .Item("58").Total = (gPARAMS02.CuotaSindicalMonto * 2) - mANUALES.Item("58A").AcumuladoMensual
+                                .Item("58").Total = (gPARAMS02.CuotaSindicalMonto * 2) - mANUALES.Item("58").AcumuladoMensual
                                 'Descuento se cobra cada quincena
                             End If
                         End If
@@ -1569,8 +1567,8 @@ Public Class CLS_RENBERO_031_fin
                             auxMes = 12
                             auxAno = auxAno - 1
                         End If
-                        PeriodoAUsentismoIni = CDate("23/" & auxMes & "/" & auxAno)
-                        PeriodoAUsentismoFin = CDate("22/" & .FechaCorteFinal.Month.ToString & "/" & .FechaCorteFinal.Year.ToString)
+                        PeriodoAUsentismoIni = Date.ParseExact("23/" & auxMes & "/" & auxAno, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
+                        PeriodoAUsentismoFin = Date.ParseExact("22/" & .FechaCorteFinal.Month.ToString & "/" & .FechaCorteFinal.Year.ToString, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
                         Dim arrayAUSENTISMOS() As DataRow
 
