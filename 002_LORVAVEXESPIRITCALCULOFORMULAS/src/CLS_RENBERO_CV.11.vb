@@ -542,11 +542,11 @@ Partial Public Class CLS_RENBERO_CV
                         ' 49.Total, so 49 must start the run at 0.
                         For Each cPS In mCONCEPTOS
                             sPs = cPS.Clave.Trim & ","
-                            ' The key is searched with a trailing comma appended, so every key in
-                            ' the list, including the last one, needs a trailing comma. The
-                            ' nonzero position from InStr combines with the Boolean test as a true
-                            ' condition.
-                            If InStr(gPARAMS02.ConceptosPrevisionSocial, sPs) And cPS.TipoConcepto.Trim = "P" Then
+                            ' The key is searched with a comma on both sides (a comma is put in
+                            ' front of the list), so every key in the list, including the last
+                            ' one, needs a trailing comma. The nonzero position from InStr
+                            ' combines with the Boolean test as a true condition.
+                            If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", ""), "," & sPs) And cPS.TipoConcepto.Trim = "P" Then
                                 .Item("49").Total += cPS.Total
                             End If
                         Next
