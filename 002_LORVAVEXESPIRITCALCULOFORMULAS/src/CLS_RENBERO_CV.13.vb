@@ -182,11 +182,11 @@ Partial Public Class CLS_RENBERO_CV : Implements I_FORMULARIO
 
                 For Each mCONCEPTO In mCONCEPTOS
                     '2% SOBRE NOMINA
-                    Tok = mCONCEPTO.Clave.Trim() & ","
-                    ' The key is matched with a trailing comma so that it does not match a longer
-                    ' key starting with the same characters. Any nonzero InStr position counts as
+                    Tok = "," & mCONCEPTO.Clave.Trim() & ","
+                    ' The key is matched between commas so that it does not match a longer
+                    ' key containing the same characters. Any nonzero InStr position counts as
                     ' found.
-                    If InStr(gPARAMS02.Conceptos2pSn, Tok) And _
+                    If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", ""), Tok) And _
                         mCONCEPTO.TipoConcepto.Trim() = "P" And _
                         mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
                         ' The rate is used as a plain multiplier, so 2% must be stored as 0.02. A
@@ -196,7 +196,7 @@ Partial Public Class CLS_RENBERO_CV : Implements I_FORMULARIO
                     End If
 
                     'Conceptos sujetos a calculo del IETU
-                    If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim()) <> 0 Then
+                    If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim() & ",") <> 0 Then
                         .Item("BIETU").Total += mCONCEPTO.Total
                     End If
 
@@ -283,10 +283,9 @@ Partial Public Class CLS_RENBERO_CV : Implements I_FORMULARIO
                     '*Neto redondeado a cheque
 
                     If .Item("50").Cap1 <> 0 Then
-                        ' Cap1 is reduced by CHEQ and saved back as the new captured amount and
-                        ' incidence.
-                        .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                        .Item("50").Total = .Item("50").Cap1
+                        ' The total is Cap1 reduced by CHEQ, and the captured amount itself is
+                        ' kept as the incidence.
+                        .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                         .Item("50").Capturado = True
                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                     ElseIf .Item("50").Cap2 <> 0 Then
@@ -295,9 +294,9 @@ Partial Public Class CLS_RENBERO_CV : Implements I_FORMULARIO
                         .Item("50").Total = .Item("50").Cap3
                     Else
                         ' An uncaptured 50 is 61 minus CHEQ, for example 8250 - 3000 = 5250, and
-                        ' is also stored as a capture.
-                        .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                        .Item("50").Total = .Item("50").Cap1
+                        ' 61 is stored as its capture.
+                        .Item("50").Cap1 = .Item("61").Total
+                        .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                         .Item("50").Capturado = True
                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                     End If
