@@ -585,6 +585,7 @@ Partial Public Class CLS_RENBERO_CV
                 If (AcumEx + CalculoHrsDobles(RETHRDobles.pFaltanP)) > Emonto Then
                     CalculoHrsDobles(RETHRDobles.pExentEF) = Emonto - AcumEx
                     If CalculoHrsDobles(RETHRDobles.pExentEF) < 0 Then CalculoHrsDobles(RETHRDobles.pExentEF) = 0
+                    CalculoHrsDobles(RETHRDobles.pGravadoP) = CalculoHrsDobles(RETHRDobles.pTotalP) - CalculoHrsDobles(RETHRDobles.pExentEF)
 
                     CalculoHrsDobles(RETHRDobles.pFaltanP) = Emonto
                 Else
