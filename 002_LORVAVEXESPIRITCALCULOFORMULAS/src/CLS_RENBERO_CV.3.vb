@@ -54,6 +54,7 @@ Partial Public Class CLS_RENBERO_CV
                 If AcumEx + Resultado(3) > Exento Then
                     Resultado(1) = Exento - AcumEx
                     If Resultado(1) < 0 Then Resultado(1) = 0
+                    Resultado(2) = Resultado(0) - Resultado(1)
                     Resultado(3) = Exento
                 Else
                     Resultado(3) = AcumEx + Resultado(3)
@@ -106,6 +107,7 @@ Partial Public Class CLS_RENBERO_CV
                 If AcumEx + Resultado(3) > Exento Then
                     Resultado(1) = Exento - AcumEx
                     If Resultado(1) < 0 Then Resultado(1) = 0
+                    Resultado(2) = Resultado(0) - Resultado(1)
                     Resultado(3) = Exento
                 Else
                     Resultado(3) = AcumEx + Resultado(3)
@@ -180,7 +182,10 @@ Partial Public Class CLS_RENBERO_CV
                             ' The exempt parts of items 10, 17 and 18 count against the same
                             ' limit.
                             ExentoPrevio = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
-                            If ExentoPrevio > Exento Then .Item("10C").Exento = Exento - ExentoPrevio
+                            If ExentoPrevio + .Item("10C").Exento > Exento Then
+                                .Item("10C").Exento = Math.Max(0, Exento - ExentoPrevio)
+                                .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
+                            End If
                         End If
 
                         .Item("EX10").Total += .Item("10C").Exento
@@ -213,6 +218,14 @@ Partial Public Class CLS_RENBERO_CV
         Catch ex As Exception
             MessageBox.Show("p_12_COMPENSACION_SALARIO_ : " & ex.Message)
         End Try
+    End Function
+
+    Private Function EnListaClaves(ByVal Lista As String, ByVal Clave As String) As Boolean
+        If String.IsNullOrEmpty(Lista) OrElse String.IsNullOrEmpty(Clave) Then Return False
+        For Each Elemento As String In Lista.Split(","c)
+            If Elemento.Trim = Clave Then Return True
+        Next
+        Return False
     End Function
 
     Function p_13_COMPENSACION_EJECUTIVA_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION, mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
@@ -282,12 +295,12 @@ Partial Public Class CLS_RENBERO_CV
 
                         If TrabEjecutivo Then
 
-                            ' InStr is read as a Boolean, so any nonzero position counts as a
-                            ' match. These lists are searched without comma delimiters. Exit
+                            ' Each list is split on commas and the key must equal a whole
+                            ' entry; an empty key never matches. Exit
                             ' Function leaves Total at the zero set above and skips the
                             ' Exento/Gravado assignment at the end.
-                            If InStr(gPARAMS02.NoPagaFondoDepto, TRABAJADORc.ClaveDepartamento.Trim) Then Exit Function
-                            If InStr(gPARAMS02.NoPagaFondoPuesto, TRABAJADORc.ClavePuesto.Trim) Then Exit Function
+                            If EnListaClaves(gPARAMS02.NoPagaFondoDepto, TRABAJADORc.ClaveDepartamento.Trim) Then Exit Function
+                            If EnListaClaves(gPARAMS02.NoPagaFondoPuesto, TRABAJADORc.ClavePuesto.Trim) Then Exit Function
 
                             DiasEfectivos = CONCEPTOS.Item("DVIG").Total + CONCEPTOS.Item("DVAC").Total + CONCEPTOS.Item("SEPD").Total
                             Diasx = CONCEPTOS.Item("DVAC").Total + CONCEPTOS.Item("DIASC").Total + CONCEPTOS.Item("DPEND").Total
