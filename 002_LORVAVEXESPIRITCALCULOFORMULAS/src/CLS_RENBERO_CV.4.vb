@@ -82,10 +82,9 @@ Partial Public Class CLS_RENBERO_CV
                             DiasRegularesVacaciones = 1
                         End If
 
-                        ' DateDiff "yyyy" counts calendar-year boundaries crossed, not completed
-                        ' years. The +1 makes the first year of service 1. A hire late in one year
-                        ' and a period ending early in the next therefore give 2.
-                        Antiguedad = (DateDiff("yyyy", mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+                        ' Completed years of service; the +1 makes the first year of service 1. A
+                        ' hire late in one year and a period ending early in the next give 1.
+                        Antiguedad = (AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
                         Dim r_primavac() As DataRow
                         r_primavac = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
                         Dim i_dvaca As Integer = 0
@@ -449,8 +448,12 @@ Partial Public Class CLS_RENBERO_CV
                                         End If
                                     Else
                                         If EXCENTO > .Item("21").Total And .Item("21").Total > 0 Then
-                                            .Item("EX21").Total = EXCENTO
+                                            .Item("EX21").Total = .Item("21").Total
                                             .Item("PGR1").Total += (.Item("21").Total - EXCENTO)
+                                            .Item("21").Exento = .Item("21").Total
+                                            .Item("21").Gravado = (.Item("21").Total - .Item("21").Exento)
+                                        ElseIf .Item("21").Total > EXCENTO Then
+                                            .Item("EX21").Total = EXCENTO
                                             .Item("21").Exento = EXCENTO
                                             .Item("21").Gravado = (.Item("21").Total - .Item("21").Exento)
                                         Else
