@@ -197,10 +197,11 @@ Partial Public Class CLS_RENBERO_CV
             With mTRABAJADOR
                 With mPERIODO
                     With mCONCEPTOS
-                        ' Here the 30-day exempt cap is applied as a whole per call and is not
-                        ' reduced by amounts accumulated earlier in the year.
+                        ' Here the 30-day exempt cap is reduced by the amount already exempted
+                        ' earlier in the year, and never goes below zero.
                         Dim mUMA As Double = IIf(.Item("30").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
-                        Dim mAguinaldo As Double = mUMA * 30
+                        Dim mAguinaldo As Double = mUMA * 30 - mANUALES("EX30").AcumuladoAnual
+                        If mAguinaldo < 0 Then mAguinaldo = 0
                         ' Days in the calendar month of the period's start date. Only 31 is tested
                         ' below.
                         Dim mDiasDef As Integer = DateTime.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
@@ -225,10 +226,11 @@ Partial Public Class CLS_RENBERO_CV
                             ' with C, and PagoConfianza is set.
                             If mDiasDef = 31 And Mid(mPERIODO.Categoria, 1, 1) = "Q" And mPERIODO.IsMesFin And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then mAdeudo = 1
 
-                            ' DateDiff by year counts calendar-year boundaries crossed, not full
-                            ' years. An entry in December and a period ending the next January
-                            ' give 2, not 1.
+                            ' DateDiff by year counts calendar-year boundaries crossed, so one is
+                            ' taken off when the anniversary has not been reached by the period end.
+                            ' An entry in December and a period ending the next January give 1.
                             Dim mAniosTrab As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                            If mAniosTrab > 1 AndAlso DateAdd(DateInterval.Year, mAniosTrab - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then mAniosTrab -= 1
 
                             Dim MyRow() As DataRow
                             Dim myValue As Integer
