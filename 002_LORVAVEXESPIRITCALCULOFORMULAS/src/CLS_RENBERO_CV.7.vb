@@ -31,9 +31,8 @@ Partial Public Class CLS_RENBERO_CV
 
             Dim DIAS_LABORADOS As Double = CONCEPTOS("DNOM").Total + CONCEPTOS("DPEND").Total
             ' Projects the period's income to a month. For example, 7,000 over 14 days is 500
-            ' a day, times 30.4166 gives 15,208.30. With zero days worked, Double division
-            ' gives Infinity or NaN rather than an exception, and that value goes into the
-            ' table lookups.
+            ' a day, times 30.4166 gives 15,208.30. With zero days worked, the projection is
+            ' set to 0 before the table lookups.
             Dim PercepcionesMensual As Double = (CONCEPTOS("PGR1").Total / (DIAS_LABORADOS)) * DIAS_
 
             ' Cap1, then Cap2, then Cap3: the first nonzero one wins. It is written back into
@@ -49,6 +48,7 @@ Partial Public Class CLS_RENBERO_CV
                 CONCEPTOS("PGR1").Total = CONCEPTOS("PGR1").Cap3
                 PercepcionesMensual = (CONCEPTOS("PGR1").Total / (DIAS_LABORADOS)) * DIAS_
             End If
+            If DIAS_LABORADOS = 0 Then PercepcionesMensual = 0
 
             'Obtener las tablas del calculo
             'Art 113 Ingresos por salarios
@@ -456,9 +456,9 @@ Partial Public Class CLS_RENBERO_CV
                             ' Total is added to, so whatever it held before the call is
                             ' included.
                             mCONCEPTOS("51C").Total += IIf(AbonoNeg > 0, SALDO_POS.Descuento, SALDO_POS.Saldo)
-                            ' Overwritten for each matching record, so with several 51C
-                            ' balances only the last remainder is kept.
-                            mCONCEPTOS("51C").Saldo = IIf(AbonoNeg > 0, AbonoNeg, 0)
+                            ' Added for each matching record, so with several 51C
+                            ' balances every remainder is kept.
+                            mCONCEPTOS("51C").Saldo += IIf(AbonoNeg > 0, AbonoNeg, 0)
                         End If 'if concepto 
                     Next 'for each
                 End If 'saldos nothing
