@@ -52,12 +52,11 @@ Partial Public Class CLS_RENBERO_CV
                    If .Item("58").Capturado Then
                        .Item("58").Total = .Item("58").Cap1
                    Else
-                       ' VB's And binds tighter than Or, so this reads as (category S, a nonzero
-                       ' CuotaSindicalMonto and a company outside 001-004, 006 and 012) Or
-                       ' (company 005 outside branch 005). The second half alone charges the flat
-                       ' fee, whatever the category or the fee amount. And does not
+                       ' This reads as category S, a nonzero CuotaSindicalMonto, a company
+                       ' outside 001-004, 006 and 012, and not branch 005 of company 005, which
+                       ' is handled at month end below. And does not
                        ' short-circuit, so every Trim here runs.
-                       If lTRABAJADOR.CategoriaFactor.Trim = "S" And gPARAMS02.CuotaSindicalMonto <> 0 And ((lTRABAJADOR.ClaveCompania.Trim <> "001") And (lTRABAJADOR.ClaveCompania.Trim <> "002") And (lTRABAJADOR.ClaveCompania.Trim <> "003") And (lTRABAJADOR.ClaveCompania.Trim <> "004") And (lTRABAJADOR.ClaveCompania.Trim <> "006") And (lTRABAJADOR.ClaveCompania.Trim <> "012")) Or (lTRABAJADOR.ClaveCompania.Trim = "005") And (lTRABAJADOR.ClaveSucursal.Trim <> "005") Then
+                       If lTRABAJADOR.CategoriaFactor.Trim = "S" And gPARAMS02.CuotaSindicalMonto <> 0 And ((lTRABAJADOR.ClaveCompania.Trim <> "001") And (lTRABAJADOR.ClaveCompania.Trim <> "002") And (lTRABAJADOR.ClaveCompania.Trim <> "003") And (lTRABAJADOR.ClaveCompania.Trim <> "004") And (lTRABAJADOR.ClaveCompania.Trim <> "006") And (lTRABAJADOR.ClaveCompania.Trim <> "012")) And Not ((lTRABAJADOR.ClaveCompania.Trim = "005") And (lTRABAJADOR.ClaveSucursal.Trim = "005")) Then
                            .Item("58").Total = gPARAMS02.CuotaSindicalMonto
                        Else
                            If lTRABAJADOR.CategoriaFactor.Trim = "S" Then
