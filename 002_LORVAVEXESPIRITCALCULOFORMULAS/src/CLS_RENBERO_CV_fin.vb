@@ -191,13 +191,13 @@ Partial Public Class CLS_RENBERO_CV_fin
                 Else
                     If CONCEPTOS.Item("19").Cap1 <> 0 Then
                         '-No paga prima dominical para tipo de trabajador, departamento y puesto.
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalTT, TRABAJADOR.TipoTrabajador.Trim) <> 0 Then
+                        If InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & TRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then
                             ' Exclusion only clears Capturado. Total, EX19 and PGR1 are left as
                             ' they were.
                             CONCEPTOS.Item("19").Capturado = False
-                        ElseIf InStr(gPARAMS02.NoPagaPrimaDominicalDepto, TRABAJADOR.ClaveDepartamento.Trim) <> 0 Then
+                        ElseIf InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & TRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
                             CONCEPTOS.Item("19").Capturado = False
-                        ElseIf InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, TRABAJADOR.ClavePuesto.Trim) <> 0 Then
+                        ElseIf InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & TRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                             CONCEPTOS.Item("19").Capturado = False
                         ElseIf TRABAJADOR.Descanso1.Trim = "DOMINGO" Or TRABAJADOR.Descanso2.Trim = "DOMINGO" Then
                             CONCEPTOS.Item("19").Capturado = False
@@ -440,10 +440,10 @@ Partial Public Class CLS_RENBERO_CV_fin
                 End If
             Else
                 If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
-                    ' The count starts on 1 January of the current year by the machine clock, or
-                    ' on the hire date if that is later; the termination year is not used. "01/01"
-                    ' parses the same in day-first and month-first cultures.
-                    Dim INICIOANIO As Date = CDate("01/01/" & Date.Now.Year.ToString)
+                    ' The count starts on 1 January of the termination year, or on the hire date
+                    ' if that is later. "01/01" parses the same in day-first and month-first
+                    ' cultures.
+                    Dim INICIOANIO As Date = CDate("01/01/" & mFINIQUITO.FechaBaja.Year.ToString)
                     If mFINIQUITO.FechaIngreso >= INICIOANIO Then INICIOANIO = mFINIQUITO.FechaIngreso
                     Dim mDiasAus As Integer = 0
                     Dim dTabDias() As DataRow
@@ -503,7 +503,7 @@ Partial Public Class CLS_RENBERO_CV_fin
                 CONCEPTOS.Item("EX30").Total = vEXENTO
                 CONCEPTOS.Item("30").Exento = vEXENTO
                 CONCEPTOS.Item("30").Gravado = CONCEPTOS.Item("30").Total - CONCEPTOS.Item("30").Exento
-            ElseIf CONCEPTOS.Item("30").Total < vEXENTO And vEXENTO > 0 Then
+            ElseIf CONCEPTOS.Item("30").Total <= vEXENTO And vEXENTO > 0 Then
                 CONCEPTOS.Item("EX30").Total = CONCEPTOS.Item("30").Total
                 CONCEPTOS.Item("30").Exento = CONCEPTOS.Item("30").Total
                 CONCEPTOS.Item("30").Gravado = CONCEPTOS.Item("30").Total - CONCEPTOS.Item("30").Exento
@@ -549,10 +549,10 @@ Partial Public Class CLS_RENBERO_CV_fin
                         CONCEPTO.Cap1 = (mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario)
                         CONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        ' This branch is chosen by IndemnizacionMeses, but the days are
-                        ' AntiguedadMeses × 30. Example: 3 months give 90 days.
-                        CONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        CONCEPTO.Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                        ' This branch is chosen by IndemnizacionMeses, and the days are
+                        ' IndemnizacionMeses × 30. Example: 3 months give 90 days.
+                        CONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        CONCEPTO.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         CONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                         CONCEPTO.Total = (mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario)
@@ -567,8 +567,8 @@ Partial Public Class CLS_RENBERO_CV_fin
                         CONCEPTO.Cap1 = (mFINIQUITO.AntiguedadMonto / CONCEPTO.Cap3)
                         CONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        CONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        CONCEPTO.Total = (mFINIQUITO.AntiguedadMeses * 30) * CONCEPTO.Cap3
+                        CONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        CONCEPTO.Total = (mFINIQUITO.IndemnizacionMeses * 30) * CONCEPTO.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         CONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                         CONCEPTO.Total = (mFINIQUITO.IndeminizacionDias * CONCEPTO.Cap3)
@@ -1125,7 +1125,7 @@ Partial Public Class CLS_RENBERO_CV_fin
                     CONCEPTO.Total = 0
                 End If
             Else
-                If Not mSALDOS.Item("49Y") Is Nothing Then
+                If Not mSALDOS.Item("64") Is Nothing Then
                     CONCEPTO.Total = mSALDOS.Item("64").Saldo
                 End If
             End If
@@ -1242,7 +1242,7 @@ Partial Public Class CLS_RENBERO_CV_fin
                 If Not mSALDOS.Item("54") Is Nothing Then
                     ' Example: 5000 + 5000 + 200 × 2 − 1000 accumulated = 9400. This is computed
                     ' only when a 54 balance exists.
-                    CONCEPTO.Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + CONCEPTOS.Item("42").Total * 2 - vAcu
+                    CONCEPTO.Total = mSALDOS.Item("54").Saldo + If(mSALDOS.Item("54A") Is Nothing, 0, mSALDOS.Item("54A").Saldo) + CONCEPTOS.Item("42").Total * 2 - vAcu
                 End If
             End If
 
