@@ -464,7 +464,7 @@ Public Class CLS_RENBERO_fin
 
                     If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
 
-                        fechaInicioAguinaldo = ("01/01/" & Date.Now.Year.ToString)
+                        fechaInicioAguinaldo = ("01/01/" & mFINIQUITO.FechaBaja.Year.ToString)
                         ' A worker hired this year accrues from the hire date.
                         If mFINIQUITO.FechaIngreso >= fechaInicioAguinaldo Then fechaInicioAguinaldo = mFINIQUITO.FechaIngreso
 
@@ -590,8 +590,8 @@ Public Class CLS_RENBERO_fin
                         .Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         .Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        .Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                        .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        .Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         .Cap1 = mFINIQUITO.IndeminizacionDias
                         .Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -608,8 +608,8 @@ Public Class CLS_RENBERO_fin
                         .Cap1 = mFINIQUITO.AntiguedadMonto / .Cap3
                         .Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        .Total = mFINIQUITO.AntiguedadMeses * 30 * .Cap3
+                        .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        .Total = mFINIQUITO.IndemnizacionMeses * 30 * .Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         .Cap1 = mFINIQUITO.IndeminizacionDias
                         .Total = mFINIQUITO.IndeminizacionDias * .Cap3
@@ -1175,7 +1175,7 @@ Public Class CLS_RENBERO_fin
                     End If
                 Else
                     'si no martca saldo este...
-                    If Not mSALDOS.Item("49Y") Is Nothing Then
+                    If Not mSALDOS.Item("64") Is Nothing Then
                         .Total = mSALDOS.Item("64").Saldo
                     End If
 
