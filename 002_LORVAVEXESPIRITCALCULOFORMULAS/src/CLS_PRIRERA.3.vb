@@ -625,9 +625,9 @@ Partial Public Class CLS_PRIRERA
                     vIPV = (mC("10").Total + mC("19").Total + mC("18").Total + mC("17").Total + mC("45").Total) / vt52
                     vSBC = mT.SueldoIntegrado
 
-                    ' Takes the newest row dated no later than now. With no row every rate
-                    ' stays zero, so 52 computes as zero.
-                    vDatosPorcent = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    ' Takes the newest row dated no later than the period's final date. With no
+                    ' row every rate stays zero, so 52 computes as zero.
+                    vDatosPorcent = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & mP.FechaFinal & "'", "FECHA DESC")
                     If vDatosPorcent.Length > 0 Then
                         vRow = vDatosPorcent(0)
                         vcpt = IIf(Not IsDBNull(vRow("cpt")), vRow("cpt"), 0)

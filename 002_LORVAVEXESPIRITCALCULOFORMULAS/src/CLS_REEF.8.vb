@@ -244,7 +244,7 @@ Partial Public Class CLS_REEF
             SMB3 = SM * 3
 
             'buscamos la configuracion actual de el esdo de porcentajes
-            Dim Data As DataRow() = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            Dim Data As DataRow() = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If Data.Length > 0 Then
                 Dim _row As DataRow = Data(0)
                 CUOTA_FIJA = _row("cfp")
@@ -363,9 +363,9 @@ Partial Public Class CLS_REEF
     Public Function c_PROAG_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim _CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            ' DateDiff by year counts calendar-year boundaries, not anniversaries. An employee
-            ' hired in December with a period ending the next January gets 1, so Antiguedad is 2.
-            Dim Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' DateDiff by year counts calendar-year boundaries; the +1 is dropped when the
+            ' anniversary in the final year falls after the period end, giving completed years + 1.
+            Dim Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
             Dim DiasAguinaldo As Integer
             Dim PesosAguinaldo As Double
 
@@ -398,7 +398,7 @@ Partial Public Class CLS_REEF
             Dim PesosAguinaldo As Double
 
             _CONCEPTOS = mCONCEPTOS
-            Antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
 
             Dim Filas As Data.DataRow() = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
             If Filas.Length > 0 Then
@@ -416,7 +416,7 @@ Partial Public Class CLS_REEF
     Public Function c_PVAC_PROVISION_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim _CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
 
             Dim DiasVacacionen As Integer
             Dim PesosVacaciones As Double
@@ -445,7 +445,7 @@ Partial Public Class CLS_REEF
             Dim PesosPrima As Double
 
             _CONCEPTOS = mCONCEPTOS
-            Antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
 
             Dim filas As Data.DataRow() = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
             If filas.Length > 0 Then

@@ -141,10 +141,10 @@ Partial Public Class CLS_REEF
 
 
             For Each mConcepto In mCONCEPTOS
-                ' A trailing comma is added so the key is matched against comma-terminated entries
-                ' in the parameter list. A nonzero InStr position counts as a match.
-                mSe_aplica = mConcepto.Clave.Trim & ","
-                If InStr(gPARAMS02.Conceptos2pSn, mSe_aplica) And mConcepto.TipoConcepto.Trim = "P" _
+                ' The key wrapped in commas is searched for inside the comma-separated list, also
+                ' wrapped in commas. A nonzero InStr position counts as a match.
+                mSe_aplica = "," & mConcepto.Clave.Trim & ","
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", mSe_aplica) And mConcepto.TipoConcepto.Trim = "P" _
                                                               And mConcepto.Total <> 0 _
                                                               And mConcepto.Totaliza Then
                     With mCONCEPTOS.Item("2%SN")

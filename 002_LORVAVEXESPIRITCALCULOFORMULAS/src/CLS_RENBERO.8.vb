@@ -165,10 +165,10 @@ Partial Public Class CLS_RENBERO
                 dbDATOS = (CON("DVAC").Total * CON("21").Total + CON("30").Total) / 365
                 dbCONCEPTO18 = (CON("10").Total + CON("19").Total + CON("18").Total + CON("17").Total + CON("45").Total) / dbCONCEPTO19
                 dbSUELDO_DIARIO_CALCULO_IMSS = TRABAJADOR.SueldoIntegrado
-                ' Takes the newest rate row whose FECHA is not after the current moment. If no row
+                ' Takes the newest rate row whose FECHA is not after the period start. If no row
                 ' matches, every rate and limit stays 0, and each part of the total below works
                 ' out to 0.
-                ROW2 = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                ROW2 = dbPORCIMSS.Select("FECHA<=#" & PERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                 If ROW2.Length > 0 Then
 
 

@@ -55,7 +55,7 @@ Partial Public Class CLS_PM_NF
          Dim drs_PORSIMSS() As DataRow
 
          'IMS PA
-         drs_PORSIMSS = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" + Now() + "'", "FECHA DESC")
+         drs_PORSIMSS = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & xPERIODO.FechaFinal & "'", "FECHA DESC")
 
          If drs_PORSIMSS.Length > 0 Then
 
