@@ -109,7 +109,7 @@ Partial Public Class CLS_RENBERO
                         'obtencion de credito
                         If mTRABAJADOR.TipoCredito = 1 Or mTRABAJADOR.TipoCredito = 4 Then  '(CEROU OTORGÓ CRÉDITO ANTES DEL 30 DE ENERO DE 1998 ) SU ORIGEN ERA EN % CONVERTIDO A PESOS
 
-                            If mTRABAJADOR.FechaOtorgamiento <= CDate("30/1/1998") Then  'MENOR O IGUAL
+                            If mTRABAJADOR.FechaOtorgamiento <= New Date(1998, 1, 30) Then  'MENOR O IGUAL
                                 'PASO 1
                                 SalarioMinimoZona = CDbl(GetSalarioMinimo_(xTrabajador, xPeriodo))
                                 ' Integrated salary expressed in multiples of the zone minimum

@@ -511,7 +511,7 @@ Partial Public Class CLS_PRIRERA
                 mSueldoMes = mTRABAJADOR.SueldoDiario * mDiasMes
                 oImpuesto.CalculoReglamento113_(mSueldoMes)
                 'subsidio dle reglamento 79
-                factor = oImpuesto.ISPT / mSueldoMes
+                If mSueldoMes <> 0 Then factor = oImpuesto.ISPT / mSueldoMes
                 ' PGR3 must already be calculated for this worker.
                 subsidio = mCONCEPTOS("PGR3").Total
                 subsidioRegla_79 = subsidio * factor
