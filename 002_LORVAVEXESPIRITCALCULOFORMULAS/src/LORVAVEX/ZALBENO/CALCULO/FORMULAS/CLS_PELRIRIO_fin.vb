@@ -391,11 +391,9 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                 Else
                     If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
 
-                        ' The year comes from the system clock, not from FechaBaja. When FechaBaja
-                        ' falls in an earlier year, the start is after it and the day count below
-                        ' becomes 0. Day and month are both 01, so the text converts the same
-                        ' under any culture.
-                        mFecA = CDate("01/01/" + Date.Now.Year.ToString)
+                        ' The year comes from FechaBaja. Day and month are both 01, so the text
+                        ' converts the same under any culture.
+                        mFecA = CDate("01/01/" + mFINIQUITO.FechaBaja.Year.ToString)
                         If mFINIQUITO.FechaIngreso >= mFecA Then mFecA = mFINIQUITO.FechaIngreso
 
 
@@ -864,8 +862,8 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     ' Only the part above the exempt amount goes to PGR1. The exempt part is also
                     ' added to EXEN.
                     mCONCEPTOSr.Item("PGR1").Total = mCONCEPTOSr.Item("PGR1").Total + (mCONCEPTOSr.Item("45").Total - mCONCEPTOSr.Item("EX49").Total)
-                    mCONCEPTOSr.Item("49").Exento = mSALARIO_MINIMO_EXentos_G
-                    mCONCEPTOSr.Item("49").Gravado = mCONCEPTOSr.Item("49").Total - mCONCEPTOSr.Item("49").Exento
+                    mCONCEPTOSr.Item("45").Exento = mSALARIO_MINIMO_EXentos_G
+                    mCONCEPTOSr.Item("45").Gravado = mCONCEPTOSr.Item("45").Total - mCONCEPTOSr.Item("45").Exento
 
                 End If
 
@@ -941,7 +939,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                 If mCONCEPTOSr.Capturado Then
                     mCONCEPTOSr.Total = mCONCEPTOSr.Cap1
                 Else
-                    If mSALDOS.Item("49Y") IsNot Nothing Then
+                    If mSALDOS.Item("64") IsNot Nothing Then
                         mCONCEPTOSr.Total = mSALDOS.Item("64").Saldo
                     End If
                 End If

@@ -347,8 +347,9 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     ' InStr returns a position. Under Option Strict Off the Boolean becomes -1 or
                     ' 0, so the bitwise And is nonzero only when the key followed by a comma is
                     ' found and the type is "P". Each key in ConceptosPrevisionSocial therefore
-                    ' needs a trailing comma.
-                    If InStr(gPARAMS02.ConceptosPrevisionSocial, StrbldrConceptosVALIDOS) And cCONCEPTOs.TipoConcepto.Trim = "P" Then
+                    ' needs a trailing comma; the list gets a leading one and loses its blanks, so
+                    ' only a whole key matches.
+                    If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", ""), "," & StrbldrConceptosVALIDOS) And cCONCEPTOs.TipoConcepto.Trim = "P" Then
                         With miCONCEPTOs.Item("49")
                             ' Adds onto the current Total of 49 without clearing it first, so that
                             ' Total must be zero when this method starts.
@@ -640,6 +641,9 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
                 'CALCULO DE AÑOS DE ANTIGUEDAD AL FINAL DE ESTE PERIODO NOMINAL
                 iAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' DateDiff counts calendar-year changes, so a year not completed by the period end
+                ' is taken back.
+                If DateAdd(DateInterval.Year, iAntiguedad - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then iAntiguedad -= 1
                 ' antiguedad is matched as text. When no row matches, dProv stays 0 and AGUI is
                 ' set to 0.
                 Dim drTIPOSINTEGRACION As DataRow() = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim &

@@ -462,9 +462,8 @@ ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_C
                     Dim DiasDeAguinaldo As Integer
                     Dim dtAUS As DataTable
                     ' Day and month are both 01, so this string reads as January 1 whatever the
-                    ' date order of the culture. The year comes from the clock, not from the exit
-                    ' date.
-                    Dim FechaInicioAguinaldo As Date = "01/01/" & Now.Year.ToString
+                    ' date order of the culture. The year is that of the exit date.
+                    Dim FechaInicioAguinaldo As Date = "01/01/" & mFINIQUITO.FechaBaja.Year.ToString
                     Dim DiasAguinaldo As Double
 
                     ' Someone hired during the current year counts from the hire date.
@@ -1012,7 +1011,7 @@ ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_C
                     End If
 
                     .Exento = .Total
-                    mCONCEPTOS.Item("EX44").Total = .Exento
+                    mCONCEPTOS.Item("EX44").Total += .Exento
                 Else
 
                     If Not mSALDOS.Item("54A") Is Nothing Then
@@ -1225,7 +1224,7 @@ ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_C
                     End If
 
                 Else
-                    If Not mSALDOS.Item(("49Y")) Is Nothing Then
+                    If Not mSALDOS.Item(("64")) Is Nothing Then
                         .Total = mSALDOS.Item(("64")).Saldo
                     End If
 
