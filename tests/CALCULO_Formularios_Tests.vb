@@ -80,9 +80,11 @@ Public Class CALCULO_Formularios_Tests
     End Sub
 
     ''' <summary>PELDADOR: paga los 15 días y descuenta las faltas como percepción negativa (06); d_52_Imss cobra
-    ''' prestaciones en dinero y gastos médicos del trabajador (0.25 % + 0.375 % del SDI 470.48) por los 15 días.</summary>
+    ''' prestaciones en dinero y gastos médicos del trabajador (0.25 % + 0.375 % del SDI 470.48) por los 15 días. Los
+    ''' vales capturados (45, 1,000, bajo el tope) quedan exentos en el propio 45 y no suben PGR1.</summary>
     <Fact>
     Public Sub Peldador_FaltasComoPercepcionNegativa_ImssDeLos15Dias()
+        Captura("8521", "852", "202686", "45", 1000, 0)
         Dim avisos As List(Of String) = Calcula("852", "202686")
         Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
         Assert.Equal(15 * 450.0, Importe("8521", "202686", "01"), 2)
@@ -90,6 +92,7 @@ Public Class CALCULO_Formularios_Tests
         Assert.Equal(5850.0, Importe("8521", "202686", "PGR1"), 2)
         Assert.Equal(470.48 * (0.25 + 0.375) / 100 * 15, Importe("8521", "202686", "52"), 2)
         Assert.Equal(500.0, Importe("8521", "202686", "63"), 2)
+        Assert.Equal(1000.0, Importe("8521", "202686", "45", "EXENTO"), 2)
     End Sub
 
     ''' <summary>SOLVER: aplica los saldos con operación F, que liquida el préstamo completo (3,000);
@@ -246,6 +249,36 @@ Public Class CALCULO_Formularios_Tests
                                                    End Sub)
             Assert.True(textos.Count = 0, String.Join(" | ", textos))
             Assert.Equal(15 / 365 * 318 * 480, FINIQUITOS_Anuales_Tests.Concepto(f.Id, "30"), 2)
+        Finally
+            System.Threading.Thread.CurrentThread.CurrentCulture = cultura
+            FINIQUITOS_Anuales_Tests.Ejecuta("DELETE FROM dbFINIQUITOS_DET WHERE ID_FINIQUITO = @P0; DELETE FROM dbFINIQUITOS WHERE ID = @P0", f.Id)
+        End Try
+    End Sub
+
+    ''' <summary>El mismo finiquito de un año anterior en PELDADOR (CLS_PELDADOR_fin): 318 días de los 15 de aguinaldo
+    ''' al sueldo de 450.</summary>
+    <Fact>
+    Public Sub Peldador_FiniquitoDeUnAnioAnterior_PagaElAguinaldoDeEseAnio()
+        Dim cultura As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
+        Dim f As New CLS_FINIQUITO
+        Try
+            System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("es-MX")
+            With f
+                .ClaveTrabajador = "8521" : .Nombre = "PEREZ DIAZ LAURA" : .RFC = "PEDL810202AB2"
+                .ClaveCompania = "852" : .ClaveSucursal = "CLI" : .ClaveDepartamento = "ADM" : .ClavePuesto = "AUX"
+                .TipoFactor = "CONFIANZA" : .FactorIntegracion = 1.0455 : .SalarioDiario = 450 : .SalarioIntegrado = 470.48
+                .FechaIngreso = New Date(2025, 2, 1) : .FechaBaja = New Date(2025, 12, 15)
+                .ClaveFiniquito = "F01" : .ClaveCausa = "RV" : .ConsideraNomina = False
+                .FechaAplicacion = New Date(2026, 12, 15) : .Fecha_Pago = .FechaAplicacion : .LiquidaSaldos = "NO" : .Historial_Vig = "NO"
+                .Cheque = 0 : .operacion = "N" : .modo = "MANUAL" : .Categoria = "NORMAL"
+                .DiasAguinaldo = 15 : .DiasVacaciones = 14 : .PorcentajePrima = 25
+            End With
+            Dim textos As List(Of String) = Avisos(Sub()
+                                                       f.Insert()
+                                                       f.CalculoFiniquito(True, "852")
+                                                   End Sub)
+            Assert.True(textos.Count = 0, String.Join(" | ", textos))
+            Assert.Equal(15 / 365 * 318 * 450, FINIQUITOS_Anuales_Tests.Concepto(f.Id, "30"), 2)
         Finally
             System.Threading.Thread.CurrentThread.CurrentCulture = cultura
             FINIQUITOS_Anuales_Tests.Ejecuta("DELETE FROM dbFINIQUITOS_DET WHERE ID_FINIQUITO = @P0; DELETE FROM dbFINIQUITOS WHERE ID = @P0", f.Id)
