@@ -285,4 +285,34 @@ Public Class CALCULO_Formularios_Tests
         End Try
     End Sub
 
+    ''' <summary>El mismo finiquito de un año anterior en REEF (CLS_REEF_fin): 318 días de los 15 de aguinaldo
+    ''' al sueldo de 300.</summary>
+    <Fact>
+    Public Sub Reef_FiniquitoDeUnAnioAnterior_PagaElAguinaldoDeEseAnio()
+        Dim cultura As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
+        Dim f As New CLS_FINIQUITO
+        Try
+            System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("es-MX")
+            With f
+                .ClaveTrabajador = "8601" : .Nombre = "RIOS ESPINOSA FERNANDO" : .RFC = "RIEF890101AC0"
+                .ClaveCompania = "860" : .ClaveSucursal = "CLI" : .ClaveDepartamento = "ADM" : .ClavePuesto = "AUX"
+                .TipoFactor = "CONFIANZA" : .FactorIntegracion = 1.0455 : .SalarioDiario = 300 : .SalarioIntegrado = 313.65
+                .FechaIngreso = New Date(2025, 2, 1) : .FechaBaja = New Date(2025, 12, 15)
+                .ClaveFiniquito = "F01" : .ClaveCausa = "RV" : .ConsideraNomina = False
+                .FechaAplicacion = New Date(2026, 12, 15) : .Fecha_Pago = .FechaAplicacion : .LiquidaSaldos = "NO" : .Historial_Vig = "NO"
+                .Cheque = 0 : .operacion = "N" : .modo = "MANUAL" : .Categoria = "NORMAL"
+                .DiasAguinaldo = 15 : .DiasVacaciones = 14 : .PorcentajePrima = 25
+            End With
+            Dim textos As List(Of String) = Avisos(Sub()
+                                                       f.Insert()
+                                                       f.CalculoFiniquito(True, "860")
+                                                   End Sub)
+            Assert.True(textos.Count = 0, String.Join(" | ", textos))
+            Assert.Equal(15 / 365 * 318 * 300, FINIQUITOS_Anuales_Tests.Concepto(f.Id, "30"), 2)
+        Finally
+            System.Threading.Thread.CurrentThread.CurrentCulture = cultura
+            FINIQUITOS_Anuales_Tests.Ejecuta("DELETE FROM dbFINIQUITOS_DET WHERE ID_FINIQUITO = @P0; DELETE FROM dbFINIQUITOS WHERE ID = @P0", f.Id)
+        End Try
+    End Sub
+
 End Class
