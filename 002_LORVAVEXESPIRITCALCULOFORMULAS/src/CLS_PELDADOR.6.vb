@@ -604,10 +604,10 @@ Partial Public Class CLS_PELDADOR : Implements I_FORMULARIO
             salDF25d = salMinimoDF * 25
             salDF3d = salMinimoDF * 3
 
-            ' Takes the most recent rate row whose FECHA is not later than the current clock.
+            ' Takes the most recent rate row whose FECHA is not later than the period's start.
             ' If there is no such row every rate stays 0 and the provision comes out 0 with no
             ' error.
-            rowDatosPIMSS = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            rowDatosPIMSS = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If rowDatosPIMSS.Length > 0 Then
                 lREgPATRONAL = rowDatosPIMSS(0)
                 tasaCF = lREgPATRONAL("cfp")

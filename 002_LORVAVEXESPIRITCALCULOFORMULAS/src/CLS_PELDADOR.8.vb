@@ -17,13 +17,13 @@ Partial Public Class CLS_PELDADOR
             mCONCEPTOS("2%SN").Total = 0
 
             For Each CONCEPTO In mCONCEPTOS
-                ' The trailing comma lets the key match an entry of the comma-separated
-                ' Conceptos2pSn list. Every key there must be followed by a comma, the last one
-                ' included.
-                CLAVE = (CONCEPTO.Clave.Trim + ",")
+                ' The key wrapped in commas is searched for inside the comma-separated
+                ' Conceptos2pSn list, also wrapped in commas with its spaces removed, so only a
+                ' whole key matches and the last key needs no trailing comma.
+                CLAVE = "," & CONCEPTO.Clave.Trim & ","
                 ' InStr returns a position, and any nonzero position counts as a match. Only
                 ' totalling percepciones (type P) with a nonzero total add to the base.
-                If InStr(gPARAMS02.Conceptos2pSn, CLAVE) And (CONCEPTO.TipoConcepto.Trim = "P") And (CONCEPTO.Total <> 0) And CONCEPTO.Totaliza Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", CLAVE) And (CONCEPTO.TipoConcepto.Trim = "P") And (CONCEPTO.Total <> 0) And CONCEPTO.Totaliza Then
                     ' Example: with a rate of 0.02, percepciones of 8,000 and 2,000 add 200.
                     mCONCEPTOS("2%SN").Total += (CONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina)
                 End If
