@@ -586,7 +586,7 @@ Partial Public Class CLS_ALDEVIA
             ' and PROAG is still overwritten with it.
             With mCONCEPTOS
                 'Aquí obtienen los diast de aguinaldos segun el tipo de trabajador que sea y la antiguedad que tenga para pasarle ese valor 
-                Dim Antiguedad As Integer = AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 '(Esta funcionalidad ya se encuentra actulizada con todos los tipos de trabajadores, salvo si existieran nuevos)
                 Dim mROW = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
@@ -617,7 +617,7 @@ Partial Public Class CLS_ALDEVIA
             ' amounts for the same inputs.
             With mCONCEPTOS
                 'Aquí obtienen los diast de aguinaldos segun el tipo de trabajador que sea y la antiguedad que tenga para pasarle ese valor 
-                Dim Antiguedad As Integer = AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 '(Esta funcionalidad ya se encuentra actulizada con todos los tipos de trabajadores, salvo si existieran nuevos)
                 Dim mROW = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
@@ -649,7 +649,7 @@ Partial Public Class CLS_ALDEVIA
             'PROVISION DE VACACIONES
             With mCONCEPTOS
                 'Aquí obtienen los dias de vacaciones segun el tipo de trabajador que sea y la antiguedad que tenga para pasarle ese valor 
-                mANTG = (AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)) + 1
+                mANTG = (MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)) + 1
 
                 '(Esta funcionalidad ya se encuentra actulizada con todos los tipos de trabajadores, salvo si existieran nuevos)
                 Dim mROW = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTG & "'")
@@ -667,12 +667,6 @@ Partial Public Class CLS_ALDEVIA
             MessageBox.Show("c_PVAC_PROVISION_VACACIONES_() : " + ex.Message)
         End Try
 
-    End Function
-
-    Private Function AniosCumplidos(ByVal mDesde As Date, ByVal mHasta As Date) As Integer
-        Dim mAnios As Integer = DateDiff(DateInterval.Year, mDesde, mHasta)
-        If mHasta < DateAdd(DateInterval.Year, mAnios, mDesde) Then mAnios -= 1
-        Return mAnios
     End Function
 
     'Fin de las reglas de negocio

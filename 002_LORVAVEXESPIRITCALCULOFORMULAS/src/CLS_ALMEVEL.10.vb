@@ -543,8 +543,7 @@ Partial Public Class CLS_ALMEVEL
             ' DateDiff counts calendar-year boundaries crossed, so one is taken off while the
             ' anniversary is not yet reached. For example, hired in December with the period
             ' ending the next January gives 0 + 1 = 1.
-            lAntig = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
-            If DateAdd(DateInterval.Year, lAntig, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then lAntig -= 1
+            lAntig = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
             lAntig += 1
 
             lProvisionAguinaldo = 0

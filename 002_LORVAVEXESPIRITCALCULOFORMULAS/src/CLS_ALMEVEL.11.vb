@@ -33,8 +33,7 @@ Partial Public Class CLS_ALMEVEL
             ' DateDiff by year counts calendar-year boundaries crossed, so one is taken off while the
             ' anniversary is not yet reached. A hire in December and a period ending in January of
             ' the next year give 0 + 1 = 1 here.
-            _antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
-            If DateAdd(DateInterval.Year, _antiguedad, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then _antiguedad -= 1
+            _antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
             _antiguedad += 1
             dre_diasAguinaldo = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & _antiguedad & "'")
             If dre_diasAguinaldo.Length > 0 Then
@@ -62,8 +61,7 @@ Partial Public Class CLS_ALMEVEL
         Dim total As Double
         Try
             g_CONCEPTOS = mCONCEPTOS
-            _antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
-            If DateAdd(DateInterval.Year, _antiguedad, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then _antiguedad -= 1
+            _antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
             _antiguedad += 1
             dre_diasVacaciones = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & _antiguedad & "'")
             If dre_diasVacaciones.Length > 0 Then
@@ -86,8 +84,7 @@ Partial Public Class CLS_ALMEVEL
         Dim primavacaciones As Double
         Try
             g_CONCEPTOS = mCONCEPTOS
-            _antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
-            If DateAdd(DateInterval.Year, _antiguedad, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then _antiguedad -= 1
+            _antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
             _antiguedad += 1
             dre_diasVacaciones = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & _antiguedad & "'")
             If dre_diasVacaciones.Length > 0 Then

@@ -540,7 +540,7 @@ Partial Public Class CLS_CALDENOR
 
             ' Completed years are counted and one is added, so a first-year employee is looked up
             ' with 1.
-            Dim mANTIGUEDAD As Integer = (DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1))
+            Dim mANTIGUEDAD As Integer = (MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
 
             Dim vFactorIntegracion() As DataRow
             ' Seniority is compared as a quoted string. The worker type has its quotes doubled so

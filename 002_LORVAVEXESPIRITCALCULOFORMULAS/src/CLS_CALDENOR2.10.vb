@@ -412,7 +412,7 @@ Partial Public Class CLS_CALDENOR2
             gCONCEPTOS = mCONCEPTOS
 
             ' ARMA EL FILTRO PARA LA BUSQUEDA
-            mANTIGUEDAD = AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
 
             ' antiguedad is compared as a quoted value against the table. When no row matches
@@ -470,7 +470,7 @@ Partial Public Class CLS_CALDENOR2
 
             ' ARMA EL FILTRO PARA LA BUSQUEDA
 
-            mANTIGUEDAD = AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
 
             qFILTRO_PRESTA = "CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'"
@@ -517,7 +517,7 @@ Partial Public Class CLS_CALDENOR2
             End If
 
             ' ARMA EL FILTRO PARA LA BUSQUEDA
-            mANTIGUEDAD = AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
 
             qFILTRO_PRESTA = "CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'"
@@ -554,7 +554,7 @@ Partial Public Class CLS_CALDENOR2
         Try
 
             gCONCEPTOS = mCONCEPTOS
-            mANTIGUEDAD = AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' ARMA EL FILTRO PARA LA BUSQUEDA
             qFILTRO_PRESTA = "CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'"
             matTIPOSINTEGRACION = MOD_TABLAS.dbTIPOSINTEGRACION.Select(qFILTRO_PRESTA)
@@ -642,12 +642,6 @@ Partial Public Class CLS_CALDENOR2
             MessageBox.Show("c_AYDE_Deportes_ : " + ex.Message)
         End Try
 
-    End Function
-
-    Private Function AniosCumplidos(ByVal mINGRESO As Date, ByVal mFINAL As Date) As Integer
-        Dim mANIOS As Integer = CInt(DateAndTime.DateDiff(DateInterval.Year, mINGRESO, mFINAL))
-        If DateAndTime.DateAdd(DateInterval.Year, mANIOS, mINGRESO) > mFINAL Then mANIOS -= 1
-        Return mANIOS
     End Function
 
     'Conceptos totalizadores

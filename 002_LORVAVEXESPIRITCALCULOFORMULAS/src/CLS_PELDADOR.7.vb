@@ -67,7 +67,7 @@ Partial Public Class CLS_PELDADOR
                 ' DateDiff by year counts calendar-year boundaries crossed; the +1 is dropped when the
                 ' anniversary in the final year falls after the period end, giving completed years + 1.
                 ' Someone hired in December whose period ends the next January gets a factor of 1.
-                Dim nANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
+                Dim nANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim nDIASAGUINALDO As Integer
                 Dim dblPROVISIONAGUINALDO As Double
                 ' Quotes in the worker type are doubled so the DataTable filter stays valid.
@@ -111,7 +111,7 @@ Partial Public Class CLS_PELDADOR
                     crAGUI.Total = 0
                 End If
             Else
-                Dim nANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
+                Dim nANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim nDIASAGUINALDO As Integer
                 Dim dblPROVISIONAGUINALDO As Double
                 Dim drTIPOS As DataRow() = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & nANTIGUEDAD & "'")
@@ -147,7 +147,7 @@ Partial Public Class CLS_PELDADOR
                     crPVAC.Total = 0
                 End If
             Else
-                Dim nANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
+                Dim nANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim nDIASVACACIONES2 As Integer
                 Dim dblPROVISIONVACACIONES As Double
                 Dim drTIPOS As DataRow() = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & nANTIGUEDAD & "'")
@@ -183,7 +183,7 @@ Partial Public Class CLS_PELDADOR
                     crPROPV.Total = 0
                 End If
             Else
-                Dim nANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
+                Dim nANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim nDIASVACACIONES2 As Integer
                 Dim dblPROPORCIONPRIMA As Double
                 Dim dblPROVISIONPRIMAVACACIONES As Double

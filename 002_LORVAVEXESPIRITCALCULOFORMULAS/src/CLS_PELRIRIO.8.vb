@@ -178,7 +178,7 @@ Partial Public Class CLS_PELRIRIO
             Dim mANT As Integer
             ' Completed years of service, plus one, give the seniority key of the integration
             ' table. Example: hired in December 2020, period ending January 2022 gives 2.
-            mANT = fnAniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            mANT = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Dim mImporte As Double
             Dim mDias As Integer
@@ -214,7 +214,7 @@ Partial Public Class CLS_PELRIRIO
             End If
 
             Dim mANT As Integer
-            mANT = fnAniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            mANT = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Dim mImporte As Double
             Dim mDias As Integer
@@ -267,7 +267,7 @@ Partial Public Class CLS_PELRIRIO
             Dim mDiaHabil As Integer = IIf(Strings.Mid(mPERIODO.Categoria, 1, 1) = "S", 1, 0)
             Dim mANT As Integer
             Dim mPorcSAR As Double
-            mANT = fnAniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            mANT = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             drow = dbTIPOSINTEGRACION.Select(String.Format("CLAVE_FACTOR = '{0}' AND antiguedad = '{1}'", mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''"), mANT))
             If drow.Length > 0 Then
                 mDias = drow(0).Item("dias_vacaciones")
@@ -466,11 +466,5 @@ Partial Public Class CLS_PELRIRIO
         End Try
 
     End Sub
-
-    Private Function fnAniosCumplidos(ByVal mIngreso As Date, ByVal mFecha As Date) As Integer
-        Dim mAnios As Integer = DateDiff(DateInterval.Year, mIngreso, mFecha)
-        If DateAdd(DateInterval.Year, mAnios, mIngreso) > mFecha Then mAnios -= 1
-        Return mAnios
-    End Function
 
 End Class

@@ -255,8 +255,7 @@ Partial Public Class CLS_PM_BAQ
                 AgregaConfianza = 1
             End If
             '
-            Antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
-            If DateAdd(DateInterval.Year, Antiguedad, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then Antiguedad -= 1
+            Antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
             Antiguedad += 1
 
 
@@ -313,8 +312,7 @@ Partial Public Class CLS_PM_BAQ
                 AgregaConfianza = 1
             End If
             '
-            Antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
-            If DateAdd(DateInterval.Year, Antiguedad, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then Antiguedad -= 1
+            Antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
             Antiguedad += 1
 
             dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & CStr(Antiguedad) & "'")
@@ -460,8 +458,7 @@ Partial Public Class CLS_PM_BAQ
             '----------------------------------------------------------------
 
             AplicaSubsidio = IIf(Mid(mPERIODO.Categoria, 1, 1) = "S", 1, 0)
-            Antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
-            If DateAdd(DateInterval.Year, Antiguedad, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then Antiguedad -= 1
+            Antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
             Antiguedad += 1
             '
             ' PROVISION DE PRIMA VACACIONAL.

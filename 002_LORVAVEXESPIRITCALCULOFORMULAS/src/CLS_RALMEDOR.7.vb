@@ -117,7 +117,7 @@ Partial Public Class CLS_RALMEDOR : Implements I_FORMULARIO
             ' DateDiff by year counts calendar-year boundaries crossed; the +1 is dropped when the
             ' anniversary in the final year falls after the period end, giving completed years + 1.
             ' Someone hired in December whose period ends the next January gets a factor of 1.
-            qDiasFactor = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
+            qDiasFactor = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim dr As System.Data.DataRow()
             ' antiguedad is compared as a quoted string. With no matching row the total stays
             ' 0, and 0 is still written to the concept.
@@ -141,7 +141,7 @@ Partial Public Class CLS_RALMEDOR : Implements I_FORMULARIO
         Dim qCONCEPTOS As CLS_COLLECTION_CONCEPTOS, qDiasAguinaldos As Integer, qTotalAguinaldos As Double, qDiasFactor As Integer
         Try
             qCONCEPTOS = mCONCEPTOS
-            qDiasFactor = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
+            qDiasFactor = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim dr As System.Data.DataRow()
             dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & qDiasFactor & "'")
             If dr.Length > 0 Then
@@ -158,7 +158,7 @@ Partial Public Class CLS_RALMEDOR : Implements I_FORMULARIO
         Dim qCONCEPTOS As CLS_COLLECTION_CONCEPTOS, qDiasVacaciones As Integer, qTotalVacaciones As Double, qDiasFactor As Integer
         Try
             qCONCEPTOS = mCONCEPTOS
-            qDiasFactor = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
+            qDiasFactor = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim dr As System.Data.DataRow()
             dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & qDiasFactor & "'")
             If dr.Length > 0 Then
@@ -175,7 +175,7 @@ Partial Public Class CLS_RALMEDOR : Implements I_FORMULARIO
         Dim qCONCEPTOS As CLS_COLLECTION_CONCEPTOS, qDiasVacaciones As Integer, qPorcentajePrima As Double, qTotalPrima As Double, qDiasFactor As Integer
         Try
             qCONCEPTOS = mCONCEPTOS
-            qDiasFactor = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
+            qDiasFactor = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim dr As System.Data.DataRow()
             dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & qDiasFactor & "'")
             If dr.Length > 0 Then

@@ -46,7 +46,7 @@ Partial Public Class CLS_RENBERO
                 ' DateDiff by year counts calendar-year boundaries; the +1 is dropped while this
                 ' year's anniversary is after the period end, so someone hired in December whose
                 ' period ends the next January gets 1.
-                Dim ANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
+                Dim ANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim DIAS_AGUINALDO As Integer
                 Dim IMPORTE As Double
                 Dim ROW As DataRow()
@@ -85,7 +85,7 @@ Partial Public Class CLS_RENBERO
                             diaadinsional = 1
                         End If
 
-                        ANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
+                        ANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                         ROW = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & ANTIGUEDAD & "'")
                         If ROW.Length > 0 Then
                             DIAS_AGUINALDO = ROW(0)("dias_aguinaldo")
@@ -119,7 +119,7 @@ Partial Public Class CLS_RENBERO
                             diaadinsional = 1
                         End If
 
-                        ANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
+                        ANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                         ROW = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & ANTIGUEDAD & "'")
                         If ROW.Length > 0 Then
                             DIAS_VACACIONES = ROW(0)("dias_vacaciones")
@@ -139,7 +139,7 @@ Partial Public Class CLS_RENBERO
 
         Try
             With mCONCEPTOS
-                Dim ANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + IIf(DateAdd(DateInterval.Year, DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal), mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal, 0, 1)
+                Dim ANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim DIAS_VACACIONES As Integer
                 Dim PORCENTAJE_PRIMA As Double
                 Dim IMPORTE As Double

@@ -338,7 +338,7 @@ Partial Public Class CLS_RENBERO_CV
 
             ' Seniority is completed years of service plus one, so ant = 1 until the first
             ' anniversary of the hire date.
-            Dim ant As Integer = AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim ant As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             ' The seniority is compared as text. With no matching row the provision is set to 0.
             dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & ant & "'")
@@ -388,7 +388,7 @@ Partial Public Class CLS_RENBERO_CV
             End If
 
             ' Seniority is counted the same way as in c_PROAG_PROVISION_AGUINALDO_.
-            Dim ant As Integer = AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim ant As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & ant & "'")
             If dr.Length > 0 Then
@@ -434,7 +434,7 @@ Partial Public Class CLS_RENBERO_CV
                 DiasPE = 1 '+1 Conceptos de confianza * 31 dias = se pagan 16 dias * quincena
             End If
 
-            Dim ant As Integer = AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim ant As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & ant & "'")
             If dr.Length > 0 Then
@@ -469,7 +469,7 @@ Partial Public Class CLS_RENBERO_CV
             sTrabajador = mTRABAJADOR
             sPeriodo = mPERIODO
 
-            Dim ant As Integer = AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim ant As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & ant & "'")
             If dr.Length > 0 Then
@@ -603,12 +603,6 @@ Partial Public Class CLS_RENBERO_CV
         Catch ex As Exception
             MessageBox.Show("d_DEDU_DEDUCCIONES_ : " & ex.Message)
         End Try
-    End Function
-
-    Private Function AniosCumplidos(ByVal FechaIngreso As Date, ByVal FechaFinal As Date) As Integer
-        Dim anios As Integer = DateDiff(DateInterval.Year, FechaIngreso, FechaFinal)
-        If anios > 0 AndAlso FechaIngreso.AddYears(anios) > FechaFinal Then anios -= 1
-        Return anios
     End Function
 
 End Class

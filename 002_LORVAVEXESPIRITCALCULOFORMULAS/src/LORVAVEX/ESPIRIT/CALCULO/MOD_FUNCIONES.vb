@@ -383,6 +383,16 @@ Public Module MOD_FUNCIONES
 
     End Function
 
+    ''' <summary>
+    ''' Completed years between two dates. DateDiff by year counts calendar-year boundaries crossed,
+    ''' so one is taken off while the anniversary in the last year is not yet reached.
+    ''' </summary>
+    Public Function AniosCumplidos(ByVal mDesde As Date, ByVal mHasta As Date) As Integer
+        Dim mAnios As Integer = DateDiff(DateInterval.Year, mDesde, mHasta)
+        If DateAdd(DateInterval.Year, mAnios, mDesde) > mHasta Then mAnios -= 1
+        Return mAnios
+    End Function
+
     Public Function GetSalarioMinimo_(ByVal T As CLS_TRABAJADORc, ByVal P As CLS_PERIODO) As Object
 
         Dim sMINIMO As String = ""

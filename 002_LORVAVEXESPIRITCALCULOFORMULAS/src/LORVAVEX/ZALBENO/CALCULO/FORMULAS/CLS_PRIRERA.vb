@@ -640,10 +640,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                 End If
 
                 'CALCULO DE AÑOS DE ANTIGUEDAD AL FINAL DE ESTE PERIODO NOMINAL
-                iAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
-                ' DateDiff counts calendar-year changes, so a year not completed by the period end
-                ' is taken back.
-                If DateAdd(DateInterval.Year, iAntiguedad - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then iAntiguedad -= 1
+                iAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 ' antiguedad is matched as text. When no row matches, dProv stays 0 and AGUI is
                 ' set to 0.
                 Dim drTIPOSINTEGRACION As DataRow() = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim &
