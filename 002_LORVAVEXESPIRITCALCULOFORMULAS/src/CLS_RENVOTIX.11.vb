@@ -178,13 +178,13 @@ CNC("DIASP").Total + CNC("DIASR").Total + CNC("DIASS").Total
             Dim mCNC As CLS_CONCEPTO
             For Each mCNC In mCONCEPTOS
 
-                ' The key is matched with a trailing comma, so every entry in
-                ' ConceptosPrevisionSocial, the last one included, must end with a comma.
+                ' The key is matched between commas, and the list gets a comma at both ends and
+                ' loses its blanks, so only a whole key of ConceptosPrevisionSocial matches.
                 sPREVISION_SOCIAL = mCNC.Clave.Trim & ","
                 ' InStr returns a position, or 0 when absent. And with the Boolean (True is
                 ' -1) keeps that position, so the test is nonzero only when both conditions
                 ' hold.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, sPREVISION_SOCIAL) And _
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & sPREVISION_SOCIAL) And _
                 mCNC.TipoConcepto.Trim = "P" Then
                     ' Adds onto whatever CNC("49").Total already holds. Nothing here resets
                     ' it, so running this twice for one worker counts the concepts twice.
@@ -502,9 +502,8 @@ CNC("DIASP").Total + CNC("DIASR").Total + CNC("DIASS").Total
             _iDiasMes = DateTime.DaysInMonth(Year(P.FechaInicial), Month(P.FechaInicial))
 
             _iDiasMes2 = 0
-            ' The rate row is chosen by the current clock, not by the period's dates. It is
-            ' the newest row with FECHA on or before now.
-            DR = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' The rate row is the newest one with FECHA on or before the period's start.
+            DR = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             ' With no rate row every rate stays 0, and the whole accrual comes out 0.
             If DR.Length > 0 Then
                 DR0 = DR(0)
@@ -637,9 +636,9 @@ CNC("DIASP").Total + CNC("DIASR").Total + CNC("DIASS").Total
             Dim Resultado As Double
 
             Dim _AÑO As Integer
-            ' DateDiff by year counts calendar-year changes, not anniversaries. A worker hired
-            ' in December with a period ending the next January gets 1 + 1 = 2.
-            _AÑO = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Whole years up to the last anniversary on or before the period end, plus one. A
+            ' worker hired in December with a period ending the next January gets 0 + 1 = 1.
+            _AÑO = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             ' The factor row is picked by worker type and year of service, and antiguedad is
             ' compared as a quoted string.
@@ -683,7 +682,7 @@ CNC("DIASP").Total + CNC("DIASR").Total + CNC("DIASS").Total
             If _iDiasMes = 31 And Mid(P.Categoria, 1, 1) = "Q" And P.IsMesFin = True And Mid(T.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then _iDiasMes2 = 1
 
             Dim _AÑO As Integer
-            _AÑO = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            _AÑO = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Dim Resultado As Double
             DR = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & _AÑO & "'")
