@@ -37,10 +37,9 @@ Partial Public Class CLS_RENVOTIX
 
             End If
 
-            ' DateDiff by year counts calendar-year boundaries crossed, not whole years served.
-            ' Hired in December with a period ending the next January gives 1, so mAnyo = 2. A
-            ' first-year worker gets 1.
-            mAnyo = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years at the period end plus one: hired in December with a period ending
+            ' the next January gives 1, and so does any first-year worker.
+            mAnyo = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             ' Quotes are doubled to keep the DataTable filter valid. The seniority is compared as
             ' quoted text against the antiguedad column.
@@ -75,7 +74,7 @@ Partial Public Class CLS_RENVOTIX
             Dim mDiasVac As Integer
             Dim mTotal As Double
 
-            mAnyo = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            mAnyo = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             mRows = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & mAnyo & "'")
 
@@ -264,6 +263,7 @@ Partial Public Class CLS_RENVOTIX
 
             End If
 
+            If mDifer < 0 Then mDifer = 0
             mCON("CHEQ").Total = 0
             mCON("TOTA").Total = 0
             mCON("TARJ").Total = 0
@@ -388,11 +388,10 @@ Partial Public Class CLS_RENVOTIX
             Dim mConceptos2PorcSN As String
             For Each mCONCEPTO In mCONCEPTOS
 
-                mConceptos2PorcSN = mCONCEPTO.Clave.Trim & ","
-                ' InStr returns a position, so any match counts as True. Each key gets a trailing
-                ' comma, so key 1 does not match inside "10,". The parameter list needs a comma
-                ' after every key, the last one included.
-                If InStr(gPARAMS02.Conceptos2pSn, mConceptos2PorcSN) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
+                mConceptos2PorcSN = "," & mCONCEPTO.Clave.Trim & ","
+                ' InStr returns a position, so any match counts as True. Each key is wrapped in
+                ' commas, as is the list without its blanks, so key 1 does not match inside "11".
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", mConceptos2PorcSN) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
 
                     ' The rate is multiplied in directly, so it is held as a fraction: 0.02 on a
                     ' total of 10000 adds 200 to 2%SN and 10000 to B2%N.
@@ -401,9 +400,9 @@ Partial Public Class CLS_RENVOTIX
 
                 End If
 
-                ' This match has no comma and no type, Totaliza or zero-total filter, so any key
-                ' found as a substring of ConceptosIETU adds to BIETU.
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
+                ' This match has no type, Totaliza or zero-total filter, so any key that is a
+                ' whole entry of ConceptosIETU adds to BIETU.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", mConceptos2PorcSN) Then
                     mCONCEPTOS("BIETU").Total += mCONCEPTO.Total
                 End If
 
