@@ -235,6 +235,7 @@ Partial Public Class CLS_RENVOTIX
                             ' that remainder is exempted and the budget is spent.
                             If mD_Exentos >= mHrs_DblesTplesPermitidas_decada Then
                                 .Item("EX10").Total += mHrs_DblesTplesPermitidas_decada
+                                .Item("PGR1").Total += mDatos(2)
                                 .Item("10").Exento += mHrs_DblesTplesPermitidas_decada
                                 .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                                 mHrs_DblesTplesPermitidas_decada = 0
@@ -258,7 +259,7 @@ Partial Public Class CLS_RENVOTIX
                             mDatos = SUB_FESTIVO_(mTRABAJADOR, mPERIODO, item.FestivoActual, 0, mDIAS, mACUMULADO, .Item("17").Exento_UMA)
                             .Item("17").Cap1 += item.FestivoActual
                             .Item("17").Total += mDatos(0)
-                            mACUMULADO += mDatos(3)  'acumulado del periodo
+                            If item.FestivoActual > 0 Then mACUMULADO = mDatos(3)  'acumulado del periodo
                             mD_Exentos = mDatos(1)
                             ' And binds tighter than Or here, so the test reads: exempt at or
                             ' above the remaining budget, or (budget left and a nonzero 17 total
@@ -299,7 +300,7 @@ Partial Public Class CLS_RENVOTIX
                             mDatos = SUB_DESCANSO_(mTRABAJADOR, mPERIODO, item.DescansoActuales, 0, mDIAS, mACUMULADO, .Item("18").Exento_UMA)
                             .Item("18").Cap1 += item.DescansoActuales
                             .Item("18").Total += mDatos(0)
-                            mACUMULADO += mDatos(3)  'acumulado del periodo
+                            If item.DescansoActuales > 0 Then mACUMULADO = mDatos(3)  'acumulado del periodo
                             mD_Exentos = mDatos(3)
                             If mD_Exentos >= mHrs_DblesTplesPermitidas_decada And mHrs_DblesTplesPermitidas_decada > 0 Then
                                 .Item("EX18").Total += mHrs_DblesTplesPermitidas_decada
@@ -417,6 +418,7 @@ Partial Public Class CLS_RENVOTIX
                     If AcumEx + mDobles(3) > MExento Then
                         mDobles(1) = MExento - AcumEx
                         If mDobles(1) < 0 Then mDobles(1) = 0
+                        mDobles(2) = mDobles(0) - mDobles(1)
                         mDobles(3) = MExento
                     Else
                         mDobles(3) = AcumEx + mDobles(3)
