@@ -41,6 +41,7 @@ Partial Public Class CLS_RENVOTIX
                 If AcumEx + Base17x(3) > TopeEx Then
                     Base17x(1) = TopeEx - AcumEx
                     If Base17x(1) < 0 Then Base17x(1) = 0
+                    Base17x(2) = Base17x(0) - Base17x(1)
                     Base17x(3) = TopeEx
                 Else
                     Base17x(3) = AcumEx + Base17x(3)
@@ -85,6 +86,7 @@ Partial Public Class CLS_RENVOTIX
                 If AcumEx + Base17x(3) > TopeEx Then
                     Base17x(1) = TopeEx - AcumEx
                     If Base17x(1) < 0 Then Base17x(1) = 0
+                    Base17x(2) = Base17x(0) - Base17x(1)
                     Base17x(3) = TopeEx
                 Else
                     Base17x(3) = AcumEx + Base17x(3)
@@ -146,7 +148,11 @@ Partial Public Class CLS_RENVOTIX
                         ' Reads the exempt amounts already set on 10, 17 and 18, so those concepts
                         ' must be calculated before this one for the check to see them.
                         Dim TotalExento As Double = mCONCEPTOSx.Item("10").Exento + mCONCEPTOSx.Item("17").Exento + mCONCEPTOSx.Item("18").Exento
-                        If TotalExento > TopeExentoHD Then mCONCEPTOSx.Item("10C").Exento = TopeExentoHD - TotalExento
+                        If TotalExento > TopeExentoHD Then
+                            mCONCEPTOSx.Item("10C").Exento = TopeExentoHD - TotalExento
+                            If mCONCEPTOSx.Item("10C").Exento < 0 Then mCONCEPTOSx.Item("10C").Exento = 0
+                            mCONCEPTOSx.Item("10C").Gravado = mCONCEPTOSx.Item("10C").Total - mCONCEPTOSx.Item("10C").Exento
+                        End If
                     End If
                     ' EX10 and EXEN are running sums, so this concept must be calculated only once
                     ' per run.
@@ -216,8 +222,8 @@ Partial Public Class CLS_RENVOTIX
                     If odatos.Length > 0 Then CompEjecutiva = IIf(Not IsDBNull(odatos(0).Item("COMP_EJECUTIVA")), odatos(0).Item("COMP_EJECUTIVA"), False)
 
                     If CompEjecutiva = True Then
-                        If InStr(gPARAMS02.NoPagaFondoDepto, mTRABAJADORx.ClaveDepartamento.Trim) Then GoTo Salir
-                        If InStr(gPARAMS02.NoPagaFondoPuesto, mTRABAJADORx.ClavePuesto.Trim) Then GoTo Salir
+                        If mTRABAJADORx.ClaveDepartamento.Trim <> "" AndAlso InStr("," + Replace(gPARAMS02.NoPagaFondoDepto, " ", "") + ",", "," + mTRABAJADORx.ClaveDepartamento.Trim + ",") > 0 Then GoTo Salir
+                        If mTRABAJADORx.ClavePuesto.Trim <> "" AndAlso InStr("," + Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") + ",", "," + mTRABAJADORx.ClavePuesto.Trim + ",") > 0 Then GoTo Salir
                         base25diasx = mCONCEPTOSx.Item("DVIG").Total + mCONCEPTOSx.Item("DVAC").Total + mCONCEPTOSx.Item("SEPD").Total
 
                         dvacac = mCONCEPTOSx.Item("DVAC").Total + mCONCEPTOSx.Item("DIASC").Total + mCONCEPTOSx.Item("DPEND").Total
