@@ -393,12 +393,12 @@ Partial Public Class CLS_RENVOTIX
                 If .Item("PGR1").Total + .Item("PSGR").Total > 0 Then
 
                     ' At month end the real monthly total is taxed. Otherwise the month is
-                    ' projected from the per-day average, for example (6000 + 6000) / 15 days ×
-                    ' 30.4 = 24320. With no paid days the base is 0.
+                    ' projected from the per-day average, for example (6000 + 6000) / 30 days ×
+                    ' 30.4 = 12160. With no paid days the base is 0.
                     If T_PERIODO.IsMesFin Then
                         GRAVAR = IIf(_DiasPagar > 0, T_ANUALES.Item("PGR1").AcumuladoMensual + .Item("PGR1").Total + T_ANUALES.Item("PSGR").AcumuladoMensual + .Item("PSGR").Total, 0)
                     Else
-                        GRAVAR = IIf(_DiasPagar > 0, ((T_ANUALES.Item("PGR1").AcumuladoMensual + .Item("PGR1").Total + T_ANUALES.Item("PSGR").AcumuladoMensual + .Item("PSGR").Total) / _DiasPagar) * _DiasProyecta, 0)
+                        GRAVAR = IIf(_DiasPagar > 0, ((T_ANUALES.Item("PGR1").AcumuladoMensual + .Item("PGR1").Total + T_ANUALES.Item("PSGR").AcumuladoMensual + .Item("PSGR").Total) / _DiasTotales) * _DiasProyecta, 0)
                     End If
 
                     ' SI SE VA EDITAR LA RETENCCION DE ISR
