@@ -56,7 +56,7 @@ Partial Public Class CLS_RENVOTIX
             ' starting in March.
             dDIAS_MES = CDbl(IIf(TR.CategoriaFactor.Trim = "C", 30, DateTime.DaysInMonth(PE.FechaInicial.Year, PE.FechaInicial.Month)))
             Dim iAYUDA_DIAS As Integer = 0
-            If (dDIAS_MES = 31) And ((Mid(mPERIODO.Categoria, 1, 1) = "Q") Or (Mid(mPERIODO.Categoria, 1, 1) = "M")) And (mPERIODO.IsMesFin = True) And (TR.CategoriaFactor = "C") And (gPARAMS02.PagoConfianza = True) Then iAYUDA_DIAS = 1
+            If (DateTime.DaysInMonth(PE.FechaInicial.Year, PE.FechaInicial.Month) = 31) And ((Mid(mPERIODO.Categoria, 1, 1) = "Q") Or (Mid(mPERIODO.Categoria, 1, 1) = "M")) And (mPERIODO.IsMesFin = True) And (TR.CategoriaFactor = "C") And (gPARAMS02.PagoConfianza = True) Then iAYUDA_DIAS = 1
 
 
             Dim sCLAUSULA As String
