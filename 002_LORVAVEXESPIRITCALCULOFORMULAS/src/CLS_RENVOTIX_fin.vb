@@ -345,10 +345,9 @@ Public Class CLS_RENVOTIX_fin
                         ' Years of service for the table lookup. The count runs from hire, both
                         ' ends inclusive, and is never below 1.
                         Dim AniosAntig As Integer = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        ' Assigning the quotient to an Integer rounds to the nearest whole number,
-                        ' with halves going to even. So 547 inclusive days give 1 year and 548
-                        ' days give 2. The Truncate below already sees a whole number.
-                        AniosAntig = AniosAntig / 365
+                        ' Integer division drops the fraction, so 547 and 548 inclusive days both
+                        ' give 1 year. The Truncate below already sees a whole number.
+                        AniosAntig = AniosAntig \ 365
                         AniosAntig = CInt(Decimal.Truncate(AniosAntig))
                         AniosAntig = IIf(AniosAntig <= 0, 1, AniosAntig)
 
@@ -498,9 +497,9 @@ Public Class CLS_RENVOTIX_fin
 
                     If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
 
-                        ' January 1 of the current year by the system clock, moved to the hire
+                        ' January 1 of the termination year, moved to the hire
                         ' date for workers hired later.
-                        FechaInicial = CDate("01/01/" & Date.Now.Year.ToString)
+                        FechaInicial = CDate("01/01/" & mF.FechaBaja.Year.ToString)
 
                         If mF.FechaIngreso >= FechaInicial Then
                             FechaInicial = mF.FechaIngreso
@@ -536,9 +535,9 @@ Public Class CLS_RENVOTIX_fin
                     ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
 
                         ' Same years-of-service rule as for vacations: inclusive days / 365,
-                        ' rounded to nearest when stored, minimum 1.
+                        ' truncated to whole years, minimum 1.
                         Dim AniosAntig As Integer = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        AniosAntig = AniosAntig / 365
+                        AniosAntig = AniosAntig \ 365
                         AniosAntig = CInt(Decimal.Truncate(AniosAntig))
                         AniosAntig = IIf(AniosAntig <= 0, 1, AniosAntig)
 
@@ -572,7 +571,7 @@ Public Class CLS_RENVOTIX_fin
                     .Item("EX30").Total = Tope
                     .Item("30").Exento = Tope
                     .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
-                ElseIf .Item("30").Total < Tope And Tope > 0 Then
+                ElseIf .Item("30").Total <= Tope And Tope > 0 Then
                     'Todo el Total del conceptos es exento
                     .Item("EX30").Total = .Item("30").Total
                     .Item("30").Exento = .Item("30").Total
@@ -627,9 +626,9 @@ Public Class CLS_RENVOTIX_fin
                             .Cap1 = mF.AntiguedadMonto / mT.SueldoDiario
                             .Total = mF.AntiguedadMonto
                         ElseIf mF.IndemnizacionMeses <> 0 Then
-                            ' Months count as 30 days each: AntiguedadMeses 3 gives 90 days.
-                            .Cap1 = mF.AntiguedadMeses * 30
-                            .Total = mF.AntiguedadMeses * 30 * mT.SueldoDiario
+                            ' Months count as 30 days each: IndemnizacionMeses 3 gives 90 days.
+                            .Cap1 = mF.IndemnizacionMeses * 30
+                            .Total = mF.IndemnizacionMeses * 30 * mT.SueldoDiario
                         ElseIf mF.IndeminizacionDias <> 0 Then
                             .Cap1 = mF.IndeminizacionDias
                             .Total = mF.IndeminizacionDias * mT.SueldoDiario
@@ -644,8 +643,8 @@ Public Class CLS_RENVOTIX_fin
                             .Cap1 = mF.AntiguedadMonto / .Cap3
                             .Total = mF.AntiguedadMonto
                         ElseIf mF.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mF.AntiguedadMeses * 30
-                            .Total = mF.AntiguedadMeses * 30 * .Cap3
+                            .Cap1 = mF.IndemnizacionMeses * 30
+                            .Total = mF.IndemnizacionMeses * 30 * .Cap3
                         ElseIf mF.IndeminizacionDias <> 0 Then
                             .Cap1 = mF.IndeminizacionDias
                             .Total = mF.IndeminizacionDias * .Cap3
@@ -1198,7 +1197,7 @@ Public Class CLS_RENVOTIX_fin
                     End If
                 Else
                     'Caducidad del saldo es dic2010
-                    If Not mSALDOS.Item("49Y") Is Nothing Then
+                    If Not mSALDOS.Item("64") Is Nothing Then
                         .Total = mSALDOS.Item("64").Saldo
                     End If
                 End If
@@ -1320,7 +1319,7 @@ Public Class CLS_RENVOTIX_fin
                     If Not mSALDOS.Item("54") Is Nothing Then
                         ' The refund is balance 54 + balance 54A + twice this period's 42 - c_42.
                         ' Example: 5000 + 5000 + 2*300 - 1200 = 9400.
-                        .Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + (mC.Item("42").Total * 2) - c_42
+                        .Total = mSALDOS.Item("54").Saldo + If(mSALDOS.Item("54A") Is Nothing, 0, mSALDOS.Item("54A").Saldo) + (mC.Item("42").Total * 2) - c_42
                     End If
 
                 End If
