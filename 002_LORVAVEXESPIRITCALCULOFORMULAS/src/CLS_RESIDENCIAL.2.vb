@@ -159,11 +159,11 @@ Partial Public Class CLS_RESIDENCIAL
                         .Item("EX10").Total += HorasDobles(1)
                         ' Only the taxable part (index 2) goes into PGR1. When the daily wage is
                         ' at or below the minimum wage, index 2 stays 0 and the whole amount
-                        ' counts as exempt.
+                        ' counts as exempt until the accumulated cap is reached.
                         .Item("PGR1").Total += HorasDobles(2)
                         .Item("10").Exento += HorasDobles(1)
                         .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
-                        PND_AGUINALDO += HorasDobles(3)
+                        If TALON.HorasExtraDobles > 0 Then PND_AGUINALDO = HorasDobles(3)
 
                         HorasTriples = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, TALON.HorasExtraTriples)
                         .Item("11").Cap1 += TALON.HorasExtraTriples
@@ -179,7 +179,7 @@ Partial Public Class CLS_RESIDENCIAL
                         .Item("PGR1").Total += FestivoTrabajados(2)
                         .Item("17").Exento += FestivoTrabajados(1)
                         .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
-                        PND_AGUINALDO += FestivoTrabajados(3)
+                        If TALON.FestivoActual > 0 Then PND_AGUINALDO = FestivoTrabajados(3)
 
 
                         DescansoTrabajados = SUB_DESCANSO_(mTRABAJADOR, mPERIODO, TALON.DescansoActuales, 0, limite, PND_AGUINALDO)
@@ -189,7 +189,7 @@ Partial Public Class CLS_RESIDENCIAL
                         .Item("PGR1").Total += DescansoTrabajados(2)
                         .Item("18").Exento += DescansoTrabajados(1)
                         .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
-                        PND_AGUINALDO += DescansoTrabajados(3)
+                        If TALON.DescansoActuales > 0 Then PND_AGUINALDO = DescansoTrabajados(3)
                     End If
 
                 End With
@@ -294,6 +294,7 @@ Partial Public Class CLS_RESIDENCIAL
                         If rETORNO(1) < 0 Then
                             rETORNO(1) = 0
                         End If
+                        rETORNO(2) = rETORNO(0) - rETORNO(1)
                         rETORNO(3) = MontoExento
                     Else
                         ' si tiene laborales pendiente de entero
@@ -345,6 +346,7 @@ Partial Public Class CLS_RESIDENCIAL
                         If rETORNO(1) < 0 Then
                             rETORNO(1) = 0
                         End If
+                        rETORNO(2) = rETORNO(0) - rETORNO(1)
                         rETORNO(3) = MontoExento
                     Else
                         rETORNO(3) = AcumEx + rETORNO(3)
@@ -398,6 +400,7 @@ Partial Public Class CLS_RESIDENCIAL
                         If rETORNO(1) < 0 Then
                             rETORNO(1) = 0
                         End If
+                        rETORNO(2) = rETORNO(0) - rETORNO(1)
                         rETORNO(3) = MontoExento
                     Else
                         rETORNO(3) = AcumEx + rETORNO(3)
