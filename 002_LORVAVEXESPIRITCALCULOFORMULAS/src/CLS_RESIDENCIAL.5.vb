@@ -33,8 +33,8 @@ Partial Public Class CLS_RESIDENCIAL
                             .Item("EX49").Total = Exento
                             .Item("EXEN").Total += .Item("EX49").Total
                             .Item("PGR1").Total += (.Item("45").Total - .Item("EX49").Total)
-                            .Item("49").Exento = Exento
-                            .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                            .Item("45").Exento = Exento
+                            .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
                         Else
                             ' When SUELDO is zero nothing is written, so concept 45 and the exempt
                             ' totals keep whatever they held before.
@@ -84,8 +84,8 @@ Partial Public Class CLS_RESIDENCIAL
                                 .Item("EX49").Total = Exento
                                 .Item("EXEN").Total += .Item("EX49").Total
                                 .Item("PGR1").Total += (.Item("45").Total - .Item("EX49").Total)
-                                .Item("49").Exento = Exento
-                                .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                                .Item("45").Exento = Exento
+                                .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
 
                             End If
                         End If
