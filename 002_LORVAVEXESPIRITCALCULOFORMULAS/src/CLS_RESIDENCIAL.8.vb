@@ -124,7 +124,7 @@ Partial Public Class CLS_RESIDENCIAL
 
             lPERIODO = mPERIODO
 
-            MessageBox.Show("FechaInicial : " & lPERIODO.FechaInicial & "   FechaFinal : " & lPERIODO.FechaFinal)
+            System.Diagnostics.Debug.WriteLine("FechaInicial : " & lPERIODO.FechaInicial & "   FechaFinal : " & lPERIODO.FechaFinal)
 
             ltabla = lTRABAJADOR.GetAusentismos
 
@@ -139,7 +139,7 @@ Partial Public Class CLS_RESIDENCIAL
                 t = filas.Length
             End If
 
-            MessageBox.Show("FechaInicial : " & lPERIODO.FechaInicial & "   FechaFinal : " & lPERIODO.FechaFinal & "  total: " & t)
+            System.Diagnostics.Debug.WriteLine("FechaInicial : " & lPERIODO.FechaInicial & "   FechaFinal : " & lPERIODO.FechaFinal & "  total: " & t)
             lCONCEPTOS("DPE").Total = t
         Catch ex As Exception
             MessageBox.Show("c_DPE_DiasPermisoEspecial: " & ex.Message)
@@ -236,9 +236,9 @@ Partial Public Class CLS_RESIDENCIAL
             lbaseprima = lSalarioMinimo * 25
             lbaseextra = lSalarioMinimo * 3
 
-            ' This takes the rate row with the latest FECHA on or before now. If no row matches,
-            ' every rate stays 0 and all contributions below are 0.
-            filas = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' This takes the rate row with the latest FECHA on or before the period's start. If
+            ' no row matches, every rate stays 0 and all contributions below are 0.
+            filas = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
             If filas.Length > 0 Then
                 fila = filas(0)
@@ -385,10 +385,9 @@ Partial Public Class CLS_RESIDENCIAL
 
             lCONCEPTOS = mCONCEPTOS
 
-            ' DateDiff by year counts calendar year boundaries crossed, not full years worked. A
-            ' hire on the last day of one year with a period ending the next day gives seniority
-            ' 2.
-            lANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Seniority is the completed years plus 1. A hire on the last day of one year with a
+            ' period ending the next day gives seniority 1.
+            lANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             ' The seniority is compared as a quoted string. If no row matches the worker type and
             ' seniority, the provision stays 0.
@@ -416,7 +415,7 @@ Partial Public Class CLS_RESIDENCIAL
             Dim filas() As DataRow
 
             lCONCEPTOS = mCONCEPTOS
-            lANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            lANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             filas = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & Replace(mTRABAJADOR.TipoTrabajador.Trim, "'", "''") & "' AND antiguedad = '" & lANTIGUEDAD & "'")
             If filas.Length > 0 Then
@@ -446,7 +445,7 @@ Partial Public Class CLS_RESIDENCIAL
 
             lCONCEPTOS = mCONCEPTOS
 
-            lANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            lANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             filas = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & Replace(mTRABAJADOR.TipoTrabajador.Trim, "'", "''") & "' AND antiguedad = '" & lANTIGUEDAD & "'")
             If filas.Length > 0 Then
                 ' The day count is read into an Integer, so a fractional table value is rounded.
@@ -478,7 +477,7 @@ Partial Public Class CLS_RESIDENCIAL
             Dim lPRIMA_VACACIONES As Double
 
             lCONCEPTOS = mCONCEPTOS
-            lANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            lANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             filas = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & Replace(mTRABAJADOR.TipoTrabajador.Trim, "'", "''") & "' AND antiguedad = '" & lANTIGUEDAD & "'")
             If filas.Length > 0 Then
