@@ -177,13 +177,13 @@ Partial Public Class CLS_RESIDENCIAL
             For Each mCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
 
                 Dim mConcepto2pSN As String
-                ' The list is matched on comma-terminated keys, so key "1," is not found inside
-                ' "10,".
-                mConcepto2pSN = mCONCEPTO.Clave.Trim & ","
+                ' The key wrapped in commas is matched as a whole item of the list, so key "1" is
+                ' not found inside "10" or "01".
+                mConcepto2pSN = "," & mCONCEPTO.Clave.Trim & ","
                 ' InStr returns a position, and any non-zero position counts as true. And does not
                 ' short-circuit, so every condition is evaluated.
                 If _
-                    InStr(gPARAMS02.Conceptos2pSn, mConcepto2pSN) And _
+                    InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", mConcepto2pSN) And _
                     mCONCEPTO.TipoConcepto.Trim = "P" And _
                     mCONCEPTO.Total <> 0 And _
                     mCONCEPTO.Totaliza Then
@@ -197,9 +197,9 @@ Partial Public Class CLS_RESIDENCIAL
 
                 End If
 
-                ' This is a plain substring match with no comma, type or Totaliza filter. Any
-                ' concept whose key appears anywhere in the list adds its total.
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
+                ' The key is matched as a whole comma-separated item, with no type or Totaliza
+                ' filter. Any concept whose key is an item of the list adds its total.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim & ",") Then
 
                     With mCONCEPTOS
                         .Item("BIETU").Total = .Item("BIETU").Total + (mCONCEPTO.Total)
@@ -295,9 +295,7 @@ Partial Public Class CLS_RESIDENCIAL
                     'DEBEMOS PONER QUE EL CONCEPTO 50 ES LA DIFERENCIA EN PESOS ENTRE EL SALARIO NOMINAL DEL EMPLEADO Y EL VALOR DIARIO X DIAS DE PAGO
 
                     If .Item("50").Cap1 <> 0 Then
-                        ' Cap1 is overwritten with the reduced amount, so each rerun subtracts
-                        ' CHEQ again from the stored value.
-                        .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
+                        ' Cap1 already holds the stored amount, so it is used as it stands.
                         .Item("50").Total = .Item("50").Cap1
                         .Item("50").Capturado = True
                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
@@ -429,10 +427,10 @@ Partial Public Class CLS_RESIDENCIAL
         mFechaIngreso = Convert.ToDateTime(mDateTest)
 
         ' DateDiff counts calendar-day boundaries, so an anniversary falling today gives 0 and
-        ' returns the previous year's date. For example, hired 29/2/2016: on 10 March 2023 the
+        ' returns today's date. For example, hired 29/2/2016: on 10 March 2023 the
         ' result is 28/2/2023, and on 10 February 2023 it is 28/2/2022.
         Dim mDif As Integer = DateDiff(DateInterval.Day, mFechaIngreso, DateTime.Now)
-        If mDif > 0 Then
+        If mDif >= 0 Then
             Return mFechaIngreso
         Else
             If mMes = 2 And mDia = 29 AndAlso Not DateTime.IsLeapYear(DateTime.Now.Year - 1) Then
