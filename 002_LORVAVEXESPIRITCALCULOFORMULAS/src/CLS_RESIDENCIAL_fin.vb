@@ -283,9 +283,9 @@ Partial Public Class CLS_RESIDENCIAL_fin
                     End If
 
                 Else
-                    ' The year comes from the system clock. If the hire date is later than January
+                    ' The year comes from the termination date. If the hire date is later than January
                     ' 1, counting starts at the hire date.
-                    FechaInicio = "01/01/" + Date.Now.Year.ToString
+                    FechaInicio = New Date(TRABAJADOR.FechaBaja.Year, 1, 1)
 
                     If TRABAJADOR.FechaIngreso >= FechaInicio Then FechaInicio = TRABAJADOR.FechaIngreso
 
@@ -386,8 +386,8 @@ Partial Public Class CLS_RESIDENCIAL_fin
                             .Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -400,8 +400,8 @@ Partial Public Class CLS_RESIDENCIAL_fin
                             .Cap1 = mFINIQUITO.AntiguedadMonto / .Cap3
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * .Cap3
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * .Cap3
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * .Cap3
@@ -497,9 +497,9 @@ Partial Public Class CLS_RESIDENCIAL_fin
                         ' and a wage of 350 give a base of 200. Then 200 * 12 days * 3 years =
                         ' 7200.
                         If mTRABAJADOR.SueldoDiario > SUELDOMINIMO * 2 Then
-                            .Total = .Cap1 * (SUELDOMINIMO * 2)
+                            .Total = .Cap1 * (SUELDOMINIMO * 2) * mTRABAJADOR.Antiguedad
                         Else
-                            .Total = .Cap1 * (mTRABAJADOR.SueldoDiario)
+                            .Total = .Cap1 * (mTRABAJADOR.SueldoDiario) * mTRABAJADOR.Antiguedad
                         End If
                     ElseIf Not .Cap2 = 0 Then
                         .Total = .Cap2
@@ -550,8 +550,8 @@ Partial Public Class CLS_RESIDENCIAL_fin
                     End If
 
                     ' The balance of 54 plus the current contribution from 42 is paid out fully
-                    ' exempt. EX44 is assigned here, and 44A adds to it in its calculated branch,
-                    ' so 44 must run first.
+                    ' exempt. EX44 is assigned here, and 44A adds to it in both branches, so 44
+                    ' must run first.
                     .Total += mCONCEPTOS.Item("42").Total
                     .Exento += mCONCEPTOS.Item("42").Total
                     mCONCEPTOS.Item("EX44").Total = .Exento
@@ -582,7 +582,7 @@ Partial Public Class CLS_RESIDENCIAL_fin
                     End If
 
                     .Exento = .Total
-                    mCONCEPTOS.Item("EX44").Total = .Exento
+                    mCONCEPTOS.Item("EX44").Total += .Exento
 
                 Else
                     If mSALDOS.Item("54A") IsNot Nothing Then
@@ -681,8 +681,8 @@ Partial Public Class CLS_RESIDENCIAL_fin
                     .Item("EX49").Total = EXE
                     .Item("EXEN").Total += .Item("EX49").Total
                     .Item("PGR1").Total += (.Item("45").Total - .Item("EX49").Total)
-                    .Item("49").Exento = EXE
-                    .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                    .Item("45").Exento = EXE
+                    .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
                 End If
             End With
         Catch ex As Exception
@@ -710,9 +710,8 @@ Partial Public Class CLS_RESIDENCIAL_fin
                     End If
                 Else
 
-                    ' Runs only when a 49Y balance exists. The amount then comes from the 64
-                    ' balance.
-                    If mSALDOS.Item("49Y") IsNot Nothing Then
+                    ' Runs only when a 64 balance exists; the amount comes from it.
+                    If mSALDOS.Item("64") IsNot Nothing Then
                         .Total = mSALDOS.Item("64").Saldo
 
 
@@ -918,7 +917,7 @@ Partial Public Class CLS_RESIDENCIAL_fin
                         ' Adds both fund balances and twice the current 42 contribution, then
                         ' subtracts what 54B already returned this year. It only applies when a 54
                         ' balance exists.
-                        .Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + (mCONCEPTOS.Item("42").Total * 2) - ACUMULADOANU
+                        .Total = mSALDOS.Item("54").Saldo + If(mSALDOS.Item("54A") Is Nothing, 0, mSALDOS.Item("54A").Saldo) + (mCONCEPTOS.Item("42").Total * 2) - ACUMULADOANU
                     End If
                 End If
             End With
@@ -1017,8 +1016,8 @@ Partial Public Class CLS_RESIDENCIAL_fin
                     MES_ANTERIOR = 12
                     ANIO = ANIO - 1
                 End If
-                FechaInicioPeriodo = "23/" + MES_ANTERIOR.ToString + "/" + ANIO.ToString
-                FechaFinPeriodo = "22/" + PERIODO.FechaCorteFinal.Month.ToString + "/" + PERIODO.FechaCorteFinal.Year.ToString
+                FechaInicioPeriodo = New Date(ANIO, MES_ANTERIOR, 23)
+                FechaFinPeriodo = New Date(PERIODO.FechaCorteFinal.Year, PERIODO.FechaCorteFinal.Month, 22)
 
                 tab = TRABAJADOR.GetAusentismos()
                 If Not tab Is Nothing Then
