@@ -194,13 +194,12 @@ Partial Public Class CLS_ROYAL
                             .Gravado = .Total - .Exento
                         End If
                     ElseIf .Cap1 <> 0 Then
-                        ' Each exclusion list is matched with the key wrapped in commas, so "1"
-                        ' does not match "12"; a list only matches if it also starts and ends with
-                        ' a comma. A match leaves the function with Total, Exento and EX19
-                        ' untouched.
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalTT, "," & mTRABAJADOR.TipoTrabajador.Trim & ",") Then Exit Function
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") Then Exit Function
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, "," & mTRABAJADOR.ClavePuesto.Trim & ",") Then Exit Function
+                        ' A blank key matches nothing, and a key matches only a whole entry of
+                        ' the comma-separated list, so "1" does not match "12". A match leaves the
+                        ' function with Total, Exento and EX19 untouched.
+                        If mTRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then Exit Function
+                        If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                        If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then Exit Function
                         If mTRA.Descanso1.Trim = "DOMINGO" Or mTRA.Descanso2.Trim = "DOMINGO" Then Exit Function
                         .Total = .Cap1 * mTRA.SueldoDiario * gPARAMS02.PrimaDominical
                         SAL_MINIMO = CDbl(GetSalarioMinimo_(mTRA, mPER))
@@ -386,13 +385,15 @@ Partial Public Class CLS_ROYAL
                     Else
                         col.Item("EX21").Total = 0.01
                         .Exento = 0.01
-                        .Gravado = .Total
+                        .Gravado = Math.Max(0, .Total - .Exento)
+                        col.Item("PGR1").Total += .Gravado
                     End If
 
                 Else
 
-                    If SAL_MIN > .Total And .Total > 0 Then
+                    If .Total > SAL_MIN Then
                         col.Item("EX21").Total = SAL_MIN
+                        col.Item("PGR1").Total += (.Total - SAL_MIN)
                         .Exento = SAL_MIN
                         .Gravado = .Total - .Exento
                     Else
@@ -437,8 +438,7 @@ Partial Public Class CLS_ROYAL
                 FI = FI.AddDays(-1)
             End If
 
-            ' CDate reads this text with the current culture, so the day/month order needs a
-            ' day-first culture.
+            ' This d/M/yyyy text is parsed with that exact format, whatever the current culture.
             F_Vaca = FI.Day.ToString & "/" & FI.Month.ToString & "/" & mPER.Ejercicio.ToString.Trim
 
             If gPARAMS02.Frecuencia_PrimaVac.Trim = "PA" Then
@@ -449,8 +449,8 @@ Partial Public Class CLS_ROYAL
             If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
                 ' IM and FM use the whole accumulation month as the window but pay only in its
                 ' first or last period.
-                Fin = CDate("1/" & mPER.MesAcumula & "/" & mPER.Ejercicio)
-                FT = CDate(mPER.Dias_Mes & "/" & mPER.MesAcumula & "/" & mPER.Ejercicio)
+                Fin = New Date(mPER.Ejercicio, mPER.MesAcumula, 1)
+                FT = New Date(mPER.Ejercicio, mPER.MesAcumula, mPER.Dias_Mes)
                 If mPER.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then
                     Proceso_Aniversario = True
                 End If
@@ -464,7 +464,7 @@ Partial Public Class CLS_ROYAL
 
             ' Runs only when the hire date is before the window and the anniversary falls inside
             ' the window from Fin to FT. Otherwise 21 keeps its prior values.
-            If Proceso_Aniversario And FI < Fin And Fin <= CDate(F_Vaca) And FT >= CDate(F_Vaca) Then
+            If Proceso_Aniversario And FI < Fin And Fin <= Date.ParseExact(F_Vaca, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture) And FT >= Date.ParseExact(F_Vaca, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture) Then
                 '*************************
                 AniosAntiguedad = DateDiff(DateInterval.Day, FI, mPER.FechaInicial.AddMonths(-2)) / 365
                 AniosAntiguedad = Fix(AniosAntiguedad)
@@ -507,7 +507,7 @@ Partial Public Class CLS_ROYAL
                     End If
 
                 Else
-                    If SAL_MIN > col.Item("21").Total And col.Item("21").Total > 0 Then
+                    If col.Item("21").Total > SAL_MIN Then
                         col.Item("EX21").Total = SAL_MIN
                         col.Item("21").Exento = SAL_MIN
                         col.Item("21").Gravado = col.Item("21").Total - col.Item("21").Exento
