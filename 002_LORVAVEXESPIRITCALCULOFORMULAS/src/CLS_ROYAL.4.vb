@@ -169,10 +169,7 @@ Partial Public Class CLS_ROYAL
                 UFG = IIf(mCONCEPTOS("45").Total <= UMA, mCONCEPTOS("45").Total, UMA)
                 mCONCEPTOS("EX49").Total = UFG
                 mCONCEPTOS("45").Exento = UFG
-
-                'EL 49 TAMBIEN TIENE EXENTO EL MISMO TOTAL
-                mCONCEPTOS("49").Exento = UFG
-                mCONCEPTOS("49").Gravado = mCONCEPTOS("49").Total - mCONCEPTOS("49").Exento
+                mCONCEPTOS("45").Gravado = mCONCEPTOS("45").Total - mCONCEPTOS("45").Exento
             Else
                 mCONCEPTOS("45").Total = 0
             End If
@@ -500,15 +497,15 @@ Partial Public Class CLS_ROYAL
             ' even in later periods.
             If mCOLECCION("PGR1").Cap1 <> 0 Then
                 mCOLECCION("PGR1").Total = mCOLECCION("PGR1").Cap1
-                pagototal = mCOLECCION("PGR1").Total / pagototal_VIG
+                pagototal = IIf(pagototal_VIG > 0, mCOLECCION("PGR1").Total / pagototal_VIG, 0)
                 pagototal = pagototal * 30.4166
             ElseIf mCOLECCION("PGR1").Cap2 <> 0 Then
                 mCOLECCION("PGR1").Total = mCOLECCION("PGR1").Cap2
-                pagototal = mCOLECCION("PGR1").Total / pagototal_VIG
+                pagototal = IIf(pagototal_VIG > 0, mCOLECCION("PGR1").Total / pagototal_VIG, 0)
                 pagototal = pagototal * 30.4166
             ElseIf mCOLECCION("PGR1").Cap3 <> 0 Then
                 mCOLECCION("PGR1").Total = mCOLECCION("PGR1").Cap3
-                pagototal = mCOLECCION("PGR1").Total / pagototal_VIG
+                pagototal = IIf(pagototal_VIG > 0, mCOLECCION("PGR1").Total / pagototal_VIG, 0)
                 pagototal = pagototal * 30.4166
             End If
 
@@ -775,6 +772,7 @@ Partial Public Class CLS_ROYAL
         Dim oSALDOS As CLS_SALDOS
         Dim oCONCEPTO As CLS_CONCEPTO
         Dim resta As Double
+        Dim restante As Double
         Try
             If mCONCEPTOS("51C").Capturado Then
                 If mCONCEPTOS("51C").Cap1 <> 0 Then
@@ -792,9 +790,10 @@ Partial Public Class CLS_ROYAL
                             ' else the rest. For example, a balance of 300 with an instalment
                             ' of 200 takes 200 and leaves 100; a balance of 150 takes 150 and
                             ' leaves 0. This adds to whatever Total already holds, and with
-                            ' several balances Saldo keeps only the last remainder.
+                            ' several balances their remainders add up in Saldo.
                             oCONCEPTO.Total += IIf(resta > 0, oSALDOS.Descuento, oSALDOS.Saldo)
-                            mCONCEPTOS("51C").Saldo = IIf(resta > 0, resta, 0)
+                            restante += IIf(resta > 0, resta, 0)
+                            mCONCEPTOS("51C").Saldo = restante
                         End If
                     Next
                 End If
