@@ -338,6 +338,7 @@ Partial Public Class CLS_ROYAL
             Else
                 Dim mINFONAVIT As Double
                 Dim mSaldo As CLS_SALDOS
+                Dim mRESTANTE As Double
 
                 ' The total is reset first so the loop accumulates from zero. With no saldos
                 ' collection, or no record for "63", the deduction stays zero.
@@ -353,10 +354,10 @@ Partial Public Class CLS_ROYAL
                             ' leaves 300. With saldo 150, it charges 150 and leaves 0. Equal
                             ' values charge the full balance and leave 0.
                             mCONCEPTOS.Item("63").Total += IIf(mINFONAVIT > 0, mSaldo.Descuento, mSaldo.Saldo)
-                            ' Amounts from several records with key "63" add up in Total, but
-                            ' Saldo is overwritten each time, so it keeps only the last matching
-                            ' record's remainder.
-                            mCONCEPTOS.Item("63").Saldo = IIf(mINFONAVIT > 0, mINFONAVIT, 0)
+                            ' Amounts from several records with key "63" add up in Total, and
+                            ' their remainders add up in Saldo.
+                            mRESTANTE += IIf(mINFONAVIT > 0, mINFONAVIT, 0)
+                            mCONCEPTOS.Item("63").Saldo = mRESTANTE
                         End If
                     Next
                 End If
