@@ -26,10 +26,9 @@ Partial Public Class CLS_ROYAL
     Public Function c_PROAG_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                ' DateDiff by year counts calendar-year boundaries crossed, not completed years. A
-                ' hire in December paid in the next January already gets seniority 2. The +1 makes
-                ' the first year 1, matching the antiguedad rows.
-                Dim mTEMP_ANTIGUEDAD As Integer = CType(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1, Integer)
+                ' Seniority counts completed years of service. The +1 makes the first year 1,
+                ' matching the antiguedad rows.
+                Dim mTEMP_ANTIGUEDAD As Integer = AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 ' Only the first matching row is read. With no row for this worker type and
                 ' seniority, the provision is written as 0, overwriting any earlier value.
                 Dim DRtmp() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mTEMP_ANTIGUEDAD & "'")
@@ -55,7 +54,7 @@ Partial Public Class CLS_ROYAL
     Public Function c_AGUI_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                Dim mTEMP_ANTIGUEDAD As Integer = CType(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1, Integer)
+                Dim mTEMP_ANTIGUEDAD As Integer = AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim DRtmp() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mTEMP_ANTIGUEDAD & "'")
                 Dim mDias_Personal As Integer = 0
                 Dim mDias_Empresa As Double = 0
@@ -73,7 +72,7 @@ Partial Public Class CLS_ROYAL
     Public Function c_PVAC_PROVISION_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                Dim mTEMP_ANTIGUEDAD As Integer = CType(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1, Integer)
+                Dim mTEMP_ANTIGUEDAD As Integer = AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim DRtmp() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mTEMP_ANTIGUEDAD & "'")
                 Dim mDias_Personal As Integer = 0
                 Dim mDias_Empresa As Double = 0
@@ -91,7 +90,7 @@ Partial Public Class CLS_ROYAL
     Public Function c_PROPV_PROVISION_PRIMA_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                Dim mTEMP_ANTIGUEDAD As Integer = CType(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1, Integer)
+                Dim mTEMP_ANTIGUEDAD As Integer = AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim DRtmp() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mTEMP_ANTIGUEDAD & "'")
                 Dim mVacaciones_Personal As Integer = 0
                 Dim mPorcentaje_Prima As Double
@@ -180,7 +179,7 @@ Partial Public Class CLS_ROYAL
                                                  "FROM dbENC77 T " & _
                                                  "WHERE(T.cve107 = @CLAVE) " & _
                                                  "and (T.cve343 = 'NO')"
-                            Dim mConnection As New SqlConnection(gCONFIG.CONN_STRING_SIST)
+                            Using mConnection As New SqlConnection(gCONFIG.CONN_STRING_SIST)
                             Dim mCommand As SqlCommand
                             Dim mAdapter As SqlDataAdapter
                             mConnection.Open()
@@ -205,6 +204,7 @@ Partial Public Class CLS_ROYAL
                             mTEMPO.Dispose()
                             mAdapter.Dispose()
                             mConnection.Dispose()
+                            End Using
                         Else
                             .Item("CHEQ").Total = .Item("PERC").Total - .Item("DEDU").Total
                         End If
@@ -345,10 +345,10 @@ Partial Public Class CLS_ROYAL
             mCONCEPTOS.Item("2%SN").Total = 0.0#
             For Each mCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
                 Dim mTEMPORAL As String = mCONCEPTO.Clave.Trim & ","
-                ' InStr gives a position, and any non-zero position counts as a match. So this is
-                ' a substring test on the comma list, and the last key in Conceptos2pSn needs its
-                ' own trailing comma to be found.
-                If InStr(gPARAMS02.Conceptos2pSn, mTEMPORAL) And mCONCEPTO.TipoConcepto.Trim = "P" And Not mCONCEPTO.Total = 0.0# And mCONCEPTO.Totaliza Then
+                ' InStr gives a position, and any non-zero position counts as a match. Both sides
+                ' are bounded by commas so only whole keys match, and the last key in
+                ' Conceptos2pSn needs no trailing comma.
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & mTEMPORAL) And mCONCEPTO.TipoConcepto.Trim = "P" And Not mCONCEPTO.Total = 0.0# And mCONCEPTO.Totaliza Then
                     ' The parameter is used as a multiplier, not divided by 100 like
                     ' FactorSubcidio. Example: 5000 * 0.02 = 100.
                     mCONCEPTOS.Item("2%SN").Total += (mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina)
