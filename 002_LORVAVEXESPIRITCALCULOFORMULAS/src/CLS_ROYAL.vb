@@ -211,6 +211,8 @@ Partial Public Class CLS_ROYAL
             m_Conceptos("10").Total = 0
             m_Conceptos("EX10").Total = 0
 
+            Dim mCaptura_11 As Double = 0
+            If m_Conceptos("11").Capturado Then mCaptura_11 = m_Conceptos("11").Cap1
             m_Conceptos("11").Cap1 = 0
             m_Conceptos("11").Total = 0
 
@@ -239,6 +241,7 @@ Partial Public Class CLS_ROYAL
 
             ' All rows are summed into one record, so overtime, holiday and rest-day counts
             ' from every row are paid together.
+            Dim mPrimeraFila As Boolean = True
             For Each ltiempoExtra As CLS_TIEMPoEXTRA In mCONCEPTOSHrs
                 With ltiempoExtra
                     mTimepoExtra.DescansoActuales += .DescansoActuales
@@ -255,7 +258,8 @@ Partial Public Class CLS_ROYAL
                     ' a row's Semana differs from the row before it, and it is set back to 0
                     ' before anything else reads it. Rows of the same week that are not next
                     ' to each other count again.
-                    mTimepoExtra.Total += IIf(mTimepoExtra.Semana = .Semana, 0, 1)
+                    mTimepoExtra.Total += IIf(mPrimeraFila OrElse mTimepoExtra.Semana = .Semana, 0, 1)
+                    mPrimeraFila = False
                     mTimepoExtra.Semana = .Semana
                 End With
             Next
@@ -282,8 +286,8 @@ Partial Public Class CLS_ROYAL
                     m_Conceptos("10").Gravado = m_Conceptos("10").Total - m_Conceptos("10").Exento
 
                     mHora_Proc = mTimepoExtra.HorasExtraActuales - mDias_a_Pagar
-                    If Not m_Conceptos("11").Cap1 = 0 Then
-                        mHora_Proc = m_Conceptos("11").Cap1
+                    If Not mCaptura_11 = 0 Then
+                        mHora_Proc = mCaptura_11
                     End If
                     mResultados_Triples = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, mHora_Proc)
 
@@ -304,8 +308,8 @@ Partial Public Class CLS_ROYAL
                     m_Conceptos("10").Exento += mResultados_Extras(1)
                     m_Conceptos("10").Gravado = m_Conceptos("10").Total - m_Conceptos("10").Exento
 
-                    If Not m_Conceptos("11").Cap1 = 0 Then
-                        mHora_Proc = m_Conceptos("11").Cap1
+                    If Not mCaptura_11 = 0 Then
+                        mHora_Proc = mCaptura_11
                         mResultados_Triples = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, mHora_Proc)
 
 
@@ -379,6 +383,12 @@ Partial Public Class CLS_ROYAL
                     mMontoExtras_Anteriores = mResultados_Triples(0)
                     mMontoExentas_Anteriores = mResultados_Triples(1)
                     mFestivo_PrimeraPrima = mResultados_Triples(2)
+
+                    m_Conceptos("11").Cap1 += mHora_Proc
+                    m_Conceptos("11").Total += mResultados_Triples(0)
+                    m_Conceptos("PGR1").Total += mResultados_Triples(2)
+                    m_Conceptos("11").Exento = 0
+                    m_Conceptos("11").Gravado = m_Conceptos("11").Total - m_Conceptos("11").Exento
                 Else
                     mHora_Proc = mTimepoExtra.HorasExtraAnteriores
                     mResultados_Extras = SUB_HORAS_EXTRAS_DOBLES_P_(mTRABAJADOR, mPERIODO, mHora_Proc, 0, CInt(mPrima_Aplicada))
@@ -395,6 +405,8 @@ Partial Public Class CLS_ROYAL
                     m_Conceptos("PGR1").Total += mResultados_Extras(2)
 
                 End If
+                m_Conceptos("10").Exento += mResultados_Extras(1)
+                m_Conceptos("10").Gravado = m_Conceptos("10").Total - m_Conceptos("10").Exento
                 ' A captured amount in Cap2 replaces the computed holiday pay.
                 ' mResultados_Festivo then keeps its initial zero slots, so the rest-day call
                 ' below receives only the overtime exempt part.
@@ -415,6 +427,8 @@ Partial Public Class CLS_ROYAL
                     m_Conceptos("EX17").Total += mResultados_Festivo(1)
                     m_Conceptos("PGR1").Total += mResultados_Festivo(2)
                 End If
+                m_Conceptos("17").Exento += mResultados_Festivo(1)
+                m_Conceptos("17").Gravado = m_Conceptos("17").Total - m_Conceptos("17").Exento
                 'dias de descanso
                 mHora_Proc = mTimepoExtra.DescansoAnteriores
                 mResultados_Descanso = SUB_DESCANSO_(mTRABAJADOR, mPERIODO, mHora_Proc, (mResultados_Extras(1) + mResultados_Festivo(1)), mPrima_Aplicada)
@@ -429,6 +443,8 @@ Partial Public Class CLS_ROYAL
                 m_Conceptos("18").Total += mResultados_Descanso(0)
                 m_Conceptos("EX18").Total += mResultados_Descanso(1)
                 m_Conceptos("PGR1").Total += mResultados_Descanso(2)
+                m_Conceptos("18").Exento += mResultados_Descanso(1)
+                m_Conceptos("18").Gravado = m_Conceptos("18").Total - m_Conceptos("18").Exento
             End If
             ' EXEN gathers the exempt totals of 10, 17 and 18 after either branch has run.
             m_Conceptos("EXEN").Total += m_Conceptos("EX10").Total
