@@ -203,16 +203,16 @@ Public Class CLS_ROYAL_fin
                     End If
                 Else
                     If lrCONCEPTOS.Item("19").Cap1 <> 0 Then
-                        ' InStr matches substrings, so a short code also matches inside a
-                        ' longer code in the parameter list. Exiting here also skips the
+                        ' A blank code matches nothing, and a code matches only a whole key of
+                        ' the comma-separated parameter list. Exiting here also skips the
                         ' addition of EX19 to EXEN at the end.
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalTT, lrTRABAJADOR.TipoTrabajador.Trim) <> 0 Then
+                        If lrTRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & lrTRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then
                             Exit Function
                         End If
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, lrTRABAJADOR.ClaveDepartamento.Trim) <> 0 Then
+                        If lrTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & lrTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
                             Exit Function
                         End If
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, lrTRABAJADOR.ClavePuesto.Trim) <> 0 Then
+                        If lrTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & lrTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                             Exit Function
                         End If
                         ' Workers who rest on Sunday get no premium through the Cap1 path. The
@@ -360,9 +360,8 @@ Public Class CLS_ROYAL_fin
                     lrCONCEPTOS.Item("30").Total = 0
                 End If
             Else
-                ' The start of the year comes from the system clock's year, not from
-                ' FechaBaja.
-                ldtFechaIniAguinaldo = "01/01/" & Date.Now.Year.ToString
+                ' The start of the year comes from the year of FechaBaja.
+                ldtFechaIniAguinaldo = New Date(lrTRABAJADOR.FechaBaja.Year, 1, 1)
                 ' A worker hired during the year counts from the hire date.
                 If lrTRABAJADOR.FechaIngreso >= ldtFechaIniAguinaldo Then
                     ldtFechaIniAguinaldo = lrTRABAJADOR.FechaIngreso
@@ -593,7 +592,7 @@ Public Class CLS_ROYAL_fin
                     lrCONCEPTO.Total = 0
                 End If
                 lrCONCEPTO.Exento += lrCONCEPTO.Total
-                mCONCEPTOS.Item("EX44").Total = lrCONCEPTO.Exento
+                mCONCEPTOS.Item("EX44").Total += lrCONCEPTO.Exento
             Else
                 ' The employer side uses the balance of 54A plus the same contribution 42.
                 If mSALDOS.Item("54A") Is Nothing = False Then
@@ -604,7 +603,7 @@ Public Class CLS_ROYAL_fin
 
                 lrCONCEPTO.Total += mCONCEPTOS.Item("42").Total
                 lrCONCEPTO.Exento += mCONCEPTOS.Item("42").Total
-                mCONCEPTOS.Item("EX44").Total = lrCONCEPTO.Exento
+                mCONCEPTOS.Item("EX44").Total += lrCONCEPTO.Exento
 
             End If
 
@@ -694,8 +693,8 @@ Public Class CLS_ROYAL_fin
             lrConcepto = lrCONCEPTOS.Item("PGR1")
             lrConcepto.Total += (lrCONCEPTOS.Item("45").Total - lrCONCEPTOS.Item("EX49").Total)
 
-            lrCONCEPTOS.Item("49").Exento = ldbExento
-            lrCONCEPTOS.Item("49").Gravado = lrCONCEPTOS.Item("49").Total - lrCONCEPTOS.Item("49").Exento
+            lrCONCEPTOS.Item("45").Exento = ldbExento
+            lrCONCEPTOS.Item("45").Gravado = lrCONCEPTOS.Item("45").Total - lrCONCEPTOS.Item("45").Exento
 
         Catch ex As Exception
             MessageBox.Show("p_45_VALES_DESPENSA_ (" & lrTRABAJADOR.Clave.Trim & "): " & ex.Message)
@@ -780,13 +779,13 @@ Public Class CLS_ROYAL_fin
                 ' even outside the month's first period.
                 If lrCONCEPTOS.Item("PGR1").Cap1 <> 0 Then
                     lrCONCEPTOS.Item("PGR1").Total = lrCONCEPTOS.Item("PGR1").Cap1
-                    ldbIngresoNeto = (lrCONCEPTOS.Item("PGR1").Total / ldbDivisor) * 30.4166
+                    ldbIngresoNeto = IIf(ldbDivisor > 0, (lrCONCEPTOS.Item("PGR1").Total / ldbDivisor) * 30.4166, lrCONCEPTOS.Item("PGR1").Total)
                 ElseIf lrCONCEPTOS.Item("PGR1").Cap2 <> 0 Then
                     lrCONCEPTOS.Item("PGR1").Total = lrCONCEPTOS.Item("PGR1").Cap2
-                    ldbIngresoNeto = (lrCONCEPTOS.Item("PGR1").Total / ldbDivisor) * 30.4166
+                    ldbIngresoNeto = IIf(ldbDivisor > 0, (lrCONCEPTOS.Item("PGR1").Total / ldbDivisor) * 30.4166, lrCONCEPTOS.Item("PGR1").Total)
                 ElseIf lrCONCEPTOS.Item("PGR1").Cap3 <> 0 Then
                     lrCONCEPTOS.Item("PGR1").Total = lrCONCEPTOS.Item("PGR1").Cap3
-                    ldbIngresoNeto = (lrCONCEPTOS.Item("PGR1").Total / ldbDivisor) * 30.4166
+                    ldbIngresoNeto = IIf(ldbDivisor > 0, (lrCONCEPTOS.Item("PGR1").Total / ldbDivisor) * 30.4166, lrCONCEPTOS.Item("PGR1").Total)
                 End If
 
                 lrTABLA_ISR = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(ldbIngresoNeto)
@@ -1207,8 +1206,8 @@ Public Class CLS_ROYAL_fin
 
     ''' <summary>
     ''' Returns the last anniversary of the hire date strictly before today, using 28 Feb for a
-    ''' 29 Feb hire date in non-leap years. The d/M/yyyy string is parsed with the current
-    ''' culture, so it needs a day-first date format.
+    ''' 29 Feb hire date in non-leap years. The d/M/yyyy string is parsed with that exact
+    ''' format, whatever the current culture.
     ''' </summary>
     Private Function fnUltimoAniversario(ByVal FechaIngreso As Date) As Date
         Dim dia, mes As Integer
@@ -1230,7 +1229,7 @@ Public Class CLS_ROYAL_fin
         End If
 
 
-        ldtFEC = Convert.ToDateTime(strFEC)
+        ldtFEC = Date.ParseExact(strFEC, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         lonDIAS = DateDiff(DateInterval.Day, ldtFEC, Date.Now)
 
         ' An anniversary that falls today is not greater than zero, so the one from the
@@ -1247,7 +1246,7 @@ Public Class CLS_ROYAL_fin
             Else
                 strFEC = dia & "/" & mes & "/" & (Date.Now.Year - 1)
             End If
-            Return (Convert.ToDateTime(strFEC))
+            Return (Date.ParseExact(strFEC, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture))
         End If
     End Function
 
