@@ -420,7 +420,7 @@ Partial Public Class CLS_RSA
 
 
             Else
-                oFORMULA.Total = mCONCEPTOS("54").AcumuladoAnual - (mCONCEPTOS("71").Total / 2)
+                oFORMULA.Total = mCONCEPTOS("54A").AcumuladoAnual - (mCONCEPTOS("71").Total / 2)
 
             End If
 
@@ -540,8 +540,8 @@ Partial Public Class CLS_RSA
 
 
                 oCONCEPTOS("PGR1").Total += (oCONCEPTOS("45").Total - oCONCEPTOS("EX49").Total)
-                oCONCEPTOS("49").Exento = UMA_PX49
-                oCONCEPTOS("49").Gravado = oCONCEPTOS("49").Total - oCONCEPTOS("49").Exento
+                oCONCEPTOS("45").Exento = UMA_PX49
+                oCONCEPTOS("45").Gravado = oCONCEPTOS("45").Total - oCONCEPTOS("45").Exento
 
             End If
 
