@@ -66,13 +66,13 @@ Partial Public Class CLS_RSA
                     ' dropping the month-to-date average.
                     If mCON("PGR1").Cap1 <> 0 Then
                         mCON("PGR1").Total = mCON("PGR1").Cap1
-                        Ingresos100 = (mCON("PGR1").Total / mDiasN) * DiasProyecta
+                        Ingresos100 = IIf(mDiasN > 0, (mCON("PGR1").Total / mDiasN) * DiasProyecta, 0)
                     ElseIf mCON("PGR1").Cap2 <> 0 Then
                         mCON("PGR1").Total = mCON("PGR1").Cap2
-                        Ingresos100 = (mCON("PGR1").Total / mDiasN) * DiasProyecta
+                        Ingresos100 = IIf(mDiasN > 0, (mCON("PGR1").Total / mDiasN) * DiasProyecta, 0)
                     ElseIf mCON("PGR1").Cap3 <> 0 Then
                         mCON("PGR1").Total = mCON("PGR1").Cap3
-                        Ingresos100 = (mCON("PGR1").Total / mDiasN) * DiasProyecta
+                        Ingresos100 = IIf(mDiasN > 0, (mCON("PGR1").Total / mDiasN) * DiasProyecta, 0)
                     End If
                     ' All three tables are looked up with the same projected monthly base.
                     oTabla = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(Ingresos100)
@@ -598,20 +598,19 @@ Partial Public Class CLS_RSA
                 ' This fixed value replaces the gPARAMS02.DiasProyecta assigned above.
                 DiasProyecta = 30.4166
 
-                ' With mDiasN = 0 the Double divisions give Infinity or NaN instead of raising an
-                ' exception, so the Catch does not see it.
+                ' With mDiasN = 0 the projected base is 0, so the prorated amounts are 0.
                 mDiasN = mCON("DNOM").Total + mCON("DPEND").Total
                 ' Example: 6000 / 15 days × 30.4166 = 12166.64.
-                Ingresos100 = (mCON("PGR1").Total / mDiasN) * DiasProyecta
+                Ingresos100 = IIf(mDiasN <> 0, (mCON("PGR1").Total / mDiasN) * DiasProyecta, 0)
                 If mCON("PGR1").Cap1 <> 0 Then
                     mCON("PGR1").Total = mCON("PGR1").Cap1
-                    Ingresos100 = (mCON("PGR1").Total / mDiasN) * DiasProyecta
+                    Ingresos100 = IIf(mDiasN <> 0, (mCON("PGR1").Total / mDiasN) * DiasProyecta, 0)
                 ElseIf mCON("PGR1").Cap2 <> 0 Then
                     mCON("PGR1").Total = mCON("PGR1").Cap2
-                    Ingresos100 = (mCON("PGR1").Total / mDiasN) * DiasProyecta
+                    Ingresos100 = IIf(mDiasN <> 0, (mCON("PGR1").Total / mDiasN) * DiasProyecta, 0)
                 ElseIf mCON("PGR1").Cap3 <> 0 Then
                     mCON("PGR1").Total = mCON("PGR1").Cap3
-                    Ingresos100 = (mCON("PGR1").Total / mDiasN) * DiasProyecta
+                    Ingresos100 = IIf(mDiasN <> 0, (mCON("PGR1").Total / mDiasN) * DiasProyecta, 0)
                 End If
 
 
