@@ -29,17 +29,17 @@ Partial Public Class CLS_RSA
         Dim LC As CLS_COLLECTION_CONCEPTOS
 
         Try
-            ' Cap1 of 51E wins. Otherwise the choice between its Cap2 and Cap3 is made by the
-            ' captured fields of 56C. With all zero, Total is left as it was.
+            ' Cap1 of 51E wins. Otherwise its Cap2, then its Cap3, is used when non-zero.
+            ' With all zero, Total is left as it was.
             LC = mCONCEPTOS
             '
             If LC("51E").Cap1 <> 0 Then
                 ' Si Recibio subsidio
                 LC("51E").Total = LC("51E").Cap1
-            ElseIf LC("56C").Cap2 <> 0 Then
+            ElseIf LC("51E").Cap2 <> 0 Then
                 ' Si no recibio Subsidio Y recibio ISR Mensual
                 LC("51E").Total = LC("51E").Cap2
-            ElseIf LC("56C").Cap3 <> 0 Then
+            ElseIf LC("51E").Cap3 <> 0 Then
                 ' Si no recibio ISR_Mensual
                 LC("51E").Total = LC("51E").Cap3
             End If
@@ -431,7 +431,7 @@ Partial Public Class CLS_RSA
                 If mTRABAJADOR.TipoCredito = 1 Or mTRABAJADOR.TipoCredito = 4 Then
                     ' For credits granted on or before the cutoff, the percentage is read from
                     ' gdtDESCUENTOsINFONAVIT according to salary band.
-                    If T.FechaOtorgamiento <= CDate("30/1/1998") Then
+                    If T.FechaOtorgamiento <= New Date(1998, 1, 30) Then
                         Dim UltSalarioMinimo As Double
                         Dim PorcientoSuelInteg As Double
                         Dim filas3() As DataRow
