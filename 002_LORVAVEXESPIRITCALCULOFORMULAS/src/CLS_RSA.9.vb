@@ -171,9 +171,10 @@ Partial Public Class CLS_RSA
             ' The total was cleared just above, so a rerun does not add onto the previous result.
             For Each mCONCEPTO In mCONCEPTOS
                 xClv = mCONCEPTO.Clave.Trim & ","
-                ' Conceptos2pSn is searched for the key followed by a comma. Only nonzero
+                ' The key wrapped in commas is searched for in Conceptos2pSn, also wrapped in
+                ' commas with its spaces removed, so only a whole key matches. Only nonzero
                 ' perceptions (P) that totalize are counted.
-                If InStr(gPARAMS02.Conceptos2pSn, xClv) _
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & xClv) _
                     And mCONCEPTO.TipoConcepto.Trim = "P" _
                     And mCONCEPTO.Total <> 0 _
                     And mCONCEPTO.Totaliza Then
@@ -253,7 +254,6 @@ Partial Public Class CLS_RSA
                             End If
 
                             If .Item("50").Cap1 <> 0 Then
-                                .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Total = .Item("50").Cap1
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
@@ -364,8 +364,7 @@ Partial Public Class CLS_RSA
 
     ''' <summary>
     ''' Returns the latest anniversary of FechaIngreso before today. Dates are built as
-    ''' day/month/year strings, so Convert.ToDateTime must read them in that order under the current
-    ''' culture.
+    ''' day/month/year strings and parsed with that exact format, whatever the current culture.
     ''' </summary>
     Function fnUltimoAniversario(ByVal FechaIngreso As DateTime) As Date
         'Se extrae el Dia y el Mes de la fecha a evaluar
@@ -385,7 +384,7 @@ Partial Public Class CLS_RSA
             'Se forma la cadena de fecha.-
             cad = CStr((Dia - 1)) & "/" & ADia & "/" & Date.Now.Year.ToString
             'La cadena se convierte a fecha.-
-            dat = Convert.ToDateTime(cad)
+            dat = Date.ParseExact(cad, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
             'Se obtiene la diferencia en Dias entre la fecha a Evaluar y la de Ingreso
             difDias = DateDiff(DateInterval.Day, dat, Date.Now)
             ' The anniversary counts only if it is strictly before today. For a hire on 15/3 and
@@ -399,7 +398,7 @@ Partial Public Class CLS_RSA
             'Se forma la cadena de fecha.-
             cad = CStr(Dia) & "/" & ADia & "/" & Date.Now.Year.ToString
             'La cadena se convierte a fecha.-
-            dat = Convert.ToDateTime(cad)
+            dat = Date.ParseExact(cad, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
             'Se obtiene la diferencia en Dias entre la fecha a Evaluar y la de Ingreso
             difDias = DateDiff(DateInterval.Day, dat, Date.Now)
             If difDias > 0 Then
@@ -421,7 +420,7 @@ Partial Public Class CLS_RSA
             cad = CStr(Dia) & "/" & ADia & "/" & CStr(Date.Now.Year - 1)
         End If
         'La cadena se convierte a fecha.-
-        Return Convert.ToDateTime(cad)
+        Return Date.ParseExact(cad, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
     End Function
 
 End Class
