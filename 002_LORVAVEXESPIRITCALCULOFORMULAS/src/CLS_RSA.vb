@@ -475,7 +475,7 @@ ByVal mPERIODO As CLS_PERIODO, _
                 If .Capturado Then
                     If .Cap1 <> 0 Then
                         mCONCEPTOS.Item("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     Else
                         If .Cap2 <> 0 Then
                             .Total = .Cap2
@@ -489,8 +489,7 @@ ByVal mPERIODO As CLS_PERIODO, _
                     End If
                 Else
                     .Cap1 = mCONCEPTOS.Item("DIASC").Total
-                    ' Without the -1 factor, the uncaptured amount comes out positive. 2 days
-                    ' at 300 gives 600.
+                    ' As on the captured path, the amount is positive. 2 days at 300 gives 600.
                     .Total = mCONCEPTOS.Item("DIASC").Total * mTRABAJADOR.SueldoDiario
 
                 End If
