@@ -247,9 +247,9 @@ Partial Public Class CLS_RSA_fin
                         .Item("30").Total = 0.0#
                     End If
                 Else
-                    ' The proportional period starts on 1 January of the current year of the
-                    ' machine clock, or on the hire date if that is later.
-                    Dim FECHA_PROMEDIO As Date = CDate("01/01/" & Date.Now.Year.ToString)
+                    ' The proportional period starts on 1 January of the termination year,
+                    ' or on the hire date if that is later.
+                    Dim FECHA_PROMEDIO As Date = New Date(mTRABAJADOR_.FechaBaja.Year, 1, 1)
                     If mTRABAJADOR_.FechaIngreso >= FECHA_PROMEDIO Then FECHA_PROMEDIO = mTRABAJADOR_.FechaIngreso
                     Dim DIASF As Integer
                     Dim DiasProporcion As Integer
@@ -340,8 +340,8 @@ Partial Public Class CLS_RSA_fin
                     mCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                     mCONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                 ElseIf Not mFINIQUITO.IndemnizacionMeses = 0.0 Then
-                    mCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                    mCONCEPTO.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                    mCONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                    mCONCEPTO.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                 ElseIf Not mFINIQUITO.IndeminizacionDias = 0.0 Then
                     mCONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                     mCONCEPTO.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -456,9 +456,9 @@ Partial Public Class CLS_RSA_fin
                 End If
                 mCONCEPTO.Total += mCONCEPTOS.Item("42").Total
                 mCONCEPTO.Exento += mCONCEPTOS.Item("42").Total
-                ' This method runs after p_44 in the sequence, so EX44 ends up holding this
-                ' concept's exempt amount.
-                mCONCEPTOS.Item("EX44").Total = mCONCEPTO.Exento
+                ' This method runs after p_44 in the sequence, so EX44 ends up holding both
+                ' concepts' exempt amounts.
+                mCONCEPTOS.Item("EX44").Total += mCONCEPTO.Exento
             End If
         Catch ex As Exception
             MessageBox.Show("p_44A_LiquidacionFondoAhorroEmpresa : " & ex.Message)
@@ -523,8 +523,8 @@ Partial Public Class CLS_RSA_fin
                     .Item("EX49").Total = mGEX
                     .Item("EXEN").Total += .Item("EX49").Total
                     .Item("PGR1").Total += .Item("45").Total - .Item("EX49").Total
-                    .Item("49").Exento = mGEX
-                    .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                    .Item("45").Exento = mGEX
+                    .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
                 End If
             End With
         Catch ex As Exception
@@ -551,7 +551,7 @@ Partial Public Class CLS_RSA_fin
                         mCONCEPTO.Total = 0.0#
                     End If
                 Else
-                    If Not mSALDOS.Item("49Y") Is Nothing Then
+                    If Not mSALDOS.Item("64") Is Nothing Then
                         mCONCEPTO.Total = mSALDOS.Item("64").Saldo
                     End If
                 End If
@@ -770,7 +770,7 @@ Partial Public Class CLS_RSA_fin
                     If Not mSALDOS.Item("54") Is Nothing Then
                         ' Both fund balances are added, plus the 42 contribution counted
                         ' twice, less what was already returned.
-                        mCONCEPTO.Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + .Item("42").Total * 2 - ANUAL_Rebajado
+                        mCONCEPTO.Total = mSALDOS.Item("54").Saldo + If(mSALDOS.Item("54A") Is Nothing, 0.0#, mSALDOS.Item("54A").Saldo) + .Item("42").Total * 2 - ANUAL_Rebajado
                     End If
                 End If
             End With
@@ -842,8 +842,8 @@ Partial Public Class CLS_RSA_fin
                 Mes = 12
                 Anio = Anio - 1
             End If
-            Dim DiaInicio As Date = CDate("23/" & Mes & "/" & Anio)
-            Dim DiaFIn As Date = CDate("22/" & mPERIODO_.FechaCorteFinal.Month.ToString & "/" & mPERIODO_.FechaCorteFinal.Year.ToString)
+            Dim DiaInicio As Date = New Date(Anio, Mes, 23)
+            Dim DiaFIn As Date = New Date(mPERIODO_.FechaCorteFinal.Year, mPERIODO_.FechaCorteFinal.Month, 22)
             Dim dtABSENT As DataTable = mTRABAJADOR_.GetAusentismos
             If Not dtABSENT Is Nothing Then
                 ' Only absences inside the cutoff range and of the listed types count, one day
