@@ -124,6 +124,8 @@ Partial Public Class CLS_SELTERA
                 If ((collConceptos("17").Total / 2) > (dblSALARIO_MINIMO * 10)) Then collConceptos("17").Exento = dblSALARIO_MINIMO * 10
             End If
             collConceptos("17").Gravado = collConceptos("17").Total - collConceptos("17").Exento
+            collConceptos("PGR1").Total -= collConceptos("17").Exento
+            collConceptos("EXEN").Total += collConceptos("17").Exento
         Catch ex As Exception
             MessageBox.Show("p_17_DESCANSO_ : " & ex.Message)
         End Try
@@ -404,10 +406,11 @@ SALIDA:
                 Else
                     collConceptos("EX21").Total = 0.01
                     collConceptos("21").Exento = 0.01 '             /*COLOCO LA PARTE EXENTA EN PRIMA VACACIONAL*/
-                    collConceptos("21").Gravado = collConceptos("21").Total
+                    collConceptos("21").Gravado = Math.Max(0, collConceptos("21").Total - collConceptos("21").Exento)
+                    collConceptos("PGR1").Total += collConceptos("21").Gravado
                 End If
             Else
-                If ((dSalarioMinimo > collConceptos("21").Total) And collConceptos("21").Total > 0) Then
+                If ((collConceptos("21").Total > dSalarioMinimo) And collConceptos("21").Total > 0) Then
                     collConceptos("EX21").Total = dSalarioMinimo ' '/*COLOCO LA PARTE EXENTA EN PRIMA VACACIONAL*/
                     '            ''coloco la diferencia de prima gravada en e/conceptoS PAGOS
                     eEX21 = collConceptos("PGR1")
