@@ -18,7 +18,7 @@ Partial Public Class CLS_SELTERA
     Public Function p_21_PRIMA_VACACIONAL_ANIVERSARIO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mCONCEPTOSANUALES As CLS_COLLECTION_CONCEPTOS)
         Dim vCALCULADO As Boolean = False
         Dim vFECHA_FIN As Date
-        Dim vFECHA As String
+        Dim vFECHA As Date
         Dim vFECHA_INI As Date
         Dim vMESES As Double
         Try
@@ -44,15 +44,15 @@ Partial Public Class CLS_SELTERA
 
 
                 ' When the period's year is not a leap year, a Feb 29 seniority date moves to Feb
-                ' 28 so the anniversary string below forms a real date. The shifted date is also
+                ' 28 so the anniversary below forms a real date. The shifted date is also
                 ' used in the window test and the years count.
                 Dim ES_AÑO_BISIESTO As Boolean = Not vPERIODO.IsBisiesto = True And FECHA_ANTIGUEDAD.Day.ToString() = "29" And FECHA_ANTIGUEDAD.Month.ToString() = "2"
                 If ES_AÑO_BISIESTO = True Then
                     FECHA_ANTIGUEDAD = FECHA_ANTIGUEDAD.AddDays(-1)
                 End If
-                ' CDate reads this day/month/year string with the current culture, so the
-                ' anniversary only parses correctly under a day-first culture.
-                vFECHA = FECHA_ANTIGUEDAD.Day.ToString() + "/" + FECHA_ANTIGUEDAD.Month.ToString() + "/" + vPERIODO.Ejercicio.ToString().Trim()
+                ' The anniversary in the period's year, built from its parts so it does not depend
+                ' on the culture.
+                vFECHA = New Date(vPERIODO.Ejercicio, FECHA_ANTIGUEDAD.Month, FECHA_ANTIGUEDAD.Day)
 
                 ' PA computes every period over the period's own dates. IM and FM use the whole
                 ' accumulation month but compute only on its first (IM) or last (FM) period. Any
@@ -63,8 +63,8 @@ Partial Public Class CLS_SELTERA
                     vCALCULADO = True
                 End If
                 If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
-                    vFECHA_INI = CDate("1/" & vPERIODO.MesAcumula & "/" & vPERIODO.Ejercicio)
-                    vFECHA_FIN = CDate(vPERIODO.Dias_Mes & "/" & vPERIODO.MesAcumula & "/" & vPERIODO.Ejercicio)
+                    vFECHA_INI = New Date(vPERIODO.Ejercicio, vPERIODO.MesAcumula, 1)
+                    vFECHA_FIN = New Date(vPERIODO.Ejercicio, vPERIODO.MesAcumula, vPERIODO.Dias_Mes)
                     If vPERIODO.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then
                         vCALCULADO = True
                     End If
@@ -137,15 +137,17 @@ Partial Public Class CLS_SELTERA
                             .Item("EX21").Total = vEXENTOXSM
                             .Item("21").Exento = vEXENTOXSM
                             .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
+                            .Item("PGR1").Total += .Item("21").Gravado
                         ElseIf vEXENTOXSM = 0 Then
                             .Item("EX21").Total = 0.01
                             .Item("21").Exento = 0.01
                             .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
+                            .Item("PGR1").Total += .Item("21").Gravado
                         End If
 
                     Else
 
-                        If v2xSM > .Item("21").Total And .Item("21").Total > 0 Then
+                        If .Item("21").Total > v2xSM And .Item("21").Total > 0 Then
 
                             .Item("EX21").Total = v2xSM
                             .Item("PGR1").Total += (.Item("21").Total - v2xSM)
@@ -229,7 +231,7 @@ Partial Public Class CLS_SELTERA
                 Else
 
 
-                    If v2xSM > .Item("21").Total And .Item("21").Total > 0 Then
+                    If .Item("21").Total > v2xSM And .Item("21").Total > 0 Then
 
                         .Item("EX21").Total = v2xSM
                         .Item("PGR1").Total += (.Item("21").Total - v2xSM)
