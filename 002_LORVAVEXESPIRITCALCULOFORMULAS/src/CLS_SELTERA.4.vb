@@ -250,10 +250,9 @@ Partial Public Class CLS_SELTERA : Implements I_FORMULARIO
                         End If
                     End If
                 Else
-                    ' Same balance 54 as item 44, so if both items run, that balance is paid and
-                    ' counted as exempt twice.
-                    If Not mSALDOS("54") Is Nothing Then
-                        .Total = mSALDOS("54").Saldo
+                    ' The company's fund is balance 54A; balance 54 is the worker's, paid by 44.
+                    If Not mSALDOS("54A") Is Nothing Then
+                        .Total = mSALDOS("54A").Saldo
                     End If
                 End If
                 .Exento = .Total 'quitar este renglon en caso de que NO sea exento 
@@ -407,8 +406,8 @@ Partial Public Class CLS_SELTERA : Implements I_FORMULARIO
 
     ''' <summary>
     ''' Needs 45 to have run first. It rebuilds 49 as 45 plus 45A and adds 45A on top of the exempt
-    ''' amount that 45 left. Running it twice counts 45A twice in PGR1, EX49, EXEN and 49's exempt
-    ''' part.
+    ''' amount that 45 left, up to the same limit. Running it twice counts 45A twice in PGR1 and
+    ''' can add more of it to EX49, EXEN and 49's exempt part.
     ''' </summary>
     Public Function p_45A_COMPLEMENTO_VALES(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Try
@@ -425,16 +424,19 @@ Partial Public Class CLS_SELTERA : Implements I_FORMULARIO
             AnlxDbO("45A").Gravado = AnlxDbO("45A").Total - AnlxDbO("45A").Exento
 
 
+            Dim LimiteVales As Double = Math.Round(CDbl(IIf(mTRABAJADOR.Aplica_Uma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)) * 30, 0)
+            Dim ExentoComplemento As Double = Math.Min(AnlxDbO("45A").Total, Math.Max(0, LimiteVales - AnlxDbO("EX49").Total))
+
             vgConcepto = AnlxDbO("EX49")
-            vgConcepto.Total += AnlxDbO("45A").Total
+            vgConcepto.Total += ExentoComplemento
 
             vgConcepto = AnlxDbO("EXEN")
-            vgConcepto.Total += AnlxDbO("45A").Total
+            vgConcepto.Total += ExentoComplemento
 
             AnlxDbO("49").Total = AnlxDbO("45").Total + AnlxDbO("45A").Total
             vgConcepto = AnlxDbO("49")
-            ' 45A is counted as exempt on 49 while 45A itself stays fully taxable.
-            vgConcepto.Exento += AnlxDbO("45A").Total
+            ' 45A is counted as exempt on 49, up to the limit, while 45A itself stays fully taxable.
+            vgConcepto.Exento += ExentoComplemento
             AnlxDbO("49").Gravado = AnlxDbO("49").Total - AnlxDbO("49").Exento
         Catch ex As Exception
             MessageBox.Show("p_45A_COMPLEMENTO_VALES : " & ex.Message)
