@@ -67,13 +67,13 @@ Partial Public Class CLS_SELTERA
             ' month start. The first non-zero of Cap1, Cap2, Cap3 wins.
             If CONCEPTOS("PGR1").Cap1 <> 0 Then
                 CONCEPTOS("PGR1").Total = CONCEPTOS("PGR1").Cap1
-                ingresoMensual = CONCEPTOS("PGR1").Total / N_SuelDiariocc * DiasProyectap
+                ingresoMensual = IIf(N_SuelDiariocc > 0, CONCEPTOS("PGR1").Total / N_SuelDiariocc * DiasProyectap, 0)
             ElseIf CONCEPTOS("PGR1").Cap2 <> 0 Then
                 CONCEPTOS("PGR1").Total = CONCEPTOS("PGR1").Cap2
-                ingresoMensual = CONCEPTOS("PGR1").Total / N_SuelDiariocc * DiasProyectap
+                ingresoMensual = IIf(N_SuelDiariocc > 0, CONCEPTOS("PGR1").Total / N_SuelDiariocc * DiasProyectap, 0)
             ElseIf CONCEPTOS("PGR1").Cap3 <> 0 Then
                 CONCEPTOS("PGR1").Total = CONCEPTOS("PGR1").Cap3
-                ingresoMensual = CONCEPTOS("PGR1").Total / N_SuelDiariocc * DiasProyectap
+                ingresoMensual = IIf(N_SuelDiariocc > 0, CONCEPTOS("PGR1").Total / N_SuelDiariocc * DiasProyectap, 0)
             End If
 
             'Obtenemos la tabla de impuestos
@@ -385,6 +385,7 @@ Partial Public Class CLS_SELTERA
                     CreditoSueldoMensual = CreditoSueldoMensual - MANUALES("CRED").AcumuladoMensual
                 Else
                     CreditoSueldoMensual = (CreditoSueldoMensual / DiasProyectap) * DiasProyectam
+                    CreditoSueldoMensual = CreditoSueldoMensual - MANUALES("CRED").AcumuladoMensual
                 End If
 
                 CONCEPTOS("CRED").Total = CreditoSueldoMensual
@@ -721,7 +722,7 @@ Partial Public Class CLS_SELTERA
                             If RTNISRMd + RTNISRcd = 0 Then
                                 CONCEPTOS("IMP1").Total = 0
                             Else
-                                CONCEPTOS("IMP1").Total = (impuestocalculado / CreditoSueldoMensualD) * RTNISRcd
+                                CONCEPTOS("IMP1").Total = ((impuestocalculado - MANUALES("IMP1").AcumuladoMensual) / CreditoSueldoMensualD) * RTNISRcd
 
                             End If
                         End If
@@ -764,7 +765,7 @@ Partial Public Class CLS_SELTERA
                                 If RTNISRMd + RTNISRcd = 0 Then
                                     CONCEPTOS("CRED").Total = 0
                                 Else
-                                    CONCEPTOS("CRED").Total = ((CreditoSueldoMensual) / CreditoSueldoMensualD) * RTNISRcd
+                                    CONCEPTOS("CRED").Total = ((CreditoSueldoMensual - MANUALES("CRED").AcumuladoMensual) / CreditoSueldoMensualD) * RTNISRcd
 
                                 End If
                             End If
@@ -871,17 +872,17 @@ Partial Public Class CLS_SELTERA
 
             N_SuelDiariocc = CONCEPTOS("DVIG").Total + CONCEPTOS("DVAC").Total + CONCEPTOS("DPEND").Total
 
-            ingresoMensual = (CONCEPTOS("PGR1").Total / N_SuelDiariocc) * DiasProyectap
+            ingresoMensual = IIf(N_SuelDiariocc > 0, (CONCEPTOS("PGR1").Total / N_SuelDiariocc) * DiasProyectap, 0)
 
             If CONCEPTOS("PGR1").Cap1 <> 0 Then
                 CONCEPTOS("PGR1").Total = CONCEPTOS("PGR1").Cap1
-                ingresoMensual = (CONCEPTOS("PGR1").Total / N_SuelDiariocc) * DiasProyectap
+                ingresoMensual = IIf(N_SuelDiariocc > 0, (CONCEPTOS("PGR1").Total / N_SuelDiariocc) * DiasProyectap, 0)
             ElseIf CONCEPTOS("PGR1").Cap2 <> 0 Then
                 CONCEPTOS("PGR1").Total = CONCEPTOS("PGR1").Cap2
-                ingresoMensual = (CONCEPTOS("PGR1").Total / N_SuelDiariocc) * DiasProyectap
+                ingresoMensual = IIf(N_SuelDiariocc > 0, (CONCEPTOS("PGR1").Total / N_SuelDiariocc) * DiasProyectap, 0)
             ElseIf CONCEPTOS("PGR1").Cap3 <> 0 Then
                 CONCEPTOS("PGR1").Total = CONCEPTOS("PGR1").Cap3
-                ingresoMensual = (CONCEPTOS("PGR1").Total / N_SuelDiariocc) * DiasProyectap
+                ingresoMensual = IIf(N_SuelDiariocc > 0, (CONCEPTOS("PGR1").Total / N_SuelDiariocc) * DiasProyectap, 0)
             End If
 
             'Obtenemos la tabla de impuestos
