@@ -111,7 +111,11 @@ Partial Public Class CLS_SELTERA
             If mCON.Item("21").Reglamento = 86 Then
 
                 If mCONCEPTOS.Item("51B").Capturado Then
-                    mDomingosDeReposo3 = mCONCEPTOS.Item("51B").Cap1
+                    If mCON.Item("30").Reglamento = 86 Then
+                        mDomingosDeReposo3 = 0
+                    Else
+                        mDomingosDeReposo3 = mCONCEPTOS.Item("51B").Cap1
+                    End If
                 Else
                     '********************************************************************************
                     '*** P R I M A   D O M I N I C A L  N O   R E G L A M E N T A D A
@@ -447,9 +451,9 @@ Partial Public Class CLS_SELTERA
 
                     mSUELDO_IMSS = mTRA.SueldoIntegrado
 
-                    ' The newest rate row dated up to now is used. With no row, every rate
-                    ' stays 0 and the dues total is 0.
-                    mDataRow = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+                    ' The newest rate row dated on or before the period's start is used. With no
+                    ' row, every rate stays 0 and the dues total is 0.
+                    mDataRow = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                     If mDataRow.Length > 0 Then
 
