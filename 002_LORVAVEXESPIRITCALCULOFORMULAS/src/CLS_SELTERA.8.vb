@@ -284,7 +284,7 @@ Partial Public Class CLS_SELTERA
             cTRABAJADOR = mTRABAJADOR
             cCOL_CONCEPTOS = mCONCEPTOS
             cPERIODO = mPERIODO
-            System.Windows.Forms.MessageBox.Show("FechaInicial : " & cPERIODO.FechaInicial & "   FechaFinal : " & cPERIODO.FechaFinal)
+            System.Diagnostics.Debug.WriteLine("FechaInicial : " & cPERIODO.FechaInicial & "   FechaFinal : " & cPERIODO.FechaFinal)
             ' When no table comes back, no rows are counted and DPE is set to 0.
             dtAUSENTISMOS = cTRABAJADOR.GetAusentismos
 
@@ -295,7 +295,7 @@ Partial Public Class CLS_SELTERA
                 drAUSENTISMOS = dtAUSENTISMOS.Select(FiltroAusentismos)
                 TotalDias = drAUSENTISMOS.Length
             End If
-            System.Windows.Forms.MessageBox.Show("FechaInicial : " & cPERIODO.FechaInicial & "   FechaFinal : " & cPERIODO.FechaFinal & "  total: " & TotalDias)
+            System.Diagnostics.Debug.WriteLine("FechaInicial : " & cPERIODO.FechaInicial & "   FechaFinal : " & cPERIODO.FechaFinal & "  total: " & TotalDias)
             cCOL_CONCEPTOS("DPE").Total = TotalDias
         Catch ex As Exception
             MessageBox.Show("c_DPE_DiasPermisoEspecial: " & ex.Message)
@@ -412,9 +412,9 @@ Partial Public Class CLS_SELTERA
             TopeEnfermedad = SalarioMinimoDf * 25.0
             TopeExcedente = SalarioMinimoDf * 3.0
 
-            ' Sorted newest first, so row 0 holds the latest rates dated on or before now.
-            ' With no row, every rate stays 0.
-            drPORCIMSS = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' Sorted newest first, so row 0 holds the latest rates dated on or before the
+            ' period's start. With no row, every rate stays 0.
+            drPORCIMSS = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
             If drPORCIMSS.Length > 0 Then
                 With drPORCIMSS(0)
@@ -519,10 +519,9 @@ Partial Public Class CLS_SELTERA
 
         Try
             cCOL_CONCEPTOS = mCONCEPTOS
-            ' DateDiff by year counts calendar year boundaries crossed, not full years served,
-            ' and the +1 makes the first year 1. A worker hired in December with the period
-            ' ending the next January gets 1 + 1 = 2.
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Only full years served count, and the +1 makes the first year 1. A worker hired
+            ' in December with the period ending the next January gets 0 + 1 = 1.
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' The lookup is by worker type and seniority. With no row, the amount stays 0.
             drINTEGRATION = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
             If drINTEGRATION.Length > 0 Then
@@ -552,7 +551,7 @@ Partial Public Class CLS_SELTERA
 
         Try
             cCOL_CONCEPTOS = mCONCEPTOS
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             drCONSTRUCC = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
             If drCONSTRUCC.Length > 0 Then
                 dias_aguinaldo = CInt(drCONSTRUCC(0).Item("dias_aguinaldo"))
@@ -575,7 +574,7 @@ Partial Public Class CLS_SELTERA
 
         Try
             cCOL_CONCEPTOS = mCONCEPTOS
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' With no row for this type and seniority, PVAC is set to 0.
             drCONSTRUCC = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
             If drCONSTRUCC.Length > 0 Then
