@@ -12,10 +12,9 @@ Partial Public Class CLS_SELTERA : Implements I_FORMULARIO
         Dim Vacaciones As Integer
         Try
             mCONCEPTO = mCONCEPTOS
-            ' DateDiff by year counts calendar-year boundaries, not completed years. Someone hired
-            ' on the last day of one year gets 1 for a period ending the next day, so Antiguedad
-            ' is 2. The +1 makes the first year of service 1, not 0.
-            Antiguedad = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, , FirstWeekOfYear.Jan1)) + 1
+            ' Completed years of service to the period end. The +1 makes the first year of service
+            ' 1, not 0.
+            Antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' Quotes in the worker type are doubled so the DataTable filter still parses.
             ' Antiguedad is compared as quoted text, so the table's antiguedad values must match
             ' its plain digits.
@@ -195,12 +194,13 @@ Partial Public Class CLS_SELTERA : Implements I_FORMULARIO
         Try
             mCONCEPTOS("2%SN").Total = 0
             For Each mCONCEPTO In mCONCEPTOS
-                ' The key is searched with a trailing comma, so every entry in Conceptos2pSn, the
-                ' last included, must end with a comma.
-                CLAVE = mCONCEPTO.Clave.Trim & ","
+                ' The key wrapped in commas is searched for inside Conceptos2pSn, also wrapped in
+                ' commas with its spaces removed, so only a whole key matches and the last key
+                ' needs no trailing comma.
+                CLAVE = "," & mCONCEPTO.Clave.Trim & ","
                 ' InStr returns a position. And-ed with the Boolean tests (-1 or 0), the result is
                 ' nonzero only when the key is found and all the tests hold.
-                If InStr(gPARAMS02.Conceptos2pSn, CLAVE) And mCONCEPTO.TipoConcepto.Trim = "P" And Not (mCONCEPTO.Total = 0) And mCONCEPTO.Totaliza Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", CLAVE) And mCONCEPTO.TipoConcepto.Trim = "P" And Not (mCONCEPTO.Total = 0) And mCONCEPTO.Totaliza Then
                     ' The parameter is applied as a fraction. If it holds 0.02, a concept of 1000
                     ' adds 20.
                     mCONCEPTOS("2%SN").Total += mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
@@ -419,13 +419,12 @@ Partial Public Class CLS_SELTERA : Implements I_FORMULARIO
         Else
             sFecha = Dia & "/" & Mes & "/" & Date.Now.Year.ToString
         End If
-        ' The text is day/month/year and is parsed with the current culture, so it needs a culture
-        ' that reads the day first.
-        Fecha = Convert.ToDateTime(sFecha)
-        Dim dias As Integer = DateDiff(DateInterval.Day, Fecha, Date.Now)
-        ' Fecha is midnight and Now carries a time, so on the anniversary itself the day
-        ' difference truncates to 0. That day returns the previous year's anniversary.
-        If dias > 0 Then
+        ' The text is day/month/year and is parsed with that exact format.
+        Fecha = Date.ParseExact(sFecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
+        Dim dias As Integer = DateDiff(DateInterval.Day, Fecha, Date.Today)
+        ' Fecha and Today are both midnight, so on the anniversary itself the day difference is
+        ' 0. That day returns this year's anniversary.
+        If dias >= 0 Then
             Return Fecha
         Else
             If Mes = 2 And Dia = 29 AndAlso Not Date.IsLeapYear(Date.Now.Year - 1) Then
@@ -433,7 +432,7 @@ Partial Public Class CLS_SELTERA : Implements I_FORMULARIO
             Else
                 sFecha = Dia & "/" & Mes & "/" & CStr(Date.Now.Year - 1)
             End If
-            Return Convert.ToDateTime(sFecha)
+            Return Date.ParseExact(sFecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
     End Function
 
