@@ -72,7 +72,7 @@ Partial Public Class CLS_SELTERA
             With mCONCEPTOS("02")
                 If .Capturado Then
                     If .Cap1 <> 0 Then
-                        .Total = .Cap1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                         ' A captured day count also adds to DVIG, the same as in the computed
                         ' case.
                         With mCONCEPTOS("DVIG") : .Total += mCONCEPTOS("02").Cap1 : End With
