@@ -242,9 +242,9 @@ Public Class CLS_SELTERA_fin
                     COLLECTION("30").Total = 0
                 End If
             Else
-                ' The year start comes from the current date, not from the period. Day and
+                ' The year start comes from the termination date's year, not from the period. Day and
                 ' month are both 01, so date order in the culture does not affect the parse.
-                FECHAINI = "01/01/" & Date.Now.Year.ToString
+                FECHAINI = "01/01/" & TRABAJADOR.FechaBaja.Year.ToString
                 ' Workers hired this year accrue only from their hire date.
                 If TRABAJADOR.FechaIngreso >= FECHAINI Then
                     FECHAINI = TRABAJADOR.FechaIngreso
@@ -328,8 +328,8 @@ Public Class CLS_SELTERA_fin
                     CON.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                     CON.Total = mFINIQUITO.AntiguedadMonto
                 ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                    CON.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                    CON.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                    CON.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                    CON.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                 ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                     CON.Cap1 = mFINIQUITO.IndeminizacionDias
                     CON.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -430,9 +430,8 @@ Public Class CLS_SELTERA_fin
                     CON.Total = 0
                 End If
                 CON.Exento = CON.Total
-                ' On the captured path, EX44 is assigned rather than added to, so it drops the
-                ' amount p_44 set.
-                mCONCEPTOS("EX44").Total = CON.Exento
+                ' On the captured path, EX44 is added to, so it keeps the amount p_44 set.
+                mCONCEPTOS("EX44").Total += CON.Exento
             Else
                 If mSALDOS("54A") Is Nothing = False Then
                     CON.Total = mSALDOS("54A").Saldo
@@ -558,7 +557,7 @@ Public Class CLS_SELTERA_fin
                     CON.Total = 0
                 End If
             Else
-                If mSALDOS("49Y") Is Nothing = False Then
+                If mSALDOS("64") Is Nothing = False Then
                     CON.Total = mSALDOS("64").Saldo
                 End If
             End If
@@ -846,8 +845,8 @@ Public Class CLS_SELTERA_fin
                 mes = 12
                 ano -= 1
             End If
-            Dim d1 As Date = "23/" & mes & "/" & ano
-            Dim d2 As Date = "22/" & PERIODO.FechaCorteFinal.Month.ToString & "/" & PERIODO.FechaCorteFinal.Year.ToString
+            Dim d1 As Date = New Date(ano, mes, 23)
+            Dim d2 As Date = New Date(PERIODO.FechaCorteFinal.Year, PERIODO.FechaCorteFinal.Month, 22)
 
             DT = mTRABAJADOR_.GetAusentismos()
             If DT Is Nothing = False Then
@@ -1083,9 +1082,9 @@ Public Class CLS_SELTERA_fin
 
             Dim EmpresaRows As DataRow()
             Dim NewExcedenteRow As DataRow
-            ' The rates come from the newest row dated at or before now. With no row, every
-            ' rate stays 0 and the provision is zero.
-            Dim TasasRows As DataRow() = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' The rates come from the newest row dated at or before the period's start. With no
+            ' row, every rate stays 0 and the provision is zero.
+            Dim TasasRows As DataRow() = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If TasasRows.Length > 0 Then
                 NewExcedenteRow = TasasRows(0)
                 cv_obrero = NewExcedenteRow.Item("cfp")
