@@ -165,7 +165,7 @@ Partial Public Class CLS_SOLBENO
                                 .Item("17").Total += mFestivo_17_(0)
 
 
-                                SumatoriaResultado += mFestivo_17_(3)
+                                If mItem.FestivoActual > 0 Then SumatoriaResultado = mFestivo_17_(3)
 
                                 mTotal = mFestivo_17_(1)
 
@@ -223,7 +223,7 @@ Partial Public Class CLS_SOLBENO
                                 .Item("18").Cap1 += mItem.DescansoActuales
                                 .Item("18").Total += mDescanso_18_(0)
 
-                                SumatoriaResultado += mDescanso_18_(3)
+                                If mItem.DescansoActuales > 0 Then SumatoriaResultado = mDescanso_18_(3)
 
                                 mTotal = mDescanso_18_(1)
 
