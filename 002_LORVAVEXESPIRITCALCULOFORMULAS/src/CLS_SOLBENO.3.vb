@@ -203,9 +203,9 @@ Partial Public Class CLS_SOLBENO
                         .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                     End If
                 Else
-                    If CDbl(EXENTO_TEMP) > CDbl(.Item("21").Total) And CDbl(.Item("21").Total) > 0 Then
+                    If CDbl(EXENTO_TEMP) > CDbl(.Item("21").Total) And CDbl(.Item("21").Total) >= 0 Then
                         .Item("EX21").Total = CDbl(.Item("21").Total)
-                        .Item("PGR1").Total += CDbl(.Item("21").Total - EXENTO_TEMP)
+                        .Item("PGR1").Total += CDbl(.Item("21").Total - .Item("EX21").Total)
                         .Item("21").Exento = CDbl(.Item("21").Total)
                         .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                     Else
@@ -326,14 +326,14 @@ Partial Public Class CLS_SOLBENO
                             .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                         End If
                     Else
-                        If CDbl(EXENTO_TEMP) > CDbl(.Item("21").Total) And CDbl(.Item("21").Total) > 0 Then
-                            .Item("EX21").Total = CDbl(EXENTO_TEMP)
-                            .Item("PGR1").Total += CDbl(.Item("21").Total - EXENTO_TEMP)
-                            .Item("21").Exento = CDbl(EXENTO_TEMP)
+                        If CDbl(EXENTO_TEMP) > CDbl(.Item("21").Total) And CDbl(.Item("21").Total) >= 0 Then
+                            .Item("EX21").Total = CDbl(.Item("21").Total)
+                            .Item("PGR1").Total += CDbl(.Item("21").Total - .Item("EX21").Total)
+                            .Item("21").Exento = CDbl(.Item("21").Total)
                             .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                         Else
-                            .Item("EX21").Total = CDbl(.Item("21").Total)
-                            .Item("21").Exento = CDbl(.Item("21").Total)
+                            .Item("EX21").Total = CDbl(EXENTO_TEMP)
+                            .Item("21").Exento = CDbl(EXENTO_TEMP)
                             .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                         End If
                     End If
