@@ -61,7 +61,11 @@ Partial Public Class CLS_SOLBENO
             ' or PSGR.
             If moConceptos("PGR1").Cap1 <> 0.0 Then
                 moConceptos("PGR1").Total = moConceptos("PGR1").Cap1
-                Sueldo = moConceptos("PGR1").Total / Sueldos * 30
+                If Sueldos <> 0.0 Then
+                    Sueldo = moConceptos("PGR1").Total / Sueldos * 30
+                Else
+                    Sueldo = 0
+                End If
             End If
 
 
@@ -752,7 +756,7 @@ Partial Public Class CLS_SOLBENO
 
                     Dim oRows() As DataRow
                     'obtenemos los porcentajes de empresa y trabajador imss
-                    oRows = dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+                    oRows = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                     If oRows.Length > 0 Then
                         With oRows(0)
