@@ -220,11 +220,11 @@ Partial Public Class CLS_SOLBENO
             per = mPERIODO
             cons = mCONCEPTOS
             For Each wCONCEPTO In mCONCEPTOS
-                w_PREVISION_SOCIAL = wCONCEPTO.Clave.Trim & ","
+                w_PREVISION_SOCIAL = "," & wCONCEPTO.Clave.Trim & ","
                 ' InStr returns the match position, and And with True (-1) keeps it nonzero, so
-                ' this acts as a logical test. Matching is by substring on the key plus a comma,
-                ' so the list is expected as comma-terminated keys.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, w_PREVISION_SOCIAL) And wCONCEPTO.TipoConcepto.Trim = "P" Then
+                ' this acts as a logical test. Matching is on the whole key between commas, with
+                ' the list wrapped in commas and without its blanks.
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", w_PREVISION_SOCIAL) And wCONCEPTO.TipoConcepto.Trim = "P" Then
                     ' Each qualifying total is added on top of the current total of 49, which is
                     ' never set to zero in this method.
                     mCONCEPTOS("49").Total += wCONCEPTO.Total
@@ -308,9 +308,9 @@ Partial Public Class CLS_SOLBENO
             ndiasmes = System.DateTime.DaysInMonth(Year(per.FechaInicial), Month(per.FechaInicial))
             ' fci_esp is always 0 in this method, unlike the other provisions.
             fci_esp = 0
-            ' Takes the newest rate row dated no later than now. With no row, every rate stays 0
-            ' and all IMSS amounts come out 0.
-            dr = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' Takes the newest rate row dated no later than the period's start. With no row,
+            ' every rate stays 0 and all IMSS amounts come out 0.
+            dr = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If dr.Length > 0 Then
                 x_Porcimss = dr(0)
                 cfp_ = x_Porcimss("cfp")
@@ -419,9 +419,9 @@ Partial Public Class CLS_SOLBENO
             If ndiasmes = 31 And Mid(per.Categoria, 1, 1) = "Q" And per.IsMesFin = True And Mid(mTR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                 fci_esp = 1
             End If
-            ' DateDiff by year counts calendar-year boundaries crossed, not full years served. A
-            ' December hire with a period ending the next January gives 1 + 1 = 2.
-            ant = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years at the period end plus one, so a December hire with a period ending
+            ' the next January gives 1.
+            ant = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & ant & "'")
             If dr.Length > 0 Then
                 dagui = dr(0).Item("dias_aguinaldo")
@@ -454,7 +454,7 @@ Partial Public Class CLS_SOLBENO
             If ndiasmes = 31 And Mid(per.Categoria, 1, 1) = "Q" And per.IsMesFin = True And Mid(mTR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                 fci_esp = 1
             End If
-            ant = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ant = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & ant & "'")
             If dr.Length > 0 Then
                 dvac = dr(0).Item("dias_vacaciones")
