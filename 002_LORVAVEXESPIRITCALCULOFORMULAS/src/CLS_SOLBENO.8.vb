@@ -50,9 +50,9 @@ Partial Public Class CLS_SOLBENO
                 Dim claveCategoria As Integer = IIf(Mid(mPERIODO.Categoria, 1, 1) = "S", 1, 0) 'Semanal
                 Dim antiguedad As Integer
 
-                ' DateDiff by year counts calendar-year boundaries, not completed years. A
-                ' December hire with a period ending the next January gives 1, so antiguedad is 2.
-                antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Completed years at the period end plus one, so a December hire with a period
+                ' ending the next January gives 1.
+                antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 ' Single quotes are doubled so the worker type cannot break the filter expression.
                 ' If no row matches, PAGOEXT stays 0 and PROPV is written as 0.
                 oDataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & antiguedad & "'")
@@ -87,19 +87,20 @@ Partial Public Class CLS_SOLBENO
 
             For Each oCONCEPTO In mCONCEPTOS
                 With oCONCEPTO
-                    ClaveB = .Clave.Trim & ","
-                    ' The trailing comma means every key in Conceptos2pSn must end with a comma.
+                    ClaveB = "," & .Clave.Trim & ","
+                    ' The key is matched between commas in the list wrapped in commas and without
+                    ' blanks, so only a whole key counts.
                     ' With a factor of 0.02, a total of 1000 adds 20 to 2%SN and 1000 to B2%N.
-                    If InStr(gPARAMS02.Conceptos2pSn, ClaveB) And .TipoConcepto.Trim = "P" And .Total <> 0 And .Totaliza Then
+                    If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", ClaveB) And .TipoConcepto.Trim = "P" And .Total <> 0 And .Totaliza Then
 
                         mCONCEPTOS("2%SN").Total += .Total * gPARAMS02._2PorcientoSobreNomina
                         mCONCEPTOS("B2%N").Total += .Total
 
                     End If
 
-                    ' Here the key is searched without the comma, so it matches anywhere in the
-                    ' list text, for any concept type, zero totals included.
-                    If InStr(gPARAMS02.ConceptosIETU, .Clave.Trim) <> 0 Then
+                    ' Here the key must equal one comma-separated entry of the list, for any
+                    ' concept type, zero totals included.
+                    If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", ClaveB) <> 0 Then
                         mCONCEPTOS("BIETU").Total += .Total
                     End If
                 End With
@@ -172,8 +173,8 @@ Partial Public Class CLS_SOLBENO
                         Dim Neto As Double
                         Dim xIdSG As Integer
 
-                        ' Neto is taken before SGIRO is set, so the amount written to the payment
-                        ' field below is PERC-DEDU and can be negative.
+                        ' Neto is taken before SGIRO is set; the amount written to the payment
+                        ' field below is PERC-DEDU, and 0 when that is negative.
                         Neto = mCONCEPTOS("PERC").Total - mCONCEPTOS("DEDU").Total
 
                         'Agrego el sobregiro
@@ -182,7 +183,7 @@ Partial Public Class CLS_SOLBENO
 
                             If Neto < 0 Then
                                 ' With PERC 800 and DEDU 1000, Neto is -200, SGIRO becomes 200 and
-                                ' the payment field gets -200.
+                                ' the payment field gets 0.
                                 Dim DIF As Double = Neto * (-1)
                                 mCONCEPTOS("SGIRO").Total = DIF
                             Else
@@ -192,6 +193,7 @@ Partial Public Class CLS_SOLBENO
                         ' A captured SGIRO overrides the computed one. This comes after Neto, so
                         ' it does not change the payment amounts.
                         If mCONCEPTOS("SGIRO").Capturado Then mCONCEPTOS("SGIRO").Total = mCONCEPTOS("SGIRO").Cap1
+                        If Neto < 0 Then Neto = 0
                         mCONCEPTOS("CHEQ").Total = 0
                         mCONCEPTOS("TOTA").Total = 0
                         mCONCEPTOS("TARJ").Total = 0
@@ -346,14 +348,13 @@ Partial Public Class CLS_SOLBENO
         Else
             strFecha = CStr(dias) & "/" & mes & "/" & Date.Now.Year.ToString
         End If
-        ' Convert.ToDateTime reads the text with the current culture, so this needs a day-first
-        ' date format; in a month-first culture the day and month swap or the parse throws.
+        ' The text is read as day/month/year whatever the current culture.
         ' Nothing here catches the exception, so it reaches the caller.
-        mFecha = Convert.ToDateTime(strFecha)
+        mFecha = Date.ParseExact(strFecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         ' DateDiff by day counts day boundaries, so an anniversary falling today gives 0 and
-        ' returns the previous year's date instead.
+        ' is returned as the last anniversary.
         Diferencia = DateDiff(DateInterval.Day, mFecha, Date.Now)
-        If Diferencia > 0 Then
+        If Diferencia >= 0 Then
             Return mFecha
         Else
             'Verifica si es año bisiesto
@@ -366,7 +367,7 @@ Partial Public Class CLS_SOLBENO
             Else
                 strFecha = CStr(dias) & "/" & mes & "/" & CStr(Date.Now.Year - 1)
             End If
-            Return Convert.ToDateTime(strFecha)
+            Return Date.ParseExact(strFecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
     End Function
 End Class
