@@ -489,8 +489,8 @@ Partial Public Class CLS_SOLBENO
     End Function
 
     ''' <summary>
-    ''' Paid leave (02I), using the day counter DIASC. Captured values are deducted and forced
-    ''' negative, as in p_02A.
+    ''' Paid leave (02I), using the day counter DIASC. The days are paid, not deducted, since
+    ''' c_DVIG_DiasTrabajados takes DIASC out of the worked days.
     ''' </summary>
     Public Function p_02I_PermisoCSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                     ByVal mPERIODO As CLS_PERIODO, _
@@ -505,16 +505,11 @@ Partial Public Class CLS_SOLBENO
             If CONCEPTO.Capturado Then
                 If Not CONCEPTO.Cap1 = 0 Then
                     mCONCEPTOS("DIASC").Total = CONCEPTO.Cap1
-                    CONCEPTO.Total = CONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario * -1
+                    CONCEPTO.Total = CONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario
                 ElseIf Not CONCEPTO.Cap2 = 0 Then
                     CONCEPTO.Total = CONCEPTO.Cap2
                 Else
                     CONCEPTO.Total = 0
-                End If
-
-                'importe debe ser un numero negativo
-                If CONCEPTO.Total > 0 Then
-                    CONCEPTO.Total = CONCEPTO.Total * -1
                 End If
 
             Else
