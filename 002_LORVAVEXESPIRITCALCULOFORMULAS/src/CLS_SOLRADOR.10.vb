@@ -43,6 +43,9 @@ Partial Public Class CLS_SOLRADOR
                             ' 100 at rate 20 gives Total 2000 and Exento01 1000.
                             mCon.Item("01A").Total = mCon.Item("01A").Cap1 * gPARAMS02.TipoCambio
                             Exento01 = mCon.Item("01A").Total / 2
+                        ElseIf mCon.Item("01A").Cap2 <> 0 Then
+                            mCon.Item("01A").Total = mCon.Item("01A").Cap2
+                            Exento01 = mCon.Item("01A").Total / 2
                         ElseIf mCon.Item("01A").Cap3 <> 0 Then
                             ' Cap3 is taken as already in local currency, with no conversion.
                             mCon.Item("01A").Total = mCon.Item("01A").Cap3
@@ -59,9 +62,9 @@ Partial Public Class CLS_SOLRADOR
                             mCon.Item("61").Total = mCon.Item("61").Cap3
                         Else
 
-                            ' When only Cap2 of 01A was set, neither branch above runs and
-                            ' Exento01 stays 0 here. The derived amount is stored as a Cap1
-                            ' capture so it is kept as an incidence for this employee.
+                            ' Exento01 holds the exempt half worked out above. The derived amount
+                            ' is stored as a Cap1 capture so it is kept as an incidence for this
+                            ' employee.
                             mCon.Item("61").Total = Exento01 - mCon.Item("65A").Total
                             mCon.Item("61").Cap1 = mCon.Item("61").Total
                             mCon.Item("61").Capturado = True
@@ -251,25 +254,25 @@ Partial Public Class CLS_SOLRADOR
         vDia = FechaIngreso.Month
         vMes = FechaIngreso.Day
         ' A 29 February hire date maps to the 28th in a non-leap year. vMes holds the day and
-        ' vDia the month, and the string is day/month/year, read by Convert.ToDateTime under
-        ' the current culture.
+        ' vDia the month, and the string is day/month/year, read as such whatever the current
+        ' culture.
         If (vDia = 2 And vMes = 29) AndAlso (Date.IsLeapYear(Date.Now.Year) = False) Then
-            vFecha = Convert.ToDateTime((vMes - 1) & "/" & vDia & "/" & Date.Now.Year.ToString)
+            vFecha = Date.ParseExact((vMes - 1) & "/" & vDia & "/" & Date.Now.Year.ToString, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         Else
-            vFecha = Convert.ToDateTime(vMes & "/" & vDia & "/" & Date.Now.Year.ToString)
+            vFecha = Date.ParseExact(vMes & "/" & vDia & "/" & Date.Now.Year.ToString, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
         End If
         ' vFecha is at midnight, so an anniversary falling today gives 0 days. That case
-        ' returns last year's date.
+        ' returns today's date.
         vDias = DateDiff(DateInterval.Day, vFecha, Date.Now)
 
-        If vDias > 0 Then
+        If vDias >= 0 Then
             Return vFecha
         Else
             If (vDia = 2 And vMes = 29) AndAlso (Date.IsLeapYear(Date.Now.Year - 1) = False) Then
-                vFecha = Convert.ToDateTime((vMes - 1) & "/" & vDia & "/" & Date.Now.Year - 1)
+                vFecha = Date.ParseExact((vMes - 1) & "/" & vDia & "/" & Date.Now.Year - 1, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
             Else
-                vFecha = Convert.ToDateTime(vMes & "/" & vDia & "/" & Date.Now.Year - 1)
+                vFecha = Date.ParseExact(vMes & "/" & vDia & "/" & Date.Now.Year - 1, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
             End If
             Return vFecha
         End If
