@@ -128,7 +128,7 @@ Partial Public Class CLS_SOLRADOR  :  Implements I_FORMULARIO
                         SemanaActual = ConsultE.Semana
                     Next
                     ' Each iteration handles one grouped week. sem is the exempt amount already
-                    ' used; it is passed to each helper and grows by each returned element 3.
+                    ' used; it is passed to each helper and takes each returned element 3 when larger.
                     For Each ConsultE As CLS_TIEMPoEXTRA In NewConsult
                         Dim Factor As Double = 1
                         Dim HorasMaximas As Integer = CInt(9 * Factor)
@@ -151,7 +151,7 @@ Partial Public Class CLS_SOLRADOR  :  Implements I_FORMULARIO
                                 .Item("10").Exento += val(1)
                                 .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                             End With
-                            sem += val(3)
+                            sem = Math.Max(sem, val(3))
                             Dim val2() As Double = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, ConsultE.HorasExtraTriples)
                             With mCONCEPTOS
                                 .Item("11").Cap1 += ConsultE.HorasExtraTriples
@@ -174,7 +174,7 @@ Partial Public Class CLS_SOLRADOR  :  Implements I_FORMULARIO
                                 .Item("17").Exento += val5(1)
                                 .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
                             End With
-                            sem += val5(3)
+                            sem = Math.Max(sem, val5(3))
                             Dim val3() As Double = SUB_DESCANSO_(mTRABAJADOR, mPERIODO, ConsultE.DescansoActuales, 0, Factor, sem)
                             With mCONCEPTOS
                                 .Item("18").Cap1 += ConsultE.DescansoActuales
@@ -184,7 +184,7 @@ Partial Public Class CLS_SOLRADOR  :  Implements I_FORMULARIO
                                 .Item("18").Exento += val3(1)
                                 .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
                             End With
-                            sem += val3(3)
+                            sem = Math.Max(sem, val3(3))
                         End If
                     Next
                     ' The exempt subtotals go to EXEN once, after all weeks are done.
