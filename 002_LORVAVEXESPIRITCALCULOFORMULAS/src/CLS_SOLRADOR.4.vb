@@ -76,8 +76,8 @@ Partial Public Class CLS_SOLRADOR
             mConcep("EX49").Total = TotalGrabado
             mConcep("EXEN").Total += mConcep("EX49").Total
             mConcep("PGR1").Total += (mConcep("45").Total - mConcep("EX49").Total)
-            mConcep("49").Exento = TotalGrabado
-            mConcep("49").Gravado = mConcep("49").Total - mConcep("49").Exento
+            mConcep("45").Exento = TotalGrabado
+            mConcep("45").Gravado = mConcep("45").Total - mConcep("45").Exento
 
 
         Catch ex As Exception
