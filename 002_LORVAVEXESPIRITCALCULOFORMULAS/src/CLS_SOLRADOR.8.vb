@@ -174,7 +174,7 @@ Partial Public Class CLS_SOLRADOR
             Dim dts() As DataRow
             Dim total As Integer
             Dim filtro As String
-            MessageBox.Show("FechaInicial : " & PERIODO.FechaInicial & "   FechaFinal : " & PERIODO.FechaFinal)
+            System.Diagnostics.Debug.WriteLine("FechaInicial : " & PERIODO.FechaInicial & "   FechaFinal : " & PERIODO.FechaFinal)
             dt = TRABAJADOR.GetAusentismos
             If Not dt Is Nothing Then
 
@@ -187,7 +187,7 @@ Partial Public Class CLS_SOLRADOR
                 total = dts.Length
 
             End If
-            MessageBox.Show("FechaInicial : " & PERIODO.FechaInicial & "   FechaFinal : " & PERIODO.FechaFinal & "  total: " & total)
+            System.Diagnostics.Debug.WriteLine("FechaInicial : " & PERIODO.FechaInicial & "   FechaFinal : " & PERIODO.FechaFinal & "  total: " & total)
             CONCEPTOS("DPE").Total = total
         Catch ex As Exception
             MessageBox.Show("c_DPE_DiasPermisoEspecial: " & ex.Message)
@@ -234,9 +234,9 @@ Partial Public Class CLS_SOLRADOR
             Dim salmin As Double = gPARAMS02.SalarioMinimoDf
             Dim smimss_limit As Double = salmin * 25
             Dim smimss_limit2 As Double = salmin * 3
-            ' Rates come from the newest row dated on or before the current clock, not the period
-            ' dates. If no row matches, every rate stays 0 and the provision is 0.
-            Dim drsP() As DataRow = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' Rates come from the newest row dated on or before the period's start. If no row
+            ' matches, every rate stays 0 and the provision is 0.
+            Dim drsP() As DataRow = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             Dim p_cfp As Double
             Dim p_cpp As Double
             Dim p_pdp As Double
@@ -356,9 +356,9 @@ Partial Public Class CLS_SOLRADOR
     Public Function c_PROAG_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            ' DateDiff by year counts calendar-year boundaries, not full years worked. A hire in
-            ' December with a period ending the next January already gives 1 + 1 = 2.
-            Dim val As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Seniority counts full years worked, plus 1. A hire in December with a period
+            ' ending the next January gives 0 + 1 = 1.
+            Dim val As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim dias_aguinaldo As Integer
             Dim prov_aguinaldo As Double
             Dim drsD() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & val & "'")
@@ -381,7 +381,7 @@ Partial Public Class CLS_SOLRADOR
     Public Function c_AGUI_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim val As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim val As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim dias_aguinaldo As Integer
             Dim prov_aguinaldo As Double
             Dim drsD() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & val & "'")
@@ -400,7 +400,7 @@ Partial Public Class CLS_SOLRADOR
     Public Function c_PVAC_PROVISION_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim val As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim val As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim dias_vacaciones As Integer
             Dim prov_vacaciones As Double
             Dim drsD() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & val & "'")
