@@ -17,10 +17,9 @@ Partial Public Class CLS_SOLRADOR
         Dim dREN As DataRow()
         Try
             cCONCEPTOS = mCONCEPTOS
-            ' DateDiff by year counts calendar-year boundaries crossed, not completed years. The
-            ' +1 puts a first-year worker on row 1, and someone hired in December with a period
-            ' ending the next January already counts as 2.
-            vANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years of service. The +1 puts a first-year worker on row 1, and someone
+            ' hired in December with a period ending the next January is still on row 1.
+            vANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' The seniority is compared as quoted text, so the table column must hold the same
             ' string form.
             dREN = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim _
@@ -311,22 +310,21 @@ Partial Public Class CLS_SOLRADOR
             mCONCEPTOS("BIETU").Total = 0
 
             For Each CON_ In mCONCEPTOS
-                ' The trailing comma keeps a key from matching a longer key that starts with it:
-                ' "1," is not found in "15,". The list in Conceptos2pSn must therefore end every
-                ' key with a comma.
-                CONSTANTE = CON_.Clave.Trim & ","
+                ' The key wrapped in commas is searched for in Conceptos2pSn, also wrapped in
+                ' commas with its blanks removed, so only a whole key matches: ",1," is not found
+                ' in ",15,".
+                CONSTANTE = "," & CON_.Clave.Trim & ","
                 'Aqui tengo 2 lista una que es b2%N y la otra es Biutu buscar el total de la base iutu
-                If InStr(gPARAMS02.Conceptos2pSn, CONSTANTE) And CON_.TipoConcepto.Trim = "P" And CON_.Total <> 0 And CON_.Totaliza Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", CONSTANTE) And CON_.TipoConcepto.Trim = "P" And CON_.Total <> 0 And CON_.Totaliza Then
                     ' The parameter is used as a direct multiplier here, while FactorSubcidio is
                     ' divided by 100.
                     mCONCEPTOS("2%SN").Total += CON_.Total * gPARAMS02._2PorcientoSobreNomina
                     mCONCEPTOS("B2%N").Total += CON_.Total
                 End If
 
-                ' This test has no trailing comma and no type or Totaliza filter. Any concept
-                ' whose key appears anywhere inside ConceptosIETU, even inside a longer key, is
-                ' added to BIETU.
-                If InStr(gPARAMS02.ConceptosIETU, CON_.Clave.Trim) Then
+                ' This test has no type or Totaliza filter. Any concept whose key is listed in
+                ' ConceptosIETU, as a whole key, is added to BIETU.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", CONSTANTE) Then
                     mCONCEPTOS("BIETU").Total += CON_.Total
                 End If
 
