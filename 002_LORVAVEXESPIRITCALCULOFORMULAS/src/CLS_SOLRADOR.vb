@@ -401,7 +401,7 @@ Partial Public Class CLS_SOLRADOR
                 If .Capturado Then
                     If .Cap1 <> 0 Then
                         mCONCEPTOS("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2
                     ElseIf .Cap3 <> 0 Then
@@ -411,8 +411,7 @@ Partial Public Class CLS_SOLRADOR
                     End If
                 Else
                     .Cap1 = mCONCEPTOS("DIASC").Total
-                    ' This calculated amount is positive, while a captured Cap1 gives a negative
-                    ' amount.
+                    ' This calculated amount is positive, the same as for a captured Cap1.
                     .Total = mCONCEPTOS("DIASC").Total * mTRABAJADOR.SueldoDiario
                 End If
 
