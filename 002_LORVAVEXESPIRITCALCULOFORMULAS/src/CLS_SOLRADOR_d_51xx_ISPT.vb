@@ -294,6 +294,7 @@ Partial Public Class CLS_SOLRADOR
                 CONCEPTOS("PGR1").Total = CONCEPTOS("PGR1").Cap3
                 iPercepBase = CONCEPTOS("PGR1").Total / iSueldoBase * iDifDias
             End If
+            If iSueldoBase = 0 Then iPercepBase = 0
 
             'Consulta las Tablas de ISPT y Subsidio
             Dim TablaIsptUnoCada30Dias As CLS_TABLAS_IMPUESTOS
@@ -381,13 +382,16 @@ Partial Public Class CLS_SOLRADOR
 
             End If
 
-            ' Captured 51A values apply without checking Capturado, and 51 is not zeroed.
-            If CONCEPTOS("51A").Cap1 <> 0 Then
-                CONCEPTOS("51A").Total = CONCEPTOS("51A").Cap1
-            ElseIf CONCEPTOS("51A").Cap2 <> 0 Then
-                CONCEPTOS("51A").Total = CONCEPTOS("51A").Cap2
-            ElseIf CONCEPTOS("51A").Cap3 <> 0 Then
-                CONCEPTOS("51A").Total = CONCEPTOS("51A").Cap3
+            ' Captured 51A values apply only when Capturado is set, and 51 is then zeroed.
+            If CONCEPTOS("51A").Capturado Then
+                If CONCEPTOS("51A").Cap1 <> 0 Then
+                    CONCEPTOS("51A").Total = CONCEPTOS("51A").Cap1
+                ElseIf CONCEPTOS("51A").Cap2 <> 0 Then
+                    CONCEPTOS("51A").Total = CONCEPTOS("51A").Cap2
+                ElseIf CONCEPTOS("51A").Cap3 <> 0 Then
+                    CONCEPTOS("51A").Total = CONCEPTOS("51A").Cap3
+                End If
+                CONCEPTOS("51").Total = 0
             End If
 
         Catch ex As Exception
