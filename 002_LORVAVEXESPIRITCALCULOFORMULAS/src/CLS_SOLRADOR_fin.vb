@@ -307,10 +307,10 @@ Partial Public Class CLS_SOLRADOR_fin
                         .Total = 0
                     End If
                 ElseIf mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
-                    ' The year comes from the system clock, not from the period, and a later hire
-                    ' date replaces it. Day and month are both 01, so the culture's date order
-                    ' cannot change the result.
-                    mFECHA = "01/01/" & DateTime.Now.Year.ToString()
+                    ' The year comes from the termination date, and a later hire date replaces
+                    ' it. Day and month are both 01, so the culture's date order cannot change
+                    ' the result.
+                    mFECHA = "01/01/" & TRABAJADOR.FechaBaja.Year.ToString()
 
                     If TRABAJADOR.FechaIngreso >= mFECHA Then
                         mFECHA = TRABAJADOR.FechaIngreso
@@ -602,7 +602,7 @@ Partial Public Class CLS_SOLRADOR_fin
                         .Total = 0
                     End If
                     .Exento = .Total
-                    mCONCEPTOS("EX44").Total = .Exento
+                    mCONCEPTOS("EX44").Total += .Exento
                 Else
                     If Not mSALDOS("54A") Is Nothing Then
                         .Total = mSALDOS("54A").Saldo
@@ -693,8 +693,8 @@ Partial Public Class CLS_SOLRADOR_fin
                 .Item("EXEN").Total += .Item("EX49").Total
 
                 .Item("PGR1").Total += .Item("45").Total - .Item("EX49").Total
-                .Item("49").Exento = Cal2
-                .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                .Item("45").Exento = Cal2
+                .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
 
             End With
 
@@ -724,7 +724,7 @@ Partial Public Class CLS_SOLRADOR_fin
                     End If
                 Else
 
-                    If Not mSALDOS("49Y") Is Nothing Then
+                    If Not mSALDOS("64") Is Nothing Then
                         .Total = mSALDOS("64").Saldo
                     End If
 
@@ -898,7 +898,7 @@ Partial Public Class CLS_SOLRADOR_fin
                     If Not mSALDOS("54") Is Nothing Then
                         ' Both fund balances plus twice the current 42 contribution, less what 54B
                         ' already returned this year. Example: 5000 + 5000 + 2 × 300 − 0 = 10600.
-                        .Total = mSALDOS("54").Saldo + (mSALDOS("54A").Saldo) + (CONCEPTOS("42").Total) * 2 - mACUMULADO_ANUAL
+                        .Total = mSALDOS("54").Saldo + (If(mSALDOS("54A") Is Nothing, 0, mSALDOS("54A").Saldo)) + (CONCEPTOS("42").Total) * 2 - mACUMULADO_ANUAL
                     End If
 
                 End If
