@@ -234,7 +234,7 @@ Partial Public Class CLS_SOLTANEX
                                 ' Credits granted on or before this date look their percentage up
                                 ' in the discount table. Later ones use ValorCredito as the
                                 ' percentage.
-                                If mTRABAJADOR.FechaOtorgamiento <= "30/1/1998" Then
+                                If mTRABAJADOR.FechaOtorgamiento <= New Date(1998, 1, 30) Then
                                     ' Any AplicaUma value other than "SI" selects the minimum
                                     ' wage.
                                     UMA_SMDF = IIf(mCONCEPTOS.Item("56").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
@@ -270,14 +270,14 @@ Partial Public Class CLS_SOLTANEX
 
                             ElseIf mTRABAJADOR.TipoCredito = 2 Then
                                 valor_bimestral = mTRABAJADOR.ValorCredito
-                                ' When the credit starts inside this period, the amount is first
-                                ' scaled by the days from its start to the period end.
+                                ' When the credit starts inside this period, the discount days
+                                ' are the days from its start to the period end.
                                 If (mTRABAJADOR.FechaIniciaCredito >= mPERIODO.FechaInicial And mTRABAJADOR.FechaIniciaCredito <= mPERIODO.FechaFinal) Then
                                     ' DateDiff counts whole days between the dates, so a credit
                                     ' starting on the period's final date gives 0 days and a 0
                                     ' total.
                                     Dim dias_periodo As Double = DateDiff(DateInterval.Day, mTRABAJADOR.FechaIniciaCredito, mPERIODO.FechaFinal)
-                                    valor_bimestral = valor_bimestral * 2 / mPERIODO.Dias_Bim * dias_periodo
+                                    dias_desconto = dias_periodo
                                 End If
                                 ' Fixed-amount credits are spread over the bimester days. Example:
                                 ' 1200 × 2 / 61 × 15 ≈ 590.16.
