@@ -25,13 +25,13 @@ Partial Public Class CLS_SOLTANEX
                             mTOTAL = Convert.ToDouble(Decimal.Truncate(mTOTAL))
 
                             For Each mCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
-                                ' The trailing comma keeps a key such as "1" from matching an
-                                ' entry "10,". ConceptosPrevisionSocial is read as a list of
-                                ' comma-terminated keys.
+                                ' The key is searched with a comma on both sides in
+                                ' ConceptosPrevisionSocial, also wrapped in commas with its blanks
+                                ' removed, so only a whole key matches, the last one included.
                                 Dim ConceptoBuscado As String = mCONCEPTO.Clave.Trim & ","
                                 ' Only perception concepts, type "P", whose key is in the list are
                                 ' summed.
-                                If (InStr(gPARAMS02.ConceptosPrevisionSocial, ConceptoBuscado) And mCONCEPTO.TipoConcepto.Trim = "P") Then
+                                If (InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & ConceptoBuscado) And mCONCEPTO.TipoConcepto.Trim = "P") Then
                                     ' The 49 Total is not reset here, so any amount already stored
                                     ' in it is added to.
                                     .Item("49").Total += mCONCEPTO.Total
@@ -346,7 +346,7 @@ Partial Public Class CLS_SOLTANEX
                             Dim drSOLICITUD() As DataRow
                             Dim mFILTRO As String
 
-                            MessageBox.Show("FechaInicial : " & .FechaInicial & "   FechaFinal : " & .FechaFinal)
+                            System.Diagnostics.Debug.WriteLine("FechaInicial : " & .FechaInicial & "   FechaFinal : " & .FechaFinal)
 
                             dtSOLICITUD = mTRABAJADOR.GetAusentismos()
                             ' With no absence table the count stays 0, and DPE is set to 0.
@@ -359,7 +359,7 @@ Partial Public Class CLS_SOLTANEX
                                 drSOLICITUD = dtSOLICITUD.Select(mFILTRO)
                                 mDIAS_PERMISOS_ESPECIALES = drSOLICITUD.Length
                             End If
-                            MessageBox.Show("FechaInicial : " & .FechaInicial & "   FechaFinal : " & .FechaFinal & "  total: " & mDIAS_PERMISOS_ESPECIALES)
+                            System.Diagnostics.Debug.WriteLine("FechaInicial : " & .FechaInicial & "   FechaFinal : " & .FechaFinal & "  total: " & mDIAS_PERMISOS_ESPECIALES)
                             mCONCEPTOS.Item("DPE").Total = mDIAS_PERMISOS_ESPECIALES
                         End With
                     End With
@@ -413,9 +413,8 @@ Partial Public Class CLS_SOLTANEX
                         ' applies.
                         Dim mCUOTA_FIJA_SMGDF = mSALARIO_BASE * 3
 
-                        ' The newest rate row dated on or before the current time is used, not one
-                        ' tied to the period.
-                        Dim drPORCIMSS() As DataRow = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                        ' The newest rate row dated on or before the period's start is used.
+                        Dim drPORCIMSS() As DataRow = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                         Dim drPORC As DataRow
                         Dim mCFP As Double
                         Dim mCPP As Double
@@ -545,9 +544,9 @@ Partial Public Class CLS_SOLTANEX
         Function c_PROAG_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
             Try
                 With mCONCEPTOS
-                    ' DateDiff by year counts year boundaries crossed, not full years, and 1 is
-                    ' added. A December hire with a period ending the next January gets 1 + 1 = 2.
-                    Dim mANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    ' Full years of service are counted, and 1 is added. A December hire with a
+                    ' period ending the next January gets 0 + 1 = 1.
+                    Dim mANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                     Dim mDIAS_AGUINALDO As Integer
                     ' antiguedad is compared as text, so the table value has to match the number
                     ' exactly.
@@ -574,7 +573,7 @@ Partial Public Class CLS_SOLTANEX
         Function c_AGUI_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
             Try
                 With mCONCEPTOS
-                    Dim mANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    Dim mANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                     Dim mDIAS_AGUINALDO As Integer
                     Dim dtTIPOS_INTEG() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")
                     Dim drTIPOS_INTEG As DataRow
