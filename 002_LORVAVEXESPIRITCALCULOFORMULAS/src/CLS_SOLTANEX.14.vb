@@ -22,9 +22,8 @@ Partial Public Class CLS_SOLTANEX
 
             mCollection = mCONCEPTOS
 
-            ' DateDiff with DateInterval.Year counts calendar-year boundaries, not completed
-            ' years. A hire in December with a period ending the next January gives 1 + 1 = 2.
-            Dim mANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Seniority is the completed years at the period end, plus one.
+            Dim mANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             mCol_Tipos_Int = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")
             ' If no integration row matches this worker type and seniority, PROVISION stays 0 and
             ' PVAC is overwritten with 0.
@@ -51,7 +50,7 @@ Partial Public Class CLS_SOLTANEX
             'PROPV = ((DVAC / 365) * (DNOM + DPEND + SEPD) * ITR) * (PORC.PRIMA ( 25 ) / 100) 
             mCollection = mCONCEPTOS
 
-            Dim mANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim mANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             mCol_Tipos_Int = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")
             If mCol_Tipos_Int.Length > 0 Then
                 mDIAS = mCol_Tipos_Int(0).Item("dias_vacaciones")
@@ -259,17 +258,18 @@ Partial Public Class CLS_SOLTANEX
             mCONCEPTOS.Item("B2%N").Total = 0
             mCONCEPTOS.Item("BIETU").Total = 0
             For Each mCONCEPTO In mCONCEPTOS
-                ' The trailing comma makes the lookup match against a comma-terminated list of
-                ' keys in Conceptos2pSn. A nonzero InStr position counts as True.
-                COMPARE = mCONCEPTO.Clave.Trim & ","
-                If InStr(gPARAMS02.Conceptos2pSn, COMPARE) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
+                ' The key wrapped in commas is searched for in Conceptos2pSn, also wrapped in
+                ' commas with its blanks removed, so only a whole key matches. A nonzero InStr
+                ' position counts as True.
+                COMPARE = "," & mCONCEPTO.Clave.Trim & ","
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", COMPARE) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
                     ' The parameter multiplies the total as it is, without dividing by 100.
                     mCONCEPTOS.Item("2%SN").Total += (mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina)
                     mCONCEPTOS.Item("B2%N").Total += (mCONCEPTO.Total)
                 End If
-                ' The IETU base adds any concept whose key text appears in ConceptosIETU, with no
+                ' The IETU base adds any concept whose key is listed in ConceptosIETU, with no
                 ' check on type, Totaliza or zero total.
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim & ",") Then
                     mCONCEPTOS.Item("BIETU").Total += (mCONCEPTO.Total)
                 End If
             Next
@@ -401,9 +401,9 @@ Partial Public Class CLS_SOLTANEX
                     End If
 
                     mCONCEPTO.Exento = 0
-                    ' The class comparison is exact and untrimmed. Only NORMAL earnings count as
+                    ' The class comparison is exact on the trimmed value. Only NORMAL earnings count as
                     ' fully taxable, and exempt amounts start at 0.
-                    mCONCEPTO.Gravado = IIf(mCONCEPTO.ClaseCon = "NORMAL", mCONCEPTO.Total, 0)
+                    mCONCEPTO.Gravado = IIf(mCONCEPTO.ClaseCon.Trim = "NORMAL", mCONCEPTO.Total, 0)
                 End If
             Next
         Catch ex As Exception
