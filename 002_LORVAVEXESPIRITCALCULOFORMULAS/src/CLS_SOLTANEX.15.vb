@@ -19,15 +19,15 @@ Partial Public Class CLS_SOLTANEX
 		Dim mes = FechaIngreso.Month
 		Dim dia = FechaIngreso.Day
 		' A 29 February join date becomes 28 February in a non-leap year, because "29/2/yyyy"
-		' would not parse and Convert.ToDateTime would throw.
+		' would not parse and DateTime.ParseExact would throw.
 		If mes = 2 And dia = 29 AndAlso Not Date.IsLeapYear(DateTime.Now.Year) Then
 			auxF = (dia - 1) & "/" & mes & "/" & DateTime.Now.Year.ToString()
 		Else
 			auxF = dia & "/" & mes & "/" & DateTime.Now.Year.ToString()
 		End If
-		' The string is built as day/month/year and parsed with the current culture, so it is read
-		' as intended only where that culture puts the day before the month.
-		dd1 = Convert.ToDateTime(auxF)
+		' The string is built as day/month/year and parsed with that exact pattern, so it is read
+		' the same whatever the machine culture is.
+		dd1 = DateTime.ParseExact(auxF, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
 		' dd1 is midnight, so on the anniversary itself difDias is 0 and last year's date is
 		' returned instead of today's.
 		difDias = DateDiff(DateInterval.Day, dd1, DateTime.Now)
@@ -43,7 +43,7 @@ Partial Public Class CLS_SOLTANEX
 			Else
 				auxF = dia & "/" & mes & "/" & DateTime.Now.Year - 1
 			End If
-			Return Convert.ToDateTime(auxF)
+			Return DateTime.ParseExact(auxF, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
 		End If
 	End Function
 
