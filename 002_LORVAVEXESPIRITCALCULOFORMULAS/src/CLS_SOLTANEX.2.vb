@@ -230,9 +230,9 @@ Partial Public Class CLS_SOLTANEX
                         ' to mTRABAJADOR.
                         If .TipoFactor.Trim = "SA" Then
                             ' InStr returns a position, so any nonzero result means the trimmed
-                            ' key occurs somewhere in this text. The match is by substring, not by
-                            ' whole comma-separated entry.
-                            If InStr("00203, 00204, 00205, 00402, 00403, 00404, 01306, 01307, 01308, 02812, 02813, 02814, 03101, 03102, 03103, 04510, 04511, 04512, 06002, 06003, 06004, 06301, 06302, 06303, 06602, 06614, 06905, 06906, 06907, 07607, 07608, 07609, 07706, 07707, 07708, 14201, 14202, 14203, 14801, 14802, 14803, 01865, 01864, 01863,01866,01867,01868,01869,018610,018611,06641,2010,2011,2012,20203,20206,20207,01306,01307,01308,01401,01402,01403", .ClavePuesto.Trim) <> 0 Then
+                            ' key occurs in this text. The match is by whole comma-separated
+                            ' entry, with spaces removed from the list.
+                            If InStr("," & Replace("00203, 00204, 00205, 00402, 00403, 00404, 01306, 01307, 01308, 02812, 02813, 02814, 03101, 03102, 03103, 04510, 04511, 04512, 06002, 06003, 06004, 06301, 06302, 06303, 06602, 06614, 06905, 06906, 06907, 07607, 07608, 07609, 07706, 07707, 07708, 14201, 14202, 14203, 14801, 14802, 14803, 01865, 01864, 01863,01866,01867,01868,01869,018610,018611,06641,2010,2011,2012,20203,20206,20207,01306,01307,01308,01401,01402,01403", " ", "") & ",", "," & .ClavePuesto.Trim & ",") <> 0 Then
                                 mMontoConcepto = .SueldoDiario * mDiasCalculo
                                 ' The bonus is 10% of daily wage times calculated days. For
                                 ' example, a wage of 300 over 15 days gives 4500 * 0.1 = 450.
@@ -272,11 +272,11 @@ Partial Public Class CLS_SOLTANEX
                         Else
 
                             If mTRABAJADOR.TipoFactor.Trim = "SA" Then
-                                If InStr("00203,00204,00205,00402,00403,00404,00602,01306,01307,01308,02812,02813,02814" &
+                                If InStr("," & "00203,00204,00205,00402,00403,00404,00602,01306,01307,01308,02812,02813,02814" &
                                          ",03101,03102,03103,04509,04510,04511,04512,06002,06003,06004,06301,06302,06303,06602" &
                                          ",06614,06905,06906,06907,07607,07608,07609,07706,07707,07708,14201,14202,14203" &
                                          ",14801,14802,14803,01865,01864,01863,01866,01867,01868,01869,018610,018611,06641" &
-                                         ",2010,2011,2012,20203,20206,20207,01306,01307,01308,01401,01402,01403", mTRABAJADOR.ClavePuesto.Trim) <> 0 Then
+                                         ",2010,2011,2012,20203,20206,20207,01306,01307,01308,01401,01402,01403" & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                                     ' .Dias is mPERIODO.Dias because mPERIODO is the innermost
                                     ' With. The fixed 133 is spread over the period days and then
                                     ' paid per calculated day. For example, 133 / 15 * 15 = 133,
@@ -335,7 +335,7 @@ Partial Public Class CLS_SOLTANEX
                             ' Only department "045" with a matching job key gets this award.
                             ' Everyone else keeps whatever 07B total is already set.
                             If mTRABAJADOR.ClaveDepartamento.Trim = "045" Then
-                                If InStr("04509,04521", mTRABAJADOR.ClavePuesto.Trim) <> 0 Then
+                                If InStr(",04509,04521,", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                                     mMontoConcepto = 133 / .Dias
                                     mMontoConcepto *= mDiasCalculo
                                     mCONCEPTOS.Item("07B").Total = mMontoConcepto
