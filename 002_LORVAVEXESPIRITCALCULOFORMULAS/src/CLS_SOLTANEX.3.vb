@@ -259,8 +259,8 @@ Partial Public Class CLS_SOLTANEX
                                         descansosFestivos = IIf(descansosFestivos <= 0.0#, 0, descansosFestivos)
                                     Else
                                         If Not mCONCEPTOS("10C").Total = 0.0# And dblTope >= 0.0# Then
-                                            mCONCEPTOS("EX10").Total += dblTope
-                                            mCONCEPTOS("10C").Exento += dblTope
+                                            mCONCEPTOS("EX10").Total += 0.0#
+                                            mCONCEPTOS("10C").Exento += 0.0#
                                             mCONCEPTOS("10C").Gravado = mCONCEPTOS("10C").Total - mCONCEPTOS("10C").Exento
                                             descansosFestivos = 0.0#
                                         End If
