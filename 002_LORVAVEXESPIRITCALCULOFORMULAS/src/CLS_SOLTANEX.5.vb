@@ -13,10 +13,10 @@ Partial Public Class CLS_SOLTANEX
 
             mDiasVac = 0
             mDiasSep = 0
-            ' Captured with zero days clears the vacation pay and DVAC. Captured with days sets
+            ' Captured with zero days and no amount clears the vacation pay and DVAC. Captured with days sets
             ' the pay to days × daily wage, and DVAC mirrors those days.
             If mI_Conceptos("20").Capturado Then
-                If mI_Conceptos("20").Cap1 = 0 Then
+                If mI_Conceptos("20").Cap1 = 0 And mI_Conceptos("20").Cap2 = 0 Then
                     mI_Conceptos("20").Total = 0
                     mI_Conceptos("DVAC").Cap1 = 0
                     mI_Conceptos("DVAC").Total = 0
@@ -154,14 +154,14 @@ Partial Public Class CLS_SOLTANEX
             Dim mI_CONCEPTOSANUALES As CLS_COLLECTION_CONCEPTOS = mCONCEPTOSANUALES
 
             If mI_Conceptos("21").Capturado Then
-                If mI_Conceptos("21").Cap1 = 0 Then
+                If mI_Conceptos("21").Cap1 = 0 And mI_Conceptos("21").Cap2 = 0 And mI_Conceptos("21").Cap3 = 0 Then
                     mI_Conceptos("21").Total = 0
                 ElseIf mI_Conceptos("21").Cap1 <> 0 Then
                     ' A captured premium is the entered days, times the daily wage, times the
                     ' worker's f_pvaca percent.
                     mI_Conceptos("21").Total = mI_Conceptos("21").Cap1 * mI_Trabajador.SueldoDiario * (mI_Trabajador.f_pvaca / 100)
                 ElseIf mI_Conceptos("21").Cap2 <> 0 Then
-                    mI_Conceptos("21").Total = mI_Conceptos("21").Cap1 * mI_Trabajador.SueldoDiario * (mI_Conceptos("21").Cap2 / 100)
+                    mI_Conceptos("21").Total = (mI_Conceptos("20").Total + mI_Conceptos("20A").Total) * (mI_Conceptos("21").Cap2 / 100)
                 Else
                     mI_Conceptos("21").Total = mI_Conceptos("21").Cap3
                 End If
@@ -313,7 +313,7 @@ Partial Public Class CLS_SOLTANEX
                     End If
                 End If
             Else
-                If mExento > mI_Conceptos("21").Total And mI_Conceptos("21").Total > 0 Then
+                If mI_Conceptos("21").Total > mExento And mI_Conceptos("21").Total > 0 Then
                     mI_Conceptos("EX21").Total = mExento
                     mI_Conceptos("21").Exento = mExento
                     mI_Conceptos("21").Gravado = mI_Conceptos("21").Total - mI_Conceptos("21").Exento
@@ -351,8 +351,8 @@ Partial Public Class CLS_SOLTANEX
             ' In a non-leap year, a 29 February anniversary moves to 28 February so the date text
             ' built next names a day that exists.
             If mI_Periodo.IsBisiesto = False And mFechaAniversario.Day.ToString = "29" And mFechaAniversario.Month.ToString = "2" Then mFechaAniversario = mFechaAniversario.AddDays(-1)
-            ' Builds the anniversary in the period's fiscal year as day/month/year text. CDate
-            ' reads this text in the current culture's date order.
+            ' Builds the anniversary in the period's fiscal year as day/month/year text, parsed
+            ' with that exact pattern whatever the machine culture.
             mStrFind = mFechaAniversario.Day.ToString & "/" & mFechaAniversario.Month.ToString & "/" & mI_Periodo.Ejercicio.ToString.Trim
 
             ' Frequency PA uses the payroll period itself as the window, and the premium is
@@ -366,14 +366,14 @@ Partial Public Class CLS_SOLTANEX
             ' Frequencies IM and FM use the whole MesAcumula month as the window. The premium is
             ' computed only in the first period of the month for IM, or the last period for FM.
             If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
-                mFecPrimaVac = CDate("1/" & mI_Periodo.MesAcumula & "/" & mI_Periodo.Ejercicio)
-                mFechaFinPrimaVac = CDate(mI_Periodo.Dias_Mes & "/" & mI_Periodo.MesAcumula & "/" & mI_Periodo.Ejercicio)
+                mFecPrimaVac = New Date(CInt(mI_Periodo.Ejercicio), CInt(mI_Periodo.MesAcumula), 1)
+                mFechaFinPrimaVac = New Date(CInt(mI_Periodo.Ejercicio), CInt(mI_Periodo.MesAcumula), CInt(mI_Periodo.Dias_Mes))
                 If mI_Periodo.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then mDeterminaPrima = True
                 If mI_Periodo.IsMesFin And gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then mDeterminaPrima = True
             End If
 
             ' primar vacacional aniversario
-            If mDeterminaPrima = True And mFechaAniversario < mFecPrimaVac And mFecPrimaVac <= CDate(mStrFind) And mFechaFinPrimaVac >= CDate(mStrFind) Then
+            If mDeterminaPrima = True And mFechaAniversario < mFecPrimaVac And mFecPrimaVac <= DateTime.ParseExact(mStrFind, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture) And mFechaFinPrimaVac >= DateTime.ParseExact(mStrFind, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture) Then
                 ' Reached only when the premium is due in this period, the hire date is before the
                 ' window start, and this fiscal year's anniversary falls inside the window.
                 ' Seniority counts days from the anniversary date to two months before the period
@@ -427,7 +427,7 @@ Partial Public Class CLS_SOLTANEX
                     End If
 
                 Else
-                    If mExento > mI_Conceptos("21").Total And mI_Conceptos("21").Total > 0 Then
+                    If mI_Conceptos("21").Total > mExento And mI_Conceptos("21").Total > 0 Then
                         mI_Conceptos("EX21").Total = mExento
                         mI_Conceptos("PGR1").Total += (mI_Conceptos("21").Total - mExento)
                         mI_Conceptos("21").Exento = mExento
@@ -480,7 +480,7 @@ Partial Public Class CLS_SOLTANEX
                     mI_Conceptos("21").Gravado = mI_Conceptos("21").Total - mI_Conceptos("21").Exento
                 End If
             Else
-                If mExento > mI_Conceptos("21").Total And mI_Conceptos("21").Total > 0 Then
+                If mI_Conceptos("21").Total > mExento And mI_Conceptos("21").Total > 0 Then
                     mI_Conceptos("EX21").Total = mExento
                     mI_Conceptos("21").Exento = mExento
                     mI_Conceptos("21").Gravado = mI_Conceptos("21").Total - mI_Conceptos("21").Exento
