@@ -427,7 +427,7 @@ Partial Public Class CLS_SOLTANEX
                     ' these factor types EG is split 40/60 on SueldoDiario. For example, 500 a
                     ' day over 2 days gives 400 in 46A and 600 in 46B. Other types pay only
                     ' the 60% part, on SueldoIntegrado, and leave 46A at 0.
-                    If InStr("CB,CC,CD,CE,SA", mTrabajadorCalc.TipoFactor.Trim) Then
+                    If InStr(",CB,CC,CD,CE,SA,", "," & mTrabajadorCalc.TipoFactor.Trim & ",") Then
                         If tipo.Trim = "EG" Then
                             mINCAP_40 = mTrabajadorCalc.SueldoDiario * Dias * 0.4
                             mINCAP_60 = mTrabajadorCalc.SueldoDiario * Dias * 0.6
