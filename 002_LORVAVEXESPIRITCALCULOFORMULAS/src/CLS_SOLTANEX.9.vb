@@ -65,10 +65,11 @@ Partial Public Class CLS_SOLTANEX
             If diasMes <= 0 Then diasMes = 1
             ' Any category other than "SEMANAL" is treated as a 15-day period.
             diasPeriodo = IIf(PERIODO.Categoria = "SEMANAL", 7, 15)
-            ' diasMes includes the current period. With 2 periods in the month and the first
-            ' one running, 2 × 15 = 30 days are projected at the daily salary. In the
+            ' diasMes includes the current period, which is already paid in PGR1, so only the
+            ' remaining periods are projected. With 2 periods in the month and the first
+            ' one running, 1 × 15 = 15 days are projected at the daily salary. In the
             ' month-end period nothing is projected and only real accumulations count.
-            diasProyectados = IIf(PERIODO.IsMesFin, 0, diasMes * diasPeriodo)
+            diasProyectados = IIf(PERIODO.IsMesFin, 0, (diasMes - 1) * diasPeriodo)
             ' The proration divisor is periods in the month times period length, e.g. 2 × 15 =
             ' 30 or 4 × 7 = 28.
             numDiasMes = PERIODO.SecuenciasMes * diasPeriodo
@@ -857,9 +858,9 @@ Partial Public Class CLS_SOLTANEX
 
             SalarioIntegrado = TRABAJADOR.SueldoIntegrado
 
-            ' This takes the newest row dated no later than now. With no row, all rates stay 0
-            ' and every branch yields 0.
-            Dim rows() As DataRow = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' This takes the newest row dated no later than the period's start. With no row, all
+            ' rates stay 0 and every branch yields 0.
+            Dim rows() As DataRow = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If rows.Length > 0 Then
                 Dim row As DataRow = rows(0)
                 ct_Patronal_Prima = IIf(Not IsDBNull(row("cpt")), row("cpt"), 0)
