@@ -221,10 +221,9 @@ Partial Public Class CLS_SOLTANEX_fin
                     With mCONCEPTOS
 
                         Dim YearActual As New Date
-                        ' The window starts on 1 January of the current year by the system clock,
-                        ' not the year of FechaBaja. A later hire date moves the start to
-                        ' FechaIngreso.
-                        YearActual = "01/01/" & Date.Now.Year.ToString
+                        ' The window starts on 1 January of the year of FechaBaja. A later hire
+                        ' date moves the start to FechaIngreso.
+                        YearActual = "01/01/" & mFINIQUITO.FechaBaja.Year.ToString
                         If mFINIQUITO.FechaIngreso < YearActual Then
                             YearActual = YearActual
                         Else
@@ -330,7 +329,7 @@ Partial Public Class CLS_SOLTANEX_fin
                                         .Item("21").Cap2 = mTRABAJADOR.f_pvaca
                                     Else
                                         If .Item("21").Cap2 <> 0 Then
-                                            .Item("21").Total = .Item("21").Cap1 * (mTRABAJADOR.SueldoDiario * (.Item("21").Cap2 / 100))
+                                            .Item("21").Total = DiasVac * (mTRABAJADOR.SueldoDiario * (.Item("21").Cap2 / 100))
                                         Else
                                             If .Item("21").Cap3 <> 0 Then
                                                 .Item("21").Total = .Item("21").Cap3
@@ -478,7 +477,7 @@ Partial Public Class CLS_SOLTANEX_fin
                                         .Item("21").Cap2 = mTRABAJADOR.f_pvaca
                                     Else
                                         If Not .Item("21").Cap2 = 0 Then
-                                            .Item("21").Total = .Item("21").Cap1 * (mTRABAJADOR.SueldoDiario * (.Item("21").Cap2 / 100))
+                                            .Item("21").Total = (.Item("20").Total + .Item("20A").Total) * (.Item("21").Cap2 / 100)
                                         End If
                                     End If
                                 End If
@@ -575,7 +574,7 @@ Partial Public Class CLS_SOLTANEX_fin
                                 End If
                             End If
                         Else
-                            If ExentoProporcional > .Item("21").Total And .Item("21").Total > 0 Then
+                            If .Item("21").Total > ExentoProporcional Then
                                 .Item("EX21").Total = ExentoProporcional
                                 .Item("21").Exento = ExentoProporcional
                                 .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
@@ -627,9 +626,9 @@ Partial Public Class CLS_SOLTANEX_fin
                                 Dim FechaInicioAguinaldo As Date
                                 Dim rows As System.Data.DataRow()
                                 Dim DiasAgui As Integer
-                                ' Same year window as in p_20A: 1 January of the current system
-                                ' year, or the hire date if that is later.
-                                FechaInicioAguinaldo = "01/01/" & Date.Now.Year.ToString
+                                ' Same year window as in p_20A: 1 January of the leaving year, or
+                                ' the hire date if that is later.
+                                FechaInicioAguinaldo = "01/01/" & mFINIQUITO.FechaBaja.Year.ToString
                                 If mFINIQUITO.FechaIngreso < FechaInicioAguinaldo Then
                                     FechaInicioAguinaldo = FechaInicioAguinaldo
                                 Else
@@ -732,10 +731,10 @@ Partial Public Class CLS_SOLTANEX_fin
                             .Total = mFINIQUITO.AntiguedadMonto
                         Else
                             If Not mFINIQUITO.IndemnizacionMeses = 0 Then
-                                ' When IndemnizacionMeses is nonzero, the days are AntiguedadMeses
+                                ' When IndemnizacionMeses is nonzero, the days are IndemnizacionMeses
                                 ' times 30. Example: 3 months at 400 give 90 days and 36000.
-                                .Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                                .Total = (mFINIQUITO.AntiguedadMeses * 30) * (mTRABAJADOR.SueldoDiario)
+                                .Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                                .Total = (mFINIQUITO.IndemnizacionMeses * 30) * (mTRABAJADOR.SueldoDiario)
                             Else
                                 If Not mFINIQUITO.IndeminizacionDias = 0 Then
                                     .Cap1 = mFINIQUITO.IndeminizacionDias
@@ -756,8 +755,8 @@ Partial Public Class CLS_SOLTANEX_fin
                             .Total = mFINIQUITO.AntiguedadMonto
                         Else
                             If Not mFINIQUITO.IndemnizacionMeses = 0 Then
-                                .Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                                .Total = (mFINIQUITO.AntiguedadMeses * 30) * (.Cap3)
+                                .Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                                .Total = (mFINIQUITO.IndemnizacionMeses * 30) * (.Cap3)
                             Else
                                 If Not mFINIQUITO.IndeminizacionDias = 0 Then
                                     .Cap1 = mFINIQUITO.IndeminizacionDias
@@ -1125,8 +1124,7 @@ Partial Public Class CLS_SOLTANEX_fin
                         Else
                             ValesProporcion = Decimal.ToDouble(Decimal.Truncate(ValesProporcion))
                         End If
-                        If mCONCEPTOSTmp.Item("45").Capturado = True Or mCONCEPTOSTmp.Item("45").Cap1 <> 0 _
-                           Or mCONCEPTOSTmp.Item("45").Cap1 = 0 Then
+                        If mCONCEPTOSTmp.Item("45").Capturado = True Or mCONCEPTOSTmp.Item("45").Cap1 <> 0 Then
                             mCONCEPTOSTmp.Item("45").Total = mCONCEPTOSTmp.Item("45").Cap1
                             ' Vouchers are exempt up to ValesProporcion. Example: Cap1 1200 with a
                             ' 1065 limit gives 1065 exempt and 135 taxable. The same exempt amount
@@ -1197,7 +1195,7 @@ Partial Public Class CLS_SOLTANEX_fin
                             End If
                         End If
                     Else
-                        If Not mSALDOS("49Y") Is Nothing Then
+                        If Not mSALDOS("64") Is Nothing Then
                             .Total = mSALDOS("64").Saldo
                         End If
                     End If
@@ -1485,9 +1483,9 @@ Partial Public Class CLS_SOLTANEX_fin
                         ' taken from it before it is replaced by the integrated daily wage, which
                         ' is the base for every branch below.
                         SDI = mTRABAJADOR.SueldoIntegrado
-                        ' Rates come from the newest dbPORCIMSS row dated no later than now. With
-                        ' no row, every rate stays 0.
-                        rows = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                        ' Rates come from the newest dbPORCIMSS row dated no later than the
+                        ' period's start. With no row, every rate stays 0.
+                        rows = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                         If rows.Length > 0 Then
                             Dim dr As DataRow = rows(0)
                             porcent_cpt = IIf(Not IsDBNull(dr("cpt")), dr("cpt"), 0)
@@ -1675,7 +1673,7 @@ Partial Public Class CLS_SOLTANEX_fin
                                 If mTRABAJADOR.TipoCredito = 1 Or mTRABAJADOR.TipoCredito = 4 Then
                                     ' Only credits granted on or before the date in this line use
                                     ' the discount table.
-                                    If mTRABAJADOR.FechaOtorgamiento <= CDate("30/1/1998") Then
+                                    If mTRABAJADOR.FechaOtorgamiento <= New Date(1998, 1, 30) Then
                                         SdoMinimo = IIf(mCONCEPTOS.Item("56").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                                         Dim DesInf As Double
                                         ' The wage, measured in multiples of UMA or the minimum
