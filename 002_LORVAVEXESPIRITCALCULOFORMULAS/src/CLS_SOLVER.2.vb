@@ -240,15 +240,15 @@ Partial Public Class CLS_SOLVER
                     End If
 
                 ElseIf Not oCONCEPTOS.Item("19").Cap1 = 0 Then
-                    ' The exclusion lists are searched as plain text, so the trimmed key found
-                    ' anywhere inside the list string counts as a match. A match exits before
-                    ' Total is set and before EX19 is added to EXEN. The lists are checked only on
-                    ' the Cap1 path, and Cap2 is paid regardless.
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalTT, oTRABAJADOR.TipoTrabajador.Trim) <> 0 Then
+                    ' A blank key matches nothing, and a key matches only a whole entry of the
+                    ' comma-separated exclusion list. A match exits before Total is set and
+                    ' before EX19 is added to EXEN. The lists are checked only on the Cap1 path,
+                    ' and Cap2 is paid regardless.
+                    If oTRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & oTRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then
                         Exit Function
-                    ElseIf InStr(gPARAMS02.NoPagaPrimaDominicalDepto, oTRABAJADOR.ClaveDepartamento.Trim) <> 0 Then
+                    ElseIf oTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & oTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
                         Exit Function
-                    ElseIf InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, oTRABAJADOR.ClavePuesto.Trim) <> 0 Then
+                    ElseIf oTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & oTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                         Exit Function
                     Else
                         oCONCEPTOS.Item("19").Total = oCONCEPTOS.Item("19").Cap1 * oTRABAJADOR.SueldoDiario * gPARAMS02.PrimaDominical
@@ -456,12 +456,16 @@ Partial Public Class CLS_SOLVER
             ' used.
             Dim ldFechaAlta As Date = IIf(oTRABAJADOR.FechaIngreso = Date.MinValue, oTRABAJADOR.FechaAlta, oTRABAJADOR.FechaIngreso)
             ' Pays only in the period that holds the anniversary. The hire date must fall before
-            ' the period starts, and its day and month in the current calendar year (Date.Now, not
-            ' the period's year) must lie between FechaInicial and FechaFinal. The date is built
-            ' as day/month/year text, so CDate depends on the current culture reading that order.
-            ' A 29 February hire date throws in non-leap years and ends in the Catch. Outside this
+            ' the period starts, and its anniversary in the period's year must lie between
+            ' FechaInicial and FechaFinal. When the period spans two years and the anniversary in
+            ' the year of FechaInicial falls before the period, the one in the year of FechaFinal
+            ' is used. A 29 February hire date falls on 28 February in non-leap years. Outside this
             ' window the Total of 21 is left as it was.
-            If ldFechaAlta < oPERIODO.FechaInicial And oPERIODO.FechaInicial <= CDate(ldFechaAlta.Day.ToString & "/" & ldFechaAlta.Month.ToString & "/" & Date.Now.Year) And oPERIODO.FechaFinal >= CDate(ldFechaAlta.Day.ToString & "/" & ldFechaAlta.Month.ToString & "/" & Date.Now.Year) Then
+            Dim ldAniversario As Date = ldFechaAlta.Date.AddYears(oPERIODO.FechaInicial.Year - ldFechaAlta.Year)
+            If ldAniversario < oPERIODO.FechaInicial Then
+                ldAniversario = ldFechaAlta.Date.AddYears(oPERIODO.FechaFinal.Year - ldFechaAlta.Year)
+            End If
+            If ldFechaAlta < oPERIODO.FechaInicial And oPERIODO.FechaInicial <= ldAniversario And oPERIODO.FechaFinal >= ldAniversario Then
                 ' Seniority is counted up to two months before the period start, truncated to
                 ' whole years, then raised by one. For example, 1,900 days gives 5.2, which
                 ' truncates to 5, so the table is searched for seniority 6.
