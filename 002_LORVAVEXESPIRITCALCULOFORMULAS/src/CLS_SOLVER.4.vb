@@ -69,8 +69,8 @@ Partial Public Class CLS_SOLVER
                 mCONC("EXEN").Total += mCONC("EX49").Total
                 mCONC("PGR1").Total += (mCONC("45").Total - mCONC("EX49").Total)
 
-                mCONC("49").Exento = mEXENTO_VALES
-                mCONC("49").Gravado = mCONC("49").Total - mCONC("49").Exento
+                mCONC("45").Exento = mEXENTO_VALES
+                mCONC("45").Gravado = mCONC("45").Total - mCONC("45").Exento
             End With
 
         Catch ex As Exception
@@ -301,13 +301,13 @@ Partial Public Class CLS_SOLVER
                 ' the current period's days, even in later periods of the month.
                 If .Item("PGR1").Cap1 <> 0 Then
                     .Item("PGR1").Total = .Item("PGR1").Cap1
-                    AnualTotal = (.Item("PGR1").Total / mDIAS_PGR1) * 30.4166
+                    AnualTotal = If(mDIAS_PGR1 > 0, (.Item("PGR1").Total / mDIAS_PGR1) * 30.4166, 0)
                 ElseIf .Item("PGR1").Cap2 <> 0 Then
                     .Item("PGR1").Total = .Item("PGR1").Cap2
-                    AnualTotal = (.Item("PGR1").Total / mDIAS_PGR1) * 30.4166
+                    AnualTotal = If(mDIAS_PGR1 > 0, (.Item("PGR1").Total / mDIAS_PGR1) * 30.4166, 0)
                 ElseIf .Item("PGR1").Cap3 <> 0 Then
                     .Item("PGR1").Total = .Item("PGR1").Cap3
-                    AnualTotal = (.Item("PGR1").Total / mDIAS_PGR1) * 30.4166
+                    AnualTotal = If(mDIAS_PGR1 > 0, (.Item("PGR1").Total / mDIAS_PGR1) * 30.4166, 0)
                 End If
 
                 Dim mTV As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(AnualTotal)
