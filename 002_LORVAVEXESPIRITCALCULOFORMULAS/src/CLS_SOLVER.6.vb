@@ -36,9 +36,9 @@ Public Function c_PIMSP_PROVISION_IMSS_(ByVal mTRABAJADOR As CLS_TRABAJADORc, By
     dblTOPE_25_SMGDF = dblSUELDO_MINIMO * 25
     dblTOPE3_SMGDF = dblSUELDO_MINIMO * 3
 
-    ' Takes the newest rate row whose FECHA is not after the current moment. If there is none,
+    ' Takes the newest rate row whose FECHA is not after the period's start. If there is none,
     ' every rate stays 0, and so does every component below.
-    arrNOM_PORCIIMSS = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+    arrNOM_PORCIIMSS = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
     If arrNOM_PORCIIMSS.Length > 0 Then
       rowNOM_PORCIIMSS = arrNOM_PORCIIMSS(0)
@@ -141,9 +141,8 @@ Public Function c_PROAG_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADOR
 
     C1 = mCONCEPTOS
 
-    ' DateDiff by year counts calendar-year boundaries, not completed years. A hire in
-    ' December with a period ending the following January gives 1, so TOTYEAR is 2.
-    TOTYEAR = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday) + 1
+    ' Seniority counts completed years of service up to the period end.
+    TOTYEAR = AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
     'se le agrego +1 para que me dé la antigüedad. ejemplo: Tiene 5 meses de antigüedad me daba 0, con el +1 me da 1.
 
     arrTIPOSINT = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "'" & " AND antiguedad = '" & TOTYEAR & "'")
@@ -175,7 +174,7 @@ Public Function c_AGUI_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc
     Dim AG_PROV_AGUINALDO As Double
     Dim arrTIPOSINT As DataRow()
 
-    TOTYEAR = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday) + 1
+    TOTYEAR = AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
     'se le agrego +1 para que me dé la antigüedad. ejemplo: Tiene 5 meses de antigüedad me daba 0, con el +1 me da 1.
 
     arrTIPOSINT = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "'" & " AND antiguedad = '" & TOTYEAR & "'")
@@ -202,7 +201,7 @@ Public Function c_PVAC_PROVISION_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADOR
 
     C1 = mCONCEPTOS
 
-    TOTYEAR = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday) + 1
+    TOTYEAR = AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
     'se le agrego +1 para que me dé la antigüedad. ejemplo: Tiene 5 meses de antigüedad me daba 0, con el +1 me da 1.
 
     arrTIPOSINT = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "'" & " AND antiguedad = '" & TOTYEAR & "'")
@@ -231,7 +230,7 @@ Public Function c_PROPV_PROVISION_PRIMA_VACACIONES_(ByVal mTRABAJADOR As CLS_TRA
 
     C1 = mCONCEPTOS
 
-    TOTYEAR = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday) + 1
+    TOTYEAR = AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
     'se le agrego +1 para que me dé la antigüedad. ejemplo: Tiene 5 meses de antigüedad me daba 0, con el +1 me da 1.
 
     arrTIPOSINT = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "'" & " AND antiguedad = '" & TOTYEAR & "'")
@@ -388,10 +387,10 @@ Public Function c_DOS_POR_CIENTO_SN_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal
 
     mCONCEPTOS("2%SN").Total = 0
     For Each mCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
-      ' The trailing comma means a key matches only where the list has it followed by a comma,
-      ' so "1" does not match "12,".
+      ' The key is matched between commas in the comma-wrapped list, so "1" does not match
+      ' "12," or "21,".
       sCONCEPTO = mCONCEPTO.Clave.Trim & ","
-      If InStr(gPARAMS02.Conceptos2pSn, sCONCEPTO) And (mCONCEPTO.TipoConcepto.Trim = "P") And mCONCEPTO.Total <> 0 And (mCONCEPTO.Totaliza = True) Then
+      If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & sCONCEPTO) And (mCONCEPTO.TipoConcepto.Trim = "P") And mCONCEPTO.Total <> 0 And (mCONCEPTO.Totaliza = True) Then
         ' The rate is used as a plain multiplier, not divided by 100 like the IMSS rates.
         ' Example: a rate of 0.03 on a total of 1000 adds 30.
         mCONCEPTOS("2%SN").Total += (mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina)
