@@ -65,11 +65,9 @@ Partial Public Class CLS_SOLVER : Implements I_FORMULARIO
                 If xCONCEPTOS("50").Cap1 <> 0 Then
 
 
-                    ' The reduced amount replaces Cap1 and is flagged as captured, so every call
-                    ' subtracts the current CHEQ total again from whatever Cap1 the previous call
-                    ' left.
-                    xCONCEPTOS("50").Cap1 = xCONCEPTOS("50").Cap1 - xCONCEPTOS("CHEQ").Total
-                    xCONCEPTOS("50").Total = xCONCEPTOS("50").Cap1
+                    ' Cap1 keeps the amount before CHEQ and is flagged as captured; only the
+                    ' Total is reduced, so every call subtracts CHEQ from the same Cap1.
+                    xCONCEPTOS("50").Total = xCONCEPTOS("50").Cap1 - xCONCEPTOS("CHEQ").Total
                     xCONCEPTOS("50").Capturado = True
                     xCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
 
@@ -86,8 +84,8 @@ Partial Public Class CLS_SOLVER : Implements I_FORMULARIO
 
                     ' 61 has to be settled above because this branch reads its Total. Example: 725
                     ' minus a CHEQ total of 200 gives 525.
-                    xCONCEPTOS("50").Cap1 = xCONCEPTOS("61").Total - xCONCEPTOS("CHEQ").Total
-                    xCONCEPTOS("50").Total = xCONCEPTOS("50").Cap1
+                    xCONCEPTOS("50").Cap1 = xCONCEPTOS("61").Total
+                    xCONCEPTOS("50").Total = xCONCEPTOS("50").Cap1 - xCONCEPTOS("CHEQ").Total
                     xCONCEPTOS("50").Capturado = True
                     xCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                 End If
