@@ -279,13 +279,14 @@ Partial Public Class CLS_SOLVER
         Dim InicialE, InicialT, InicialF, InicialD As Double
         Dim NumExentos As Double
         Dim kExentos As Integer
+        Dim PrimerRegistro As Boolean = True
         ' With no overtime records the method returns without touching any concept.
         If mCONCEPTOSHrs Is Nothing Then Exit Function
         Try
             '1 *************** Calculos
             With mCONCEPTOS
-                ' Only these four totals are reset here. Cap1, Exento and the EX17/EX18 totals
-                ' are added to with +=, so they build on whatever they held on entry.
+                ' Only these four totals are reset here. Cap1 of 10, 17 and 18, Exento and the
+                ' EX17/EX18 totals are added to with +=, so they build on whatever they held on entry.
                 .Item("10").Total = 0
                 .Item("EX10").Total = 0
                 .Item("11").Total = 0
@@ -307,11 +308,12 @@ Partial Public Class CLS_SOLVER
                     .HorasExtraTotales += HrE.HorasExtraTotales
                     .ClavePeriodo = HrE.ClavePeriodo
                     ' Total is borrowed as a counter here. It goes up each time a record's
-                    ' week differs from the week before it, and the first record is compared
-                    ' with the default week of a new object. It is reset to 0 right after it
+                    ' week differs from the week before it, and the first record is not
+                    ' counted. It is reset to 0 right after it
                     ' sets NumExentos.
-                    .Total += IIf(.Semana = HrE.Semana, 0, 1)
+                    .Total += IIf(PrimerRegistro OrElse .Semana = HrE.Semana, 0, 1)
                     .Semana = HrE.Semana
+                    PrimerRegistro = False
                 End With
             Next
             ThExten = 0
@@ -343,7 +345,7 @@ Partial Public Class CLS_SOLVER
                     If mCONCEPTOS.Item("11").Cap1 <> 0 Then InicialT = mCONCEPTOS.Item("11").Cap1
                     A02 = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, InicialT)
                     With mCONCEPTOS
-                        .Item("11").Cap1 += InicialT
+                        .Item("11").Cap1 = InicialT
                         .Item("11").Total += A02(0)
                         .Item("PGR1").Total += A02(2)
 
@@ -369,7 +371,7 @@ Partial Public Class CLS_SOLVER
                         InicialT = mCONCEPTOS.Item("11").Cap1
                         A02 = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, InicialT)
                         With mCONCEPTOS
-                            .Item("11").Cap1 += InicialT
+                            .Item("11").Cap1 = InicialT
                             .Item("11").Total += A02(0)
                             .Item("PGR1").Total += A02(2)
 
@@ -444,6 +446,9 @@ Partial Public Class CLS_SOLVER
                         .Item("10").Total += A01(0)
                         .Item("EX10").Total += A01(1)
                         .Item("PGR1").Total += A01(2)
+
+                        .Item("10").Exento += A01(1)
+                        .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                     End With
 
                     InicialT = tHorasExtra.HorasExtraAnteriores - kExentos
@@ -451,6 +456,14 @@ Partial Public Class CLS_SOLVER
                     ThExten = A02(0)
                     THtriExento = A02(1)
                     TFesExento = A02(2)
+                    With mCONCEPTOS
+                        .Item("11").Cap1 = InicialT
+                        .Item("11").Total += A02(0)
+                        .Item("PGR1").Total += A02(2)
+
+                        .Item("11").Exento = 0
+                        .Item("11").Gravado = .Item("11").Total - .Item("11").Exento
+                    End With
 
                 Else
 
@@ -466,12 +479,16 @@ Partial Public Class CLS_SOLVER
                         .Item("10").Total += A01(0)
                         .Item("EX10").Total += A01(1)
                         .Item("PGR1").Total += A01(2)
+
+                        .Item("10").Exento += A01(1)
+                        .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                     End With
 
                 End If
 
                 If mCONCEPTOS.Item("17").Cap2 <> 0 Then
                     mCONCEPTOS.Item("17").Total = mCONCEPTOS.Item("17").Cap2
+                    mCONCEPTOS.Item("17").Gravado = mCONCEPTOS.Item("17").Total - mCONCEPTOS.Item("17").Exento
                 Else
                     InicialF = tHorasExtra.FestivoAnteriores
                     A03 = SUB_FESTIVO_(mTRABAJADOR, mPERIODO, InicialF, A01(1), NumExentos)
@@ -489,6 +506,9 @@ Partial Public Class CLS_SOLVER
 
                         .Item("EX17").Total += A03(1)
                         .Item("PGR1").Total += A03(2)
+
+                        .Item("17").Exento += A03(1)
+                        .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
                     End With
 
                 End If
@@ -509,6 +529,8 @@ Partial Public Class CLS_SOLVER
                     .Item("EX18").Total += A03(1)
                     .Item("PGR1").Total += A03(2)
 
+                    .Item("18").Exento += A03(1)
+                    .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
                 End With
             End If
             '*************** EXENTOS
@@ -564,7 +586,7 @@ Partial Public Class CLS_SOLVER
             With mTRABAJADOR
                 If Horas > 0 Then
                     Minimo = GetSalarioMinimo_(mTRABAJADOR, mPERIODO)
-                    Exento = Minimo * 5 * nExentos
+                    Exento = Math.Max(0, Minimo * 5 * nExentos - MontoAnterior)
 
                     ' The hourly rate is the daily wage over 8, doubled. A daily wage of 400
                     ' and 9 hours give 400 / 8 × 2 × 9 = 900.
@@ -611,7 +633,7 @@ Partial Public Class CLS_SOLVER
             With mTRABAJADOR
                 If Dias > 0 Then
                     Minimo = GetSalarioMinimo_(mTRABAJADOR, mPERIODO)
-                    Exento = Minimo * 5 * nExentos
+                    Exento = Math.Max(0, Minimo * 5 * nExentos - MontoAnterior)
 
                     ' Rest days are paid per day, not per hour. A daily wage of 400 and 1 day
                     ' give 800.
@@ -656,8 +678,8 @@ Partial Public Class CLS_SOLVER
                     ' The nExentos argument is replaced here by the number of holiday days
                     ' rounded up: 1.5 days gives 2, and 2 days gives 2.
                     nExentos = IIf(Dias - Fix(CDec(Dias)) > 0, Fix(CDec(Dias)) + 1, Fix(CDec(Dias)))
-                    ' With a minimum of 200 and 1.5 days, the cap is 200 × 5 × 2 = 2000.
-                    Exento = Minimo * 5 * nExentos
+                    ' With a minimum of 200 and 1.5 days, the cap is 200 × 5 × 2 = 2000, less MontoAnterior.
+                    Exento = Math.Max(0, Minimo * 5 * nExentos - MontoAnterior)
 
                     pMontoFinal(0) = (.SueldoDiario) * 2 * Dias    '********* ESPECIAL
                     If .SueldoDiario <= Minimo Then  '**************** SI EL SUELDO DIARIO ES IGUAL O MENOR AL MINIMO
