@@ -334,7 +334,7 @@ Partial Public Class CLS_SYTETIX : Implements I_FORMULARIO
 
                     If mTOT_DED > 0 And mTOT_DED < mCONCEPTOS("SUNE").Total And mDIFERENCIA_NETO > mMAXIMO_NETO_PESOS Then
                         mTOT_PERC = mTOT2
-                        mTOT_PERC = IIf(mTOT_PERC > 0, 0, mTOT_PERC)
+                        mTOT_PERC = IIf(mTOT_PERC < 0, 0, mTOT_PERC)
 
                         mCONCEPTOS("50").Total = mTOT_PERC
                         mCONCEPTOS("50").Gravado = mTOT_PERC
