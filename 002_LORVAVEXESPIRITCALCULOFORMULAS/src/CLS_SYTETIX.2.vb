@@ -408,7 +408,7 @@ Partial Public Class CLS_SYTETIX
                         End If
                     End If
                 Else
-                    If UMA > Conceptos("21").Total And Conceptos("21").Total > 0 Then
+                    If Conceptos("21").Total > UMA And Conceptos("21").Total > 0 Then
                         Conceptos("EX21").Total = UMA
                         Conceptos("PGR1").Total += (Conceptos("21").Total - UMA)
                         Conceptos("21").Exento = UMA
@@ -545,7 +545,7 @@ Partial Public Class CLS_SYTETIX
                         End If
                     End If
                 Else
-                    If Exento > Conceptos("21").Total And Conceptos("21").Total > 0 Then
+                    If Conceptos("21").Total > Exento And Conceptos("21").Total > 0 Then
                         Conceptos("EX21").Total = Exento
                         Conceptos("PGR1").Total += (Conceptos("21").Total - Exento)
                         Conceptos("21").Exento = Exento
