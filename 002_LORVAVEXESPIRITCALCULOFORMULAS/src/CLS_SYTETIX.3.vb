@@ -194,10 +194,10 @@ Partial Public Class CLS_SYTETIX
                             .Total = 0
                         End If
                     Else
-                        ' Starts on January 1 of the current clock year, not the year of
-                        ' FechaBaja. The day and month are both 01, so the string reads the same
-                        ' under day-first or month-first cultures.
-                        Dim mFECHA As Date = "01/01/" & Date.Now.Year.ToString
+                        ' Starts on January 1 of the year of FechaBaja. The day and month are
+                        ' both 01, so the string reads the same under day-first or month-first
+                        ' cultures.
+                        Dim mFECHA As Date = "01/01/" & mFINIQUITO.FechaBaja.Year.ToString
                         ' A hire date later in the year moves the start of the proportional count
                         ' up to that date.
                         If mFINIQUITO.FechaIngreso >= mFECHA Then
@@ -249,7 +249,7 @@ Partial Public Class CLS_SYTETIX
                     .Item("EX30").Total = Tope
                     .Item("30").Exento = Tope
                     .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
-                ElseIf .Item("30").Total < Tope And Tope > 0 Then
+                ElseIf .Item("30").Total <= Tope And Tope > 0 Then
                     .Item("EX30").Total = .Item("30").Total
                     .Item("30").Exento = .Item("30").Total
                     .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
@@ -382,8 +382,8 @@ Partial Public Class CLS_SYTETIX
                             .Total = mFINIQUITO.AntiguedadMonto
 
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                            .Total = ((mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario)
+                            .Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                            .Total = ((mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario)
 
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
