@@ -434,13 +434,13 @@ Partial Public Class CLS_SYTETIX
             With mCONCEPTOS
                 With mANUALES
                     With mTRABAJADOR
-                        With mCONCEPTOS.Item("72")
+                        With mCONCEPTOS.Item("73")
                             If .Capturado = True Then
-                                If mCONCEPTOS.Item("72").Cap1 <> 0 Then
+                                If mCONCEPTOS.Item("73").Cap1 <> 0 Then
                                     ' For example, 2 days × SueldoDiario 350 = 700.
-                                    mCONCEPTOS.Item("72").Total = mCONCEPTOS.Item("72").Cap1 * mTRABAJADOR.SueldoDiario
-                                ElseIf mCONCEPTOS.Item("72").Cap2 <> 0 Then
-                                    mCONCEPTOS.Item("72").Total = mCONCEPTOS.Item("72").Cap2
+                                    mCONCEPTOS.Item("73").Total = mCONCEPTOS.Item("73").Cap1 * mTRABAJADOR.SueldoDiario
+                                ElseIf mCONCEPTOS.Item("73").Cap2 <> 0 Then
+                                    mCONCEPTOS.Item("73").Total = mCONCEPTOS.Item("73").Cap2
                                 End If
 
                             End If
