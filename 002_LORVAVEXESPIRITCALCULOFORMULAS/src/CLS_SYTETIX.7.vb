@@ -580,9 +580,11 @@ Partial Public Class CLS_SYTETIX
 
             Else
                 Dim [oF] As DataRow()
-                ' Every row classified T for the worker counts, with no date or type filter,
-                ' unlike the E and M queries.
-                [oF] = MOD_TABLAS.gdtINCAPACIDADES.Select("CLAVE_TRABAJADOR='" & mTRABAJADOR.Clave & "' and clasificacion='T'")
+                ' Every row classified T for the worker within the incapacity window counts,
+                ' with no type filter, unlike the E and M queries.
+                [oF] = MOD_TABLAS.gdtINCAPACIDADES.Select("CLAVE_TRABAJADOR='" & mTRABAJADOR.Clave & "' and clasificacion='T'" &
+                     " and (fecha>='" & Format(gPARAMS02.FechaIncapacidadInicial, "dd/MM/yyyy") &
+                     "' and fecha<='" & Format(gPARAMS02.FechaIncapacidadFinal, "dd/MM/yyyy") & "')")
                 If [oF] IsNot Nothing Then oDias = [oF].Length
                 oC.Total = oDias
             End If
