@@ -44,10 +44,9 @@ Partial Public Class CLS_SYTETIX
             Dim DiasHav As Integer
 
             Dim myDataRow As DataRow
-            ' Takes the newest rate row dated on or before the moment the calculation runs, not
-            ' the period's own dates. With no such row every rate stays 0, so all amounts and
-            ' PIMSP come out 0.
-            Dim ArrDataRow() As DataRow = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' Takes the newest rate row dated on or before the period's end date. With no such
+            ' row every rate stays 0, so all amounts and PIMSP come out 0.
+            Dim ArrDataRow() As DataRow = dbPORCIMSS.Select("FECHA<='" & mPERIODO.FechaFinal & "'", "FECHA DESC")
             If ArrDataRow.Length > 0 Then
                 myDataRow = ArrDataRow(0)
                 ' These seven columns are read without a DBNull check, so a null throws and is
@@ -225,10 +224,11 @@ Partial Public Class CLS_SYTETIX
                 Dim dias_de_aguinaldo As Integer
                 Dim valor_a_multiplicar As Double
                 Dim myDataRow() As DataRow
-                ' DateDiff by year counts calendar-year boundaries crossed, not full years worked.
-                ' A December hire with a period ending the next January gets seniority 2. The +1
-                ' makes the first year look up antiguedad 1.
-                Dim Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Seniority counts full years worked: the year count drops by one when the
+                ' anniversary falls after the period end, so a December hire with a period ending
+                ' the next January gets seniority 1. The +1 makes the first year look up
+                ' antiguedad 1.
+                Dim Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 myDataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
                 ' With no table row for this worker type and seniority, the amount stays 0 and is
                 ' written as 0. The concept is not left unchanged.
@@ -287,7 +287,7 @@ Partial Public Class CLS_SYTETIX
                 Dim dias_de_aguinaldo As Integer
                 Dim valor_a_multiplicar As Double
                 Dim myDataRow() As DataRow
-                Dim Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 myDataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
                 If myDataRow.Length > 0 Then
                     dias_de_aguinaldo = myDataRow(0)("dias_aguinaldo")
@@ -339,7 +339,7 @@ Partial Public Class CLS_SYTETIX
                 Dim dias_de_vacaciones As Integer
                 Dim valor_a_multiplicar As Double
                 Dim myDataRow() As DataRow
-                Dim Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 myDataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
                 If myDataRow.Length > 0 Then
                     dias_de_vacaciones = myDataRow(0)("dias_vacaciones")
@@ -390,7 +390,7 @@ Partial Public Class CLS_SYTETIX
                 Dim porcentaje_prima As Double
                 Dim valor_a_multiplicar As Double
                 Dim myDataRow() As DataRow
-                Dim Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 myDataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
                 If myDataRow.Length > 0 Then
                     dias_de_vacaciones = myDataRow(0)("dias_vacaciones")
