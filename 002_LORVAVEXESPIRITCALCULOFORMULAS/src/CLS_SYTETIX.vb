@@ -496,16 +496,17 @@ Partial Public Class CLS_SYTETIX 'FROM PELDADOR
                     If mTRABAJADOR.SueldoDiario <= SDIReferenciaExencion Then
                         ListMontos(1) = ListMontos(0)
                     Else
-                        ' Above the reference, half of the amount is exempt up to TopeExento and
-                        ' the rest is taxed. For example, an amount of 300 with a cap of 1000
+                        ' Above the reference, half of the amount is exempt up to what is left of
+                        ' TopeExento after MontoAnterior, and the rest is taxed. For example, with
+                        ' no MontoAnterior, an amount of 300 with a cap of 1000
                         ' splits 150 / 150. An amount of 3000 with the same cap splits 1000 /
                         ' 2000.
-                        If ListMontos(0) / 2 <= TopeExento Then
+                        If (ListMontos(0) / 2) + MontoAnterior <= TopeExento Then
                             ListMontos(1) = (ListMontos(0) / 2)
                             ListMontos(2) = ListMontos(0) / 2
                         Else
-                            ListMontos(1) = TopeExento
-                            ListMontos(2) = (ListMontos(0) - TopeExento)
+                            ListMontos(1) = TopeExento - MontoAnterior
+                            ListMontos(2) = (ListMontos(0) - TopeExento + MontoAnterior)
                         End If
                     End If
                     Return ListMontos
