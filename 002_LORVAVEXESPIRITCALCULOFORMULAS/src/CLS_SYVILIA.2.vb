@@ -399,6 +399,7 @@ Partial Public Class CLS_SYVILIA : Implements I_FORMULARIO
         Dim NUEVO_TOPE_EXENTO As Double
         Dim TRABAJADOR As CLS_TRABAJADORc
         Dim PERIODO As CLS_PERIODO
+        Dim ANIVERSARIO As Date
         Try
 
             CONCEPTOS = mCONCEPTOS
@@ -413,11 +414,13 @@ Partial Public Class CLS_SYVILIA : Implements I_FORMULARIO
             ' An unset FechaIngreso equals Nothing (Date.MinValue), so FechaAlta is used instead.
             FECHA_INGRESO = IIf(TRABAJADOR.FechaIngreso = Nothing, TRABAJADOR.FechaAlta, TRABAJADOR.FechaIngreso)
 
-            ' This branch runs only when the hire date precedes the period and the hire
-            ' anniversary, built from the hire day and month with the current calendar year
-            ' (Now.Year), falls within the period. In any other period this function adds only the
-            ' existing EX21 total to EXEN.
-            If FECHA_INGRESO < PERIODO.FechaInicial And PERIODO.FechaInicial <= CDate(FECHA_INGRESO.Day.ToString & "/" & FECHA_INGRESO.Month.ToString & "/" & Now.Year) And PERIODO.FechaFinal >= CDate(FECHA_INGRESO.Day.ToString & "/" & FECHA_INGRESO.Month.ToString & "/" & Now.Year) Then
+            ' This branch runs only when the hire date precedes the period and the first hire
+            ' anniversary on or after the period start (29 February maps to 28 February in
+            ' non-leap years) falls within the period. In any other period this function adds
+            ' only the existing EX21 total to EXEN.
+            ANIVERSARIO = FECHA_INGRESO.Date.AddYears(PERIODO.FechaInicial.Year - FECHA_INGRESO.Year)
+            If ANIVERSARIO < PERIODO.FechaInicial Then ANIVERSARIO = FECHA_INGRESO.Date.AddYears(PERIODO.FechaInicial.Year - FECHA_INGRESO.Year + 1)
+            If FECHA_INGRESO < PERIODO.FechaInicial And PERIODO.FechaInicial <= ANIVERSARIO And PERIODO.FechaFinal >= ANIVERSARIO Then
                 ' Years of service are counted up to two months before the period start,
                 ' truncated, then incremented. Example: 1,100 days / 365 = 3.01, truncated to 3,
                 ' so the lookup uses 4.
