@@ -2,7 +2,7 @@ Partial Public Class CLS_SYVILIA : Implements I_FORMULARIO
 
 #Region "52 IMSS_"
     ''' <summary>
-    ''' Concept 52 comes from captures or, failing those, from the current rate row and the period
+    ''' Concept 52 comes from captures or, failing those, from the period's rate row and the period
     ''' day counts. Results go into mCONCEPTOS; the function returns no value.
     ''' </summary>
     Public Function d_52_Imss(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
@@ -55,10 +55,10 @@ Partial Public Class CLS_SYVILIA : Implements I_FORMULARIO
                     Dim mDescuento_Vto_Excedente As Integer
                     Dim mTestado As Integer
 
-                    ' Takes the newest dbPORCIMSS row whose FECHA is not later than now. If no row
-                    ' matches, every rate stays 0 and each part below comes out as 0, so concept
-                    ' 52 totals 0.
-                    mARRAY = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    ' Takes the newest dbPORCIMSS row whose FECHA is not later than the period's
+                    ' start. If no row matches, every rate stays 0 and each part below comes out
+                    ' as 0, so concept 52 totals 0.
+                    mARRAY = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If mARRAY.Length > 0 Then
                         mArrRow = mARRAY(0)
                         mDescuento_Utilidad = IIf(Not IsDBNull(mArrRow("cpt")), mArrRow("cpt"), 0)
@@ -581,7 +581,7 @@ Partial Public Class CLS_SYVILIA : Implements I_FORMULARIO
             ' Only Cap1 decides here. A zero Cap1 resets the Total to 0 even when Cap2 or Cap3
             ' hold values.
             If mCONCEPTOS("62").Cap1 <> 0 Then
-                mCONCEPTOS("62").Total = mCONCEPTOS("63").Cap1
+                mCONCEPTOS("62").Total = mCONCEPTOS("62").Cap1
             Else
                 mCONCEPTOS("62").Total = 0.0
             End If
