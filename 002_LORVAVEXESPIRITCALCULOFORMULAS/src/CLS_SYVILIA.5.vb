@@ -353,8 +353,8 @@ Partial Public Class CLS_SYVILIA
                     Entero = Decimal.Truncate(.Item("TOTA").Total + mTRABAJADOR.AJUSTE_anterior)
                     .Item("AJUS").Total = .Item("TOTA").Total + mTRABAJADOR.AJUSTE_anterior - Entero
                     .Item("TOTA").Total = Entero
-                    ' AJUS is added to deductions so that gross minus deductions still equals the
-                    ' truncated net.
+                    ' AJUS is a deduction concept, so it is added to DEDU. The previous leftover is
+                    ' paid within the truncated net and is not part of the gross.
                     .Item("DEDU").Total = .Item("DEDU").Total + .Item("AJUS").Total
                 Else
                     Dim Entero As Int32
