@@ -151,7 +151,6 @@ Partial Public Class CLS_SYVILIA
 
                 '--- SUELDO EN PESOS ---
                 If pCONCEPTOS("50").Cap1 <> 0 Then
-                    pCONCEPTOS("50").Cap1 -= pCONCEPTOS("CHEQ").Total
                     pCONCEPTOS("50").Total = pCONCEPTOS("50").Cap1
                     pCONCEPTOS("50").Capturado = True
                     pCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
