@@ -224,6 +224,7 @@ Partial Public Class CLS_SYVILIA
 
                 '>>> Calculamos el resumen de las horas extras
                 Dim cHE As CLS_TIEMPoEXTRA
+                Dim Primero As Boolean = True
                 For Each cHE In mCONCEPTOSHrs
                     With cHE
                         With aCAP
@@ -240,12 +241,12 @@ Partial Public Class CLS_SYVILIA
                             .HorasExtraTotales += cHE.HorasExtraTotales
 
                             .ClavePeriodo = cHE.ClavePeriodo
-                            ' Counts how often the week changes between rows. The running count
-                            ' starts at 0, so the first row already adds 1 whenever its week
-                            ' differs from aCAP's initial Semana. The count only feeds
+                            ' Counts how often the week changes between rows. The first row
+                            ' only sets the starting week and adds nothing. The count only feeds
                             ' SemanasTruncas below.
-                            .Total += IIf(.Semana <> cHE.Semana, 1, 0)
+                            .Total += IIf(Not Primero And .Semana <> cHE.Semana, 1, 0)
                             .Semana = cHE.Semana
+                            Primero = False
                         End With
                     End With
                 Next
@@ -282,7 +283,7 @@ Partial Public Class CLS_SYVILIA
                         ' A captured Cap1 on concept 11 replaces the computed triple hours.
                         If .Item("11").Cap1 <> 0 Then HrsTriples = .Item("11").Cap1
                         Dim aHOT As Double() = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, HrsTriples)
-                        .Item("11").Cap1 += HrsTriples
+                        .Item("11").Cap1 = HrsTriples
                         .Item("11").Total += aHOT(0)
                         .Item("PGR1").Total += aHOT(2)
 
@@ -302,7 +303,7 @@ Partial Public Class CLS_SYVILIA
                         If .Item("11").Cap1 <> 0 Then
                             Dim HrsTriples As Double = .Item("11").Cap1
                             Dim aHOT As Double() = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, HrsTriples)
-                            .Item("11").Cap1 += HrsTriples
+                            .Item("11").Cap1 = HrsTriples
                             .Item("11").Total += aHOT(0)
                             .Item("PGR1").Total += aHOT(2)
 
@@ -359,6 +360,8 @@ Partial Public Class CLS_SYVILIA
                         .Item("10").Total += aHOR(0)
                         .Item("EX10").Total += aHOR(1)
                         .Item("PGR1").Total += aHOR(2)
+                        .Item("10").Exento += aHOR(1)
+                        .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
 
                         '>>> Horas extras Triples 
                         Dim HrsTriples As Double = aCAP.HorasExtraAnteriores - Exentos
@@ -366,6 +369,11 @@ Partial Public Class CLS_SYVILIA
                         Pagado = aHOT(0)
                         MontoAnterior = aHOT(1)
                         MontoPorIsr = aHOT(2)
+                        .Item("11").Cap1 = HrsTriples
+                        .Item("11").Total += aHOT(0)
+                        .Item("PGR1").Total += aHOT(2)
+                        .Item("11").Exento = 0
+                        .Item("11").Gravado = .Item("11").Total - .Item("11").Exento
 
                     Else
                         '>>> Horas extras Dobles HORAS_EXTRAS
@@ -379,6 +387,8 @@ Partial Public Class CLS_SYVILIA
                         .Item("10").Total += aHOR(0)
                         .Item("EX10").Total += aHOR(1)
                         .Item("PGR1").Total += aHOR(2)
+                        .Item("10").Exento += aHOR(1)
+                        .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                     End If
                     If .Item("17").Cap2 <> 0 Then
                         .Item("17").Total = .Item("17").Cap2
@@ -395,7 +405,9 @@ Partial Public Class CLS_SYVILIA
                         .Item("17").Total += aFES(0)
                         .Item("EX17").Total += aFES(1)
                         .Item("PGR1").Total += aFES(2)
+                        .Item("17").Exento += aFES(1)
                     End If
+                    .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
                     '>>> Descansos
                     Dim HrsDescanso As Double = aCAP.DescansoAnteriores
                     Dim aDES As Double() = SUB_DESCANSO_(mTRABAJADOR, mPERIODO, HrsDescanso, aHOR(1) + aFES(1), SemanasTruncas)
@@ -408,6 +420,8 @@ Partial Public Class CLS_SYVILIA
                     .Item("18").Total += aDES(0)
                     .Item("EX18").Total += aDES(1)
                     .Item("PGR1").Total += aDES(2)
+                    .Item("18").Exento += aDES(1)
+                    .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
                 End If
 
                 ' EXEN collects the exempt parts of overtime, holidays and rest days.
@@ -492,7 +506,7 @@ Partial Public Class CLS_SYVILIA
                     If (Dias > 0) Then
                         '>>>>>>>> Obtenemos el Salario Mínimo del Trabajador
                         Dim SMInt As Double = GetSalarioMinimo_(mTRABAJADOR, mPERIODO)
-                        Dim ExentoHrs As Double = SMInt * 5 * nExentos
+                        Dim ExentoHrs As Double = Max(SMInt * 5 * nExentos - MontoAnterior, 0)
 
                         ' Rest-day pay is the daily salary times 2 per day. The exempt split
                         ' follows the same rule as double hours.
