@@ -356,7 +356,7 @@ Public Class CLS_RENBERO_fin
                         ' departure, with a minimum of 1. That count is the lookup key for the
                         ' vacation-days factor.
                         CONTADOR_DE_VACACIONES_PROPORCIONALES = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
-                        CONTADOR_DE_VACACIONES_PROPORCIONALES = CONTADOR_DE_VACACIONES_PROPORCIONALES / 365
+                        CONTADOR_DE_VACACIONES_PROPORCIONALES = CONTADOR_DE_VACACIONES_PROPORCIONALES \ 365
                         CONTADOR_DE_VACACIONES_PROPORCIONALES = Decimal.Truncate(CONTADOR_DE_VACACIONES_PROPORCIONALES)
                         CONTADOR_DE_VACACIONES_PROPORCIONALES = IIf(CONTADOR_DE_VACACIONES_PROPORCIONALES <= 0, 1, CONTADOR_DE_VACACIONES_PROPORCIONALES)
                         'Si aplica todas SUS vacaciones VACACIONES Proporcionales
@@ -506,7 +506,7 @@ Public Class CLS_RENBERO_fin
 
                         Dim CONTADOR_DE_AGUINALDOS_PROPORCIONALES As Integer
                         CONTADOR_DE_AGUINALDOS_PROPORCIONALES = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
-                        CONTADOR_DE_AGUINALDOS_PROPORCIONALES = CONTADOR_DE_AGUINALDOS_PROPORCIONALES / 365
+                        CONTADOR_DE_AGUINALDOS_PROPORCIONALES = CONTADOR_DE_AGUINALDOS_PROPORCIONALES \ 365
                         CONTADOR_DE_AGUINALDOS_PROPORCIONALES = Decimal.Truncate(CONTADOR_DE_AGUINALDOS_PROPORCIONALES)
                         CONTADOR_DE_AGUINALDOS_PROPORCIONALES = IIf(CONTADOR_DE_AGUINALDOS_PROPORCIONALES <= 0, 1, CONTADOR_DE_AGUINALDOS_PROPORCIONALES)
 
@@ -1061,15 +1061,15 @@ Public Class CLS_RENBERO_fin
                     End If
 
                     ' If this amount plus the month-to-date stays within the limit, all of it is
-                    ' exempt. Otherwise the exempt part is the whole limit. For example, a limit
+                    ' exempt. Otherwise the exempt part is what remains of the limit. For example, a limit
                     ' of 1500 with 1000 already paid and 450 now gives 450 exempt.
-                    tope_mes_vales_a_pagar = IIf((.Item("45").Total + mANUALES.Item("45").AcumuladoMensual) <= TopeMesVales, .Item("45").Total, TopeMesVales)
+                    tope_mes_vales_a_pagar = IIf((.Item("45").Total + mANUALES.Item("45").AcumuladoMensual) <= TopeMesVales, .Item("45").Total, IIf(TopeMesVales > mANUALES.Item("45").AcumuladoMensual, TopeMesVales - mANUALES.Item("45").AcumuladoMensual, 0))
 
                     .Item("EX49").Total = tope_mes_vales_a_pagar
                     .Item("EXEN").Total = .Item("EXEN").Total + .Item("EX49").Total
                     .Item("PGR1").Total = .Item("PGR1").Total + (.Item("45").Total - .Item("EX49").Total)
-                    .Item("49").Exento = tope_mes_vales_a_pagar
-                    .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                    .Item("45").Exento = tope_mes_vales_a_pagar
+                    .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
                 End If
 
             End With
@@ -1748,8 +1748,8 @@ Public Class CLS_RENBERO_fin
                 mANO -= 1
             End If
 
-            mFECHA_INI = "23/" & mMES & "/" & mANO
-            mFECHA_FIN = "22/" & mPERIODO2.FechaCorteFinal.Month.ToString & "/" & mPERIODO2.FechaCorteFinal.Year.ToString
+            mFECHA_INI = New Date(mANO, mMES, 23)
+            mFECHA_FIN = New Date(mPERIODO2.FechaCorteFinal.Year, mPERIODO2.FechaCorteFinal.Month, 22)
 
             Dim drAuses() As DataRow
 
