@@ -292,9 +292,9 @@ Partial Public Class CLS_RENVOTIX
                             If x_Dias_Mes = 31 And Mid(mPERIODO.Categoria, 1, 1) = "Q" And mPERIODO.IsMesFin = True And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then
                                 D30 = 1
                             End If
-                            ' DateDiff by Year counts calendar-year changes, not anniversaries. A
-                            ' December hire paid in a January period already gets 2.
-                            mAntiguedad = DateDiff(Microsoft.VisualBasic.DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                            ' Completed years at the period end plus one, so a December hire paid
+                            ' in a January period gets 1.
+                            mAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                             ' Single quotes are doubled so the worker type cannot break the filter
                             ' text. antiguedad is matched as a quoted value.
                             mDSINT = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & mAntiguedad & "'")

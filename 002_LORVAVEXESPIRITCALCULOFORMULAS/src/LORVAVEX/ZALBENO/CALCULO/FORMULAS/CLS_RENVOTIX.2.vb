@@ -153,9 +153,9 @@ dinamico:
                 SBCD = (.Item("DVAC").Total * .Item("21").Total + .Item("30").Total) / 365
                 SBCM = (.Item("10").Total + .Item("19").Total + .Item("18").Total + .Item("17").Total + .Item("45").Total) / iDiasIMSS3_UMA
                 SB = oTRABAJADOR.SueldoIntegrado
-                ' Takes the rate row with the latest FECHA not after the current moment. If no row
+                ' Takes the rate row with the latest FECHA not after the period's start. If no row
                 ' qualifies, every rate stays 0 and the computed total is 0.
-                KIMSSE = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" + CStr(Now) + "'", "FECHA DESC")
+                KIMSSE = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                 If KIMSSE.Length > 0 Then
                     KIMSS = KIMSSE(0)
                     ' DBNull rate columns count as 0. CVST and IVST are Integer, so a fractional

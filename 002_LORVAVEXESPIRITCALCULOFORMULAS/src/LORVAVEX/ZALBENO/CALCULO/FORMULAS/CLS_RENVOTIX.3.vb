@@ -80,10 +80,9 @@ Partial Public Class CLS_RENVOTIX
 
     End Sub
     ''' <summary>
-    ''' Returns the most recent anniversary of FechaIngreso that falls strictly before today. It
-    ''' tries this year's date first and falls back to last year's. For example, hired 15/3/2010: on
-    ''' 20/6/2024 it returns 15/3/2024, on 10/1/2024 it returns 15/3/2023, and on 15/3/2024 itself
-    ''' it also returns 15/3/2023.
+    ''' Returns the most recent anniversary of FechaIngreso on or before today. It tries this
+    ''' year's date first and falls back to last year's. For example, hired 15/3/2010: on 20/6/2024
+    ''' and on 15/3/2024 itself it returns 15/3/2024, and on 10/1/2024 it returns 15/3/2023.
     ''' </summary>
     Public Function fnUltimoAniversario(ByVal FechaIngreso As DateTime) As DateTime
         Dim FechaCadena As String
@@ -109,17 +108,16 @@ Partial Public Class CLS_RENVOTIX
         End If
 
 
-        ' Convert.ToDateTime parses with the current culture, so "d/m/yyyy" is read as day, month,
-        ' year only where that culture puts the day first.
-        RetFecha = Convert.ToDateTime(FechaCadena)
+        ' The text is read as day/month/year whatever the current culture.
+        RetFecha = Date.ParseExact(FechaCadena, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         ' DateDiff by day counts calendar-day boundaries from RetFecha to now. It is positive only
         ' when this year's anniversary is already behind today, and it is zero on the anniversary
         ' itself.
         Resultado = DateDiff(DateInterval.Day, RetFecha, DateTime.Now)
 
-        ' When the anniversary is today or still ahead this year, the code goes on to build last
-        ' year's date.
-        If (Resultado > 0) Then
+        ' When the anniversary is still ahead this year, the code goes on to build last year's
+        ' date.
+        If (Resultado >= 0) Then
             Return RetFecha
         End If
 
@@ -137,7 +135,7 @@ Partial Public Class CLS_RENVOTIX
 
         ' Last year's date is returned without a second DateDiff check. It is always earlier than
         ' today because this year's date was not.
-        Return Convert.ToDateTime(FechaCadena)
+        Return Date.ParseExact(FechaCadena, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
     End Function
     ''' <summary>
     ''' Runs the whole calculation for one employee, always in this order: day counts, then

@@ -78,9 +78,9 @@ Partial Public Class CLS_RENVOTIX
             End If
 
 
-            ' DateDiff by year counts calendar-year boundaries crossed, not full years of service.
-            ' Hired in December with a period ending the next January gives 1 + 1 = 2.
-            aniosAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years of service at the period end plus one. Hired in December with a
+            ' period ending the next January gives 0 + 1 = 1.
+            aniosAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             drFactores = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & aniosAntiguedad & "'")
             diasVacaciones = 0
@@ -251,9 +251,9 @@ Partial Public Class CLS_RENVOTIX
                 End If
             Else
 
-                If UMA_15 > uCONCEPTOS("21").Total And uCONCEPTOS("21").Total > 0 Then
+                If UMA_15 > uCONCEPTOS("21").Total And uCONCEPTOS("21").Total >= 0 Then
                     uCONCEPTOS("EX21").Total = uCONCEPTOS("21").Total
-                    uCONCEPTOS("PGR1").Total += uCONCEPTOS("21").Total - UMA_15
+                    uCONCEPTOS("PGR1").Total += uCONCEPTOS("21").Total - uCONCEPTOS("EX21").Total
                     uCONCEPTOS("21").Exento = uCONCEPTOS("21").Total
                     uCONCEPTOS("21").Gravado = uCONCEPTOS("21").Total - uCONCEPTOS("21").Exento
                 Else
@@ -393,10 +393,10 @@ Partial Public Class CLS_RENVOTIX
                             uCONCEPTOS("21").Gravado = uCONCEPTOS("21").Total - uCONCEPTOS("21").Exento
                         End If
                     Else
-                        If UMA_15_anual > uCONCEPTOS("21").Total And uCONCEPTOS("21").Total > 0 Then
+                        If UMA_15_anual > uCONCEPTOS("21").Total And uCONCEPTOS("21").Total >= 0 Then
                             'pagos excentos....
                             uCONCEPTOS("EX21").Total = uCONCEPTOS("21").Total
-                            uCONCEPTOS("PGR1").Total += uCONCEPTOS("21").Total - UMA_15_anual
+                            uCONCEPTOS("PGR1").Total += uCONCEPTOS("21").Total - uCONCEPTOS("EX21").Total
                             uCONCEPTOS("21").Exento = uCONCEPTOS("21").Total
                             uCONCEPTOS("21").Gravado = uCONCEPTOS("21").Total - uCONCEPTOS("21").Exento
                         Else
