@@ -328,7 +328,7 @@ SALIR:
                     ElseIf mFINIQUITO.ClaveFiniquito.Trim() = "F09" Then
 
                         Dim vAniosTrabajador As Integer = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        vAniosTrabajador = vAniosTrabajador / 365.0#
+                        vAniosTrabajador = vAniosTrabajador \ 365
                         vAniosTrabajador = Convert.ToInt32(System.Decimal.Truncate(vAniosTrabajador))
 
                         ' Years of service, never less than 1, select the row of differentiated
@@ -467,14 +467,14 @@ SALIR:
                 Else
                     Dim vDiasTrabajados As Integer
                     Dim vFechaUltimoAniversario As Date
-                    ' Settlement types other than F09 count days from 1 January of the current
+                    ' Settlement types other than F09 count days from 1 January of the leaving
                     ' year, or from the hire date if later, minus unpaid absences.
                     If mFINIQUITO.ClaveFiniquito.Trim() <> "F09" Then
                         Dim vPorcentajeAguinaldo As Double
                         Dim vDiasAguinaldoAcumulado As Integer
                         ' "01/01/" reads as 1 January whether the culture puts the day or the
                         ' month first.
-                        vFechaUltimoAniversario = CDate("01/01/" & Now.Year.ToString)
+                        vFechaUltimoAniversario = CDate("01/01/" & mFINIQUITO.FechaBaja.Year.ToString)
                         If mFINIQUITO.FechaIngreso >= vFechaUltimoAniversario Then
                             vFechaUltimoAniversario = mFINIQUITO.FechaIngreso
                         End If
@@ -516,7 +516,7 @@ SALIR:
                     ElseIf mFINIQUITO.ClaveFiniquito.Trim() = "F09" Then
 
                         Dim vAniosTrabajador As Integer = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        vAniosTrabajador = vAniosTrabajador / 365.0#
+                        vAniosTrabajador = vAniosTrabajador \ 365
                         vAniosTrabajador = Convert.ToInt32(System.Decimal.Truncate(vAniosTrabajador))
                         vAniosTrabajador = IIf(vAniosTrabajador <= 0, 1, vAniosTrabajador)
 
@@ -550,13 +550,12 @@ SALIR:
                 ' A negative remainder is clamped to zero, which leaves the whole bonus taxable
                 ' below.
                 mTopeExento = IIf(mTopeExento < 0, 0, mTopeExento)
-                ' When Total equals the remaining limit exactly, none of the branches runs, and
-                ' EX30, Exento and Gravado keep their previous values.
+                ' A Total equal to the remaining limit is wholly exempt.
                 If vConceptos("30").Total > mTopeExento And mTopeExento > 0 Then
                     vConceptos("EX30").Total = mTopeExento
                     vConceptos("30").Exento = mTopeExento
                     vConceptos("30").Gravado = vConceptos("30").Total - vConceptos("30").Exento
-                ElseIf vConceptos("30").Total < mTopeExento And mTopeExento > 0 Then
+                ElseIf vConceptos("30").Total <= mTopeExento And mTopeExento > 0 Then
                     vConceptos("EX30").Total = vConceptos("30").Total
                     vConceptos("30").Exento = vConceptos("30").Total
                     vConceptos("30").Gravado = vConceptos("30").Total - vConceptos("30").Exento
@@ -599,8 +598,8 @@ SALIR:
                             mConcepto.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                             mConcepto.Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            mConcepto.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            mConcepto.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                            mConcepto.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            mConcepto.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             mConcepto.Cap1 = mFINIQUITO.IndeminizacionDias
                             mConcepto.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -614,8 +613,8 @@ SALIR:
                             mConcepto.Cap1 = mFINIQUITO.AntiguedadMonto / mConcepto.Cap3
                             mConcepto.Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            mConcepto.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            mConcepto.Total = mFINIQUITO.AntiguedadMeses * 30 * mConcepto.Cap3
+                            mConcepto.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            mConcepto.Total = mFINIQUITO.IndemnizacionMeses * 30 * mConcepto.Cap3
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             mConcepto.Cap1 = mFINIQUITO.IndeminizacionDias
                             mConcepto.Total = mFINIQUITO.IndeminizacionDias * mConcepto.Cap3
@@ -1081,7 +1080,7 @@ SALIR:
                 If mConcepto.Capturado Then
                     mConcepto.Total = mConcepto.Cap1
                 Else
-                    If mSALDOS("49Y") IsNot Nothing Then
+                    If mSALDOS("64") IsNot Nothing Then
                         mConcepto.Total = mSALDOS("64").Saldo
                     End If
                 End If
@@ -1169,8 +1168,8 @@ SALIR:
                     If mSALDOS("54") IsNot Nothing Then
                         ' The refund is both fund balances plus twice this period's contribution
                         ' 42, minus what was already refunded this year. Example: 5000 + 5000 + 2
-                        ' × 200 − 1000 = 9400. Reading 54A assumes it exists whenever 54 does.
-                        mConcepto.Total = (mSALDOS("54").Saldo + mSALDOS("54A").Saldo + (vConceptos("42").Total * 2)) - vAcumFALA
+                        ' × 200 − 1000 = 9400. A missing 54A balance counts as 0.
+                        mConcepto.Total = (mSALDOS("54").Saldo + If(mSALDOS("54A") Is Nothing, 0, mSALDOS("54A").Saldo) + (vConceptos("42").Total * 2)) - vAcumFALA
                     End If
                 End If
             Catch vError As System.Exception
