@@ -238,10 +238,9 @@ Partial Public Class CLS_RSA
                         ' The premium is computed only when the period starts after the base date
                         ' and the anniversary falls within the period. The anniversary is built
                         ' from the base day and month plus the year of the system clock, not the
-                        ' period's year, and the text is parsed by CDate. Outside that window 21
-                        ' keeps whatever it held, and 267 still adds the current EX21 total to
-                        ' EXEN.
-                        If FECHA_BASE < mPERIODO.FechaInicial And (mPERIODO.FechaInicial <= CDate(FECHA_BASE.Day & "/" & FECHA_BASE.Month & "/" & Now.Year)) And (mPERIODO.FechaFinal >= CDate(FECHA_BASE.Day & "/" & FECHA_BASE.Month & "/" & Now.Year)) Then
+                        ' period's year. Outside that window 21 keeps whatever it held, and 267
+                        ' still adds the current EX21 total to EXEN.
+                        If FECHA_BASE < mPERIODO.FechaInicial And (mPERIODO.FechaInicial <= New Date(Now.Year, FECHA_BASE.Month, FECHA_BASE.Day)) And (mPERIODO.FechaFinal >= New Date(Now.Year, FECHA_BASE.Month, FECHA_BASE.Day)) Then
 
 
                             'calcula meses laborados
