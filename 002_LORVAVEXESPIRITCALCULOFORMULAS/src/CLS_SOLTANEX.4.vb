@@ -82,11 +82,10 @@ Partial Public Class CLS_SOLTANEX
                             vIMPORTE = IIf(mDIAS_NO_TRABAJADOS > 0, 0, vIMPORTE * mDIAS_SUMA_PROPORCIONAR)
                         Else
                             If mTRABAJADOR.TipoFactor.Trim = "SA" Then
-                                ' This list is searched with no separators around the code, so any
-                                ' code whose text occurs anywhere in it matches, including a
-                                ' fragment spanning two entries. If the code is not found, or
-                                ' TipoFactor is not "SA", vIMPORTE stays 0.
-                                If InStr("00203,00204,00205,00402,00403,00404,00405,00406,00410,01306,01307,01308,02812,02813,02814,03101,03102,03103,04510,04511,04512,06002,06003,06004,06301,06302,06303,06614,06905,06906,06907,07607,07608,07609,07706,07707,07708,14201,14202,14203,14204,14801,14802,14803,01865,01864,01863,01866,01867,01868,01869,018610,018611,06641,2010,2011,2012,20203,20206,20207,01306,01307,01308,01401,01402,01403", mTRABAJADOR.ClavePuesto.Trim) <> 0 Then
+                                ' The code is searched with a comma on both sides, so only a whole
+                                ' listed code matches. If the code is not found, or TipoFactor is
+                                ' not "SA", vIMPORTE stays 0.
+                                If InStr(",00203,00204,00205,00402,00403,00404,00405,00406,00410,01306,01307,01308,02812,02813,02814,03101,03102,03103,04510,04511,04512,06002,06003,06004,06301,06302,06303,06614,06905,06906,06907,07607,07608,07609,07706,07707,07708,14201,14202,14203,14204,14801,14802,14803,01865,01864,01863,01866,01867,01868,01869,018610,018611,06641,2010,2011,2012,20203,20206,20207,01306,01307,01308,01401,01402,01403,", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                                     vIMPORTE = (148.5 / .Dias)
                                     vIMPORTE = vIMPORTE * mDIAS_SUMA_PROPORCIONAR
                                 End If
@@ -192,28 +191,27 @@ CONCEPTUALIZAR:
                             vDIASV = vDIASV + mCONCEPTOS.Item("DPEND").Total
                             vDIASV = IIf(vDIASV < 0, 0, vDIASV)
 
-                            ' Appending a comma to the code anchors only its end, so a shorter
-                            ' code that ends a listed entry also matches; for example, "205"
-                            ' matches inside "00205,". The five checks run in order and each match
+                            ' The code is searched with a comma on both sides, so only a whole
+                            ' listed code matches. The five checks run in order and each match
                             ' overwrites vIMPORTE, so a code found in several lists gets the last
                             ' matching amount: 250, then 500, then 750.
-                            If InStr("00205,20207,00602,04509,00207,01308,01403,", mTRABAJADOR.ClavePuesto.Trim & ",") Then
+                            If InStr(",00205,20207,00602,04509,00207,01308,01403,", "," & mTRABAJADOR.ClavePuesto.Trim & ",") Then
                                 vIMPORTE = (250 / mPERIODO.Dias)
                                 vIMPORTE = vIMPORTE * vDIASV
                             End If
-                            If InStr("01308,02814,06907,07609,07708,00205,00404,03103,04512,06004,06303,14203,14208,14803,01866,018611,2012,", mTRABAJADOR.ClavePuesto.Trim & ",") Then
+                            If InStr(",01308,02814,06907,07609,07708,00205,00404,03103,04512,06004,06303,14203,14208,14803,01866,018611,2012,", "," & mTRABAJADOR.ClavePuesto.Trim & ",") Then
                                 vIMPORTE = (250 / mPERIODO.Dias)
                                 vIMPORTE = vIMPORTE * vDIASV
                             End If
-                            If InStr("00204,20206,00604,02211,10101,01307,01402,", mTRABAJADOR.ClavePuesto.Trim & ",") Then
+                            If InStr(",00204,20206,00604,02211,10101,01307,01402,", "," & mTRABAJADOR.ClavePuesto.Trim & ",") Then
                                 vIMPORTE = (500 / mPERIODO.Dias)
                                 vIMPORTE = vIMPORTE * vDIASV
                             End If
-                            If InStr("01307,02813,02212,06906,07608,07707,00204,00403,03102,04511,06003,06302,14202,14207,14802,01867,018610,10105,", mTRABAJADOR.ClavePuesto.Trim & ",") Then
+                            If InStr(",01307,02813,02212,06906,07608,07707,00204,00403,03102,04511,06003,06302,14202,14207,14802,01867,018610,10105,", "," & mTRABAJADOR.ClavePuesto.Trim & ",") Then
                                 vIMPORTE = (500 / mPERIODO.Dias)
                                 vIMPORTE = vIMPORTE * vDIASV
                             End If
-                            If InStr("2005,00213,20203,00206,00203,14314,01306,02812,06905,07607,07706,00203,00402,00406,00411,03101,04510,06002,06301,14201,14801,14204,01868,01869,06641,2010,01501,01502,01503,04701,19803,06701,06702,018614,018615,018616,018617,01501,01502,01503,01505,01506,01306,01401,", mTRABAJADOR.ClavePuesto.Trim & ",") Then
+                            If InStr(",2005,00213,20203,00206,00203,14314,01306,02812,06905,07607,07706,00203,00402,00406,00411,03101,04510,06002,06301,14201,14801,14204,01868,01869,06641,2010,01501,01502,01503,04701,19803,06701,06702,018614,018615,018616,018617,01501,01502,01503,01505,01506,01306,01401,", "," & mTRABAJADOR.ClavePuesto.Trim & ",") Then
                                 vIMPORTE = (750 / mPERIODO.Dias)
                                 vIMPORTE = vIMPORTE * vDIASV
                             End If
