@@ -165,9 +165,9 @@ Partial Public Class CLS_SYVILIA
                         .Item("30").Total = 0.0
                     End If
                 Else
-                    ' The proration never starts before January 1 of the current year. A worker
+                    ' The proration never starts before January 1 of the leaving year. A worker
                     ' hired later in the year starts from the hire date.
-                    mFI = "01/01/" & Now.Year().ToString
+                    mFI = "01/01/" & mTRABAJADOR.FechaBaja.Year().ToString
                     If (mTRABAJADOR.FechaIngreso >= mFI) Then
                         mFI = mTRABAJADOR.FechaIngreso
                     End If
