@@ -497,7 +497,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     If lTRABAJADOR.TipoCredito = 1 Or lTRABAJADOR.TipoCredito = 4 Then
                         ' Credits granted on or before this date take their rate from the discount
                         ' table, looked up by salary in multiples of the minimum wage.
-                        If lTRABAJADOR.FechaOtorgamiento <= CDate("30/1/1998") Then
+                        If lTRABAJADOR.FechaOtorgamiento <= New Date(1998, 1, 30) Then
                             Dim dVSMGP As Double
                             dVSMGP = GetSalarioMinimo_(lTRABAJADOR, lPERIODO)
                             Dim drTASAS() As DataRow
