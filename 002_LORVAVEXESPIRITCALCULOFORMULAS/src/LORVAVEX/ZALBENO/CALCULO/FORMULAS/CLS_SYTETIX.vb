@@ -820,9 +820,9 @@ Partial Public Class CLS_SYTETIX
                             Dim IMSS_PORC_TOPE_CVT As Integer
                             Dim IMSS_PORC_TOPE_IVT As Integer
 
-                            ' The rate row used is the newest one dated on or before the current
-                            ' clock time, not the period date.
-                            dr = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                            ' The rate row used is the newest one dated on or before the period's
+                            ' end date.
+                            dr = dbPORCIMSS.Select("FECHA<='" & mPERIODO.FechaFinal & "'", "FECHA DESC")
                             ' With no matching row every rate and cap stays zero, so all computed
                             ' dues come out zero.
                             If dr.Length > 0 Then
