@@ -57,7 +57,7 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
 
                                     'SI EL TIPO DE NO PAGA PRIMA D. LA ENCUENTRA EN PARAMETROS
 
-                                    If InStr(gPARAMS02.NoPagaPrimaDominicalTT, mTRABAJADOR.TipoTrabajador.Trim) <> 0 Then
+                                    If mTRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then
 
                                         'SALGASE
 
@@ -65,11 +65,10 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
 
                                     End If
 
-                                    ' InStr matches substrings, so a key is excluded if it
-                                    ' appears anywhere in the parameter text, not only as a
-                                    ' whole entry. The same applies to the worker-type and
-                                    ' position checks.
-                                    If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, mTRABAJADOR.ClaveDepartamento.Trim) <> 0 Then
+                                    ' A blank key matches nothing, and a key is excluded only
+                                    ' as a whole entry of the comma-separated parameter list.
+                                    ' The same applies to the worker-type and position checks.
+                                    If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
 
                                         'SALGASE
 
@@ -77,7 +76,7 @@ Partial Public Class CLS_RESIDENCIAL : Implements I_FORMULARIO
 
                                     End If
 
-                                    If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, mTRABAJADOR.ClavePuesto.Trim) <> 0 Then
+                                    If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
 
                                         'SALGASE
 

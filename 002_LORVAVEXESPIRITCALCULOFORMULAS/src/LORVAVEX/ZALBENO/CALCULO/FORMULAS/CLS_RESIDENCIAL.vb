@@ -172,11 +172,9 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
                         SDi = mTRABAJADOR_.SueldoIntegrado
 
-                        ' The rate row is the newest one dated on or before the current clock
-                        ' time, not the period dates. Recalculating an old period therefore uses
-                        ' today's rates. If no row qualifies, every k stays 0 and the computed
-                        ' total is 0.
-                        fila = dbPORCIMSS.Select("FECHA<='" & CStr(Now) & "'", "FECHA DESC")
+                        ' The rate row is the newest one dated on or before the period's start.
+                        ' If no row qualifies, every k stays 0 and the computed total is 0.
+                        fila = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                         If fila.Length > 0 Then
                             reg = fila(0)
