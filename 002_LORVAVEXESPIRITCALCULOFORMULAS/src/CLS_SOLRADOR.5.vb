@@ -185,9 +185,9 @@ Partial Public Class CLS_SOLRADOR
 
                     SUELDO_BASE_DIARIO = lTRABAJADOR.SueldoIntegrado
 
-                    ' This takes the most recent rate row whose FECHA is not after the current
-                    ' moment. If none matches, every rate stays zero and so does the deduction.
-                    dtTABLAIMSS1 = dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+                    ' This takes the most recent rate row whose FECHA is not after the period's
+                    ' start. If none matches, every rate stays zero and so does the deduction.
+                    dtTABLAIMSS1 = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If dtTABLAIMSS1.Length > 0 Then
                         dw = dtTABLAIMSS1(0)
                         dcPDT = IIf(Not IsDBNull(dw("cpt")), dw("cpt"), 0)    ' DESCUENTO DE CUOTA OBRERA PATRONAL TEMPORAL

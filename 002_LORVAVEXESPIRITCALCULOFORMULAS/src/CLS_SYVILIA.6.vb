@@ -185,11 +185,10 @@ CALCULAR_VALOR:
             Sueldo3Smg = Smg * 3
 
             'buscamos los porcentajes de provision
-            mRows = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
-            ' The rates come from the newest row dated up to the current clock, not the period
-            ' dates. With no row, every rate stays 0 and PIMSP comes out 0. Only retiro, cvp and
-            ' APINF tolerate null columns; a null in the others fails the conversion and ends in
-            ' the message box.
+            mRows = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
+            ' The rates come from the newest row dated up to the period's start. With no row,
+            ' every rate stays 0 and PIMSP comes out 0. Only retiro, cvp and APINF tolerate null
+            ' columns; a null in the others fails the conversion and ends in the message box.
             If mRows.Length > 0 Then
                 mRow = mRows(0)
                 CF = mRow.Item("cfp") ' CUOTA FIJA
