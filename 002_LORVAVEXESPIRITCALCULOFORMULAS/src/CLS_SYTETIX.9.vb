@@ -68,12 +68,12 @@ Partial Public Class CLS_SYTETIX
             mCONCEPTOS("2%SN").Total = 0
 
             For Each muestraConcepto In mCONCEPTOS
-                ' The key is searched as "key," so the last entry in Conceptos2pSn needs a
-                ' trailing comma to match.
-                Clave = muestraConcepto.Clave.Trim & ","
+                ' The key wrapped in commas is searched for in Conceptos2pSn, also wrapped in
+                ' commas with its blanks removed, so only a whole key matches.
+                Clave = "," & muestraConcepto.Clave.Trim & ","
                 ' The position returned by InStr counts as true when it is non-zero. Only
                 ' non-zero perceptions flagged Totaliza contribute.
-                If InStr(gPARAMS02.Conceptos2pSn, Clave) And muestraConcepto.TipoConcepto.Trim = "P" And muestraConcepto.Total <> 0 And muestraConcepto.Totaliza Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", Clave) And muestraConcepto.TipoConcepto.Trim = "P" And muestraConcepto.Total <> 0 And muestraConcepto.Totaliza Then
                     ' The rate is used as stored, with no division by 100 (unlike
                     ' FactorSubcidio). A stored 0.02 on a total of 5000 adds 100.
                     mCONCEPTOS("2%SN").Total += muestraConcepto.Total * gPARAMS02._2PorcientoSobreNomina
@@ -103,7 +103,7 @@ Partial Public Class CLS_SYTETIX
         Try
             Dim miConcepto As CLS_CONCEPTO
             For Each miConcepto In mCONCEPTOS
-                If InStr(gPARAMS02.ConceptosIETU, miConcepto.Clave.Trim) Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & miConcepto.Clave.Trim & ",") Then
                 End If
             Next
         Catch ex As Exception
@@ -291,8 +291,8 @@ Partial Public Class CLS_SYTETIX
 
         If Mes = 2 And Dia = 29 Then
             If Date.IsLeapYear(Date.Now.Year) = False Then
-                ' The text is built as day/month/year and parsed by Convert.ToDateTime using
-                ' the current culture's date order.
+                ' The text is built as day/month/year and read as such whatever the current
+                ' culture.
                 FechaStr = CStr(Dia - 1) & "/" & CStr(Mes) & "/" & Date.Now.Year.ToString
             Else
                 FechaStr = CStr(Dia) & "/" & CStr(Mes) & "/" & Date.Now.Year.ToString
@@ -301,7 +301,7 @@ Partial Public Class CLS_SYTETIX
             FechaStr = CStr(Dia) & "/" & CStr(Mes) & "/" & Date.Now.Year.ToString
         End If
 
-        Aniversario = Convert.ToDateTime(FechaStr)
+        Aniversario = Date.ParseExact(FechaStr, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         dias = DateDiff(DateInterval.Day, Aniversario, Date.Now)
         ' On the anniversary day itself the difference is 0, so last year's date is returned.
         ' Example: hired 15/3, today 15/3/2024 gives 15/3/2023; today 10/6/2024 gives
@@ -318,7 +318,7 @@ Partial Public Class CLS_SYTETIX
             Else
                 FechaStr = CStr(Dia) & "/" & CStr(Mes) & "/" & CStr(Date.Now.Year - 1)
             End If
-            Return Convert.ToDateTime(FechaStr)
+            Return Date.ParseExact(FechaStr, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
     End Function
 
