@@ -96,15 +96,27 @@ Public Class CALCULO_Formularios_Tests
     End Sub
 
     ''' <summary>SOLVER: aplica los saldos con operación F, que liquida el préstamo completo (3,000);
-    ''' d_65C_DIAS_PAGADOS_EXE_ cobra el día pagado de más al sueldo diario.</summary>
+    ''' d_65C_DIAS_PAGADOS_EXE_ cobra el día pagado de más al sueldo diario. Los vales capturados (45, 1,000, bajo el
+    ''' tope) quedan exentos en el propio 45.</summary>
     <Fact>
     Public Sub Solver_PrestamoLiquidadoCompleto_DiaPagadoDeMas()
         Captura("8531", "853", "202687", "65C", 1, 0)
+        Captura("8531", "853", "202687", "45", 1000, 0)
         Dim avisos As List(Of String) = Calcula("853", "202687")
         Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
         Assert.Equal(13 * 600.0, Importe("8531", "202687", "01"), 2)
         Assert.Equal(3000.0, Importe("8531", "202687", "63"), 2)
         Assert.Equal(600.0, Importe("8531", "202687", "65C"), 2)
+        Assert.Equal(1000.0, Importe("8531", "202687", "45", "EXENTO"), 2)
+    End Sub
+
+    ''' <summary>RSA: el permiso con goce capturado (02I, 2 días) se paga al sueldo diario de 400, como el calculado.</summary>
+    <Fact>
+    Public Sub Rsa_PermisoConGoceCapturadoSePaga()
+        Captura("8621", "862", "202696", "02I", 2, 0)
+        Dim avisos As List(Of String) = Calcula("862", "202696")
+        Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
+        Assert.Equal(2 * 400.0, Importe("8621", "202696", "02I"), 2)
     End Sub
 
     ''' <summary>VALMEVEL: d_51D_AjusteAnualIspt pasa el ajuste anual capturado a favor (-150) al concepto 890Z, que
@@ -309,6 +321,36 @@ Public Class CALCULO_Formularios_Tests
                                                    End Sub)
             Assert.True(textos.Count = 0, String.Join(" | ", textos))
             Assert.Equal(15 / 365 * 318 * 300, FINIQUITOS_Anuales_Tests.Concepto(f.Id, "30"), 2)
+        Finally
+            System.Threading.Thread.CurrentThread.CurrentCulture = cultura
+            FINIQUITOS_Anuales_Tests.Ejecuta("DELETE FROM dbFINIQUITOS_DET WHERE ID_FINIQUITO = @P0; DELETE FROM dbFINIQUITOS WHERE ID = @P0", f.Id)
+        End Try
+    End Sub
+
+    ''' <summary>El mismo finiquito de un año anterior en SELTERA (CLS_SELTERA_fin): 318 días de los 15 de
+    ''' aguinaldo al sueldo de 350.</summary>
+    <Fact>
+    Public Sub Seltera_FiniquitoDeUnAnioAnterior_PagaElAguinaldoDeEseAnio()
+        Dim cultura As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
+        Dim f As New CLS_FINIQUITO
+        Try
+            System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("es-MX")
+            With f
+                .ClaveTrabajador = "8611" : .Nombre = "SERRANO TERAN ALMA" : .RFC = "SETA900202AC1"
+                .ClaveCompania = "861" : .ClaveSucursal = "CLI" : .ClaveDepartamento = "ADM" : .ClavePuesto = "AUX"
+                .TipoFactor = "CONFIANZA" : .FactorIntegracion = 1.0455 : .SalarioDiario = 350 : .SalarioIntegrado = 365.93
+                .FechaIngreso = New Date(2025, 2, 1) : .FechaBaja = New Date(2025, 12, 15)
+                .ClaveFiniquito = "F01" : .ClaveCausa = "RV" : .ConsideraNomina = False
+                .FechaAplicacion = New Date(2026, 12, 15) : .Fecha_Pago = .FechaAplicacion : .LiquidaSaldos = "NO" : .Historial_Vig = "NO"
+                .Cheque = 0 : .operacion = "N" : .modo = "MANUAL" : .Categoria = "NORMAL"
+                .DiasAguinaldo = 15 : .DiasVacaciones = 14 : .PorcentajePrima = 25
+            End With
+            Dim textos As List(Of String) = Avisos(Sub()
+                                                       f.Insert()
+                                                       f.CalculoFiniquito(True, "861")
+                                                   End Sub)
+            Assert.True(textos.Count = 0, String.Join(" | ", textos))
+            Assert.Equal(15 / 365 * 318 * 350, FINIQUITOS_Anuales_Tests.Concepto(f.Id, "30"), 2)
         Finally
             System.Threading.Thread.CurrentThread.CurrentCulture = cultura
             FINIQUITOS_Anuales_Tests.Ejecuta("DELETE FROM dbFINIQUITOS_DET WHERE ID_FINIQUITO = @P0; DELETE FROM dbFINIQUITOS WHERE ID = @P0", f.Id)
