@@ -438,8 +438,7 @@ Partial Public Class CLS_BELRETRO : Implements I_FORMULARIO
             Dim _Aguinaldo As Double
 
             ' Completed years of service up to FechaFinal, plus 1, so the first year is 1.
-            Dim _AntigAnios As Long = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
-            If DateAdd(DateInterval.Year, _AntigAnios, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then _AntigAnios -= 1
+            Dim _AntigAnios As Long = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
             Dim _Antiguedad As Integer = _AntigAnios + 1
             Dim row() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & _Antiguedad & "'")
 
@@ -481,8 +480,7 @@ Partial Public Class CLS_BELRETRO : Implements I_FORMULARIO
             End If
             '------------------------------------------
 
-            Dim _AntigAnios As Long = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
-            If DateAdd(DateInterval.Year, _AntigAnios, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then _AntigAnios -= 1
+            Dim _AntigAnios As Long = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
             Dim _Antiguedad As Integer = _AntigAnios + 1
             Dim row() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & _Antiguedad & "'")
 
@@ -524,8 +522,7 @@ Partial Public Class CLS_BELRETRO : Implements I_FORMULARIO
                 _Q31A_Cargar = 1
             End If
 
-            Dim _AntigAnios As Long = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
-            If DateAdd(DateInterval.Year, _AntigAnios, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then _AntigAnios -= 1
+            Dim _AntigAnios As Long = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
             Dim _Antiguedad As Integer = _AntigAnios + 1
             Dim row() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & _Antiguedad & "'")
 

@@ -24,9 +24,7 @@ Partial Public Class CLS_BELRETRO
                 ' c_SAR_PROVISION_SAR_ adds it to the day count.
                 MeasAntigueda = IIf(Mid(mPERIODO.Categoria, 1, 1) = "S", 1, 0)
                 ' Completed years of service up to FechaFinal, plus 1.
-                Dim AntigAnios As Long = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, _
-                                                  mPERIODO.FechaFinal)
-                If DateAdd(DateInterval.Year, AntigAnios, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then AntigAnios -= 1
+                Dim AntigAnios As Long = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
                 Dim Antiguedad As Integer = AntigAnios + 1
                 ' Antiguedad is matched as a quoted string against the table. When no row exists
                 ' for this worker type and seniority, nPrima stays 0.

@@ -622,8 +622,7 @@ Partial Public Class CLS_BELRETRO
                         ' Completed years of service up to FechaFinal, plus 1. A December hire
                         ' and a January period end count as 0 completed years, plus 1 gives 1.
                         ' The lookup row therefore depends on this count.
-                        Dim mAntigAnios As Long = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
-                        If DateAdd(DateInterval.Year, mAntigAnios, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then mAntigAnios -= 1
+                        Dim mAntigAnios As Long = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
                         Dim mAntigDias As Integer = mAntigAnios + 1
 
                         ' Single quotes are doubled so the worker type cannot break the

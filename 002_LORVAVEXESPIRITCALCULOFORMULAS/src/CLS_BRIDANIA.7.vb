@@ -612,10 +612,8 @@ Partial Public Class CLS_BRIDANIA
             If nDIASMES = 31 And Mid(mCPER.Categoria, 1, 1) = "Q" And mCPER.IsMesFin And Mid(mCTRA.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then iDIASPRO = 1
 
 
-            ' DateDiff by year counts calendar-year changes, not full years, so one year is taken
-            ' back when the anniversary has not been reached by the period end.
-            Dim dANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
-            If DateAdd(DateInterval.Year, dANTIGUEDAD - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then dANTIGUEDAD -= 1
+            ' Completed years at the period end, plus 1.
+            Dim dANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Dim dsDiasAgui As DataRow() = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & dANTIGUEDAD & "'")
 

@@ -43,8 +43,7 @@ Partial Public Class CLS_CALDENOR
             With mCONCEPTOS
                 ' Completed years plus one, the seniority key used in the table lookup; someone
                 ' hired in December with a period ending the next January gets 1.
-                Dim antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
-                If DateAdd(DateInterval.Year, antiguedad - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then antiguedad -= 1
+                Dim antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim dias_aguinaldo As Integer
                 Dim aguinaldo As Double
                 Dim DT As Data.DataTable
@@ -77,8 +76,7 @@ Partial Public Class CLS_CALDENOR
                         If (DiasMes = 31 And Mid(.Categoria, 1, 1) = "Q" And .IsMesFin And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza) Then
                             adicional = 1
                         End If
-                        Dim antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
-                        If DateAdd(DateInterval.Year, antiguedad - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then antiguedad -= 1
+                        Dim antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                         Dim dias_aguinaldo As Integer
                         Dim aguinaldo As Double
                         Dim DT As Data.DataTable
@@ -111,8 +109,7 @@ Partial Public Class CLS_CALDENOR
                         If (DiasMes = 31 And Mid(.Categoria, 1, 1) = "Q" And .IsMesFin And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza) Then
                             adicional = 1
                         End If
-                        Dim antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
-                        If DateAdd(DateInterval.Year, antiguedad - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then antiguedad -= 1
+                        Dim antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                         Dim dias_vacaciones As Integer
                         Dim vacaciones As Double
                         Dim DT As Data.DataTable
@@ -134,8 +131,7 @@ Partial Public Class CLS_CALDENOR
     Public Function c_PROPV_PROVISION_PRIMA_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                Dim antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
-                If DateAdd(DateInterval.Year, antiguedad - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then antiguedad -= 1
+                Dim antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim dias_vacaciones As Integer
                 Dim porcentaje_prima As Double
                 Dim pantorial As Double

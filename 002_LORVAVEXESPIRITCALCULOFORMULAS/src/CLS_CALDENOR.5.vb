@@ -182,11 +182,8 @@ Partial Public Class CLS_CALDENOR
                         KDay = 1
                     End If
 
-                    ' DateDiff by year counts calendar-year boundaries crossed; one is taken off
-                    ' when the anniversary has not been reached, giving completed years. Adding 1
-                    ' makes the first year key 1. The key is matched as text against antiguedad.
-                    qryDIASAGUINALDO = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
-                    If DateAdd(DateInterval.Year, qryDIASAGUINALDO - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then qryDIASAGUINALDO -= 1
+                    ' Completed years plus 1, so the first year key is 1. The key is matched as text against antiguedad.
+                    qryDIASAGUINALDO = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                     TABLA = MOD_TABLAS.dbTIPOSINTEGRACION
                     dataROW = TABLA.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & CStr(qryDIASAGUINALDO) & "'")
                     ' If no row matches the worker type and seniority, factor stays 0 and the

@@ -177,7 +177,7 @@ Dim mTrab  = mTRABAJADOR
             Dim mDRs() As DataRow
             ' Seniority counts completed anniversaries plus one. A hire in December with a period
             ' ending the next January gives 1.
-            Dim mANTI As Integer = fnANTIGUEDAD(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
+            Dim mANTI As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' Seniority is compared as text. When no row matches, the amount stays 0 and the
             ' concept is set to 0.
             mDRs = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTI & "'")
@@ -209,7 +209,7 @@ Dim mTrab  = mTRABAJADOR
             If mDMe = 31 And Mid(mPTR.Categoria, 1, 1) = "Q" And mPTR.IsMesFin = True And Mid(mTRAB.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then mAproxConf = 1
 
             Dim mDRs() As DataRow
-            Dim mANTI As Integer = fnANTIGUEDAD(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
+            Dim mANTI As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             mDRs = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTI & "'")
             Dim mDiasV As Integer
             Dim mMonto As Double
@@ -288,7 +288,7 @@ Dim mTrab  = mTRABAJADOR
             Dim mCR01 As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim SMid As Integer = IIf(Mid(mPERIODO.Categoria, 1, 1) = "S", 1, 0)
             Dim mDRs() As DataRow
-            Dim mANTI As Integer = fnANTIGUEDAD(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
+            Dim mANTI As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             mDRs = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTI & "'")
             Dim mDiasV As Integer
             Dim mMonto As Double
@@ -481,11 +481,6 @@ Dim mTrab  = mTRABAJADOR
 
     End Sub
 
-    Private Function fnANTIGUEDAD(ByVal mIngreso As Date, ByVal mFinal As Date) As Integer
-        Dim mAnios As Integer = CInt(DateDiff(DateInterval.Year, mIngreso, mFinal))
-        If DateAdd(DateInterval.Year, mAnios, mIngreso) > mFinal Then mAnios -= 1
-        Return mAnios + 1
-    End Function
 
 
 #End Region

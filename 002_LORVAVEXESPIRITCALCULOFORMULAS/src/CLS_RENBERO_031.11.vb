@@ -382,11 +382,9 @@ Partial Public Class CLS_RENBERO_031
 
         Try
             mvarCONCEPTOS = mCONCEPTOS
-            ' DateDiff by year counts calendar-year boundaries, so one is taken off while the
-            ' anniversary is not yet reached. A December hire with a period ending the next
-            ' January gets row year 1.
-            mvarAÑO = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
-            If DateAdd(DateInterval.Year, mvarAÑO - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then mvarAÑO -= 1
+            ' Completed years plus 1. A December hire with a period ending the next January gets
+            ' row year 1.
+            mvarAÑO = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' antiguedad is matched as a quoted string. No match for the worker type and year
             ' leaves the provision at 0.
             mvarDataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mvarAÑO & "'")
@@ -436,8 +434,7 @@ Partial Public Class CLS_RENBERO_031
             End If
             '//////////////////////////////////////////////////////////////////////////////////////
             ' VALIDANDO DEL PERIODO DE CALCULO EL AÑO DE DIAS CONSTITUCIONALES ADICIONANDO 1 A LA FECHA FINAL DEL PERIODO YA QUE EMPIEZA EN 0
-            mvarAÑO = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
-            If DateAdd(DateInterval.Year, mvarAÑO - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then mvarAÑO -= 1
+            mvarAÑO = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' Same year rule as PROAG. No matching row leaves AGUI at 0.
             mvarDataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & (mvarAÑO) & "'")
             If mvarDataRow.Length > 0 Then
@@ -487,8 +484,7 @@ Partial Public Class CLS_RENBERO_031
             End If
 
             '//////////////////////////////////////////////////////////////////////////////////////
-            mvarAÑO = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
-            If DateAdd(DateInterval.Year, mvarAÑO - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then mvarAÑO -= 1
+            mvarAÑO = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             mvarDataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & (mvarAÑO) & "'")
             If mvarDataRow.Length > 0 Then
                 lmvarDIAS_VACACIONES = mvarDataRow(0).Item("dias_vacaciones")
@@ -522,8 +518,7 @@ Partial Public Class CLS_RENBERO_031
         Try
             mvarCONCEPTOS = mCONCEPTOS
             '/////////////////////////////////////////////////////////////////////////////
-            mvarAÑO = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
-            If DateAdd(DateInterval.Year, mvarAÑO - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then mvarAÑO -= 1
+            mvarAÑO = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             mvarDataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & (mvarAÑO) & "'")
             If mvarDataRow.Length > 0 Then
                 lmvarDIAS_VACACIONES = mvarDataRow(0).Item("dias_vacaciones")

@@ -222,12 +222,9 @@ Partial Public Class CLS_RENBERO_031
                             If lDiasMes = 31 And Mid(.Categoria, 1, 1) = "Q" And .IsMesFin And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                                 lAguinaldo_confianza = 1
                             End If
-                            ' DateDiff by year counts calendar-year boundaries, not full years, so
-                            ' one is taken off when the anniversary has not yet been reached. A
-                            ' hire in June and a period ending the following January give 0 + 1 =
-                            ' 1.
-                            Dim lANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
-                            If DateAdd(DateInterval.Year, lANTIGUEDAD - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then lANTIGUEDAD -= 1
+                            ' Completed years plus 1. A hire in June and a period ending the
+                            ' following January give 0 + 1 = 1.
+                            Dim lANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                             Dim lDias_Aguinaldo As Integer
                             Dim lANGUI_ANUAL As Double
 

@@ -47,10 +47,8 @@ Partial Public Class CLS_BRIDANIA
 
             End If
 
-            ' DateDiff by year counts calendar-year changes, not full years, so one year is taken
-            ' back when the anniversary has not been reached by the period end.
-            lAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
-            If DateAdd(DateInterval.Year, lAntiguedad - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then lAntiguedad -= 1
+            ' Completed years at the period end, plus 1.
+            lAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' Apostrophes in the worker type are doubled so they stay inside the quoted literal of
             ' the DataTable.Select filter.
             DR = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim().Replace("'", "''") & "' AND antiguedad = '" & lAntiguedad & "'")
@@ -128,8 +126,7 @@ Graba:
             Dim DR As DataRow()
 
             lFac = IIf(Mid(mPERIODO.Categoria, 1, 1) = "S", 1, 0)
-            lAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
-            If DateAdd(DateInterval.Year, lAntiguedad - 1, mTRABAJADOR.FechaIngreso) > mPERIODO.FechaFinal Then lAntiguedad -= 1
+            lAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             DR = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim().Replace("'", "''") & "' AND antiguedad = '" & lAntiguedad & "'")
 
 BuscaDias:
