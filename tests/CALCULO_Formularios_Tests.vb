@@ -234,6 +234,36 @@ Public Class CALCULO_Formularios_Tests
         Assert.Equal(primera, Importe("8591", "202693", "11"), 2)
     End Sub
 
+    ''' <summary>Registra y calcula (CLS_FINIQUITO.CalculoFiniquito, cultura es-MX) el finiquito F01 del trabajador con
+    ''' ingreso el 1/2/2025, baja el 15/12/2025 y aplicación el 15/12/2026; revisa que no haya avisos y regresa el
+    ''' aguinaldo (30). Borra el finiquito al terminar.</summary>
+    Private Shared Function AguinaldoDeFiniquitoDeUnAnioAnterior(ByVal trabajador As String, ByVal nombre As String, ByVal rfc As String, ByVal empresa As String, ByVal sueldo As Double, ByVal integrado As Double) As Double
+        Dim cultura As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
+        Dim f As New CLS_FINIQUITO
+        Try
+            System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("es-MX")
+            With f
+                .ClaveTrabajador = trabajador : .Nombre = nombre : .RFC = rfc
+                .ClaveCompania = empresa : .ClaveSucursal = "CLI" : .ClaveDepartamento = "ADM" : .ClavePuesto = "AUX"
+                .TipoFactor = "CONFIANZA" : .FactorIntegracion = 1.0455 : .SalarioDiario = sueldo : .SalarioIntegrado = integrado
+                .FechaIngreso = New Date(2025, 2, 1) : .FechaBaja = New Date(2025, 12, 15)
+                .ClaveFiniquito = "F01" : .ClaveCausa = "RV" : .ConsideraNomina = False
+                .FechaAplicacion = New Date(2026, 12, 15) : .Fecha_Pago = .FechaAplicacion : .LiquidaSaldos = "NO" : .Historial_Vig = "NO"
+                .Cheque = 0 : .operacion = "N" : .modo = "MANUAL" : .Categoria = "NORMAL"
+                .DiasAguinaldo = 15 : .DiasVacaciones = 14 : .PorcentajePrima = 25
+            End With
+            Dim textos As List(Of String) = Avisos(Sub()
+                                                       f.Insert()
+                                                       f.CalculoFiniquito(True, empresa)
+                                                   End Sub)
+            Assert.True(textos.Count = 0, String.Join(" | ", textos))
+            Return FINIQUITOS_Anuales_Tests.Concepto(f.Id, "30")
+        Finally
+            System.Threading.Thread.CurrentThread.CurrentCulture = cultura
+            FINIQUITOS_Anuales_Tests.Ejecuta("DELETE FROM dbFINIQUITOS_DET WHERE ID_FINIQUITO = @P0; DELETE FROM dbFINIQUITOS WHERE ID = @P0", f.Id)
+        End Try
+    End Function
+
     ''' <summary>
     ''' Finiquito de la empresa BAHIA (CLS_BAHIA_fin) con baja el 15/12/2025, aplicado en el periodo de diciembre de 2026:
     ''' el aguinaldo proporcional cuenta desde el ingreso (1/2/2025) hasta la baja, 318 días de los 15 de aguinaldo al
@@ -241,120 +271,28 @@ Public Class CALCULO_Formularios_Tests
     ''' </summary>
     <Fact>
     Public Sub Bahia_FiniquitoDeUnAnioAnterior_PagaElAguinaldoDeEseAnio()
-        Dim cultura As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
-        Dim f As New CLS_FINIQUITO
-        Try
-            System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("es-MX")
-            With f
-                .ClaveTrabajador = "8581" : .Nombre = "BAEZ HIDALGO ANA" : .RFC = "BAHA870808AB8"
-                .ClaveCompania = "858" : .ClaveSucursal = "CLI" : .ClaveDepartamento = "ADM" : .ClavePuesto = "AUX"
-                .TipoFactor = "CONFIANZA" : .FactorIntegracion = 1.0455 : .SalarioDiario = 480 : .SalarioIntegrado = 501.84
-                .FechaIngreso = New Date(2025, 2, 1) : .FechaBaja = New Date(2025, 12, 15)
-                .ClaveFiniquito = "F01" : .ClaveCausa = "RV" : .ConsideraNomina = False
-                .FechaAplicacion = New Date(2026, 12, 15) : .Fecha_Pago = .FechaAplicacion : .LiquidaSaldos = "NO" : .Historial_Vig = "NO"
-                .Cheque = 0 : .operacion = "N" : .modo = "MANUAL" : .Categoria = "NORMAL"
-                .DiasAguinaldo = 15 : .DiasVacaciones = 14 : .PorcentajePrima = 25
-            End With
-            Dim textos As List(Of String) = Avisos(Sub()
-                                                       f.Insert()
-                                                       f.CalculoFiniquito(True, "858")
-                                                   End Sub)
-            Assert.True(textos.Count = 0, String.Join(" | ", textos))
-            Assert.Equal(15 / 365 * 318 * 480, FINIQUITOS_Anuales_Tests.Concepto(f.Id, "30"), 2)
-        Finally
-            System.Threading.Thread.CurrentThread.CurrentCulture = cultura
-            FINIQUITOS_Anuales_Tests.Ejecuta("DELETE FROM dbFINIQUITOS_DET WHERE ID_FINIQUITO = @P0; DELETE FROM dbFINIQUITOS WHERE ID = @P0", f.Id)
-        End Try
+        Assert.Equal(15 / 365 * 318 * 480, AguinaldoDeFiniquitoDeUnAnioAnterior("8581", "BAEZ HIDALGO ANA", "BAHA870808AB8", "858", 480, 501.84), 2)
     End Sub
 
     ''' <summary>El mismo finiquito de un año anterior en PELDADOR (CLS_PELDADOR_fin): 318 días de los 15 de aguinaldo
     ''' al sueldo de 450.</summary>
     <Fact>
     Public Sub Peldador_FiniquitoDeUnAnioAnterior_PagaElAguinaldoDeEseAnio()
-        Dim cultura As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
-        Dim f As New CLS_FINIQUITO
-        Try
-            System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("es-MX")
-            With f
-                .ClaveTrabajador = "8521" : .Nombre = "PEREZ DIAZ LAURA" : .RFC = "PEDL810202AB2"
-                .ClaveCompania = "852" : .ClaveSucursal = "CLI" : .ClaveDepartamento = "ADM" : .ClavePuesto = "AUX"
-                .TipoFactor = "CONFIANZA" : .FactorIntegracion = 1.0455 : .SalarioDiario = 450 : .SalarioIntegrado = 470.48
-                .FechaIngreso = New Date(2025, 2, 1) : .FechaBaja = New Date(2025, 12, 15)
-                .ClaveFiniquito = "F01" : .ClaveCausa = "RV" : .ConsideraNomina = False
-                .FechaAplicacion = New Date(2026, 12, 15) : .Fecha_Pago = .FechaAplicacion : .LiquidaSaldos = "NO" : .Historial_Vig = "NO"
-                .Cheque = 0 : .operacion = "N" : .modo = "MANUAL" : .Categoria = "NORMAL"
-                .DiasAguinaldo = 15 : .DiasVacaciones = 14 : .PorcentajePrima = 25
-            End With
-            Dim textos As List(Of String) = Avisos(Sub()
-                                                       f.Insert()
-                                                       f.CalculoFiniquito(True, "852")
-                                                   End Sub)
-            Assert.True(textos.Count = 0, String.Join(" | ", textos))
-            Assert.Equal(15 / 365 * 318 * 450, FINIQUITOS_Anuales_Tests.Concepto(f.Id, "30"), 2)
-        Finally
-            System.Threading.Thread.CurrentThread.CurrentCulture = cultura
-            FINIQUITOS_Anuales_Tests.Ejecuta("DELETE FROM dbFINIQUITOS_DET WHERE ID_FINIQUITO = @P0; DELETE FROM dbFINIQUITOS WHERE ID = @P0", f.Id)
-        End Try
+        Assert.Equal(15 / 365 * 318 * 450, AguinaldoDeFiniquitoDeUnAnioAnterior("8521", "PEREZ DIAZ LAURA", "PEDL810202AB2", "852", 450, 470.48), 2)
     End Sub
 
     ''' <summary>El mismo finiquito de un año anterior en REEF (CLS_REEF_fin): 318 días de los 15 de aguinaldo
     ''' al sueldo de 300.</summary>
     <Fact>
     Public Sub Reef_FiniquitoDeUnAnioAnterior_PagaElAguinaldoDeEseAnio()
-        Dim cultura As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
-        Dim f As New CLS_FINIQUITO
-        Try
-            System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("es-MX")
-            With f
-                .ClaveTrabajador = "8601" : .Nombre = "RIOS ESPINOSA FERNANDO" : .RFC = "RIEF890101AC0"
-                .ClaveCompania = "860" : .ClaveSucursal = "CLI" : .ClaveDepartamento = "ADM" : .ClavePuesto = "AUX"
-                .TipoFactor = "CONFIANZA" : .FactorIntegracion = 1.0455 : .SalarioDiario = 300 : .SalarioIntegrado = 313.65
-                .FechaIngreso = New Date(2025, 2, 1) : .FechaBaja = New Date(2025, 12, 15)
-                .ClaveFiniquito = "F01" : .ClaveCausa = "RV" : .ConsideraNomina = False
-                .FechaAplicacion = New Date(2026, 12, 15) : .Fecha_Pago = .FechaAplicacion : .LiquidaSaldos = "NO" : .Historial_Vig = "NO"
-                .Cheque = 0 : .operacion = "N" : .modo = "MANUAL" : .Categoria = "NORMAL"
-                .DiasAguinaldo = 15 : .DiasVacaciones = 14 : .PorcentajePrima = 25
-            End With
-            Dim textos As List(Of String) = Avisos(Sub()
-                                                       f.Insert()
-                                                       f.CalculoFiniquito(True, "860")
-                                                   End Sub)
-            Assert.True(textos.Count = 0, String.Join(" | ", textos))
-            Assert.Equal(15 / 365 * 318 * 300, FINIQUITOS_Anuales_Tests.Concepto(f.Id, "30"), 2)
-        Finally
-            System.Threading.Thread.CurrentThread.CurrentCulture = cultura
-            FINIQUITOS_Anuales_Tests.Ejecuta("DELETE FROM dbFINIQUITOS_DET WHERE ID_FINIQUITO = @P0; DELETE FROM dbFINIQUITOS WHERE ID = @P0", f.Id)
-        End Try
+        Assert.Equal(15 / 365 * 318 * 300, AguinaldoDeFiniquitoDeUnAnioAnterior("8601", "RIOS ESPINOSA FERNANDO", "RIEF890101AC0", "860", 300, 313.65), 2)
     End Sub
 
     ''' <summary>El mismo finiquito de un año anterior en SELTERA (CLS_SELTERA_fin): 318 días de los 15 de
     ''' aguinaldo al sueldo de 350.</summary>
     <Fact>
     Public Sub Seltera_FiniquitoDeUnAnioAnterior_PagaElAguinaldoDeEseAnio()
-        Dim cultura As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
-        Dim f As New CLS_FINIQUITO
-        Try
-            System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("es-MX")
-            With f
-                .ClaveTrabajador = "8611" : .Nombre = "SERRANO TERAN ALMA" : .RFC = "SETA900202AC1"
-                .ClaveCompania = "861" : .ClaveSucursal = "CLI" : .ClaveDepartamento = "ADM" : .ClavePuesto = "AUX"
-                .TipoFactor = "CONFIANZA" : .FactorIntegracion = 1.0455 : .SalarioDiario = 350 : .SalarioIntegrado = 365.93
-                .FechaIngreso = New Date(2025, 2, 1) : .FechaBaja = New Date(2025, 12, 15)
-                .ClaveFiniquito = "F01" : .ClaveCausa = "RV" : .ConsideraNomina = False
-                .FechaAplicacion = New Date(2026, 12, 15) : .Fecha_Pago = .FechaAplicacion : .LiquidaSaldos = "NO" : .Historial_Vig = "NO"
-                .Cheque = 0 : .operacion = "N" : .modo = "MANUAL" : .Categoria = "NORMAL"
-                .DiasAguinaldo = 15 : .DiasVacaciones = 14 : .PorcentajePrima = 25
-            End With
-            Dim textos As List(Of String) = Avisos(Sub()
-                                                       f.Insert()
-                                                       f.CalculoFiniquito(True, "861")
-                                                   End Sub)
-            Assert.True(textos.Count = 0, String.Join(" | ", textos))
-            Assert.Equal(15 / 365 * 318 * 350, FINIQUITOS_Anuales_Tests.Concepto(f.Id, "30"), 2)
-        Finally
-            System.Threading.Thread.CurrentThread.CurrentCulture = cultura
-            FINIQUITOS_Anuales_Tests.Ejecuta("DELETE FROM dbFINIQUITOS_DET WHERE ID_FINIQUITO = @P0; DELETE FROM dbFINIQUITOS WHERE ID = @P0", f.Id)
-        End Try
+        Assert.Equal(15 / 365 * 318 * 350, AguinaldoDeFiniquitoDeUnAnioAnterior("8611", "SERRANO TERAN ALMA", "SETA900202AC1", "861", 350, 365.93), 2)
     End Sub
 
 End Class
