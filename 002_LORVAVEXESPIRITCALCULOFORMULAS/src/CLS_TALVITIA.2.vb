@@ -40,11 +40,11 @@ Partial Public Class CLS_TALVITIA
                                 NUM += 1
                                 ' Rows are merged only while consecutive rows share the same week.
                                 ' A week that comes back after another week starts a new entry
-                                ' with the same key. Because nSem starts at 0, a first row of week
-                                ' 0 takes the lookup branch.
-                                If HORAS.Semana <> nSem Then
+                                ' with the same key. The first row always starts a new entry.
+                                If NUM = 1 OrElse HORAS.Semana <> nSem Then
                                     Hrs = New CLS_TIEMPoEXTRA
                                     Hrs.ClaveConcepto = HORAS.Semana.ToString
+                                    HH.Add(Hrs)
                                 Else
                                     Hrs = HH(HORAS.Semana.ToString)
                                 End If
@@ -64,7 +64,6 @@ Partial Public Class CLS_TALVITIA
                                     Hrs.Semana = HORAS.Semana
 
                                 End With
-                                HH.Add(Hrs)
                                 nSem = HORAS.Semana
 
                             Next
