@@ -215,6 +215,10 @@ Partial Public Class CLS_TALVITIA : Implements I_FORMULARIO
                 Else
                     oCONCEPTOS("21").Total = 0
                 End If
+                ' Only the part of the yearly threshold not yet used this year is available.
+                If oCNANUALES IsNot Nothing AndAlso Not oPERIODO.IsAnioInicio Then
+                    umbralEXENTO = Math.Max(umbralEXENTO - oCNANUALES("EX21").AcumuladoAnual, 0)
+                End If
                 ' EX21 is reset before the split. When Total is 0, Exento and Gravado keep their
                 ' previous values.
                 oCONCEPTOS("EX21").Total = 0 'siempre comienza en EXCENTO = 0, ya que se va toda a gravado NO EXENTO
@@ -324,6 +328,7 @@ Partial Public Class CLS_TALVITIA : Implements I_FORMULARIO
                     Else
                         'exento=0
                         oCONCEPTOS("EX21").Total = 0
+                        oCONCEPTOS("PGR1").Total += oCONCEPTOS("21").Total
                         oCONCEPTOS("21").Exento = 0
                         oCONCEPTOS("21").Gravado = oCONCEPTOS("21").Total - oCONCEPTOS("21").Exento
                     End If
@@ -331,9 +336,9 @@ Partial Public Class CLS_TALVITIA : Implements I_FORMULARIO
                 End If
             Else
                 'si no hay acumulados, exento el mas barato
-                If umbralEXENTO > oCONCEPTOS("21").Total And oCONCEPTOS("21").Total > 0 Then
+                If umbralEXENTO > oCONCEPTOS("21").Total And oCONCEPTOS("21").Total >= 0 Then
                     oCONCEPTOS("EX21").Total = oCONCEPTOS("21").Total
-                    oCONCEPTOS("PGR1").Total += oCONCEPTOS("21").Total - umbralEXENTO
+                    oCONCEPTOS("PGR1").Total += oCONCEPTOS("21").Total - oCONCEPTOS("EX21").Total
                     oCONCEPTOS("21").Exento = oCONCEPTOS("21").Total
                     oCONCEPTOS("21").Gravado = oCONCEPTOS("21").Total - oCONCEPTOS("21").Exento
                 Else
@@ -459,7 +464,7 @@ Partial Public Class CLS_TALVITIA : Implements I_FORMULARIO
                     End If
                 Else
                     'si no hay acumulados, exento el mas barato
-                    If umbralEXENTO > oCONCEPTOS("21").Total And oCONCEPTOS("21").Total > 0 Then
+                    If oCONCEPTOS("21").Total >= umbralEXENTO Then
                         oCONCEPTOS("EX21").Total = umbralEXENTO
                         oCONCEPTOS("PGR1").Total += oCONCEPTOS("21").Total - umbralEXENTO
                         oCONCEPTOS("21").Exento = umbralEXENTO
@@ -529,7 +534,7 @@ Partial Public Class CLS_TALVITIA : Implements I_FORMULARIO
                 End If
             Else
                 'si no hay acumulados, exento el mas barato
-                If umbralEXENTO > oCONCEPTOS("21").Total And oCONCEPTOS("21").Total > 0 Then
+                If umbralEXENTO > oCONCEPTOS("21").Total And oCONCEPTOS("21").Total >= 0 Then
                     oCONCEPTOS("EX21").Total = oCONCEPTOS("21").Total
                     oCONCEPTOS("21").Exento = oCONCEPTOS("21").Total
                     oCONCEPTOS("21").Gravado = oCONCEPTOS("21").Total - oCONCEPTOS("21").Exento
