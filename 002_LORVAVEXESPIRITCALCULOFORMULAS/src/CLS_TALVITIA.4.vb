@@ -474,7 +474,7 @@ As Object 'Implements I_FORMULARIO.p_44A_DevolucionFondoAhorroEmpresa
                         .Total = 0
                     End If
                     .Exento = .Total
-                    mCONCEPTOS("EX44").Total = .Exento
+                    mCONCEPTOS("EX44").Total += .Exento
                 Else
                     If Not mSALDOS("54A") Is Nothing Then
                         .Total = CDbl(mSALDOS("54A").Saldo)
