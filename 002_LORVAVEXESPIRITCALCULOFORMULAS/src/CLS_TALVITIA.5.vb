@@ -122,7 +122,7 @@ Partial Public Class CLS_TALVITIA
                         ' The period amount is projected to DiasProyecta days so the monthly table
                         ' applies. For example, 15000 over 15 days with DiasProyecta 30.4 gives
                         ' 30400.
-                        PERCEPCION = (.Item("PGR1").Total + .Item("PSGR").Total) / SDISR_TOTAL * DiasProyecta
+                        PERCEPCION = (mANUALES("PGR1").AcumuladoMensual + .Item("PGR1").Total + mANUALES("PSGR").AcumuladoMensual + .Item("PSGR").Total) / SDISR_TOTAL * DiasProyecta
                     End If
 
                     ' A captured PGR1 overrides the projected or accumulated base computed just
