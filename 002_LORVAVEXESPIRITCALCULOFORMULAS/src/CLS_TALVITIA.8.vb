@@ -622,11 +622,11 @@ Partial Public Class CLS_TALVITIA : Implements I_FORMULARIO
 
             ' Every concept in the collection is visited, including 49 itself.
             For Each mCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
-                ' Each key in ConceptosPrevisionSocial must be followed by a comma, the last one
-                ' too, or it is not found.
-                ConcPrevision = mCONCEPTO.Clave.Trim() & ","
+                ' Both the key and ConceptosPrevisionSocial are bounded by commas, so only a whole
+                ' key matches, and the last key in the list needs no trailing comma.
+                ConcPrevision = "," & mCONCEPTO.Clave.Trim() & ","
                 ' Only perceptions (TipoConcepto "P") whose key is in the list are added.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, ConcPrevision) And _
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", ConcPrevision) And _
                     (mCONCEPTO.TipoConcepto.Trim() = "P") Then
 
                     ' This adds onto whatever 49.Total already holds, so it must start at zero and
