@@ -256,7 +256,7 @@ Partial Public Class CLS_TALVITIA
             End If
             '//////////////
 
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' Needs a row matching both worker type and seniority year. With no row the provision
             ' stays 0 and the total is still overwritten with 0.
             dtTIPOSINTEGRACION = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
@@ -308,7 +308,7 @@ Partial Public Class CLS_TALVITIA
             End If
             '//////////////
 
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             dtTIPOSINTEGRACION = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
             If dtTIPOSINTEGRACION.Length > 0 Then
                 dias_vacaciones = dtTIPOSINTEGRACION(0)("dias_vacaciones")
@@ -379,7 +379,7 @@ Partial Public Class CLS_TALVITIA
                 PagoConfianza = 0
             End If
 
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             dtTIPOSINTEGRACION = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
             If dtTIPOSINTEGRACION.Length > 0 Then
                 dias_vacaciones = dtTIPOSINTEGRACION(0)("dias_vacaciones")
@@ -408,18 +408,18 @@ Partial Public Class CLS_TALVITIA
             mCONCEPTOS("B2%N").Total = 0
             mCONCEPTOS("BIETU").Total = 0
             For Each mCONCEPTO In mCONCEPTOS
-                ' The trailing comma keeps "P1" from matching inside "P10,". It requires every
-                ' entry in the list to end with a comma, including the last one.
+                ' The key and Conceptos2pSn are both bounded by commas, so "1" does not match
+                ' inside "21", and the last key in the list needs no trailing comma.
                 lCadena = mCONCEPTO.Clave.Trim & ","
-                If InStr(gPARAMS02.Conceptos2pSn, lCadena) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & lCadena) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
                     ' The parameter is used as a fraction, not a percent. A value of 0.02 on 1000
                     ' adds 20.
                     mCONCEPTOS("2%SN").Total += mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
                     mCONCEPTOS("B2%N").Total += mCONCEPTO.Total
                 End If
-                ' This match has no comma and no type or Totaliza filter, so any concept whose key
-                ' appears inside the list counts, deductions included.
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
+                ' This match has no type or Totaliza filter, so any concept whose key is listed
+                ' counts, deductions included.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim & ",") Then
                     mCONCEPTOS("BIETU").Total += mCONCEPTO.Total
                 End If
             Next
