@@ -443,16 +443,14 @@ Partial Public Class CLS_TALVITIA
             With mCONCEPTOS.Item("02I")
                 If .Capturado Then
                     If .Cap1 <> 0 Then
-                        ' Captured days go to DIASC, and in this path the amount is made negative.
+                        ' Captured days go to DIASC and are paid at the daily wage, as on the
+                        ' non-captured path; the amount is positive.
                         mCONCEPTOS.Item("DIASC").Total = .Cap1
-                        .Total = (.Cap1 * mTRABAJADOR.SueldoDiario) * -1
+                        .Total = (.Cap1 * mTRABAJADOR.SueldoDiario)
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2
                     Else
                         .Total = 0
-                    End If
-                    If .Total > 0 Then
-                        .Total = .Total * -1
                     End If
                 Else
                     .Cap1 = mCONCEPTOS.Item("DIASC").Total
