@@ -47,12 +47,11 @@ Partial Public Class CLS_TALVIVEL
                                     .Item("19").Gravado = .Item("19").Total - .Item("19").Exento
                                 End If
                             ElseIf .Item("19").Cap1 <> 0 Then
-                                ' InStr returns the match position, read as True when nonzero.
-                                ' Matching is by substring within the parameter list, so a key
-                                ' contained inside a longer listed key also matches.
-                                If InStr(gPARAMS02.NoPagaPrimaDominicalTT, mTRABAJADOR.TipoTrabajador.Trim) Then Exit Function
-                                If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, mTRABAJADOR.ClaveDepartamento.Trim) Then Exit Function
-                                If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, mTRABAJADOR.ClavePuesto.Trim) Then Exit Function
+                                ' A blank key matches nothing, and a key matches only a whole entry
+                                ' of the comma-separated list, so "1" does not match "12".
+                                If mTRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then Exit Function
+                                If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                                If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then Exit Function
                                 ' Each Exit Function here also skips adding EX19 into EXEN at the
                                 ' end, and leaves 19's Total as it was.
                                 If mTRABAJADOR.Descanso1.Trim = "DOMINGO" Or mTRABAJADOR.Descanso2.Trim = "DOMINGO" Then Exit Function
@@ -168,8 +167,8 @@ Partial Public Class CLS_TALVIVEL
 #Region "p_21 PRIMA_VACACIONAL Definida"
     ''' <summary>
     ''' A captured concept is priced here directly as Cap1 days times the daily wage times the
-    ''' f_pvaca percent. It is marked fully exempt in EX21 without the annual ceiling, without
-    ''' setting Exento or Gravado, and without adding to EXEN or PGR1. Otherwise
+    ''' f_pvaca percent. Its exempt part in EX21 is capped by the annual ceiling, the excess is
+    ''' taxed into PGR1, Exento and Gravado are set and EX21 is added to EXEN. Otherwise
     ''' gPARAMS02.TipoPrimaVacacional picks P, A or C, and any other value computes nothing.
     ''' </summary>
     Function p_21_PRIMA_VACACIONAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
@@ -182,7 +181,18 @@ Partial Public Class CLS_TALVIVEL
                             'Revisamos principalmente si fue capturado
                             If mCONCEPTOS.Item("21").Capturado Then
                                 mCONCEPTOS.Item("21").Total = mCONCEPTOS.Item("21").Cap1 * mTRABAJADOR.SueldoDiario * (mTRABAJADOR.f_pvaca / 100)
-                                mCONCEPTOS.Item("EX21").Total = mCONCEPTOS.Item("21").Total
+                                Dim miTopeExento As Double = GetSalarioMinimo_(mTRABAJADOR, mPERIODO) * 15
+                                If Not mCONCEPTOSANUALES Is Nothing AndAlso Not mPERIODO.IsAnioInicio Then miTopeExento = miTopeExento - mCONCEPTOSANUALES.Item("EX21").AcumuladoAnual
+                                If miTopeExento < 0 Then miTopeExento = 0
+                                If miTopeExento > mCONCEPTOS.Item("21").Total Then
+                                    mCONCEPTOS.Item("EX21").Total = mCONCEPTOS.Item("21").Total
+                                Else
+                                    mCONCEPTOS.Item("EX21").Total = miTopeExento
+                                    mCONCEPTOS.Item("PGR1").Total = mCONCEPTOS.Item("PGR1").Total + (mCONCEPTOS.Item("21").Total - miTopeExento)
+                                End If
+                                mCONCEPTOS.Item("21").Exento = mCONCEPTOS.Item("EX21").Total
+                                mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
+                                mCONCEPTOS.Item("EXEN").Total = mCONCEPTOS.Item("EXEN").Total + mCONCEPTOS.Item("EX21").Total
                             ElseIf gPARAMS02.TipoPrimaVacacional = "P" Then 'Parametro para saber si Paga prima vacacional como propocional o aniversario
                                 ' Captured concepts never reach this call, so the Capturado
                                 ' branches inside the proportional and captured variants only take
@@ -327,7 +337,7 @@ Partial Public Class CLS_TALVIVEL
                             ' f_pvaca values are rounded on assignment.
                             myDias_Vaca = mTRABAJADOR.f_vaca
                             ' The test below builds the anniversary from the hire day and month
-                            ' with the clock's current year, not the period's year. It requires
+                            ' in the period's year, Feb 29 falling on Feb 28. It requires
                             ' the hire date to precede FechaInicial and the anniversary to fall
                             ' between FechaInicial and FechaFinal.
                             myPorc_Vaca = mTRABAJADOR.f_pvaca
@@ -335,7 +345,9 @@ Partial Public Class CLS_TALVIVEL
                             'Revisamos si la fecha de ingreso es menor al Inicio de año
                             'Tomamos en cuenta los dias de vacaciones anuales, como aliciente para todo el año
 
-                            If (myFechaIngreso < mPERIODO.FechaInicial And mPERIODO.FechaInicial <= CDate(myFechaIngreso.Day.ToString & "/" & myFechaIngreso.Month.ToString & "/" & Date.Now.Year)) And (mPERIODO.FechaFinal >= CDate(myFechaIngreso.Day.ToString & "/" & myFechaIngreso.Month.ToString & "/" & Date.Now.Year)) Then
+                            Dim myAniversario As Date = New Date(mPERIODO.FechaInicial.Year, myFechaIngreso.Month, Math.Min(myFechaIngreso.Day, Date.DaysInMonth(mPERIODO.FechaInicial.Year, myFechaIngreso.Month)))
+                            If myAniversario < mPERIODO.FechaInicial Then myAniversario = New Date(mPERIODO.FechaFinal.Year, myFechaIngreso.Month, Math.Min(myFechaIngreso.Day, Date.DaysInMonth(mPERIODO.FechaFinal.Year, myFechaIngreso.Month)))
+                            If (myFechaIngreso < mPERIODO.FechaInicial And mPERIODO.FechaInicial <= myAniversario) And (mPERIODO.FechaFinal >= myAniversario) Then
 
                                 pANIOS_ANT = DateDiff(DateInterval.Day, myFechaIngreso, mPERIODO.FechaInicial.AddMonths(-2)) / 365
                                 pANIOS_ANT = Decimal.Truncate(pANIOS_ANT)
