@@ -242,16 +242,16 @@ Partial Public Class CLS_TALVIVEL
                                 End If
                             Else
                                 Dim strC As String
-                                ' The period dates are written into the filter as dd/MM/yyyy text,
-                                ' so the comparison depends on how fha194 compares to that text.
-                                strC = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and (fha194>='" & Format(mPERIODO.FechaInicial, "dd/MM/yyyy") & "' and fha194<='" & Format(mPERIODO.FechaFinal, "dd/MM/yyyy") & "') and (tipo ='R')"
+                                ' The period dates are written in the #MM/dd/yyyy# form, the
+                                ' DataTable literal date syntax.
+                                strC = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and (fha194>=#" & Format(mPERIODO.FechaInicial, "MM/dd/yyyy") & "# and fha194<=#" & Format(mPERIODO.FechaFinal, "MM/dd/yyyy") & "#) and (tipo ='R')"
 
                                 ' Rows of type R are counted, but the count is only used in DPPR.
                                 Rs1 = gdtFALTAS.Select(strC)
                                 'AUSENTISMOS DEL PERIODO
                                 mDPEND = Rs1.Length
 
-                                strC = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and (fha194>='" & Format(mPERIODO.FechaInicial, "dd/MM/yyyy") & "' and fha194<='" & Format(mPERIODO.FechaFinal, "dd/MM/yyyy") & "') and (tipo IN ('F','S'))"
+                                strC = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and (fha194>=#" & Format(mPERIODO.FechaInicial, "MM/dd/yyyy") & "# and fha194<=#" & Format(mPERIODO.FechaFinal, "MM/dd/yyyy") & "#) and (tipo IN ('F','S'))"
 
                                 ' Any row of type F or S in the period cancels the bonus.
                                 Rs1 = gdtFALTAS.Select(strC)
@@ -341,13 +341,13 @@ Partial Public Class CLS_TALVIVEL
                                 End If
                             Else
                                 Dim strC As String
-                                strC = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and (fha194>='" & Format(mPERIODO.FechaInicial, "dd/MM/yyyy") & "' and fha194<='" & Format(mPERIODO.FechaFinal, "dd/MM/yyyy") & "') and (tipo ='R')"
+                                strC = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and (fha194>=#" & Format(mPERIODO.FechaInicial, "MM/dd/yyyy") & "# and fha194<=#" & Format(mPERIODO.FechaFinal, "MM/dd/yyyy") & "#) and (tipo ='R')"
 
                                 Rs1 = gdtFALTAS.Select(strC)
                                 'AUSENTISMOS DEL PERIODO
                                 mDPEND = Rs1.Length
 
-                                strC = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and (fha194>='" & Format(mPERIODO.FechaInicial, "dd/MM/yyyy") & "' and fha194<='" & Format(mPERIODO.FechaFinal, "dd/MM/yyyy") & "') and (tipo IN ('F','S'))"
+                                strC = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and (fha194>=#" & Format(mPERIODO.FechaInicial, "MM/dd/yyyy") & "# and fha194<=#" & Format(mPERIODO.FechaFinal, "MM/dd/yyyy") & "#) and (tipo IN ('F','S'))"
 
                                 Rs1 = gdtFALTAS.Select(strC)
                                 'INCAPACIDADES DEL PERIODO
@@ -378,6 +378,7 @@ Partial Public Class CLS_TALVIVEL
                                 ' calculated before this function, or its later run would set its
                                 ' Total again.
                                 mCONCEPTOS.Item("40").Total = 0
+                                mCONCEPTOS.Item("40").Gravado = mCONCEPTOS.Item("40").Total - mCONCEPTOS.Item("40").Exento
                             End If
 
 
@@ -684,9 +685,9 @@ Partial Public Class CLS_TALVIVEL
                         .Total = 0
                     End If
                 Else
-                    ' This uses the same formula and the same "54" accumulated value as the worker
-                    ' settlement.
-                    .Total = mCONCEPTOS.Item("54").AcumuladoAnual - (mCONCEPTOS.Item("71").Total / 2)
+                    ' This uses the same formula as the worker settlement, with the company "54A"
+                    ' accumulated value.
+                    .Total = mCONCEPTOS.Item("54A").AcumuladoAnual - (mCONCEPTOS.Item("71").Total / 2)
                 End If
             End With
         Catch ex As System.Exception
