@@ -31,9 +31,9 @@ Partial Public Class CLS_TALVIVEL
                     ' The window starts at FechaUltimoMov only when that date falls inside it.
                     ' Absences before it in the same period are then not counted.
                     If (Trabajador.FechaUltimoMov >= vINI) And (Trabajador.FechaUltimoMov <= vFIN) Then vINI = Trabajador.FechaUltimoMov
-                    ' Dates are written as dd/MM/yyyy text in quotes. How they compare depends on
-                    ' the type of the fha194 column.
-                    vFILTROAUS = "(cve146='" & (Trabajador.Clave.Trim() & ("') and (fha194>='" & (Format(vINI, "dd/MM/yyyy") & ("' and fha194<='" & (Format(vFIN, "dd/MM/yyyy") & "') and (tipo ='C')")))))
+                    ' Dates are written in the #MM/dd/yyyy# form, the DataTable literal date
+                    ' syntax.
+                    vFILTROAUS = "(cve146='" & (Trabajador.Clave.Trim() & ("') and (fha194>=#" & (Format(vINI, "MM/dd/yyyy") & ("# and fha194<=#" & (Format(vFIN, "MM/dd/yyyy") & "#) and (tipo ='C')")))))
                     Aus = gdtAUSENTISMOSc.Select(vFILTROAUS)
                     ' Each matching row counts as one day, so two records on the same date count
                     ' as two.
@@ -73,7 +73,7 @@ Partial Public Class CLS_TALVIVEL
                         vFIN = Periodo.FechaFinal
                     End If
                     If (Trabajador.FechaUltimoMov >= vINI) And (Trabajador.FechaUltimoMov <= vFIN) Then vINI = Trabajador.FechaUltimoMov
-                    vFILTROAUS = "(cve146='" & (Trabajador.Clave.Trim() & ("') and (fha194>='" & (Format(vINI, "dd/MM/yyyy") & ("' and fha194<='" & (Format(vFIN, "dd/MM/yyyy") & "') and (tipo ='D')")))))
+                    vFILTROAUS = "(cve146='" & (Trabajador.Clave.Trim() & ("') and (fha194>=#" & (Format(vINI, "MM/dd/yyyy") & ("# and fha194<=#" & (Format(vFIN, "MM/dd/yyyy") & "#) and (tipo ='D')")))))
                     Aus = gdtAUSENTISMOSc.Select(vFILTROAUS)
                     I = Aus.Length
                     Conceptos("DDESC").Total = I
@@ -111,7 +111,7 @@ Partial Public Class CLS_TALVIVEL
                         vFIN = Periodo.FechaFinal
                     End If
                     If (Trabajador.FechaUltimoMov >= vINI) And (Trabajador.FechaUltimoMov <= vFIN) Then vINI = Trabajador.FechaUltimoMov
-                    vFILTROAUS = "(cve146='" & (Trabajador.Clave.Trim() & ("') and (fha194>='" & (Format(vINI, "dd/MM/yyyy") & ("' and fha194<='" & (Format(vFIN, "dd/MM/yyyy") & "') and (tipo ='X')")))))
+                    vFILTROAUS = "(cve146='" & (Trabajador.Clave.Trim() & ("') and (fha194>=#" & (Format(vINI, "MM/dd/yyyy") & ("# and fha194<=#" & (Format(vFIN, "MM/dd/yyyy") & "#) and (tipo ='X')")))))
                     Aus = gdtAUSENTISMOSc.Select(vFILTROAUS)
                     I = Aus.Length
                     Conceptos("DIASX").Total = I
@@ -149,7 +149,7 @@ Partial Public Class CLS_TALVIVEL
                 vFIN = Periodo.FechaFinal
             End If
             If (Trabajador.FechaUltimoMov >= vINI) And (Trabajador.FechaUltimoMov <= vFIN) Then vINI = Trabajador.FechaUltimoMov
-            vFILTROAUS = "(cve146='" & (Trabajador.Clave.Trim() & ("') and (fha194>='" & (Format(vINI, "dd/MM/yyyy") & ("' and fha194<='" & (Format(vFIN, "dd/MM/yyyy") & "') and (tipo ='V')")))))
+            vFILTROAUS = "(cve146='" & (Trabajador.Clave.Trim() & ("') and (fha194>=#" & (Format(vINI, "MM/dd/yyyy") & ("# and fha194<=#" & (Format(vFIN, "MM/dd/yyyy") & "#) and (tipo ='V')")))))
             Aus = gdtAUSENTISMOSc.Select(vFILTROAUS)
             I = Aus.Length
             Conceptos("DVAC").Total = I
@@ -414,7 +414,7 @@ Partial Public Class CLS_TALVIVEL
             Trabajador = mTRABAJADOR
             Conceptos = mCONCEPTOS
             Periodo = mPERIODO
-            MessageBox.Show("FechaInicial : " & Periodo.FechaInicial & "   FechaFinal : " & Periodo.FechaFinal)
+            System.Diagnostics.Debug.WriteLine("FechaInicial : " & Periodo.FechaInicial & "   FechaFinal : " & Periodo.FechaFinal)
             DiasAus = Trabajador.GetAusentismos
             ' When no absence table is returned, the count stays 0 and DPE is set to 0.
             If Not DiasAus Is Nothing Then
@@ -425,7 +425,7 @@ Partial Public Class CLS_TALVIVEL
                 RegistrosAus = DiasAus.Select(Filtro)
                 TotalAusentismos = RegistrosAus.Length
             End If
-            MessageBox.Show("FechaInicial : " & Periodo.FechaInicial & "   FechaFinal : " & Periodo.FechaFinal & "  total: " & TotalAusentismos)
+            System.Diagnostics.Debug.WriteLine("FechaInicial : " & Periodo.FechaInicial & "   FechaFinal : " & Periodo.FechaFinal & "  total: " & TotalAusentismos)
             Conceptos("DPE").Total = TotalAusentismos
         Catch ex As Exception
             MessageBox.Show("c_DPE_DiasPermisoEspecial: " & ex.Message)
