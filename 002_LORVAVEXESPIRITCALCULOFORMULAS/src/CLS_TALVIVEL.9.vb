@@ -28,10 +28,10 @@ Partial Public Class CLS_TALVIVEL
             Dim aportacion_patronal As Double
             Dim gastos_medicos_cuota_social As Double
             Dim RDr As System.Data.DataRow()
-            ' The rates come from the latest dbPORCIMSS row dated up to the current clock, not the
-            ' period's dates. If no row exists, every rate stays 0, so every IMSS amount below is
+            ' The rates come from the latest dbPORCIMSS row dated on or before the period's start.
+            ' If no row exists, every rate stays 0, so every IMSS amount below is
             ' 0.
-            RDr = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            RDr = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If RDr.Length > 0 Then
                 Dim Drx As DataRow
                 Drx = RDr(0)
@@ -130,10 +130,9 @@ Partial Public Class CLS_TALVIVEL
     Function c_PROAG_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim Concepto_mod As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            ' DateDiff by year counts calendar-year boundaries crossed, not full years worked. The
-            ' +1 then makes the first year 1. A December hire with a period ending the next
-            ' January gets Antiguedad 2.
-            Dim Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' AniosCumplidos counts full years worked. The +1 then makes the first year 1. A
+            ' December hire with a period ending the next January gets Antiguedad 1.
+            Dim Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim dias_aguinaldo As Integer = 0
             Dim PROV_AGUI As Double = 0
             Dim RDr As System.Data.DataRow()
@@ -158,7 +157,7 @@ Partial Public Class CLS_TALVIVEL
     Function c_AGUI_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim Concepto_mod As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim dias_aguinaldo As Integer = 0
             Dim PROV_AGUI As Double = 0
             Dim RDr As System.Data.DataRow()
@@ -176,7 +175,7 @@ Partial Public Class CLS_TALVIVEL
     Function c_PVAC_PROVISION_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim Concepto_mod As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim dias_vacaciones As Integer = 0
             Dim PROV_VACA As Double = 0
             Dim RDr As System.Data.DataRow()
@@ -194,7 +193,7 @@ Partial Public Class CLS_TALVIVEL
     Function c_PROPV_PROVISION_PRIMA_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim Concepto_mod As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim dias_vacaciones As Integer = 0
             Dim PROV_PRIM_VACA As Double = 0
             Dim RDr As System.Data.DataRow()
@@ -383,18 +382,18 @@ Partial Public Class CLS_TALVIVEL
             mCONCEPTOS("BIETU").Total = 0
 
             For Each Cncp As CLS_CONCEPTO In mCONCEPTOS
-                ' Conceptos2pSn is searched for the key followed by a comma. This stops a key from
-                ' matching just the start of a longer one, so "PER" does not match "PERC,".
+                ' Conceptos2pSn is searched for the key between commas. This stops a key from
+                ' matching just part of a longer one, so "PER" does not match "PERC,".
                 Dim CncpClave As String = Cncp.Clave.Trim & ","
-                If InStr(gPARAMS02.Conceptos2pSn, CncpClave) And (Cncp.TipoConcepto.Trim = "P") And (Cncp.Total <> 0) And Cncp.Totaliza Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & CncpClave) And (Cncp.TipoConcepto.Trim = "P") And (Cncp.Total <> 0) And Cncp.Totaliza Then
                     ' The parameter is multiplied directly, with no division by 100. If it is
                     ' 0.02, a total of 1000 adds 20.
                     mCONCEPTOS("2%SN").Total += Cncp.Total * gPARAMS02._2PorcientoSobreNomina
                     mCONCEPTOS("B2%N").Total += Cncp.Total
                 End If
-                ' This check has no comma, type, Totaliza or zero filter, so any concept whose key
-                ' appears inside ConceptosIETU is added.
-                If InStr(gPARAMS02.ConceptosIETU, Cncp.Clave.Trim) Then mCONCEPTOS("BIETU").Total += Cncp.Total
+                ' This check has no type, Totaliza or zero filter, so any concept whose key
+                ' appears between commas in ConceptosIETU is added.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & Cncp.Clave.Trim & ",") Then mCONCEPTOS("BIETU").Total += Cncp.Total
             Next
         Catch ex As Exception
             MessageBox.Show("c_DOS_POR_CIENTO_SN_ : " & ex.Message)
