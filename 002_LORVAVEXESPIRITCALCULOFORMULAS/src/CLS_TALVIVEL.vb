@@ -149,7 +149,7 @@ Partial Public Class CLS_TALVIVEL
 
                     ' The running exemption passed to the holiday and rest-day calls includes what
                     ' double overtime used, so all three share the same weekly cap.
-                    AcumulaExento += RESULT_01(3)
+                    AcumulaExento = Max(AcumulaExento, RESULT_01(3))
 
                     'Llamado a las Horas Triples
 
@@ -174,7 +174,7 @@ Partial Public Class CLS_TALVIVEL
                         .Item("17").Exento += RESULT_02(1)
                         .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
                     End With
-                    AcumulaExento += RESULT_02(3)
+                    AcumulaExento = Max(AcumulaExento, RESULT_02(3))
 
 
                     'DESCANSO
@@ -188,7 +188,7 @@ Partial Public Class CLS_TALVIVEL
                         .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
                     End With
 
-                    AcumulaExento += RESULT_03(3)
+                    AcumulaExento = Max(AcumulaExento, RESULT_03(3))
 
                 End If
 
@@ -283,6 +283,7 @@ salida:
                         If ArrResult(1) < 0 Then
                             ArrResult(1) = 0
                         End If
+                        ArrResult(2) = ArrResult(0) - ArrResult(1)
                         '
                         ArrResult(3) = ExMonto
                     Else
@@ -344,6 +345,7 @@ salida:
                         End If
                         '
                         ArrResult(3) = ExMonto
+                        ArrResult(2) = ArrResult(0) - ArrResult(1)
                     Else
                         ArrResult(3) = AcumEx + ArrResult(3)
                     End If
@@ -397,6 +399,7 @@ salida:
                         End If
                         '
                         ArrResult(3) = ExMonto
+                        ArrResult(2) = ArrResult(0) - ArrResult(1)
                     Else
                         ArrResult(3) = AcumEx + ArrResult(3)
                     End If
