@@ -290,7 +290,7 @@ Public Class CLS_TALVIVEL_fin
                 Else
 
                     'fecha desde donde se tomara el aguinaldo
-                    FechaIngreso = ("01/01/" & Date.Now.Year.ToString)
+                    FechaIngreso = New Date(TRABAJADOR.FechaBaja.Year, 1, 1)
                     If TRABAJADOR.FechaIngreso >= FechaIngreso Then
                         FechaIngreso = TRABAJADOR.FechaIngreso
                     End If
@@ -394,8 +394,8 @@ Public Class CLS_TALVIVEL_fin
                         CONCEPTO.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         CONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        CONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        CONCEPTO.Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                        CONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        CONCEPTO.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         CONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                         CONCEPTO.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -411,8 +411,8 @@ Public Class CLS_TALVIVEL_fin
                         CONCEPTO.Cap1 = mFINIQUITO.AntiguedadMonto / CONCEPTO.Cap3
                         CONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        CONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        CONCEPTO.Total = (mFINIQUITO.AntiguedadMeses * 30) * CONCEPTO.Cap3
+                        CONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        CONCEPTO.Total = (mFINIQUITO.IndemnizacionMeses * 30) * CONCEPTO.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         CONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                         CONCEPTO.Total = mFINIQUITO.IndeminizacionDias * CONCEPTO.Cap3
@@ -616,9 +616,9 @@ Public Class CLS_TALVIVEL_fin
                         CONCEPTO.Total = 0
                     End If
                     CONCEPTO.Exento = CONCEPTO.Total
-                    ' This runs after p_44_LiquidacionFondoAhorroTrabajador. The captured branch
-                    ' replaces EX44, while the computed branch adds to it.
-                    .Item("EX44").Total = CONCEPTO.Exento
+                    ' This runs after p_44_LiquidacionFondoAhorroTrabajador. Both branches add to
+                    ' EX44.
+                    .Item("EX44").Total += CONCEPTO.Exento
                 Else
 
                     If Not mSALDOS("54A") Is Nothing Then
@@ -739,7 +739,7 @@ Public Class CLS_TALVIVEL_fin
                     End If
                 Else
                     'liquidación de Caja de Ahorro
-                    If Not mSALDOS("49Y") Is Nothing Then
+                    If Not mSALDOS("64") Is Nothing Then
                         CONCEPTO.Total = mSALDOS("64").Saldo
                     End If
                 End If
@@ -948,9 +948,12 @@ Public Class CLS_TALVIVEL_fin
                 End If
             Else
                 If Not mSALDOS("54") Is Nothing Then
-                    ' Both saldos plus this period's 42 counted twice, matching the 42 added to
-                    ' both 44 and 44A, minus the 54B accumulated for the year.
-                    CONCEPTO_54B.Total = mSALDOS("54").Saldo + mSALDOS("54A").Saldo + (CONCEPTOS("42").Total * 2) - ACUMULADOS_CLAVE_42
+                    ' Saldo 54, plus 54A when present, plus this period's 42 counted twice, matching
+                    ' the 42 added to both 44 and 44A, minus the 54B accumulated for the year.
+                    CONCEPTO_54B.Total = mSALDOS("54").Saldo + (CONCEPTOS("42").Total * 2) - ACUMULADOS_CLAVE_42
+                    If Not mSALDOS("54A") Is Nothing Then
+                        CONCEPTO_54B.Total += mSALDOS("54A").Saldo
+                    End If
                 End If
             End If
 
