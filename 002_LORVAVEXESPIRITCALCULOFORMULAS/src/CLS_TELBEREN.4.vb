@@ -96,10 +96,10 @@ Partial Public Class CLS_TELBEREN
 
                 SalarioBase = prmTrabajador.SueldoIntegrado
 
-                ' The rate row is the most recent one dated on or before the current clock time,
-                ' not the pay period's dates, so recalculating an old period uses today's rates.
+                ' The rate row is the most recent one dated on or before the pay period's start
+                ' date, so recalculating an old period uses the rates in force for it.
                 ' If no row qualifies, every rate stays 0 and the calculated contribution is 0.
-                rowsP = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                rowsP = dbPORCIMSS.Select("FECHA<=#" & prmPeriodo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                 If rowsP.Length > 0 Then
                     mdtTablaIMSS = rowsP(0)
                     CPT = IIf(Not IsDBNull(mdtTablaIMSS.Item("cpt")), mdtTablaIMSS.Item("cpt"), 0)
@@ -323,10 +323,9 @@ Partial Public Class CLS_TELBEREN
                         If mTRABAJADOR.TipoCredito = 1 Or mTRABAJADOR.TipoCredito = 4 Then
 
 
-                            ' The string literal is converted to a date with the current culture,
-                            ' which must read it day first; otherwise the conversion throws and
-                            ' the error message is shown.
-                            If (lcTrabajador.FechaOtorgamiento <= "30/1/1998") Then
+                            ' The cut-off date is built as a date, so it does not depend on the
+                            ' current culture.
+                            If (lcTrabajador.FechaOtorgamiento <= New Date(1998, 1, 30)) Then
 
                                 SalarioMinimoMes = GetSalarioMinimo_(lcTrabajador, lcPeriodo)
                                 ' The integrated wage is expressed in minimum wages to pick the
@@ -456,7 +455,7 @@ Partial Public Class CLS_TELBEREN
 
                         If mTRABAJADOR.TipoCredito = 1 Or mTRABAJADOR.TipoCredito = 4 Then
 
-                            If (lcTrabajador.FechaOtorgamiento <= "30/1/1998") Then
+                            If (lcTrabajador.FechaOtorgamiento <= New Date(1998, 1, 30)) Then
 
                                 SalarioMinimoMes = GetSalarioMinimo_(lcTrabajador, lcPeriodo)
                                 lcTrabajadorSueldoIntegrado = lcTrabajador.SueldoIntegrado / SalarioMinimoMes
