@@ -106,7 +106,7 @@ Partial Public Class CLS_TELBEREN
         Try
             With mCONCEPTOS
                 'ES EL 62 PERO LOS USUARIOS LO AFECTAN EN EL 63
-                If .Item("62").Cap1 <> Cero Then
+                If .Item("63").Cap1 <> Cero Then
                     .Item("62").Total = .Item("63").Cap1
                 Else
                     .Item("62").Total = 0
