@@ -328,10 +328,10 @@ Partial Public Class CLS_TELBEREN
             FLIMITESBC_SMG = SMG * 25
             FLIMITESBC_SMT = SMG * 3
 
-            MiSQL = "FECHA<='" & Now & "'"
+            MiSQL = "FECHA<=#" & PERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
             TablaPORCIMSS = MOD_TABLAS.dbPORCIMSS
-            ' Takes the most recent rate row dated up to now. With no row, every rate stays 0 and
-            ' all contributions come out 0.
+            ' Takes the most recent rate row dated on or before the period's start. With no row,
+            ' every rate stays 0 and all contributions come out 0.
             rPORCIMSS = TablaPORCIMSS.Select(MiSQL, "FECHA DESC")
             If rPORCIMSS.Length > 0 Then
                 rTABLA = rPORCIMSS(0)
@@ -448,9 +448,8 @@ Partial Public Class CLS_TELBEREN
             Dim PROAG As Double
             Dim rFROMULUTILIDAD() As DataRow
 
-            ' DateDiff by year counts calendar year boundaries crossed, not full years. Hiring in
-            ' December with a period ending the next January gives 1, so Antiguedad is 2.
-            Antiguedad = DateDiff(DateInterval.Year, TRABAJADOR.FechaIngreso, PERIODO.FechaFinal) + 1
+            ' Completed years at the period end, plus 1.
+            Antiguedad = MOD_FUNCIONES.AniosCumplidos(TRABAJADOR.FechaIngreso, PERIODO.FechaFinal) + 1
 
             ' Antiguedad is compared as a text literal, so it has to match the stored value
             ' exactly.
@@ -481,7 +480,7 @@ Partial Public Class CLS_TELBEREN
             Dim AGUI As Double
             Dim rFROMULUTILIDAD() As DataRow
 
-            Antiguedad = DateDiff(DateInterval.Year, TRABAJADOR.FechaIngreso, PERIODO.FechaFinal) + 1
+            Antiguedad = MOD_FUNCIONES.AniosCumplidos(TRABAJADOR.FechaIngreso, PERIODO.FechaFinal) + 1
             rFROMULUTILIDAD = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & TRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
             If rFROMULUTILIDAD.Length > 0 Then
                 DiasVacaciones = rFROMULUTILIDAD(0).Item("dias_aguinaldo")
@@ -509,7 +508,7 @@ Partial Public Class CLS_TELBEREN
             Dim PVAC As Double
             Dim rFROMULUTILIDAD() As DataRow
 
-            Antiguedad = DateDiff(DateInterval.Year, TRABAJADOR.FechaIngreso, PERIODO.FechaFinal) + 1
+            Antiguedad = MOD_FUNCIONES.AniosCumplidos(TRABAJADOR.FechaIngreso, PERIODO.FechaFinal) + 1
             rFROMULUTILIDAD = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & TRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
             If rFROMULUTILIDAD.Length > 0 Then
                 ' Uses dias_vacaciones instead of dias_aguinaldo, with the same 365-day proration
