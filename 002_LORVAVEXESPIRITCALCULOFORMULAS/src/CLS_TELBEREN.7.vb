@@ -31,10 +31,9 @@ Partial Public Class CLS_TELBEREN
             With mCONCEPTOS
                 Dim AntigA As Integer
                 Dim RowsPRIMA_VACACIONES() As DataRow
-                ' DateDiff by year counts calendar-year boundaries, not full years served, so
-                ' joining on Dec 31 with a period ending Jan 1 already gives 1, and the +1
-                ' makes it 2. The result is the seniority row looked up in the table.
-                AntigA = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+                ' Completed years at the period end, plus 1, give the seniority row looked up
+                ' in the table.
+                AntigA = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 ' Only the first matching row is used. With no row for this worker type and
                 ' seniority, the amount stays at its default of 0 and PROPV is still
                 ' overwritten.
@@ -218,11 +217,11 @@ Partial Public Class CLS_TELBEREN
             Dim mCONCEPTO As CLS_CONCEPTO
             mCONCEPTOS.Item("2%SN").Total = 0
             For Each mCONCEPTO In mCONCEPTOS
-                ' A comma is appended to the key so it matches an entry in the comma-separated
-                ' parameter list, e.g. "05," inside "01,05,". The list must therefore end
-                ' every key with a comma, including the last one.
-                Encontrado = mCONCEPTO.Clave.Trim & ","
-                If InStr(gPARAMS02.Conceptos2pSn, Encontrado) <> 0 And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza = True Then
+                ' The key wrapped in commas is searched for in the parameter list, also wrapped
+                ' in commas with its blanks removed, so only a whole key matches and the last
+                ' key needs no trailing comma.
+                Encontrado = "," & mCONCEPTO.Clave.Trim & ","
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", Encontrado) <> 0 And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza = True Then
                     With mCONCEPTOS.Item("2%SN")
                         .Total += mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
                     End With
@@ -274,6 +273,9 @@ Partial Public Class CLS_TELBEREN
                                 ' Half of the converted amount. For example, Cap1 1000 at an
                                 ' exchange rate of 20 gives 01A = 20000 and 10000 here.
                                 SueldoTabuladoUS = .Item("01A").Total / 2
+                            ElseIf .Item("01A").Cap2 <> 0 Then
+                                .Item("01A").Total = .Item("01A").Cap2
+                                SueldoTabuladoUS = .Item("01A").Total / 2
                             ElseIf .Item("01A").Cap3 <> 0 Then
                                 .Item("01A").Total = .Item("01A").Cap3
                                 SueldoTabuladoUS = .Item("01A").Total / 2
@@ -295,8 +297,7 @@ Partial Public Class CLS_TELBEREN
                                 .Item("61").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
                             If .Item("50").Cap1 <> 0 Then
-                                .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             ElseIf .Item("50").Cap2 <> 0 Then
@@ -307,8 +308,8 @@ Partial Public Class CLS_TELBEREN
                                 ' With nothing captured for 50, it takes 61 less CHEQ. CHEQ
                                 ' must already hold this period's net before this runs, and 61
                                 ' must be set just above.
-                                .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                .Item("50").Cap1 = .Item("61").Total
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
@@ -424,12 +425,12 @@ Partial Public Class CLS_TELBEREN
         Else
             FechaAniv = Dia.ToString & "/" & Mes.ToString & "/" & Date.Now.Year.ToString
         End If
-        Fecha = Convert.ToDateTime(FechaAniv)
+        Fecha = DateTime.ParseExact(FechaAniv, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         DiasDif = CInt(DateDiff(DateInterval.Day, Fecha, Date.Now))
-        ' A positive difference means this year's anniversary is already behind today and is
+        ' A difference of zero or more means this year's anniversary is today or behind and is
         ' returned; otherwise the anniversary of the previous year is built, with the same Feb
         ' 29 handling for that year.
-        If DiasDif > 0 Then
+        If DiasDif >= 0 Then
             Return Fecha
         Else
             If Mes = 2 And Dia = 29 AndAlso Not Date.IsLeapYear(Date.Now.Year - 1) Then
@@ -442,7 +443,7 @@ Partial Public Class CLS_TELBEREN
             Else
                 FechaAniv = Dia.ToString & "/" & Mes.ToString & "/" & (Date.Now.Year - 1).ToString
             End If
-            Return Convert.ToDateTime(FechaAniv)
+            Return DateTime.ParseExact(FechaAniv, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
     End Function
 
