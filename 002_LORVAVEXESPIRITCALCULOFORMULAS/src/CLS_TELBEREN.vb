@@ -330,7 +330,7 @@ Partial Public Class CLS_TELBEREN
                         End If
                         S_H_E_T1 = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, HorasNormales)
 
-                        mCONCEPTOS("11").Cap1 += HorasNormales
+                        mCONCEPTOS("11").Cap1 = HorasNormales
                         mCONCEPTOS("11").Total += S_H_E_T1(0)
                         mCONCEPTOS("PGR1").Total += S_H_E_T1(2)
 
@@ -354,7 +354,7 @@ Partial Public Class CLS_TELBEREN
                             HorasNormales = mCONCEPTOS("11").Cap1
                             S_H_E_T1 = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, HorasNormales)
 
-                            mCONCEPTOS("11").Cap1 += HorasNormales
+                            mCONCEPTOS("11").Cap1 = HorasNormales
                             mCONCEPTOS("11").Total += S_H_E_T1(0)
                             mCONCEPTOS("PGR1").Total += S_H_E_T1(2)
 
@@ -422,6 +422,8 @@ Partial Public Class CLS_TELBEREN
                         mCONCEPTOS("10").Total += S_H_E_2V(0)
                         mCONCEPTOS("EX10").Total += S_H_E_2V(1)
                         mCONCEPTOS("PGR1").Total += S_H_E_2V(2)
+                        mCONCEPTOS("10").Exento += S_H_E_2V(1)
+                        mCONCEPTOS("10").Gravado = mCONCEPTOS("10").Total - mCONCEPTOS("10").Exento
 
                         'calulo las triples
                         HorasNormales = MB.HorasExtraAnteriores - nExentos
@@ -430,6 +432,13 @@ Partial Public Class CLS_TELBEREN
                         MontoTriples = S_H_E_T1(0) 'Lo Aplicado
                         ExentoMv = S_H_E_T1(1)
                         GravadoTriples = S_H_E_T1(2)
+
+                        mCONCEPTOS("11").Cap1 += HorasNormales
+                        mCONCEPTOS("11").Total += MontoTriples
+                        mCONCEPTOS("PGR1").Total += GravadoTriples
+
+                        mCONCEPTOS("11").Exento = 0
+                        mCONCEPTOS("11").Gravado = mCONCEPTOS("11").Total - mCONCEPTOS("11").Exento
                     Else
                         HorasNormales = MB.HorasExtraAnteriores
                         'calculo las horas Dobles
@@ -445,10 +454,19 @@ Partial Public Class CLS_TELBEREN
                         mCONCEPTOS("10").Total += S_H_E_2V(0)
                         mCONCEPTOS("EX10").Total += S_H_E_2V(1)
                         mCONCEPTOS("PGR1").Total += S_H_E_2V(2)
+                        mCONCEPTOS("10").Exento += S_H_E_2V(1)
+                        mCONCEPTOS("10").Gravado = mCONCEPTOS("10").Total - mCONCEPTOS("10").Exento
                     End If
 
                     If mCONCEPTOS("17").Cap2 <> 0 Then
+                        HorasNormales = MB.FestivoAnteriores
+                        FV = SUB_FESTIVO_(mTRABAJADOR, mPERIODO, HorasNormales, S_H_E_2V(1), nDias)
                         mCONCEPTOS("17").Total = mCONCEPTOS("17").Cap2
+                        mCONCEPTOS("EX17").Total += FV(1)
+                        mCONCEPTOS("PGR1").Total += FV(2)
+
+                        mCONCEPTOS("17").Exento += FV(1)
+                        mCONCEPTOS("17").Gravado = mCONCEPTOS("17").Total - mCONCEPTOS("17").Exento
                     Else
 
                         'calculo los festivos
@@ -466,6 +484,8 @@ Partial Public Class CLS_TELBEREN
                         mCONCEPTOS("EX17").Total += FV(1)
                         mCONCEPTOS("PGR1").Total += FV(2)
 
+                        mCONCEPTOS("17").Exento += FV(1)
+                        mCONCEPTOS("17").Gravado = mCONCEPTOS("17").Total - mCONCEPTOS("17").Exento
                     End If
 
 
@@ -484,6 +504,8 @@ Partial Public Class CLS_TELBEREN
                     mCONCEPTOS("EX18").Total += Mv(1)
                     mCONCEPTOS("PGR1").Total += Mv(2)
 
+                    mCONCEPTOS("18").Exento += Mv(1)
+                    mCONCEPTOS("18").Gravado = mCONCEPTOS("18").Total - mCONCEPTOS("18").Exento
                 End If
 
                 'El exentoo
