@@ -313,13 +313,13 @@ Partial Public Class CLS_TELBEREN
             ' this is not the month's first period.
             If C_CONCEPTOS("PGR1").Cap1 <> 0 Then
                 C_CONCEPTOS("PGR1").Total = C_CONCEPTOS("PGR1").Cap1
-                PGR1 = C_CONCEPTOS("PGR1").Total / acum * 30.4166
+                If acum > 0 Then PGR1 = C_CONCEPTOS("PGR1").Total / acum * 30.4166 Else PGR1 = 0
             ElseIf C_CONCEPTOS("PGR1").Cap2 <> 0 Then
                 C_CONCEPTOS("PGR1").Total = C_CONCEPTOS("PGR1").Cap2
-                PGR1 = C_CONCEPTOS("PGR1").Total / acum * 30.4166
+                If acum > 0 Then PGR1 = C_CONCEPTOS("PGR1").Total / acum * 30.4166 Else PGR1 = 0
             ElseIf C_CONCEPTOS("PGR1").Cap3 <> 0 Then
                 C_CONCEPTOS("PGR1").Total = C_CONCEPTOS("PGR1").Cap3
-                PGR1 = C_CONCEPTOS("PGR1").Total / acum * 30.4166
+                If acum > 0 Then PGR1 = C_CONCEPTOS("PGR1").Total / acum * 30.4166 Else PGR1 = 0
             End If
 
             C_TablaImpuestosMensuales = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(PGR1)
