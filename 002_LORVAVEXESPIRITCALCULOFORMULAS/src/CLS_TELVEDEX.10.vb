@@ -320,10 +320,11 @@ Partial Public Class CLS_TELVEDEX
 
             For Each oCONCEPTO In mCONCEPTOS
                 vConceptoPS = oCONCEPTO.Clave.Trim() & ","
-                ' A concept qualifies when its key followed by a comma appears in
-                ' ConceptosPrevisionSocial and it is a perception ("P"). InStr returns a position,
+                ' A concept qualifies when its key appears as a whole comma-separated entry in
+                ' ConceptosPrevisionSocial (blanks removed and a comma at both ends, so the last key
+                ' needs no trailing comma) and it is a perception ("P"). InStr returns a position,
                 ' and any position above 0 counts as a match.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, vConceptoPS) And oCONCEPTO.TipoConcepto.Trim() = "P" Then
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & vConceptoPS) > 0 And oCONCEPTO.TipoConcepto.Trim() = "P" Then
                     ' Matches are added to the existing 49 total. 49 is not reset here, so it
                     ' builds on its value on entry.
                     oCONCEPTOS("49").Total += oCONCEPTO.Total
@@ -432,11 +433,11 @@ Partial Public Class CLS_TELVEDEX
 
                 vFILTRO = "(CLAVE_TRABAJADOR = '" & oTRABAJADOR.Clave.Trim.Replace("'", "''") & "') and (fecha >= '" & Format(vFECHA_INICIAL, "dd/MM/yyyy") & "' and fecha <='" & Format(vFECHA_FINAL, "dd/MM/yyyy") & "') and (CLAVE_AUSENTISMO ='V')"
 
-                ' Vacation rows in gdtVACACIONES within the window are subtracted here as well,
-                ' and the result is clamped at 0.
+                ' Vacation rows in gdtVACACIONES within the window not already counted in DVAC.Cap1
+                ' are subtracted here, and the result is clamped at 0.
                 DR = gdtVACACIONES.Select(vFILTRO)
                 nVACPeriodo = DR.Length
-                oCONCEPTOS("DVIG").Total -= nVACPeriodo
+                oCONCEPTOS("DVIG").Total -= Math.Max(0, nVACPeriodo - oCONCEPTOS("DVAC").Cap1)
 
                 If oCONCEPTOS("DVIG").Total < 0 Then
                     oCONCEPTOS("DVIG").Total = 0
@@ -563,13 +564,15 @@ Partial Public Class CLS_TELVEDEX
                     oCONCEPTOS("02H").Gravado = (nPagoCF * mTRABAJADOR.SueldoDiario) * -1
                 End If
 
+                ' Paid leave (02I) and vacation rest days (02J) are paid, not deducted, so their
+                ' Total and Gravado stay positive.
                 If oCONCEPTOS("DIASC").Total >= 1 Then
                     nPagoCF = oCONCEPTOS("DIASC").Total * vFactor
                     nPagoCF = CLS_TRABAJADORc.TruncaDecimalesDos(nPagoCF, 2)
                     oCONCEPTOS("02I").Cap1 = oCONCEPTOS("DIASC").Total
                     oCONCEPTOS("02I").Total = (nPagoCF * mTRABAJADOR.SueldoDiario)
                     oCONCEPTOS("02I").Exento = 0
-                    oCONCEPTOS("02I").Gravado = (nPagoCF * mTRABAJADOR.SueldoDiario) * -1
+                    oCONCEPTOS("02I").Gravado = (nPagoCF * mTRABAJADOR.SueldoDiario)
                 End If
 
                 ' Dias De Descanso
@@ -579,7 +582,7 @@ Partial Public Class CLS_TELVEDEX
                     oCONCEPTOS("02J").Cap1 = oCONCEPTOS("DIASX").Total
                     oCONCEPTOS("02J").Total = (nPagoCF * mTRABAJADOR.SueldoDiario)
                     oCONCEPTOS("02J").Exento = 0
-                    oCONCEPTOS("02J").Gravado = (nPagoCF * mTRABAJADOR.SueldoDiario) * -1
+                    oCONCEPTOS("02J").Gravado = (nPagoCF * mTRABAJADOR.SueldoDiario)
                 End If
 
 
