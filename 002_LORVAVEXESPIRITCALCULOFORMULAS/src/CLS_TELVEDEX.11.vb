@@ -29,7 +29,7 @@ Partial Public Class CLS_TELVEDEX
             With mTRABAJADOR
                 With mCONCEPTOS
                     With mPERIODO
-                        MessageBox.Show("FechaInicial : " & mPERIODO.FechaInicial & "   FechaFinal : " & mPERIODO.FechaFinal)
+                        System.Diagnostics.Debug.WriteLine("FechaInicial : " & mPERIODO.FechaInicial & "   FechaFinal : " & mPERIODO.FechaFinal)
                         dtAUS = mTRABAJADOR.GetAusentismos
                         If Not dtAUS Is Nothing Then
                             Dim sql As String
@@ -43,7 +43,7 @@ Partial Public Class CLS_TELVEDEX
                             NoDias = filas.Length
                         End If
 
-                        MessageBox.Show("FechaInicial : " & mPERIODO.FechaInicial & "   FechaFinal : " & mPERIODO.FechaFinal & "  total: " & NoDias)
+                        System.Diagnostics.Debug.WriteLine("FechaInicial : " & mPERIODO.FechaInicial & "   FechaFinal : " & mPERIODO.FechaFinal & "  total: " & NoDias)
                         ' When the worker has no absence table, NoDias is never assigned and keeps
                         ' its default of 0, so DPE is reset to 0 rather than left unchanged.
                         mCONCEPTOS.Item("DPE").Total = NoDias
