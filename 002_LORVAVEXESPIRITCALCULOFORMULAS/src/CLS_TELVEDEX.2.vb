@@ -44,6 +44,7 @@ Partial Public Class CLS_TELVEDEX
                         If AcumEx + x(3) > Exen Then
                             x(1) = Exen - AcumEx
                             If x(1) < 0 Then x(1) = 0
+                            x(2) = x(0) - x(1)
                             x(3) = Exen
                         Else
                             x(3) = AcumEx + x(3)
@@ -156,6 +157,8 @@ Partial Public Class CLS_TELVEDEX
                                     mEX10 = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
                                     If mEX10 > mExen Then
                                         .Item("10C").Exento = mExen - mEX10
+                                        If .Item("10C").Exento < 0 Then .Item("10C").Exento = 0
+                                        .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
                                     End If
                                 End If
                                 ' The exempt part goes into both EX10 and EXEN.
@@ -254,7 +257,7 @@ Partial Public Class CLS_TELVEDEX
                             Dim Pisos As Double
                             ' Only the listed position keys get an amount. For any other key Pisos
                             ' stays 0, and Total is set to 0 unless the concept was captured.
-                            If InStr(("001001,001002,001003"), mTRABAJADOR.ClavePuesto.Trim) Then
+                            If InStr(",001001,001002,001003,", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                                 ' Spreads 16 over the period's days and pays it per day paid. A
                                 ' 15-day period with 15 paid days gives 16, and with 10 paid days
                                 ' about 10.67.
@@ -378,20 +381,19 @@ Partial Public Class CLS_TELVEDEX
                             mDias = mDias - .Item("DIASS").Total
                             mDias = mDias - .Item("DIASX").Total
 
-                            ' InStr is a substring test, so any key that appears inside the listed
-                            ' code matches. These three checks are independent Ifs, so a later
-                            ' match overwrites an earlier one.
-                            If InStr(("001001"), mTRABAJADOR.ClavePuesto.Trim) Then
+                            ' Only the whole listed position key matches; an empty key or a
+                            ' fragment of a code does not. These three checks are independent Ifs.
+                            If mTRABAJADOR.ClavePuesto.Trim = "001001" Then
                                 ' The fixed amount is prorated by days paid over the period
                                 ' length. 750 over a 14-day period with 7 paid days gives 375.
                                 mPagoDias = 750 / mPERIODO.Dias
                                 mPagoDias = mPagoDias * mDias
                             End If
-                            If InStr(("001002"), mTRABAJADOR.ClavePuesto.Trim) Then
+                            If mTRABAJADOR.ClavePuesto.Trim = "001002" Then
                                 mPagoDias = 500 / mPERIODO.Dias
                                 mPagoDias = mPagoDias * mDias
                             End If
-                            If InStr(("001003"), mTRABAJADOR.ClavePuesto.Trim) Then
+                            If mTRABAJADOR.ClavePuesto.Trim = "001003" Then
                                 mPagoDias = 250 / mPERIODO.Dias
                                 mPagoDias = mPagoDias * mDias
                             End If
