@@ -27,7 +27,7 @@ Partial Public Class CLS_TELVEDEX
 
             ' Each captured day pays double the daily salary, and Cap2 is added as a flat amount.
             lCONCEPTOS("18").Total = CDbl(lCONCEPTOS("18").Cap1) * lTRABAJADOR.SueldoDiario * 2 + CDbl(lCONCEPTOS("18").Cap2)
-            ' PGR1 receives the full total here, before the exempt part below is computed.
+            ' PGR1 receives the full total here; the exempt part is taken off once computed below.
             lCONCEPTOS("PGR1").Total += CDbl(lCONCEPTOS("18").Total) 'SE SUMAN LOS PERCEPCIONES GRAVADAS T.
 
             lCONCEPTOS("18").Exento = 0
@@ -51,6 +51,7 @@ Partial Public Class CLS_TELVEDEX
 
 
             lCONCEPTOS("18").Gravado = CDbl(lCONCEPTOS("18").Total) - CDbl(lCONCEPTOS("18").Exento)
+            lCONCEPTOS("PGR1").Total -= CDbl(lCONCEPTOS("18").Exento)
 
         Catch ex As Exception
             ' Errors are only shown to the user. The method returns normally, and totals already
@@ -210,9 +211,9 @@ Partial Public Class CLS_TELVEDEX
 
             ' Reset first so that worker types outside the list end with a zero total.
             lCONCEPTOS("20B").Total = 0
-            ' InStr is a substring test against "SA,SE", so a partial value such as "S" also
-            ' passes.
-            If InStr("SA,SE", lTRABAJADOR.TipoFactor.Trim) <> 0 Then
+            ' The type must match a whole entry of the list, so the list and the value are
+            ' wrapped in commas.
+            If InStr(",SA,SE,", "," & lTRABAJADOR.TipoFactor.Trim & ",") <> 0 Then
 
                 If lCONCEPTOS("20B").Capturado Then
                     lCONCEPTOS("20B").Total = lCONCEPTOS("20B").Cap1
@@ -280,8 +281,10 @@ Partial Public Class CLS_TELVEDEX
                 If CDbl(lCONCEPTOS("21").Cap1) <> 0 Then
                     lCONCEPTOS("21").Total = CDbl(lCONCEPTOS("21").Cap1) * lTRABAJADOR.SueldoDiario * (lTRABAJADOR.f_pvaca / 100)
                 Else
+                    ' With only Cap2 (a percent) captured, the premium is that percent of the
+                    ' vacation amounts, as p_21_PRIMA_VACACIONAL_PROPORCIONAL_ does without days.
                     If CDbl(lCONCEPTOS("21").Cap2) <> 0 Then
-                        lCONCEPTOS("21").Total = CDbl(lCONCEPTOS("21").Cap1) * lTRABAJADOR.SueldoDiario * (CDbl(lCONCEPTOS("21").Cap2) / 100)
+                        lCONCEPTOS("21").Total = (CDbl(lCONCEPTOS("20").Total) + CDbl(lCONCEPTOS("20A").Total)) * (CDbl(lCONCEPTOS("21").Cap2) / 100)
                     Else
                         lCONCEPTOS("21").Total = CDbl(lCONCEPTOS("21").Cap3)
                     End If
@@ -403,11 +406,12 @@ Partial Public Class CLS_TELVEDEX
                         lCONCEPTOS("21").Gravado = lCONCEPTOS("21").Total - lCONCEPTOS("21").Exento
 
                     Else
-                        ' When no yearly exemption is left, 0.01 is recorded as exempt and Gravado
-                        ' keeps the whole total. This branch adds nothing to PGR1.
+                        ' When no yearly exemption is left, 0.01 is recorded as exempt and the rest
+                        ' of the total, never below 0, is taxable and added to PGR1.
                         lCONCEPTOS("EX21").Total = 0.01
                         lCONCEPTOS("21").Exento = 0.01
-                        lCONCEPTOS("21").Gravado = lCONCEPTOS("21").Total
+                        lCONCEPTOS("21").Gravado = Math.Max(lCONCEPTOS("21").Total - lCONCEPTOS("21").Exento, 0)
+                        lCONCEPTOS("PGR1").Total += CDbl(lCONCEPTOS("21").Gravado)
 
                     End If
                 End If
@@ -532,16 +536,19 @@ Partial Public Class CLS_TELVEDEX
                     Else
                         If lEx > 0 Then
                             lCONCEPTOS("EX21").Total = lEx
+                            lCONCEPTOS("PGR1").Total += CDbl(lCONCEPTOS("21").Total) - lEx
                             lCONCEPTOS("21").Exento = lEx
                             lCONCEPTOS("21").Gravado = lCONCEPTOS("21").Total - lCONCEPTOS("21").Exento
 
                         Else
                             ' With nothing left of the yearly limit, 0.01 is recorded as exempt
-                            ' and the rest of the total is taxable.
+                            ' and the rest of the total, never below 0, is taxable and added to
+                            ' PGR1.
                             If lEx = 0 Then
                                 lCONCEPTOS("EX21").Total = 0.01
                                 lCONCEPTOS("21").Exento = 0.01
-                                lCONCEPTOS("21").Gravado = lCONCEPTOS("21").Total - lCONCEPTOS("21").Exento
+                                lCONCEPTOS("21").Gravado = Math.Max(lCONCEPTOS("21").Total - lCONCEPTOS("21").Exento, 0)
+                                lCONCEPTOS("PGR1").Total += CDbl(lCONCEPTOS("21").Gravado)
 
                             End If
 
