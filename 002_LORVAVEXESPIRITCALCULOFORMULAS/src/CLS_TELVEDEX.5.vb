@@ -256,7 +256,7 @@ Partial Public Class CLS_TELVEDEX
                         .Total = 0
                     End If
                 Else
-                    .Total = mCONCEPTOS("54").AcumuladoAnual - mCONCEPTOS("71").Total / 2
+                    .Total = mCONCEPTOS("54A").AcumuladoAnual - mCONCEPTOS("71").Total / 2
                 End If
             End With
         Catch ex As Exception
@@ -480,9 +480,9 @@ Partial Public Class CLS_TELVEDEX
                             End If
                         End If
 
-                        ' InStr matches a substring of the list, so an empty TipoFactor or a
-                        ' fragment such as "CB,C" also takes this branch.
-                        If InStr("CB,CC,CD,CE,SA", mTRABAJADOR.TipoFactor.Trim()) Then
+                        ' Only a TipoFactor equal to one of the listed types takes this branch:
+                        ' the list and the value are wrapped in commas.
+                        If InStr(",CB,CC,CD,CE,SA,", "," & mTRABAJADOR.TipoFactor.Trim() & ",") <> 0 Then
                             If Tipo.Trim = "EG" Then
                                 ' These factor types split illness into 40% and 60% of
                                 ' SueldoDiario. The other types below get only 60% of
