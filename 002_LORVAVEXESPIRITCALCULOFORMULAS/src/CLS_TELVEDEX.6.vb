@@ -598,7 +598,7 @@ Partial Public Class CLS_TELVEDEX
                             ' Payroll type 6 scales the credit by the share of current days not
                             ' absent. For example, -300 with 10 days and 2 absent gives -300 / 10
                             ' * 8 = -240.
-                            CONCEPTOS("51A").Total = (Chequeo_ISR / mDVIGACTUAL * (mDVIGACTUAL - CONCEPTOS("DAUS").Total))
+                            CONCEPTOS("51A").Total = If(mDVIGACTUAL <> 0, (Chequeo_ISR / mDVIGACTUAL * (mDVIGACTUAL - CONCEPTOS("DAUS").Total)), 0.0)
                         Case Else
                             CONCEPTOS("51A").Total = Chequeo_ISR
                     End Select
