@@ -188,7 +188,7 @@ Partial Public Class CLS_TELVEDEX : Implements I_FORMULARIO
                 ' A month-end refund is prorated by days covered. With weekly periods, 4
                 ' sequences give mDias = 28. A 51A of -300 with 21 days is -300 / 28 * 21 =
                 ' -225.
-                vConceptos("51A").Total = vConceptos("51A").Total / mDias * (mConceptosMes("DVIG").AcumuladoMensual + mConceptosMes("SEPD").AcumuladoMensual + mDdiasVac)
+                vConceptos("51A").Total = vConceptos("51A").Total / mDias * (mConceptosMes("DVIG").AcumuladoMensual + mConceptosMes("SEPD").AcumuladoMensual + mConceptosMes("DVAC").AcumuladoMensual + mDdiasVac)
             End If
             If vConceptos("51").Capturado Then
                 If vConceptos("51").Cap1 <> 0 Then
@@ -372,10 +372,10 @@ Partial Public Class CLS_TELVEDEX : Implements I_FORMULARIO
                 DivisionMes = 1
             End If
             CDIAPAG = CInt(IIf(vPeriodoL.Categoria = "SEMANAL", 7, 15))
-            vPago = CInt(IIf(vPeriodoL.IsMesFin, 0, DivisionMes * CDIAPAG))
+            vPago = CInt(IIf(vPeriodoL.IsMesFin, 0, (DivisionMes - 1) * CDIAPAG))
             mDias = vPeriodoL.SecuenciasMes * CDIAPAG
-            ' S6_1 adds projected salary for the remaining days, but S6 does not. Unlike
-            ' d_51_ISPT_ProyectaSUBSMen, the current period's days are not subtracted from
+            ' S6_1 adds projected salary for the remaining days, but S6 does not. As in
+            ' d_51_ISPT_ProyectaSUBSMen, the current period's days are left out of
             ' vPago.
             S6_1 = vConceptos("PGR1").Total + vAnual("PGR1").AcumuladoMensual + vContext.SueldoDiario * vPago
             S6 = vConceptos("PGR1").Total + vAnual("PGR1").AcumuladoMensual
@@ -558,17 +558,17 @@ Partial Public Class CLS_TELVEDEX : Implements I_FORMULARIO
             mDiasProyecta = 30.4166
             mDias = vConceptos("DNOM").Total + vConceptos("DPEND").Total
             '...........................................
-            mBASEDT113 = vConceptos("PGR1").Total / (mDias) * mDiasProyecta
+            mBASEDT113 = CDbl(IIf(mDias > 0, vConceptos("PGR1").Total / (mDias) * mDiasProyecta, 0))
             ' Unlike d_51_ISPT_ProyectaDiasFijos, a captured PGR1 is still projected by days.
             If vConceptos("PGR1").Cap1 <> 0 Then
                 vConceptos("PGR1").Total = vConceptos("PGR1").Cap1
-                mBASEDT113 = vConceptos("PGR1").Total / (mDias) * mDiasProyecta
+                mBASEDT113 = CDbl(IIf(mDias > 0, vConceptos("PGR1").Total / (mDias) * mDiasProyecta, 0))
             ElseIf vConceptos("PGR1").Cap2 <> 0 Then
                 vConceptos("PGR1").Total = vConceptos("PGR1").Cap2
-                mBASEDT113 = vConceptos("PGR1").Total / (mDias) * mDiasProyecta
+                mBASEDT113 = CDbl(IIf(mDias > 0, vConceptos("PGR1").Total / (mDias) * mDiasProyecta, 0))
             ElseIf vConceptos("PGR1").Cap3 <> 0 Then
                 vConceptos("PGR1").Total = vConceptos("PGR1").Cap3
-                mBASEDT113 = vConceptos("PGR1").Total / (mDias) * mDiasProyecta
+                mBASEDT113 = CDbl(IIf(mDias > 0, vConceptos("PGR1").Total / (mDias) * mDiasProyecta, 0))
             End If
             TablaISPT = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(mBASEDT113)
             TablaCreditos = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(mBASEDT113)
