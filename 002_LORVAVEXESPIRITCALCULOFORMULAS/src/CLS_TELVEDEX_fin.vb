@@ -181,7 +181,7 @@ Partial Public Class CLS_TELVEDEX_fin
 
     ''' <summary>
     ''' Calculates proportional vacation pay 20A and vacation premium 21 up to FechaBaja. The
-    ''' window starts on 1 January of the current calendar year, or on the hire date if that is
+    ''' absence window starts on 1 January of the leaving year, or on the hire date if that is
     ''' later.
     ''' </summary>
     Public Function p_20A_VacacionesProporcion(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
@@ -211,7 +211,7 @@ Partial Public Class CLS_TELVEDEX_fin
 
 
                 ' The text is turned into a Date using the current culture's date order.
-                FechaInicioAnio = "01/01/" & DateTime.Now.Year.ToString
+                FechaInicioAnio = "01/01/" & mFINIQUITO.FechaBaja.Year.ToString
 
                 If mFINIQUITO.FechaIngreso >= FechaInicioAnio Then
                     FechaInicioAnio = mFINIQUITO.FechaIngreso
@@ -320,7 +320,7 @@ Partial Public Class CLS_TELVEDEX_fin
                                 .Item("21").Total = .Item("21").Cap1 * mTRABAJADOR.SueldoDiario * (mTRABAJADOR.f_pvaca / 100)
                                 .Item("21").Cap2 = mTRABAJADOR.f_pvaca
                             ElseIf .Item("21").Cap2 Then
-                                .Item("21").Total = .Item("21").Cap1 * mTRABAJADOR.SueldoDiario * (.Item("21").Cap2 / 100)
+                                .Item("21").Total = TotalProvision * mTRABAJADOR.SueldoDiario * (.Item("21").Cap2 / 100)
                             ElseIf .Item("21").Cap3 Then
                                 .Item("21").Total = .Item("21").Cap3
                             End If
@@ -417,7 +417,9 @@ Partial Public Class CLS_TELVEDEX_fin
                         .Item("21").Total = .Item("21").Cap1 * mTRABAJADOR.SueldoDiario * (mTRABAJADOR.f_pvaca / 100)
                         .Item("21").Cap2 = mTRABAJADOR.f_pvaca
                     ElseIf .Item("21").Cap2 Then
-                        .Item("21").Total = .Item("21").Cap1 * mTRABAJADOR.SueldoDiario * (.Item("21").Cap2 / 100)
+                        ' Cap1 is 0 here, so the percent is applied to the proportional
+                        ' vacation pay 20A, as p_20A_VacacionesProporcion does.
+                        .Item("21").Total = .Item("20A").Total * (.Item("21").Cap2 / 100)
                     End If
 
                     NegativoGravable = GetSalarioMinimo_(mTRABAJADOR, mPERIODO) * 15
@@ -487,7 +489,7 @@ Partial Public Class CLS_TELVEDEX_fin
                     End If
                 Else
                     If mFINIQUITO.ClaveFiniquito.Trim <> "EXTRA" Then
-                        FechaInicioAnio = "01/01/" & Date.Now.Year.ToString
+                        FechaInicioAnio = "01/01/" & mFINIQUITO.FechaBaja.Year.ToString
 
                         If mFINIQUITO.FechaIngreso >= FechaInicioAnio Then
                             FechaInicioAnio = mFINIQUITO.FechaIngreso
@@ -590,8 +592,8 @@ Partial Public Class CLS_TELVEDEX_fin
                         .Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         .Total = mFINIQUITO.AntiguedadMonto
                     ElseIf Not mFINIQUITO.IndemnizacionMeses = 0 Then
-                        .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        .Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                        .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        .Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                     ElseIf Not mFINIQUITO.IndeminizacionDias = 0 Then
                         .Cap1 = mFINIQUITO.IndeminizacionDias
                         .Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -606,8 +608,8 @@ Partial Public Class CLS_TELVEDEX_fin
                         .Cap1 = mFINIQUITO.AntiguedadMonto / .Cap3
                         .Total = mFINIQUITO.AntiguedadMonto
                     ElseIf Not mFINIQUITO.IndemnizacionMeses = 0 Then
-                        .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        .Total = mFINIQUITO.AntiguedadMeses * 30 * .Cap3
+                        .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        .Total = mFINIQUITO.IndemnizacionMeses * 30 * .Cap3
                     ElseIf Not mFINIQUITO.IndeminizacionDias = 0 Then
                         .Cap1 = mFINIQUITO.IndeminizacionDias
                         .Total = mFINIQUITO.IndeminizacionDias * .Cap3
@@ -1557,10 +1559,9 @@ Partial Public Class CLS_TELVEDEX_fin
                         End If
                     End If
                 Else
-                    ' Only the "54" balance is checked for Nothing. The "54A" balance is read
-                    ' directly.
+                    ' The "54" balance must exist. A missing "54A" balance counts as 0.
                     If Not mSALDOS.Item("54") Is Nothing Then
-                        .Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + (mCONCEPTOS.Item("42").Total * 2) - AcumuladoAnualPagAntes
+                        .Total = mSALDOS.Item("54").Saldo + If(mSALDOS.Item("54A") Is Nothing, 0, mSALDOS.Item("54A").Saldo) + (mCONCEPTOS.Item("42").Total * 2) - AcumuladoAnualPagAntes
                     End If
                 End If
             End With
