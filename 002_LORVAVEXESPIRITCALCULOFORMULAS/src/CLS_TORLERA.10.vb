@@ -234,7 +234,7 @@ Partial Public Class CLS_TORLERA
                             End If
                             filtro = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and (fha194>='" & Format(fchInicial, "dd/MM/yyyy") & "' and fha194<='" & Format(fchFinal, "dd/MM/yyyy") & "') and (tipo ='R')"
                             d = gdtFALTAS.Select(filtro)
-                            i = 0
+                            i = d.Length
                             If mTRABAJADOR.ClaveTipoNomina.Trim = "1" And i > 6 Then
                                 i = 6
                             End If
