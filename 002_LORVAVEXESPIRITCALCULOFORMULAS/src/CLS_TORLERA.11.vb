@@ -98,18 +98,18 @@ Partial Public Class CLS_TORLERA
             TOPE49 = Decimal.Truncate(TOPE49)
 
             For Each CONCEPTO In mCONCEPTOS
-                ' The trailing comma stops a key from matching the start of a longer key in the
-                ' comma-separated list, but a key that is the tail of another entry still matches.
+                ' The commas on both sides stop a key from matching only part of a longer key in
+                ' the comma-separated list.
                 TEMP = CONCEPTO.Clave.Trim() & ","
                 ' InStr returns a position and a True comparison converts to -1, so the bitwise
                 ' And is nonzero exactly when the key is in the list and the concept type is P.
-                If ((InStr(gPARAMS02.ConceptosPrevisionSocial, TEMP) And CONCEPTO.TipoConcepto.Trim() = "P") <> 0) Then
+                If ((InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & TEMP) And CONCEPTO.TipoConcepto.Trim() = "P") <> 0) Then
                     ' 49.Total is not cleared first, so the sum builds on whatever it held on
                     ' entry and a second call adds the same concepts again.
                     mCONCEPTOS.Item("49").Total += CONCEPTO.Total
                 End If
             Next
-            mCONCEPTOS.Item("EX49").Total = mCONCEPTOS.Item("49").Total
+            mCONCEPTOS.Item("EX49").Total = IIf(mCONCEPTOS.Item("49").Total > TOPE49, TOPE49, mCONCEPTOS.Item("49").Total)
         Catch ex As Exception
             MessageBox.Show("c_49_PREVISION_SOCIAL_ : " & ex.Message)
         End Try
@@ -473,9 +473,9 @@ Partial Public Class CLS_TORLERA
         Try
             XCONCEPTOS = mCONCEPTOS
 
-            ' DateDiff by year counts calendar-year changes, not full years. Someone hired in
-            ' December with a period ending the next January gets 1 + 1 = 2.
-            ANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years of service plus one. Someone hired in December with a period ending
+            ' the next January gets 0 + 1 = 1.
+            ANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' antiguedad is matched as text. With no matching row, TOTAL stays 0 and PROAG is set
             ' to 0.
             RENGLONES = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & ANTIGUEDAD & "'")
