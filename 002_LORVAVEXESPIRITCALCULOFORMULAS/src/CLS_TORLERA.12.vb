@@ -37,10 +37,9 @@ Partial Public Class CLS_TORLERA
             End If
 
 
-            ' DateDiff with DateInterval.Year counts calendar-year boundaries crossed, not
-            ' completed years, and the +1 makes the first year 1. A hire in December with a period
-            ' ending the following January gives 2.
-            mAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
+            ' Completed years of service, and the +1 makes the first year 1. A hire in December
+            ' with a period ending the following January gives 0 + 1 = 1.
+            mAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' The worker type has its quotes doubled so it fits inside the filter literal.
             ' Antiguedad is compared as a quoted value, so the table needs a row for every
             ' seniority count in use.
@@ -88,7 +87,7 @@ Partial Public Class CLS_TORLERA
                 mValor1 = 1
             End If
 
-            mAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
+            mAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim mrwTIPOSINT() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & mAntiguedad & "'")
             Dim mValor_ As Double
             If mrwTIPOSINT.Length > 0 Then
@@ -116,7 +115,7 @@ Partial Public Class CLS_TORLERA
             Dim mSem As Integer = IIf(Mid$(mPERIODO.Categoria, 1, 1) = "S", 1, 0)
             Dim mrwTIPOSINT() As DataRow
 
-            mAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
+            mAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             mrwTIPOSINT = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & mAntiguedad & "'")
             Dim mPorcentaje As Double
             Dim mValor_ As Double
@@ -434,18 +433,18 @@ Partial Public Class CLS_TORLERA
                 mCLAVE = uCONCEPTO.Clave.Trim & ","
                 ' InStr returns a position, and the Boolean terms become -1 or 0, so the bitwise
                 ' And is non-zero only when the key is found and every test holds. The key is
-                ' searched with a trailing comma, so each key in Conceptos2pSn must be followed by
-                ' a comma, the last one included.
-                If (InStr(gPARAMS02.Conceptos2pSn, mCLAVE) And uCONCEPTO.TipoConcepto.Trim = "P" And uCONCEPTO.Total <> 0 And uCONCEPTO.Totaliza) Then
+                ' matched between commas in Conceptos2pSn, with its blanks removed, so only a
+                ' whole listed key counts.
+                If (InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & mCLAVE) And uCONCEPTO.TipoConcepto.Trim = "P" And uCONCEPTO.Total <> 0 And uCONCEPTO.Totaliza) Then
                     ' _2PorcientoSobreNomina is used directly as a multiplier, not divided by 100
                     ' as FactorSubcidio is.
                     mCONCEPTOS.Item("2%SN").Total += uCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
                     mCONCEPTOS.Item("B2%N").Total += uCONCEPTO.Total
                 End If
 
-                ' No comma is appended here, so any key that appears as a substring of
+                ' The key is matched between commas, so only a whole key listed in
                 ' ConceptosIETU adds its total.
-                If InStr(gPARAMS02.ConceptosIETU, uCONCEPTO.Clave.Trim) Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & uCONCEPTO.Clave.Trim & ",") > 0 Then
                     mCONCEPTOS.Item("BIETU").Total += uCONCEPTO.Total
                 End If
 
@@ -500,12 +499,14 @@ Partial Public Class CLS_TORLERA
                 'primero hace el search en la tabla y si no localiza el 61 la utilidad pasa al calculo en pesos, como esta el 61 ejecuta este codigo:
                 If .Item("01A").Cap1 <> 0 Or .Item("01A").Cap2 <> 0 Or .Item("01A").Cap3 <> 0 Then
                     ' Cap1 is converted with TipoCambio and Cap3 is taken as is. If only Cap2 is
-                    ' set, 01A.Total is not recalculated and mMITAD stays 0.
+                    ' set, 01A.Total is not recalculated and mMITAD is half of the current total.
                     If .Item("01A").Cap1 <> 0 Then
                         .Item("01A").Total = .Item("01A").Cap1 * gPARAMS02.TipoCambio
                         mMITAD = .Item("01A").Total / 2
                     ElseIf .Item("01A").Cap3 <> 0 Then
                         .Item("01A").Total = .Item("01A").Cap3
+                        mMITAD = .Item("01A").Total / 2
+                    Else
                         mMITAD = .Item("01A").Total / 2
                     End If
 
@@ -528,9 +529,7 @@ Partial Public Class CLS_TORLERA
                     End If
 
                     If .Item("50").Cap1 <> 0 Then
-                        ' Cap1 is overwritten with itself minus CHEQ and saved, so each run
-                        ' deducts CHEQ from the amount saved by the previous run.
-                        .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
+                        ' Cap1 already holds the saved amount net of CHEQ, so it is taken as is.
                         .Item("50").Total = .Item("50").Cap1
                         .Item("50").Capturado = True
                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
