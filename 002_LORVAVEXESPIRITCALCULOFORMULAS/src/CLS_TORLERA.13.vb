@@ -195,9 +195,8 @@ Partial Public Class CLS_TORLERA
             mFecha = CStr(mDia) & "/" & CStr(mMes) & "/" & Date.Now.Year.ToString
         End If
 
-        ' The text is built as day/month/year, so parsing depends on the current culture reading
-        ' the day first.
-        mFecha1 = Convert.ToDateTime(mFecha)
+        ' The text is built as day/month/year and parsed with that exact pattern.
+        mFecha1 = DateTime.ParseExact(mFecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         mDias = DateDiff(DateInterval.Day, mFecha1, Date.Now)
         ' An anniversary that falls today gives 0 days, so the previous year's date is returned.
         ' For example, with a hire date of 15/3 and today 10/3/2024, the result is 15/3/2023.
@@ -215,7 +214,7 @@ Partial Public Class CLS_TORLERA
                 mFecha = CStr(mDia) & "/" & CStr(mMes) & "/" & CStr(Date.Now.Year - 1)
             End If
 
-            Return Convert.ToDateTime(mFecha)
+            Return DateTime.ParseExact(mFecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
     End Function
 
