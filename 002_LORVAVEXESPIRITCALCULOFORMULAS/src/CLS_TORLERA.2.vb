@@ -53,6 +53,7 @@ Partial Public Class CLS_TORLERA
             If AcumEx + Resultado(3) > TopeExento Then
                Resultado(1) = TopeExento - AcumEx
                If Resultado(1) < 0 Then Resultado(1) = 0
+               Resultado(2) = Resultado(0) - Resultado(1)
                Resultado(3) = TopeExento
             Else
                Resultado(3) = AcumEx + Resultado(3)
@@ -137,7 +138,10 @@ Partial Public Class CLS_TORLERA
                   ' weekly cap. Those concepts must be calculated before this one for the check
                   ' to see them.
                   Acumexentas = COLCONCEPTOS("10").Exento + COLCONCEPTOS("17").Exento + COLCONCEPTOS("18").Exento
-                  If Acumexentas > HorasExtrasExentas Then COLCONCEPTOS("10C").Exento = HorasExtrasExentas - Acumexentas
+                  If Acumexentas + COLCONCEPTOS("10C").Exento > HorasExtrasExentas Then
+                     COLCONCEPTOS("10C").Exento = Math.Max(HorasExtrasExentas - Acumexentas, 0)
+                     COLCONCEPTOS("10C").Gravado = COLCONCEPTOS("10C").Total - COLCONCEPTOS("10C").Exento
+                  End If
                End If
                ' EX10 and EXEN are running totals for the period. Only the exempt part is
                ' added, and only when Total is not zero.
@@ -539,10 +543,9 @@ Partial Public Class CLS_TORLERA
          End If
 
 
-         ' DateDiff by year counts calendar-year boundaries crossed, not full anniversaries.
-         ' Adding 1 gives the current year of service: hired in December with the period ending
-         ' the next January gives 2.
-         AntiguedadEnAñosT = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+         ' Completed years of service at the period end. Adding 1 gives the current year of
+         ' service: hired in December with the period ending the next January gives 0 + 1 = 1.
+         AntiguedadEnAñosT = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
          ' If no row matches the worker type and seniority, the proportion stays zero, so 20A
          ' comes out zero.
          ar_Datos = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & AntiguedadEnAñosT & "'")
