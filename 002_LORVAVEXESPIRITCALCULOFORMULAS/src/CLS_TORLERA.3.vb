@@ -148,9 +148,9 @@ Implements I_FORMULARIO
                    End If
                End If
            Else
-               If ExentoConcepto21 > mCONCEPTOS_("21").Total And mCONCEPTOS_("21").Total > 0 Then
+               If ExentoConcepto21 > mCONCEPTOS_("21").Total And mCONCEPTOS_("21").Total >= 0 Then
                    mCONCEPTOS_("EX21").Total = mCONCEPTOS_("21").Total
-                   mCONCEPTOS_("PGR1").Total += mCONCEPTOS_("21").Total - ExentoConcepto21
+                   mCONCEPTOS_("PGR1").Total += mCONCEPTOS_("21").Total - mCONCEPTOS_("EX21").Total
                    mCONCEPTOS_("21").Exento = mCONCEPTOS_("21").Total
                    mCONCEPTOS_("21").Gravado = mCONCEPTOS_("21").Total - mCONCEPTOS_("21").Exento
                Else
@@ -201,14 +201,13 @@ Implements I_FORMULARIO
                ' Se saca el día de la fecha de ingreso para saber cuándo se pagará
                mDia = IIf(mTRABAJADOR_.FechaIngreso = Nothing, mTRABAJADOR_.FechaAlta, mTRABAJADOR_.FechaIngreso)
                ' A hire date of 29 February is moved to the 28th in non-leap periods, because the
-               ' anniversary text built below must parse as a real date in the period's year.
+               ' anniversary built below must be a real date in the period's year.
                If mPERIODO_.IsBisiesto = False And mDia.Day.ToString = "29" And mDia.Month.ToString = "2" Then
                    mDia = mDia.AddDays(-1)
                End If
-               ' This text is in day/month/year order and is later read by CDate, which uses the
-               ' current culture. A day-first date format is therefore assumed here and in the
-               ' month window below.
-               mFechaAniversario_ = mDia.Day.ToString & "/" & mDia.Month.ToString & "/" & mPERIODO_.Ejercicio.ToString.Trim
+               ' The anniversary in the period's year and the month window below are built from
+               ' their parts, so they do not depend on the culture.
+               mFechaAniversario = New Date(CInt(mPERIODO_.Ejercicio.ToString.Trim), mDia.Month, mDia.Day)
                ' With "PA", the window is the period itself and the premium can be paid in any
                ' period. With "IM" or "FM", the window is the whole accumulation month, but
                ' payment is allowed only in its first period (IM) or its last period (FM). With
@@ -219,8 +218,8 @@ Implements I_FORMULARIO
                    mPagaAguinaldo = True
                End If
                If gPARAMS02.Frecuencia_PrimaVac.Trim() = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim() = "FM" Then
-                   mFechaInicio = "1" & "/" & mPERIODO_.MesAcumula & "/" & mPERIODO_.Ejercicio
-                   mFechaFin = mPERIODO_.Dias_Mes & "/" & mPERIODO_.MesAcumula & "/" & mPERIODO_.Ejercicio
+                   mFechaInicio = New Date(CInt(mPERIODO_.Ejercicio.ToString.Trim), CInt(mPERIODO_.MesAcumula), 1)
+                   mFechaFin = New Date(CInt(mPERIODO_.Ejercicio.ToString.Trim), CInt(mPERIODO_.MesAcumula), CInt(mPERIODO_.Dias_Mes))
                    If mPERIODO_.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim() = "IM" Then
                        mPagaAguinaldo = True
                    End If
@@ -229,7 +228,7 @@ Implements I_FORMULARIO
                    End If
                End If
                'verificamos si le toca pago total pero tomando en cuenta todos los dias de vacaciones si no cumplio un aniversario completo
-               If mPagaAguinaldo = True And mDia < mFechaInicio And mFechaInicio <= CDate(mFechaAniversario_) And mFechaFin >= CDate(mFechaAniversario_) Then
+               If mPagaAguinaldo = True And mDia < mFechaInicio And mFechaInicio <= mFechaAniversario And mFechaFin >= mFechaAniversario Then
                    ' Seniority is counted in whole days from the hire date to two months before
                    ' the period start, divided by 365, truncated, and then increased by one. For
                    ' example, a hire on 10/3/2018 and a period starting 1/3/2024 give about 2122
@@ -282,7 +281,7 @@ Implements I_FORMULARIO
                            End If
                        End If
                    Else
-                       If ExentoConcepto21 > mCONCEPTOS_("21").Total And mCONCEPTOS_("21").Total > 0 Then
+                       If ExentoConcepto21 < mCONCEPTOS_("21").Total And mCONCEPTOS_("21").Total > 0 Then
                            mCONCEPTOS_("EX21").Total = ExentoConcepto21
                            mCONCEPTOS_("21").Exento = ExentoConcepto21
                            mCONCEPTOS_("21").Gravado = mCONCEPTOS_("21").Total - mCONCEPTOS_("21").Exento
@@ -348,9 +347,9 @@ Implements I_FORMULARIO
                    mCONCEPTOS_("21").Gravado = mCONCEPTOS_("21").Total - mCONCEPTOS_("21").Exento
                End If
            Else
-               If ExentoConcepto21 > mCONCEPTOS_("21").Total And mCONCEPTOS_("21").Total > 0 Then
+               If ExentoConcepto21 > mCONCEPTOS_("21").Total And mCONCEPTOS_("21").Total >= 0 Then
                    mCONCEPTOS_("EX21").Total = mCONCEPTOS_("21").Total
-                   mCONCEPTOS_("PGR1").Total += mCONCEPTOS_("21").Total - ExentoConcepto21
+                   mCONCEPTOS_("PGR1").Total += mCONCEPTOS_("21").Total - mCONCEPTOS_("EX21").Total
                    mCONCEPTOS_("21").Exento = mCONCEPTOS_("21").Total
                    mCONCEPTOS_("21").Gravado = mCONCEPTOS_("21").Total - mCONCEPTOS_("21").Exento
                Else
