@@ -117,10 +117,11 @@ Partial Public Class CLS_TORLERA
                 Dim mPER = mPERIODO
                 ' LIMITE DE EXENCION: UMA O SALARIO MINIMO POR 30 DIAS
                 Dim mSALARIO_BASE As Double = IIf(.Item("30").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
-                Dim mMONTO_EXENTO As Double = mSALARIO_BASE * 30
+                Dim mMONTO_EXENTO As Double = mSALARIO_BASE * 30 - mANUALES("EX30").AcumuladoAnual
+                mMONTO_EXENTO = IIf(mMONTO_EXENTO < 0, 0, mMONTO_EXENTO)
                 Dim mDAYS_IN_PERIODO = DateTime.DaysInMonth(Year(mPER.FechaInicial), Month(mPER.FechaInicial))
-                ' This variant gives no credit for the annual EX30 accumulation; the full 30-day
-                ' limit applies on every call. It never touches PGR2. Captured Cap1 is an amount
+                ' The 30-day limit is reduced by the EX30 already accumulated this year, floored at
+                ' zero. It never touches PGR2. Captured Cap1 is an amount
                 ' here, while p_30_AGUINALDO_ treats Cap1 as days.
                 If .Item("30").Capturado Then
                     .Item("30").Total = .Item("30").Cap1
@@ -147,12 +148,12 @@ Partial Public Class CLS_TORLERA
 
 
                     ' ANTIGUEDAD DEL TRABAJADOR EN EL ACTUAL
-                    Dim xTOTAL_ANIOS As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    Dim xTOTAL_ANIOS As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                     ' RECUPERA LOS DIAS DE AGUINALDO DESDE LA TABLA DE PERIODOS DE PAGO.
                     Dim xROWS() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & xTOTAL_ANIOS & "'")
-                    ' xTOTAL_ANIOS comes from DateDiff in years, which counts calendar-year
-                    ' boundaries crossed, not full years, plus one. Joining in December 2020 with
-                    ' a period ending January 2021 gives 2. When no row matches, xCANT stays 0, so
+                    ' xTOTAL_ANIOS counts completed years of service, plus one. Joining in
+                    ' December 2020 with a period ending January 2021 gives 1.
+                    ' When no row matches, xCANT stays 0, so
                     ' Total is 0 and fully exempt. Only the first matching row is used.
                     Dim xDIAS_AGUINALDO As Integer
                     Dim xCANT As Double
