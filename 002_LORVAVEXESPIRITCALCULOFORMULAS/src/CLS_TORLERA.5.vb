@@ -236,7 +236,8 @@ Partial Public Class CLS_TORLERA
 
                 If mPERIODO.TipoNomina = 6 Then
                     ' Payroll type 6 zeroes 42 and EX42 after PSGR has already received the
-                    ' taxable part, and PSGR is not adjusted here.
+                    ' taxable part, so that taxable part is taken back out of PSGR first.
+                    mCONCEPTOS.Item("PSGR").Total = mCONCEPTOS.Item("PSGR").Total - (mCONCEPTOS.Item("42").Total - mCONCEPTOS.Item("EX42").Total)
                     mCONCEPTOS.Item("42").Total = 0
                     mCONCEPTOS.Item("EX42").Total = 0
                     mCONCEPTOS.Item("42").Exento = 0
