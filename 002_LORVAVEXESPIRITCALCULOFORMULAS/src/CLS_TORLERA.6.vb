@@ -273,7 +273,7 @@ Partial Public Class CLS_TORLERA
 
 
                 '***** IMPUESTOS ***** '
-                If .Item("PGR1").Total > 0 Then
+                If .Item("PGR1").Total > 0 Or .Item("PGR1").Cap1 <> 0 Or .Item("PGR1").Cap2 <> 0 Or .Item("PGR1").Cap3 <> 0 Then
 
                     If mPERIODO.IsMesFin Then
                         ' IIf evaluates both branches, so the division still runs when
@@ -286,8 +286,8 @@ Partial Public Class CLS_TORLERA
                     End If
 
                     ' A captured PGR1 replaces the projected base as-is, with no day scaling. The
-                    ' first non-zero of Cap1, Cap2, Cap3 wins. The PGR1 > 0 test above was made
-                    ' before this override.
+                    ' first non-zero of Cap1, Cap2, Cap3 wins. The test above also admits a
+                    ' captured PGR1.
                     If .Item("PGR1").Cap1 <> 0 Then
                         .Item("PGR1").Total = .Item("PGR1").Cap1
                         ISR_Rango = .Item("PGR1").Total
@@ -593,18 +593,18 @@ Partial Public Class CLS_TORLERA
 
                 ' Example: PGR1 3000 over 7 days gives 3000 / 7 * 30.4166 = 13035.69 as the
                 ' monthly base.
-                ISR_Proy = .Item("PGR1").Total / DiasImpuesto * DiasMensuales
+                ISR_Proy = If(DiasImpuesto <> 0, .Item("PGR1").Total / DiasImpuesto * DiasMensuales, 0)
 
                 '***** IMPUESTOS ***** '
                 If .Item("PGR1").Cap1 <> 0 Then
                     .Item("PGR1").Total = .Item("PGR1").Cap1
-                    ISR_Proy = .Item("PGR1").Total / DiasImpuesto * DiasMensuales
+                    ISR_Proy = If(DiasImpuesto <> 0, .Item("PGR1").Total / DiasImpuesto * DiasMensuales, 0)
                 ElseIf .Item("PGR1").Cap2 <> 0 Then
                     .Item("PGR1").Total = .Item("PGR1").Cap2
-                    ISR_Proy = .Item("PGR1").Total / DiasImpuesto * DiasMensuales
+                    ISR_Proy = If(DiasImpuesto <> 0, .Item("PGR1").Total / DiasImpuesto * DiasMensuales, 0)
                 ElseIf .Item("PGR1").Cap3 <> 0 Then
                     .Item("PGR1").Total = .Item("PGR1").Cap3
-                    ISR_Proy = .Item("PGR1").Total / DiasImpuesto * DiasMensuales
+                    ISR_Proy = If(DiasImpuesto <> 0, .Item("PGR1").Total / DiasImpuesto * DiasMensuales, 0)
                 End If
 
 
