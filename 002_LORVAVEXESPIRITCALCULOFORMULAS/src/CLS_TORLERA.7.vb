@@ -62,9 +62,9 @@ Partial Public Class CLS_TORLERA
                 ' d_51E_AJUSTE_MES_ANT_SUBS_EMPLEO_.
                 If .Item("51E").Cap1 <> 0 Then
                     .Item("51E").Total = .Item("51E").Cap1
-                ElseIf .Item("56C").Cap2 <> 0 Then
+                ElseIf .Item("51E").Cap2 <> 0 Then
                     .Item("51E").Total = .Item("51E").Cap2
-                ElseIf .Item("56C").Cap3 <> 0 Then
+                ElseIf .Item("51E").Cap3 <> 0 Then
                     .Item("51E").Total = .Item("51E").Cap3
                 End If
 
