@@ -478,11 +478,12 @@ Partial Public Class CLS_TORLERA
         Try
             With mCONCEPTOS.Item("02I")
                 If .Capturado Then
-                    ' Captured days go to DIASC and are deducted, while Cap2 and Cap3 are
+                    ' Captured days go to DIASC and are paid like the calculated ones, since
+                    ' c_DVIG takes DIASC out of the worked days, while Cap2 and Cap3 are
                     ' amounts kept as typed.
                     If .Cap1 <> 0 Then
                         mCONCEPTOS.Item("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2
                     ElseIf .Cap3 <> 0 Then
