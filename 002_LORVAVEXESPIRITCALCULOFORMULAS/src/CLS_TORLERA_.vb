@@ -187,12 +187,13 @@ Partial Public Class CLS_TORLERA
                     '-- CALCULO DEL TRABAJADOR AUTORIZADOD  
                     Dim SalarioMinimoArea As Double = IIf(.Item("08A").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                     ' Example: a daily unit of 200 gives 3200. If 31 is 2500, 08A is 700. If 31
-                    ' exceeds 3200, the result is negative and is still added.
+                    ' exceeds 3200, 08A is 0.
                     Dim SalarioMinimoMes As Double = SalarioMinimoArea * 16
 
                     '--SI ES TRABAJADOR AUTORIZADO
                     If .Item("31").Total <> 0 Then
                         .Item("08A").Total = SalarioMinimoMes - .Item("31").Total
+                        If .Item("08A").Total < 0 Then .Item("08A").Total = 0
                     End If         '--Trabajadores IMSS
                 End If
 
@@ -365,13 +366,13 @@ Partial Public Class CLS_TORLERA
 
                                 If Gravado >= SueldoHrs Then
                                     .Item("EX10").Total += (SueldoHrs)
+                                    .Item("PGR1").Total += (ResD(0) - SueldoHrs)
                                     .Item("10").Exento += (SueldoHrs)
                                     .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                                     SueldoHrs = 0
                                 Else
                                     .Item("EX10").Total += (ResD(1))
-                                    ' PGR1 receives the taxable share of the doubles only in this
-                                    ' branch.
+                                    ' PGR1 receives the taxable share of the doubles.
                                     .Item("PGR1").Total += (ResD(2))
                                     .Item("10").Exento += (ResD(1))
                                     .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
@@ -484,7 +485,7 @@ Partial Public Class CLS_TORLERA
                                     .Item("EX10").Total += (ResF(1))
                                     .Item("10C").Exento += (ResF(1))
                                     .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
-                                    SueldoHrs -= ResX(1)
+                                    SueldoHrs -= ResF(1)
                                     SueldoHrs = IIf(SueldoHrs <= 0, 0, SueldoHrs)
                                 ElseIf .Item("10C").Total <> 0 And Gravado >= 0 Then
                                     .Item("EX10").Total += (0)
@@ -594,6 +595,7 @@ Partial Public Class CLS_TORLERA
                         If ((AcumEx) + _RES(3)) > SalarioQuincenal Then
                             _RES(1) = SalarioQuincenal - AcumEx   'acuEx tiene lo ya considerado, _res(3) lo de arriba H.E. DOBLES ordinarias
                             If _RES(1) < 0 Then _RES(1) = 0
+                            _RES(2) = _RES(0) - _RES(1)
                             _RES(3) = (SalarioQuincenal)
                         Else
                             _RES(3) = AcumEx + _RES(3)
@@ -713,6 +715,7 @@ Partial Public Class CLS_TORLERA
                         If ((AcumEx) + _RES(3)) > SalarioQuincenal Then
                             _RES(1) = SalarioQuincenal - AcumEx   'acuEx tiene lo ya considerado, _res(3) lo de arriba H.E. DOBLES ordinarias
                             If _RES(1) < 0 Then _RES(1) = 0
+                            _RES(2) = _RES(0) - _RES(1)
                             _RES(3) = (SalarioQuincenal)
                         Else
                             _RES(3) = AcumEx + _RES(3)
