@@ -186,22 +186,22 @@ Public Class CLS_TORLERA_fin
                 Else
                     If Not (CONCEPTOS("19").Cap1 = 0) Then
 
-                        ' InStr returns the match position, so any non-zero result counts as
-                        ' listed. A code also matches as a substring of a longer code in the list.
-                        ' An empty trimmed key counts as listed whenever the list is non-empty.
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalTT, TRABAJADOR.TipoTrabajador.Trim) Then
+                        ' A blank key matches nothing, and a code counts as listed only as a
+                        ' whole entry of the comma-separated list. The same applies to the
+                        ' department and position checks.
+                        If TRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & TRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then
                             ' Clearing Capturado marks the concept as not to be paid. Exit
                             ' Function leaves 19.Total, EX19 and PGR1 as they were.
                             CONCEPTOS("19").Capturado = False
                             Exit Function
                         End If
 
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, TRABAJADOR.ClaveDepartamento.Trim) Then
+                        If TRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & TRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
                             CONCEPTOS("19").Capturado = False
                             Exit Function
                         End If
 
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, TRABAJADOR.ClavePuesto.Trim) Then
+                        If TRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & TRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                             CONCEPTOS("19").Capturado = False
                             Exit Function
                         End If
@@ -305,7 +305,7 @@ Public Class CLS_TORLERA_fin
                     Dim DiasVacProp As DataRow
 
                     dias_vacap = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    dias_vacap /= 365
+                    dias_vacap \= 365
                     dias_vacap = Math.Truncate(dias_vacap)
                     ' The years passed to the factor lookup are never below 1.
                     dias_vacap = IIf(dias_vacap <= 0, 1, dias_vacap)
@@ -441,9 +441,9 @@ Public Class CLS_TORLERA_fin
                     Dim DXA As Double = 0
                     Dim MontoAgui As Double = 0
                     Dim InicioAnio As Date
-                    ' The start is 1 January of the current year by the system clock, regardless
-                    ' of FechaBaja. It is moved forward when the worker joined later that year.
-                    InicioAnio = "01/01/" & Now.Year.ToString
+                    ' The start is 1 January of the year of FechaBaja. It is moved forward when
+                    ' the worker joined later that year.
+                    InicioAnio = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
                     If mFINIQUITO.FechaIngreso >= InicioAnio Then
                         InicioAnio = mFINIQUITO.FechaIngreso
@@ -492,11 +492,11 @@ Public Class CLS_TORLERA_fin
 
                 ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                     Dim dias_aguip As Integer = 0
-                    Dim Agui_Prop_Dif As Integer = 0
+                    Dim Agui_Prop_Dif As Double = 0
                     Dim DiasAguiProp As DataRow
 
                     dias_aguip = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    dias_aguip /= 365
+                    dias_aguip \= 365
                     dias_aguip = Math.Truncate(dias_aguip)
                     dias_aguip = IIf(dias_aguip <= 0, 1, dias_aguip)
                     Agui_Prop_Dif = 0
@@ -526,13 +526,12 @@ Public Class CLS_TORLERA_fin
             mEXENTO30 -= mANUALES("EX30").AcumuladoAnual
             mEXENTO30 = IIf(mEXENTO30 < 0, 0, mEXENTO30)
 
-            ' Exact equality between Total and a positive mEXENTO30 matches none of the branches.
-            ' In that case EX30, Exento and Gravado keep their previous values.
+            ' A Total equal to a positive mEXENTO30 is fully exempt.
             If CONCEPTOS("30").Total > mEXENTO30 And mEXENTO30 > 0 Then
                 CONCEPTOS("EX30").Total = mEXENTO30
                 CONCEPTOS("30").Exento = mEXENTO30
                 CONCEPTOS("30").Gravado = CONCEPTOS("30").Total - CONCEPTOS("30").Exento
-            ElseIf CONCEPTOS("30").Total < mEXENTO30 And mEXENTO30 > 0 Then
+            ElseIf CONCEPTOS("30").Total <= mEXENTO30 And mEXENTO30 > 0 Then
                 CONCEPTOS("EX30").Total = CONCEPTOS("30").Total
                 CONCEPTOS("30").Exento = CONCEPTOS("30").Total
                 CONCEPTOS("30").Gravado = CONCEPTOS("30").Total - CONCEPTOS("30").Exento
@@ -577,8 +576,8 @@ Public Class CLS_TORLERA_fin
                         .Cap1 = FINIQUITO.AntiguedadMonto / TRABAJADOR.SueldoDiario
                         .Total = FINIQUITO.AntiguedadMonto
                     ElseIf Not FINIQUITO.IndemnizacionMeses = 0 Then
-                        .Cap1 = FINIQUITO.AntiguedadMeses * 30
-                        .Total = FINIQUITO.AntiguedadMeses * 30 * TRABAJADOR.SueldoDiario
+                        .Cap1 = FINIQUITO.IndemnizacionMeses * 30
+                        .Total = FINIQUITO.IndemnizacionMeses * 30 * TRABAJADOR.SueldoDiario
                     ElseIf Not FINIQUITO.IndeminizacionDias = 0 Then
                         .Cap1 = FINIQUITO.IndeminizacionDias
                         .Total = FINIQUITO.IndeminizacionDias * TRABAJADOR.SueldoDiario
@@ -594,8 +593,8 @@ Public Class CLS_TORLERA_fin
                         .Cap1 = FINIQUITO.AntiguedadMonto / .Cap3
                         .Total = FINIQUITO.AntiguedadMonto
                     ElseIf Not FINIQUITO.IndemnizacionMeses = 0 Then
-                        .Cap1 = FINIQUITO.AntiguedadMeses * 30
-                        .Total = FINIQUITO.AntiguedadMeses * 30 * .Cap3
+                        .Cap1 = FINIQUITO.IndemnizacionMeses * 30
+                        .Total = FINIQUITO.IndemnizacionMeses * 30 * .Cap3
                     ElseIf Not FINIQUITO.IndeminizacionDias = 0 Then
                         .Cap1 = FINIQUITO.IndeminizacionDias
                         .Total = FINIQUITO.IndeminizacionDias * .Cap3
@@ -961,7 +960,7 @@ Public Class CLS_TORLERA_fin
             Dim Coef_Vales As Double = 0
             If CONCEPTOS("45").Capturado Then
                 VTOT = CONCEPTOS("45").Cap1
-                VTOT = CONCEPTOS("45").Cap2
+                If Not CONCEPTOS("45").Cap2 = 0 Then VTOT = CONCEPTOS("45").Cap2
             Else
                 If Mid(TRABAJADOR.TipoTrabajador.Trim, 1, 1) = "S" Then
                     'VD=PARAMETRO PARA CONSULTAR EL VALOR DIARIO DE VALES DE DESPENSA
@@ -989,6 +988,7 @@ Public Class CLS_TORLERA_fin
                 Else
                     VTOT = Truncate(CDec(VTOT))
                 End If
+                CONCEPTOS("45").Total = VTOT
 
                 ' The exempt part is the whole amount while the month's total stays within VALX30,
                 ' and VALX30 otherwise.
@@ -996,8 +996,8 @@ Public Class CLS_TORLERA_fin
                 CONCEPTOS("EX49").Total = VAL_EXN
                 CONCEPTOS("EXEN").Total += CONCEPTOS("EX49").Total
                 CONCEPTOS("PGR1").Total += CONCEPTOS("45").Total - CONCEPTOS("EX49").Total
-                CONCEPTOS("49").Exento = VAL_EXN
-                CONCEPTOS("49").Gravado = CONCEPTOS("49").Total - CONCEPTOS("49").Exento
+                CONCEPTOS("45").Exento = VAL_EXN
+                CONCEPTOS("45").Gravado = CONCEPTOS("45").Total - CONCEPTOS("45").Exento
             End If
         Catch ex As Exception
             MessageBox.Show("p_45_ValesDespensa_FIN (" & mTRABAJADOR.Clave.Trim & "): " & ex.Message)
@@ -1094,7 +1094,7 @@ Public Class CLS_TORLERA_fin
                     End If
                 Else
 
-                    If Not (mSALDOS("49Y") Is Nothing) Then
+                    If Not (mSALDOS("64") Is Nothing) Then
                         .Total = mSALDOS("64").Saldo
 
                     End If
@@ -1770,7 +1770,7 @@ Public Class CLS_TORLERA_fin
                         Inicio = TRABAJADOR.FechaUltimoMov
                     End If
 
-                    DrCommand = "(cve146='" & TRABAJADOR.Clave.Trim & "')"
+                    DrCommand = "(cve146='" & TRABAJADOR.Clave.Trim & "') and (fha194>='" & Format(Inicio, "dd/MM/yyyy") & "' and fha194<='" & Format(Fin, "dd/MM/yyyy") & "')"
 
                     DrAUS = gdtFALTAS.Select(DrCommand)
                     DiasF = DrAUS.Length
