@@ -1,4 +1,5 @@
 Imports System.Windows.Forms
+Imports System.Globalization
 Imports LORVAVEX.ESPIRIT.MOD_GLOBAL
 
 Partial Public Class CLS_TORMEVIO
@@ -67,9 +68,9 @@ Partial Public Class CLS_TORMEVIO
             Dim strCLAVE As String
             For Each mCONCEPTO In mCONCEPTOS
                 strCLAVE = mCONCEPTO.Clave.Trim & ","
-                ' The key is searched with a trailing comma, so each entry in Conceptos2pSn must
-                ' end in a comma, including the last one.
-                If InStr(gPARAMS02.Conceptos2pSn, strCLAVE) _
+                ' The key and Conceptos2pSn (blanks removed) are both wrapped in commas, so only
+                ' a whole key matches, and the last key needs no trailing comma.
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & strCLAVE) _
                 And mCONCEPTO.TipoConcepto.Trim = "P" _
                 And mCONCEPTO.Total <> 0 _
                 And mCONCEPTO.Totaliza = True Then
@@ -78,9 +79,9 @@ Partial Public Class CLS_TORMEVIO
                     mCONCEPTOS("2%SN").Total += mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
                     mCONCEPTOS("B2%N").Total += mCONCEPTO.Total
                 End If
-                ' Unlike the 2% list, the IETU key is searched without a trailing comma. IETU also
+                ' The IETU list is matched by whole key in the same way. IETU also
                 ' ignores type and the Totaliza flag.
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) <> 0 Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim & ",") <> 0 Then
                     mCONCEPTOS("BIETU").Total += mCONCEPTO.Total
                 End If
             Next
@@ -118,9 +119,12 @@ Partial Public Class CLS_TORMEVIO
             If mCONCEPTOS01("01A").Cap1 <> 0 Or mCONCEPTOS01("01A").Cap2 <> 0 Or mCONCEPTOS01("01A").Cap3 <> 0 Then
                 'MULTIPLICAMOS LA DE "01A" POR EL TIPO DE CAMBIO
                 If mCONCEPTOS01("01A").Cap1 <> 0 Then
-                    ' Cap1 is converted with TipoCambio, while Cap3 is taken as is. With Cap1
-                    ' 1,000 and rate 17, the total is 17,000 and the proportion is 8,500.
+                    ' Cap1 is converted with TipoCambio, while Cap2 and Cap3 are taken as is. With
+                    ' Cap1 1,000 and rate 17, the total is 17,000 and the proportion is 8,500.
                     mCONCEPTOS01("01A").Total = (mCONCEPTOS01("01A").Cap1 * gPARAMS02.TipoCambio)
+                    lnPROPORCION = mCONCEPTOS01("01A").Total / 2
+                ElseIf mCONCEPTOS01("01A").Cap2 <> 0 Then
+                    mCONCEPTOS01("01A").Total = mCONCEPTOS01("01A").Cap2
                     lnPROPORCION = mCONCEPTOS01("01A").Total / 2
                 ElseIf mCONCEPTOS01("01A").Cap3 <> 0 Then
                     mCONCEPTOS01("01A").Total = mCONCEPTOS01("01A").Cap3
@@ -169,7 +173,7 @@ Partial Public Class CLS_TORMEVIO
         Try
             Dim mCONCEPTO As CLS_CONCEPTO
             For Each mCONCEPTO In mCONCEPTOS
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) <> 0 Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim & ",") <> 0 Then
                 End If
             Next
         Catch ex As Exception
@@ -290,9 +294,9 @@ Partial Public Class CLS_TORMEVIO
         Else
             FechaConverter = dia & "/" & mes & "/" & Date.Now.Year.ToString
         End If
-        ' The string is day/month/year and Convert.ToDateTime parses it with the current culture.
-        ' A month-first culture would swap day and month, or fail for days above 12.
-        AniversarioActual = Convert.ToDateTime(FechaConverter)
+        ' The string is day/month/year and is parsed with that exact pattern.
+        ' The current culture does not change the order of day and month.
+        AniversarioActual = DateTime.ParseExact(FechaConverter, "d/M/yyyy", CultureInfo.InvariantCulture)
 
         ' DateDiff counts day boundaries from midnight of the anniversary. Only a date strictly
         ' before today gives D > 0.
@@ -308,7 +312,7 @@ Partial Public Class CLS_TORMEVIO
             Else
                 FechaConverter = dia & "/" & mes & "/" & Date.Now.Year - 1
             End If
-            Return Convert.ToDateTime(FechaConverter)
+            Return DateTime.ParseExact(FechaConverter, "d/M/yyyy", CultureInfo.InvariantCulture)
         End If
     End Function
 
