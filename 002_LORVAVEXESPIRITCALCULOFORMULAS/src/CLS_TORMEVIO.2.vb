@@ -222,6 +222,7 @@ Partial Public Class CLS_TORMEVIO : Implements I_FORMULARIO
 
                         If .Item("31").Total <> 0 Then
                             .Item("08A").Total = monto_tope_mensual - .Item("31").Total
+                            If .Item("08A").Total < 0 Then .Item("08A").Total = 0
 
                         End If
 
@@ -270,6 +271,7 @@ Partial Public Class CLS_TORMEVIO : Implements I_FORMULARIO
 
                     If .Item("31").Total <> 0 Then
                         .Item("08B").Total = monto_tope_mensual - .Item("31").Total
+                        If .Item("08B").Total < 0 Then .Item("08B").Total = 0
 
                     End If
                 End If
@@ -434,6 +436,7 @@ Partial Public Class CLS_TORMEVIO : Implements I_FORMULARIO
                                 If Horas_FALTA >= Monto_Tope_Aguinaldo Then
 
                                     .Item("EX10").Total += Monto_Tope_Aguinaldo
+                                    .Item("PGR1").Total += ConceptoHDos(2)
                                     .Item("10").Exento += Monto_Tope_Aguinaldo
                                     .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                                     Monto_Tope_Aguinaldo = 0
@@ -528,9 +531,9 @@ Partial Public Class CLS_TORMEVIO : Implements I_FORMULARIO
                                 .Item("18").Total += ConceptoCT(0)
                                 Horas_Extras_Ant += ConceptoCT(3)
 
-                                ' For rest days the cap comparison uses index 3 of the result,
-                                ' but the amount exempted below is index 1.
-                                Horas_FALTA = ConceptoCT(3)
+                                ' For rest days the cap comparison and the amount exempted
+                                ' below both use index 1 of the result.
+                                Horas_FALTA = ConceptoCT(1)
 
                                 If Horas_FALTA >= Monto_Tope_Aguinaldo And Monto_Tope_Aguinaldo > 0 Then
 
@@ -691,7 +694,7 @@ Partial Public Class CLS_TORMEVIO : Implements I_FORMULARIO
 
                         ' The all-exempt test always compares against the minimum wage, even
                         ' when ExentoUMA selects the UMA as the cap base. In this branch index
-                        ' 2 (taxable) stays 0.
+                        ' 2 (taxable) stays 0 unless the running cap below cuts the exempt part.
                         If .SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
 
                             Concepto(1) = Concepto(0)
@@ -724,6 +727,7 @@ Partial Public Class CLS_TORMEVIO : Implements I_FORMULARIO
                         If AcumEx + Concepto(3) > Result Then
                             Concepto(1) = (Result - AcumEx)
                             If Concepto(1) < 0 Then Concepto(1) = 0
+                            Concepto(2) = Concepto(0) - Concepto(1)
                             Concepto(3) = Result
                         Else
                             Concepto(3) = AcumEx + Concepto(3)
