@@ -112,6 +112,7 @@ Partial Public Class CLS_TORMEVIO
                 If AcumEx + RESULTADO(3) > EX1D Then
                     RESULTADO(1) = EX1D - AcumEx
                     If RESULTADO(1) < 0 Then RESULTADO(1) = 0
+                    RESULTADO(2) = RESULTADO(0) - RESULTADO(1)
                     RESULTADO(3) = EX1D
                 Else
                     ' Index 3 ends as the running exempt total, AcumEx plus this item's share, not
@@ -173,6 +174,7 @@ Partial Public Class CLS_TORMEVIO
                 If AcumEx + RESULTADO(3) > EX1D Then
                     RESULTADO(1) = EX1D - AcumEx
                     If RESULTADO(1) < 0 Then RESULTADO(1) = 0
+                    RESULTADO(2) = RESULTADO(0) - RESULTADO(1)
                     RESULTADO(3) = EX1D
                 Else
                     RESULTADO(3) = AcumEx + (RESULTADO(3))
@@ -371,6 +373,8 @@ Partial Public Class CLS_TORMEVIO
                                 ACUM_EX = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
                                 If ACUM_EX > EX1D Then
                                     .Item("10C").Exento = EX1D - ACUM_EX
+                                    If .Item("10C").Exento < 0 Then .Item("10C").Exento = 0
+                                    .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
                                 End If
 
                             End If
@@ -604,6 +608,8 @@ Partial Public Class CLS_TORMEVIO
                         monto_final = SUELDO_13 - monto_final
                         pCONCEPTOS.Item("13").Cap2 = monto_final
                         pCONCEPTOS.Item("13").Total = monto_final
+                    Else
+                        monto_final = 0
                     End If
                 End If
             End If
