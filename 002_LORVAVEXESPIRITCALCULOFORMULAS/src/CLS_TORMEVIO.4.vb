@@ -159,10 +159,9 @@ Partial Public Class CLS_TORMEVIO
                             End If
                         End If
 
-                        ' DateDiff by year counts calendar-year boundaries crossed, not completed
-                        ' years. Joining on the last day of one year with a period ending early
-                        ' the next gives 1, so Aniversario is 2.
-                        Dim Aniversario As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                        ' Completed years of service at the period end plus one. Joining on the
+                        ' last day of one year with a period ending early the next gives 0 + 1 = 1.
+                        Dim Aniversario As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                         ' Quotes in the worker type are doubled for the DataTable filter. The
                         ' seniority year is compared as text.
@@ -178,8 +177,8 @@ Partial Public Class CLS_TORMEVIO
                             Dias = i / 365
                         End If
                         ' This forces concept 21 into its captured branch with Cap1 set to the
-                        ' per-day fraction, not a count of days.
-                        mCONCEPTOS.Item("21").Cap1 = Dias
+                        ' proportional vacation days of the period.
+                        mCONCEPTOS.Item("21").Cap1 = Dias * (mCONCEPTOS.Item("DNOM").Total + mCONCEPTOS.Item("DPEND").Total + Extra)
                         mCONCEPTOS.Item("21").Capturado = True
                         mCONCEPTOS.Item("20A").Cap1 = Dias
                         ' Example: 12 vacation days gives Dias 12/365 ≈ 0.03288. With DNOM 15,
@@ -228,11 +227,11 @@ Partial Public Class CLS_TORMEVIO
                                 ' may exempt up to the full 15-day cap.
                                 If SMGP > mCONCEPTOS.Item("21").Total Then
                                     mCONCEPTOS.Item("EX21").Total = mCONCEPTOS.Item("21").Total
-                                    mCONCEPTOS.Item("PGR1").Total += (mCONCEPTOS.Item("21").Total - SMGP)
                                     mCONCEPTOS.Item("21").Exento = mCONCEPTOS.Item("21").Total
                                     mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
                                 Else
                                     mCONCEPTOS.Item("EX21").Total = SMGP
+                                    mCONCEPTOS.Item("PGR1").Total += (mCONCEPTOS.Item("21").Total - SMGP)
                                     mCONCEPTOS.Item("21").Exento = SMGP
                                     mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
                                 End If
@@ -321,13 +320,13 @@ Partial Public Class CLS_TORMEVIO
                                 End If
                             End With
                         Else
-                            If SMGP > mCONCEPTOS("21").Total And mCONCEPTOS("21").Total > 0 Then
+                            If SMGP > mCONCEPTOS("21").Total Then
                                 mCONCEPTOS.Item("EX21").Total = mCONCEPTOS("21").Total
-                                mCONCEPTOS.Item("PGR1").Total += (mCONCEPTOS.Item("21").Total - SMGP)
                                 mCONCEPTOS.Item("21").Exento = mCONCEPTOS.Item("21").Total
                                 mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
                             Else
                                 mCONCEPTOS.Item("EX21").Total = SMGP
+                                mCONCEPTOS.Item("PGR1").Total += (mCONCEPTOS.Item("21").Total - SMGP)
                                 mCONCEPTOS.Item("21").Exento = SMGP
                                 mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
                             End If
@@ -351,7 +350,7 @@ Partial Public Class CLS_TORMEVIO
         Dim dias_exento As Integer = 0
         Dim rows As System.Data.DataRow()
         Dim fechaIngreso As Date
-        Dim Mes As String
+        Dim Mes As Date
         Dim PeriodoInicial As Date
         Dim PeriodoFinal As Date
         Dim Aniversario As Boolean = False
@@ -371,14 +370,14 @@ Partial Public Class CLS_TORMEVIO
                         fechaIngreso = IIf(mTRABAJADOR.FechaIngreso = Date.MinValue, mTRABAJADOR.FechaAlta, mTRABAJADOR.FechaIngreso)
 
                         ' A Feb 29 hire date moves to Feb 28 in a non-leap period so that the
-                        ' anniversary string built next is a valid date.
+                        ' anniversary built next is a valid date.
                         If mPERIODO.IsBisiesto = False And fechaIngreso.Day.ToString = "29" And fechaIngreso.Month.ToString = "2" Then
                             fechaIngreso = fechaIngreso.AddDays(-1)
                         End If
 
-                        ' Mes is built day first and parsed with CDate, so the later comparisons
-                        ' depend on the current culture reading day/month/year.
-                        Mes = fechaIngreso.Day.ToString & "/" & fechaIngreso.Month.ToString & "/" & mPERIODO.Ejercicio.ToString.Trim
+                        ' Mes is this year's anniversary, built from its parts so the current
+                        ' culture plays no part.
+                        Mes = New Date(mPERIODO.Ejercicio, fechaIngreso.Month, fechaIngreso.Day)
                         ' With PA the window is the pay period itself. With IM or FM it is the
                         ' whole accrual month, and the premium applies only in the period that
                         ' opens (IM) or closes (FM) that month.
@@ -390,10 +389,10 @@ Partial Public Class CLS_TORMEVIO
                         ' With any other frequency Aniversario stays False and no premium is
                         ' calculated. EX21 is still added to EXEN below.
                         If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
-                            PeriodoInicial = CDate("1" & "/" & CStr(mPERIODO.MesAcumula) & "/" & mPERIODO.Ejercicio)
-                            ' Dias_Mes must be the length of MesAcumula, or CDate raises for a day
-                            ' past the month's end.
-                            PeriodoFinal = CDate(mPERIODO.Dias_Mes & "/" & CStr(mPERIODO.MesAcumula) & "/" & mPERIODO.Ejercicio)
+                            PeriodoInicial = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, 1)
+                            ' Dias_Mes must be the length of MesAcumula, or New Date raises for a
+                            ' day past the month's end.
+                            PeriodoFinal = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, mPERIODO.Dias_Mes)
 
                             If mPERIODO.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then
                                 Aniversario = True
@@ -408,7 +407,7 @@ Partial Public Class CLS_TORMEVIO
                         dias_exento = mTRABAJADOR.f_pvaca
 
                         'Agregar condicion que verifique si el Q actual corresponde al aniversario del trabajador
-                        If Aniversario And fechaIngreso < PeriodoInicial And PeriodoInicial <= CDate(Mes) And PeriodoFinal >= CDate(Mes) Then
+                        If Aniversario And fechaIngreso < PeriodoInicial And PeriodoInicial <= Mes And PeriodoFinal >= Mes Then
                             dias = DateDiff(DateInterval.Day, fechaIngreso, mPERIODO.FechaInicial.AddMonths(-2)) / 365
                             dias = Decimal.Truncate(CType(dias, Decimal))
 
@@ -452,14 +451,14 @@ Partial Public Class CLS_TORMEVIO
                                     End If
                                 End With
                             Else
-                                If SMGP > mCONCEPTOS("21").Total And mCONCEPTOS("21").Total > 0 Then
+                                If SMGP > mCONCEPTOS("21").Total Then
+                                    mCONCEPTOS.Item("EX21").Total = mCONCEPTOS.Item("21").Total
+                                    mCONCEPTOS("21").Exento = mCONCEPTOS("21").Total
+                                    mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
+                                Else
                                     mCONCEPTOS.Item("EX21").Total = SMGP
                                     mCONCEPTOS.Item("PGR1").Total += (mCONCEPTOS("21").Total - SMGP)
                                     mCONCEPTOS("21").Exento = SMGP
-                                    mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
-                                Else
-                                    mCONCEPTOS.Item("EX21").Total = mCONCEPTOS.Item("21").Total
-                                    mCONCEPTOS("21").Exento = mCONCEPTOS("21").Total
                                     mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
                                 End If
                             End If
@@ -525,13 +524,13 @@ Partial Public Class CLS_TORMEVIO
                                 End If
                             End With
                         Else
-                            If SMGP > mCONCEPTOS("21").Total And mCONCEPTOS("21").Total > 0 Then
+                            If SMGP > mCONCEPTOS("21").Total Then
                                 mCONCEPTOS.Item("EX21").Total = mCONCEPTOS("21").Total
-                                mCONCEPTOS.Item("PGR1").Total += (mCONCEPTOS.Item("21").Total - SMGP)
                                 mCONCEPTOS.Item("21").Exento = mCONCEPTOS.Item("21").Total
                                 mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
                             Else
                                 mCONCEPTOS.Item("EX21").Total = SMGP
+                                mCONCEPTOS.Item("PGR1").Total += (mCONCEPTOS.Item("21").Total - SMGP)
                                 mCONCEPTOS.Item("21").Exento = SMGP
                                 mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
                             End If
