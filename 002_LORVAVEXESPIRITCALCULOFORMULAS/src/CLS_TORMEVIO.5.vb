@@ -301,10 +301,10 @@ Partial Public Class CLS_TORMEVIO
                     ' type starts with "C", and PagoConfianza is set.
                     If (mMES = 31 And Mid(mPERIODO01.Categoria, 1, 1) = "Q" And mPERIODO01.IsMesFin And Mid(mTRA.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza) Then MasDia = 1
 
-                    ' DateDiff by year counts calendar-year boundaries, not completed years.
-                    ' Someone hired in December with the period ending the next January gets 1, so
-                    ' mAntiguedad is 2.
-                    mAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    ' Seniority counts completed years at the period end plus one. Someone hired
+                    ' in December with the period ending the next January has 0 completed years,
+                    ' so mAntiguedad is 1.
+                    mAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                     ' Apostrophes are doubled because the type is put into a DataTable.Select
                     ' filter. The seniority is compared as quoted text.
                     drFacts = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & mAntiguedad & "'")
