@@ -188,9 +188,9 @@ Partial Public Class CLS_TORMEVIO
 									.Item("42").Capturado = False
 								End If
 
-								' A captured amount is taken wholly as exempt. The monthly
-								' caps above apply only in the calculated branch.
-								.Item("42").Exento = nFONDO_AHORRO
+								' A captured amount is exempt up to the monthly exempt cap.
+								' The prorated cap applies only in the calculated branch.
+								.Item("42").Exento = IIf(nFONDO_AHORRO > EX42_MENSUAL, EX42_MENSUAL, nFONDO_AHORRO)
 							Else
 								' The parameter lists are matched with a comma on each side,
 								' so they must start and end with a comma (e.g. ",304,").
