@@ -61,9 +61,9 @@ Partial Public Class CLS_TORMEVIO
                         IMP_SP = 0
                     End If
 
-                    ' A non-zero annual adjustment in 890Z or 590Z cancels the computed bonus tax.
-                    ' Those concepts are filled by d_51D_AjusteAnualIspt from 51D, so this check
-                    ' only sees them if that method ran earlier in the same calculation.
+                    ' A captured, non-zero annual adjustment in 890Z or 590Z cancels the computed
+                    ' bonus tax. The capture is read because in the bonus run d_590Z_AJUSTE_ copies
+                    ' it to the 590Z total only after this step.
                     If (PGR30("890Z").Capturado Or PGR30("590Z").Capturado) And (PGR30("890Z").Cap1 <> 0 Or PGR30("590Z").Cap1 <> 0) Then
                         IMP_SP = 0
                     End If
@@ -181,9 +181,10 @@ Partial Public Class CLS_TORMEVIO
                     oISPT.CalculoReglamento113SinSubsEmp_(Sueldo)
 
                     ' This is the effective tax rate of a full month's salary. For example, a tax
-                    ' of 1500 on 15000 gives 0.10. A zero salary gives NaN here rather than an
-                    ' exception.
-                    ISR_Porc = oISPT.ISPT / Sueldo
+                    ' of 1500 on 15000 gives 0.10. A zero salary leaves the rate at zero.
+                    If Sueldo <> 0 Then
+                        ISR_Porc = oISPT.ISPT / Sueldo
+                    End If
 
                     Base = mCONCEPTOS("PGR3").Total 'PAGOS HORAS EXTRAS
 
