@@ -481,7 +481,7 @@ Partial Public Class CLS_TORMEVIO
 
             Dim DIA2 As Integer = 0
             ' This uses the same 31-day rule as d_52_Imss, but without the operacion check.
-            If Total_Dias_Mes = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And MTRAB.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
+            If Date.DaysInMonth(MPERINO.FechaInicial.Year, MPERINO.FechaInicial.Month) = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And MTRAB.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
                 DIA2 = 1
             End If
 
@@ -550,7 +550,7 @@ Partial Public Class CLS_TORMEVIO
                             ' ValorCredito 20, 25 or 30 selects that column, and any other
                             ' value is used directly as the percentage. If no row matches, the
                             ' percentage stays 0.
-                            If MTRAB.FechaOtorgamiento <= CDate("30/1/1998") Then
+                            If MTRAB.FechaOtorgamiento <= New Date(1998, 1, 30) Then
                                 Dim UMA As Double = IIf(mCONCEPTOS("56").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                                 Dim SMGD = MTRAB.SueldoIntegrado / UMA
                                 Dim row01() As DataRow
