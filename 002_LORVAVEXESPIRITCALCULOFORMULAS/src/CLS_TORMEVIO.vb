@@ -428,10 +428,10 @@ Partial Public Class CLS_TORMEVIO
                 With mCONCEPTOS("02I")
                     If .Capturado = True Then
                         If .Cap1 <> 0 Then
-                            ' The captured days go to "DIASC" and give a negative amount in this
-                            ' branch.
+                            ' The captured days go to "DIASC" and give a positive amount, as on
+                            ' the uncaptured path.
                             mCONCEPTOS("DIASC").Total = .Cap1
-                            .Total = (.Cap1 * mTRABAJADOR.SueldoDiario) * -1
+                            .Total = (.Cap1 * mTRABAJADOR.SueldoDiario)
                         ElseIf .Cap2 <> 0 Then
                             .Total = .Cap2
                         ElseIf .Cap3 <> 0 Then
