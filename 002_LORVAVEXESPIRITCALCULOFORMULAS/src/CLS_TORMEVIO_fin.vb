@@ -253,10 +253,9 @@ Public Class CLS_TORMEVIO_fin
                         Dim iDiasCorrectos As Double = 0.0
                         Dim AniosTrabajados As Integer = 0
                         AniosTrabajados = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        ' Assigning the quotient to an Integer rounds it to the nearest whole
-                        ' number, with halves going to even. Example: 548 / 365 = 1.50 gives
-                        ' 2, and 400 / 365 = 1.10 gives 1.
-                        AniosTrabajados = AniosTrabajados / 365
+                        ' Integer division drops the fraction. Example: 548 \ 365 gives 1,
+                        ' and 400 \ 365 gives 1.
+                        AniosTrabajados = AniosTrabajados \ 365
                         AniosTrabajados = Convert.ToInt32(Decimal.Truncate(AniosTrabajados))
                         ' Fewer than one year is treated as one year for the lookup.
                         AniosTrabajados = IIf(AniosTrabajados <= 0, 1, AniosTrabajados)
@@ -372,9 +371,8 @@ Public Class CLS_TORMEVIO_fin
                 Else
                     If mFINIQUITO.ClaveFiniquito.Trim() <> "F09" Then
                         ' Both day and month are 1, so the text converts to January 1 under
-                        ' any culture. The year is the one on the system clock, not the leave
-                        ' year.
-                        Dim dbl_dato As Date = "01/01/" & Date.Now.Year.ToString
+                        ' any culture. The year is the leave year.
+                        Dim dbl_dato As Date = "01/01/" & mFINIQUITO.FechaBaja.Year.ToString
                         ' A hire date after January 1 starts the count at the hire date.
                         If mFINIQUITO.FechaIngreso >= dbl_dato Then dbl_dato = mFINIQUITO.FechaIngreso
                         Dim tblAusentismosVigentes As DataTable = TRABAJADOR.GetAusentismos()
@@ -403,7 +401,7 @@ Public Class CLS_TORMEVIO_fin
                     ElseIf mFINIQUITO.ClaveFiniquito.Trim() = "F09" Then
                         Dim AniosTrabajados As Integer = 0
                         AniosTrabajados = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        AniosTrabajados = AniosTrabajados / 365
+                        AniosTrabajados = AniosTrabajados \ 365
                         AniosTrabajados = Convert.ToInt32(Decimal.Truncate(AniosTrabajados))
                         AniosTrabajados = IIf(AniosTrabajados <= 0, 1, AniosTrabajados)
                         Dim iDiasCorrectos As Integer = 0
@@ -472,8 +470,8 @@ Public Class CLS_TORMEVIO_fin
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
                             ' A month counts as 30 days. Example: 3 months at a wage of 400
                             ' give 90 days and 36000.
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -488,8 +486,8 @@ Public Class CLS_TORMEVIO_fin
                             .Cap1 = mFINIQUITO.AntiguedadMonto / .Cap3
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * .Cap3
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * .Cap3
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * .Cap3
@@ -903,7 +901,7 @@ Public Class CLS_TORMEVIO_fin
                 Else
                     ' Without capture, Total changes only when this saldo exists. Otherwise it
                     ' keeps its earlier value.
-                    If mSALDOS.Item("49Y") Is Nothing = False Then
+                    If mSALDOS.Item("64") Is Nothing = False Then
                         mCONCEPTO.Total = mSALDOS.Item("64").Saldo
                     End If
                 End If
@@ -994,7 +992,7 @@ Public Class CLS_TORMEVIO_fin
                     If mSALDOS.Item("54") Is Nothing = False Then
                         ' The return is both fund balances plus twice 42, matching the 42
                         ' added in p_44 and p_44A. Example: 5000 + 5000 + 2 × 200 − 0 = 10400.
-                        mCONCEPTO.Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + (.Item("42").Total * 2) - ES_EXENTA
+                        mCONCEPTO.Total = mSALDOS.Item("54").Saldo + If(mSALDOS.Item("54A") Is Nothing, 0, mSALDOS.Item("54A").Saldo) + (.Item("42").Total * 2) - ES_EXENTA
 
                     End If
                 End If
