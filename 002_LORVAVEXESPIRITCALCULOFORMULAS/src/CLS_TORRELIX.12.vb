@@ -225,7 +225,7 @@ Partial Public Class CLS_TORRELIX : Implements I_FORMULARIO
 
        ''' <summary>
        ''' Social welfare total. Adds into concept 49 the Total of every perception ("P") whose
-       ''' key, followed by a comma, appears in ConceptosPrevisionSocial.
+       ''' key is a whole entry of ConceptosPrevisionSocial.
        ''' </summary>
        Public Function c_49_PREVISION_SOCIAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
            Try
@@ -249,10 +249,10 @@ Partial Public Class CLS_TORRELIX : Implements I_FORMULARIO
                ZMD = Fix(CDec(ZMD))
 
                For Each oCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
-                   ' The comma is part of the match, so each key in the list needs a comma after
-                   ' it, the last one included.
-                   strBuscarConcepto = oCONCEPTO.Clave.Trim & ","
-                   If (InStr(gPARAMS02.ConceptosPrevisionSocial, strBuscarConcepto) And oCONCEPTO.TipoConcepto.Trim = "P") Then
+                   ' The key and the list (spaces removed) are both wrapped in commas, so only a
+                   ' whole key matches and the last key needs no trailing comma.
+                   strBuscarConcepto = "," & oCONCEPTO.Clave.Trim & ","
+                   If (InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", strBuscarConcepto) And oCONCEPTO.TipoConcepto.Trim = "P") Then
                        ' Adds onto 49's current Total, so a value already there on entry stays in
                        ' the sum.
                        oCONCEPTOS("49").Total += oCONCEPTO.Total
