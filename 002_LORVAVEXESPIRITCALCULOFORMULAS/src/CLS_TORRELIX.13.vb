@@ -31,10 +31,9 @@ Partial Public Class CLS_TORRELIX
         Dim lCONCEPTOS As CLS_COLLECTION_CONCEPTOS
         Try
             With mCONCEPTOS : lCONCEPTOS = mCONCEPTOS : End With
-            ' DateDiff by year counts calendar-year boundaries crossed, not completed years, and
-            ' the +1 makes the first year 1. A December hire with a period ending the next January
-            ' already gets 2.
-            lAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Seniority counts completed years, and the +1 makes the first year 1. A December
+            ' hire with a period ending the next January still gets 1.
+            lAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim lDiasAguinaldo As Integer
             Dim lTotal As Double
             ' Seniority is matched as text against antiguedad. With no matching row the total
@@ -64,7 +63,7 @@ Partial Public Class CLS_TORRELIX
                     lDiasAdicionales = 1
                 End If
 
-                lAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                lAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim lDiasAguinaldo As Integer
                 Dim lTotal As Double
                 Dim lRows As DataRow() = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & CStr(lAntiguedad) & "'")
@@ -91,7 +90,7 @@ Partial Public Class CLS_TORRELIX
                     lDiasAdicionales = 1
                 End If
 
-                lAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                lAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim lDiasVacas As Integer
                 Dim lTotal As Double
                 Dim lRows As DataRow() = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & CStr(lAntiguedad) & "'")
@@ -110,7 +109,7 @@ Partial Public Class CLS_TORRELIX
         Dim lCONCEPTOS As CLS_COLLECTION_CONCEPTOS
         Try
             With mCONCEPTOS : lCONCEPTOS = mCONCEPTOS : End With
-            lAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            lAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim lDiasVacas As Integer
             Dim lPorcentajeVacas As Double
             Dim lTotal As Double
@@ -362,15 +361,13 @@ Partial Public Class CLS_TORRELIX
             mCONCEPTOS.Item("BIETU").Total = 0              '<-- Base IETU 
             For Each lCon In mCONCEPTOS
 
-                ' The trailing comma stops a key from matching the start of a longer key ("5," is
-                ' not found in "51,"), so every key in Conceptos2pSn, the last included, must end
-                ' with a comma.
+                ' The key and Conceptos2pSn (spaces removed) are both wrapped in commas, so only a
+                ' whole key matches ("5" matches neither "51" nor "15") and the last key needs no
+                ' trailing comma.
                 lStr1 = lCon.Clave.Trim & ","
 
-                ' InStr gives a 1-based position, or 0 when absent. Combined by the bitwise And
-                ' with True (-1), it stays nonzero, so the test passes whenever the key is found
-                ' and the other three conditions hold.
-                If InStr(gPARAMS02.Conceptos2pSn, lStr1) And lCon.TipoConcepto.Trim = "P" And lCon.Total <> 0 And lCon.Totaliza Then
+                ' The test passes whenever the key is listed and the other three conditions hold.
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & lStr1) And lCon.TipoConcepto.Trim = "P" And lCon.Total <> 0 And lCon.Totaliza Then
                     With mCONCEPTOS.Item("2%SN")
                         ' Applied as a direct multiplier, unlike FactorSubcidio and
                         ' porcentaje_prima, which are divided by 100.
@@ -381,10 +378,9 @@ Partial Public Class CLS_TORRELIX
                     End With
                 End If
 
-                ' Unlike the 2% test, the key is searched without a trailing comma and with no
-                ' type, total or Totaliza filter, so any concept whose key appears anywhere in
-                ' ConceptosIETU is added.
-                If InStr(gPARAMS02.ConceptosIETU, lCon.Clave.Trim) Then
+                ' Unlike the 2% test, there is no type, total or Totaliza filter, so any concept
+                ' whose key is listed in ConceptosIETU is added.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & lCon.Clave.Trim & ",") Then
                     With mCONCEPTOS.Item("BIETU")
                         .Total += lCon.Total
                     End With
