@@ -77,7 +77,6 @@ Partial Public Class CLS_TORRELIX
                                 .Item("61").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
                             If .Item("50").Cap1 <> 0 Then
-                                .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Total = .Item("50").Cap1
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
@@ -221,9 +220,8 @@ Partial Public Class CLS_TORRELIX
             aniversario_anio_actual = CStr(dia) & "/" & CStr(mes) & "/" & Date.Now.Year.ToString
         End If
 
-        ' The string is day/month/year and is parsed with the current culture, which must read the
-        ' day first.
-        anio_almacenado = Convert.ToDateTime(aniversario_anio_actual)
+        ' The string is day/month/year and is parsed with that exact format.
+        anio_almacenado = DateTime.ParseExact(aniversario_anio_actual, "d/M/yyyy", Globalization.CultureInfo.InvariantCulture)
 
         dias_faltantesA = CInt(DateDiff(DateInterval.Day, anio_almacenado, Date.Now))
         If dias_faltantesA > 0 Then
@@ -236,7 +234,7 @@ Partial Public Class CLS_TORRELIX
             Else
                 aniversario_anio_actual = CStr(dia) & "/" & CStr(mes) & "/" & CStr(Date.Now.Year - 1)
             End If
-            Return Convert.ToDateTime(aniversario_anio_actual)
+            Return DateTime.ParseExact(aniversario_anio_actual, "d/M/yyyy", Globalization.CultureInfo.InvariantCulture)
         End If
     End Function
 
