@@ -237,10 +237,11 @@ Partial Public Class CLS_TORRELIX
               'PARA EXENTO TOPE
               aEx = SubDobles(1)
 
-              ' When the exempt share reaches the remaining cap, only the cap is exempt and PGR1
-              ' is not increased here. PGR1 receives SubDobles(2) only in the Else branch.
+              ' When the exempt share reaches the remaining cap, only the cap is exempt and the
+              ' rest of the pay goes to PGR1. Otherwise PGR1 receives SubDobles(2).
               If aEx >= MontoEx Then
                 .Item("EX10").Total += MontoEx
+                .Item("PGR1").Total += SubDobles(0) - MontoEx
                 .Item("10").Exento += MontoEx
                 .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                 MontoEx = 0
@@ -313,6 +314,7 @@ Partial Public Class CLS_TORRELIX
               ' Changing the order of these blocks changes which concept keeps the exemption.
               If aEx >= MontoEx Then
                 .Item("EX18").Total += MontoEx
+                .Item("PGR1").Total += SubDes(0) - MontoEx
                 .Item("18").Exento += MontoEx
                 .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
                 MontoEx = 0
@@ -416,6 +418,7 @@ Partial Public Class CLS_TORRELIX
             If AcumEx + nReturn(3) > nSMenterior Then
               nReturn(1) = nSMenterior - AcumEx
               If nReturn(1) < 0 Then nReturn(1) = 0
+              nReturn(2) = nReturn(0) - nReturn(1)
               nReturn(3) = nSMenterior
             Else
               nReturn(3) = AcumEx + nReturn(3)
@@ -465,6 +468,7 @@ Partial Public Class CLS_TORRELIX
             If AcumEx + nReturn(3) > nSMenterior Then
               nReturn(1) = nSMenterior - AcumEx
               If nReturn(1) < 0 Then nReturn(1) = 0
+              nReturn(2) = nReturn(0) - nReturn(1)
               nReturn(3) = nSMenterior
             Else
               nReturn(3) = AcumEx + nReturn(3)
@@ -510,6 +514,7 @@ Partial Public Class CLS_TORRELIX
             If AcumEx + nReturn(3) > nSMenterior Then
               nReturn(1) = nSMenterior - AcumEx
               If nReturn(1) < 0 Then nReturn(1) = 0
+              nReturn(2) = nReturn(0) - nReturn(1)
               nReturn(3) = nSMenterior
             Else
               nReturn(3) = AcumEx + nReturn(3)
@@ -558,6 +563,7 @@ Partial Public Class CLS_TORRELIX
             If AcumEx + nReturn(3) > nSMenterior Then
               nReturn(1) = nSMenterior - AcumEx
               If nReturn(1) < 0 Then nReturn(1) = 0
+              nReturn(2) = nReturn(0) - nReturn(1)
               nReturn(3) = nSMenterior
             Else
               nReturn(3) = AcumEx + nReturn(3)
