@@ -58,7 +58,8 @@ Partial Public Class CLS_TORRELIX
             ' 18 have to run before this one.
             SumTotExt = mCNTs.Item("10").Exento + mCNTs.Item("17").Exento + mCNTs.Item("18").Exento
             If SumTotExt > LimiteImss Then
-              mCNTs.Item("10C").Exento = LimiteImss - (SumTotExt)
+              mCNTs.Item("10C").Exento = System.Math.Max(0, LimiteImss - (SumTotExt))
+              mCNTs.Item("10C").Gravado = mCNTs.Item("10C").Total - mCNTs.Item("10C").Exento
             End If
           End If
           ' These totals accumulate, so running the formula twice for the same worker and period
@@ -152,10 +153,11 @@ Partial Public Class CLS_TORRELIX
 							CompEjecutivo = IIf(Not IsDBNull(dRows(0)("COMP_EJECUTIVA")), dRows(0)("COMP_EJECUTIVA"), False)
 						End If
             If CompEjecutivo Then
-              ' InStr matches substrings, so a short code also matches inside a longer code in the
-              ' list. Exiting here leaves Total at 0 and skips the Exento and Gravado updates.
-              If InStr(gPARAMS02.NoPagaFondoDepto, mTRABAJADOR.ClaveDepartamento.Trim) <> 0 Then Exit Function
-              If InStr(gPARAMS02.NoPagaFondoPuesto, mTRABAJADOR.ClavePuesto.Trim) <> 0 Then Exit Function
+              ' The lists (spaces removed) and codes are wrapped in commas so that only whole codes
+              ' match, and a blank code matches nothing. Exiting here leaves Total at 0 and skips
+              ' the Exento and Gravado updates.
+              If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+              If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then Exit Function
               DiasDevengados = mConceptos.Item("DVIG").Total + mConceptos.Item("DVAC").Total + mConceptos.Item("SEPD").Total
 
               TodProv = mConceptos.Item("DVAC").Total + mConceptos.Item("DIASC").Total + mConceptos.Item("DPEND").Total
@@ -469,11 +471,12 @@ Partial Public Class CLS_TORRELIX
 
                 If mCNTs.Item("19").Cap1 <> 0 Then
                     ' NO se calcula el 50% dominical para los trabajadores excluidos por tipo, departamento o puesto
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalTT, "," & mTRABAJADOR.TipoTrabajador.Trim & ",") Then Exit Function
-                    ' Lists are searched with the code wrapped in commas, so each list must begin
-                    ' and end with a comma for the first and last entries to match.
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") Then Exit Function
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, "," & mTRABAJADOR.ClavePuesto.Trim & ",") Then Exit Function
+                    If mTRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then Exit Function
+                    ' Lists (spaces removed) and codes are both wrapped in commas, so only whole
+                    ' codes match, the first and last entries included, and a blank code matches
+                    ' nothing.
+                    If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                    If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then Exit Function
 
                     ' Workers whose rest day is Sunday get no premium from Cap1, and the early
                     ' exit also skips the EXEN update below.
@@ -562,9 +565,9 @@ Partial Public Class CLS_TORRELIX
         DiasFes = 1
       End If
 
-      ' DateDiff by year counts calendar-year boundaries, not full anniversaries: a hire in
-      ' December and a period ending the next January give 1 + 1 = 2.
-      AniosT = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+      ' Completed years at the period end, plus 1: a hire in December and a period ending the next
+      ' January give 1.
+      AniosT = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
       ' The seniority is matched as text, so the table's antiguedad values must be stored as plain
       ' integers without padding.
       dRows = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & AniosT & "'")
