@@ -246,14 +246,14 @@ Partial Public Class CLS_TORRELIX
                     .Item("42").Gravado = .Item("42").Total - .Item("42").Exento
 
                 Else
-                    ' The parameter lists are matched with a comma on each side of the key, so
-                    ' "30" does not match inside "130". The list therefore needs leading and
-                    ' trailing commas. Leaving here skips everything below, so EXEN is not
-                    ' increased and 42 keeps the Total it already had.
-                    If InStr(gPARAMS02.NoPagaFondoDepto, "," & TRABAJADOR.ClaveDepartamento.Trim & ",") Then
+                    ' The parameter lists (spaces removed) and the key are both wrapped in
+                    ' commas, so "30" does not match inside "130", the first and last entries
+                    ' match too, and a blank key matches nothing. Leaving here skips everything
+                    ' below, so EXEN is not increased and 42 keeps the Total it already had.
+                    If TRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & TRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
                         Exit Function
                     End If
-                    If InStr(gPARAMS02.NoPagaFondoPuesto, "," & TRABAJADOR.ClavePuesto.Trim & ",") Then
+                    If TRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & TRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                         Exit Function
                     End If
 
@@ -318,9 +318,10 @@ Partial Public Class CLS_TORRELIX
                 .Item("42").Gravado = .Item("42").Total - .Item("42").Exento
 
 
-                ' For payroll type 6 the concept and its exempt mirror end at zero. This runs
-                ' after EXEN has already been increased.
+                ' For payroll type 6 the concept and its exempt mirror end at zero, and the
+                ' amount already added to EXEN is taken back out.
                 If mPERIODO_ACTUAL.TipoNomina = 6 Then
+                    .Item("EXEN").Total -= .Item("EX42").Total
                     .Item("42").Total = 0
                     .Item("EX42").Total = 0
                     .Item("42").Exento = 0
@@ -563,6 +564,8 @@ Partial Public Class CLS_TORRELIX
                         .Item("44Z").Total = .Item("44Z").Cap2
                     ElseIf .Item("44Z").Cap3 <> 0 Then
                         .Item("44Z").Total = .Item("44Z").Cap3
+                    Else
+                        .Item("44Z").Total = 0
                     End If
                 Else
                     ' The settlement is the sum of both refunds and concept 28, so 44, 44A and 28
