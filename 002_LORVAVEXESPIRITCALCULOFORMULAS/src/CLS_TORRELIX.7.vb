@@ -111,7 +111,7 @@ Partial Public Class CLS_TORRELIX
                             ' spread over this period's days plus the month's manual days.
                             mVALES_MAX = 250 - mANUALES("45").AcumuladoMensual
 
-                            mVALES_DESPENSA = (((mVALES_MAX) / mDIAS) * mDIAS_TOTAL) + (mCONCEPTOS("DIASO").Total + mANUALES("DIASO").AcumuladoMensual)
+                            mVALES_DESPENSA = ((mVALES_MAX) / mDIAS) * mDIAS_TOTAL
 
                         ElseIf mTRABAJADOR_.ClaveCompania.Trim = "002" And mPERIODO_.IsMesFin And mTRABAJADOR_.TipoFactor.Trim = "SPA" And mDIAS_TOTAL >= 21 Then
                             mVALES_DESPENSA = 440
