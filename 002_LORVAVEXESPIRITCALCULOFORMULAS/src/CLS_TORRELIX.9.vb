@@ -287,10 +287,10 @@ Partial Public Class CLS_TORRELIX
                     .Item("58").Total = .Item("58").Cap1
                 Else
                     ' And binds tighter than Or, so this reads as (CategoriaFactor "S", a
-                    ' nonzero CuotaSindicalMonto and a company outside 001, 002, 003, 004, 006
-                    ' and 012) or (company 005 with a branch other than 005). The second half
+                    ' nonzero CuotaSindicalMonto and a company outside 001, 002, 003, 004, 005,
+                    ' 006 and 012) or (company 005 with a branch other than 005). The second half
                     ' charges the flat amount whatever the CategoriaFactor.
-                    If ClavesTrab.CategoriaFactor.Trim = "S" And gPARAMS02.CuotaSindicalMonto <> 0 And (ClavesTrab.ClaveCompania.Trim <> "001" And ClavesTrab.ClaveCompania.Trim <> "002" And ClavesTrab.ClaveCompania.Trim <> "003" And ClavesTrab.ClaveCompania.Trim <> "004" And ClavesTrab.ClaveCompania.Trim <> "006" And ClavesTrab.ClaveCompania.Trim <> "012") Or ClavesTrab.ClaveCompania.Trim = "005" And ClavesTrab.ClaveSucursal.Trim <> "005" Then
+                    If ClavesTrab.CategoriaFactor.Trim = "S" And gPARAMS02.CuotaSindicalMonto <> 0 And (ClavesTrab.ClaveCompania.Trim <> "001" And ClavesTrab.ClaveCompania.Trim <> "002" And ClavesTrab.ClaveCompania.Trim <> "003" And ClavesTrab.ClaveCompania.Trim <> "004" And ClavesTrab.ClaveCompania.Trim <> "005" And ClavesTrab.ClaveCompania.Trim <> "006" And ClavesTrab.ClaveCompania.Trim <> "012") Or ClavesTrab.ClaveCompania.Trim = "005" And ClavesTrab.ClaveSucursal.Trim <> "005" Then
                         .Item("58").Total = gPARAMS02.CuotaSindicalMonto
                     Else
                         ' These Ifs are independent and each one overwrites Total. If none
