@@ -734,7 +734,7 @@ Partial Public Class CLS_TORRELIX
             If C.Capturado Then
                 If C.Cap1 <> 0 Then
                     mCONCEPTOS("DIASC").Total = C.Cap1
-                    C.Total = C.Cap1 * mTRABAJADOR.SueldoDiario * -1
+                    C.Total = C.Cap1 * mTRABAJADOR.SueldoDiario
                 Else
                     If C.Cap2 <> 0 Then
                         C.Total = C.Cap2
