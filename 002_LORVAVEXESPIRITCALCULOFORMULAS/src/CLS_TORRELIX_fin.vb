@@ -243,21 +243,22 @@ Public Class CLS_TORRELIX_fin : Inherits CLS_TORRELIX
                         End If
                     Else
                         ' Only the Cap1 route checks the exclusions below. Cap2 and Cap3 are paid
-                        ' whatever the worker type, department, post or rest day.
+                        ' whatever the worker type, department, post or rest day. A key is excluded
+                        ' only as a whole entry of its comma-separated list, and a blank key never.
                         If MiConcepto.Item("19").Cap1 <> 0 Then
 
                             'SI SE ENCUENTRA EL TRABJADOR CON EL TIPO DE TRABAJADOR SE SALE DEL METODO
-                            If InStr(gPARAMS02.NoPagaPrimaDominicalTT, Trabajador.TipoTrabajador.Trim) Then
+                            If Trabajador.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & Trabajador.TipoTrabajador.Trim & ",") <> 0 Then
                                 Exit Function
                             End If
 
                             'SI SE ENCUENTRA CON EL TIPO DE DEPARTAMENTO SE SALE DEL METODO
-                            If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, Trabajador.ClaveDepartamento.Trim) Then
+                            If Trabajador.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & Trabajador.ClaveDepartamento.Trim & ",") <> 0 Then
                                 Exit Function
                             End If
 
                             'SI SE ENCUENTRA CON EL TIPO DE PUESTO SE SALE DEL METODO
-                            If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, Trabajador.ClavePuesto.Trim) Then
+                            If Trabajador.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & Trabajador.ClavePuesto.Trim & ",") <> 0 Then
                                 Exit Function
                             End If
 
@@ -377,10 +378,8 @@ Public Class CLS_TORRELIX_fin : Inherits CLS_TORRELIX
 
                     'si tiene vacaciones proporcionales
                     AnosLaborados = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    ' AnosLaborados is an Integer, so this assignment already rounds the quotient
-                    ' to the nearest whole number, halves to even, before the Truncate below runs.
-                    ' 548 days give 1.501, which becomes 2.
-                    AnosLaborados = AnosLaborados / 365
+                    ' Integer division counts whole years only: 548 days give 1, not 2.
+                    AnosLaborados = AnosLaborados \ 365
                     AnosLaborados = Convert.ToInt32(Decimal.Truncate(AnosLaborados))
                     ' At least one year is looked up, even for stays shorter than a year.
                     AnosLaborados = IIf(AnosLaborados <= 0, 1, AnosLaborados)
@@ -580,10 +579,9 @@ Public Class CLS_TORRELIX_fin : Inherits CLS_TORRELIX
 
                     'si tiene vacaciones proporcionales
                     AnosLab = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    ' AnosLab is an Integer, so, as with the vacation lookup, the quotient is
-                    ' rounded to a whole number here before the Truncate. Fewer than one year is
-                    ' then raised to one.
-                    AnosLab = AnosLab / 365
+                    ' As with the vacation lookup, integer division counts whole years only.
+                    ' Fewer than one year is then raised to one.
+                    AnosLab = AnosLab \ 365
                     AnosLab = Convert.ToInt32(Decimal.Truncate(AnosLab))
                     AnosLab = IIf(AnosLab <= 0, 1, AnosLab)
 
@@ -678,8 +676,8 @@ Public Class CLS_TORRELIX_fin : Inherits CLS_TORRELIX
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
                         ' Months count as 30 days each: 3 months at 400 a day give 90 × 400 =
                         ' 36000.
-                        mConcepto.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        mConcepto.Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                        mConcepto.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        mConcepto.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         mConcepto.Cap1 = mFINIQUITO.IndeminizacionDias
                         mConcepto.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -694,8 +692,8 @@ Public Class CLS_TORRELIX_fin : Inherits CLS_TORRELIX
                         mConcepto.Cap1 = mFINIQUITO.AntiguedadMonto / mConcepto.Cap3
                         mConcepto.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        mConcepto.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        mConcepto.Total = (mFINIQUITO.AntiguedadMeses * 30) * mConcepto.Cap3
+                        mConcepto.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        mConcepto.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mConcepto.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         mConcepto.Cap1 = mFINIQUITO.IndeminizacionDias
                         mConcepto.Total = mFINIQUITO.IndeminizacionDias * mConcepto.Cap3
@@ -1144,10 +1142,10 @@ Public Class CLS_TORRELIX_fin : Inherits CLS_TORRELIX
 
                     .Exento = .Total
 
-                    ' Assigning here replaces the EX44 value set by
-                    ' p_44_LiquidacionFondoAhorroTrabajador, while the calculated branch below
-                    ' adds to it.
-                    mCONCEPTOS.Item("EX44").Total = .Exento
+                    ' Adding here keeps the EX44 value set by
+                    ' p_44_LiquidacionFondoAhorroTrabajador, as the calculated branch below
+                    ' also does.
+                    mCONCEPTOS.Item("EX44").Total += .Exento
 
                 Else
                     If Not mSALDOS.Item("54A") Is Nothing Then
@@ -1270,10 +1268,11 @@ Public Class CLS_TORRELIX_fin : Inherits CLS_TORRELIX
                 End If
 
                 ' All of 45 is exempt while it plus the month's accumulated 45 stays within the
-                ' limit; otherwise the exempt part is the limit itself. With 600 and nothing
-                ' accumulated against a limit of 1500, all 600 is exempt.
+                ' limit; otherwise the exempt part is what is left of the limit after the month's
+                ' accumulated 45. With 600 and nothing accumulated against a limit of 1500, all
+                ' 600 is exempt.
                 Exento = IIf(MiConcepto.Item("45").Total + MiConcepto49.Item("45").AcumuladoMensual <= SalAnual, _
-                             MiConcepto.Item("45").Total, SalAnual)
+                             MiConcepto.Item("45").Total, Math.Max(SalAnual - MiConcepto49.Item("45").AcumuladoMensual, 0))
 
 
                 'como se iba a calcular solo cuando se acumulabla proyección mensual hay que darles salida a las 
@@ -1675,7 +1674,7 @@ Public Class CLS_TORRELIX_fin : Inherits CLS_TORRELIX
                 If Not mSALDOS.Item("54") Is Nothing Then
 
                     'ACUMULADO DE FONDO DE AHORRO (54,54A,54B) MENOS EL MISMO FONDO DE AHORRO AJUSTADO (54B)
-                    DevFondoAhorro.Total = (mSALDOS("54").Saldo + mSALDOS("54A").Saldo + (MiConceptos.Item("42").Total * 2) - AcumuladoDevFondoAhorro)
+                    DevFondoAhorro.Total = (mSALDOS("54").Saldo + If(mSALDOS.Item("54A") Is Nothing, 0, mSALDOS("54A").Saldo) + (MiConceptos.Item("42").Total * 2) - AcumuladoDevFondoAhorro)
 
 
                 End If
@@ -1736,7 +1735,7 @@ Public Class CLS_TORRELIX_fin : Inherits CLS_TORRELIX
                         End If
 
                         If Trabajador.ClaveCompania.Trim = "009" And MiConcepto.Item("DNOM").Total > 0 Then
-                            MiConcepto.Item("58").Total = (gPARAMS02.CuotaSindicalMonto * 2) - MiAcumuladoMensual.Item("58A").AcumuladoMensual
+                            MiConcepto.Item("58").Total = (gPARAMS02.CuotaSindicalMonto * 2) - MiAcumuladoMensual.Item("58").AcumuladoMensual
                         End If
                     End If
                 End If
@@ -2143,8 +2142,8 @@ Public Class CLS_TORRELIX_fin : Inherits CLS_TORRELIX
                 Año = Año - 1
             End If
 
-            FechaI_Inc = CDate("23" & "/" & Mes & "/" & Año)
-            FechaF_Inc = CDate("22" & "/" & Periodo.FechaCorteFinal.Month.ToString & "/" & Periodo.FechaCorteFinal.Year.ToString)
+            FechaI_Inc = New DateTime(Año, Mes, 23)
+            FechaF_Inc = New DateTime(Periodo.FechaCorteFinal.Year, Periodo.FechaCorteFinal.Month, 22)
 
 
             'obtener las incapacidades del trabajador
