@@ -212,8 +212,8 @@ Partial Public Class CLS_TORVAVEX
                 Next
 
                 ' The exempt total adds the exempt part of concept 45 on top of the social-welfare
-                ' sum.
-                th.Item("EX49").Total = th.Item("49").Total + th.Item("45").Exento
+                ' sum, capped at the ceiling.
+                th.Item("EX49").Total = Min(th.Item("49").Total, TopePrevision) + th.Item("45").Exento
 
             End With
         Catch ex As Exception
@@ -269,7 +269,7 @@ Partial Public Class CLS_TORVAVEX
                     DiasRestar1 = th.Item("DIASF").Total + th.Item("DINCAP").Total + th.Item("DIASM").Total + th.Item("DIAST").Total + th.Item("DIASO").Total + th.Item("DIASP").Total + th.Item("DIASR").Total + th.Item("DIASS").Total
                     ' Validity days start from the worker's days and drop vacation, C, X and DPXP
                     ' days. Example: 7 days with 1 vacation day give 6, 2 absence days leave 4,
-                    ' and one vacation row in the window leaves 3.
+                    ' and one prior-period vacation row in the window leaves 3.
                     th.Item("DVIG").Total = .DiasTrabajados - DiasRestar
                     If Mid(mPer.Categoria.Trim(), 1, 1) = "S" And th.Item("DVIG").Total > 6 Then th.Item("DVIG").Total = 6
                     If gPARAMS02.PagoVigencia = "NO" Then
@@ -299,9 +299,9 @@ Partial Public Class CLS_TORVAVEX
                             "') and (fecha >= '" & Format(dfi, "dd/MM/yyyy") & _
                             "' and fecha <='" & Format(dff, "dd/MM/yyyy") & _
                             "') and (CLAVE_AUSENTISMO ='V')"
-                    foundRows = gdtVACACIONES.Select(filtro)
+                    foundRows = gdtVACACIONESPERANT.Select(filtro)
                     renglones = foundRows.Length
-                    ' Vacation rows falling inside the cut window are subtracted once more after
+                    ' Prior-period vacation rows falling inside the cut window are subtracted after
                     ' the absences, and the result is never allowed below zero.
                     th.Item("DVIG").Total -= renglones
                     If th.Item("DVIG").Total < 0 Then th.Item("DVIG").Total = 0
@@ -419,7 +419,7 @@ Partial Public Class CLS_TORVAVEX
                         th.Item("02I").Cap1 = th.Item("DIASC").Total
                         th.Item("02I").Total = DI * mTRABAJADOR.SueldoDiario
                         th.Item("02I").Exento = 0
-                        th.Item("02I").Gravado = DI * mTRABAJADOR.SueldoDiario * -1
+                        th.Item("02I").Gravado = DI * mTRABAJADOR.SueldoDiario
                     End If
 
                     If th.Item("DIASX").Total >= 1 Then
@@ -428,7 +428,7 @@ Partial Public Class CLS_TORVAVEX
                         th.Item("02J").Cap1 = th.Item("DIASX").Total
                         th.Item("02J").Total = DI * mTRABAJADOR.SueldoDiario
                         th.Item("02J").Exento = 0
-                        th.Item("02J").Gravado = DI * mTRABAJADOR.SueldoDiario * -1
+                        th.Item("02J").Gravado = DI * mTRABAJADOR.SueldoDiario
                     End If
 
                     ' This recount also includes incapacity, M and T days, which the DAUS total
@@ -466,7 +466,7 @@ Partial Public Class CLS_TORVAVEX
                     Dim th As CLS_COLLECTION_CONCEPTOS
                     th = mCONCEPTOS
 
-                    MessageBox.Show("FechaInicial : " & .FechaInicial & _
+                    System.Diagnostics.Debug.WriteLine("FechaInicial : " & .FechaInicial & _
                                     "   FechaFinal : " & .FechaFinal)
 
                     Dim dt As DataTable = mTRABAJADOR.GetAusentismos
@@ -488,7 +488,7 @@ Partial Public Class CLS_TORVAVEX
 
                     End If
 
-                    MessageBox.Show("FechaInicial : " & .FechaInicial & _
+                    System.Diagnostics.Debug.WriteLine("FechaInicial : " & .FechaInicial & _
                                      "   FechaFinal : " & .FechaFinal & _
                                      "  total: " & total)
 
