@@ -119,9 +119,9 @@ Partial Public Class CLS_TORVAVEX
     Public Function c_PROAG_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim conc As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            ' DateDiff by year counts year boundaries crossed, not completed years. A worker hired
-            ' in the same calendar year as the period's end date gets seniority 1.
-            Dim Antiguedad As Integer = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            ' Seniority is the number of completed years of service plus one, so a worker still
+            ' in the first year of service gets seniority 1.
+            Dim Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim Dias As Integer
             Dim Provision As Double = 0.0
             ' If no row matches both the worker type and the seniority, the provision is written
@@ -146,7 +146,7 @@ Partial Public Class CLS_TORVAVEX
     Public Function c_AGUI_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim conc As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim Antiguedad As Integer = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            Dim Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim Dias As Integer
             Dim Provision As Double = 0.0
             Dim Filas As DataRow() = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
@@ -164,7 +164,7 @@ Partial Public Class CLS_TORVAVEX
     Public Function c_PVAC_PROVISION_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim conc As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim Antiguedad As Integer = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            Dim Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim Dias As Integer
             Dim Provision As Double = 0.0
             Dim Filas As DataRow() = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
@@ -182,7 +182,7 @@ Partial Public Class CLS_TORVAVEX
     Public Function c_PROPV_PROVISION_PRIMA_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim conc As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim Antiguedad As Integer = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            Dim Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim Dias As Integer
             Dim PorcPrima As Double
             Dim Provision As Double = 0.0
