@@ -9,12 +9,13 @@ Partial Public Class CLS_TORVAVEX
             mCONCEPTOS("B2%N").Total = 0
             mCONCEPTOS("BIETU").Total = 0
             For Each mConcep As CLS_CONCEPTO In mCONCEPTOS
-                ' The trailing comma stops a key such as "1" from matching "10," in the
-                ' comma-separated list. The last entry in the list needs its own comma.
+                ' The key wrapped in commas is searched for in the list, also wrapped in commas
+                ' with its spaces removed, so only a whole key matches: "1" does not match "10",
+                ' and the last entry needs no comma of its own.
                 Dim mClave As String = mConcep.Clave.Trim + ","
                 ' InStr returns a position that is combined bitwise with the Boolean tests. Any
                 ' nonzero position counts as a match.
-                If InStr(gPARAMS02.Conceptos2pSn, mClave) _
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & mClave) _
                     And mConcep.TipoConcepto.Trim = "P" _
                     And mConcep.Total <> 0 _
                     And mConcep.Totaliza Then
@@ -26,8 +27,8 @@ Partial Public Class CLS_TORVAVEX
                     End With
                 End If
                 ' This check ignores the concept type and Totaliza, so any listed concept adds to
-                ' BIETU.
-                If InStr(gPARAMS02.ConceptosIETU, mConcep.Clave.Trim) <> 0 Then 'IETU = 1
+                ' BIETU. The key is matched whole, in the same way as above.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mConcep.Clave.Trim & ",") <> 0 Then 'IETU = 1
                     With mCONCEPTOS("BIETU")
                         .Total = .Total + mConcep.Total
                     End With
@@ -101,7 +102,6 @@ Partial Public Class CLS_TORVAVEX
                                 mCONCEPTOS("61").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
                             If mCONCEPTOS("50").Cap1 <> 0 Then
-                                mCONCEPTOS("50").Cap1 = mCONCEPTOS("50").Cap1 - mCONCEPTOS("CHEQ").Total
                                 mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap1
                                 mCONCEPTOS("50").Capturado = True
                                 mCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
@@ -247,11 +247,11 @@ Partial Public Class CLS_TORVAVEX
             If DateTime.IsLeapYear(Date.Now.Year) = False Then Isleap = 1
         End If
         If Isleap Then
-            ' A 29 February hire falls on 28 February in a non-leap year. The day/month/year
-            ' string is parsed with the current culture's date order.
-            fnUltimoAniversario = Convert.ToDateTime((dia - 1) & "/" & mes & "/" & Date.Now.Year.ToString)
+            ' A 29 February hire falls on 28 February in a non-leap year. The date is built from
+            ' its year, month and day parts.
+            fnUltimoAniversario = New Date(Date.Now.Year, mes, dia - 1)
         Else
-            fnUltimoAniversario = Convert.ToDateTime(dia & "/" & mes & "/" & Date.Now.Year.ToString)
+            fnUltimoAniversario = New Date(Date.Now.Year, mes, dia)
         End If
         ' The anniversary is built at midnight, so on the anniversary day itself this count is 0
         ' and the previous year is used.
@@ -264,11 +264,10 @@ Partial Public Class CLS_TORVAVEX
                 If DateTime.IsLeapYear(Date.Now.Year - 1) = False Then Isleap = 1
             End If
             If Isleap Then
-                ' Subtraction binds tighter than &, so Year - 1 is worked out before it is joined
-                ' into the string.
-                fnUltimoAniversario = Convert.ToDateTime((dia - 1) & "/" & mes & "/" & Date.Now.Year - 1)
+                ' The previous year is passed as the year part of the date.
+                fnUltimoAniversario = New Date(Date.Now.Year - 1, mes, dia - 1)
             Else
-                fnUltimoAniversario = Convert.ToDateTime(dia & "/" & mes & "/" & Date.Now.Year - 1)
+                fnUltimoAniversario = New Date(Date.Now.Year - 1, mes, dia)
             End If
             Return fnUltimoAniversario
         End If
