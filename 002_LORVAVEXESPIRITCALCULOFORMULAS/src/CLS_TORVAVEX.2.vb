@@ -306,13 +306,14 @@ Partial Public Class CLS_TORVAVEX
                             Dim nResultados As Double() = SUB_HORAS_EXTRAS_DOBLES_P_(mTRABAJADOR, mPERIODO, HorasExtras.HorasExtraDobles, 0, DomingoAnterior, AcumExcento)
                             .Item("10").Cap1 += HorasExtras.HorasExtraDobles
                             .Item("10").Total += nResultados(0)
-                            AcumExcento += +nResultados(3)
+                            AcumExcento = nResultados(3)
                             'Exento '***********************
                             Resultado = nResultados(1)
                             ' The exempt part is capped at what remains of the weekly limit;
                             ' reaching it leaves nothing for holidays or rest days that week.
                             If Resultado >= ExentoDom Then
                                 .Item("EX10").Total += ExentoDom
+                                .Item("PGR1").Total += nResultados(0) - ExentoDom
                                 .Item("10").Exento += ExentoDom
                                 .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                                 ExentoDom = 0
@@ -349,7 +350,7 @@ Partial Public Class CLS_TORVAVEX
                             Dim nResultadosFestivo As Double() = SUB_FESTIVO_(mTRABAJADOR, mPERIODO, HorasExtras.FestivoActual, 0, DomingoAnterior, AcumExcento)
                             .Item("17").Cap1 += HorasExtras.FestivoActual
                             .Item("17").Total += nResultadosFestivo(0)
-                            AcumExcento += +nResultadosFestivo(3)
+                            If HorasExtras.FestivoActual > 0 Then AcumExcento = nResultadosFestivo(3)
                             Resultado = nResultadosFestivo(1)
                             ' Holidays draw from the same weekly limit already reduced by the
                             ' doubles; the limit is taken whole, the exempt part is taken
@@ -378,7 +379,7 @@ Partial Public Class CLS_TORVAVEX
 
                             .Item("18").Cap1 += HorasExtras.DescansoActuales
                             .Item("18").Total += nResultadosDescanso(0)
-                            AcumExcento += +nResultadosDescanso(3)
+                            If HorasExtras.DescansoActuales > 0 Then AcumExcento = nResultadosDescanso(3)
                             Resultado = nResultadosDescanso(1)
                             ' Same three branches as holidays, now against whatever the
                             ' doubles and holidays left of the weekly limit.
@@ -412,7 +413,7 @@ Partial Public Class CLS_TORVAVEX
                             .Item("EX10").Total += nResultadosFijas(1)
                             .Item("10C").Exento += nResultadosFijas(1)
                             .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
-                            AcumExcento += +nResultadosFijas(3)
+                            If HorasExtras.HorasExtra_fijas > 0 Then AcumExcento = nResultadosFijas(3)
                             '#End Region
                             SemanaActual = HorasExtras.Semana
                         End If
@@ -491,6 +492,7 @@ Partial Public Class CLS_TORVAVEX
                     If AcumEx + nResultado(3) > ExentoDom Then
                         nResultado(1) = ExentoDom - AcumEx
                         If nResultado(1) < 0 Then nResultado(1) = 0
+                        nResultado(2) = nResultado(0) - nResultado(1)
                         nResultado(3) = ExentoDom
                     Else
                         nResultado(3) = AcumEx + nResultado(3)
@@ -537,6 +539,7 @@ Partial Public Class CLS_TORVAVEX
                     If AcumEx + nResultado(3) > ExentoDom Then
                         nResultado(1) = ExentoDom - AcumEx
                         If nResultado(1) < 0 Then nResultado(1) = 0
+                        nResultado(2) = nResultado(0) - nResultado(1)
                         nResultado(3) = ExentoDom
                     Else
                         nResultado(3) = AcumEx + nResultado(3)
@@ -583,6 +586,7 @@ Partial Public Class CLS_TORVAVEX
                     If AcumEx + nResultado(3) > ExentoDom Then
                         nResultado(1) = ExentoDom - AcumEx
                         If nResultado(1) < 0 Then nResultado(1) = 0
+                        nResultado(2) = nResultado(0) - nResultado(1)
                         nResultado(3) = ExentoDom
                     Else
                         nResultado(3) = AcumEx + nResultado(3)
