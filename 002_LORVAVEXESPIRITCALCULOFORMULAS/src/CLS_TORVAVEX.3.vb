@@ -53,6 +53,7 @@ Partial Public Class CLS_TORVAVEX
                         If AcumEx + _RETURN(3) > nMax Then
                             _RETURN(1) = nMax - AcumEx
                             If _RETURN(1) < 0 Then _RETURN(1) = 0
+                            _RETURN(2) = _RETURN(0) - _RETURN(1)
                             _RETURN(3) = (nMax)
                         Else
                             _RETURN(3) = ((AcumEx + _RETURN(3)))
@@ -203,7 +204,8 @@ Partial Public Class CLS_TORVAVEX
                             ' their exemptions from an earlier pass are used.
                             ACUMULADO = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
                             If ACUMULADO > Nmax Then
-                                .Item("10C").Exento = Nmax - ACUMULADO
+                                .Item("10C").Exento = Math.Max(0, Nmax - ACUMULADO)
+                                .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
                             End If
                         End If
                         ' Percepciones Exentas
