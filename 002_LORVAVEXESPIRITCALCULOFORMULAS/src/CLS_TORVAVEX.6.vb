@@ -193,9 +193,9 @@ Partial Public Class CLS_TORVAVEX
                         .Total = 0
                     End If
                 Else
-                    ' This uses the same formula as the worker liquidation, from concepts 54
-                    ' and 71. Both concepts therefore get the same uncaptured amount.
-                    .Total = mCONCEPTOS("54").AcumuladoAnual - mCONCEPTOS("71").Total / 2
+                    ' This uses the same formula as the worker liquidation, but from the
+                    ' company fund, concept 54A, and from concept 71.
+                    .Total = mCONCEPTOS("54A").AcumuladoAnual - mCONCEPTOS("71").Total / 2
                 End If
 
             End With
