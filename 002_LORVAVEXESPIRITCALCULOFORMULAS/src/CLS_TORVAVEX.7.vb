@@ -579,9 +579,12 @@ Public Function d_51x_REGLAMENTO_86_PTU_(ByVal mTRABAJADOR As CLS_TRABAJADORc, B
                                             ' Type 6 scales the negative amount by the share of
                                             ' this period's days not absent. For example, -70 over
                                             ' 7 days with 1 absence gives -60. With no paid days
-                                            ' the divisor is 0 and the result is not a finite
-                                            ' number.
-                                            .Item("51A").Total = (IsptNeto / DiasImssPorPagar) * (DiasImssPorPagar - .Item("DAUS").Total)
+                                            ' nothing is charged.
+                                            If DiasImssPorPagar <> 0 Then
+                                                .Item("51A").Total = (IsptNeto / DiasImssPorPagar) * (DiasImssPorPagar - .Item("DAUS").Total)
+                                            Else
+                                                .Item("51A").Total = 0
+                                            End If
                                         Case Else
                                             .Item("51A").Total = IsptNeto
                                     End Select
