@@ -187,8 +187,9 @@ Partial Public Class CLS_TORVAVEX
             ' Period length is 7 days for SEMANAL and 15 days otherwise.
             diasMesPAGO = IIf(p.Categoria = "SEMANAL", 7, 15)
             ' Days still to be paid at the daily wage this month, and zero at month end. For
-            ' example, with two periods left in a quincenal month this is 2 × 15 = 30 days.
-            secuenciaPeriodo = IIf(p.IsMesFin, 0, mesesVigentes * diasMesPAGO)
+            ' example, with two periods left in a quincenal month, counting the current one, this
+            ' is 1 × 15 = 15 days.
+            secuenciaPeriodo = IIf(p.IsMesFin, 0, (mesesVigentes - 1) * diasMesPAGO)
             ' The month's total period days, for example 2 × 15 = 30 or 4 × 7 = 28.
             totalSecuenciasMes = p.SecuenciasMes * diasMesPAGO
             'BASE GRABABLE POR SECUENCIA DE PERIODO (QUINCENA)
@@ -340,13 +341,13 @@ Partial Public Class CLS_TORVAVEX
                 c("51").Total = 0
             End If
             ' These overrides run after 51 and 51A have already been derived, so a captured IMP1
-            ' or CRED changes only the stored concept, not this period's withholding. Only Cap1 is
-            ' read here, and it is used even when it is zero.
+            ' or CRED changes only the stored concept, not this period's withholding. The first
+            ' nonzero cap is used, and zero when all caps are zero.
             If c("IMP1").Capturado Then
-                c("IMP1").Total = c("IMP1").Cap1
+                c("IMP1").Total = IIf(c("IMP1").Cap1 <> 0, c("IMP1").Cap1, IIf(c("IMP1").Cap2 <> 0, c("IMP1").Cap2, c("IMP1").Cap3))
             End If
             If c("CRED").Capturado Then
-                c("CRED").Total = c("CRED").Cap1
+                c("CRED").Total = IIf(c("CRED").Cap1 <> 0, c("CRED").Cap1, IIf(c("CRED").Cap2 <> 0, c("CRED").Cap2, c("CRED").Cap3))
             End If
         Catch ex As Exception
             MessageBox.Show("d_51_ISPT_ProporcionInversa (" + t.Clave.Trim + "): " + ex.Message)
@@ -389,18 +390,18 @@ Partial Public Class CLS_TORVAVEX
             'Los calculos los realiza proporcionalmente a los dias del PERIODO (Quincenal|Semanal).
             diasLaborados = c("DNOM").Total + c("DPEND").Total
             ' For example, PGR1 3000 over 15 days gives 3000 / 15 × 30.4166 ≈ 6083.32.
-            baseGravable = c("PGR1").Total / diasLaborados * DiasProyectar
+            baseGravable = IIf(diasLaborados > 0, c("PGR1").Total / diasLaborados * DiasProyectar, 0)
 
             ' Unlike in ProyectaDiasFijos, a captured PGR1 is re-projected from the days worked.
             If c("PGR1").Cap1 <> 0 Then
                 c("PGR1").Total = c("PGR1").Cap1
-                baseGravable = c("PGR1").Total / diasLaborados * DiasProyectar
+                baseGravable = IIf(diasLaborados > 0, c("PGR1").Total / diasLaborados * DiasProyectar, 0)
             ElseIf c("PGR1").Cap2 <> 0 Then
                 c("PGR1").Total = c("PGR1").Cap2
-                baseGravable = c("PGR1").Total / diasLaborados * DiasProyectar
+                baseGravable = IIf(diasLaborados > 0, c("PGR1").Total / diasLaborados * DiasProyectar, 0)
             ElseIf c("PGR1").Cap3 <> 0 Then
                 c("PGR1").Total = c("PGR1").Cap3
-                baseGravable = c("PGR1").Total / diasLaborados * DiasProyectar
+                baseGravable = IIf(diasLaborados > 0, c("PGR1").Total / diasLaborados * DiasProyectar, 0)
             End If
 
             Dim Tabla113 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(baseGravable)
