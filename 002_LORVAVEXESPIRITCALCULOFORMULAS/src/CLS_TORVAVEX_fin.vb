@@ -245,9 +245,9 @@ Public Class CLS_TORVAVEX_fin
             Dim criterio As String
             Dim TopePrimaVacacional As Double
 
-            ' The absence window starts on 1 January of the current calendar year, or on the
+            ' The absence window starts on 1 January of the year of the exit date, or on the
             ' hire date if that is later.
-            Fecha = CDate("01/01/" & Now.Year.ToString)
+            Fecha = CDate("01/01/" & mFINIQUITO.FechaBaja.Year.ToString)
 
             If mFINIQUITO.FechaIngreso >= Fecha Then
                 Fecha = mFINIQUITO.FechaIngreso
@@ -371,7 +371,7 @@ Public Class CLS_TORVAVEX_fin
                             col("21").Total = col("21").Cap1 * mTrab.SueldoDiario * (mTrab.f_pvaca / 100)
                             col("21").Cap2 = mTrab.f_pvaca
                         ElseIf col("21").Cap2 <> 0 Then
-                            col("21").Total = col("21").Cap1 * mTrab.SueldoDiario * (col("21").Cap2 / 100)
+                            col("21").Total = col("20A").Total * (col("21").Cap2 / 100)
                         ElseIf col("21").Cap3 <> 0 Then
                             col("21").Total = col("21").Cap3
                         End If
@@ -489,12 +489,14 @@ Public Class CLS_TORVAVEX_fin
                         col("21").Total = col("21").Cap1 * mTrab.SueldoDiario * (mTrab.f_pvaca / 100)
                         col("21").Cap2 = mTrab.f_pvaca
                     ElseIf col("21").Cap2 <> 0 Then
-                        col("21").Total = col("21").Cap1 * mTrab.SueldoDiario * (col("21").Cap2 / 100)
+                        col("21").Total = col("20A").Total * (col("21").Cap2 / 100)
                     End If
 
                 End If
 
                 Dim mCont As Double = GetSalarioMinimo_(mTrab, periodo) * 15
+
+                col("PGR1").Total -= col("21").Gravado
 
                 If col("21").Total > mCont Then
                     col("EX21").Total = mCont
@@ -566,7 +568,7 @@ Public Class CLS_TORVAVEX_fin
                 End If
             Else
                 If mFINIQUITO.ClaveFiniquito.Trim <> "EXTRA" Then
-                    Fecha = CDate("01/01/" & Now.Year.ToString)
+                    Fecha = CDate("01/01/" & mFINIQUITO.FechaBaja.Year.ToString)
 
                     If mFINIQUITO.FechaIngreso >= Fecha Then
                         Fecha = mFINIQUITO.FechaIngreso
@@ -667,8 +669,8 @@ Public Class CLS_TORVAVEX_fin
                             .Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -682,8 +684,8 @@ Public Class CLS_TORVAVEX_fin
                             .Cap1 = mFINIQUITO.AntiguedadMonto / .Cap3
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * .Cap3
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * .Cap3
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * .Cap3
@@ -957,7 +959,7 @@ Public Class CLS_TORVAVEX_fin
                     End If
 
                     .Exento = .Total
-                    mCONCEPTOS("EX44").Total = .Exento
+                    mCONCEPTOS("EX44").Total += .Exento
                 Else
                     If Not mSALDOS("54A") Is Nothing Then
                         .Total = mSALDOS("54A").Saldo
@@ -1806,7 +1808,7 @@ Public Class CLS_TORVAVEX_fin
                                 ' from the table row bracketing SDI in minimum wages.
                                 ' Percentages other than 20, 25 or 30 use ValorCredito itself.
                                 ' For example, SDI 500 and minimum 100 give 5 minimum wages.
-                                If mTrab.FechaOtorgamiento <= CDate("30/1/1998") Then
+                                If mTrab.FechaOtorgamiento <= New Date(1998, 1, 30) Then
 
                                     ValorUnitarioMaxZona = GetSalarioMinimo_(mTrab, periodo)
 
@@ -2021,8 +2023,8 @@ Public Class CLS_TORVAVEX_fin
                 año = año - 1
             End If
 
-            fecha1 = CDate("23/" & Mes & "/" & año)
-            fecha2 = CDate("22/" & periodo.FechaCorteFinal.Month.ToString & "/" & periodo.FechaCorteFinal.Year.ToString)
+            fecha1 = New Date(año, Mes, 23)
+            fecha2 = New Date(periodo.FechaCorteFinal.Year, periodo.FechaCorteFinal.Month, 22)
 
             'agregado ('F','I','O','P','R','S','PE')
             ausentismos = mTrab.GetAusentismos
