@@ -550,7 +550,7 @@ Partial Public Class CLS_VALMEVEL
                     End If
                 Else
                     'seccion provicional mientras existe el 71
-                    Concepto.Total = .Item("54").AcumuladoAnual - .Item("71").Total / 2
+                    Concepto.Total = .Item("54A").AcumuladoAnual - .Item("71").Total / 2
                 End If
 
             End With
@@ -600,7 +600,7 @@ Partial Public Class CLS_VALMEVEL
     End Function
     ''' <summary>
     ''' Grocery vouchers. The exempt part is capped at 30 daily minimum wages rounded to whole
-    ''' units. The exempt amount is recorded under EX49 and concept 49, and the taxable excess is
+    ''' units. The exempt amount is recorded under EX49 and concept 45, and the taxable excess is
     ''' added to PGR1.
     ''' </summary>
     Public Function p_45_ValesDespensa(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO,
@@ -645,8 +645,8 @@ Partial Public Class CLS_VALMEVEL
                         mCONCEPTOS.Item("EX49").Total = ConceptosPag
                         mCONCEPTOS.Item("EXEN").Total = mCONCEPTOS.Item("EXEN").Total + mCONCEPTOS.Item("EX49").Total
                         mCONCEPTOS.Item("PGR1").Total = mCONCEPTOS.Item("PGR1").Total + (mCONCEPTOS.Item("45").Total - mCONCEPTOS.Item("EX49").Total)
-                        mCONCEPTOS.Item("49").Exento = ConceptosPag
-                        mCONCEPTOS.Item("49").Gravado = mCONCEPTOS.Item("49").Total - mCONCEPTOS.Item("49").Exento
+                        mCONCEPTOS.Item("45").Exento = ConceptosPag
+                        mCONCEPTOS.Item("45").Gravado = mCONCEPTOS.Item("45").Total - mCONCEPTOS.Item("45").Exento
                     Else
                         'Integra faltas y vacaxiones con goce
 
@@ -705,8 +705,8 @@ Partial Public Class CLS_VALMEVEL
 
                         mCONCEPTOS.Item("PGR1").Total = mCONCEPTOS.Item("PGR1").Total + (mCONCEPTOS.Item("45").Total - mCONCEPTOS.Item("EX49").Total)
 
-                        mCONCEPTOS.Item("49").Exento = ConceptosPag
-                        mCONCEPTOS.Item("49").Gravado = mCONCEPTOS.Item("49").Total - mCONCEPTOS.Item("49").Exento
+                        mCONCEPTOS.Item("45").Exento = ConceptosPag
+                        mCONCEPTOS.Item("45").Gravado = mCONCEPTOS.Item("45").Total - mCONCEPTOS.Item("45").Exento
 
                     End If
                 End With
