@@ -240,20 +240,16 @@ Partial Public Class CLS_TALVIVEL
         Mes = FechaIngreso.Month
         Dia = FechaIngreso.Day
 
-        Dim fechIngReconstruida As String
         Dim difdias As Integer
 
-        ' A 29 February hire date becomes 28 February in a non-leap year, so the string still
-        ' parses.
+        ' A 29 February hire date becomes 28 February in a non-leap year, so the date is still
+        ' valid. The date is built from its parts, so no culture is involved.
         If (Mes = 2 And Dia = 29) AndAlso Not DateTime.IsLeapYear(Date.Now.Year) Then
-            fechIngReconstruida = Dia - 1 & "/" & Mes & "/" & Date.Now.Year.ToString
+            ultimo = New Date(Date.Now.Year, Mes, Dia - 1)
         Else
-            ' The date is built as day/month/year text, so Convert.ToDateTime reads it correctly
-            ' only under a culture that puts the day first.
-            fechIngReconstruida = Dia & "/" & Mes & "/" & Date.Now.Year.ToString
+            ultimo = New Date(Date.Now.Year, Mes, Dia)
         End If
 
-        ultimo = Convert.ToDateTime(fechIngReconstruida)
         difdias = DateDiff(DateInterval.Day, ultimo, Date.Now)
         If difdias > 0 Then
             Return ultimo
@@ -261,14 +257,11 @@ Partial Public Class CLS_TALVIVEL
             ' La fehca que salió no es mayor a la actual, es en el mismo mes por mencionar alguna
             ' si es así, le restamos un año y se la hechamos al calculo del siguiente aniversario.
             If (Mes = 2 And Dia = 29) AndAlso Not DateTime.IsLeapYear(Date.Now.Year - 1) Then
-                ' Subtraction binds tighter than &, so the previous year is computed before it is
-                ' joined into the string.
-                fechIngReconstruida = Dia - 1 & "/" & Mes & "/" & Date.Now.Year - 1
+                ultimo = New Date(Date.Now.Year - 1, Mes, Dia - 1)
             Else
-                fechIngReconstruida = Dia & "/" & Mes & "/" & Date.Now.Year - 1
+                ultimo = New Date(Date.Now.Year - 1, Mes, Dia)
             End If
 
-            ultimo = Convert.ToDateTime(fechIngReconstruida)
             Return ultimo
         End If
 

@@ -528,7 +528,7 @@ Partial Public Class CLS_TALVIVEL
                     N_SalarioIntegrado = mTRABAJADORc.SueldoIntegrado
 
                     'Calculo para IMSS
-                    N_Rowsd = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    N_Rowsd = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If N_Rowsd.Length() > 0 Then
                         N_Rowd = N_Rowsd(0)
                         N_PrimaRiesgo = IIf(Not IsDBNull(N_Rowd.Item("cpt")), N_Rowd.Item("cpt"), 0)

@@ -153,7 +153,7 @@ Partial Public Class CLS_TALVIVEL : Implements I_FORMULARIO
                 Dim FILTRO As String
                 ' Both ends of the range are inclusive. Absences, permits, late arrivals and
                 ' suspensions all share gdtFALTAS and are told apart only by the tipo letter.
-                FILTRO = "(cve146='" & TRABAJADOR.Clave.Trim & "') and (fha194>='" & Format(FECHAINI, "dd/MM/yyyy") & "' and fha194<='" & Format(FECHAFIN, "dd/MM/yyyy") & "') and (tipo ='F')"
+                FILTRO = "(cve146='" & TRABAJADOR.Clave.Trim & "') and (fha194>=#" & Format(FECHAINI, "MM/dd/yyyy") & "# and fha194<=#" & Format(FECHAFIN, "MM/dd/yyyy") & "#) and (tipo ='F')"
                 Dim RR() As DataRow = MOD_TABLAS.gdtFALTAS.Select(FILTRO)
 
                 ' Each matching row counts as one day. Two rows for the same date count as two
@@ -220,7 +220,7 @@ Partial Public Class CLS_TALVIVEL : Implements I_FORMULARIO
                 FECHAINI = TRABAJADOR.FechaUltimoMov
             End If
             Dim FILTRO As String
-            FILTRO = "(cve146='" & TRABAJADOR.Clave.Trim & "') and (fha194>='" & Format(FECHAINI, "dd/MM/yyyy") & "' and fha194<='" & Format(FECHAFIN, "dd/MM/yyyy") & "') and (tipo ='PP')"
+            FILTRO = "(cve146='" & TRABAJADOR.Clave.Trim & "') and (fha194>=#" & Format(FECHAINI, "MM/dd/yyyy") & "# and fha194<=#" & Format(FECHAFIN, "MM/dd/yyyy") & "#) and (tipo ='PP')"
             ' Paternity rows come from gdtAUSENTISMOSc, not gdtFALTAS. The column names are the
             ' same, so the filter has the same shape.
             Dim RR() As DataRow = MOD_TABLAS.gdtAUSENTISMOSc.Select(FILTRO)
@@ -288,7 +288,7 @@ Partial Public Class CLS_TALVIVEL : Implements I_FORMULARIO
                 ' gdtINCAPACIDADES uses CLAVE_TRABAJADOR and FECHA where the absence tables use
                 ' cve146 and fha194. A filter copied between the tables has to swap the column
                 ' names.
-                FILTRO = "(CLAVE_TRABAJADOR='" & TRABAJADOR.Clave.Trim & "') and (FECHA>='" & Format(FECHAINI, "dd/MM/yyyy") & "' and FECHA<='" & Format(FECHAFIN, "dd/MM/yyyy") & "') and (tipo ='I')"
+                FILTRO = "(CLAVE_TRABAJADOR='" & TRABAJADOR.Clave.Trim & "') and (FECHA>=#" & Format(FECHAINI, "MM/dd/yyyy") & "# and FECHA<=#" & Format(FECHAFIN, "MM/dd/yyyy") & "#) and (tipo ='I')"
                 Dim RR() As DataRow = MOD_TABLAS.gdtINCAPACIDADES.Select(FILTRO)
                 I = RR.Length
 
@@ -354,7 +354,7 @@ Partial Public Class CLS_TALVIVEL : Implements I_FORMULARIO
 
                 ' Only maternity rows, type 'M', are counted. They share gdtINCAPACIDADES with
                 ' general and work-risk incapacities.
-                FILTRO = "(CLAVE_TRABAJADOR='" & TRABAJADOR.Clave.Trim & "') and (FECHA>='" & Format(FECHAINI, "dd/MM/yyyy") & "' and FECHA<='" & Format(FECHAFIN, "dd/MM/yyyy") & "') and (tipo ='M')"
+                FILTRO = "(CLAVE_TRABAJADOR='" & TRABAJADOR.Clave.Trim & "') and (FECHA>=#" & Format(FECHAINI, "MM/dd/yyyy") & "# and FECHA<=#" & Format(FECHAFIN, "MM/dd/yyyy") & "#) and (tipo ='M')"
                 Dim RR() As DataRow = MOD_TABLAS.gdtINCAPACIDADES.Select(FILTRO)
                 I = RR.Length
 
@@ -418,7 +418,7 @@ Partial Public Class CLS_TALVIVEL : Implements I_FORMULARIO
                 Dim FILTRO As String
 
                 ' Only work-risk rows, type 'T', are counted from gdtINCAPACIDADES.
-                FILTRO = "(CLAVE_TRABAJADOR='" & TRABAJADOR.Clave.Trim & "') and (FECHA>='" & Format(FECHAINI, "dd/MM/yyyy") & "' and FECHA<='" & Format(FECHAFIN, "dd/MM/yyyy") & "') and (tipo ='T')"
+                FILTRO = "(CLAVE_TRABAJADOR='" & TRABAJADOR.Clave.Trim & "') and (FECHA>=#" & Format(FECHAINI, "MM/dd/yyyy") & "# and FECHA<=#" & Format(FECHAFIN, "MM/dd/yyyy") & "#) and (tipo ='T')"
                 Dim RR() As DataRow = MOD_TABLAS.gdtINCAPACIDADES.Select(FILTRO)
                 I = RR.Length
 
@@ -479,7 +479,7 @@ Partial Public Class CLS_TALVIVEL : Implements I_FORMULARIO
                 End If
                 Dim FILTRO As String
                 ' Type 'O' rows in gdtFALTAS are the solidarity permits.
-                FILTRO = "(cve146='" & TRABAJADOR.Clave.Trim & "') and (fha194>='" & Format(FECHAINI, "dd/MM/yyyy") & "' and fha194<='" & Format(FECHAFIN, "dd/MM/yyyy") & "') and (tipo ='O')"
+                FILTRO = "(cve146='" & TRABAJADOR.Clave.Trim & "') and (fha194>=#" & Format(FECHAINI, "MM/dd/yyyy") & "# and fha194<=#" & Format(FECHAFIN, "MM/dd/yyyy") & "#) and (tipo ='O')"
                 Dim RR() As DataRow = MOD_TABLAS.gdtFALTAS.Select(FILTRO)
                 I = RR.Length
                 If TRABAJADOR.ClaveTipoNomina.Trim = "1" And I > 6 Then
@@ -531,7 +531,7 @@ Partial Public Class CLS_TALVIVEL : Implements I_FORMULARIO
                 Dim FILTRO As String
                 ' Type 'P' rows in gdtFALTAS are the unpaid permits. The single letter 'P' does
                 ' not match the paternity code 'PP', which lives in another table anyway.
-                FILTRO = "(cve146='" & TRABAJADOR.Clave.Trim & "') and (fha194>='" & Format(FECHAINI, "dd/MM/yyyy") & "' and fha194<='" & Format(FECHAFIN, "dd/MM/yyyy") & "') and (tipo ='P')"
+                FILTRO = "(cve146='" & TRABAJADOR.Clave.Trim & "') and (fha194>=#" & Format(FECHAINI, "MM/dd/yyyy") & "# and fha194<=#" & Format(FECHAFIN, "MM/dd/yyyy") & "#) and (tipo ='P')"
                 Dim RR() As DataRow = MOD_TABLAS.gdtFALTAS.Select(FILTRO)
                 I = RR.Length
                 If TRABAJADOR.ClaveTipoNomina.Trim = "1" And I > 6 Then
@@ -591,7 +591,7 @@ Partial Public Class CLS_TALVIVEL : Implements I_FORMULARIO
                 End If
                 Dim FILTRO As String
                 ' Each late-arrival row counts as a whole day, in the same way as an absence row.
-                FILTRO = "(cve146='" & TRABAJADOR.Clave.Trim & "') and (fha194>='" & Format(FECHAINI, "dd/MM/yyyy") & "' and fha194<='" & Format(FECHAFIN, "dd/MM/yyyy") & "') and (tipo ='R')"
+                FILTRO = "(cve146='" & TRABAJADOR.Clave.Trim & "') and (fha194>=#" & Format(FECHAINI, "MM/dd/yyyy") & "# and fha194<=#" & Format(FECHAFIN, "MM/dd/yyyy") & "#) and (tipo ='R')"
                 Dim RR() As DataRow = MOD_TABLAS.gdtFALTAS.Select(FILTRO)
                 I = RR.Length
 
@@ -651,7 +651,7 @@ Partial Public Class CLS_TALVIVEL : Implements I_FORMULARIO
                     FECHAINI = TRABAJADOR.FechaUltimoMov
                 End If
                 Dim FILTRO As String
-                FILTRO = "(cve146='" & TRABAJADOR.Clave.Trim & "') and (fha194>='" & Format(FECHAINI, "dd/MM/yyyy") & "' and fha194<='" & Format(FECHAFIN, "dd/MM/yyyy") & "') and (tipo ='S')"
+                FILTRO = "(cve146='" & TRABAJADOR.Clave.Trim & "') and (fha194>=#" & Format(FECHAINI, "MM/dd/yyyy") & "# and fha194<=#" & Format(FECHAFIN, "MM/dd/yyyy") & "#) and (tipo ='S')"
                 Dim RR() As DataRow = MOD_TABLAS.gdtFALTAS.Select(FILTRO)
 
                 I = RR.Length
