@@ -478,8 +478,8 @@ Partial Public Class CLS_TELBEREN : Implements I_FORMULARIO
             ' between the period's start and end dates. Otherwise 21 keeps its earlier Total, and
             ' EX21 is still added to EXEN below.
             If (F < oPeriodo.FechaInicial) _
-            And oPeriodo.FechaInicial <= CDate(F.Day.ToString & "/" & F.Month.ToString & "/" & Now.Year) _
-            And oPeriodo.FechaFinal >= CDate(F.Day.ToString & "/" & F.Month.ToString & "/" & Now.Year) Then
+            And oPeriodo.FechaInicial <= New Date(Now.Year, F.Month, F.Day) _
+            And oPeriodo.FechaFinal >= New Date(Now.Year, F.Month, F.Day) Then
 
                 ' Seniority is measured up to two months before the period start, truncated to
                 ' whole years, then counted as the year in progress. Example: hired 2015-03-10,
