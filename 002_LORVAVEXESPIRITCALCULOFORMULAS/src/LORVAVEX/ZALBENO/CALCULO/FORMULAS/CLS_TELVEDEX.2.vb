@@ -120,20 +120,19 @@ Partial Public Class CLS_TELVEDEX
                 Dim mCONCEPTO As CLS_CONCEPTO
                 For Each mCONCEPTO In mCONCEPTOS
 
-                    ' A comma is appended, so every key in Conceptos2pSn must be followed by a
-                    ' comma, including the last one.
-                    mCADENA = mCONCEPTO.Clave.Trim & ","
+                    ' The key wrapped in commas is searched for in Conceptos2pSn, also wrapped in
+                    ' commas with its blanks removed, so only a whole key matches.
+                    mCADENA = "," & mCONCEPTO.Clave.Trim & ","
 
-                    If (InStr(gPARAMS02.Conceptos2pSn, mCADENA)) And (mCONCEPTO.TipoConcepto.Trim = "P") And (mCONCEPTO.Total <> 0) And (mCONCEPTO.Totaliza) Then
+                    If (InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", mCADENA)) And (mCONCEPTO.TipoConcepto.Trim = "P") And (mCONCEPTO.Total <> 0) And (mCONCEPTO.Totaliza) Then
                         ' The rate is applied as a multiplier, so 2% must be stored as 0.02.
                         ' Example: a total of 10,000 adds 200 to 2%SN and 10,000 to B2%N.
                         .Item("2%SN").Total += mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
                         .Item("B2%N").Total += mCONCEPTO.Total
                     End If
 
-                    ' No comma is appended here, so the key matches anywhere in the ConceptosIETU
-                    ' text.
-                    If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
+                    ' Only a whole key of ConceptosIETU matches.
+                    If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim & ",") Then
                         .Item("BIETU").Total += mCONCEPTO.Total
                     End If
 
@@ -252,7 +251,7 @@ Partial Public Class CLS_TELVEDEX
 
             For Each mCONCEPTO In mCONCEPTOS
 
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim & ",") Then
                     With mCONCEPTOS
                     End With
                 End If

@@ -623,13 +623,15 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                         End If
 
                         ' This caps the week's total exemption. For example, with AcumEx at 300
-                        ' and 400 more exempt against a cap of 500, only 200 is exempt and (3)
-                        ' becomes 500. The exempt part never goes below 0.
+                        ' and 400 more exempt against a cap of 500, only 200 is exempt, the rest
+                        ' of the pay goes to (2) and (3) becomes 500. The exempt part never goes
+                        ' below 0.
                         If AcumEx + Sdet(3) > SueldoExento Then
                             Sdet(1) = SueldoExento - AcumEx
                             If Sdet(1) < 0 Then
                                 Sdet(1) = 0
                             End If
+                            Sdet(2) = Sdet(0) - Sdet(1)
                             Sdet(3) = SueldoExento
                         Else
                             Sdet(3) = AcumEx + Sdet(3)
@@ -686,6 +688,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                         If AcumEx + Sdet(3) > SueldoExento Then
                             Sdet(1) = SueldoExento - AcumEx
                             If Sdet(1) < 0 Then Sdet(1) = 0
+                            Sdet(2) = Sdet(0) - Sdet(1)
                             Sdet(3) = SueldoExento
                         Else
                             Sdet(3) = AcumEx + Sdet(3)
@@ -747,6 +750,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                             If Sdet(1) < 0 Then
                                 Sdet(1) = 0
                             End If
+                            Sdet(2) = Sdet(0) - Sdet(1)
                             Sdet(3) = SueldoExento
                         Else
                             Sdet(3) = AcumEx + Sdet(3)
