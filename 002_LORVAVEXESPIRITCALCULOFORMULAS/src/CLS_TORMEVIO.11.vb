@@ -199,10 +199,10 @@ Partial Public Class CLS_TORMEVIO
                                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             With mCONCEPTOS
-                ' DateDiff by year counts calendar-year boundaries, not anniversaries, and the
-                ' + 1 makes the first year 1. Example: hired in December with a period ending
-                ' the next January gives 2.
-                Dim ant As Integer = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+                ' Completed years of service at the period end, and the + 1 makes the first
+                ' year 1. Example: hired in December with a period ending the next January
+                ' gives 1.
+                Dim ant As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim dd() As DataRow
                 ' Seniority is matched as text against the table row for the trimmed worker
                 ' type. With no match the provision stays 0.
@@ -239,7 +239,7 @@ Partial Public Class CLS_TORMEVIO
                         If DiasMes = 31 And Mid(mPERIODO.Categoria, 1, 1) = "Q" And mPERIODO.IsMesFin = True And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then
                             mDiasMes = 1
                         End If
-                        Dim ant As Integer = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+                        Dim ant As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                         Dim dd() As DataRow
                         dd = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & ant & "'")
                         Dim vAGUI As Double
@@ -276,7 +276,7 @@ Partial Public Class CLS_TORMEVIO
                         If DiasMes = 31 And Mid(mPERIODO.Categoria, 1, 1) = "Q" And mPERIODO.IsMesFin = True And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then
                             mDiasMes = 1
                         End If
-                        Dim ant As Integer = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+                        Dim ant As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                         Dim dd() As DataRow
                         dd = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & ant & "'")
                         Dim vVAC As Double
@@ -304,7 +304,7 @@ Partial Public Class CLS_TORMEVIO
                                        ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Try
             With mCONCEPTOS
-                Dim ant As Integer = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+                Dim ant As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim dd() As DataRow
                 dd = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & ant & "'")
                 Dim vVAC As Double
