@@ -201,20 +201,18 @@ Partial Public Class CLS_TORRELIX
             ' A default (midnight, year 1) FechaIngreso falls back to FechaAlta as the
             ' anniversary base.
             Dim FechaIngresoST As Date = IIf(mTRA.FechaIngreso = #12:00:00 AM#, mTRA.FechaAlta, mTRA.FechaIngreso)
-            Dim FechaIngresoNew As String
+            Dim FechaIngresoNew As Date
             ' A 29 February hire date becomes 28 February in a non-leap period, so that the
-            ' anniversary string built next is a real date. FechaIngresoST itself is changed,
+            ' anniversary built next is a real date. FechaIngresoST itself is changed,
             ' so the comparisons and DateDiff below also use the 28th.
             If Not mPER.IsBisiesto And FechaIngresoST.Day.ToString = "29" And FechaIngresoST.Month.ToString = "2" Then
                 FechaIngresoST = FechaIngresoST.AddDays(-1)
             End If
 
 
-            ' This builds the anniversary in the period's fiscal year as day/month/year text.
-            ' The comparisons below convert it implicitly to Date, which depends on a culture
-            ' that reads the day first. The same applies to the month bounds built from
-            ' strings further down.
-            FechaIngresoNew = FechaIngresoST.Day.ToString & "/" & FechaIngresoST.Month.ToString & "/" & mPER.Ejercicio.ToString.Trim
+            ' This builds the anniversary in the period's fiscal year as a date, and the month
+            ' bounds further down are built as dates too, so no culture is involved.
+            FechaIngresoNew = New Date(mPER.Ejercicio, FechaIngresoST.Month, FechaIngresoST.Day)
 
 
             Dim FechaInicialDate As Date
@@ -230,8 +228,8 @@ Partial Public Class CLS_TORRELIX
             End If
             'FECHA FINAL DEL MES SI SE PAGA PRIMA Y FINIQUITO POR FIN DE MES
             If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
-                FechaInicialDate = ("1" & "/" & mPER.MesAcumula & "/" & mPER.Ejercicio)
-                FechaFinalDate = ((mPER.Dias_Mes & "/" & mPER.MesAcumula & "/" & mPER.Ejercicio))
+                FechaInicialDate = New Date(mPER.Ejercicio, mPER.MesAcumula, 1)
+                FechaFinalDate = New Date(mPER.Ejercicio, mPER.MesAcumula, mPER.Dias_Mes)
                 If mPER.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then
                     bndIsPeriodoPV = True
                 End If
@@ -270,7 +268,7 @@ Partial Public Class CLS_TORRELIX
                     ' from it.
                     mCON("21").Cap3 = mCON("21").Total / 365
 
-                    Dim DiasLaborados As Integer = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(FechaIngresoST.Day.ToString & "/" & FechaIngresoST.Month.ToString & "/" & Now.Year)) And mPER.FechaFinal >= (FechaIngresoST.Day.ToString & "/" & FechaIngresoST.Month.ToString & "/" & Now.Year)
+                    Dim DiasLaborados As Integer = DateDiff(DateInterval.Day, New Date(2014, 1, 16), New Date(Now.Year, FechaIngresoST.Month, FechaIngresoST.Day)) And mPER.FechaFinal >= New Date(Now.Year, FechaIngresoST.Month, FechaIngresoST.Day)
 
                     mCON("21").Total = mCON("21").Cap3 * DiasLaborados
                 End If

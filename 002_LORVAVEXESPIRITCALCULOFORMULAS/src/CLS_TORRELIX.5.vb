@@ -216,10 +216,9 @@ Partial Public Class CLS_TORRELIX
                         mDiasNocturnos = 1
                     End If
 
-                    ' DateDiff by year counts calendar-year boundaries, not completed years.
-                    ' Joining in December with a period ending the next January gives 1, so the
-                    ' seniority used is 2.
-                    Dim mANTIGUEDAD As Integer = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+                    ' Completed years at the period end, plus 1. Joining in December with a period
+                    ' ending the next January gives 0 completed years, so the seniority used is 1.
+                    Dim mANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                     Dim mDiasAguinaldoFact As Double
                     Dim mDiasAguinaldo As Integer
                     ' Single quotes in the worker type are doubled so the DataTable.Select filter
