@@ -258,8 +258,9 @@ Partial Public Class CLS_TORVAVEX
                     mVarCONCEPTOS.Item("21").Total = _
                     mVarCONCEPTOS.Item("21").Cap1 * mVarTRABAJADOR.SueldoDiario * (mVarTRABAJADOR.f_pvaca / 100)
                 ElseIf mVarCONCEPTOS.Item("21").Cap2 <> 0 Then   'SI ES PAGO DE FINIQUITO MANDAN LOS DIAS QUE CORRESPONDAN
+                    ' Cap1 is 0 here, so the Cap2 percent is taken of the vacation pay in 20.
                     mVarCONCEPTOS.Item("21").Total = _
-                    mVarCONCEPTOS.Item("21").Cap1 * mVarTRABAJADOR.SueldoDiario * (mVarCONCEPTOS.Item("21").Cap2 / 100)
+                    mVarCONCEPTOS.Item("20").Total * (mVarCONCEPTOS.Item("21").Cap2 / 100)
                 Else
                     ' With neither Cap1 nor Cap2, Cap3 is taken as the ready amount.
                     mVarCONCEPTOS.Item("21").Total = mVarCONCEPTOS.Item("21").Cap3
@@ -408,7 +409,7 @@ Partial Public Class CLS_TORVAVEX
             Dim mVarCONCEPTOSANUALES As CLS_COLLECTION_CONCEPTOS = mCONCEPTOSANUALES
             Dim Es_Aniv As Boolean = False
             Dim Fecha1, Fecha2 As Date
-            Dim Texto_Aniv As String
+            Dim Texto_Aniv As Date
             Dim Antig As Double = 0
             Dim Monto_Maximo_Ctrl As Double
             Dim Ben_Vac As Integer = 0
@@ -422,17 +423,17 @@ Partial Public Class CLS_TORVAVEX
             If Not mVarPERIODO.IsBisiesto And Fecha_Ingreso.Day.ToString = "29" And Fecha_Ingreso.Month.ToString = "2" Then
                 Fecha_Ingreso = Fecha_Ingreso.AddDays(-1)
             End If
-            ' The anniversary is built as day/month/year text and read with CDate, so it relies on
-            ' a day-first culture setting. The same applies to the month bounds below.
-            Texto_Aniv = Fecha_Ingreso.Day.ToString & "/" & Fecha_Ingreso.Month.ToString & "/" & mVarPERIODO.Ejercicio.ToString.Trim
+            ' The anniversary and the month bounds below are built from their year, month and day
+            ' parts, whatever the current culture.
+            Texto_Aniv = New Date(mVarPERIODO.Ejercicio, Fecha_Ingreso.Month, Fecha_Ingreso.Day)
             ' "PA" makes every period eligible, with the window being the period's own dates.
             If gPARAMS02.Frecuencia_PrimaVac.Trim = "PA" Then
                 Fecha1 = mVarPERIODO.FechaInicial
                 Fecha2 = mVarPERIODO.FechaFinal
                 Es_Aniv = True
             ElseIf gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
-                Fecha1 = CDate("1/" & mVarPERIODO.MesAcumula & "/" & mVarPERIODO.Ejercicio)
-                Fecha2 = CDate(CStr(mVarPERIODO.Dias_Mes) & "/" & CStr(mVarPERIODO.MesAcumula) & "/" & CStr(mVarPERIODO.Ejercicio))
+                Fecha1 = New Date(mVarPERIODO.Ejercicio, mVarPERIODO.MesAcumula, 1)
+                Fecha2 = New Date(mVarPERIODO.Ejercicio, mVarPERIODO.MesAcumula, mVarPERIODO.Dias_Mes)
                 If mVarPERIODO.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then Es_Aniv = True
                 If mVarPERIODO.IsMesFin And gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then Es_Aniv = True
             End If
@@ -441,7 +442,7 @@ Partial Public Class CLS_TORVAVEX
             ' The worker must have been hired before the window starts, and the anniversary must
             ' fall within the window's dates, ends included. For example, a hire on 15/3 is paid
             ' in the window covering 15/3 of Ejercicio.
-            If Es_Aniv And Fecha_Ingreso < Fecha1 And Fecha1 <= CDate(Texto_Aniv) And Fecha2 >= CDate(Texto_Aniv) Then
+            If Es_Aniv And Fecha_Ingreso < Fecha1 And Fecha1 <= Texto_Aniv And Fecha2 >= Texto_Aniv Then
                 Antig = DateDiff(DateInterval.Day, Fecha_Ingreso, mVarPERIODO.FechaInicial.AddMonths(-2)) / 365
                 Antig = Decimal.Truncate(CDec(Antig))
                 Antig = Antig + 1
