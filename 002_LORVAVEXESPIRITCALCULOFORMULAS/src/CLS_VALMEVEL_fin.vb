@@ -759,8 +759,8 @@ Public Class CLS_VALMEVEL_fin
 
                 .Item("EXEN").Total += .Item("EX49").Total
                 .Item("PGR1").Total += (.Item("45").Total - .Item("EX49").Total)
-                .Item("49").Exento = mVALES
-                .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                .Item("45").Exento = mVALES
+                .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
 
             End With
         Catch ex As Exception
