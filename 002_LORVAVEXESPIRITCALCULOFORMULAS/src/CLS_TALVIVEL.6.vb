@@ -61,10 +61,10 @@ Partial Public Class CLS_TALVIVEL
                         ' The absence and incapacity windows start at the credit start date, not
                         ' the period start. Each matching row removes one day from
                         ' DiasCalculoInfonavit.
-                        Sql = "(cve146='" & tra.Clave.Trim & "') and (fha194>='" & Format(tra.FechaIniciaCredito, "dd/MM/yyyy") & "' and fha194<='" & Format(mPER.FechaFinal, "dd/MM/yyyy") & "') and (tipo IN ('F','O','P','R','S'))"
+                        Sql = "(cve146='" & tra.Clave.Trim & "') and (fha194>=#" & Format(tra.FechaIniciaCredito, "MM/dd/yyyy") & "# and fha194<=#" & Format(mPER.FechaFinal, "MM/dd/yyyy") & "#) and (tipo IN ('F','O','P','R','S'))"
                         drA = gdtFALTAS.Select(Sql)
                         Dias = drA.Length
-                        Sql = "(CLAVE_TRABAJADOR='" & tra.Clave.Trim & "') and (FECHA>='" & Format(tra.FechaIniciaCredito, "dd/MM/yyyy") & "' and FECHA<='" & Format(mPER.FechaFinal, "dd/MM/yyyy") & "') and (tipo in ('I','M','T'))"
+                        Sql = "(CLAVE_TRABAJADOR='" & tra.Clave.Trim & "') and (FECHA>=#" & Format(tra.FechaIniciaCredito, "MM/dd/yyyy") & "# and FECHA<=#" & Format(mPER.FechaFinal, "MM/dd/yyyy") & "#) and (tipo in ('I','M','T'))"
                         drA = gdtINCAPACIDADES.Select(Sql)
                         Dias += drA.Length
                         aDias -= Dias
