@@ -134,11 +134,11 @@ Partial Public Class CLS_TALVITIA : Implements I_FORMULARIO
 
 
                     TotalSalario = vTRA.SueldoIntegrado
-                    ' The newest rate row with FECHA not after the current moment is used. With no
+                    ' The newest rate row with FECHA not after the period's start date is used. With no
                     ' row, every rate stays 0, so every term is 0. Rates are percentages and are
                     ' divided by 100 below. cvst and ivst are Integer, so fractional table values
                     ' are rounded.
-                    adtPorcImss = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    adtPorcImss = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If adtPorcImss.Length > 0 Then
                         adtPorc = adtPorcImss(0)
                         cpt = IIf(Not IsDBNull(adtPorc.Item("cpt")), adtPorc.Item("cpt"), 0)

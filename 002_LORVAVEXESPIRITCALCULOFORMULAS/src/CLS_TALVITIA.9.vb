@@ -76,9 +76,9 @@ Partial Public Class CLS_TALVITIA
             ' Ahora pagamos 31 del mes siempre
             CapturaNoIntegrables = 0
 
-            ' Rates come from the newest row dated on or before the current clock time, not the
-            ' period dates. With no row, every rate stays 0.
-            dtPORCIMSS = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' Rates come from the newest row dated on or before the period's start date
+            ' (FechaInicial). With no row, every rate stays 0.
+            dtPORCIMSS = dbPORCIMSS.Select("FECHA<=#" & mPERI.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If dtPORCIMSS.Length > 0 Then
                 dtPORCIMSS1 = dtPORCIMSS(0)
 

@@ -126,10 +126,10 @@ Partial Public Class CLS_TELVEDEX
                     topevsm = salario_topeado * 25
                     topeuma = salario_topeado * 3
 
-                    ' Takes the most recent rate row dated on or before the current moment, not
-                    ' the period date. If no row qualifies, every rate stays 0 and every provision
+                    ' Takes the most recent rate row dated on or before the period's start date
+                    ' (FechaInicial). If no row qualifies, every rate stays 0 and every provision
                     ' below comes out 0.
-                    dataR = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+                    dataR = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If dataR.Length > 0 Then
                         dataRow = dataR(0)
                         cfp = dataRow("cfp")

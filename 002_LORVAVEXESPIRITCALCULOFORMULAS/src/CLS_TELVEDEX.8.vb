@@ -261,7 +261,7 @@ Partial Public Class CLS_TELVEDEX : Implements I_FORMULARIO
                     ' The rows are sorted by FECHA descending, so row 0 is the most recent
                     ' rate set. If no row matches, every rate stays 0 and the computed total
                     ' is 0.
-                    mRg_Porc = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    mRg_Porc = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If mRg_Porc.Length > 0 Then
                         With mRg_Porc(0)
                             nPorcDedTope = IIf(Not IsDBNull(.Item("cpt")), .Item("cpt"), 0)         'PORCENTAJE DEDUCION TOPE

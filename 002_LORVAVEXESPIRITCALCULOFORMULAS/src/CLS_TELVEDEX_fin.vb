@@ -1347,7 +1347,7 @@ Partial Public Class CLS_TELVEDEX_fin
     ''' <summary>
     ''' Employee social security deduction 52. It applies only to a daily wage above
     ''' SalarioMinimoDf, and the rates come from the newest dbPORCIMSS row dated on or before
-    ''' now.
+    ''' the period's start date.
     ''' </summary>
     Public Function d_52_Imss_fin(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO,
            mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION, mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
@@ -1437,7 +1437,7 @@ Partial Public Class CLS_TELVEDEX_fin
 
                         SueldoDiarioIMSS = mTRABAJADOR.SueldoIntegrado
 
-                        Dim DiasArray() As DataRow = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                        Dim DiasArray() As DataRow = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                         Dim PorcProveedor As DataRow
                         ' With no rate row, every rate and both cap multipliers stay 0, and
                         ' the computed 52 comes out as 0.

@@ -359,8 +359,8 @@ Partial Public Class CLS_TORLERA
             IND31 = 0
 
             '____________________TASAS IMSS Y GRUPO DE RIESGO______________________
-            mFiltro = "FECHA<='" & Now & "'"
-            ' The newest rate row dated up to now is used. With no row every rate stays 0 and the
+            mFiltro = "FECHA<=#" & XPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
+            ' The newest rate row dated up to the period's start date is used. With no row every rate stays 0 and the
             ' provision comes out 0. retiro, cvp and APINF may be null and then count as 0, while
             ' a null in the other columns throws into the Catch.
             RENGLONES = dbPORCIMSS.Select(mFiltro, "FECHA DESC")

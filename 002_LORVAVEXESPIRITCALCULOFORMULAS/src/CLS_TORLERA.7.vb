@@ -411,10 +411,10 @@ ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object
                                     Dim ImporteIRSS As Double = (((mCONCEPTOS.Item("10").Total) + (mCONCEPTOS.Item("19").Total) + (mCONCEPTOS.Item("18").Total) + (mCONCEPTOS.Item("17").Total) + (mCONCEPTOS.Item("45").Total)) / (DiasTrabajados))
 
                                     Sueldo = mTRABAJADOR.SueldoIntegrado
-                                    ' Take the newest rate row whose FECHA is not after now;
+                                    ' Take the newest rate row whose FECHA is not after the period's start;
                                     ' with no row, every rate and cap stays 0 and the computed
                                     ' amounts come out 0.
-                                    reg1 = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                                    reg1 = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                                     If reg1.Length > 0 Then
                                         reg = reg1(0)
                                         ' cpt, pdt, crpt, ivt and cvt hold percentages. cvst

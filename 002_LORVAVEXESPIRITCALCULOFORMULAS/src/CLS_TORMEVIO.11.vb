@@ -59,11 +59,9 @@ Partial Public Class CLS_TORMEVIO
                         Dim vAPINF As Double = 0
 
                         Dim dr() As DataRow
-                        ' Takes the newest rate row dated up to the moment of calculation, not
-                        ' the period date. The filter embeds Now as current-culture text, so
-                        ' recalculating an old period uses whatever rates apply when it is
-                        ' run.
-                        dr = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                        ' Takes the newest rate row dated on or before the period's start date, so
+                        ' recalculating an old period uses the rates in force for that period.
+                        dr = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                         ' With no rate row every percentage stays 0, so the provision comes
                         ' out 0 rather than failing.
                         If dr.Length > 0 Then

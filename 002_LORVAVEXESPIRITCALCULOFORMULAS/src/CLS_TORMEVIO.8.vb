@@ -130,10 +130,10 @@ Partial Public Class CLS_TORMEVIO
 
 
                 Dim row As DataRow
-                ' The rate row is the latest one dated on or before the current clock, not the
-                ' period dates. If no row matches, every rate stays 0 and the computed
+                ' The rate row is the latest one dated on or before the period's start date
+                ' (FechaInicial). If no row matches, every rate stays 0 and the computed
                 ' deduction comes out 0.
-                dt = dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+                dt = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
 
                 If dt.Length > 0 Then

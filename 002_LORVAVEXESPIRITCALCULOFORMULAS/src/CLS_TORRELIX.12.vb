@@ -535,8 +535,8 @@ Partial Public Class CLS_TORRELIX : Implements I_FORMULARIO
                Days_ = 0
 
                ' Sorted newest first, so the rates come from the latest row dated on or before
-               ' now. With no such row every rate stays 0 and the provision comes out 0.
-               Rows = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+               ' the period's start date. With no such row every rate stays 0 and the provision comes out 0.
+               Rows = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & oPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                If (Rows.Length > 0) Then
                    Columna = Rows(0)
                    PorCFP = CDbl(Columna("cfp"))

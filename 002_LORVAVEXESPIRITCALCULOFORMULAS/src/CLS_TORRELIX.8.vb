@@ -219,9 +219,9 @@ Partial Public Class CLS_TORRELIX
 
                 SumaOtrasPercepciones = (conceptos("10").Total + conceptos("19").Total + conceptos("18").Total + conceptos("17").Total + conceptos("45").Total) / DiasPC
                 IBCGlobal = mTRABAJADOR.SueldoIntegrado
-                ' The newest rate row dated up to now is used. If the table has no such row,
+                ' The newest rate row dated up to the period's start date is used. If the table has no such row,
                 ' every rate and cap stays zero, and the computed total is zero.
-                PorcentajesIMSS = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                PorcentajesIMSS = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                 If PorcentajesIMSS.Length > 0 Then
                     PorcentajesIMSSf = PorcentajesIMSS(0)
                     porEP = IIf(Not IsDBNull(PorcentajesIMSSf("cpt")), PorcentajesIMSSf("cpt"), 0)

@@ -23,8 +23,8 @@ Partial Public Class CLS_TORVAVEX
             Dim CuotaFija, Excedente, PrestDinero, GastosPens, Riesgo, InvVida, Guarderia, CesVejez, Infonavit As Double
             Dim Fila As DataRow
             ' Rows are sorted newest first, so Filas(0) is the latest rate set dated on or before
-            ' now. With no such row every percentage stays 0 and all quotas come out zero.
-            Dim Filas As DataRow() = dbPORCIMSS.Select("FECHA<='" & CStr(Now) & "'", "FECHA DESC")
+            ' the period's start date. With no such row every percentage stays 0 and all quotas come out zero.
+            Dim Filas As DataRow() = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If Filas.Length > 0 Then
                 Fila = Filas(0)
                 PorcCuotaFija = CDbl(Fila("cfp"))

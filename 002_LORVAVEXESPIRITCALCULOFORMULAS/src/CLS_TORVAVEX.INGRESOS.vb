@@ -159,10 +159,9 @@ Partial Public Class CLS_TORVAVEX : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
                     ldSueldoBase = llTrabajador.SueldoIntegrado
 
-                    ' The rate row is chosen by the run time (Now), not by the period dates.
-                    ' The descending sort makes the first row the newest one already in
-                    ' effect, so recalculating an old period uses today's rates.
-                    a_porc = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    ' The rate row is chosen by the period's start date (FechaInicial), not by the run time.
+                    ' The descending sort makes the first row the newest one in effect for the period.
+                    a_porc = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                     ' When no rate row is found, every percentage and multiplier stays 0, so
                     ' all five parts, and therefore concept 52, come out as 0.
