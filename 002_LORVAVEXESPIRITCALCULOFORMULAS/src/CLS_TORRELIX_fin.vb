@@ -525,10 +525,8 @@ Public Class CLS_TORRELIX_fin : Inherits CLS_TORRELIX
                 'si es una liquidacion puede ser que tenga que calcular el aguinaldo proporcional
                 If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
 
-                    ' The year comes from the system clock, not from the termination date or the
-                    ' period. The string is converted with the current culture, and 01/01 reads
-                    ' the same whether day or month comes first.
-                    FechaAnual = "01/01/" & Date.Now.Year.ToString
+                    ' The window starts on 1 January of the year of the termination date.
+                    FechaAnual = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
                     'si la fecha de ingreso es menos al 01/01 del año de liquidacion se considera 01/01
                     If mFINIQUITO.FechaIngreso >= FechaAnual Then
@@ -1283,8 +1281,8 @@ Public Class CLS_TORRELIX_fin : Inherits CLS_TORRELIX
                 ' PGR1 gets only the part of 45 above the exempt amount.
                 MiConcepto("PGR1").Total += MiConcepto.Item("45").Total - MiConcepto.Item("EX49").Total
 
-                MiConcepto.Item("49").Exento = Exento
-                MiConcepto.Item("49").Gravado = MiConcepto.Item("49").Total - MiConcepto.Item("49").Exento
+                MiConcepto.Item("45").Exento = Exento
+                MiConcepto.Item("45").Gravado = MiConcepto.Item("45").Total - MiConcepto.Item("45").Exento
 
             End If
 
@@ -1411,7 +1409,7 @@ Public Class CLS_TORRELIX_fin : Inherits CLS_TORRELIX
 
 
             Else
-                If Not mSALDOS.Item("49Y") Is Nothing Then
+                If Not mSALDOS.Item("64") Is Nothing Then
                     MiConcepto.Total = mSALDOS("64").Saldo
 
                 End If

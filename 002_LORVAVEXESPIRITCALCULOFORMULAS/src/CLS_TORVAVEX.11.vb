@@ -201,10 +201,10 @@ Partial Public Class CLS_TORVAVEX
 
                 For Each cto As CLS_CONCEPTO In mCONCEPTOS
                     ConceptoLeyenda = cto.Clave.Trim & ","
-                    ' A key matches when the key followed by a comma appears anywhere in the
-                    ' parameter list, so every key in that list, including the last, needs a
-                    ' trailing comma. Only perception concepts of type P are summed.
-                    If InStr(gPARAMS02.ConceptosPrevisionSocial, ConceptoLeyenda) And cto.TipoConcepto.Trim() = "P" Then
+                    ' A key matches when it appears as a whole comma-separated entry in the
+                    ' parameter list (blanks removed and a comma at both ends, so the last key
+                    ' needs no trailing comma). Only perception concepts of type P are summed.
+                    If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & ConceptoLeyenda) > 0 And cto.TipoConcepto.Trim() = "P" Then
                         ' This adds to whatever concept 49 already holds, so its total must start
                         ' at zero for the period or earlier amounts are counted again.
                         th.Item("49").Total += cto.Total

@@ -1132,7 +1132,7 @@ Public Class CLS_TORVAVEX_fin
                         .Total = 0
                     End If
                 Else
-                    If Not mSALDOS("49Y") Is Nothing Then
+                    If Not mSALDOS("64") Is Nothing Then
                         .Total = mSALDOS("64").Saldo
                     End If
 
@@ -1571,9 +1571,9 @@ Public Class CLS_TORVAVEX_fin
 
                     SDI_M = mTrab.SueldoIntegrado
 
-                    ' The newest rate row dated up to now is used. If there is none, every
+                    ' The newest rate row dated up to the period's start date is used. If there is none, every
                     ' rate stays 0 and 52 comes out 0.
-                    gdtPORCIMSST = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    gdtPORCIMSST = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                     If gdtPORCIMSST.Length > 0 Then
                         Rw = gdtPORCIMSST(0)

@@ -42,10 +42,10 @@ Partial Public Class CLS_VALMEVEL
             SMGVDF = SalMin * 25
             SMX3VDF = SalMin * 3
 
-            ' Rates come from the newest row whose FECHA is on or before today, not the period's
-            ' dates. With no such row, every rate stays 0 and every component except work risk
+            ' Rates come from the newest row whose FECHA is on or before the period's start
+            ' date. With no such row, every rate stays 0 and every component except work risk
             ' comes out 0.
-            datP = dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+            datP = dbPORCIMSS.Select("FECHA<=#" & EstePeriodo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If datP.Length > 0 Then
                 dat = datP(0)
                 CFP = dat.Item("cfp") 'cuota fija
@@ -147,13 +147,12 @@ Partial Public Class CLS_VALMEVEL
             Dim dat As DataRow
 
             'Antigüedad
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
 
-            ' DateDiff with DateInterval.Year counts calendar-year changes, not full
-            ' anniversaries. A hire in December with the period ending the next January gives 1,
-            ' so seniority is 2. With no row for this worker type and seniority, the provision is
-            ' 0.
+            ' Seniority is the completed years of service plus one. A hire in December with the
+            ' period ending the next January has 0 completed years, so seniority is 1. With no row
+            ' for this worker type and seniority, the provision is 0.
             datT = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
             If datT.Length > 0 Then
                 dat = datT(0)
@@ -185,7 +184,7 @@ Partial Public Class CLS_VALMEVEL
             Dim dat As DataRow
 
             'Antigüedad
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             datT = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
             If datT.Length > 0 Then
@@ -211,7 +210,7 @@ Partial Public Class CLS_VALMEVEL
             Dim dat As DataRow
 
             'Antigüedad
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             datT = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
             If datT.Length > 0 Then
@@ -240,7 +239,7 @@ Partial Public Class CLS_VALMEVEL
             Dim dat As DataRow
 
             'Antigüedad
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             datT = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
             If datT.Length > 0 Then
@@ -471,20 +470,20 @@ Partial Public Class CLS_VALMEVEL
             mCOLLECTION("BIETU").Total = 0
 
             For Each kCONCEPTO In mCOLLECTION
-                ' The trailing comma stops a key from matching the start of a longer key: "1," is
-                ' not found in a list holding "10,". Every key in Conceptos2pSn therefore needs a
-                ' comma after it, the last one included.
+                ' The key wrapped in commas is searched for in the list, also wrapped in commas
+                ' with its spaces removed, so only a whole key matches: "1" does not match "10",
+                ' and the last entry needs no comma of its own.
                 clave = kCONCEPTO.Clave.Trim & ","
-                If InStr(gPARAMS02.Conceptos2pSn, clave) And kCONCEPTO.TipoConcepto.Trim = "P" And kCONCEPTO.Total <> 0 And kCONCEPTO.Totaliza Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & clave) And kCONCEPTO.TipoConcepto.Trim = "P" And kCONCEPTO.Total <> 0 And kCONCEPTO.Totaliza Then
                     ' B2%N holds the base and 2%SN holds the base times the rate. A base of 1000
                     ' at a rate of 0.02 gives 20.
                     mCOLLECTION("2%SN").Total += (kCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina)
                     mCOLLECTION("B2%N").Total += kCONCEPTO.Total
                 End If
                 'Acumula los conceptos que considera Ietu
-                If InStr(gPARAMS02.ConceptosIETU, kCONCEPTO.Clave.Trim()) Then
-                    ' This test has no comma and checks neither type, Totaliza nor a zero total,
-                    ' so any concept whose key appears anywhere inside ConceptosIETU is added to
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & kCONCEPTO.Clave.Trim() & ",") Then
+                    ' The key is matched whole, as above, but this test checks neither type,
+                    ' Totaliza nor a zero total, so any concept listed in ConceptosIETU is added to
                     ' BIETU.
                     mCOLLECTION("BIETU").Total += kCONCEPTO.Total
                 End If

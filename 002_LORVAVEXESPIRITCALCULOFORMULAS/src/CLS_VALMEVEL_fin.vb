@@ -303,8 +303,8 @@ Public Class CLS_VALMEVEL_fin
                 Else
 
                     Dim FechaCalculoIngreso As Date
-                    ' The year comes from the system clock, not from FechaBaja.
-                    FechaCalculoIngreso = "01/01/" & DateTime.Now.Year.ToString()
+                    ' The year is the one of FechaBaja.
+                    FechaCalculoIngreso = New Date(mTRABAJADOR.FechaBaja.Year, 1, 1)
 
                     If mTRABAJADOR.FechaIngreso >= FechaCalculoIngreso Then FechaCalculoIngreso = mTRABAJADOR.FechaIngreso
                     DatosA = mTRABAJADOR.GetAusentismos
@@ -791,7 +791,7 @@ Public Class CLS_VALMEVEL_fin
                         End If
                     End If
                 Else
-                    If Not mSALDOS.Item("49Y") Is Nothing Then
+                    If Not mSALDOS.Item("64") Is Nothing Then
                         .Total = mSALDOS.Item("64").Saldo
                     End If
                 End If
