@@ -132,6 +132,20 @@ Public Class CALCULO_Formularios_Tests
         Assert.Equal(13 * 380.0 + 150, Importe("8541", "202688", "PERC"), 2)
     End Sub
 
+    ''' <summary>VALMEVEL: los vales de despensa capturados (45 = 1,000, bajo el tope de 30 salarios mínimos) quedan
+    ''' exentos en el propio 45. Borra la captura al terminar.</summary>
+    <Fact>
+    Public Sub Valmevel_ValesCapturadosExentosEn45()
+        Try
+            Captura("8541", "854", "202688", "45", 1000, 0)
+            Dim avisos As List(Of String) = Calcula("854", "202688")
+            Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
+            Assert.Equal(1000.0, Importe("8541", "202688", "45", "EXENTO"), 2)
+        Finally
+            FINIQUITOS_Anuales_Tests.Ejecuta("DELETE FROM dbTRABNOMI_ACT WHERE CLAVE_TRABAJADOR = '8541' AND CLAVE_CONCEPTO = '45'")
+        End Try
+    End Sub
+
     ''' <summary>WELMEDEX: d_53_VALES_DESPENSA_ copia los vales capturados (400) a la percepción 45; el ISR es el de la
     ''' tabla 55 menos el subsidio sobre la percepción gravada de 13 días.</summary>
     <Fact>
@@ -293,6 +307,13 @@ Public Class CALCULO_Formularios_Tests
     <Fact>
     Public Sub Seltera_FiniquitoDeUnAnioAnterior_PagaElAguinaldoDeEseAnio()
         Assert.Equal(15 / 365 * 318 * 350, AguinaldoDeFiniquitoDeUnAnioAnterior("8611", "SERRANO TERAN ALMA", "SETA900202AC1", "861", 350, 365.93), 2)
+    End Sub
+
+    ''' <summary>El mismo finiquito de un año anterior en VALMEVEL (CLS_VALMEVEL_fin): 318 días de los 15 de
+    ''' aguinaldo al sueldo de 380.</summary>
+    <Fact>
+    Public Sub Valmevel_FiniquitoDeUnAnioAnterior_PagaElAguinaldoDeEseAnio()
+        Assert.Equal(15 / 365 * 318 * 380, AguinaldoDeFiniquitoDeUnAnioAnterior("8541", "VALDEZ MENA SOFIA", "VAMS830404AB4", "854", 380, 397.29), 2)
     End Sub
 
 End Class
