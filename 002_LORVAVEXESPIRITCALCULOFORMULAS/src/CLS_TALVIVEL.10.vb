@@ -58,6 +58,9 @@ Partial Public Class CLS_TALVIVEL
                         ' 1000.
                         mCONCEPTOS("01A").Total = (mCONCEPTOS("01A").Cap1 * gPARAMS02.TipoCambio)
                         Vartotal = mCONCEPTOS("01A").Total / 2
+                    ElseIf mCONCEPTOS("01A").Cap2 <> 0 Then
+                        mCONCEPTOS("01A").Total = mCONCEPTOS("01A").Cap2
+                        Vartotal = mCONCEPTOS("01A").Total / 2
                     ElseIf mCONCEPTOS("01A").Cap3 <> 0 Then
                         mCONCEPTOS("01A").Total = mCONCEPTOS("01A").Cap3
                         Vartotal = mCONCEPTOS("01A").Total / 2
@@ -83,11 +86,10 @@ Partial Public Class CLS_TALVIVEL
                         mCONCEPTOS("61").InsertIncidencia(mTRABAJADOR.Clave)
                     End If
 
-                    ' 50 follows the same precedence. With Cap1 set, CHEQ is subtracted from Cap1
-                    ' itself, so each call takes CHEQ off the already reduced value.
+                    ' 50 follows the same precedence. With Cap1 set, Total is Cap1 less CHEQ and
+                    ' Cap1 itself is kept, so a later run does not take CHEQ off twice.
                     If mCONCEPTOS("50").Cap1 <> 0 Then
-                        mCONCEPTOS("50").Cap1 = mCONCEPTOS("50").Cap1 - mCONCEPTOS("CHEQ").Total
-                        mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap1
+                        mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap1 - mCONCEPTOS("CHEQ").Total
                         mCONCEPTOS("50").Capturado = True
                         mCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                     ElseIf mCONCEPTOS("50").Cap2 <> 0 Then
@@ -95,10 +97,10 @@ Partial Public Class CLS_TALVIVEL
                     ElseIf mCONCEPTOS("50").Cap3 <> 0 Then
                         mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap3
                     Else
-                        ' With nothing captured, 50 is 61 less CHEQ, e.g. 850 - 300 = 550. It is
-                        ' then stored and flagged like 61 above.
-                        mCONCEPTOS("50").Cap1 = mCONCEPTOS("61").Total - mCONCEPTOS("CHEQ").Total
-                        mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap1
+                        ' With nothing captured, 50 is 61 less CHEQ, e.g. 850 - 300 = 550. Cap1
+                        ' stores 61 (not the net) and is flagged like 61 above.
+                        mCONCEPTOS("50").Cap1 = mCONCEPTOS("61").Total
+                        mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap1 - mCONCEPTOS("CHEQ").Total
                         mCONCEPTOS("50").Capturado = True
                         mCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                     End If
@@ -227,8 +229,8 @@ Partial Public Class CLS_TALVIVEL
 
 
     ''' <summary>
-    ''' Returns the most recent hire-date anniversary strictly before now. A worker whose
-    ''' anniversary falls today gets last year's. Example: hired on 15 March, today is 10 June, so
+    ''' Returns the most recent hire-date anniversary on or before today. A worker whose
+    ''' anniversary falls today gets today's date. Example: hired on 15 March, today is 10 June, so
     ''' this year's 15 March; on 10 February, last year's.
     ''' </summary>
     Public Function fnUltimoAniversario(ByVal FechaIngreso As Date) As Date
@@ -251,7 +253,7 @@ Partial Public Class CLS_TALVIVEL
         End If
 
         difdias = DateDiff(DateInterval.Day, ultimo, Date.Now)
-        If difdias > 0 Then
+        If difdias >= 0 Then
             Return ultimo
         Else
             ' La fehca que salió no es mayor a la actual, es en el mismo mes por mencionar alguna

@@ -83,7 +83,7 @@ Partial Public Class CLS_TALVIVEL
                     If mTRABAJADOR.TipoCredito = 1 Or mTRABAJADOR.TipoCredito = 4 Then
                         ' For credits granted up to the cutoff, the percentage comes from the
                         ' table, looked up by integrated salary counted in minimum wages.
-                        If (tra.FechaOtorgamiento <= "30/1/1998") Then
+                        If (tra.FechaOtorgamiento <= New Date(1998, 1, 30)) Then
                             mSalarioMinimo = GetSalarioMinimo_(tra, mPER)
                             ' Example: SueldoIntegrado 300 and minimum wage 100 give 3.0. That
                             ' matches the row with Rango_inferior < 3 and Rango_superior >= 3.

@@ -474,12 +474,12 @@ Partial Public Class CLS_TELBEREN : Implements I_FORMULARIO
             F = IIf(oTRABAJADOR.FechaIngreso = Nothing, oTRABAJADOR.FechaAlta, oTRABAJADOR.FechaIngreso)
 
             ' The premium is computed only when hiring came before the period start and this
-            ' calendar year's anniversary, built from the hire day and month plus Now.Year, falls
+            ' calendar year's anniversary (hire day and month in Now.Year, 29 Feb on 28 Feb) falls
             ' between the period's start and end dates. Otherwise 21 keeps its earlier Total, and
             ' EX21 is still added to EXEN below.
             If (F < oPeriodo.FechaInicial) _
-            And oPeriodo.FechaInicial <= New Date(Now.Year, F.Month, F.Day) _
-            And oPeriodo.FechaFinal >= New Date(Now.Year, F.Month, F.Day) Then
+            And oPeriodo.FechaInicial <= New Date(Now.Year, F.Month, Math.Min(F.Day, Date.DaysInMonth(Now.Year, F.Month))) _
+            And oPeriodo.FechaFinal >= New Date(Now.Year, F.Month, Math.Min(F.Day, Date.DaysInMonth(Now.Year, F.Month))) Then
 
                 ' Seniority is measured up to two months before the period start, truncated to
                 ' whole years, then counted as the year in progress. Example: hired 2015-03-10,

@@ -169,10 +169,8 @@ Partial Public Class CLS_TELBEREN : Implements I_FORMULARIO
 
                     'Ver si ingreso este año
                     Dim mfechaInicial As Date
-                    ' Day and month are both 01, so the string converts to January 1 of the
-                    ' year of FechaBaja under any date order. The year comes from FechaBaja,
-                    ' not from the system clock.
-                    mfechaInicial = ("01/01/" & mTRABAJADOR.FechaBaja.Year.ToString)
+                    ' January 1 of the year of FechaBaja, not of the system clock.
+                    mfechaInicial = New Date(mTRABAJADOR.FechaBaja.Year, 1, 1)
                     ' For workers hired this year, counting starts at the hire date instead of
                     ' January 1.
                     If mTRABAJADOR.FechaIngreso >= mfechaInicial Then

@@ -296,11 +296,11 @@ Partial Public Class CLS_TELBEREN
                             ' Each matching absence row and each incapacity row dated from the
                             ' credit start to the period end removes one day. The result is
                             ' floored at 0 below.
-                            whereDias = "(cve146='" & lcTrabajador.Clave.Trim & "') and (fha194>='" & Format(lcTrabajador.FechaIniciaCredito, "dd/MM/yyyy") & "' and fha194<='" & Format(lcPeriodo.FechaFinal, "dd/MM/yyyy") & "') and (tipo IN ('F','O','P','R','S'))"
+                            whereDias = "(cve146='" & lcTrabajador.Clave.Trim & "') and (fha194>=#" & Format(lcTrabajador.FechaIniciaCredito, "MM/dd/yyyy") & "# and fha194<=#" & Format(lcPeriodo.FechaFinal, "MM/dd/yyyy") & "#) and (tipo IN ('F','O','P','R','S'))"
                             rows = gdtFALTAS.Select(whereDias)
                             lnDias = rows.Length
 
-                            whereDias = "(CLAVE_TRABAJADOR='" & lcTrabajador.Clave.Trim & "') and (FECHA>='" & Format(lcTrabajador.FechaIniciaCredito, "dd/MM/yyyy") & "' and FECHA<='" & Format(lcPeriodo.FechaFinal, "dd/MM/yyyy") & "') and (tipo in ('I','M','T'))"
+                            whereDias = "(CLAVE_TRABAJADOR='" & lcTrabajador.Clave.Trim & "') and (FECHA>=#" & Format(lcTrabajador.FechaIniciaCredito, "MM/dd/yyyy") & "# and FECHA<=#" & Format(lcPeriodo.FechaFinal, "MM/dd/yyyy") & "#) and (tipo in ('I','M','T'))"
                             rows = gdtINCAPACIDADES.Select(whereDias)
                             lnDias = lnDias + rows.Length
 
@@ -431,10 +431,10 @@ Partial Public Class CLS_TELBEREN
 
                             DiasAportacion = mTRABAJADOR.DiasCalculoInfonavit
 
-                            whereDias = "(cve146='" & lcTrabajador.Clave.Trim & "') and (fha194>='" & Format(lcTrabajador.FechaIniciaCredito, "dd/MM/yyyy") & "' and fha194<='" & Format(lcPeriodo.FechaFinal, "dd/MM/yyyy") & "') and (tipo IN ('F','O','P','R','S'))"
+                            whereDias = "(cve146='" & lcTrabajador.Clave.Trim & "') and (fha194>=#" & Format(lcTrabajador.FechaIniciaCredito, "MM/dd/yyyy") & "# and fha194<=#" & Format(lcPeriodo.FechaFinal, "MM/dd/yyyy") & "#) and (tipo IN ('F','O','P','R','S'))"
                             rows = gdtFALTAS.Select(whereDias)
                             lnDias = 0
-                            whereDias = "(CLAVE_TRABAJADOR='" & lcTrabajador.Clave.Trim & "') and (FECHA>='" & Format(lcTrabajador.FechaIniciaCredito, "dd/MM/yyyy") & "' and FECHA<='" & Format(lcPeriodo.FechaFinal, "dd/MM/yyyy") & "') and (tipo in ('I','M','T'))"
+                            whereDias = "(CLAVE_TRABAJADOR='" & lcTrabajador.Clave.Trim & "') and (FECHA>=#" & Format(lcTrabajador.FechaIniciaCredito, "MM/dd/yyyy") & "# and FECHA<=#" & Format(lcPeriodo.FechaFinal, "MM/dd/yyyy") & "#) and (tipo in ('I','M','T'))"
                             rows = gdtINCAPACIDADES.Select(whereDias)
                             lnDias = 0
                             DiasAportacion = DiasAportacion - lnDias

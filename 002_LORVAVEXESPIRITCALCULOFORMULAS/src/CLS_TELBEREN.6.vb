@@ -40,8 +40,8 @@ Partial Public Class CLS_TELBEREN
                     FechaInicio = TRABAJADOR.FechaUltimoMov
                 End If
                 MiSQL = "(cve146='" & TRABAJADOR.Clave.Trim & "') and " _
-                    & "(fha194>='" & Format(FechaInicio, "dd/MM/yyyy") & "' and " _
-                    & "fha194<='" & Format(FechaFin, "dd/MM/yyyy") & "') and " _
+                    & "(fha194>=#" & Format(FechaInicio, "MM/dd/yyyy") & "# and " _
+                    & "fha194<=#" & Format(FechaFin, "MM/dd/yyyy") & "#) and " _
                     & "(tipo ='F')"
                 r = MOD_TABLAS.gdtFALTAS.Select(MiSQL)
                 Acumulado = r.Length
@@ -83,8 +83,8 @@ Partial Public Class CLS_TELBEREN
                     FechaInicio = TRABAJADOR.FechaUltimoMov
                 End If
                 MiSQL = "(cve146='" & TRABAJADOR.Clave.Trim & "') and " _
-                    & "(fha194>='" & Format(FechaInicio, "dd/MM/yyyy") & "' and " _
-                    & "fha194<='" & Format(FechaFin, "dd/MM/yyyy") & "') and " _
+                    & "(fha194>=#" & Format(FechaInicio, "MM/dd/yyyy") & "# and " _
+                    & "fha194<=#" & Format(FechaFin, "MM/dd/yyyy") & "#) and " _
                     & "(tipo ='PP')"
                 ' Unlike DIASF, this reads gdtAUSENTISMOSc with type 'PP' and applies no cap.
                 r = MOD_TABLAS.gdtAUSENTISMOSc.Select(MiSQL)
@@ -124,8 +124,8 @@ Partial Public Class CLS_TELBEREN
                     FechaInicio = TRABAJADOR.FechaUltimoMov
                 End If
                 MiSQL = "(cve146='" & TRABAJADOR.Clave.Trim & "') and " _
-                    & "(fha194>='" & Format(FechaInicio, "dd/MM/yyyy") & "' and " _
-                    & "fha194<='" & Format(FechaFin, "dd/MM/yyyy") & "') and " _
+                    & "(fha194>=#" & Format(FechaInicio, "MM/dd/yyyy") & "# and " _
+                    & "fha194<=#" & Format(FechaFin, "MM/dd/yyyy") & "#) and " _
                     & "(tipo ='R')"
                 ' Late arrivals are records of type 'R' in gdtAUSENTISMOSc, with no cap.
                 r = MOD_TABLAS.gdtAUSENTISMOSc.Select(MiSQL)

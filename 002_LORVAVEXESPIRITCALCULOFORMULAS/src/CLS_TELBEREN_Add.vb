@@ -71,8 +71,8 @@ Partial Public Class CLS_TELBEREN
                     C_CONCEPTO.Total = 0
                 End If
             Else
-                ' Same settlement rule as concept 43: annual 54 minus half of 71.
-                C_CONCEPTO.Total = mCONCEPTOS("54").AcumuladoAnual - (mCONCEPTOS("71").Total / 2)
+                ' Same settlement rule as concept 43, on the company's fund: annual 54A minus half of 71.
+                C_CONCEPTO.Total = mCONCEPTOS("54A").AcumuladoAnual - (mCONCEPTOS("71").Total / 2)
             End If
         Catch ex As Exception
             MessageBox.Show("p_43A_LiquidacionFondoAhorroEmpresa : " & ex.Message)

@@ -252,9 +252,8 @@ Partial Public Class CLS_TELVEDEX
                                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                ' DateDiff by year counts calendar-year boundaries crossed, not completed years.
-                ' Hired in December with a period ending the next January gives 1 + 1 = 2.
-                Dim antig As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Completed years at the period end, plus 1.
+                Dim antig As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim dias_aguinaldo As Integer
                 Dim porprov2 As Double
                 Dim filas2() As DataRow
@@ -286,7 +285,7 @@ Partial Public Class CLS_TELVEDEX
                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                Dim antig As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim antig As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim dias_aguinaldo As Integer
                 Dim porprov2 As Double
                 Dim filas2() As DataRow
@@ -310,7 +309,7 @@ Partial Public Class CLS_TELVEDEX
                                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                Dim antig As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim antig As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim dias_vacaciones As Integer
                 Dim porprov2 As Double
                 Dim filas2() As DataRow
@@ -334,7 +333,7 @@ Partial Public Class CLS_TELVEDEX
                                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                Dim antig As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim antig As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim dias_vacaciones As Integer
                 Dim porcentaje_prima As Double
                 Dim porprov2 As Double

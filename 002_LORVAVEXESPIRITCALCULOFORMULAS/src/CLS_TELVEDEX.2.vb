@@ -21,9 +21,9 @@ Partial Public Class CLS_TELVEDEX
                         nExentos = IIf(Dias - Decimal.Truncate(Dias) > 0, Decimal.Truncate(Dias) + 1, Decimal.Truncate(Dias))
                         Exen = UMA * 5 * nExentos
                         x(0) = .SueldoDiario * 2 * Dias
-                        ' At or below one UMA of daily wage the whole amount is exempt and x(2)
-                        ' stays 0. Above it, half is exempt up to Exen. With UMA 100 and Exen 500,
-                        ' a total of 1,400 gives 500 exempt and 900 taxable.
+                        ' At or below one UMA of daily wage the whole amount is exempt; x(2) is
+                        ' set only by the running cap below. Above it, half is exempt up to Exen.
+                        ' With UMA 100 and Exen 500, a total of 1,400 gives 500 exempt and 900 taxable.
                         If .SueldoDiario <= UMA Then
                             x(1) = x(0)
                             x(3) = x(0)

@@ -210,8 +210,8 @@ Partial Public Class CLS_TELVEDEX_fin
                 Dim mDEDUCCION As CLS_CONCEPTO
 
 
-                ' The text is turned into a Date using the current culture's date order.
-                FechaInicioAnio = "01/01/" & mFINIQUITO.FechaBaja.Year.ToString
+                ' 1 January of the leaving year, built without culture-dependent text.
+                FechaInicioAnio = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
                 If mFINIQUITO.FechaIngreso >= FechaInicioAnio Then
                     FechaInicioAnio = mFINIQUITO.FechaIngreso
@@ -489,7 +489,7 @@ Partial Public Class CLS_TELVEDEX_fin
                     End If
                 Else
                     If mFINIQUITO.ClaveFiniquito.Trim <> "EXTRA" Then
-                        FechaInicioAnio = "01/01/" & mFINIQUITO.FechaBaja.Year.ToString
+                        FechaInicioAnio = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
                         If mFINIQUITO.FechaIngreso >= FechaInicioAnio Then
                             FechaInicioAnio = mFINIQUITO.FechaIngreso
@@ -1014,7 +1014,7 @@ Partial Public Class CLS_TELVEDEX_fin
 
     ''' <summary>
     ''' Pays out the savings balance 49Y. When not captured, the total is read from the balance
-    ''' keyed "64", and only when a "49Y" balance exists. Otherwise Total keeps its entry value.
+    ''' keyed "64", and only when that "64" balance exists. Otherwise Total keeps its entry value.
     ''' </summary>
     Public Function p_49Y_LiquidacionCajaAhorro(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION)
 
@@ -1036,7 +1036,7 @@ Partial Public Class CLS_TELVEDEX_fin
                         End If
                     End If
                 Else
-                    If Not mSALDOS.Item("49Y") Is Nothing Then
+                    If Not mSALDOS.Item("64") Is Nothing Then
                         .Total = mSALDOS.Item("64").Saldo
                     End If
                 End If

@@ -232,7 +232,7 @@ Partial Public Class CLS_TORRELIX
               .Item("10").Total += SubDobles(0)
 
               'PARA SALDO
-              Horas_Extras += SubDobles(3)
+              If semana.HorasExtraDobles > 0 Then Horas_Extras = SubDobles(3)
 
               'PARA EXENTO TOPE
               aEx = SubDobles(1)
@@ -264,7 +264,7 @@ Partial Public Class CLS_TORRELIX
               SubFes = SUB_FESTIVO_(mTRABAJADOR, mPERIODO, semana.FestivoActual, 0, nHorasx, Horas_Extras)
               .Item("17").Cap1 += semana.FestivoActual
               .Item("17").Total += SubFes(0)
-              Horas_Extras += SubFes(3)
+              If semana.FestivoActual > 0 Then Horas_Extras = SubFes(3)
               aEx = SubFes(1)
 
 
@@ -306,7 +306,7 @@ Partial Public Class CLS_TORRELIX
               SubDes = SUB_DESCANSO_(mTRABAJADOR, mPERIODO, semana.DescansoActuales, 0, nHorasx, Horas_Extras)
               .Item("18").Cap1 += semana.DescansoActuales
               .Item("18").Total += SubDes(0)
-              Horas_Extras += SubDes(3)
+              If semana.DescansoActuales > 0 Then Horas_Extras = SubDes(3)
               aEx = SubDes(1)
 
 
@@ -327,8 +327,8 @@ Partial Public Class CLS_TORRELIX
                 MontoEx = IIf(MontoEx <= 0, 0, MontoEx)
               End If
 
-              ' Fixed overtime does not draw on MontoEx, but its exempt share still adds to
-              ' Horas_Extras.
+              ' Fixed overtime does not draw on MontoEx, but its exempt share still counts in
+              ' Horas_Extras. Each helper returns the week's new running total in (3).
               SubHExfijas = SUB_HORAS_EXTRAS_FIJAS_P_(mTRABAJADOR, mPERIODO, semana.HorasExtra_fijas, 0, nHorasx, Horas_Extras)
               .Item("10C").Cap1 += semana.HorasExtra_fijas
               .Item("10C").Total += SubHExfijas(0)
@@ -336,7 +336,7 @@ Partial Public Class CLS_TORRELIX
               .Item("PGR1").Total += SubHExfijas(2)
               .Item("10C").Exento += SubHExfijas(1)
               .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
-              Horas_Extras += SubHExfijas(3)
+              If semana.HorasExtra_fijas > 0 Then Horas_Extras = SubHExfijas(3)
               nSemana = semana.Semana
 
             End If

@@ -247,7 +247,7 @@ Public Class CLS_TORVAVEX_fin
 
             ' The absence window starts on 1 January of the year of the exit date, or on the
             ' hire date if that is later.
-            Fecha = CDate("01/01/" & mFINIQUITO.FechaBaja.Year.ToString)
+            Fecha = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
             If mFINIQUITO.FechaIngreso >= Fecha Then
                 Fecha = mFINIQUITO.FechaIngreso
@@ -568,7 +568,7 @@ Public Class CLS_TORVAVEX_fin
                 End If
             Else
                 If mFINIQUITO.ClaveFiniquito.Trim <> "EXTRA" Then
-                    Fecha = CDate("01/01/" & mFINIQUITO.FechaBaja.Year.ToString)
+                    Fecha = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
                     If mFINIQUITO.FechaIngreso >= Fecha Then
                         Fecha = mFINIQUITO.FechaIngreso

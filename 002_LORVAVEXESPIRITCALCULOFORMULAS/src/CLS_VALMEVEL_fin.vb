@@ -418,8 +418,8 @@ Public Class CLS_VALMEVEL_fin
                             .Total = mFINIQUITO.AntiguedadMonto
                         Else
                             If mFINIQUITO.IndemnizacionMeses <> 0 Then
-                                .Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                                .Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                                .Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                                .Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                             Else
                                 If mFINIQUITO.IndeminizacionDias <> 0 Then
                                     .Cap1 = mFINIQUITO.IndeminizacionDias
@@ -443,8 +443,8 @@ Public Class CLS_VALMEVEL_fin
                             .Total = mFINIQUITO.AntiguedadMonto
                         Else
                             If mFINIQUITO.IndemnizacionMeses <> 0 Then
-                                .Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                                .Total = (mFINIQUITO.AntiguedadMeses * 30) * .Cap3
+                                .Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                                .Total = (mFINIQUITO.IndemnizacionMeses * 30) * .Cap3
                             Else
                                 If mFINIQUITO.IndeminizacionDias <> 0 Then
                                     .Cap1 = mFINIQUITO.IndeminizacionDias

@@ -607,8 +607,8 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
                         Sdet(0) = (.SueldoDiario / 8) * 2 * Horas
 
-                        ' When the daily wage is at most one UMA, the whole amount is exempt and
-                        ' (2) stays 0.
+                        ' When the daily wage is at most one UMA, the whole amount is exempt; (2)
+                        ' is set only by the weekly cap below.
                         If .SueldoDiario <= UMA Then
                             Sdet(1) = Sdet(0)
                             Sdet(3) = Sdet(0)
