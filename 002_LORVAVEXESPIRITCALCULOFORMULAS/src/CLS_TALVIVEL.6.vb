@@ -61,10 +61,10 @@ Partial Public Class CLS_TALVIVEL
                         ' The absence and incapacity windows start at the credit start date, not
                         ' the period start. Each matching row removes one day from
                         ' DiasCalculoInfonavit.
-                        Sql = "(cve146='" & tra.Clave.Trim & "') and (fha194>='" & Format(tra.FechaIniciaCredito, "dd/MM/yyyy") & "' and fha194<='" & Format(mPER.FechaFinal, "dd/MM/yyyy") & "') and (tipo IN ('F','O','P','R','S'))"
+                        Sql = "(cve146='" & tra.Clave.Trim & "') and (fha194>=#" & Format(tra.FechaIniciaCredito, "MM/dd/yyyy") & "# and fha194<=#" & Format(mPER.FechaFinal, "MM/dd/yyyy") & "#) and (tipo IN ('F','O','P','R','S'))"
                         drA = gdtFALTAS.Select(Sql)
                         Dias = drA.Length
-                        Sql = "(CLAVE_TRABAJADOR='" & tra.Clave.Trim & "') and (FECHA>='" & Format(tra.FechaIniciaCredito, "dd/MM/yyyy") & "' and FECHA<='" & Format(mPER.FechaFinal, "dd/MM/yyyy") & "') and (tipo in ('I','M','T'))"
+                        Sql = "(CLAVE_TRABAJADOR='" & tra.Clave.Trim & "') and (FECHA>=#" & Format(tra.FechaIniciaCredito, "MM/dd/yyyy") & "# and FECHA<=#" & Format(mPER.FechaFinal, "MM/dd/yyyy") & "#) and (tipo in ('I','M','T'))"
                         drA = gdtINCAPACIDADES.Select(Sql)
                         Dias += drA.Length
                         aDias -= Dias
@@ -83,7 +83,7 @@ Partial Public Class CLS_TALVIVEL
                     If mTRABAJADOR.TipoCredito = 1 Or mTRABAJADOR.TipoCredito = 4 Then
                         ' For credits granted up to the cutoff, the percentage comes from the
                         ' table, looked up by integrated salary counted in minimum wages.
-                        If (tra.FechaOtorgamiento <= "30/1/1998") Then
+                        If (tra.FechaOtorgamiento <= New Date(1998, 1, 30)) Then
                             mSalarioMinimo = GetSalarioMinimo_(tra, mPER)
                             ' Example: SueldoIntegrado 300 and minimum wage 100 give 3.0. That
                             ' matches the row with Rango_inferior < 3 and Rango_superior >= 3.

@@ -96,10 +96,10 @@ Partial Public Class CLS_TELBEREN
 
                 SalarioBase = prmTrabajador.SueldoIntegrado
 
-                ' The rate row is the most recent one dated on or before the current clock time,
-                ' not the pay period's dates, so recalculating an old period uses today's rates.
+                ' The rate row is the most recent one dated on or before the pay period's start
+                ' date, so recalculating an old period uses the rates in force for it.
                 ' If no row qualifies, every rate stays 0 and the calculated contribution is 0.
-                rowsP = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                rowsP = dbPORCIMSS.Select("FECHA<=#" & prmPeriodo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                 If rowsP.Length > 0 Then
                     mdtTablaIMSS = rowsP(0)
                     CPT = IIf(Not IsDBNull(mdtTablaIMSS.Item("cpt")), mdtTablaIMSS.Item("cpt"), 0)
@@ -296,11 +296,11 @@ Partial Public Class CLS_TELBEREN
                             ' Each matching absence row and each incapacity row dated from the
                             ' credit start to the period end removes one day. The result is
                             ' floored at 0 below.
-                            whereDias = "(cve146='" & lcTrabajador.Clave.Trim & "') and (fha194>='" & Format(lcTrabajador.FechaIniciaCredito, "dd/MM/yyyy") & "' and fha194<='" & Format(lcPeriodo.FechaFinal, "dd/MM/yyyy") & "') and (tipo IN ('F','O','P','R','S'))"
+                            whereDias = "(cve146='" & lcTrabajador.Clave.Trim & "') and (fha194>=#" & Format(lcTrabajador.FechaIniciaCredito, "MM/dd/yyyy") & "# and fha194<=#" & Format(lcPeriodo.FechaFinal, "MM/dd/yyyy") & "#) and (tipo IN ('F','O','P','R','S'))"
                             rows = gdtFALTAS.Select(whereDias)
                             lnDias = rows.Length
 
-                            whereDias = "(CLAVE_TRABAJADOR='" & lcTrabajador.Clave.Trim & "') and (FECHA>='" & Format(lcTrabajador.FechaIniciaCredito, "dd/MM/yyyy") & "' and FECHA<='" & Format(lcPeriodo.FechaFinal, "dd/MM/yyyy") & "') and (tipo in ('I','M','T'))"
+                            whereDias = "(CLAVE_TRABAJADOR='" & lcTrabajador.Clave.Trim & "') and (FECHA>=#" & Format(lcTrabajador.FechaIniciaCredito, "MM/dd/yyyy") & "# and FECHA<=#" & Format(lcPeriodo.FechaFinal, "MM/dd/yyyy") & "#) and (tipo in ('I','M','T'))"
                             rows = gdtINCAPACIDADES.Select(whereDias)
                             lnDias = lnDias + rows.Length
 
@@ -323,10 +323,9 @@ Partial Public Class CLS_TELBEREN
                         If mTRABAJADOR.TipoCredito = 1 Or mTRABAJADOR.TipoCredito = 4 Then
 
 
-                            ' The string literal is converted to a date with the current culture,
-                            ' which must read it day first; otherwise the conversion throws and
-                            ' the error message is shown.
-                            If (lcTrabajador.FechaOtorgamiento <= "30/1/1998") Then
+                            ' The cut-off date is built as a date, so it does not depend on the
+                            ' current culture.
+                            If (lcTrabajador.FechaOtorgamiento <= New Date(1998, 1, 30)) Then
 
                                 SalarioMinimoMes = GetSalarioMinimo_(lcTrabajador, lcPeriodo)
                                 ' The integrated wage is expressed in minimum wages to pick the
@@ -432,10 +431,10 @@ Partial Public Class CLS_TELBEREN
 
                             DiasAportacion = mTRABAJADOR.DiasCalculoInfonavit
 
-                            whereDias = "(cve146='" & lcTrabajador.Clave.Trim & "') and (fha194>='" & Format(lcTrabajador.FechaIniciaCredito, "dd/MM/yyyy") & "' and fha194<='" & Format(lcPeriodo.FechaFinal, "dd/MM/yyyy") & "') and (tipo IN ('F','O','P','R','S'))"
+                            whereDias = "(cve146='" & lcTrabajador.Clave.Trim & "') and (fha194>=#" & Format(lcTrabajador.FechaIniciaCredito, "MM/dd/yyyy") & "# and fha194<=#" & Format(lcPeriodo.FechaFinal, "MM/dd/yyyy") & "#) and (tipo IN ('F','O','P','R','S'))"
                             rows = gdtFALTAS.Select(whereDias)
                             lnDias = 0
-                            whereDias = "(CLAVE_TRABAJADOR='" & lcTrabajador.Clave.Trim & "') and (FECHA>='" & Format(lcTrabajador.FechaIniciaCredito, "dd/MM/yyyy") & "' and FECHA<='" & Format(lcPeriodo.FechaFinal, "dd/MM/yyyy") & "') and (tipo in ('I','M','T'))"
+                            whereDias = "(CLAVE_TRABAJADOR='" & lcTrabajador.Clave.Trim & "') and (FECHA>=#" & Format(lcTrabajador.FechaIniciaCredito, "MM/dd/yyyy") & "# and FECHA<=#" & Format(lcPeriodo.FechaFinal, "MM/dd/yyyy") & "#) and (tipo in ('I','M','T'))"
                             rows = gdtINCAPACIDADES.Select(whereDias)
                             lnDias = 0
                             DiasAportacion = DiasAportacion - lnDias
@@ -456,7 +455,7 @@ Partial Public Class CLS_TELBEREN
 
                         If mTRABAJADOR.TipoCredito = 1 Or mTRABAJADOR.TipoCredito = 4 Then
 
-                            If (lcTrabajador.FechaOtorgamiento <= "30/1/1998") Then
+                            If (lcTrabajador.FechaOtorgamiento <= New Date(1998, 1, 30)) Then
 
                                 SalarioMinimoMes = GetSalarioMinimo_(lcTrabajador, lcPeriodo)
                                 lcTrabajadorSueldoIntegrado = lcTrabajador.SueldoIntegrado / SalarioMinimoMes

@@ -71,8 +71,8 @@ Partial Public Class CLS_TELBEREN
                     C_CONCEPTO.Total = 0
                 End If
             Else
-                ' Same settlement rule as concept 43: annual 54 minus half of 71.
-                C_CONCEPTO.Total = mCONCEPTOS("54").AcumuladoAnual - (mCONCEPTOS("71").Total / 2)
+                ' Same settlement rule as concept 43, on the company's fund: annual 54A minus half of 71.
+                C_CONCEPTO.Total = mCONCEPTOS("54A").AcumuladoAnual - (mCONCEPTOS("71").Total / 2)
             End If
         Catch ex As Exception
             MessageBox.Show("p_43A_LiquidacionFondoAhorroEmpresa : " & ex.Message)
@@ -313,13 +313,13 @@ Partial Public Class CLS_TELBEREN
             ' this is not the month's first period.
             If C_CONCEPTOS("PGR1").Cap1 <> 0 Then
                 C_CONCEPTOS("PGR1").Total = C_CONCEPTOS("PGR1").Cap1
-                PGR1 = C_CONCEPTOS("PGR1").Total / acum * 30.4166
+                If acum > 0 Then PGR1 = C_CONCEPTOS("PGR1").Total / acum * 30.4166 Else PGR1 = 0
             ElseIf C_CONCEPTOS("PGR1").Cap2 <> 0 Then
                 C_CONCEPTOS("PGR1").Total = C_CONCEPTOS("PGR1").Cap2
-                PGR1 = C_CONCEPTOS("PGR1").Total / acum * 30.4166
+                If acum > 0 Then PGR1 = C_CONCEPTOS("PGR1").Total / acum * 30.4166 Else PGR1 = 0
             ElseIf C_CONCEPTOS("PGR1").Cap3 <> 0 Then
                 C_CONCEPTOS("PGR1").Total = C_CONCEPTOS("PGR1").Cap3
-                PGR1 = C_CONCEPTOS("PGR1").Total / acum * 30.4166
+                If acum > 0 Then PGR1 = C_CONCEPTOS("PGR1").Total / acum * 30.4166 Else PGR1 = 0
             End If
 
             C_TablaImpuestosMensuales = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(PGR1)

@@ -29,7 +29,7 @@ Partial Public Class CLS_TELVEDEX
             With mTRABAJADOR
                 With mCONCEPTOS
                     With mPERIODO
-                        MessageBox.Show("FechaInicial : " & mPERIODO.FechaInicial & "   FechaFinal : " & mPERIODO.FechaFinal)
+                        System.Diagnostics.Debug.WriteLine("FechaInicial : " & mPERIODO.FechaInicial & "   FechaFinal : " & mPERIODO.FechaFinal)
                         dtAUS = mTRABAJADOR.GetAusentismos
                         If Not dtAUS Is Nothing Then
                             Dim sql As String
@@ -43,7 +43,7 @@ Partial Public Class CLS_TELVEDEX
                             NoDias = filas.Length
                         End If
 
-                        MessageBox.Show("FechaInicial : " & mPERIODO.FechaInicial & "   FechaFinal : " & mPERIODO.FechaFinal & "  total: " & NoDias)
+                        System.Diagnostics.Debug.WriteLine("FechaInicial : " & mPERIODO.FechaInicial & "   FechaFinal : " & mPERIODO.FechaFinal & "  total: " & NoDias)
                         ' When the worker has no absence table, NoDias is never assigned and keeps
                         ' its default of 0, so DPE is reset to 0 rather than left unchanged.
                         mCONCEPTOS.Item("DPE").Total = NoDias
@@ -126,10 +126,10 @@ Partial Public Class CLS_TELVEDEX
                     topevsm = salario_topeado * 25
                     topeuma = salario_topeado * 3
 
-                    ' Takes the most recent rate row dated on or before the current moment, not
-                    ' the period date. If no row qualifies, every rate stays 0 and every provision
+                    ' Takes the most recent rate row dated on or before the period's start date
+                    ' (FechaInicial). If no row qualifies, every rate stays 0 and every provision
                     ' below comes out 0.
-                    dataR = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+                    dataR = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If dataR.Length > 0 Then
                         dataRow = dataR(0)
                         cfp = dataRow("cfp")
@@ -252,9 +252,8 @@ Partial Public Class CLS_TELVEDEX
                                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                ' DateDiff by year counts calendar-year boundaries crossed, not completed years.
-                ' Hired in December with a period ending the next January gives 1 + 1 = 2.
-                Dim antig As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Completed years at the period end, plus 1.
+                Dim antig As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim dias_aguinaldo As Integer
                 Dim porprov2 As Double
                 Dim filas2() As DataRow
@@ -286,7 +285,7 @@ Partial Public Class CLS_TELVEDEX
                                                 ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                Dim antig As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim antig As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim dias_aguinaldo As Integer
                 Dim porprov2 As Double
                 Dim filas2() As DataRow
@@ -310,7 +309,7 @@ Partial Public Class CLS_TELVEDEX
                                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                Dim antig As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim antig As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim dias_vacaciones As Integer
                 Dim porprov2 As Double
                 Dim filas2() As DataRow
@@ -334,7 +333,7 @@ Partial Public Class CLS_TELVEDEX
                                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                Dim antig As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim antig As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim dias_vacaciones As Integer
                 Dim porcentaje_prima As Double
                 Dim porprov2 As Double

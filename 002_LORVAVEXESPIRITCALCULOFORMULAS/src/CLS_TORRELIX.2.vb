@@ -232,15 +232,16 @@ Partial Public Class CLS_TORRELIX
               .Item("10").Total += SubDobles(0)
 
               'PARA SALDO
-              Horas_Extras += SubDobles(3)
+              If semana.HorasExtraDobles > 0 Then Horas_Extras = SubDobles(3)
 
               'PARA EXENTO TOPE
               aEx = SubDobles(1)
 
-              ' When the exempt share reaches the remaining cap, only the cap is exempt and PGR1
-              ' is not increased here. PGR1 receives SubDobles(2) only in the Else branch.
+              ' When the exempt share reaches the remaining cap, only the cap is exempt and the
+              ' rest of the pay goes to PGR1. Otherwise PGR1 receives SubDobles(2).
               If aEx >= MontoEx Then
                 .Item("EX10").Total += MontoEx
+                .Item("PGR1").Total += SubDobles(0) - MontoEx
                 .Item("10").Exento += MontoEx
                 .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                 MontoEx = 0
@@ -263,7 +264,7 @@ Partial Public Class CLS_TORRELIX
               SubFes = SUB_FESTIVO_(mTRABAJADOR, mPERIODO, semana.FestivoActual, 0, nHorasx, Horas_Extras)
               .Item("17").Cap1 += semana.FestivoActual
               .Item("17").Total += SubFes(0)
-              Horas_Extras += SubFes(3)
+              If semana.FestivoActual > 0 Then Horas_Extras = SubFes(3)
               aEx = SubFes(1)
 
 
@@ -305,7 +306,7 @@ Partial Public Class CLS_TORRELIX
               SubDes = SUB_DESCANSO_(mTRABAJADOR, mPERIODO, semana.DescansoActuales, 0, nHorasx, Horas_Extras)
               .Item("18").Cap1 += semana.DescansoActuales
               .Item("18").Total += SubDes(0)
-              Horas_Extras += SubDes(3)
+              If semana.DescansoActuales > 0 Then Horas_Extras = SubDes(3)
               aEx = SubDes(1)
 
 
@@ -313,6 +314,7 @@ Partial Public Class CLS_TORRELIX
               ' Changing the order of these blocks changes which concept keeps the exemption.
               If aEx >= MontoEx Then
                 .Item("EX18").Total += MontoEx
+                .Item("PGR1").Total += SubDes(0) - MontoEx
                 .Item("18").Exento += MontoEx
                 .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
                 MontoEx = 0
@@ -325,8 +327,8 @@ Partial Public Class CLS_TORRELIX
                 MontoEx = IIf(MontoEx <= 0, 0, MontoEx)
               End If
 
-              ' Fixed overtime does not draw on MontoEx, but its exempt share still adds to
-              ' Horas_Extras.
+              ' Fixed overtime does not draw on MontoEx, but its exempt share still counts in
+              ' Horas_Extras. Each helper returns the week's new running total in (3).
               SubHExfijas = SUB_HORAS_EXTRAS_FIJAS_P_(mTRABAJADOR, mPERIODO, semana.HorasExtra_fijas, 0, nHorasx, Horas_Extras)
               .Item("10C").Cap1 += semana.HorasExtra_fijas
               .Item("10C").Total += SubHExfijas(0)
@@ -334,7 +336,7 @@ Partial Public Class CLS_TORRELIX
               .Item("PGR1").Total += SubHExfijas(2)
               .Item("10C").Exento += SubHExfijas(1)
               .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
-              Horas_Extras += SubHExfijas(3)
+              If semana.HorasExtra_fijas > 0 Then Horas_Extras = SubHExfijas(3)
               nSemana = semana.Semana
 
             End If
@@ -416,6 +418,7 @@ Partial Public Class CLS_TORRELIX
             If AcumEx + nReturn(3) > nSMenterior Then
               nReturn(1) = nSMenterior - AcumEx
               If nReturn(1) < 0 Then nReturn(1) = 0
+              nReturn(2) = nReturn(0) - nReturn(1)
               nReturn(3) = nSMenterior
             Else
               nReturn(3) = AcumEx + nReturn(3)
@@ -465,6 +468,7 @@ Partial Public Class CLS_TORRELIX
             If AcumEx + nReturn(3) > nSMenterior Then
               nReturn(1) = nSMenterior - AcumEx
               If nReturn(1) < 0 Then nReturn(1) = 0
+              nReturn(2) = nReturn(0) - nReturn(1)
               nReturn(3) = nSMenterior
             Else
               nReturn(3) = AcumEx + nReturn(3)
@@ -510,6 +514,7 @@ Partial Public Class CLS_TORRELIX
             If AcumEx + nReturn(3) > nSMenterior Then
               nReturn(1) = nSMenterior - AcumEx
               If nReturn(1) < 0 Then nReturn(1) = 0
+              nReturn(2) = nReturn(0) - nReturn(1)
               nReturn(3) = nSMenterior
             Else
               nReturn(3) = AcumEx + nReturn(3)
@@ -558,6 +563,7 @@ Partial Public Class CLS_TORRELIX
             If AcumEx + nReturn(3) > nSMenterior Then
               nReturn(1) = nSMenterior - AcumEx
               If nReturn(1) < 0 Then nReturn(1) = 0
+              nReturn(2) = nReturn(0) - nReturn(1)
               nReturn(3) = nSMenterior
             Else
               nReturn(3) = AcumEx + nReturn(3)

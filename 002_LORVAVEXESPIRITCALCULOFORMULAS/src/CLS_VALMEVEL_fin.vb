@@ -303,8 +303,8 @@ Public Class CLS_VALMEVEL_fin
                 Else
 
                     Dim FechaCalculoIngreso As Date
-                    ' The year comes from the system clock, not from FechaBaja.
-                    FechaCalculoIngreso = "01/01/" & DateTime.Now.Year.ToString()
+                    ' The year is the one of FechaBaja.
+                    FechaCalculoIngreso = New Date(mTRABAJADOR.FechaBaja.Year, 1, 1)
 
                     If mTRABAJADOR.FechaIngreso >= FechaCalculoIngreso Then FechaCalculoIngreso = mTRABAJADOR.FechaIngreso
                     DatosA = mTRABAJADOR.GetAusentismos
@@ -418,8 +418,8 @@ Public Class CLS_VALMEVEL_fin
                             .Total = mFINIQUITO.AntiguedadMonto
                         Else
                             If mFINIQUITO.IndemnizacionMeses <> 0 Then
-                                .Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                                .Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                                .Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                                .Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                             Else
                                 If mFINIQUITO.IndeminizacionDias <> 0 Then
                                     .Cap1 = mFINIQUITO.IndeminizacionDias
@@ -443,8 +443,8 @@ Public Class CLS_VALMEVEL_fin
                             .Total = mFINIQUITO.AntiguedadMonto
                         Else
                             If mFINIQUITO.IndemnizacionMeses <> 0 Then
-                                .Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                                .Total = (mFINIQUITO.AntiguedadMeses * 30) * .Cap3
+                                .Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                                .Total = (mFINIQUITO.IndemnizacionMeses * 30) * .Cap3
                             Else
                                 If mFINIQUITO.IndeminizacionDias <> 0 Then
                                     .Cap1 = mFINIQUITO.IndeminizacionDias
@@ -759,8 +759,8 @@ Public Class CLS_VALMEVEL_fin
 
                 .Item("EXEN").Total += .Item("EX49").Total
                 .Item("PGR1").Total += (.Item("45").Total - .Item("EX49").Total)
-                .Item("49").Exento = mVALES
-                .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                .Item("45").Exento = mVALES
+                .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
 
             End With
         Catch ex As Exception
@@ -791,7 +791,7 @@ Public Class CLS_VALMEVEL_fin
                         End If
                     End If
                 Else
-                    If Not mSALDOS.Item("49Y") Is Nothing Then
+                    If Not mSALDOS.Item("64") Is Nothing Then
                         .Total = mSALDOS.Item("64").Saldo
                     End If
                 End If
