@@ -188,7 +188,6 @@ Implements I_FORMULARIO
            Dim mBaseFiscal As Double
            Dim ExentoConcepto21 As Double
            Dim mFechaAniversario As System.DateTime
-           Dim mFechaAniversario_ As String
            Dim mFechaInicio As System.DateTime
            Dim mFechaFin As System.DateTime
            Dim mPagaAguinaldo As Boolean = False
