@@ -86,7 +86,7 @@ Partial Public Class CLS_VALMEVEL
                 If Not HE.IsSemanaTrunca Then
                     ' MontoExento carries the exempt figure across every week, and across the
                     ' double-hour, holiday and rest-day calls in that order. Each call
-                    ' receives it as AcumEx and adds its index 3 to it.
+                    ' receives it as AcumEx and returns the new running figure in its index 3.
                     Dim MontosHrsExD() As Double = SUB_HORAS_EXTRAS_DOBLES_P_(mTRABAJADOR, mPERIODO, HE.HorasExtraDobles, 0, nExentos, MontoExento)
 
 
@@ -98,7 +98,7 @@ Partial Public Class CLS_VALMEVEL
                     COL_CONCEPTOS.Item("PGR1").Total += MontosHrsExD(2)
                     COL_CONCEPTOS.Item("10").Exento += MontosHrsExD(1)
                     COL_CONCEPTOS.Item("10").Gravado = COL_CONCEPTOS.Item("10").Total - COL_CONCEPTOS.Item("10").Exento
-                    MontoExento += MontosHrsExD(3)
+                    If HE.HorasExtraDobles > 0 Then MontoExento = MontosHrsExD(3)
 
                     Dim MontosHrsT() As Double = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, HE.HorasExtraTriples)
                     COL_CONCEPTOS.Item("11").Cap1 += HE.HorasExtraTriples
@@ -114,7 +114,7 @@ Partial Public Class CLS_VALMEVEL
                     COL_CONCEPTOS.Item("PGR1").Total += Montos09(2)
                     COL_CONCEPTOS.Item("17").Exento += Montos09(1)
                     COL_CONCEPTOS.Item("17").Gravado = COL_CONCEPTOS.Item("17").Total - COL_CONCEPTOS.Item("17").Exento
-                    MontoExento += Montos09(3)
+                    If HE.FestivoActual > 0 Then MontoExento = Montos09(3)
 
                     Dim Montos07() As Double = SUB_DESCANSO_(mTRABAJADOR, mPERIODO, HE.DescansoActuales, 0, nExentos, MontoExento)
                     COL_CONCEPTOS.Item("18").Cap1 += HE.DescansoActuales
@@ -123,7 +123,7 @@ Partial Public Class CLS_VALMEVEL
                     COL_CONCEPTOS.Item("PGR1").Total += Montos07(2)
                     COL_CONCEPTOS.Item("18").Exento += Montos07(1)
                     COL_CONCEPTOS.Item("18").Gravado = COL_CONCEPTOS.Item("18").Total - COL_CONCEPTOS.Item("18").Exento
-                    MontoExento += Montos07(3)
+                    If HE.DescansoActuales > 0 Then MontoExento = Montos07(3)
                 End If
             Next
 
@@ -197,11 +197,12 @@ Partial Public Class CLS_VALMEVEL
                     End If
                     ' The exemption is capped against what earlier calls already exempted.
                     ' With a cap of 500, AcumEx of 400 and 300 exempt here, only 100 stays
-                    ' exempt, and never less than 0. Index 2 keeps its earlier value; callers
-                    ' take Gravado as Total minus Exento.
+                    ' exempt, and never less than 0. Index 2 takes up what is no longer
+                    ' exempt; callers take Gravado as Total minus Exento.
                     If AcumEx + MONTOS(3) > MontoExento Then
                         MONTOS(1) = MontoExento - AcumEx
                         If MONTOS(1) < 0 Then MONTOS(1) = 0
+                        MONTOS(2) = MONTOS(0) - MONTOS(1)
                         MONTOS(3) = MontoExento
                     Else
                         MONTOS(3) = AcumEx + MONTOS(3)
