@@ -516,22 +516,26 @@ Partial Public Class CLS_VALRERO
             Limite = Decimal.Truncate(Limite)
 
             For Each Concepto In mCONCEPTOS
-                ' Adding the comma makes the key match only up to a list separator, so the list
-                ' must end each key with a comma, including the last one.
-                D = Concepto.Clave.Trim + ","
+                ' Commas on both sides of the key and of the list make the key match only a
+                ' whole list entry, the first and last included.
+                D = "," + Concepto.Clave.Trim + ","
 
                 ' InStr returns the position, or 0 when absent. With Option Strict Off the Boolean
                 ' becomes -1 or 0 before the bitwise And, so the result is nonzero only when the
-                ' key plus a comma is in the list and the type is "P".
-                If (InStr(gPARAMS02.ConceptosPrevisionSocial, D) And Concepto.TipoConcepto.Trim = "P") Then
+                ' key is an entry of the list and the type is "P".
+                If (InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", D) And Concepto.TipoConcepto.Trim = "P") Then
                     ' Adds onto whatever "49" already holds. The total is not cleared in this
                     ' function, so running it twice in one calculation doubles the amount.
                     Cnc("49").Total = Cnc("49").Total + Concepto.Total
                 End If
             Next
-            ' The EX49 exempt amount is the social-welfare total plus the exempt part of concept
-            ' "45".
-            Cnc("EX49").Total = Cnc("49").Total + Cnc("45").Exento
+            ' The EX49 exempt amount is the social-welfare total, limited to Limite, plus the
+            ' exempt part of concept "45".
+            If Cnc("49").Total > Limite Then
+                Cnc("EX49").Total = Limite + Cnc("45").Exento
+            Else
+                Cnc("EX49").Total = Cnc("49").Total + Cnc("45").Exento
+            End If
 
         Catch mierr As Exception
             MessageBox.Show("c_49_PREVISION_SOCIAL_ : " & mierr.Message)
@@ -631,9 +635,11 @@ Partial Public Class CLS_VALRERO
                 rs = gdtVACACIONES.Select(strSql)
                 k = rs.Length
 
-                ' Vacation rows in gdtVACACIONES within the window are subtracted here on top of
-                ' DVAC.Cap1 above.
-                Cnc("DVIG").Total = Cnc("DVIG").Total - k
+                ' Vacation rows in gdtVACACIONES within the window that DVAC.Cap1 above does not
+                ' already hold are subtracted here.
+                If k > Cnc("DVAC").Cap1 Then
+                    Cnc("DVIG").Total = Cnc("DVIG").Total - (k - Cnc("DVAC").Cap1)
+                End If
 
                 ' The result never goes below 0.
                 If Cnc("DVIG").Total < 0 Then
