@@ -163,19 +163,19 @@ Partial Public Class CLS_VALRERO
             mCONCEPTOS("B2%N").Total = 0
             mCONCEPTOS("BIETU").Total = 0
             For Each nCon As CLS_CONCEPTO In mCONCEPTOS
-                ' The trailing comma limits the match to a whole key, so the parameter list must
-                ' end every key with a comma, including the last one.
-                Dim nClave As String = nCon.Clave.Trim + ","
+                ' The commas on both sides limit the match to a whole key of the parameter list,
+                ' the first and last included.
+                Dim nClave As String = "," + nCon.Clave.Trim + ","
                 ' InStr gives a position. And-ing it with True (-1) keeps it non-zero, so this
                 ' acts as a logical test.
-                If InStr(gPARAMS02.Conceptos2pSn, nClave) And nCon.TipoConcepto.Trim = "P" And nCon.Total <> 0 And nCon.Totaliza Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", nClave) And nCon.TipoConcepto.Trim = "P" And nCon.Total <> 0 And nCon.Totaliza Then
                     ' The rate is applied as a fraction, not a percentage. A rate of 0.02 on 1000
                     ' adds 20.
                     mCONCEPTOS("2%SN").Total += nCon.Total * gPARAMS02._2PorcientoSobreNomina
                     mCONCEPTOS("B2%N").Total += nCon.Total
                 End If
 
-                If InStr(gPARAMS02.ConceptosIETU, nCon.Clave.Trim) <> 0 Then mCONCEPTOS("BIETU").Total += nCon.Total
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & nCon.Clave.Trim & ",") <> 0 Then mCONCEPTOS("BIETU").Total += nCon.Total
 
             Next
         Catch ex As Exception
@@ -235,10 +235,9 @@ Partial Public Class CLS_VALRERO
                         .Item("61").InsertIncidencia(mTRABAJADOR.Clave)
                     End If
                     If Not .Item("50").Cap1 = 0 Then
-                        ' Cap1 itself is overwritten with the amount net of CHEQ, so CHEQ must be
+                        ' The total is Cap1 net of CHEQ, so CHEQ must be
                         ' final before this runs.
-                        .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                        .Item("50").Total = .Item("50").Cap1
+                        .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                         .Item("50").Capturado = True
                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                     ElseIf Not .Item("50").Cap2 = 0 Then
@@ -248,8 +247,8 @@ Partial Public Class CLS_VALRERO
                     Else
                         ' Concept 61 must be resolved above before this line, since 50 is derived
                         ' from its total.
-                        .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                        .Item("50").Total = .Item("50").Cap1
+                        .Item("50").Cap1 = .Item("61").Total
+                        .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                         .Item("50").Capturado = True
                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                     End If
