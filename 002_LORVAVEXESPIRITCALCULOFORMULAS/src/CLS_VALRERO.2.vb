@@ -175,12 +175,11 @@ Partial Public Class CLS_VALRERO
                     .Item("06").Total = .Item("06").Cap1
                 Else
                     If mTRABAJ.TipoFactor.Trim = "SA" Then
-                        ' InStr matches by substring and any nonzero position counts as a hit. A
-                        ' position key that is part of a listed key, such as 0186 inside 01865,
-                        ' also qualifies. This list differs from the one in p_07.
-                        If InStr("00203, 00204, 00205, 00402, 00403, 00404, 01306, 01307, 01308, 03101, 03102, 03103, 04510, 04511, 04512, " & _
+                        ' The position key must equal one of the listed keys exactly. This list
+                        ' differs from the one in p_07.
+                        If Array.IndexOf(Split(Replace("00203, 00204, 00205, 00402, 00403, 00404, 01306, 01307, 01308, 03101, 03102, 03103, 04510, 04511, 04512, " & _
                                   "06002, 06003, 06004, 06301, 06302, 06303, 06602, 06614, 06905, 06906, 06907, 07607, 07608, 07609, 07706, 07707, 07708, 14201, " & _
-                                  "14202, 14203, 14801, 14802, 14803, 01865, 01864, 01863,01866,01867,01868,01869,018610,018611,06641", mTRABAJ.ClavePuesto.Trim) Then
+                                  "14202, 14203, 14801, 14802, 14803, 01865, 01864, 01863,01866,01867,01868,01869,018610,018611,06641", " ", ""), ","), mTRABAJ.ClavePuesto.Trim) >= 0 Then
                             ' Example: a daily wage of 300 over 15 days gives 4500, and 10% of
                             ' that is 450.
                             _importe = mTRABAJ.SueldoDiario * dias
@@ -224,8 +223,8 @@ Partial Public Class CLS_VALRERO
                     .Item("07").Total = .Item("07").Cap1
                 Else
                     If mTRABAJ.TipoFactor.Trim = "SA" Then
-                        If InStr("00203,00204,00205,00402,00403,00404,00602,01306,01307,01308,03101,03102,03103," & _
-                                 "04509,04510,04511,04512,06002,06003,06004,06301,06302,06303,06602,06614,06905,06906,06907,07607,07608,07609,07706,07707,07708,14201,14202,14203,14801,14802,14803,01865,01864,01863,01866,01867,01868,01869,018610,018611,06641", mTRABAJ.ClavePuesto.Trim) Then
+                        If Array.IndexOf(Split("00203,00204,00205,00402,00403,00404,00602,01306,01307,01308,03101,03102,03103," & _
+                                 "04509,04510,04511,04512,06002,06003,06004,06301,06302,06303,06602,06614,06905,06906,06907,07607,07608,07609,07706,07707,07708,14201,14202,14203,14801,14802,14803,01865,01864,01863,01866,01867,01868,01869,018610,018611,06641", ","), mTRABAJ.ClavePuesto.Trim) >= 0 Then
                             ' The fixed 133 is spread over the period's days and paid per counted
                             ' day. For a 7-day period, 7 days give 133 and 5 days give 95. If Dias
                             ' is 0, the division yields Infinity instead of throwing.
@@ -270,9 +269,9 @@ Partial Public Class CLS_VALRERO
                     .Item("07B").Total = .Item("07B").Cap1
                 Else
                     If mTRABAJ.ClaveDepartamento.Trim = "045" Then
-                        ' 07B applies only to department 045 and these positions, and it has no
-                        ' TipoFactor check, unlike 06 and 07.
-                        If InStr("04509,04521", mTRABAJ.ClavePuesto.Trim) Then
+                        ' 07B applies only to department 045 and these positions, matched as whole
+                        ' keys, and it has no TipoFactor check, unlike 06 and 07.
+                        If InStr(",04509,04521,", "," & mTRABAJ.ClavePuesto.Trim & ",") <> 0 Then
                             _importe = (133 / mPER.Dias)
                             _importe = _importe * dias
                             .Item("07B").Total = _importe
