@@ -104,6 +104,7 @@ Partial Public Class CLS_VALRERO
                 If (AcumEx + Datos(3)) > UMAS Then
                     Datos(1) = UMAS - AcumEx
                     If Datos(1) < 0 Then Datos(1) = 0
+                    Datos(2) = Datos(0) - Datos(1)
                     Datos(3) = UMAS
                 Else
                     Datos(3) = AcumEx + Datos(3)
@@ -359,9 +360,10 @@ Partial Public Class CLS_VALRERO
                         ' Exempt amounts already set on concepts 10, 17 and 18 are read here
                         ' against the same 5-UMA limit, so they must be computed before this
                         ' concept.
-                        Exentos = CL_CONCEPTOS("10").Exento + CL_CONCEPTOS("17").Exento + CL_CONCEPTOS("18").Exento
+                        Exentos = CL_CONCEPTOS("10").Exento + CL_CONCEPTOS("17").Exento + CL_CONCEPTOS("18").Exento + CL_CONCEPTOS("10C").Exento
 
-                        If Exentos > UMAS Then CL_CONCEPTOS("10C").Exento = UMAS - Exentos
+                        If Exentos > UMAS Then CL_CONCEPTOS("10C").Exento = Math.Max(UMAS - (Exentos - CL_CONCEPTOS("10C").Exento), 0)
+                        CL_CONCEPTOS("10C").Gravado = CL_CONCEPTOS("10C").Total - CL_CONCEPTOS("10C").Exento
                     End If
 
                     ' This concept's exempt part goes to both the EX10 and EXEN totals; the other
@@ -516,10 +518,10 @@ Partial Public Class CLS_VALRERO
                     FACTOR = FACTOR * DIAS
                 Else
                     If TRABAJADOR.TipoFactor.Trim = "SA" Then
-                        ' The job code is found by substring position in this list, not by exact
-                        ' match. Only workers with TipoFactor SA are checked; any other job leaves
-                        ' FACTOR at 0, so the total is 0.
-                        If InStr("00203,00204,00205,00402,00403,00404,00405,00406,00410,01306,01307,01308,03101,03102,03103,04510,04511,04512,06002,06003,06004,06301,06302,06303,06614,06905,06906,06907,07607,07608,07609,07706,07707,07708,14201,14202,14203,14204,14801,14802,14803,01865,01864,01863,01866,01867,01868,01869,018610,018611,06641", TRABAJADOR.ClavePuesto.Trim) <> 0 Then
+                        ' The job code must equal one of the listed codes exactly. Only workers
+                        ' with TipoFactor SA are checked; any other job leaves FACTOR at 0, so the
+                        ' total is 0.
+                        If InStr(",00203,00204,00205,00402,00403,00404,00405,00406,00410,01306,01307,01308,03101,03102,03103,04510,04511,04512,06002,06003,06004,06301,06302,06303,06614,06905,06906,06907,07607,07608,07609,07706,07707,07708,14201,14202,14203,14204,14801,14802,14803,01865,01864,01863,01866,01867,01868,01869,018610,018611,06641,", "," & TRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                             ' For example, 148.5 / 15 days * 12 worked days = 118.8.
                             FACTOR = 148.5 / PERIODO.Dias
                             FACTOR = FACTOR * DIAS
@@ -663,22 +665,23 @@ Partial Public Class CLS_VALRERO
                 DIAS -= CL_CONCEPTOS("DIASS").Total
                 DIAS -= CL_CONCEPTOS("DIASX").Total
 
-                ' The trailing comma makes a code match only a whole list entry followed by a
-                ' comma. InStr returns a position, and any nonzero position converts to True.
-                PUESTO = TRABAJADOR.ClavePuesto.Trim & ","
-                If (InStr("00602,04509,", PUESTO.Trim)) Then
+                ' The commas on both sides make a code match only a whole list entry, so each
+                ' list starts and ends with a comma. InStr returns a position, and any nonzero
+                ' position converts to True.
+                PUESTO = "," & TRABAJADOR.ClavePuesto.Trim & ","
+                If (InStr(",00602,04509,", PUESTO.Trim)) Then
                     ' Monthly amounts are prorated by days worked over the period days. For
                     ' example, 250 / 15 * 12 = 200. A zero PERIODO.Dias divides Doubles by zero
                     ' and gives Infinity or NaN, not an exception.
                     FACTOR = 250 / PERIODO.Dias ' ( DIAS DEL PERIODO )
                     FACTOR = FACTOR * DIAS
                 End If
-                If (InStr("01308,06907,07609,07708,00205,00404,03103,04512,06004,06303,14203,14208,14803,01866,018611,", PUESTO.Trim)) Then
+                If (InStr(",01308,06907,07609,07708,00205,00404,03103,04512,06004,06303,14203,14208,14803,01866,018611,", PUESTO.Trim)) Then
                     FACTOR = 250 / PERIODO.Dias ' ( DIAS DEL PERIODO )
                     FACTOR = FACTOR * DIAS
                 End If
 
-                If (InStr("00604,02211,10101,", PUESTO.Trim)) Then
+                If (InStr(",00604,02211,10101,", PUESTO.Trim)) Then
                     FACTOR = 350 / PERIODO.Dias ' ( DIAS DEL PERIODO )
                     FACTOR = FACTOR * DIAS
                 End If
@@ -686,12 +689,12 @@ Partial Public Class CLS_VALRERO
 
                 ' The lists are checked in order and each match overwrites FACTOR, so for a code
                 ' in several lists the last list wins.
-                If (InStr("01307,02212,06906,07608,07707,00204,00403,03102,04511,06003,06302,14202,14207,14802,01867,018610,10105,", PUESTO.Trim)) Then
+                If (InStr(",01307,02212,06906,07608,07707,00204,00403,03102,04511,06003,06302,14202,14207,14802,01867,018610,10105,", PUESTO.Trim)) Then
                     FACTOR = 500 / PERIODO.Dias ' ( DIAS DEL PERIODO )
                     FACTOR = FACTOR * DIAS
                 End If
 
-                If (InStr("01306,06905,07607,07706,00203,00402,00406,00411,03101,04510,06002,06301,14201,14801,14204,01868,01869,06641", PUESTO.Trim)) Then
+                If (InStr(",01306,06905,07607,07706,00203,00402,00406,00411,03101,04510,06002,06301,14201,14801,14204,01868,01869,06641,", PUESTO.Trim)) Then
                     FACTOR = 750 / PERIODO.Dias ' ( DIAS DEL PERIODO )
                     FACTOR = FACTOR * DIAS
                 End If
