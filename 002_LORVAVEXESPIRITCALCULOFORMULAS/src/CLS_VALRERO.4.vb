@@ -237,16 +237,16 @@ Partial Public Class CLS_VALRERO : Implements I_FORMULARIO
             If mConceptos.Item("19").Capturado Then
 
                 If mConceptos.Item("19").Cap1 <> 0 Then
-                    ' The exclusion lists are matched as ",key," so each list must start and end
-                    ' with a comma, e.g. ",A,B,". A key at either end without its own comma is
-                    ' never found. Any match zeroes the Sunday count in Cap1.
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalTT, "," & empleado.TipoTrabajador.Trim & ",") <> 0 Then
+                    ' A key matches only a whole entry of the comma-separated exclusion list,
+                    ' the first and last included, and a blank key matches nothing. Any match
+                    ' zeroes the Sunday count in Cap1.
+                    If empleado.TipoTrabajador.Trim <> "" And InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & empleado.TipoTrabajador.Trim & ",") <> 0 Then
                         mConceptos.Item("19").Cap1 = 0.0
                     End If
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, "," & empleado.ClaveDepartamento.Trim & ",") <> 0 Then
+                    If empleado.ClaveDepartamento.Trim <> "" And InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & empleado.ClaveDepartamento.Trim & ",") <> 0 Then
                         mConceptos.Item("19").Cap1 = 0.0
                     End If
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, "," & empleado.ClavePuesto.Trim & ",") <> 0 Then
+                    If empleado.ClavePuesto.Trim <> "" And InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & empleado.ClavePuesto.Trim & ",") <> 0 Then
                         mConceptos.Item("19").Cap1 = 0.0
                     End If
 
@@ -499,7 +499,8 @@ Partial Public Class CLS_VALRERO : Implements I_FORMULARIO
             Dim mcant As Double
 
             If mConceptos.Item("21").Capturado Then
-                If mConceptos.Item("21").Cap1 = 0 Then
+                ' All three captures at zero clear the premium.
+                If mConceptos.Item("21").Cap1 = 0 And mConceptos.Item("21").Cap2 = 0 And mConceptos.Item("21").Cap3 = 0 Then
                     mConceptos.Item("21").Total = 0.0
                 Else
                     If mConceptos.Item("21").Cap1 <> 0 Then
@@ -508,7 +509,8 @@ Partial Public Class CLS_VALRERO : Implements I_FORMULARIO
                         mConceptos.Item("21").Total = mConceptos.Item("21").Cap1 * empleado.SueldoDiario * (empleado.f_pvaca / 100)
                     Else
                         If mConceptos.Item("21").Cap2 <> 0 Then
-                            mConceptos.Item("21").Total = mConceptos.Item("21").Cap1 * empleado.SueldoDiario * (mConceptos.Item("21").Cap2 / 100)
+                            ' Cap1 is 0 here, so the Cap2 percent is taken of the vacation pay in 20.
+                            mConceptos.Item("21").Total = mConceptos.Item("20").Total * (mConceptos.Item("21").Cap2 / 100)
                         Else
                             mConceptos.Item("21").Total = mConceptos.Item("21").Cap3
                         End If
@@ -546,9 +548,13 @@ Partial Public Class CLS_VALRERO : Implements I_FORMULARIO
                                 mConceptos.Item("21").Exento = mcant
                                 mConceptos.Item("21").Gravado = mConceptos.Item("21").Total - mConceptos.Item("21").Exento
                             Else
+                                ' With the yearly cap used up, 0.01 is still recorded as exempt
+                                ' and the rest of the total, never below 0, is taxable and
+                                ' added to PGR1.
                                 mConceptos.Item("EX21").Total = 0.01
                                 mConceptos.Item("21").Exento = 0.01
-                                mConceptos.Item("21").Gravado = mConceptos.Item("21").Total
+                                mConceptos.Item("21").Gravado = Math.Max(mConceptos.Item("21").Total - mConceptos.Item("21").Exento, 0)
+                                mConceptos.Item("PGR1").Total += mConceptos.Item("21").Gravado
                             End If
                         End If
                     End With
