@@ -842,12 +842,14 @@ Partial Public Class CLS_VALRERO
                         If mCONCEPTOS("45").Capturado Then
 
 
-                            ' A captured amount is taken as Cap1 without the cap and treated
-                            ' as fully exempt. Gravado is left as it was.
+                            ' A captured amount is taken as Cap1 without the cap. Its exempt
+                            ' part is limited to the prorated cap and the rest is taxable.
                             mCONCEPTOS("45").Total = mCONCEPTOS("45").Cap1
-                            mCONCEPTOS("45").Exento = mCONCEPTOS("45").Cap1
+                            Exento = IIf(mCONCEPTOS("45").Total <= ValesDespensaDecimales, mCONCEPTOS("45").Total, ValesDespensaDecimales)
+                            mCONCEPTOS("45").Exento = Exento
+                            mCONCEPTOS("45").Gravado = mCONCEPTOS("45").Total - Exento
 
-                            mCONCEPTOS("EX49").Total = mCONCEPTOS("45").Total
+                            mCONCEPTOS("EX49").Total = Exento
 
                         Else
 
