@@ -59,9 +59,9 @@ Partial Public Class CLS_VALRERO
                         End If
                     End If
 
-                    ' InStr matches any substring of the list, so an empty TipoFactor also
-                    ' takes the unionized branch.
-                    If InStr("CB,CC,CD,CE,SA", oTRABAJADOR.TipoFactor.Trim) <> 0 Then 'SINDICALIZADOS 
+                    ' Only a TipoFactor equal to one of the listed codes takes the unionized
+                    ' branch.
+                    If Array.IndexOf(New String() {"CB", "CC", "CD", "CE", "SA"}, oTRABAJADOR.TipoFactor.Trim) >= 0 Then 'SINDICALIZADOS 
 
                         If tipo.Trim = "EG" Then
                             ' Unionized EG days split daily salary 40% to 46A and 60% to 46B.
