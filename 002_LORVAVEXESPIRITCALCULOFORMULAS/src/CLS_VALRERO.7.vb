@@ -318,9 +318,8 @@ Partial Public Class CLS_VALRERO
             End If
             If PERIODO.IsMesFin And CONCEPTOS("51A").Total < 0 Then
                 ' At month end a negative balance is prorated over the month's days by accumulated
-                ' DVIG and SEPD plus this period's days, e.g. -120 / 28 * 21 = -90. Accumulated
-                ' DVAC is not part of the factor.
-                CONCEPTOS("51A").Total = (CONCEPTOS("51A").Total / _DIAS2) * (ANUALES("DVIG").AcumuladoMensual + ANUALES("SEPD").AcumuladoMensual + VAC)
+                ' DVIG, SEPD and DVAC plus this period's days, e.g. -120 / 28 * 21 = -90.
+                CONCEPTOS("51A").Total = (CONCEPTOS("51A").Total / _DIAS2) * (ANUALES("DVIG").AcumuladoMensual + ANUALES("SEPD").AcumuladoMensual + ANUALES("DVAC").AcumuladoMensual + VAC)
             End If
             If CONCEPTOS("51").Capturado Then
                 If CONCEPTOS("51").Cap1 <> 0 Then
@@ -508,9 +507,10 @@ Partial Public Class CLS_VALRERO
             If RealSecuencias <= 0 Then RealSecuencias = 1
 
             PeriodosRestantes = IIf(PERIODO.Categoria = "SEMANAL", 7, 15)
-            ' Unlike d_51_ISPT_Proyecta, the current period's days are not deducted here, so 3
-            ' weekly periods left give 21.
+            ' As in d_51_ISPT_Proyecta, the current period's days are deducted here, so 3
+            ' weekly periods left give 14.
             Dias = IIf(PERIODO.IsMesFin, 0, RealSecuencias * PeriodosRestantes)
+            If Dias > 0 Then Dias = Dias - PeriodosRestantes
             DiasMes = PERIODO.SecuenciasMes * PeriodosRestantes
             TotalGravableMesActual = CONCEPTOS("PGR1").Total + ANUALES("PGR1").AcumuladoMensual + (TRABAJADOR.SueldoDiario * Dias)
             ' Despite its name this holds an amount: this period's PGR1 plus the month's
