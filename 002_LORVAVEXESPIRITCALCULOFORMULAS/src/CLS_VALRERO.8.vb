@@ -82,12 +82,13 @@ Partial Public Class CLS_VALRERO
                             ' from the credit start date to the period end.
                             mDiasBim = mTRABAJADOR.DiasCalculoInfonavit + mCONCEPTOS("DFXV").Total
                             ' Single quotes in the worker key are doubled so the DataTable
-                            ' filter expression still parses.
-                            mphrase = "(cve146='" & mDatosPrestacion.Clave.Trim.Replace("'", "''") & "') and (fha194>='" & Format(mDatosPrestacion.FechaIniciaCredito, "dd/MM/yyyy") & "' and fha194<='" & Format(mperiod.FechaFinal, "dd/MM/yyyy") & "') and (tipo IN ('F','O','P','R','S'))"
+                            ' filter expression still parses. Dates use the #MM/dd/yyyy# literal
+                            ' form, whatever the current culture.
+                            mphrase = "(cve146='" & mDatosPrestacion.Clave.Trim.Replace("'", "''") & "') and (fha194>=#" & Format(mDatosPrestacion.FechaIniciaCredito, "MM/dd/yyyy") & "# and fha194<=#" & Format(mperiod.FechaFinal, "MM/dd/yyyy") & "#) and (tipo IN ('F','O','P','R','S'))"
                             dra = gdtFALTAS.Select(mphrase)
                             mTOTALFALTAS = dra.Length
 
-                            mphrase = "(CLAVE_TRABAJADOR='" & mDatosPrestacion.Clave.Trim.Replace("'", "''") & "') and (FECHA>='" & Format(mDatosPrestacion.FechaIniciaCredito, "dd/MM/yyyy") & "' and FECHA<='" & Format(mperiod.FechaFinal, "dd/MM/yyyy") & "') and (tipo in ('I','M','T'))"
+                            mphrase = "(CLAVE_TRABAJADOR='" & mDatosPrestacion.Clave.Trim.Replace("'", "''") & "') and (FECHA>=#" & Format(mDatosPrestacion.FechaIniciaCredito, "MM/dd/yyyy") & "# and FECHA<=#" & Format(mperiod.FechaFinal, "MM/dd/yyyy") & "#) and (tipo in ('I','M','T'))"
                             dra = gdtINCAPACIDADES.Select(mphrase)
                             mTOTALFALTAS = mTOTALFALTAS + dra.Length
 
@@ -105,7 +106,7 @@ Partial Public Class CLS_VALRERO
 
                         ''' Cambio del credito por cuota fija
                         If mTRABAJADOR.TipoCredito = 1 Or mTRABAJADOR.TipoCredito = 4 Then
-                            If mDatosPrestacion.FechaOtorgamiento <= "30/1/1998" Then
+                            If mDatosPrestacion.FechaOtorgamiento <= New Date(1998, 1, 30) Then
                                 ' Para los créditos anteriores a 03/1997 se multiplica por el 
                                 ' SD del trabajador por el % de descuento contenido en la tabla
                                 mUMA_Mensual = gPARAMS02.UMA_Diario
