@@ -270,10 +270,9 @@ Public Class CLS_VALRERO_fin
             Manuales = mANUALES
 
             Try
-                ' The absence count starts on the first day of the current clock year, or on
-                ' the hire date when that is later. Day and month are both 01, so the
-                ' culture's date order does not change the result.
-                Dim FechaIngreso As DateTime = CDate("01/01/" & DateTime.Now.Year.ToString)
+                ' The absence count starts on 1 January of the year of the exit date, or on
+                ' the hire date when that is later.
+                Dim FechaIngreso As DateTime = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
                 If mFINIQUITO.FechaIngreso >= FechaIngreso Then
                     FechaIngreso = mFINIQUITO.FechaIngreso
@@ -412,7 +411,7 @@ Public Class CLS_VALRERO_fin
 
                             ElseIf Conceptos.Item("21").Cap2 <> 0.0 Then
 
-                                Conceptos.Item("21").Total = Conceptos.Item("21").Cap1 * mTRABAJADOR.SueldoDiario * (Conceptos.Item("21").Cap2 / 100)
+                                Conceptos.Item("21").Total = Conceptos.Item("20A").Total * (Conceptos.Item("21").Cap2 / 100)
 
                             ElseIf Conceptos.Item("21").Cap3 <> 0.0 Then
 
@@ -551,7 +550,7 @@ Public Class CLS_VALRERO_fin
 
                         ElseIf .Item("21").Cap2 <> 0.0 Then
 
-                            .Item("21").Total = .Item("21").Cap1 * Trabajador.SueldoDiario * (.Item("21").Cap2 / 100)
+                            .Item("21").Total = .Item("20A").Total * (.Item("21").Cap2 / 100)
 
                         End If
                     End If
@@ -603,8 +602,8 @@ Public Class CLS_VALRERO_fin
 
     ''' <summary>
     ''' Proportional year-end bonus (30). A captured value is days (Cap1) at the daily salary,
-    ''' or an amount (Cap2). Otherwise, unless the settlement is "EXTRA", days accrue from the
-    ''' first day of the current clock year, or the later hire date, to termination. The exempt
+    ''' or an amount (Cap2). Otherwise, unless the settlement is "EXTRA", days accrue from
+    ''' 1 January of the year of termination, or the later hire date, to termination. The exempt
     ''' part is capped at 30 minimum wages less what was already exempt this year. The taxable
     ''' part goes to PGR2.
     ''' </summary>
@@ -643,7 +642,7 @@ Public Class CLS_VALRERO_fin
 
                     If mFINIQUITO.ClaveFiniquito.Trim <> "EXTRA" Then
 
-                        dFechaInicio = CDate("01/01/" & DateTime.Now.Year.ToString)
+                        dFechaInicio = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
 
                         If mFINIQUITO.FechaIngreso >= dFechaInicio Then
@@ -769,8 +768,8 @@ Public Class CLS_VALRERO_fin
 
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
                             ' Example: 3 months give 90 days, and 90 × 300 = 27,000.
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = ((mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario)
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = ((mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario)
 
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
@@ -791,8 +790,8 @@ Public Class CLS_VALRERO_fin
                             .Total = mFINIQUITO.AntiguedadMonto
 
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = ((mFINIQUITO.AntiguedadMeses * 30) * .Cap3)
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = ((mFINIQUITO.IndemnizacionMeses * 30) * .Cap3)
 
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
@@ -1092,8 +1091,8 @@ Public Class CLS_VALRERO_fin
                     End If
                     .Exento = .Total
 
-                    ' A captured 44A replaces EX44 instead of adding to it.
-                    mCONCEPTOS.Item("EX44").Total = .Exento
+                    ' A captured 44A adds to the EX44 set by p_44_LiquidacionFondoAhorroTrabajador.
+                    mCONCEPTOS.Item("EX44").Total += .Exento
 
                 Else
                     If Not mSALDOS.Item("54A") Is Nothing Then
@@ -1304,7 +1303,7 @@ Public Class CLS_VALRERO_fin
                             .Total = 0.0
                         End If
                     Else
-                        If Not mSALDOS.Item("49Y") Is Nothing Then
+                        If Not mSALDOS.Item("64") Is Nothing Then
                             .Total = mSALDOS.Item("64").Saldo
                         End If
 
@@ -1716,9 +1715,9 @@ Public Class CLS_VALRERO_fin
                         Dim IVSTg As Integer
                         Dim CVSTg As Integer
 
-                        ' Takes the most recent rate row dated no later than now. With no row,
-                        ' or a null column, the rate is 0 and its piece adds nothing.
-                        RowIMSS = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                        ' Takes the most recent rate row dated no later than the period's start.
+                        ' With no row, or a null column, the rate is 0 and its piece adds nothing.
+                        RowIMSS = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & Periodo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                         If RowIMSS.Length > 0 Then
                             rIMSS = RowIMSS(0)
 
@@ -1946,11 +1945,11 @@ Public Class CLS_VALRERO_fin
                                 Dim stringquery As String
 
 
-                                stringquery = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and (fha194>='" & Format(mTRABAJADOR.FechaIniciaCredito, "dd/MM/yyyy") & "' and fha194<='" & Format(mPERIODO.FechaFinal, "dd/MM/yyyy") & "') and (tipo IN ('F','O','P','R','S'))"
+                                stringquery = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and (fha194>=#" & Format(mTRABAJADOR.FechaIniciaCredito, "MM/dd/yyyy") & "# and fha194<=#" & Format(mPERIODO.FechaFinal, "MM/dd/yyyy") & "#) and (tipo IN ('F','O','P','R','S'))"
                                 rows = MOD_TABLAS.gdtFALTAS.Select(stringquery)
                                 Dim Canti As Integer = rows.Length
 
-                                stringquery = "(CLAVE_TRABAJADOR='" & mTRABAJADOR.Clave.Trim & "') and (FECHA>='" & Format(mTRABAJADOR.FechaIniciaCredito, "dd/MM/yyyy") & "' and FECHA<='" & Format(mPERIODO.FechaFinal, "dd/MM/yyyy") & "') and (tipo in ('I','M','T'))"
+                                stringquery = "(CLAVE_TRABAJADOR='" & mTRABAJADOR.Clave.Trim & "') and (FECHA>=#" & Format(mTRABAJADOR.FechaIniciaCredito, "MM/dd/yyyy") & "# and FECHA<=#" & Format(mPERIODO.FechaFinal, "MM/dd/yyyy") & "#) and (tipo in ('I','M','T'))"
                                 rows = MOD_TABLAS.gdtINCAPACIDADES.Select(stringquery)
                                 Canti += rows.Length
 
@@ -1969,7 +1968,7 @@ Public Class CLS_VALRERO_fin
 
                             If mTRABAJADOR.TipoCredito = 1 Or mTRABAJADOR.TipoCredito = 4 Then '2 = % de integracion/ 3 Soc > 1997
                                 'Nuevos Clientes 21 octubre 2009
-                                If Trabajador.FechaOtorgamiento <= "30/1/1998" Then
+                                If Trabajador.FechaOtorgamiento <= New Date(1998, 1, 30) Then
 
                                     Dim SalarioMInimoZona As Double
                                     Dim PorcentajeCV As Double
