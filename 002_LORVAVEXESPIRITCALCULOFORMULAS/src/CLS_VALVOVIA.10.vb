@@ -223,7 +223,7 @@ Partial Public Class CLS_VALVOVIA
                                 ' Only credits granted on or before this cutoff look up their
                                 ' percentage in gdtDESCUENTOsINFONAVIT. Later credits use the
                                 ' employee's ValorCredito as it stands.
-                                If (Trab.FechaOtorgamiento <= "30/1/1998") Then
+                                If (Trab.FechaOtorgamiento <= New Date(1998, 1, 30)) Then
                                     salarioMinimo = GetSalarioMinimo_(Trab, periodo)
 
                                     ' Integrated salary expressed in multiples of the minimum
@@ -310,9 +310,9 @@ Partial Public Class CLS_VALVOVIA
             Trab = mTRABAJADOR
             mescompleto = System.DateTime.DaysInMonth(periodo.FechaInicial.Year, periodo.FechaInicial.Month)
 
-            ' Unlike d_56_CreditoInfonavit, this always uses the minimum wage and ignores
-            ' Aplica_Uma.
-            SalarioMinimoDf = gPARAMS02.SalarioMinimoDf
+            ' As in d_56_CreditoInfonavit, the UMA is used only when Aplica_Uma is exactly
+            ' "SI".
+            SalarioMinimoDf = IIf(Trab.Aplica_Uma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
             _Concepto = mCONCEPTOS("56R")
             With _Concepto
@@ -365,7 +365,7 @@ Partial Public Class CLS_VALVOVIA
                             End If
 
                             If mTRABAJADOR.TipoCredito = enumTiposCreditoInfonavit.InfonavitPCS Or mTRABAJADOR.TipoCredito = enumTiposCreditoInfonavit.InfonavitPDSM Then
-                                If (Trab.FechaOtorgamiento <= "30/1/1998") Then
+                                If (Trab.FechaOtorgamiento <= New Date(1998, 1, 30)) Then
                                     salarioMinimo = GetSalarioMinimo_(Trab, periodo)
 
                                     infoDCI = Trab.SueldoIntegrado / salarioMinimo
