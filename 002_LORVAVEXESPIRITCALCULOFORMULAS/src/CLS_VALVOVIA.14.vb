@@ -527,13 +527,13 @@ Partial Public Class CLS_VALVOVIA
             ' previous result.
             mCol("49").Total = 0
             For Each mConcepto In mCONCEPTOS
-                ' A trailing comma is appended to the key, so each key in ConceptosPrevisionSocial
-                ' must be followed by a comma, including the last one.
-                mClave = mConcepto.Clave.Trim & ","
+                ' The key and the list (spaces removed) are both wrapped in commas, so only
+                ' whole keys match, the first and last entries included.
+                mClave = "," & mConcepto.Clave.Trim & ","
                 ' InStr returns a position, which is 0 when the key is absent. Under Option Strict
                 ' Off the And is bitwise with True (-1), so a found key stays non-zero. Only type
                 ' "P" concepts with a non-zero total are added.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, mClave) And mConcepto.TipoConcepto.Trim = "P" And mConcepto.Total <> 0 Then
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", mClave) And mConcepto.TipoConcepto.Trim = "P" And mConcepto.Total <> 0 Then
                     mCol("49").Total += mConcepto.Total
                 End If
             Next
