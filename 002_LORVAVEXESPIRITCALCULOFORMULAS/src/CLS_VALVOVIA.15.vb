@@ -23,11 +23,11 @@ Partial Public Class CLS_VALVOVIA
             CONCEPTOS("49R").Total = 0
 
             For Each Concepto In mCONCEPTOS
-                ' The key is searched with a trailing comma, so the list must end every key with a
-                ' comma, the last one included, or that key never matches.
-                Clave_Concepto = Concepto.Clave.Trim & ","
+                ' The key and the list (spaces removed) are both wrapped in commas, so only whole
+                ' keys match, the first and last entries included.
+                Clave_Concepto = Concepto.Clave.Trim
                 ' Only concepts of type "P" with a nonzero total are added.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, Clave_Concepto) And Concepto.TipoConcepto.Trim = "P" And Concepto.Total <> 0 Then
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & Clave_Concepto & ",") > 0 And Concepto.TipoConcepto.Trim = "P" And Concepto.Total <> 0 Then
                     CONCEPTOS("49R").Total = CONCEPTOS("49R").Total + Concepto.Total
                 End If
             Next
@@ -447,9 +447,9 @@ Partial Public Class CLS_VALVOVIA
             limite = salarioMinimo * 3
 
 
-            ' Takes the rates from the row with the latest FECHA not after now. If no row matches,
-            ' every rate stays 0 and so does each part that uses one.
-            dtrows_global = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' Takes the rates from the row with the latest FECHA not after the period start. If no
+            ' row matches, every rate stays 0 and so does each part that uses one.
+            dtrows_global = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If dtrows_global.Length > 0 Then
                 dtrow_global = dtrows_global(0)
                 enfermedad_maternidad = dtrow_global("cfp")
