@@ -411,12 +411,12 @@ Partial Public Class CLS_VALVOVIA
             mCONCEPTOS("BIETU").Total = 0
 
             For Each oCONCEPTO In mCONCEPTOS
-                ' The key plus a comma is searched as a substring of Conceptos2pSn, so every
-                ' entry in that list must end with a comma, the last one included.
-                vCOT = oCONCEPTO.Clave.Trim & ","
+                ' The key and the list (spaces removed) are both wrapped in commas, so only
+                ' whole keys match, the first and last entries included.
+                vCOT = "," & oCONCEPTO.Clave.Trim & ","
                 ' InStr returns a position. Any nonzero position combined with True counts as
                 ' a match, and 0 fails.
-                If InStr(gPARAMS02.Conceptos2pSn, vCOT) And (oCONCEPTO.TipoConcepto.Trim = "P" And oCONCEPTO.Total <> 0 And oCONCEPTO.Totaliza) Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", vCOT) And (oCONCEPTO.TipoConcepto.Trim = "P" And oCONCEPTO.Total <> 0 And oCONCEPTO.Totaliza) Then
                     ' The rate is applied directly as a multiplier, not divided by 100 like
                     ' FactorSubcidio, so 2% must be held as 0.02: a total of 10000 adds 200.
                     mCONCEPTOS("2%SN").Total = mCONCEPTOS("2%SN").Total + (oCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina)
@@ -424,8 +424,8 @@ Partial Public Class CLS_VALVOVIA
                 End If
 
                 ' The IETU base adds every listed concept with no type, total or Totaliza
-                ' filter, and matches the key with no trailing comma.
-                If InStr(gPARAMS02.ConceptosIETU, oCONCEPTO.Clave.Trim) Then
+                ' filter, matching whole keys the same way.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", vCOT) Then
                     mCONCEPTOS("BIETU").Total = mCONCEPTOS("BIETU").Total + oCONCEPTO.Total
                 End If
             Next
@@ -447,13 +447,13 @@ Partial Public Class CLS_VALVOVIA
             ' These totals are not reset here and have no Total or Totaliza filter. They add
             ' onto whatever 2%SNR, B2%NR and BIETUR already hold.
             For Each oCONCEPTO In mCONCEPTOS
-                vCOT = oCONCEPTO.Clave.Trim & ","
-                If InStr(gPARAMS02.Conceptos2pSn, vCOT) And (oCONCEPTO.TipoConcepto.Trim = "P") Then
+                vCOT = "," & oCONCEPTO.Clave.Trim & ","
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", vCOT) And (oCONCEPTO.TipoConcepto.Trim = "P") Then
                     mCONCEPTOS("2%SNR").Total = mCONCEPTOS("2%SNR").Total + (oCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina)
                     mCONCEPTOS("B2%NR").Total = mCONCEPTOS("B2%NR").Total + oCONCEPTO.Total
                 End If
 
-                If InStr(gPARAMS02.ConceptosIETU, oCONCEPTO.Clave.Trim) Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", vCOT) Then
                     mCONCEPTOS("BIETUR").Total = mCONCEPTOS("BIETUR").Total + oCONCEPTO.Total
                 End If
             Next
@@ -496,7 +496,7 @@ Partial Public Class CLS_VALVOVIA
                 '--- Calcula el apoyo para actividades deportivas
                 Dim Apoyo As Double = 15000
                 ' The limit of 15000 is halved to 7500 when the period category starts with
-                ' "S". It is only used as a threshold for REMA.
+                ' "S". AEAD is capped at it when Cap3 is above it.
                 If Mid(mPERIODO.Categoria.Trim, 1, 1) = "S" Then
                     Apoyo = Apoyo / 2
                 End If
@@ -511,11 +511,12 @@ Partial Public Class CLS_VALVOVIA
                 If .Item("AEAD").Capturado Then
                     .Item("AEAD").Total = .Item("AEAD").Cap1
                 Else
-                    ' Once REMA is above the limit, AEAD becomes 0 rather than being capped at
-                    ' the limit. Otherwise AEAD takes all of Cap3, e.g. REMA 4000 with TOTA
+                    ' Once Cap3 is above the limit, AEAD is capped at the limit. Otherwise
+                    ' AEAD takes all of Cap3, e.g. REMA 4000 with TOTA
                     ' and CHEQ at 0 gives Cap3 4000, AEAD 4000, Cap3 0.
-                    If .Item("REMA").Total > 0 And .Item("REMA").Total > Apoyo Then
-                        .Item("AEAD").Total = 0
+                    If .Item("REMA").Cap3 > 0 And .Item("REMA").Cap3 > Apoyo Then
+                        .Item("AEAD").Total = Apoyo
+                        .Item("REMA").Cap3 = .Item("REMA").Cap3 - .Item("AEAD").Total
                     Else
                         .Item("AEAD").Total = .Item("REMA").Cap3
                         .Item("REMA").Cap3 = .Item("REMA").Cap3 - .Item("AEAD").Total
