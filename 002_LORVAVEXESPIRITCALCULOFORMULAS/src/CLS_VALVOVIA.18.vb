@@ -306,6 +306,10 @@ Partial Public Class CLS_VALVOVIA
                     ConceptosxD.Item("01A").Total = ConceptosxD.Item("01A").Cap1 * gParams02.TipoCambio
                     Aux2 = ConceptosxD.Item("01A").Total / 2
 
+                ElseIf ConceptosxD.Item("01A").Cap2 <> 0.0 Then
+                    ConceptosxD.Item("01A").Total = ConceptosxD.Item("01A").Cap2
+                    Aux2 = ConceptosxD.Item("01A").Total / 2
+
                 ElseIf ConceptosxD.Item("01A").Cap3 <> 0.0 Then
 
                     ConceptosxD.Item("01A").Total = ConceptosxD.Item("01A").Cap3
@@ -335,8 +339,7 @@ Partial Public Class CLS_VALVOVIA
                 ' The first nonzero capture of 50 wins. Only the Cap1 path and the derived path
                 ' subtract CHEQ.
                 If ConceptosxD.Item("50").Cap1 <> 0.0 Then
-                    ConceptosxD.Item("50").Cap1 = ConceptosxD.Item("50").Cap1 - ConceptosxD.Item("CHEQ").Total
-                    ConceptosxD.Item("50").Total = ConceptosxD.Item("50").Cap1
+                    ConceptosxD.Item("50").Total = ConceptosxD.Item("50").Cap1 - ConceptosxD.Item("CHEQ").Total
                     ConceptosxD.Item("50").Capturado = True
                     ConceptosxD.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                 ElseIf ConceptosxD.Item("50").Cap2 <> 0.0 Then
@@ -347,8 +350,8 @@ Partial Public Class CLS_VALVOVIA
 
                     ' Derived from 61, which must be settled above first. Example: 61 = 4200 and
                     ' CHEQ = 1000 give 3200.
-                    ConceptosxD.Item("50").Cap1 = ConceptosxD.Item("61").Total - ConceptosxD.Item("CHEQ").Total
-                    ConceptosxD.Item("50").Total = ConceptosxD.Item("50").Cap1
+                    ConceptosxD.Item("50").Cap1 = ConceptosxD.Item("61").Total
+                    ConceptosxD.Item("50").Total = ConceptosxD.Item("50").Cap1 - ConceptosxD.Item("CHEQ").Total
                     ConceptosxD.Item("50").Capturado = True
                     ConceptosxD.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                 End If
@@ -514,17 +517,13 @@ Partial Public Class CLS_VALVOVIA
         ' instead. The result is an Integer flag and is tested as a Boolean (nonzero is true).
         Dim GenerateFebruary29th As Integer = If(Mes = 2 And Dia = 29 AndAlso Not DateTime.IsLeapYear(DateTime.Now.Year), 1, 0)
         Dim FechaConvertida As DateTime
-        Dim sFechaConvertida As String
+        ' The date is built from its numbers, so the machine's date order does not matter.
         If GenerateFebruary29th Then
             'Se debe generar la fecha para el 28 de febrero porque el dia 29 no existe en este año
-            sFechaConvertida = (Dia - 1) & "/" & Mes & "/" & DateTime.Now.Year.ToString
+            FechaConvertida = New Date(DateTime.Now.Year, Mes, Dia - 1)
         Else
-            sFechaConvertida = Dia & "/" & Mes & "/" & DateTime.Now.Year.ToString
+            FechaConvertida = New Date(DateTime.Now.Year, Mes, Dia)
         End If
-        ' The text is built as day/month/year and parsed with Convert.ToDateTime, which follows
-        ' the current culture's date order. Under a month-first culture, days and months swap or
-        ' the parse fails.
-        FechaConvertida = Convert.ToDateTime(sFechaConvertida)
 
         'Se obtiene la diferencia en días entre el aniversario de este año y la fecha actual
         Dim DiferenciaDias As Integer = DateDiff(DateInterval.Day, FechaConvertida, DateTime.Now)
@@ -537,11 +536,10 @@ Partial Public Class CLS_VALVOVIA
             'Se toma el año anterior
             If Mes = 2 And Dia = 29 AndAlso Not DateTime.IsLeapYear(DateTime.Now.Year - 1) Then
                 'Se debe generar la fecha para el 28 de febrero porque el dia 29 no existe en este año
-                sFechaConvertida = (Dia - 1) & "/" & Mes & "/" & (DateTime.Now.Year - 1)
+                FechaConvertida = New Date(DateTime.Now.Year - 1, Mes, Dia - 1)
             Else
-                sFechaConvertida = Dia & "/" & Mes & "/" & (DateTime.Now.Year - 1)
+                FechaConvertida = New Date(DateTime.Now.Year - 1, Mes, Dia)
             End If
-            FechaConvertida = Convert.ToDateTime(sFechaConvertida)
             Return FechaConvertida
 
         End If
