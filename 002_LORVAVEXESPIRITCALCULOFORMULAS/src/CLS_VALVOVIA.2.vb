@@ -374,20 +374,20 @@ Partial Public Class CLS_VALVOVIA
 
                     ElseIf .Item("19").Cap1 <> 0 Then
 
-                        ' The worker's code is wrapped in commas so only a whole list entry
-                        ' matches. The list therefore needs a leading and a trailing comma for its
-                        ' first and last entries to match.
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalTT, "," & oT.TipoTrabajador.Trim() & ",") <> 0 Then
+                        ' The worker's code and the list (spaces removed) are both wrapped in
+                        ' commas, so only a whole list entry matches, the first and last included.
+                        ' A blank code matches nothing.
+                        If oT.TipoTrabajador.Trim() <> "" And InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & oT.TipoTrabajador.Trim() & ",") <> 0 Then
                             ' Exit Function also skips adding EX19 into EXEN, and concept 19 keeps
                             ' whatever values it had.
                             Exit Function
                         End If
 
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, "," & oT.ClaveDepartamento.Trim & ",") <> 0 Then
+                        If oT.ClaveDepartamento.Trim <> "" And InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & oT.ClaveDepartamento.Trim & ",") <> 0 Then
                             Exit Function
                         End If
 
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, "," & oT.ClavePuesto.Trim & ",") <> 0 Then
+                        If oT.ClavePuesto.Trim <> "" And InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & oT.ClavePuesto.Trim & ",") <> 0 Then
                             Exit Function
                         End If
 
@@ -455,15 +455,15 @@ Partial Public Class CLS_VALVOVIA
                         End If
                     ElseIf .Item("19R").Cap1 <> 0 Then
 
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalTT, oT.TipoTrabajador.Trim) <> 0 Then
+                        If oT.TipoTrabajador.Trim() <> "" And InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & oT.TipoTrabajador.Trim() & ",") <> 0 Then
                             Exit Function
                         End If
 
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, oT.ClaveDepartamento.Trim) <> 0 Then
+                        If oT.ClaveDepartamento.Trim <> "" And InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & oT.ClaveDepartamento.Trim & ",") <> 0 Then
                             Exit Function
                         End If
 
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, oT.ClavePuesto.Trim) <> 0 Then
+                        If oT.ClavePuesto.Trim <> "" And InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & oT.ClavePuesto.Trim & ",") <> 0 Then
                             Exit Function
                         End If
 
