@@ -597,14 +597,6 @@ Partial Public Class CLS_VALVOVIA
                         [REM] = IIf([REM] < 0, MIN, [REM])
                         [REM] = IIf([REM] > MAX, MAX, [REM])
                         .Item("39").Total = [REM]
-                        ' When REMA.Cap1 is strictly above LIM, the clamped value is replaced by
-                        ' LIM - PERC. That result gets no MIN floor or MAX cap, ignores DEDU, and
-                        ' is negative whenever PERC exceeds LIM. When REMA.Cap1 equals LIM
-                        ' exactly, the clamped value stays.
-                        If .Item("REMA").Cap1 > LIM Then
-                            .Item("39").Total = LIM - _
-                                                .Item("PERC").Total
-                        End If
                         ' The days check applies only in this branch. A captured amount, or the
                         ' below-LIM result, is paid even with no days.
                         If (.Item("DVIG").Total - .Item("DAUS").Total) <= 0 Then
@@ -612,12 +604,12 @@ Partial Public Class CLS_VALVOVIA
                         End If
                     End If
                 End If
-                ' REMA.Cap3 = REMA.Total - PERC - DEDU. Both amounts are subtracted, whereas the
-                ' amount in 538 adds DEDU back. Example: 3000 - 2500 - 500 = 0. This also runs
+                ' REMA.Cap3 = REMA.Total - (PERC - DEDU), the same net pay used above. Example:
+                ' 3000 - 2500 + 500 = 1000. This also runs
                 ' when 39 is captured, using whatever REMA.Total already holds.
                 .Item("REMA").Cap3 = .Item("REMA").Total _
                                     - .Item("PERC").Total _
-                                    - .Item("DEDU").Total
+                                    + .Item("DEDU").Total
                 .Item("39").Exento = .Item("39").Total
                 .Item("39").Gravado = 0
             End With
