@@ -77,8 +77,8 @@ Partial Public Class CLS_VALVOVIA : Implements I_FORMULARIO
       Conceptos("EXEN").Total += Conceptos("EX49").Total
       Conceptos("PGR1").Total += Conceptos("45").Total - Conceptos("EX49").Total
 
-      Conceptos("49").Exento = mEXCmr
-      Conceptos("49").Gravado = Conceptos("49").Total - Conceptos("49").Exento
+      Conceptos("45").Exento = mEXCmr
+      Conceptos("45").Gravado = Conceptos("45").Total - Conceptos("45").Exento
 
     Catch ex As Exception
       ' Errors are shown and swallowed. Totals written before the failure stay in place.
