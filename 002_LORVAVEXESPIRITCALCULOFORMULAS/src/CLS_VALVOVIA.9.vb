@@ -119,7 +119,7 @@ Partial Public Class CLS_VALVOVIA
                 sbt = TRA.SueldoIntegrado
 
                 'PORCENTAJE DE CUOTAS PATRONALES
-                arr = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                arr = dbPORCIMSS.Select("FECHA<=#" & PER.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                 If arr.Length > 0 Then
                     drw = arr(0)
                     ' Null columns read as 0. The rates are percentages, divided by 100 where
@@ -280,14 +280,14 @@ Partial Public Class CLS_VALVOVIA
 
 
                 'Calcular la Porcion de prima dominica
-                sb = (CON("DVACR").Total * CON("2R1").Total + CON("30R").Total) / 365
+                sb = (CON("DVACR").Total * CON("21R").Total + CON("30R").Total) / 365
 
                 PPD = (CON("10R").Total + CON("19R").Total + CON("18R").Total + CON("17R").Total + CON("45R").Total) / idxt
 
                 sbt = TRA.SueldoIntegrado
 
                 'PORCENTAJE DE CUOTAS PATRONALES
-                arr = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                arr = dbPORCIMSS.Select("FECHA<=#" & PER.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                 If arr.Length > 0 Then
                     drw = arr(0)
                     dblcpt = IIf(Not IsDBNull(drw("cpt")), drw("cpt"), 0)
