@@ -145,7 +145,7 @@ Partial Public Class CLS_VALVOVIA
                         .Item(("10")).Exento += mHEXDobles(1)
                         .Item(("10")).Gravado = .Item(("10")).Total - .Item(("10")).Exento
                         'DESPUES SE PASA EL ACUMULADO EXENTO
-                        mExentoAcumulado += mHEXDobles(3)
+                        If mHEX.HorasExtraDobles > 0 Then mExentoAcumulado = mHEXDobles(3)
 
 
                         'HRS EXTRA TRIPLES
@@ -183,7 +183,7 @@ Partial Public Class CLS_VALVOVIA
                         .Item(("17")).Exento += mHEXFestivos(1)
                         .Item(("17")).Gravado = .Item(("17")).Total - .Item(("17")).Exento
                         'DESPUES SE PASA EL ACUMULADO EXENTO
-                        mExentoAcumulado += mHEXFestivos(3)
+                        If mHEX.FestivoActual > 0 Then mExentoAcumulado = mHEXFestivos(3)
 
 
                         'HRS EXTRA DESCANSO
@@ -204,7 +204,7 @@ Partial Public Class CLS_VALVOVIA
                         .Item(("18")).Exento += mHEXDescanso(1)
                         .Item(("18")).Gravado = .Item(("18")).Total - .Item(("18")).Exento
                         'DESPUES SE PASA EL ACUMULADO EXENTO
-                        mExentoAcumulado += mHEXDescanso(3)
+                        If mHEX.DescansoActuales > 0 Then mExentoAcumulado = mHEXDescanso(3)
                     End If
                 Next
 
@@ -313,7 +313,7 @@ Partial Public Class CLS_VALVOVIA
 
 
                         'DESPUES SE PASA EL ACUMULADO EXENTO
-                        mExentoAcumulado += mHEXDobles(3)
+                        If mHEX.HorasExtraDobles > 0 Then mExentoAcumulado = mHEXDobles(3)
                         'HRS EXTRA TRIPLES
                         mHEXTriples = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, mHEX.HorasExtraTriples)
                         mCONCEPTO = .Item(("11R"))
@@ -338,7 +338,7 @@ Partial Public Class CLS_VALVOVIA
 
                         End With
                         'DESPUES SE PASA EL ACUMULADO EXENTO
-                        mExentoAcumulado += mHEXFestivos(3)
+                        If mHEX.FestivoActual > 0 Then mExentoAcumulado = mHEXFestivos(3)
 
                         'HRS EXTRA DESCANSO
                         mHEXDescanso = SUB_DESCANSO_(mTRABAJADOR, mPERIODO, mHEX.DescansoActuales, 0, mDoblesVeces, mExentoAcumulado)
@@ -351,7 +351,7 @@ Partial Public Class CLS_VALVOVIA
 
                         End With
                         'DESPUES SE PASA EL ACUMULADO EXENTO
-                        mExentoAcumulado += mHEXDescanso(3)
+                        If mHEX.DescansoActuales > 0 Then mExentoAcumulado = mHEXDescanso(3)
                     End If
 
                 Next
@@ -443,10 +443,11 @@ Partial Public Class CLS_VALVOVIA
                         ' If AcumEx already exceeds the limit, the difference would be negative,
                         ' so the exempt share floors at 0.
                         If TOTALES(1) < 0 Then TOTALES(1) = 0
+                        TOTALES(2) = TOTALES(0) - TOTALES(1)
                         TOTALES(3) = mTOPEEXENTO
                     Else
-                        ' Index 3 is returned as AcumEx plus this call's exempt share, not as the
-                        ' share alone.
+                        ' Index 3 is returned as AcumEx plus this call's exempt share, so callers
+                        ' take it as the new running total.
                         TOTALES(3) = AcumEx + TOTALES(3)
                     End If
 
@@ -509,6 +510,7 @@ Partial Public Class CLS_VALVOVIA
                     If AcumEx + TOTALES(3) > mTOPEEXENTO Then
                         TOTALES(1) = mTOPEEXENTO - AcumEx
                         If TOTALES(1) < 0 Then TOTALES(1) = 0
+                        TOTALES(2) = TOTALES(0) - TOTALES(1)
                         TOTALES(3) = mTOPEEXENTO
                     Else
                         TOTALES(3) = AcumEx + TOTALES(3)
@@ -569,6 +571,7 @@ Partial Public Class CLS_VALVOVIA
                     If AcumEx + TOTALES(3) > mTOPEEXENTO Then
                         TOTALES(1) = mTOPEEXENTO - AcumEx
                         If TOTALES(1) < 0 Then TOTALES(1) = 0
+                        TOTALES(2) = TOTALES(0) - TOTALES(1)
                         TOTALES(3) = mTOPEEXENTO
                     Else
                         TOTALES(3) = AcumEx + TOTALES(3)
@@ -675,8 +678,9 @@ Partial Public Class CLS_VALVOVIA
                             ' 10R, 17R and 18R, so it must run after that method for those amounts
                             ' to count against the limit.
                             ExentoAcum = .Item(("10R")).Exento + .Item(("17R")).Exento + .Item(("18R")).Exento
-                            If ExentoAcum > mTopeExentoTemp Then
-                                .Item(("10CR")).Exento = (mTopeExentoTemp - ExentoAcum)
+                            If ExentoAcum + .Item(("10CR")).Exento > mTopeExentoTemp Then
+                                .Item(("10CR")).Exento = Max(0.0, mTopeExentoTemp - ExentoAcum)
+                                .Item(("10CR")).Gravado = .Item(("10CR")).Total - .Item(("10CR")).Exento
                             End If
                         End If
                     End If
