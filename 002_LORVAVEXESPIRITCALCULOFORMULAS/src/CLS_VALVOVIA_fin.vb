@@ -430,9 +430,8 @@ Partial Public Class CLS_VALVOVIA_fin
             Dim ldtVacacionesDif As DataTable
             Dim ldrRowVacacionesDif As DataRow
             Dim fechaAgui As Date
-            Dim faguil As Date = Now()
-            ' The counting year comes from the system clock, not from FechaBaja.
-            Dim numaguil As Integer = faguil.Year
+            ' The counting year comes from FechaBaja, not from the system clock.
+            Dim numaguil As Integer = mTRA.FechaBaja.Year
             If mCON.Item("30").Capturado Then
                 ' Here a captured Cap1 is an amount, not days.
                 If mCON.Item("30").Cap1 <> 0 Then
@@ -445,9 +444,9 @@ Partial Public Class CLS_VALVOVIA_fin
             Else
                 If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
 
-                    ' Day and month are both 01, so this conversion gives the same date in any
-                    ' culture. A hire date later than 1 January moves the start to the hire date.
-                    fechaAgui = "01/01/" & numaguil.ToString
+                    ' The window starts on 1 January of the leaving year. A hire date later than
+                    ' that moves the start to the hire date.
+                    fechaAgui = New Date(numaguil, 1, 1)
                     If mTRA.FechaIngreso >= fechaAgui Then
                         fechaAgui = mTRA.FechaIngreso
                     End If
@@ -552,8 +551,7 @@ Partial Public Class CLS_VALVOVIA_fin
             Dim ldtVacacionesDif As DataTable
             Dim ldrRowVacacionesDif As DataRow
             Dim fechaAgui As Date
-            Dim faguil As Date = Now()
-            Dim numaguil As Integer = faguil.Year
+            Dim numaguil As Integer = mTRA.FechaBaja.Year
             If mCON.Item("30R").Capturado Then
                 If mCON.Item("30R").Cap1 <> 0 Then
                     mCON.Item("30R").Total = mCON.Item("30R").Cap1
@@ -565,7 +563,7 @@ Partial Public Class CLS_VALVOVIA_fin
             Else
                 If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
 
-                    fechaAgui = "01/01/" & numaguil.ToString
+                    fechaAgui = New Date(numaguil, 1, 1)
                     If mTRA.FechaIngreso >= fechaAgui Then
                         fechaAgui = mTRA.FechaIngreso
                     End If
@@ -670,8 +668,8 @@ Partial Public Class CLS_VALVOVIA_fin
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
                         ' Months are converted at 30 days each. Example: 3 months is 90 days, or
                         ' 36,000 at 400 a day.
-                        mCON.Cap1 = mFINIQUITO.AntiguedadMeses * 30 'NO PUEDE SER MENOR A 90 dias
-                        mCON.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                        mCON.Cap1 = mFINIQUITO.IndemnizacionMeses * 30 'NO PUEDE SER MENOR A 90 dias
+                        mCON.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         mCON.Cap1 = mFINIQUITO.IndeminizacionDias 'NO PUEDE SER MENOR A 90 dias
                         mCON.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -685,8 +683,8 @@ Partial Public Class CLS_VALVOVIA_fin
                         mCON.Cap1 = mFINIQUITO.AntiguedadMonto / mCON.Cap3
                         mCON.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        mCON.Cap1 = mFINIQUITO.AntiguedadMeses * 30 'NO PUEDE SER MENOR A 90 dias
-                        mCON.Total = mFINIQUITO.AntiguedadMeses * 30 * mCON.Cap3
+                        mCON.Cap1 = mFINIQUITO.IndemnizacionMeses * 30 'NO PUEDE SER MENOR A 90 dias
+                        mCON.Total = mFINIQUITO.IndemnizacionMeses * 30 * mCON.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         mCON.Cap1 = mFINIQUITO.IndeminizacionDias 'NO PUEDE SER MENOR A 90 dias
                         mCON.Total = mFINIQUITO.IndeminizacionDias * mCON.Cap3
@@ -853,7 +851,7 @@ Partial Public Class CLS_VALVOVIA_fin
                     m_conc.Total = 0
                 End If
                 m_conc.Exento = m_conc.Total
-                mCONCEPTOS.Item("EX44").Total = m_conc.Exento
+                mCONCEPTOS.Item("EX44").Total += m_conc.Exento
             Else
                 If Not mSALDOS.Item("54A") Is Nothing Then
                     m_conc.Total = mSALDOS.Item("54A").Saldo
@@ -874,7 +872,7 @@ Partial Public Class CLS_VALVOVIA_fin
 
     ''' <summary>
     ''' Computes meal vouchers 45, capped at 30 minimum wages rounded to whole pesos. The exempt
-    ''' figure is recorded in EX49, EXEN and concept 49.
+    ''' figure is recorded in EX49, EXEN and concept 45.
     ''' </summary>
     Function p_45_ValesDespensa_FIN(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, _
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, _
@@ -950,8 +948,8 @@ Partial Public Class CLS_VALVOVIA_fin
 
                 mCON.Item("PGR1").Total += (mCON.Item("45").Total - mCON.Item("EX49").Total)
 
-                mCON.Item("49").Exento = ValesExentos
-                mCON.Item("49").Gravado = mCON.Item("49").Total - mCON.Item("49").Exento
+                mCON.Item("45").Exento = ValesExentos
+                mCON.Item("45").Gravado = mCON.Item("45").Total - mCON.Item("45").Exento
             End If
 
         Catch ex As Exception
@@ -979,7 +977,7 @@ Partial Public Class CLS_VALVOVIA_fin
                     m_concepto.Total = 0
                 End If
             Else
-                If Not mSALDOS.Item("49Y") Is Nothing Then
+                If Not mSALDOS.Item("64") Is Nothing Then
                     m_concepto.Total = mSALDOS.Item("64").Saldo
                 End If
             End If
