@@ -353,7 +353,7 @@ Partial Public Class CLS_VELNENEX
                     Else
                         ' Without annual accumulations, the cap is compared against this period's
                         ' amount alone.
-                        If vPrimaExenta > .Item("21").Total And .Item("21").Total > 0 Then
+                        If .Item("21").Total > vPrimaExenta And .Item("21").Total > 0 Then
                             .Item("EX21").Total = vPrimaExenta
                             .Item("21").Exento = vPrimaExenta
                             .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
@@ -377,7 +377,7 @@ Partial Public Class CLS_VELNENEX
                                             ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mCONCEPTOSANUALES As CLS_COLLECTION_CONCEPTOS)
         Dim vSalirAlternativa As Boolean = False
         Dim vFechaIIF As Date
-        Dim vFechaFinDB As String
+        Dim vFechaFinDB As Date
         Dim vFechaIni As System.DateTime
         Dim vFechaFin As System.DateTime
         Dim vDias_vac As Integer = 0
@@ -398,15 +398,15 @@ Partial Public Class CLS_VELNENEX
                 ' FechaAlta.
                 vFechaIIF = IIf(mTRABAJADOR.FechaIngreso = Nothing, mTRABAJADOR.FechaAlta, mTRABAJADOR.FechaIngreso)
 
-                ' Without this shift, a Feb 29 start gives an anniversary string that cannot
-                ' become a date in a common year.
+                ' Without this shift, a Feb 29 start gives an anniversary that does not exist in
+                ' a common year.
                 If Not mPERIODO.IsBisiesto And vFechaIIF.Day.ToString = "29" And vFechaIIF.Month.ToString = "2" Then
                     ' *** Caso: Ingreso 29 de Feb y año no Bisiesto -> Mueve Ingreso a 28 de Feb ***
                     vFechaIIF = vFechaIIF.AddDays(-1)
                 End If
-                ' Anniversary in the fiscal year as a day/month/year string. The comparisons below
-                ' convert it to a date with the current culture, which has to read the day first.
-                vFechaFinDB = vFechaIIF.Day.ToString & "/" & vFechaIIF.Month.ToString & "/" & mPERIODO.Ejercicio.ToString.Trim
+                ' Anniversary in the fiscal year, and the month bounds below, built from their year,
+                ' month and day parts, whatever the current culture.
+                vFechaFinDB = New Date(mPERIODO.Ejercicio, vFechaIIF.Month, vFechaIIF.Day)
 
                 ' PA checks each period against its own dates. IM and FM use the whole
                 ' accumulating month, but only in its first or last period. Any other setting
@@ -416,8 +416,8 @@ Partial Public Class CLS_VELNENEX
                     vFechaFin = mPERIODO.FechaFinal
                     vSalirAlternativa = True
                 ElseIf gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
-                    vFechaIni = "1" & "/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio
-                    vFechaFin = mPERIODO.Dias_Mes & "/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio
+                    vFechaIni = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, 1)
+                    vFechaFin = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, mPERIODO.Dias_Mes)
                     If mPERIODO.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then vSalirAlternativa = True
                     If mPERIODO.IsMesFin And gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then vSalirAlternativa = True
                 End If
@@ -481,7 +481,7 @@ Partial Public Class CLS_VELNENEX
                             End If
                         End With
                     Else
-                        If vPrimaExenta > .Item("21").Total And .Item("21").Total > 0 Then
+                        If .Item("21").Total > vPrimaExenta And .Item("21").Total > 0 Then
                             .Item("EX21").Total = vPrimaExenta
                             .Item("21").Exento = vPrimaExenta
                             .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
