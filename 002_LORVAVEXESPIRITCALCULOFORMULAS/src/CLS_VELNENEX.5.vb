@@ -9,10 +9,9 @@ Partial Public Class CLS_VELNENEX
         Try
             mCOL_NOM = mCONCEPTOS
             Dim antiguedad As Integer
-            ' DateDiff with DateInterval.Year counts calendar-year boundaries crossed, not
-            ' completed years, so a December hire with a period ending the next January gets 1 + 1
-            ' = 2. The + 1 makes the first year look up the row with antiguedad 1.
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Seniority counts completed years, so a December hire with a period ending the next
+            ' January has 0. The + 1 makes the first year look up the row with antiguedad 1.
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim RowSelect() As DataRow
             RowSelect = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
             Dim valor As Double
@@ -40,7 +39,7 @@ Partial Public Class CLS_VELNENEX
         Try
             mCOL_NOM = mCONCEPTOS
             Dim antiguedad As Integer
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim RowSelect() As DataRow
             RowSelect = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
             Dim valor As Double
@@ -59,7 +58,7 @@ Partial Public Class CLS_VELNENEX
         Try
             mCOL_NOM = mCONCEPTOS
             Dim antiguedad As Integer
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim RowSelect() As DataRow
             RowSelect = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
             Dim valor As Double
@@ -77,7 +76,7 @@ Partial Public Class CLS_VELNENEX
         Try
             mCOL_NOM = mCONCEPTOS
             Dim antiguedad As Integer
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim RowSelect() As DataRow
             RowSelect = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
             Dim valor As Double
@@ -172,7 +171,6 @@ Partial Public Class CLS_VELNENEX
                                                         "WHERE(T.cve107 = @clave) " & _
                                                         "and (T.cve343 = 'NO')"
                         Dim _conn As SqlConnection = New SqlConnection(gCONFIG.CONN_STRING_SIST)
-                        _conn.Open()
                         Dim _sqlCommand As SqlCommand
                         _sqlCommand = New SqlCommand()
                         _sqlCommand.Connection = _conn
@@ -182,7 +180,15 @@ Partial Public Class CLS_VELNENEX
                         _sqlCommand.Parameters.AddWithValue("@clave", mTRABAJADOR.Clave.Trim)
                         Dim _dataAdapter As New SqlDataAdapter(_sqlCommand)
                         Dim dt As New DataTable
-                        _dataAdapter.Fill(dt)
+                        Try
+                            _conn.Open()
+                            _dataAdapter.Fill(dt)
+                        Finally
+                            _conn.Close()
+                            _sqlCommand.Dispose()
+                            _dataAdapter.Dispose()
+                            _conn.Dispose()
+                        End Try
                         ' Two or more matching rows go to the Else branch, the same as zero rows.
                         ' The first branch writes TOTA and leaves CHEQ with whatever value it
                         ' already had.
@@ -195,11 +201,7 @@ Partial Public Class CLS_VELNENEX
                             'TOTAL PERCEPCIONES - TOTAL DEDUCCIONES
                             mCOL_NOM("CHEQ").Total = mCOL_NOM("PERC").Total - mCOL_NOM("DEDU").Total
                         End If
-                        _conn.Close()
-                        _sqlCommand.Dispose()
                         dt.Dispose()
-                        _dataAdapter.Dispose()
-                        _conn.Dispose()
                     Else
                         ' Outside PTU periods, all card and cheque net pay goes to CHEQ with no
                         ' database lookup.
@@ -358,11 +360,11 @@ Partial Public Class CLS_VELNENEX
             Dim texto As String
 
             For Each mCON_NOM In mCONCEPTOS
-                ' The trailing comma means each key in Conceptos2pSn must be followed by a comma,
-                ' including the last one. The match is by substring, so "1," is also found inside
-                ' "21,".
-                texto = mCON_NOM.Clave.Trim & ","
-                If InStr(gPARAMS02.Conceptos2pSn, texto) And mCON_NOM.TipoConcepto.Trim = "P" And mCON_NOM.Total <> 0 And mCON_NOM.Totaliza Then
+                ' The key wrapped in commas is searched for in the list, also wrapped in commas
+                ' with its spaces removed, so only a whole key matches: "1" is not found inside
+                ' "21", and the last entry needs no comma of its own.
+                texto = "," & mCON_NOM.Clave.Trim & ","
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", texto) And mCON_NOM.TipoConcepto.Trim = "P" And mCON_NOM.Total <> 0 And mCON_NOM.Totaliza Then
                     ' _2PorcientoSobreNomina is used as a plain multiplier, with no division by
                     ' 100, so it must be stored as a fraction. For example, 0.02 on a total of
                     ' 5000 adds 100.
@@ -395,7 +397,7 @@ Partial Public Class CLS_VELNENEX
         Dim mCON_NOM As CLS_CONCEPTO
         Try
             For Each mCON_NOM In mCONCEPTOS
-                If InStr(gPARAMS02.ConceptosIETU, mCON_NOM.Clave.Trim) Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCON_NOM.Clave.Trim & ",") Then
                 End If
             Next
         Catch ex As Exception
