@@ -428,6 +428,11 @@ Partial Public Class CLS_VELNENEX
                         t11 = arQuercus11(0)    '2.2MONTO_HE_TRIPLES_anterior
                         e11 = arQuercus11(1)
                         g11 = arQuercus11(2)
+                        .Item("11").Cap1 += cap
+                        .Item("11").Total += t11
+                        .Item("PGR1").Total += g11
+                        .Item("11").Exento = 0
+                        .Item("11").Gravado = .Item("11").Total - .Item("11").Exento
                     Else                                                                '6 HORAS_10_ANTERIOR_(POST)
                         cap = mTMP_01.HorasExtraAnteriores
                         arQuercus10 = SUB_HORAS_EXTRAS_DOBLES_P_(mTRABAJADOR, mPERIODO, cap, 0, P_NOC_05_01)
@@ -441,10 +446,16 @@ Partial Public Class CLS_VELNENEX
                         .Item("EX10").Total += arQuercus10(1)
                         .Item("PGR1").Total += arQuercus10(2)
                     End If
+                    .Item("10").Exento += arQuercus10(1)
+                    .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
 
                     '..FERIADOS PAGADOS................
                     If .Item("17").Cap2 <> 0 Then
+                        cap = mTMP_01.FestivoAnteriores
+                        arQuercus17 = SUB_FESTIVO_(mTRABAJADOR, mPERIODO, cap, arQuercus10(1), P_NOC_05_01)
                         .Item("17").Total = .Item("17").Cap2
+                        .Item("EX17").Total += arQuercus17(1)
+                        .Item("PGR1").Total += arQuercus17(2)
                     Else
                         cap = mTMP_01.FestivoAnteriores
                         arQuercus17 = SUB_FESTIVO_(mTRABAJADOR, mPERIODO, cap, arQuercus10(1), P_NOC_05_01)
@@ -458,6 +469,8 @@ Partial Public Class CLS_VELNENEX
                         .Item("EX17").Total += arQuercus17(1)
                         .Item("PGR1").Total += arQuercus17(2)
                     End If
+                    .Item("17").Exento += arQuercus17(1)
+                    .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
 
                     cap = mTMP_01.DescansoAnteriores
                     arQuercus18 = SUB_DESCANSO_(mTRABAJADOR, mPERIODO, cap, arQuercus10(1) + arQuercus17(1), P_NOC_05_01)
@@ -471,6 +484,8 @@ Partial Public Class CLS_VELNENEX
                     .Item("18").Total += arQuercus18(0)
                     .Item("EX18").Total += arQuercus18(1)
                     .Item("PGR1").Total += arQuercus18(2)
+                    .Item("18").Exento += arQuercus18(1)
+                    .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
                 End If
                 ' EXEN receives the whole EX10, EX17 and EX18 totals, not only what this call
                 ' added. Any earlier value left in EX17 or EX18 is therefore counted in EXEN
