@@ -344,10 +344,10 @@ Partial Public Class CLS_VELNENEX_CV
                                 .Item("40").Total = (.Item("01").Total + .Item("02P").Total + .Item("05").Total + .Item("20").Total) * gPARAMS02.PremioPuntualidadCp
                             End If
                         End If
-                        If gPARAMS02.PremioPuntualidadSc <> 0 Or gPARAMS02.PremioPuntualidadCc <> 0 Then
+                        If (Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "S" AndAlso gPARAMS02.PremioPuntualidadSc <> 0) OrElse (Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) <> "S" AndAlso gPARAMS02.PremioPuntualidadCc <> 0) Then
                             ' Prorates the amount by the days that count. For example, 300 with
-                            ' Dias 15 and DVIG+DVAC+DPXP of 12 gives 240. This step runs whenever
-                            ' either fixed parameter is nonzero, whatever the worker type.
+                            ' Dias 15 and DVIG+DVAC+DPXP of 12 gives 240. This step runs only
+                            ' when the fixed parameter of this worker's type is nonzero.
                             .Item("40").Total = (.Item("40").Total / mPERIODO.Dias) * (.Item("DVIG").Total + .Item("DVAC").Total + .Item("DPXP").Total)
                         End If
                     End If
@@ -397,7 +397,7 @@ Partial Public Class CLS_VELNENEX_CV
                             End If
                         End If
 
-                        If gPARAMS02.PremioAsistenciaSc <> 0 Or gPARAMS02.PremioAsistenciaCc <> 0 Then
+                        If (Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "S" AndAlso gPARAMS02.PremioAsistenciaSc <> 0) OrElse (Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) <> "S" AndAlso gPARAMS02.PremioAsistenciaCc <> 0) Then
                             ' The same proration by counted days used for concept 40.
                             .Item("41").Total = (.Item("41").Total / mPERIODO.Dias) * (.Item("DVIG").Total + .Item("DVAC").Total + .Item("DPXP").Total)
                         End If
