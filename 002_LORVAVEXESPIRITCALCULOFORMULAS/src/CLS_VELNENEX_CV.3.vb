@@ -670,19 +670,19 @@ ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
                 lCONCEPTOS.ITEM("PGR1").Total = lCONCEPTOS.ITEM("PGR1").Cap1
 
                 'Si captura el sueldo calcula el sueldo proporcional a 30.4 el cual sirve a la tabla del mes
-                lMes = (lCONCEPTOS.ITEM("PGR1").Total / lDiasBase * 30.4166)
+                lMes = If(lDiasBase > 0, lCONCEPTOS.ITEM("PGR1").Total / lDiasBase * 30.4166, 0.0)
 
             ElseIf lCONCEPTOS.ITEM("PGR1").Cap2 <> 0 Then
                 lCONCEPTOS.ITEM("PGR1").Total = lCONCEPTOS.ITEM("PGR1").Cap2
 
                 'Si captura el sueldo calcula el sueldo proporcional a 30.4 el cual sirve a la tabla del mes
-                lMes = (lCONCEPTOS.ITEM("PGR1").Total / lDiasBase * 30.4166)
+                lMes = If(lDiasBase > 0, lCONCEPTOS.ITEM("PGR1").Total / lDiasBase * 30.4166, 0.0)
 
             ElseIf lCONCEPTOS.ITEM("PGR1").Cap3 <> 0 Then
                 lCONCEPTOS.ITEM("PGR1").Total = lCONCEPTOS.ITEM("PGR1").Cap3
 
                 'Si captura el sueldo calcula el sueldo proporcional a 30.4 el cual sirve a la tabla del mes
-                lMes = (lCONCEPTOS.ITEM("PGR1").Total / lDiasBase * 30.4166)
+                lMes = If(lDiasBase > 0, lCONCEPTOS.ITEM("PGR1").Total / lDiasBase * 30.4166, 0.0)
 
             End If
 
