@@ -3,6 +3,7 @@ Imports System.Math
 Imports MinetraLogic.v5.ConfiguradorDocumentos
 Imports Procnasa.v5
 Imports System.Security.Cryptography
+Imports System.Globalization
 Imports System.Windows.Forms
 Imports MinetraCore.v5.Formularios
 Imports MinetraLogic.v5.Formularios
@@ -301,7 +302,7 @@ Partial Public Class CLS_VELNENEX_CV
                     SI = mt.SalarioIntegradoAnterior
 
                     'VARIABLES DEL PRIMER PERIODO
-                    dr2 = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    dr2 = dbPORCIMSS.Select("FECHA<=#" & mp.FechaInicial.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If dr2.Length > 0 Then
                         dr = dr2(0)
                         cpt = IIf(Not IsDBNull(dr("cpt")), dr("cpt"), 0)
@@ -353,7 +354,7 @@ Partial Public Class CLS_VELNENEX_CV
                     EG = mt.SueldoIntegrado
 
 
-                    dr2 = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    dr2 = dbPORCIMSS.Select("FECHA<=#" & mp.FechaInicial.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If dr2.Length > 0 Then
                         dr = dr2(0)
                         cpt = IIf(Not IsDBNull(dr("cpt")), dr("cpt"), 0)
@@ -368,7 +369,8 @@ Partial Public Class CLS_VELNENEX_CV
 
                     DiasFPEV = DFALTAN
 
-                    DAUS = mcs("DAUS").Total
+                    ' Absence days are already counted in the first segment.
+                    DAUS = 0
                     DINCAP = mcs("DINCAP").Total
 
                     'Periodo 2
@@ -400,7 +402,7 @@ Partial Public Class CLS_VELNENEX_CV
                     MVPCP = (mcs("10").Total + mcs("19").Total + mcs("18").Total + mcs("17").Total + mcs("45").Total) / mt.DiasTrabajados
                     EG = mt.SueldoIntegrado
 
-                    dr2 = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    dr2 = dbPORCIMSS.Select("FECHA<=#" & mp.FechaInicial.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If dr2.Length > 0 Then
                         dr = dr2(0)
                         cpt = IIf(Not IsDBNull(dr("cpt")), dr("cpt"), 0)
