@@ -360,10 +360,10 @@ Partial Public Class CLS_VELNENEX_CV
                         vntotaPs = CDbl(Decimal.Truncate(vntotaPs))
 
                         Dim cnpSocial As String = gPARAMS02.ConceptosPrevisionSocial
-                        ' Each element of the string is used as a concept key, and its total is
+                        ' Each comma-separated entry of the string is used as a concept key, and its total is
                         ' added onto whatever 49 already holds.
-                        For Each cnp In cnpSocial
-                            .Item("49").Total += .Item(cnp).Total
+                        For Each cnp In cnpSocial.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
+                            .Item("49").Total += .Item(CStr(cnp).Trim).Total
                         Next
                         ' Exempt is the smaller of the accumulated total and the cap. With a total
                         ' of 900 and a cap of 703, 703 is exempt and 197 is taxed.
