@@ -478,11 +478,11 @@ Partial Public Class CLS_VELNENEX_CV
                             Else
                                 ' Without annual concepts, no exemption already used this year
                                 ' is subtracted.
-                                If (lLIMIT > .Item("21").Total) And (.Item("21").Total > 0) Then 'TODA EXCENTA
+                                If (.Item("21").Total > lLIMIT) And (.Item("21").Total > 0) Then
                                     .Item("EX21").Total = lLIMIT
                                     .Item("21").Exento = lLIMIT
                                     .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
-                                Else
+                                Else 'TODA EXCENTA
                                     .Item("EX21").Total = .Item("21").Total
                                     .Item("21").Exento = .Item("21").Total
                                     .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
@@ -519,21 +519,20 @@ Partial Public Class CLS_VELNENEX_CV
                         ' An unset FechaIngreso (Date.MinValue) falls back to FechaAlta.
                         Dim lFECHAINGRESO As Date = IIf(mTRABAJADOR.FechaIngreso = Date.MinValue, mTRABAJADOR.FechaAlta, mTRABAJADOR.FechaIngreso)
                         ' A February 29 hire date becomes February 28 in non-leap years, so
-                        ' the anniversary text built below can be parsed. The shifted date is
-                        ' also used for seniority.
+                        ' the anniversary built below exists. The shifted date is also used
+                        ' for seniority.
                         If mPERIODO.IsBisiesto = False And lFECHAINGRESO.Day.ToString = "29" And
                         lFECHAINGRESO.Month.ToString = "2" Then
                             lFECHAINGRESO = lFECHAINGRESO.AddDays(-1)
                         End If
-                        Dim lFECHAAPLICA As String
+                        Dim lFECHAAPLICA As Date
                         Dim lFECHAINI As Date
                         Dim lFECHAFIN As Date
                         Dim lPAGAQUINCENA As Boolean = False
 
-                        ' This is built as day/month/year text and read back with CDate, which
-                        ' uses the current culture, so the culture must read dates day first.
-                        lFECHAAPLICA = lFECHAINGRESO.Day.ToString & "/" & lFECHAINGRESO.Month.ToString &
-                                    "/" & mPERIODO.Ejercicio.ToString.Trim
+                        ' This and the month bounds below are built from their year, month and
+                        ' day parts, whatever the current culture.
+                        lFECHAAPLICA = New Date(mPERIODO.Ejercicio, lFECHAINGRESO.Month, lFECHAINGRESO.Day)
 
                         ' PA makes the window the period itself, so any period can pay. IM or
                         ' FM makes the window the whole accumulation month, paid only in its
@@ -546,10 +545,10 @@ Partial Public Class CLS_VELNENEX_CV
                         End If
                         If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or
                         gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
-                            lFECHAINI = "1/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio
+                            lFECHAINI = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, 1)
                             ' Dias_Mes is used as the day number, so it must be the last day
                             ' of MesAcumula.
-                            lFECHAFIN = mPERIODO.Dias_Mes & "/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio
+                            lFECHAFIN = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, mPERIODO.Dias_Mes)
                             If mPERIODO.IsMesInicio = True And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then
                                 lPAGAQUINCENA = True
                             End If
@@ -562,7 +561,7 @@ Partial Public Class CLS_VELNENEX_CV
                         ' year's anniversary falls inside the window. Otherwise concept 21
                         ' keeps the total it already held.
                         If lPAGAQUINCENA = True And
-                            lFECHAINGRESO < lFECHAINI And lFECHAINI <= CDate(lFECHAAPLICA) And lFECHAFIN >= CDate(lFECHAAPLICA) Then
+                            lFECHAINGRESO < lFECHAINI And lFECHAINI <= lFECHAAPLICA And lFECHAFIN >= lFECHAAPLICA Then
                             ' Seniority in whole years is counted from hire to two months
                             ' before the period start, plus one. Example: 1,100 days gives
                             ' 3.01, truncated to 3, so the table is looked up for 4.
@@ -619,11 +618,11 @@ Partial Public Class CLS_VELNENEX_CV
                                 End If
 
                             Else
-                                If (lLIMIT > .Item("21").Total) And (.Item("21").Total > 0) Then 'TODA EXCENTA
+                                If (.Item("21").Total > lLIMIT) And (.Item("21").Total > 0) Then
                                     .Item("EX21").Total = lLIMIT
                                     .Item("21").Exento = lLIMIT
                                     .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
-                                Else
+                                Else 'TODA EXCENTA
                                     .Item("EX21").Total = .Item("21").Total
                                     .Item("21").Exento = .Item("21").Total
                                     .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
