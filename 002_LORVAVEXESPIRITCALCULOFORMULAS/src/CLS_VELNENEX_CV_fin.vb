@@ -226,12 +226,11 @@ Public Class CLS_VELNENEX_CV_fin : Inherits CLS_VELNENEX_CV
                 Dim mper As CLS_PERIODO = mPERIODO
                 Dim mfi As CLS_FINIQUITO = mFINIQUITO
                 Dim drs() As DataRow
-                Dim Saldo As Integer = 0
+                Dim Saldo As Double = 0
                 Dim Prestacion As Integer = 0
                 Dim Duracion As Integer = 0
                 If .ITEM("20B").Capturado Then
-                    ' Saldo is an Integer, so a fractional Cap1 is rounded to even: 2.5
-                    ' becomes 2.
+                    ' Saldo keeps any fraction of Cap1: 2.5 stays 2.5.
                     Saldo = .ITEM("20B").Cap1
                 Else
                     If (mfi.PagaVac = "SI") Then
@@ -329,13 +328,12 @@ Public Class CLS_VELNENEX_CV_fin : Inherits CLS_VELNENEX_CV
                 Exento = IIf(.ITEM("30").Exento_UMA, gPARAMS02.UMA_Diario * 30, gPARAMS02.SalarioMinimoDf * 30)
                 Exento -= mANUALES("EX30").AcumuladoAnual
                 Exento = IIf(Exento <= 0, 0, Exento)
-                ' A Total exactly equal to a positive Exento matches none of the branches, so
-                ' EX30, Exento and Gravado keep their earlier values.
+                ' A Total exactly equal to a positive Exento is fully exempt.
                 If (.ITEM("30").Total > Exento And Exento > 0) Then
                     .ITEM("EX30").Total = Exento
                     .ITEM("30").Exento = Exento
                     .ITEM("30").Gravado = .ITEM("30").Total - .ITEM("30").Exento
-                ElseIf (.ITEM("30").Total < Exento And Exento > 0) Then
+                ElseIf (.ITEM("30").Total <= Exento And Exento > 0) Then
                     .ITEM("EX30").Total = .ITEM("30").Total
                     .ITEM("30").Exento = .ITEM("30").Total
                     .ITEM("30").Gravado = .ITEM("30").Total - .ITEM("30").Exento
@@ -554,10 +552,10 @@ Public Class CLS_VELNENEX_CV_fin : Inherits CLS_VELNENEX_CV
     End Function
 
     ''' <summary>
-    ''' Monthly-projection ISR. Captured 51 or 51A wins and skips the calculation, as long as
-    ''' its Cap1 is non-zero. Otherwise the taxable amount is projected to a month, taxed with
-    ''' table 113, and reduced by the table 115 subsidy, and each result is scaled back to the
-    ''' days paid.
+    ''' Monthly-projection ISR. Captured 51 or 51A wins and skips the calculation; a Cap1 of
+    ''' zero leaves its Total as it was, which a settlement starts at zero. Otherwise the
+    ''' taxable amount is projected to a month, taxed with table 113, and reduced by the table
+    ''' 115 subsidy, and each result is scaled back to the days paid.
     ''' </summary>
     Public Overrides Function d_51_ISPT_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
         Try
@@ -613,13 +611,13 @@ Public Class CLS_VELNENEX_CV_fin : Inherits CLS_VELNENEX_CV
                 ' current period's days only, and accumulated days are left out.
                 If C.Item("PGR1").Cap1 <> 0 Then
                     C.Item("PGR1").Total = C.Item("PGR1").Cap1
-                    mAcumuladosPER = (C.Item("PGR1").Total / DiasActulesentrada) * 30.4166
+                    mAcumuladosPER = IIf(DiasActulesentrada > 0, (C.Item("PGR1").Total / DiasActulesentrada) * 30.4166, C.Item("PGR1").Total)
                 ElseIf C.Item("PGR1").Cap2 <> 0 Then
                     C.Item("PGR1").Total = C.Item("PGR1").Cap2
-                    mAcumuladosPER = C.Item("PGR1").Total / DiasActulesentrada * 30.4166
+                    mAcumuladosPER = IIf(DiasActulesentrada > 0, C.Item("PGR1").Total / DiasActulesentrada * 30.4166, C.Item("PGR1").Total)
                 ElseIf C.Item("PGR1").Cap3 <> 0 Then
                     C.Item("PGR1").Total = C.Item("PGR1").Cap3
-                    mAcumuladosPER = C.Item("PGR1").Total / DiasActulesentrada * 30.4166
+                    mAcumuladosPER = IIf(DiasActulesentrada > 0, C.Item("PGR1").Total / DiasActulesentrada * 30.4166, C.Item("PGR1").Total)
                 End If
 
                 ' Both tables are looked up with the same monthly projection.
@@ -1030,39 +1028,34 @@ Public Class CLS_VELNENEX_CV_fin : Inherits CLS_VELNENEX_CV
     End Function
 
     ''' <summary>
-    ''' The anniversary is built as a day/month/year string and parsed with the current culture,
-    ''' so it assumes a culture that reads the day first. A 29 February hire date becomes 28
-    ''' February in a non-leap year.
+    ''' The anniversary is built from its parts with New Date, so no culture is involved. A 29
+    ''' February hire date becomes 28 February in a non-leap year.
     ''' </summary>
     Private Function fnUltimoAniversario(ByVal FechaIngreso As Date) As Date
         Dim mmes As Integer = FechaIngreso.Month
         Dim mdia As Integer = FechaIngreso.Day
 
-        Dim mfecha1 As String
+        Dim training1 As Date
         If mmes = 2 And mdia = 29 AndAlso Not Date.IsLeapYear(Date.Now.Year) Then
-            mfecha1 = CStr(mdia - 1) & "/" & CStr(mmes) & "/" & Date.Now.Year.ToString
+            training1 = New Date(Date.Now.Year, mmes, mdia - 1)
         Else
-            mfecha1 = CStr(mdia) & "/" & CStr(mmes) & "/" & Date.Now.Year.ToString
+            training1 = New Date(Date.Now.Year, mmes, mdia)
         End If
 
-        Dim training1 As Date = Convert.ToDateTime(mfecha1)
         Dim Dias As Integer
 
         Dias = DateDiff(DateInterval.Day, training1, Date.Now)
-        ' The current year's anniversary is returned only once at least one whole day has
-        ' passed since it. On the anniversary itself the previous year's date is returned.
-        If Dias > 0 Then
+        ' The current year's anniversary is returned from the anniversary itself onward.
+        ' Before it, the previous year's date is returned.
+        If Dias >= 0 Then
             Return training1
         End If
 
-        Dim mfecha2 As String
         If mmes = 2 And mdia = 29 AndAlso Not Date.IsLeapYear(Date.Now.Year - 1) Then
-            mfecha2 = CStr(mdia - 1) & "/" & CStr(mmes) & "/" & CStr(Date.Now.Year - 1)
+            Return New Date(Date.Now.Year - 1, mmes, mdia - 1)
         Else
-            mfecha2 = CStr(mdia) & "/" & CStr(mmes) & "/" & CStr(Date.Now.Year - 1)
+            Return New Date(Date.Now.Year - 1, mmes, mdia)
         End If
-
-        Return Convert.ToDateTime(mfecha2)
     End Function
 
     ''' <summary>
