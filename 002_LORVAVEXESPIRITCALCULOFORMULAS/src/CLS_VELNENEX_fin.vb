@@ -558,8 +558,8 @@ Public Class CLS_VELNENEX_fin
             ' Only the part above the exemption is added to PGR1.
             mCONCEPTO("PGR1").Total += (mCONCEPTO("45").Total - mCONCEPTO("EX49").Total)
 
-            mCONCEPTO("49").Exento = ValExento
-            mCONCEPTO("49").Gravado = mCONCEPTO("49").Total - mCONCEPTO("49").Exento
+            mCONCEPTO("45").Exento = ValExento
+            mCONCEPTO("45").Gravado = mCONCEPTO("45").Total - mCONCEPTO("45").Exento
 
         Catch ex As Exception
             MessageBox.Show("p_45_VALES_DESPENSA_ (" & TRABAJADOR.Clave.Trim & "): " & ex.Message)
@@ -676,13 +676,13 @@ Public Class CLS_VELNENEX_fin
                     ' period's days only.
                     If mCONCEPTO("PGR1").Cap1 <> 0 Then
                         mCONCEPTO("PGR1").Total = mCONCEPTO("PGR1").Cap1
-                        TEMPSUELDO = (mCONCEPTO("PGR1").Total / Dias) * (30.4166)
+                        TEMPSUELDO = IIf(Dias > 0, (mCONCEPTO("PGR1").Total / Dias) * (30.4166), mCONCEPTO("PGR1").Total)
                     ElseIf mCONCEPTO("PGR1").Cap2 <> 0 Then
                         mCONCEPTO("PGR1").Total = mCONCEPTO("PGR1").Cap2
-                        TEMPSUELDO = (mCONCEPTO("PGR1").Total / Dias) * (30.4166)
+                        TEMPSUELDO = IIf(Dias > 0, (mCONCEPTO("PGR1").Total / Dias) * (30.4166), mCONCEPTO("PGR1").Total)
                     ElseIf mCONCEPTO("PGR1").Cap3 <> 0 Then
                         mCONCEPTO("PGR1").Total = mCONCEPTO("PGR1").Cap3
-                        TEMPSUELDO = (mCONCEPTO("PGR1").Total / Dias) * (30.4166)
+                        TEMPSUELDO = IIf(Dias > 0, (mCONCEPTO("PGR1").Total / Dias) * (30.4166), mCONCEPTO("PGR1").Total)
                     End If
 
 
@@ -1214,7 +1214,7 @@ Public Class CLS_VELNENEX_fin
 #Region "MOTOR CALCULO FINIQUITO"
 
     ''' <summary>
-    ''' Returns the hire-date anniversary most recently passed before today, not before the leave
+    ''' Returns the hire-date anniversary most recently reached on or before today, not the leave
     ''' date. Callers adjust for the leave date.
     ''' </summary>
     Private Function fnUltimoAniversario(ByVal FechaIngreso As Date) As Date
@@ -1223,7 +1223,6 @@ Public Class CLS_VELNENEX_fin
         Dim Mes As Integer = FechaIngreso.Day
         Dim isBis As Integer
         Dim FechaUBase As Date
-        Dim FechaStrVar As String
         Dim DayToBase As Integer
 
 
@@ -1237,19 +1236,17 @@ Public Class CLS_VELNENEX_fin
         End If
 
         If isBis <> 0 Then
-            ' The string is built as day/month/year and read by Convert.ToDateTime with the
-            ' current culture, so it parses as intended only where the culture reads the day
-            ' first.
-            FechaStrVar = CStr(Mes - 1) & "/" & CStr(Dia) & "/" & Date.Now.Year.ToString
+            ' The date is built from its parts (Dia holds the month, Mes the day), so no
+            ' culture is involved.
+            FechaUBase = New Date(Date.Now.Year, Dia, Mes - 1)
         Else
-            FechaStrVar = CStr(Mes) & "/" & CStr(Dia) & "/" & Date.Now.Year.ToString
+            FechaUBase = New Date(Date.Now.Year, Dia, Mes)
         End If
 
-        FechaUBase = Convert.ToDateTime(FechaStrVar)
         DayToBase = DateDiff(DateInterval.Day, FechaUBase, Date.Now)
 
-        ' On the anniversary itself DateDiff gives 0, so the previous year's date is returned.
-        If DayToBase > 0 Then
+        ' On the anniversary itself DateDiff gives 0, and this year's date is returned.
+        If DayToBase >= 0 Then
             Return FechaUBase
         Else
 
@@ -1265,11 +1262,10 @@ Public Class CLS_VELNENEX_fin
             End If
 
             If isBis <> 0 Then
-                FechaStrVar = CStr(Mes - 1) & "/" & CStr(Dia) & "/" & CStr(Date.Now.Year - 1)
+                Return New Date(Date.Now.Year - 1, Dia, Mes - 1)
             Else
-                FechaStrVar = CStr(Mes) & "/" & CStr(Dia) & "/" & CStr(Date.Now.Year - 1)
+                Return New Date(Date.Now.Year - 1, Dia, Mes)
             End If
-            Return Convert.ToDateTime(FechaStrVar)
         End If
     End Function
 
