@@ -38,7 +38,7 @@ Partial Public Class CLS_VELNOTRO
                         mFecha_Inicio = TRABAJADOR.FechaUltimoMov
                     End If
 
-                    Dim mCriterio_Busqueda As String = "(cve146='" + TRABAJADOR.Clave.Trim + "') and (fha194>='" & Format(mFecha_Inicio, "dd/MM/yyyy") & "' and fha194<='" & Format(mFecha_Final, "dd/MM/yyyy") & "') and (tipo ='X')"
+                    Dim mCriterio_Busqueda As String = "(cve146='" + TRABAJADOR.Clave.Trim + "') and (fha194>=#" & Format(mFecha_Inicio, "MM/dd/yyyy") & "# and fha194<=#" & Format(mFecha_Final, "MM/dd/yyyy") & "#) and (tipo ='X')"
                     ' Each matching row counts as one day, so two rows on the same date count
                     ' twice.
                     Dim movimiento() As DataRow = gdtAUSENTISMOSc.Select(mCriterio_Busqueda)
@@ -80,7 +80,7 @@ Partial Public Class CLS_VELNOTRO
                     mFecha_Inicio = TRABAJADOR.FechaUltimoMov
                 End If
 
-                Dim mCriterio_Busqueda As String = "(CLAVE_TRABAJADOR='" + TRABAJADOR.Clave.Trim + "') and (FECHA>='" & Format(mFecha_Inicio, "dd/MM/yyyy") & "' and FECHA<='" & Format(mFecha_Final, "dd/MM/yyyy") & "') and (CLAVE_AUSENTISMO ='V')"
+                Dim mCriterio_Busqueda As String = "(CLAVE_TRABAJADOR='" + TRABAJADOR.Clave.Trim + "') and (FECHA>=#" & Format(mFecha_Inicio, "MM/dd/yyyy") & "# and FECHA<=#" & Format(mFecha_Final, "MM/dd/yyyy") & "#) and (CLAVE_AUSENTISMO ='V')"
                 Dim movimiento() As DataRow = gdtVACACIONES.Select(mCriterio_Busqueda)
 
                 mtotal_movimientos = movimiento.Length
@@ -180,12 +180,11 @@ Partial Public Class CLS_VELNOTRO
             msalario_minimo = Decimal.Truncate(msalario_minimo)
             For Each concepto As CLS_CONCEPTO In mCONCEPTOS
 
-                Valor_Texto = concepto.Clave.Trim & ","
+                Valor_Texto = "," & concepto.Clave.Trim & ","
 
-                ' Each list entry is matched as key plus comma, so the last entry in
-                ' ConceptosPrevisionSocial needs its own trailing comma. Only type "P" concepts
-                ' count.
-                If (InStr(gPARAMS02.ConceptosPrevisionSocial, Valor_Texto) And concepto.TipoConcepto.Trim() = "P") <> 0 Then
+                ' Each list entry is matched as the whole key between commas, the last entry in
+                ' ConceptosPrevisionSocial included. Only type "P" concepts count.
+                If (InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", Valor_Texto) And concepto.TipoConcepto.Trim() = "P") <> 0 Then
                     ' Adds to whatever 49 already holds; 49 is not cleared in this method.
                     CONCEPTOS.Item("49").Total = CONCEPTOS.Item("49").Total + concepto.Total
                 End If
@@ -339,8 +338,8 @@ Partial Public Class CLS_VELNOTRO
 
             Dim movimientos As DataTable = TRABAJADOR.GetAusentismos
             If movimientos IsNot Nothing Then
-                ' This filter uses #MM/dd/yyyy# date literals, unlike the dd/MM/yyyy strings used
-                ' for the other tables. Only "PE" rows in the period count.
+                ' This filter uses #MM/dd/yyyy# date literals, as the other tables do. Only "PE"
+                ' rows in the period count.
                 Dim mCriterio_Busqueda As String = "(fecha_ausentismo>=#" & Format(PERIODO.FechaInicial, "MM/dd/yyyy") & _
                 "#) AND (fecha_ausentismo<=#" & Format(PERIODO.FechaFinal, "MM/dd/yyyy") & "#) AND " & _
                 "(tipo_ausentismo IN ('PE'))"
@@ -432,7 +431,7 @@ Partial Public Class CLS_VELNOTRO
             mdias_falta_asistencia = 0
             mtotales_dias_mes = Date.DaysInMonth(Year(PERIODO.FechaInicial), Month(PERIODO.FechaInicial)) ' ** Dias Del Mes
             ' ** Busca las Cuotas IMSS mas Recientes
-            Dim mTiposCuotas() As DataRow = dbPORCIMSS.Select("FECHA<='" + Now + "'", "FECHA DESC")
+            Dim mTiposCuotas() As DataRow = dbPORCIMSS.Select("FECHA<=#" & PERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If mTiposCuotas.Length > 0 Then
                 Dim mTiposCuotasRow As DataRow = mTiposCuotas(0)
 
