@@ -47,12 +47,12 @@ Partial Public Class CLS_VELNOTRO
 
                 'DAGUI
                 'se calculan los dias de aguinaldo
-                Dim antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim dias_aguinaldo As Integer
                 Dim dpagui As Double = 0
-                ' DateDiff by year counts calendar year boundaries crossed, not full years worked.
-                ' Hired in December with a period ending the next January gives 1, plus 1, so
-                ' seniority 2. The lookup needs an exact row for worker type and seniority,
+                ' Only full years worked up to the period end are counted.
+                ' Hired in December with a period ending the next January gives 0, plus 1, so
+                ' seniority 1. The lookup needs an exact row for worker type and seniority,
                 ' otherwise the provision stays 0.
                 Dim fa() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
                 If fa.Length > 0 Then
@@ -82,7 +82,7 @@ Partial Public Class CLS_VELNOTRO
                         End If
 
 
-                        Dim antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                        Dim antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                         Dim dias_aguinaldo As Integer
                         Dim dpagui As Double = 0
                         Dim fa() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
@@ -115,7 +115,7 @@ Partial Public Class CLS_VELNOTRO
 
                         'DVACA
                         'se calculan los dias de vacaciones
-                        Dim antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                        Dim antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                         Dim dias_vacaciones As Integer
                         Dim dpvac As Double = 0
                         Dim fa() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
@@ -140,7 +140,7 @@ Partial Public Class CLS_VELNOTRO
                 Dim comp As Integer = IIf(Mid(mPERIODO.Categoria, 1, 1) = "S", 1, 0)
                 'DVACA
                 'se calculan los dias de vacaciones
-                Dim antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim dias_vacaciones As Integer
                 Dim porcentaje_prima As Double
                 Dim dpvac As Double = 0
