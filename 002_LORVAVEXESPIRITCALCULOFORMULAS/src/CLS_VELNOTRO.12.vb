@@ -23,18 +23,18 @@ Partial Public Class CLS_VELNOTRO
 
             For Each mCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
 
-                ' The trailing comma makes the key end at a list separator, so key "1" does
-                ' not match the start of "10,".
-                Concepto = mCONCEPTO.Clave.Trim & ","
+                ' The key is matched whole between commas, so key "1" does not match "10" or
+                ' "01", and the last entry of the list counts too.
+                Concepto = "," & mCONCEPTO.Clave.Trim & ","
                 ' InStr gives a position, or 0 when absent, and And with True (-1) keeps it
                 ' nonzero. Only perceptions that total and are not zero count; a total of
                 ' 10,000 at a rate of 0.02 adds 200.
-                If InStr(gPARAMS02.Conceptos2pSn, Concepto) And (mCONCEPTO.TipoConcepto.Trim = "P") And (mCONCEPTO.Total <> 0) And (mCONCEPTO.Totaliza) Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", Concepto) And (mCONCEPTO.TipoConcepto.Trim = "P") And (mCONCEPTO.Total <> 0) And (mCONCEPTO.Totaliza) Then
                     mCONCEPTOS.Item("2%SN").Total += mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
                     mCONCEPTOS.Item("B2%N").Total += mCONCEPTO.Total
                 End If
 
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim & ",") Then
                     mCONCEPTOS.Item("BIETU").Total += mCONCEPTO.Total
                 End If
 
@@ -71,8 +71,7 @@ Partial Public Class CLS_VELNOTRO
                         Dim xdiasmes As Integer = Date.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
                         Dim Dollar_Hoy As Double = mCONCEPTOS.Item("50").Total
 
-                        ' A Cap2-only capture passes this test but leaves 01A.Total as it was
-                        ' and CapturaBase at 0, so an automatic 61 becomes minus 65A.
+                        ' Cap1 is converted at the exchange rate; Cap2 and Cap3 are taken as is.
                         If mCONCEPTOS.Item("01A").Cap1 <> 0 Or mCONCEPTOS.Item("01A").Cap2 <> 0 Or mCONCEPTOS.Item("01A").Cap3 <> 0 Then
                             Dim CapturaBase As Double
                             If mCONCEPTOS.Item("01A").Cap1 <> 0 Then
@@ -82,7 +81,10 @@ Partial Public Class CLS_VELNOTRO
                                 mCONCEPTOS.Item("01A").Total = mCONCEPTOS.Item("01A").Cap1 * gPARAMS02.TipoCambio
                                 CapturaBase = mCONCEPTOS.Item("01A").Total / 2
                             Else
-                                If mCONCEPTOS.Item("01A").Cap3 <> 0 Then
+                                If mCONCEPTOS.Item("01A").Cap2 <> 0 Then
+                                    mCONCEPTOS.Item("01A").Total = mCONCEPTOS.Item("01A").Cap2
+                                    CapturaBase = mCONCEPTOS.Item("01A").Total / 2
+                                ElseIf mCONCEPTOS.Item("01A").Cap3 <> 0 Then
                                     mCONCEPTOS.Item("01A").Total = mCONCEPTOS.Item("01A").Cap3
                                     CapturaBase = mCONCEPTOS.Item("01A").Total / 2
                                 End If
@@ -109,10 +111,9 @@ Partial Public Class CLS_VELNOTRO
                                 End If
                             End If
                             If mCONCEPTOS.Item("50").Cap1 <> 0 Then
-                                ' Cap1 is overwritten with the amount net of CHEQ, and that
-                                ' net value is what later runs read.
-                                mCONCEPTOS.Item("50").Cap1 = mCONCEPTOS.Item("50").Cap1 - mCONCEPTOS.Item("CHEQ").Total
-                                mCONCEPTOS.Item("50").Total = mCONCEPTOS.Item("50").Cap1
+                                ' Cap1 keeps the amount before CHEQ, and the total is taken
+                                ' net of CHEQ on every run.
+                                mCONCEPTOS.Item("50").Total = mCONCEPTOS.Item("50").Cap1 - mCONCEPTOS.Item("CHEQ").Total
                                 mCONCEPTOS.Item("50").Capturado = True
                                 mCONCEPTOS.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             Else
@@ -123,9 +124,9 @@ Partial Public Class CLS_VELNOTRO
                                         mCONCEPTOS.Item("50").Total = mCONCEPTOS.Item("50").Cap3
                                     Else
                                         ' For example, 61 of 7,000 with CHEQ of 2,000 gives
-                                        ' 2,000 less, a payout of 5,000, stored as Cap1.
-                                        mCONCEPTOS.Item("50").Cap1 = mCONCEPTOS.Item("61").Total - mCONCEPTOS.Item("CHEQ").Total
-                                        mCONCEPTOS.Item("50").Total = mCONCEPTOS.Item("50").Cap1
+                                        ' 2,000 less, a payout of 5,000; Cap1 keeps the 7,000.
+                                        mCONCEPTOS.Item("50").Cap1 = mCONCEPTOS.Item("61").Total
+                                        mCONCEPTOS.Item("50").Total = mCONCEPTOS.Item("50").Cap1 - mCONCEPTOS.Item("CHEQ").Total
                                         mCONCEPTOS.Item("50").Capturado = True
                                         mCONCEPTOS.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                                     End If
@@ -302,16 +303,8 @@ Partial Public Class CLS_VELNOTRO
             AcumulaDias = 1
         End If
 
-        Dim xFecha As String
-        If AcumulaDias Then
-            xFecha = CStr(Dia - 1) & "/" & CStr(Mes) & "/" & Date.Now.Year.ToString
-        Else
-            xFecha = CStr(Dia) & "/" & CStr(Mes) & "/" & Date.Now.Year.ToString
-        End If
-
-        ' The string is read as day/month/year only under a current culture that puts the day
-        ' first; under month-first settings, days above 12 fail to parse.
-        Dim xDate As Date = Convert.ToDateTime(xFecha)
+        ' The date is built from its parts, so the current culture plays no part.
+        Dim xDate As Date = New Date(Date.Now.Year, Mes, Dia - AcumulaDias)
         Dim Dias As Integer = DateDiff(DateInterval.Day, xDate, Date.Now)
         ' Only an anniversary already past counts. One that falls today gives 0 days, so last
         ' year's date is returned; for example, hired 15/3/2010 and run on 10/3/2024 gives
@@ -327,12 +320,7 @@ Partial Public Class CLS_VELNOTRO
                 AcumulaDias = 0
             End If
 
-            If AcumulaDias Then
-                xFecha = CStr(Dia - 1) & "/" & CStr(Mes) & "/" & (Date.Now.Year - 1).ToString
-            Else
-                xFecha = CStr(Dia) & "/" & CStr(Mes) & "/" & (Date.Now.Year - 1).ToString
-            End If
-            Return Convert.ToDateTime(xFecha)
+            Return New Date(Date.Now.Year - 1, Mes, Dia - AcumulaDias)
         End If
     End Function
 
