@@ -146,9 +146,9 @@ Partial Public Class CLS_VELNOTRO
                     ' Without a captured amount, the compensation tops 31 up to 16 minimum
                     ' wages. For example, minimum wage 60 gives 960, and a 31 total of 900
                     ' leaves 60. This needs 31 computed first, it stays zero when 31 is zero,
-                    ' and it goes negative when 31 exceeds the 16-wage amount.
+                    ' and it stays zero when 31 reaches the 16-wage amount.
                     Dim SMG As Double = SAL_MIN * 16
-                    If .Item("31").Total <> 0 Then
+                    If .Item("31").Total <> 0 And SMG > .Item("31").Total Then
                         .Item("08A").Total = SMG - .Item("31").Total
                     End If
                 End If
@@ -423,12 +423,13 @@ Partial Public Class CLS_VELNOTRO
 
                 ' When the running exempt would pass EXENTO, only what is left of EXENTO is
                 ' exempt, never below zero, and the running total is pinned at EXENTO. Slot
-                ' (2) keeps the value from the split above.
+                ' (2) takes the rest of the gross amount.
                 If (AcumEx + C_(3)) > EXENTO Then
                     C_(1) = EXENTO - AcumEx
                     If C_(1) < 0 Then
                         C_(1) = 0
                     End If
+                    C_(2) = C_(0) - C_(1)
                     C_(3) = EXENTO
                 Else
                     C_(3) = AcumEx + C_(3)
@@ -479,6 +480,7 @@ Partial Public Class CLS_VELNOTRO
                     If C_(1) < 0 Then
                         C_(1) = 0
                     End If
+                    C_(2) = C_(0) - C_(1)
                     C_(3) = EXENTO
                 Else
                     C_(3) = AcumEx + C_(3)
@@ -529,6 +531,7 @@ Partial Public Class CLS_VELNOTRO
                     If C_(1) < 0 Then
                         C_(1) = 0
                     End If
+                    C_(2) = C_(0) - C_(1)
                     C_(3) = EXENTO
                 Else
                     C_(3) = AcumEx + C_(3)
@@ -579,6 +582,7 @@ Partial Public Class CLS_VELNOTRO
                     If C_(1) < 0 Then
                         C_(1) = 0
                     End If
+                    C_(2) = C_(0) - C_(1)
                     C_(3) = EXENTO
                 Else
                     C_(3) = AcumEx + C_(3)
