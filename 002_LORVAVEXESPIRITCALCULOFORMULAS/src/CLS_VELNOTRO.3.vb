@@ -62,7 +62,8 @@ Partial Public Class CLS_VELNOTRO : Implements I_FORMULARIO
                             End With
                             'Si el limite de exencion del trabajador es mayor que la exencion permitida, se toma el exento del igualando
                             If nt > LimDeExencion Then
-                                cTMP("10C").Exento = LimDeExencion - nt
+                                cTMP("10C").Exento = Max(0.0, LimDeExencion - nt)
+                                cTMP("10C").Gravado = cTMP("10C").Total - cTMP("10C").Exento
                             End If
                         End If
                         ' The exempt share is added to the running totals, so a second call in the
@@ -544,10 +545,9 @@ Partial Public Class CLS_VELNOTRO : Implements I_FORMULARIO
                 End If
 
                 Dim antiguedad As Integer
-                ' The year count is the number of calendar-year boundaries crossed plus one, not
-                ' full years of service. A worker hired on the last day of one year, in a period
-                ' ending early the next year, gets 1 + 1 = 2.
-                antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
+                ' The year count is the completed years of service plus one. A worker hired on
+                ' the last day of one year, in a period ending early the next year, gets 0 + 1 = 1.
+                antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 Dim drTemp() As DataRow
                 ' Doubling single quotes keeps a quote in the worker type from breaking the
