@@ -86,13 +86,13 @@ Partial Public Class CLS_VELNOTRO
                     mCONCEPTOS("EX21").Total = mCONCEPTOS("21").Total
 
                     Dim mPGR1 As CLS_CONCEPTO = mCONCEPTOS("PGR1")
-                    mPGR1.Total += mCONCEPTOS("21").Total - ldblMonto
+                    mPGR1.Total += mCONCEPTOS("21").Total - mCONCEPTOS("EX21").Total
 
                     mCONCEPTOS("21").Exento = mCONCEPTOS("21").Total
                     mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
                 Else
-                    mCONCEPTOS("EX21").Total = ldblMonto
-                    mCONCEPTOS("21").Exento = ldblMonto
+                    mCONCEPTOS("EX21").Total = Math.Min(ldblMonto, mCONCEPTOS("21").Total)
+                    mCONCEPTOS("21").Exento = mCONCEPTOS("EX21").Total
                     mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
                 End If
             End If
@@ -111,7 +111,7 @@ Partial Public Class CLS_VELNOTRO
         Try
             Dim lintDias As Double = 0
             Dim ldteFRM_DO As Date
-            Dim ldteFHA_AO As String
+            Dim ldteFHA_AO As Date
             Dim ldteFHA_DO As Date
             Dim ldteFHA_AF As Date
             Dim lbolMENOR = 0
@@ -130,15 +130,14 @@ Partial Public Class CLS_VELNOTRO
 
                 ldteFRM_DO = IIf(mTRABAJADOR.FechaIngreso = #12:00:00 AM#, mTRABAJADOR.FechaAlta, mTRABAJADOR.FechaIngreso)
 
-                ' The anniversary string below is parsed with CDate. Moving 29 February to the
-                ' 28th keeps that parse valid in a non-leap exercise year.
+                ' The anniversary date below is built in the exercise year. Moving 29 February
+                ' to the 28th keeps it valid in a non-leap exercise year.
                 If mPERIODO.IsBisiesto = False And ldteFRM_DO.Day.ToString = "29" And ldteFRM_DO.Month.ToString = "2" Then 'TRABAJDOR NACIO 29 de FEBRERO : Y El año no es bisiesto
                     ldteFRM_DO = ldteFRM_DO.AddDays(-1)
                 End If
 
-                ' The string is built as day/month/year, and CDate reads it with the current
-                ' culture. The comparisons below therefore depend on a day-first date order.
-                ldteFHA_AO = ldteFRM_DO.Day.ToString & "/" & ldteFRM_DO.Month.ToString & "/" & mPERIODO.Ejercicio.ToString.Trim
+                ' The date is built from its parts, so the current culture plays no part.
+                ldteFHA_AO = New Date(mPERIODO.Ejercicio, ldteFRM_DO.Month, ldteFRM_DO.Day)
 
                 If gPARAMS02.Frecuencia_PrimaVac.Trim = "PA" Then
                     ' With PA the window is the period itself, and the flag is always set.
@@ -149,10 +148,9 @@ Partial Public Class CLS_VELNOTRO
 
                 If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
                     ' The window is the whole accumulation month, from 1/MesAcumula to
-                    ' Dias_Mes/MesAcumula of Ejercicio, for example 1/5 to 31/5. It relies on the
-                    ' same day-first parsing.
-                    ldteFHA_DO = "1/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio
-                    ldteFHA_AF = mPERIODO.Dias_Mes & "/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio
+                    ' Dias_Mes/MesAcumula of Ejercicio, for example 1/5 to 31/5.
+                    ldteFHA_DO = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, 1)
+                    ldteFHA_AF = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, mPERIODO.Dias_Mes)
                     ' With IM the premium is paid only in the first period of the month, and with
                     ' FM only in the last period.
                     If mPERIODO.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then lbolFLAG_MES = True
@@ -220,8 +218,8 @@ Partial Public Class CLS_VELNOTRO
                             mCONCEPTOS("21").Exento = mCONCEPTOS("21").Total
                             mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
                         Else
-                            mCONCEPTOS("EX21").Total = ldblMonto
-                            mCONCEPTOS("21").Exento = ldblMonto
+                            mCONCEPTOS("EX21").Total = Math.Min(ldblMonto, mCONCEPTOS("21").Total)
+                            mCONCEPTOS("21").Exento = mCONCEPTOS("EX21").Total
                             mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
                         End If
                     End If
@@ -286,12 +284,12 @@ Partial Public Class CLS_VELNOTRO
                 If ldblMonto > mCONCEPTOS("21").Total And mCONCEPTOS("21").Total > 0 Then
                     mCONCEPTOS("EX21").Total = mCONCEPTOS("21").Total
                     Dim mPGR1 As CLS_CONCEPTO = mCONCEPTOS("PGR1")
-                    mPGR1.Total += mCONCEPTOS("21").Total - ldblMonto
+                    mPGR1.Total += mCONCEPTOS("21").Total - mCONCEPTOS("EX21").Total
                     mCONCEPTOS("21").Exento = mCONCEPTOS("21").Total
                     mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
                 Else
-                    mCONCEPTOS("EX21").Total = ldblMonto
-                    mCONCEPTOS("21").Exento = ldblMonto
+                    mCONCEPTOS("EX21").Total = Math.Min(ldblMonto, mCONCEPTOS("21").Total)
+                    mCONCEPTOS("21").Exento = mCONCEPTOS("EX21").Total
                     mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
                 End If
             End If
