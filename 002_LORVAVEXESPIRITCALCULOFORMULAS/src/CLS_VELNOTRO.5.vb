@@ -110,9 +110,9 @@ Partial Public Class CLS_VELNOTRO
                   And Mid(trab.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then consMAS = 1
 
 
-                ' DateDiff by year counts changes of year number, not full anniversaries. Entry in
-                ' December with a period end the following January gives 1 + 1 = 2.
-                Dim antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Completed years of service plus one. Entry in December with a period end the
+                ' following January gives 0 + 1 = 1.
+                Dim antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
 
                 ' If no row matches the worker type and seniority, valor stays 0. The bonus then
@@ -245,7 +245,7 @@ Partial Public Class CLS_VELNOTRO
                 Dim f02I As Double = mCONCEPTOS.Item("02G").Cap3 'Inasistencias
                 Dim diasVacaciones As Double = mCONCEPTOS.Item("DVAC").Total
                 Dim faltas As Double = mCONCEPTOS.Item("02T").Cap1
-                Dim strSQL As String = "(cve146='" & .Clave.Trim & "') and (fha194>='" & Format(mPERIODO.FechaCorteInicial, "dd/MM/yyyy") & "' and fha194<='" & Format(mPERIODO.FechaCorteFinal, "dd/MM/yyyy") & "') and (tipo='F' or tipo='I' or tipo='S')"
+                Dim strSQL As String = "(cve146='" & .Clave.Trim & "') and (fha194>=#" & Format(mPERIODO.FechaCorteInicial, "MM/dd/yyyy") & "# and fha194<=#" & Format(mPERIODO.FechaCorteFinal, "MM/dd/yyyy") & "#) and (tipo='F' or tipo='I' or tipo='S')"
                 Dim drs() As DataRow = gdtFALTAS.Select(strSQL)
                 Dim i As Double = drs.Length
                 Dim sMinDF As Double = gPARAMS02.SalarioMinimoDf
@@ -362,7 +362,7 @@ Partial Public Class CLS_VELNOTRO
                 Dim f02I As Double = mCONCEPTOS.Item("02G").Cap3 'Inasistencias
                 Dim diasVacaciones As Double = mCONCEPTOS.Item("DVAC").Total
                 Dim faltas As Double = mCONCEPTOS.Item("02T").Cap1
-                Dim strSQL As String = "(cve146='" & .Clave.Trim & "') and (fha194>='" & Format(mPERIODO.FechaCorteInicial, "dd/MM/yyyy") & "' and fha194<='" & Format(mPERIODO.FechaCorteFinal, "dd/MM/yyyy") & "') and (tipo='F' or tipo='I' or tipo='S')"
+                Dim strSQL As String = "(cve146='" & .Clave.Trim & "') and (fha194>=#" & Format(mPERIODO.FechaCorteInicial, "MM/dd/yyyy") & "# and fha194<=#" & Format(mPERIODO.FechaCorteFinal, "MM/dd/yyyy") & "#) and (tipo='F' or tipo='I' or tipo='S')"
                 Dim drs() As DataRow = gdtFALTAS.Select(strSQL)
                 Dim i As Double = drs.Length
                 Dim sMinDF As Double = gPARAMS02.SalarioMinimoDf
