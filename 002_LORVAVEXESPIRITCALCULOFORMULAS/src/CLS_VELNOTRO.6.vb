@@ -490,16 +490,16 @@ Partial Public Class CLS_VELNOTRO
             lDNOMC1 = lConceptos("DNOM").Total + lConceptos("DPEND").Total
 
             ' Example: PGR1 1400 over 14 days: 100 * 30.4166 = 3041.66.
-            mSBC = (lConceptos("PGR1").Total / lDNOMC1) * mDias
+            mSBC = IIf(lDNOMC1 <> 0, (lConceptos("PGR1").Total / lDNOMC1) * mDias, 0)
             If lConceptos("PGR1").Cap1 <> 0 Then
                 lConceptos("PGR1").Total = lConceptos("PGR1").Cap1
-                mSBC = (lConceptos("PGR1").Total / lDNOMC1) * mDias
+                mSBC = IIf(lDNOMC1 <> 0, (lConceptos("PGR1").Total / lDNOMC1) * mDias, 0)
             ElseIf lConceptos("PGR1").Cap2 <> 0 Then
                 lConceptos("PGR1").Total = lConceptos("PGR1").Cap2
-                mSBC = (lConceptos("PGR1").Total / lDNOMC1) * mDias
+                mSBC = IIf(lDNOMC1 <> 0, (lConceptos("PGR1").Total / lDNOMC1) * mDias, 0)
             ElseIf lConceptos("PGR1").Cap3 <> 0 Then
                 lConceptos("PGR1").Total = lConceptos("PGR1").Cap3
-                mSBC = (lConceptos("PGR1").Total / lDNOMC1) * mDias
+                mSBC = IIf(lDNOMC1 <> 0, (lConceptos("PGR1").Total / lDNOMC1) * mDias, 0)
             End If
 
             Dim mTI1 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(mSBC)
