@@ -46,8 +46,8 @@ Partial Public Class CLS_VELNOTRO
         End Try
     End Function
     ''' <summary>
-    ''' Total changes only for a nonzero Cap1 of 51E, or a nonzero Cap2 or Cap3 of 56C, checked in
-    ''' that order. When all of these are zero, Total keeps its previous value.
+    ''' Total changes only for a nonzero Cap1, Cap2 or Cap3 of 51E, checked in that order. When all
+    ''' of these are zero, Total keeps its previous value.
     ''' </summary>
     Public Function d_51E_ComplementoSubsidioEmpleo(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                       ByVal mPERIODO As CLS_PERIODO, _
@@ -59,9 +59,9 @@ Partial Public Class CLS_VELNOTRO
             With mCONCEPTOS
                 If .Item("51E").Cap1 <> 0 Then
                     .Item("51E").Total = .Item("51E").Cap1
-                ElseIf .Item("56C").Cap2 <> 0 Then
+                ElseIf .Item("51E").Cap2 <> 0 Then
                     .Item("51E").Total = .Item("51E").Cap2
-                ElseIf .Item("56C").Cap3 <> 0 Then
+                ElseIf .Item("51E").Cap3 <> 0 Then
                     .Item("51E").Total = .Item("51E").Cap3
                 End If
             End With
@@ -387,10 +387,10 @@ Partial Public Class CLS_VELNOTRO
                     Dim Kym_st As Integer
                     Dim KSh_st As Integer
 
-                    ' The newest rate row dated no later than now is used. If no row matches,
-                    ' every rate and cap stays zero, so every quota comes out as 0. A DBNull
-                    ' column also counts as 0.
-                    Dim row() As DataRow = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    ' The newest rate row dated no later than the period start is used. If no
+                    ' row matches, every rate and cap stays zero, so every quota comes out as 0.
+                    ' A DBNull column also counts as 0.
+                    Dim row() As DataRow = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If row.Length > 0 Then
                         Dim rowPorc As DataRow = row(0)
 
