@@ -52,7 +52,7 @@ Partial Public Class CLS_VELNOTRO
                                 If mTRABAJADOR.FechaUltimoMov >= FECHAINI And mTRABAJADOR.FechaUltimoMov <= FECHAFIN Then FECHAINI = mTRABAJADOR.FechaUltimoMov
                                 ' Rows are matched by the trimmed worker key, type 'I' and
                                 ' classification 'M'.
-                                Dim FILTRO As String = "(CLAVE_TRABAJADOR='" + mTRABAJADOR.Clave.Trim + "') and (FECHA>='" + Format(FECHAINI, "dd/MM/yyyy") + "' and FECHA<='" + Format(FECHAFIN, "dd/MM/yyyy") + "') and (tipo ='I') and (clasificacion = 'M')"
+                                Dim FILTRO As String = "(CLAVE_TRABAJADOR='" + mTRABAJADOR.Clave.Trim + "') and (FECHA>=#" + Format(FECHAINI, "MM/dd/yyyy") + "# and FECHA<=#" + Format(FECHAFIN, "MM/dd/yyyy") + "#) and (tipo ='I') and (clasificacion = 'M')"
                                 Dim faltas() As System.Data.DataRow
                                 ' Select returns an empty array when nothing matches, so the
                                 ' count becomes 0 rather than failing.
@@ -104,7 +104,7 @@ Partial Public Class CLS_VELNOTRO
                                 End If
 
                                 If mTRABAJADOR.FechaUltimoMov >= FECHAINI And mTRABAJADOR.FechaUltimoMov <= FECHAFIN Then FECHAINI = mTRABAJADOR.FechaUltimoMov
-                                Dim FILTRO As String = "(CLAVE_TRABAJADOR='" + mTRABAJADOR.Clave.Trim + "') and (FECHA>='" + Format(FECHAINI, "dd/MM/yyyy") + "' and FECHA<='" + Format(FECHAFIN, "dd/MM/yyyy") + "') and (tipo ='I') and (clasificacion = 'T')"
+                                Dim FILTRO As String = "(CLAVE_TRABAJADOR='" + mTRABAJADOR.Clave.Trim + "') and (FECHA>=#" + Format(FECHAINI, "MM/dd/yyyy") + "# and FECHA<=#" + Format(FECHAFIN, "MM/dd/yyyy") + "#) and (tipo ='I') and (clasificacion = 'T')"
                                 Dim faltas() As System.Data.DataRow
                                 faltas = gdtINCAPACIDADES.Select(FILTRO)
                                 total = faltas.Length
@@ -149,7 +149,7 @@ Partial Public Class CLS_VELNOTRO
                                 If mTRABAJADOR.FechaUltimoMov >= FECHAINI And mTRABAJADOR.FechaUltimoMov <= FECHAFIN Then FECHAINI = mTRABAJADOR.FechaUltimoMov
                                 ' Type 'O' selects solidarity leave records. The dates are
                                 ' inclusive at both ends, as for disabilities.
-                                Dim FILTRO As String = "(cve146='" + mTRABAJADOR.Clave.Trim() + "') and (fha194>='" + Format(FECHAINI, "dd/MM/yyyy") + "' and fha194<='" + Format(FECHAFIN, "dd/MM/yyyy") + "') and (tipo ='O')"
+                                Dim FILTRO As String = "(cve146='" + mTRABAJADOR.Clave.Trim() + "') and (fha194>=#" + Format(FECHAINI, "MM/dd/yyyy") + "# and fha194<=#" + Format(FECHAFIN, "MM/dd/yyyy") + "#) and (tipo ='O')"
                                 Dim faltas() As System.Data.DataRow
                                 faltas = MOD_TABLAS.gdtFALTAS.Select(FILTRO)
                                 total = faltas.Length
@@ -201,7 +201,7 @@ Partial Public Class CLS_VELNOTRO
                                     FECHAFIN = .FechaFinal
                                 End If
                                 If mTRABAJADOR.FechaUltimoMov >= FECHAINI And mTRABAJADOR.FechaUltimoMov <= FECHAFIN Then FECHAINI = mTRABAJADOR.FechaUltimoMov
-                                Dim FILTRO As String = "(cve146='" + mTRABAJADOR.Clave.Trim() + "') and (fha194>='" + Format(FECHAINI, "dd/MM/yyyy") + "' and fha194<='" + Format(FECHAFIN, "dd/MM/yyyy") + "') and (tipo ='P')"
+                                Dim FILTRO As String = "(cve146='" + mTRABAJADOR.Clave.Trim() + "') and (fha194>=#" + Format(FECHAINI, "MM/dd/yyyy") + "# and fha194<=#" + Format(FECHAFIN, "MM/dd/yyyy") + "#) and (tipo ='P')"
                                 Dim faltas() As System.Data.DataRow
                                 faltas = MOD_TABLAS.gdtFALTAS.Select(FILTRO)
                                 total = faltas.Length
@@ -249,10 +249,10 @@ Partial Public Class CLS_VELNOTRO
                                     FECHAFIN = .FechaFinal
                                 End If
                                 If mTRABAJADOR.FechaUltimoMov >= FECHAINI And mTRABAJADOR.FechaUltimoMov <= FECHAFIN Then FECHAINI = mTRABAJADOR.FechaUltimoMov
-                                Dim FILTRO As String = "(cve146='" + mTRABAJADOR.Clave.Trim() + "') and (fha194>='" + Format(FECHAINI, "dd/MM/yyyy") + "' and fha194<='" + Format(FECHAFIN, "dd/MM/yyyy") + "') and (tipo ='R')"
+                                Dim FILTRO As String = "(cve146='" + mTRABAJADOR.Clave.Trim() + "') and (fha194>=#" + Format(FECHAINI, "MM/dd/yyyy") + "# and fha194<=#" + Format(FECHAFIN, "MM/dd/yyyy") + "#) and (tipo ='R')"
                                 Dim faltas() As System.Data.DataRow
                                 faltas = MOD_TABLAS.gdtFALTAS.Select(FILTRO)
-                                total = 0
+                                total = faltas.Length
 
                                 If mTRABAJADOR.ClaveTipoNomina.Trim() = "1" And total > 6 Then
                                     total = 6
@@ -295,7 +295,7 @@ Partial Public Class CLS_VELNOTRO
                                     FECHAFIN = .FechaFinal
                                 End If
                                 If mTRABAJADOR.FechaUltimoMov >= FECHAINI And mTRABAJADOR.FechaUltimoMov <= FECHAFIN Then FECHAINI = mTRABAJADOR.FechaUltimoMov
-                                Dim FILTRO As String = "(cve146='" + mTRABAJADOR.Clave.Trim() + "') and (fha194>='" + Format(FECHAINI, "dd/MM/yyyy") + "' and fha194<='" + Format(FECHAFIN, "dd/MM/yyyy") + "') and (tipo ='S')"
+                                Dim FILTRO As String = "(cve146='" + mTRABAJADOR.Clave.Trim() + "') and (fha194>=#" + Format(FECHAINI, "MM/dd/yyyy") + "# and fha194<=#" + Format(FECHAFIN, "MM/dd/yyyy") + "#) and (tipo ='S')"
                                 Dim faltas() As System.Data.DataRow
                                 faltas = MOD_TABLAS.gdtFALTAS.Select(FILTRO)
                                 total = faltas.Length
@@ -343,7 +343,7 @@ Partial Public Class CLS_VELNOTRO
                                     FECHAFIN = .FechaFinal
                                 End If
                                 If mTRABAJADOR.FechaUltimoMov >= FECHAINI And mTRABAJADOR.FechaUltimoMov <= FECHAFIN Then FECHAINI = mTRABAJADOR.FechaUltimoMov
-                                Dim FILTRO As String = "(cve146='" + mTRABAJADOR.Clave.Trim() + "') and (fha194>='" + Format(FECHAINI, "dd/MM/yyyy") + "' and fha194<='" + Format(FECHAFIN, "dd/MM/yyyy") + "') and (tipo ='K')"
+                                Dim FILTRO As String = "(cve146='" + mTRABAJADOR.Clave.Trim() + "') and (fha194>=#" + Format(FECHAINI, "MM/dd/yyyy") + "# and fha194<=#" + Format(FECHAFIN, "MM/dd/yyyy") + "#) and (tipo ='K')"
                                 Dim faltas() As System.Data.DataRow
                                 faltas = MOD_TABLAS.gdtAUSENTISMOSc.Select(FILTRO)
                                 total = faltas.Length
@@ -389,7 +389,7 @@ Partial Public Class CLS_VELNOTRO
                                     FECHAFIN = .FechaFinal
                                 End If
                                 If mTRABAJADOR.FechaUltimoMov >= FECHAINI And mTRABAJADOR.FechaUltimoMov <= FECHAFIN Then FECHAINI = mTRABAJADOR.FechaUltimoMov
-                                Dim FILTRO As String = "(cve146='" + mTRABAJADOR.Clave.Trim() + "') and (fha194>='" + Format(FECHAINI, "dd/MM/yyyy") + "' and fha194<='" + Format(FECHAFIN, "dd/MM/yyyy") + "') and (tipo ='Z')"
+                                Dim FILTRO As String = "(cve146='" + mTRABAJADOR.Clave.Trim() + "') and (fha194>=#" + Format(FECHAINI, "MM/dd/yyyy") + "# and fha194<=#" + Format(FECHAFIN, "MM/dd/yyyy") + "#) and (tipo ='Z')"
                                 Dim faltas() As System.Data.DataRow
                                 faltas = MOD_TABLAS.gdtAUSENTISMOSc.Select(FILTRO)
                                 total = faltas.Length
@@ -477,7 +477,7 @@ Partial Public Class CLS_VELNOTRO
                                     FECHAFIN = .FechaFinal
                                 End If
                                 If mTRABAJADOR.FechaUltimoMov >= FECHAINI And mTRABAJADOR.FechaUltimoMov <= FECHAFIN Then FECHAINI = mTRABAJADOR.FechaUltimoMov
-                                Dim FILTRO As String = "(cve146='" + mTRABAJADOR.Clave.Trim() + "') and (fha194>='" + Format(FECHAINI, "dd/MM/yyyy") + "' and fha194<='" + Format(FECHAFIN, "dd/MM/yyyy") + "') and (tipo ='C')"
+                                Dim FILTRO As String = "(cve146='" + mTRABAJADOR.Clave.Trim() + "') and (fha194>=#" + Format(FECHAINI, "MM/dd/yyyy") + "# and fha194<=#" + Format(FECHAFIN, "MM/dd/yyyy") + "#) and (tipo ='C')"
                                 Dim faltas() As System.Data.DataRow
                                 faltas = MOD_TABLAS.gdtAUSENTISMOSc.Select(FILTRO)
                                 total = faltas.Length
@@ -519,7 +519,7 @@ Partial Public Class CLS_VELNOTRO
                                     FECHAFIN = .FechaFinal
                                 End If
                                 If mTRABAJADOR.FechaUltimoMov >= FECHAINI And mTRABAJADOR.FechaUltimoMov <= FECHAFIN Then FECHAINI = mTRABAJADOR.FechaUltimoMov
-                                Dim FILTRO As String = "(cve146='" + mTRABAJADOR.Clave.Trim() + "') and (fha194>='" + Format(FECHAINI, "dd/MM/yyyy") + "' and fha194<='" + Format(FECHAFIN, "dd/MM/yyyy") + "') and (tipo ='D')"
+                                Dim FILTRO As String = "(cve146='" + mTRABAJADOR.Clave.Trim() + "') and (fha194>=#" + Format(FECHAINI, "MM/dd/yyyy") + "# and fha194<=#" + Format(FECHAFIN, "MM/dd/yyyy") + "#) and (tipo ='D')"
                                 Dim faltas() As System.Data.DataRow
                                 faltas = MOD_TABLAS.gdtAUSENTISMOSc.Select(FILTRO)
                                 total = faltas.Length
