@@ -521,8 +521,8 @@ SALIR_FONDO_AHORRO_:
                         mCONCEPTO.Total = 0
                     End If
                 Else
-                    ' The same rule as the employee settlement, including the use of 54.
-                    mCONCEPTO.Total = mCONCEPTOS("54").AcumuladoAnual - mCONCEPTOS("71").Total / 2
+                    ' The same rule as the employee settlement, but on the company fund 54A.
+                    mCONCEPTO.Total = mCONCEPTOS("54A").AcumuladoAnual - mCONCEPTOS("71").Total / 2
                 End If
             End With
 
