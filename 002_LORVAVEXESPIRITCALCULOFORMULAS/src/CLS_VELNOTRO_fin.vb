@@ -238,12 +238,12 @@ Partial Public Class CLS_VELNOTRO_fin
                         Else
                             If .Item("19").Cap1 <> 0 Then
                                 ' InStr returns the match position, so any non-zero result is
-                                ' a hit and no premium is paid. The test is a substring search
-                                ' in the parameter text, not an exact item match. Leaving here
+                                ' a hit and no premium is paid. Each list, wrapped in commas, is searched
+                                ' for ",key,", so only a whole item matches. Leaving here
                                 ' also skips adding EX19 to EXEN below.
-                                If InStr(gPARAMS02.NoPagaPrimaDominicalTT, TRABAJADOR.TipoTrabajador.Trim) Then Exit Function
-                                If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, TRABAJADOR.ClaveDepartamento.Trim) Then Exit Function
-                                If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, TRABAJADOR.ClavePuesto.Trim) Then Exit Function
+                                If TRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & TRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then Exit Function
+                                If TRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & TRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                                If TRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & TRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then Exit Function
                                 ' A worker whose rest day is Sunday gets no premium.
                                 If (TRABAJADOR.Descanso1.Trim = "DOMINGO") Or (TRABAJADOR.Descanso2.Trim = "DOMINGO") Then Exit Function
 
@@ -365,14 +365,12 @@ Partial Public Class CLS_VELNOTRO_fin
                         ' and the leave day count.
                         lngDias = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
 
-                        ' lngDias is an Integer, so this assignment already rounds the
-                        ' quotient to the nearest whole number, with halves going to even. 548
-                        ' days gives 2 years and 547 gives 1, so the truncation below has
-                        ' nothing left to drop.
-                        lngDias = lngDias / 365
+                        ' Integer division drops the fraction of a year, so 548 days and 547
+                        ' days both give 1 year.
+                        lngDias = lngDias \ 365
                         Dim x = Decimal.Truncate(lngDias)
                         lngDias = Convert.ToInt32(x)
-                        ' Less than half a year still looks up the row for 1 year.
+                        ' Less than a whole year still looks up the row for 1 year.
                         lngDias = IIf(lngDias <= 0, 1, lngDias)
 
                         dblVacacionesProporcionales = 0
@@ -485,10 +483,8 @@ Partial Public Class CLS_VELNOTRO_fin
                     'Si no es finiquito por renuncia
                     If mFINIQUITO.ClaveFiniquito.Trim() <> "F09" Then
 
-                        ' The year comes from the system clock, not from the leave date. Day
-                        ' and month are both 1, so the text parses the same whichever order
-                        ' the culture uses.
-                        FechaInicioAño = "01/01/" & System.DateTime.Now.Year.ToString()
+                        ' Counting starts on 1 January of the year of the leave date.
+                        FechaInicioAño = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
                         ' For a worker hired during the year, counting starts at the hire
                         ' date.
@@ -535,7 +531,7 @@ Partial Public Class CLS_VELNOTRO_fin
 
                         lngDias = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
 
-                        lngDias = lngDias / 365
+                        lngDias = lngDias \ 365
                         Dim x = Decimal.Truncate(lngDias)
                         lngDias = Convert.ToInt32(x)
                         lngDias = IIf(lngDias <= 0, 1, lngDias)
@@ -616,8 +612,8 @@ Partial Public Class CLS_VELNOTRO_fin
                             .Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0.0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0.0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -633,8 +629,8 @@ Partial Public Class CLS_VELNOTRO_fin
                             .Cap1 = mFINIQUITO.AntiguedadMonto / .Cap3
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0.0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * .Cap3
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * .Cap3
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0.0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * .Cap3
@@ -1022,7 +1018,7 @@ Partial Public Class CLS_VELNOTRO_fin
                     End If
                     .Exento = .Total
 
-                    mCONCEPTOS.Item("EX44").Total = .Exento
+                    mCONCEPTOS.Item("EX44").Total += .Exento
                 Else
                     If mSALDOS.Item("54A") IsNot Nothing Then
                         .Total = mSALDOS.Item("54A").Saldo
@@ -1107,7 +1103,7 @@ Partial Public Class CLS_VELNOTRO_fin
 
                 If .Item("45").Capturado Then
                     dblMonto = .Item("45").Cap1
-                    dblMonto = .Item("45").Cap2
+                    If .Item("45").Cap2 <> 0 Then dblMonto = .Item("45").Cap2
                 Else
                     Dim dblPorcentaje As Double
 
@@ -1275,7 +1271,7 @@ Partial Public Class CLS_VELNOTRO_fin
                         .Total = 0.0
                     End If
                 Else
-                    If mSALDOS.Item("49Y") IsNot Nothing Then
+                    If mSALDOS.Item("64") IsNot Nothing Then
                         .Total = mSALDOS.Item("64").Saldo
                     End If
                 End If
@@ -1534,18 +1530,18 @@ Partial Public Class CLS_VELNOTRO_fin
                             ' In proportional mode the days are DiasCalculoInfonavit minus
                             ' every absence row (F, O, P, R, S) and incapacity row (I, M, T)
                             ' since the credit start, floored at zero. The date bounds are
-                            ' written as dd/MM/yyyy text.
+                            ' written as #MM/dd/yyyy# date literals.
                             If mTRABAJADOR.InfonavitProporcional Then
                                 Dias = mTRABAJADOR.DiasCalculoInfonavit
 
                                 'Se toma desde el inicio de credito
-                                SQL = "(cve146='" + TRABAJADOR.Clave.Trim.Replace("'", "''") + "') and (fha194>='" + Format(TRABAJADOR.FechaIniciaCredito, "dd/MM/yyyy") + "' and fha194<='" + Format(PERIODO.FechaFinal, "dd/MM/yyyy") + "') and (tipo IN ('F','O','P','R','S'))"
+                                SQL = "(cve146='" + TRABAJADOR.Clave.Trim.Replace("'", "''") + "') and (fha194>=#" + Format(TRABAJADOR.FechaIniciaCredito, "MM/dd/yyyy") + "# and fha194<=#" + Format(PERIODO.FechaFinal, "MM/dd/yyyy") + "#) and (tipo IN ('F','O','P','R','S'))"
 
                                 filas = MOD_TABLAS.gdtFALTAS.Select(SQL)
 
                                 DiasAusentimos = filas.Length
 
-                                SQL = "(CLAVE_TRABAJADOR='" + TRABAJADOR.Clave.Trim.Replace("'", "''") + "') and (FECHA>='" + Format(TRABAJADOR.FechaIniciaCredito, "dd/MM/yyyy") + "' and FECHA<='" + Format(PERIODO.FechaFinal, "dd/MM/yyyy") + "') and (tipo in ('I','M','T'))"
+                                SQL = "(CLAVE_TRABAJADOR='" + TRABAJADOR.Clave.Trim.Replace("'", "''") + "') and (FECHA>=#" + Format(TRABAJADOR.FechaIniciaCredito, "MM/dd/yyyy") + "# and FECHA<=#" + Format(PERIODO.FechaFinal, "MM/dd/yyyy") + "#) and (tipo in ('I','M','T'))"
 
                                 filas = MOD_TABLAS.gdtINCAPACIDADES.Select(SQL)
 
@@ -2074,7 +2070,7 @@ Partial Public Class CLS_VELNOTRO_fin
                             fecha_inicio_periodo = TRABAJADOR.FechaUltimoMov
                         End If
 
-                        sql = "(CLAVE_TRABAJADOR='" + TRABAJADOR.Clave.Trim.Replace("'", "''") + "') and (FECHA>='" + Format(fecha_inicio_periodo, "dd/MM/yyyy") + "' and FECHA<='" + Format(fecha_fin_periodo, "dd/MM/yyyy") + "') and (clasificacion ='M')"
+                        sql = "(CLAVE_TRABAJADOR='" + TRABAJADOR.Clave.Trim.Replace("'", "''") + "') and (FECHA>=#" + Format(fecha_inicio_periodo, "MM/dd/yyyy") + "# and FECHA<=#" + Format(fecha_fin_periodo, "MM/dd/yyyy") + "#) and (clasificacion ='M')"
 
                         filas = MOD_TABLAS.gdtINCAPACIDADES.Select(sql)
                         contadorIncapacidades = filas.Length
@@ -2130,7 +2126,7 @@ Partial Public Class CLS_VELNOTRO_fin
                             fecha_inicio_periodo = TRABAJADOR.FechaUltimoMov
                         End If
 
-                        sql = "(CLAVE_TRABAJADOR='" + TRABAJADOR.Clave.Trim.Replace("'", "''") + "') and (FECHA>='" + Format(fecha_inicio_periodo, "dd/MM/yyyy") + "' and FECHA<='" + Format(fecha_fin_periodo, "dd/MM/yyyy") + "') and (clasificacion ='T')"
+                        sql = "(CLAVE_TRABAJADOR='" + TRABAJADOR.Clave.Trim.Replace("'", "''") + "') and (FECHA>=#" + Format(fecha_inicio_periodo, "MM/dd/yyyy") + "# and FECHA<=#" + Format(fecha_fin_periodo, "MM/dd/yyyy") + "#) and (clasificacion ='T')"
 
                         filas = MOD_TABLAS.gdtINCAPACIDADES.Select(sql)
                         contadorIncapacidades = filas.Length
@@ -2187,7 +2183,7 @@ Partial Public Class CLS_VELNOTRO_fin
                             fecha_inicio_periodo = TRABAJADOR.FechaUltimoMov
                         End If
 
-                        sql = "(cve146='" + TRABAJADOR.Clave.Trim.Replace("'", "''") + "')"
+                        sql = "(cve146='" + TRABAJADOR.Clave.Trim.Replace("'", "''") + "') and (fha194>=#" + Format(fecha_inicio_periodo, "MM/dd/yyyy") + "# and fha194<=#" + Format(fecha_fin_periodo, "MM/dd/yyyy") + "#)"
 
                         filas = MOD_TABLAS.gdtFALTAS.Select(sql)
                         contadorFaltasInjustificada = filas.Length
@@ -2298,9 +2294,9 @@ Partial Public Class CLS_VELNOTRO_fin
             End If
 
 
-            fecha_ini_nom = CDate("23/" & mes & "/" & año)
+            fecha_ini_nom = New Date(año, mes, 23)
 
-            fecha_corte_final = CDate("22/" & PERIODO.FechaCorteFinal.Month.ToString & "/" & PERIODO.FechaCorteFinal.Year.ToString)
+            fecha_corte_final = New Date(PERIODO.FechaCorteFinal.Year, PERIODO.FechaCorteFinal.Month, 22)
 
             DiasAusentimos = TRABAJADOR.GetAusentismos
 
