@@ -207,7 +207,7 @@ Partial Public Class CLS_WELDETEC : Implements I_FORMULARIO
                                     If .Item("19").Total < 0 Then
                                         .Item("EX19").Total = .Item("19").Total
                                         .Item("19").Exento = (.Item("19").Total)
-                                        .Item("19").Gravado = .Item("19").Total + .Item("19").Exento
+                                        .Item("19").Gravado = .Item("19").Total - .Item("19").Exento
                                     Else
                                         .Item("EX19").Total = (SalMin * .Item("19").Cap1)
                                         .Item("19").Exento = (SalMin * .Item("19").Cap1)
@@ -380,15 +380,16 @@ Fin:
                             .Item("21").Exento = LimiteExentoDisp
                             .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                         Else
-                            ' With no limit left, 0.01 is recorded as exempt while the full total
-                            ' stays taxable, so Exento plus Gravado equals Total + 0.01.
+                            ' With no limit left, 0.01 is recorded as exempt and the rest of the
+                            ' total stays taxable, never below 0.
                             .Item("EX21").Total = 0.01
                             .Item("21").Exento = 0.01
-                            .Item("21").Gravado = .Item("21").Total
+                            .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
+                            If .Item("21").Gravado < 0 Then .Item("21").Gravado = 0
                         End If
                     End If
                 Else
-                    If LimiteExento > .Item("21").Total And .Item("21").Total > 0 Then
+                    If .Item("21").Total > LimiteExento Then
                         .Item("EX21").Total = LimiteExento
                         .Item("21").Exento = LimiteExento
                         .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
@@ -513,7 +514,7 @@ Fin:
                             End If
                         End If
                     Else
-                        If LimiteExento > .Item("21").Total And .Item("21").Total > 0 Then
+                        If .Item("21").Total > LimiteExento Then
                             .Item("EX21").Total = LimiteExento
                             .Item("21").Exento = LimiteExento
                             .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
