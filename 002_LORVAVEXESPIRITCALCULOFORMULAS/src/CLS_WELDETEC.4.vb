@@ -203,13 +203,12 @@ Partial Public Class CLS_WELDETEC
                     ' days worked. With a limit of 100 a day and 20 days, at most 2000 is exempt.
                     EXE = IIf(.Item("45").Total <= ValesDespensaExentosMensual, .Item("45").Total, ValesDespensaExentosMensual)
 
-                    ' The exempt amount for concept 45 is also stored as the exempt part of
-                    ' concept 49, so 49's taxable part below depends on this method having run.
+                    ' The exempt and taxable split of the vouchers is kept on concept 45; EX49
+                    ' holds the exempt amount.
                     .Item("EX49").Total = EXE
                     .Item("45").Exento = EXE
-                    .Item("49").Exento = EXE
 
-                    .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                    .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
                 Else
                     .Item("45").Total = 0
                 End If
@@ -554,17 +553,17 @@ Partial Public Class CLS_WELDETEC
                     'Ene-2014
 
                     .Item("PGR1").Total = .Item("PGR1").Cap1
-                    BaseGravadaPrm = .Item("PGR1").Total / Suma_Dias_Prima * 30.4166
+                    If Suma_Dias_Prima > 0 Then BaseGravadaPrm = .Item("PGR1").Total / Suma_Dias_Prima * 30.4166 Else BaseGravadaPrm = 0
 
                 ElseIf .Item("PGR1").Cap2 <> 0 Then
                     'Ene-2014
                     .Item("PGR1").Total = .Item("PGR1").Cap2
-                    BaseGravadaPrm = .Item("PGR1").Total / Suma_Dias_Prima * 30.4166
+                    If Suma_Dias_Prima > 0 Then BaseGravadaPrm = .Item("PGR1").Total / Suma_Dias_Prima * 30.4166 Else BaseGravadaPrm = 0
 
                 ElseIf .Item("PGR1").Cap3 <> 0 Then
                     'Ene-2014
                     .Item("PGR1").Total = .Item("PGR1").Cap3
-                    BaseGravadaPrm = .Item("PGR1").Total / Suma_Dias_Prima * 30.4166
+                    If Suma_Dias_Prima > 0 Then BaseGravadaPrm = .Item("PGR1").Total / Suma_Dias_Prima * 30.4166 Else BaseGravadaPrm = 0
 
                 End If
 
