@@ -97,10 +97,10 @@ Partial Public Class CLS_WELDETEC
                         PrimaDominical = (gConceptos("10").Total + gConceptos("19").Total + gConceptos("18").Total + gConceptos("17").Total + gConceptos("45").Total) / mTRABAJADOR.DiasTrabajados
                         'Salario Integrado del Periodo Anterior
                         SBC = mTRABAJADOR.SalarioIntegradoAnterior
-                        ' Only the newest rate row dated no later than now is used. If no row
+                        ' Only the newest rate row dated no later than the period start is used. If no row
                         ' matches, the rates keep their earlier values, which are zero on the
                         ' first pass. A null column counts as zero.
-                        Dim drPORCIMSS() As DataRow = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                        Dim drPORCIMSS() As DataRow = dbPORCIMSS.Select("FECHA<=#" & gPeriodo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                         If drPORCIMSS.Length > 0 Then
                             Dim rPORCIMSS As DataRow = drPORCIMSS(0)
                             TasaRetiro = IIf(Not IsDBNull(rPORCIMSS("cpt")), rPORCIMSS("cpt"), 0)
@@ -148,7 +148,7 @@ Partial Public Class CLS_WELDETEC
                         PrimaDominical = (gConceptos("10").Total + gConceptos("19").Total + gConceptos("18").Total + gConceptos("17").Total + gConceptos("45").Total) / mTRABAJADOR.DiasTrabajados
                         'Salario Integrado de la Nomina Actual
                         SBC = mTRABAJADOR.SueldoIntegrado
-                        drPORCIMSS = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                        drPORCIMSS = dbPORCIMSS.Select("FECHA<=#" & gPeriodo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                         If drPORCIMSS.Length > 0 Then
                             Dim rPORCIMSS As DataRow = drPORCIMSS(0)
                             TasaRetiro = IIf(Not IsDBNull(rPORCIMSS("cpt")), rPORCIMSS("cpt"), 0)
@@ -160,7 +160,8 @@ Partial Public Class CLS_WELDETEC
                             IVST = IIf(Not IsDBNull(rPORCIMSS("ivst")), rPORCIMSS("ivst"), 0)
                         End If
                         DiasPeriodo = DiasMovimientoPeriodo
-                        DiasAusentis = mCONCEPTOS("DAUS").Total
+                        ' Absence days are already counted in the first part.
+                        DiasAusentis = 0
                         DiasIncapa = mCONCEPTOS("DINCAP").Total
                         CajaRetiro = (SBC - (FacturaDia * 3)) * (TasaRetiro / 100) * (DiasPeriodo + DiasAusentis) 'Nuevo Descuento si aplica
                         If CajaRetiro < 0 Then CajaRetiro = 0
@@ -189,7 +190,7 @@ Partial Public Class CLS_WELDETEC
                         PrimaVacaciones = ((gConceptos("DVAC").Total * gConceptos("21").Total) + gConceptos("30").Total) / 365
                         PrimaDominical = (gConceptos("10").Total + gConceptos("19").Total + gConceptos("18").Total + gConceptos("17").Total + gConceptos("45").Total) / .DiasTrabajados
                         SBC = .SueldoIntegrado
-                        Dim drPORCIMSS() As DataRow = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                        Dim drPORCIMSS() As DataRow = dbPORCIMSS.Select("FECHA<=#" & gPeriodo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                         If drPORCIMSS.Length > 0 Then
                             Dim rPORCIMSS As DataRow = drPORCIMSS(0)
                             TasaRetiro = IIf(Not IsDBNull(rPORCIMSS("cpt")), rPORCIMSS("cpt"), 0)
