@@ -605,6 +605,7 @@ Partial Public Class CLS_WELDETEC
                 ' the reset, the incoming value would carry into the sum. A null mSALDOS
                 ' leaves it at zero.
                 mCONCEPTOS("63").Total = 0
+                mCONCEPTOS("63").Saldo = 0
                 If mSALDOS IsNot Nothing Then
                     For Each _cSaldo In mSALDOS
                         If _cSaldo.ClaveConcepto = "63" Then
@@ -614,9 +615,9 @@ Partial Public Class CLS_WELDETEC
                             ' leaving 0. An exact 200 with 200 charges 200 leaving 0.
                             diferenciasaldo = (_cSaldo.Saldo - _cSaldo.Descuento)
                             mCONCEPTOS("63").Total += IIf(diferenciasaldo > 0, _cSaldo.Descuento, _cSaldo.Saldo)
-                            ' With several loans, Total sums every charge but Saldo keeps only
-                            ' the last loan's remainder.
-                            mCONCEPTOS("63").Saldo = IIf(diferenciasaldo > 0, diferenciasaldo, 0)
+                            ' With several loans, Total sums every charge and Saldo sums every
+                            ' loan's remainder.
+                            mCONCEPTOS("63").Saldo += IIf(diferenciasaldo > 0, diferenciasaldo, 0)
                         End If
                     Next
                 End If
