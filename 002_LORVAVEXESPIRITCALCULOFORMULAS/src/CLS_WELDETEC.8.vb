@@ -103,10 +103,10 @@ Partial Public Class CLS_WELDETEC : Implements I_FORMULARIO
             Dim CONCEPTO As CLS_CONCEPTO
             mCONCEPTOS.Item("2%SN").Total = 0
             For Each CONCEPTO In mCONCEPTOS
-                ' The key is followed by a comma, so every entry in Conceptos2pSn, including the
-                ' last, needs a trailing comma.
-                CADENA = CONCEPTO.Clave.Trim + ","
-                If (InStr(gPARAMS02.Conceptos2pSn, CADENA) And CONCEPTO.TipoConcepto.Trim = "P" And CONCEPTO.Total <> 0 And CONCEPTO.Totaliza) Then
+                ' The key is matched whole: the list is wrapped in commas and its spaces dropped,
+                ' so 2 does not match 12 and the first and last keys match too.
+                CADENA = "," & CONCEPTO.Clave.Trim & ","
+                If (InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", CADENA) And CONCEPTO.TipoConcepto.Trim = "P" And CONCEPTO.Total <> 0 And CONCEPTO.Totaliza) Then
                     ' The payroll tax adds up over the listed perceptions that are totalled and
                     ' non-zero. A total of 1000 at a rate of 0.02 adds 20.
                     mCONCEPTOS.Item("2%SN").Total += CONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
@@ -174,10 +174,9 @@ Partial Public Class CLS_WELDETEC : Implements I_FORMULARIO
                         End If
 
                         If .Item("50").Cap1 <> 0 Then
-                            ' This reads CHEQ, so the payment split must run before it. The
-                            ' reduced Cap1 is written back to the concept.
-                            .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                            .Item("50").Total = .Item("50").Cap1
+                            ' This reads CHEQ, so the payment split must run before it. Cap1 is
+                            ' kept as captured and only the total is reduced.
+                            .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                             .Item("50").Capturado = True
                             .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
 
@@ -188,8 +187,8 @@ Partial Public Class CLS_WELDETEC : Implements I_FORMULARIO
                         Else
                             ' Without a capture, 50 is 61 less CHEQ, so 61 must be settled just
                             ' above.
-                            .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                            .Item("50").Total = .Item("50").Cap1
+                            .Item("50").Cap1 = .Item("61").Total
+                            .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                             .Item("50").Capturado = True
                             .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                         End If
@@ -311,7 +310,7 @@ Partial Public Class CLS_WELDETEC : Implements I_FORMULARIO
         Dim tabla As New DataTable
         Dim Vlr As Double
         Try
-            Dim cnx As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
+            Using cnx As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
             cnx.Open()
             Dim cmd As New SqlClient.SqlCommand
             cmd.Connection = cnx
@@ -323,6 +322,7 @@ Partial Public Class CLS_WELDETEC : Implements I_FORMULARIO
             Dim da As New SqlClient.SqlDataAdapter(cmd)
             da.Fill(tabla)
             cnx.Close()
+            End Using
             ' Only cap1 of the first row is read. With no rows the result is 0; after an error it
             ' is Nothing.
             If tabla.Rows.Count > 0 Then
