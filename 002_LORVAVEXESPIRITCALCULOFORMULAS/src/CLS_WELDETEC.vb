@@ -272,11 +272,13 @@ Partial Public Class CLS_WELDETEC
                 .Item("10").Cap1 = 0
                 .Item("10").Total = 0
                 .Item("EX10").Total = 0
+                Dim Cap11 As Double = .Item("11").Cap1
                 .Item("11").Cap1 = 0
                 .Item("11").Total = 0
                 .Item("BIMS").Total = 0
                 '----------------------------------
                 Dim TiempoExtra As New CLS_TIEMPoEXTRA
+                Dim PrimerRegistro As Boolean = True
 
                 For Each Horas_ As CLS_TIEMPoEXTRA In mCONCEPTOSHrs
                     With Horas_
@@ -297,10 +299,11 @@ Partial Public Class CLS_WELDETEC
                         TiempoExtra.ClavePeriodo = .ClavePeriodo
 
                         ' Counts changes of Semana between consecutive records. Each record is
-                        ' compared with the Semana left by the one before it. The count feeds
-                        ' CalculoVeces.
-                        TiempoExtra.Total += IIf(TiempoExtra.Semana <> .Semana, 1, 0)
+                        ' compared with the Semana left by the one before it; the first record is
+                        ' not a change. The count feeds CalculoVeces.
+                        TiempoExtra.Total += IIf(Not PrimerRegistro AndAlso TiempoExtra.Semana <> .Semana, 1, 0)
                         TiempoExtra.Semana = .Semana
+                        PrimerRegistro = False
 
                     End With
                 Next
@@ -353,8 +356,8 @@ Partial Public Class CLS_WELDETEC
 
                         Horas = TiempoExtra.HorasExtraActuales - LimiteExentos
                         ' Hours captured on concept 11 take the place of the computed excess.
-                        If .Item("11").Cap1 <> 0 Then
-                            Horas = .Item("11").Cap1
+                        If Cap11 <> 0 Then
+                            Horas = Cap11
                         End If
 
                         Montos2 = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, Horas)
@@ -380,9 +383,9 @@ Partial Public Class CLS_WELDETEC
 
                         ' Within the limit, triple-rate pay is produced only from hours
                         ' captured on concept 11.
-                        If .Item("11").Cap1 <> 0 Then
+                        If Cap11 <> 0 Then
 
-                            Horas = .Item("11").Cap1
+                            Horas = Cap11
 
                             Montos2 = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, Horas)
                             .Item("11").Cap1 += Horas
@@ -471,6 +474,10 @@ Partial Public Class CLS_WELDETEC
                         MONTONoExentos = Montos2(0)
                         HrsNoEXENTAS = Montos2(1)
                         GRAVADONoExentos = Montos2(2)
+                        .Item("11").Cap1 += Horas
+                        .Item("11").Total += Montos2(0)
+                        .Item("11").Exento = 0
+                        .Item("11").Gravado = .Item("11").Total - .Item("11").Exento
                     Else
                         Horas = TiempoExtra.HorasExtraAnteriores
                         '--------------------------------------------------------
@@ -491,6 +498,7 @@ Partial Public Class CLS_WELDETEC
 
                     If .Item("17").Cap2 <> 0 Then
                         .Item("17").Total = .Item("17").Cap2
+                        ReDim nmontos(3)
                     Else
                         Horas = TiempoExtra.FestivoAnteriores
 
