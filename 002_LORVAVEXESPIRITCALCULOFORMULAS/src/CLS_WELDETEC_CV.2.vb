@@ -390,13 +390,13 @@ Partial Public Class CLS_WELDETEC_CV : Implements I_FORMULARIO
                     .Item("41").Exento = 0.0#
                     .Item("41").Gravado = .Item("41").Total - .Item("41").Exento
                 ElseIf .Item("41").Cap2 <> 0.0# Then
-                    .Item("41").Total = .Item("41").Cap1
+                    .Item("41").Total = .Item("41").Cap2
                     .Item("PGR1").Total += .Item("41").Total
                     .Item("PERC").Total += .Item("41").Total
                     .Item("41").Exento = 0.0#
                     .Item("41").Gravado = .Item("41").Total - .Item("41").Exento
                 ElseIf .Item("41").Cap3 <> 0.0# Then
-                    .Item("41").Total = .Item("41").Cap1
+                    .Item("41").Total = .Item("41").Cap3
                     .Item("PGR1").Total += .Item("41").Total
                     .Item("PERC").Total += .Item("41").Total
                     .Item("41").Exento = 0.0#
