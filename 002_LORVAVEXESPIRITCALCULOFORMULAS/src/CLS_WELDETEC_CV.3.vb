@@ -618,13 +618,13 @@ Partial Public Class CLS_WELDETEC_CV
             ' every period, not only the first.
             If Not CONCEPTOS("PGR1").Cap1 = 0 Then
                 CONCEPTOS("PGR1").Total = CONCEPTOS("PGR1").Cap1
-                ISPT_PER = (CONCEPTOS("PGR1").Total / DiasTrabajador) * 30.4166
+                ISPT_PER = IIf(DiasTrabajador > 0, (CONCEPTOS("PGR1").Total / DiasTrabajador) * 30.4166, 0)
             ElseIf Not CONCEPTOS("PGR1").Cap2 = 0 Then
                 CONCEPTOS("PGR1").Total = CONCEPTOS("PGR1").Cap2
-                ISPT_PER = (CONCEPTOS("PGR1").Total / DiasTrabajador) * 30.4166
+                ISPT_PER = IIf(DiasTrabajador > 0, (CONCEPTOS("PGR1").Total / DiasTrabajador) * 30.4166, 0)
             ElseIf Not CONCEPTOS("PGR1").Cap3 = 0 Then
                 CONCEPTOS("PGR1").Total = CONCEPTOS("PGR1").Cap3
-                ISPT_PER = (CONCEPTOS("PGR1").Total / DiasTrabajador) * 30.4166
+                ISPT_PER = IIf(DiasTrabajador > 0, (CONCEPTOS("PGR1").Total / DiasTrabajador) * 30.4166, 0)
             End If
 
             Dim TablasIMPEMP As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(ISPT_PER)
