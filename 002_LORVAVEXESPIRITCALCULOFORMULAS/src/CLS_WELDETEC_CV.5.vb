@@ -145,7 +145,7 @@ Partial Public Class CLS_WELDETEC_CV
                         Else
                             mCuota0 = IIf(mC("56").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
-                            mC("56").Total = (pm_1 * mTRABAJADOR.ValorCredito * 2 / mP.Dias_Bim) * (diasENTRADAS + mC("DPEND").Total + mC("DVAC").Total + mC("DPXP").Total)
+                            mC("56").Total = (mCuota0 * mTRABAJADOR.ValorCredito * 2 / mP.Dias_Bim) * (diasENTRADAS + mC("DPEND").Total + mC("DVAC").Total + mC("DPXP").Total)
 
 
                         End If
@@ -466,6 +466,7 @@ Partial Public Class CLS_WELDETEC_CV
             Else
                 ' Starts from 0 so that each balance row for concept 63 can add its installment.
                 mCONCEPTOS("63").Total = 0
+                mCONCEPTOS("63").Saldo = 0
                 If mSALDOS IsNot Nothing Then
                     For Each aSaldo In mSALDOS
                         If aSaldo.ClaveConcepto = "63" Then
@@ -473,9 +474,9 @@ Partial Public Class CLS_WELDETEC_CV
                             ' with installment 200 charges the 150 and leaves 0.
                             vSALDO = aSaldo.Saldo - aSaldo.Descuento
                             mCONCEPTOS("63").Total += IIf(vSALDO > 0, aSaldo.Descuento, aSaldo.Saldo)
-                            ' With several concept-63 balances, the installments add up, but Saldo
-                            ' keeps only the last row's remainder.
-                            mCONCEPTOS("63").Saldo = IIf(vSALDO > 0, vSALDO, 0)
+                            ' With several concept-63 balances, the installments and the
+                            ' remainders add up.
+                            mCONCEPTOS("63").Saldo += IIf(vSALDO > 0, vSALDO, 0)
                         End If
                     Next
                 End If
