@@ -161,9 +161,9 @@ Partial Public Class CLS_WELDETEC_CV
                     Dim mPROV_CES_VEJ As Double
                     Dim mPROV_FJO_SAL_TRA As Double
 
-                    ' Picks the rate row with the latest FECHA not after now; with no such row
-                    ' every rate stays 0 and every part of the provision comes out 0.
-                    mWHERE = "FECHA<='" & Now & "'"
+                    ' Picks the rate row with the latest FECHA not after the period's start; with
+                    ' no such row every rate stays 0 and every part of the provision comes out 0.
+                    mWHERE = "FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                     mROWS = dbPORCIMSS.Select(mWHERE, "FECHA DESC")
                     If mROWS.Length > 0 Then
                         mROW = mROWS(0)
@@ -281,10 +281,9 @@ Partial Public Class CLS_WELDETEC_CV
         Dim mPROVISION As Double = 0
         Try
             With mCONCEPTOS
-                ' DateDiff by year counts calendar-year boundaries crossed, not whole years
-                ' served, so hiring in the last month of one year and closing in the first month
-                ' of the next gives 1 + 1 = 2.
-                Dim mAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Whole years served up to the period close, plus 1, so hiring in the last month
+                ' of one year and closing in the first month of the next gives 0 + 1 = 1.
+                Dim mAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 ' Seniority is matched as text against antiguedad; with no matching row the
                 ' provision stays 0.
                 Dim mROWS() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & mAntiguedad & "'")
@@ -320,7 +319,7 @@ Partial Public Class CLS_WELDETEC_CV
                 Dim mROWS() As DataRow = gdtFALTAS.Select(mWHERE)
                 mCONTADORFALTAS = mROWS.Length
 
-                Dim mAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim mAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 mROWS = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & mAntiguedad & "'")
                 Dim mROW As DataRow
                 Dim mDias_aguinaldo As Integer
@@ -347,7 +346,7 @@ Partial Public Class CLS_WELDETEC_CV
         Dim mPROVISION As Double = 0
         Try
             With mCONCEPTOS
-                Dim mAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim mAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim mROWS() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & mAntiguedad & "'")
                 Dim mROW As DataRow
                 Dim mDias_vacaciones As Integer
@@ -373,7 +372,7 @@ Partial Public Class CLS_WELDETEC_CV
         Dim mPROVISION As Double = 0
         Try
             With mCONCEPTOS
-                Dim mAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim mAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim mROWS() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & mAntiguedad & "'")
                 Dim mROW As DataRow
                 Dim mDias_vacaciones As Integer
@@ -545,6 +544,10 @@ Partial Public Class CLS_WELDETEC_CV
             End With
         Catch ex As Exception
             MessageBox.Show("c_CHEQ_NOMINA_ELECTRONICA_ : " & ex.Message)
+        Finally
+            If Cmd5 IsNot Nothing Then Cmd5.Dispose()
+            If dtAdapter1 IsNot Nothing Then dtAdapter1.Dispose()
+            If MyConn80 IsNot Nothing Then MyConn80.Dispose()
         End Try
     End Function
     Public Overridable Function c_CHEQ1_MONEDA_EXTRANJERA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
