@@ -143,13 +143,13 @@ Partial Public Class CLS_WELDETEC_CV
 
             For Each mCONCEPTO In mCONCEPTOS
 
-                CLAVE = mCONCEPTO.Clave.Trim + ","
+                CLAVE = "," + mCONCEPTO.Clave.Trim + ","
 
-                ' The trailing comma on the key means a key of 1 won't match an entry of 12 in
-                ' Conceptos2pSn, so every entry, the last one included, must end with a comma. The
-                ' rate is applied as a plain multiplier, so a Total of 1000 adds 1000 times
-                ' _2PorcientoSobreNomina.
-                If InStr(gPARAMS02.Conceptos2pSn, CLAVE) And mCONCEPTO.TipoConcepto.Trim = "P" And Not mCONCEPTO.Total = 0 And mCONCEPTO.Totaliza Then
+                ' The commas around the key mean a key of 1 or 2 won't match an entry of 12 in
+                ' Conceptos2pSn. The list is wrapped in commas and its spaces dropped, so its first
+                ' and last keys match too. The rate is applied as a plain multiplier, so a Total of
+                ' 1000 adds 1000 times _2PorcientoSobreNomina.
+                If InStr("," + Replace(gPARAMS02.Conceptos2pSn, " ", "") + ",", CLAVE) And mCONCEPTO.TipoConcepto.Trim = "P" And Not mCONCEPTO.Total = 0 And mCONCEPTO.Totaliza Then
                     mCONCEPTOS.Item("2%SN").Total = mCONCEPTOS.Item("2%SN").Total + (mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina)
                 End If
 
@@ -230,11 +230,9 @@ Partial Public Class CLS_WELDETEC_CV
 
                     'DEDUCCION
                     If Not .Item("50").Cap1 = 0 Then
-                        ' Cap1 is overwritten with Cap1 minus CHEQ, so each run subtracts CHEQ
-                        ' again from the stored capture. CHEQ must already hold its value for this
-                        ' period when this runs.
-                        .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                        .Item("50").Total = .Item("50").Cap1
+                        ' Total is Cap1 minus CHEQ, and the stored capture is left as is. CHEQ
+                        ' must already hold its value for this period when this runs.
+                        .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                         .Item("50").Capturado = True
                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                     ElseIf Not .Item("50").Cap2 = 0 Then
@@ -242,10 +240,10 @@ Partial Public Class CLS_WELDETEC_CV
                     ElseIf Not .Item("50").Cap3 = 0 Then
                         .Item("50").Total = .Item("50").Cap3
                     Else
-                        ' With nothing captured for 50, it takes 61 less CHEQ and is saved as a
-                        ' captured incidencia.
-                        .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                        .Item("50").Total = .Item("50").Cap1
+                        ' With nothing captured for 50, Cap1 takes 61, Total is 61 less CHEQ, and
+                        ' it is saved as a captured incidencia.
+                        .Item("50").Cap1 = .Item("61").Total
+                        .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                         .Item("50").Capturado = True
                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                     End If
@@ -398,7 +396,7 @@ Partial Public Class CLS_WELDETEC_CV
 
         Try
 
-            Dim sqlconn As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
+            Using sqlconn As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
 
             sqlconn.Open()
 
@@ -420,6 +418,7 @@ Partial Public Class CLS_WELDETEC_CV
             End If
 
             Get_No_Primas_ = Dia
+            End Using
 
         Catch ex As Exception
             MessageBox.Show("Get_No_Primas_: " + ex.Message)
