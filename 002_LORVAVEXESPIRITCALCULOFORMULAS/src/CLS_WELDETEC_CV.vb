@@ -284,6 +284,7 @@ Partial Public Class CLS_WELDETEC_CV
         Dim mCantidad As Double
         Dim mLimiteHoras As Integer
         Dim mExentos As Double
+        Dim mCap11 As Double
 
         If mCONCEPTOSHrs IsNot Nothing Then
             Try
@@ -291,6 +292,7 @@ Partial Public Class CLS_WELDETEC_CV
                     .Item("10").Cap1 = 0
                     .Item("10").Total = 0
                     .Item("EX10").Total = 0
+                    mCap11 = .Item("11").Cap1
                     .Item("11").Cap1 = 0
                     .Item("11").Total = 0
                     .Item("BIMS").Total = 0
@@ -334,7 +336,7 @@ Partial Public Class CLS_WELDETEC_CV
                                 mCantidad = mACUMULADO.HorasExtraActuales - mLimiteHoras
                                 ' A captured nonzero Cap1 on concept 11 replaces the computed
                                 ' triple-hour count.
-                                If .Item("11").Cap1 <> 0 And .Item("11").Capturado Then mCantidad = .Item("11").Cap1
+                                If mCap11 <> 0 And .Item("11").Capturado Then mCantidad = mCap11
                                 mTRIPLES = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, mCantidad)
                                 .Item("11").Cap1 += mCantidad
                                 .Item("11").Total += mTRIPLES(0)
@@ -348,8 +350,8 @@ Partial Public Class CLS_WELDETEC_CV
                                 .Item("EX10").Total += mDOBLES(1)
                                 .Item("10").Exento += mDOBLES(1)
                                 .Item("10").Gravado += (mDOBLES(0) - mDOBLES(1))
-                                If .Item("11").Cap1 <> 0 And .Item("11").Capturado Then
-                                    mCantidad = .Item("11").Cap1
+                                If mCap11 <> 0 And .Item("11").Capturado Then
+                                    mCantidad = mCap11
                                     mTRIPLES = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, mCantidad)
                                     .Item("11").Cap1 += mCantidad
                                     .Item("11").Total += mTRIPLES(0)
@@ -366,7 +368,7 @@ Partial Public Class CLS_WELDETEC_CV
                                 .Item("17").Total = .Item("17").Cap2
                                 .Item("EX17").Total += mFESTIVO(1)
                                 .Item("17").Exento += mFESTIVO(1)
-                                .Item("17").Gravado += (.Item("17").Total - .Item("17").Exento)
+                                .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
                             Else
                                 mCantidad = mACUMULADO.FestivoActual
                                 mFESTIVO = SUB_FESTIVO_(mTRABAJADOR, mPERIODO, mCantidad, mDOBLES(1), mExentos, .Item("17").Exento_UMA)
@@ -405,6 +407,10 @@ Partial Public Class CLS_WELDETEC_CV
                                 mImporteTriple = mTRIPLES(0)
                                 mExentoTriple = mTRIPLES(1)
                                 mGravadoTriple = mTRIPLES(2)
+                                .Item("11").Cap1 += mCantidad
+                                .Item("11").Total += mImporteTriple
+                                .Item("11").Exento = 0
+                                .Item("11").Gravado += mImporteTriple
                             Else
                                 mCantidad = mACUMULADO.HorasExtraAnteriores
                                 mDOBLES = SUB_HORAS_EXTRAS_DOBLES_P_(mTRABAJADOR, mPERIODO, mCantidad, 0, CInt(mExentos), .Item("10").Exento_UMA)
@@ -418,6 +424,7 @@ Partial Public Class CLS_WELDETEC_CV
                             End If
 
                             If .Item("17").Cap2 <> 0 Then
+                                mFESTIVO = SUB_FESTIVO_(mTRABAJADOR, mPERIODO, mACUMULADO.FestivoAnteriores, mDOBLES(1), mExentos, .Item("17").Exento_UMA)
                                 .Item("17").Total = .Item("17").Cap2
                             Else
                                 mCantidad = mACUMULADO.FestivoAnteriores
