@@ -181,7 +181,7 @@ Partial Public Class CLS_WELDETEC_fin
                             CONCEPTOS.Item("EX19").Total = CONCEPTOS.Item("19").Total
                             CONCEPTOS.Item("PGR1").Total += CONCEPTOS.Item("19").Total - (salarioMaximo * CONCEPTOS.Item("19").Cap1)
                             CONCEPTOS.Item("19").Exento = CONCEPTOS.Item("19").Total
-                            CONCEPTOS.Item("19").Gravado = CONCEPTOS.Item("19").Total + CONCEPTOS.Item("19").Exento
+                            CONCEPTOS.Item("19").Gravado = CONCEPTOS.Item("19").Total - CONCEPTOS.Item("19").Exento
                         Else
                             CONCEPTOS.Item("EX19").Total = salarioMaximo * CONCEPTOS.Item("19").Cap1
                             CONCEPTOS.Item("PGR1").Total += CONCEPTOS.Item("19").Total - (salarioMaximo * CONCEPTOS.Item("19").Cap1)
@@ -516,9 +516,9 @@ Partial Public Class CLS_WELDETEC_fin
                     CONCEPTO.Total = 0
                 End If
                 CONCEPTO.Exento += CONCEPTO.Total
-                ' This writes the same EX44 slot as p_44. In the run order 44A comes last, so its
-                ' value is the one kept.
-                mCONCEPTOS.Item("EX44").Total = CONCEPTO.Exento
+                ' This writes the same EX44 slot as p_44, adding the exempt part of 44 to that
+                ' of 44A.
+                mCONCEPTOS.Item("EX44").Total = mCONCEPTOS.Item("44").Exento + CONCEPTO.Exento
             Else
                 If Not mSALDOS.Item("54A") Is Nothing Then
                     CONCEPTO.Total = mSALDOS.Item("54A").Saldo
@@ -526,7 +526,7 @@ Partial Public Class CLS_WELDETEC_fin
                 End If
                 CONCEPTO.Total += mCONCEPTOS.Item("42").Total
                 CONCEPTO.Exento += mCONCEPTOS.Item("42").Total
-                mCONCEPTOS.Item("EX44").Total = CONCEPTO.Exento
+                mCONCEPTOS.Item("EX44").Total = mCONCEPTOS.Item("44").Exento + CONCEPTO.Exento
             End If
         Catch ex As Exception
             MessageBox.Show("p_44A_LiquidacionFondoAhorroEmpresa : " & ex.Message)
@@ -618,8 +618,8 @@ Partial Public Class CLS_WELDETEC_fin
 
             CONCEPTOS.Item("EXEN").Total += CONCEPTOS.Item("EX49").Total
             CONCEPTOS.Item("PGR1").Total += CONCEPTOS.Item("45").Total - CONCEPTOS.Item("EX49").Total
-            CONCEPTOS.Item("49").Exento = salarioMaximoExentoTablaAUX
-            CONCEPTOS.Item("49").Gravado = CONCEPTOS.Item("49").Total - CONCEPTOS.Item("49").Exento
+            CONCEPTOS.Item("45").Exento = salarioMaximoExentoTablaAUX
+            CONCEPTOS.Item("45").Gravado = CONCEPTOS.Item("45").Total - CONCEPTOS.Item("45").Exento
 
         Catch ex As Exception
             MessageBox.Show("p_45_VALES_DESPENSA_ (" & TRABAJADOR.Clave.Trim & "): " & ex.Message)
@@ -705,16 +705,17 @@ Partial Public Class CLS_WELDETEC_fin
                     End If
 
                     ' A captured PGR1 replaces the accumulated value. The salary is then based on
-                    ' the current days only, with no month-to-date amounts.
+                    ' the current days only, with no month-to-date amounts; with no days it is
+                    ' the captured amount as is, as above.
                     If CONCEPTOS.Item("PGR1").Cap1 <> 0 Then
                         CONCEPTOS.Item("PGR1").Total = CONCEPTOS.Item("PGR1").Cap1
-                        salario = CONCEPTOS.Item("PGR1").Total / dias * 30.4166
+                        If dias > 0 Then salario = CONCEPTOS.Item("PGR1").Total / dias * 30.4166 Else salario = CONCEPTOS.Item("PGR1").Total
                     ElseIf CONCEPTOS.Item("PGR1").Cap2 <> 0 Then
                         CONCEPTOS.Item("PGR1").Total = CONCEPTOS.Item("PGR1").Cap2
-                        salario = CONCEPTOS.Item("PGR1").Total / dias * 30.4166
+                        If dias > 0 Then salario = CONCEPTOS.Item("PGR1").Total / dias * 30.4166 Else salario = CONCEPTOS.Item("PGR1").Total
                     ElseIf CONCEPTOS.Item("PGR1").Cap3 <> 0 Then
                         CONCEPTOS.Item("PGR1").Total = CONCEPTOS.Item("PGR1").Cap3
-                        salario = CONCEPTOS.Item("PGR1").Total / dias * 30.4166
+                        If dias > 0 Then salario = CONCEPTOS.Item("PGR1").Total / dias * 30.4166 Else salario = CONCEPTOS.Item("PGR1").Total
                     End If
 
                     tabla = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(salario)
