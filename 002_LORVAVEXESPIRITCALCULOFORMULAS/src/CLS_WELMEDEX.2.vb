@@ -96,7 +96,7 @@ Partial Public Class CLS_WELMEDEX
                         End With
                         mSEMANALHr.ClavePeriodo = mCTHrs.ClavePeriodo
                         mSEMANALHr.Semana = mCTHrs.Semana
-                        mCTHTotales.Add(mSEMANALHr)
+                        If mCTHrs.Semana <> SEMAANTERIOR Then mCTHTotales.Add(mSEMANALHr)
                         SEMAANTERIOR = mCTHrs.Semana
                     Next
 
@@ -243,6 +243,7 @@ ExitHandler:
                         If AcumEx + Montod(3) > MontoExento Then
                             Montod(1) = MontoExento - AcumEx
                             If Montod(1) < 0 Then Montod(1) = 0
+                            Montod(2) = Montod(0) - Montod(1)
                             Montod(3) = MontoExento
                         Else
                             Montod(3) = AcumEx + Montod(3)
@@ -287,6 +288,7 @@ ExitHandler:
                         If AcumEx + Montod(3) > MontoExento Then
                             Montod(1) = MontoExento - AcumEx
                             If Montod(1) < 0 Then Montod(1) = 0
+                            Montod(2) = Montod(0) - Montod(1)
                             Montod(3) = MontoExento
                         Else
                             Montod(3) = AcumEx + Montod(3)
@@ -334,6 +336,7 @@ ExitHandler:
                         If AcumEx + Montod(3) > MontoExento Then
                             Montod(1) = MontoExento - AcumEx
                             If Montod(1) < 0 Then Montod(1) = 0
+                            Montod(2) = Montod(0) - Montod(1)
                             Montod(3) = MontoExento
                         Else
                             Montod(3) = AcumEx + Montod(3)
