@@ -111,7 +111,7 @@ Partial Public Class CLS_WELMEDEX
 
                             If (mTRABAJADOR.TipoCredito = 1) Or (mTRABAJADOR.TipoCredito = 4) Then
                                 '**** CENTIMOS
-                                If DateTime.Compare(TRABAJADOR.FechaOtorgamiento, "30/1/1998") <= 0 Then
+                                If DateTime.Compare(TRABAJADOR.FechaOtorgamiento, New DateTime(1998, 1, 30)) <= 0 Then
                                     SALARIOMINIMO = GetSalarioMinimo_(TRABAJADOR, PERIODO)
 
                                     ' SDYSM is the integrated wage expressed in minimum wages.
@@ -149,9 +149,9 @@ Partial Public Class CLS_WELMEDEX
                                 .Total = (FACTOR * (mTRABAJADOR.SueldoIntegrado * DIAS)) / 100
                                 BASE = mTRABAJADOR.SueldoIntegrado * TOPE * (FACTOR / 100)
                             ElseIf mTRABAJADOR.TipoCredito = 2 Then
-                                ' This deducts half the monthly ValorCredito whatever DIAS holds.
+                                ' This deducts the monthly ValorCredito prorated by DIAS.
                                 ' Example: 3000 / 30 * 15 = 1500.
-                                .Total = ((mTRABAJADOR.ValorCredito / 30) * 15)
+                                .Total = ((mTRABAJADOR.ValorCredito / 30) * DIAS)
                                 BASE = mTRABAJADOR.ValorCredito
                                 BASE = ((BASE / 30) * TOPE)
                             ElseIf mTRABAJADOR.TipoCredito = 3 Then
