@@ -42,9 +42,9 @@ Partial Public Class CLS_WELMEDEX
             rVECES_SALARIO_MINIMO_BASE_SALARIO_MAYOR = rSALARIO_MINIMO * 25
             rVECES_SALARIO_MINIMO_BASE_SALARIO_MENOR = rSALARIO_MINIMO * 3
 
-            ' Takes the newest rate row dated on or before the current clock time, not the
-            ' period's dates. With no row, every rate stays 0, so all provisions below come out 0.
-            dbPORCIMSS = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' Takes the newest rate row dated on or before the period's start date. With no row,
+            ' every rate stays 0, so all provisions below come out 0.
+            dbPORCIMSS = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If dbPORCIMSS.Length > 0 Then
                 With dbPORCIMSS(0)
                     rCUOTA_FIJA_PATRON = .Item("cfp")
@@ -147,10 +147,9 @@ Partial Public Class CLS_WELMEDEX
             Dim rDiasAguinaldo As Integer
             Dim rProvisionVacaciones As Double
             Dim rAntiguedad As Integer
-            ' DateDiff by year counts calendar-year boundaries crossed, not full years worked. The
-            ' + 1 makes the first year 1. Hired in December with the period ending the next
-            ' January gives 2.
-            rAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Full years worked up to the period's final date, plus 1 so the first year is 1.
+            ' Hired in December with the period ending the next January gives 1.
+            rAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' Seniority is compared as text against the table column. A worker type or seniority
             ' with no row leaves the provision at 0.
             dbTIPOSINTEGRACION = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & rAntiguedad & "'")
@@ -175,7 +174,7 @@ Partial Public Class CLS_WELMEDEX
             Dim rProvisionVacaciones As Double
             Dim rAntiguedad As Integer
             Dim dbTIPOSINTEGRACION As System.Data.DataRow()
-            rAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            rAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             dbTIPOSINTEGRACION = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & rAntiguedad & "'")
 
             If dbTIPOSINTEGRACION.Length > 0 Then
@@ -196,7 +195,7 @@ Partial Public Class CLS_WELMEDEX
             Dim rProvisionVacaciones As Double
             Dim rAntiguedad As Integer
             Dim dbTIPOSINTEGRACION As System.Data.DataRow()
-            rAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            rAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             dbTIPOSINTEGRACION = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & rAntiguedad & "'")
 
             If dbTIPOSINTEGRACION.Length > 0 Then
@@ -219,7 +218,7 @@ Partial Public Class CLS_WELMEDEX
             Dim rProvisionPrimaVacaciones As Double
             Dim rAntiguedad As Integer
             Dim dbTIPOSINTEGRACION As System.Data.DataRow()
-            rAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            rAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             dbTIPOSINTEGRACION = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & rAntiguedad & "'")
 
             If dbTIPOSINTEGRACION.Length > 0 Then
@@ -405,20 +404,21 @@ Partial Public Class CLS_WELMEDEX
             mCONCEPTOS("BIETU").Total = 0
             For Each CCCX As LORVAVEX.ESPIRIT.CLS_CONCEPTO In mCONCEPTOS
                 Dim rCADENAINS As String
-                ' The trailing comma means a key matches only where the comma-separated list has
-                ' it followed by a comma, so "1" does not match "10,".
-                rCADENAINS = CCCX.Clave.Trim & ","
+                ' The key and the list (spaces removed) are both wrapped in commas, so a key
+                ' matches only as a whole entry: "1" does not match "10" or "11", and the last
+                ' entry needs no comma of its own.
+                rCADENAINS = "," & CCCX.Clave.Trim & ","
                 ' InStr returns a position, and any nonzero position counts as true here. Only
                 ' nonzero earnings marked to be totalled enter the payroll-tax base.
-                If InStr(gPARAMS02.Conceptos2pSn, rCADENAINS) And CCCX.TipoConcepto.Trim = "P" And CCCX.Total <> 0 And CCCX.Totaliza = True Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", rCADENAINS) And CCCX.TipoConcepto.Trim = "P" And CCCX.Total <> 0 And CCCX.Totaliza = True Then
                     ' The parameter is used as a plain factor, unlike the table rates above, which
                     ' are divided by 100. A 2% rate must be stored as 0.02.
                     mCONCEPTOS("2%SN").Total += CCCX.Total * gPARAMS02._2PorcientoSobreNomina
                     mCONCEPTOS("B2%N").Total += CCCX.Total
                 End If
-                ' No comma is appended here, and type, Totaliza and zero totals are not checked.
-                ' Any concept whose key appears anywhere in the list text is added to BIETU.
-                If InStr(gPARAMS02.ConceptosIETU, CCCX.Clave.Trim) Then
+                ' Type, Totaliza and zero totals are not checked here.
+                ' Any concept whose key is a whole entry of the list is added to BIETU.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & CCCX.Clave.Trim & ",") Then
                     mCONCEPTOS("BIETU").Total += CCCX.Total
                 End If
             Next
