@@ -265,9 +265,9 @@ Partial Public Class CLS_WELMEDEX
 
         End If
 
-        ' The string is built as day/month/year and read with the current culture, so the result
-        ' depends on a culture that reads the day first.
-        Dim mFecha As Date = Convert.ToDateTime(fecha)
+        ' The string is built as day/month/year and read with that same fixed format, so the result
+        ' does not depend on the current culture.
+        Dim mFecha As Date = DateTime.ParseExact(fecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         dias = DateDiff(DateInterval.Day, mFecha, Date.Now)
 
         ' A positive day count means this year's anniversary is already behind today.
@@ -291,7 +291,7 @@ Partial Public Class CLS_WELMEDEX
 
             End If
 
-            Return Convert.ToDateTime(fecha)
+            Return DateTime.ParseExact(fecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
         End If
 
