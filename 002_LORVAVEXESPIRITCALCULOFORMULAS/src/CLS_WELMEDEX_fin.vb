@@ -290,9 +290,8 @@ Private OPERACION As String
                 End If
             Else
 
-                ' The start date is January 1 of the clock year, not of the leave date's year.
-                ' Either day-month or month-day parsing of this string gives January 1.
-                fechainicio = "01/01/" & Now.Year.ToString
+                ' The start date is January 1 of the leave date's year.
+                fechainicio = New Date(TRABAJADOR.FechaBaja.Year, 1, 1)
                 ' Someone hired during this year counts from the hire date instead.
                 If TRABAJADOR.FechaIngreso >= fechainicio Then
                     fechainicio = TRABAJADOR.FechaIngreso
@@ -399,8 +398,8 @@ Private OPERACION As String
                         concepto32.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         concepto32.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        concepto32.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        concepto32.Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                        concepto32.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        concepto32.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         concepto32.Cap1 = mFINIQUITO.IndeminizacionDias
                         concepto32.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -414,8 +413,8 @@ Private OPERACION As String
                         concepto32.Cap1 = mFINIQUITO.AntiguedadMonto / concepto32.Cap3
                         concepto32.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        concepto32.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        concepto32.Total = (mFINIQUITO.AntiguedadMeses * 30) * concepto32.Cap3
+                        concepto32.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        concepto32.Total = (mFINIQUITO.IndemnizacionMeses * 30) * concepto32.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         concepto32.Cap1 = mFINIQUITO.IndeminizacionDias
                         concepto32.Total = mFINIQUITO.IndeminizacionDias * concepto32.Cap3
@@ -581,8 +580,8 @@ Private OPERACION As String
                 concepto = concepto44
                 concepto.Exento = concepto.Exento + mCONCEPTOS("42").Total
 
-                ' EX44 is overwritten with the worker part. p_44A's computed branch then adds the
-                ' company part, so 44 must run before 44A.
+                ' EX44 is overwritten with the worker part. p_44A then adds the company part, so 44
+                ' must run before 44A.
                 mCONCEPTOS("EX44").Total = concepto44.Exento
 
             End If
@@ -600,7 +599,7 @@ Private OPERACION As String
         Dim concepto As CLS_CONCEPTO
         Try
             concepto44A = mCONCEPTOS("44A")
-            ' A captured amount is fully exempt. In this branch EX44 is overwritten, not added to.
+            ' A captured amount is fully exempt. In this branch it is added to EX44.
             If concepto44A.Capturado = True Then
                 If concepto44A.Cap1 <> 0 Then
                     concepto44A.Total = concepto44A.Cap1
@@ -612,7 +611,7 @@ Private OPERACION As String
                     concepto44A.Total = 0
                 End If
                 concepto44A.Exento = concepto44A.Total
-                mCONCEPTOS("EX44").Total = concepto44A.Exento
+                mCONCEPTOS("EX44").Total += concepto44A.Exento
             Else
                 ' The "54A" balance plus the 42 contribution is exempt and is added on top of the
                 ' EX44 that p_44 set.
@@ -730,8 +729,8 @@ Private OPERACION As String
                 conceptos("EXEN").Total += conceptos("EX49").Total
                 conceptos("PGR1").Total += (conceptos("45").Total - conceptos("EX49").Total)
 
-                conceptos("49").Exento = Exento
-                conceptos("49").Gravado = conceptos("49").Total - conceptos("49").Exento
+                conceptos("45").Exento = Exento
+                conceptos("45").Gravado = conceptos("45").Total - conceptos("45").Exento
             End If
 
         Catch ex As Exception
@@ -766,7 +765,7 @@ Private OPERACION As String
                     concepto49Y.Total = 0
                 End If
             Else
-                If mSALDOS("49Y") IsNot Nothing Then
+                If mSALDOS("64") IsNot Nothing Then
                     concepto49Y.Total = mSALDOS("64").Saldo
                 End If
             End If
@@ -968,8 +967,11 @@ Private OPERACION As String
             Else
                 If mSALDOS("54") IsNot Nothing Then
                     ' Example: 5000 + 5000 + 2 × 200 − 1000 already returned this year = 9400.
-                    Concepto54B.Total = mSALDOS("54").Saldo + mSALDOS("54A").Saldo + (conceptos("42").Total * 2) _
+                    Concepto54B.Total = mSALDOS("54").Saldo + (conceptos("42").Total * 2) _
                                         - P_54B
+                    If mSALDOS("54A") IsNot Nothing Then
+                        Concepto54B.Total += mSALDOS("54A").Saldo
+                    End If
                 End If
             End If
         Catch ex As Exception
@@ -1059,8 +1061,8 @@ Private OPERACION As String
             End If
 
             '---
-            FECHA_INI = "23/" & M_INI & "/" & A_INI
-            FECHA_FIN = "22/" & PERIODO.FechaCorteFinal.Month.ToString & "/" & PERIODO.FechaCorteFinal.Year.ToString
+            FECHA_INI = New Date(A_INI, M_INI, 23)
+            FECHA_FIN = New Date(PERIODO.FechaCorteFinal.Year, PERIODO.FechaCorteFinal.Month, 22)
 
             DT = TRABAJADOR.GetAusentismos
 
