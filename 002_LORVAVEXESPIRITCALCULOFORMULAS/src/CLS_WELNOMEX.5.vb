@@ -111,9 +111,9 @@ Partial Public Class CLS_WELNOMEX
                             ConceptoMA = (mCONCEPTOS.Item("10").Total + mCONCEPTOS.Item("19").Total + mCONCEPTOS.Item("18").Total + mCONCEPTOS.Item("17").Total + mCONCEPTOS.Item("45").Total) / oTRAB.DiasTrabajados
 
                             SDI = oTRAB.SueldoIntegrado
-                            ' The newest rate row dated up to the current clock is used. If no row
+                            ' The newest rate row dated up to the period's start is used. If no row
                             ' qualifies, every rate stays 0 and the whole fee comes out 0.
-                            dv = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                            dv = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                             If (dv.Length > 0) Then
                                 dr = dv(0)
@@ -359,12 +359,12 @@ Partial Public Class CLS_WELNOMEX
                         If mCONCEPTOS("56").Total > 0 Then
                             'acumulado
                             Acumulado = Amortizacion - (.Item("56").AcumuladoMensual + mCONCEPTOS("56").Total)
-                            ' Top-up rule: when this month's accumulated deduction plus this
-                            ' period's amount still falls short of the monthly amortization, the
-                            ' shortfall is added now and kept in Cap3. With Amortizacion 2400,
-                            ' AcumuladoMensual 1000 and Total 1200, 200 is added, for a Total of
-                            ' 1400.
-                            If Acumulado > 0 Then
+                            ' Top-up rule: in the month-end period, when this month's accumulated
+                            ' deduction plus this period's amount still falls short of the monthly
+                            ' amortization, the shortfall is added now and kept in Cap3. With
+                            ' Amortizacion 2400, AcumuladoMensual 1000 and Total 1200, 200 is
+                            ' added, for a Total of 1400.
+                            If Acumulado > 0 And mPERIODO.IsMesFin Then
 
                                 mCONCEPTOS("56").Cap3 = Acumulado
                                 mCONCEPTOS("56").Total += Acumulado
