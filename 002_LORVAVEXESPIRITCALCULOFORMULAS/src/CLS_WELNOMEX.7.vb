@@ -103,7 +103,7 @@ Partial Public Class CLS_WELNOMEX
             lCONCEPTOS = mCONCEPTOS
             lPERIODO = mPERIODO
 
-            MessageBox.Show("FechaInicial : " & lPERIODO.FechaInicial & "   FechaFinal : " & lPERIODO.FechaFinal)
+            System.Diagnostics.Debug.WriteLine("FechaInicial : " & lPERIODO.FechaInicial & "   FechaFinal : " & lPERIODO.FechaFinal)
 
             dtTEMP = lTRABAJADOR.GetAusentismos
             ' With no absence table the count stays 0, and DPE is still set to 0.
@@ -121,7 +121,7 @@ Partial Public Class CLS_WELNOMEX
                 ' Counts rows, not distinct dates. Two 'PE' rows on one day count as two days.
                 ldblTEMP = drTEMP.Length
             End If
-            MessageBox.Show("FechaInicial : " & lPERIODO.FechaInicial & "   FechaFinal : " & lPERIODO.FechaFinal & "  total: " & ldblTEMP)
+            System.Diagnostics.Debug.WriteLine("FechaInicial : " & lPERIODO.FechaInicial & "   FechaFinal : " & lPERIODO.FechaFinal & "  total: " & ldblTEMP)
             lCONCEPTOS("DPE").Total = ldblTEMP
 
 
@@ -209,9 +209,9 @@ Partial Public Class CLS_WELNOMEX
             ldblTOPE_3_SMDF = ldblSMDF * 25
             ldblTOPE_1y5_SMDF = ldblSMDF * 3
 
-            ' Rates come from the newest row dated on or before the current clock, not the period
-            ' dates. If no row matches, every rate stays 0 and so does every amount.
-            drTEMP = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' Rates come from the newest row dated on or before the period's start date. If no
+            ' row matches, every rate stays 0 and so does every amount.
+            drTEMP = dbPORCIMSS.Select("FECHA<=#" & lPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If drTEMP.Length > 0 Then
                 With drTEMP(0)
                     ldblCUOTA_FIJA_PATRONAL = .Item("cfp")
@@ -331,9 +331,9 @@ Partial Public Class CLS_WELNOMEX
 
             lCONCEPTOS = mCONCEPTOS
 
-            ' DateDiff by year counts year boundaries crossed, not full years served. Hired on 31
-            ' December with a period ending 1 January gives 1 + 1 = 2.
-            lintANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Seniority is the full years served up to the period end, plus one. Hired on 31
+            ' December with a period ending 1 January gives 0 + 1 = 1.
+            lintANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             ' Looks up the factor table by worker type and seniority. If no row matches, for
             ' example seniority beyond the table, the provision is written as 0.
@@ -362,7 +362,7 @@ Partial Public Class CLS_WELNOMEX
 
             lCONCEPTOS = mCONCEPTOS
 
-            lintANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            lintANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             lDRS = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & lintANTIGUEDAD & "'")
             If lDRS.Length > 0 Then
@@ -388,7 +388,7 @@ Partial Public Class CLS_WELNOMEX
 
             lCONCEPTOS = mCONCEPTOS
 
-            lintANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            lintANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             lDRS = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & lintANTIGUEDAD & "'")
             If lDRS.Length > 0 Then
@@ -415,7 +415,7 @@ Partial Public Class CLS_WELNOMEX
 
             lCONCEPTOS = mCONCEPTOS
 
-            lintANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            lintANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             lDRS = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & lintANTIGUEDAD & "'")
             If lDRS.Length > 0 Then
