@@ -65,7 +65,7 @@ Partial Public Class CLS_WELNOMEX
             With mCONCEPTOS.Item("02")
                 If .Capturado = True Then
                     If .Cap1 <> 0 Then
-                        .Total = .Cap1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                         mCONCEPTOS.Item("DVIG").Total += .Cap1
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2
@@ -355,7 +355,9 @@ Partial Public Class CLS_WELNOMEX
 
                     mTEMP.ClavePeriodo = mCONCEPTOSEXTRA.ClavePeriodo
                     mTEMP.Semana = mCONCEPTOSEXTRA.Semana
-                    mTOTALESportiempo.Add(mTEMP)
+                    If mCONCEPTOSEXTRA.Semana <> SemActual Then
+                        mTOTALESportiempo.Add(mTEMP)
+                    End If
                     SemActual = mCONCEPTOSEXTRA.Semana
                 Next
 
