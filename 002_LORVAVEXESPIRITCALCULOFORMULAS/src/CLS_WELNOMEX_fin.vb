@@ -294,10 +294,8 @@ Public Class CLS_WELNOMEX_fin
                     End If
 
                 Else
-                    ' The start is January 1 of the current system year, not the year of
-                    ' FechaBaja. Day and month are both 01, so the string reads the same under
-                    ' either date order.
-                    FechaIniAgui = "01/01/" & Now.Year.ToString
+                    ' The start is January 1 of the year of FechaBaja.
+                    FechaIniAgui = New Date(mTRABAJADORx.FechaBaja.Year, 1, 1)
                     ''conoce del desglose si pagamos  el 15 en 30 a la persona   
                     'PROPORICONAL DESDE INICIO DE AÑO
                     'SI EL EMPLEADO SE ENCUENTRA EN EL RANGO DE UN AÑO
@@ -403,8 +401,8 @@ Public Class CLS_WELNOMEX_fin
                         .Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         .Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        .Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                        .Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                        .Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                        .Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         .Cap1 = (mFINIQUITO.IndeminizacionDias)
                         .Total = (mFINIQUITO.IndeminizacionDias) * mTRABAJADOR.SueldoDiario
@@ -568,8 +566,8 @@ Public Class CLS_WELNOMEX_fin
                     '3/Diciembre/2014
                     .Item("PGR1").Total += (.Item("45").Total - .Item("EX49").Total)
 
-                    .Item("49").Exento = ValePrd
-                    .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                    .Item("45").Exento = ValePrd
+                    .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
 
 
                 End If
@@ -623,14 +621,16 @@ Public Class CLS_WELNOMEX_fin
                         oConcepto.Total = 0
                     End If
                 Else
-                    ' Only saldo 54 is checked for Nothing before 54A is read.
+                    ' Saldo 54 must exist; a missing saldo 54A counts as zero.
                     If Not mSALDOS.Item("54") Is Nothing Then
 
 
                         ' The refund is saldo 54 plus saldo 54A plus twice 42, less the annual 54B
                         ' accumulation. Example: 1000 + 1000 + 400 - 150 = 2250. EX44 receives the
                         ' same value.
-                        oConcepto.Total = (mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo) + ((.Item("42").Total * 2) - TotAcum)
+                        Dim Saldo54A As Double = 0
+                        If Not mSALDOS.Item("54A") Is Nothing Then Saldo54A = mSALDOS.Item("54A").Saldo
+                        oConcepto.Total = (mSALDOS.Item("54").Saldo + Saldo54A) + ((.Item("42").Total * 2) - TotAcum)
                         mCONCEPTOS.Item("EX44").Total = oConcepto.Total
                     End If
                 End If
@@ -714,8 +714,8 @@ Public Class CLS_WELNOMEX_fin
                     mAnio = mAnio - 1
                 End If
 
-                FechaInicial = CDate("23/" & mMesInicial & "/" & mAnio)
-                FechaFinal = CDate("22/" & mPERIODOx.FechaCorteFinal.Month.ToString & "/" & mPERIODOx.FechaCorteFinal.Year.ToString)
+                FechaInicial = New Date(mAnio, mMesInicial, 23)
+                FechaFinal = New Date(mPERIODOx.FechaCorteFinal.Year, mPERIODOx.FechaCorteFinal.Month, 22)
 
 
                 dAusentismos = mTRABAJADORx.GetAusentismos()
@@ -813,6 +813,7 @@ Public Class CLS_WELNOMEX_fin
             Else
                 If Aguinaldo >= TopeExento Then
                     ExenAgui = TopeExento
+                    TopeExento = 0
                 Else
                     ExenAgui = Aguinaldo
                     TopeExento -= Aguinaldo
@@ -820,6 +821,7 @@ Public Class CLS_WELNOMEX_fin
 
                 If PrimaVacacional >= TopeExento Then
                     ExenPrimV = TopeExento
+                    TopeExento = 0
                 Else
                     ExenPrimV = PrimaVacacional
                     TopeExento -= PrimaVacacional
