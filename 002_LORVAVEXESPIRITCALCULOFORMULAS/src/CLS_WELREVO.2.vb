@@ -334,7 +334,7 @@ Partial Public Class CLS_WELREVO
                     pCONCEPTOS.Item("21").Exento = 0.01
                     pCONCEPTOS.Item("21").Gravado = pCONCEPTOS.Item("21").Total
                 End If
-            ElseIf pSalMin15 > pCONCEPTOS.Item("21").Total And pCONCEPTOS.Item("21").Total > 0 Then
+            ElseIf pCONCEPTOS.Item("21").Total > pSalMin15 And pCONCEPTOS.Item("21").Total > 0 Then
                 pCONCEPTOS.Item("EX21").Total = pSalMin15
                 pCONCEPTOS.Item("21").Exento = pSalMin15
                 pCONCEPTOS.Item("21").Gravado = pCONCEPTOS.Item("21").Total - pCONCEPTOS.Item("21").Exento
@@ -481,7 +481,7 @@ Partial Public Class CLS_WELREVO
                     pCONCEPTOS.Item("21").Exento = 0.01
                     pCONCEPTOS.Item("21").Gravado = pCONCEPTOS.Item("21").Total - pCONCEPTOS.Item("21").Exento
                 End If
-            ElseIf pSalMin15 > pCONCEPTOS.Item("21").Total And pCONCEPTOS.Item("21").Total > 0 Then
+            ElseIf pCONCEPTOS.Item("21").Total > pSalMin15 And pCONCEPTOS.Item("21").Total > 0 Then
                 pCONCEPTOS.Item("EX21").Total = pSalMin15
                 pCONCEPTOS.Item("21").Exento = pSalMin15
                 pCONCEPTOS.Item("21").Gravado = pCONCEPTOS.Item("21").Total - pCONCEPTOS.Item("21").Exento
