@@ -229,7 +229,7 @@ Partial Public Class CLS_WELREVO
                         mVALES_DESPENSA1 = mCONC("05").Total * mVALES_DESPENSA2
                         If mVALES_DESPENSA1 > mTOPE_VALES_DESPENSA_DIA Then
 
-                            mVALES_DESPENSA1 = (mTOPE_VALES_DESPENSA_DIA / i) * (mCONC("05").Total / mTRAB.SueldoDiario)
+                            mVALES_DESPENSA1 = (mTOPE_VALES_DESPENSA_DIA / iDiasVaciones) * (mCONC("05").Total / mTRAB.SueldoDiario)
                         End If
                     End If
                     mVALES_DESPENSA += mVALES_DESPENSA1
@@ -720,7 +720,8 @@ Partial Public Class CLS_WELREVO
 
             If mCONC("21").Reglamento = 86 Then
                 If mCONC("51B").Cap1 <> 0 Then
-                    mCONC("5B").Total = mCONC("5B").Cap1
+                    ' A captured 51B counts once: 30 above takes it first when it is flagged 86.
+                    mImpuestoVacacionesPendientes = IIf(mCONC("30").Reglamento = 86, 0, mCONC("51B").Cap1)
                 Else
                     mBASE_DE_CALCULO = (mCONC("21").Total - mCONC("EX21").Total)
                     mBASE_DE_CALCULO_DOS = (mBASE_DE_CALCULO / 365) * iDiasMes
@@ -745,7 +746,7 @@ Partial Public Class CLS_WELREVO
 
             If mCONC("03").Reglamento = 86 Then
                 If mCONC("51B").Cap1 <> 0 Then
-                    mCONC("5B").Total = mCONC("5B").Cap1
+                    mImpuestoPrima = IIf(mCONC("30").Reglamento = 86 Or mCONC("21").Reglamento = 86, 0, mCONC("51B").Cap1)
                 Else
                     mBASE_DE_CALCULO = (mCONC("03").Total)
                     mBASE_DE_CALCULO_DOS = (mBASE_DE_CALCULO / 365) * iDiasMes
