@@ -380,9 +380,9 @@ Partial Public Class CLS_WELREVO
                 Dim w_TopeIMSSFijo = mSE * 25
                 Dim w_TopeEmsExterno = mSE * 3
 
-                ' Uses the newest rate row dated no later than now. If there is no such row,
-                ' every rate stays 0 and the whole provision comes out 0.
-                w_Registros = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                ' Uses the newest rate row dated no later than the period's start. If there is no
+                ' such row, every rate stays 0 and the whole provision comes out 0.
+                w_Registros = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                 If w_Registros.Length > 0 Then
                     reg = w_Registros(0)
 
@@ -503,11 +503,10 @@ Partial Public Class CLS_WELREVO
                 Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS
                 CONCEPTOS = mCONCEPTOS
                 Dim mANTIGUEDAD As Integer
-                ' DateDiff by year counts calendar-year boundaries crossed, not completed
-                ' years. Someone hired in December with a period ending the next January gets
-                ' 1, so antiguedad is 2. The result must match the antiguedad values stored in
-                ' dbTIPOSINTEGRACION.
-                mANTIGUEDAD = DateDiff(DateInterval.Year, .FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Completed years plus one: someone hired in December with a period ending the
+                ' next January has 0 completed years, so antiguedad is 1. The result must match
+                ' the antiguedad values stored in dbTIPOSINTEGRACION.
+                mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 Dim w_Dias_Aguinaldo As Integer
                 Dim w_Provision As Double
@@ -540,7 +539,7 @@ Partial Public Class CLS_WELREVO
                 Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS
                 CONCEPTOS = mCONCEPTOS
                 Dim mANTIGUEDAD As Integer
-                mANTIGUEDAD = DateDiff(DateInterval.Year, .FechaIngreso, mPERIODO.FechaFinal) + 1
+                mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 Dim w_Dias_Aguinaldo As Integer
                 Dim w_Provision As Double
@@ -571,7 +570,7 @@ Partial Public Class CLS_WELREVO
                 Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS
                 CONCEPTOS = mCONCEPTOS
                 Dim mANTIGUEDAD As Integer
-                mANTIGUEDAD = DateDiff(DateInterval.Year, .FechaIngreso, mPERIODO.FechaFinal) + 1
+                mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 Dim w_Dias_Vacaciones As Integer
                 Dim w_Provision As Double
@@ -602,7 +601,7 @@ Partial Public Class CLS_WELREVO
                 Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS
                 CONCEPTOS = mCONCEPTOS
                 Dim mANTIGUEDAD As Integer
-                mANTIGUEDAD = DateDiff(DateInterval.Year, .FechaIngreso, mPERIODO.FechaFinal) + 1
+                mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 Dim w_Dias_Vacaciones As Integer
                 Dim w_Porcentaje_Prima As Double
