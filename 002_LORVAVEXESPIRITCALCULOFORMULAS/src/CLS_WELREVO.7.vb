@@ -50,7 +50,7 @@ Partial Public Class CLS_WELREVO
                             ' periods always pay card or check through CHEQ.
                             If mPERIODO.IsPtu = True Then
                                 mQUERY = "SELECT RTRIM(T.cve343) FROM dbENC77 T WHERE(T.cve107 = @Clave) and (T.cve343 = 'NO')"
-                                Dim mCNN As New SqlConnection(gCONFIG.CONN_STRING_SIST)
+                                Using mCNN As New SqlConnection(gCONFIG.CONN_STRING_SIST)
                                 mCNN.Open()
                                 Dim mCMD As New SqlCommand
                                 mCMD.Connection = mCNN
@@ -74,6 +74,7 @@ Partial Public Class CLS_WELREVO
                                 mTABLA.Dispose()
                                 mADAP.Dispose()
                                 mCNN.Dispose()
+                                End Using
                             Else
                                 .Item("CHEQ").Total = .Item("PERC").Total - .Item("DEDU").Total
                             End If
@@ -212,13 +213,13 @@ Partial Public Class CLS_WELREVO
         Try
             mCONCEPTOS.Item("2%SN").Total = 0
             For Each mCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
-                ' The trailing comma keeps a key from matching the start of a longer key in
-                ' Conceptos2pSn. Every entry in that list, including the last, must end with a
-                ' comma to match.
-                myValidacion = mCONCEPTO.Clave.Trim & ","
+                ' The leading and trailing commas keep a key from matching part of a longer key in
+                ' Conceptos2pSn. The list is wrapped in commas and its spaces dropped, so its first
+                ' and last keys match too.
+                myValidacion = "," & mCONCEPTO.Clave.Trim & ","
                 ' InStr returns a position, and any nonzero position counts as True. Every
                 ' condition is evaluated, because And does not short-circuit.
-                If InStr(gPARAMS02.Conceptos2pSn, myValidacion) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", myValidacion) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
                     ' Adds Total times the rate. For example, at a rate of 0.02 a 5000 concept
                     ' adds 100.
                     mCONCEPTOS.Item("2%SN").Total += mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
@@ -279,10 +280,8 @@ Partial Public Class CLS_WELREVO
                                 .Item("61").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
                             If .Item("50").Cap1 <> 0 Then
-                                ' The reduced Cap1 is saved back as a captured incidence, so the
-                                ' stored value already has this CHEQ taken off. CHEQ must be final
-                                ' before this runs.
-                                .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
+                                ' The stored Cap1 already has CHEQ taken off, so it is used as is
+                                ' and saved back as a captured incidence.
                                 .Item("50").Total = .Item("50").Cap1
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
