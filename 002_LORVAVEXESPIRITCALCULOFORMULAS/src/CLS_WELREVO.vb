@@ -359,12 +359,21 @@ Partial Public Class CLS_WELREVO : Implements I_FORMULARIO
                                 .Item("10").Total += mGRAV10(0)
                                 .Item("EX10").Total += mGRAV10(1)
                                 .Item("PGR1").Total += mGRAV10(2)
+                                .Item("10").Exento += mGRAV10(1)
+                                .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                             End With
                             lHrs = .HorasExtraAnteriores - mLimite
                             Dim mGRAV11() As Double = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, lHrs)
                             Dim mMonto11 As Double = mGRAV11(0)
                             Dim mExentos11 As Double = mGRAV11(1)
                             Dim mGravado11 As Double = mGRAV11(2)
+                            With mCONCEPTOS
+                                .Item("11").Cap1 += lHrs
+                                .Item("11").Total += mMonto11
+                                .Item("PGR1").Total += mGravado11
+                                .Item("11").Exento = 0
+                                .Item("11").Gravado = .Item("11").Total - .Item("11").Exento
+                            End With
                         Else
                             Dim lHRS10 As Double = .HorasExtraAnteriores
                             mGRAV10 = SUB_HORAS_EXTRAS_DOBLES_P_(mTRABAJADOR, mPERIODO, lHRS10, 0, mExentos)
@@ -377,6 +386,8 @@ Partial Public Class CLS_WELREVO : Implements I_FORMULARIO
                                 .Item("10").Total += mGRAV10(0)
                                 .Item("EX10").Total += mGRAV10(1)
                                 .Item("PGR1").Total += mGRAV10(2)
+                                .Item("10").Exento += mGRAV10(1)
+                                .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                             End With
                         End If
                         '17 DIAS DE FESTIVO ANTERIORES----------------------------------------------
@@ -393,6 +404,8 @@ Partial Public Class CLS_WELREVO : Implements I_FORMULARIO
                             .Item("17").Total += mGRAV17(0)
                             .Item("EX17").Total += mGRAV17(1)
                             .Item("PGR1").Total += mGRAV17(2)
+                            .Item("17").Exento += mGRAV17(1)
+                            .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
                         End With
                         '18 DESCANSO//////////////////////////////////////////////////////////////////
                         Dim lDIAS18 As Double = .DescansoAnteriores
@@ -406,6 +419,8 @@ Partial Public Class CLS_WELREVO : Implements I_FORMULARIO
                             .Item("18").Total += mGRAV18(0)
                             .Item("EX18").Total += mGRAV18(1)
                             .Item("PGR1").Total += mGRAV18(2)
+                            .Item("18").Exento += mGRAV18(1)
+                            .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
                         End With
                     End If
                     ' EXEN is added to, not overwritten, so it collects the exempt amounts from
