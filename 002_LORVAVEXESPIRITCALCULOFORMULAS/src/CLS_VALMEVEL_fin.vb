@@ -630,8 +630,7 @@ Public Class CLS_VALMEVEL_fin
                         End If
                     End If
                     .Exento = .Total
-                    ' EX44 is assigned here and added to by p_44A's computed path, so p_44 must
-                    ' run before p_44A.
+                    ' EX44 is assigned here and added to by p_44A, so p_44 must run before p_44A.
                     mCONCEPTOS.Item("EX44").Total = .Exento
 
                 Else
@@ -673,7 +672,7 @@ Public Class CLS_VALMEVEL_fin
                         End If
                     End If
                     .Exento = .Total
-                    mCONCEPTOS.Item("EX44").Total = .Exento
+                    mCONCEPTOS.Item("EX44").Total += .Exento
                 Else
                     If Not mSALDOS.Item("54A") Is Nothing Then
                         .Total = mSALDOS.Item("54A").Saldo
@@ -681,7 +680,7 @@ Public Class CLS_VALMEVEL_fin
                     End If
                     .Total += mCONCEPTOS.Item("42").Total
                     .Exento += mCONCEPTOS.Item("42").Total
-                    ' Adds to the EX44 left by p_44, whereas the captured path above replaces it.
+                    ' Adds to the EX44 left by p_44, as the captured path above does.
                     mCONCEPTOS.Item("EX44").Total += .Exento
                 End If
             End With
@@ -990,7 +989,8 @@ Public Class CLS_VALMEVEL_fin
                         If Not mSALDOS.Item("54") Is Nothing Then
                             ' Example: balances 5,000 + 5,000 + 2 × 200 from 42, less 1,000
                             ' already returned this year = 9,400.
-                            .Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + (mCONCEPTOS.Item("42").Total * 2) - mAcumuladoAnual
+                            .Total = mSALDOS.Item("54").Saldo + (mCONCEPTOS.Item("42").Total * 2) - mAcumuladoAnual
+                            If Not mSALDOS.Item("54A") Is Nothing Then .Total += mSALDOS.Item("54A").Saldo
                         End If
                     End If
                 End With
