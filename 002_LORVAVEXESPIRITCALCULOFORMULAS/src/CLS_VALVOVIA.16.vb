@@ -28,7 +28,7 @@ Partial Public Class CLS_VALVOVIA
             Dim row As DataRow
             ' Rows are sorted newest first, so rows(0) holds the rates in force. With no row every
             ' rate stays 0 and every provision comes out 0.
-            rows = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+            rows = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mPERIODOx.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If rows.Length > 0 Then
                 row = rows(0)
                 mCrPatronalPrima = row("cfp")

@@ -339,11 +339,10 @@ Partial Public Class CLS_VALVOVIA
                 cDiasPresentado = cTRABAJADOR.f_vaca                                            'FACTOR DIAS DE VACACIONES
                 cprinc = cTRABAJADOR.f_pvaca                                                    'PORCIENTO A PAGAR DE VACACIONES
 
-                ' The anniversary is rebuilt as day/month/year text for the period's Ejercicio and
-                ' parsed by CDate with the current culture, so the machine's date order must be
-                ' day first. A 29 February start date fails to parse in a non-leap Ejercicio; the
-                ' exception is caught below and 21 is left as it was.
-                If x_dias < cPERIODO.FechaInicial And cPERIODO.FechaInicial <= CDate(x_dias.Day.ToString & "/" & x_dias.Month.ToString & "/" & cPERIODO.Ejercicio.ToString.Trim()) And cPERIODO.FechaFinal >= CDate(x_dias.Day.ToString & "/" & x_dias.Month.ToString & "/" & cPERIODO.Ejercicio.ToString.Trim()) Then
+                ' The anniversary is built from its numbers for the period's Ejercicio, so the
+                ' machine's date order does not matter. A 29 February start date has no date in a
+                ' non-leap Ejercicio; the exception is caught below and 21 is left as it was.
+                If x_dias < cPERIODO.FechaInicial And cPERIODO.FechaInicial <= New Date(cPERIODO.Ejercicio, x_dias.Month, x_dias.Day) And cPERIODO.FechaFinal >= New Date(cPERIODO.Ejercicio, x_dias.Month, x_dias.Day) Then
 
                     cdiasp = Fix(DateDiff(DateInterval.Day, x_dias, cPERIODO.FechaInicial.AddMonths(-2)) / 365.0)
                     cdiasp = cdiasp + 1
@@ -461,8 +460,8 @@ Partial Public Class CLS_VALVOVIA
                 cprinc = cTRABAJADOR.f_pvaca
 
                 ' Same anniversary test as the regular premium, built for the same Ejercicio, so
-                ' the same culture and 29 February conditions apply.
-                If x_dias < cPERIODO.FechaInicial And cPERIODO.FechaInicial <= CDate(x_dias.Day.ToString & "/" & x_dias.Month.ToString & "/" & cPERIODO.Ejercicio.ToString()) And cPERIODO.FechaFinal >= CDate(x_dias.Day.ToString & "/" & x_dias.Month.ToString & "/" & cPERIODO.Ejercicio.ToString()) Then
+                ' the same 29 February condition applies.
+                If x_dias < cPERIODO.FechaInicial And cPERIODO.FechaInicial <= New Date(cPERIODO.Ejercicio, x_dias.Month, x_dias.Day) And cPERIODO.FechaFinal >= New Date(cPERIODO.Ejercicio, x_dias.Month, x_dias.Day) Then
 
                     cdiasp = Fix(DateDiff(DateInterval.Day, x_dias, cPERIODO.FechaInicial.AddMonths(-2)) / 365.0)
                     cdiasp = cdiasp + 1

@@ -336,12 +336,11 @@ Partial Public Class CLS_VELNENEX
                             End If
                         End If
                         ' Punt+Asis S/C
-                        If gPARAMS02.PremioPuntualidadSc <> 0 Or gPARAMS02.PremioPuntualidadCc <> 0 Then
+                        If (Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "S" AndAlso gPARAMS02.PremioPuntualidadSc <> 0) OrElse (Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) <> "S" AndAlso gPARAMS02.PremioPuntualidadCc <> 0) Then
                             ' The fixed award is prorated by days: DVIG, DVAC and DPXP must
                             ' already be filled. Example: 200 fixed, Dias 15, 12 days counted
-                            ' gives 160. The test checks both fixed parameters whatever the
-                            ' worker type. A percentage-based total is also prorated whenever
-                            ' either fixed parameter is nonzero.
+                            ' gives 160. Only the fixed parameter of this worker's type triggers
+                            ' it, so a percentage-based total is not prorated again.
                             mCONCEPTOS("40").Total = mCONCEPTOS("40").Total / mPERIODO.Dias * (mCONCEPTOS("DVIG").Total + mCONCEPTOS("DVAC").Total + mCONCEPTOS("DPXP").Total)
                         End If
                     End If
@@ -407,10 +406,10 @@ Partial Public Class CLS_VELNENEX
                         End If
 
                         ' Punt+Asis S/C
-                        If gPARAMS02.PremioAsistenciaSc <> 0 Or gPARAMS02.PremioAsistenciaCc <> 0 Then
+                        If (Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "S" AndAlso gPARAMS02.PremioAsistenciaSc <> 0) OrElse (Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) <> "S" AndAlso gPARAMS02.PremioAsistenciaCc <> 0) Then
                             ' The same proration as for punctuality. Example: 300 fixed, Dias
-                            ' 15, 10 days counted gives 200. Either fixed parameter triggers
-                            ' it.
+                            ' 15, 10 days counted gives 200. Only the fixed parameter of this
+                            ' worker's type triggers it.
                             mCONCEPTOS("41").Total = mCONCEPTOS("41").Total / mPERIODO.Dias * (mCONCEPTOS("DVIG").Total + mCONCEPTOS("DVAC").Total + mCONCEPTOS("DPXP").Total)
                         End If
 

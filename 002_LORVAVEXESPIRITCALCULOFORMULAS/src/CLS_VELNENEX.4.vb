@@ -214,11 +214,11 @@ Partial Public Class CLS_VELNENEX
                         UMA = Decimal.Truncate(UMA)
 
                         'para sumar el total de percepciones de previsión social
-                        For Each con In gPARAMS02.ConceptosPrevisionSocial
+                        For Each con In gPARAMS02.ConceptosPrevisionSocial.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
                             ' This adds to whatever concept 49 already holds, so 49 must start at
                             ' zero or at a value meant to be included. Running the method twice
                             ' counts the benefits twice. EXEN and PGR1 below also accumulate.
-                            .Item("49").Total += .Item(con).Total
+                            .Item("49").Total += .Item(CStr(con).Trim).Total
                         Next
 
                         ' The exempt part is the smaller of the benefit total and the cap. Only
@@ -451,10 +451,10 @@ Partial Public Class CLS_VELNENEX
                     '3
                     sbmd3 = salario_minimo * 3
 
-                    ' Uses the newest rate row dated no later than now. If there is none, every
-                    ' rate stays 0 and only the work-risk term can be nonzero. cfp through ivst
-                    ' must not be null, while retiro, cvp and APINF default to 0.
-                    porcentajes = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    ' Uses the newest rate row dated no later than the period's start. If there is
+                    ' none, every rate stays 0 and only the work-risk term can be nonzero. cfp
+                    ' through ivst must not be null, while retiro, cvp and APINF default to 0.
+                    porcentajes = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If porcentajes.Length > 0 Then
                         With porcentajes(0)
                             cfp = .Item("cfp")

@@ -52,10 +52,10 @@ Partial Public Class CLS_VELNENEX_CV : Implements I_FORMULARIO
                     'Buscamos el Porcentaje de Cada Concepto del IMSS en la tabla de IMSS
                     Dim Rows() As DataRow
                     Dim Row As DataRow
-                    ' This takes the newest rate row dated on or before the current clock
-                    ' time, not the period dates. If there is no row, every rate stays 0 and
-                    ' only the risk premium part can be non-zero.
-                    Rows = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    ' This takes the newest rate row dated on or before the period's start. If
+                    ' there is no row, every rate stays 0 and only the risk premium part can be
+                    ' non-zero.
+                    Rows = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If Rows.Length > 0 Then
                         Row = Rows(0)
                         cuota_fija_porciento_PRESTACION = Row("cfp")
@@ -162,7 +162,7 @@ Partial Public Class CLS_VELNENEX_CV : Implements I_FORMULARIO
             With mCONCEPTOS
 
                 'Obtener la antigüedad del trabajador
-                Dim Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim TotalDias As Integer
                 Dim SdoIntegradoCapturado As Boolean
                 Dim porcentaje_prima As Double
@@ -201,7 +201,7 @@ Partial Public Class CLS_VELNENEX_CV : Implements I_FORMULARIO
             With mCONCEPTOS
 
                 'Obtener la antigüedad del trabajador
-                Dim Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim TotalDias As Integer
                 Dim SdoIntegradoCapturado As Boolean
                 Dim porcentaje_prima As Double
@@ -231,7 +231,7 @@ Partial Public Class CLS_VELNENEX_CV : Implements I_FORMULARIO
             With mCONCEPTOS
 
                 'Obtener la antigüedad del trabajador
-                Dim Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim TotalDias As Integer
                 Dim SdoIntegradoCapturado As Boolean
                 Dim porcentaje_prima As Double
@@ -261,7 +261,7 @@ Partial Public Class CLS_VELNENEX_CV : Implements I_FORMULARIO
             With mCONCEPTOS
 
                 'Obtener la antigüedad del trabajador
-                Dim Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim TotalDias As Integer
                 Dim SdoIntegradoCapturado As Boolean
                 Dim porcentaje_prima As Double
@@ -384,7 +384,6 @@ Partial Public Class CLS_VELNENEX_CV : Implements I_FORMULARIO
                             Consult_2 = "SELECT RTRIM(T.cve343) FROM dbENC77 T WHERE" &
                                "(T.cve107 = @Clave) and (T.cve343 = 'NO')"
                             Dim CnSist_2 As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
-                            CnSist_2.Open()
                             Dim Cmd_2 As New SqlClient.SqlCommand
                             Cmd_2.Connection = CnSist_2
                             Cmd_2.CommandTimeout = 180
@@ -394,7 +393,15 @@ Partial Public Class CLS_VELNENEX_CV : Implements I_FORMULARIO
                             Cmd_2.CommandText = Consult_2
                             Cmd_2.Parameters.AddWithValue("@Clave", mTRABAJADOR.Clave.Trim)
                             Da_2 = New SqlClient.SqlDataAdapter(Cmd_2)
-                            Da_2.Fill(dt)
+                            Try
+                                CnSist_2.Open()
+                                Da_2.Fill(dt)
+                            Finally
+                                CnSist_2.Close()
+                                Cmd_2.Dispose()
+                                Da_2.Dispose()
+                                CnSist_2.Dispose()
+                            End Try
 
                             If dt.Rows.Count = 1 Then
                                 ' PERC and DEDU must already be computed when this runs.
@@ -403,11 +410,7 @@ Partial Public Class CLS_VELNENEX_CV : Implements I_FORMULARIO
                                 .Item("CHEQ").Total = .Item("PERC").Total - .Item("DEDU").Total
                             End If
 
-                            CnSist_2.Close()
-                            Cmd_2.Dispose()
                             dt.Dispose()
-                            Da_2.Dispose()
-                            CnSist_2.Dispose()
 
                         Else
                             .Item("CHEQ").Total = .Item("PERC").Total - .Item("DEDU").Total
@@ -550,8 +553,8 @@ Partial Public Class CLS_VELNENEX_CV : Implements I_FORMULARIO
         Try
             mCONCEPTOS.Item("2%SN").Total = 0
             For Each mCONCEPTO In mCONCEPTOS
-                Clave = mCONCEPTO.Clave.Trim & ","
-                If InStr(gPARAMS02.Conceptos2pSn, Clave) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
+                Clave = "," & mCONCEPTO.Clave.Trim & ","
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", Clave) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
                     ' The parameter is multiplied as is, not divided by 100 as the rates
                     ' elsewhere are, so it must be stored as a fraction. A 3% rate on a total
                     ' of 1000 needs 0.03 to give 30.

@@ -493,8 +493,8 @@ Partial Public Class CLS_VELNOTRO
                                 ' containing an apostrophe does not break the DataTable filter
                                 ' expression. Both window dates are inclusive.
                                 kFILTER = "(cve146='" & mTRABAJADOR.Clave.Trim.Replace("'", "''") & "')" & _
-                                   " and (fha194>='" & Format(kFechaIniPer, "dd/MM/yyyy") & _
-                                    "' and fha194<='" & Format(kFechaFinPer, "dd/MM/yyyy") & "') and (tipo ='F')"
+                                   " and (fha194>=#" & Format(kFechaIniPer, "MM/dd/yyyy") & _
+                                    "# and fha194<=#" & Format(kFechaFinPer, "MM/dd/yyyy") & "#) and (tipo ='F')"
 
                                 kROWS_FALTAS = gdtFALTAS.Select(kFILTER)
                                 ' Each matching row counts as one day, so two rows on the same
@@ -559,8 +559,8 @@ Partial Public Class CLS_VELNOTRO
                             ' type 'PP', and it reads gdtAUSENTISMOSc rather than gdtFALTAS. No
                             ' day cap is applied.
                             kFILTER = "(cve146='" & mTRABAJADOR.Clave.Trim.Replace("'", "''") & "')" & _
-                               " and (fha194>='" & Format(kFechaIniPer, "dd/MM/yyyy") & _
-                                "' and fha194<='" & Format(kFechaFinPer, "dd/MM/yyyy") & "') and (tipo ='PP')"
+                               " and (fha194>=#" & Format(kFechaIniPer, "MM/dd/yyyy") & _
+                                "# and fha194<=#" & Format(kFechaFinPer, "MM/dd/yyyy") & "#) and (tipo ='PP')"
 
                             kROWS_FALTAS = gdtAUSENTISMOSc.Select(kFILTER)
 
@@ -622,9 +622,9 @@ Partial Public Class CLS_VELNOTRO
                                 ' The incapacity table uses its own column names. Only rows with
                                 ' type 'I' and classification 'E' are counted, one day per row.
                                 kFILTER = "(CLAVE_TRABAJADOR='" & mTRABAJADOR.Clave.Trim.Replace("'", "''") & "')" & _
-                                           " and (FECHA>='" & Format(kFechaIniPer, "dd/MM/yyyy") & _
-                                           "' and FECHA<='" & Format(kFechaFinPer, "dd/MM/yyyy") & _
-                                           "') and (tipo ='I') and (clasificacion = 'E')"
+                                           " and (FECHA>=#" & Format(kFechaIniPer, "MM/dd/yyyy") & _
+                                           "# and FECHA<=#" & Format(kFechaFinPer, "MM/dd/yyyy") & _
+                                           "#) and (tipo ='I') and (clasificacion = 'E')"
 
                                 kROWS_INCAPACIDADES = gdtINCAPACIDADES.Select(kFILTER)
 

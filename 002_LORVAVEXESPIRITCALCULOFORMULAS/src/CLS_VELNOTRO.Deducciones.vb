@@ -159,14 +159,14 @@ Partial Public Class CLS_VELNOTRO
                                             ' period. Each matching row subtracts one day.
                                             ' Quotes in the clave are doubled so they cannot end
                                             ' the filter's string literal.
-                                            mSQL = "(cve146='" & mTRABAJADOR.Clave.Trim.Replace("'", "''") & "') and (fha194>='" & Format$(mTRABAJADOR.FechaIniciaCredito, "dd/MM/yyyy") & "' and fha194<='" & Format$(mPERIODO.FechaFinal, "dd/MM/yyyy") & "') and (tipo IN ('F','O','P','R','S'))"
+                                            mSQL = "(cve146='" & mTRABAJADOR.Clave.Trim.Replace("'", "''") & "') and (fha194>=#" & Format$(mTRABAJADOR.FechaIniciaCredito, "MM/dd/yyyy") & "# and fha194<=#" & Format$(mPERIODO.FechaFinal, "MM/dd/yyyy") & "#) and (tipo IN ('F','O','P','R','S'))"
                                             Dim mDt() As DataRow = gdtFALTAS.Select(mSQL)
                                             mFaltasInfonavit = mDt.Length
 
                                             ' Incapacity rows of types I, M and T over the same
                                             ' range add to the same count. A date present in
                                             ' both tables is therefore subtracted twice.
-                                            mSQL = "(CLAVE_TRABAJADOR='" & mTRABAJADOR.Clave.Trim.Replace("'", "''") & "') and (FECHA>='" & Format$(mTRABAJADOR.FechaIniciaCredito, "dd/MM/yyyy") & "' and FECHA<='" & Format$(mPERIODO.FechaFinal, "dd/MM/yyyy") & "') and (tipo in ('I','M','T'))"
+                                            mSQL = "(CLAVE_TRABAJADOR='" & mTRABAJADOR.Clave.Trim.Replace("'", "''") & "') and (FECHA>=#" & Format$(mTRABAJADOR.FechaIniciaCredito, "MM/dd/yyyy") & "# and FECHA<=#" & Format$(mPERIODO.FechaFinal, "MM/dd/yyyy") & "#) and (tipo in ('I','M','T'))"
                                             mDt = gdtINCAPACIDADES.Select(mSQL)
                                             mFaltasInfonavit = mFaltasInfonavit + mDt.Length
 

@@ -386,9 +386,9 @@ Partial Public Class CLS_WELDETEC_CV
                                                   .Item("17").Total + .Item("45").Total) / mTRABAJADOR.DiasTrabajados
                             Dim SDI As Double = mTRABAJADOR.SueldoIntegrado
 
-                            ' Takes the newest rate row dated up to the current clock time, not
-                            ' the period date. With no row, every rate stays 0 and the total is 0.
-                            pat_ = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                            ' Takes the newest rate row dated up to the period's start. With no
+                            ' row, every rate stays 0 and the total is 0.
+                            pat_ = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                             If pat_.Length > 0 Then
                                 pat = pat_(0)
                                 cpt = IIf(Not IsDBNull(pat!cpt), pat!cpt, 0)

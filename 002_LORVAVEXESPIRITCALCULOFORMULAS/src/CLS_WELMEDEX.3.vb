@@ -347,12 +347,11 @@ Partial Public Class CLS_WELMEDEX
 
                             ' Pays only when the hire anniversary falls inside this period and the
                             ' hire date is before the period starts. The anniversary is built as a
-                            ' day/month/year string using the current calendar year, not the
-                            ' period's year, and is converted to a date by the current culture for
-                            ' the comparison.
+                            ' date from the hire month and day in the current calendar year, not
+                            ' the period's year, whatever the culture.
                             If mFechaAlta < mPERIODO.FechaInicial And _
-                            mPERIODO.FechaInicial <= (mFechaAlta.Day.ToString & "/" & mFechaAlta.Month.ToString & "/" & Date.Now.Year) And _
-                            mPERIODO.FechaFinal >= (mFechaAlta.Day.ToString & "/" & mFechaAlta.Month.ToString & "/" & Date.Now.Year) Then
+                            mPERIODO.FechaInicial <= New Date(Date.Now.Year, mFechaAlta.Month, mFechaAlta.Day) And _
+                            mPERIODO.FechaFinal >= New Date(Date.Now.Year, mFechaAlta.Month, mFechaAlta.Day) Then
 
 
                                 mAños = DateDiff(DateInterval.Day, mFechaAlta, mPERIODO.FechaInicial.AddMonths(-2)) / 365

@@ -75,8 +75,8 @@ Partial Public Class CLS_WELMEDEX 'welmeDex
             var_CONCEPTOS("EXEN").Total += var_CONCEPTOS("EX49").Total
 
             var_CONCEPTOS("PGR1").Total += (var_CONCEPTOS("45").Total - var_CONCEPTOS("EX49").Total)
-            var_CONCEPTOS("49").Exento = MontoMaximo
-            var_CONCEPTOS("49").Gravado = var_CONCEPTOS("49").Total - var_CONCEPTOS("49").Exento
+            var_CONCEPTOS("45").Exento = MontoMaximo
+            var_CONCEPTOS("45").Gravado = var_CONCEPTOS("45").Total - var_CONCEPTOS("45").Exento
         Catch ex As Exception
             ' Errors are shown and swallowed. Totals written before the failure stay set.
             ' Results go only into the concept collection; the function returns Nothing.

@@ -269,8 +269,8 @@ Partial Public Class CLS_WELMEDEX
                 sbc = mTRABAJADOR.SueldoIntegrado
 
                 ' Only the first row is used, which is the one with the latest FECHA not after the
-                ' current moment. The period dates play no part in choosing it.
-                Dim filas As DataRow() = CType(dbPORCIMSS, DataTable).Select("FECHA<='" & Now & "'", "FECHA DESC")
+                ' period's start date.
+                Dim filas As DataRow() = CType(dbPORCIMSS, DataTable).Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                 Dim Cuota_Patronal_Fija, PorcentajeCuotaPatronal2, PorcentajeCuotaPatronal3, PorcentajeCuotaObrero, CuotaPatronalTresSm As Double
 

@@ -442,10 +442,10 @@ Partial Public Class CLS_WELNOMEX
             ' instead.
             dtFechaBase = IIf(oTrab.FechaIngreso = #12:00:00 AM#, oTrab.FechaAlta, oTrab.FechaIngreso)
             ' This runs only when the hire date precedes the period and its anniversary in the
-            ' period's year falls inside the period. The anniversary is built as
-            ' day/month/year text and converted implicitly, so the conversion depends on the
-            ' current culture. Outside this window no premium is computed.
-            If dtFechaBase < oPer.FechaInicial And oPer.FechaInicial <= (dtFechaBase.Day.ToString & "/" & dtFechaBase.Month.ToString & "/" & oPer.Ejercicio.ToString.Trim) And oPer.FechaFinal >= (dtFechaBase.Day.ToString & "/" & dtFechaBase.Month.ToString & "/" & oPer.Ejercicio.ToString.Trim) Then
+            ' period's year falls inside the period. The anniversary is built as a date from
+            ' the period's year and the hire month and day, whatever the culture. Outside this
+            ' window no premium is computed.
+            If dtFechaBase < oPer.FechaInicial And oPer.FechaInicial <= New Date(oPer.Ejercicio, dtFechaBase.Month, dtFechaBase.Day) And oPer.FechaFinal >= New Date(oPer.Ejercicio, dtFechaBase.Month, dtFechaBase.Day) Then
                 ' Seniority is counted to two months before the period start, truncated to
                 ' whole years, plus one. Hired 15/3/2018 with a period starting 10/3/2024:
                 ' 2127 days / 365 = 5.83, which becomes 5, then 6.

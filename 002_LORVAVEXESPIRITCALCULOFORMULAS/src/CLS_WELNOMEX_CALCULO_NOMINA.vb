@@ -172,11 +172,12 @@ Partial Public Class CLS_WELNOMEX
             Dim Clave As String
 
             For Each con As CLS_CONCEPTO In mCONCEPTOS
-                Clave = con.Clave.Trim & ","
-                ' The key gets a trailing comma so that it is found as a list entry. Every entry
-                ' in Conceptos2pSn therefore needs a comma after it, including the last one. Only
-                ' perceptions (P) with a nonzero total and Totaliza set are counted.
-                If InStr(gPARAMS02.Conceptos2pSn, Clave) And con.TipoConcepto.Trim = "P" And con.Total <> 0 And con.Totaliza = True Then
+                Clave = "," & con.Clave.Trim & ","
+                ' The key and the list (spaces removed) are both wrapped in commas, so a key is
+                ' found only as a whole entry: "1" does not match "11", and the last entry needs
+                ' no comma of its own. Only perceptions (P) with a nonzero total and Totaliza set
+                ' are counted.
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", Clave) And con.TipoConcepto.Trim = "P" And con.Total <> 0 And con.Totaliza = True Then
                     ' _2PorcientoSobreNomina is used directly as a multiplier, whereas
                     ' FactorSubcidio is divided by 100.
                     mCONCEPTOS.Item("2%SN").Total += (con.Total * gPARAMS02._2PorcientoSobreNomina)
@@ -381,9 +382,9 @@ Partial Public Class CLS_WELNOMEX
             tmpFECHA = DIA & "/" & MES & "/" & Date.Now.Year.ToString
         End If
 
-        ' Convert.ToDateTime reads this day/month/year string with the current culture, so it only
-        ' gives the intended date where that culture puts the day first.
-        tmpDATE = Convert.ToDateTime(tmpFECHA)
+        ' The day/month/year string is read with that same fixed format, so the result does not
+        ' depend on the current culture.
+        tmpDATE = DateTime.ParseExact(tmpFECHA, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         tmpDIF = DateDiff(DateInterval.Day, tmpDATE, Date.Now)
 
         ' A date that falls today gives a difference of 0, so an anniversary on the current day
@@ -398,7 +399,7 @@ Partial Public Class CLS_WELNOMEX
                 tmpFECHA = DIA & "/" & MES & "/" & Date.Now.Year - 1
             End If
 
-            Return Convert.ToDateTime(tmpFECHA)
+            Return DateTime.ParseExact(tmpFECHA, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
     End Function
 

@@ -124,9 +124,9 @@ Partial Public Class CLS_WELREVO
                     'Obtener Salario Base de Cotizacion del trabajador
                     salario_base_cotizacion = tra.SueldoIntegrado
 
-                    ' Uses the most recent rate row dated on or before now. If none exists,
-                    ' every rate stays 0 and the computed total is 0.
-                    Dias = dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+                    ' Uses the most recent rate row dated on or before the period's start. If none
+                    ' exists, every rate stays 0 and the computed total is 0.
+                    Dias = dbPORCIMSS.Select("FECHA<=#" & periodo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If Dias.Length > 0 Then
                         dt = Dias(0)
                         porc_excedente_smdf = IIf(Not IsDBNull(dt("cpt")), dt("cpt"), 0)

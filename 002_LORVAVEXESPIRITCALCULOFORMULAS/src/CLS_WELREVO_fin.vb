@@ -287,9 +287,9 @@ Public Class CLS_WELREVO_fin
                     '*** Se calculan en base a la fecha de ingreso
 
                     'Determinar a partir de cuando se pagaran los dias
-                    mFECHA_JUNIO = "01/01/" & System.DateTime.Now.Year.ToString
-                    ' The count starts on January 1 of the current year or on the hire date,
-                    ' whichever is later. The year comes from DateTime.Now, not from mPERIODO.
+                    mFECHA_JUNIO = New Date(mTRABAJADOR.FechaBaja.Year, 1, 1)
+                    ' The count starts on January 1 of the leaving year or on the hire date,
+                    ' whichever is later. The year comes from FechaBaja, not from DateTime.Now.
                     If mTRABAJADOR.FechaIngreso >= mFECHA_JUNIO Then
                         mFECHA_JUNIO = mTRABAJADOR.FechaIngreso
                     End If
@@ -742,7 +742,7 @@ Public Class CLS_WELREVO_fin
                     End If
 
                     .Exento += .Total
-                    mCONCEPTOS.Item("EX44").Total = .Exento
+                    mCONCEPTOS.Item("EX44").Total += .Exento
                 Else
                     ' Same rule as 44, using saldo 54A and also adding this run's concept 42.
                     If mSALDOS.Item("54A") IsNot Nothing Then
@@ -751,7 +751,8 @@ Public Class CLS_WELREVO_fin
                     End If
                     .Total += mCONCEPTOS.Item("42").Total
                     .Exento += mCONCEPTOS.Item("42").Total
-                    mCONCEPTOS.Item("EX44").Total = .Exento
+                    ' Adds to the EX44 left by p_44, so p_44 must run first.
+                    mCONCEPTOS.Item("EX44").Total += .Exento
                 End If
 
             End With

@@ -146,8 +146,8 @@ Partial Public Class CLS_WELNOMEX
             ' calculation counts the vouchers twice.
             oConceptos("EXEN").Total += oConceptos("EX49").Total
             oConceptos("PGR1").Total += oConceptos("45").Total - oConceptos("EX49").Total
-            oConceptos("49").Exento = ExentoMax
-            oConceptos("49").Gravado = oConceptos("49").Total - oConceptos("49").Exento
+            oConceptos("45").Exento = ExentoMax
+            oConceptos("45").Gravado = oConceptos("45").Total - oConceptos("45").Exento
 
         Catch ex As Exception : MessageBox.Show("p_45_ValesDespensa_ (" & oTRABAJADOR.Clave.Trim & "): " & ex.Message)
         End Try
