@@ -222,6 +222,20 @@ Public Class CALCULO_Formularios_Tests
         Assert.Equal(500.0, Importe("8571", "202691", "63"), 2)
     End Sub
 
+    ''' <summary>VELNOTRO: el permiso con goce capturado (02I, 2 días) se paga al sueldo diario de 410, no como
+    ''' descuento. Borra la captura al terminar.</summary>
+    <Fact>
+    Public Sub Velnotro_PermisoConGoceCapturadoSePaga()
+        Try
+            Captura("8571", "857", "202691", "02I", 2, 0)
+            Dim avisos As List(Of String) = Calcula("857", "202691")
+            Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
+            Assert.Equal(2 * 410.0, Importe("8571", "202691", "02I"), 2)
+        Finally
+            FINIQUITOS_Anuales_Tests.Ejecuta("DELETE FROM dbTRABNOMI_ACT WHERE CLAVE_TRABAJADOR = '8571' AND CLAVE_CONCEPTO = '02I'")
+        End Try
+    End Sub
+
     ''' <summary>BAHIA: la vacación capturada por importe (20, Cap2 = 1,000) paga ese importe, no importe por sueldo
     ''' diario, y los vales capturados (45, 1,000, menos de 30 salarios mínimos) quedan exentos en el propio 45.</summary>
     <Fact>
@@ -314,6 +328,20 @@ Public Class CALCULO_Formularios_Tests
     <Fact>
     Public Sub Valmevel_FiniquitoDeUnAnioAnterior_PagaElAguinaldoDeEseAnio()
         Assert.Equal(15 / 365 * 318 * 380, AguinaldoDeFiniquitoDeUnAnioAnterior("8541", "VALDEZ MENA SOFIA", "VAMS830404AB4", "854", 380, 397.29), 2)
+    End Sub
+
+    ''' <summary>El mismo finiquito de un año anterior en WELMEDEX (CLS_WELMEDEX_fin): 318 días de los 15 de
+    ''' aguinaldo al sueldo de 700.</summary>
+    <Fact>
+    Public Sub Welmedex_FiniquitoDeUnAnioAnterior_PagaElAguinaldoDeEseAnio()
+        Assert.Equal(15 / 365 * 318 * 700, AguinaldoDeFiniquitoDeUnAnioAnterior("8551", "WONG MEDINA PEDRO", "WOMP840505AB5", "855", 700, 731.85), 2)
+    End Sub
+
+    ''' <summary>El mismo finiquito de un año anterior en VELNOTRO (CLS_VELNOTRO_fin): 318 días de los 15 de
+    ''' aguinaldo al sueldo de 410.</summary>
+    <Fact>
+    Public Sub Velnotro_FiniquitoDeUnAnioAnterior_PagaElAguinaldoDeEseAnio()
+        Assert.Equal(15 / 365 * 318 * 410, AguinaldoDeFiniquitoDeUnAnioAnterior("8571", "VELEZ NOTARIO RAUL", "VENR860707AB7", "857", 410, 428.66), 2)
     End Sub
 
 End Class
