@@ -261,9 +261,9 @@ Partial Public Class CLS_VALRERO
             tUMA_3 = SUELDO_MINIMOUMA * 3
 
             Dim dr() As DataRow
-            ' Taking the first row in FECHA DESC order picks the most recent rate set already in
-            ' force. With no row, every rate stays 0 and every quota below is 0.
-            dr = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' Taking the first row in FECHA DESC order picks the most recent rate set in force at
+            ' the period's start. With no row, every rate stays 0 and every quota below is 0.
+            dr = dbPORCIMSS.Select("FECHA<=#" & PER.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If dr.Length > 0 Then
                 Dim dw As DataRow
                 dw = dr(0)
@@ -374,9 +374,9 @@ Partial Public Class CLS_VALRERO
         Try
             'Variables
             Dim CON As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            ' DateDiff by year counts calendar-year boundaries, not full anniversaries. A December
-            ' hire with a period ending the next January gets 1 + 1 = 2.
-            Dim antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years of service plus one: a December hire with a period ending the next
+            ' January gets 0 + 1 = 1.
+            Dim antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim dias_aguinaldo As Integer = 0
             Dim prov_aguinaldo As Double = 0
 
@@ -404,7 +404,7 @@ Partial Public Class CLS_VALRERO
             Dim CON As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             ' This computes the same amount as c_PROAG_PROVISION_AGUINALDO_ but stores it in AGUI.
             ' Both must change together for PROAG and AGUI to stay equal.
-            Dim antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim dias_aguinaldo As Integer = 0
             Dim prov_aguinaldo As Double = 0
 
@@ -428,7 +428,7 @@ Partial Public Class CLS_VALRERO
         Try
             'Variables
             Dim CON As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim dias_vacaciones As Integer = 0
             Dim prov_vacaciones As Double = 0
 
@@ -452,7 +452,7 @@ Partial Public Class CLS_VALRERO
         Try
             'Variables
             Dim CON As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim dias_vacaciones As Integer = 0
             Dim porcentaje_prima As Double = 0
             Dim prov_prima_vacacional As Double = 0

@@ -262,7 +262,7 @@ Public Class CLS_VELNENEX_CV_fin : Inherits CLS_VELNENEX_CV
 
     ''' <summary>
     ''' Aguinaldo. Captured Cap1 or Cap2 is an amount. Otherwise it is proportional from 1
-    ''' January of the current year, or from the hire date if that is later, up to the leave
+    ''' January of the leave date's year, or from the hire date if that is later, up to the leave
     ''' date. Days absent and days of incapacity are not counted.
     ''' </summary>
     Public Function p_30_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mFINIQUITO As CLS_FINIQUITO)
@@ -286,7 +286,7 @@ Public Class CLS_VELNENEX_CV_fin : Inherits CLS_VELNENEX_CV
                         .ITEM("30").Total = 0
                     End If
                 Else
-                    Dim FechaUltimo As Date = "01/01/" & Date.Now.Year.ToString
+                    Dim FechaUltimo As Date = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                     If mFINIQUITO.FechaIngreso >= FechaUltimo Then
                         FechaUltimo = mFINIQUITO.FechaIngreso
                     End If

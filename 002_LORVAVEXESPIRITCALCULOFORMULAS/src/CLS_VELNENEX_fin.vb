@@ -282,9 +282,9 @@ Public Class CLS_VELNENEX_fin
                 End If
             Else
 
-                ' Counting starts on 1 January of the current calendar year, or on the hire date
+                ' Counting starts on 1 January of the leave date's year, or on the hire date
                 ' if that is later.
-                FechaRefer = "01/01/" & Date.Now.Year.ToString
+                FechaRefer = New Date(TRABAJADOR.FechaBaja.Year, 1, 1)
                 If TRABAJADOR.FechaIngreso >= FechaRefer Then
                     FechaRefer = mTRABAJADOR.FechaIngreso
                 End If

@@ -282,9 +282,8 @@ Partial Public Class CLS_WELDETEC_fin
 
             Else
 
-                ' Both day and month are 1, so this date parses the same under any day/month
-                ' order. The year comes from today, not from the termination date.
-                Fecha2 = CDate("01/01/" & Now.Year.ToString())
+                ' The count starts on 1 January of the termination date's year.
+                Fecha2 = New Date(mTRABAJADOR.FechaBaja.Year, 1, 1)
 
                 If mTRABAJADOR.FechaIngreso >= Fecha2 Then
                     Fecha2 = mTRABAJADOR.FechaIngreso

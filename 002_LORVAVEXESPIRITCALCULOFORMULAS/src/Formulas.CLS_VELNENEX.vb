@@ -87,10 +87,10 @@ Partial Public Class CLS_VELNENEX
 
                 SDIAnterior = mT.SalarioIntegradoAnterior
 
-                ' Takes the newest rate row dated on or before the moment of calculation, not
-                ' the period dates. If no row qualifies, the rates keep their earlier values,
-                ' which are zero on the first lookup, so every part becomes zero.
-                gdrPorcImss = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                ' Takes the newest rate row dated on or before the period's start. If no row
+                ' qualifies, the rates keep their earlier values, which are zero on the first
+                ' lookup, so every part becomes zero.
+                gdrPorcImss = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mP.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                 If gdrPorcImss.Length > 0 Then
                     mDR = gdrPorcImss(0)
                     cpt = IIf(IsDBNull(mDR("cpt")) = False, mDR("cpt"), 0)
@@ -146,7 +146,7 @@ Partial Public Class CLS_VELNENEX
 
                 SDIVigente = mT.SueldoIntegrado
 
-                gdrPorcImss = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                gdrPorcImss = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mP.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                 If gdrPorcImss.Length > 0 Then
                     mDR = gdrPorcImss(0)
                     cpt = IIf(IsDBNull(mDR("cpt")) = False, mDR("cpt"), 0)
@@ -160,7 +160,8 @@ Partial Public Class CLS_VELNENEX
 
 
                 mNumDias = CType(mVigenteDias, Integer)
-                mAguinaldoDias = CType(mC("DAUS").Total, Integer)
+                ' Absence days are already counted in the first segment.
+                mAguinaldoDias = 0
                 mAguinaldoI = CType(mC("DINCAP").Total, Integer)
                 CapPatDif1 = ((SDIVigente - (mSMDF * 3)) * (cpt / 100)) * (mNumDias + mAguinaldoDias)
                 If CapPatDif1 < 0 Then CapPatDif1 = 0
@@ -200,7 +201,7 @@ Partial Public Class CLS_VELNENEX
                 + mC("18").Total + mC("17").Total + mC("45").Total) / mT.DiasTrabajados
                 SDIVigente = mT.SueldoIntegrado
 
-                gdrPorcImss = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                gdrPorcImss = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mP.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                 If gdrPorcImss.Length > 0 Then
                     mDR = gdrPorcImss(0)
                     cpt = IIf(IsDBNull(mDR("cpt")) = False, mDR("cpt"), 0)
@@ -421,9 +422,7 @@ Partial Public Class CLS_VELNENEX
 
                 'Aplica Infonafit uma credito 20%  
                 If mT.TipoCredito = 1 Or mT.TipoCredito = 4 Then
-                    ' CDate reads this literal in the current culture, so it parses only where
-                    ' the day comes first.
-                    If mT.FechaOtorgamiento <= CDate("30/1/1998") Then
+                    If mT.FechaOtorgamiento <= New Date(1998, 1, 30) Then
                         'INFONAVIT-----  
                         Dim nSm As Double = GetSalarioMinimo_(mT, mP)
                         ' The integrated salary is expressed in multiples of the minimum to

@@ -556,9 +556,9 @@ Partial Public Class CLS_VALRERO
 
             IMSSR = mTrab.SueldoIntegrado
 
-            ' Now is embedded as text in the current culture's format. The newest rate row dated
-            ' on or before it is used. With no row, every rate stays 0 and the dues come out 0.
-            Renglon = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' The newest rate row dated on or before the period's start is used. With no row,
+            ' every rate stays 0 and the dues come out 0.
+            Renglon = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & xPeriodo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
             If Renglon.Length > 0 Then
                 pRow = Renglon(0)

@@ -14,7 +14,7 @@ Partial Public Class CLS_VALRERO
         Dim FechaFinCalculo As Date
         Dim TotalAntiguedadAnios As Double
         Dim lUMAPRIMAVACACIONAL As Double
-        Dim AnioInicioAntiguedad As String
+        Dim AnioInicioAntiguedad As Date
         Dim DiasVacaciones As Integer = 0
         Dim PorcentajePV As Integer = 0
         Dim lbProcede As Boolean = False
@@ -43,13 +43,13 @@ Partial Public Class CLS_VALRERO
 
 
             ' A February 29 start date is moved to February 28 when the period year is not a leap
-            ' year. Otherwise the anniversary string built below names a day that does not exist,
-            ' and CDate throws.
+            ' year. Otherwise the anniversary built below names a day that does not exist, and
+            ' New Date throws.
             Dim lbCorrecionFechas1 As Boolean = ((mPERIODO1.IsBisiesto = False) And (laFechaAlta.Day.ToString = "29")) 'problemas con los años bisiestos del 29 de febrero 
             If lbCorrecionFechas1 And laFechaAlta.Month.ToString = "2" Then
                 laFechaAlta = laFechaAlta.AddDays(-1)
             End If
-            AnioInicioAntiguedad = laFechaAlta.Day.ToString() & "/" & laFechaAlta.Month.ToString() & "/" & mPERIODO1.Ejercicio.ToString().Trim()
+            AnioInicioAntiguedad = New Date(mPERIODO1.Ejercicio, laFechaAlta.Month, laFechaAlta.Day)
             ' With PA the window is the payroll period itself. With IM or FM the window is the
             ' whole accumulation month, and it pays only in the month's first (IM) or last (FM)
             ' period. Any other value leaves lbProcede False.
@@ -59,8 +59,8 @@ Partial Public Class CLS_VALRERO
                 lbProcede = True
             End If
             If gPARAMS02.Frecuencia_PrimaVac.Trim() = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim() = "FM" Then
-                FechaInicioCalculo = "1/" & mPERIODO1.MesAcumula & "/" & mPERIODO1.Ejercicio
-                FechaFinCalculo = mPERIODO1.Dias_Mes & "/" & mPERIODO1.MesAcumula & "/" & mPERIODO1.Ejercicio
+                FechaInicioCalculo = New Date(mPERIODO1.Ejercicio, mPERIODO1.MesAcumula, 1)
+                FechaFinCalculo = New Date(mPERIODO1.Ejercicio, mPERIODO1.MesAcumula, mPERIODO1.Dias_Mes)
                 If mPERIODO1.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim() = "IM" Then
                     lbProcede = True
                 End If
@@ -75,7 +75,7 @@ Partial Public Class CLS_VALRERO
             ' Pays only when the worker started before the window opens and the anniversary in the
             ' period year falls inside the window. A worker hired inside the window gets nothing
             ' this run.
-            If lbProcede And laFechaAlta < FechaInicioCalculo And FechaInicioCalculo <= CDate(AnioInicioAntiguedad) And FechaFinCalculo >= CDate(AnioInicioAntiguedad) Then 'segun por si acaso
+            If lbProcede And laFechaAlta < FechaInicioCalculo And FechaInicioCalculo <= AnioInicioAntiguedad And FechaFinCalculo >= AnioInicioAntiguedad Then 'segun por si acaso
 
                 ' Service years are counted up to two months before the period start, as days /
                 ' 365, truncated, plus one. Example: 1,100 days gives 3.01, which truncates to 3
@@ -117,12 +117,14 @@ Partial Public Class CLS_VALRERO
                             mCONCEPTOS1("21").Gravado = mCONCEPTOS1("21").Total - mCONCEPTOS1("21").Exento
                         Else
                             ' When no exempt room is left, exempt is still recorded as 0.01 rather
-                            ' than zero, and taxable becomes Total minus 0.01. Removing this
-                            ' changes EX21, which the next period's AcumuladoAnual check reads.
+                            ' than zero, and taxable, Total minus 0.01 and never below 0, is added
+                            ' to PGR1. Removing this changes EX21, which the next period's
+                            ' AcumuladoAnual check reads.
                             If ExentoCalculadoPorc = 0 Then
                                 mCONCEPTOS1("EX21").Total = 0.01
                                 mCONCEPTOS1("21").Exento = 0.01
-                                mCONCEPTOS1("21").Gravado = mCONCEPTOS1("21").Total - mCONCEPTOS1("21").Exento
+                                mCONCEPTOS1("21").Gravado = Math.Max(mCONCEPTOS1("21").Total - mCONCEPTOS1("21").Exento, 0)
+                                mCONCEPTOS1("PGR1").Total += mCONCEPTOS1("21").Gravado
                             End If
                         End If
                     End If

@@ -213,7 +213,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     If .Capturado Then
                         If .Cap1 <> 0 Then
                             mCONCEPTOS("DIASC").Total = .Cap1
-                            .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                            .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                         Else
                             If .Cap2 <> 0 Then
                                 .Total = .Cap2
@@ -249,7 +249,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     If .Capturado Then
                         If .Cap1 <> 0 Then
                             mCONCEPTOS("DIASCR").Total = .Cap1
-                            .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                            .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                         Else
                             If .Cap2 <> 0 Then
                                 .Total = .Cap2

@@ -93,10 +93,9 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                 Dim topeSALMINDF25 As Double = VTCAMB * 25
                 Dim topeSALMINDF3 As Double = VTCAMB * 3
 
-                ' The rate row used is the latest one dated on or before the moment of the run,
-                ' not the period dates. If no row matches, every rate stays 0 and the provision
-                ' comes out as 0.
-                Dim vSQL As String = "FECHA<='" & Now & "'"
+                ' The rate row used is the latest one dated on or before the period's start. If
+                ' no row matches, every rate stays 0 and the provision comes out as 0.
+                Dim vSQL As String = "FECHA<=#" & vPER.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                 Dim vROWS() As DataRow = dbPORCIMSS.Select(vSQL, "FECHA DESC")
 
                 Dim PORCCFP As Double   'cuota fija patronal
@@ -243,9 +242,9 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                 Dim vEMPL = mTRABAJADOR
                 Dim vCONCEPTOS = mCONCEPTOS
                 Dim vANTIG As Integer
-                ' DateDiff by year counts calendar-year boundaries crossed, not full years. For
-                ' example, hired in December and a period ending the next January gives 1 + 1 = 2.
-                vANTIG = DateDiff(DateInterval.Year, vEMPL.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Completed years of service plus one. For example, hired in December and a
+                ' period ending the next January gives 0 + 1 = 1.
+                vANTIG = MOD_FUNCIONES.AniosCumplidos(vEMPL.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 Dim vDIASAGUI As Integer
                 Dim vPROAG As Double
@@ -276,7 +275,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                 Dim vCONCEPTOS = mCONCEPTOS
 
                 Dim vANTIG As Integer
-                vANTIG = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                vANTIG = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 Dim vDIASAGUI As Integer
                 Dim vPROAG As Double
@@ -307,7 +306,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                 Dim vCONCEPTOS = mCONCEPTOS
 
                 Dim vANTIG As Integer
-                vANTIG = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                vANTIG = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim vDIASVAC As Integer
                 Dim vPVAC As Double
 
@@ -333,7 +332,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                 Dim vCONCEPTOS = mCONCEPTOS
 
                 Dim vANTIG As Integer
-                vANTIG = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                vANTIG = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim vDIASVAC As Integer
                 Dim vPORCPRIMVAC As Double
                 Dim vPROPV As Double

@@ -300,8 +300,8 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
 				' This adds to whatever "49" already holds, so "49" must start at zero for each
 				' employee and period.
-				For Each xItem In gPARAMS02.ConceptosPrevisionSocial
-					xConceptos("49").Total += xConceptos.Item(xItem).Total
+				For Each xItem In gPARAMS02.ConceptosPrevisionSocial.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
+					xConceptos("49").Total += xConceptos.Item(CStr(xItem).Trim).Total
 				Next
 
 				' Example: a benefit total of 2000 against a cap of 1742 gives 1742 exempt and 258
