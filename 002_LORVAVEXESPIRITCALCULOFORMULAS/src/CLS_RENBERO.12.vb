@@ -309,7 +309,7 @@ Partial Public Class CLS_RENBERO
                 lClave = Concepto.Clave.Trim & ","
                 ' Only a whole key from the list passes; a key that is just the tail of a longer
                 ' key does not.
-                If EnListaPrevisionSocial(lClave) And (Concepto.TipoConcepto.Trim = "P") Then
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", ""), "," & lClave) And (Concepto.TipoConcepto.Trim = "P") Then
                     CONCEPTOS("49").Total = CONCEPTOS("49").Total + Concepto.Total
                 End If
             Next
@@ -318,15 +318,6 @@ Partial Public Class CLS_RENBERO
             MessageBox.Show("c_49_PREVISION_SOCIAL_ : " & ex.Message)
 
         End Try
-    End Function
-
-    Private Function EnListaPrevisionSocial(ByVal lClave As String) As Boolean
-        If String.IsNullOrEmpty(gPARAMS02.ConceptosPrevisionSocial) Then Return False
-        Dim partes() As String = gPARAMS02.ConceptosPrevisionSocial.Split(","c)
-        For j As Integer = 0 To partes.Length - 2
-            If partes(j).TrimStart() & "," = lClave Then Return True
-        Next
-        Return False
     End Function
 
     ''' <summary>

@@ -444,7 +444,7 @@ Partial Public Class CLS_RENBERO
             For Each S In mCONCEPTOS
                 ' The key must equal a whole entry of the comma-separated list held in
                 ' Conceptos2pSn.
-                If EstaEnLista(gPARAMS02.Conceptos2pSn, S.Clave.Trim) And S.TipoConcepto.Trim = "P" And S.Total <> 0 And S.Totaliza Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & S.Clave.Trim & ",") And S.TipoConcepto.Trim = "P" And S.Total <> 0 And S.Totaliza Then
                     With mCONCEPTOS("2%SN")
                         ' The rate is applied as stored, without dividing by 100. For example, a
                         ' base of 10000 with a rate of 0.02 gives 200.
@@ -457,7 +457,7 @@ Partial Public Class CLS_RENBERO
                 End If
                 ' The IETU base also matches whole entries only. It applies no type, nonzero or
                 ' Totaliza filter.
-                If EstaEnLista(gPARAMS02.ConceptosIETU, S.Clave.Trim) Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & S.Clave.Trim & ",") Then
                     With mCONCEPTOS("BIETU")
                         .Total = .Total + S.Total
                     End With
@@ -466,13 +466,5 @@ Partial Public Class CLS_RENBERO
         Catch exc As Exception
             MessageBox.Show("c_DOS_POR_CIENTO_SN_ : " + exc.Message)
         End Try
-    End Function
-
-    Private Function EstaEnLista(ByVal lista As String, ByVal clave As String) As Boolean
-        If lista Is Nothing Then Return False
-        For Each elemento As String In lista.Split(","c)
-            If elemento.Trim = clave Then Return True
-        Next
-        Return False
     End Function
 End Class

@@ -220,14 +220,6 @@ Partial Public Class CLS_RENBERO_CV
         End Try
     End Function
 
-    Private Function EnListaClaves(ByVal Lista As String, ByVal Clave As String) As Boolean
-        If String.IsNullOrEmpty(Lista) OrElse String.IsNullOrEmpty(Clave) Then Return False
-        For Each Elemento As String In Lista.Split(","c)
-            If Elemento.Trim = Clave Then Return True
-        Next
-        Return False
-    End Function
-
     Function p_13_COMPENSACION_EJECUTIVA_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION, mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Try
             With mPERIODO
@@ -295,12 +287,12 @@ Partial Public Class CLS_RENBERO_CV
 
                         If TrabEjecutivo Then
 
-                            ' Each list is split on commas and the key must equal a whole
-                            ' entry; an empty key never matches. Exit
+                            ' Each list, wrapped in commas with its spaces dropped, must hold
+                            ' the key as a whole entry; an empty key never matches. Exit
                             ' Function leaves Total at the zero set above and skips the
                             ' Exento/Gravado assignment at the end.
-                            If EnListaClaves(gPARAMS02.NoPagaFondoDepto, TRABAJADORc.ClaveDepartamento.Trim) Then Exit Function
-                            If EnListaClaves(gPARAMS02.NoPagaFondoPuesto, TRABAJADORc.ClavePuesto.Trim) Then Exit Function
+                            If TRABAJADORc.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & TRABAJADORc.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                            If TRABAJADORc.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & TRABAJADORc.ClavePuesto.Trim & ",") <> 0 Then Exit Function
 
                             DiasEfectivos = CONCEPTOS.Item("DVIG").Total + CONCEPTOS.Item("DVAC").Total + CONCEPTOS.Item("SEPD").Total
                             Diasx = CONCEPTOS.Item("DVAC").Total + CONCEPTOS.Item("DIASC").Total + CONCEPTOS.Item("DPEND").Total
