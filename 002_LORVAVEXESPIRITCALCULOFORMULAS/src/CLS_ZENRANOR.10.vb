@@ -20,14 +20,14 @@ Partial Public Class CLS_ZENRANOR : Implements I_FORMULARIO
             If Not System.DateTime.IsLeapYear(System.DateTime.Now.Year) Then flbAgrega = 1
         End If
         If flbAgrega = 1 Then
-            ' The text is built as day/month/year, and Convert.ToDateTime reads it with the
-            ' current culture. This only gives the intended date under a culture that puts the day
-            ' first.
+            ' The text is built as day/month/year and is read back with that same pattern under
+            ' the invariant culture, so the machine's culture does not change which part is the
+            ' day.
             xst = xdia - 1 & "/" & xmes & "/" & System.DateTime.Now.Year.ToString
         Else
             xst = xdia & "/" & xmes & "/" & System.DateTime.Now.Year.ToString
         End If
-        xdate = Convert.ToDateTime(xst)
+        xdate = DateTime.ParseExact(xst, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         ' xdate is at midnight, so an anniversary falling today is less than one whole day back
         ' and gives 0. That sends it to the previous year, so today does not count as passed.
         xnomina = DateDiff(DateInterval.Day, xdate, System.DateTime.Now)
@@ -47,7 +47,7 @@ Partial Public Class CLS_ZENRANOR : Implements I_FORMULARIO
             Else
                 xst = xdia & "/" & xmes & "/" & System.DateTime.Now.Year - 1
             End If
-            xdate = Convert.ToDateTime(xst)
+            xdate = DateTime.ParseExact(xst, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
             Return xdate
         End If
     End Function
