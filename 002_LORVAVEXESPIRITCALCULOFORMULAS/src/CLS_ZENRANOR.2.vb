@@ -87,7 +87,7 @@ Partial Public Class CLS_ZENRANOR
                             mMyCCONCEPTOHRS.Semana = mTIEMPO.Semana
                         End With
 
-                        mMYTECC.Add(mMyCCONCEPTOHRS)
+                        If mTIEMPO.Semana <> p Then mMYTECC.Add(mMyCCONCEPTOHRS)
 
                         p = mTIEMPO.Semana
                     Next
@@ -124,7 +124,7 @@ Partial Public Class CLS_ZENRANOR
                             .Item("10").Exento += IIf(Res(1) = 0, 0.01, Res(1))
                             .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
 
-                            IMSS = (IMSS + Res(3))
+                            If mTIEMPO.HorasExtraDobles > 0 Then IMSS = Res(3)
 
                             '---------------------
 
@@ -160,7 +160,7 @@ Partial Public Class CLS_ZENRANOR
                                 ' EX18 below adds only Res5(1).
                                 .Item("EX17").Total = .Item("17").Exento
 
-                                IMSS = IMSS + Res3(3)
+                                IMSS = Res3(3)
                             End If
 
                             Dim Res5() As Double = SUB_DESCANSO_(mTRABAJADOR, mPERIODO, mTIEMPO.DescansoActuales, 0, NoExtras, _
@@ -178,7 +178,7 @@ Partial Public Class CLS_ZENRANOR
                                 .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
                                 .Item("EX18").Total += Res5(1)
 
-                                IMSS = IMSS + Res5(3)
+                                IMSS = Res5(3)
                             End If
                         End If
                     Next
@@ -286,6 +286,7 @@ Partial Public Class CLS_ZENRANOR
                     If AcumEx + sresultado(3) > MontoEx Then
                         sresultado(1) = MontoEx - AcumEx
                         If sresultado(1) < 0 Then sresultado(1) = 0
+                        sresultado(2) = sresultado(0) - sresultado(1)
                         sresultado(3) = MontoEx
                     Else
                         sresultado(3) = AcumEx + sresultado(3)
