@@ -371,9 +371,9 @@ Partial Public Class CLS_ZENRANOR
             Preciosalariominimo = Preciosalariominimo / 30
             Preciosalariominimo = Preciosalariominimo * 14
 
-            ' Cap1 and Total are cleared before the captured check, so the captured branch below
-            ' reads the cleared Cap1.
-            Cols("42").Cap1 = 0
+            ' Total is cleared before the captured check. Cap1 is cleared only when the amount
+            ' is not captured.
+            If Not Cols("42").Capturado Then Cols("42").Cap1 = 0
             Cols("42").Total = 0
 
             If mCONCEPTOS("42").Capturado Then
@@ -391,12 +391,10 @@ Partial Public Class CLS_ZENRANOR
 
             Else
 
-                ' InStr returns a position, and any nonzero position counts as True. This is a
-                ' substring test, so a key contained anywhere in the parameter text matches. These
-                ' exits skip the cap and the EX42/EXEN updates, so those keep their earlier
-                ' values.
-                If InStr(gPARAMS02.NoPagaFondoDepto, Trab.ClaveDepartamento.Trim) Then Exit Function
-                If InStr(gPARAMS02.NoPagaFondoPuesto, Trab.ClavePuesto.Trim) Then Exit Function
+                ' Whole keys of the comma-separated parameter lists are matched. These exits skip
+                ' the cap and the EX42/EXEN updates, so those keep their earlier values.
+                If InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & Trab.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                If InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & Trab.ClavePuesto.Trim & ",") <> 0 Then Exit Function
                 ' Type "PL" clears Cap1, Total and Exento and leaves Gravado as it was.
                 If Trab.TipoTrabajador.Trim = "PL" Then
 
