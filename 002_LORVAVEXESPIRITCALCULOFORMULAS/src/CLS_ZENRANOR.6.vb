@@ -121,8 +121,8 @@ Partial Public Class CLS_ZENRANOR
                     End If
 
                     ' This second CATORCENAL block runs after the one above and sets the final
-                    ' IMP1 total. Off month end it prorates the full tax without subtracting the
-                    ' accumulated IMP1, so the block above never decides the result.
+                    ' IMP1 total. Off month end it prorates the tax less the accumulated IMP1,
+                    ' as the block above does.
                     If mPER.Categoria = "CATORCENAL" Then
                         If mPER.IsMesFin = True Then
                             If iTotalPercepcionesReales + dTotalPercepcionesProyectadas = 0 Then
@@ -135,7 +135,7 @@ Partial Public Class CLS_ZENRANOR
                             If iTotalPercepcionesReales + dTotalPercepcionesProyectadas = 0 Then
                                 mCONCEP("IMP1").Total = 0
                             Else
-                                mCONCEP("IMP1").Total = (mImpusto / dDiasPendientes) * dTotalPercepcionesProyectadas
+                                mCONCEP("IMP1").Total = ((mImpusto - (mMANU("IMP1").AcumuladoMensual)) / dDiasPendientes) * dTotalPercepcionesProyectadas
                             End If
                         End If
                     End If
@@ -170,7 +170,7 @@ Partial Public Class CLS_ZENRANOR
                         End If
 
                         ' This second block likewise sets the final CRED total. Off month end it
-                        ' prorates the full table credit without subtracting the accumulated CRED.
+                        ' prorates the table credit less the accumulated CRED.
                         If mPER.Categoria = "CATORCENAL" Then
                             If mPER.IsMesFin = True Then
                                 If iTotalPercepcionesReales + dTotalPercepcionesProyectadas = 0 Then
@@ -183,7 +183,7 @@ Partial Public Class CLS_ZENRANOR
                                 If iTotalPercepcionesReales + dTotalPercepcionesProyectadas = 0 Then
                                     mCONCEP("CRED").Total = 0
                                 Else
-                                    mCONCEP("CRED").Total = (fLimiteCred / dDiasPendientes) * dTotalPercepcionesProyectadas
+                                    mCONCEP("CRED").Total = ((fLimiteCred - (mMANU("CRED").AcumuladoMensual)) / dDiasPendientes) * dTotalPercepcionesProyectadas
                                 End If
                             End If
                         End If
@@ -312,6 +312,7 @@ Partial Public Class CLS_ZENRANOR
                 mCONCEP("PGR1").Total = mCONCEP("PGR1").Cap3
                 dbResultAX = mCONCEP("PGR1").Total / dbRazon * dTotalDias
             End If
+            If dbRazon = 0 Then dbResultAX = 0
 
             'ISPT
             TablaImp113 = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(dbResultAX)
