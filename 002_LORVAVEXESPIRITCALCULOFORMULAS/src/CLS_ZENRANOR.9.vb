@@ -20,9 +20,8 @@ Partial Public Class CLS_ZENRANOR
         Dim vImporDiasXSueldoXFactor As Double
         Try
             paramCnc = mCONCEPTOS
-            ' DateDiff by Year counts calendar-year boundaries crossed, not full years. Hire
-            ' in December with a period ending the next January gives 1 + 1 = 2.
-            vADO = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years of service at the period end, plus one (the year in course).
+            vADO = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             ' Quotes in TipoTrabajador are doubled so the filter expression stays valid.
             ' antiguedad is compared as a quoted string.
@@ -355,21 +354,19 @@ Partial Public Class CLS_ZENRANOR
             mCONCEPTOS.Item("BIETU").Total = 0
             'TRABAJADOR 
             For Each mConcepto In mCONCEPTOS
-                ' Each key in Conceptos2pSn must be followed by a comma, including the last
-                ' one, or that key never matches.
+                ' Whole keys are matched: the list (stored without leading or trailing comma)
+                ' is wrapped in commas with spaces removed, and so is the key.
                 txtFiltro = mConcepto.Clave.Trim & ","
-                ' InStr returns a 1-based position or 0. Under bitwise And with the Boolean
-                ' tests (True = -1), the condition is nonzero only when the key is found and
-                ' every other test holds.
-                If InStr(gPARAMS02.Conceptos2pSn, txtFiltro) And mConcepto.TipoConcepto.Trim = "P" And mConcepto.Total <> 0 And mConcepto.Totaliza Then
+                ' The concept counts only when the key is found and every other test holds.
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & txtFiltro) > 0 And mConcepto.TipoConcepto.Trim = "P" And mConcepto.Total <> 0 And mConcepto.Totaliza Then
                     ' _2PorcientoSobreNomina is used directly as a multiplier, not divided by
                     ' 100. If it holds 0.02, a base of 10000 adds 200.
                     mCONCEPTOS.Item("2%SN").Total += (mConcepto.Total * gPARAMS02._2PorcientoSobreNomina)
                     mCONCEPTOS.Item("B2%N").Total += mConcepto.Total
                 End If
-                ' The IETU base uses a plain substring test with no type or Totaliza filter,
-                ' so deductions can enter BIETU too.
-                If InStr(gPARAMS02.ConceptosIETU, mConcepto.Clave.Trim) <> 0 Then
+                ' The IETU base matches whole keys in the comma-separated list, with no type
+                ' or Totaliza filter, so listed deductions can enter BIETU too.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mConcepto.Clave.Trim & ",") > 0 Then
                     mCONCEPTOS.Item("BIETU").Total += mConcepto.Total
                 End If
             Next mConcepto
