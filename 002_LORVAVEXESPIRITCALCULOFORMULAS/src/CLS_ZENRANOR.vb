@@ -452,7 +452,7 @@ Partial Public Class CLS_ZENRANOR
             If c_sind_sueldo.Capturado = True Then
                 If c_sind_sueldo.Cap1 <> 0 Then
                     mCONCEPTOS.Item("DIASC").Total = c_sind_sueldo.Cap1
-                    c_sind_sueldo.Total = c_sind_sueldo.Cap1 * mTRABAJADOR.SueldoDiario() * -1
+                    c_sind_sueldo.Total = c_sind_sueldo.Cap1 * mTRABAJADOR.SueldoDiario()
                 ElseIf c_sind_sueldo.Cap2 <> 0 Then
                     c_sind_sueldo.Total = c_sind_sueldo.Cap2
                 ElseIf c_sind_sueldo.Cap3 <> 0 Then
@@ -462,8 +462,8 @@ Partial Public Class CLS_ZENRANOR
                 End If
             Else
                 c_sind_sueldo.Cap1 = mCONCEPTOS.Item("DIASC").Total
-                ' This branch multiplies without the -1. A nonzero DIASC count here gives a
-                ' positive amount, while the captured-days branch above gives a negative one.
+                ' DIASC days are paid at the daily salary as a positive amount, the same as the
+                ' captured-days branch above (c_DVIG already takes them out of worked days).
                 c_sind_sueldo.Total = mCONCEPTOS.Item("DIASC").Total * mTRABAJADOR.SueldoDiario()
             End If
             c_sind_sueldo.Exento = 0
