@@ -239,7 +239,7 @@ Partial Public Class CLS_ZENRANOR
             Cp = mCONCEPTOS
             CT01 = mPERIODO
 
-            MessageBox.Show("FechaInicial : " & CT01.FechaInicial & "   FechaFinal : " & CT01.FechaFinal)
+            System.Diagnostics.Debug.WriteLine("FechaInicial : " & CT01.FechaInicial & "   FechaFinal : " & CT01.FechaFinal)
             CT02 = CT00.GetAusentismos
             If CT02 IsNot Nothing Then
                 ' DataTable filters take # date literals in MM/dd/yyyy order. Both ends are
@@ -249,7 +249,7 @@ Partial Public Class CLS_ZENRANOR
                 CT05 = CT02.Select(CT04)
                 CT03 = CT05.Length
             End If
-            MessageBox.Show("FechaInicial : " & CT01.FechaInicial & "   FechaFinal : " & CT01.FechaFinal & "  total: " & CT03)
+            System.Diagnostics.Debug.WriteLine("FechaInicial : " & CT01.FechaInicial & "   FechaFinal : " & CT01.FechaFinal & "  total: " & CT03)
 
             Cp.Item("DPE").Total = CT03
         Catch ex As Exception
@@ -446,9 +446,8 @@ Partial Public Class CLS_ZENRANOR
         Try
             Cp = mCONCEPTOS
 
-            ' DateDiff by year counts calendar-year boundaries, not anniversaries. A hire in
-            ' December and a period ending the next January give 1 + 1 = 2.
-            CT00 = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years of service at the period end, plus one (the year in course).
+            CT00 = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' The seniority is matched as text. With no matching row the provision stays 0.
             Dim varCP2() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & CT00 & "'")
             If varCP2.Length > 0 Then
@@ -475,7 +474,7 @@ Partial Public Class CLS_ZENRANOR
         Try
             Cp = mCONCEPTOS
 
-            varCP0 = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            varCP0 = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Dim varCP3() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & varCP0 & "'")
             If varCP3.Length > 0 Then
@@ -502,7 +501,7 @@ Partial Public Class CLS_ZENRANOR
         Try
             Cp = mCONCEPTOS
 
-            CT00 = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            CT00 = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Dim varCP2() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & CT00 & "'")
             If varCP2.Length > 0 Then
