@@ -193,9 +193,9 @@ Partial Public Class CLS_ZENRANOR_fin
                     Anio = IIf(Anio <= 0, 1, Anio)
                     VacProporcion = 0
                     ' Only the first row is used, and a null VACACIONES_DIF gives 0 days. An empty
-                    ' table raises at Rows(0) and ends in the Catch.
+                    ' table also gives 0 days.
                     Dim SDSD As DataTable = mFINIQUITO.FactoresDiferentes(mFINIQUITO.ClaveCompania, "SAE", "SA", Anio)
-                    If Not SDSD Is Nothing Then
+                    If Not SDSD Is Nothing AndAlso SDSD.Rows.Count > 0 Then
                         Dim drSDSD As DataRow = SDSD.Rows(0)
                         VacProporcion = IIf(Not IsDBNull(drSDSD("VACACIONES_DIF")), drSDSD("VACACIONES_DIF"), 0)
                     End If
@@ -260,10 +260,9 @@ Partial Public Class CLS_ZENRANOR_fin
                 End If
             Else
                 If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
-                    ' Day and month are both 01, so the text reads the same under day-first and
-                    ' month-first settings. The year comes from the system clock, not from
-                    ' PERIODO.
-                    FechaIniAguinaldo = "01/01/" & DateTime.Now.Year.ToString
+                    ' The window starts on January 1 of the termination year, not the processing
+                    ' year or PERIODO's, built with New Date so no culture is involved.
+                    FechaIniAguinaldo = New Date(TRABAJADOR.FechaBaja.Year, 1, 1)
                     ' A worker hired this year counts from the hire date instead of January 1.
                     If TRABAJADOR.FechaIngreso >= FechaIniAguinaldo Then
                         FechaIniAguinaldo = TRABAJADOR.FechaIngreso
@@ -299,7 +298,7 @@ Partial Public Class CLS_ZENRANOR_fin
                         CONCEPTOS("30").Cap1 = 0
                         CONCEPTOS("30").Total = MontoAguinaldo - ANUALES("30").AcumuladoAnual
                         If CONCEPTOS("30").Total > 0 Then
-                            CONCEPTOS("30").Cap1 = CONCEPTOS("30").Cap1 / CONCEPTOS("30").Total
+                            CONCEPTOS("30").Cap1 = CONCEPTOS("30").Total / TRABAJADOR.SueldoDiario
                         End If
 
                     End If
@@ -310,9 +309,9 @@ Partial Public Class CLS_ZENRANOR_fin
                     Anio = IIf(Anio <= 0, 1, Anio)
                     NominasAguinaldo = 0
                     ' The F09 case takes AGUINALDO_DIF days from the first row for the years of
-                    ' service, or 0 days if that column is null.
+                    ' service, or 0 days if that column is null or the table has no row.
                     pSDSD = mFINIQUITO.FactoresDiferentes(mFINIQUITO.ClaveCompania, "SAE", "SA", Anio)
-                    If Not pSDSD Is Nothing Then
+                    If Not pSDSD Is Nothing AndAlso pSDSD.Rows.Count > 0 Then
                         drSDSD = pSDSD.Rows(0)
                         NominasAguinaldo = IIf(Not IsDBNull(drSDSD("AGUINALDO_DIF")), drSDSD("AGUINALDO_DIF"), 0)
                     End If
@@ -373,8 +372,8 @@ Partial Public Class CLS_ZENRANOR_fin
                     CONCEPTO.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                     CONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                 ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                    CONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                    CONCEPTO.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                    CONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                    CONCEPTO.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                 ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                     CONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                     CONCEPTO.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -387,8 +386,8 @@ Partial Public Class CLS_ZENRANOR_fin
                     CONCEPTO.Cap1 = mFINIQUITO.AntiguedadMonto / CONCEPTO.Cap3
                     CONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                 ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                    CONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                    CONCEPTO.Total = mFINIQUITO.AntiguedadMeses * 30 * CONCEPTO.Cap3
+                    CONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                    CONCEPTO.Total = mFINIQUITO.IndemnizacionMeses * 30 * CONCEPTO.Cap3
                 ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                     CONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                     CONCEPTO.Total = mFINIQUITO.IndeminizacionDias * CONCEPTO.Cap3
@@ -616,8 +615,8 @@ Partial Public Class CLS_ZENRANOR_fin
                 CONCEPTOS("EX49").Total = Exento
                 CONCEPTOS("EXEN").Total += CONCEPTOS("EX49").Total
                 CONCEPTOS("PGR1").Total += (CONCEPTOS("45").Total - CONCEPTOS("EX49").Total)
-                CONCEPTOS("49").Exento = Exento
-                CONCEPTOS("49").Gravado = CONCEPTOS("49").Total - CONCEPTOS("49").Exento
+                CONCEPTOS("45").Exento = Exento
+                CONCEPTOS("45").Gravado = CONCEPTOS("45").Total - CONCEPTOS("45").Exento
             End If
 
         Catch ex As Exception
@@ -643,7 +642,7 @@ Partial Public Class CLS_ZENRANOR_fin
                     CONCEPTO.Total = 0
                 End If
             Else
-                If Not mSALDOS("49Y") Is Nothing Then
+                If Not mSALDOS("64") Is Nothing Then
                     CONCEPTO.Total = mSALDOS("64").Saldo
                 End If
             End If
@@ -783,7 +782,7 @@ Partial Public Class CLS_ZENRANOR_fin
                     ' The refund is both fund balances plus 42 counted twice, less what was
                     ' already returned this year. Example: 5,000 + 5,000 + 2 * 300 - 1,000 =
                     ' 9,600.
-                    CONCEPTO.Total = mSALDOS("54").Saldo + mSALDOS("54A").Saldo + (CONCEPTOS("42").Total * 2) - Adiciona
+                    CONCEPTO.Total = mSALDOS("54").Saldo + If(mSALDOS("54A") Is Nothing, 0, mSALDOS("54A").Saldo) + (CONCEPTOS("42").Total * 2) - Adiciona
                 End If
             End If
         Catch ex As Exception
