@@ -79,8 +79,8 @@ Partial Public Class CLS_ZENROZO : Implements I_FORMULARIO
                                 AcumEx = 0 'Acumulado de horas extras exentas
                             End If
                             ' DiasA is the count of entries read in the grouping loop, not a
-                            ' number of days. SUB_DESCANSO_ multiplies its cap by it, and
-                            ' SUB_FESTIVO_ replaces it with its own rounded day count.
+                            ' number of days. SUB_FESTIVO_ replaces it with its own rounded
+                            ' day count.
                             DiasA = i
                             nExentos = IIf(Mid(mPERIODO.Categoria, 1, 1) = "Q", 18, 9)
 
@@ -106,10 +106,10 @@ Partial Public Class CLS_ZENROZO : Implements I_FORMULARIO
 
                                 .Item("10").Cap1 += OBJ_HORAS.HorasExtraDobles
                                 .Item("10").Total += MY_HORASEXTRA_DOBLE(0)
-                                ' Index 3 is the helper's accumulated exempt total. Adding it to
+                                ' Index 3 is the helper's accumulated exempt total. Taking it as
                                 ' AcumEx raises the figure the holiday and rest-day helpers
                                 ' compare against their caps.
-                                AcumEx += MY_HORASEXTRA_DOBLE(3)
+                                If OBJ_HORAS.HorasExtraDobles > 0 Then AcumEx = MY_HORASEXTRA_DOBLE(3)
                                 MontoExento = MY_HORASEXTRA_DOBLE(1)
 
                                 If MontoExento >= MontoExentoDoble Then
@@ -144,7 +144,7 @@ Partial Public Class CLS_ZENROZO : Implements I_FORMULARIO
 
                                 .Item("17").Cap1 += OBJ_HORAS.FestivoActual
                                 .Item("17").Total += MY_FESTIVO(0)
-                                AcumEx += MY_FESTIVO(3)
+                                If OBJ_HORAS.FestivoActual > 0 Then AcumEx = MY_FESTIVO(3)
                                 MontoExento = MY_FESTIVO(1)
 
                                 ' When the weekly budget is already spent, or the helper returned
@@ -184,12 +184,12 @@ Partial Public Class CLS_ZENROZO : Implements I_FORMULARIO
                                                             mPERIODO:=mPERIODO, _
                                                             Dias:=OBJ_HORAS.DescansoActuales, _
                                                             MontoAnterior:=0, _
-                                                            nExentos:=DiasA, _
+                                                            nExentos:=Math.Ceiling(OBJ_HORAS.DescansoActuales), _
                                                             AcumEx:=AcumEx)
 
                                 .Item("18").Cap1 += OBJ_HORAS.DescansoActuales
                                 .Item("18").Total += MY_DESCANSO(0)
-                                AcumEx += MY_DESCANSO(3)
+                                If OBJ_HORAS.DescansoActuales > 0 Then AcumEx = MY_DESCANSO(3)
                                 MontoExento = MY_DESCANSO(1)
 
                                 If MontoExento >= MontoExentoDoble Then
@@ -366,7 +366,7 @@ Partial Public Class CLS_ZENROZO : Implements I_FORMULARIO
                     If Dias > 0 Then
                         SalarioMinimo = GetSalarioMinimo_(mTRABAJADOR, mPERIODO)
                         ' Here the cap is five minimum wages times nExentos as passed in. When
-                        ' called from p_10_HORAS_EXTRAS_, that is the count of overtime entries.
+                        ' called from p_10_HORAS_EXTRAS_, that is the rest days worked, rounded up.
                         Dim montonews As Double = SalarioMinimo * 5 * nExentos
                         MY_DESCANSO(0) = .SueldoDiario * 2 * Dias
 
