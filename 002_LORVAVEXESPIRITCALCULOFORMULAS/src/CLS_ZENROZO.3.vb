@@ -198,7 +198,7 @@ Partial Public Class CLS_ZENROZO
                                     End If
                                 End With
                             Else
-                                If r_max_exe > .Item("21").Total And .Item("21").Total > 0 Then
+                                If r_max_exe > .Item("21").Total And .Item("21").Total >= 0 Then
                                     .Item("EX21").Total = .Item("21").Total
                                     .Item("PGR1").Total += .Item("21").Total - r_max_exe
                                     .Item("21").Exento = .Item("21").Total
@@ -297,7 +297,7 @@ Partial Public Class CLS_ZENROZO
                                 End If
                             End With
                         Else
-                            If r_max_exe > .Item("21").Total And .Item("21").Total > 0 Then
+                            If r_max_exe > .Item("21").Total And .Item("21").Total >= 0 Then
                                 .Item("EX21").Total = .Item("21").Total
                                 .Item("PGR1").Total += .Item("21").Total - r_max_exe
                                 .Item("21").Exento = .Item("21").Total
@@ -326,7 +326,7 @@ Partial Public Class CLS_ZENROZO
         Try
             Dim f_pago_vac_ini As Date
             Dim f_pago_vac_fin As Date
-            Dim f_ini_per_vac As String
+            Dim f_ini_per_vac As Date
             Dim mAplicaFechaPagoVac As Boolean = False
             Dim n_aniv As Double = 0
             Dim v_vacaciones As Integer = 0
@@ -341,14 +341,12 @@ Partial Public Class CLS_ZENROZO
                         Dim FechaCalculo As Date = IIf(mTRABAJADOR.FechaIngreso = Nothing, mTRABAJADOR.FechaAlta, mTRABAJADOR.FechaIngreso)
 
                         ' In a period year that is not a leap year, a 29 February hire date moves
-                        ' to 28 February so the anniversary string above is a valid date.
+                        ' to 28 February so the anniversary date below is a valid date.
                         If Not mPERIODO.IsBisiesto And FechaCalculo.Day.ToString = "29" And FechaCalculo.Month.ToString = "2" Then FechaCalculo = FechaCalculo.AddDays(-1)
 
-                        ' This is a day/month/year string. It is compared with Date values through
-                        ' Visual Basic's implicit conversion under the current culture, so a
-                        ' day-first date format is assumed. The same applies to the month window
-                        ' strings below.
-                        f_ini_per_vac = FechaCalculo.Day.ToString & "/" & FechaCalculo.Month.ToString & "/" & mPERIODO.Ejercicio.ToString.Trim
+                        ' This year's anniversary in the period year. It and the month window
+                        ' below are built as dates, so no culture's date format is assumed.
+                        f_ini_per_vac = New Date(mPERIODO.Ejercicio, FechaCalculo.Month, FechaCalculo.Day)
 
                         ' PA uses the period's own dates as the payment window. IM and FM use the
                         ' whole accumulation month and pay only in its first or last period. Any
@@ -360,8 +358,8 @@ Partial Public Class CLS_ZENROZO
                             mAplicaFechaPagoVac = True
 
                         ElseIf gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
-                            f_pago_vac_ini = "1/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio
-                            f_pago_vac_fin = mPERIODO.Dias_Mes & "/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio
+                            f_pago_vac_ini = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, 1)
+                            f_pago_vac_fin = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, mPERIODO.Dias_Mes)
 
                             If mPERIODO.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then mAplicaFechaPagoVac = True
                             If mPERIODO.IsMesFin And gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then mAplicaFechaPagoVac = True
@@ -393,8 +391,8 @@ Partial Public Class CLS_ZENROZO
                             If mTRABAJADOR.ClaveCompania.Trim = "009" Then
                                 .Item("21").Cap3 = .Item("21").Total / 365
 
-                                Dim n As Long = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(FechaCalculo.Day.ToString & "/" & FechaCalculo.Month.ToString & "/" & Date.Now.Year))
-                                Dim mResidentes As Integer = n And (mPERIODO.FechaFinal >= CDate(FechaCalculo.Day.ToString & "/" & FechaCalculo.Month.ToString & "/" & Date.Now.Year))
+                                Dim n As Long = DateDiff(DateInterval.Day, New Date(2014, 1, 16), f_ini_per_vac)
+                                Dim mResidentes As Integer = n And (mPERIODO.FechaFinal >= f_ini_per_vac)
                                 .Item("21").Total = .Item("21").Cap3 * mResidentes
 
                             End If
@@ -428,7 +426,7 @@ Partial Public Class CLS_ZENROZO
                                     End If
                                 End With
                             Else
-                                If r_max_exe > .Item("21").Total And .Item("21").Total > 0 Then
+                                If .Item("21").Total > r_max_exe Then
                                     .Item("EX21").Total = r_max_exe
                                     .Item("PGR1").Total += .Item("21").Total - r_max_exe
                                     .Item("21").Exento = r_max_exe
@@ -500,7 +498,7 @@ Partial Public Class CLS_ZENROZO
                                 End If
                             End With
                         Else
-                            If r_max_exe > .Item("21").Total And .Item("21").Total > 0 Then
+                            If r_max_exe > .Item("21").Total And .Item("21").Total >= 0 Then
                                 .Item("EX21").Total = .Item("21").Total
                                 .Item("21").Exento = .Item("21").Total
                                 .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
