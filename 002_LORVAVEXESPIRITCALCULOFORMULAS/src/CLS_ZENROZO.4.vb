@@ -180,7 +180,7 @@ Partial Public Class CLS_ZENROZO : Implements I_FORMULARIO
                             ' 15 × 15 = 600.
                             CON.Total = (lSMDOL * lPARAMS.PremioPuntualidadCp * mFALTA) 'NO APLICA DIVISION ENTRE DIAS DEL MES
                             'DE NO EXISTIR PRIMER FACTOR, APLICAMOS EL SEGUNDO FACTOR POR DIA
-                        ElseIf lPARAMS.PremioPuntualidadCc > 0 Then
+                        ElseIf lPARAMS.PremioPuntualidadCc > 0 And mPSOCIAL > 0 Then
                             CON.Total = ((lPARAMS.PremioPuntualidadCc / mPSOCIAL) * mFALTA)
                         End If
 
@@ -194,7 +194,7 @@ Partial Public Class CLS_ZENROZO : Implements I_FORMULARIO
                         If lPARAMS.PremioPuntualidadSp > 0 Then
                             CON.Total = (lSMDOL * lPARAMS.PremioPuntualidadSp * mFALTA) 'NO APLICA DIVISION ENTRE DIAS DEL MES
                             'DE NO EXISTIR PRIMER FACTOR, APLICAMOS EL SEGUNDO FACTOR POR DIA
-                        ElseIf lPARAMS.PremioPuntualidadSc > 0 Then
+                        ElseIf lPARAMS.PremioPuntualidadSc > 0 And mPSOCIAL > 0 Then
                             CON.Total = ((lPARAMS.PremioPuntualidadSc / mPSOCIAL) * mFALTA)
                         End If
 
@@ -291,7 +291,7 @@ Partial Public Class CLS_ZENROZO : Implements I_FORMULARIO
                             CON.Total = (lSMDOL * lPARAMS.PremioAsistenciaCp * mFALTA) 'NO APLICA DIVISION ENTRE DIAS DEL MES
                         Else
                             'DE NO EXISTIR PRIMER FACTOR, APLICAMOS EL SEGUNDO FACTOR POR DIA
-                            If lPARAMS.PremioAsistenciaCc > 0 Then
+                            If lPARAMS.PremioAsistenciaCc > 0 And mPDEDU > 0 Then
                                 CON.Total = ((lPARAMS.PremioAsistenciaCc / mPDEDU) * mFALTA)
                             End If
                         End If
@@ -301,7 +301,7 @@ Partial Public Class CLS_ZENROZO : Implements I_FORMULARIO
                         ' Non-C workers take Sc (period amount per day) before Sp (minimum wages
                         ' per day), the reverse of the C order.
                         If lPARAMS.PremioAsistenciaSc > 0 Then
-                            CON.Total = ((lPARAMS.PremioAsistenciaSc / mPDEDU) * mFALTA)
+                            If mPDEDU <> 0 Then CON.Total = ((lPARAMS.PremioAsistenciaSc / mPDEDU) * mFALTA)
                         Else
                             'DE NO EXISTIR EL SEGUNDO FACTOR, APLICAMOS EL PRIMER FACTOR
                             If lPARAMS.PremioAsistenciaSp > 0 Then
