@@ -136,11 +136,15 @@ Partial Public Class CLS_ZENROZO
                     SumaDiasAnterior -= mANUALES.Item("DAUS").AcumuladoMensual
 
                     ' Divisor for the daily base. If the current and accumulated days cancel
-                    ' to zero, the Double division yields Infinity or NaN rather than an
-                    ' exception.
+                    ' to zero, the Double division would yield Infinity or NaN rather than an
+                    ' exception, so an uncaptured base with zero days takes the zero branch.
                     TotalDias = SumaDiasReal + SumaDiasAnterior
 
-                    If .Item("PGR1").Total > 0 Then
+                    If .Item("PGR1").Capturado = True Then
+                        .Item("PGR1").Total = .Item("PGR1").Cap1
+                    End If
+
+                    If .Item("PGR1").Total > 0 And (TotalDias <> 0 Or .Item("PGR1").Capturado = True) Then
 
                         Limite = mANUALES.Item("PGR1").AcumuladoMensual + mCONCEPTOS.Item("PGR1").Total
 
