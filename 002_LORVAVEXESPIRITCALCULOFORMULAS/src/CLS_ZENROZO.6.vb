@@ -117,10 +117,10 @@ Partial Public Class CLS_ZENROZO
 
                     dblSBCCAB = oTrabajador.SueldoIntegrado
 
-                    ' Rates come from the newest dbPORCIMSS row dated on or before the moment of
-                    ' calculation, not the period dates. If no row matches, every percentage stays
+                    ' Rates come from the newest dbPORCIMSS row dated on or before the start of
+                    ' the period. If no row matches, every percentage stays
                     ' 0 and every component below works out to 0.
-                    Dim aPorcImss() As DataRow = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    Dim aPorcImss() As DataRow = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                     Dim dr As DataRow
 
