@@ -225,9 +225,8 @@ Partial Public Class CLS_ZENROZO : Implements I_FORMULARIO
 
                     ' This is an average rate, not a marginal one. Example: a base of 15,500
                     ' taxed at 1,550 gives 0.10, and a PGR3 of 2,000 then yields 200. A zero
-                    ' daily salary makes this a Double division by zero, which raises no
-                    ' exception and leaves a non-finite value in Total.
-                    totISPTG = isptRef.ISPT / sdi
+                    ' daily salary leaves the rate at zero, so Total is set to zero.
+                    If sdi <> 0 Then totISPTG = isptRef.ISPT / sdi
                     base = mCONCEPTOS.Item("PGR3").Total
                     CoefIsptGratif = base * totISPTG
                     .Total = CoefIsptGratif
