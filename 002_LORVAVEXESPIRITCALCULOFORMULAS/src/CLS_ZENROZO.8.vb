@@ -505,11 +505,9 @@ Partial Public Class CLS_ZENROZO
             For Each DT_CONCEPTOS In mCONCEPTOS
                 clave = DT_CONCEPTOS.Clave.Trim + ","
 
-                ' InStr returns a position, and with Option Strict Off the And is bitwise
-                ' against True (-1), so any nonzero position counts as a match. The key is
-                ' searched with a trailing comma, so every entry in ConceptosPrevisionSocial,
-                ' including the last, must end with a comma.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, clave) And _
+                ' The list is wrapped in commas and the key searched as ",key,", so only a
+                ' whole key in ConceptosPrevisionSocial matches, first and last included.
+                If InStr("," + Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") + ",", "," + clave) > 0 And _
                 DT_CONCEPTOS.TipoConcepto.Trim = "P" Then
                     ' This adds onto whatever 49 already holds. Nothing in this method resets
                     ' it.
