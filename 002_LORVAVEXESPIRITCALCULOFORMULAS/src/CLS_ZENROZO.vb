@@ -362,7 +362,7 @@ Partial Public Class CLS_ZENROZO : Implements I_FORMULARIO
         If .Capturado Then
           If .Cap1 <> 0.0 Then
             mCONCEPTOS("DIASC").Total = .Cap1
-            .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+            .Total = .Cap1 * mTRABAJADOR.SueldoDiario
           Else
             If .Cap2 <> 0.0 Then
               .Total = .Cap2
@@ -370,7 +370,7 @@ Partial Public Class CLS_ZENROZO : Implements I_FORMULARIO
               .Total = 0.0
             End If
           End If
-          If .Total > 0.0 Then .Total = .Total * -1
+          If .Total < 0.0 Then .Total = .Total * -1
         Else
           .Cap1 = mCONCEPTOS("DIASC").Total
           .Total = mCONCEPTOS("DIASC").Total * mTRABAJADOR.SueldoDiario
