@@ -307,7 +307,7 @@ Public Class CLS_ZENROZO_fin
 
             ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                 mio = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                mio = mio / 365
+                mio = mio \ 365
                 mio = CInt(Decimal.Truncate(mio))
                 ' Years of service are at least 1, and that number is the key into the factor
                 ' table.
@@ -412,7 +412,7 @@ Public Class CLS_ZENROZO_fin
                         'Si cambian la manera en que definen el aguinaldo proporcional, se debe calcular directo viendo si
                         'La fecha de ingreso es posterior al 1 de enero del ejercicio del finiquito y en ese caso va con esa
                         'fecha, en caso contrario se va con el 1-enero de dicho ejercicio al 31 del mismo.
-                        FechaInicioPeriodoNomina = "01/01/" & Now.Year.ToString
+                        FechaInicioPeriodoNomina = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
                         If mFINIQUITO.FechaIngreso >= FechaInicioPeriodoNomina Then
                             FechaInicioPeriodoNomina = mFINIQUITO.FechaIngreso
@@ -447,7 +447,7 @@ Public Class CLS_ZENROZO_fin
                     Else
                         If mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                             mio = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                            mio = mio / 365
+                            mio = mio \ 365
                             mio = CInt(Decimal.Truncate(mio))
                             mio = IIf(mio <= 0, 1, mio)
                             latemp = 0
@@ -521,8 +521,8 @@ Public Class CLS_ZENROZO_fin
                     If mFINIQUITO.IndemnizacionMeses <> 0 Then
                         ' Months are converted at 30 days each, so 3 months gives 90 days × the
                         ' daily rate.
-                        c.Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                        c.Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                        c.Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                        c.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         c.Cap1 = mFINIQUITO.IndeminizacionDias
                         c.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -539,8 +539,8 @@ Public Class CLS_ZENROZO_fin
                     c.Total = mFINIQUITO.AntiguedadMonto
                 Else
                     If mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        c.Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                        c.Total = (mFINIQUITO.AntiguedadMeses * 30) * c.Cap3
+                        c.Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                        c.Total = (mFINIQUITO.IndemnizacionMeses * 30) * c.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         c.Cap1 = mFINIQUITO.IndeminizacionDias
                         c.Total = mFINIQUITO.IndeminizacionDias * c.Cap3
@@ -833,7 +833,7 @@ Public Class CLS_ZENROZO_fin
                     End If
                 End If
                 c.Exento = c.Total
-                mCONCEPTOS.Item("EX44").Total = c.Exento
+                mCONCEPTOS.Item("EX44").Total += c.Exento
             Else
                 If Not mSALDOS.Item("54A") Is Nothing Then
                     c.Total = mSALDOS.Item("54A").Saldo
@@ -928,6 +928,7 @@ Public Class CLS_ZENROZO_fin
                     ValeNumerario = Decimal.Truncate(ValeNumerario) + 1
                 Else : ValeNumerario = Decimal.Truncate(ValeNumerario)
                 End If
+                c.Item("45").Total = ValeNumerario
 
                 ' When this voucher plus the month's accumulated vouchers fit within the limit,
                 ' the whole 45 Total is exempt. Otherwise the exempt part is SueldoBase.
@@ -936,8 +937,8 @@ Public Class CLS_ZENROZO_fin
                 c.Item("EXEN").Total += c.Item("EX49").Total
 
                 c.Item("PGR1").Total += (c.Item("45").Total - c.Item("EX49").Total)
-                c.Item("49").Exento = SintetizaExento
-                c.Item("49").Gravado = c.Item("49").Total - c.Item("49").Exento
+                c.Item("45").Exento = SintetizaExento
+                c.Item("45").Gravado = c.Item("45").Total - c.Item("45").Exento
             End If
 
         Catch ex As Exception
@@ -1024,7 +1025,7 @@ Public Class CLS_ZENROZO_fin
 
     ''' <summary>
     ''' Savings box payout (49Y). A capture uses Cap1. Otherwise the Total is replaced only when a
-    ''' 49Y balance exists and keeps its previous value when none does.
+    ''' 64 balance exists and keeps its previous value when none does.
     ''' </summary>
     Public Function p_49Y_LiquidacionCajaAhorro(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION)
 
@@ -1036,7 +1037,7 @@ Public Class CLS_ZENROZO_fin
             If c.Capturado Then
                 c.Total = c.Cap1
             Else
-                If Not mSALDOS.Item("49Y") Is Nothing Then
+                If Not mSALDOS.Item("64") Is Nothing Then
                     c.Total = mSALDOS.Item("64").Saldo
                 End If
             End If
@@ -1489,8 +1490,8 @@ Public Class CLS_ZENROZO_fin
         Try
             mes = PERIODO.FechaCorteFinal.Month.ToString - 1 : ejercicio = PERIODO.FechaCorteFinal.Year.ToString
             If mes <= 0 Then mes = 12 : ejercicio = ejercicio - 1
-            fechaini = CDate("23/" & mes & "/" & ejercicio)
-            fechafin = CDate("22/" & PERIODO.FechaCorteFinal.Month.ToString & "/" & PERIODO.FechaCorteFinal.Year.ToString)
+            fechaini = New Date(ejercicio, mes, 23)
+            fechafin = New Date(PERIODO.FechaCorteFinal.Year, PERIODO.FechaCorteFinal.Month, 22)
             dt = TRABAJADOR.GetAusentismos
             If Not dt Is Nothing Then
                 ' Dates are written month-first because DataTable.Select reads #…# literals in
