@@ -287,9 +287,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
     End Function
 
     ''' <summary>
-    ''' Sums into concept 49 every perception whose key, followed by a comma, appears in
-    ''' ConceptosPrevisionSocial. Every entry in that list, including the last, needs a trailing
-    ''' comma to match.
+    ''' Sums into concept 49 every perception whose key appears as a whole entry in
+    ''' ConceptosPrevisionSocial.
     ''' </summary>
     Public Function c_49_PREVISION_SOCIAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
@@ -312,10 +311,9 @@ Partial Public Class CLS_CRYSTAL_SELMERO
             SD_Total = Decimal.Truncate(SD_Total)
             For Each Concepto In mCONCEPTOS
                 sClave = Concepto.Clave.Trim & ","
-                ' InStr returns a position, 0 when the key is absent. And is bitwise here with
-                ' True as -1, so the test is nonzero only when the key is found and the concept
-                ' type is "P".
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, sClave) And Concepto.TipoConcepto.Trim() = "P" Then
+                ' The list is wrapped in commas with spaces removed, so only a whole key matches
+                ' (sClave already ends in a comma); the concept type must also be "P".
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & sClave) > 0 And Concepto.TipoConcepto.Trim() = "P" Then
                     ' This accumulates onto the current total of 49, so the result depends on 49
                     ' starting the pass at 0.
                     Conceptos.Item("49").Total += Concepto.Total
