@@ -309,11 +309,9 @@ Public Class CLS_CRYSTAL_SFO_fin
                         'el Concepto 20A se definio en el finiquito
                         'Valor Propocional
                         mDiasTranscurridos = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
-                        ' Assigning the quotient to an Integer already rounds it to the nearest
-                        ' whole year, with halves going to the even number. So 548 days gives 2,
-                        ' not 1, and the truncation on the next line only ever sees a whole
-                        ' number.
-                        mDiasTranscurridos = mDiasTranscurridos / 365
+                        ' Integer division keeps only the whole years. So 548 days gives 1, and
+                        ' the truncation on the next line only ever sees a whole number.
+                        mDiasTranscurridos = mDiasTranscurridos \ 365
                         mDiasTranscurridos = Convert.ToInt32(Decimal.Truncate(System.Convert.ToDecimal(mDiasTranscurridos)))
                         ' At least one year is passed to the table, so stays under half a year
                         ' still find a row.
@@ -390,7 +388,6 @@ Public Class CLS_CRYSTAL_SFO_fin
             Dim mDiasProporcion As Integer
             Dim mTotalDiasProporcion As Integer
             Dim mTablaPrestaciones As DataTable
-            Dim mUltimoEjercicio As String
             Dim mPrimerDiaEjercicio As Date
 
             Dim mDiasTrabajadosTiempo As Double
@@ -412,12 +409,8 @@ Public Class CLS_CRYSTAL_SFO_fin
                 End If
             Else
                 If Not mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
-                    ' This is the year of the machine clock, not of FechaBaja. "01/01/" parses the
-                    ' same with day-first and month-first culture settings. If the settlement is
-                    ' run in a later year than the termination, FechaBaja falls before this date
-                    ' and the day count below becomes zero.
-                    mUltimoEjercicio = "01/01/" & Date.Now.Year.ToString
-                    mPrimerDiaEjercicio = CDate(mUltimoEjercicio)
+                    ' The bonus is counted from 1 January of the year of FechaBaja.
+                    mPrimerDiaEjercicio = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                     ' For someone hired this year, counting starts at the hire date.
                     If mFINIQUITO.FechaIngreso >= mPrimerDiaEjercicio Then mPrimerDiaEjercicio = mFINIQUITO.FechaIngreso
                     'DEFINIR ANTIGUEDAD DEL TRABAJADOR
@@ -447,10 +440,9 @@ Public Class CLS_CRYSTAL_SFO_fin
                         'el Concepto 30 se definio en el finiquito
                         'Valor Propocional
                         mDiasTranscurridos = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
-                        ' Assigning the quotient to an Integer rounds to the nearest whole year,
-                        ' with halves going to the even number. So 548 days gives 2, and the
-                        ' truncation below receives a whole number.
-                        mDiasTranscurridos = mDiasTranscurridos / 365
+                        ' Integer division keeps only the whole years. So 548 days gives 1, and
+                        ' the truncation below receives a whole number.
+                        mDiasTranscurridos = mDiasTranscurridos \ 365
                         mDiasTranscurridos = Convert.ToInt32(Decimal.Truncate(System.Convert.ToDecimal(mDiasTranscurridos)))
                         mDiasTranscurridos = IIf(mDiasTranscurridos <= 0, 1, mDiasTranscurridos)
                         mDiasProporcion = 0
@@ -522,8 +514,8 @@ Public Class CLS_CRYSTAL_SFO_fin
                         miConcepto.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         miConcepto.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        miConcepto.Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                        miConcepto.Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                        miConcepto.Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                        miConcepto.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         miConcepto.Cap1 = mFINIQUITO.IndeminizacionDias
                         miConcepto.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -537,8 +529,8 @@ Public Class CLS_CRYSTAL_SFO_fin
                         miConcepto.Cap1 = mFINIQUITO.AntiguedadMonto / miConcepto.Cap3
                         miConcepto.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        miConcepto.Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                        miConcepto.Total = (mFINIQUITO.AntiguedadMeses * 30) * miConcepto.Cap3
+                        miConcepto.Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                        miConcepto.Total = (mFINIQUITO.IndemnizacionMeses * 30) * miConcepto.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         miConcepto.Cap1 = mFINIQUITO.IndeminizacionDias
                         miConcepto.Total = mFINIQUITO.IndeminizacionDias * miConcepto.Cap3
@@ -815,7 +807,7 @@ Public Class CLS_CRYSTAL_SFO_fin
                     miConcepto.Total = 0
                 End If
                 miConcepto.Exento = miConcepto.Total
-                mCONCEPTOS("EX44").Total = miConcepto.Exento
+                mCONCEPTOS("EX44").Total += miConcepto.Exento
             Else
                 If mSALDOS("54A") IsNot Nothing Then
                     miConcepto.Total = mSALDOS("54A").Saldo
@@ -824,8 +816,8 @@ Public Class CLS_CRYSTAL_SFO_fin
 
                 miConcepto.Total += mCONCEPTOS("42").Total
                 miConcepto.Exento += mCONCEPTOS("42").Total
-                ' Here EX44 is added to, so running p_44 first keeps both shares in EX44. A
-                ' captured 44A assigns EX44 instead.
+                ' Here EX44 is added to, as on the captured path, so running p_44 first keeps
+                ' both shares in EX44.
                 mCONCEPTOS("EX44").Total += miConcepto.Exento
             End If
         Catch ex As Exception
@@ -902,8 +894,8 @@ Public Class CLS_CRYSTAL_SFO_fin
 
                 If lnTopeValeDespensa > 0 Then
                     ' When this amount plus the vouchers already paid this month exceeds the cap,
-                    ' the amount is set to the cap.
-                    If lnValeDespensaTotaly + mANUALES("45").AcumuladoMensual > lnTopeValeDespensa Then lnValeDespensaTotaly = lnTopeValeDespensa
+                    ' the amount is set to what remains of the cap, never below zero.
+                    If lnValeDespensaTotaly + mANUALES("45").AcumuladoMensual > lnTopeValeDespensa Then lnValeDespensaTotaly = Math.Max(lnTopeValeDespensa - mANUALES("45").AcumuladoMensual, 0)
                 End If
 
                 'redondear sin centavos
@@ -912,17 +904,18 @@ Public Class CLS_CRYSTAL_SFO_fin
                 Else
                     lnValeDespensaTotaly = Decimal.Truncate(System.Convert.ToDecimal(lnValeDespensaTotaly))
                 End If
+                miConcepto("45").Total = lnValeDespensaTotaly
                 ' The exempt part is the whole 45 total while total plus monthly accumulated fits
-                ' under the cap, otherwise the cap itself. Example: 600 + 500 <= 1500 makes 600
-                ' exempt.
-                lnValeDespensaProporcional = IIf((miConcepto("45").Total + mANUALES("45").AcumuladoMensual) <= lnTopeValeDespensa, miConcepto("45").Total, lnTopeValeDespensa)
+                ' under the cap, otherwise what remains of the cap. Example: 600 + 500 <= 1500
+                ' makes 600 exempt.
+                lnValeDespensaProporcional = IIf((miConcepto("45").Total + mANUALES("45").AcumuladoMensual) <= lnTopeValeDespensa, miConcepto("45").Total, Math.Max(lnTopeValeDespensa - mANUALES("45").AcumuladoMensual, 0))
 
                 mCONCEPTOS("EX49").Total = lnValeDespensaProporcional
                 mCONCEPTOS("EXEN").Total += mCONCEPTOS("EX49").Total
                 mCONCEPTOS("PGR1").Total += mCONCEPTOS("45").Total - mCONCEPTOS("EX49").Total
 
-                mCONCEPTOS("49").Exento = lnValeDespensaProporcional
-                mCONCEPTOS("49").Gravado = mCONCEPTOS("49").Total - mCONCEPTOS("49").Exento
+                mCONCEPTOS("45").Exento = lnValeDespensaProporcional
+                mCONCEPTOS("45").Gravado = mCONCEPTOS("45").Total - mCONCEPTOS("45").Exento
             End If
 
 
@@ -1030,7 +1023,7 @@ Public Class CLS_CRYSTAL_SFO_fin
                     miConcepto.Total = 0
                 End If
             Else
-                If mSALDOS("49Y") IsNot Nothing Then
+                If mSALDOS("64") IsNot Nothing Then
                     miConcepto.Total = mSALDOS("64").Saldo
                 End If
             End If
@@ -1203,7 +1196,8 @@ Public Class CLS_CRYSTAL_SFO_fin
                 If mSALDOS("54") IsNot Nothing Then
                     ' The amount returned is both fund balances plus twice this period's concept
                     ' 42, less what has already been returned this year under 54B.
-                    miConcepto.Total = mSALDOS("54").Saldo + mSALDOS("54A").Saldo + (miConcepto1("42").Total * 2) - mTotalDeExento
+                    miConcepto.Total = mSALDOS("54").Saldo + (miConcepto1("42").Total * 2) - mTotalDeExento
+                    If mSALDOS("54A") IsNot Nothing Then miConcepto.Total += mSALDOS("54A").Saldo
 
                 End If
             End If
@@ -1246,7 +1240,7 @@ Public Class CLS_CRYSTAL_SFO_fin
                         miConcepto("58").Total = miTrabajador.SueldoDiario * 0.03 * miConcepto("DNOM").Total
                     End If
                     If miTrabajador.ClaveCompania.Trim = "009" And miConcepto("DNOM").Total > 0 Then
-                        miConcepto("58").Total = gparams02.CuotaSindicalMonto * 2 - miAcumulado("58A").AcumuladoMensual
+                        miConcepto("58").Total = gparams02.CuotaSindicalMonto * 2 - miAcumulado("58").AcumuladoMensual
 
                     End If
                 End If
