@@ -381,10 +381,10 @@ Partial Public Class CLS_TORMEVIO
             mTotalBase = Decimal.Truncate(mTotalBase)
 
             For Each mCpto As CLS_CONCEPTO In mCONCEPTOS
-                ' The key is matched with a trailing comma, so every entry in the parameter list,
-                ' including the last, must end with a comma.
-                Dim mCapCpto As String = mCpto.Clave.Trim & ","
-                If (InStr(gPARAMS02.ConceptosPrevisionSocial, mCapCpto) And mCpto.TipoConcepto.Trim = "P") Then
+                ' The key is matched between commas, so only a whole entry of the parameter
+                ' list matches, the last one included.
+                Dim mCapCpto As String = "," & mCpto.Clave.Trim & ","
+                If (InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", mCapCpto) And mCpto.TipoConcepto.Trim = "P") Then
                     ' This adds to whatever 49 already holds; 49 is not set to zero first.
                     mCNCPTS.Item("49").Total += mCpto.Total
                 End If
