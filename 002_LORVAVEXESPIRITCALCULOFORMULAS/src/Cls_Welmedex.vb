@@ -433,7 +433,7 @@ Partial Public Class CLS_WELMEDEX
                 If .Capturado Then
                     If .Cap1 <> 0 Then
                         mCONCEPTOS.Item("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2
                     ElseIf .Cap3 <> 0 Then
@@ -465,7 +465,7 @@ Partial Public Class CLS_WELMEDEX
             With mCONCEPTOS.Item("02P")
                 If .Capturado Then
                     If .Cap1 <> 0 Then
-                        .Total = .Cap1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     Else
                         .Total = 0
                     End If
