@@ -140,14 +140,14 @@ Public Class CLS_WELDETEC_CV_fin
                                 .Item("18").Exento = (.Item("18").Total / 2)
                                 .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
                             Else
-                                .Item("EX18").Total = xTOPESueldo - (.Item("EX10").Total) - (.Item("EX17").Total)
+                                .Item("EX18").Total = Math.Max(0, xTOPESueldo - (.Item("EX10").Total) - (.Item("EX17").Total))
                                 .Item("PGR1").Total += (.Item("18").Total - .Item("EX18").Total)
 
-                                .Item("18").Exento = xTOPESueldo - (.Item("EX10").Total) - (.Item("EX17").Total)
+                                .Item("18").Exento = .Item("EX18").Total
                                 .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
                             End If
-                            ' When 10 and 17 have used up the cap, the subtraction goes negative.
-                            ' EX18 is held at zero so that EXEN below does not shrink.
+                            ' When 10 and 17 have used up the cap, EX18 is held at zero so that
+                            ' EXEN below does not shrink.
                             If .Item("EX18").Total <= 0 Then
                                 .Item("EX18").Total = 0
                             End If
@@ -364,7 +364,7 @@ FIN:
 
     ''' <summary>
     ''' Year-end bonus. Cap1, then Cap2, are taken as amounts. Without a capture, the days from 1
-    ''' January of the current year (or the hire date, if later) up to the termination date are
+    ''' January of the termination year (or the hire date, if later) up to the termination date are
     ''' counted, absence and incapacity rows are taken off, and the result is prorated against the
     ''' yearly entitlement. Example: PrestacionAguinaldo 15 and 100 days at SueldoDiario 400 give 15
     ''' / 365 * 100 * 400 ≈ 1643.84.
@@ -382,9 +382,8 @@ FIN:
                             .Item("30").Total = 0.0R
                         End If
                     Else
-                        ' Day and month are both 1, so the culture's date order cannot change the
-                        ' parse. The year comes from the clock, not from the termination date.
-                        Dim xAniversario As Date = CType("01/01/" & Date.Now.Year.ToString, Date)
+                        ' Counting starts on 1 January of the year of the termination date.
+                        Dim xAniversario As Date = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                         If mFINIQUITO.FechaIngreso >= xAniversario Then
                             xAniversario = mFINIQUITO.FechaIngreso
                         End If
@@ -443,7 +442,7 @@ FIN:
                         .Item("EX30").Total = xTopeExento
                         .Item("30").Exento = xTopeExento
                         .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
-                    ElseIf .Item("30").Total < xTopeExento And xTopeExento > 0 Then
+                    ElseIf .Item("30").Total <= xTopeExento And xTopeExento > 0 Then
                         .Item("EX30").Total = .Item("30").Total
                         .Item("30").Exento = .Item("30").Total
                         .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
@@ -523,11 +522,11 @@ FIN:
                             .Item("32A").Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
 
                             .Item("32A").Total = mFINIQUITO.AntiguedadMonto
-                        ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
+                        ElseIf mFINIQUITO.AntiguedadMeses <> 0 Then
                             .Item("32A").Cap1 = mFINIQUITO.AntiguedadMeses * 30
 
                             .Item("32A").Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
-                        ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
+                        ElseIf mFINIQUITO.AntiguedadDias <> 0 Then
                             .Item("32A").Cap1 = mFINIQUITO.AntiguedadDias
 
                             .Item("32A").Total = mFINIQUITO.AntiguedadDias * mTRABAJADOR.SueldoDiario
@@ -722,8 +721,9 @@ FIN:
                             xSumaMensual = .Item("45").Total + mAnuales.Item("45").AcumuladoMensual
 
                             ' If this amount plus the month-to-date total fits under the cap, all
-                            ' of it is exempt. Otherwise the exempt part is the whole cap.
-                            xTopeExento = IIf(xSumaMensual <= xTopeExentoDIA, .Item("45").Total, xTopeExentoDIA)
+                            ' of it is exempt. Otherwise the exempt part is what remains of the cap
+                            ' after the month-to-date total.
+                            xTopeExento = IIf(xSumaMensual <= xTopeExentoDIA, .Item("45").Total, Math.Max(0, xTopeExentoDIA - mAnuales.Item("45").AcumuladoMensual))
                             .Item("EX49").Total = xTopeExento
                             ' EXEN and PGR1 are assigned here, not added to, so this replaces
                             ' whatever earlier steps left in them.
