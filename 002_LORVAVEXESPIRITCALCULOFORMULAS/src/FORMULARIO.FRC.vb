@@ -212,6 +212,7 @@ Partial Public Class CLS_FLAMENCO
             Dim HorasExtrasDobles_() As Double
             Dim Festivos_() As Double
             Dim Festivo_(3) As Double
+            Dim Horas11Capturadas As Double
 
             With mCONCEPTOS
                 ' Only 10, EX10, 11 and BIMS are cleared here. 17, 18, EX17 and EX18 are added to
@@ -220,6 +221,7 @@ Partial Public Class CLS_FLAMENCO
                 .Item("10").Total = 0
                 .Item("EX10").Total = 0
 
+                Horas11Capturadas = .Item("11").Cap1
                 .Item("11").Cap1 = 0
                 .Item("11").Total = 0
 
@@ -273,8 +275,8 @@ Partial Public Class CLS_FLAMENCO
                     End With
                     ' The triple hours are whatever exceeds the 18 double hours.
                     HorasExtraEntre_ = hrx.HorasExtraActuales - CoeficienteDivisor
-                    If mCONCEPTOS.Item("11").Cap1 <> 0 Then
-                        HorasExtraEntre_ = mCONCEPTOS.Item("11").Cap1
+                    If Horas11Capturadas <> 0 Then
+                        HorasExtraEntre_ = Horas11Capturadas
                     End If
 
                     Dim HorasExtrasTriples_() As Double = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, HorasExtraEntre_)
@@ -303,8 +305,8 @@ Partial Public Class CLS_FLAMENCO
                         .Item("10").Exento += HorasExtrasDobles_(1)
                         .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                     End With
-                    If mCONCEPTOS.Item("11").Cap1 <> 0 Then
-                        HorasExtraEntre_ = mCONCEPTOS.Item("11").Cap1
+                    If Horas11Capturadas <> 0 Then
+                        HorasExtraEntre_ = Horas11Capturadas
                         Dim HorasExtrasTriples_() As Double = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, HorasExtraEntre_)
                         With mCONCEPTOS
                             .Item("11").Cap1 += HorasExtraEntre_
@@ -385,6 +387,8 @@ Partial Public Class CLS_FLAMENCO
                         .Item("EX10").Total += HorasExtrasDobles_(1)
 
                         .Item("PGR1").Total += HorasExtrasDobles_(2)
+                        .Item("10").Exento += HorasExtrasDobles_(1)
+                        .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                     End With
 
                     HorasExtraEntre_ = hrx.HorasExtraAnteriores - CoeficienteDivisor
@@ -392,6 +396,12 @@ Partial Public Class CLS_FLAMENCO
                     MontoHrs17_02 = HorasExtrasTriples_(0)
                     MontoExentoHrs17_02 = HorasExtrasTriples_(1)
                     H02Pendientes = HorasExtrasTriples_(2)
+                    With mCONCEPTOS
+                        .Item("11").Cap1 += HorasExtraEntre_
+                        .Item("11").Total += HorasExtrasTriples_(0)
+                        .Item("11").Exento = 0
+                        .Item("11").Gravado = .Item("11").Total - .Item("11").Exento
+                    End With
                 Else
                     Dim HorasExtraEntre_ As Double = hrx.HorasExtraAnteriores
                     HorasExtrasDobles_ = SUB_HORAS_EXTRAS_DOBLES_P_(mTRABAJADOR, mPERIODO, HorasExtraEntre_, 0, Exentos17_18)
@@ -408,6 +418,8 @@ Partial Public Class CLS_FLAMENCO
                         .Item("EX10").Total += HorasExtrasDobles_(1)
 
                         .Item("PGR1").Total += HorasExtrasDobles_(2)
+                        .Item("10").Exento += HorasExtrasDobles_(1)
+                        .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                     End With
                 End If
 
@@ -416,6 +428,7 @@ Partial Public Class CLS_FLAMENCO
                     ' When Cap2 is captured, Festivo_ keeps its initial four zeros, so the
                     ' rest-day call below adds 0 for the festive exemption.
                     mCONCEPTOS.Item("17").Total = mCONCEPTOS.Item("17").Cap2
+                    mCONCEPTOS.Item("17").Gravado = mCONCEPTOS.Item("17").Total - mCONCEPTOS.Item("17").Exento
                 Else
 
                     HorasExtraEntre = hrx.FestivoAnteriores
@@ -433,6 +446,8 @@ Partial Public Class CLS_FLAMENCO
 
                         .Item("EX17").Total += Festivo_(1)
                         .Item("PGR1").Total += Festivo_(2)
+                        .Item("17").Exento += Festivo_(1)
+                        .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
                     End With
 
                 End If
@@ -444,7 +459,7 @@ Partial Public Class CLS_FLAMENCO
                 MontoExentoHrs17_01 = Descansos_(1)
                 H01Pendientes = Descansos_(2)
 
-                Descansos_ = SUB_DESCANSO_(mTRABAJADOR, mPERIODO, HorasExtraEntre, MontoHrs17_01, Exentos17_18)
+                Descansos_ = SUB_DESCANSO_(mTRABAJADOR, mPERIODO, HorasExtraEntre, HorasExtrasDobles_(1) + Festivo_(1), Exentos17_18)
 
                 With mCONCEPTOS
                     .Item("18").Cap1 += HorasExtraEntre
@@ -453,6 +468,8 @@ Partial Public Class CLS_FLAMENCO
                     .Item("EX18").Total += Descansos_(1)
 
                     .Item("PGR1").Total += Descansos_(2)
+                    .Item("18").Exento += Descansos_(1)
+                    .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
                 End With
 
             End If
@@ -550,7 +567,8 @@ Partial Public Class CLS_FLAMENCO
                 If Dias > 0 Then
 
                     Salario = GetSalarioMinimo_(mTRABAJADOR, mPERIODO)
-                    BaseMontoExento = Salario * 5 * nExentos
+                    BaseMontoExento = Salario * 5 * nExentos - MontoAnterior
+                    If BaseMontoExento < 0 Then BaseMontoExento = 0
 
                     RetVariables(0) = (.SueldoDiario) * 2 * Dias
                     If .SueldoDiario <= Salario Then
