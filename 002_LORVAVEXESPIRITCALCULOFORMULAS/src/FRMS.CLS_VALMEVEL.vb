@@ -407,10 +407,10 @@ Partial Public Class CLS_VALMEVEL
 
             If CONC.Capturado Then
                 If CONC.Cap1 <> 0 Then
-                    ' The captured day count goes to DIASC and is charged as a negative amount
-                    ' at the current daily wage.
+                    ' The captured day count goes to DIASC and is paid as a positive amount at
+                    ' the current daily wage, as on the uncaptured path.
                     mCONCEPTOS.Item("DIASC").Total = CONC.Cap1
-                    CONC.Total = (CONC.Cap1 * mTRABAJADOR.SueldoDiario * -1)
+                    CONC.Total = (CONC.Cap1 * mTRABAJADOR.SueldoDiario)
                 ElseIf CONC.Cap2 <> 0 Then
                     CONC.Total = CONC.Cap2
                 ElseIf CONC.Cap3 <> 0 Then
