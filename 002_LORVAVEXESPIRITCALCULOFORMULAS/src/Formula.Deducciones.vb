@@ -161,8 +161,8 @@ Partial Public Class CLS_CRYSTAL_INS
                                         ' period. At month end the difference to 69 is taken.
                                         ' Example: 34.5 already accumulated gives 69 - 34.5 =
                                         ' 34.5.
-                                        If mPERIODO.IsMesFin And mANUALES("58A").AcumuladoMensual < 69 Then
-                                            mCONCEPTOS("58A").Total = 69 - mANUALES("58A").AcumuladoMensual
+                                        If mPERIODO.IsMesFin Then
+                                            mCONCEPTOS("58A").Total = Max(0, 69 - mANUALES("58A").AcumuladoMensual)
                                         Else
                                             mCONCEPTOS("58A").Total = 34.5
                                         End If
@@ -197,8 +197,8 @@ Partial Public Class CLS_CRYSTAL_INS
                                         ' Same scheme as 58A with a monthly cap of 5 charged
                                         ' as 2.5 per period. Example: 2.5 accumulated at month
                                         ' end gives 5 - 2.5 = 2.5.
-                                        If mPERIODO.IsMesFin And mANUALES("58B").AcumuladoMensual < 5.0 Then
-                                            mCONCEPTOS("58B").Total = 5.0 - mANUALES("58B").AcumuladoMensual
+                                        If mPERIODO.IsMesFin Then
+                                            mCONCEPTOS("58B").Total = Max(0, 5.0 - mANUALES("58B").AcumuladoMensual)
                                         Else
                                             mCONCEPTOS("58B").Total = 2.5
                                         End If
