@@ -258,10 +258,10 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                                 mVacacionesMas = 1
                             End If
 
-                            ' DateDiff by year counts calendar-year boundaries crossed, not
-                            ' completed years, and the +1 makes the first year 1. Someone
-                            ' hired in December whose period ends the next January gets 2.
-                            Dim AntSistema As Integer = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1)
+                            ' Seniority counts completed years up to the period end, and the
+                            ' +1 makes the first year 1. Someone hired in December whose
+                            ' period ends the next January gets 1.
+                            Dim AntSistema As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                             Dim ResultadoVacaciones() As DataRow = Nothing
                             Dim FactorVacaciones As Double = 0
                             Dim DiasVacaciones As Integer = 0
