@@ -214,11 +214,10 @@ Public Class CLS_IXRALIO_fin
                     If mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                         ANNO_INT = DateDiff(DateInterval.Day, _
                                             mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        ' Storing the Double quotient in the Integer rounds to the nearest whole
-                        ' number, with ties going to even. So 548 days gives 1.501 and becomes 2
-                        ' years, and 500 days gives 1.37 and becomes 1. The truncate on the next
-                        ' line then only sees a whole number.
-                        ANNO_INT = ANNO_INT / 365
+                        ' Integer division drops the fraction, so 548 days gives 1.501 and
+                        ' becomes 1 year, and 500 days gives 1.37 and becomes 1. The truncate on
+                        ' the next line then only sees a whole number.
+                        ANNO_INT = ANNO_INT \ 365
 
                         ANNO_INT = Convert.ToInt32(Decimal.Truncate(ANNO_INT))
                         ANNO_INT = IIf(ANNO_INT <= 0, 1, ANNO_INT)
@@ -310,10 +309,9 @@ Public Class CLS_IXRALIO_fin
                 End If
             Else
                 If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
-                    ' Counting starts on 1 January of the current clock year, or on the hire date
-                    ' if that is later. Day and month are both 01, so the string converts to the
-                    ' same date under either order.
-                    FECHA_CALCULO = "01/01/" & Date.Now.Year.ToString
+                    ' Counting starts on 1 January of the leaving year, or on the hire date
+                    ' if that is later.
+                    FECHA_CALCULO = New Date(mTRAB.FechaBaja.Year, 1, 1)
                     If mTRAB.FechaIngreso >= FECHA_CALCULO Then
                         FECHA_CALCULO = mTRAB.FechaIngreso
                     End If
@@ -351,10 +349,9 @@ Public Class CLS_IXRALIO_fin
                     If mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                         ANNO_INT = DateDiff(DateInterval.Day, _
                                             mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        ' This has the same rounding as the vacation branch. The quotient is
-                        ' rounded, not truncated, when stored in the Integer, so 548 days becomes
-                        ' 2 years.
-                        ANNO_INT = ANNO_INT / 365
+                        ' This has the same integer division as the vacation branch, so 548 days
+                        ' becomes 1 year.
+                        ANNO_INT = ANNO_INT \ 365
 
                         ANNO_INT = Convert.ToInt32(Decimal.Truncate(ANNO_INT))
                         ANNO_INT = IIf(ANNO_INT <= 0, 1, ANNO_INT)
@@ -421,8 +418,8 @@ Public Class CLS_IXRALIO_fin
                         mCTO.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         mCTO.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        mCTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        mCTO.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                        mCTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        mCTO.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         mCTO.Cap1 = mFINIQUITO.IndeminizacionDias
                         mCTO.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -435,8 +432,8 @@ Public Class CLS_IXRALIO_fin
                         mCTO.Cap1 = mFINIQUITO.AntiguedadMonto / mCTO.Cap3
                         mCTO.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        mCTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        mCTO.Total = mFINIQUITO.AntiguedadMeses * 30 * mCTO.Cap3
+                        mCTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        mCTO.Total = mFINIQUITO.IndemnizacionMeses * 30 * mCTO.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         mCTO.Cap1 = mFINIQUITO.IndeminizacionDias
                         mCTO.Total = mFINIQUITO.IndeminizacionDias * mCTO.Cap3
@@ -600,8 +597,8 @@ Public Class CLS_IXRALIO_fin
                     mCTOP.Total = 0
                 End If
                 mCTOP.Exento = mCTOP.Total
-                ' A captured 44A replaces EX44, dropping what p_44 set.
-                mCONCEPTOS.Item("EX44").Total = mCTOP.Exento
+                ' A captured 44A adds to the EX44 that p_44 set.
+                mCONCEPTOS.Item("EX44").Total += mCTOP.Exento
             Else
                 If mSALDOS.Item("54A") IsNot Nothing Then
                     mCTOP.Total = mSALDOS.Item("54A").Saldo
@@ -697,8 +694,8 @@ Public Class CLS_IXRALIO_fin
                 mCTOS.Item("EX49").Total = exento
                 mCTOS.Item("EXEN").Total += mCTOS.Item("EX49").Total
                 mCTOS.Item("PGR1").Total += mCTOS.Item("45").Total - mCTOS.Item("EX49").Total
-                mCTOS.Item("49").Exento = exento
-                mCTOS.Item("49").Gravado = mCTOS.Item("49").Total - mCTOS.Item("49").Exento
+                mCTOS.Item("45").Exento = exento
+                mCTOS.Item("45").Gravado = mCTOS.Item("45").Total - mCTOS.Item("45").Exento
 
             End If
 
@@ -725,7 +722,7 @@ Public Class CLS_IXRALIO_fin
                     mC49Y.Total = 0
                 End If
             Else
-                If mSALDOS.Item("49Y") IsNot Nothing Then
+                If mSALDOS.Item("64") IsNot Nothing Then
                     mC49Y.Total = mSALDOS.Item("64").Saldo
                 End If
             End If
@@ -963,7 +960,10 @@ Public Class CLS_IXRALIO_fin
                     '   Saldo acum. + Lo depositado en el fondo obrero por la empresa (se supone
                     '   que deposita lo mismo que el trabajador) - Acumulado anual de lo descontado al trabajador
                     '   en el fondo de ahorro.
-                    mC54B.Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + (mCTO.Item("42").Total * 2) - AcumuladoAnual
+                    mC54B.Total = mSALDOS.Item("54").Saldo + (mCTO.Item("42").Total * 2) - AcumuladoAnual
+                    If mSALDOS.Item("54A") IsNot Nothing Then
+                        mC54B.Total += mSALDOS.Item("54A").Saldo
+                    End If
                 End If
             End If
 
@@ -1056,8 +1056,8 @@ Public Class CLS_IXRALIO_fin
                 Ano = Ano - 1
             End If
 
-            FechaIni = "23/" & MES & "/" & Ano
-            FechaFin = "22/" & mPERI.FechaCorteFinal.Month.ToString & "/" & mPERI.FechaCorteFinal.Year.ToString
+            FechaIni = New Date(Ano, MES, 23)
+            FechaFin = New Date(mPERI.FechaCorteFinal.Year, mPERI.FechaCorteFinal.Month, 22)
 
             mAusentismos = mTRAB.GetAusentismos()
             If mAusentismos IsNot Nothing Then
