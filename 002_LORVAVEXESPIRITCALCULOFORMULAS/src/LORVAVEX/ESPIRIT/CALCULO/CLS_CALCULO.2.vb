@@ -52,15 +52,15 @@ Partial Public Class CLS_CALCULO
 
                     ' Declared as Object, so ProcessarCalculoNomina is resolved at run time. Every
                     ' formula class must expose it with the argument order used below.
-                    Dim oCalcula_ As Object
+                    Dim oCalcula_ As Object = Nothing
                     ' gPARAMS02 is reloaded for each employee, so the formula key can differ
                     ' between employees of the same run.
                     lProceso.Text = "Realizando cálculo (" & Trabajador.Clave.Trim & ") cargando formulario " & gPARAMS02.ClaveFormulario.ToUpper.Trim
                     System.Windows.Forms.Application.DoEvents()
 
                     ' The key is upper-cased and trimmed, so "gfx " selects the same class as
-                    ' "GFX". A key with no Case leaves oCalcula_ as Nothing. The call below then
-                    ' throws and the outer catch ends the run for every remaining employee.
+                    ' "GFX". A key with no Case leaves oCalcula_ as Nothing. That employee is then
+                    ' skipped and the run goes on with the next one.
                     Select Case gPARAMS02.ClaveFormulario.ToUpper.Trim
                         Case "GFX"
                             oCalcula_ = New FORMULAS.CLS_FLAMENCO
@@ -215,6 +215,7 @@ Partial Public Class CLS_CALCULO
                         Case "CYVEVIK"
                             oCalcula_ = New FORMULAS.CLS_CYVEVIK
                     End Select
+                    If oCalcula_ Is Nothing Then Continue For
 
                     ' Restores the label that showed the formula being loaded.
                     lProceso.Text = "Realizando cálculo (" & Trabajador.Clave.Trim & ")"
