@@ -41,9 +41,8 @@ Partial Public Class CLS_CALCULO
                 gPARAMS02.LoadParametrosByTrabajadorByEjercicio(Trabajador.Clave.Trim, mPeriodo.Ejercicio)
 
                 ' The key is upper-cased and trimmed, so case and surrounding spaces do not
-                ' matter. There is no Case Else. An unmatched key leaves o holding the previous
-                ' employee's formula object. On the first employee it leaves o as Nothing, and the
-                ' call below then throws.
+                ' matter. An unmatched key skips the employee, so no employee is calculated
+                ' with another key's formula object.
                 Select Case gPARAMS02.ClaveFormulario.ToUpper.Trim
                     Case "GFX"
                         Dim obj As New FORMULAS.CLS_FLAMENCO
@@ -280,6 +279,8 @@ Partial Public Class CLS_CALCULO
                     Case "CYVEVIK"
                         Dim obj As New FORMULAS.CLS_CYVEVIK
                         o = obj
+                    Case Else
+                        Continue For
                 End Select
                 ' Employees flagged not to be calculated still go through the formula object,
                 ' which receives only their concepts.
