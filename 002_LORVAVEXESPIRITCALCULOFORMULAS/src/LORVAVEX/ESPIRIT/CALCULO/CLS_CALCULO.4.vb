@@ -52,7 +52,8 @@ Partial Public Class CLS_CALCULO
                 gPARAMS02.LoadParametrosByTrabajadorByEjercicio(trabajador.Clave.Trim, periodoActual.Ejercicio)
 
                 ' The key is upper-cased and trimmed. Every Case label must therefore be upper
-                ' case, with no spaces at either end.
+                ' case, with no spaces at either end. A key with no Case skips an employee to be
+                ' calculated, and the run goes on with the next one.
                 Select Case gPARAMS02.ClaveFormulario.ToUpper.Trim
                     Case "GFX" : objBaseClass = New FORMULAS.CLS_FLAMENCO
                     Case "BRAREMEX" : objBaseClass = New FORMULAS.CLS_WELREVO
@@ -130,6 +131,7 @@ Partial Public Class CLS_CALCULO
                     Case "DISENO" : objBaseClass = New FORMULAS.CLS_DISENO
                     Case "DISENOS" : objBaseClass = New FORMULAS.CLS_DISENOS
                     Case "CYVEVIK" : objBaseClass = New FORMULAS.CLS_CYVEVIK
+                    Case Else : If trabajador.CalcularNomina Then Continue For
 
                 End Select
 
