@@ -208,6 +208,8 @@ Partial Public Class CLS_CALCULO
                         CalculoNomina = New FORMULAS.CLS_DISENOS
                     Case "CYVEVIK"
                         CalculoNomina = New FORMULAS.CLS_CYVEVIK
+                    Case Else
+                        Continue For
                 End Select
 
                 ' Or does not short-circuit, and either condition is enough. In a profit-sharing
