@@ -63,9 +63,8 @@ Partial Public Class CLS_CALCULO
 
 
                 ' Late-bound Object, so the formula method is resolved at run time. If the key
-                ' matches no Case, this stays Nothing and the call below throws, ending the whole
-                ' run.
-                Dim objFormula
+                ' matches no Case, this stays Nothing and a worker to be calculated is skipped.
+                Dim objFormula As Object = Nothing
                 ' Parameters are loaded per worker and fiscal year into the shared gPARAMS02, so
                 ' the formula can differ from one worker to the next.
                 gPARAMS02.LoadParametrosByTrabajadorByEjercicio(Trab.Clave.Trim, Periodo_Aux.Ejercicio)
@@ -149,6 +148,7 @@ Partial Public Class CLS_CALCULO
                     Case "DISENO" : objFormula = New CLS_DISENO
                     Case "DISENOS" : objFormula = New CLS_DISENOS
                     Case "CYVEVIK" : objFormula = New CLS_CYVEVIK
+                    Case Else : If Trab.CalcularNomina Then Continue For
 
                 End Select
 
