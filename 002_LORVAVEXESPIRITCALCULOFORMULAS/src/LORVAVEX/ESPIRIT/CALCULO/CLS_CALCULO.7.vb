@@ -81,10 +81,11 @@ Partial Public Class CLS_CALCULO
 
                     ' The key comes from each employee's own parameters, so different employees in
                     ' one run can use different formula classes. Matching ignores case and
-                    ' surrounding spaces. A key with no Case leaves FormulaDeCalculo as the
-                    ' previous employee set it. For the first employee it is Nothing, and the call
-                    ' below then throws into the outer Catch. A new formula class needs its own
-                    ' Case here, because keys and class names do not always match.
+                    ' surrounding spaces. FormulaDeCalculo is cleared for each employee, so a key
+                    ' with no Case leaves it as Nothing, and that employee is skipped. A new
+                    ' formula class needs its own Case here, because keys and class names do not
+                    ' always match.
+                    FormulaDeCalculo = Nothing
                     Select Case gPARAMS02.ClaveFormulario.ToUpper.Trim
 
                         Case "GFX"
@@ -319,6 +320,7 @@ Partial Public Class CLS_CALCULO
                             FormulaDeCalculo = New FORMULAS.CLS_CYVEVIK
 
                     End Select
+                    If FormulaDeCalculo Is Nothing Then Continue For
 
 
                     ' This runs again for every employee, after that employee's parameters are
