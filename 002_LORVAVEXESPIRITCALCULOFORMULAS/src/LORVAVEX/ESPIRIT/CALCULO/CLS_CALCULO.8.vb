@@ -39,7 +39,7 @@ Partial Public Class CLS_CALCULO
             MessageBox.Show("CalculoPrimasDominicales_ : " & ex.Message)
         Finally
             _CNN.Close()
-            _CMD.Dispose()
+            If _CMD IsNot Nothing Then _CMD.Dispose()
             _CNN.Dispose()
         End Try
     End Function
@@ -62,7 +62,7 @@ Partial Public Class CLS_CALCULO
             MessageBox.Show("CalculoPrimasDominicales2_ : " & ex.Message)
         Finally
             _CNN.Close()
-            _CMD.Dispose()
+            If _CMD IsNot Nothing Then _CMD.Dispose()
             _CNN.Dispose()
         End Try
     End Function
@@ -93,7 +93,7 @@ Partial Public Class CLS_CALCULO
             MessageBox.Show("CalculoPrimasDominicales2_ : " & ex.Message)
         Finally
             _CNN.Close()
-            _CMD.Dispose()
+            If _CMD IsNot Nothing Then _CMD.Dispose()
             _CNN.Dispose()
         End Try
     End Function
@@ -120,7 +120,7 @@ Partial Public Class CLS_CALCULO
             MessageBox.Show("CalculoPrimasDominicales_ : " & ex.Message)
         Finally
             _CNN.Close()
-            _CMD.Dispose()
+            If _CMD IsNot Nothing Then _CMD.Dispose()
             _CNN.Dispose()
         End Try
     End Function
@@ -142,7 +142,7 @@ Partial Public Class CLS_CALCULO
             MessageBox.Show("CLS_CALCULO.InicializaPrimasDominicalesNomina_ : " & ex.Message)
         Finally
             _CNN.Close()
-            _CMD.Dispose()
+            If _CMD IsNot Nothing Then _CMD.Dispose()
             _CNN.Dispose()
         End Try
     End Function
@@ -175,7 +175,7 @@ Partial Public Class CLS_CALCULO
             MessageBox.Show("CLS_CALCULO.InicializaTotalesNominaGeneral : " & ex.Message)
         Finally
             _CNN.Close()
-            _CMD.Dispose()
+            If _CMD IsNot Nothing Then _CMD.Dispose()
             _CNN.Dispose()
         End Try
     End Sub
@@ -200,7 +200,7 @@ Partial Public Class CLS_CALCULO
             MessageBox.Show("CLS_CALCULO.InicializaTotalesNominaIndividual : " & ex.Message)
         Finally
             _CNN.Close()
-            _CMD.Dispose()
+            If _CMD IsNot Nothing Then _CMD.Dispose()
             _CNN.Dispose()
         End Try
     End Sub
@@ -233,7 +233,7 @@ Partial Public Class CLS_CALCULO
             Return False
         Finally
             _CNN.Close()
-            _CMD.Dispose()
+            If _CMD IsNot Nothing Then _CMD.Dispose()
             _CNN.Dispose()
         End Try
 
@@ -264,7 +264,7 @@ Partial Public Class CLS_CALCULO
             Return 0
         Finally
             _CNN.Close()
-            _CMD.Dispose()
+            If _CMD IsNot Nothing Then _CMD.Dispose()
             _CNN.Dispose()
         End Try
 
@@ -293,7 +293,6 @@ Partial Public Class CLS_CALCULO
             _CMD.Parameters.Add("@FECFIN", FechaFin)
             _CMD.Parameters.Add("@COSTO", Costo)
             _CMD.Parameters.Add("@FORMULARIO", Formulario.Trim)
-            _CMD.ExecuteNonQuery()
             ' The connection is already open, so the adapter leaves it open and the Finally block
             ' still closes it.
             _ADP = New SqlDataAdapter(_CMD)
@@ -303,7 +302,7 @@ Partial Public Class CLS_CALCULO
             MessageBox.Show("CalculoCuartosExtras : " & ex.Message)
         Finally
             _CNN.Close()
-            _CMD.Dispose()
+            If _CMD IsNot Nothing Then _CMD.Dispose()
             _CNN.Dispose()
         End Try
 
@@ -329,7 +328,6 @@ Partial Public Class CLS_CALCULO
             _CMD.Parameters.Add("@CVETRA", CveTrabajador.Trim)
             _CMD.Parameters.Add("@IMPORTE", Importe)
             _CMD.Parameters.Add("@OPERACION", Operacion)
-            _CMD.ExecuteNonQuery()
             _ADP = New SqlDataAdapter(_CMD)
             _ADP.Fill(_DT)
             Return _DT
@@ -337,7 +335,7 @@ Partial Public Class CLS_CALCULO
             MessageBox.Show("AfectaRemanenteExtras : " & ex.Message)
         Finally
             _CNN.Close()
-            _CMD.Dispose()
+            If _CMD IsNot Nothing Then _CMD.Dispose()
             _CNN.Dispose()
         End Try
 
@@ -374,9 +372,9 @@ Partial Public Class CLS_CALCULO
             MessageBox.Show("RespaldaAcumulados : " & ex.Message)
         Finally
             _CNN.Close()
-            _CMD.Dispose()
+            If _CMD IsNot Nothing Then _CMD.Dispose()
             _DT.Dispose()
-            _ADP.Dispose()
+            If _ADP IsNot Nothing Then _ADP.Dispose()
             _CNN.Dispose()
         End Try
     End Function
@@ -407,9 +405,9 @@ Partial Public Class CLS_CALCULO
             MessageBox.Show("RestauraAcumulados : " & ex.Message)
         Finally
             _CNN.Close()
-            _CMD.Dispose()
+            If _CMD IsNot Nothing Then _CMD.Dispose()
             _DT.Dispose()
-            _ADP.Dispose()
+            If _ADP IsNot Nothing Then _ADP.Dispose()
             _CNN.Dispose()
         End Try
     End Function
@@ -444,9 +442,9 @@ Partial Public Class CLS_CALCULO
             MessageBox.Show("DesacumulaTotalesNomina : " & ex.Message)
         Finally
             _CNN.Close()
-            _CMD.Dispose()
+            If _CMD IsNot Nothing Then _CMD.Dispose()
             _DT.Dispose()
-            _ADP.Dispose()
+            If _ADP IsNot Nothing Then _ADP.Dispose()
             _CNN.Dispose()
         End Try
     End Function
@@ -478,9 +476,9 @@ Partial Public Class CLS_CALCULO
             MessageBox.Show("DesacumulaTotalesNominaIndiv : " & ex.Message)
         Finally
             _CNN.Close()
-            _CMD.Dispose()
+            If _CMD IsNot Nothing Then _CMD.Dispose()
             _DT.Dispose()
-            _ADP.Dispose()
+            If _ADP IsNot Nothing Then _ADP.Dispose()
             _CNN.Dispose()
         End Try
     End Function
@@ -513,9 +511,9 @@ Partial Public Class CLS_CALCULO
             MessageBox.Show("CalculaDesacumNominaGral : " & ex.Message)
         Finally
             _CNN.Close()
-            _CMD.Dispose()
+            If _CMD IsNot Nothing Then _CMD.Dispose()
             _DT.Dispose()
-            _ADP.Dispose()
+            If _ADP IsNot Nothing Then _ADP.Dispose()
             _CNN.Dispose()
         End Try
     End Function
@@ -546,9 +544,9 @@ Partial Public Class CLS_CALCULO
             MessageBox.Show("CalculaDesacumNominaGral : " & ex.Message)
         Finally
             _CNN.Close()
-            _CMD.Dispose()
+            If _CMD IsNot Nothing Then _CMD.Dispose()
             _DT.Dispose()
-            _ADP.Dispose()
+            If _ADP IsNot Nothing Then _ADP.Dispose()
             _CNN.Dispose()
         End Try
     End Function
@@ -582,9 +580,9 @@ Partial Public Class CLS_CALCULO
             MessageBox.Show("CalculaDesacumFiniquitos : " & ex.Message)
         Finally
             _CNN.Close()
-            _CMD.Dispose()
+            If _CMD IsNot Nothing Then _CMD.Dispose()
             _DT.Dispose()
-            _ADP.Dispose()
+            If _ADP IsNot Nothing Then _ADP.Dispose()
             _CNN.Dispose()
         End Try
 
