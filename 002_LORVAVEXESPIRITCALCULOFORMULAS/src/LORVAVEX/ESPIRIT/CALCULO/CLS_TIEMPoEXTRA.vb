@@ -190,7 +190,7 @@ Public NotInheritable Class CLS_TIEMPoEXTRA
                     ' its position in the collection, so it is valid only when flag_exist_row is
                     ' True.
                     For Each TiempoExtraITM In TiempoExtraCOL
-                        If TiempoExtraITM.Semana = dr_afectado("SEMANA") Then
+                        If TiempoExtraITM.Semana = IIf(IsDBNull(dr_afectado("SEMANA")) = False, dr_afectado("SEMANA"), 0) Then
                             flag_exist_row = True
                             index_row = contador
                             Exit For
