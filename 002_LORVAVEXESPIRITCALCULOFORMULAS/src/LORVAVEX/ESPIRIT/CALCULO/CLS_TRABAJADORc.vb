@@ -261,11 +261,11 @@ Public NotInheritable Class CLS_TRABAJADORc : Inherits CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("GetFAEspecial : " & ex.Message)
         Finally
-            objConnection.Close()
-            objCommand.Dispose()
+            If Not objConnection Is Nothing Then objConnection.Close()
+            If Not objCommand Is Nothing Then objCommand.Dispose()
             dt.Dispose()
-            objAdapter.Dispose()
-            objConnection.Dispose()
+            If Not objAdapter Is Nothing Then objAdapter.Dispose()
+            If Not objConnection Is Nothing Then objConnection.Dispose()
         End Try
         Return FAEsp
     End Function
@@ -304,12 +304,13 @@ Public NotInheritable Class CLS_TRABAJADORc : Inherits CLS_TRABAJADOR
 
         Catch ex As Exception
             MessageBox.Show("ValidaBloqueo : " & ex.Message)
+            valida = True
         Finally
-            objConnection.Close()
-            objCommand.Dispose()
+            If Not objConnection Is Nothing Then objConnection.Close()
+            If Not objCommand Is Nothing Then objCommand.Dispose()
             dtProv.Dispose()
-            objAdapter.Dispose()
-            objConnection.Dispose()
+            If Not objAdapter Is Nothing Then objAdapter.Dispose()
+            If Not objConnection Is Nothing Then objConnection.Dispose()
         End Try
         Return valida
     End Function
@@ -341,12 +342,13 @@ Public NotInheritable Class CLS_TRABAJADORc : Inherits CLS_TRABAJADOR
 
         Catch ex As Exception
             MessageBox.Show("BloqueaOperacion : " & ex.Message)
+            Return -1
         Finally
-            objConnection.Close()
-            objCommand.Dispose()
+            If Not objConnection Is Nothing Then objConnection.Close()
+            If Not objCommand Is Nothing Then objCommand.Dispose()
             dtwk.Dispose()
-            objAdapter.Dispose()
-            objConnection.Dispose()
+            If Not objAdapter Is Nothing Then objAdapter.Dispose()
+            If Not objConnection Is Nothing Then objConnection.Dispose()
         End Try
     End Function
     ' truncar decimales
@@ -397,11 +399,11 @@ Public NotInheritable Class CLS_TRABAJADORc : Inherits CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("CLS_TRABAJADORc.EmpCalc  : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If Not cn Is Nothing Then cn.Close()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If Not da Is Nothing Then da.Dispose()
+            If Not cn Is Nothing Then cn.Dispose()
         End Try
     End Function
     Public Shared Function ValidaParametros(filEmpresa As String, ByVal filSucursal As String) As DataTable
@@ -434,11 +436,11 @@ Public NotInheritable Class CLS_TRABAJADORc : Inherits CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("CLS_TRABAJADORc.ValidaParametros  : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If Not cn Is Nothing Then cn.Close()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If Not da Is Nothing Then da.Dispose()
+            If Not cn Is Nothing Then cn.Dispose()
         End Try
     End Function
     Public Shared Function ValidaCapturas45(filEmpresa As String, ByVal CveNomina As String, ByVal FilSuc As String) As DataTable
@@ -472,11 +474,11 @@ Public NotInheritable Class CLS_TRABAJADORc : Inherits CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("CLS_TRABAJADORc.ValidaCapturas45  : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If Not cn Is Nothing Then cn.Close()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If Not da Is Nothing Then da.Dispose()
+            If Not cn Is Nothing Then cn.Dispose()
         End Try
     End Function
     Public Shared Function CargaCapturasFijasNomiAct(filEmpresa As String, ByVal CveNomina As String, ByVal FilSuc As String, ByVal CveTrab As String) As DataTable
@@ -510,11 +512,11 @@ Public NotInheritable Class CLS_TRABAJADORc : Inherits CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("CLS_TRABAJADORc.CargaCapturasFijasNomiAct  : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If Not cn Is Nothing Then cn.Close()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If Not da Is Nothing Then da.Dispose()
+            If Not cn Is Nothing Then cn.Dispose()
         End Try
     End Function
     Public Shared Function CargaCapturasFijasFiniquitos(ByVal id_finiquito As Integer) As DataTable
@@ -545,11 +547,11 @@ Public NotInheritable Class CLS_TRABAJADORc : Inherits CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("CLS_TRABAJADORc.CargaCapturasFijasFiniquitos  : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If Not cn Is Nothing Then cn.Close()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If Not da Is Nothing Then da.Dispose()
+            If Not cn Is Nothing Then cn.Dispose()
         End Try
     End Function
     Public Shared Function ValidaCalEmpleadosNegativos(filEmpresa As String, ByVal CveNomina As String, ByVal FilSuc As String, ByVal CvePer As String) As DataTable
@@ -584,11 +586,11 @@ Public NotInheritable Class CLS_TRABAJADORc : Inherits CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("ValidaCalEmpleadosNegativos  : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If Not cn Is Nothing Then cn.Close()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If Not da Is Nothing Then da.Dispose()
+            If Not cn Is Nothing Then cn.Dispose()
         End Try
     End Function
     Public Shared Function FiniquitoBorraCalculoNomina(ByVal Clave_Trabajador As String) As Double
@@ -620,11 +622,11 @@ Public NotInheritable Class CLS_TRABAJADORc : Inherits CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("CLS_FINIQUITO.FiniquitoBorraCalculoNomina  : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If Not cn Is Nothing Then cn.Close()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If Not da Is Nothing Then da.Dispose()
+            If Not cn Is Nothing Then cn.Dispose()
         End Try
     End Function
     Public Shared Function GetSaldoDiasVacaciones(ByVal Clave_Trabajador As String) As Double
@@ -672,11 +674,11 @@ Public NotInheritable Class CLS_TRABAJADORc : Inherits CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("CLS_FINIQUITO.GetSaldoDiasVacaciones  : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If Not cn Is Nothing Then cn.Close()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If Not da Is Nothing Then da.Dispose()
+            If Not cn Is Nothing Then cn.Dispose()
         End Try
     End Function
     Public Shared Function GetDiasPeriodoAnterior(ByVal CveTrabajador As String, ByVal TipoNomina As String, ByVal CvePeriodo As Integer, ByVal Ejercicio As Integer) As Double
@@ -726,11 +728,11 @@ Public NotInheritable Class CLS_TRABAJADORc : Inherits CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("CLS_FINIQUITO.GetSaldoDiasVacaciones  : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If Not cn Is Nothing Then cn.Close()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If Not da Is Nothing Then da.Dispose()
+            If Not cn Is Nothing Then cn.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -741,7 +743,7 @@ Public NotInheritable Class CLS_TRABAJADORc : Inherits CLS_TRABAJADOR
     ''' </summary>
     Public Shared Function GetConceptoConsulta(ByVal CveTrabajador As String, ByVal CveConcepto As String, ByVal Operacion As String, ByVal Periodo As Integer, ByVal Ejercicio As Integer) As Double
         Dim cantidad As Double = 0
-        Dim valor As Integer = 0
+        Dim valor As Double = 0
         Dim CadSql As String
         Dim mes As String
 
@@ -793,8 +795,8 @@ Public NotInheritable Class CLS_TRABAJADORc : Inherits CLS_TRABAJADOR
             cantidad = 0
             If dtP.Rows.Count > 0 Then
                 If Not IsDBNull(dtP.Rows(0)("valor")) Then
-                    ' valor is an Integer, so a fractional amount is rounded when stored. Example:
-                    ' 10.6 becomes 11.
+                    ' valor is a Double, so a fractional amount is kept when stored. Example:
+                    ' 10.6 stays 10.6.
                     valor = dtP.Rows(0)("valor")
                     If valor > 0 Then
                         cantidad = valor
@@ -1256,16 +1258,16 @@ Public NotInheritable Class CLS_TRABAJADORc : Inherits CLS_TRABAJADOR
                                 trabajador.DiasTrabajados = 0
                             End If
                         Else
-                            ' Here periodo.Dias fills both the period-length slot and the DAplica
-                            ' slot. Workers of a listed factor type are therefore paid the full
-                            ' period length, while the severance path passes gPARAMS02.DiasAplica.
+                            ' Here periodo.Dias fills the period-length slot and
+                            ' gPARAMS02.DiasAplica fills the DAplica slot, as in the severance
+                            ' path.
                             trabajador.DiasTrabajados = CalcDiasTrabajados(periodo.Dias, _
                                                                            periodo.IsMesFin, _
                                                                            trabajador.DiasAusentismo, _
                                                                            trabajador.DiasIncapacidad, _
                                                                            trabajador.CategoriaFactor, _
                                                                            gPARAMS02.PagoConfianza, _
-                                                                           periodo.Dias, _
+                                                                           gPARAMS02.DiasAplica, _
                                                                            gPARAMS02.TipoTrabajador, _
                                                                            trabajador.TipoTrabajador, _
                                                                            gPARAMS02.PagoVigencia.Trim, _
@@ -2108,11 +2110,11 @@ Public NotInheritable Class CLS_TRABAJADORc : Inherits CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("CLS_TRABAJADORC LoadCategoriaPuesto : " & ex.Message)
         Finally
-            cn.Close()
+            If Not cn Is Nothing Then cn.Close()
             dt.Dispose()
-            da.Dispose()
-            cmd.Dispose()
-            cn.Dispose()
+            If Not da Is Nothing Then da.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
+            If Not cn Is Nothing Then cn.Dispose()
         End Try
 
     End Function
@@ -2146,11 +2148,11 @@ Public NotInheritable Class CLS_TRABAJADORc : Inherits CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("CLS_TRABAJADORC LoadAntiguedadTrabajador : " & ex.Message)
         Finally
-            cn.Close()
+            If Not cn Is Nothing Then cn.Close()
             dt.Dispose()
-            da.Dispose()
-            cmd.Dispose()
-            cn.Dispose()
+            If Not da Is Nothing Then da.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
+            If Not cn Is Nothing Then cn.Dispose()
         End Try
     End Function
     ''' <summary>
