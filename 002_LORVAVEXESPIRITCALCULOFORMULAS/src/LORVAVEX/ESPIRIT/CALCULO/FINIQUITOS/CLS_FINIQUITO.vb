@@ -1317,13 +1317,16 @@ Public Class CLS_FINIQUITO
         Dim SQLcmd As SqlClient.SqlCommand
         Dim SQLcmdUpdateDet As SqlClient.SqlCommand
         Dim SQLConn As SqlClient.SqlConnection
+        Dim SQLtrans As SqlClient.SqlTransaction
 
         Try
             SQLConn = New SqlConnection(gCONFIG.CONN_STRING_SIST)
             SQLConn.Open()
+            SQLtrans = SQLConn.BeginTransaction()
 
             SQLcmd = New SqlCommand()
             SQLcmd.Connection = SQLConn
+            SQLcmd.Transaction = SQLtrans
             SQLcmd.CommandTimeout = 30000
             SQLcmd.CommandType = CommandType.StoredProcedure
             SQLcmd.CommandText = "sp_CLS_FINIQUITO_DeleteFiniquitoDetalle_"
@@ -1332,6 +1335,7 @@ Public Class CLS_FINIQUITO
 
             SQLcmdUpdateDet = New SqlCommand()
             SQLcmdUpdateDet.Connection = SQLConn
+            SQLcmdUpdateDet.Transaction = SQLtrans
             SQLcmdUpdateDet.CommandTimeout = 30000
             SQLcmdUpdateDet.CommandType = CommandType.StoredProcedure
             SQLcmdUpdateDet.CommandText = "sp_CLS_FINIQUITO_UpdateFiniquitoDetalle_"
@@ -1373,18 +1377,27 @@ Public Class CLS_FINIQUITO
 
                     End With
                 Next
+                SQLtrans.Commit()
 
                 'para verificar cuando la sumatoria de percepciones - sumatoria de deducciones = 0, poner la variable ID_NETO_EN_CERO=1
                 FiniquitosNetosEnCeros(_ID)
+            Else
+                SQLtrans.Commit()
             End If
 
         Catch ex As Exception
+            If Not SQLtrans Is Nothing AndAlso Not SQLtrans.Connection Is Nothing Then
+                Try
+                    SQLtrans.Rollback()
+                Catch exRb As Exception
+                End Try
+            End If
             MessageBox.Show("CLS_FINIQUITO.UpdateFiniquitoDetalle : " & ex.Message)
 
         Finally
             SQLConn.Close()
-            SQLcmd.Dispose()
-            SQLcmdUpdateDet.Dispose()
+            If Not SQLcmd Is Nothing Then SQLcmd.Dispose()
+            If Not SQLcmdUpdateDet Is Nothing Then SQLcmdUpdateDet.Dispose()
             SQLConn.Dispose()
 
         End Try
@@ -1587,10 +1600,11 @@ Public Class CLS_FINIQUITO
             If TRABAJADOR.DiasTrabajados < 0 Then TRABAJADOR.DiasTrabajados = 0
 
             ' With PagoVigencia "SI", absence and incapacity days are taken off the worked days.
-            ' This comes after the floor at 0, so 10 worked days with 12 days absent leaves -2.
+            ' The result is floored at 0 again, so 10 worked days with 12 days absent leaves 0.
             If gPARAMS02.PagoVigencia = "SI" Then
                 If TRABAJADOR.DiasTrabajados > 0 Then
                     TRABAJADOR.DiasTrabajados -= (TRABAJADOR.DiasAusentismo + TRABAJADOR.DiasIncapacidad)
+                    If TRABAJADOR.DiasTrabajados < 0 Then TRABAJADOR.DiasTrabajados = 0
                 End If
             End If
 
