@@ -464,6 +464,9 @@ Public Module MOD_FUNCIONES
 
         Catch ex As Exception
             MessageBox.Show("SetProcesoEnCalculo_ : " & ex.Message)
+        Finally
+            sqlCmd.Dispose()
+            sqlCN.Dispose()
         End Try
 
     End Sub
@@ -488,6 +491,9 @@ Public Module MOD_FUNCIONES
 
         Catch ex As Exception
             MessageBox.Show("GetProcesoEnCalculo_ : " & ex.Message)
+        Finally
+            sqlCmd.Dispose()
+            sqlCN.Dispose()
         End Try
 
     End Function
