@@ -352,7 +352,7 @@ Module MOD_TABLAS
         System.Windows.Forms.Application.DoEvents()
 
         System.Windows.Forms.Application.DoEvents()
-        SetREGISTROsPATRONALES("")
+        SetREGISTROsPATRONALES(gPARAMS02.ClaveCompania.Trim)
         System.Windows.Forms.Application.DoEvents()
         System.Windows.Forms.Application.DoEvents()
         SetPERcNOMINaANTERIOrIndividual(ClaveTrabajador, Periodo.TipoNomina, Periodo.FechaInicial)
@@ -1125,6 +1125,13 @@ Module MOD_TABLAS
 
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show("MOD_TABLAS.SetDATOsANTERIORES2 : " & ex.Message)
+        Finally
+            da.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If cn IsNot Nothing Then
+                cn.Close()
+                cn.Dispose()
+            End If
         End Try
     End Function
 
@@ -1181,6 +1188,13 @@ Module MOD_TABLAS
 
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show("MOD_TABLAS.SetDATOsANTERIORES3 : " & ex.Message)
+        Finally
+            da.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If cn IsNot Nothing Then
+                cn.Close()
+                cn.Dispose()
+            End If
         End Try
     End Function
 
