@@ -255,9 +255,11 @@ Public Class CLS_SALDOS_COLLECTION
         End Get
         Set(ByVal Value As CLS_SALDOS)
             Dim mSALDO As CLS_SALDOS
-            For Each mSALDO In _ITEMS
+            For i As Integer = 0 To _ITEMS.Count - 1
+                mSALDO = CType(_ITEMS(i), CLS_SALDOS)
                 If mSALDO.ClaveConcepto.ToUpper.Trim = ClaveConcepto.ToUpper.Trim Then
-                    mSALDO = Value
+                    _ITEMS(i) = Value
+                    Exit For
                 End If
             Next
         End Set
