@@ -168,7 +168,7 @@ Graba:
                     mCONCEPTOS("B2%N").Total += lCon.Total
                 End If
 
-                If InStr(gPARAMS02.ConceptosIETU, lCon.Clave.Trim()) Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & lCon.Clave.Trim() & ",") Then
                     mCONCEPTOS("BIETU").Total += lCon.Total
                 End If
 
@@ -403,7 +403,7 @@ Graba:
             Año = CStr(Dia)
             FechaTexto = Año & "/" & CStr(Mes) & "/" & Date.Now.Year.ToString
         End If
-        AnioAniversario = Convert.ToDateTime(FechaTexto)
+        AnioAniversario = DateTime.ParseExact(FechaTexto, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         ' Verifica si el año actual el ultimo aniversario aun no ha sucedido, en caso
         ' de que no haya sucedido, el ultimo aniversario ha sido el del año pasado.
         DiferenciaFechas = DateDiff(DateInterval.Day, AnioAniversario, Date.Now)
@@ -418,7 +418,7 @@ Graba:
                 Año = CStr(Dia)
                 FechaTexto = Año & "/" & CStr(Mes) & "/" & CStr(Date.Now.Year - 1)
             End If
-            AnioAniversario = Convert.ToDateTime(FechaTexto)
+            AnioAniversario = DateTime.ParseExact(FechaTexto, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
             Return AnioAniversario
         End If
 
