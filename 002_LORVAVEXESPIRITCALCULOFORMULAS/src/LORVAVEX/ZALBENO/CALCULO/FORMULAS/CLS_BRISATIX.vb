@@ -26,15 +26,14 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
                             For Each xCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
                                 Dim xCLAVEXX As String
-                                ' The comma is added so the key matches a list entry written as
-                                ' "KEY,". Every key in the parameter list, the last one included,
-                                ' must therefore end with a comma.
+                                ' The key is matched between commas, so only a whole entry of
+                                ' the parameter list matches, the last one included.
                                 xCLAVEXX = xCONCEPTO.Clave.Trim & ","
                                 ' The "And" here works bit by bit: the InStr position is combined
                                 ' with the Boolean, where True is -1. The result is non-zero only
                                 ' when the key is in the list and the type is "P". Both sides are
                                 ' always evaluated.
-                                If InStr(gPARAMS02.ConceptosPrevisionSocial, xCLAVEXX) And xCONCEPTO.TipoConcepto.Trim = "P" Then
+                                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & xCLAVEXX) And xCONCEPTO.TipoConcepto.Trim = "P" Then
                                     ' This adds onto whatever Total concept 49 already holds;
                                     ' nothing here resets it first.
                                     .Item("49").Total += xCONCEPTO.Total
@@ -42,8 +41,9 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                             Next
 
                             ' EX49 is the gathered welfare total plus the exempt part of concept
-                            ' 45.
+                            ' 45, capped at SalarioMX.
                             .Item("EX49").Total = (.Item("49").Total + .Item("45").Exento)
+                            If .Item("EX49").Total > SalarioMX Then .Item("EX49").Total = SalarioMX
 
                         End With
                     End With
@@ -267,7 +267,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                                     .Item("02I").Cap1 = .Item("DIASC").Total
                                     .Item("02I").Total = Fraccion * mTrabajador.SueldoDiario
                                     .Item("02I").Exento = 0
-                                    .Item("02I").Gravado = Fraccion * mTrabajador.SueldoDiario * -1
+                                    .Item("02I").Gravado = Fraccion * mTrabajador.SueldoDiario
                                 End If
                                 If .Item("DIASX").Total >= 1 Then
                                     Fraccion = .Item("DIASX").Total * DiasSS
@@ -275,7 +275,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                                     .Item("02J").Cap1 = .Item("DIASX").Total
                                     .Item("02J").Total = Fraccion * mTrabajador.SueldoDiario
                                     .Item("02J").Exento = 0
-                                    .Item("02J").Gravado = Fraccion * mTrabajador.SueldoDiario * -1
+                                    .Item("02J").Gravado = Fraccion * mTrabajador.SueldoDiario
                                 End If
                                 '******************************************
                                 If gPARAMS02.PagoVigencia = "NO" And .Item("DAUS").Total < 7 Then
@@ -316,7 +316,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                 With mTRABAJADOR
                     With mCONCEPTOS
                         With mPERIODO
-                            MessageBox.Show("FechaInicial : " & mPERIODO.FechaInicial & "   FechaFinal : " & mPERIODO.FechaFinal)
+                            System.Diagnostics.Debug.WriteLine("FechaInicial : " & mPERIODO.FechaInicial & "   FechaFinal : " & mPERIODO.FechaFinal)
 
                             Dim xTabla As DataTable
                             xTabla = mTRABAJADOR.GetAusentismos
@@ -333,7 +333,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                                 ' for the same day count twice. With no table, DPE is set to 0.
                                 DiasAUSENT = rAUSENT.Length
                             End If
-                            MessageBox.Show("FechaInicial : " & mPERIODO.FechaInicial & "   FechaFinal : " & mPERIODO.FechaFinal & "  total: " & DiasAUSENT)
+                            System.Diagnostics.Debug.WriteLine("FechaInicial : " & mPERIODO.FechaInicial & "   FechaFinal : " & mPERIODO.FechaFinal & "  total: " & DiasAUSENT)
                             mCONCEPTOS.Item("DPE").Total = DiasAUSENT
                         End With
                     End With
@@ -507,10 +507,10 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     Dim rTable() As DataRow
                     Dim antiguedad As Integer
                     Dim totalAGUINALDODIAS As Double
-                    ' DateDiff by year counts changes of calendar year, not full years. A worker
-                    ' hired in December with a period ending the next January gives 1, so
-                    ' antiguedad is 2.
-                    antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    ' antiguedad is the number of full years of service plus one. A worker
+                    ' hired in December with a period ending the next January has 0 full
+                    ' years, so antiguedad is 1.
+                    antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                     ' antiguedad is compared as quoted text in the filter.
                     rTable = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & antiguedad & "'")
                     ' With no matching row, the bonus stays 0.
@@ -536,7 +536,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     Dim rTable() As DataRow
                     Dim antiguedad As Integer
                     Dim totalAGUINALDODIAS As Double
-                    antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                     rTable = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & antiguedad & "'")
                     If rTable.Length > 0 Then
                         Dim AgniTablaT As Integer = rTable(0).Item("dias_aguinaldo")
