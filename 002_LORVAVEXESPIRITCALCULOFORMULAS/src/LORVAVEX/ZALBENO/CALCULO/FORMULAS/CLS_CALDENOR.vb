@@ -101,9 +101,9 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     End If
 
                     If Trabajador.ClaveCompania.Trim = "012" Then
-                        ' This prorates the parameter over the period length, and it counts DIASO
-                        ' days as paid.
-                        PESOS45 = ((gPARAMS02.ValesDespensaSc / PeriodoX.Dias) * (DiasPeriodoAux + Conceptos("DIASO").Total))
+                        ' This prorates the parameter over the period length; DiasPeriodoAux already
+                        ' counts DIASO days as paid.
+                        PESOS45 = ((gPARAMS02.ValesDespensaSc / PeriodoX.Dias) * DiasPeriodoAux)
                     End If
 
                     If Trabajador.ClaveCompania.Trim = "006" And PeriodoX.IsMesFin = True Then
@@ -111,7 +111,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                         ' paid this month. It is then prorated over the days accumulated in the
                         ' month.
                         PESOS45M = 250 - Anuales("45").AcumuladoMensual
-                        PESOS45 = (PESOS45M / DiasMes) * DiasPeriodoAcu + (Conceptos("DIASO").Total + Anuales("DIASO").AcumuladoMensual)
+                        PESOS45 = (PESOS45M / DiasMes) * DiasPeriodoAcu
                     End If
 
                     ' SPA qualifies at exactly 21 accumulated days, while SNA below needs more
