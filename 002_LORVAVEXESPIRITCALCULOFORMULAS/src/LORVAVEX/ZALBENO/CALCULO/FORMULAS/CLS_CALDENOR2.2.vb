@@ -224,11 +224,12 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                         With mPERIODO
 
                             Dim mANTIGUEDAD, mDiasAguinaldo, mMesFin As Integer
-                            ' This is the daily value. The per-period exemption is 30 of it, with
-                            ' no deduction for what was exempted earlier in the year.
+                            ' This is the daily value. The yearly exemption is 30 of it, less what
+                            ' was exempted earlier in the year.
                             Dim mExento As Double = IIf(mCONCEPTOS.Item("30").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
-                            Dim mExentoAguinaldo As Double = mExento * 30
+                            Dim mExentoAguinaldo As Double = mExento * 30 - mANUALES.Item("EX30").AcumuladoAnual
+                            mExentoAguinaldo = IIf(mExentoAguinaldo <= 0, 0, mExentoAguinaldo)
 
                             Dim mDiasMes As Integer
                             mDiasMes = Date.DaysInMonth(Year(.FechaInicial), Month(.FechaInicial))
@@ -256,10 +257,9 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                                     mMesFin = 1
                                 End If
 
-                                ' DateDiff by year counts calendar-year boundaries crossed, not
-                                ' full years worked, and 1 is added. Hired in December with a
-                                ' period ending the next January gives 2.
-                                mANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                                ' Completed years of service, plus 1. Hired in December with a
+                                ' period ending the next January gives 1.
+                                mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                                 Dim mFACTOR As String = mTRABAJADOR.TipoTrabajador.Trim()
                                 ' Quotes are doubled for the DataTable.Select filter, and
