@@ -436,7 +436,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS 'CLS_CALDENOR2
                     If .Capturado Then
                         If Not (.Cap1 = 0) Then
                             mCONCEPTOS.Item("DIASC").Total = .Cap1
-                            .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                            .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                         ElseIf Not (.Cap2 = 0) Then
                             .Total = .Cap2
                         ElseIf Not (.Cap3 = 0) Then
