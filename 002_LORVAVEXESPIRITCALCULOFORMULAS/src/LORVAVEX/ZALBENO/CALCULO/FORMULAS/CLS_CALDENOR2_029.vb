@@ -56,10 +56,11 @@ Partial Public Class CLS_CALDENOR2_029
                 End If
                 ' AcumEx is exemption already used by earlier earnings. The combined amount may
                 ' not pass dMontoEx, so only the remainder is exempt, floored at zero, and (3)
-                ' stops at the cap. (2) is not recomputed here.
+                ' stops at the cap. (2) takes the rest of the total.
                 If AcumEx + DatosGravado(3) > dMontoEx Then
                     DatosGravado(1) = dMontoEx - AcumEx
                     If DatosGravado(1) < 0 Then DatosGravado(1) = 0
+                    DatosGravado(2) = DatosGravado(0) - DatosGravado(1)
                     DatosGravado(3) = dMontoEx
                 Else
                     DatosGravado(3) = AcumEx + DatosGravado(3)
@@ -110,6 +111,7 @@ Partial Public Class CLS_CALDENOR2_029
                 If AcumEx + DatosGravado(3) > dMontoEx Then
                     DatosGravado(1) = dMontoEx - AcumEx
                     If DatosGravado(1) < 0 Then DatosGravado(1) = 0
+                    DatosGravado(2) = DatosGravado(0) - DatosGravado(1)
                     DatosGravado(3) = dMontoEx
                 Else
                     DatosGravado(3) = AcumEx + DatosGravado(3)
@@ -187,8 +189,10 @@ Partial Public Class CLS_CALDENOR2_029
                             ' AcumEx is the exemption already taken by concepts 10, 17 and 18.
                             ' Those must be computed before this one for the cap check to see
                             ' them.
-                            If (AcumEx) > dMONTOex Then
+                            If (AcumEx + .Item("10C").Exento) > dMONTOex Then
                                 .Item("10C").Exento = dMONTOex - AcumEx
+                                If .Item("10C").Exento < 0 Then .Item("10C").Exento = 0
+                                .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
                             End If
                         End If
 
