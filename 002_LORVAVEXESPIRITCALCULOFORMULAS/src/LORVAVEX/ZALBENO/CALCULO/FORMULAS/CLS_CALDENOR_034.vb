@@ -114,12 +114,11 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
                 'ISR A RETENER
                 Impuesto = CONCEPTOS.ITEM("IMP1").Total - CONCEPTOS.ITEM("CRED").Total
-                ' An exact zero matches neither branch, so 51 and 51A keep whatever they held
-                ' before.
+                ' An exact zero falls into the else branch and sets both concepts to zero.
                 If Impuesto > 0 Then
                     CONCEPTOS.ITEM("51").Total = Impuesto
                     CONCEPTOS.ITEM("51A").Total = 0
-                ElseIf Impuesto < 0 Then
+                Else
                     CONCEPTOS.ITEM("51").Total = 0
                     CONCEPTOS.ITEM("51A").Total = Impuesto
                 End If
@@ -199,8 +198,8 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
                 ' Overrides the parameter read at declaration; 30.4166 is about 365 / 12.
                 Dias = 30.4166
-                ' Days paid plus pending days. These are Doubles, so zero days makes the divisions
-                ' below give Infinity or NaN instead of raising an error.
+                ' Days paid plus pending days. These are Doubles; with zero days the base is set
+                ' to zero below, so the period amounts come out as zero.
                 Dias2 = CONCEPTOS.ITEM("DNOM").Total + CONCEPTOS.ITEM("DPEND").Total
                 ' Daily income times a month. Example: 7,000 over 14 days is 500 a day, or
                 ' 15,208.30 a month.
@@ -218,6 +217,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     CONCEPTOS.ITEM("PGR1").Total = CONCEPTOS.ITEM("PGR1").Cap3
                     Base1 = CONCEPTOS.ITEM("PGR1").Total / Dias2 * Dias
                 End If
+                If Dias2 = 0 Then Base1 = 0
 
 
                 BaseImpuesto1 = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(Base1)
@@ -541,12 +541,12 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     SueldoMensual = mTRABAJADOR.SueldoDiario * Dias
                     BaseImpuestoMensual.CalculoReglamento113SinSubsEmp_(SueldoMensual)
                     'CUADRO
-                    Porcentaje1 = BaseImpuestoMensual.ISPT / SueldoMensual
+                    If SueldoMensual <> 0 Then Porcentaje1 = BaseImpuestoMensual.ISPT / SueldoMensual
                     Porcentaje2 = mCONCEPTOS.ITEM("PGR3").Total
 
                     ' Example: a daily wage of 500 over 30 days is 15,000, ISR of 1,800 gives a
-                    ' rate of 0.12, and a PGR3 of 10,000 gives 1,200. A zero wage makes the rate
-                    ' 0/0, which is NaN; NaN fails the < 0 test and is stored in 51C.
+                    ' rate of 0.12, and a PGR3 of 10,000 gives 1,200. A zero wage leaves the rate
+                    ' at 0, so 51C is 0.
                     ImporteRetiro = Porcentaje2 * Porcentaje1
                     If ImporteRetiro < 0 Then
                         ' Concept 800 is written only here; for a zero or positive result it keeps
