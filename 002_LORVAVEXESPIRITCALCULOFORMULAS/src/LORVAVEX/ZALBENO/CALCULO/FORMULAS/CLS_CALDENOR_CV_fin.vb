@@ -336,7 +336,7 @@ Public Class CLS_CALDENOR_CV_fin
 
                     Dim Anioantig As Integer
                     Anioantig = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    Anioantig = Anioantig / 365
+                    Anioantig = Anioantig \ 365
                     Anioantig = Decimal.Truncate(Anioantig)
                     ' At least one year is used for the table lookup.
                     Anioantig = IIf(Anioantig <= 0, 1, Anioantig)
@@ -503,10 +503,9 @@ Public Class CLS_CALDENOR_CV_fin
             Else
                 If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
                     '-----------------------------------------------
-                    FechaIngreso = CDate("01/01/" & Date.Now.Year.ToString)
-                    ' The window runs from 1 January of the current system year, or the hire date
-                    ' if later, up to termination. It uses Date.Now, not the period, so a
-                    ' settlement calculated in a later year starts its window in that year.
+                    FechaIngreso = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
+                    ' The window runs from 1 January of the termination year, or the hire date
+                    ' if later, up to termination.
                     If mFINIQUITO.FechaIngreso >= FechaIngreso Then FechaIngreso = mFINIQUITO.FechaIngreso
                     '-----------------------------------------------Revisar Faltas
                     dt = TRABAJADOR.GetAusentismos()
@@ -537,7 +536,7 @@ Public Class CLS_CALDENOR_CV_fin
                     '-----------------------------------------------
                     Dim Anioantig As Integer
                     Anioantig = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    Anioantig = Anioantig / 365
+                    Anioantig = Anioantig \ 365
                     Anioantig = Decimal.Truncate(Anioantig)
                     Anioantig = IIf(Anioantig <= 0, 1, Anioantig)
 
@@ -572,7 +571,7 @@ Public Class CLS_CALDENOR_CV_fin
                 CONCEPTOS.Item("EX30").Total = TopeMontoDiario
                 CONCEPTOS.Item("30").Exento = TopeMontoDiario
                 CONCEPTOS.Item("30").Gravado = CONCEPTOS.Item("30").Total - CONCEPTOS.Item("30").Exento
-            ElseIf CONCEPTOS.Item("30").Total < TopeMontoDiario And TopeMontoDiario > 0 Then
+            ElseIf CONCEPTOS.Item("30").Total <= TopeMontoDiario And TopeMontoDiario > 0 Then
                 CONCEPTOS.Item("EX30").Total = CONCEPTOS.Item("30").Total
                 CONCEPTOS.Item("30").Exento = CONCEPTOS.Item("30").Total
                 CONCEPTOS.Item("30").Gravado = CONCEPTOS.Item("30").Total - CONCEPTOS.Item("30").Exento
@@ -617,8 +616,8 @@ Public Class CLS_CALDENOR_CV_fin
                         oConcepto.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         oConcepto.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        oConcepto.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        oConcepto.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                        oConcepto.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        oConcepto.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         oConcepto.Cap1 = mFINIQUITO.IndeminizacionDias
                         oConcepto.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -632,8 +631,8 @@ Public Class CLS_CALDENOR_CV_fin
                         oConcepto.Cap1 = mFINIQUITO.AntiguedadMonto / oConcepto.Cap3
                         oConcepto.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        oConcepto.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        oConcepto.Total = mFINIQUITO.AntiguedadMeses * 30 * oConcepto.Cap3
+                        oConcepto.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        oConcepto.Total = mFINIQUITO.IndemnizacionMeses * 30 * oConcepto.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         oConcepto.Cap1 = mFINIQUITO.IndeminizacionDias
                         oConcepto.Total = mFINIQUITO.IndeminizacionDias * oConcepto.Cap3
@@ -1165,7 +1164,7 @@ Public Class CLS_CALDENOR_CV_fin
                     oConcepto.Total = 0
                 End If
             Else
-                If Not mSALDOS.Item("49Y") Is Nothing Then
+                If Not mSALDOS.Item("64") Is Nothing Then
                     oConcepto.Total = mSALDOS.Item("64").Saldo
                 End If
             End If
@@ -1274,9 +1273,10 @@ Public Class CLS_CALDENOR_CV_fin
                 '-----------------------------------------------
                 If Not mSALDOS.Item("54") Is Nothing Then
                     ' The return is the 54 and 54A balances plus twice concept 42, less the annual
-                    ' 54B. Example: 5000 + 5000 + 2 x 200 - 1000 = 9400. If the 54A entry is
-                    ' Nothing, the .Saldo access throws and the catch reports it.
-                    oConcepto.Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + (CONCEPTOS.Item("42").Total * 2) - FondoAhorroEmpleadoAnual
+                    ' 54B. Example: 5000 + 5000 + 2 x 200 - 1000 = 9400. A missing 54A balance
+                    ' counts as 0.
+                    oConcepto.Total = mSALDOS.Item("54").Saldo + (CONCEPTOS.Item("42").Total * 2) - FondoAhorroEmpleadoAnual
+                    If Not mSALDOS.Item("54A") Is Nothing Then oConcepto.Total += mSALDOS.Item("54A").Saldo
                 End If
             End If
         Catch ex As Exception
@@ -1320,7 +1320,7 @@ Public Class CLS_CALDENOR_CV_fin
                             End If
                             '--------------------------------
                             If TRABAJADOR.ClaveCompania.Trim = "009" And CONCEPTOS.Item("DNOM").Total > 0 Then
-                                CONCEPTOS.Item("58").Total = ((gPARAMS02.CuotaSindicalMonto) * 2) - ANUALES.Item("58A").AcumuladoMensual
+                                CONCEPTOS.Item("58").Total = ((gPARAMS02.CuotaSindicalMonto) * 2) - ANUALES.Item("58").AcumuladoMensual
                             End If
                             '--------------------------------
                         End If
