@@ -60,7 +60,7 @@ Partial Public Class CLS_CRYSTAL
                         ' 10, 17 and 18. Those concepts must be calculated before this one, or
                         ' this comparison sees stale or zero values.
                         mEXENTOS = mCONCEPTOS_("10").Exento + mCONCEPTOS_("17").Exento + mCONCEPTOS_("18").Exento
-                        If mEXENTOS > (mSM1 * 5) Then mCONCEPTOS_("10C").Exento = (mSM1 * 5) - mEXENTOS
+                        If mEXENTOS > (mSM1 * 5) Then mCONCEPTOS_("10C").Exento = 0 : mCONCEPTOS_("10C").Gravado = mCONCEPTOS_("10C").Total
                     End If
                     ' These use +=, so EX10 and EXEN must start the period at zero. Running this
                     ' twice for one worker counts the exemption twice.
@@ -564,9 +564,9 @@ Partial Public Class CLS_CRYSTAL
             ' starting with "Q", a month-end period, a worker type starting with "C", and
             ' PagoConfianza switched on.
             If mDiasMes = 31 And Mid(mPERIODO_.Categoria, 1, 1) = "Q" And mPERIODO_.IsMesFin And Mid(mTRABAJADOR_.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then mAdicionar = 1
-            ' DateDiff by year counts calendar-year boundaries crossed, plus one. Someone hired in
-            ' December with a period ending the next January gets 2.
-            mAntigu = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            ' Seniority is the year of service the worker is in: completed years plus one.
+            ' Someone hired in December with a period ending the next January gets 1.
+            mAntigu = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             drDato = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mAntigu & "'")
             'Escodio los valoresde vacacaiones en la tabla de vacaciones foxpro
             'por el de vacaciones creado en la BAse de datos SQL 
