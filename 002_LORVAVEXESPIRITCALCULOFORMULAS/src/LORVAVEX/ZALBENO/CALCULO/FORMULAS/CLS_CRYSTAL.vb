@@ -476,7 +476,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                 If mCPT.Capturado Then
                     If mCPT.Cap1 <> 0 Then
                         mCONCEPTOS("DIASC").Total = mCPT.Cap1
-                        mCPT.Total = mCPT.Cap1 * mTRABAJADOR.SueldoDiario * (-1)
+                        mCPT.Total = mCPT.Cap1 * mTRABAJADOR.SueldoDiario
                     ElseIf mCPT.Cap2 <> 0 Then
                         mCPT.Total = mCPT.Cap2
                     ElseIf mCPT.Cap3 <> 0 Then
