@@ -333,7 +333,7 @@ Exit_Procedure:
                     ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
 
                         Dim aniosAntiguedad As Integer = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
-                        aniosAntiguedad = aniosAntiguedad / 365
+                        aniosAntiguedad = aniosAntiguedad \ 365
                         aniosAntiguedad = Convert.ToInt32(Decimal.Truncate(aniosAntiguedad))
                         ' Seniority is never less than one year for the table lookup.
                         aniosAntiguedad = IIf(aniosAntiguedad <= 0, 1, aniosAntiguedad)
@@ -440,9 +440,8 @@ Exit_Procedure:
                         Dim rowsAusentismos() As DataRow
 
                         Dim consulta As String
-                        ' Day and month are both 1, so the day/month order of the culture does not
-                        ' change the date. The year comes from the clock, not from the leave date.
-                        fechaInicialA = "01/01/" + Now.Year.ToString
+                        ' The year comes from the leave date.
+                        fechaInicialA = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                         ' A hire date inside the year moves the start forward.
                         If mFINIQUITO.FechaIngreso >= fechaInicialA Then fechaInicialA = mFINIQUITO.FechaIngreso
 
@@ -479,7 +478,7 @@ Exit_Procedure:
                     ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
 
                         Dim aniosAntiguedad As Integer = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
-                        aniosAntiguedad = aniosAntiguedad / 365
+                        aniosAntiguedad = aniosAntiguedad \ 365
                         aniosAntiguedad = Convert.ToInt32(Decimal.Truncate(aniosAntiguedad))
                         aniosAntiguedad = IIf(aniosAntiguedad <= 0, 1, aniosAntiguedad)
                         Dim DiasAgDif As Integer = 0
@@ -551,8 +550,8 @@ Exit_Procedure:
                         c.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         c.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        c.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        c.Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                        c.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        c.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         c.Cap1 = mFINIQUITO.IndeminizacionDias
                         c.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -566,8 +565,8 @@ Exit_Procedure:
                         c.Cap1 = mFINIQUITO.AntiguedadMonto / c.Cap3
                         c.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        c.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        c.Total = (mFINIQUITO.AntiguedadMeses * 30) * c.Cap3
+                        c.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        c.Total = (mFINIQUITO.IndemnizacionMeses * 30) * c.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         c.Cap1 = mFINIQUITO.IndeminizacionDias
                         c.Total = mFINIQUITO.IndeminizacionDias * c.Cap3
@@ -1010,15 +1009,15 @@ Exit_Procedure:
                     ' truncated.
                     ImporteVal = IIf(ImporteVal - Decimal.Truncate(ImporteVal) > 0.5, Decimal.Add(Decimal.Truncate(ImporteVal), Decimal.One), Decimal.Truncate(ImporteVal))
                     ' The voucher is fully exempt while it plus this month's accumulation stays
-                    ' within the cap. Otherwise the exempt part is the cap.
-                    ImporteNom = IIf(.Item("45").Total + mANUALES.Item("45").AcumuladoMensual <= Topado, .Item("45").Total, Topado)
+                    ' within the cap. Otherwise the exempt part is what remains of the cap.
+                    ImporteNom = IIf(.Item("45").Total + mANUALES.Item("45").AcumuladoMensual <= Topado, .Item("45").Total, Math.Max(Topado - mANUALES.Item("45").AcumuladoMensual, 0))
 
                     .Item("EX49").Total = ImporteNom
 
                     .Item("EXEN").Total = .Item("EXEN").Total + .Item("EX49").Total
                     .Item("PGR1").Total = .Item("PGR1").Total + (.Item("45").Total - .Item("EX49").Total)
-                    .Item("49").Exento = ImporteNom
-                    .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                    .Item("45").Exento = ImporteNom
+                    .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
                 End If
             End With
         Catch ex As Exception
@@ -1108,7 +1107,7 @@ Exit_Procedure:
                     End If
                 Else
 
-                    If mSALDOS.Item("49Y") IsNot Nothing Then
+                    If mSALDOS.Item("64") IsNot Nothing Then
                         .Total = mSALDOS.Item("64").Saldo
 
                     End If
@@ -1323,7 +1322,8 @@ Exit_Procedure:
                         ' Adds both fund balances and twice the current contribution (worker and
                         ' company), minus what was already returned this year. With 5000 + 5000 +
                         ' 2 × 200 − 1000 the result is 9400.
-                        .Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + (tmpC.Item("42").Total * 2) - acumFondoAhorro
+                        .Total = mSALDOS.Item("54").Saldo + (tmpC.Item("42").Total * 2) - acumFondoAhorro
+                        If mSALDOS.Item("54A") IsNot Nothing Then .Total += mSALDOS.Item("54A").Saldo
                     End If
 
                 End If
