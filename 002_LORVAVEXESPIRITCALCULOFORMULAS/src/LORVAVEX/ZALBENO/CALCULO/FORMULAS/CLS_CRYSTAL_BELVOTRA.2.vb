@@ -114,12 +114,11 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
 
 
             ' A captured amount wins over the calculation, with Cap1 first, then Cap2, then Cap3.
-            ' Only a Cap1 capture is also added to the DNOM total. When all three are zero the
+            ' No capture changes the DNOM total. When all three are zero the
             ' deduction is zero.
             If (mAum.Capturado) Then
                 If (mAum.Cap1 <> 0) Then
                     mAum.Total = mAum.Cap1
-                    mCONCEPTOS("DNOM").Total += mAum.Cap1
                 Else
                     If (mAum.Cap2 <> 0) Then
                         mAum.Total = mAum.Cap2
