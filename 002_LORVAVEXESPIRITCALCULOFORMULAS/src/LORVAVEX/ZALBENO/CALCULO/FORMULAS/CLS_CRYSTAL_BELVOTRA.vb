@@ -531,9 +531,9 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     If .Capturado Then
                         If .Cap1 <> 0 Then
                             mCONCEPTOS.item("DIASC").Total = .Cap1
-                            ' The captured day path negates the amount in the same way as the
-                            ' deduction concepts.
-                            .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                            ' The captured day path keeps the amount positive, as the derived
+                            ' path does, so the days are paid.
+                            .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                         Else
                             If .Cap2 <> 0 Then
                                 .Total = .Cap2
@@ -546,7 +546,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     Else
                         .Cap1 = mCONCEPTOS.item("DIASC").Total
                         ' On the derived path the amount stays positive, so the DIASC days are
-                        ' paid. The captured Cap1 path above negates them.
+                        ' paid. The captured Cap1 path above pays them the same way.
                         .Total = mCONCEPTOS.item("DIASC").Total * mTRABAJADOR.SueldoDiario
                     End If
                     .Exento = 0
