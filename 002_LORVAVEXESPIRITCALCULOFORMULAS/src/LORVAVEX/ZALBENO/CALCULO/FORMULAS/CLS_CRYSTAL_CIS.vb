@@ -41,10 +41,9 @@ Partial Public Class CLS_CRYSTAL_CIS : Implements I_FORMULARIO
             Dim wDias() As DataRow
 
             wCONCEPTOS = mCONCEPTOS
-            ' DateDiff by year counts calendar-year boundaries crossed, not completed years, and
-            ' +1 makes seniority start at 1; hired in December with the period ending the next
-            ' January gives 1 + 1 = 2.
-            wANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Seniority counts completed years, and +1 makes it start at 1; hired in December
+            ' with the period ending the next January gives 0 + 1 = 1.
+            wANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             wDias = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & wANTIGUEDAD & "'")
             ' With no matching row for this worker type and seniority, the provision is written as
             ' 0.
@@ -84,7 +83,7 @@ Partial Public Class CLS_CRYSTAL_CIS : Implements I_FORMULARIO
                     wDiaExtra = 1
                 End If
 
-                wANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                wANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 wDias = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & wANTIGUEDAD & "'")
                 If wDias.Length > 0 Then
                     wDAGUI = wDias(0)("dias_aguinaldo")
@@ -120,7 +119,7 @@ Partial Public Class CLS_CRYSTAL_CIS : Implements I_FORMULARIO
                     wDiaExtra = 1
                 End If
 
-                wANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                wANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 wDias = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & wANTIGUEDAD & "'")
                 If wDias.Length > 0 Then
                     wDVACA = wDias(0)("dias_vacaciones")
@@ -148,7 +147,7 @@ Partial Public Class CLS_CRYSTAL_CIS : Implements I_FORMULARIO
             Dim wDias() As DataRow
 
             wCONCEPTOS = mCONCEPTOS
-            wANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            wANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             wDias = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & wANTIGUEDAD & "'")
             If wDias.Length > 0 Then
                 wDvaca = wDias(0)("dias_vacaciones")
@@ -441,9 +440,9 @@ Partial Public Class CLS_CRYSTAL_CIS : Implements I_FORMULARIO
                     mCONCEPTOS("2%SN").Total += (wCONCEPTO_.Total * gPARAMS02._2PorcientoSobreNomina)
                     mCONCEPTOS("B2%N").Total += wCONCEPTO_.Total
                 End If
-                ' This test uses the key without the comma and has no type, total or Totaliza
-                ' filter, so any concept whose key occurs anywhere in ConceptosIETU is added.
-                If InStr(gPARAMS02.ConceptosIETU, wCONCEPTO_.Clave.Trim) Then
+                ' This test matches the whole key between commas and has no type, total or
+                ' Totaliza filter, so any concept whose key is listed in ConceptosIETU is added.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & wCONCEPTO_.Clave.Trim & ",") > 0 Then
                     mCONCEPTOS("BIETU").Total += wCONCEPTO_.Total
                 End If
             Next
