@@ -58,11 +58,11 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
                     ' AcumEx is the exempt amount already granted. Exempt is cut to the room left
                     ' under the cap, never below 0, e.g. AcumEx 700 plus 450 against 1000 leaves
-                    ' 300 exempt. Only indexes 1 and 3 change here; index 2 keeps its earlier
-                    ' value.
+                    ' 300 exempt. Index 2 takes the rest of the total.
                     If AcumEx + mRES(3) > mExento Then
                         mRES(1) = mExento - AcumEx
                         If mRES(1) < 0 Then mRES(1) = 0
+                        mRES(2) = mRES(0) - mRES(1)
                         mRES(3) = mExento
 
                     Else
@@ -115,10 +115,11 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                         End If
                     End If
 
-                    ' Same shared-cap rule as in SUB_DESCANSO_. Index 2 is not adjusted.
+                    ' Same shared-cap rule as in SUB_DESCANSO_. Index 2 takes the rest of the total.
                     If AcumEx + mRES(3) > mExento Then
                         mRES(1) = mExento - AcumEx
                         If mRES(1) < 0 Then mRES(1) = 0
+                        mRES(2) = mRES(0) - mRES(1)
                         mRES(3) = mExento
 
                     Else
@@ -206,12 +207,14 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                                     End If
                                     ' Reads the exempt amounts of 10, 17 and 18 as they stand now,
                                     ' so those concepts must be calculated before this one. The
-                                    ' adjustment applies only when their sum alone exceeds the
-                                    ' cap. Gravado keeps the value set above.
+                                    ' adjustment applies when their sum plus this exempt exceeds
+                                    ' the cap, and Gravado then takes the rest of the total.
                                     Acum = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
 
-                                    If Acum > mExento Then
+                                    If Acum + .Item("10C").Exento > mExento Then
                                         .Item("10C").Exento = mExento - Acum
+                                        If .Item("10C").Exento < 0 Then .Item("10C").Exento = 0
+                                        .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
 
                                     End If
 
