@@ -317,7 +317,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                         DiasTranscurridos = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
                         ' Service years come from the inclusive day count over 365. A result of
                         ' zero or less is raised to 1 on the following line.
-                        DiasTranscurridos = DiasTranscurridos / 365
+                        DiasTranscurridos = DiasTranscurridos \ 365
                         DiasTranscurridos = Convert.ToInt32(Decimal.Truncate(DiasTranscurridos))
                         'si el trabajador tiene menos de un año y lleva el 10, lo ponemos de 1 año.
                         DiasTranscurridos = IIf(DiasTranscurridos <= 0, 1, DiasTranscurridos)
@@ -452,9 +452,8 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     End If
                 Else
                     If mFINIQUITO.ClaveFiniquito.Trim() <> "F09" Then
-                        ' The "01/01/" prefix reads the same in day-first and month-first
-                        ' cultures. The year is the system clock's, not the termination year.
-                        Dim INICIO_ANO As Date = "01/01/" & Date.Now.Year.ToString()
+                        ' The year is taken from the termination date.
+                        Dim INICIO_ANO As Date = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                         ' A hire date later in the year moves the start of the year-end bonus
                         ' window to that date.
                         If mFINIQUITO.FechaIngreso >= INICIO_ANO Then
@@ -490,7 +489,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                         '--- Se manda a traer los días proporcionales del aguinaldo de la beca
                         Dim DiasTranscurridos As Integer
                         DiasTranscurridos = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        DiasTranscurridos = DiasTranscurridos / 365
+                        DiasTranscurridos = DiasTranscurridos \ 365
                         DiasTranscurridos = Convert.ToInt32(Decimal.Truncate(DiasTranscurridos))
                         'si el trabajador tiene menos de un año y lleva el 10, lo ponemos de 1 año.
                         DiasTranscurridos = IIf(DiasTranscurridos <= 0, 1, DiasTranscurridos)
@@ -517,7 +516,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     mCONCEPTOS("EX30").Total = AguiAplicaCon
                     mCONCEPTOS("30").Exento = AguiAplicaCon
                     mCONCEPTOS("30").Gravado = mCONCEPTOS("30").Total - mCONCEPTOS("30").Exento
-                ElseIf mCONCEPTOS("30").Total < AguiAplicaCon And AguiAplicaCon > 0 Then
+                ElseIf mCONCEPTOS("30").Total <= AguiAplicaCon And AguiAplicaCon > 0 Then
                     mCONCEPTOS("EX30").Total = mCONCEPTOS("30").Total
                     mCONCEPTOS("30").Exento = mCONCEPTOS("30").Total
                     mCONCEPTOS("30").Gravado = mCONCEPTOS("30").Total - mCONCEPTOS("30").Exento
@@ -564,8 +563,8 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
                             ' Each month counts as 30 days: 3 months give 90 days, which at 400 is
                             ' 36000.
-                            mCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            mCONCEPTO.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                            mCONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            mCONCEPTO.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             mCONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                             mCONCEPTO.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -582,8 +581,8 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                             mCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMonto / mCONCEPTO.Cap3
                             mCONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            mCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            mCONCEPTO.Total = mFINIQUITO.AntiguedadMeses * 30 * mCONCEPTO.Cap3
+                            mCONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            mCONCEPTO.Total = mFINIQUITO.IndemnizacionMeses * 30 * mCONCEPTO.Cap3
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             mCONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                             mCONCEPTO.Total = mFINIQUITO.IndeminizacionDias * mCONCEPTO.Cap3
@@ -1055,7 +1054,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                         End If
                     Else
                         ' The balance is read only when no capture was made for 49Y.
-                        If mSALDOS("49Y") IsNot Nothing Then
+                        If mSALDOS("64") IsNot Nothing Then
                             mCONCEPTO.Total = mSALDOS("64").Saldo
                         End If
                     End If
@@ -1167,7 +1166,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                             ' Both fund balances plus twice the period's 42 contribution, less
                             ' what has already been paid this year. Example: 5000 + 5000 + 2 * 200
                             ' - 1000 = 9400.
-                            mCONCEPTO.Total = mSALDOS("54").Saldo + mSALDOS("54A").Saldo + (mCONCEPTORS("42").Total * 2) - PAGO_YA_REALIZADO
+                            mCONCEPTO.Total = mSALDOS("54").Saldo + If(mSALDOS("54A") IsNot Nothing, mSALDOS("54A").Saldo, 0) + (mCONCEPTORS("42").Total * 2) - PAGO_YA_REALIZADO
                         End If
                     End If
                 End With
@@ -1515,8 +1514,8 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     Y1 = Y1 - 1
                 End If
 
-                Dim txtFecha1 As Date = "23/" & C1 & "/" & Y1
-                Dim txtFecha2 As Date = "22/" & Mper.FechaCorteFinal.Month.ToString() & "/" & Mper.FechaCorteFinal.Year.ToString()
+                Dim txtFecha1 As Date = New Date(Y1, C1, 23)
+                Dim txtFecha2 As Date = New Date(Mper.FechaCorteFinal.Year, Mper.FechaCorteFinal.Month, 22)
 
                 Dim mDIAS_AUSENTISMO As Integer
 
