@@ -398,9 +398,11 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                 .Item("42").Total = mFondoAhorroEmpleado
                 .Item("EX42").Total = .Item("42").Exento
 
-                ' Only the taxable excess goes to PSGR. It is added before the payroll-type 6
-                ' reset below, so that reset does not take it back out of PSGR.
-                .Item("PSGR").Total += .Item("42").Total - .Item("EX42").Total
+                ' Only the taxable excess goes to PSGR. Payroll type 6 adds nothing, since it
+                ' pays no savings fund.
+                If mPERIODO.TipoNomina <> 6 Then
+                    .Item("PSGR").Total += .Item("42").Total - .Item("EX42").Total
+                End If
 
 
                 ' Payroll type 6 pays no savings fund. This is the only place in this function
