@@ -107,7 +107,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                                 al = 250 - mANU.Item("45").AcumuladoMensual
                                 ' The base is what remains of 250 after vouchers already paid this
                                 ' month.
-                                mImporteVAles = (al / mDiasMesActual) * mDiasTotalMes + (mCON.Item("DIASO").Total + mANU.Item("DIASO").AcumuladoMensual)
+                                mImporteVAles = (al / mDiasMesActual) * mDiasTotalMes
                             End If
                             ' SPA qualifies from 21 days in the month; SNA qualifies only above
                             ' 21.
