@@ -351,8 +351,9 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
 
                             ' Payroll type 6 zeroes concept 42 and EX42 after PSGR has already
-                            ' been increased above. That PSGR amount stays as it is.
+                            ' been increased above. That PSGR amount is taken back out first.
                             If mPERIODO.TipoNomina = 6 Then
+                                .Item("PSGR").Total -= (.Item("42").Total - .Item("EX42").Total)
                                 .Item("42").Total = 0
                                 .Item("EX42").Total = 0
 
