@@ -181,7 +181,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
             If iPERIODO.IsMesFin And iCONCEPTOS("51A").Total < 0 Then
                 ' At month end the negative net is scaled by days worked over days in the month.
                 ' Example: -200 / 28 * 21 = -150.
-                iCONCEPTOS("51A").Total = (iCONCEPTOS("51A").Total / iDiasMes) * (iMANUALES("DVIG").AcumuladoMensual + iMANUALES("SEPD").AcumuladoMensual + iDiasAplicadosDNOM_DPEND_DVAC)
+                iCONCEPTOS("51A").Total = (iCONCEPTOS("51A").Total / iDiasMes) * (iMANUALES("DVIG").AcumuladoMensual + iMANUALES("SEPD").AcumuladoMensual + iMANUALES("DVAC").AcumuladoMensual + iDiasAplicadosDNOM_DPEND_DVAC)
             End If
             'Si El 51 Es Capturado Hay Que Esto En Cero el 51A
             If iCONCEPTOS("51").Capturado Then
@@ -244,7 +244,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
 
             iDiasAplicadosDNOM_DPEND = iCONCEPTOS("DNOM").Total + iCONCEPTOS("DPEND").Total
             ' Example: 4000 over 15 days gives 4000 / 15 * 30.4166 ≈ 8111.09. With zero days,
-            ' Double division gives Infinity or NaN rather than an exception.
+            ' the projection is reset to 0 after the captures below.
             iDiasProyecta = iCONCEPTOS("PGR1").Total / iDiasAplicadosDNOM_DPEND * iDiasPeriodo
             ' The first nonzero capture replaces PGR1 and the projection is redone; the Capturado
             ' flag is not checked here.
@@ -258,6 +258,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
                 iCONCEPTOS("PGR1").Total = iCONCEPTOS("PGR1").Cap3
                 iDiasProyecta = iCONCEPTOS("PGR1").Total / iDiasAplicadosDNOM_DPEND * iDiasPeriodo
             End If
+            If iDiasAplicadosDNOM_DPEND = 0 Then iDiasProyecta = 0
             Dim iTBIMP As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(iDiasProyecta)
             Dim iTBSUBS As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(iDiasProyecta)
             Dim iTBCRED As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos115(iDiasProyecta)
@@ -515,8 +516,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
                 mISPT.CalculoReglamento113_(iTotalSueldo)
 
                 ' Example: 1200 tax / 9000 salary ≈ 0.1333, so PGR3 of 3000 gives 400. Zero salary
-                ' gives NaN.
-                i30 = mISPT.ISPT / iTotalSueldo
+                ' gives a rate of 0.
+                If iTotalSueldo <> 0 Then i30 = mISPT.ISPT / iTotalSueldo
 
                 Dim iTotalPGR3 As Double = mCONCEPTOS("PGR3").Total
                 Dim iTotal As Double = iTotalPGR3 * i30
