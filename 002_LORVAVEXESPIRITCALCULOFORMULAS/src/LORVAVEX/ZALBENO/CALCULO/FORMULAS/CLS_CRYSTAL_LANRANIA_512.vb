@@ -59,6 +59,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                 If (AcumEx + mRes(3)) > SueldoExento Then
                     mRes(1) = SueldoExento - AcumEx
                     If mRes(1) < 0 Then mRes(1) = 0
+                    mRes(2) = mRes(0) - mRes(1)
                     mRes(3) = SueldoExento
                 Else
                     mRes(3) = AcumEx + mRes(3)
@@ -115,6 +116,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                 If (AcumEx + mRes(3)) > SueldoExento Then
                     mRes(1) = SueldoExento - AcumEx
                     If mRes(1) < 0 Then mRes(1) = 0
+                    mRes(2) = mRes(0) - mRes(1)
                     mRes(3) = SueldoExento
                 Else
                     mRes(3) = AcumEx + mRes(3)
@@ -199,6 +201,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
 
                             If mMontoPrestaciones > SueldoExento Then
                                 .Item("10C").Exento = SueldoExento - mMontoPrestaciones
+                                If .Item("10C").Exento < 0 Then .Item("10C").Exento = 0
+                                .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
                             End If
 
 
