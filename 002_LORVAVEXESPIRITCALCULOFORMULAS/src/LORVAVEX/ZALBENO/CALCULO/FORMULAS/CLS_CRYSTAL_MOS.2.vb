@@ -371,12 +371,12 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
                 For Each oCONCEPTO In mCONCEPTOS
 
-                    ' Keys are matched with a trailing comma. Every entry in
-                    ' ConceptosPrevisionSocial, including the last, needs a comma after it.
+                    ' Keys are matched as whole entries: the list is wrapped in commas, so
+                    ' ConceptosPrevisionSocial needs no leading or trailing comma.
                     sCONCEPTO = oCONCEPTO.Clave.Trim & ","
 
                     ' Only concepts of type "P" are added.
-                    If InStr(gPARAMS02.ConceptosPrevisionSocial, sCONCEPTO) And oCONCEPTO.TipoConcepto.Trim = "P" Then
+                    If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & sCONCEPTO) > 0 And oCONCEPTO.TipoConcepto.Trim = "P" Then
                         ' This adds onto the current total of 49, which is not reset here. Running
                         ' it twice on the same collection doubles the amount.
                         pCONCEPTOS("49").Total += oCONCEPTO.Total
