@@ -121,6 +121,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
                     Dim salariominimootorgable As Double = sm * 16
                     If .Item("31").Total <> 0 Then
                         .Item("08A").Total = salariominimootorgable - .Item("31").Total
+                        If .Item("08A").Total < 0 Then .Item("08A").Total = 0
                     End If
                 End If
                 .Item("PGR2").Total += .Item("08A").Total
@@ -391,6 +392,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
                     If AcumEx + DIBIR(3) > ExencionDePeriodo Then
                         DIBIR(1) = ExencionDePeriodo - AcumEx
                         If DIBIR(1) < 0 Then DIBIR(1) = 0
+                        DIBIR(2) = DIBIR(0) - DIBIR(1)
                         DIBIR(3) = ExencionDePeriodo
                     Else
                         DIBIR(3) = AcumEx + DIBIR(3)
@@ -438,6 +440,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
                     If AcumEx + DIBIR(3) > ExencionDePeriodo Then
                         DIBIR(1) = ExencionDePeriodo - AcumEx
                         If DIBIR(1) < 0 Then DIBIR(1) = 0
+                        DIBIR(2) = DIBIR(0) - DIBIR(1)
                         DIBIR(3) = ExencionDePeriodo
                     Else
                         DIBIR(3) = AcumEx + DIBIR(3)
@@ -481,6 +484,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
                     If AcumEx + DIBIR(3) > ExencionDePeriodo Then
                         DIBIR(1) = ExencionDePeriodo - AcumEx
                         If DIBIR(1) < 0 Then DIBIR(1) = 0
+                        DIBIR(2) = DIBIR(0) - DIBIR(1)
                         DIBIR(3) = ExencionDePeriodo
                     Else
                         DIBIR(3) = AcumEx + DIBIR(3)
@@ -525,6 +529,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
                     If AcumEx + DIBIR(3) > ExencionDePeriodo Then
                         DIBIR(1) = ExencionDePeriodo - AcumEx
                         If DIBIR(1) < 0 Then DIBIR(1) = 0
+                        DIBIR(2) = DIBIR(0) - DIBIR(1)
                         DIBIR(3) = ExencionDePeriodo
                     Else
                         DIBIR(3) = AcumEx + DIBIR(3)
