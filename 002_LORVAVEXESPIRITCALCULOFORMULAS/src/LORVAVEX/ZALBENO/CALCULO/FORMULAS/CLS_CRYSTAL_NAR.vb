@@ -39,7 +39,6 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     If CT.Item("21").Total <> 0 Then
                         If SMV > CT.Item("21").Total Then
                             CT.Item("EX21").Total = CT.Item("21").Total
-                            CT.Item("PGR1").Total += (CT.Item("21").Total - SMV)
                             CT.Item("21").Exento = CT.Item("21").Total
                             CT.Item("21").Gravado = CT.Item("21").Total - CT.Item("21").Exento
                         Else
@@ -138,9 +137,8 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                         CT.Item("21").Gravado = CT.Item("21").Total
                     End If
                 Else
-                    If VSMR > CT.Item("21").Total And CT.Item("21").Total > 0 Then
+                    If VSMR > CT.Item("21").Total And CT.Item("21").Total >= 0 Then
                         CT.Item("EX21").Total = CT.Item("21").Total
-                        CT.Item("PGR1").Total += (CT.Item("21").Total - VSMR)
                         CT.Item("21").Exento = CT.Item("21").Total
                         CT.Item("21").Gravado = CT.Item("21").Total - CT.Item("21").Exento
                     Else
@@ -246,14 +244,14 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                         End If
 
                     Else
-                        If VSMR > CT.Item("21").Total And CT.Item("21").Total > 0 Then
+                        If VSMR > CT.Item("21").Total And CT.Item("21").Total >= 0 Then
+                            CT.Item("EX21").Total = CT.Item("21").Total
+                            CT.Item("21").Exento = CT.Item("21").Total
+                            CT.Item("21").Gravado = CT.Item("21").Total - CT.Item("21").Exento
+                        Else
                             CT.Item("EX21").Total = VSMR
                             CT.Item("PGR1").Total += (CT.Item("21").Total - VSMR)
                             CT.Item("21").Exento = VSMR
-                            CT.Item("21").Gravado = CT.Item("21").Total - CT.Item("21").Exento
-                        Else
-                            CT.Item("EX21").Total = CT.Item("21").Total
-                            CT.Item("21").Exento = CT.Item("21").Total
                             CT.Item("21").Gravado = CT.Item("21").Total - CT.Item("21").Exento
                         End If
                     End If
@@ -313,9 +311,8 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                         CT.Item("21").Gravado = CT.Item("21").Total - CT.Item("21").Exento
                     End If
                 Else
-                    If SMV > CT.Item("21").Total And CT.Item("21").Total > 0 Then
+                    If SMV > CT.Item("21").Total And CT.Item("21").Total >= 0 Then
                         CT.Item("EX21").Total = CT.Item("21").Total
-                        CT.Item("PGR1").Total += (CT.Item("21").Total - SMV)
                         CT.Item("21").Exento = CT.Item("21").Total
                         CT.Item("21").Gravado = CT.Item("21").Total - CT.Item("21").Exento
                     Else
