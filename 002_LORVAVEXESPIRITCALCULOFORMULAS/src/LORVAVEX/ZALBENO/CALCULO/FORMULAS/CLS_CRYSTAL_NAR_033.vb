@@ -54,7 +54,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
             ' (DIASM, DIAST) days, which get their own treatment.
             tDiasIncapacidad = MANUALES.Item("DAUS").AcumuladoMensual
             tDiasIncapacidad = tDiasIncapacidad - (MANUALES.Item("DINCAP").AcumuladoMensual + MANUALES.Item("DIASM").AcumuladoMensual + MANUALES.Item("DIAST").AcumuladoMensual)
-            If DiasIncapacidad < 7 Then
+            If tDiasIncapacidad < 7 Then
                 tDiasIncapacidad = 0
             Else
                 tDiasIncapacidad = tDiasIncapacidad - 7
@@ -420,7 +420,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
             ' period's starting month.
             BaseDiasMes = IIf(TRABAJADOR.CategoriaFactor.Trim = "C", 30, Date.DaysInMonth(PERIODO.FechaInicial.Year, PERIODO.FechaInicial.Month))
             Dim existeFaltasConfianza As Integer = 0
-            If BaseDiasMes = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And TRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
+            If Date.DaysInMonth(PERIODO.FechaInicial.Year, PERIODO.FechaInicial.Month) = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And TRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
                 existeFaltasConfianza = 1
             End If
             m_Concepto = mCONCEPTOS("56")
