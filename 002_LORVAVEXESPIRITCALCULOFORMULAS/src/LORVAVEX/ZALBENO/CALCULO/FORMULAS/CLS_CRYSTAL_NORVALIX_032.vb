@@ -58,7 +58,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
             lDiasBaseISR = 30.4166
 
             ' With DNOM + DPEND equal to zero, the Double division gives Infinity or NaN, not an
-            ' exception, and that value is passed to the table lookups.
+            ' exception, so the base is set to zero before the table lookups.
             dSalSinMin = Mconceptos("PGR1").Total / (Mconceptos("DNOM").Total + Mconceptos("DPEND").Total) * lDiasBaseISR
             ' The first non-zero capture, in the order Cap1, Cap2, Cap3, replaces PGR1's Total.
             ' Later formulas that read PGR1 see the captured amount, and the monthly base is
@@ -73,6 +73,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                 Mconceptos("PGR1").Total = Mconceptos("PGR1").Cap3
                 dSalSinMin = Mconceptos("PGR1").Total / (Mconceptos("DNOM").Total + Mconceptos("DPEND").Total) * lDiasBaseISR
             End If
+            If (Mconceptos("DNOM").Total + Mconceptos("DPEND").Total) = 0 Then dSalSinMin = 0
 
             mTablaISR113 = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(dSalSinMin)
             'Tabla del SUBSIDIO
@@ -450,9 +451,8 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
                 mISPT.CalculoReglamento113SinSubsEmp_(lSueldoTotalMes)
 
-                ' With a zero daily salary this is 0 / 0 = NaN. The comparison below is then
-                ' false, so NaN is stored in 51C.
-                lPorcentaje = mISPT.ISPT / lSueldoTotalMes
+                ' With a zero daily salary the rate stays 0, so 0 is stored in 51C.
+                If lSueldoTotalMes <> 0 Then lPorcentaje = mISPT.ISPT / lSueldoTotalMes
                 Dim lTotalPTU As Double
                 Dim lTotalConcepto As Double
 
