@@ -82,10 +82,10 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                     vGravadoValesDespensa = (350 / vDiasMes) * vDiasTrabajados
                 ElseIf vTrabajador.ClaveCompania.Trim = "012" Then
                     'SOLO (012)---------------------------------------------
-                    vGravadoValesDespensa = (gPARAMS02.ValesDespensaSc / vPeriodo.Dias) * (vDiasTrabajados + vCollectionGrav("DIASO").Total)
+                    vGravadoValesDespensa = (gPARAMS02.ValesDespensaSc / vPeriodo.Dias) * vDiasTrabajados
                 ElseIf (vTrabajador.ClaveCompania.Trim = "006" And vPeriodo.IsMesFin) Then
                     acumulado45A = 250 - vCollectionExento("45").AcumuladoMensual
-                    vGravadoValesDespensa = (acumulado45A / vDiasMes) * vDiasPeriodo + (vCollectionGrav("DIASO").Total + vCollectionExento("DIASO").AcumuladoMensual)
+                    vGravadoValesDespensa = (acumulado45A / vDiasMes) * vDiasPeriodo
                 ElseIf (vTrabajador.ClaveCompania.Trim = "002" And vPeriodo.IsMesFin And vTrabajador.TipoFactor.Trim = "SPA" And vDiasPeriodo >= 21) Then
                     vGravadoValesDespensa = 440
                 ElseIf (vTrabajador.ClaveCompania.Trim = "002" And vPeriodo.IsMesFin And vTrabajador.TipoFactor.Trim = "SNA" And vDiasPeriodo > 21) Then
@@ -96,7 +96,7 @@ Partial Public Class CLS_CRYSTAL_SELMERO
 
             ElseIf vTrabajador.ClaveCompania.Trim <> "009" Then
                 vFactor = gPARAMS02.ValesDespensaCp
-                vGravadoValesDespensa = vTrabajador.SueldoDiario * (vDiasTrabajados + vCollectionGrav("DIASO").Total) * vFactor
+                vGravadoValesDespensa = vTrabajador.SueldoDiario * vDiasTrabajados * vFactor
             ElseIf vTrabajador.ClaveCompania.Trim = "009" Then
                 vGravadoValesDespensa = vTrabajador.SueldoDiario * 0.08 * vDiasTrabajados
             End If
