@@ -368,7 +368,7 @@ p_19_FIN:
                     mANIOSLABORADOS = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
                     ' Years are the inclusive days over 365, forced to at least 1 so the factor
                     ' lookup always gets a year.
-                    mANIOSLABORADOS = mANIOSLABORADOS / 365
+                    mANIOSLABORADOS = mANIOSLABORADOS \ 365
                     mANIOSLABORADOS = Convert.ToInt32(Decimal.Truncate(mANIOSLABORADOS))
                     mANIOSLABORADOS = IIf(mANIOSLABORADOS <= 0, 1, mANIOSLABORADOS)
                     DiasVacaciones = 0
@@ -542,10 +542,9 @@ p_21_PRIMA_VACACIONAL_FIN_:
                 End If
             Else
                 If (mFINIQUITO.ClaveFiniquito.Trim <> "F09") Then
-                    ' Counting starts on 1 January of the system clock's year, or on the hire date
-                    ' if that is later. Day and month are both "01", so the string parses the same
-                    ' under any culture.
-                    fecha_ing = "01/01/" + Date.Now.Year.ToString()
+                    ' Counting starts on 1 January of the termination year, or on the hire date
+                    ' if that is later.
+                    fecha_ing = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                     If mFINIQUITO.FechaIngreso >= fecha_ing Then
                         fecha_ing = mFINIQUITO.FechaIngreso
                     End If
@@ -580,7 +579,7 @@ p_21_PRIMA_VACACIONAL_FIN_:
                     'Dias de aguinaldo Proporcional
                     'Dias en el ultimo año laborado
                     mANIOSLABORADOS = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    mANIOSLABORADOS = mANIOSLABORADOS / 365
+                    mANIOSLABORADOS = mANIOSLABORADOS \ 365
                     mANIOSLABORADOS = Convert.ToInt32(Decimal.Truncate(mANIOSLABORADOS))
                     mANIOSLABORADOS = IIf(mANIOSLABORADOS <= 0, 1, mANIOSLABORADOS)
                     '
@@ -617,7 +616,7 @@ p_21_PRIMA_VACACIONAL_FIN_:
                 '
                 COLCON.Item("30").Exento = t_tope
                 COLCON.Item("30").Gravado = COLCON.Item("30").Total - COLCON.Item("30").Exento
-            ElseIf COLCON.Item("30").Total < t_tope And t_tope > 0 Then
+            ElseIf COLCON.Item("30").Total <= t_tope And t_tope > 0 Then
                 COLCON.Item("EX30").Total = COLCON.Item("30").Total
                 '
                 COLCON.Item("30").Exento = COLCON.Item("30").Total
@@ -670,8 +669,8 @@ p_21_PRIMA_VACACIONAL_FIN_:
                         ' Months are turned into days at 30 per month. 3 months gives Cap1 = 90
                         ' and Total = 90 * SueldoDiario. The fields are tried in this order and
                         ' the first non-zero one wins.
-                        Concepto.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        Concepto.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                        Concepto.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        Concepto.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         Concepto.Cap1 = mFINIQUITO.IndeminizacionDias
                         Concepto.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -687,8 +686,8 @@ p_21_PRIMA_VACACIONAL_FIN_:
                         Concepto.Cap1 = mFINIQUITO.AntiguedadMonto / Concepto.Cap3
                         Concepto.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        Concepto.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        Concepto.Total = mFINIQUITO.AntiguedadMeses * 30 * Concepto.Cap3
+                        Concepto.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        Concepto.Total = mFINIQUITO.IndemnizacionMeses * 30 * Concepto.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         Concepto.Cap1 = mFINIQUITO.IndeminizacionDias
                         Concepto.Total = mFINIQUITO.IndeminizacionDias * Concepto.Cap3
@@ -1290,7 +1289,7 @@ p_45A_FIN:
                     mconc.Total = 0
                 End If
             Else
-                If Not mSALDOS.Item("49Y") Is Nothing Then
+                If Not mSALDOS.Item("64") Is Nothing Then
                     mconc.Total = mSALDOS.Item("64").Saldo
                 End If
             End If
@@ -1404,7 +1403,8 @@ p_49Y_FIN:
                 ' annual 54B. Example: 5000 + 5000 + 500 - 1000 = 9500.
                 If Not mSALDOS.Item("54") Is Nothing Then
                     'PARA DEV FONACOT POR CAMBIO DE CONDICIONES DE DESCUENTO******************************
-                    mconc.Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + COLCON.Item("42").Total * 2 - DevConc
+                    mconc.Total = mSALDOS.Item("54").Saldo + COLCON.Item("42").Total * 2 - DevConc
+                    If Not mSALDOS.Item("54A") Is Nothing Then mconc.Total += mSALDOS.Item("54A").Saldo
                 End If
             End If
         Catch mi_error As Exception
@@ -1462,11 +1462,10 @@ p_49Y_FIN:
                             'COMPAÑIA: 009, SUCURSAL 005 MATRIZ
                             '
                             If mtrab.ClaveCompania.Trim = "009" And COLCON.Item("DNOM").Total > 0 Then
-                                ' Company "009" is charged twice the amount less what 58A has
-                                ' accumulated this month. Example: amount 50 and 30 accumulated
-                                ' give 70. This reads the monthly accumulation, not the 58A
-                                ' computed later in this run.
-                                COLCON.Item("58").Total = (gPARAMS02.CuotaSindicalMonto * 2) - manua.Item("58A").AcumuladoMensual
+                                ' Company "009" is charged twice the amount less the dues (58)
+                                ' already charged this month. Example: amount 50 and 30 accumulated
+                                ' give 70.
+                                COLCON.Item("58").Total = (gPARAMS02.CuotaSindicalMonto * 2) - manua.Item("58").AcumuladoMensual
                             End If
                         End If
                     End If
