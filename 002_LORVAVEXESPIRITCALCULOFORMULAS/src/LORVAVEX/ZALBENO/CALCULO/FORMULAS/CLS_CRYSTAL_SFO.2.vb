@@ -51,7 +51,7 @@ Partial Public Class CLS_CRYSTAL_SFO : Implements I_FORMULARIO
                     If mMB > mCOL_CONCEPTO.Item("21").Total Then
                         mCOL_CONCEPTO.Item("EX21").Total = mCOL_CONCEPTO.Item("21").Total
 
-                        mCOL_CONCEPTO.Item("PGR1").Total += ((mCOL_CONCEPTO.Item("21").Total) - mMB)
+                        mCOL_CONCEPTO.Item("PGR1").Total += ((mCOL_CONCEPTO.Item("21").Total) - mCOL_CONCEPTO.Item("EX21").Total)
 
                         mCOL_CONCEPTO.Item("21").Exento = mCOL_CONCEPTO.Item("21").Total
                         mCOL_CONCEPTO.Item("21").Gravado = mCOL_CONCEPTO.Item("21").Total - mCOL_CONCEPTO.Item("21").Exento
@@ -164,23 +164,24 @@ Partial Public Class CLS_CRYSTAL_SFO : Implements I_FORMULARIO
                     mCOL_CONCEPTO.Item("21").Exento = mTOTAL_EXEN
                     mCOL_CONCEPTO.Item("21").Gravado = mCOL_CONCEPTO.Item("21").Total - mCOL_CONCEPTO.Item("21").Exento
                 Else
-                    ' When no exemption remains, a token 0.01 is still recorded as exempt while
-                    ' the whole Total is reported as taxable.
+                    ' When no exemption remains, a token 0.01 is still recorded as exempt and
+                    ' the rest of Total is reported as taxable, never below 0.
                     mCOL_CONCEPTO.Item("EX21").Total = 0.01
                     mCOL_CONCEPTO.Item("21").Exento = 0.01
-                    mCOL_CONCEPTO.Item("21").Gravado = mCOL_CONCEPTO.Item("21").Total
+                    mCOL_CONCEPTO.Item("21").Gravado = mCOL_CONCEPTO.Item("21").Total - mCOL_CONCEPTO.Item("21").Exento
+                    If mCOL_CONCEPTO.Item("21").Gravado < 0 Then mCOL_CONCEPTO.Item("21").Gravado = 0
                 End If
 
             Else
 
                 If (mMB > mCOL_CONCEPTO.Item("21").Total) And (mCOL_CONCEPTO.Item("21").Total > 0) Then 'Toda la prima es EXENTA 21
                     mCOL_CONCEPTO.Item("EX21").Total = mCOL_CONCEPTO.Item("21").Total
-                    mCOL_CONCEPTO.Item("PGR1").Total += ((mCOL_CONCEPTO.Item("21").Total) - mMB)
+                    mCOL_CONCEPTO.Item("PGR1").Total += ((mCOL_CONCEPTO.Item("21").Total) - mCOL_CONCEPTO.Item("EX21").Total)
                     mCOL_CONCEPTO.Item("21").Exento = mCOL_CONCEPTO.Item("21").Total
                     mCOL_CONCEPTO.Item("21").Gravado = mCOL_CONCEPTO.Item("21").Total - mCOL_CONCEPTO.Item("21").Exento
                 Else
-                    mCOL_CONCEPTO.Item("EX21").Total = mMB
-                    mCOL_CONCEPTO.Item("21").Exento = mMB
+                    mCOL_CONCEPTO.Item("EX21").Total = Math.Min(mMB, mCOL_CONCEPTO.Item("21").Total)
+                    mCOL_CONCEPTO.Item("21").Exento = mCOL_CONCEPTO.Item("EX21").Total
                     mCOL_CONCEPTO.Item("21").Gravado = mCOL_CONCEPTO.Item("21").Total - mCOL_CONCEPTO.Item("21").Exento
                 End If
 
@@ -325,18 +326,20 @@ Partial Public Class CLS_CRYSTAL_SFO : Implements I_FORMULARIO
                             mCOL_CONCEPTO.Item("EX21").Total = 0.01
                             mCOL_CONCEPTO.Item("21").Exento = 0.01
                             mCOL_CONCEPTO.Item("21").Gravado = mCOL_CONCEPTO.Item("21").Total - mCOL_CONCEPTO.Item("21").Exento
+                            If mCOL_CONCEPTO.Item("21").Gravado < 0 Then mCOL_CONCEPTO.Item("21").Gravado = 0
                         End If
 
                     Else
 
                         If (mMB > mCOL_CONCEPTO.Item("21").Total) And (mCOL_CONCEPTO.Item("21").Total > 0) Then 'Toda la prima es EXENTA 21
-                            mCOL_CONCEPTO.Item("EX21").Total = mMB
-                            mCOL_CONCEPTO.Item("PGR1").Total += ((mCOL_CONCEPTO.Item("21").Total) - mMB)
-                            mCOL_CONCEPTO.Item("21").Exento = mMB
+                            mCOL_CONCEPTO.Item("EX21").Total = mCOL_CONCEPTO.Item("21").Total
+                            mCOL_CONCEPTO.Item("PGR1").Total += ((mCOL_CONCEPTO.Item("21").Total) - mCOL_CONCEPTO.Item("EX21").Total)
+                            mCOL_CONCEPTO.Item("21").Exento = mCOL_CONCEPTO.Item("21").Total
                             mCOL_CONCEPTO.Item("21").Gravado = mCOL_CONCEPTO.Item("21").Total - mCOL_CONCEPTO.Item("21").Exento
                         Else
-                            mCOL_CONCEPTO.Item("EX21").Total = mCOL_CONCEPTO.Item("21").Total
-                            mCOL_CONCEPTO.Item("21").Exento = mCOL_CONCEPTO.Item("21").Total
+                            mCOL_CONCEPTO.Item("EX21").Total = Math.Min(mMB, mCOL_CONCEPTO.Item("21").Total)
+                            mCOL_CONCEPTO.Item("PGR1").Total += ((mCOL_CONCEPTO.Item("21").Total) - mCOL_CONCEPTO.Item("EX21").Total)
+                            mCOL_CONCEPTO.Item("21").Exento = mCOL_CONCEPTO.Item("EX21").Total
                             mCOL_CONCEPTO.Item("21").Gravado = mCOL_CONCEPTO.Item("21").Total - mCOL_CONCEPTO.Item("21").Exento
                         End If
 
@@ -414,12 +417,12 @@ Partial Public Class CLS_CRYSTAL_SFO : Implements I_FORMULARIO
 
                 If (mMB > mCOL_CONCEPTO.Item("21").Total) And (mCOL_CONCEPTO.Item("21").Total > 0) Then 'Toda la prima es EXENTA 21
                     mCOL_CONCEPTO.Item("EX21").Total = mCOL_CONCEPTO.Item("21").Total
-                    mCOL_CONCEPTO.Item("PGR1").Total += ((mCOL_CONCEPTO.Item("21").Total) - mMB)
+                    mCOL_CONCEPTO.Item("PGR1").Total += ((mCOL_CONCEPTO.Item("21").Total) - mCOL_CONCEPTO.Item("EX21").Total)
                     mCOL_CONCEPTO.Item("21").Exento = mCOL_CONCEPTO.Item("21").Total
                     mCOL_CONCEPTO.Item("21").Gravado = mCOL_CONCEPTO.Item("21").Total - mCOL_CONCEPTO.Item("21").Exento
                 Else
-                    mCOL_CONCEPTO.Item("EX21").Total = mMB
-                    mCOL_CONCEPTO.Item("21").Exento = mMB
+                    mCOL_CONCEPTO.Item("EX21").Total = Math.Min(mMB, mCOL_CONCEPTO.Item("21").Total)
+                    mCOL_CONCEPTO.Item("21").Exento = mCOL_CONCEPTO.Item("EX21").Total
                     mCOL_CONCEPTO.Item("21").Gravado = mCOL_CONCEPTO.Item("21").Total - mCOL_CONCEPTO.Item("21").Exento
                 End If
             End If
