@@ -95,9 +95,9 @@ Partial Public Class CLS_CRYSTAL_SFO_028
                         '**************RETENCIONES IMSS ACTUALES*******************
                         Dim SueldoIntegrado As Double = _TRABAJADOR.SueldoIntegrado
                         ' Rates are ordered newest first, so Rows(0) is the latest set dated on or
-                        ' before the current moment, not the period date. If no row qualifies,
+                        ' before the period's start date. If no row qualifies,
                         ' every rate stays 0 and each quota below computes to 0.
-                        Dim Rows As DataRow() = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                        Dim Rows As DataRow() = dbPORCIMSS.Select("FECHA<=#" & _PERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                         Dim cpt As Double
                         Dim pdt As Double
@@ -418,7 +418,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
                 ' uses the calendar days of the period's starting month.
                 Dim DiasMes As Double = IIf(_TRABAJADOR.CategoriaFactor.Trim() = "C", 30, System.DateTime.DaysInMonth(_PERIODO.FechaInicial.Year, _PERIODO.FechaInicial.Month))
 
-                If DiasMes = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And _TRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
+                If System.DateTime.DaysInMonth(_PERIODO.FechaInicial.Year, _PERIODO.FechaInicial.Month) = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And _TRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
                     Ult_MesDeVacDatas = 1
                 End If
                 Dim _Compara As CLS_CONCEPTO = mCONCEPTOS.Item("56")
