@@ -1178,14 +1178,14 @@ Public Class CLS_WELREVO_fin
         End If
 
         If mAnadirAno Then
-            ' The string is built day first, so Convert.ToDateTime has to parse it under a
-            ' day-first culture.
+            ' The string is built day first and is parsed with that same day-first pattern,
+            ' whatever the machine's culture.
             mFechaUltimoAniversario = CStr(mDia - 1) & "/" & CStr(mMes) & "/" & System.DateTime.Now.Year.ToString
         Else
             mFechaUltimoAniversario = CStr(mDia) & "/" & CStr(mMes) & "/" & System.DateTime.Now.Year.ToString
         End If
 
-        mFechaActualEfectivoPago = Convert.ToDateTime(mFechaUltimoAniversario)
+        mFechaActualEfectivoPago = DateTime.ParseExact(mFechaUltimoAniversario, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
         ' DateDiff counts whole days up to DateTime.Now. On the anniversary itself the count is 0,
         ' so last year's anniversary is returned.
@@ -1208,7 +1208,7 @@ Public Class CLS_WELREVO_fin
                 mFechaUltimoAniversario = CStr(mDia) & "/" & CStr(mMes) & "/" & CStr(System.DateTime.Now.Year - 1)
             End If
 
-            Return Convert.ToDateTime(mFechaUltimoAniversario)
+            Return DateTime.ParseExact(mFechaUltimoAniversario, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
 
     End Function
