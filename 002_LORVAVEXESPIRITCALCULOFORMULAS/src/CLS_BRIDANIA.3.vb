@@ -124,16 +124,16 @@ Partial Public Class CLS_BRIDANIA
 
                 'Si FechaIngreso no tiene valor entonces se calcula con FechaAlta
                 Dim vFechaIngreso As Date = IIf(mTRABAJADOR.FechaIngreso = Date.MinValue, mTRABAJADOR.FechaAlta, mTRABAJADOR.FechaIngreso)
-                Dim vFechaAlta As String 'Fecha del cumpleaños de ingreso del trabajador
+                Dim vFechaAlta As Date 'Fecha del cumpleaños de ingreso del trabajador
                 Dim idxAniversario As Double
                 ' In a non-leap year a 29 February hire date becomes the 28th so the anniversary
-                ' text is a valid date; later comparisons then use the 28th too.
+                ' is a valid date; later comparisons then use the 28th too.
                 If Not mPERIODO.IsBisiesto And vFechaIngreso.Day.ToString = "29" And vFechaIngreso.Month.ToString = "2" Then
                     vFechaIngreso = vFechaIngreso.AddDays(-1)
                 End If
-                ' The anniversary is built as day/month/year text and read back by CDate, which
-                ' follows the current culture's date order, so this relies on a day-first culture.
-                vFechaAlta = vFechaIngreso.Day.ToString & "/" & vFechaIngreso.Month.ToString & "/" & mPERIODO.Ejercicio.ToString.Trim
+                ' The anniversary is built as a date from the period's year and the hire month
+                ' and day, so it does not depend on the culture's date order.
+                vFechaAlta = New Date(mPERIODO.Ejercicio, vFechaIngreso.Month, vFechaIngreso.Day)
 
                 Dim vFechaPeriodoIncio As Date
                 Dim vFechaPeriodoFin As Date
@@ -149,8 +149,8 @@ Partial Public Class CLS_BRIDANIA
                 ' The window is the whole MesAcumula month, ending on day Dias_Mes. IM pays only
                 ' in the month's first period and FM only in its last.
                 If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
-                    vFechaPeriodoIncio = CDate("1/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio)
-                    vFechaPeriodoFin = CDate(mPERIODO.Dias_Mes & "/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio)
+                    vFechaPeriodoIncio = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, 1)
+                    vFechaPeriodoFin = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, mPERIODO.Dias_Mes)
 
                     If mPERIODO.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then
                         vPagoIncluido = True
@@ -189,8 +189,8 @@ Partial Public Class CLS_BRIDANIA
                         ' of Total / 365, and Total becomes that share times the factor below.
                         ' These dates use the current system year, not Ejercicio.
                         .Item("21").Cap3 = .Item("21").Total / 365
-                        Dim diferencia As Long = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(vFechaIngreso.Day.ToString & "/" & vFechaIngreso.Month.ToString & "/" & Date.Now.Year))
-                        Dim VACACIONES_GRAVADO As Integer = diferencia And mPERIODO.FechaFinal >= CDate(vFechaIngreso.Day.ToString & "/" & vFechaIngreso.Month.ToString & "/" & Date.Now.Year)
+                        Dim diferencia As Long = DateDiff(DateInterval.Day, New Date(2014, 1, 16), New Date(Date.Now.Year, vFechaIngreso.Month, vFechaIngreso.Day))
+                        Dim VACACIONES_GRAVADO As Integer = diferencia And mPERIODO.FechaFinal >= New Date(Date.Now.Year, vFechaIngreso.Month, vFechaIngreso.Day)
                         .Item("21").Total = .Item("21").Cap3 * VACACIONES_GRAVADO
                     End If
 

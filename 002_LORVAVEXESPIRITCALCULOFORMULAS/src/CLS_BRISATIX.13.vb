@@ -4,10 +4,9 @@ Partial Public Class CLS_BRISATIX
     Function c_PVAC_PROVISION_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                ' DateDiff by year counts calendar-year boundaries crossed, not full years served:
-                ' hired in December with the period ending the next January gives 1, so Antiguedad
-                ' is 2.
-                Dim Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Completed years of service plus one: hired in December with the period ending
+                ' the next January gives 0 full years, so Antiguedad is 1.
+                Dim Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 ' The single quote is doubled so a worker type containing an apostrophe cannot
                 ' break the filter; Antiguedad is compared as a quoted text value.
                 Dim rows() As DataRow = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & Antiguedad & "'")
@@ -32,7 +31,7 @@ Partial Public Class CLS_BRISATIX
         Try
 
             With mCONCEPTOS
-                Dim Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim rows() As DataRow = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & Antiguedad & "'")
                 Dim TotalFinal As Double
                 If rows.Length > 0 Then

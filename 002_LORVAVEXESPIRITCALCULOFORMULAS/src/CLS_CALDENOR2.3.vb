@@ -70,10 +70,9 @@ Partial Public Class CLS_CALDENOR2
             If diasaniomes = 31 And Mid(oPeriodo.Categoria, 1, 1) = "Q" And oPeriodo.IsMesFin = True And Mid(oTrabajador.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then
                 dias_bo = 1
             End If
-            ' DateDiff by year counts changes of calendar year, not completed years. A
-            ' December hire with a period ending in January a month later gives 1, so the
-            ' lookup uses seniority 2.
-            iAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years of service, plus 1. A December hire with a period ending in
+            ' January a month later has 0 completed years, so the lookup uses seniority 1.
+            iAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' Quotes in the worker type are doubled so the value stays inside the
             ' DataTable.Select string literal.
             rTipoIntegracion = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & iAntiguedad & "'")

@@ -568,10 +568,11 @@ Partial Public Class CLS_CALDENOR2_029
                         End If
 
                         ' This caps the week's running exempt at u5g. With AcumEx 700 and 450
-                        ' new, only 300 is exempt and (3) becomes 1,000.
+                        ' new, only 300 is exempt, (2) takes the rest and (3) becomes 1,000.
                         If AcumEx + mVALORES(3) > u5g Then
                             mVALORES(1) = u5g - AcumEx
                             If mVALORES(1) < 0 Then mVALORES(1) = 0
+                            mVALORES(2) = mVALORES(0) - mVALORES(1)
                             mVALORES(3) = u5g
                         Else
                             mVALORES(3) = AcumEx + mVALORES(3)

@@ -662,12 +662,12 @@ Partial Public Class CLS_CALDENOR_034
             Dim DifeReal As Double = cCon("IMP1").Total - cCon("CRED").Total
 
             ' A positive difference is tax to withhold (51). A negative one is credit to pay,
-            ' kept negative in 51A. When the difference is exactly zero, neither concept is
-            ' written here.
+            ' kept negative in 51A. An exact zero falls into the else branch and sets both
+            ' concepts to zero.
             If DifeReal > 0 Then
                 cCon("51").Total = DifeReal
                 cCon("51A").Total = 0
-            ElseIf DifeReal < 0 Then
+            Else
                 cCon("51").Total = 0
                 cCon("51A").Total = DifeReal
             End If

@@ -172,9 +172,9 @@ Partial Public Class CLS_CRYSTAL
                     ' starting with "Q", month end, a worker type starting with "C", and
                     ' PagoConfianza enabled.
                     If mDiasDelAño = 31 And Mid(mPER.Categoria, 1, 1) = "Q" And mPER.IsMesFin = True And Mid(mTRAB.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then mAguinaldoDias = 1
-                    ' DateDiff by year counts calendar-year boundaries crossed, not full years.
-                    ' Hired in December with the period ending the next January gives 1 + 1 = 2.
-                    Dim mAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    ' Completed years plus one: hired in December with the period ending the next
+                    ' January gives 0 + 1 = 1.
+                    Dim mAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                     ' Single quotes are doubled so the worker type cannot break the
                     ' DataTable.Select filter string.
                     Dim mRow() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & mAntiguedad & "'")

@@ -460,9 +460,9 @@ Partial Public Class CLS_CRYSTAL
             Dim mROWS() As DataRow
 
 
-            ' DateDiff by year counts calendar-year boundaries, not anniversaries, plus one. A
-            ' worker hired in December gets 2 in a period ending the next January.
-            mANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years plus one. A worker hired in December gets 1 in a period ending the
+            ' next January.
+            mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             ' Seniority is compared as text. With no matching row the provision is written as 0.
             mROWS = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")
@@ -500,7 +500,7 @@ Partial Public Class CLS_CRYSTAL
             End If
 
 
-            mANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             mROWS = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")
 
@@ -536,7 +536,7 @@ Partial Public Class CLS_CRYSTAL
                 mDIAS_ADICIONALES = 1
             End If
 
-            mANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             mROWS = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")
             If mROWS.Length > 0 Then
@@ -563,7 +563,7 @@ Partial Public Class CLS_CRYSTAL
             Dim mPROV_VACA As Double
             Dim mROWS() As DataRow
 
-            mANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             '////////////////////////////////////////////////////////////////////////////////////////////////////
             mROWS = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")
             If mROWS.Length > 0 Then

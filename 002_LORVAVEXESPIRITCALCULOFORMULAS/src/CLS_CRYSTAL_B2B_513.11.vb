@@ -255,9 +255,9 @@ Partial Public Class CLS_CRYSTAL_B2B_513
 
             With mCONCEPTOS
 
-                ' DateDiff by year counts calendar-year boundaries crossed, not completed years.
-                ' Hired in December with a period ending the next January gives 1 + 1 = 2.
-                AntiguedadTrab = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Completed years plus one: hired in December with a period ending the next
+                ' January gives 0 + 1 = 1.
+                AntiguedadTrab = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 ' Looks up the integration factor by worker type and this seniority. When no row
                 ' matches, PROAG is written as 0 and overwrites any earlier value.
                 rows = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & AntiguedadTrab & "'")
@@ -298,7 +298,7 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                 If DIAS_A_MES = 31 And Mid(mPERIODO.Categoria, 1, 1) = "Q" And mPERIODO.IsMesFin = True And Mid(mTRABAJADOR.TipoTrabajador.Trim(), 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then EXTRA_DIA = 1
 
 
-                AntiguedadTrab = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                AntiguedadTrab = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 rows = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & AntiguedadTrab & "'")
                 If rows.Length > 0 Then
                     DiasAguinaldos = rows(0)("dias_aguinaldo")
@@ -335,7 +335,7 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                 EXTRA_DIA = 0
                 If DIAS_A_MES = 31 And Mid(mPERIODO.Categoria, 1, 1) = "Q" And mPERIODO.IsMesFin = True And Mid(mTRABAJADOR.TipoTrabajador.Trim(), 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then EXTRA_DIA = 1
 
-                AntiguedadTrab = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                AntiguedadTrab = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 rows = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & AntiguedadTrab & "'")
                 If rows.Length > 0 Then
                     DiasVacas = rows(0)("dias_vacaciones")
@@ -365,7 +365,7 @@ Partial Public Class CLS_CRYSTAL_B2B_513
 
                 Dim AntiguedadTrab As Integer
 
-                AntiguedadTrab = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                AntiguedadTrab = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 rows = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & AntiguedadTrab & "'")
                 If rows.Length > 0 Then
                     DiasVacas = rows(0)("dias_vacaciones")

@@ -704,9 +704,9 @@ Partial Public Class CLS_CRYSTAL_CIS
             ' end, for worker types starting with C, and with PagoConfianza on.
             If DiasDel_Mes = 31 And Mid(Periodo.Categoria, 1, 1) = "Q" And Periodo.IsMesFin And Mid(Tr.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then DiasConfianza = 1
 
-            ' DateDiff by year counts calendar-year boundaries, not full years. A December
-            ' hire seen in a January period already gives 1 + 1 = 2.
-            Anio = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years plus one. A December hire seen in a January period gives 0 + 1 =
+            ' 1.
+            Anio = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             'EVALUAR POR TABLA DE TIPOS DE INTEGRACIONES '
 

@@ -189,10 +189,9 @@ Partial Public Class CLS_CRYSTAL_CIS
                 If MESDIAS = 31 And Mid(mPRD.Categoria, 1, 1) = "Q" And mPRD.IsMesFin() And Mid(mTRA.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                     xBIS = 1
                 End If
-                ' A year-based DateDiff counts changes of calendar year, not completed
-                ' anniversaries. A worker hired late in one year already gets a seniority of 2
+                ' Completed years plus one: a worker hired late in one year gets a seniority of 1
                 ' early in the next year.
-                ANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 ' Single quotes in the worker type are doubled to keep the filter expression
                 ' valid. The seniority is compared as a quoted string.
                 rowX = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & ANTIGUEDAD & "'")

@@ -644,6 +644,7 @@ Partial Public Class CLS_CRYSTAL_CIS_506 : Implements I_FORMULARIO
                         If (AcumEx + ValoresHE_DOBLES(3)) > TOPEDOMINI Then
                             ValoresHE_DOBLES(1) = TOPEDOMINI - AcumEx
                             ValoresHE_DOBLES(1) = IIf(ValoresHE_DOBLES(1) < 0, 0, ValoresHE_DOBLES(1))
+                            ValoresHE_DOBLES(2) = ValoresHE_DOBLES(0) - ValoresHE_DOBLES(1)
                             ValoresHE_DOBLES(3) = TOPEDOMINI
                         Else
                             ValoresHE_DOBLES(3) = AcumEx + ValoresHE_DOBLES(3)

@@ -553,6 +553,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512 : Implements I_FORMULARIO
                     If AcumEx + mMONTOS(3) > mSalarioMinimoEx Then
                         mMONTOS(1) = mSalarioMinimoEx - AcumEx
                         If mMONTOS(1) < 0 Then mMONTOS(1) = 0
+                        mMONTOS(2) = mMONTOS(0) - mMONTOS(1)
                         mMONTOS(3) = mSalarioMinimoEx
                     Else
                         mMONTOS(3) = AcumEx + mMONTOS(3)

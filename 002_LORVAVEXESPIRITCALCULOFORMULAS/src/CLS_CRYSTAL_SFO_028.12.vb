@@ -263,7 +263,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
             DiasJustificados = 0
 
             'Tasas imss
-            oROWS = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            oROWS = dbPORCIMSS.Select("FECHA<=#" & oPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If oROWS.Length > 0 Then
                 oRow = oROWS(0)
                 PORCENTAJE_CFP = oRow("cfp")

@@ -62,13 +62,12 @@ Partial Public Class CLS_ZENRANOR
                         If lrCONCEPTOS("19").Cap1 <> 0 Then
                             'este CHECO ES PARA EL No pago de Prima dominical a cada trabajador
 
-                            If InStr(gPARAMS02.NoPagaPrimaDominicalTT, lrTRABAJADOR.TipoTrabajador.Trim) <> 0 Then Exit Function
-                            ' Each exclusion is a substring test on the parameter text. A trimmed
-                            ' key that is empty matches any non-empty list. Every exit here
-                            ' returns before EX19 is added to EXEN, so an excluded worker adds
-                            ' nothing to it.
-                            If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, lrTRABAJADOR.ClaveDepartamento.Trim) <> 0 Then Exit Function
-                            If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, lrTRABAJADOR.ClavePuesto.Trim) <> 0 Then Exit Function
+                            If lrTRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & lrTRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then Exit Function
+                            ' Each exclusion matches whole keys of the comma-separated parameter
+                            ' list. Every exit here returns before EX19 is added to EXEN, so an
+                            ' excluded worker adds nothing to it.
+                            If lrTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & lrTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                            If lrTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & lrTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then Exit Function
                             ' A worker whose rest day, first or second, is "DOMINGO" gets no
                             ' premium from the Cap1 path. The Cap2 and Cap3 paths skip this check
                             ' and the exclusion lists.
@@ -383,13 +382,13 @@ Partial Public Class CLS_ZENRANOR
             ' are rounded before use.
             dTopDiasVac = lrTRABAJADOR.f_vaca
             dTopPrimaVac = lrTRABAJADOR.f_pvaca
-            ' The anniversary date is built as a day/month/year string from Date.Now.Year, not
-            ' from the period's year, and is parsed by CDate under the current culture. The
+            ' The anniversary date is built from the hire day and month in Date.Now.Year, not
+            ' the period's year, with New Date so the machine's culture plays no part. The
             ' premium is paid only when the worker started before the period and that anniversary
             ' falls between FechaInicial and FechaFinal inclusive.
             If lr_FECHAINI < lr_Periodo.FechaInicial And _
-            lr_Periodo.FechaInicial <= CDate(lr_FECHAINI.Day.ToString & "/" & lr_FECHAINI.Month.ToString & "/" & Date.Now.Year) And _
-            lr_Periodo.FechaFinal >= CDate(lr_FECHAINI.Day.ToString & "/" & lr_FECHAINI.Month.ToString & "/" & Date.Now.Year) Then
+            lr_Periodo.FechaInicial <= New Date(Date.Now.Year, lr_FECHAINI.Month, lr_FECHAINI.Day) And _
+            lr_Periodo.FechaFinal >= New Date(Date.Now.Year, lr_FECHAINI.Month, lr_FECHAINI.Day) Then
                 vtopdias = DateDiff(DateInterval.Day, lr_FECHAINI, lr_Periodo.FechaInicial.AddMonths(-2)) / 365
                 vtopdias = Decimal.Truncate(vtopdias)
                 vtopdias = vtopdias + 1

@@ -106,8 +106,8 @@ Partial Public Class CLS_ZENRANOR : Implements I_FORMULARIO
                         .Item("EX49").Total = mExencion
                         .Item("EXEN").Total += .Item("EX49").Total
                         .Item("PGR1").Total += .Item("45").Total - .Item("EX49").Total
-                        .Item("49").Exento = mExencion
-                        .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                        .Item("45").Exento = mExencion
+                        .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
 
                     ElseIf mVigenciaAnterior <> 0 Then
 
@@ -166,8 +166,8 @@ Partial Public Class CLS_ZENRANOR : Implements I_FORMULARIO
                         .Item("EX49").Total = mExencion
                         .Item("EXEN").Total += .Item("EX49").Total
                         .Item("PGR1").Total += .Item("45").Total - .Item("EX49").Total
-                        .Item("49").Exento = mExencion
-                        .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                        .Item("45").Exento = mExencion
+                        .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
                     End If
                 End If
 

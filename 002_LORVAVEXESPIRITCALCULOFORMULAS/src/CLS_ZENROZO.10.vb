@@ -131,12 +131,11 @@ Partial Public Class CLS_ZENROZO
 
         Xesbisiesto = If((Xm = 2 And xD = 29) AndAlso (Not Date.IsLeapYear(Date.Now.Year)), 1, 0)
         If Xesbisiesto Then
-            ' The text is built as day/month/year and Convert.ToDateTime parses it with the
-            ' current culture, so this needs a day-first date format. A 29 February hire date
-            ' becomes the 28th when the current year is not leap.
-            FechaJS = Convert.ToDateTime((xD - 1).ToString() & "/" & Xm.ToString() & "/" & Date.Now.Year.ToString)
+            ' The date is built from its parts, so no culture's date format is assumed. A 29
+            ' February hire date becomes the 28th when the current year is not leap.
+            FechaJS = New Date(Date.Now.Year, Xm, xD - 1)
         Else
-            FechaJS = Convert.ToDateTime((xD).ToString() & "/" & Xm.ToString() & "/" & Date.Now.Year.ToString)
+            FechaJS = New Date(Date.Now.Year, Xm, xD)
         End If
 
         ' DateDiff counts day boundaries, so an anniversary falling today gives 0 and the previous
@@ -155,9 +154,9 @@ Partial Public Class CLS_ZENROZO
                 Xesbisiesto = 0
             End If
             If Xesbisiesto Then
-                FechaJS = Convert.ToDateTime((xD - 1).ToString() & "/" & Xm.ToString() & "/" & (Date.Now.Year - 1).ToString)
+                FechaJS = New Date(Date.Now.Year - 1, Xm, xD - 1)
             Else
-                FechaJS = Convert.ToDateTime((xD).ToString() & "/" & Xm.ToString() & "/" & (Date.Now.Year - 1).ToString)
+                FechaJS = New Date(Date.Now.Year - 1, Xm, xD)
             End If
             Return FechaJS
         End If

@@ -59,10 +59,9 @@ Partial Public Class CLS_ZENROZO : Implements I_FORMULARIO
             Dim dr2 As DataRow
 
 
-            ' The rate row is the newest one dated on or before the run time (Now), not the
-            ' period dates. If no row matches, every rate stays 0 and all quotas except risk
-            ' come out 0.
-            rGPrInfonavit = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' The rate row is the newest one dated on or before the start of the period. If
+            ' no row matches, every rate stays 0 and all quotas except risk come out 0.
+            rGPrInfonavit = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & gPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
             If rGPrInfonavit.Length > 0 Then
                 dr2 = rGPrInfonavit(0)
@@ -358,10 +357,9 @@ Partial Public Class CLS_ZENROZO : Implements I_FORMULARIO
             For Each mCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
 
                 lsCALC = mCONCEPTO.Clave.Trim & ","
-                ' InStr returns a position. Combined with And and True = -1, any nonzero
-                ' position counts as a match. Conceptos2pSn must list each key followed by a
-                ' comma, including the last one.
-                If InStr(gPARAMS02.Conceptos2pSn, lsCALC) And mCONCEPTO.TipoConcepto.Trim() = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
+                ' The list is wrapped in commas and the key searched as ",key,", so only a
+                ' whole key in Conceptos2pSn matches, first and last included.
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & lsCALC) > 0 And mCONCEPTO.TipoConcepto.Trim() = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
                     ' _2PorcientoSobreNomina is used as a fraction, not a percent. Example:
                     ' 0.02 on 1000 adds 20.
                     mCONCEPTOS.Item("2%SN").Total += mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
@@ -369,9 +367,9 @@ Partial Public Class CLS_ZENROZO : Implements I_FORMULARIO
                 End If
 
 
-                ' The IETU base matches the key anywhere in ConceptosIETU without a trailing
-                ' comma. It applies no type, Totaliza or zero filter.
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) <> 0 Then
+                ' The IETU base takes whole keys of ConceptosIETU only. It applies no type,
+                ' Totaliza or zero filter.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim & ",") > 0 Then
                     mCONCEPTOS.Item("BIETU").Total += mCONCEPTO.Total
                 End If
 

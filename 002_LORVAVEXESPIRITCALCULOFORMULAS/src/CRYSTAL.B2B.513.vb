@@ -69,10 +69,9 @@ Partial Public Class CLS_CRYSTAL_B2B_513 : Implements I_FORMULARIO
                 Prima_Vaca = 1
             End If
 
-            ' DateDiff by year counts calendar-year boundaries crossed, not completed years;
-            ' adding one gives the service year used as the antiguedad key. A hire in December
-            ' and a period ending the next January already yields 2.
-            Antig = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            ' Completed years plus one give the service year used as the antiguedad key. A hire
+            ' in December and a period ending the next January yields 1.
+            Antig = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             ' Quotes in the worker type are doubled so the DataTable.Select filter stays a
             ' valid string literal.
