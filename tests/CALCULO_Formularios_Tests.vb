@@ -161,6 +161,23 @@ Public Class CALCULO_Formularios_Tests
         Assert.Equal(isr, Importe("8551", "202689", "51"), 2)
     End Sub
 
+    ''' <summary>WELMEDEX: los permisos capturados por días se pagan al sueldo diario (700): con goce (02I, 2 días) en
+    ''' positivo y de paternidad (02P, 3 días). Borra sus capturas al terminar, porque el periodo es el de la prueba de
+    ''' vales.</summary>
+    <Fact>
+    Public Sub Welmedex_PermisosCapturadosPorDiasSePaganAlSueldoDiario()
+        Try
+            Captura("8551", "855", "202689", "02I", 2, 0)
+            Captura("8551", "855", "202689", "02P", 3, 0)
+            Dim avisos As List(Of String) = Calcula("855", "202689")
+            Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
+            Assert.Equal(2 * 700.0, Importe("8551", "202689", "02I"), 2)
+            Assert.Equal(3 * 700.0, Importe("8551", "202689", "02P"), 2)
+        Finally
+            FINIQUITOS_Anuales_Tests.Ejecuta("DELETE FROM dbTRABNOMI_ACT WHERE CLAVE_TRABAJADOR = '8551' AND CLAVE_CONCEPTO IN ('02I', '02P')")
+        End Try
+    End Sub
+
     ''' <summary>CALDENOR: los contadores c_DVIG / c_DNOM dejan 13 días y c_PIMSP_PROVISION_IMSS_ provisiona la cuota
     ''' fija (20.40 % del salario mínimo 248.93) y las cuotas patronales sobre el SDI 543.66 (0.70 + 1.05 + 1.75 + 1.00
     ''' + 3.150 %) por los 15 días del periodo.</summary>
