@@ -540,9 +540,8 @@ Partial Public Class CLS_ALMEVEL
 
         Try
             lCONCEPTOS = mCONCEPTOS
-            ' DateDiff counts calendar-year boundaries crossed, so one is taken off while the
-            ' anniversary is not yet reached. For example, hired in December with the period
-            ' ending the next January gives 0 + 1 = 1.
+            ' Completed years at the period end, plus 1. For example, hired in December with the
+            ' period ending the next January gives 0 + 1 = 1.
             lAntig = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
             lAntig += 1
 

@@ -30,9 +30,8 @@ Partial Public Class CLS_ALMEVEL
         Dim total As Double
         Try
             g_CONCEPTOS = mCONCEPTOS
-            ' DateDiff by year counts calendar-year boundaries crossed, so one is taken off while the
-            ' anniversary is not yet reached. A hire in December and a period ending in January of
-            ' the next year give 0 + 1 = 1 here.
+            ' Completed years at the period end, plus 1. A hire in December and a period ending in
+            ' January of the next year give 0 + 1 = 1 here.
             _antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)
             _antiguedad += 1
             dre_diasAguinaldo = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & _antiguedad & "'")

@@ -171,7 +171,7 @@ Partial Public Class CLS_BRIDANIA
                 ' 10/03/2015 with a window of 01/03/2024 to 15/03/2024 puts the anniversary
                 ' 10/03/2024 inside, so it pays. In the hire year the hire date is never before
                 ' the window start, so nothing is paid.
-                If vPagoIncluido And vFechaIngreso < vFechaPeriodoIncio And vFechaPeriodoIncio <= CDate(vFechaAlta) And vFechaPeriodoFin >= CDate(vFechaAlta) Then
+                If vPagoIncluido And vFechaIngreso < vFechaPeriodoIncio And vFechaPeriodoIncio <= vFechaAlta And vFechaPeriodoFin >= vFechaAlta Then
 
                     ' Whole 365-day years from hire to two months before the period start, plus
                     ' one. Example: 1100 days gives 3.01, truncated to 3, then 4.

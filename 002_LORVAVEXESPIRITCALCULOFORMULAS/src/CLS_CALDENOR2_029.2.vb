@@ -550,7 +550,7 @@ Partial Public Class CLS_CALDENOR2_029
                         mVALORES(0) = .SueldoDiario / 8 * 2 * Horas
 
                         ' At or below the minimum wage the whole pay is exempt and (2) stays
-                        ' 0.
+                        ' 0 until the weekly cap below is reached.
                         If .SueldoDiario <= gPARAMS02.SalarioMinimoDf Then ' control de sueldo
                             mVALORES(1) = mVALORES(0)
                             mVALORES(3) = mVALORES(0)

@@ -620,7 +620,7 @@ Partial Public Class CLS_CRYSTAL_CIS_506 : Implements I_FORMULARIO
                         ValoresHE_DOBLES(0) = ((mTRABAJADOR.SueldoDiario) / 8) * 2 * Horas
 
                         ' At or below the minimum wage, everything is exempt, even when the cap
-                        ' base is UMA. Index 2 stays 0 here.
+                        ' base is UMA. Index 2 stays 0 here until the weekly cap below is reached.
                         If mTRABAJADOR.SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                             ValoresHE_DOBLES(1) = ValoresHE_DOBLES(0) ' Todo exento
                             ValoresHE_DOBLES(3) = ValoresHE_DOBLES(0) ' Todo exento

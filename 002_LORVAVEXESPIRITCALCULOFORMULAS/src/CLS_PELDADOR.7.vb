@@ -64,9 +64,8 @@ Partial Public Class CLS_PELDADOR
                     crPROAG.Total = 0
                 End If
             Else
-                ' DateDiff by year counts calendar-year boundaries crossed; the +1 is dropped when the
-                ' anniversary in the final year falls after the period end, giving completed years + 1.
-                ' Someone hired in December whose period ends the next January gets a factor of 1.
+                ' Completed years at the period end, plus 1. Someone hired in December whose period
+                ' ends the next January gets a factor of 1.
                 Dim nANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim nDIASAGUINALDO As Integer
                 Dim dblPROVISIONAGUINALDO As Double

@@ -114,9 +114,8 @@ Partial Public Class CLS_RALMEDOR : Implements I_FORMULARIO
         Dim qCONCEPTOS As CLS_COLLECTION_CONCEPTOS, qDiasAguinaldos As Integer, qTotalAguinaldos As Double, qDiasFactor As Integer
         Try
             qCONCEPTOS = mCONCEPTOS
-            ' DateDiff by year counts calendar-year boundaries crossed; the +1 is dropped when the
-            ' anniversary in the final year falls after the period end, giving completed years + 1.
-            ' Someone hired in December whose period ends the next January gets a factor of 1.
+            ' Completed years at the period end, plus 1. Someone hired in December whose period
+            ' ends the next January gets a factor of 1.
             qDiasFactor = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim dr As System.Data.DataRow()
             ' antiguedad is compared as a quoted string. With no matching row the total stays

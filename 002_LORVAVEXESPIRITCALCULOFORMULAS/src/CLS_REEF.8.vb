@@ -363,8 +363,7 @@ Partial Public Class CLS_REEF
     Public Function c_PROAG_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim _CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            ' DateDiff by year counts calendar-year boundaries; the +1 is dropped when the
-            ' anniversary in the final year falls after the period end, giving completed years + 1.
+            ' Completed years at the period end, plus 1.
             Dim Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim DiasAguinaldo As Integer
             Dim PesosAguinaldo As Double

@@ -43,8 +43,7 @@ Partial Public Class CLS_RENBERO
     Public Function c_PROAG_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                ' DateDiff by year counts calendar-year boundaries; the +1 is dropped while this
-                ' year's anniversary is after the period end, so someone hired in December whose
+                ' Completed years at the period end, plus 1, so someone hired in December whose
                 ' period ends the next January gets 1.
                 Dim ANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim DIAS_AGUINALDO As Integer

@@ -1732,24 +1732,10 @@ Public Class CLS_RENBERO_fin
         Try
             Dim myTABLA As DataTable
             Dim Filter As String
-            Dim mFECHA_INI As Date
-            Dim mFECHA_FIN As Date
             Dim mDAUS As Integer
             Dim mTRAB As CLS_TRABAJADORc = mTRABAJADOR
             Dim mCONCEPTOS2 As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim mPERIODO2 As CLS_PERIODO = mPERIODO
-            Dim mMES As Integer
-            Dim mANO As Integer
-            mMES = CInt(mPERIODO2.FechaCorteFinal.Month.ToString) - 1
-            mANO = mPERIODO2.FechaCorteFinal.Year.ToString
-
-            If mMES <= 0 Then
-                mMES = 12
-                mANO -= 1
-            End If
-
-            mFECHA_INI = New Date(mANO, mMES, 23)
-            mFECHA_FIN = New Date(mPERIODO2.FechaCorteFinal.Year, mPERIODO2.FechaCorteFinal.Month, 22)
 
             Dim drAuses() As DataRow
 

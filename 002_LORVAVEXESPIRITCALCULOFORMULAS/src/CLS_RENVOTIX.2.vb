@@ -401,7 +401,7 @@ Partial Public Class CLS_RENVOTIX
                     ' leaving 450 taxable. Twelve hours give 1200: 500 exempt, 700 taxable.
                     mDobles(0) = (.SueldoDiario / 8) * 2 * Horas
                     ' Pay at or below the minimum wage is fully exempt, with nothing in the
-                    ' taxable slot.
+                    ' taxable slot, until the cap below is reached.
                     If .SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                         mDobles(1) = mDobles(0)
                         mDobles(3) = mDobles(0)

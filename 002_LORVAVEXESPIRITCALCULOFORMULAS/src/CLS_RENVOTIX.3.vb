@@ -18,8 +18,9 @@ Partial Public Class CLS_RENVOTIX
                 SD = IIf(ExentoUMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                 TopeEx = SD * 5 * nExentos
                 Base17x(0) = mTRABAJADORx.SueldoDiario * 2 * Dias
-                ' At or below the minimum wage the whole amount is exempt and slot 2 stays 0. This
-                ' test uses the minimum wage even when ExentoUMA picks the UMA for the cap.
+                ' At or below the minimum wage the whole amount is exempt and slot 2 stays 0 until
+                ' the cap below is reached. This test uses the minimum wage even when ExentoUMA
+                ' picks the UMA for the cap.
                 If mTRABAJADORx.SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                     Base17x(1) = Base17x(0)
                     Base17x(3) = Base17x(0)

@@ -1003,21 +1003,7 @@ Partial Public Class CLS_RESIDENCIAL_fin
             Dim dvFilas As DataRow()
             Dim sDiasAusentimos As Integer = 0
 
-            Dim FechaInicioPeriodo As Date
-            Dim FechaFinPeriodo As Date
-            Dim MES_ANTERIOR As Integer
-            Dim ANIO As Integer
-
             With mCONCEPTOS
-
-                MES_ANTERIOR = PERIODO.FechaCorteFinal.Month.ToString - 1
-                ANIO = PERIODO.FechaCorteFinal.Year.ToString
-                If MES_ANTERIOR <= 0 Then
-                    MES_ANTERIOR = 12
-                    ANIO = ANIO - 1
-                End If
-                FechaInicioPeriodo = New Date(ANIO, MES_ANTERIOR, 23)
-                FechaFinPeriodo = New Date(PERIODO.FechaCorteFinal.Year, PERIODO.FechaCorteFinal.Month, 22)
 
                 tab = TRABAJADOR.GetAusentismos()
                 If Not tab Is Nothing Then

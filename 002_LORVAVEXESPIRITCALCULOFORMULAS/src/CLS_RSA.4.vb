@@ -600,18 +600,15 @@ Partial Public Class CLS_RSA
 
                 ' With mDiasN = 0 the projected base is 0, so the prorated amounts are 0.
                 mDiasN = mCON("DNOM").Total + mCON("DPEND").Total
-                ' Example: 6000 / 15 days × 30.4166 = 12166.64.
-                Ingresos100 = IIf(mDiasN <> 0, (mCON("PGR1").Total / mDiasN) * DiasProyecta, 0)
                 If mCON("PGR1").Cap1 <> 0 Then
                     mCON("PGR1").Total = mCON("PGR1").Cap1
-                    Ingresos100 = IIf(mDiasN <> 0, (mCON("PGR1").Total / mDiasN) * DiasProyecta, 0)
                 ElseIf mCON("PGR1").Cap2 <> 0 Then
                     mCON("PGR1").Total = mCON("PGR1").Cap2
-                    Ingresos100 = IIf(mDiasN <> 0, (mCON("PGR1").Total / mDiasN) * DiasProyecta, 0)
                 ElseIf mCON("PGR1").Cap3 <> 0 Then
                     mCON("PGR1").Total = mCON("PGR1").Cap3
-                    Ingresos100 = IIf(mDiasN <> 0, (mCON("PGR1").Total / mDiasN) * DiasProyecta, 0)
                 End If
+                ' Example: 6000 / 15 days × 30.4166 = 12166.64.
+                Ingresos100 = IIf(mDiasN <> 0, (mCON("PGR1").Total / mDiasN) * DiasProyecta, 0)
 
 
                 oTabla = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(Ingresos100)

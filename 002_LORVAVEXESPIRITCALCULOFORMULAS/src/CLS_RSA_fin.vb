@@ -836,14 +836,6 @@ Partial Public Class CLS_RSA_fin
             Dim mTRABAJADOR_ = mTRABAJADOR
             Dim mCONCEPTOS_ = mCONCEPTOS
             Dim mPERIODO_ = mPERIODO
-            Dim Mes As Integer = CInt(mPERIODO_.FechaCorteFinal.Month.ToString) - 1
-            Dim Anio As Integer = CInt(mPERIODO_.FechaCorteFinal.Year.ToString)
-            If Mes <= 0 Then
-                Mes = 12
-                Anio = Anio - 1
-            End If
-            Dim DiaInicio As Date = New Date(Anio, Mes, 23)
-            Dim DiaFIn As Date = New Date(mPERIODO_.FechaCorteFinal.Year, mPERIODO_.FechaCorteFinal.Month, 22)
             Dim dtABSENT As DataTable = mTRABAJADOR_.GetAusentismos
             If Not dtABSENT Is Nothing Then
                 ' Only absences inside the cutoff range and of the listed types count, one day

@@ -79,7 +79,7 @@ Partial Public Class CLS_SELTERA
 
                 ' Runs only on a period chosen by the frequency setting, for someone hired before
                 ' the window start, whose anniversary this year falls inside the window.
-                If vCALCULADO = True And FECHA_ANTIGUEDAD < vFECHA_INI And vFECHA_INI <= CDate(vFECHA) And vFECHA_FIN >= CDate(vFECHA) Then
+                If vCALCULADO = True And FECHA_ANTIGUEDAD < vFECHA_INI And vFECHA_INI <= vFECHA And vFECHA_FIN >= vFECHA Then
 
                     ' Years of service run from the seniority date to two months before the period
                     ' start, truncated and then plus one. For example, 800 days gives 800/365 =

@@ -380,13 +380,11 @@ Partial Public Class CLS_SELTERA
                 CreditoSueldoMensual = TablaSubsidioB.CuotaFija
 
                 'CRED
-                If PERIODO.IsMesFin Then
-                    ' At close the credit already granted this month is subtracted.
-                    CreditoSueldoMensual = CreditoSueldoMensual - MANUALES("CRED").AcumuladoMensual
-                Else
+                If Not PERIODO.IsMesFin Then
                     CreditoSueldoMensual = (CreditoSueldoMensual / DiasProyectap) * DiasProyectam
-                    CreditoSueldoMensual = CreditoSueldoMensual - MANUALES("CRED").AcumuladoMensual
                 End If
+                ' At close and before it, the credit already granted this month is subtracted.
+                CreditoSueldoMensual = CreditoSueldoMensual - MANUALES("CRED").AcumuladoMensual
 
                 CONCEPTOS("CRED").Total = CreditoSueldoMensual
 
@@ -872,18 +870,15 @@ Partial Public Class CLS_SELTERA
 
             N_SuelDiariocc = CONCEPTOS("DVIG").Total + CONCEPTOS("DVAC").Total + CONCEPTOS("DPEND").Total
 
-            ingresoMensual = IIf(N_SuelDiariocc > 0, (CONCEPTOS("PGR1").Total / N_SuelDiariocc) * DiasProyectap, 0)
-
             If CONCEPTOS("PGR1").Cap1 <> 0 Then
                 CONCEPTOS("PGR1").Total = CONCEPTOS("PGR1").Cap1
-                ingresoMensual = IIf(N_SuelDiariocc > 0, (CONCEPTOS("PGR1").Total / N_SuelDiariocc) * DiasProyectap, 0)
             ElseIf CONCEPTOS("PGR1").Cap2 <> 0 Then
                 CONCEPTOS("PGR1").Total = CONCEPTOS("PGR1").Cap2
-                ingresoMensual = IIf(N_SuelDiariocc > 0, (CONCEPTOS("PGR1").Total / N_SuelDiariocc) * DiasProyectap, 0)
             ElseIf CONCEPTOS("PGR1").Cap3 <> 0 Then
                 CONCEPTOS("PGR1").Total = CONCEPTOS("PGR1").Cap3
-                ingresoMensual = IIf(N_SuelDiariocc > 0, (CONCEPTOS("PGR1").Total / N_SuelDiariocc) * DiasProyectap, 0)
             End If
+
+            ingresoMensual = IIf(N_SuelDiariocc > 0, (CONCEPTOS("PGR1").Total / N_SuelDiariocc) * DiasProyectap, 0)
 
             'Obtenemos la tabla de impuestos
             Dim TablaImp113 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(ingresoMensual)

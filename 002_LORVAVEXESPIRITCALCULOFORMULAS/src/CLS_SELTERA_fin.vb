@@ -839,14 +839,6 @@ Public Class CLS_SELTERA_fin
             Dim mTRABAJADOR_ As CLS_TRABAJADORc = mTRABAJADOR
             COLLECTION = mCONCEPTOS
             Dim PERIODO As CLS_PERIODO = mPERIODO
-            Dim mes As Integer = CInt(PERIODO.FechaCorteFinal.Month.ToString) - 1
-            Dim ano As Integer = (PERIODO.FechaCorteFinal.Year.ToString)
-            If mes <= 0 Then
-                mes = 12
-                ano -= 1
-            End If
-            Dim d1 As Date = New Date(ano, mes, 23)
-            Dim d2 As Date = New Date(PERIODO.FechaCorteFinal.Year, PERIODO.FechaCorteFinal.Month, 22)
 
             DT = mTRABAJADOR_.GetAusentismos()
             If DT Is Nothing = False Then

@@ -373,7 +373,8 @@ Partial Public Class CLS_SOLTANEX
             End If
 
             ' primar vacacional aniversario
-            If mDeterminaPrima = True And mFechaAniversario < mFecPrimaVac And mFecPrimaVac <= DateTime.ParseExact(mStrFind, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture) And mFechaFinPrimaVac >= DateTime.ParseExact(mStrFind, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture) Then
+            Dim mFechaAnivEjercicio As Date = DateTime.ParseExact(mStrFind, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
+            If mDeterminaPrima = True And mFechaAniversario < mFecPrimaVac And mFecPrimaVac <= mFechaAnivEjercicio And mFechaFinPrimaVac >= mFechaAnivEjercicio Then
                 ' Reached only when the premium is due in this period, the hire date is before the
                 ' window start, and this fiscal year's anniversary falls inside the window.
                 ' Seniority counts days from the anniversary date to two months before the period

@@ -488,7 +488,6 @@ Partial Public Class CLS_SOLVER
 
                 If mCONCEPTOS.Item("17").Cap2 <> 0 Then
                     mCONCEPTOS.Item("17").Total = mCONCEPTOS.Item("17").Cap2
-                    mCONCEPTOS.Item("17").Gravado = mCONCEPTOS.Item("17").Total - mCONCEPTOS.Item("17").Exento
                 Else
                     InicialF = tHorasExtra.FestivoAnteriores
                     A03 = SUB_FESTIVO_(mTRABAJADOR, mPERIODO, InicialF, A01(1), NumExentos)
@@ -508,10 +507,10 @@ Partial Public Class CLS_SOLVER
                         .Item("PGR1").Total += A03(2)
 
                         .Item("17").Exento += A03(1)
-                        .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
                     End With
 
                 End If
+                mCONCEPTOS.Item("17").Gravado = mCONCEPTOS.Item("17").Total - mCONCEPTOS.Item("17").Exento
                 InicialD = tHorasExtra.DescansoAnteriores
                 ' On this path A03 stays Nothing when holiday pay came from a captured Cap2,
                 ' so its exempt part counts as 0.

@@ -436,11 +436,11 @@ Partial Public Class CLS_SYTETIX
                     With mTRABAJADOR
                         With mCONCEPTOS.Item("73")
                             If .Capturado = True Then
-                                If mCONCEPTOS.Item("73").Cap1 <> 0 Then
+                                If .Cap1 <> 0 Then
                                     ' For example, 2 days × SueldoDiario 350 = 700.
-                                    mCONCEPTOS.Item("73").Total = mCONCEPTOS.Item("73").Cap1 * mTRABAJADOR.SueldoDiario
-                                ElseIf mCONCEPTOS.Item("73").Cap2 <> 0 Then
-                                    mCONCEPTOS.Item("73").Total = mCONCEPTOS.Item("73").Cap2
+                                    .Total = .Cap1 * mTRABAJADOR.SueldoDiario
+                                ElseIf .Cap2 <> 0 Then
+                                    .Total = .Cap2
                                 End If
 
                             End If

@@ -103,7 +103,7 @@ Partial Public Class CLS_SYTETIX
         Try
             Dim miConcepto As CLS_CONCEPTO
             For Each miConcepto In mCONCEPTOS
-                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & miConcepto.Clave.Trim & ",") Then
+                If InStr(gPARAMS02.ConceptosIETU, miConcepto.Clave.Trim) Then
                 End If
             Next
         Catch ex As Exception

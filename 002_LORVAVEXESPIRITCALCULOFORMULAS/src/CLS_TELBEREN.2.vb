@@ -477,9 +477,10 @@ Partial Public Class CLS_TELBEREN : Implements I_FORMULARIO
             ' calendar year's anniversary (hire day and month in Now.Year, 29 Feb on 28 Feb) falls
             ' between the period's start and end dates. Otherwise 21 keeps its earlier Total, and
             ' EX21 is still added to EXEN below.
+            Dim Aniversario As Date = New Date(Now.Year, F.Month, Math.Min(F.Day, Date.DaysInMonth(Now.Year, F.Month)))
             If (F < oPeriodo.FechaInicial) _
-            And oPeriodo.FechaInicial <= New Date(Now.Year, F.Month, Math.Min(F.Day, Date.DaysInMonth(Now.Year, F.Month))) _
-            And oPeriodo.FechaFinal >= New Date(Now.Year, F.Month, Math.Min(F.Day, Date.DaysInMonth(Now.Year, F.Month))) Then
+            And oPeriodo.FechaInicial <= Aniversario _
+            And oPeriodo.FechaFinal >= Aniversario Then
 
                 ' Seniority is measured up to two months before the period start, truncated to
                 ' whole years, then counted as the year in progress. Example: hired 2015-03-10,

@@ -558,18 +558,15 @@ Partial Public Class CLS_TELVEDEX : Implements I_FORMULARIO
             mDiasProyecta = 30.4166
             mDias = vConceptos("DNOM").Total + vConceptos("DPEND").Total
             '...........................................
-            mBASEDT113 = CDbl(IIf(mDias > 0, vConceptos("PGR1").Total / (mDias) * mDiasProyecta, 0))
             ' Unlike d_51_ISPT_ProyectaDiasFijos, a captured PGR1 is still projected by days.
             If vConceptos("PGR1").Cap1 <> 0 Then
                 vConceptos("PGR1").Total = vConceptos("PGR1").Cap1
-                mBASEDT113 = CDbl(IIf(mDias > 0, vConceptos("PGR1").Total / (mDias) * mDiasProyecta, 0))
             ElseIf vConceptos("PGR1").Cap2 <> 0 Then
                 vConceptos("PGR1").Total = vConceptos("PGR1").Cap2
-                mBASEDT113 = CDbl(IIf(mDias > 0, vConceptos("PGR1").Total / (mDias) * mDiasProyecta, 0))
             ElseIf vConceptos("PGR1").Cap3 <> 0 Then
                 vConceptos("PGR1").Total = vConceptos("PGR1").Cap3
-                mBASEDT113 = CDbl(IIf(mDias > 0, vConceptos("PGR1").Total / (mDias) * mDiasProyecta, 0))
             End If
+            mBASEDT113 = CDbl(IIf(mDias > 0, vConceptos("PGR1").Total / (mDias) * mDiasProyecta, 0))
             TablaISPT = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(mBASEDT113)
             TablaCreditos = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(mBASEDT113)
             TablaSubsidios = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos115(mBASEDT113)

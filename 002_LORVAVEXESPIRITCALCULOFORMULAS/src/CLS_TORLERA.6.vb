@@ -591,21 +591,17 @@ Partial Public Class CLS_TORLERA
                 ' the full day set.
                 DiasImpuesto = .Item("DNOM").Total + .Item("DPEND").Total
 
-                ' Example: PGR1 3000 over 7 days gives 3000 / 7 * 30.4166 = 13035.69 as the
-                ' monthly base.
-                ISR_Proy = If(DiasImpuesto <> 0, .Item("PGR1").Total / DiasImpuesto * DiasMensuales, 0)
-
                 '***** IMPUESTOS ***** '
                 If .Item("PGR1").Cap1 <> 0 Then
                     .Item("PGR1").Total = .Item("PGR1").Cap1
-                    ISR_Proy = If(DiasImpuesto <> 0, .Item("PGR1").Total / DiasImpuesto * DiasMensuales, 0)
                 ElseIf .Item("PGR1").Cap2 <> 0 Then
                     .Item("PGR1").Total = .Item("PGR1").Cap2
-                    ISR_Proy = If(DiasImpuesto <> 0, .Item("PGR1").Total / DiasImpuesto * DiasMensuales, 0)
                 ElseIf .Item("PGR1").Cap3 <> 0 Then
                     .Item("PGR1").Total = .Item("PGR1").Cap3
-                    ISR_Proy = If(DiasImpuesto <> 0, .Item("PGR1").Total / DiasImpuesto * DiasMensuales, 0)
                 End If
+                ' Example: PGR1 3000 over 7 days gives 3000 / 7 * 30.4166 = 13035.69 as the
+                ' monthly base.
+                ISR_Proy = If(DiasImpuesto <> 0, .Item("PGR1").Total / DiasImpuesto * DiasMensuales, 0)
 
 
                 Dim ImpuestoTabla = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(ISR_Proy)

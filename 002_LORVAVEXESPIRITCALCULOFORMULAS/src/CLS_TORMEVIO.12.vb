@@ -173,7 +173,7 @@ Partial Public Class CLS_TORMEVIO
         Try
             Dim mCONCEPTO As CLS_CONCEPTO
             For Each mCONCEPTO In mCONCEPTOS
-                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim & ",") <> 0 Then
+                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) <> 0 Then
                 End If
             Next
         Catch ex As Exception

@@ -436,7 +436,6 @@ Partial Public Class CLS_TORMEVIO : Implements I_FORMULARIO
                                 If Horas_FALTA >= Monto_Tope_Aguinaldo Then
 
                                     .Item("EX10").Total += Monto_Tope_Aguinaldo
-                                    .Item("PGR1").Total += ConceptoHDos(2)
                                     .Item("10").Exento += Monto_Tope_Aguinaldo
                                     .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                                     Monto_Tope_Aguinaldo = 0

@@ -227,11 +227,11 @@ Partial Public Class CLS_TORMEVIO
                                 ' may exempt up to the full 15-day cap.
                                 If SMGP > mCONCEPTOS.Item("21").Total Then
                                     mCONCEPTOS.Item("EX21").Total = mCONCEPTOS.Item("21").Total
+                                    mCONCEPTOS.Item("PGR1").Total += (mCONCEPTOS.Item("21").Total - SMGP)
                                     mCONCEPTOS.Item("21").Exento = mCONCEPTOS.Item("21").Total
                                     mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
                                 Else
                                     mCONCEPTOS.Item("EX21").Total = SMGP
-                                    mCONCEPTOS.Item("PGR1").Total += (mCONCEPTOS.Item("21").Total - SMGP)
                                     mCONCEPTOS.Item("21").Exento = SMGP
                                     mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
                                 End If
@@ -322,11 +322,11 @@ Partial Public Class CLS_TORMEVIO
                         Else
                             If SMGP > mCONCEPTOS("21").Total Then
                                 mCONCEPTOS.Item("EX21").Total = mCONCEPTOS("21").Total
+                                mCONCEPTOS.Item("PGR1").Total += (mCONCEPTOS.Item("21").Total - SMGP)
                                 mCONCEPTOS.Item("21").Exento = mCONCEPTOS.Item("21").Total
                                 mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
                             Else
                                 mCONCEPTOS.Item("EX21").Total = SMGP
-                                mCONCEPTOS.Item("PGR1").Total += (mCONCEPTOS.Item("21").Total - SMGP)
                                 mCONCEPTOS.Item("21").Exento = SMGP
                                 mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
                             End If
@@ -526,11 +526,11 @@ Partial Public Class CLS_TORMEVIO
                         Else
                             If SMGP > mCONCEPTOS("21").Total Then
                                 mCONCEPTOS.Item("EX21").Total = mCONCEPTOS("21").Total
+                                mCONCEPTOS.Item("PGR1").Total += (mCONCEPTOS.Item("21").Total - SMGP)
                                 mCONCEPTOS.Item("21").Exento = mCONCEPTOS.Item("21").Total
                                 mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
                             Else
                                 mCONCEPTOS.Item("EX21").Total = SMGP
-                                mCONCEPTOS.Item("PGR1").Total += (mCONCEPTOS.Item("21").Total - SMGP)
                                 mCONCEPTOS.Item("21").Exento = SMGP
                                 mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
                             End If

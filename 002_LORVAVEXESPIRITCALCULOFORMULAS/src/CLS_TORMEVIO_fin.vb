@@ -370,9 +370,8 @@ Public Class CLS_TORMEVIO_fin
                     End If
                 Else
                     If mFINIQUITO.ClaveFiniquito.Trim() <> "F09" Then
-                        ' Both day and month are 1, so the text converts to January 1 under
-                        ' any culture. The year is the leave year.
-                        Dim dbl_dato As Date = "01/01/" & mFINIQUITO.FechaBaja.Year.ToString
+                        ' January 1 of the leave year.
+                        Dim dbl_dato As Date = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                         ' A hire date after January 1 starts the count at the hire date.
                         If mFINIQUITO.FechaIngreso >= dbl_dato Then dbl_dato = mFINIQUITO.FechaIngreso
                         Dim tblAusentismosVigentes As DataTable = TRABAJADOR.GetAusentismos()

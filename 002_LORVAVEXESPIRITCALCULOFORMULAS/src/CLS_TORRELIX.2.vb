@@ -237,11 +237,10 @@ Partial Public Class CLS_TORRELIX
               'PARA EXENTO TOPE
               aEx = SubDobles(1)
 
-              ' When the exempt share reaches the remaining cap, only the cap is exempt and the
-              ' rest of the pay goes to PGR1. Otherwise PGR1 receives SubDobles(2).
+              ' When the exempt share reaches the remaining cap, only the cap is exempt and PGR1
+              ' is not increased here. PGR1 receives SubDobles(2) only in the Else branch.
               If aEx >= MontoEx Then
                 .Item("EX10").Total += MontoEx
-                .Item("PGR1").Total += SubDobles(0) - MontoEx
                 .Item("10").Exento += MontoEx
                 .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                 MontoEx = 0
@@ -314,7 +313,6 @@ Partial Public Class CLS_TORRELIX
               ' Changing the order of these blocks changes which concept keeps the exemption.
               If aEx >= MontoEx Then
                 .Item("EX18").Total += MontoEx
-                .Item("PGR1").Total += SubDes(0) - MontoEx
                 .Item("18").Exento += MontoEx
                 .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
                 MontoEx = 0

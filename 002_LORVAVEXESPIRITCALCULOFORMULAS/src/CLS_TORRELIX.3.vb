@@ -58,8 +58,9 @@ Partial Public Class CLS_TORRELIX
             ' 18 have to run before this one.
             SumTotExt = mCNTs.Item("10").Exento + mCNTs.Item("17").Exento + mCNTs.Item("18").Exento
             If SumTotExt > LimiteImss Then
-              mCNTs.Item("10C").Exento = System.Math.Max(0, LimiteImss - (SumTotExt))
-              mCNTs.Item("10C").Gravado = mCNTs.Item("10C").Total - mCNTs.Item("10C").Exento
+              ' 10, 17 and 18 already take the whole cap, so none of 10C is exempt.
+              mCNTs.Item("10C").Exento = 0
+              mCNTs.Item("10C").Gravado = mCNTs.Item("10C").Total
             End If
           End If
           ' These totals accumulate, so running the formula twice for the same worker and period

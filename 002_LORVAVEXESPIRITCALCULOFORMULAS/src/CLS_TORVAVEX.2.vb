@@ -313,7 +313,6 @@ Partial Public Class CLS_TORVAVEX
                             ' reaching it leaves nothing for holidays or rest days that week.
                             If Resultado >= ExentoDom Then
                                 .Item("EX10").Total += ExentoDom
-                                .Item("PGR1").Total += nResultados(0) - ExentoDom
                                 .Item("10").Exento += ExentoDom
                                 .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                                 ExentoDom = 0

@@ -204,8 +204,9 @@ Partial Public Class CLS_TORVAVEX
                             ' their exemptions from an earlier pass are used.
                             ACUMULADO = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
                             If ACUMULADO > Nmax Then
-                                .Item("10C").Exento = Math.Max(0, Nmax - ACUMULADO)
-                                .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
+                                ' 10, 17 and 18 already take the whole cap, so none of 10C is exempt.
+                                .Item("10C").Exento = 0
+                                .Item("10C").Gravado = .Item("10C").Total
                             End If
                         End If
                         ' Percepciones Exentas

@@ -389,20 +389,17 @@ Partial Public Class CLS_TORVAVEX
 
             'Los calculos los realiza proporcionalmente a los dias del PERIODO (Quincenal|Semanal).
             diasLaborados = c("DNOM").Total + c("DPEND").Total
-            ' For example, PGR1 3000 over 15 days gives 3000 / 15 × 30.4166 ≈ 6083.32.
-            baseGravable = IIf(diasLaborados > 0, c("PGR1").Total / diasLaborados * DiasProyectar, 0)
 
             ' Unlike in ProyectaDiasFijos, a captured PGR1 is re-projected from the days worked.
             If c("PGR1").Cap1 <> 0 Then
                 c("PGR1").Total = c("PGR1").Cap1
-                baseGravable = IIf(diasLaborados > 0, c("PGR1").Total / diasLaborados * DiasProyectar, 0)
             ElseIf c("PGR1").Cap2 <> 0 Then
                 c("PGR1").Total = c("PGR1").Cap2
-                baseGravable = IIf(diasLaborados > 0, c("PGR1").Total / diasLaborados * DiasProyectar, 0)
             ElseIf c("PGR1").Cap3 <> 0 Then
                 c("PGR1").Total = c("PGR1").Cap3
-                baseGravable = IIf(diasLaborados > 0, c("PGR1").Total / diasLaborados * DiasProyectar, 0)
             End If
+            ' For example, PGR1 3000 over 15 days gives 3000 / 15 × 30.4166 ≈ 6083.32.
+            baseGravable = IIf(diasLaborados > 0, c("PGR1").Total / diasLaborados * DiasProyectar, 0)
 
             Dim Tabla113 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(baseGravable)
             Dim Tabla114 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(baseGravable)

@@ -496,8 +496,6 @@ Public Class CLS_TORVAVEX_fin
 
                 Dim mCont As Double = GetSalarioMinimo_(mTrab, periodo) * 15
 
-                col("PGR1").Total -= col("21").Gravado
-
                 If col("21").Total > mCont Then
                     col("EX21").Total = mCont
 

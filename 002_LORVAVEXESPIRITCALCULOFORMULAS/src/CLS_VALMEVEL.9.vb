@@ -111,7 +111,7 @@ Partial Public Class CLS_VALMEVEL
                            ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS)
         Try
             For Each mConc As LORVAVEX.ESPIRIT.CLS_CONCEPTO In mCONCEPTOS
-                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mConc.Clave.Trim & ",") Then
+                If InStr(gPARAMS02.ConceptosIETU, mConc.Clave.Trim) Then
                 End If
             Next
         Catch ex As Exception

@@ -549,12 +549,10 @@ Partial Public Class CLS_VALRERO : Implements I_FORMULARIO
                                 mConceptos.Item("21").Gravado = mConceptos.Item("21").Total - mConceptos.Item("21").Exento
                             Else
                                 ' With the yearly cap used up, 0.01 is still recorded as exempt
-                                ' and the rest of the total, never below 0, is taxable and
-                                ' added to PGR1.
+                                ' and the rest of the total, never below 0, is taxable.
                                 mConceptos.Item("EX21").Total = 0.01
                                 mConceptos.Item("21").Exento = 0.01
                                 mConceptos.Item("21").Gravado = Math.Max(mConceptos.Item("21").Total - mConceptos.Item("21").Exento, 0)
-                                mConceptos.Item("PGR1").Total += mConceptos.Item("21").Gravado
                             End If
                         End If
                     End With

@@ -397,7 +397,7 @@ Partial Public Class CLS_VELNENEX
         Dim mCON_NOM As CLS_CONCEPTO
         Try
             For Each mCON_NOM In mCONCEPTOS
-                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCON_NOM.Clave.Trim & ",") Then
+                If InStr(gPARAMS02.ConceptosIETU, mCON_NOM.Clave.Trim) Then
                 End If
             Next
         Catch ex As Exception

@@ -430,7 +430,6 @@ Partial Public Class CLS_VELNENEX
                         g11 = arQuercus11(2)
                         .Item("11").Cap1 += cap
                         .Item("11").Total += t11
-                        .Item("PGR1").Total += g11
                         .Item("11").Exento = 0
                         .Item("11").Gravado = .Item("11").Total - .Item("11").Exento
                     Else                                                                '6 HORAS_10_ANTERIOR_(POST)
@@ -455,7 +454,6 @@ Partial Public Class CLS_VELNENEX
                         arQuercus17 = SUB_FESTIVO_(mTRABAJADOR, mPERIODO, cap, arQuercus10(1), P_NOC_05_01)
                         .Item("17").Total = .Item("17").Cap2
                         .Item("EX17").Total += arQuercus17(1)
-                        .Item("PGR1").Total += arQuercus17(2)
                     Else
                         cap = mTMP_01.FestivoAnteriores
                         arQuercus17 = SUB_FESTIVO_(mTRABAJADOR, mPERIODO, cap, arQuercus10(1), P_NOC_05_01)

@@ -31,7 +31,7 @@ Partial Public Class CLS_VELNENEX_CV
         Try
             Dim tmpCONC As CLS_CONCEPTO
             For Each tmpCONC In mCONCEPTOS
-                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & tmpCONC.Clave.Trim & ",") <> 0 Then
+                If InStr(gPARAMS02.ConceptosIETU, tmpCONC.Clave.Trim) <> 0 Then
 
                 End If
             Next

@@ -62,7 +62,7 @@ Partial Public Class CLS_VELNOTRO : Implements I_FORMULARIO
                             End With
                             'Si el limite de exencion del trabajador es mayor que la exencion permitida, se toma el exento del igualando
                             If nt > LimDeExencion Then
-                                cTMP("10C").Exento = Max(0.0, LimDeExencion - nt)
+                                cTMP("10C").Exento = 0
                                 cTMP("10C").Gravado = cTMP("10C").Total - cTMP("10C").Exento
                             End If
                         End If

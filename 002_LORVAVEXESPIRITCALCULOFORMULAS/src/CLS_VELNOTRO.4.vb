@@ -161,7 +161,7 @@ Partial Public Class CLS_VELNOTRO
                 lintREGION_PROP = mTRABAJADOR.f_pvaca
 
                 'SI PAGO DE GRATIFICACION ES ANUAL Y LA FECHA DE ALTA ES ANTERIOR A LA DECLARADA EN PARAMETROS
-                If lbolFLAG_MES = True And ldteFRM_DO < ldteFHA_DO And ldteFHA_DO <= CDate(ldteFHA_AO) And ldteFHA_AF >= CDate(ldteFHA_AO) Then
+                If lbolFLAG_MES = True And ldteFRM_DO < ldteFHA_DO And ldteFHA_DO <= ldteFHA_AO And ldteFHA_AF >= ldteFHA_AO Then
 
                     lintDias = DateDiff(DateInterval.Day, ldteFRM_DO, mPERIODO.FechaInicial.AddMonths(-2)) / 365
 

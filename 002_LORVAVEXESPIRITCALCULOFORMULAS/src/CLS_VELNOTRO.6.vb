@@ -489,18 +489,15 @@ Partial Public Class CLS_VELNOTRO
             ' Period days are DNOM plus DPEND.
             lDNOMC1 = lConceptos("DNOM").Total + lConceptos("DPEND").Total
 
-            ' Example: PGR1 1400 over 14 days: 100 * 30.4166 = 3041.66.
-            mSBC = IIf(lDNOMC1 <> 0, (lConceptos("PGR1").Total / lDNOMC1) * mDias, 0)
             If lConceptos("PGR1").Cap1 <> 0 Then
                 lConceptos("PGR1").Total = lConceptos("PGR1").Cap1
-                mSBC = IIf(lDNOMC1 <> 0, (lConceptos("PGR1").Total / lDNOMC1) * mDias, 0)
             ElseIf lConceptos("PGR1").Cap2 <> 0 Then
                 lConceptos("PGR1").Total = lConceptos("PGR1").Cap2
-                mSBC = IIf(lDNOMC1 <> 0, (lConceptos("PGR1").Total / lDNOMC1) * mDias, 0)
             ElseIf lConceptos("PGR1").Cap3 <> 0 Then
                 lConceptos("PGR1").Total = lConceptos("PGR1").Cap3
-                mSBC = IIf(lDNOMC1 <> 0, (lConceptos("PGR1").Total / lDNOMC1) * mDias, 0)
             End If
+            ' Example: PGR1 1400 over 14 days: 100 * 30.4166 = 3041.66.
+            mSBC = IIf(lDNOMC1 <> 0, (lConceptos("PGR1").Total / lDNOMC1) * mDias, 0)
 
             Dim mTI1 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(mSBC)
             Dim mTI2 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(mSBC)

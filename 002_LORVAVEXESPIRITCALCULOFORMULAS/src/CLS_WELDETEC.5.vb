@@ -148,17 +148,6 @@ Partial Public Class CLS_WELDETEC
                         PrimaDominical = (gConceptos("10").Total + gConceptos("19").Total + gConceptos("18").Total + gConceptos("17").Total + gConceptos("45").Total) / mTRABAJADOR.DiasTrabajados
                         'Salario Integrado de la Nomina Actual
                         SBC = mTRABAJADOR.SueldoIntegrado
-                        drPORCIMSS = dbPORCIMSS.Select("FECHA<=#" & gPeriodo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
-                        If drPORCIMSS.Length > 0 Then
-                            Dim rPORCIMSS As DataRow = drPORCIMSS(0)
-                            TasaRetiro = IIf(Not IsDBNull(rPORCIMSS("cpt")), rPORCIMSS("cpt"), 0)
-                            TasaPatronal = IIf(Not IsDBNull(rPORCIMSS("pdt")), rPORCIMSS("pdt"), 0)
-                            TasaMaternidad = IIf(Not IsDBNull(rPORCIMSS("crpt")), rPORCIMSS("crpt"), 0)
-                            TasaEnfermedad = IIf(Not IsDBNull(rPORCIMSS("ivt")), rPORCIMSS("ivt"), 0)
-                            TasaInvalidez = IIf(Not IsDBNull(rPORCIMSS("cvt")), rPORCIMSS("cvt"), 0)
-                            CVST = IIf(Not IsDBNull(rPORCIMSS("cvst")), rPORCIMSS("cvst"), 0)
-                            IVST = IIf(Not IsDBNull(rPORCIMSS("ivst")), rPORCIMSS("ivst"), 0)
-                        End If
                         DiasPeriodo = DiasMovimientoPeriodo
                         ' Absence days are already counted in the first part.
                         DiasAusentis = 0

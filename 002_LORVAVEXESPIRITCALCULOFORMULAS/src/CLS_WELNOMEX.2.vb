@@ -445,7 +445,8 @@ Partial Public Class CLS_WELNOMEX
             ' period's year falls inside the period. The anniversary is built as a date from
             ' the period's year and the hire month and day, whatever the culture. Outside this
             ' window no premium is computed.
-            If dtFechaBase < oPer.FechaInicial And oPer.FechaInicial <= New Date(oPer.Ejercicio, dtFechaBase.Month, dtFechaBase.Day) And oPer.FechaFinal >= New Date(oPer.Ejercicio, dtFechaBase.Month, dtFechaBase.Day) Then
+            Dim dtAniversario As Date = New Date(oPer.Ejercicio, dtFechaBase.Month, dtFechaBase.Day)
+            If dtFechaBase < oPer.FechaInicial And oPer.FechaInicial <= dtAniversario And oPer.FechaFinal >= dtAniversario Then
                 ' Seniority is counted to two months before the period start, truncated to
                 ' whole years, plus one. Hired 15/3/2018 with a period starting 10/3/2024:
                 ' 2127 days / 365 = 5.83, which becomes 5, then 6.

@@ -119,26 +119,6 @@ Partial Public Class CLS_ZENRANOR
                             End If
                         End If
                     End If
-
-                    ' This second CATORCENAL block runs after the one above and sets the final
-                    ' IMP1 total. Off month end it prorates the tax less the accumulated IMP1,
-                    ' as the block above does.
-                    If mPER.Categoria = "CATORCENAL" Then
-                        If mPER.IsMesFin = True Then
-                            If iTotalPercepcionesReales + dTotalPercepcionesProyectadas = 0 Then
-                                mCONCEP("IMP1").Total = 0
-                            Else
-                                mCONCEP("IMP1").Total = (mImpusto - (mMANU("IMP1").AcumuladoMensual))
-                            End If
-
-                        Else
-                            If iTotalPercepcionesReales + dTotalPercepcionesProyectadas = 0 Then
-                                mCONCEP("IMP1").Total = 0
-                            Else
-                                mCONCEP("IMP1").Total = ((mImpusto - (mMANU("IMP1").AcumuladoMensual)) / dDiasPendientes) * dTotalPercepcionesProyectadas
-                            End If
-                        End If
-                    End If
                 End If
 
                 If mCONCEP("CRED").Capturado = True Then
@@ -152,25 +132,6 @@ Partial Public Class CLS_ZENRANOR
                     ' reversed as a negative CRED.
                     If fLimiteCred > 0 Then
                         'prorrateo
-                        If mPER.Categoria = "CATORCENAL" Then
-                            If mPER.IsMesFin = True Then
-                                If iTotalPercepcionesReales + dTotalPercepcionesProyectadas = 0 Then
-                                    mCONCEP("CRED").Total = 0
-                                Else
-                                    mCONCEP("CRED").Total = (fLimiteCred - (mMANU("CRED").AcumuladoMensual))
-                                End If
-
-                            Else
-                                If iTotalPercepcionesReales + dTotalPercepcionesProyectadas = 0 Then
-                                    mCONCEP("CRED").Total = 0
-                                Else
-                                    mCONCEP("CRED").Total = ((fLimiteCred - (mMANU("CRED").AcumuladoMensual)) / dDiasPendientes) * dTotalPercepcionesProyectadas
-                                End If
-                            End If
-                        End If
-
-                        ' This second block likewise sets the final CRED total. Off month end it
-                        ' prorates the table credit less the accumulated CRED.
                         If mPER.Categoria = "CATORCENAL" Then
                             If mPER.IsMesFin = True Then
                                 If iTotalPercepcionesReales + dTotalPercepcionesProyectadas = 0 Then

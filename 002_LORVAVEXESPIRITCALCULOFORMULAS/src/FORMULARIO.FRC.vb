@@ -459,8 +459,6 @@ Partial Public Class CLS_FLAMENCO
                 MontoExentoHrs17_01 = Descansos_(1)
                 H01Pendientes = Descansos_(2)
 
-                Descansos_ = SUB_DESCANSO_(mTRABAJADOR, mPERIODO, HorasExtraEntre, HorasExtrasDobles_(1) + Festivo_(1), Exentos17_18)
-
                 With mCONCEPTOS
                     .Item("18").Cap1 += HorasExtraEntre
                     .Item("18").Total += Descansos_(0)

@@ -146,18 +146,6 @@ Partial Public Class CLS_VELNENEX
 
                 SDIVigente = mT.SueldoIntegrado
 
-                gdrPorcImss = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mP.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
-                If gdrPorcImss.Length > 0 Then
-                    mDR = gdrPorcImss(0)
-                    cpt = IIf(IsDBNull(mDR("cpt")) = False, mDR("cpt"), 0)
-                    pdt = IIf(IsDBNull(mDR("pdt")) = False, mDR("pdt"), 0)
-                    crpt = IIf(IsDBNull(mDR("crpt")) = False, mDR("crpt"), 0)
-                    ivt = IIf(IsDBNull(mDR("ivt")) = False, mDR("ivt"), 0)
-                    cvt = IIf(IsDBNull(mDR("cvt")) = False, mDR("cvt"), 0)
-                    CVTST = IIf(IsDBNull(mDR("cvst")) = False, mDR("cvst"), 0)
-                    IVTST = IIf(IsDBNull(mDR("ivst")) = False, mDR("ivst"), 0)
-                End If
-
 
                 mNumDias = CType(mVigenteDias, Integer)
                 ' Absence days are already counted in the first segment.

@@ -597,8 +597,6 @@ Public Class CLS_IXRALIO_fin
                     mCTOP.Total = 0
                 End If
                 mCTOP.Exento = mCTOP.Total
-                ' A captured 44A adds to the EX44 that p_44 set.
-                mCONCEPTOS.Item("EX44").Total += mCTOP.Exento
             Else
                 If mSALDOS.Item("54A") IsNot Nothing Then
                     mCTOP.Total = mSALDOS.Item("54A").Saldo
@@ -606,9 +604,9 @@ Public Class CLS_IXRALIO_fin
                 End If
                 mCTOP.Total += mCONCEPTOS.Item("42").Total
                 mCTOP.Exento += mCONCEPTOS.Item("42").Total
-                ' This adds to the EX44 set by p_44 instead of replacing it.
-                mCONCEPTOS.Item("EX44").Total += mCTOP.Exento
             End If
+            ' 44A, captured or not, adds to the EX44 that p_44 set instead of replacing it.
+            mCONCEPTOS.Item("EX44").Total += mCTOP.Exento
 
         Catch ex As Exception
             MessageBox.Show("p_44A_LiquidacionFondoAhorroEmpresa : " & ex.Message)
@@ -1034,10 +1032,6 @@ Public Class CLS_IXRALIO_fin
         Dim mTRAB As CLS_TRABAJADORc
         Dim mPERI As CLS_PERIODO
         Dim mAusentismos As DataTable
-        Dim FechaIni As Date
-        Dim FechaFin As Date
-        Dim Ano As Integer
-        Dim MES As Integer
         Dim NO_DIAS_AUS As Integer
         Dim drs() As DataRow
         Dim SQL As String
@@ -1047,17 +1041,6 @@ Public Class CLS_IXRALIO_fin
             mTRAB = mTRABAJADOR
             mCTOS = mCONCEPTOS
             mPERI = mPERIODO
-
-            MES = CInt(mPERI.FechaCorteFinal.Month.ToString) - 1
-            Ano = mPERI.FechaCorteFinal.Year.ToString
-
-            If MES <= 0 Then
-                MES = 12
-                Ano = Ano - 1
-            End If
-
-            FechaIni = New Date(Ano, MES, 23)
-            FechaFin = New Date(mPERI.FechaCorteFinal.Year, mPERI.FechaCorteFinal.Month, 22)
 
             mAusentismos = mTRAB.GetAusentismos()
             If mAusentismos IsNot Nothing Then

@@ -35,7 +35,8 @@ Partial Public Class CLS_CALDENOR2_029
 
                 DatosGravado(0) = TRABAJADOR.SueldoDiario * 2 * Dias 'Total a Pagar
                 ' This compares against the minimum wage even when ExentoUMA selects the UMA for
-                ' the cap. At or below it the whole total is exempt, and (2) stays zero.
+                ' the cap. At or below it the whole total is exempt, and (2) is zero unless the
+                ' shared-cap check below makes part of it taxable.
                 If TRABAJADOR.SueldoDiario <= gPARAMS02.SalarioMinimoDf Then
                     DatosGravado(1) = DatosGravado(0)
                     DatosGravado(3) = DatosGravado(0)

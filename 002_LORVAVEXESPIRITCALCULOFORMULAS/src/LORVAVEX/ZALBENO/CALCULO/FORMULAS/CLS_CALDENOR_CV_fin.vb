@@ -564,9 +564,9 @@ Public Class CLS_CALDENOR_CV_fin
             TopeMontoDiario = IIf(TopeMontoDiario < 0, 0, TopeMontoDiario)
 
 
-            ' A total above the remaining ceiling gets the ceiling exempt, and a total below it is
-            ' fully exempt. A spent ceiling leaves everything taxable. Concept 30 is not added to
-            ' PGR1 here.
+            ' A total above the remaining ceiling gets the ceiling exempt, and a total at or below
+            ' it is fully exempt. A spent ceiling leaves everything taxable. Concept 30 is not
+            ' added to PGR1 here.
             If CONCEPTOS.Item("30").Total > TopeMontoDiario And TopeMontoDiario > 0 Then
                 CONCEPTOS.Item("EX30").Total = TopeMontoDiario
                 CONCEPTOS.Item("30").Exento = TopeMontoDiario

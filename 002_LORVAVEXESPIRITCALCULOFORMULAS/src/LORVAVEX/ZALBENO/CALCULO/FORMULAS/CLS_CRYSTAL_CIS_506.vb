@@ -33,8 +33,8 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     ' Example: SueldoDiario 300 and Dias 1.5 give 900.
                     mRES(0) = (mTRAB.SueldoDiario * 2) * Dias 'TOTAL POR PAGAR
 
-                    ' At or below the daily reference the whole amount is exempt and index 2 stays
-                    ' 0.
+                    ' At or below the daily reference the whole amount is exempt, and index 2 is 0
+                    ' unless the shared-cap check below makes part of it taxable.
                     If mTRAB.SueldoDiario <= UMA Then
                         mRES(1) = mRES(0) ' EXENTO
                         mRES(3) = mRES(0)

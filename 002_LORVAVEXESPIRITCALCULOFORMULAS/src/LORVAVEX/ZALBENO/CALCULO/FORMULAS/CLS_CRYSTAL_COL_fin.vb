@@ -1507,16 +1507,6 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                 Dim mROW() As DataRow
 
 
-                Dim C1 As Integer = CInt(Mper.FechaCorteFinal.Month.ToString()) - 1
-                Dim Y1 As Integer = CInt(Mper.FechaCorteFinal.Year.ToString())
-                If C1 <= 0 Then
-                    C1 = 12
-                    Y1 = Y1 - 1
-                End If
-
-                Dim txtFecha1 As Date = New Date(Y1, C1, 23)
-                Dim txtFecha2 As Date = New Date(Mper.FechaCorteFinal.Year, Mper.FechaCorteFinal.Month, 22)
-
                 Dim mDIAS_AUSENTISMO As Integer
 
                 Dim mTABLE As DataTable = mTRABAJADOR_.GetAusentismos

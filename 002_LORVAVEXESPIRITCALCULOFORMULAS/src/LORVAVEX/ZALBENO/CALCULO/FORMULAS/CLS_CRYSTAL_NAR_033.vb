@@ -29,7 +29,6 @@ Partial Public Class CLS_CRYSTAL_NAR_033
             Dim InvValidez, Cesantia As Double                      'Invalidez y Vida (Cesantia y Vida)
             Dim RiesgoTrabajo, Guarderias As Integer
             Dim DiasTrabajador As Integer                           'Días que trabajó el trabajador y que afectan a la operación
-            Dim DiasIncapacidad As Integer                          'Días incapacidades y maternidad para formula de IMSS
             Dim DiasAusencias As Integer                            'Días ausencias
             Dim tDiasIncapacidad As Integer                         'Total de días de incapacidad en el periodo
             Dim DiasDefinitivoPrimaSeg As Integer

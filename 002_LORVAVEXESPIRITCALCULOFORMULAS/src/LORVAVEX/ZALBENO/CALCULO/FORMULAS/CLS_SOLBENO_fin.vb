@@ -472,9 +472,7 @@ SALIR:
                     If mFINIQUITO.ClaveFiniquito.Trim() <> "F09" Then
                         Dim vPorcentajeAguinaldo As Double
                         Dim vDiasAguinaldoAcumulado As Integer
-                        ' "01/01/" reads as 1 January whether the culture puts the day or the
-                        ' month first.
-                        vFechaUltimoAniversario = CDate("01/01/" & mFINIQUITO.FechaBaja.Year.ToString)
+                        vFechaUltimoAniversario = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                         If mFINIQUITO.FechaIngreso >= vFechaUltimoAniversario Then
                             vFechaUltimoAniversario = mFINIQUITO.FechaIngreso
                         End If

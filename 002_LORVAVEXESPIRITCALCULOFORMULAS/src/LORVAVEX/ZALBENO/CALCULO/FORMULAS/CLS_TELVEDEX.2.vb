@@ -132,7 +132,7 @@ Partial Public Class CLS_TELVEDEX
                     End If
 
                     ' Only a whole key of ConceptosIETU matches.
-                    If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim & ",") Then
+                    If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", mCADENA) Then
                         .Item("BIETU").Total += mCONCEPTO.Total
                     End If
 
@@ -251,7 +251,7 @@ Partial Public Class CLS_TELVEDEX
 
             For Each mCONCEPTO In mCONCEPTOS
 
-                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim & ",") Then
+                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
                     With mCONCEPTOS
                     End With
                 End If
