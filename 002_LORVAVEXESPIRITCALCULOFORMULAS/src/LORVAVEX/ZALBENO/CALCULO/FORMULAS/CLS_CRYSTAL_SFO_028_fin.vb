@@ -356,10 +356,9 @@ Public Class CLS_CRYSTAL_SFO_028_fin
                         ' Seniority in whole years, counted inclusively from hire to termination.
                         cANTIGUEDAD = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja, _
                                                   FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
-                        ' The quotient is rounded when stored in the Integer. 547 days gives 1
-                        ' year and 548 days (1.501) gives 2, so the truncation on the next line
-                        ' sees a whole number.
-                        cANTIGUEDAD = cANTIGUEDAD / 365 'antigudad cerrada o entera
+                        ' Integer division drops the fraction. 547 days and 548 days (1.501) both
+                        ' give 1 year, so the truncation on the next line sees a whole number.
+                        cANTIGUEDAD = cANTIGUEDAD \ 365 'antigudad cerrada o entera
                         cANTIGUEDAD = Convert.ToInt32(Decimal.Truncate(cANTIGUEDAD))
                         ' Less than one year is treated as 1 year for the table lookup.
                         cANTIGUEDAD = IIf(cANTIGUEDAD <= 0, 1, cANTIGUEDAD)
@@ -420,12 +419,14 @@ Public Class CLS_CRYSTAL_SFO_028_fin
             Dim cFINIQUITO As CLS_FINIQUITO = mFINIQUITO
             Dim dRegistros() As DataRow
 
-            Dim uVACACIONES As Integer = 0
-            Dim uPRESTACION As Integer = 0
-            Dim uDURACION As Integer = 0
+            Dim uVACACIONES As Double = 0
+            Dim uPRESTACION As Double = 0
+            Dim uDURACION As Double = 0
 
             If cCONCEPTOS.Item("20B").Capturado Then
                 uVACACIONES = cCONCEPTOS.Item("20B").Cap1
+                uPRESTACION = cCONCEPTOS.Item("20B").Cap2
+                uDURACION = cCONCEPTOS.Item("20B").Cap3
             Else
                 ' The balance table is read only when PagaVac is exactly "SI". Single quotes in
                 ' the key are doubled so the Select filter parses.
@@ -445,14 +446,13 @@ Public Class CLS_CRYSTAL_SFO_028_fin
                 End If
             End If
 
-            ' In the captured path PRESTACION and DURACION are still 0, so Cap2 and Cap3 are
-            ' overwritten with 0.
+            ' In the captured path PRESTACION and DURACION come from Cap2 and Cap3, so they keep
+            ' their captured values.
             cCONCEPTOS.Item("20B").Cap1 = uVACACIONES
             cCONCEPTOS.Item("20B").Cap2 = uPRESTACION
             cCONCEPTOS.Item("20B").Cap3 = uDURACION
 
-            ' uVACACIONES is an Integer, so a captured 2.5 days is stored as 2 (round half to
-            ' even), and 2 * 400 = 800.
+            ' uVACACIONES keeps fractional days, so a captured 2.5 days gives 2.5 * 400 = 1000.
             cCONCEPTOS.Item("20B").Total = uVACACIONES * cTRABAJADOR.SueldoDiario
 
             cCONCEPTOS.Item("20B").Exento = 0.0
@@ -533,9 +533,8 @@ Public Class CLS_CRYSTAL_SFO_028_fin
 
             Else
                 If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
-                    ' The start is January 1 of the year on the machine clock, not of the
-                    ' termination year.
-                    dAniversario = CDate("01/01/" & Date.Now.Year.ToString)
+                    ' The start is January 1 of the termination year.
+                    dAniversario = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                     ' A worker hired this year counts from the hire date.
                     If mFINIQUITO.FechaIngreso >= dAniversario Then
                         dAniversario = mFINIQUITO.FechaIngreso
@@ -575,7 +574,7 @@ Public Class CLS_CRYSTAL_SFO_028_fin
                         Dim cANTIGUEDAD As Integer
                         cANTIGUEDAD = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja, _
                                                   FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
-                        cANTIGUEDAD = cANTIGUEDAD / 365 'antigudad cerrada o entera
+                        cANTIGUEDAD = cANTIGUEDAD \ 365 'antigudad cerrada o entera
                         cANTIGUEDAD = Convert.ToInt32(Decimal.Truncate(cANTIGUEDAD))
                         cANTIGUEDAD = IIf(cANTIGUEDAD <= 0, 1, cANTIGUEDAD)
 
@@ -610,14 +609,14 @@ Public Class CLS_CRYSTAL_SFO_028_fin
             uEXENTA_UMAS = IIf(uEXENTA_UMAS < 0, 0, uEXENTA_UMAS)
 
             ' A total of 2400 against 2000 remaining gives 2000 exempt and 400 taxable. A total
-            ' exactly equal to the remaining exemption matches no branch, so EX30, Exento and
-            ' Gravado keep their previous values. The taxable part is not added to PGR1 here.
+            ' exactly equal to the remaining exemption is fully exempt. The taxable part is not
+            ' added to PGR1 here.
             If cCONCEPTOS.Item("30").Total > uEXENTA_UMAS And uEXENTA_UMAS > 0.0 Then
                 cCONCEPTOS.Item("EX30").Total = uEXENTA_UMAS
                 cCONCEPTOS.Item("30").Exento = uEXENTA_UMAS
                 cCONCEPTOS.Item("30").Gravado = cCONCEPTOS.Item("30").Total - _
                                                 cCONCEPTOS.Item("30").Exento
-            ElseIf cCONCEPTOS.Item("30").Total < uEXENTA_UMAS And uEXENTA_UMAS > 0.0 Then
+            ElseIf cCONCEPTOS.Item("30").Total <= uEXENTA_UMAS And uEXENTA_UMAS > 0.0 Then
                 cCONCEPTOS.Item("EX30").Total = cCONCEPTOS.Item("30").Total
                 cCONCEPTOS.Item("30").Exento = cCONCEPTOS.Item("30").Total
                 cCONCEPTOS.Item("30").Gravado = cCONCEPTOS.Item("30").Total - _
@@ -673,11 +672,10 @@ Public Class CLS_CRYSTAL_SFO_028_fin
                         cCONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                     Else
                         If mFINIQUITO.IndemnizacionMeses <> 0.0 Then
-                            ' The check is on IndemnizacionMeses, but the days come from
-                            ' AntiguedadMeses * 30. With 3 months and 400 a day, that is 90 days
-                            ' and 36000.
-                            cCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            cCONCEPTO.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                            ' The days come from IndemnizacionMeses * 30. With 3 months and 400 a
+                            ' day, that is 90 days and 36000.
+                            cCONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            cCONCEPTO.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                         Else
                             If mFINIQUITO.IndeminizacionDias <> 0.0 Then
                                 cCONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
@@ -698,8 +696,8 @@ Public Class CLS_CRYSTAL_SFO_028_fin
                         cCONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                     Else
                         If mFINIQUITO.IndemnizacionMeses <> 0.0 Then
-                            cCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            cCONCEPTO.Total = mFINIQUITO.AntiguedadMeses * 30 * cCONCEPTO.Cap3
+                            cCONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            cCONCEPTO.Total = mFINIQUITO.IndemnizacionMeses * 30 * cCONCEPTO.Cap3
                         Else
                             If mFINIQUITO.IndeminizacionDias <> 0.0 Then
                                 cCONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
@@ -1308,7 +1306,7 @@ Public Class CLS_CRYSTAL_SFO_028_fin
             cCONCEPTOS = mCONCEPTOS
 
             ' Captured priority is Cap1, then Cap2, then Cap3. Without a capture, Total is set
-            ' only when a "49Y" balance exists.
+            ' only when a "64" balance exists.
             If cCONCEPTO.Capturado Then
                 If cCONCEPTO.Cap1 <> 0.0 Then
                     cCONCEPTO.Total = cCONCEPTO.Cap1
@@ -1321,7 +1319,7 @@ Public Class CLS_CRYSTAL_SFO_028_fin
 
                 End If
             Else
-                If Not mSALDOS.Item("49Y") Is Nothing Then
+                If Not mSALDOS.Item("64") Is Nothing Then
                     cCONCEPTO.Total = mSALDOS.Item("64").Saldo
                 End If
             End If
@@ -1432,9 +1430,10 @@ Public Class CLS_CRYSTAL_SFO_028_fin
                 If Not mSALDOS.Item("54") Is Nothing Then
 
                     ' Balance 54 plus 54A plus twice this period's 42, less what 54B already
-                    ' accumulated this year. 5000 + 5000 + 400 − 1000 = 9400. Only the existence
-                    ' of 54 is checked.
-                    cCONCEPTO.Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + cCONCEPTOS.Item("42").Total * 2 - uFondoAhorroAnual
+                    ' accumulated this year. 5000 + 5000 + 400 − 1000 = 9400. Balance 54A is
+                    ' added only when it exists.
+                    cCONCEPTO.Total = mSALDOS.Item("54").Saldo + cCONCEPTOS.Item("42").Total * 2 - uFondoAhorroAnual
+                    If Not mSALDOS.Item("54A") Is Nothing Then cCONCEPTO.Total = cCONCEPTO.Total + mSALDOS.Item("54A").Saldo
 
                 End If
             End If
@@ -1847,8 +1846,8 @@ Public Class CLS_CRYSTAL_SFO_028_fin
             Dim uAño As Integer = cPERIODO.FechaCorteFinal.Year.ToString
             If uMes <= 0 Then uMes = 12 : uAño = uAño - 1
 
-            Dim uFechaIni As Date = "23" & "/" & uMes & "/" & uAño
-            Dim uFechaFin As Date = "22" & "/" & cPERIODO.FechaCorteFinal.Month.ToString & "/" & cPERIODO.FechaCorteFinal.Year.ToString
+            Dim uFechaIni As Date = New Date(uAño, uMes, 23)
+            Dim uFechaFin As Date = New Date(cPERIODO.FechaCorteFinal.Year, cPERIODO.FechaCorteFinal.Month, 22)
 
             dSQL = cTRABAJADOR.GetAusentismos
 
