@@ -505,10 +505,10 @@ Partial Public Class CLS_CRYSTAL_SFO_504
             kTRABAJADOR = mTRABAJADOR
 
             ' Category "C" always counts a 30-day month. Others use the real length of the start
-            ' month, which scales the monthly amounts and flags 31-day months.
+            ' month, which scales the monthly amounts.
             LastDayFebrero = IIf(kTRABAJADOR.CategoriaFactor.Trim = "C", 30, DateTime.DaysInMonth(kPERIODO.FechaInicial.Year, kPERIODO.FechaInicial.Month))
             ' This is the same extra-day rule as in d_52_Imss, without the operacion check.
-            If LastDayFebrero = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin = True Then
+            If DateTime.DaysInMonth(kPERIODO.FechaInicial.Year, kPERIODO.FechaInicial.Month) = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin = True Then
                 If kTRABAJADOR.CategoriaFactor = "C" Then
                     If gPARAMS02.PagoConfianza = True Then
                         ValorBaseFaIncap = 1
