@@ -62,6 +62,7 @@ Partial Public Class CLS_CRYSTAL_SFO_504 : Implements I_FORMULARIO
                 If AcumEx + dblResul(3) > dblMontoExento Then
                     dblResul(1) = dblMontoExento - AcumEx
                     If dblResul(1) < 0 Then dblResul(1) = 0
+                    dblResul(2) = dblResul(0) - dblResul(1)
                     dblResul(3) = dblMontoExento
                 Else
                     dblResul(3) = AcumEx + dblResul(3)
@@ -132,6 +133,7 @@ Partial Public Class CLS_CRYSTAL_SFO_504 : Implements I_FORMULARIO
                 If AcumEx + dblResul(3) > dblMontoExento Then
                     dblResul(1) = dblMontoExento - AcumEx
                     If dblResul(1) < 0 Then dblResul(1) = 0
+                    dblResul(2) = dblResul(0) - dblResul(1)
                     dblResul(3) = dblMontoExento
                 Else
                     dblResul(3) = AcumEx + dblResul(3)
@@ -218,7 +220,8 @@ Partial Public Class CLS_CRYSTAL_SFO_504 : Implements I_FORMULARIO
                             dblMontoTotalExento = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
 
                             If dblMontoTotalExento > dblMontoExento Then
-                                .Item("10C").Exento = dblMontoExento - dblMontoTotalExento
+                                .Item("10C").Exento = 0
+                                .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
                             End If
 
                         End If
