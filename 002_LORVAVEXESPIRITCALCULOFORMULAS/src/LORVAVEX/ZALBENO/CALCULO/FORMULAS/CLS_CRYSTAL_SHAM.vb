@@ -588,7 +588,7 @@ SALE:
     End Function
     ''' <summary>
     ''' Totals into concept 49 the Total of every perception listed in ConceptosPrevisionSocial,
-    ''' then mirrors it into EX49.
+    ''' then sets EX49 to that total, limited to the minimum wage times the days.
     ''' </summary>
     Public Function c_49_PREVISION_SOCIAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
@@ -609,10 +609,9 @@ SALE:
             For Each Concepto As CLS_CONCEPTO In mCONCEPTOS
                 sClave = Concepto.Clave.Trim & ","
                 ' InStr gives the position of the key with its trailing comma, or 0 when absent;
-                ' And with the Boolean test keeps a nonzero result only when the concept type is
-                ' also "P". Keys are matched comma-terminated, so the last key in the list needs a
-                ' trailing comma as well.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, sClave) And Concepto.TipoConcepto.Trim = "P" Then
+                ' only concepts of type "P" are added. Keys are matched whole, between commas; the
+                ' list is wrapped in commas, so the last key needs no trailing comma.
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & sClave) > 0 And Concepto.TipoConcepto.Trim = "P" Then
                     ' The sum builds on whatever Total concept 49 already holds; it is not reset
                     ' here.
                     With CS("49")
@@ -621,8 +620,8 @@ SALE:
                 End If
             Next
 
-            ' EX49 takes the full 49 total.
-            CS("EX49").Total = CS("49").Total
+            ' EX49 takes the 49 total, limited to the minimum wage times the days.
+            CS("EX49").Total = Min(CS("49").Total, TOT)
 
         Catch ex As Exception
 
