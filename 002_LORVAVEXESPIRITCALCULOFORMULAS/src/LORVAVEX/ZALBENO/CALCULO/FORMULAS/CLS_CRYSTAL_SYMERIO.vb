@@ -166,7 +166,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
             Else
                 SalarioMin1 = gPARAMS02.SalarioMinimoZona
                 Salario16Dias = SalarioMin1 * 16
-                If ConcpetosCollection("31").Total <> 0 Then
+                If ConcpetosCollection("31").Total <> 0 And ConcpetosCollection("31").Total < Salario16Dias Then
                     ConcpetosCollection("08A").Total = Salario16Dias - ConcpetosCollection("31").Total
                 End If
 
@@ -564,10 +564,11 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
                 End If
 
                 ' The exempt part is cut to whatever remains of Tope after AcumEx, never below 0.
-                ' Example: AcumEx 400 and exempt 150 give 100. HRS(2) keeps its earlier value.
+                ' Example: AcumEx 400 and exempt 150 give 100. HRS(2) takes the rest of the gross.
                 If AcumEx + HRS(3) > Tope Then
                     HRS(1) = Tope - AcumEx
                     If HRS(1) < 0 Then HRS(1) = 0
+                    HRS(2) = HRS(0) - HRS(1)
 
                     HRS(3) = Tope
 
@@ -628,6 +629,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
                 If AcumEx + HRS(3) > Tope Then
                     HRS(1) = Tope - AcumEx
                     If HRS(1) < 0 Then HRS(1) = 0
+                    HRS(2) = HRS(0) - HRS(1)
 
                     HRS(3) = Tope
 
@@ -686,6 +688,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
                 If AcumEx + HRS(3) > Tope Then
                     HRS(1) = Tope - AcumEx
                     If HRS(1) < 0 Then HRS(1) = 0
+                    HRS(2) = HRS(0) - HRS(1)
 
                     HRS(3) = Tope
 
@@ -746,6 +749,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
                 If AcumEx + HRS(3) > Tope Then
                     HRS(1) = Tope - AcumEx
                     If HRS(1) < 0 Then HRS(1) = 0
+                    HRS(2) = HRS(0) - HRS(1)
 
                     HRS(3) = Tope
 
