@@ -59,8 +59,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO_518
                 End If
                 'Si el 50 esta capturado, pues ahi lo dejamos 
                 If wConceptos.Item("50").Cap1 <> 0 Then
-                    wConceptos.Item("50").Cap1 = wConceptos.Item("50").Cap1 - wConceptos.Item("CHEQ").Total
-                    wConceptos.Item("50").Total = wConceptos.Item("50").Cap1
+                    wConceptos.Item("50").Total = wConceptos.Item("50").Cap1 - wConceptos.Item("CHEQ").Total
                     wConceptos.Item("50").Capturado = True
                     wConceptos.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                 ElseIf wConceptos.Item("50").Cap2 <> 0 Then
@@ -69,8 +68,8 @@ Partial Public Class CLS_CRYSTAL_SYMERIO_518
                     wConceptos.Item("50").Total = wConceptos.Item("50").Cap3
                 Else
                     'Capturamos el complemento p/ deposito quincenal
-                    wConceptos.Item("50").Cap1 = wConceptos.Item("61").Total - wConceptos.Item("CHEQ").Total
-                    wConceptos.Item("50").Total = wConceptos.Item("50").Cap1
+                    wConceptos.Item("50").Cap1 = wConceptos.Item("61").Total
+                    wConceptos.Item("50").Total = wConceptos.Item("50").Cap1 - wConceptos.Item("CHEQ").Total
                     wConceptos.Item("50").Capturado = True
                     wConceptos.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                 End If
