@@ -85,8 +85,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                 icont = 0
                 ' Only consecutive rows with the same Semana are merged into one record keyed by
                 ' the week as text. The same week appearing again after a different week starts a
-                ' new record. Add runs on every row, including rows that only summed into an
-                ' existing record.
+                ' new record. Add runs only on the row that starts a new record.
                 For Each rsHorasExtra In mCONCEPTOSHrs
 
                     icont = icont + 1
@@ -113,7 +112,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
                     RsTiempoExtra.ClavePeriodo = rsHorasExtra.ClavePeriodo
                     RsTiempoExtra.Semana = rsHorasExtra.Semana
-                    oListHrsExtra.Add(RsTiempoExtra)
+                    If rsHorasExtra.Semana <> semanaAnterior Then oListHrsExtra.Add(RsTiempoExtra)
 
 
                     semanaAnterior = rsHorasExtra.Semana
@@ -138,9 +137,9 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     If rsHorasExtra.Semana <> semanaAnterior Then
                         acumEx = 0.0#
                     End If
-                    ' This is the count of raw rows read, not of weeks. SUB_FESTIVO_ replaces it,
+                    ' This is one week, the unit of each merged record. SUB_FESTIVO_ replaces it,
                     ' but SUB_DESCANSO_ multiplies its cap by it.
-                    acumExTmp = icont
+                    acumExTmp = 1
                     '4 veces
                     mDivisorHD = 36
                     'parte A despues de 3 veces
@@ -208,12 +207,12 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                         dblExentosDE = arrayFES(1)
 
                         ' Once any cap is left and there are holiday days with a nonzero total,
-                        ' the full exempt amount from SUB_FESTIVO_ is added, not clipped to the
+                        ' the exempt amount from SUB_FESTIVO_ is added, clipped to the
                         ' remaining Exentos. The cap then closes for the rest of the week.
                         If dblExentosDE >= Exentos Or (Exentos > 0.0# And oConceptos.Item("17").Total <> 0.0# And rsHorasExtra.FestivoActual > 0.0#) Then
                             If Exentos > 0 Then
-                                oConceptos.Item("EX17").Total += arrayFES(1)
-                                oConceptos.Item("17").Exento += arrayFES(1)
+                                oConceptos.Item("EX17").Total += Math.Min(arrayFES(1), Exentos)
+                                oConceptos.Item("17").Exento += Math.Min(arrayFES(1), Exentos)
 
                                 oConceptos.Item("17").Gravado = oConceptos.Item("17").Total - oConceptos.Item("17").Exento
                                 Exentos = 0.0#
@@ -305,7 +304,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                             oConceptos.Item("10C").Exento += arrayHF(1)
 
                             oConceptos.Item("10C").Gravado = oConceptos.Item("10C").Total - oConceptos.Item("10C").Exento
-                            Exentos = Exentos - arrayDES(1)
+                            Exentos = Exentos - arrayHF(1)
 
                             Exentos = IIf(Exentos <= 0.0#, 0, Exentos)
                         ElseIf oConceptos.Item("10C").Total <> 0.0# And (dblExentosDE >= 0.0#) Then
