@@ -362,7 +362,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_fin
                     mCONCEPTOS("21").Cap1 = 0
                     mCONCEPTOS("21").Capturado = False
                     Dim dias As Integer = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    dias = dias / 365
+                    dias = dias \ 365
                     dias = Decimal.Truncate(dias)
 
                     ' Service under one year uses the one-year row of the factor table.
@@ -535,9 +535,9 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_fin
             Else
 
                 If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
-                    ' The year starts on January 1 of the system clock's year, not the period's
-                    ' year. "01/01" parses the same whether the culture reads day or month first.
-                    Dim dia_inicial As Date = CDate("01/01/" & Date.Now.Year.ToString)
+                    ' The year starts on January 1 of the termination date's year, not the period's
+                    ' year.
+                    Dim dia_inicial As Date = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                     If mFINIQUITO.FechaIngreso >= dia_inicial Then dia_inicial = mFINIQUITO.FechaIngreso
 
                     'AUSENTISMOS----------------------------------------------
@@ -571,7 +571,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_fin
 
                 ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                     Dim dias As Integer = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    dias /= 365
+                    dias \= 365
                     dias = Decimal.Truncate(dias)
                     dias = IIf(dias <= 0, 1, dias)
 
@@ -666,8 +666,8 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_fin
                         cONCEPTO32.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         cONCEPTO32.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        cONCEPTO32.Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                        cONCEPTO32.Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                        cONCEPTO32.Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                        cONCEPTO32.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         cONCEPTO32.Cap1 = mFINIQUITO.IndeminizacionDias
                         cONCEPTO32.Total = (mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario)
@@ -680,8 +680,8 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_fin
                         cONCEPTO32.Cap1 = mFINIQUITO.AntiguedadMonto / cONCEPTO32.Cap3
                         cONCEPTO32.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        cONCEPTO32.Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                        cONCEPTO32.Total = (mFINIQUITO.AntiguedadMeses * 30) * cONCEPTO32.Cap3
+                        cONCEPTO32.Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                        cONCEPTO32.Total = (mFINIQUITO.IndemnizacionMeses * 30) * cONCEPTO32.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         cONCEPTO32.Cap1 = mFINIQUITO.IndeminizacionDias
                         cONCEPTO32.Total = (mFINIQUITO.IndeminizacionDias * cONCEPTO32.Cap3)
@@ -1202,7 +1202,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_fin
                 concepto44.Total = concepto44.Cap1
 
             Else
-                If Not mSALDOS("49Y") Is Nothing Then
+                If Not mSALDOS("64") Is Nothing Then
                     concepto44.Total = mSALDOS("64").Saldo
 
                 End If
@@ -1316,7 +1316,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_fin
                     ' The refund is both fund balances plus concept 42 counted twice (once for
                     ' each fund, as p_44 and p_44A do), less what 54B already discounted this
                     ' year. For example, 5000 + 5000 + 2 × 200 - 1000 gives 9400.
-                    concepto.Total = (mSALDOS("54").Saldo + mSALDOS("54A").Saldo) + mCONCEPTOS_("42").Total * 2 - acumuladoF
+                    concepto.Total = (mSALDOS("54").Saldo + If(mSALDOS("54A") Is Nothing, 0, mSALDOS("54A").Saldo)) + mCONCEPTOS_("42").Total * 2 - acumuladoF
                 End If
 
             End If
