@@ -187,10 +187,8 @@ Partial Public Class CLS_CRYSTAL_VTA
                         mAgui = 1
                     End If
 
-                    ' DateDiff by year counts calendar year boundaries crossed, not full years,
-                    ' and the +1 makes the first year 1. A hire late in one year reaches 2 early
-                    ' in the next.
-                    antiguedad = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+                    ' Completed years of service; the +1 makes the first year 1.
+                    antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                     ' The lookup needs an exact match on worker type and seniority. With no row
                     ' the factor stays 0, so the bonus and its exempt part are 0.
