@@ -736,7 +736,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                 If PERIODO.IsMesFin And CONCEPTOS("51A").Total < 0 Then
                     ' At month end the subsidy is scaled by the days counted over DIAS_SUBSIDIO.
                     ' Example: -400 with 21 of 28 days gives -400 / 28 × 21 = -300.
-                    CONCEPTOS("51A").Total = CONCEPTOS("51A").Total / DIAS_SUBSIDIO * (ANUALES("DVIG").AcumuladoMensual + ANUALES("SEPD").AcumuladoMensual + AUX1)
+                    CONCEPTOS("51A").Total = CONCEPTOS("51A").Total / DIAS_SUBSIDIO * (ANUALES("DVIG").AcumuladoMensual + ANUALES("SEPD").AcumuladoMensual + ANUALES("DVAC").AcumuladoMensual + AUX1)
 
                 End If
 
