@@ -53,7 +53,8 @@ Partial Public Class CLS_CRYSTAL_VTA
                                     otros_exentos = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
 
                                     If otros_exentos > Min5Vec Then
-                                        .Item("10C").Exento = Min5Vec - otros_exentos
+                                        .Item("10C").Exento = 0
+                                        .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
                                     End If
 
                                 End If
@@ -171,8 +172,8 @@ Partial Public Class CLS_CRYSTAL_VTA
 
                                     ' Leaving here keeps Total at the zero set above and skips the
                                     ' exempt and taxable split at the end.
-                                    If InStr(gPARAMS02.NoPagaFondoDepto, mTRABAJADOR.ClaveDepartamento.Trim) Then Exit Function
-                                    If InStr(gPARAMS02.NoPagaFondoPuesto, mTRABAJADOR.ClavePuesto.Trim) Then Exit Function
+                                    If mTRABAJADOR.ClaveDepartamento.Trim <> "" And InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") > 0 Then Exit Function
+                                    If mTRABAJADOR.ClavePuesto.Trim <> "" And InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") > 0 Then Exit Function
 
                                     dbldiasDIAvIGENCIA = .Item("DVIG").Total + .Item("DVAC").Total + .Item("SEPD").Total
                                     dblDIASPENDIENTES = .Item("DVAC").Total + .Item("DIASC").Total + .Item("DPEND").Total
@@ -700,9 +701,8 @@ Partial Public Class CLS_CRYSTAL_VTA
                             webart110 = 1
                         End If
 
-                        ' DateDiff by year compares calendar years only, so crossing one year end
-                        ' counts as a full year. One is added to look up the seniority row.
-                        w_Dias = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                        ' Completed years of service; one is added to look up the seniority row.
+                        w_Dias = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                         ' With no row for this type and seniority, vacation days and the
                         ' proportion stay zero, so 20A comes out as zero.
                         Dim drFacINT() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & w_Dias & "'")
