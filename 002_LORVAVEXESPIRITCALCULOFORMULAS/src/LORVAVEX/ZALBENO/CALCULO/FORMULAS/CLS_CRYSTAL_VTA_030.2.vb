@@ -478,7 +478,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                 If (mCONCEPTOS_A_CALCULAR("PGR1").Total + mCONCEPTOS_A_CALCULAR("PSGR").Total) > 0 Then
 
                     ' At month end the base is the real monthly taxable total. Otherwise the
-                    ' month-to-date total is divided by this period's days and scaled to
+                    ' month-to-date total is divided by the month-to-date days and scaled to
                     ' DiasProyecta. For example, 6,000 over 15 days with DiasProyecta 30.4 gives
                     ' 12,160.
                     If mPERIODOS_CALCULO.IsMesFin = True Then
@@ -493,7 +493,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                         Total = IIf(TotalDias > 0, ((mAUXILIAR("PGR1").AcumuladoMensual +
                                                     mCONCEPTOS_A_CALCULAR("PGR1").Total +
                                                     mAUXILIAR("PSGR").AcumuladoMensual +
-                                                    mCONCEPTOS_A_CALCULAR("PSGR").Total) / TotalDias * Dias_Total_ISR_Nomina), 0)
+                                                    mCONCEPTOS_A_CALCULAR("PSGR").Total) / DiasTotal * Dias_Total_ISR_Nomina), 0)
                     End If
 
                     ' A captured PGR1 replaces both the concept and the tax base, with no scaling.
