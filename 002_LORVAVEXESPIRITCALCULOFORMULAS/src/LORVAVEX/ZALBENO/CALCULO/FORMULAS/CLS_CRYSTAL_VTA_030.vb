@@ -286,8 +286,8 @@ Partial Public Class CLS_CRYSTAL_VTA_030
     ''' <summary>
     ''' Year-end bonus paid inside the regular payroll. A captured amount is used as is; otherwise a
     ''' daily share of the yearly bonus days from the integration table is prorated over the
-    ''' period's days. The exempt limit here is 30 times the daily value, not reduced by the year's
-    ''' accumulation, and no PGR total is updated.
+    ''' period's days. The exempt limit here is 30 times the daily value, reduced by the year's
+    ''' accumulation in EX30, and no PGR total is updated.
     ''' </summary>
     Public Overridable Function p_30_AGUINALDONOM_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                                     ByVal mPERIODO As CLS_PERIODO, _
@@ -301,8 +301,10 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                         'EXENTO
                         '********************************************************************************************************
                         Dim mEXENTO_UMA As Double = IIf(.Item("30").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
-                        ' Example: a daily value of 100 gives an exempt limit of 3000.
+                        ' Example: a daily value of 100 gives an exempt limit of 3000 before the year's accumulation.
                         Dim mEXENTO_30_DIAS_UMA As Double = mEXENTO_UMA * 30
+                        mEXENTO_30_DIAS_UMA -= mANUALES.Item("EX30").AcumuladoAnual
+                        mEXENTO_30_DIAS_UMA = IIf(mEXENTO_30_DIAS_UMA <= 0, 0, mEXENTO_30_DIAS_UMA)
 
                         '********************************************************************************************************
                         'BUSCAR EL AGUIANALDO QUE CORRESPONDE
