@@ -331,13 +331,13 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                                 End With
                             Else
                                 If mSALARIOMINIMO > .Item("21").Total And .Item("21").Total > 0 Then
-                                    .Item("EX21").Total = mSALARIOMINIMO
-                                    .Item("21").Exento = mSALARIOMINIMO
+                                    .Item("EX21").Total = .Item("21").Total
+                                    .Item("21").Exento = .Item("21").Total
                                     .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
 
                                 Else
-                                    .Item("EX21").Total = .Item("21").Total
-                                    .Item("21").Exento = .Item("21").Total
+                                    .Item("EX21").Total = mSALARIOMINIMO
+                                    .Item("21").Exento = mSALARIOMINIMO
                                     .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
 
                                 End If
