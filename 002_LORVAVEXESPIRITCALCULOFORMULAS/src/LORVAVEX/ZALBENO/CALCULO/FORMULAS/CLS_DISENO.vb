@@ -183,7 +183,7 @@ Partial Public Class CLS_DISENO
                                 dblResto10 = 0
                             End If
 
-                            sinMatriz = cont
+                            sinMatriz = UnConceptoHrs.DescansoActuales
                             ' The first 18 hours of the week ("Q") or 9 hours (other categories)
                             ' are double, the rest triple. For example, 12 hours give 9 double and
                             ' 3 triple. Both are added with +=, so any value already on the record
@@ -488,8 +488,8 @@ Partial Public Class CLS_DISENO
 
     ''' <summary>
     ''' Rest-day pay is daily wage × 2 × days. Unlike holidays, the exempt cap multiplies by the
-    ''' nExentos argument: minimum wage × 5 × nExentos. The caller passes the raw entry count, so
-    ''' with 3 entries and a minimum wage of 100 the cap is 1500. With nExentos = 0 and a wage above
+    ''' nExentos argument: minimum wage × 5 × nExentos. The caller passes the week's rest days, so
+    ''' with 3 days and a minimum wage of 100 the cap is 1500. With nExentos = 0 and a wage above
     ''' minimum, nothing is exempt.
     ''' </summary>
     Private Function SUB_DESCANSO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
