@@ -133,8 +133,9 @@ Partial Public Class CLS_DRATEREL
                             ' Boolean as -1 or 0, so the test is true only when the key is found
                             ' and the concept type is "P". The comma appended to buscar stops a
                             ' key from matching a longer key that starts with it, as "4," against
-                            ' "49,".
-                            If InStr(gPARAMS02.ConceptosPrevisionSocial, buscar) And mCONCEPTO.TipoConcepto.Trim = "P" Then
+                            ' "49,", and the comma put before both stops it matching a longer key
+                            ' that ends with it, as ",4," against ",14,".
+                            If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & buscar) And mCONCEPTO.TipoConcepto.Trim = "P" Then
                                 ' The total is added to, never reset, so any value it already
                                 ' holds becomes part of the sum.
                                 .Item("49").Total += mCONCEPTO.Total
