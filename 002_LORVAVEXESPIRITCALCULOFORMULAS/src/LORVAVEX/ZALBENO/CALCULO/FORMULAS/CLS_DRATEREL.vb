@@ -137,6 +137,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     ' 400. A concept 31 of zero leaves 08A at 0.
                     If CONCEPTOS("31").Total <> 0 Then
                         CONCEPTOS("08A").Total = SalarioMinimo_Quicenal - CONCEPTOS("31").Total
+                        If CONCEPTOS("08A").Total < 0 Then CONCEPTOS("08A").Total = 0
                     End If
                 End If
                 CONCEPTO = CONCEPTOS("PGR2")
@@ -234,7 +235,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     HOR_Semana.ClavePeriodo = HOR_Datos.ClavePeriodo
                     HOR_Semana.Semana = HOR_Datos.Semana
 
-                    colDatosSemanal.Add(HOR_Semana)
+                    If HOR_Datos.Semana <> SemanaTemp Then colDatosSemanal.Add(HOR_Semana)
 
                     SemanaTemp = HOR_Datos.Semana
                 Next
