@@ -283,10 +283,10 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     Dim factorAguinaldo As Double
                     Dim vUMA As Double
                     vUMA = IIf(xCAT.Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
-                    ' This variant applies the full 30-day exempt cap on each call and does not
-                    ' subtract the annual accumulated exemption. It also does not add its taxable
-                    ' part to PGR2.
-                    Dim EX30 As Double = vUMA * 30
+                    ' This variant applies the 30-day exempt cap less the annual accumulated
+                    ' exemption. It does not add its taxable part to PGR2.
+                    Dim EX30 As Double = vUMA * 30 - mANUALES.Item("EX30").AcumuladoAnual
+                    EX30 = IIf(EX30 <= 0, 0, EX30)
 
                     Dim diasMes As Integer = Date.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
 
