@@ -162,10 +162,10 @@ Partial Public Class CLS_FENDAZO
                 If (.Item("45").Total <> 0) Then
                     TopeExento = sueldoMin * dblDias
                     exento = IIf(.Item("45").Total <= TopeExento, .Item("45").Total, TopeExento)
-                    .Item("EX49").Total = .Item("45").Total
-                    .Item("49").Exento = .Item("45").Total
-                    ' Exento was just set to the full amount, so Gravado comes out zero here.
-                    .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                    .Item("EX49").Total = exento
+                    .Item("45").Exento = exento
+                    ' Exento was just capped at TopeExento, so Gravado holds any excess here.
+                    .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
                 End If
             End With
         Catch ex As Exception
@@ -358,13 +358,13 @@ Partial Public Class CLS_FENDAZO
             ' period's days, even when it is not the first period of the month.
             If Conceptos("PGR1").Cap1 <> 0 Then
                 Conceptos("PGR1").Total = Conceptos("PGR1").Cap1
-                Renglon = (Conceptos("PGR1").Total / DiasVigente) * 30.4166
+                If DiasVigente > 0 Then Renglon = (Conceptos("PGR1").Total / DiasVigente) * 30.4166 Else Renglon = 0
             ElseIf Conceptos("PGR1").Cap2 <> 0 Then
                 Conceptos("PGR1").Total = Conceptos("PGR1").Cap2
-                Renglon = (Conceptos("PGR1").Total / DiasVigente) * 30.4166
+                If DiasVigente > 0 Then Renglon = (Conceptos("PGR1").Total / DiasVigente) * 30.4166 Else Renglon = 0
             ElseIf Conceptos("PGR1").Cap3 <> 0 Then
                 Conceptos("PGR1").Total = Conceptos("PGR1").Cap3
-                Renglon = (Conceptos("PGR1").Total / DiasVigente) * 30.4166
+                If DiasVigente > 0 Then Renglon = (Conceptos("PGR1").Total / DiasVigente) * 30.4166 Else Renglon = 0
             End If
 
 
