@@ -36,12 +36,16 @@ Partial Public Class CLS_GARDAZO
             ' the first holiday found between the cut dates falls on or before FechaModificacion.
             If mTRABAJADORaux.MovimientoEnPeriodoActual(mTRABAJADORaux, mPERIODOaux.FechaInicial, mPERIODOaux.FechaFinal) Then
                 If Not gdtFESTIVOS Is Nothing AndAlso gdtFESTIVOS.Rows.Count > 0 Then
-                    sCriterio = "(mes = " & mPERIODOaux.FechaCorteInicial.Month & " AND dia >= " & mPERIODOaux.FechaCorteInicial.Day & ") OR (mes = " & mPERIODOaux.FechaCorteFinal.Month & " AND dia <= " & mPERIODOaux.FechaCorteFinal.Day & ")"
+                    If mPERIODOaux.FechaCorteInicial.Month = mPERIODOaux.FechaCorteFinal.Month Then
+                        sCriterio = "mes = " & mPERIODOaux.FechaCorteInicial.Month & " AND dia >= " & mPERIODOaux.FechaCorteInicial.Day & " AND dia <= " & mPERIODOaux.FechaCorteFinal.Day
+                    Else
+                        sCriterio = "(mes = " & mPERIODOaux.FechaCorteInicial.Month & " AND dia >= " & mPERIODOaux.FechaCorteInicial.Day & ") OR (mes = " & mPERIODOaux.FechaCorteFinal.Month & " AND dia <= " & mPERIODOaux.FechaCorteFinal.Day & ")"
+                    End If
                     drEstos = gdtFESTIVOS.Select(sCriterio)
                     If drEstos.Length > 0 Then
-                        ' The date text is built as day/month/year and parsed by CDate using the
-                        ' current culture. The year always comes from FechaCorteInicial.
-                        datVariable = CDate(drEstos(0).Item("dia").ToString & "/" & drEstos(0).Item("mes").ToString & "/" & mPERIODOaux.FechaCorteInicial.Year)
+                        ' The date is built from the day and month, taking the year of the cut
+                        ' date that falls in the same month.
+                        datVariable = New DateTime(If(CInt(drEstos(0).Item("mes")) = mPERIODOaux.FechaCorteInicial.Month, mPERIODOaux.FechaCorteInicial.Year, mPERIODOaux.FechaCorteFinal.Year), CInt(drEstos(0).Item("mes")), CInt(drEstos(0).Item("dia")))
                         If datVariable <= mTRABAJADORaux.FechaModificacion Then
                             dblSueldoDiario = mTRABAJADORaux.SalarioAnterior
                         End If
@@ -470,7 +474,7 @@ Partial Public Class CLS_GARDAZO
 
                 End If
             Else
-                If dblSalarioMinimo > mCONCEPTOSaux.Item("21").Total And mCONCEPTOSaux.Item("21").Total > 0 Then
+                If mCONCEPTOSaux.Item("21").Total > dblSalarioMinimo Then
                     mCONCEPTOSaux.Item("EX21").Total = dblSalarioMinimo
                     mCONCEPTOSaux.Item("21").Exento = dblSalarioMinimo
                     mCONCEPTOSaux.Item("21").Gravado = mCONCEPTOSaux.Item("21").Total - mCONCEPTOSaux.Item("21").Exento
