@@ -283,8 +283,7 @@ Partial Public Class CLS_IXRALIO : Implements I_FORMULARIO
             ' Every projection below uses 30.4166 days per month.
             DIAS_MES = 30.4166
 
-            ' If both are zero, the Double divisions below give infinity or NaN rather than an
-            ' exception.
+            ' If both are zero, the monthly base is set to 0 once the captures below are applied.
             SALARIO_BASE_IMPUESTOS = CONCEPTOS("DNOM").Total + CONCEPTOS("DPEND").Total
             ' This turns period income into monthly income. Example: 1,500 over 15 base days gives
             ' 1,500 / 15 * 30.4166 = 4,562.49.
@@ -304,6 +303,8 @@ Partial Public Class CLS_IXRALIO : Implements I_FORMULARIO
                 IMPUESTO_ANUAL = ((CONCEPTOS("PGR1").Total) / SALARIO_BASE_IMPUESTOS) * DIAS_MES
             End If
 
+
+            If SALARIO_BASE_IMPUESTOS = 0 Then IMPUESTO_ANUAL = 0
 
             tablaImpuestos = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(IMPUESTO_ANUAL) 'OJO
             tablaSubsidio = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(IMPUESTO_ANUAL) 'OJO
