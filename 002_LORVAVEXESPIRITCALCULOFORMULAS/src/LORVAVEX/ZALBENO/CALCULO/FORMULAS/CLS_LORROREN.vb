@@ -36,8 +36,8 @@ Partial Public Class CLS_LORROREN
                     With mCONCEPTOS
                         Dim mDiasDelMes As Integer = DateTime.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
                         mDias = .Item("50").Total
-                        ' If only Cap2 is set, the 01A total is left as it is and mPeSemana stays
-                        ' 0.
+                        ' The first of Cap1, Cap2 or Cap3 that is set gives the 01A total and
+                        ' mPeSemana.
                         If .Item("01A").Cap1 <> 0 Or .Item("01A").Cap2 <> 0 Or .Item("01A").Cap3 <> 0 Then
                             Dim mPeSemana As Double
                             If .Item("01A").Cap1 <> 0 Then
@@ -45,6 +45,9 @@ Partial Public Class CLS_LORROREN
                                 ' rate; Cap3 is taken as already converted. Example: 1000 * 20 =
                                 ' 20000, and mPeSemana becomes 10000.
                                 .Item("01A").Total = .Item("01A").Cap1 * gPARAMS02.TipoCambio
+                                mPeSemana = .Item("01A").Total / 2
+                            ElseIf .Item("01A").Cap2 <> 0 Then
+                                .Item("01A").Total = .Item("01A").Cap2
                                 mPeSemana = .Item("01A").Total / 2
                             ElseIf .Item("01A").Cap3 <> 0 Then
                                 .Item("01A").Total = .Item("01A").Cap3
@@ -69,10 +72,9 @@ Partial Public Class CLS_LORROREN
                             End If
 
                             If .Item("50").Cap1 <> 0 Then
-                                ' A captured 50 is reduced by the CHEQ total and the reduced value
-                                ' is stored back as the capture.
-                                .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                ' A captured 50 is reduced by the CHEQ total; the capture itself
+                                ' keeps its value, so a later run reduces it only once.
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             ElseIf .Item("50").Cap2 <> 0 Then
@@ -81,9 +83,10 @@ Partial Public Class CLS_LORROREN
                                 .Item("50").Total = .Item("50").Cap3
                             Else
                                 ' 50 gets what remains of 61 after the CHEQ total, so 61 must be
-                                ' settled first. Example: 8500 - 3000 = 5500.
-                                .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                ' settled first. Example: 8500 - 3000 = 5500. The capture keeps
+                                ' 61 before CHEQ.
+                                .Item("50").Cap1 = .Item("61").Total
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
