@@ -223,9 +223,9 @@ Partial Public Class CLS_LORVADEX : Implements I_FORMULARIO
                         End If
 
                         ' Second half: days from the movement on, priced at the current integrated
-                        ' salary set above.
+                        ' salary set above. Absence days are already counted in the first half.
                         intDiasPeriodoPrima = dblDiasMov
-                        intDiasAusPrima = .Item("DAUS").Total
+                        intDiasAusPrima = 0
                         intIncapPrima = .Item("DINCAP").Total
                         dblMontoICF = (dblSalarioBase - (UMA * 3)) * (dblCPT / 100) * (intDiasPeriodoPrima + intDiasAusPrima)
                         If dblMontoICF < 0 Then dblMontoICF = 0
