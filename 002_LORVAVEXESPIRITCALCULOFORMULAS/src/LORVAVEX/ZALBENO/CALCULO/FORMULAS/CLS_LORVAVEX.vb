@@ -101,7 +101,7 @@ Partial Public Class CLS_LORVAVEX
                                 .ClavePeriodo = mCONCEPTOHRS.ClavePeriodo
                                 .Semana = mCONCEPTOHRS.Semana
                             End With
-                            mTIEMPoEXTRAPADRE.Add(mTIEMPoEXTRA)
+                            If mCONCEPTOHRS.Semana <> mNumerosSemanas Then mTIEMPoEXTRAPADRE.Add(mTIEMPoEXTRA)
 
                             ' Remembers the week just read, so the next row can tell whether it
                             ' continues the same week.
@@ -596,7 +596,8 @@ Partial Public Class CLS_LORVAVEX
                                 Dim Acum As Double
                                 Acum = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
                                 If Acum > Gobierno_5 Then
-                                    .Item("10C").Exento = Gobierno_5 - Acum
+                                    .Item("10C").Exento = 0
+                                    .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
                                 End If
                             End If
 
