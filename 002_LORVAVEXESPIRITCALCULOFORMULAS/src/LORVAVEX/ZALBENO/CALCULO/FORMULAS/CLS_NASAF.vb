@@ -528,8 +528,8 @@ Partial Public Class CLS_NASAF : Implements I_FORMULARIO
     End Function
 
     ''' <summary>
-    ''' Captured Cap1 days are negated as in p_02A_FaltaInjust. Days not captured are read from
-    ''' DIASC.
+    ''' Captured Cap1 days are paid at the daily salary, like days not captured, which are read
+    ''' from DIASC.
     ''' </summary>
     Public Function p_02I_PermisoCSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
@@ -541,7 +541,7 @@ Partial Public Class CLS_NASAF : Implements I_FORMULARIO
                 If C_FALTAS.Cap1 <> 0 Then
 
                     mCONCEPTOS("DIASC").Total = C_FALTAS.Cap1
-                    C_FALTAS.Total = C_FALTAS.Cap1 * mTRABAJADOR.SueldoDiario * -1
+                    C_FALTAS.Total = C_FALTAS.Cap1 * mTRABAJADOR.SueldoDiario
 
                 ElseIf C_FALTAS.Cap2 <> 0 Then
 
