@@ -201,6 +201,7 @@ Partial Public Class CLS_PELDADOR
                             ' A worker terminated in the period is counted only up to the
                             ' termination date, inclusively, instead of the period end.
                             If mTRABAJADOR.BajaEnPeriodo Then Tope = DateDiff(DateInterval.Day, mTRABAJADOR.FechaIniciaCredito, mTRABAJADOR.FechaBaja) + 1
+                            If Tope < 0 Then Tope = 0
                         End If
 
                         If .Item("65").Capturado = True Then
