@@ -655,10 +655,10 @@ Partial Public Class CLS_PM_BAQ
             ' The sum is added onto whatever concept 49 already holds, so it must start at zero
             ' for each worker and period. Running this again adds the amounts a second time.
             For Each ConceptosSocial In mCONCEPTOS
-                ConceptosPrevision = ConceptosSocial.Clave.Trim & ","
-                ' ConceptosPrevisionSocial must list each concept key followed by a comma,
-                ' including the last key. Only perceptions (type "P") are added.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, ConceptosPrevision) And ConceptosSocial.TipoConcepto.Trim = "P" Then
+                ConceptosPrevision = "," & ConceptosSocial.Clave.Trim & ","
+                ' Each key in ConceptosPrevisionSocial is matched whole. Only perceptions (type
+                ' "P") are added.
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", ConceptosPrevision) > 0 And ConceptosSocial.TipoConcepto.Trim = "P" Then
                     CONCEPTOS("49").Total += ConceptosSocial.Total
                 End If
 
