@@ -71,7 +71,10 @@ Partial Public Class CLS_RENBERO
                             ' This check reads the Exento already stored on 10, 17 and 18. Their
                             ' values at the moment of the call decide whether it applies, so the
                             ' order in which concepts are computed matters.
-                            If SumaExentos > MAXIMO Then ConceptosAutomaticos("10C").Exento = MAXIMO - SumaExentos
+                            If SumaExentos > MAXIMO Then
+                                ConceptosAutomaticos("10C").Exento = 0
+                                ConceptosAutomaticos("10C").Gravado = ConceptosAutomaticos("10C").Total - ConceptosAutomaticos("10C").Exento
+                            End If
                         End If
                         'SOLO MOSTRAR
                         ConceptosAutomaticos("EX10").Total += ConceptosAutomaticos("10C").Exento
@@ -165,8 +168,8 @@ Partial Public Class CLS_RENBERO
                             If varHoraExtra = True Then
                                 ' An early exit here leaves Total at the zero set above, and
                                 ' Exento and Gravado keep whatever they held before.
-                                If InStr(gPARAMS02.NoPagaFondoDepto, mTRABAJADOR.ClaveDepartamento.Trim) Then Exit Function
-                                If InStr(gPARAMS02.NoPagaFondoPuesto, mTRABAJADOR.ClavePuesto.Trim) Then Exit Function
+                                If mTRABAJADOR.ClaveDepartamento.Trim <> "" And InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") > 0 Then Exit Function
+                                If mTRABAJADOR.ClavePuesto.Trim <> "" And InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") > 0 Then Exit Function
                                 dVAC = ConceptosAutomaticos("DVIG").Total + ConceptosAutomaticos("DVAC").Total + ConceptosAutomaticos("SEPD").Total
                                 dDPTO = ConceptosAutomaticos("DVAC").Total + ConceptosAutomaticos("DIASC").Total + ConceptosAutomaticos("DPEND").Total
                                 dExento = ConceptosAutomaticos("DAUS").Total
@@ -570,10 +573,9 @@ e:      Exit Function
                     If Mes = 31 And Mid(.Categoria, 1, 1) = "Q" And .IsMesFin = True And Mid(mTRABAJADOR.TipoTrabajador.Trim(), 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then  'SI ES TIPO MENSUAL C=MENSUAL CAALCULO DE VACACIONES HY DIAS ANTES COMPLETO
                         DIAS_MESES += 1
                     End If
-                    ' DateDiff by year counts calendar-year boundaries crossed, not completed
-                    ' anniversaries, and one is added. A hire in December with the period ending
-                    ' the next January gives 1 + 1 = 2.
-                    antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    ' Completed years of service, plus one. A hire in December with the period
+                    ' ending the next January gives 0 + 1 = 1.
+                    antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                     ' The vacation days and premium come from the row matching the worker type and
                     ' this seniority value. With no matching row all three values stay zero, so
                     ' 20A ends as zero.
