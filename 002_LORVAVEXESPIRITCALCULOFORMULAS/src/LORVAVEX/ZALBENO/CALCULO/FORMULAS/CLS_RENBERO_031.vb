@@ -311,14 +311,14 @@ Partial Public Class CLS_RENBERO_031
                 'SE RESTO EL EXCENTO EN ANTERIOR CONCEPTO
                 mCONCEPTOS.Item("42").Total = cFondoFinal
                 mCONCEPTOS.Item("EX42").Total = mCONCEPTOS.Item("42").Exento
-                ' PSGR accumulates only the taxable part, Total minus EX42.
-                mCONCEPTOS.Item("PSGR").Total = mCONCEPTOS.Item("PSGR").Total + (mCONCEPTOS.Item("42").Total - mCONCEPTOS.Item("EX42").Total)
+                ' PSGR accumulates only the taxable part, Total minus EX42, except for payroll type 6.
+                If mPERIODO.TipoNomina <> 6 Then mCONCEPTOS.Item("PSGR").Total = mCONCEPTOS.Item("PSGR").Total + (mCONCEPTOS.Item("42").Total - mCONCEPTOS.Item("EX42").Total)
 
                 'FIN DE CALCULO NORMAL
 
                 'VALIDACION EN CASO DE NOMINA SEPARADA DE PRIMAS NO PAGA UN FONDO DE AHORRO
                 If mPERIODO.TipoNomina = 6 Then
-                    ' Payroll type 6 zeroes the fund after the PSGR increase above, which stays.
+                    ' Payroll type 6 zeroes the fund, and PSGR was not increased above.
                     ' The executive deduction below then subtracts nothing.
                     mCONCEPTOS.Item("42").Total = 0
                     mCONCEPTOS.Item("EX42").Total = 0
