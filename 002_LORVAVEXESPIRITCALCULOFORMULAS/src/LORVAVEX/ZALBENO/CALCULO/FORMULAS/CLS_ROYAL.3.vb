@@ -121,7 +121,7 @@ Partial Public Class CLS_ROYAL
         Dim aNO_PRIMAS As Double
         Dim aDATASET As New DataTable
         Try
-            Dim aCONN As New SqlConnection(gCONFIG.CONN_STRING_SIST)
+            Using aCONN As New SqlConnection(gCONFIG.CONN_STRING_SIST)
             aCONN.Open()
             Dim aCOMM As New SqlCommand
             aCOMM.Connection = aCONN
@@ -132,6 +132,7 @@ Partial Public Class CLS_ROYAL
             aCOMM.Parameters.Add("@clave_trabajador", clave_trabajador)
             Dim aDATA As New SqlDataAdapter(aCOMM)
             aDATA.Fill(aDATASET)
+            End Using
             ' With no row the result stays 0. A null cap1 raises a conversion error that the
             ' handler reports, and the function then returns Nothing.
             If aDATASET.Rows.Count > 0 Then
