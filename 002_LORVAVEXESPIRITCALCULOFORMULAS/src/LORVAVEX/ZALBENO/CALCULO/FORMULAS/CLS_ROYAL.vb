@@ -182,7 +182,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
                         ' Only the days at the new salary are charged here.
                         dDIASBIMESTRE = CInt(dDiasXSalario)
-                        dDAUS = CInt(lCOLLECTION_CONCEPTOS.ITEM("DAUS").Total)
+                        dDAUS = 0
                         dDINCAP = CInt(lCOLLECTION_CONCEPTOS.ITEM("DINCAP").Total)
 
 
