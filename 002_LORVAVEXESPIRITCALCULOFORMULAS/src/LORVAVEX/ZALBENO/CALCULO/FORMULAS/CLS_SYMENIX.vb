@@ -159,8 +159,8 @@ Public Class CLS_SYMENIX
             With mCONCEPTOS
                 Dim PrimasSemanasExtras As Double
 
-                ' Only 10, EX10, 11 and BIMS are zeroed. 17, 18 and the Cap1 counts are added to
-                ' below, so they build on whatever they held on entry.
+                ' Only 10, EX10, 11 and BIMS are zeroed. 17, 18 and the Cap1 counts of 10, 17 and
+                ' 18 are added to below, so they build on whatever they held on entry.
                 .Item("10").Total = 0
                 .Item("EX10").Total = 0
                 .Item("11").Total = 0
@@ -239,7 +239,7 @@ Public Class CLS_SYMENIX
                         If .Item("11").Cap1 Then Horas = .Item("11").Cap1
 
                         mTriples = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, Horas)
-                        .Item("11").Cap1 += Horas
+                        .Item("11").Cap1 = Horas
                         .Item("11").Total += mTriples(0)
                         ' Triple pay has no exempt part; slot 2 repeats the full amount as
                         ' taxable.
@@ -260,7 +260,7 @@ Public Class CLS_SYMENIX
 
                             Horas = .Item("11").Cap1
                             mTriples = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, Horas)
-                            .Item("11").Cap1 += Horas
+                            .Item("11").Cap1 = Horas
                             .Item("11").Total += mTriples(0)
                             .Item("PGR1").Total += mTriples(2)
                             .Item("11").Exento = 0
@@ -302,6 +302,8 @@ Public Class CLS_SYMENIX
                         .Item("10").Total += mDobles(0)
                         .Item("EX10").Total += mDobles(1)
                         .Item("PGR1").Total += mDobles(2)
+                        .Item("10").Exento += mDobles(1)
+                        .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
 
                         '-- Triples
                         Horas = mTiempoExtra.HorasExtraAnteriores - CUOTA
@@ -309,6 +311,10 @@ Public Class CLS_SYMENIX
                         Triple = mTriples(0)
                         Primas = mTriples(1)
                         IMSS = mTriples(2)
+                        .Item("11").Cap1 = Horas
+                        .Item("11").Total += mTriples(0)
+                        .Item("11").Exento = 0
+                        .Item("11").Gravado = .Item("11").Total - .Item("11").Exento
                     Else
                         Horas = mTiempoExtra.HorasExtraAnteriores
                         mDobles = SUB_HORAS_EXTRAS_DOBLES_P_(mTRABAJADOR, mPERIODO, Horas, 0, Porcentaje)
@@ -320,6 +326,8 @@ Public Class CLS_SYMENIX
                         .Item("10").Total += mDobles(0)
                         .Item("EX10").Total += mDobles(1)
                         .Item("PGR1").Total += mDobles(2)
+                        .Item("10").Exento += mDobles(1)
+                        .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                     End If
 
                     '-- Festivos.
@@ -333,6 +341,8 @@ Public Class CLS_SYMENIX
                     .Item("17").Total += mFestivo(0)
                     .Item("EX17").Total += mFestivo(1)
                     .Item("PGR1").Total += mFestivo(2)
+                    .Item("17").Exento += mFestivo(1)
+                    .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
 
                     '-- Descanso.
                     Horas = mTiempoExtra.DescansoAnteriores
@@ -345,6 +355,8 @@ Public Class CLS_SYMENIX
                     .Item("18").Total += mDescanso(0)
                     .Item("EX18").Total += mDescanso(1)
                     .Item("PGR1").Total += mDescanso(2)
+                    .Item("18").Exento += mDescanso(1)
+                    .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
                 End If
                 ' Adds the overtime exempt parts to EXEN. c_EXEN_EXENTOS_NOMINA_ later replaces
                 ' EXEN with the sum of all Exento fields.
@@ -701,7 +713,7 @@ Public Class CLS_SYMENIX
 
                 If .Item("21").Capturado Then
                     If .Item("21").Cap1 Then
-                        .Item("21").Total = .Item("21").Cap1 * mTRABAJADOR.SueldoDiario * Porcentaje
+                        .Item("21").Total = .Item("21").Cap1 * mTRABAJADOR.SueldoDiario * (Porcentaje / 100)
                     ElseIf .Item("21").Cap2 Then
                         .Item("21").Total = .Item("21").Cap2
                     ElseIf .Item("21").Cap3 Then
@@ -743,7 +755,7 @@ Public Class CLS_SYMENIX
 
                     End If
                 Else
-                    If (JE > (.Item("21").Total) And .Item("21").Total > 0) Then
+                    If ((.Item("21").Total) > JE And .Item("21").Total > 0) Then
                         .Item("EX21").Total = JE
                         .Item("PGR1").Total += .Item("21").Total - JE
                         .Item("21").Exento = JE
@@ -893,13 +905,13 @@ Public Class CLS_SYMENIX
                     .Item("40").Exento = 0
                     .Item("40").Gravado = .Item("40").Total - .Item("40").Exento
                 ElseIf .Item("40").Cap2 Then
-                    .Item("40").Total = .Item("40").Cap1
+                    .Item("40").Total = .Item("40").Cap2
                     .Item("PGR1").Total += .Item("40").Total
                     .Item("PERC").Total += .Item("40").Total
                     .Item("40").Exento = 0
                     .Item("40").Gravado = .Item("40").Total - .Item("40").Exento
                 ElseIf .Item("40").Cap3 Then
-                    .Item("40").Total = .Item("40").Cap1
+                    .Item("40").Total = .Item("40").Cap3
                     .Item("PGR1").Total += .Item("40").Total
                     .Item("PERC").Total += .Item("40").Total
                     .Item("40").Exento = 0
@@ -940,13 +952,13 @@ Public Class CLS_SYMENIX
                     .Item("41").Exento = 0
                     .Item("41").Gravado = .Item("41").Total - .Item("41").Exento
                 ElseIf .Item("41").Cap2 Then
-                    .Item("41").Total = .Item("41").Cap1
+                    .Item("41").Total = .Item("41").Cap2
                     .Item("PGR1").Total += .Item("41").Total
                     .Item("PERC").Total += .Item("41").Total
                     .Item("41").Exento = 0
                     .Item("41").Gravado = .Item("41").Total - .Item("41").Exento
                 ElseIf .Item("41").Cap3 Then
-                    .Item("41").Total = .Item("41").Cap1
+                    .Item("41").Total = .Item("41").Cap3
                     .Item("PGR1").Total += .Item("41").Total
                     .Item("PERC").Total += .Item("41").Total
                     .Item("41").Exento = 0
@@ -1049,7 +1061,7 @@ Public Class CLS_SYMENIX
     End Function
     ''' <summary>
     ''' Food vouchers: rate times wage for the days worked, capped and rounded to whole units. The
-    ''' result is split into exempt and taxable parts recorded on concept 49.
+    ''' result is split into exempt and taxable parts recorded on concept 45.
     ''' </summary>
     Public Function p_45_VALES_DESPENSA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO _
     , ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
@@ -1062,7 +1074,7 @@ Public Class CLS_SYMENIX
                         '-------------------------------------------------------
 
                         Dim DiasTrabajados As Integer = .Item("DVIG").Total + .Item("DVAC").Total
-                        Dim DiasTotales As Integer
+                        Dim DiasTotales As Integer = mPERIODO.Dias
                         Dim SMi As Double = GetSalarioMinimo_(mTRABAJADOR, mPERIODO)
                         ' The cap is 15.2 minimum wages, rounded to a whole number with
                         ' Math.Round's half-to-even rule. A minimum wage of 100 gives 1520.
@@ -1123,8 +1135,8 @@ Public Class CLS_SYMENIX
                         .Item("EXEN").Total += .Item("EX49").Total
                         .Item("PGR1").Total += .Item("45").Total - .Item("EX49").Total
 
-                        .Item("49").Exento = Exento2
-                        .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                        .Item("45").Exento = Exento2
+                        .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
                     End With
                 End With
             End With
@@ -1537,7 +1549,6 @@ Public Class CLS_SYMENIX
                 ElseIf mTRABAJADOR.SueldoIntegrado < JN * 1.0452 Then
                     .Item("52").Total = 0
                 Else
-                    .Item("30").Total = 0
                     imms = (.Item("DVAC").Total * .Item("21").Total + .Item("30").Total) / 365
                     IGuardes = (.Item("10").Total + .Item("19").Total + .Item("18").Total + .Item("17").Total + .Item("45").Total) _
                     / mTRABAJADOR.DiasTrabajados
