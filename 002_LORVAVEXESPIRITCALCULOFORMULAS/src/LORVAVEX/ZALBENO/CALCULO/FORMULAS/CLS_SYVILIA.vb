@@ -100,8 +100,8 @@ Partial Public Class CLS_SYVILIA
             ' and only after EX49 has been assigned.
             mCONCEPTOS_("EXEN").Total += mCONCEPTOS_("EX49").Total
             mCONCEPTOS_("PGR1").Total += mCONCEPTOS_("45").Total - mCONCEPTOS_("EX49").Total
-            mCONCEPTOS_("49").Exento = EXENTO_VALES
-            mCONCEPTOS_("49").Gravado = mCONCEPTOS_("49").Total - mCONCEPTOS_("49").Exento
+            mCONCEPTOS_("45").Exento = EXENTO_VALES
+            mCONCEPTOS_("45").Gravado = mCONCEPTOS_("45").Total - mCONCEPTOS_("45").Exento
         Catch ex As Exception
             MessageBox.Show("p_45_VALES_DESPENSA_ (" & mTRABAJADOR_.Clave.Trim & "): " & ex.Message)
         End Try
