@@ -89,9 +89,8 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     If .Item("58A").Capturado = True Then
                         .Item("58A").Total = .Item("58A").Cap1
                     Else
-                        ' InStr is truthy whenever the worker type is any substring of "SAK". So
-                        ' "SA", "AK" or "K" also get the fixed 34.5, not only "SAK".
-                        If InStr("SAK", mTRABAJADOR.TipoTrabajador.Trim) Then
+                        ' Only worker type "SAK" gets the fixed 34.5.
+                        If mTRABAJADOR.TipoTrabajador.Trim = "SAK" Then
                             .Item("58A").Total = 34.5
                         End If
                     End If
@@ -170,10 +169,10 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                         End If
 
                     Else
-                        ' InStr tests a substring of the whole list, so partial types such as "CJ"
-                        ' also match. The cafeteria charge equals the totals of concepts 40 and
-                        ' 41, which must be calculated before this runs.
-                        If InStr("CER, CJL, CAQ", mTRABAJADOR.TipoTrabajador.Trim) Then
+                        ' Only the exact types CER, CJL and CAQ match. The cafeteria charge equals
+                        ' the totals of concepts 40 and 41, which must be calculated before this
+                        ' runs.
+                        If mTRABAJADOR.TipoTrabajador.Trim = "CER" Or mTRABAJADOR.TipoTrabajador.Trim = "CJL" Or mTRABAJADOR.TipoTrabajador.Trim = "CAQ" Then
                             .Item("59").Total = .Item("40").Total + .Item("41").Total
                         End If
                     End If
