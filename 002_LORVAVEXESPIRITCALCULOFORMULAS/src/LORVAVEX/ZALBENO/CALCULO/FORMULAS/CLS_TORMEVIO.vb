@@ -54,9 +54,9 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                                     If mTRABAJADOR.TipoTrabajador.Trim = "CER" Then
                                         ' (topeSM2 * 30) / 30 equals topeSM2. Example: a cap of
                                         ' 200 over 14 days is 2800; minus 2500 in 45 this gives
-                                        ' 300. No floor is applied, so the result is negative when
-                                        ' 45 exceeds the cap.
-                                        mCONCEPTOS.Item("45A").Total = ((topeSM2 * 30) / 30) * DIAS_LAB - mCONCEPTOS.Item("45").Total
+                                        ' 300. The result is floored at zero when 45 exceeds the
+                                        ' cap.
+                                        mCONCEPTOS.Item("45A").Total = Math.Max(0, ((topeSM2 * 30) / 30) * DIAS_LAB - mCONCEPTOS.Item("45").Total)
                                     End If
                                 End If
                                 mCONCEPTOS.Item("45A").Exento = 0
@@ -643,7 +643,8 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                             base_quincena = mCONCEPTOS.Item("DNOM").Total + mCONCEPTOS.Item("DPEND").Total
                             ' Monthly projection from the period's base days. Example: 7500 / 15 *
                             ' 30.4166 is about 15208.3. If DNOM + DPEND is zero, the division
-                            ' yields Infinity or NaN instead of throwing.
+                            ' yields Infinity or NaN instead of throwing, so gravado is then
+                            ' set to zero before the table lookup.
                             gravado = mCONCEPTOS.Item("PGR1").Total / base_quincena * DiasProy
 
                             If mCONCEPTOS.Item("PGR1").Cap1 <> 0 Then
@@ -659,6 +660,9 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                                 gravado = mCONCEPTOS.Item("PGR1").Total / base_quincena * DiasProy
                             End If
 
+                            If base_quincena = 0 Then
+                                gravado = 0
+                            End If
                             Dim tablaimp As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(gravado)
                             Dim tablaemp As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(gravado)
                             Dim tablacred As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos115(gravado)
