@@ -67,7 +67,7 @@ Partial Public Class CLS_VALRERO
 
             ' PGR1 is projected to a month. For example 7,500 over 15 days gives 7,500 / 15 *
             ' 30.4166 = 15,208.30. With Double arithmetic, zero days gives Infinity or NaN here
-            ' instead of an exception.
+            ' instead of an exception, so PImpMens is set to 0 below.
             PImpMens = (xCONCEPTOS.Item("PGR1").Total / P07) * mDiasPromedio
             ' A captured PGR1 is written back into the shared collection, so later formulas that
             ' read PGR1 see the captured amount. The first nonzero of Cap1, Cap2, Cap3 wins, and
@@ -82,6 +82,7 @@ Partial Public Class CLS_VALRERO
                 xCONCEPTOS.Item("PGR1").Total = xCONCEPTOS.Item("PGR1").Cap3
                 PImpMens = (xCONCEPTOS.Item("PGR1").Total / P07) * mDiasPromedio
             End If
+            If P07 = 0 Then PImpMens = 0
 
             ' TABLAS DE IMPUESTOS
             tLeyISPT = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(PImpMens)
