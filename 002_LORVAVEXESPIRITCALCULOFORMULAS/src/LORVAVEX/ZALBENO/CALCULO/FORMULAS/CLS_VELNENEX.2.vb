@@ -37,6 +37,7 @@ Partial Public Class CLS_VELNENEX
                 ' Reset before the loop because the balance records are added with +=. Without it,
                 ' a value from an earlier run would be carried into this one.
                 mC("57").Total = 0
+                mC("57").Saldo = 0
 
                 If Not mSALDOS Is Nothing Then
                     For Each S As CLS_SALDOS In mSALDOS
@@ -52,10 +53,9 @@ Partial Public Class CLS_VELNENEX
                                 .Total += IIf(mDXP > 0, S.Descuento, S.Saldo)
                             End With
 
-                            ' Total adds up across every record with key 57, but Saldo is assigned
-                            ' rather than added, so with several records it holds the remainder of
-                            ' the last one.
-                            mC("57").Saldo = IIf(mDXP > 0, mDXP, 0)
+                            ' Total and Saldo both add up across every record with key 57, so with
+                            ' several records Saldo holds the sum of their remainders.
+                            mC("57").Saldo += IIf(mDXP > 0, mDXP, 0)
 
                         End If
                     Next
@@ -388,6 +388,7 @@ Partial Public Class CLS_VELNENEX
 
             Else
                 mCONCEPTOS("63").Total = 0
+                mCONCEPTOS("63").Saldo = 0
 
                 If Not mSALDOS Is Nothing Then
                     For Each S As CLS_SALDOS In mSALDOS
@@ -402,7 +403,7 @@ Partial Public Class CLS_VELNENEX
                                 .Total += IIf(mDXP > 0, S.Descuento, S.Saldo)
                             End With
 
-                            mCONCEPTOS("63").Saldo = IIf(mDXP > 0, mDXP, 0)
+                            mCONCEPTOS("63").Saldo += IIf(mDXP > 0, mDXP, 0)
                         End If
                     Next
 
