@@ -417,13 +417,13 @@ Partial Public Class CLS_VELNENEX
             ' earlier days, even outside the month's first period.
             If mCOLECCION("PGR1").Cap1 <> 0 Then
                 mCOLECCION("PGR1").Total = mCOLECCION("PGR1").Cap1
-                mBASE_TOTAL = mCOLECCION("PGR1").Total / mBASE * 30.4166
+                mBASE_TOTAL = IIf(mBASE > 0, mCOLECCION("PGR1").Total / mBASE * 30.4166, 0)
             ElseIf mCOLECCION("PGR1").Cap2 <> 0 Then
                 mCOLECCION("PGR1").Total = mCOLECCION("PGR1").Cap2
-                mBASE_TOTAL = mCOLECCION("PGR1").Total / mBASE * 30.4166
+                mBASE_TOTAL = IIf(mBASE > 0, mCOLECCION("PGR1").Total / mBASE * 30.4166, 0)
             ElseIf mCOLECCION("PGR1").Cap3 <> 0 Then
                 mCOLECCION("PGR1").Total = mCOLECCION("PGR1").Cap3
-                mBASE_TOTAL = mCOLECCION("PGR1").Total / mBASE * 30.4166
+                mBASE_TOTAL = IIf(mBASE > 0, mCOLECCION("PGR1").Total / mBASE * 30.4166, 0)
             End If
 
 
