@@ -17,9 +17,9 @@ Partial Public Class CLS_VELNENEX_CV
                                 .Item("DVIG").Total = .Item("01").Cap1
                                 .Item("01").Total = mTRABAJADOR.SueldoDiario * .Item("01").Cap1
                             ElseIf .Item("01").Cap2 <> 0 Then 'Se capturaron horaas trabajadas
-                                ' The Cap2 value is taken as the amount itself; it is not
-                                ' multiplied by any rate.
-                                .Item("01").Total = .Item("01").Cap2
+                                ' The Cap2 value holds hours, paid at the daily wage divided
+                                ' by 8.
+                                .Item("01").Total = mTRABAJADOR.SueldoDiario / 8 * .Item("01").Cap2
                             Else
                                 .Item("01").Total = 0
                             End If
@@ -58,13 +58,13 @@ Partial Public Class CLS_VELNENEX_CV
                                             mSALDOS As CLS_SALDOS_COLLECTION,
                                             mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Try
-            ' A captured Cap1 is used as the amount as is. Otherwise the days come from DPXP and
+            ' A captured Cap1 holds the days; otherwise the days come from DPXP. Either way they
             ' are paid at the daily wage. For example, 5 days at 300 gives 1500.
             With mCONCEPTOS.Item("02P")
                 If .Capturado Then 'Se capturaron dias de permiso de paternidad
 
                     If .Cap1 <> 0 Then
-                        .Total = .Cap1  'Se capturaron dias pendientes
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario  'Se capturaron dias pendientes
                     Else
                         .Total = 0
                     End If
@@ -200,10 +200,12 @@ Partial Public Class CLS_VELNENEX_CV
         Dim HorasExentas As Integer, TipoFactor As Double
         Dim LimiteDobles As Integer
         Dim mHrF() As Double
+        Dim Cap11 As Double
         Try
             With mCONCEPTOS
                 ' These items are cleared first because every posting below uses +=. A second run
                 ' would otherwise add onto the previous results.
+                Cap11 = IIf(.Item("11").Capturado, .Item("11").Cap1, 0)
                 .Item("10").Cap1 = 0 : .Item("10").Total = 0
                 .Item("EX10").Total = 0
                 .Item("11").Cap1 = 0 : .Item("11").Total = 0
@@ -263,9 +265,9 @@ Partial Public Class CLS_VELNENEX_CV
                         End With
 
                         Hrs = TEX.HorasExtraActuales - LimiteDobles
-                        If Not .Item("11").Cap1 = 0 Then Hrs = .Item("11").Cap1
+                        If Not Cap11 = 0 Then Hrs = Cap11
 
-                        ' When Cap1 of item 11 is nonzero, the captured hours replace the computed
+                        ' When hours were captured in item 11, they replace the computed
                         ' excess.
                         mHrT = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, Hrs)
                         With .Item("11")
@@ -291,8 +293,8 @@ Partial Public Class CLS_VELNENEX_CV
                             .Gravado = .Total - .Exento
                         End With
 
-                        If Not .Item("11").Cap1 = 0 Then
-                            Hrs = .Item("11").Cap1
+                        If Not Cap11 = 0 Then
+                            Hrs = Cap11
 
                             mHrT = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, Hrs)
                             With .Item("11")
