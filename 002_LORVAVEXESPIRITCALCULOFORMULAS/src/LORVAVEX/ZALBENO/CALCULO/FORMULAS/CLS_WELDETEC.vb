@@ -421,9 +421,9 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                 Dim vEMPL = mTRABAJADOR
                 'Creamos la tabla de reursos
                 Dim vRecursosTable As New DataTable
-                Dim vSqlCmd As SqlCommand
+                Dim vSqlCmd As SqlCommand = Nothing
                 Dim vSqlConn As SqlConnection
-                Dim vSqlDa As SqlDataAdapter
+                Dim vSqlDa As SqlDataAdapter = Nothing
                 Dim vSqlStr As String
 
                 ' A captured CHEQ takes its first nonzero value from Cap1, Cap2, Cap3 in that
@@ -448,6 +448,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                                                    "(T.cve343 = 'NO')"
 
                         vSqlConn = New SqlConnection(gCONFIG.CONN_STRING_SIST)
+                        Try
                         vSqlConn.Open()
                         vSqlCmd = New System.Data.SqlClient.SqlCommand
                         vSqlCmd.Connection = vSqlConn
@@ -465,15 +466,17 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                             vCONCEPTOS.Item("CHEQ").Total = vCONCEPTOS.Item("PERC").Total - vCONCEPTOS.Item("DEDU").Total
                         End If
 
+                        Finally
                         'cerramos la conexion y el comando
                         vSqlConn.Close()
-                        vSqlCmd.Dispose()
+                        If vSqlCmd IsNot Nothing Then vSqlCmd.Dispose()
                         'cerramos el DataTable 
                         vRecursosTable.Dispose()
                         'cerramos el dataAdautor
-                        vSqlDa.Dispose()
+                        If vSqlDa IsNot Nothing Then vSqlDa.Dispose()
                         'cerramos el connecction
                         vSqlConn.Dispose()
+                        End Try
                     Else
                         vCONCEPTOS.Item("CHEQ").Total = vCONCEPTOS.Item("PERC").Total - vCONCEPTOS.Item("DEDU").Total
                     End If
