@@ -295,6 +295,7 @@ Partial Public Class CLS_WELMEDEX
                             ' after p_40_PremioPuntualidad, which would otherwise set concept 40's
                             ' Total again.
                             mCONCEPTOS.Item("40").Total = 0
+                            mCONCEPTOS.Item("40").Gravado = 0
                         End If
                         .Exento = 0
                         .Gravado = .Total - .Exento
