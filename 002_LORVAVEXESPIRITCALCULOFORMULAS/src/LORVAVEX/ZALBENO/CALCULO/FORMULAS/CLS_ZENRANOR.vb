@@ -124,9 +124,9 @@ Partial Public Class CLS_ZENRANOR
                     SUELDOINTEGRADO = TRABAJADOR.SueldoIntegrado
 
                     'Calculo de Porcentajes sobre tabla
-                    Dim ROWs = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
-                    ' The rate row is the newest dbPORCIMSS row dated up to the current clock, not
-                    ' up to the period dates, so recalculating an old period uses today's rates.
+                    Dim ROWs = dbPORCIMSS.Select("FECHA<=#" & PERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
+                    ' The rate row is the newest dbPORCIMSS row dated up to the period start, so
+                    ' recalculating an old period uses the rates that applied to that period.
                     ' If no row matches, every rate and multiple stays 0 and concept 52 comes out
                     ' as 0.
                     If ROWs.Length > 0 Then
@@ -396,7 +396,7 @@ Partial Public Class CLS_ZENRANOR
                         ' Rango_inferior < VSM <= Rango_superior. For example, salary 300 over
                         ' minimum wage 100 gives VSM 3.
                         If mTRABAJADOR.TipoCredito = 1 Or mTRABAJADOR.TipoCredito = 4 Then
-                            If TRABAJADOR.FechaOtorgamiento <= "30/1/1998" Then
+                            If TRABAJADOR.FechaOtorgamiento <= New Date(1998, 1, 30) Then
                                 SMSF = GetSalarioMinimo_(TRABAJADOR, PERIODO)
                                 VSM = TRABAJADOR.SueldoIntegrado / SMSF
 
