@@ -570,7 +570,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                             ' The captured days go to DIASC, which the non-captured branch reads
                             ' back.
                             .Item("DIASC").Total = mCONCEPTO.Cap1
-                            mCONCEPTO.Total = mCONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario * -1
+                            mCONCEPTO.Total = mCONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario
                         Else
                             If mCONCEPTO.Cap2 <> 0 Then
                                 mCONCEPTO.Total = mCONCEPTO.Cap2
