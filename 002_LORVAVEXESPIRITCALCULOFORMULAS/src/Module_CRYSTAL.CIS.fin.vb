@@ -468,8 +468,8 @@ Public Class CLS_CRYSTAL_CIS_fin
                     mCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                     mCONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                 ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                    mCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                    mCONCEPTO.Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                    mCONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                    mCONCEPTO.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                 ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                     mCONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                     mCONCEPTO.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -483,8 +483,8 @@ Public Class CLS_CRYSTAL_CIS_fin
                     mCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMonto / mCONCEPTO.Cap3
                     mCONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                 ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                    mCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                    mCONCEPTO.Total = (mFINIQUITO.AntiguedadMeses * 30) * mCONCEPTO.Cap3
+                    mCONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                    mCONCEPTO.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mCONCEPTO.Cap3
                 ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                     mCONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                     mCONCEPTO.Total = mFINIQUITO.IndeminizacionDias * mCONCEPTO.Cap3
@@ -890,8 +890,8 @@ Public Class CLS_CRYSTAL_CIS_fin
                 Conceptos("EXEN").Total += Conceptos("EX49").Total
                 ' The part above the exempt amount is taxable.
                 Conceptos("PGR1").Total += (Conceptos("45").Total - Conceptos("EX49").Total)
-                Conceptos("49").Exento = Misc
-                Conceptos("49").Gravado = Conceptos("49").Total - Conceptos("49").Exento
+                Conceptos("45").Exento = Misc
+                Conceptos("45").Gravado = Conceptos("45").Total - Conceptos("45").Exento
 
             End If
             Exit Function
@@ -996,7 +996,7 @@ Public Class CLS_CRYSTAL_CIS_fin
                     mCONCEPTO.Total = 0
                 End If
             Else
-                If Not mSALDOS("49Y") Is Nothing Then
+                If Not mSALDOS("64") Is Nothing Then
                     mCONCEPTO.Total = mSALDOS("64").Saldo
                 End If
             End If
