@@ -235,9 +235,9 @@ Partial Public Class CLS_PM_NF
          Dim xPRIMA As Double
          Dim xANTIGUEDAD_TRABAJADOR As Integer
 
-         ' DateDiff with DateInterval.Year counts calendar-year boundaries, not anniversaries.
-         ' Someone hired in December with a period ending the next January gets 1 + 1 = 2 here.
-         xANTIGUEDAD_TRABAJADOR = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)) + 1
+         ' Seniority is completed years of service plus one. Someone hired in December with a
+         ' period ending the next January gets 0 + 1 = 1 here.
+         xANTIGUEDAD_TRABAJADOR = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
          ' antiguedad is compared as a quoted string. When no row matches, xPRIMA stays 0 and AGUI
          ' is written as 0.
@@ -289,7 +289,7 @@ Partial Public Class CLS_PM_NF
          Dim xPRIMA As Double
          Dim xANTIGUEDAD_TRABAJADOR As Integer
 
-         xANTIGUEDAD_TRABAJADOR = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)) + 1
+         xANTIGUEDAD_TRABAJADOR = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
          drs_PRIMA = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & xANTIGUEDAD_TRABAJADOR & "'")
 
@@ -418,7 +418,7 @@ Partial Public Class CLS_PM_NF
          Dim xPRIMA As Double
          Dim xANTIGUEDAD_TRABAJADOR As Integer
 
-         xANTIGUEDAD_TRABAJADOR = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)) + 1
+         xANTIGUEDAD_TRABAJADOR = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
          drs_PRIMA = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & xANTIGUEDAD_TRABAJADOR & "'")
 
@@ -454,22 +454,17 @@ Partial Public Class CLS_PM_NF
 
          For Each xCONCEPTO In mCONCEPTOS
 
-            ' A comma is appended so the key matches only a list entry that ends with the key, for
-            ' example "AB," in "X,AB,". A shorter key that is the tail of a longer one, such as
-            ' "B," inside "AB,", still matches.
-            xCLAVECONCEPTO = xCONCEPTO.Clave.Trim & ","
+            ' Commas are put around the key and the list (spaces removed) so the key matches only
+            ' a whole list entry, for example ",AB," in ",X,AB,".
+            xCLAVECONCEPTO = "," & xCONCEPTO.Clave.Trim & ","
 
-            ' InStr returns a position, not a Boolean. Bitwise And with the True (-1) results
-            ' keeps that position non-zero, so the test passes whenever the key is found anywhere
-            ' in the list.
-            If InStr(gPARAMS02.Conceptos2pSn, xCLAVECONCEPTO) And xCONCEPTO.TipoConcepto.Trim = "P" And xCONCEPTO.Total <> 0 And xCONCEPTO.Totaliza = True Then
+            If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", xCLAVECONCEPTO) > 0 And xCONCEPTO.TipoConcepto.Trim = "P" And xCONCEPTO.Total <> 0 And xCONCEPTO.Totaliza = True Then
                mCONCEPTOS.Item("2%SN").Total += xCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
                mCONCEPTOS.Item("B2%N").Total += xCONCEPTO.Total
             End If
 
-            ' No comma is appended here, so any key contained anywhere in ConceptosIETU counts
-            ' toward BIETU.
-            If InStr(gPARAMS02.ConceptosIETU, xCONCEPTO.Clave.Trim) Then
+            ' The key counts toward BIETU only when it matches a whole entry of ConceptosIETU.
+            If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", xCLAVECONCEPTO) > 0 Then
                mCONCEPTOS.Item("BIETU").Total += xCONCEPTO.Total
             End If
 
