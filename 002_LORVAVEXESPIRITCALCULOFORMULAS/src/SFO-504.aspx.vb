@@ -112,7 +112,7 @@ Partial Public Class CLS_CRYSTAL_SFO_504
                                             ' accumulated this month is prorated over the month's
                                             ' calendar days.
                                             Dias = (250 - mANUALES.Item("45").AcumuladoMensual)
-                                            Total_ValesDespensa = (Dias / lTotalDias) * (lDiasMesAplica) + (.Item("DIASO").Total + mANUALES.Item("DIASO").AcumuladoMensual)
+                                            Total_ValesDespensa = (Dias / lTotalDias) * (lDiasMesAplica)
                                         End If
 
                                         ' SPA qualifies at 21 days or more, SNA below only above
