@@ -399,6 +399,7 @@ Sale_Choro:
                             Dim UMA_ As Double = IIf(.Item("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
                             'VERIFICAR EXENTO DE LA PRIMA VACACIONAL
                             Dim EXEN_ As Double = UMA_ - (mCONCEPTOSANUALES.Item("EX21").AcumuladoAnual)
+                            If EXEN_ < 0 Then EXEN_ = 0
 
                             ' A captured premium takes Cap2 as the amount. Its exempt part is
                             ' limited to 15 daily units minus the year's accumulated EX21. For
