@@ -233,9 +233,9 @@ Partial Public Class ZENNOVEX_CUN
             For Each CONCEPTO As CLS_CONCEPTO In mCONCEPTOS
                 ClaveConcepto = CONCEPTO.Clave.Trim & ","
                 ' InStr returns a position, nonzero when found. And-ing it with the Boolean
-                ' (-1 or 0) keeps it nonzero only for type "P". Every key in
-                ' ConceptosPrevisionSocial must be followed by a comma, the last one included.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, ClaveConcepto) And (CONCEPTO.TipoConcepto.Trim = "P") Then CONCEPTOS.Item("49").Total += CONCEPTO.Total
+                ' (-1 or 0) keeps it nonzero only for type "P". The list is wrapped in commas so
+                ' only a whole key of ConceptosPrevisionSocial matches.
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & ClaveConcepto) And (CONCEPTO.TipoConcepto.Trim = "P") Then CONCEPTOS.Item("49").Total += CONCEPTO.Total
             Next
             ' EX49 mirrors the full accumulated amount.
             CONCEPTOS.Item("EX49").Total = CONCEPTOS.Item("49").Total
