@@ -496,10 +496,8 @@ Public Class ZENNOVEX_CUN2_fin
             With mCONCEPTOS
                 Dim tr As CLS_TRABAJADOR = mTRABAJADOR
                 Dim pe As CLS_PERIODO = mPERIODO
-                ' This is the start of the current calendar year from the system clock, not
-                ' from the period. Day and month are both 01, so the culture's date order does
-                ' not change the result.
-                Dim fecsueldo As Date = CDate("01/01/" & Date.Now.Year.ToString) 'fechaInicio
+                ' This is the start of the calendar year of the termination date.
+                Dim fecsueldo As Date = New Date(mFINIQUITO.FechaBaja.Year, 1, 1) 'fechaInicio
                 Dim S_dias As Integer
                 Dim DiasProporcion As Integer
                 Dim AguinaldoProp As Double
@@ -593,7 +591,7 @@ Public Class ZENNOVEX_CUN2_fin
                     .Item("30").Exento = Exenta
                     .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
 
-                ElseIf .Item("30").Total < Exenta And Exenta > 0 Then
+                ElseIf .Item("30").Total <= Exenta And Exenta > 0 Then
                     .Item("EX30").Total = .Item("30").Total
                     .Item("30").Exento = .Item("30").Total
                     .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
@@ -657,8 +655,8 @@ Public Class ZENNOVEX_CUN2_fin
 
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
                             ' Each month counts as 30 days, so 3 months give 90 days.
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
 
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
@@ -677,8 +675,8 @@ Public Class ZENNOVEX_CUN2_fin
                             .Total = mFINIQUITO.AntiguedadMonto
 
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * .Cap3
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * .Cap3
 
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
@@ -1250,7 +1248,7 @@ Public Class ZENNOVEX_CUN2_fin
                     End If
 
                 Else
-                    If mSALDOS.Item("49Y") IsNot Nothing Then
+                    If mSALDOS.Item("64") IsNot Nothing Then
                         .Total = mSALDOS.Item("64").Saldo
                     End If
 
@@ -1763,8 +1761,8 @@ Public Class ZENNOVEX_CUN2_fin
                 ano = ano - 1
             End If
 
-            FechaInicioMin = CDate("23" & "/" & mes & "/" & ano)
-            FechaFinMax = CDate("22" & "/" & pe.FechaCorteFinal.Month.ToString & "/" & pe.FechaCorteFinal.Year.ToString)
+            FechaInicioMin = New Date(ano, mes, 23)
+            FechaFinMax = New Date(pe.FechaCorteFinal.Year, pe.FechaCorteFinal.Month, 22)
 
 
             tabladaus = tr.GetAusentismos()
