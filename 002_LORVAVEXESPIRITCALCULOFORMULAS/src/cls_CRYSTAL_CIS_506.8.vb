@@ -448,7 +448,7 @@ Partial Public Class CLS_CRYSTAL_CIS_506
 
             Dim df_Dias As Integer = 0
             ' si es tiempo completo  y el ciclo es quincenal o mensual y es el mes final
-            If DiasMes = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And XTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
+            If System.DateTime.DaysInMonth(XPERIODO.FechaInicial.Year, XPERIODO.FechaInicial.Month) = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And XTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
                 df_Dias = 1
             End If
             XCONCEPTO = mCONCEPTOS("56")
