@@ -386,6 +386,10 @@ Partial Public Class CLS_CRYSTAL_SELMERO
             Dias = gPARAMS02.DiasProyecta
             Dias = 30.4166
             DiasNominasAfectadas = (depuro("DNOM").Total + depuro("DPEND").Total)
+            ' With no paid days the income is taken as a whole month.
+            If DiasNominasAfectadas = 0 Then
+                DiasNominasAfectadas = Dias
+            End If
             ' Daily taxable income scaled to a month. For example, 1500 over 15 paid days gives
             ' 100 * 30.4166 = 3041.66.
             ingresoGravado_BaseCalcu = depuro("PGR1").Total / DiasNominasAfectadas * Dias
