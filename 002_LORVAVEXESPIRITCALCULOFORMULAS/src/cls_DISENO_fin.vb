@@ -390,7 +390,7 @@ Partial Public Class CLS_DISENO_fin
                     ' selects the FactoresDiferentes row. Only the first row is read, and a
                     ' null VACACIONES_DIF counts as 0 days.
                     dayscount1 = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    dayscount1 = dayscount1 / 365
+                    dayscount1 = dayscount1 \ 365
                     dayscount1 = Convert.ToInt32(Decimal.Truncate(dayscount1))
                     dayscount1 = IIf(dayscount1 <= 0, 1, dayscount1)
                     dias = 0.0#
@@ -541,7 +541,7 @@ Partial Public Class CLS_DISENO_fin
                     ' Integer, so a fractional AGUINALDO_DIF is stored as a whole number of
                     ' days, and a null counts as 0.
                     dayscount1 = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    dayscount1 = dayscount1 / 365
+                    dayscount1 = dayscount1 \ 365
                     dayscount1 = Convert.ToInt32(Decimal.Truncate(dayscount1))
                     dayscount1 = IIf(dayscount1 <= 0, 1, dayscount1)
 
@@ -622,8 +622,8 @@ Partial Public Class CLS_DISENO_fin
                         concepto_t.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0.0# Then
                         ' Months are converted at 30 days each, so 3 months gives 90 days.
-                        concepto_t.Cap1 = mFINIQUITO.AntiguedadMeses * 30.0#
-                        concepto_t.Total = mFINIQUITO.AntiguedadMeses * 30.0# * mTRABAJADOR.SueldoDiario
+                        concepto_t.Cap1 = mFINIQUITO.IndemnizacionMeses * 30.0#
+                        concepto_t.Total = mFINIQUITO.IndemnizacionMeses * 30.0# * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0.0# Then
                         concepto_t.Cap1 = mFINIQUITO.IndeminizacionDias
                         concepto_t.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -638,8 +638,8 @@ Partial Public Class CLS_DISENO_fin
                         concepto_t.Cap1 = mFINIQUITO.AntiguedadMonto / concepto_t.Cap3
                         concepto_t.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0.0# Then
-                        concepto_t.Cap1 = mFINIQUITO.AntiguedadMeses * 30.0#
-                        concepto_t.Total = mFINIQUITO.AntiguedadMeses * 30.0# * concepto_t.Cap3
+                        concepto_t.Cap1 = mFINIQUITO.IndemnizacionMeses * 30.0#
+                        concepto_t.Total = mFINIQUITO.IndemnizacionMeses * 30.0# * concepto_t.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0.0# Then
                         concepto_t.Cap1 = mFINIQUITO.IndeminizacionDias
                         concepto_t.Total = mFINIQUITO.IndeminizacionDias * concepto_t.Cap3
@@ -1125,7 +1125,7 @@ Partial Public Class CLS_DISENO_fin
             If CONCEPTO_t1.Capturado = True Then
                 CONCEPTO_t1.Total = CONCEPTO_t1.Cap1
             Else
-                If Not mSALDOS.Item("49Y") Is Nothing Then
+                If Not mSALDOS.Item("64") Is Nothing Then
 
                     CONCEPTO_t1.Total = mSALDOS.Item("64").Saldo
                 End If
