@@ -529,7 +529,7 @@ Partial Public Class CLS_PELBENEX
                     If Not mPERIODO.TipoNomina.ToString.Trim = "6" Then
                         mCONCEPTOS.Item("51A").Total = ISR
                     Else
-                        mCONCEPTOS.Item("51A").Total = ISR / DiasLabP * (DiasLabP - mCONCEPTOS.Item("DAUS").Total)
+                        mCONCEPTOS.Item("51A").Total = If(DiasLabP <> 0, ISR / DiasLabP * (DiasLabP - mCONCEPTOS.Item("DAUS").Total), ISR)
                     End If
                 Else
                     mCONCEPTOS.Item("51A").Total = ISR / SecuenciasMens * (DiasLaboradosMax - mCONCEPTOS.Item("DAUS").Total)
