@@ -460,7 +460,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                 Dim sqlc As String
 
                 Dim idv6 As Integer = 0
-                If vDiasBim = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin = True And mTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza = True Then idv6 = 1
+                If Date.DaysInMonth(mPERIODO.FechaInicial.Year, mPERIODO.FechaInicial.Month) = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin = True And mTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza = True Then idv6 = 1
 
 
                 With mCONCEPTOS.item("56")
