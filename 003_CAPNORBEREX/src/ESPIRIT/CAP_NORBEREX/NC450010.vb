@@ -71,13 +71,15 @@ Partial Public Class NC450010
             ' Index 0 ("Altas") sends @ins_del = 1 (transfer). Any other selection sends 0 (undo).
             If cmbAltas.SelectedIndex() = 0 Then
 
-                TrasnferenciaPatronal(txtClaveCompania.Text.Trim, txtsuc2.Text.Trim, 1)
-                MessageBox.Show("Trasnferencia Exitosa", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                If TrasnferenciaPatronal(txtClaveCompania.Text.Trim, txtsuc2.Text.Trim, 1) Then
+                    MessageBox.Show("Trasnferencia Exitosa", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                End If
 
             Else
 
-                TrasnferenciaPatronal(txtClaveCompania.Text.Trim, txtsuc2.Text.Trim, 0)
-                MessageBox.Show("Trasnferencia Eliminada", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                If TrasnferenciaPatronal(txtClaveCompania.Text.Trim, txtsuc2.Text.Trim, 0) Then
+                    MessageBox.Show("Trasnferencia Eliminada", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                End If
 
             End If
 
@@ -194,10 +196,12 @@ Partial Public Class NC450010
 
 
                 Dim insert As Integer = cmd.ExecuteNonQuery
+                Return True
 
             End With
         Catch e As Exception
             MessageBox.Show("TrasnferenciaPatronal : " + e.Message)
+            Return False
 
         Finally
             ' The connection is closed before the command is disposed. Either may be Nothing if
