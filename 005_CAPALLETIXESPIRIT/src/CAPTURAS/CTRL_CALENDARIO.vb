@@ -191,7 +191,7 @@ Public Class CTRL_CALENDARIO
             Next
             'Consulta el dia con el que se inicia el mes y los dias que comprende
             Dim Inicio As String = "1/" & _fecha.Month.ToString & "/" & _fecha.Year.ToString
-            Dim ipDate As Date = Date.Parse(Inicio)
+            Dim ipDate As Date = New Date(_fecha.Year, _fecha.Month, 1)
             Dim iDiasDeMes As Integer = DateTime.DaysInMonth(ipDate.Year, ipDate.Month)
             Dim mDiaInicial As Integer = ipDate.DayOfWeek
             mDiaInicial = IIf(mDiaInicial = 7, 0, mDiaInicial)
@@ -209,8 +209,8 @@ Public Class CTRL_CALENDARIO
     Public Sub SetInsidencias()
         Try
             If Not (dtAUSENTISMOS Is Nothing) Then 'Filtramos que solo los que deben ser tomados
-                Dim InicioInsi As Date = CType("1/" & _fecha.Month.ToString & "/" & _fecha.Year.ToString, DateTime)
-                Dim FinInsi As Date = CType(DateTime.DaysInMonth(_fecha.Year, _fecha.Month) & "/" & _fecha.Month.ToString & "/" & _fecha.Year.ToString, DateTime)
+                Dim InicioInsi As Date = New Date(_fecha.Year, _fecha.Month, 1)
+                Dim FinInsi As Date = New Date(_fecha.Year, _fecha.Month, DateTime.DaysInMonth(_fecha.Year, _fecha.Month))
                 Dim dr As DataRow
                 Dim i As Integer
                 Dim dRows As DataRow() = dtAUSENTISMOS.Select("fecha_ausentismo>='" + Format(InicioInsi, "dd/MM/yyyy") + "' AND fecha_ausentismo<='" + Format(FinInsi, "dd/MM/yyyy") + "'")
@@ -239,8 +239,8 @@ Public Class CTRL_CALENDARIO
                 Dim drTemp As DataRow
                 Dim drMovs() As DataRow
                 Dim mTipoMovimiento As String
-                Dim mINICIO As Date = CType("1/" & _fecha.Month.ToString & "/" & _fecha.Year.ToString, DateTime)
-                Dim mFIN As Date = CType(Date.DaysInMonth(_fecha.Year, _fecha.Month) & "/" & _fecha.Month.ToString & "/" & _fecha.Year.ToString, DateTime)
+                Dim mINICIO As Date = New Date(_fecha.Year, _fecha.Month, 1)
+                Dim mFIN As Date = New Date(_fecha.Year, _fecha.Month, Date.DaysInMonth(_fecha.Year, _fecha.Month))
                 Dim iDiasDeMes As Integer = DateTime.DaysInMonth(mINICIO.Year, mINICIO.Month)
                 Dim mDiaInicial As Integer = mINICIO.DayOfWeek
                 mDiaInicial = IIf(mDiaInicial = 7, 0, mDiaInicial)
