@@ -54,9 +54,9 @@ Partial Public Class CTRL_DIA_2
     End Property
 
     Private Sub CTRL_DIA_2_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' Load clears any code that was set before the control was first shown.
-        _CLAVE_INSIDENCIA = ""
-        lblInsidencia.Text = ""
+        ' Load shows any code that was set before the control was first shown.
+        If _CLAVE_INSIDENCIA Is Nothing Then _CLAVE_INSIDENCIA = ""
+        lblInsidencia.Text = _CLAVE_INSIDENCIA
         ' White becomes what old_color restores, because the designer's Tan is also the focus
         ' colour.
         Me.BackColor = Color.White
