@@ -123,7 +123,7 @@ Public Class CTRL_TRABAJADORES
         'Complete filter string
         If txtClave.Text.Trim = "" Then
             sNum = sNum & ""
-        Else : sNum = "(CLAVE_TRABAJADOR LIKE '" & txtClave.Text.Replace("'", "''") & "*') " & Microsoft.VisualBasic.IIf(sNum.Trim = String.Empty, sNum, " and " & sNum)
+        Else : sNum = "(CLAVE_TRABAJADOR LIKE '" & EscapaLike_(txtClave.Text.Replace("'", "''")) & "*') " & Microsoft.VisualBasic.IIf(sNum.Trim = String.Empty, sNum, " and " & sNum)
         End If
 
         'Apply filter to DataView 
@@ -134,6 +134,7 @@ Public Class CTRL_TRABAJADORES
         rowCount = dtTRABAJADORES.DefaultView.Count
         'Show status
         If rowCount > 0 Then
+            dgDatos.CurrentRowIndex = 0
             dgDatos.Select(0)
             btnAceptar.Enabled = True
         Else
@@ -386,7 +387,7 @@ Public Class CTRL_TRABAJADORES
         contadore = MiContar
 
         Dim Contar2() As String
-        Contar2 = Split(txtnomcomp.Text.Replace("'", "''"), " ")
+        Contar2 = Split(EscapaLike_(txtnomcomp.Text.Replace("'", "''")), " ")
         ' Contar leaves its count of spaces in MiContar, so contadore holds the number of spaces
         ' typed, one less than the number of words. Doubling quotes before splitting lets each
         ' word go straight into a LIKE pattern.
@@ -428,6 +429,7 @@ Public Class CTRL_TRABAJADORES
         rowCount = dtTRABAJADORES.DefaultView.Count
         'Show status
         If rowCount > 0 Then
+            dgDatos.CurrentRowIndex = 0
             dgDatos.Select(0)
             btnAceptar.Enabled = True
         Else
@@ -462,6 +464,18 @@ Public Class CTRL_TRABAJADORES
             If Contador = 0 Then Exit While
             MiContar = MiContar + 1
         End While
+    End Function
+
+    Private Function EscapaLike_(ByVal s As String) As String
+        Dim sb As New System.Text.StringBuilder
+        For Each c As Char In s
+            If c = "["c OrElse c = "]"c OrElse c = "*"c OrElse c = "%"c Then
+                sb.Append("[").Append(c).Append("]")
+            Else
+                sb.Append(c)
+            End If
+        Next
+        Return sb.ToString()
     End Function
 
 #End Region
