@@ -103,9 +103,9 @@ Public Class CLS_CONTRATOS
         Catch ex As Exception
             MessageBox.Show("CLS_CONTRATOS.Insert : " & ex.Message)
         Finally
-            oConec.Close()
-            loComandoSQL.Dispose()
-            oConec.Dispose()
+            If oConec IsNot Nothing Then oConec.Close()
+            If loComandoSQL IsNot Nothing Then loComandoSQL.Dispose()
+            If oConec IsNot Nothing Then oConec.Dispose()
         End Try
     End Sub
     ''' <summary>
@@ -131,9 +131,9 @@ Public Class CLS_CONTRATOS
         Catch ex As Exception
             MessageBox.Show("InsertContratosMasivos : " & ex.Message)
         Finally
-            oConec.Close()
-            loComandoSQL.Dispose()
-            oConec.Dispose()
+            If oConec IsNot Nothing Then oConec.Close()
+            If loComandoSQL IsNot Nothing Then loComandoSQL.Dispose()
+            If oConec IsNot Nothing Then oConec.Dispose()
         End Try
     End Sub
     ''' <summary>
@@ -154,9 +154,9 @@ Public Class CLS_CONTRATOS
         Catch ex As Exception
             MessageBox.Show("CLS_TRABAJADOR.Delete : " & ex.Message)
         Finally
-            oConec.Close()
-            loComandoSQL.Dispose()
-            oConec.Dispose()
+            If oConec IsNot Nothing Then oConec.Close()
+            If loComandoSQL IsNot Nothing Then loComandoSQL.Dispose()
+            If oConec IsNot Nothing Then oConec.Dispose()
         End Try
     End Sub
     ''' <summary>
@@ -179,9 +179,9 @@ Public Class CLS_CONTRATOS
         Catch ex As Exception
             MessageBox.Show("CLS_TRABAJADOR.DeleteMasivos : " & ex.Message)
         Finally
-            oConec.Close()
-            loComandoSQL.Dispose()
-            oConec.Dispose()
+            If oConec IsNot Nothing Then oConec.Close()
+            If loComandoSQL IsNot Nothing Then loComandoSQL.Dispose()
+            If oConec IsNot Nothing Then oConec.Dispose()
         End Try
     End Sub
     ''' <summary>
@@ -217,11 +217,11 @@ Public Class CLS_CONTRATOS
         Catch ex As Exception
             MessageBox.Show("GetCatalogoDeContratos : " & ex.Message)
         Finally
-            oConec.Close()
-            loComandoSQL.Dispose()
+            If oConec IsNot Nothing Then oConec.Close()
+            If loComandoSQL IsNot Nothing Then loComandoSQL.Dispose()
             dt.Dispose()
-            da.Dispose()
-            oConec.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If oConec IsNot Nothing Then oConec.Dispose()
         End Try
     End Function
     Public Shared Function GetContratosByTrabajador(ClaveTrabajador As String) As DataTable
@@ -245,11 +245,11 @@ Public Class CLS_CONTRATOS
         Catch ex As Exception
             MessageBox.Show("GetCatalogoContratosByTrabajador : " & ex.Message)
         Finally
-            oConec.Close()
-            loComandoSQL.Dispose()
+            If oConec IsNot Nothing Then oConec.Close()
+            If loComandoSQL IsNot Nothing Then loComandoSQL.Dispose()
             dt.Dispose()
-            da.Dispose()
-            oConec.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If oConec IsNot Nothing Then oConec.Dispose()
         End Try
     End Function
     Public Shared Function GetContratosByTrabajadorAll(ClaveTrabajador As String) As DataTable
@@ -272,11 +272,11 @@ Public Class CLS_CONTRATOS
         Catch ex As Exception
             MessageBox.Show("GetCatalogoContratosByTrabajador : " & ex.Message)
         Finally
-            oConec.Close()
-            loComandoSQL.Dispose()
+            If oConec IsNot Nothing Then oConec.Close()
+            If loComandoSQL IsNot Nothing Then loComandoSQL.Dispose()
             dt.Dispose()
-            da.Dispose()
-            oConec.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If oConec IsNot Nothing Then oConec.Dispose()
         End Try
     End Function
     Public Shared Function GetVencimientosContratos(FechaInicial As Date, FechaFinal As Date,Duracion As Integer) As DataTable
@@ -303,11 +303,11 @@ Public Class CLS_CONTRATOS
         Catch ex As Exception
             MessageBox.Show("GetVencimientosContratos : " & ex.Message)
         Finally
-            oConec.Close()
-            loComandoSQL.Dispose()
+            If oConec IsNot Nothing Then oConec.Close()
+            If loComandoSQL IsNot Nothing Then loComandoSQL.Dispose()
             dt.Dispose()
-            da.Dispose()
-            oConec.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If oConec IsNot Nothing Then oConec.Dispose()
         End Try
 
     End Function
@@ -337,11 +337,11 @@ Public Class CLS_CONTRATOS
         Catch ex As Exception
             MessageBox.Show("GetHistoricoVencimientos : " & ex.Message)
         Finally
-            oConec.Close()
-            loComandoSQL.Dispose()
+            If oConec IsNot Nothing Then oConec.Close()
+            If loComandoSQL IsNot Nothing Then loComandoSQL.Dispose()
             dt.Dispose()
-            da.Dispose()
-            oConec.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If oConec IsNot Nothing Then oConec.Dispose()
         End Try
 
     End Function
@@ -370,11 +370,11 @@ Public Class CLS_CONTRATOS
         Catch ex As Exception
             MessageBox.Show("ActualizaEstatusContratos : " & ex.Message)
         Finally
-            oConec.Close()
-            loComandoSQL.Dispose()
+            If oConec IsNot Nothing Then oConec.Close()
+            If loComandoSQL IsNot Nothing Then loComandoSQL.Dispose()
             dt.Dispose()
-            da.Dispose()
-            oConec.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If oConec IsNot Nothing Then oConec.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -399,11 +399,11 @@ Public Class CLS_CONTRATOS
         Catch ex As Exception
             MessageBox.Show("ActualizaEstatusContratos : " & ex.Message)
         Finally
-            oConec.Close()
-            loComandoSQL.Dispose()
+            If oConec IsNot Nothing Then oConec.Close()
+            If loComandoSQL IsNot Nothing Then loComandoSQL.Dispose()
             dt.Dispose()
-            da.Dispose()
-            oConec.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If oConec IsNot Nothing Then oConec.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -432,11 +432,11 @@ Public Class CLS_CONTRATOS
         Catch ex As Exception
             MessageBox.Show("ActualizaDuracionVencimientos : " & ex.Message)
         Finally
-            oConec.Close()
-            loComandoSQL.Dispose()
+            If oConec IsNot Nothing Then oConec.Close()
+            If loComandoSQL IsNot Nothing Then loComandoSQL.Dispose()
             dt.Dispose()
-            da.Dispose()
-            oConec.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If oConec IsNot Nothing Then oConec.Dispose()
         End Try
     End Function
 
