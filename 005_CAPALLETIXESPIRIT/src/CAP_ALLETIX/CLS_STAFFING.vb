@@ -97,9 +97,9 @@ Public Class CLS_STAFFING
         Catch ex As Exception
             MessageBox.Show("CLS_STAFFING.Insert : " & ex.Message)
         Finally
-            oConec.Close()
-            loComandoSQL.Dispose()
-            oConec.Dispose()
+            If oConec IsNot Nothing Then oConec.Close()
+            If loComandoSQL IsNot Nothing Then loComandoSQL.Dispose()
+            If oConec IsNot Nothing Then oConec.Dispose()
         End Try
     End Sub
 
@@ -121,9 +121,9 @@ Public Class CLS_STAFFING
         Catch ex As Exception
             MessageBox.Show("CLS_STAFFING.Delete : " & ex.Message)
         Finally
-            oConec.Close()
-            loComandoSQL.Dispose()
-            oConec.Dispose()
+            If oConec IsNot Nothing Then oConec.Close()
+            If loComandoSQL IsNot Nothing Then loComandoSQL.Dispose()
+            If oConec IsNot Nothing Then oConec.Dispose()
         End Try
     End Sub
     ''' <summary>
@@ -147,11 +147,11 @@ Public Class CLS_STAFFING
         Catch ex As Exception
             MessageBox.Show("GetStaffing : " & ex.Message)
         Finally
-            oConec.Close()
-            loComandoSQL.Dispose()
+            If oConec IsNot Nothing Then oConec.Close()
+            If loComandoSQL IsNot Nothing Then loComandoSQL.Dispose()
             dt.Dispose()
-            da.Dispose()
-            oConec.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If oConec IsNot Nothing Then oConec.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -191,9 +191,9 @@ Public Class CLS_STAFFING
         Catch ex As Exception
             MessageBox.Show("CLS_STAFFING.InsertRegistro : " & ex.Message)
         Finally
-            oConec.Close()
-            loComandoSQL.Dispose()
-            oConec.Dispose()
+            If oConec IsNot Nothing Then oConec.Close()
+            If loComandoSQL IsNot Nothing Then loComandoSQL.Dispose()
+            If oConec IsNot Nothing Then oConec.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -231,9 +231,9 @@ Public Class CLS_STAFFING
         Catch ex As Exception
             MessageBox.Show("CLS_STAFFING.UpdateRegistro : " & ex.Message)
         Finally
-            oConec.Close()
-            loComandoSQL.Dispose()
-            oConec.Dispose()
+            If oConec IsNot Nothing Then oConec.Close()
+            If loComandoSQL IsNot Nothing Then loComandoSQL.Dispose()
+            If oConec IsNot Nothing Then oConec.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -255,9 +255,9 @@ Public Class CLS_STAFFING
         Catch ex As Exception
             MessageBox.Show("CLS_STAFFING.DeleteRegistro : " & ex.Message)
         Finally
-            oConec.Close()
-            loComandoSQL.Dispose()
-            oConec.Dispose()
+            If oConec IsNot Nothing Then oConec.Close()
+            If loComandoSQL IsNot Nothing Then loComandoSQL.Dispose()
+            If oConec IsNot Nothing Then oConec.Dispose()
         End Try
     End Sub
 End Class
