@@ -29,6 +29,7 @@ Module MOD_FOTOS
                 ' Copying into a new Bitmap lets imgTemp be disposed right away, which releases
                 ' the lock GDI+ keeps on the source file.
                 Dim imgTemp As New Bitmap(FullFileName)
+                If SourceToImage IsNot Nothing Then SourceToImage.Dispose()
                 SourceToImage = New Bitmap(imgTemp.Width, imgTemp.Height)
                 g = Graphics.FromImage(SourceToImage)
                 g.DrawImage(imgTemp, 0, 0, SourceToImage.Width, SourceToImage.Height)
@@ -40,6 +41,7 @@ Module MOD_FOTOS
                 NameFile = FullFileName.Substring(FullFileName.LastIndexOf("\") + 1)
                 Directory.CreateDirectory(Application.StartupPath + "\tmp")
                 FileCopy(FullFileName, Application.StartupPath + "\tmp\" + NameFile)
+                Return Application.StartupPath + "\tmp\" + NameFile
             End If
         Catch ex As Exception
             MessageBox.Show("FormatPicture : " + ex.Message)
@@ -96,7 +98,11 @@ Module MOD_FOTOS
             gOriginal.DrawImage(SourceToImage, 0, 0, imgAux.Width, imgAux.Height)
             ' 85 is the JPEG quality on a 0 to 100 scale. A file of the same name in tmp is
             ' overwritten.
-            SaveJPGComprimida(imgAux, Application.StartupPath + "\tmp\" + FileName, 85)
+            If Not CBool(SaveJPGComprimida(imgAux, Application.StartupPath + "\tmp\" + FileName, 85)) Then
+                gOriginal.Dispose()
+                imgAux.Dispose()
+                Return Nothing
+            End If
             img = New Bitmap(Application.StartupPath + "\tmp\" + FileName)
             aux = New Bitmap(img.Width, img.Height)
             g = Graphics.FromImage(aux)
@@ -104,6 +110,7 @@ Module MOD_FOTOS
             g.Dispose()
             img.Dispose()
             gOriginal.Dispose()
+            imgAux.Dispose()
             Return Application.StartupPath + "\tmp\" + FileName
         Catch ex As Exception
             MessageBox.Show("ComprimirImagen : " + ex.Message)
@@ -115,8 +122,10 @@ Module MOD_FOTOS
         parametros.Param(0) = New EncoderParameter(Encoder.Quality, compresion)
         Try
             imagen.Save(archivo, codificador, parametros)
+            Return True
         Catch ex As Exception
             MessageBox.Show("SaveJPGComprimida : " + ex.Message)
+            Return False
         End Try
     End Function
     ''' <summary>
