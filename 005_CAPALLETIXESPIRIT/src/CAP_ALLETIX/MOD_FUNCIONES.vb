@@ -27,7 +27,7 @@ Public Module MOD_FUNCIONES
             End If
             Fila = 1 : Col = 0 : Carceles = 0
             ' With no column styles, Carceles stays 0 and an empty sheet opens.
-            If Datos.TableStyles(0) IsNot Nothing Then
+            If Datos.TableStyles.Count > 0 Then
                 tabla = Datos.TableStyles(0)
                 For Each colGrid In tabla.GridColumnStyles
                     Titulo(Carceles) = colGrid.HeaderText
@@ -64,6 +64,7 @@ Public Module MOD_FUNCIONES
             ' the user.
             Marshal.ReleaseComObject(oXL)
         Catch ex As Exception
+            If oXL IsNot Nothing Then Marshal.ReleaseComObject(oXL)
             MessageBox.Show("ExportaDataGridToExcel : " + ex.Message)
         End Try
     End Sub
@@ -127,6 +128,7 @@ Public Module MOD_FUNCIONES
             oHoja = Nothing
             Marshal.ReleaseComObject(oXL)
         Catch ex As Exception
+            If oXL IsNot Nothing Then Marshal.ReleaseComObject(oXL)
             MessageBox.Show("ExportaDataGridToExcel : " + ex.Message)
         End Try
     End Sub
