@@ -57,7 +57,9 @@ Module SUB_MAIN
                     fform = New NC430010
             End Select
 
-            fform.ShowDialog()
+            If fform IsNot Nothing Then
+                fform.ShowDialog()
+            End If
 
         Catch ex As Exception
             MessageBox.Show("Main : " + ex.Message)
