@@ -117,12 +117,10 @@ Public Class CLS_CALENDARIOS
                 .Parameters.Add("@FechaInicial", FechaInicial)
                 .Parameters.Add("@FechaFinal", FechaFinal)
                 .Parameters.Add("@DiasporPeriodo", DiasPeriodo)
-
-                Dim i As Integer = .ExecuteNonQuery()
             End With
 
-            ' Fill executes the same command again with the same parameters on the still-open
-            ' connection and reads the result set it returns.
+            ' Fill runs the procedure once on the still-open connection and reads the result set
+            ' it returns.
             da = New SqlClient.SqlDataAdapter(cmd)
             da.Fill(dt)
 
@@ -184,8 +182,8 @@ Public Class CLS_CALENDARIOS
     End Function
 
     ''' <summary>
-    ''' Inserts a calendar from the fields. Declared without a return type, it always returns
-    ''' Nothing; failures are only shown in a message box and never rethrown.
+    ''' Inserts a calendar from the fields. Declared without a return type, it returns True on
+    ''' success and False on failure; failures are shown in a message box and never rethrown.
     ''' </summary>
     Public Function InsertCalendariosNomina()
 
@@ -209,9 +207,11 @@ Public Class CLS_CALENDARIOS
 
                 Dim i As Integer = .ExecuteNonQuery()
             End With
+            Return True
 
         Catch ex As Exception
             MessageBox.Show("InsertCalendariosNomina : " & ex.Message)
+            Return False
         Finally
             If conn IsNot Nothing Then conn.Close()
             If cmd IsNot Nothing Then cmd.Dispose()
@@ -251,9 +251,11 @@ Public Class CLS_CALENDARIOS
 
                 Dim i As Integer = .ExecuteNonQuery()
             End With
+            Return True
 
         Catch ex As Exception
             MessageBox.Show("UpdateCalendariosNomina : " & ex.Message)
+            Return False
         Finally
             If conn IsNot Nothing Then conn.Close()
             If cmd IsNot Nothing Then cmd.Dispose()
