@@ -35,7 +35,7 @@ Module MOD_FUNCIONES
             Dim k As Integer = 0
             Dim Campos(99) As String
             Col = 0
-            If Datos.TableStyles.Item(0) IsNot Nothing Then
+            If Datos.TableStyles.Count > 0 AndAlso Datos.TableStyles.Item(0) IsNot Nothing Then
                 With Datos.TableStyles.Item(0)
 
 
