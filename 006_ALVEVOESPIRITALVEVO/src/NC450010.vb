@@ -155,9 +155,9 @@ Public Class NC450010
         Dim fnNC460011 As NC460011
 
         Try
-            ' And does not short-circuit, so validaFechas also runs, and may show its own message,
-            ' after ValidaCampos has failed.
-            If ValidaCampos() And validaFechas() Then
+            ' AndAlso short-circuits, so validaFechas runs, and may show its own message,
+            ' only after ValidaCampos has passed.
+            If ValidaCampos() AndAlso validaFechas() Then
                 ' Finally turns the form back on after the dialog closes, after a failed
                 ' validation and after an exception.
                 Me.Enabled = False
@@ -170,6 +170,7 @@ Public Class NC450010
                 fnNC460011.dias = CInt(Me.txtDiasPeriodo.Text)
 
                 fnNC460011.ShowDialog()
+                fnNC460011.Dispose()
             End If
         Catch ex As Exception
             MessageBox.Show("btnGenerar_Click : " & ex.Message)
@@ -190,15 +191,15 @@ Public Class NC450010
             Return False
         Else
             ' The type is compared as text, so only an exact "2" gets the semi-monthly checks. The
-            ' end day is checked only when the start day is 1. A start on day 16 returns True
-            ' without checking the end day.
+            ' end day is checked when the start day is 1 or 16.
             If txtTipoNomina.Text = "2" And (dtpFechaInicial.Value.Day <> 1) Then
                 If dtpFechaInicial.Value.Day <> 16 Then
                     MessageBox.Show("EN NOMINA QUINCENAL la FECHA de INICIO el DIA debe ser 1 'o' 16", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Me.dtpFechaInicial.Focus()
                     Return False
                 End If
-            ElseIf txtTipoNomina.Text = "2" And (dtpFechaFinal.Value.Day <> 15) Then
+            End If
+            If txtTipoNomina.Text = "2" And (dtpFechaFinal.Value.Day <> 15) Then
                 ' Accepted end days are 15, 28, 29, 30 and 31, whatever the month.
                 If dtpFechaFinal.Value.Day <> 31 Then
                     If dtpFechaFinal.Value.Day <> 28 Then
