@@ -143,12 +143,20 @@ Public Class NC460011
         Dim a As Integer
         Do
             n = 1
-            a = proBar.Value + n
-            If a > proBar.Maximum Then a = proBar.Maximum - 30
-            proBar.Value = a
+            Me.Invoke(New System.Windows.Forms.MethodInvoker(AddressOf AvanzaProgreso))
             System.Windows.Forms.Application.DoEvents()
             Threading.Thread.Sleep(1000)
         Loop
+    End Sub
+
+    Private Sub AvanzaProgreso()
+        Dim a As Integer = proBar.Value + 1
+        If a > proBar.Maximum Then a = proBar.Maximum - 30
+        proBar.Value = a
+    End Sub
+
+    Private Sub LlenaProgreso()
+        proBar.Value = proBar.Maximum
     End Sub
 
     Private Sub TimerProgragessFake(ByVal State As Object)
@@ -183,10 +191,10 @@ Public Class NC460011
             ' The progress loop is stopped first so it cannot overwrite the full bar. The 300 ms
             ' pause keeps the full bar visible before the panel goes behind the grid.
             trdProgress.Abort()
-            proBar.Value = proBar.Maximum
+            Me.Invoke(New System.Windows.Forms.MethodInvoker(AddressOf LlenaProgreso))
             System.Windows.Forms.Application.DoEvents()
             System.Threading.Thread.Sleep(300)
-            pnlTimer.SendToBack()
+            Me.Invoke(New System.Windows.Forms.MethodInvoker(AddressOf pnlTimer.SendToBack))
         Catch eCal As Exception
             MessageBox.Show("CreaCalendarios : " & eCal.Message)
         End Try
@@ -326,9 +334,10 @@ Public Class NC460011
                 .Dias = _dias
             End With
 
-            mPERIODO.InsertCalendariosNomina()
-            MessageBox.Show("Calendarios de Nomina Guardados", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
-            btnAplicar.Enabled = False
+            If mPERIODO.InsertCalendariosNomina() Then
+                MessageBox.Show("Calendarios de Nomina Guardados", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                btnAplicar.Enabled = False
+            End If
         Catch exInst As Exception
             MessageBox.Show("btnAplicar_Click : " & exInst.Message)
         End Try
