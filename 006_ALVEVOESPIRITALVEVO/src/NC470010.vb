@@ -151,25 +151,25 @@ Public Class NC470010
 
             ' Panel3 and Panel4 share the same location and size, so the grid and the edit form
             ' are swapped by visibility and BringToFront.
+            ' These indexes follow the order in which SetTableStyle_ adds its column styles (0
+            ' CVE_TIPONOMINA, 1 DESCRIPCION, 2 and 3 the dates, 4 NAPP, 5 PERIODOACTUAL, 6
+            ' PERIODOSXMES, 7 FIN_PERIODO, 8 DIAS); reordering the columns there changes which
+            ' field lands in each box.
+            txtTipoNomina.Text = Convert.ToString(dgDatos(dgDatos.CurrentRowIndex, 0)).Trim
+            Label11.Text = Convert.ToString(dgDatos(dgDatos.CurrentRowIndex, 1)).Trim
+            txtPeriodoNomina.Text = Convert.ToString(dgDatos(dgDatos.CurrentRowIndex, 4)).Trim
+            dtpFechaInicial.Value = CType(dgDatos(dgDatos.CurrentRowIndex, 2), Date)
+            dtpFechaFinal.Value = CType(dgDatos(dgDatos.CurrentRowIndex, 3), Date)
+            txtPeriodoActual.Text = Convert.ToString(dgDatos(dgDatos.CurrentRowIndex, 5))
+            txtPeriodosMes.Text = Convert.ToString(dgDatos(dgDatos.CurrentRowIndex, 6))
+            txtFinPeriodo.Text = Convert.ToString(dgDatos(dgDatos.CurrentRowIndex, 7)).Trim
+            txtDias.Text = Convert.ToString(dgDatos(dgDatos.CurrentRowIndex, 8))
+
             Panel4.Visible = False
             Panel1.Visible = False
 
             Panel3.Visible = True
             Panel3.BringToFront()
-
-            ' These indexes follow the order in which SetTableStyle_ adds its column styles (0
-            ' CVE_TIPONOMINA, 1 DESCRIPCION, 2 and 3 the dates, 4 NAPP, 5 PERIODOACTUAL, 6
-            ' PERIODOSXMES, 7 FIN_PERIODO, 8 DIAS); reordering the columns there changes which
-            ' field lands in each box.
-            txtTipoNomina.Text = CType(dgDatos(dgDatos.CurrentRowIndex, 0), Object).trim
-            Label11.Text = CType(dgDatos(dgDatos.CurrentRowIndex, 1), Object).trim
-            txtPeriodoNomina.Text = CType(dgDatos(dgDatos.CurrentRowIndex, 4), Object).trim
-            dtpFechaInicial.Value = CType(dgDatos(dgDatos.CurrentRowIndex, 2), Date)
-            dtpFechaFinal.Value = CType(dgDatos(dgDatos.CurrentRowIndex, 3), Date)
-            txtPeriodoActual.Text = CStr(dgDatos(dgDatos.CurrentRowIndex, 5))
-            txtPeriodosMes.Text = CStr(dgDatos(dgDatos.CurrentRowIndex, 6))
-            txtFinPeriodo.Text = CType(dgDatos(dgDatos.CurrentRowIndex, 7), Object).trim
-            txtDias.Text = CStr(dgDatos(dgDatos.CurrentRowIndex, 8))
 
         Catch ex As Exception
             MessageBox.Show("Editar_Click : " & ex.Message)
@@ -199,8 +199,8 @@ Public Class NC470010
                 .FinPeriodo = txtFinPeriodo.Text.Trim
                 .Dias = CInt(txtDias.Text.Trim)
                 ' Runs only after every property above is set, so the update sees the whole edited
-                ' row.
-                .UpdateCalendariosNomina()
+                ' row. If it fails (its message already shown), the edit panel stays open.
+                If Not .UpdateCalendariosNomina() Then Exit Sub
             End With
             MessageBox.Show("Los datos del Catalogo de Calendarios se han actualizado", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
