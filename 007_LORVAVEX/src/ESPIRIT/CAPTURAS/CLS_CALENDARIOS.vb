@@ -415,9 +415,8 @@ Dim _fecha_pago As Date
             cm.Parameters.Add("@APLICASEPD", AplicaSepD.Trim())
             cm.Parameters.Add("@APLICAMESN", AplicaMesN.Trim())
 
-            i = cm.ExecuteNonQuery()
             da = New SqlDataAdapter(cm)
-            da.Fill(dt)
+            i = da.Fill(dt)
             Cursor.Current = Cursors.Default
             Return dt
         Catch ex As Exception
