@@ -45,11 +45,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.GetCatMunicipioByEntidad : " & ex.Message)
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dtb.Dispose()
-            dta.Dispose()
-            cnn.Dispose()
+            If dta IsNot Nothing Then dta.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -84,11 +84,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.GetCatEntidades : " & ex.Message)
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dtb.Dispose()
-            dta.Dispose()
-            cnn.Dispose()
+            If dta IsNot Nothing Then dta.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -133,11 +133,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.ActualizaEntidades : " & ex.Message)
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dtb.Dispose()
-            dta.Dispose()
-            cnn.Dispose()
+            If dta IsNot Nothing Then dta.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -187,11 +187,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("GetCatalogosEscolaridad : " & ex.Message)
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dtb.Dispose()
-            dta.Dispose()
-            cnn.Dispose()
+            If dta IsNot Nothing Then dta.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
 
     End Function
@@ -226,9 +226,9 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("InsertCatalogosEscolaridad : " & ex.Message)
         Finally
-            cnn.Close()
-            cmd.Dispose()
-            cnn.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -262,9 +262,9 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("UpdateCatalogosEscolaridad : " & ex.Message)
         Finally
-            cnn.Close()
-            cmd.Dispose()
-            cnn.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -313,10 +313,10 @@ Partial Public Class CLS_GENERAL
         Finally
             ' Unlike the other readers, this Finally does not dispose dtb. It disposes only the
             ' connection, the command and the adapter.
-            cnn.Close()
-            cmd.Dispose()
-            cnn.Dispose()
-            dta.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
+            If dta IsNot Nothing Then dta.Dispose()
         End Try
 
     End Function
@@ -354,9 +354,9 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("InsertCatalogosEscolaridad : " & ex.Message)
         Finally
-            cnn.Close()
-            cmd.Dispose()
-            cnn.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -387,9 +387,9 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("UpdateCatalogosCarreras : " & ex.Message)
         Finally
-            cnn.Close()
-            cmd.Dispose()
-            cnn.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -418,11 +418,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.GetOrigenRecursos : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dtb.Dispose()
-            dta.Dispose()
-            cn.Dispose()
+            If dta IsNot Nothing Then dta.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
 
@@ -458,11 +458,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("BorraTrabajadorDatosExtras : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dtb.Dispose()
-            dta.Dispose()
-            cn.Dispose()
+            If dta IsNot Nothing Then dta.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
 
@@ -498,11 +498,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("GetEmpleadosDocsVarios : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dtb.Dispose()
-            dta.Dispose()
-            cn.Dispose()
+            If dta IsNot Nothing Then dta.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
 
@@ -534,11 +534,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("GetEjerciciosAcumuladosEmpresa : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dtb.Dispose()
-            dta.Dispose()
-            cn.Dispose()
+            If dta IsNot Nothing Then dta.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
 
@@ -572,11 +572,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.ValidaTrabBorradoFisico : " & ex.Message)
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dtb.Dispose()
-            dta.Dispose()
-            cnn.Dispose()
+            If dta IsNot Nothing Then dta.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -613,11 +613,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.MarcaTrabajadorCalculo : " & ex.Message)
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dtb.Dispose()
-            dta.Dispose()
-            cnn.Dispose()
+            If dta IsNot Nothing Then dta.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -650,11 +650,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.GetNumeroEmpleados : " & ex.Message)
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dtb.Dispose()
-            dta.Dispose()
-            cnn.Dispose()
+            If dta IsNot Nothing Then dta.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -681,11 +681,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.GetNumeroEmpleadosEmpresa : " & ex.Message)
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dtb.Dispose()
-            dta.Dispose()
-            cnn.Dispose()
+            If dta IsNot Nothing Then dta.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -714,11 +714,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.GetNumeroEmpleadosEmpresaSucursal : " & ex.Message)
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dtb.Dispose()
-            dta.Dispose()
-            cnn.Dispose()
+            If dta IsNot Nothing Then dta.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -745,11 +745,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.GetPropiedadesDocumento : " & ex.Message)
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dtb.Dispose()
-            dta.Dispose()
-            cnn.Dispose()
+            If dta IsNot Nothing Then dta.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
