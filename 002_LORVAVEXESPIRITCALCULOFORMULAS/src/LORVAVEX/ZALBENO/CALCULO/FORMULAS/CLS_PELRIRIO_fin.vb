@@ -302,11 +302,10 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     Else 'FINIQUITOS APP
                         If mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                             mDIAS = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                            ' Assigning the Double quotient to the Integer mDIAS rounds it to the
-                            ' nearest whole number, so the Truncate that follows sees an integer.
-                            ' Example: 400 days give 1.096, which becomes 1. 200 days give 0.548,
-                            ' which also becomes 1.
-                            mDIAS = mDIAS / 365
+                            ' Integer division drops the fraction, so the Truncate that follows
+                            ' sees an integer. Example: 400 days give 1.096, which becomes 1. 200
+                            ' days give 0.548, which becomes 0.
+                            mDIAS = mDIAS \ 365
                             mDIAS = Convert.ToInt32(Decimal.Truncate(mDIAS)) 'CUANTOS AÑOS
                             ' Under one year of service the table is still looked up with 1 year.
                             mDIAS = IIf(mDIAS <= 0, 1, mDIAS)
@@ -391,9 +390,8 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                 Else
                     If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
 
-                        ' The year comes from FechaBaja. Day and month are both 01, so the text
-                        ' converts the same under any culture.
-                        mFecA = CDate("01/01/" + mFINIQUITO.FechaBaja.Year.ToString)
+                        ' The year comes from FechaBaja.
+                        mFecA = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                         If mFINIQUITO.FechaIngreso >= mFecA Then mFecA = mFINIQUITO.FechaIngreso
 
 
@@ -416,11 +414,11 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                             nIncapacidadDias = drFiltro.Length
                         End If
 
-                        mDIAS = DateDiff(DateInterval.Day, mFecA, mFINIQUITO.FechaBaja) + 1
+                        mDIAS = DateDiff(DateInterval.Day, mFecA, mFINIQUITO.FechaBaja)
                         'restar dias de incapacidad aca...
                         mDIAS = mDIAS - nIncapacidadDias
-                        ' The span is already inclusive after the +1 above, and this adds one more
-                        ' day. Example: a 73-day inclusive span with 2 absences gives 71, then 72.
+                        ' The +1 below makes the span inclusive. Example: a 72-day span with 2
+                        ' absences gives 70, then 71.
                         If mFINIQUITO.FechaBaja >= mFecA Then
                             mDIAS = mDIAS + 1
                         Else
@@ -437,7 +435,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     Else
                         If mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                             mDIAS = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                            mDIAS = mDIAS / 365
+                            mDIAS = mDIAS \ 365
                             mDIAS = Convert.ToInt32(Decimal.Truncate(mDIAS)) 'CUANTOS AÑOS
                             mDIAS = IIf(mDIAS <= 0, 1, mDIAS)
 
@@ -507,8 +505,8 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                             mCONCEPTOSr.Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
                             ' A month counts as 30 days. Example: 3 months give 90 days.
-                            mCONCEPTOSr.Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                            mCONCEPTOSr.Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                            mCONCEPTOSr.Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                            mCONCEPTOSr.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             mCONCEPTOSr.Cap1 = mFINIQUITO.IndeminizacionDias
                             mCONCEPTOSr.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -523,8 +521,8 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                             mCONCEPTOSr.Cap1 = mFINIQUITO.AntiguedadMonto / mCONCEPTOSr.Cap3
                             mCONCEPTOSr.Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            mCONCEPTOSr.Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                            mCONCEPTOSr.Total = (mFINIQUITO.AntiguedadMeses * 30) * mCONCEPTOSr.Cap3
+                            mCONCEPTOSr.Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                            mCONCEPTOSr.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mCONCEPTOSr.Cap3
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             mCONCEPTOSr.Cap1 = mFINIQUITO.IndeminizacionDias
                             mCONCEPTOSr.Total = mFINIQUITO.IndeminizacionDias * mCONCEPTOSr.Cap3
@@ -853,10 +851,11 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                         mCUOTA_VALES = Decimal.Truncate(mCUOTA_VALES)
                     End If
                     ' The exempt part is the full Total when this month's accumulation plus Total
-                    ' stays within the limit, otherwise the limit. Example: 600 with nothing
-                    ' accumulated, against 1500, is fully exempt.
+                    ' stays within the limit, otherwise what remains of the limit after this
+                    ' month's accumulation. Example: 600 with nothing accumulated, against 1500,
+                    ' is fully exempt.
                     mSALARIO_MINIMO_EXentos_G = IIf(mCONCEPTOSr.Item("45").Total + mANUALESr.Item("45").AcumuladoMensual <= mDIAS_VALES, _
-                                                                              mCONCEPTOSr.Item("45").Total, mDIAS_VALES)
+                                                                              mCONCEPTOSr.Item("45").Total, Math.Max(mDIAS_VALES - mANUALESr.Item("45").AcumuladoMensual, 0))
                     mCONCEPTOSr.Item("EX49").Total = mSALARIO_MINIMO_EXentos_G
                     mCONCEPTOSr.Item("EXEN").Total = mCONCEPTOSr.Item("EXEN").Total + mCONCEPTOSr.Item("EX49").Total
                     ' Only the part above the exempt amount goes to PGR1. The exempt part is also
@@ -1114,9 +1113,10 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                 Else
                     If mSALDOS.Item("54") IsNot Nothing Then
                         ' Concept 42 is counted twice because it is added once to the worker fund
-                        ' (44) and once to the company fund (44A). Saldo 54A is read without the
-                        ' existence check made for 54. Example: 5000 + 5000 + 200 * 2 = 10400.
-                        mCONCEPTOSr.Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + mCOLLECTIONr.Item("42").Total * 2
+                        ' (44) and once to the company fund (44A). A missing saldo 54A adds
+                        ' nothing. Example: 5000 + 5000 + 200 * 2 = 10400.
+                        mCONCEPTOSr.Total = mSALDOS.Item("54").Saldo + mCOLLECTIONr.Item("42").Total * 2
+                        If mSALDOS.Item("54A") IsNot Nothing Then mCONCEPTOSr.Total = mCONCEPTOSr.Total + mSALDOS.Item("54A").Saldo
                         ' Whatever was already paid under 54B this year is taken off.
                         mCONCEPTOSr.Total = mCONCEPTOSr.Total - mtotal
                     End If

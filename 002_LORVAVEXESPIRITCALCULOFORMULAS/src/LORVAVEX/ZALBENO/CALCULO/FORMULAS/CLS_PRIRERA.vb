@@ -346,10 +346,9 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
                     ' InStr returns a position. Under Option Strict Off the Boolean becomes -1 or
                     ' 0, so the bitwise And is nonzero only when the key followed by a comma is
-                    ' found and the type is "P". Each key in ConceptosPrevisionSocial therefore
-                    ' needs a trailing comma; the list gets a leading one and loses its blanks, so
-                    ' only a whole key matches.
-                    If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", ""), "," & StrbldrConceptosVALIDOS) And cCONCEPTOs.TipoConcepto.Trim = "P" Then
+                    ' found and the type is "P". The list gets a leading and a trailing comma and
+                    ' loses its blanks, so only a whole key matches, the last one included.
+                    If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & StrbldrConceptosVALIDOS) And cCONCEPTOs.TipoConcepto.Trim = "P" Then
                         With miCONCEPTOs.Item("49")
                             ' Adds onto the current Total of 49 without clearing it first, so that
                             ' Total must be zero when this method starts.

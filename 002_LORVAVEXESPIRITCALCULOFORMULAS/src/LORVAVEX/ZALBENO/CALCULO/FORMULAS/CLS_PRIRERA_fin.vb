@@ -357,7 +357,7 @@ Public Class CLS_PRIRERA_fin
 
                         Dim DiasDeVacaciones As Integer = DateDiff(DateInterval.Day, _
                            mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        DiasDeVacaciones = DiasDeVacaciones / 365
+                        DiasDeVacaciones = DiasDeVacaciones \ 365
                         DiasDeVacaciones = Decimal.Truncate(DiasDeVacaciones)
                         ' Less than one completed year still looks up the factors for year 1.
                         DiasDeVacaciones = IIf(DiasDeVacaciones <= 0, 1, DiasDeVacaciones)
@@ -518,7 +518,7 @@ ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_C
 
                         Dim DiasDeAguinaldo As Integer = DateDiff(DateInterval.Day, _
                            mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        DiasDeAguinaldo = DiasDeAguinaldo / 365
+                        DiasDeAguinaldo = DiasDeAguinaldo \ 365
                         DiasDeAguinaldo = Decimal.Truncate(DiasDeAguinaldo)
                         DiasDeAguinaldo = IIf(DiasDeAguinaldo <= 0, 1, DiasDeAguinaldo)
 
@@ -617,8 +617,8 @@ ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_C
                         Else
 
                             If mFINIQUITO.IndemnizacionMeses <> 0 Then
-                                .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                                .Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                                .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                                .Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                             Else
 
                                 If mFINIQUITO.IndeminizacionDias <> 0 Then
@@ -643,8 +643,8 @@ ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_C
                         Else
 
                             If mFINIQUITO.IndemnizacionMeses <> 0 Then
-                                .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                                .Total = mFINIQUITO.AntiguedadMeses * 30 * .Cap3
+                                .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                                .Total = mFINIQUITO.IndemnizacionMeses * 30 * .Cap3
                             Else
 
                                 If mFINIQUITO.IndeminizacionDias <> 0 Then
@@ -1115,10 +1115,10 @@ ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_C
                 End If
 
                 ' The amount is exempt only while it plus the month's accumulation stays within
-                ' the limit. Example: 800 with 500 already paid is 1300 against 1500, so all 800
-                ' is exempt.
+                ' the limit, otherwise what remains of the limit. Example: 800 with 500 already
+                ' paid is 1300 against 1500, so all 800 is exempt.
                 importe = IIf(mCBC.Item("45").Total + mANU.Item("45").AcumuladoMensual _
-                  <= VMayor, mCBC.Item("45").Total, VMayor)
+                  <= VMayor, mCBC.Item("45").Total, Math.Max(VMayor - mANU.Item("45").AcumuladoMensual, 0))
                 mCBC.Item("EX49").Total = importe
                 mCBC.Item("EXEN").Total += mCBC.Item("EX49").Total
                 mCBC.Item("PGR1").Total += (mCBC.Item("45").Total - mCBC.Item("EX49").Total)
@@ -1421,7 +1421,10 @@ ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_C
                     If Not mSALDOS.Item(("54")) Is Nothing Then
                         ' Example: balances 5000 and 5000, a period contribution 42 of 200, and
                         ' 1000 already returned in the year give 5000 + 5000 + 400 - 1000 = 9400.
-                        .Total = mSALDOS.Item(("54")).Saldo + mSALDOS.Item(("54A")).Saldo + (CBC.Item("42").Total * 2) - Imp
+                        .Total = mSALDOS.Item(("54")).Saldo + (CBC.Item("42").Total * 2) - Imp
+                        If Not mSALDOS.Item(("54A")) Is Nothing Then
+                            .Total += mSALDOS.Item(("54A")).Saldo
+                        End If
                     End If
 
                 End If

@@ -496,7 +496,7 @@ SALIR:
                             mNumeroDias = mVigencia.Length
                         End If
 
-                        vDiasTrabajados = DateDiff(DateInterval.Day, vFechaUltimoAniversario, mFINIQUITO.FechaBaja) + 1
+                        vDiasTrabajados = DateDiff(DateInterval.Day, vFechaUltimoAniversario, mFINIQUITO.FechaBaja)
                         vDiasTrabajados = vDiasTrabajados - mNumeroDias
                         ' A leaving date before the start date gives zero days.
                         If (mFINIQUITO.FechaBaja >= vFechaUltimoAniversario) Then
@@ -997,10 +997,11 @@ SALIR:
                     Else
                         mVales_det = Convert.ToDouble(System.Decimal.Truncate(mVales_det))
                     End If
+                    vConceptos("45").Total = mVales_det
 
 
-                    ' The exempt part is based on the unrounded Total and is booked under EX49 and
-                    ' concept 49, not concept 45.
+                    ' The exempt part is based on the capped, rounded Total and is booked under
+                    ' EX49 and concept 49, not concept 45.
                     Dim mExento As Double = IIf((vConceptos("45").Total + mANUALESc("45").AcumuladoMensual) <= vTope, vConceptos("45").Total, vTope)
                     vConceptos("EX49").Total = mExento
                     vConceptos("EXEN").Total += vConceptos("EX49").Total
@@ -1457,8 +1458,8 @@ SALIR:
                     vAnoTemp = vAnoTemp - 1
                 End If
 
-                vFecha2 = "23/" & vMesTemp & "/" & vAnoTemp
-                vFecha3 = "22/" & vPeriodo.FechaCorteFinal.Month.ToString() & "/" & vPeriodo.FechaCorteFinal.Year.ToString()
+                vFecha2 = New Date(vAnoTemp, vMesTemp, 23)
+                vFecha3 = New Date(vPeriodo.FechaCorteFinal.Year, vPeriodo.FechaCorteFinal.Month, 22)
                 Dim vFiltro As String
                 Dim mAusentismo As DataTable = vTrabajador.GetAusentismos()
                 Dim mVigencia() As DataRow

@@ -68,11 +68,11 @@ Partial Public Class CLS_SYTETIX
                                     mTA = IIf(md > 0, .Item("PGR1").AcumuladoMensual + mCONCEPTOS.Item("PGR1").Total + .Item("PSGR").AcumuladoMensual + mCONCEPTOS.Item("PSGR").Total, 0)
                                 Else
                                     ' Outside month end, taxable income is projected to a full
-                                    ' month. Example: accumulated 8,000 plus current 7,000 over md
-                                    ' = 15 days, with DiasProyecta = 30, gives 15,000/15*30 =
-                                    ' 30,000. When md is zero the result is 0, which avoids
-                                    ' dividing by zero.
-                                    mTA = IIf(md > 0, (.Item("PGR1").AcumuladoMensual + mCONCEPTOS.Item("PGR1").Total + .Item("PSGR").AcumuladoMensual + mCONCEPTOS.Item("PSGR").Total) / md * mNDP, 0)
+                                    ' month. Example: accumulated 8,000 plus current 7,000 over
+                                    ' md_calculo = 15 days (accumulated plus current), with
+                                    ' DiasProyecta = 30, gives 15,000/15*30 = 30,000. When md is
+                                    ' zero the result is 0, which avoids dividing by zero.
+                                    mTA = IIf(md > 0, (.Item("PGR1").AcumuladoMensual + mCONCEPTOS.Item("PGR1").Total + .Item("PSGR").AcumuladoMensual + mCONCEPTOS.Item("PSGR").Total) / md_calculo * mNDP, 0)
                                 End If
 
                                 ' The first nonzero of Cap1, Cap2, Cap3 replaces both the PGR1
@@ -821,8 +821,8 @@ Partial Public Class CLS_SYTETIX
                             Dim IMSS_PORC_TOPE_IVT As Integer
 
                             ' The rate row used is the newest one dated on or before the period's
-                            ' end date.
-                            dr = dbPORCIMSS.Select("FECHA<='" & mPERIODO.FechaFinal & "'", "FECHA DESC")
+                            ' start date.
+                            dr = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                             ' With no matching row every rate and cap stays zero, so all computed
                             ' dues come out zero.
                             If dr.Length > 0 Then

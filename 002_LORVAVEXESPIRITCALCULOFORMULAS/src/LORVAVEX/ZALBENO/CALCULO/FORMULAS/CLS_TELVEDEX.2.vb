@@ -214,9 +214,7 @@ Partial Public Class CLS_TELVEDEX
                     ' This must follow the 61 block because the fallback below subtracts CHEQ from
                     ' the 61 total just set.
                     If .Item("50").Cap1 <> 0 Then
-                        .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-
-                        .Item("50").Total = .Item("50").Cap1
+                        .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                         .Item("50").Capturado = True
 
                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
@@ -226,8 +224,8 @@ Partial Public Class CLS_TELVEDEX
                     ElseIf .Item("50").Cap3 <> 0 Then
                         .Item("50").Total = .Item("50").Cap3
                     Else
-                        .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                        .Item("50").Total = .Item("50").Cap1
+                        .Item("50").Cap1 = .Item("61").Total
+                        .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                         .Item("50").Capturado = True
 
                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
@@ -404,10 +402,9 @@ Partial Public Class CLS_TELVEDEX
             fechaAniversario = dia & "/" & mes & "/" & DateTime.Now.Year.ToString()
         End If
 
-        ' The string is parsed with the current culture, so it reads as day/month/year only where
-        ' that culture puts the day first. For a hire date of 29/2, a non-leap current year gives
-        ' 28/2 of this year.
-        Dim ultAniversario As DateTime = Convert.ToDateTime(fechaAniversario)
+        ' The string is always parsed as day/month/year, whatever the current culture. For a hire
+        ' date of 29/2, a non-leap current year gives 28/2 of this year.
+        Dim ultAniversario As DateTime = DateTime.ParseExact(fechaAniversario, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
         ' dif is 0 when the anniversary is today, so today's date counts as not yet passed and
         ' last year's date is returned. Example: hired 29/2/2016 and today 1/1/2023 gives
@@ -427,7 +424,7 @@ Partial Public Class CLS_TELVEDEX
                 fechaAniversario = dia & "/" & mes & "/" & (DateTime.Now.Year - 1)
             End If
 
-            Return Convert.ToDateTime(fechaAniversario)
+            Return DateTime.ParseExact(fechaAniversario, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
         End If
 
