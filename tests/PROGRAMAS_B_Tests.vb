@@ -88,6 +88,24 @@ Public Class PROGRAMAS_B_Tests
         End Try
     End Sub
 
+    ''' <summary>Clave 45: en la nómina quincenal (tipo 2) un periodo que empieza el día 16 también revisa el día final;
+    ''' del 16 al 20 se rechaza.</summary>
+    <Fact>
+    Public Sub ALVEVO_QuincenalDel16RevisaElDiaFinal()
+        Dim mensajes As List(Of String) = Avisos(
+            Sub()
+                Using frm As New Global.ALVEVO.ESPIRIT.ALVEVO.NC450010
+                    frm.Show()
+                    Ctl(Of TextBox)(frm, "txtTipoNomina").Text = "2"
+                    Ctl(Of TextBox)(frm, "txtDiasPeriodo").Text = "15"
+                    Ctl(Of DateTimePicker)(frm, "dtpFechaInicial").Value = #2/16/2030#
+                    Ctl(Of DateTimePicker)(frm, "dtpFechaFinal").Value = #2/20/2030#
+                    Llama(frm, "ValidaCampos")
+                End Using
+            End Sub)
+        Assert.Contains("FECHA FINAL INCORRECTA", mensajes)
+    End Sub
+
     ' ---------------------------------------------------------------------------------------------- RESPALDO (050)
 
     ''' <summary>Clave 30: alta de un respaldo (NR100040), su configuración (NR100010), clave repetida rechazada y borrado
