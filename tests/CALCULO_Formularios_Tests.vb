@@ -178,6 +178,21 @@ Public Class CALCULO_Formularios_Tests
         End Try
     End Sub
 
+    ''' <summary>WELMEDEX: con las faltas del 3 y 4 de diciembre se pierde el premio de asistencia y con él el de
+    ''' puntualidad capturado (500): el 40 queda en 0 y no entra a la percepción gravada.</summary>
+    <Fact>
+    Public Sub Welmedex_FaltasAnulanLaPuntualidadCapturadaSinGravarla()
+        Try
+            Captura("8551", "855", "202689", "40", 500, 0)
+            Dim avisos As List(Of String) = Calcula("855", "202689")
+            Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
+            Assert.Equal(0.0, Importe("8551", "202689", "40"), 2)
+            Assert.Equal(13 * 700.0, Importe("8551", "202689", "PGR1"), 2)
+        Finally
+            FINIQUITOS_Anuales_Tests.Ejecuta("DELETE FROM dbTRABNOMI_ACT WHERE CLAVE_TRABAJADOR = '8551' AND CLAVE_CONCEPTO = '40'")
+        End Try
+    End Sub
+
     ''' <summary>CALDENOR: los contadores c_DVIG / c_DNOM dejan 13 días y c_PIMSP_PROVISION_IMSS_ provisiona la cuota
     ''' fija (20.40 % del salario mínimo 248.93) y las cuotas patronales sobre el SDI 543.66 (0.70 + 1.05 + 1.75 + 1.00
     ''' + 3.150 %) por los 15 días del periodo.</summary>
