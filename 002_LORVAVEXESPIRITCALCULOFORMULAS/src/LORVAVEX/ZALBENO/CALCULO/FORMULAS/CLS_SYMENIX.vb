@@ -302,8 +302,6 @@ Public Class CLS_SYMENIX
                         .Item("10").Total += mDobles(0)
                         .Item("EX10").Total += mDobles(1)
                         .Item("PGR1").Total += mDobles(2)
-                        .Item("10").Exento += mDobles(1)
-                        .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
 
                         '-- Triples
                         Horas = mTiempoExtra.HorasExtraAnteriores - CUOTA
@@ -311,10 +309,6 @@ Public Class CLS_SYMENIX
                         Triple = mTriples(0)
                         Primas = mTriples(1)
                         IMSS = mTriples(2)
-                        .Item("11").Cap1 = Horas
-                        .Item("11").Total += mTriples(0)
-                        .Item("11").Exento = 0
-                        .Item("11").Gravado = .Item("11").Total - .Item("11").Exento
                     Else
                         Horas = mTiempoExtra.HorasExtraAnteriores
                         mDobles = SUB_HORAS_EXTRAS_DOBLES_P_(mTRABAJADOR, mPERIODO, Horas, 0, Porcentaje)
@@ -326,8 +320,6 @@ Public Class CLS_SYMENIX
                         .Item("10").Total += mDobles(0)
                         .Item("EX10").Total += mDobles(1)
                         .Item("PGR1").Total += mDobles(2)
-                        .Item("10").Exento += mDobles(1)
-                        .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                     End If
 
                     '-- Festivos.
@@ -341,8 +333,6 @@ Public Class CLS_SYMENIX
                     .Item("17").Total += mFestivo(0)
                     .Item("EX17").Total += mFestivo(1)
                     .Item("PGR1").Total += mFestivo(2)
-                    .Item("17").Exento += mFestivo(1)
-                    .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
 
                     '-- Descanso.
                     Horas = mTiempoExtra.DescansoAnteriores
@@ -355,8 +345,6 @@ Public Class CLS_SYMENIX
                     .Item("18").Total += mDescanso(0)
                     .Item("EX18").Total += mDescanso(1)
                     .Item("PGR1").Total += mDescanso(2)
-                    .Item("18").Exento += mDescanso(1)
-                    .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
                 End If
                 ' Adds the overtime exempt parts to EXEN. c_EXEN_EXENTOS_NOMINA_ later replaces
                 ' EXEN with the sum of all Exento fields.
