@@ -42,9 +42,9 @@ Partial Public Class CLS_GENERAL
             MessageBox.Show("GetPropiedadesDocumentoByEmpresa : " & ex.Message)
         Finally
             cnn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             tbl.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cnn.Dispose()
         End Try
     End Function
@@ -78,9 +78,9 @@ Partial Public Class CLS_GENERAL
             MessageBox.Show("CLS_GENERAL.GetCatalogoDocumentosVarios_ : " & ex.Message)
         Finally
             cnn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             tbl.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cnn.Dispose()
         End Try
     End Function
@@ -114,9 +114,9 @@ Partial Public Class CLS_GENERAL
             MessageBox.Show("GetCatalogoDocumentosVariosByEmpresa : " & ex.Message)
         Finally
             cnn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             tbl.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cnn.Dispose()
         End Try
     End Function
@@ -149,9 +149,9 @@ Partial Public Class CLS_GENERAL
             MessageBox.Show("GetTrabajadoresTodos : " & ex.Message)
         Finally
             cnn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             tbl.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cnn.Dispose()
         End Try
     End Function
@@ -193,8 +193,8 @@ Partial Public Class CLS_GENERAL
         Finally
             cnn.Close()
             tbl.Dispose()
-            da.Dispose()
-            cmd.Dispose()
+            If Not da Is Nothing Then da.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             cnn.Dispose()
         End Try
     End Function
@@ -250,8 +250,8 @@ Partial Public Class CLS_GENERAL
         Finally
             conn.Close()
             tbl.Dispose()
-            da.Dispose()
-            cmd.Dispose()
+            If Not da Is Nothing Then da.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             conn.Dispose()
         End Try
     End Function
@@ -272,7 +272,7 @@ Partial Public Class CLS_GENERAL
             ' A missing file skips the upload without any message.
             If File.Exists(FileName) Then
                 s = New FileStream(FileName, FileMode.Open, FileAccess.Read)
-                documento = New Byte(s.Length) {}
+                documento = New Byte(s.Length - 1) {}
                 i = s.Read(documento, 0, documento.Length)
                 s.Close()
 
@@ -293,14 +293,15 @@ Partial Public Class CLS_GENERAL
                 cmd.Parameters.Add(par)
 
                 i = cmd.ExecuteNonQuery()
+                Return i
             End If
         Catch ex As Exception
             MessageBox.Show("InsertLogo : " & ex.Message)
         Finally
-            cnn.Close()
-            cmd.Dispose()
-            cnn.Dispose()
-            Kill(FileName)
+            If Not cnn Is Nothing Then cnn.Close()
+            If Not cmd Is Nothing Then cmd.Dispose()
+            If Not cnn Is Nothing Then cnn.Dispose()
+            If File.Exists(FileName) Then Kill(FileName)
         End Try
     End Function
 
@@ -332,7 +333,7 @@ Partial Public Class CLS_GENERAL
             MessageBox.Show("UpdateMensajeRecibo : " & ex.Message)
         Finally
             cnn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             cnn.Dispose()
         End Try
     End Function
@@ -366,9 +367,9 @@ Partial Public Class CLS_GENERAL
             MessageBox.Show("GetCatalogoMensajeRecibos : " & ex.Message)
         Finally
             cnn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             tbl.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cnn.Dispose()
         End Try
     End Function
@@ -400,9 +401,9 @@ Partial Public Class CLS_GENERAL
             MessageBox.Show("GetCatalogoCuotasIMSS : " & ex.Message)
         Finally
             cnn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             tbl.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cnn.Dispose()
         End Try
     End Function
@@ -446,7 +447,7 @@ Partial Public Class CLS_GENERAL
             MessageBox.Show("UpdateAcumuladoAnualTrabajador : " & ex.Message)
         Finally
             cnn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             cnn.Dispose()
         End Try
     End Function
@@ -479,7 +480,7 @@ Partial Public Class CLS_GENERAL
             MessageBox.Show("DeleteAcumuladoAnualTrabajador : " & ex.Message)
         Finally
             cnn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             cnn.Dispose()
         End Try
     End Function
@@ -520,7 +521,7 @@ Partial Public Class CLS_GENERAL
             MessageBox.Show("InsertAcumuladoAnualTrabajador : " & ex.Message)
         Finally
             cnn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             cnn.Dispose()
         End Try
     End Function
@@ -562,7 +563,7 @@ Partial Public Class CLS_GENERAL
             MessageBox.Show("UpdateAcumuladoBimestralTrabajador : " & ex.Message)
         Finally
             cnn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             cnn.Dispose()
         End Try
     End Function
@@ -603,7 +604,7 @@ Partial Public Class CLS_GENERAL
             MessageBox.Show("InsertAcumuladoBimestralTrabajador : " & ex.Message)
         Finally
             cnn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             cnn.Dispose()
         End Try
     End Function
@@ -636,7 +637,7 @@ Partial Public Class CLS_GENERAL
             MessageBox.Show("DeleteAcumuladoBimestralTrabajador : " & ex.Message)
         Finally
             cnn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             cnn.Dispose()
         End Try
     End Function
