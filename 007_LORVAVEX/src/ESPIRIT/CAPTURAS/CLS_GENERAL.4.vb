@@ -7,7 +7,7 @@ Partial Public Class CLS_GENERAL
     ''' Overwrites the twelve monthly totals of one worker, concept and year within one company. The
     ''' row is identified by year, worker key, concept key and trimmed company key. The function has
     ''' no declared type and nothing is assigned to its name, so callers always get Nothing back.
-    ''' Success and failure can only be told apart by whether a message box appears.
+    ''' Errors are shown in a message box and then rethrown to the caller.
     ''' </summary>
     Function UpdateAcumuladoMensualTrabajador(ByVal ANIO As String, ByVal CLAVE_TRABAJADOR As String, ByVal CLAVE_CONCEPTO As String, ByVal ENERO As Double, ByVal FEBRERO As Double, ByVal MARZO As Double, ByVal ABRIL As Double, ByVal MAYO As Double, ByVal JUNIO As Double, ByVal JULIO As Double, ByVal AGOSTO As Double, ByVal SEPTIEMBRE As Double, ByVal OCTUBRE As Double, ByVal NOVIEMBRE As Double, ByVal DICIEMBRE As Double, ByVal CveEmpresa As String)
         Dim SqlStatement As String
@@ -57,9 +57,9 @@ Partial Public Class CLS_GENERAL
             End With
 
         Catch ex As Exception
-            ' Errors are not rethrown. The user sees the message and the caller continues as if
-            ' the call had returned.
+            ' The user sees the message and the error is then rethrown to the caller.
             MessageBox.Show("UpdateAcumuladoMensualTrabajador : " & ex.Message)
+            Throw
         Finally
             EspirituConnSist.Close()
             If Not Comm Is Nothing Then Comm.Dispose()
@@ -394,8 +394,8 @@ Partial Public Class CLS_GENERAL
 
     ''' <summary>
     ''' Saves the full company record from this instance's fields. Every field that is trimmed must
-    ''' be non-Nothing, or the first Nothing one throws and nothing is sent. Returns 0 whether or
-    ''' not the save worked.
+    ''' be non-Nothing, or the first Nothing one throws and nothing is sent. Returns 0 on success;
+    ''' errors are rethrown after a message.
     ''' </summary>
     Function ActualizaEmpresas() As Integer
         Dim RowCount As Long
@@ -501,6 +501,7 @@ Partial Public Class CLS_GENERAL
             End With
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.ActualizaEmpresas : " + ex.Message)
+            Throw
         Finally
             cn.Close()
             If Not cm Is Nothing Then cm.Dispose()
