@@ -43,11 +43,11 @@ Partial Public Class CLS_GENERAL
             ' so the caller gets the type's default value.
             MessageBox.Show("CLS_GENERAL.GetCatDepartamentos : " & ex.Message)
         Finally
-            objConn.Close()
-            cmdt1.Dispose()
+            If objConn IsNot Nothing Then objConn.Close()
+            If cmdt1 IsNot Nothing Then cmdt1.Dispose()
             dtNomina.Dispose()
-            daNomina.Dispose()
-            objConn.Dispose()
+            If daNomina IsNot Nothing Then daNomina.Dispose()
+            If objConn IsNot Nothing Then objConn.Dispose()
         End Try
     End Function
 
@@ -75,11 +75,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.GetCatDeptosCCostos : " & ex.Message)
         Finally
-            objConn.Close()
-            cmdt1.Dispose()
+            If objConn IsNot Nothing Then objConn.Close()
+            If cmdt1 IsNot Nothing Then cmdt1.Dispose()
             dtNomina.Dispose()
-            daNomina.Dispose()
-            objConn.Dispose()
+            If daNomina IsNot Nothing Then daNomina.Dispose()
+            If objConn IsNot Nothing Then objConn.Dispose()
         End Try
     End Function
 
@@ -106,11 +106,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.GetTrabSupervisores : " & ex.Message)
         Finally
-            objConn.Close()
-            cmdt1.Dispose()
+            If objConn IsNot Nothing Then objConn.Close()
+            If cmdt1 IsNot Nothing Then cmdt1.Dispose()
             dtNomina.Dispose()
-            daNomina.Dispose()
-            objConn.Dispose()
+            If daNomina IsNot Nothing Then daNomina.Dispose()
+            If objConn IsNot Nothing Then objConn.Dispose()
         End Try
     End Function
 
@@ -155,11 +155,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.ActualizaDepartamentos : " & ex.Message)
         Finally
-            objConn.Close()
-            cmdt1.Dispose()
+            If objConn IsNot Nothing Then objConn.Close()
+            If cmdt1 IsNot Nothing Then cmdt1.Dispose()
             dt.Dispose()
-            da.Dispose()
-            objConn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If objConn IsNot Nothing Then objConn.Dispose()
         End Try
     End Function
 
@@ -194,11 +194,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.BorraDepartamentos : " & ex.Message)
         Finally
-            objConn.Close()
-            cmdt1.Dispose()
+            If objConn IsNot Nothing Then objConn.Close()
+            If cmdt1 IsNot Nothing Then cmdt1.Dispose()
             dt.Dispose()
-            da.Dispose()
-            objConn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If objConn IsNot Nothing Then objConn.Dispose()
         End Try
     End Function
 
@@ -231,11 +231,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.ValidaExisteTrabReplica : " & ex.Message)
         Finally
-            objConn.Close()
-            cmdt1.Dispose()
+            If objConn IsNot Nothing Then objConn.Close()
+            If cmdt1 IsNot Nothing Then cmdt1.Dispose()
             dt.Dispose()
-            da.Dispose()
-            objConn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If objConn IsNot Nothing Then objConn.Dispose()
         End Try
     End Function
 
@@ -268,11 +268,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.ValidaExisteCatPuestoReplica_ : " & ex.Message)
         Finally
-            objConn.Close()
-            cmdt1.Dispose()
+            If objConn IsNot Nothing Then objConn.Close()
+            If cmdt1 IsNot Nothing Then cmdt1.Dispose()
             dt.Dispose()
-            da.Dispose()
-            objConn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If objConn IsNot Nothing Then objConn.Dispose()
         End Try
     End Function
 
@@ -304,11 +304,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.ActualizaCatPuestoReplica_ : " & ex.Message)
         Finally
-            objConn.Close()
-            cmdt1.Dispose()
+            If objConn IsNot Nothing Then objConn.Close()
+            If cmdt1 IsNot Nothing Then cmdt1.Dispose()
             dt.Dispose()
-            da.Dispose()
-            objConn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If objConn IsNot Nothing Then objConn.Dispose()
         End Try
     End Function
 
@@ -339,11 +339,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.ActualizaRelReplica_ : " & ex.Message)
         Finally
-            objConn.Close()
-            cmdt1.Dispose()
+            If objConn IsNot Nothing Then objConn.Close()
+            If cmdt1 IsNot Nothing Then cmdt1.Dispose()
             dt.Dispose()
-            da.Dispose()
-            objConn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If objConn IsNot Nothing Then objConn.Dispose()
         End Try
     End Function
 
@@ -372,11 +372,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.GetCatPuestosUnico : " & ex.Message)
         Finally
-            objConn.Close()
-            cmdt1.Dispose()
+            If objConn IsNot Nothing Then objConn.Close()
+            If cmdt1 IsNot Nothing Then cmdt1.Dispose()
             dt.Dispose()
-            da.Dispose()
-            objConn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If objConn IsNot Nothing Then objConn.Dispose()
         End Try
     End Function
 
@@ -405,11 +405,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.GetRelMarcaReplica : " & ex.Message)
         Finally
-            objConn.Close()
-            cmdt1.Dispose()
+            If objConn IsNot Nothing Then objConn.Close()
+            If cmdt1 IsNot Nothing Then cmdt1.Dispose()
             dt.Dispose()
-            da.Dispose()
-            objConn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If objConn IsNot Nothing Then objConn.Dispose()
         End Try
     End Function
 
@@ -439,11 +439,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.GetCatPuestos : " & ex.Message)
         Finally
-            objConn.Close()
-            cmdt1.Dispose()
+            If objConn IsNot Nothing Then objConn.Close()
+            If cmdt1 IsNot Nothing Then cmdt1.Dispose()
             dtNomina.Dispose()
-            daNomina.Dispose()
-            objConn.Dispose()
+            If daNomina IsNot Nothing Then daNomina.Dispose()
+            If objConn IsNot Nothing Then objConn.Dispose()
         End Try
     End Function
 
@@ -475,11 +475,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.GetCatPuestosBuscaReferencias : " & ex.Message)
         Finally
-            objConn.Close()
-            cmdt1.Dispose()
+            If objConn IsNot Nothing Then objConn.Close()
+            If cmdt1 IsNot Nothing Then cmdt1.Dispose()
             dtNomina.Dispose()
-            daNomina.Dispose()
-            objConn.Dispose()
+            If daNomina IsNot Nothing Then daNomina.Dispose()
+            If objConn IsNot Nothing Then objConn.Dispose()
         End Try
     End Function
 
@@ -507,11 +507,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.GetCatTipoFactor : " & ex.Message)
         Finally
-            objConn.Close()
-            cmdt1.Dispose()
+            If objConn IsNot Nothing Then objConn.Close()
+            If cmdt1 IsNot Nothing Then cmdt1.Dispose()
             dtNomina.Dispose()
-            daNomina.Dispose()
-            objConn.Dispose()
+            If daNomina IsNot Nothing Then daNomina.Dispose()
+            If objConn IsNot Nothing Then objConn.Dispose()
         End Try
     End Function
 
@@ -571,11 +571,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.ActualizaPuestos : " & ex.Message)
         Finally
-            objConn.Close()
-            cmdt1.Dispose()
+            If objConn IsNot Nothing Then objConn.Close()
+            If cmdt1 IsNot Nothing Then cmdt1.Dispose()
             dt.Dispose()
-            da.Dispose()
-            objConn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If objConn IsNot Nothing Then objConn.Dispose()
         End Try
     End Function
 
