@@ -65,11 +65,11 @@ Partial Public Class CLS_GENERAL
         Catch exC As Exception
             MessageBox.Show("CLS_GENERAL.ActualizaPuestosUnico : " & exC.Message)
         Finally
-            SQL_Partic.Close()
-            COMMAND.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Close()
+            If Not COMMAND Is Nothing Then COMMAND.Dispose()
             DTCaptura.Dispose()
-            ADAPTADOR.Dispose()
-            SQL_Partic.Dispose()
+            If Not ADAPTADOR Is Nothing Then ADAPTADOR.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Dispose()
         End Try
 
     End Function
@@ -105,11 +105,11 @@ Partial Public Class CLS_GENERAL
         Catch exC As Exception
             MessageBox.Show("CLS_GENERAL.ActualizaGrupoPuestos : " & exC.Message)
         Finally
-            SQL_Partic.Close()
-            COMMAND.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Close()
+            If Not COMMAND Is Nothing Then COMMAND.Dispose()
             DTCaptura.Dispose()
-            ADAPTADOR.Dispose()
-            SQL_Partic.Dispose()
+            If Not ADAPTADOR Is Nothing Then ADAPTADOR.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Dispose()
         End Try
 
     End Function
@@ -148,11 +148,11 @@ Partial Public Class CLS_GENERAL
         Catch exC As Exception
             MessageBox.Show("CLS_GENERAL.BuscaDeptoPuestosByEmpresa : " & exC.Message)
         Finally
-            SQL_Partic.Close()
-            COMMAND.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Close()
+            If Not COMMAND Is Nothing Then COMMAND.Dispose()
             DTCaptura.Dispose()
-            ADAPTADOR.Dispose()
-            SQL_Partic.Dispose()
+            If Not ADAPTADOR Is Nothing Then ADAPTADOR.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Dispose()
         End Try
 
     End Function
@@ -182,11 +182,11 @@ Partial Public Class CLS_GENERAL
         Catch exC As Exception
             MessageBox.Show("CLS_GENERAL.IntegraStaffingGral : " & exC.Message)
         Finally
-            SQL_Partic.Close()
-            COMMAND.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Close()
+            If Not COMMAND Is Nothing Then COMMAND.Dispose()
             DTCaptura.Dispose()
-            ADAPTADOR.Dispose()
-            SQL_Partic.Dispose()
+            If Not ADAPTADOR Is Nothing Then ADAPTADOR.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Dispose()
         End Try
 
     End Function
@@ -219,11 +219,11 @@ Partial Public Class CLS_GENERAL
         Catch exC As Exception
             MessageBox.Show("CLS_GENERAL.IntegraReplicaStaffingGral : " & exC.Message)
         Finally
-            SQL_Partic.Close()
-            COMMAND.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Close()
+            If Not COMMAND Is Nothing Then COMMAND.Dispose()
             DTCaptura.Dispose()
-            ADAPTADOR.Dispose()
-            SQL_Partic.Dispose()
+            If Not ADAPTADOR Is Nothing Then ADAPTADOR.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Dispose()
         End Try
 
     End Function
@@ -262,11 +262,11 @@ Partial Public Class CLS_GENERAL
         Catch exC As Exception
             MessageBox.Show("CLS_GENERAL.BorraPuestos : " & exC.Message)
         Finally
-            SQL_Partic.Close()
-            COMMAND.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Close()
+            If Not COMMAND Is Nothing Then COMMAND.Dispose()
             DTCaptura.Dispose()
-            ADAPTADOR.Dispose()
-            SQL_Partic.Dispose()
+            If Not ADAPTADOR Is Nothing Then ADAPTADOR.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Dispose()
         End Try
     End Function
 
@@ -303,11 +303,11 @@ Partial Public Class CLS_GENERAL
         Catch exC As Exception
             MessageBox.Show("CLS_GENERAL.BorraPuestosUnico : " & exC.Message)
         Finally
-            SQL_Partic.Close()
-            COMMAND.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Close()
+            If Not COMMAND Is Nothing Then COMMAND.Dispose()
             DTCaptura.Dispose()
-            ADAPTADOR.Dispose()
-            SQL_Partic.Dispose()
+            If Not ADAPTADOR Is Nothing Then ADAPTADOR.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Dispose()
         End Try
     End Function
 
@@ -339,11 +339,11 @@ Partial Public Class CLS_GENERAL
         Catch exC As Exception
             MessageBox.Show("CLS_GENERAL.GetCatPerfiles : " & exC.Message)
         Finally
-            SQL_Partic.Close()
-            COMMAND.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Close()
+            If Not COMMAND Is Nothing Then COMMAND.Dispose()
             DTCaptura.Dispose()
-            ADAPTADOR.Dispose()
-            SQL_Partic.Dispose()
+            If Not ADAPTADOR Is Nothing Then ADAPTADOR.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Dispose()
         End Try
     End Function
 
@@ -374,11 +374,11 @@ Partial Public Class CLS_GENERAL
         Catch exC As Exception
             MessageBox.Show("CLS_GENERAL.ActualizaPerfiles : " & exC.Message)
         Finally
-            SQL_Partic.Close()
-            COMMAND.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Close()
+            If Not COMMAND Is Nothing Then COMMAND.Dispose()
             DTCaptura.Dispose()
-            ADAPTADOR.Dispose()
-            SQL_Partic.Dispose()
+            If Not ADAPTADOR Is Nothing Then ADAPTADOR.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Dispose()
         End Try
     End Function
 #End Region
@@ -411,11 +411,11 @@ Partial Public Class CLS_GENERAL
         Catch exC As Exception
             MessageBox.Show("CLS_GENERAL.ActualizaBloqueoPantalla : " & exC.Message)
         Finally
-            SQL_Partic.Close()
-            COMMAND.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Close()
+            If Not COMMAND Is Nothing Then COMMAND.Dispose()
             DTCaptura.Dispose()
-            ADAPTADOR.Dispose()
-            SQL_Partic.Dispose()
+            If Not ADAPTADOR Is Nothing Then ADAPTADOR.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Dispose()
         End Try
     End Function
 
@@ -444,11 +444,11 @@ Partial Public Class CLS_GENERAL
         Catch exC As Exception
             MessageBox.Show("CLS_GENERAL.LlenaPerfiles : " & exC.Message)
         Finally
-            SQL_Partic.Close()
-            COMMAND.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Close()
+            If Not COMMAND Is Nothing Then COMMAND.Dispose()
             DTCaptura.Dispose()
-            ADAPTADOR.Dispose()
-            SQL_Partic.Dispose()
+            If Not ADAPTADOR Is Nothing Then ADAPTADOR.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Dispose()
         End Try
     End Function
 
@@ -481,11 +481,11 @@ Partial Public Class CLS_GENERAL
         Catch exC As Exception
             MessageBox.Show("CLS_GENERAL.ActualizaPerfilesGral : " & exC.Message)
         Finally
-            SQL_Partic.Close()
-            COMMAND.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Close()
+            If Not COMMAND Is Nothing Then COMMAND.Dispose()
             DTCaptura.Dispose()
-            ADAPTADOR.Dispose()
-            SQL_Partic.Dispose()
+            If Not ADAPTADOR Is Nothing Then ADAPTADOR.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Dispose()
         End Try
     End Function
 
@@ -546,9 +546,9 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("InsertDataAccess2 : " & ex.Message)
         Finally
-            SQL_Partic.Close()
-            Command.Dispose()
-            SQL_Partic.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Close()
+            If Not Command Is Nothing Then Command.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Dispose()
         End Try
     End Sub
 
@@ -575,9 +575,9 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_ESTUDER.InsertDataAccess : " & ex.Message)
         Finally
-            SQL_Partic.Close()
-            Command.Dispose()
-            SQL_Partic.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Close()
+            If Not Command Is Nothing Then Command.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Dispose()
         End Try
     End Sub
 
@@ -613,11 +613,11 @@ Partial Public Class CLS_GENERAL
         Catch exC As Exception
             MessageBox.Show("CLS_GENERAL.GetCatPerfilesUsuario : " & exC.Message)
         Finally
-            SQL_Partic.Close()
-            COMMAND.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Close()
+            If Not COMMAND Is Nothing Then COMMAND.Dispose()
             DTCaptura.Dispose()
-            ADAPTADOR.Dispose()
-            SQL_Partic.Dispose()
+            If Not ADAPTADOR Is Nothing Then ADAPTADOR.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Dispose()
         End Try
     End Function
 
@@ -653,11 +653,11 @@ Partial Public Class CLS_GENERAL
         Catch exC As Exception
             MessageBox.Show("CLS_GENERAL.ActualizaPerfilesUsuario : " & exC.Message)
         Finally
-            SQL_Partic.Close()
-            COMMAND.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Close()
+            If Not COMMAND Is Nothing Then COMMAND.Dispose()
             DTCaptura.Dispose()
-            ADAPTADOR.Dispose()
-            SQL_Partic.Dispose()
+            If Not ADAPTADOR Is Nothing Then ADAPTADOR.Dispose()
+            If Not SQL_Partic Is Nothing Then SQL_Partic.Dispose()
         End Try
     End Function
 
