@@ -46,11 +46,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             Call MessageBox.Show("CLS_GENERAL.ActualizaClasificacionBaja : " & ex.Message)
         Finally
-            cnSQL.Close()
-            cmdSQL.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Close()
+            If cmdSQL IsNot Nothing Then cmdSQL.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            cnSQL.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Dispose()
         End Try
 
     End Function
@@ -104,11 +104,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             Call MessageBox.Show("CLS_GENERAL.GetBitacoraOperacionByBuscarTexto : " & ex.Message)
         Finally
-            cnSQL.Close()
-            cmdSQL.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Close()
+            If cmdSQL IsNot Nothing Then cmdSQL.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            cnSQL.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Dispose()
         End Try
 
     End Function
@@ -160,11 +160,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             Call MessageBox.Show("CLS_GENERAL.GetBitacoraOperacionByTrabajador : " & ex.Message)
         Finally
-            cnSQL.Close()
-            cmdSQL.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Close()
+            If cmdSQL IsNot Nothing Then cmdSQL.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            cnSQL.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Dispose()
         End Try
 
     End Function
@@ -200,11 +200,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             Call MessageBox.Show("CLS_GENERAL.GetBajaAnt : " & ex.Message)
         Finally
-            cnSQL.Close()
-            cmdSQL.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Close()
+            If cmdSQL IsNot Nothing Then cmdSQL.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            cnSQL.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Dispose()
         End Try
 
     End Function
@@ -237,11 +237,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             Call MessageBox.Show("CLS_GENERAL.ABCBorraNomina : " & ex.Message)
         Finally
-            cnSQL.Close()
-            cmdSQL.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Close()
+            If cmdSQL IsNot Nothing Then cmdSQL.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            cnSQL.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Dispose()
         End Try
 
     End Function
@@ -280,11 +280,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             Call MessageBox.Show("CLS_GENERAL.ABCBuscaNomina : " & ex.Message)
         Finally
-            cnSQL.Close()
-            cmdSQL.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Close()
+            If cmdSQL IsNot Nothing Then cmdSQL.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            cnSQL.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Dispose()
         End Try
 
     End Function
@@ -317,11 +317,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             Call MessageBox.Show("CLS_GENERAL.GetCatGradoAcademico : " & ex.Message)
         Finally
-            cnSQL.Close()
-            cmdSQL.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Close()
+            If cmdSQL IsNot Nothing Then cmdSQL.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            cnSQL.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Dispose()
         End Try
 
     End Function
@@ -354,11 +354,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             Call MessageBox.Show("CLS_GENERAL.GetCatNivelAcademico : " & ex.Message)
         Finally
-            cnSQL.Close()
-            cmdSQL.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Close()
+            If cmdSQL IsNot Nothing Then cmdSQL.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            cnSQL.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Dispose()
         End Try
 
     End Function
@@ -391,11 +391,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             Call MessageBox.Show("CLS_GENERAL.ActualizaNivelAcademico : " & ex.Message)
         Finally
-            cnSQL.Close()
-            cmdSQL.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Close()
+            If cmdSQL IsNot Nothing Then cmdSQL.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            cnSQL.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Dispose()
         End Try
 
     End Function
@@ -429,11 +429,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             Call MessageBox.Show("CLS_GENERAL.ActualizaGradoAcademico : " & ex.Message)
         Finally
-            cnSQL.Close()
-            cmdSQL.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Close()
+            If cmdSQL IsNot Nothing Then cmdSQL.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            cnSQL.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Dispose()
         End Try
 
     End Function
@@ -466,11 +466,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             Call MessageBox.Show("CLS_GENERAL.GetCatInstituciones : " & ex.Message)
         Finally
-            cnSQL.Close()
-            cmdSQL.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Close()
+            If cmdSQL IsNot Nothing Then cmdSQL.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            cnSQL.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Dispose()
         End Try
 
     End Function
@@ -506,11 +506,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             Call MessageBox.Show("CLS_GENERAL.ActualizaInstituciones : " & ex.Message)
         Finally
-            cnSQL.Close()
-            cmdSQL.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Close()
+            If cmdSQL IsNot Nothing Then cmdSQL.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            cnSQL.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Dispose()
         End Try
 
     End Function
@@ -548,11 +548,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             Call MessageBox.Show("GetCatFideicomisos : " & ex.Message)
         Finally
-            cnSQL.Close()
-            cmdSQL.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Close()
+            If cmdSQL IsNot Nothing Then cmdSQL.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            cnSQL.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Dispose()
         End Try
 
     End Function
@@ -586,11 +586,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             Call MessageBox.Show("ActualizaFideicomisos : " & ex.Message)
         Finally
-            cnSQL.Close()
-            cmdSQL.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Close()
+            If cmdSQL IsNot Nothing Then cmdSQL.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            cnSQL.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Dispose()
         End Try
 
     End Function
@@ -630,11 +630,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             Call MessageBox.Show("CLS_GENERAL.BorraFactorIntegracion : " & ex.Message)
         Finally
-            cnSQL.Close()
-            cmdSQL.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Close()
+            If cmdSQL IsNot Nothing Then cmdSQL.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            cnSQL.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Dispose()
         End Try
 
     End Function
@@ -673,11 +673,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             Call MessageBox.Show("CLS_GENERAL.BorraFactorIntegracion : " & ex.Message)
         Finally
-            cnSQL.Close()
-            cmdSQL.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Close()
+            If cmdSQL IsNot Nothing Then cmdSQL.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            cnSQL.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Dispose()
         End Try
 
     End Function
@@ -710,11 +710,11 @@ Partial Public Class CLS_GENERAL
         Catch ex As Exception
             Call MessageBox.Show("GetPeriodosByTipoNominaEmpresa : " & ex.Message)
         Finally
-            cnSQL.Close()
-            cmdSQL.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Close()
+            If cmdSQL IsNot Nothing Then cmdSQL.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            cnSQL.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If cnSQL IsNot Nothing Then cnSQL.Dispose()
         End Try
 
     End Function
