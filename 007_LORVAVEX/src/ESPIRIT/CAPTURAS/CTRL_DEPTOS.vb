@@ -486,7 +486,7 @@ Public Class CTRL_DEPTOS
             End Using
 
         Catch ex As Exception
-            MessageBox.Show("InsertHitoricoPuestos : " & ex.Message)
+            Throw New Exception("InsertHitoricoPuestos : " & ex.Message, ex)
         End Try
 
     End Sub
