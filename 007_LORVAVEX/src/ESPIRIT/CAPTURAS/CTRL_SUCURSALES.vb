@@ -76,6 +76,7 @@ Public Class CTRL_SUCURSALES
             Dim dtHisto As DataTable = CType(dgHistSucursales.DataSource, DataTable)
 
             _modo_Operacion = "EDITAR "
+            _nuevo = False
 
             If Not dtHisto Is Nothing Then
                 If dtHisto.Rows.Count > 0 Then
@@ -511,7 +512,7 @@ Public Class CTRL_SUCURSALES
     Private Sub InsertHitoricoSucursal()
 
         Try
-            Dim cn As SqlConnection = New SqlConnection(gCONFIG.CONN_STRING_SIST)
+            Using cn As SqlConnection = New SqlConnection(gCONFIG.CONN_STRING_SIST)
             cn.Open()
 
             Dim cm As SqlCommand = New SqlCommand
@@ -532,9 +533,10 @@ Public Class CTRL_SUCURSALES
             cm.Parameters.Add("@RCA", "")
 
             cm.ExecuteNonQuery()
+            End Using
 
         Catch ex As Exception
-            MessageBox.Show("InsertHitoricoPuestos : " & ex.Message)
+            Throw New Exception("InsertHitoricoPuestos : " & ex.Message, ex)
         End Try
 
     End Sub
