@@ -37,9 +37,10 @@ Partial Public Class NC100010
         End If
     End Sub
     Private Sub mskFechaAntiguedad_LostFocus(sender As Object, e As System.EventArgs) Handles mskFechaAntiguedad.LostFocus
-        ' CDate raises an exception when the masked text is blank or not a date, and no handler
-        ' here catches it. DateDiff counts whole days up to now, so a future date gives a negative
+        ' Masked text that is blank or not a date is skipped, since CDate would raise an exception
+        ' on it. DateDiff counts whole days up to now, so a future date gives a negative
         ' count.
+        If Not IsDate(mskFechaAntiguedad.Text.Trim) Then Exit Sub
         Dim antiguedad As Double = DateDiff(DateInterval.Day, CDate(mskFechaAntiguedad.Text.Trim), Now)
         Dim ANT_FACTOR As Double
         ' The integer division counts completed years, and 1 is added so the first year already
@@ -166,6 +167,9 @@ Partial Public Class NC100010
         RPT.SetParameterValue("@DESCRIPCION", msg.Trim)
         rvVisor.crvVisor.ReportSource = RPT
         rvVisor.ShowDialog()
+        rvVisor.Dispose()
+        RPT.Close()
+        RPT.Dispose()
     End Sub
     Private Sub txtTurnoActual_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtTurnoActual.DoubleClick
         ' lContinua is cleared while the lookup runs, so the LostFocus check and the combo
@@ -226,7 +230,7 @@ Partial Public Class NC100010
     End Sub
     Private Sub ValidaParametrosCaptura()
         Dim sDia As String
-        Dim sNombreDia As String
+        Dim sNombreDia As String = Date.Today.ToString("dddd")
         Dim fAhora As Date
         Dim fHoraIni As Date
         Dim fHoraFin As Date
