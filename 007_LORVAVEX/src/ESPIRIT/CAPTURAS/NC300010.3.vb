@@ -164,6 +164,7 @@ Partial Public Class NC300010
         newCell = New DataGridCell
         newCell.RowNumber = dg.CurrentRowIndex
         newCell.ColumnNumber = 0
+        dg.CurrentCell = newCell
     End Sub
 
 #End Region
