@@ -80,6 +80,7 @@ Partial Public Class NC300010
 
         ' Edit mode disables this box and Add mode enables it, so anything that changes its
         ' Enabled state also decides whether Save updates or inserts.
+        Try
         If txtClaveMensual.Enabled = False Then 'Este dato indica que es modo de actualización, en caso contrario es modo de inserción
             mGENERAL.UpdateAcumuladoMensualTrabajador(txtAnio.Text, txtClave.Text, txtClaveMensual.Text, CDbl(txtEnero.Text), CDbl(txtFebrero.Text), CDbl(txtMarzo.Text), CDbl(txtAbril.Text), _
                                        CDbl(txtMayo.Text), CDbl(txtJunio.Text), CDbl(txtJulio.Text), CDbl(txtAgosto.Text), CDbl(txtSeptiembre.Text), _
@@ -105,6 +106,9 @@ Partial Public Class NC300010
             txtClave.Enabled = True
             txtAnio.Enabled = True
         End If
+        Catch ex As Exception
+            MessageBox.Show("btnGrabarMensual_Click : " + ex.Message)
+        End Try
     End Sub
 
     Private Sub btnAgregarMensual_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAgregarMensual.Click
@@ -202,7 +206,8 @@ Partial Public Class NC300010
     Private Sub btnBorrarMensual_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBorrarMensual.Click
         'Borrar el concepto del acumulado mensual
         Dim drFilaC As DataRow
-        ' This needs a current row, and this handler has no Count check or Try around it.
+        ' This needs a current row, and this handler has no Count check around it.
+        Try
         Dim cmCurrencyManager As BindingManagerBase = Me.dgMensual.BindingContext(Me.dgMensual.DataSource, Me.dgMensual.DataMember)
         drFilaC = CType(cmCurrencyManager.Current, DataRowView).Row
         ' Button1 is Yes, so pressing Enter confirms the delete.
@@ -212,11 +217,15 @@ Partial Public Class NC300010
             MessageBox.Show("Acumulado Eliminado Satisfactoriamente.", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
             GetAcumuladosMensual_(txtClave.Text, cmbOperacion.SelectedIndex)
         End If
+        Catch ex As Exception
+            MessageBox.Show("btnBorrarMensual_Click : " + ex.Message)
+        End Try
     End Sub
 
 #End Region
 
     Private Sub btnImprimir_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnImprimir.Click
+        Try
         Dim CReporte As New NC300011_R2
 
         'Validamos los parametros para Crystal Reports
@@ -237,6 +246,9 @@ Partial Public Class NC300010
         VisorC.ReporteLogon(CReporte)
         VisorC.crvVisor.ReportSource = CReporte
         VisorC.ShowDialog()
+        Catch ex As Exception
+            MessageBox.Show("btnImprimir_Click : " + ex.Message)
+        End Try
     End Sub
 
     Private Sub btnExportar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExportar.Click
