@@ -54,6 +54,7 @@ Partial Public Class NC300010
     End Sub
 
     Public Sub ExportaAcumuladosToExcel(ByVal DatosA As DataGrid, ByVal DatosB As DataGrid, ByVal DatosM As DataGrid)
+        Dim CulturaOriginal As System.Globalization.CultureInfo = Thread.CurrentThread.CurrentCulture
         Try
             ' All three grids must have a data source. If any is Nothing, the export stops here
             ' and Excel is never started. Each source is later cast to DataTable, so any other
@@ -132,7 +133,7 @@ Partial Public Class NC300010
             '*Late Binding
             Excel = CreateObject("Excel.Application")  'Create the Excel Application using Late binding
             ' Late-bound Excel calls are made under en-US so Excel reads values and formats
-            ' consistently. This culture stays on the thread after the export.
+            ' consistently. The previous culture is restored on the thread after the export.
             Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("en-US")
             With Excel
                 ' This is set before Workbooks.Add so the new workbook has exactly the three
@@ -226,6 +227,8 @@ Partial Public Class NC300010
             ' Any failure is shown with the method name as a prefix, including a missing Excel
             ' installation or a failed cast.
             MessageBox.Show("ExportaAcumuladosToExcel : " & ex.Message)
+        Finally
+            Thread.CurrentThread.CurrentCulture = CulturaOriginal
         End Try
     End Sub
 
