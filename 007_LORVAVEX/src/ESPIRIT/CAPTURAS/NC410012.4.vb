@@ -154,7 +154,7 @@ Partial Public Class NC410012
             _descripcionBITA += ", Aplica Integridad: " + IIf(chkAplicaIntegridad.Checked, "SI", "NO")
             _descripcionBITA += ", Sindicalizados: " + txtClaveSindicalizado.Text.Trim
             _descripcionBITA += ", CuotaSindicalMonto: " + txtCuotaSindicalC.Text.Trim
-            _descripcionBITA += ", CuotaSindicalPorcentaje: 0"
+            _descripcionBITA += ", CuotaSindicalPorcentaje: " + txtCuotaSindicalP.Text.Trim
             _descripcionBITA += ", InscripcionSindical: " + txtInscripcionSindical.Text.Trim
             _descripcionBITA += ", SeguroVidaSindicato: " + txtSeguroVidaSindicato.Text.Trim
             _descripcionBITA += ", ValesDespensaSc: " + txtValesDespensaCs.Text.Trim
