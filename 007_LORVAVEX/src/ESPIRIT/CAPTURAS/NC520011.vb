@@ -175,16 +175,16 @@ Public Class NC520011
             Label5.Visible = True
             cmbCategoria.Visible = True
         End If
-        rPeriodo = dtFRECUENCIAS.Select("frecuencia = '" & _tiponomina.ToUpper.Trim & "'")
+        rPeriodo = dtFRECUENCIAS.Select("frecuencia = '" & _tiponomina.ToUpper.Trim.Replace("'", "''") & "'")
         rPeriodoD = rPeriodo(0)
-        txtFrecuencia.Text = IIf(Not IsDBNull(rPeriodoD.Item("frecuencia")), Trim(rPeriodoD.Item("frecuencia")), "")
-        txtDescripcion.Text = IIf(Not IsDBNull(rPeriodoD.Item("DESCRIPCION")), Trim(rPeriodoD.Item("DESCRIPCION")), "")
+        txtFrecuencia.Text = IIf(Not IsDBNull(rPeriodoD.Item("frecuencia")), Trim(rPeriodoD.Item("frecuencia").ToString), "")
+        txtDescripcion.Text = IIf(Not IsDBNull(rPeriodoD.Item("DESCRIPCION")), Trim(rPeriodoD.Item("DESCRIPCION").ToString), "")
         If bvalor = True Then
             ' Only runs when periods were bound; otherwise the combo has no data source.
-            cmbPeriodos.SelectedValue = IIf(Not IsDBNull(rPeriodoD.Item("PeriodoActual")), Trim(rPeriodoD.Item("PeriodoActual")), "")
+            cmbPeriodos.SelectedValue = IIf(Not IsDBNull(rPeriodoD.Item("PeriodoActual")), Trim(rPeriodoD.Item("PeriodoActual").ToString), "")
         End If
         ' "99" is used when the row has no ISPT table.
-        cmbTablaISPT.SelectedValue = IIf(Not IsDBNull(rPeriodoD.Item("tabla_ispt")), Trim(rPeriodoD.Item("tabla_ispt")), "99")
+        cmbTablaISPT.SelectedValue = IIf(Not IsDBNull(rPeriodoD.Item("tabla_ispt")), Trim(rPeriodoD.Item("tabla_ispt").ToString), "99")
         ' Remembers the period loaded, so ValidaDatosPeriodo can tell when the user picks a
         ' different one.
         _periodoActualSeleccionado = cmbPeriodos.Text
@@ -209,9 +209,9 @@ Public Class NC520011
         Dim _opBloqueaAnt As String
 
         ' Null columns fall back to no lock, lock type P, and no lock of earlier periods.
-        _opbloquea = IIf(Not IsDBNull(rPeriodoD.Item("BLOQUEACAL")), Trim(rPeriodoD.Item("BLOQUEACAL")), "NO")
-        _tipoBloquea = IIf(Not IsDBNull(rPeriodoD.Item("BLOQUEATIPO")), Trim(rPeriodoD.Item("BLOQUEATIPO")), "P")
-        _opBloqueaAnt = IIf(Not IsDBNull(rPeriodoD.Item("BLOQUEAAANT")), Trim(rPeriodoD.Item("BLOQUEAAANT")), "NO")
+        _opbloquea = IIf(Not IsDBNull(rPeriodoD.Item("BLOQUEACAL")), Trim(rPeriodoD.Item("BLOQUEACAL").ToString), "NO")
+        _tipoBloquea = IIf(Not IsDBNull(rPeriodoD.Item("BLOQUEATIPO")), Trim(rPeriodoD.Item("BLOQUEATIPO").ToString), "P")
+        _opBloqueaAnt = IIf(Not IsDBNull(rPeriodoD.Item("BLOQUEAAANT")), Trim(rPeriodoD.Item("BLOQUEAAANT").ToString), "NO")
         chkBloquea.Checked = IIf(_opbloquea = "SI", True, False)
         chkBloqueaAnteriores.Checked = IIf(_opBloqueaAnt = "SI", True, False)
         ChkAplicaAvisoAuse.Checked = IIf(rPeriodoD.Item("APLICA_AVISO_AUSE") = "SI", True, False)
@@ -278,7 +278,7 @@ Public Class NC520011
                 Dim _tope_ause As Integer
                 ' Empty text is saved as 0. The keypress filter and MaxLength 2 keep the value
                 ' between 0 and 99.
-                _tope_ause = IIf(txtTopeAuse.Text.Trim = String.Empty, 0, CDbl(txtTopeAuse.Text))
+                _tope_ause = IIf(txtTopeAuse.Text.Trim = String.Empty, 0, Val(txtTopeAuse.Text))
                 CLS_PERIODO.ActualizaFrecuenciasPago(_CveEmpresa.Trim, _
                                                     txtFrecuencia.Text.Trim, _
                                                     txtDescripcion.Text.Trim, _
@@ -336,7 +336,7 @@ Public Class NC520011
         Dim codigo As String
         codigo = Me.txtFrecuencia.Text.Trim
         dtFRECUENCIAS2 = CLS_PERIODO.GetFrecuenciasPago(_CveEmpresa.Trim, Me.txtFrecuencia.Text.Trim)
-        Dim r_row() As DataRow = dtFRECUENCIAS2.Select("frecuencia='" & Me.txtFrecuencia.Text.Trim & "'")
+        Dim r_row() As DataRow = dtFRECUENCIAS2.Select("frecuencia='" & Me.txtFrecuencia.Text.Trim.Replace("'", "''") & "'")
         If r_row.Length > 0 Then
             MessageBox.Show("Frecuencia de Pago ya Existe.", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Error)
             ' Clearing the code makes ValidaCapturas reject a save until a code that does not
@@ -420,6 +420,7 @@ Public Class NC520011
             _DiasPeriodo = 30
             chkAplicaDiasN.Visible = True
         End If
+        ValidachkAplicaAviso()
     End Sub
 
     Private Sub cmbPeriodos_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbPeriodos.SelectedIndexChanged
