@@ -239,6 +239,9 @@ Public Class NC550010
                     visor.ReporteLogon(cr)
                     visor.crvVisor.ReportSource = cr
                     visor.ShowDialog()
+                    visor.Dispose()
+                    cr.Close()
+                    cr.Dispose()
                 End If
                 ' FORMATO: no employee data is loaded. The report receives only the company key as
                 ' a parameter.
@@ -254,6 +257,9 @@ Public Class NC550010
                     visor.ReporteLogon(cr)
                     visor.crvVisor.ReportSource = cr
                     visor.ShowDialog()
+                    visor.Dispose()
+                    cr.Close()
+                    cr.Dispose()
                 End If
             Else
                 MessageBox.Show("No existe documento : " & lcArchivoDocumento.Trim, "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -433,6 +439,7 @@ Public Class NC550010
             If rowCount > 0 Then
                 ' Highlights the first match so the > button moves it. When nothing matches, the
                 ' button is disabled.
+                Me.dgTrabajadores1.CurrentRowIndex = 0
                 Me.dgTrabajadores1.Select(0)
                 btnSelect.Enabled = True
             Else
