@@ -106,12 +106,11 @@ Partial Public Class NC560011
                 _descripcionBITA += ", Empresa: " & CveEmpresa.Trim
                 _descripcionBITA += ", Descripcion: " & txtDescripcion.Text.Trim & ", RFC : " & txtRfc.Text.Trim
                 _descripcionBITA += ", Representante : " & txtRepresentante.Text.Trim & ", Ocupacion : " & txtOcupacion.Text.Trim
-                ' SelectedValue is trimmed late-bound. If a combo has no selection, this throws
-                ' after the save has already happened, so the record stays saved with no log entry
-                ' and the catch shows the error.
-                _descripcionBITA += ", Perfil : " & cmbPerfiles.SelectedValue.Trim & "-" & cmbPerfiles.Text.Trim
-                _descripcionBITA += ", Banco : " & cmbBanco.SelectedValue.Trim & "-" & cmbBanco.Text.Trim
-                _descripcionBITA += ", Grupo Empresa : " & cmbGrupos.SelectedValue.Trim & "-" & cmbGrupos.Text.Trim
+                ' SelectedValue is converted to text before trimming. A combo with no selection
+                ' is logged with an empty key.
+                _descripcionBITA += ", Perfil : " & Convert.ToString(cmbPerfiles.SelectedValue).Trim & "-" & cmbPerfiles.Text.Trim
+                _descripcionBITA += ", Banco : " & Convert.ToString(cmbBanco.SelectedValue).Trim & "-" & cmbBanco.Text.Trim
+                _descripcionBITA += ", Grupo Empresa : " & Convert.ToString(cmbGrupos.SelectedValue).Trim & "-" & cmbGrupos.Text.Trim
                 _descripcionBITA += ", Clave Banco : " & txtClaveBanco.Text.Trim & ", Sucursal : " & txtClaveSucursal.Text.Trim
                 _descripcionBITA += ", Oficina Gestora : " & txtOficinaGestora.Text.Trim & ", Prod. Vales : " & txtProdVales.Text.Trim
                 _descripcionBITA += ", Sucursal Kit : " & txtSucursalKit.Text.Trim & ", Num. Contrato : " & txtNumContrato.Text.Trim
@@ -122,7 +121,7 @@ Partial Public Class NC560011
                 _descripcionBITA += ", Respetar Asignada: " & IIf(chkRespetarCve.Checked, "SI", "NO")
                 _descripcionBITA += ", Ceros Izquierda: " & IIf(chkRellenar.Checked, "SI", "NO")
                 _descripcionBITA += ", CtaIva: " & txtCtaIva.Text.Trim & ",   Iva: " & txtiva.Text.Trim
-                _descripcionBITA += ", Banco FA : " & cmbBancoFA.SelectedValue.Trim & "-" & cmbBancoFA.Text.Trim
+                _descripcionBITA += ", Banco FA : " & Convert.ToString(cmbBancoFA.SelectedValue).Trim & "-" & cmbBancoFA.Text.Trim
                 _descripcionBITA += ", Contrato FA : " & txtContratoFA.Text.Trim
                 _descripcionBITA += ", Sub-Contrato FA : " & txtsubcontratoFA.Text.Trim
                 _descripcionBITA += ", Nombre Corto : " & txtNombreCorto.Text.Trim
