@@ -228,11 +228,11 @@ Public Class NC580011
 
                 End With
 
-                mSUCURSAL.ActualizaSucursales()
+                If mSUCURSAL.ActualizaSucursales() <> 0 Then Exit Sub
 
 
-                ' This audit entry is written only after ActualizaSucursales returns without
-                ' throwing. A failed save goes to the Catch with no audit record.
+                ' This audit entry is written only after ActualizaSucursales returns 0. A failed
+                ' save shows its message, returns -1 and leaves with no audit record.
                 Me._descripcionBITA = "CATALOGO SUCURSALES, GRABAR Operacion: " & IIf(Operacion.Trim = "A", "ALTA", "EDITAR")
                 _descripcionBITA &= ", Empresa: " & CveEmpresa.Trim
                 _descripcionBITA &= ", Sucursal: " & txtCveSucursal.Text.Trim & "-" & txtDescripcion.Text.Trim()
@@ -267,6 +267,7 @@ Public Class NC580011
     End Sub
 
     Private Function ValidaCapturas() As Boolean
+        Dim com As Double
         ValidaCapturas = True
         If txtCveSucursal.Text.Trim = "" Then
             ValidaCapturas = False
@@ -276,6 +277,10 @@ Public Class NC580011
             ValidaCapturas = False
             MessageBox.Show("Debe capturar : Descripcion", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Error)
             txtDescripcion.Focus()
+        ElseIf txtComMan.Text.Trim <> String.Empty AndAlso (Not Double.TryParse(txtComMan.Text.Trim, com) OrElse com < 0 OrElse com > 100) Then
+            ValidaCapturas = False
+            MessageBox.Show("Comision fuera de rango.", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            txtComMan.Focus()
         End If
 
     End Function
@@ -375,7 +380,8 @@ Public Class NC580011
         If txtComMan.Text.Trim = String.Empty Then txtComMan.Text = "0"
         ' The comparison converts the text to a number. The valid range is 0 to 100 inclusive. A
         ' value such as 150 only shows the message and is kept as typed.
-        If txtComMan.Text.Trim < 0 Or txtComMan.Text.Trim > 100 Then MessageBox.Show("Comision fuera de rango.", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Dim com As Double
+        If Not Double.TryParse(txtComMan.Text.Trim, com) OrElse com < 0 OrElse com > 100 Then MessageBox.Show("Comision fuera de rango.", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Sub
 
 End Class
