@@ -38,6 +38,7 @@ Public Class NC820010 : Inherits System.Windows.Forms.Form
                 ' reports it.
                 _GeRequisitionCaptureForm.RequisicionInfo = _RequisitionBal.GetEntityObjects(DatosDataGridView.CurrentRow.Cells(0).Value)
                 _GeRequisitionCaptureForm.ShowDialog()
+                RefreshGrid()
             End Using
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
