@@ -98,6 +98,9 @@ Public Class NP200011
 
         Catch ex As Exception
             MessageBox.Show("btnGrabar_Click: " & ex.Message)
+            Label2.Visible = False
+            btnCerrar.Enabled = True
+            ValidaReg()
         Finally
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         End Try
@@ -147,6 +150,12 @@ Public Class NP200011
         _filtroCveSucursal = CStr(cmbSucursal.SelectedValue)
         dgTrabajadores1.DataSource = Nothing
         dgTrabajadores2.DataSource = Nothing
+        If _filtroCveSucursal Is Nothing Then
+            dtTRABAJADORES = Nothing
+            dtTRABAJADORES2 = Nothing
+            ValidaReg()
+            Exit Sub
+        End If
         dtTRABAJADORES = CLS_CATALOGOS.GetTrabajadoresTodosEmpresaSucursalByGrupoEstadoPflABC(_filtroCveEmpresa.Trim, _filtroCveSucursal.Trim, "TODOS")
         If Not dtTRABAJADORES Is Nothing AndAlso dtTRABAJADORES.Rows.Count > 0 Then
             dtTRABAJADORES.DefaultView.Sort = "CLAVE_TRABAJADOR"
