@@ -39,13 +39,15 @@ Public Class CLS_DATOsEXTRAS
             Dim cb As New SqlCommandBuilder(daDATOS)
             daDATOS.InsertCommand = cb.GetInsertCommand
             daDATOS.UpdateCommand = cb.GetUpdateCommand
-            ' Every call adds its rows to the same shared table, including LoadDatosExtras2, so
-            ' repeated loads accumulate rows.
+            ' Every call starts a fresh table, which SaveDatosExtras later saves.
+            dtDATOS = New DataTable
             daDATOS.Fill(dtDATOS)
             Return dtDATOS
         Catch ex As Exception
             ' After the message the function returns Nothing, so callers must check for it.
             MessageBox.Show("CLS_DATOsEXTRAS.LoadDatosExtras : " & ex.Message)
+        Finally
+            If conn IsNot Nothing Then conn.Close()
         End Try
     End Function
 
@@ -68,6 +70,8 @@ Public Class CLS_DATOsEXTRAS
             Return dtDATOS
         Catch ex As Exception
             MessageBox.Show("CLS_DATOsEXTRAS.LoadDatosExtras2 : " & ex.Message)
+        Finally
+            If conn IsNot Nothing Then conn.Close()
         End Try
     End Function
 
