@@ -202,10 +202,10 @@ Public Class NC570011
                     ' has already run.
                     .Usuario = _usuario.Trim
                 End With
-                mREGPAT.ActualizaRegPatronal()
+                If mREGPAT.ActualizaRegPatronal() <> 0 Then Exit Sub
 
-                ' The save log is built only after ActualizaRegPatronal returns. If the save
-                ' throws, no entry is written and the catch shows the error.
+                ' The save log is built only after ActualizaRegPatronal returns 0. A failed save
+                ' shows its message, returns -1 and leaves with no entry written.
                 _descripcionBITA = "CATALOGO REGISTRO PATRONAL, GRABAR Operacion: " & IIf(Operacion.Trim = "A", "ALTA", "EDITAR")
                 _descripcionBITA += ", Registro: " & txtRegistro.Text.Trim & "-" & txtDescripcion.Text.Trim
                 _descripcionBITA += ", Zona: " & cmbZona.Text.Trim

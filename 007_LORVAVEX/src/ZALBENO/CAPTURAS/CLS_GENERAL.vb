@@ -65,9 +65,10 @@ Partial Public Class CLS_GENERAL
             Return 0
         Catch ex As Exception
             ' Any failure ends here, including an unset field reaching Trim. The message box is
-            ' the only signal. The function then falls through and returns 0, the Integer default,
-            ' which is also the value returned on success.
+            ' shown and the function then returns -1, which differs from the 0 returned on
+            ' success.
             MessageBox.Show("CLS_GENERAL.ActualizaRegPatronal : " & ex.Message)
+            Return -1
         Finally
             ' Close runs before Dispose. The Nothing checks cover a throw before the connection,
             ' command or adapter was created, for example from New SqlConnection or cn.Open.
@@ -202,6 +203,7 @@ Partial Public Class CLS_GENERAL
             Return 0
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.ActualizaSucursales : " & ex.Message)
+            Return -1
         Finally
             If cn IsNot Nothing Then cn.Close()
             If cm IsNot Nothing Then cm.Dispose()
