@@ -230,6 +230,10 @@ Partial Public Class NC510011
 
         respuesta = True
 
+        If Me.txtClave.Text.Trim = "" Then
+            respuesta = False
+            MessageBox.Show("Debe capturar : Clave", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End If
         If Me.txtDescripcion.Text.Trim = "" Then
             respuesta = False
             MessageBox.Show("Debe capturar : Descripcion", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -316,9 +320,10 @@ Partial Public Class NC510011
         cmbReferenciaSAT.DataSource = dtREFERENCIASAT
         cmbReferenciaSAT.DisplayMember = "DESCRIPCION"
         cmbReferenciaSAT.ValueMember = "CLAVE"
-        ' This selects the first reference by default. On an empty table, setting index 0 throws,
-        ' and no handler here catches it.
-        cmbReferenciaSAT.SelectedIndex = 0
+        ' This selects the first reference by default when the table has rows.
+        If dtREFERENCIASAT IsNot Nothing AndAlso dtREFERENCIASAT.Rows.Count > 0 Then
+            cmbReferenciaSAT.SelectedIndex = 0
+        End If
     End Sub
 
     Private Sub LinkLabel1_Click(sender As Object, e As EventArgs) Handles LinkLabel1.Click
