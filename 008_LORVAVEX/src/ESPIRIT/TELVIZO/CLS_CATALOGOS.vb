@@ -31,9 +31,9 @@ Public Class CLS_CATALOGOS
             MessageBox.Show("GetCatalogoProductos : " & ex.Message)
         Finally
             oConn.Close()
-            oCmd.Dispose()
+            If oCmd IsNot Nothing Then oCmd.Dispose()
             oDt.Dispose()
-            Adapter.Dispose()
+            If Adapter IsNot Nothing Then Adapter.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -58,9 +58,9 @@ Public Class CLS_CATALOGOS
             MessageBox.Show("GetCatalogoAlmecenes : " & ex.Message)
         Finally
             oConn.Close()
-            oCmd.Dispose()
+            If oCmd IsNot Nothing Then oCmd.Dispose()
             oDt.Dispose()
-            Adapter.Dispose()
+            If Adapter IsNot Nothing Then Adapter.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -85,9 +85,9 @@ Public Class CLS_CATALOGOS
             MessageBox.Show("GetCatalogoAlmecenes : " & ex.Message)
         Finally
             oConn.Close()
-            oCmd.Dispose()
+            If oCmd IsNot Nothing Then oCmd.Dispose()
             oDt.Dispose()
-            Adapter.Dispose()
+            If Adapter IsNot Nothing Then Adapter.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -112,9 +112,9 @@ Public Class CLS_CATALOGOS
             MessageBox.Show("GetCatalogoAlmecenes : " & ex.Message)
         Finally
             oConn.Close()
-            oCmd.Dispose()
+            If oCmd IsNot Nothing Then oCmd.Dispose()
             oDt.Dispose()
-            Adapter.Dispose()
+            If Adapter IsNot Nothing Then Adapter.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -139,7 +139,7 @@ Public Class CLS_CATALOGOS
             MessageBox.Show("GetMovimientoMaximoProducto : " & ex.Message)
         Finally
             oConn.Close()
-            oCmd.Dispose()
+            If oCmd IsNot Nothing Then oCmd.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -167,7 +167,7 @@ Public Class CLS_CATALOGOS
             MessageBox.Show("GetLlenaDescripcion : " & ex.Message)
         Finally
             oConn.Close()
-            oCmd.Dispose()
+            If oCmd IsNot Nothing Then oCmd.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -197,10 +197,11 @@ Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetCatalogoParaCorrecion : " & ex.Message)
         Finally
+            Cursor.Current = Cursors.Default
             oConn.Close()
-            oCmd.Dispose()
+            If oCmd IsNot Nothing Then oCmd.Dispose()
             oDt.Dispose()
-            Adapter.Dispose()
+            If Adapter IsNot Nothing Then Adapter.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -228,7 +229,7 @@ Public Class CLS_CATALOGOS
             MessageBox.Show("GetNivelUsuario_ : " & ex.Message)
         Finally
             oConn.Close()
-            oCmd.Dispose()
+            If oCmd IsNot Nothing Then oCmd.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -257,7 +258,7 @@ Public Class CLS_CATALOGOS
             MessageBox.Show("ValidaAlEditarExistencia : " & ex.Message)
         Finally
             oConn.Close()
-            oCmd.Dispose()
+            If oCmd IsNot Nothing Then oCmd.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -287,7 +288,7 @@ Public Class CLS_CATALOGOS
             MessageBox.Show("ValidaAlEditarExistencia : " & ex.Message)
         Finally
             oConn.Close()
-            oCmd.Dispose()
+            If oCmd IsNot Nothing Then oCmd.Dispose()
             oConn.Dispose()
         End Try
     End Function
