@@ -26,9 +26,9 @@ Public Class CLS_DELETE
         Catch ex As Exception
             MessageBox.Show("DeleteHistorialMovimientosBar_ : " & ex.Message)
         Finally
-            oConn.Close()
-            oCmd.Dispose()
-            oConn.Dispose()
+            If oConn IsNot Nothing Then oConn.Close()
+            If oCmd IsNot Nothing Then oCmd.Dispose()
+            If oConn IsNot Nothing Then oConn.Dispose()
         End Try
     End Function
 
