@@ -190,6 +190,7 @@ Public Class Bar
                     chklMotivos.DisplayMember = "Descripcion"
                     chklMotivos.ValueMember = "ClaveMotivo"
                     chkComentario.Checked = False
+                    txtComentario.Text = ""
                     txtComentario.Enabled = False
                     pnlMotivo.Visible = True
                 End If
@@ -216,7 +217,7 @@ Public Class Bar
         ElseIf checkeditems.Count > 1 Then
             MessageBox.Show("NO puede seleccionar mas de un Motivo de Salida")
         Else
-            CLS_INSERT.InsertaMotivoSalida(CLAVE, chklMotivos.SelectedValue.ToString.Trim, txtComentario.Text.Trim)
+            CLS_INSERT.InsertaMotivoSalida(CLAVE, CType(checkeditems(0), DataRowView).Item("ClaveMotivo").ToString.Trim, txtComentario.Text.Trim)
             sbpMensaje.Text = "Salida Bar OK"
             pnlMotivo.Visible = False
             lblDatos.Visible = False
