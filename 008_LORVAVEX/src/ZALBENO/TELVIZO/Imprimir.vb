@@ -22,6 +22,7 @@ Public Class Imprimir
         Dim CR As CR_VISOR = Nothing
         Dim CRL As LORVAVEX.StatusAlmacen = Nothing
         Dim CRC As LORVAVEX.CONFRONTADias = Nothing
+        Dim CRS As ReportDocument = Nothing
         Try
             CR = New CR_VISOR()
 
@@ -40,12 +41,14 @@ Public Class Imprimir
                 CR.crvVisor.ReportSource = CRC
             ElseIf cmbReporte.SelectedIndex = 2 Then
                 Dim SB As New LORVAVEX.SalidasBar()
+                CRS = SB
                 SB.SetParameterValue("@FECHA", dtpFecha.Value)
                 CR.ReporteLogon(SB)
                 CR.crvVisor.ReportSource = SB
 
             ElseIf cmbReporte.SelectedIndex = 3 Then
                 Dim SB As New LORVAVEX.RPT_Etiquetas_RANGO()
+                CRS = SB
                 SB.SetParameterValue("@CLAVE", txtClaveEtiqueta.Text.Trim)
                 ' The range ends go to the report as trimmed text, not converted to numbers.
                 SB.SetParameterValue("@DEL", txtDel.Text.Trim)
@@ -64,12 +67,14 @@ Public Class Imprimir
             ' Repeats the branch test above so each report disposed here is the one created in
             ' that branch.
             If cmbReporte.SelectedIndex = 0 Then
-                CRL.Dispose()
+                If CRL IsNot Nothing Then CRL.Dispose()
             ElseIf cmbReporte.SelectedIndex = 1 Then
-                CRC.Dispose()
+                If CRC IsNot Nothing Then CRC.Dispose()
+            ElseIf CRS IsNot Nothing Then
+                CRS.Dispose()
             End If
 
-            CR.Dispose()
+            If CR IsNot Nothing Then CR.Dispose()
         End Try
     End Sub
 
