@@ -85,6 +85,8 @@ Public Class Productos
         txtUM.Text = ""
         txtCosto.Text = ""
         txtStock.Text = ""
+        txtCBAlta.Text = ""
+        txtCBAlta.Enabled = True
 
         pnlCatProGrid.Visible = False
         txtCategoria.Focus()
@@ -170,7 +172,7 @@ Public Class Productos
             ' Reads characters 2 to 5 of every ClaveProducto, takes the highest as a number and
             ' adds 1. With no rows MAX is null, so the result is 1. Example: a highest key of
             ' "C042" gives 42 + 1 = 43.
-            cmd.CommandText = "select(CASE WHEN CONVERT(int,MAX(substring(ClaveProducto,2,4)))+1 is null THEN 1 ELSE CONVERT(int,MAX(substring(ClaveProducto,2,4)))+1 END)from dbENC28"
+            cmd.CommandText = "select(CASE WHEN MAX(CONVERT(int,substring(ClaveProducto,2,4)))+1 is null THEN 1 ELSE MAX(CONVERT(int,substring(ClaveProducto,2,4)))+1 END)from dbENC28"
             ' Pads the number to three digits after "C": 43 becomes "C043" and 1 becomes "C001".
             ' From 1000 on no zeros are added, so the key becomes "C1000".
             Me.txtClaveProducto.Text = "C" & InsertaCerosEnNumero(CInt(cmd.ExecuteScalar), 3, 0)
@@ -178,7 +180,7 @@ Public Class Productos
             MessageBox.Show("SeteoClaveProducto : " & ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             cn.Dispose()
         End Try
     End Sub
@@ -323,7 +325,7 @@ Public Class Productos
         Dim cmd As SqlClient.SqlCommand
 
         Try
-            Dim cn As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
+            Using cn As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
             cn.Open()
 
             cmd = New SqlClient.SqlCommand
@@ -360,6 +362,7 @@ Public Class Productos
             tmrMsj.Enabled = False
             tmrMsj.Enabled = True
             tmrMsj.Start()
+            End Using
         Catch ex As Exception
             MessageBox.Show("ValidaExistencia : " & ex.Message)
         End Try
@@ -420,7 +423,7 @@ Public Class Productos
                     ' Converts the typed text to Double. Text that is not a number throws here and
                     ' goes to the Catch before any database call.
                     iStock = VEENTRADA
-                    Dim cn As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
+                    Using cn As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
                     cn.Open()
 
                     Dim cmd As New SqlClient.SqlCommand
@@ -431,7 +434,7 @@ Public Class Productos
 
                     'SUMANDO EL STOCK
 
-                    cmd.CommandText = "update dbENC28 set Stock = Stock + @Stock where RTRIM(CodigoBarra) = @CodigoBarra "
+                    cmd.CommandText = "update dbENC28 set Stock = Stock + @Stock where RTRIM(CodigoBarra) = @CodigoBarra AND NUM_DOC > 0 "
                     cmd.Parameters.AddWithValue("@Stock", iStock)
                     cmd.Parameters.AddWithValue("@CodigoBarra", CODBARRA.Trim)
 
@@ -440,7 +443,7 @@ Public Class Productos
                     CDCLAVE.CommandTimeout = 500
                     CDCLAVE.CommandType = CommandType.Text
                     'OBTIENE TU CLAVE DE PRODUCTO EN VEZ DE PEDIRTE LA CODIGOBARRA EN LA TABLA DE PRODUCTOS
-                    CDCLAVE.CommandText = "select ClaveProducto from dbENC28 where RTRIM(CodigoBarra) = @CodigoBarra "
+                    CDCLAVE.CommandText = "select ClaveProducto from dbENC28 where RTRIM(CodigoBarra) = @CodigoBarra AND NUM_DOC > 0 "
                     CDCLAVE.Parameters.AddWithValue("@CodigoBarra", CODBARRA.Trim)
                     ' CLAVE and iStock are kept in fields because the motive panel handlers print
                     ' labels from them when txtStock is empty.
@@ -452,6 +455,7 @@ Public Class Productos
                     ' Runs the stock UPDATE prepared above, after the history row has been
                     ' written. The returned value is not used.
                     cmd.ExecuteScalar()
+                    End Using
 
                     txtCodBarra.Visible = False
                     'ELEGIMOS SI VA A PROMOCION O ES COMPRA
@@ -461,6 +465,7 @@ Public Class Productos
                         chklMotivos.DataSource = dtMOTIVOSENTRADAS
                         chklMotivos.DisplayMember = "Descripcion"
                         chklMotivos.ValueMember = "ClaveEntrada"
+                        txtStock.Text = ""
                         pnlMotivo.Visible = True
 
                     Else
@@ -575,8 +580,8 @@ Public Class Productos
         Catch ex As Exception
             MessageBox.Show(" : " & ex.Message)
         Finally
-            FRM.Dispose()
-            CRV.Dispose()
+            If FRM IsNot Nothing Then FRM.Dispose()
+            If CRV IsNot Nothing Then CRV.Dispose()
         End Try
 
     End Sub
@@ -711,7 +716,7 @@ Public Class Productos
                 MessageBox.Show("NO puede seleccionar mas de un Motivo de Entrada al Almacen")
             Else
                 pnlMotivo.Visible = False
-                Dim cn As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
+                Using cn As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
                 cn.Open()
 
                 cmd = New SqlClient.SqlCommand
@@ -722,9 +727,10 @@ Public Class Productos
                 ' No key from this entry is passed. The row updated is only the one with the
                 ' highest CVE_ENC in dbENC31.
                 cmd.CommandText = "update dbENC31 set TipoEntrada = @TipoEntrada where CVE_ENC = (SELECT MAX(CVE_ENC) FROM dbENC31)"
-                cmd.Parameters.AddWithValue("@TipoEntrada", chklMotivos.SelectedValue.ToString.Trim)
+                cmd.Parameters.AddWithValue("@TipoEntrada", DirectCast(ChkBoxCol(0), DataRowView).Item("ClaveEntrada").ToString.Trim)
 
                 cmd.ExecuteScalar()
+                End Using
 
                 MessageBox.Show("                   Motivo de Entrada Registrado Exitosamente" & vbCrLf & vbCrLf & "ACEPTE y Espere unos momentos se estan generando las ETIQUETAS", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Me.Enabled = False
