@@ -22,7 +22,7 @@ Module SUB_MAIN
 
             LORVAVEX.PROCNASA.GLOBAL.CONFIG.CLAVE_SISTEMA = "ESTUDER"
 
-            If aArrgs.Length > 0 Then
+            If aArrgs.Length > 1 Then
                 nLogin = aArrgs(0)
                 nPass = aArrgs(1)
 
@@ -90,11 +90,13 @@ Module SUB_MAIN
                 MessageBox.Show("No se encuentra disponible la Base de Datos del Sistema. Consulte con su administrador de sistemas", "Presione el boton para continuar", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Return False
             Finally
-                myConexion.Dispose()
+                If Not myConexion Is Nothing Then
+                    myConexion.Dispose()
+                End If
             End Try
 
             Try
-                myConexion = New SqlConnection(gCONFIG.SystemConnectionString)
+                myConexion = New SqlConnection(gCONFIG.PassConnectionString)
                 myConexion.Open()
                 myConexion.Close()
             Catch ex As Exception
