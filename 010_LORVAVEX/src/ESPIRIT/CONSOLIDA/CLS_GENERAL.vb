@@ -849,11 +849,11 @@ Public Class CLS_GENERAL
             ' Finally runs on both the success and the failure path, after any Return value has
             ' been taken. The connection is therefore closed before the caller receives the
             ' result.
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
 
     End Function
@@ -896,11 +896,11 @@ Public Class CLS_GENERAL
             ' which looks the same as a pair that is not registered.
             MessageBox.Show("ValidaExisteInstanciasSql : " & ex.Message)
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
 
     End Function
@@ -932,11 +932,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("BorraInstanciasSql : " & ex.Message)
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
 
@@ -980,11 +980,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("ActualizaInstanciasSql : " & ex.Message)
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
 
@@ -1012,11 +1012,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("GetInstanciasSql : " & ex.Message)
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
 
@@ -1046,11 +1046,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             Return True
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
 
@@ -1078,11 +1078,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.GetBases : " & ex.Message)
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
 
@@ -1109,11 +1109,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.GetConfig : " & ex.Message)
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
 
@@ -1140,11 +1140,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.GetTablas : " & ex.Message)
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
 
@@ -1168,11 +1168,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.GetPeriodos : " & ex.Message)
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
 
@@ -1207,11 +1207,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             Return True
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
 
@@ -1243,11 +1243,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             Return True
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -1273,11 +1273,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             Return True
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -1303,11 +1303,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             Return True
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
 
@@ -1334,11 +1334,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             Return True
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -1363,11 +1363,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             Return True
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -1392,11 +1392,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             Return True
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -1421,11 +1421,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             Return True
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -1450,11 +1450,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             Return True
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -1479,11 +1479,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             Return True
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -1512,11 +1512,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.GetTablasMigrar : " & ex.Message)
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -1545,11 +1545,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             Return True
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
 
@@ -1578,11 +1578,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             Return True
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
 
@@ -1615,11 +1615,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             Return True
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
 
@@ -1647,11 +1647,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             Return True
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
 
@@ -1679,11 +1679,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             Return True
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
 
@@ -1710,11 +1710,11 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             Return True
         Finally
-            conn.Close()
-            sqlcmd.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
-            conn.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
 #End Region
