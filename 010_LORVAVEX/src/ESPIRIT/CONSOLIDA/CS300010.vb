@@ -174,14 +174,15 @@ Public Class CS300010
                     Dim drv As DataRowView = CType(bmAsunto.Current, DataRowView)
 
                     With drv.Row
-                        ' A DBNull in any of these columns fails the conversion. The Catch reports
-                        ' it, and the remaining fields keep their old values.
+                        ' A DBNull in the ID column fails the conversion. The Catch reports it,
+                        ' and the remaining fields keep their old values. A DBNull in a text
+                        ' column becomes an empty string.
                         _RegID = .Item("ID")
-                        _NomServidor = .Item("NOMBRE_SERVIDOR")
-                        _NomInstancia = .Item("INSTANCIA_SQL")
-                        _UsuarioSql = .Item("USUARIO_SQL")
-                        _PassSql = .Item("PASSWORD_SQL")
-                        _BaseEspirit = .Item("BASE_ESPIRIT")
+                        _NomServidor = .Item("NOMBRE_SERVIDOR").ToString()
+                        _NomInstancia = .Item("INSTANCIA_SQL").ToString()
+                        _UsuarioSql = .Item("USUARIO_SQL").ToString()
+                        _PassSql = .Item("PASSWORD_SQL").ToString()
+                        _BaseEspirit = .Item("BASE_ESPIRIT").ToString()
                     End With
                 End If
             End If
@@ -209,6 +210,7 @@ Public Class CS300010
     ''' A double click on the grid also opens the edit dialog.
     ''' </summary>
     Private Sub btnEditar_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnEditar.Click, dgDatos.DoubleClick
+        If Not btnEditar.Enabled Then Exit Sub
         TomaValor()
         Operacion = "E"
         Dim lObjeto As New CS400011
@@ -322,6 +324,7 @@ Public Class CS300010
         Dim tsc As DataGridColumnStyle
         Dim nmCol As Integer
         Dim Titulo As String
+        Dim culturaOriginal As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
 
         Try
             If Datos.DataSource Is Nothing Then
@@ -341,15 +344,17 @@ Public Class CS300010
 
                 For Each tsc In ts.GridColumnStyles
 
-                    ArrCol(nmCol) = tsc.HeaderText
-                    ArrFld(nmCol) = tsc.MappingName
-                    nmCol += 1
+                    If tsc.MappingName <> "PASSWORD_SQL" Then
+                        ArrCol(nmCol) = tsc.HeaderText
+                        ArrFld(nmCol) = tsc.MappingName
+                        nmCol += 1
+                    End If
                 Next
 
             End If
 
             Excel = CreateObject("Excel.Application")
-            ' The culture is not restored, so later formatting on this thread uses en-US.
+            ' The culture is restored when the export ends.
             System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("en-US")
 
             'libro de trabajo
@@ -380,6 +385,7 @@ Public Class CS300010
         Catch ex As Exception
             MessageBox.Show("ExportaDataGridToExcel : " + ex.Message)
         Finally
+            System.Threading.Thread.CurrentThread.CurrentCulture = culturaOriginal
             If Excel IsNot Nothing Then
                 ' Runs on success and on error, so this reference is always released.
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(Excel)
