@@ -68,21 +68,21 @@ Partial Public Class CS400011
         ' Rows(0) throws if no row matches RegID. The exception reaches the Try in CS400011_Load
         ' and shows as a message.
         With dtINSTANCIASSQL.Rows(0)
-            txtNombreServidor.Text = IIf(IsDBNull(.Item("NOMBRE_SERVIDOR")) = False, Trim(.Item("NOMBRE_SERVIDOR")), "")
-            txtInstanciaSQL.Text = IIf(IsDBNull(.Item("INSTANCIA_SQL")) = False, Trim(.Item("INSTANCIA_SQL")), "")
-            txtUsuario.Text = IIf(IsDBNull(.Item("USUARIO_SQL")) = False, Trim(.Item("USUARIO_SQL")), "")
-            txtPassword.Text = IIf(IsDBNull(.Item("PASSWORD_SQL")) = False, Trim(.Item("PASSWORD_SQL")), "")
-            txtBaseEspirit.Text = IIf(IsDBNull(.Item("BASE_ESPIRIT")) = False, Trim(.Item("BASE_ESPIRIT")), "")
-            tipoBase = IIf(IsDBNull(.Item("TIPO_BASE")) = False, Trim(.Item("TIPO_BASE")), "")
+            txtNombreServidor.Text = If(IsDBNull(.Item("NOMBRE_SERVIDOR")) = False, Trim(.Item("NOMBRE_SERVIDOR")), "")
+            txtInstanciaSQL.Text = If(IsDBNull(.Item("INSTANCIA_SQL")) = False, Trim(.Item("INSTANCIA_SQL")), "")
+            txtUsuario.Text = If(IsDBNull(.Item("USUARIO_SQL")) = False, Trim(.Item("USUARIO_SQL")), "")
+            txtPassword.Text = If(IsDBNull(.Item("PASSWORD_SQL")) = False, Trim(.Item("PASSWORD_SQL")), "")
+            txtBaseEspirit.Text = If(IsDBNull(.Item("BASE_ESPIRIT")) = False, Trim(.Item("BASE_ESPIRIT")), "")
+            tipoBase = If(IsDBNull(.Item("TIPO_BASE")) = False, Trim(.Item("TIPO_BASE")), "")
             ' If the stored type matches no item, FindStringExact returns -1 and clears the
             ' selection, so the record is saved with an empty type.
             cmbTipoBase.SelectedIndex = cmbTipoBase.FindStringExact(tipoBase.Trim)
 
-            creaLog = IIf(IsDBNull(.Item("CREA_LOG")) = False, Trim(.Item("CREA_LOG")), "")
+            creaLog = If(IsDBNull(.Item("CREA_LOG")) = False, Trim(.Item("CREA_LOG")), "")
             ' Only the exact text "SI" checks the box. Any other value, including lowercase,
             ' leaves it unchecked.
             chkCreaLog.Checked = IIf(creaLog = "SI", True, False)
-            txtRuta.Text = IIf(IsDBNull(.Item("RUTA_LOG")) = False, Trim(.Item("RUTA_LOG")), "")
+            txtRuta.Text = If(IsDBNull(.Item("RUTA_LOG")) = False, Trim(.Item("RUTA_LOG")), "")
 
             ' Called directly because CheckedChanged does not fire when Checked keeps its current
             ' value.
