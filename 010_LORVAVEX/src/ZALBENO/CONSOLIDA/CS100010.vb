@@ -337,9 +337,10 @@ Public Class CS100010
     ''' </summary>
     Private Sub Actualiza_Bases()
         Dim Cn As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
+        Dim Cmd As New SqlClient.SqlCommand
+        Try
         Cn.Open()
 
-        Dim Cmd As New SqlClient.SqlCommand
         Cmd.Connection = Cn
         ' SqlCommand counts this in seconds, so 30000 allows about 8 hours 20 minutes per call.
         Cmd.CommandTimeout = 30000
@@ -406,9 +407,11 @@ Public Class CS100010
 
         Next
 
-        Cn.Close()
-        Cmd.Dispose()
-        Cn.Dispose()
+        Finally
+            Cn.Close()
+            Cmd.Dispose()
+            Cn.Dispose()
+        End Try
     End Sub
 
     Private Sub Button6_Click(sender As Object, e As EventArgs) Handles Button6.Click 
