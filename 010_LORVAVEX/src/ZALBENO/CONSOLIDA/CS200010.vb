@@ -90,7 +90,7 @@ Public Class CS200010
                 ' For example, a RUTA_LOG of C:\Logs becomes C:\Logs\log_consolida.txt. When
                 ' CREA_LOG is off, ValidaRUTA skips the path check, but the name is still built
                 ' and shown even though nothing is written.
-                _RutaLOG = _RutaLOG & "\log_consolida.txt"
+                _RutaLOG = _RutaLOG.Trim & "\log_consolida.txt"
 
                 Label3.Text = "Salida LOG : " & _RutaLOG.Trim
 
@@ -212,7 +212,14 @@ Public Class CS200010
     End Function
 
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
-        Proseso_Consolida()
+        Try
+            Proseso_Consolida()
+        Catch ex As Exception
+            ProgressBar1.Visible = False
+            Label5.Visible = False
+            btnCerrar.Enabled = True
+            MessageBox.Show("Proseso_Consolida : " & ex.Message)
+        End Try
     End Sub
 
     Private Sub Proseso_Consolida()
@@ -710,9 +717,9 @@ Public Class CS200010
 
     Private Sub ConsolidaConfiguraPerfiles()
 
-        ' This is the only step that traps exceptions. An exception here skips the remaining
-        ' perfil calls and shows a message box, and the run then continues with step 9. Exceptions
-        ' in the other steps are not caught inside this form.
+        ' This is the only step that traps its own exceptions. An exception here skips the remaining
+        ' perfil calls, is flagged and logged, shows a message box, and the run then continues with
+        ' step 9. Exceptions in the other steps end the run and are reported by Button5_Click.
         Try
             'Inicializamos RefUnica y la asignamos a los catálogos perfilables
 
@@ -825,8 +832,11 @@ Public Class CS200010
                 llenalog(_cadenaError)
             End If
         Catch ex As Exception
+            _HUBOERROR = True
             MessageBox.Show("Error en : ConsolidaConfiguraPerfiles", "Presione el botón para continuar", _
             MessageBoxButtons.OK, MessageBoxIcon.Error)
+            _cadenaError = "** ERROR ** ConsolidaConfiguraPerfiles : " & ex.Message
+            llenalog(_cadenaError)
         End Try
 
     End Sub
