@@ -18,7 +18,7 @@ Module SUB_MAIN
 			PROCNASA.[GLOBAL].CONFIG.CLAVE_SISTEMA = "ESTUDER"
 
 			' Expects the user, then the password, then an optional window code.
-			If aArrgs.Length > 0 Then
+			If aArrgs.Length > 1 Then
 
 				Dim usr As String = aArrgs(0)
 				Dim pwd As String = aArrgs(1)
@@ -99,7 +99,7 @@ Module SUB_MAIN
 				MessageBox.Show("No se encuentra disponible la Base de Datos del Sistema. Consulte con su administrador de sistemas", "Presione el boton para continuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
 				Return False
 			Finally
-				cnPRUEBA.Dispose()
+				If cnPRUEBA IsNot Nothing Then cnPRUEBA.Dispose()
 			End Try
 
 			Try
