@@ -101,8 +101,8 @@ Partial Public Class CLS_DECLARACION
                 ' and 12 gives "12".
                 MesIni = IIf(Not IsDBNull(DrEmpleado("mes_inicial")), DrEmpleado("mes_inicial"), 1)
                 MesInicio = IIf(MesIni < 10, "0" & MesIni.ToString, MesIni.ToString)
-                ' A null end month also becomes 1, not 12.
-                MesFin = IIf(Not IsDBNull(DrEmpleado("mes_final")), DrEmpleado("mes_final"), 1)
+                ' A null end month becomes 12.
+                MesFin = IIf(Not IsDBNull(DrEmpleado("mes_final")), DrEmpleado("mes_final"), 12)
                 MesFinal = IIf(MesFin < 10, "0" & MesFin.ToString, MesFin.ToString)
                 Rfc = IIf(Not IsDBNull(DrEmpleado("rfc")), DrEmpleado("rfc"), "")
                 Curp = IIf(Not IsDBNull(DrEmpleado("curp")), DrEmpleado("curp"), "")
@@ -331,14 +331,23 @@ Partial Public Class CLS_DECLARACION
                 ' Ind counts the lines already written. The error message reports it.
                 Ind = Ind + 1
             Next
-            ' Closing the writer flushes the buffered lines and also closes the FileStream
-            ' underneath it.
-            sw.Close()
+            ' Flushing writes the buffered lines to the file. The writer, and the FileStream
+            ' underneath it, are closed once in Finally.
+            sw.Flush()
         Catch ex As Exception
             ' Two message boxes are shown in turn. The first gives the exception text. The second
             ' gives the checkpoint, the number of lines written and the key of the current row.
             MessageBox.Show("GeneraArchivoMelretix2007 : " & ex.Message)
             MessageBox.Show("Indicador: " & indicador.ToString & " ;Contador: " & Ind.ToString & " ;Clave: " & ClaveTrab.Trim)
+        Finally
+            ' Closing the writer also closes the FileStream. After an error it keeps the lines
+            ' already written.
+            If sw IsNot Nothing Then
+                sw.Close()
+            ElseIf FileRepEmp IsNot Nothing Then
+                FileRepEmp.Close()
+            End If
+            If Cnn IsNot Nothing Then Cnn.Close()
         End Try
     End Function
 #End Region
