@@ -17,12 +17,12 @@ Namespace ESPIRIT.MELRETIX
 
             Dim dt As New DataTable
             Dim dr As DataRow
-            Dim cn As SqlConnection
+            Dim cn As SqlConnection = Nothing
             Dim cm As SqlCommand
             Dim da As SqlDataAdapter
             Dim dato As String
-            Dim dmp As System.IO.FileStream
-            Dim sw As System.IO.StreamWriter
+            Dim dmp As System.IO.FileStream = Nothing
+            Dim sw As System.IO.StreamWriter = Nothing
             Dim Contador As Integer
             Dim indicador As Integer
             Dim clave As String = ""
@@ -813,9 +813,10 @@ Namespace ESPIRIT.MELRETIX
 
                 Next
 
-                ' Close flushes the buffered text and also closes dmp; the last lines reach the
-                ' file only here.
-                sw.Close()
+                ' Flush writes the buffered text; the last lines reach the file only here. The
+                ' writer, and dmp under it, are closed once in Finally.
+                sw.Flush()
+                GeneraArchivoMelretix2009 = Contador
 
             Catch ex As Exception
 
@@ -827,6 +828,15 @@ Namespace ESPIRIT.MELRETIX
                 ' 41 of the fourth row. If the failure happens before the loop, both are 0 and the
                 ' clave is empty.
                 MessageBox.Show("Indicador: " + indicador.ToString() + " ;Contador: " + Contador.ToString() + " ;Clave: " + clave.Trim())
+            Finally
+                ' Closing the writer also closes dmp. After an error it keeps the lines already
+                ' written.
+                If sw IsNot Nothing Then
+                    sw.Close()
+                ElseIf dmp IsNot Nothing Then
+                    dmp.Close()
+                End If
+                If cn IsNot Nothing Then cn.Close()
             End Try
         End Function
 #End Region
