@@ -670,9 +670,9 @@ Partial Public Class CLS_DECLARACION
 
             Next
 
-            ' Close flushes the buffered text and closes the underlying FileStream. It runs only
-            ' when every row was written without error.
-            MyStreamWriter.Close()
+            ' Flush writes the buffered text. The writer and the underlying FileStream are
+            ' closed once in the Finally block below, on success and on error.
+            MyStreamWriter.Flush()
 
         Catch ex As Exception
             ' The exception is reported only through these message boxes and is not rethrown.
@@ -681,6 +681,15 @@ Partial Public Class CLS_DECLARACION
             ' sections present, a failure on campo60 shows 59. With neither section present, the
             ' same failure shows 34: the 32 fixed fields plus campo58 and campo59.
             MessageBox.Show("Indicador: " & contador.ToString & " ;Contador: " & Contador2.ToString & " ;Clave: " & Clave_trabajador.Trim)
+        Finally
+            If MyStreamWriter IsNot Nothing Then
+                MyStreamWriter.Close()
+            ElseIf MyFileStream IsNot Nothing Then
+                MyFileStream.Close()
+            End If
+            If sqlcnn IsNot Nothing Then
+                sqlcnn.Close()
+            End If
         End Try
 
     End Function
