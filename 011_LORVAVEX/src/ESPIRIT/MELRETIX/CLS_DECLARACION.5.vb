@@ -666,14 +666,24 @@ Partial Public Class CLS_DECLARACION
 
             Next
 
-            ' Closing the writer flushes the buffered lines and closes the FileStream. Lines
-            ' written before this point may still be held in memory only.
-            SW.Close()
+            ' Flushing writes the buffered lines; before this point some may still be held in
+            ' memory only. The writer and the FileStream are closed once in Finally.
+            SW.Flush()
+            Return Total
 
         Catch ex As Exception
             ' Any exception from the file, the connection, the procedure or a column lookup ends
             ' the export here. It is shown in a message box instead of propagating to the caller.
             MessageBox.Show("GeneraArchivoMelretix2011 : " & ex.Message)
+        Finally
+            ' Closing the writer also closes the FileStream. After an error it keeps the lines
+            ' already written.
+            If Not SW Is Nothing Then
+                SW.Close()
+            ElseIf Not FS Is Nothing Then
+                FS.Close()
+            End If
+            If Not cn Is Nothing Then cn.Close()
         End Try
 
     End Function
