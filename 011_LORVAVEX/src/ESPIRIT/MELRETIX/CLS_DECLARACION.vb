@@ -41,9 +41,9 @@ Partial Public Class CLS_DECLARACION
             MessageBox.Show("CLS_DECLARACION.GetTrabajadoresAcumulados : " + ex.Message)
         Finally
             sql_cn.Close()
-            sql_cm.Dispose()
+            If sql_cm IsNot Nothing Then sql_cm.Dispose()
             registros.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             sql_cn.Dispose()
         End Try
 
@@ -85,9 +85,9 @@ Partial Public Class CLS_DECLARACION
             MessageBox.Show("CLS_DECLARACION.GetTrabajadoresAcumuladosEmp : " + ex.Message)
         Finally
             sql_cn.Close()
-            sql_cm.Dispose()
+            If sql_cm IsNot Nothing Then sql_cm.Dispose()
             registros.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             sql_cn.Dispose()
         End Try
 
@@ -124,9 +124,9 @@ Partial Public Class CLS_DECLARACION
             MessageBox.Show("CLS_DECLARACION.GetEjerciciosAcumulados : " + ex.Message)
         Finally
             sql_cn.Close()
-            sql_cm.Dispose()
+            If sql_cm IsNot Nothing Then sql_cm.Dispose()
             registros.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             sql_cn.Dispose()
         End Try
 
@@ -165,9 +165,9 @@ Partial Public Class CLS_DECLARACION
             MessageBox.Show("CLS_DECLARACION.GetEjerciciosAcumuladosEmp : " + ex.Message)
         Finally
             sql_cn.Close()
-            sql_cm.Dispose()
+            If sql_cm IsNot Nothing Then sql_cm.Dispose()
             registros.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             sql_cn.Dispose()
         End Try
 
@@ -207,9 +207,9 @@ Partial Public Class CLS_DECLARACION
             MessageBox.Show("CLS_DECLARACION.GetDatosFijos : " + ex.Message)
         Finally
             sql_cn.Close()
-            sql_cm.Dispose()
+            If sql_cm IsNot Nothing Then sql_cm.Dispose()
             registros.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             sql_cn.Dispose()
         End Try
 
@@ -246,9 +246,9 @@ Partial Public Class CLS_DECLARACION
             MessageBox.Show("CLS_DECLARACION.GetCatalogoDeclaracionRenglones : " + ex.Message)
         Finally
             sql_cn.Close()
-            sql_cm.Dispose()
+            If sql_cm IsNot Nothing Then sql_cm.Dispose()
             registros.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             sql_cn.Dispose()
         End Try
 
@@ -285,9 +285,9 @@ Partial Public Class CLS_DECLARACION
             MessageBox.Show("CLS_DECLARACION.GetCatalogoDeclaracionConfiguracion : " + ex.Message)
         Finally
             sql_cn.Close()
-            sql_cm.Dispose()
+            If sql_cm IsNot Nothing Then sql_cm.Dispose()
             registros.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             sql_cn.Dispose()
         End Try
 
@@ -332,9 +332,9 @@ Partial Public Class CLS_DECLARACION
             MessageBox.Show("CLS_DECLARACION.ActualizaDatosFijos : " + ex.Message)
         Finally
             sql_cn.Close()
-            sql_cm.Dispose()
+            If sql_cm IsNot Nothing Then sql_cm.Dispose()
             registros.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             sql_cn.Dispose()
         End Try
 
@@ -371,7 +371,7 @@ Partial Public Class CLS_DECLARACION
             MessageBox.Show("CLS_DECLARACION.InsertDeclaracionRenglon : " + ex.Message)
         Finally
             sql_cn.Close()
-            sql_cm.Dispose()
+            If sql_cm IsNot Nothing Then sql_cm.Dispose()
             sql_cn.Dispose()
         End Try
 
@@ -408,7 +408,7 @@ Partial Public Class CLS_DECLARACION
             MessageBox.Show("CLS_DECLARACION.InsertDeclaracionConfiguracion : " + ex.Message)
         Finally
             sql_cn.Close()
-            sql_cm.Dispose()
+            If sql_cm IsNot Nothing Then sql_cm.Dispose()
             sql_cn.Dispose()
         End Try
 
@@ -442,7 +442,7 @@ Partial Public Class CLS_DECLARACION
             MessageBox.Show("CLS_DECLARACION.DeleteDeclaracionRenglon : " + ex.Message)
         Finally
             sql_cn.Close()
-            sql_cm.Dispose()
+            If sql_cm IsNot Nothing Then sql_cm.Dispose()
             sql_cn.Dispose()
         End Try
 
@@ -476,7 +476,7 @@ Partial Public Class CLS_DECLARACION
             MessageBox.Show("CLS_DECLARACION.DeleteDeclaracionConfiguracion : " + ex.Message)
         Finally
             sql_cn.Close()
-            sql_cm.Dispose()
+            If sql_cm IsNot Nothing Then sql_cm.Dispose()
             sql_cn.Dispose()
         End Try
 
@@ -523,7 +523,7 @@ Partial Public Class CLS_DECLARACION
             iCampos = 0
             ' Only the first table style decides which columns are exported, in what order and
             ' under which header text. Grid columns without a style in it are left out.
-            If Datos.TableStyles.Item(0) Is Nothing = False Then
+            If Datos.TableStyles.Count > 0 Then
                 oDgc = Datos.TableStyles(0)
                 For Each column In oDgc.GridColumnStyles
                     arreglo(iCampos) = column.HeaderText
