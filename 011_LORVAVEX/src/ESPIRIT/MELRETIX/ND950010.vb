@@ -98,9 +98,10 @@ Public Class ND950010
 
         ' Llenar tabla con la informacion de los trabajadores seleccionados
         Dim cnSqlClient As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
-        cnSqlClient.Open()
         Dim cmSqlClient As New SqlClient.SqlCommand
         Dim nroceldas As Integer
+        Try
+        cnSqlClient.Open()
         cmSqlClient.Connection = cnSqlClient
         ' CommandTimeout is in seconds.
         cmSqlClient.CommandTimeout = 30000
@@ -128,9 +129,14 @@ Public Class ND950010
             cmSqlClient.Parameters.Clear()
 
         Next
+        Catch ex As Exception
+            MessageBox.Show("btnAceptar_Click : " & ex.Message)
+            Exit Sub
+        Finally
         cnSqlClient.Close()
         cmSqlClient.Dispose()
         cnSqlClient.Dispose()
+        End Try
 
         ' Saves the retainer and representative boxes for the chosen company before the
         ' declaration is produced.
@@ -336,15 +342,15 @@ Public Class ND950010
         Dim dtDatosFijos As DataTable
         dtDatosFijos = CLS_DECLARACION.GetDatosFijos(FiltroEmpresa.Trim)
         If Not dtDatosFijos Is Nothing AndAlso dtDatosFijos.Rows.Count > 0 Then
-            ' The filter matches every row whose RAZON is not null. Only the first match is used.
-            rowsDatosFijos = dtDatosFijos.Select("(razon <> '') or (razon = '')")
+            ' The filter matches every row, including one whose RAZON is null. Only the first match is used.
+            rowsDatosFijos = dtDatosFijos.Select("(razon <> '') or (razon = '') or (razon is null)")
             drFijos = rowsDatosFijos(0)
-            txtCompaniaNombre.Text = IIf(Not IsDBNull(drFijos("RAZON")), Trim(drFijos("RAZON")), "")
-            txtCompaniaRfc.Text = IIf(Not IsDBNull(drFijos("RFC_RS")), Trim(drFijos("RFC_RS")), "")
-            txtCompaniaCurp.Text = IIf(Not IsDBNull(drFijos("CURP_RS")), Trim(drFijos("CURP_RS")), "")
-            txtRepresentaNombre.Text = IIf(Not IsDBNull(drFijos("REPRESENTANTE")), Trim(drFijos("REPRESENTANTE")), "")
-            txtRepresentaRfc.Text = IIf(Not IsDBNull(drFijos("RFC_RL")), Trim(drFijos("RFC_RL")), "")
-            txtRepresentaCurp.Text = IIf(Not IsDBNull(drFijos("CURP_RL")), Trim(drFijos("CURP_RL")), "")
+            txtCompaniaNombre.Text = IIf(Not IsDBNull(drFijos("RAZON")), Trim(drFijos("RAZON").ToString), "")
+            txtCompaniaRfc.Text = IIf(Not IsDBNull(drFijos("RFC_RS")), Trim(drFijos("RFC_RS").ToString), "")
+            txtCompaniaCurp.Text = IIf(Not IsDBNull(drFijos("CURP_RS")), Trim(drFijos("CURP_RS").ToString), "")
+            txtRepresentaNombre.Text = IIf(Not IsDBNull(drFijos("REPRESENTANTE")), Trim(drFijos("REPRESENTANTE").ToString), "")
+            txtRepresentaRfc.Text = IIf(Not IsDBNull(drFijos("RFC_RL")), Trim(drFijos("RFC_RL").ToString), "")
+            txtRepresentaCurp.Text = IIf(Not IsDBNull(drFijos("CURP_RL")), Trim(drFijos("CURP_RL").ToString), "")
         End If
     End Sub
 
@@ -425,11 +431,11 @@ Public Class ND950010
                 Dim dr_Trabajador1 As DataRow
                 Dim x As Integer
 
-                ' The For bounds are read once, so the loop runs once per row that was in the list
+                ' The For bounds are read once, so the loop runs once per row shown in the list
                 ' at the start, even as rows are removed. Each pass moves whatever row the binding
                 ' manager reports as current, so the loop empties the list one current row at a
                 ' time.
-                For x = 0 To dtTRABAJADORES1.Rows.Count - 1
+                For x = 0 To dtTRABAJADORES1.DefaultView.Count - 1
                     bmrTrabajadores1 = dgTrabajadores1.BindingContext(dgTrabajadores1.DataSource, dgTrabajadores1.DataMember)
 
                     dr_Trabajador1 = CType(bmrTrabajadores1.Current, DataRowView).Row
@@ -1013,6 +1019,14 @@ Public Class ND950010
     Private Sub FiltraTrabAnual()
         Dim dtTRABAJADORES2 As DataTable
         Try
+            ' A company with no accumulated years has no employees to list.
+            If cmbEjercicio.Items.Count = 0 Then
+                dgTrabajadores1.DataSource = Nothing
+                dgTrabajadores2.DataSource = Nothing
+                btnAceptar.Enabled = False
+                Label21.Text = "Empleados: 0"
+                Exit Sub
+            End If
 
             dtTRABAJADORES = CLS_DECLARACION.GetTrabajadoresAcumuladosEmp(cmbEjercicio.Text.Trim, FiltroEmpresa.Trim)
             dtTRABAJADORES.DefaultView.Sort = "CLAVE_TRABAJADOR"
@@ -1067,8 +1081,10 @@ Public Class ND950010
         cmbEjercicio.DataSource = dtEjercicios
         cmbEjercicio.DisplayMember = "ejercicio"
         cmbEjercicio.ValueMember = "ejercicio"
-        ' Requires at least one year row. SelectedIndex 0 on an empty list throws.
-        cmbEjercicio.SelectedIndex = 0
+        ' SelectedIndex 0 is set only when there is at least one year row.
+        If Not dtEjercicios Is Nothing AndAlso dtEjercicios.Rows.Count > 0 Then
+            cmbEjercicio.SelectedIndex = 0
+        End If
 
         cmbEntidad.DataSource = CLS_CATALOGOS.GetCatalogoEstados()
         cmbEntidad.DisplayMember = "nombre"
