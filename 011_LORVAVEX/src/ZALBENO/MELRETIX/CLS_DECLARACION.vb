@@ -10,12 +10,12 @@ Partial Public Class CLS_DECLARACION
     Public Shared Function GeneraArchivoMelretix(ByVal File As String, ByVal Anio As String, ByVal Zona As String, ByVal Entidad As String, ByVal Subcidio As Double, ByVal PagoPatron As Boolean, ByVal PagoSeparacion As Boolean, ByVal AsimiladosSalarios As Boolean, ByVal ClaveAsimilados As String) As Integer
         Dim _Table As New DataTable
         Dim _Row As DataRow
-        Dim _Conn As SqlConnection
+        Dim _Conn As SqlConnection = Nothing
         Dim _Cmd As SqlCommand
         Dim _Da As SqlDataAdapter
 
-        Dim FS As System.IO.FileStream
-        Dim SW As System.IO.StreamWriter
+        Dim FS As System.IO.FileStream = Nothing
+        Dim SW As System.IO.StreamWriter = Nothing
 
         Dim Mes_i As Double
         Dim Mes_f As Double
@@ -66,11 +66,11 @@ Partial Public Class CLS_DECLARACION
                 indicador = 0
                 Clave = CStr(_Row("CLAVE_TRABAJADOR"))
                 indicador = 100
-                ' A null month becomes 1, for the final month too, so a row with both months null
-                ' reads "01|01". Months below 10 get a leading zero, e.g. 3 gives "03".
+                ' A null start month becomes 1 and a null final month 12, so a row with both months
+                ' null reads "01|12". Months below 10 get a leading zero, e.g. 3 gives "03".
                 Mes_i = IIf(IsDBNull(_Row("mes_inicial")) = False, _Row("mes_inicial"), 1)
                 mi = IIf(Mes_i < 10, "0" & Mes_i.ToString, Mes_i.ToString)
-                Mes_f = IIf(IsDBNull(_Row("mes_final")) = False, _Row("mes_final"), 1)
+                Mes_f = IIf(IsDBNull(_Row("mes_final")) = False, _Row("mes_final"), 12)
                 mf = IIf(Mes_f < 10, "0" & Mes_f.ToString, Mes_f.ToString)
 
                 ' Null text becomes an empty string, and Trim below removes outer spaces before
@@ -311,8 +311,9 @@ Partial Public Class CLS_DECLARACION
                 contador = contador + 1
             Next
 
-            ' Closing the writer flushes the buffered lines and closes the file stream.
-            SW.Close()
+            ' Flushing writes the buffered lines. The writer and the file stream are closed once
+            ' in Finally.
+            SW.Flush()
 
         Catch ex As Exception
             MessageBox.Show("GeneraArchivoMelretix : " & ex.Message)
@@ -321,6 +322,15 @@ Partial Public Class CLS_DECLARACION
             ' opening the file or database failed. Contador counts lines already written, so the
             ' failing row is number Contador + 1.
             MessageBox.Show("Indicador: " & indicador.ToString & " ;Contador: " & contador.ToString & " ;Clave: " & Clave.Trim)
+        Finally
+            ' Closing the writer also closes the file stream. After an error it keeps the lines
+            ' already written.
+            If SW IsNot Nothing Then
+                SW.Dispose()
+            ElseIf FS IsNot Nothing Then
+                FS.Dispose()
+            End If
+            If _Conn IsNot Nothing Then _Conn.Dispose()
         End Try
     End Function
 
