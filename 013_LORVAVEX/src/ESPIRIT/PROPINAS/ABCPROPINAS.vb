@@ -165,7 +165,7 @@ Public Class ABCPROPINAS
                 ' "12.5" and "12,5" read differently. Empty or non-numeric text throws
                 ' InvalidCastException, which the catch below reports before anything reaches the
                 ' database.
-                UpdateCatalogoENC_ABCPropinas(txtcveesc.Text.Trim, txtnomesc.Text)
+                If Not UpdateCatalogoENC_ABCPropinas(txtcveesc.Text.Trim, txtnomesc.Text) Then Exit Sub
                 MessageBox.Show("Registro Actualizado Exitosamente")
                 'Actualiza la Tabla
                 GetCatalogoENC_ABCPROPINAS_()
@@ -226,6 +226,10 @@ Public Class ABCPROPINAS
             End If
         Catch ex As Exception
             MessageBox.Show("btnGrabar_ : " & ex.Message)
+        Finally
+            If Not CnSql Is Nothing Then CnSql.Dispose()
+            If Not CmSql Is Nothing Then CmSql.Dispose()
+            If Not DaSql Is Nothing Then DaSql.Dispose()
         End Try
     End Sub
 
@@ -290,6 +294,7 @@ Public Class ABCPROPINAS
                 Borrar = "DELETE FROM dtENC_ABCPROPINAS WHERE(Descripcion = @Descripcion)"
 
                 CnSql = New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
+                Try
 
                 CnSql.Open()
 
@@ -318,9 +323,11 @@ Public Class ABCPROPINAS
                 pnlBotones2.Visible = False
                 editar_ = False
 
+                Finally
                 CnSql.Close()
-                CmSql.Dispose()
+                If Not CmSql Is Nothing Then CmSql.Dispose()
                 CnSql.Dispose()
+                End Try
             End If
         Catch ex As Exception
             MessageBox.Show("btnBorrar_Click : " & ex.Message)
@@ -448,7 +455,7 @@ Public Class ABCPROPINAS
                 ' Puntuacion and Porcentaje are converted to Double at the call, while
                 ' CaracterTipoTrabajador goes as trimmed text. Non-numeric text throws
                 ' InvalidCastException, which the catch below reports before the procedure runs.
-                UpdateCatalogoDET_ABCPropinas(txtcvecarrera.Text.Trim, txtnomcarrera.Text, txtligaesc.Text.Trim)
+                If Not UpdateCatalogoDET_ABCPropinas(txtcvecarrera.Text.Trim, txtnomcarrera.Text, txtligaesc.Text.Trim) Then Exit Sub
                 MessageBox.Show("Registro Actualizado Exitosamente")
                 'Actualiza la Tabla
                 GetCatalogoDET_ABCPROPINAS_()
@@ -492,7 +499,7 @@ Public Class ABCPROPINAS
                 Else
 
                     ' Runs only when the score check above found no single matching row.
-                    InsertCatalogoDET_ABCPropinas(txtcvecarrera.Text.Trim, txtnomcarrera.Text, txtligaesc.Text.Trim)
+                    If Not InsertCatalogoDET_ABCPropinas(txtcvecarrera.Text.Trim, txtnomcarrera.Text, txtligaesc.Text.Trim) Then Exit Sub
                     MessageBox.Show("Registro Agregado Exitosamente")
                     'Actualiza la Tabla
                     GetCatalogoDET_ABCPROPINAS_()
@@ -519,6 +526,10 @@ Public Class ABCPROPINAS
             End If
         Catch ex As Exception
             MessageBox.Show("btnGrabar2_ : " & ex.Message)
+        Finally
+            If Not CnSql Is Nothing Then CnSql.Dispose()
+            If Not CmSql Is Nothing Then CmSql.Dispose()
+            If Not DaSql Is Nothing Then DaSql.Dispose()
         End Try
     End Sub
 
@@ -583,6 +594,7 @@ Public Class ABCPROPINAS
                 Borrar = "DELETE FROM dtDET_ABCPROPINAS WHERE(Puntuacion = @Puntuacion)"
 
                 CnSql = New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
+                Try
 
                 CnSql.Open()
 
@@ -613,9 +625,11 @@ Public Class ABCPROPINAS
                 pnlBotones4.Visible = False
                 editar2_ = False
 
+                Finally
                 CnSql.Close()
-                CmSql.Dispose()
+                If Not CmSql Is Nothing Then CmSql.Dispose()
                 CnSql.Dispose()
+                End Try
             End If
         Catch ex As Exception
             MessageBox.Show("btnBorrar2_Click : " & ex.Message)
@@ -659,20 +673,20 @@ Public Class ABCPROPINAS
             ' own message too.
             MessageBox.Show("GetCatalogosEscolaridad : " & ex.Message)
         Finally
-            cnSQL.Close()
-            cmSQL.Dispose()
-            cnSQL.Dispose()
-            daSQL.Dispose()
+            If Not cnSQL Is Nothing Then cnSQL.Close()
+            If Not cmSQL Is Nothing Then cmSQL.Dispose()
+            If Not cnSQL Is Nothing Then cnSQL.Dispose()
+            If Not daSQL Is Nothing Then daSQL.Dispose()
         End Try
 
     End Function
 
-    Public Function UpdateCatalogoENC_ABCPropinas(ByVal Descripcion As String, ByVal Porcentaje As Double)
+    Public Function UpdateCatalogoENC_ABCPropinas(ByVal Descripcion As String, ByVal Porcentaje As Double) As Boolean
         Dim _rtn As Integer
         Dim cnSQL As SqlClient.SqlConnection
         Dim cmSQL As SqlClient.SqlCommand
         ' Updates the percentage of the row named by Descripcion. Errors are shown here and not
-        ' rethrown to the caller.
+        ' rethrown; False tells the caller the update failed.
         Try
             Cursor.Current = Cursors.WaitCursor
             cnSQL = New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
@@ -688,13 +702,15 @@ Public Class ABCPROPINAS
             cmSQL.Parameters.Add("@PORCENTAJE", Porcentaje)
             _rtn = cmSQL.ExecuteNonQuery()
             Cursor.Current = Cursors.Default
+            Return True
 
         Catch ex As Exception
             MessageBox.Show("UpdateCatalogoENC_ABCPropinas : " & ex.Message)
+            Return False
         Finally
-            cnSQL.Close()
-            cmSQL.Dispose()
-            cnSQL.Dispose()
+            If Not cnSQL Is Nothing Then cnSQL.Close()
+            If Not cmSQL Is Nothing Then cmSQL.Dispose()
+            If Not cnSQL Is Nothing Then cnSQL.Dispose()
         End Try
     End Function
 
@@ -726,20 +742,20 @@ Public Class ABCPROPINAS
         Catch ex As Exception
             MessageBox.Show("GetCatalogosEscolaridad : " & ex.Message)
         Finally
-            cnSQL.Close()
-            cmSQL.Dispose()
-            cnSQL.Dispose()
-            daSQL.Dispose()
+            If Not cnSQL Is Nothing Then cnSQL.Close()
+            If Not cmSQL Is Nothing Then cmSQL.Dispose()
+            If Not cnSQL Is Nothing Then cnSQL.Dispose()
+            If Not daSQL Is Nothing Then daSQL.Dispose()
         End Try
 
     End Function
 
-    Public Function UpdateCatalogoDET_ABCPropinas(ByVal Caracter As String, ByVal Puntuacion As Double, ByVal Porcentaje As Double)
+    Public Function UpdateCatalogoDET_ABCPropinas(ByVal Caracter As String, ByVal Puntuacion As Double, ByVal Porcentaje As Double) As Boolean
         Dim _rtn As Integer
         Dim cnSQL As SqlClient.SqlConnection
         Dim cmSQL As SqlClient.SqlCommand
         ' Sends one worker type row to the update procedure. Errors are shown here and not
-        ' rethrown.
+        ' rethrown; False tells the caller the update failed.
         Try
             Cursor.Current = Cursors.WaitCursor
             cnSQL = New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
@@ -755,18 +771,20 @@ Public Class ABCPROPINAS
             cmSQL.Parameters.Add("@PORCENTAJE", Porcentaje)
             _rtn = cmSQL.ExecuteNonQuery()
             Cursor.Current = Cursors.Default
+            Return True
 
         Catch ex As Exception
             MessageBox.Show("UpdateCatalogoENC_ABCPropinas : " & ex.Message)
+            Return False
         Finally
-            cnSQL.Close()
-            cmSQL.Dispose()
-            cnSQL.Dispose()
+            If Not cnSQL Is Nothing Then cnSQL.Close()
+            If Not cmSQL Is Nothing Then cmSQL.Dispose()
+            If Not cnSQL Is Nothing Then cnSQL.Dispose()
         End Try
     End Function
 
     'Actualizar Insert 
-    Public Function InsertCatalogoDET_ABCPropinas(ByVal Caracter As String, ByVal Puntuacion As Double, ByVal Porcentaje As Double)
+    Public Function InsertCatalogoDET_ABCPropinas(ByVal Caracter As String, ByVal Puntuacion As Double, ByVal Porcentaje As Double) As Boolean
         Dim _rtn As Integer
         Dim cnSQL As SqlClient.SqlConnection
         Dim cmSQL As SqlClient.SqlCommand
@@ -786,13 +804,15 @@ Public Class ABCPROPINAS
             cmSQL.Parameters.Add("@PORCENTAJE", Porcentaje)
             _rtn = cmSQL.ExecuteNonQuery()
             Cursor.Current = Cursors.Default
+            Return True
 
         Catch ex As Exception
             MessageBox.Show("UpdateCatalogoENC_ABCPropinas : " & ex.Message)
+            Return False
         Finally
-            cnSQL.Close()
-            cmSQL.Dispose()
-            cnSQL.Dispose()
+            If Not cnSQL Is Nothing Then cnSQL.Close()
+            If Not cmSQL Is Nothing Then cmSQL.Dispose()
+            If Not cnSQL Is Nothing Then cnSQL.Dispose()
         End Try
     End Function
 End Class
