@@ -117,11 +117,25 @@ Partial Public Class NP200010
         ' An empty or blank key clears the filter. Single quotes are doubled so a key containing
         ' an apostrophe stays a valid RowFilter literal, and the trailing * makes it a prefix
         ' match. For example, A'B becomes CLAVE_TRABAJADOR LIKE 'A''B*'.
-        Dim lStrFiltro As String = If(txtClave.Text.Trim = "", "", "CLAVE_TRABAJADOR LIKE '" + txtClave.Text.Replace("'", "''") + "*'")
+        If dtPTU Is Nothing Then Exit Sub
+        Dim lStrFiltro As String = If(txtClave.Text.Trim = "", "", "CLAVE_TRABAJADOR LIKE '" + EscapaLike_(txtClave.Text).Replace("'", "''") + "*'")
         dtPTU.DefaultView.RowFilter = lStrFiltro
         ' Highlights the first row left after the filter, so Detalle reads from a visible row.
-        Me.dgDatos.Select(0)
+        If dtPTU.DefaultView.Count > 0 Then
+            Me.dgDatos.Select(0)
+        End If
     End Sub
+    Private Function EscapaLike_(ByVal pStrTexto As String) As String
+        Dim lSb As New System.Text.StringBuilder
+        For Each lChr As Char In pStrTexto
+            If lChr = "["c OrElse lChr = "]"c OrElse lChr = "*"c OrElse lChr = "%"c Then
+                lSb.Append("[").Append(lChr).Append("]")
+            Else
+                lSb.Append(lChr)
+            End If
+        Next
+        Return lSb.ToString()
+    End Function
     Private Sub btnExportar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExportar.Click
         Call ExportaDataGridToExcel(Me.dgDatos)
     End Sub
@@ -318,11 +332,12 @@ Partial Public Class NP200010
     End Sub
     ''' <summary>
     ''' The buttons stay disabled while the report viewer is open, to avoid repeat clicks. The
-    ''' Finally block re-enables them and restores the cursor even if loading the report fails.
+    ''' Finally block re-enables them (Detalle only when rows exist) and restores the cursor even
+    ''' if loading the report fails.
     ''' </summary>
     Private Sub btnImprimir_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnImprimir.Click
-        Dim rptDocument As LORVAVEX.NP200010_R
-        Dim vwrVisor As CR_VISOR
+        Dim rptDocument As LORVAVEX.NP200010_R = Nothing
+        Dim vwrVisor As CR_VISOR = Nothing
         Dim lStrFormula As String
         Try
             btnImprimir.Enabled = False
@@ -339,9 +354,15 @@ Partial Public Class NP200010
         Catch ex As Exception
             MessageBox.Show("btnImprimir_Click : " & ex.Message)
         Finally
+            If Not vwrVisor Is Nothing Then
+                vwrVisor.Dispose()
+            End If
+            If Not rptDocument Is Nothing Then
+                rptDocument.Dispose()
+            End If
             Cursor.Current = Cursors.Default
             btnImprimir.Enabled = True
-            btnDetalle.Enabled = True
+            btnDetalle.Enabled = dtPTU IsNot Nothing AndAlso dtPTU.Rows.Count > 0
             btnExportar.Enabled = True
             btnCancelar.Enabled = True
         End Try
