@@ -40,11 +40,11 @@ Partial Public Class CLS_CATALOGOS
             ' DataTable function in this class.
             MessageBox.Show("GetCatalogoSTPSTematicas : " & ex.Message)
         Finally
-            Cn.Close()
-            Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Close()
+            If Cmd IsNot Nothing Then Cmd.Dispose()
             Dt.Dispose()
-            Da.Dispose()
-            Cn.Dispose()
+            If Da IsNot Nothing Then Da.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
     End Function
 
@@ -72,11 +72,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetCatalogoSTPSProbatorios : " & ex.Message)
         Finally
-            Cn.Close()
-            Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Close()
+            If Cmd IsNot Nothing Then Cmd.Dispose()
             Dt.Dispose()
-            Da.Dispose()
-            Cn.Dispose()
+            If Da IsNot Nothing Then Da.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
     End Function
 
@@ -107,11 +107,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetCatalogoCursosByEmpresa : " & ex.Message)
         Finally
-            Cn.Close()
-            Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Close()
+            If Cmd IsNot Nothing Then Cmd.Dispose()
             Dt.Dispose()
-            Da.Dispose()
-            Cn.Dispose()
+            If Da IsNot Nothing Then Da.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
     End Function
 
@@ -140,11 +140,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetCatalogoMaestros : " & ex.Message)
         Finally
-            Cn.Close()
-            Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Close()
+            If Cmd IsNot Nothing Then Cmd.Dispose()
             Dt.Dispose()
-            Da.Dispose()
-            Cn.Dispose()
+            If Da IsNot Nothing Then Da.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
     End Function
 
@@ -171,11 +171,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetCatalogoSatelites : " & ex.Message)
         Finally
-            Cn.Close()
-            Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Close()
+            If Cmd IsNot Nothing Then Cmd.Dispose()
             Dt.Dispose()
-            Da.Dispose()
-            Cn.Dispose()
+            If Da IsNot Nothing Then Da.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
     End Function
 
@@ -233,11 +233,11 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("ActualizaSatelites : " & ex.Message)
 
         Finally
-            Cn.Close()
-            Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Close()
+            If Cmd IsNot Nothing Then Cmd.Dispose()
             Dt.Dispose()
-            Da.Dispose()
-            Cn.Dispose()
+            If Da IsNot Nothing Then Da.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
 
     End Function
@@ -271,11 +271,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetSatelitesByProductoId : " & ex.Message)
         Finally
-            Cn.Close()
-            Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Close()
+            If Cmd IsNot Nothing Then Cmd.Dispose()
             Dt.Dispose()
-            Da.Dispose()
-            Cn.Dispose()
+            If Da IsNot Nothing Then Da.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
 
     End Function
@@ -303,11 +303,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetCatalogoConceptosMPD : " & ex.Message)
         Finally
-            Cn.Close()
-            Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Close()
+            If Cmd IsNot Nothing Then Cmd.Dispose()
             Dt.Dispose()
-            Da.Dispose()
-            Cn.Dispose()
+            If Da IsNot Nothing Then Da.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
     End Function
 
@@ -334,11 +334,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetCatalogoConceptosFijosMPD : " & ex.Message)
         Finally
-            Cn.Close()
-            Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Close()
+            If Cmd IsNot Nothing Then Cmd.Dispose()
             Dt.Dispose()
-            Da.Dispose()
-            Cn.Dispose()
+            If Da IsNot Nothing Then Da.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
     End Function
 
@@ -368,11 +368,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetCatalogoTrabajadoresMPD : " & ex.Message)
         Finally
-            Cn.Close()
-            Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Close()
+            If Cmd IsNot Nothing Then Cmd.Dispose()
             Dt.Dispose()
-            Da.Dispose()
-            Cn.Dispose()
+            If Da IsNot Nothing Then Da.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
     End Function
 
@@ -402,11 +402,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetTrabajadoresCargaMPD : " & ex.Message)
         Finally
-            Cn.Close()
-            Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Close()
+            If Cmd IsNot Nothing Then Cmd.Dispose()
             Dt.Dispose()
-            Da.Dispose()
-            Cn.Dispose()
+            If Da IsNot Nothing Then Da.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
     End Function
 
@@ -435,11 +435,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetCapturasFijasMPD : " & ex.Message)
         Finally
-            Cn.Close()
-            Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Close()
+            If Cmd IsNot Nothing Then Cmd.Dispose()
             Dt.Dispose()
-            Da.Dispose()
-            Cn.Dispose()
+            If Da IsNot Nothing Then Da.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
     End Function
 
@@ -464,9 +464,9 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("AfectaCargaMPD : " & ex.Message)
         Finally
-            Cn.Close()
-            Cmd.Dispose()
-            Cn.Dispose()
+            If Cn IsNot Nothing Then Cn.Close()
+            If Cmd IsNot Nothing Then Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
     End Sub
 
@@ -506,9 +506,9 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("AfectaCargaIHE : " & ex.Message)
             Flg = False
         Finally
-            Cn.Close()
-            Cmd.Dispose()
-            Cn.Dispose()
+            If Cn IsNot Nothing Then Cn.Close()
+            If Cmd IsNot Nothing Then Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
     End Sub
 
@@ -540,9 +540,9 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("ValidaTmpCargaIHE : " & ex.Message)
             Return False
         Finally
-            Cn.Close()
-            Cmd.Dispose()
-            Cn.Dispose()
+            If Cn IsNot Nothing Then Cn.Close()
+            If Cmd IsNot Nothing Then Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
 
     End Function
@@ -589,11 +589,11 @@ Partial Public Class CLS_CATALOGOS
             ' also act after a failed query.
             Return True
         Finally
-            Cn.Close()
-            Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Close()
+            If Cmd IsNot Nothing Then Cmd.Dispose()
             Dt.Dispose()
-            Da.Dispose()
-            Cn.Dispose()
+            If Da IsNot Nothing Then Da.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
     End Function
 
@@ -622,11 +622,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetEjerciciosAcumuladosEmpresa : " & ex.Message)
         Finally
-            Cn.Close()
-            Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Close()
+            If Cmd IsNot Nothing Then Cmd.Dispose()
             Dt.Dispose()
-            Da.Dispose()
-            Cn.Dispose()
+            If Da IsNot Nothing Then Da.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
     End Function
 
@@ -673,11 +673,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetLinkURLVideo : " & ex.Message)
         Finally
-            Cn.Close()
-            Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Close()
+            If Cmd IsNot Nothing Then Cmd.Dispose()
             Dt.Dispose()
-            Da.Dispose()
-            Cn.Dispose()
+            If Da IsNot Nothing Then Da.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
     End Function
 
@@ -705,11 +705,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetBloqueoPantalla : " & ex.Message)
         Finally
-            Cn.Close()
-            Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Close()
+            If Cmd IsNot Nothing Then Cmd.Dispose()
             Dt.Dispose()
-            Da.Dispose()
-            Cn.Dispose()
+            If Da IsNot Nothing Then Da.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
     End Function
 
