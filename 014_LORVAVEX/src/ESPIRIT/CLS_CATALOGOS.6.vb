@@ -11,7 +11,7 @@ Partial Public Class CLS_CATALOGOS
 
     ''' <summary>
     ''' Tells whether a screen is locked for a company. Both keys are trimmed, so a Nothing argument
-    ''' throws inside the Try. That shows a message and the function returns False.
+    ''' throws inside the Try. That shows a message and the function returns True.
     ''' </summary>
     Public Shared Function GetBloqueoByPantalla(ByVal CveEmp As String, ByVal CvePant As String) As Boolean
         Dim Conn As SqlConnection
@@ -46,10 +46,10 @@ Partial Public Class CLS_CATALOGOS
 
             Return bResult
         Catch ex As Exception
-            ' The error is not rethrown. The user sees the message, and the function ends without
-            ' a Return, so it gives back its type's default: False here, Nothing in the other
-            ' methods.
+            ' The error is not rethrown. The user sees the message, and the screen is then reported
+            ' as locked. The other methods end without a Return and give back Nothing.
             MessageBox.Show("GetBloqueoByPantalla : " & ex.Message)
+            Return True
         Finally
             ' Conn, Cmd and Da are still unset if an earlier step throws, which is why they use ?.
             ' here. Dt is created at its declaration, so it is never Nothing. Finally runs after
