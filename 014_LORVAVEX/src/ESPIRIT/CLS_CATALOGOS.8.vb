@@ -64,8 +64,8 @@ Partial Public Class CLS_CATALOGOS
                     _CLAVE_AUTOMATICA = IIf(Not IsDBNull(DR_Row.Item("CLAVE_AUTOMATICA")), DR_Row.Item("CLAVE_AUTOMATICA"), 0)
                     ' Only the text SI maps to True; any other non-null text, including lowercase
                     ' or padded values, maps to False.
-                    _RESPETA_CVETRAB = IIf(DR_Row.Item("RESPETA_CVETRAB") = "SI", 1, 0)
-                    _CEROS_CVETRAB = IIf(DR_Row.Item("CEROS_CVETRAB") = "SI", 1, 0)
+                    _RESPETA_CVETRAB = IIf(DR_Row.Item("RESPETA_CVETRAB").ToString() = "SI", 1, 0)
+                    _CEROS_CVETRAB = IIf(DR_Row.Item("CEROS_CVETRAB").ToString() = "SI", 1, 0)
                     ' A null digit count falls back to 6 digits for the employee number.
                     _DIGITOS_CVETRAB = IIf(Not IsDBNull(DR_Row.Item("DIGITOS_CVETRAB")), DR_Row.Item("DIGITOS_CVETRAB"), 6)
 
