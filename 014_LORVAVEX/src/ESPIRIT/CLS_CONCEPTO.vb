@@ -833,9 +833,9 @@ Public Class CLS_CONCEPTO
             MessageBox.Show("ActualizaReferenciaMELRETIX_ : " & ex.Message)
         Finally
             oConn.Close()
-            oComm.Dispose()
+            If oComm IsNot Nothing Then oComm.Dispose()
             dtConsulta.Dispose()
-            oAdapter.Dispose()
+            If oAdapter IsNot Nothing Then oAdapter.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -896,9 +896,9 @@ Public Class CLS_CONCEPTO
             MessageBox.Show("GetCatalogoConceptos_ : " & ex.Message)
         Finally
             oConn.Close()
-            oComm.Dispose()
+            If oComm IsNot Nothing Then oComm.Dispose()
             dtConsulta.Dispose()
-            oAdapter.Dispose()
+            If oAdapter IsNot Nothing Then oAdapter.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -943,17 +943,17 @@ Public Class CLS_CONCEPTO
                     End With
                 Next
             End If
-            ' On any error this returns Nothing without showing a message. This includes an empty
+            ' On any error this shows a message and returns Nothing. This includes an empty
             ' catalog, because oTrax is then Nothing. Callers must check for Nothing.
             Return oTrax
 
         Catch ex As Exception
-
+            MessageBox.Show("GetConceptosByTrabajador : " & ex.Message)
         Finally
             oConn.Close()
-            oComm.Dispose()
+            If oComm IsNot Nothing Then oComm.Dispose()
             dtConsulta.Dispose()
-            oAdapter.Dispose()
+            If oAdapter IsNot Nothing Then oAdapter.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -994,16 +994,16 @@ Public Class CLS_CONCEPTO
                     End With
                 Next
             End If
-            ' As in GetConceptosByTrabajador, any error returns Nothing silently.
+            ' As in GetConceptosByTrabajador, any error shows a message and returns Nothing.
             Return oTrax
 
         Catch ex As Exception
-
+            MessageBox.Show("GetNominaByTrabajador : " & ex.Message)
         Finally
             oConn.Close()
-            oComm.Dispose()
+            If oComm IsNot Nothing Then oComm.Dispose()
             dtConsulta.Dispose()
-            oAdapter.Dispose()
+            If oAdapter IsNot Nothing Then oAdapter.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -1036,9 +1036,9 @@ Public Class CLS_CONCEPTO
             MessageBox.Show("GetNominaByTrabajador2 : " & ex.Message)
         Finally
             oConn.Close()
-            oComm.Dispose()
+            If oComm IsNot Nothing Then oComm.Dispose()
             dtConsulta.Dispose()
-            oAdapter.Dispose()
+            If oAdapter IsNot Nothing Then oAdapter.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -1072,9 +1072,9 @@ Public Class CLS_CONCEPTO
             MessageBox.Show("GetNominaByTrabajador3 : " & ex.Message)
         Finally
             oConn.Close()
-            oComm.Dispose()
+            If oComm IsNot Nothing Then oComm.Dispose()
             dtConsulta.Dispose()
-            oAdapter.Dispose()
+            If oAdapter IsNot Nothing Then oAdapter.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -1104,9 +1104,9 @@ Public Class CLS_CONCEPTO
             MessageBox.Show("CLS_CONCEPTO.GetCatalogoConceptosByConcepto : " & ex.Message)
         Finally
             oConn.Close()
-            oComm.Dispose()
+            If oComm IsNot Nothing Then oComm.Dispose()
             dtConsulta.Dispose()
-            oAdapter.Dispose()
+            If oAdapter IsNot Nothing Then oAdapter.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -1136,9 +1136,9 @@ Public Class CLS_CONCEPTO
             MessageBox.Show("CLS_CONCEPTO.GetCatalogoConceptosTodos : " & ex.Message)
         Finally
             oConn.Close()
-            oComm.Dispose()
+            If oComm IsNot Nothing Then oComm.Dispose()
             dtConsulta.Dispose()
-            oAdapter.Dispose()
+            If oAdapter IsNot Nothing Then oAdapter.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -1166,9 +1166,9 @@ Public Class CLS_CONCEPTO
             MessageBox.Show("GetCatalogoConceptosNorberia : " & ex.Message)
         Finally
             oConn.Close()
-            oComm.Dispose()
+            If oComm IsNot Nothing Then oComm.Dispose()
             dtConsulta.Dispose()
-            oAdapter.Dispose()
+            If oAdapter IsNot Nothing Then oAdapter.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -1201,9 +1201,9 @@ Public Class CLS_CONCEPTO
             MessageBox.Show("GetCatalogoConceptosNorberiaByTipo : " & ex.Message)
         Finally
             oConn.Close()
-            oComm.Dispose()
+            If oComm IsNot Nothing Then oComm.Dispose()
             dtConsulta.Dispose()
-            oAdapter.Dispose()
+            If oAdapter IsNot Nothing Then oAdapter.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -1233,9 +1233,9 @@ Public Class CLS_CONCEPTO
             MessageBox.Show("CLS_CONCEPTO.GetCatalogoConceptosTabla : " & ex.Message)
         Finally
             oConn.Close()
-            oComm.Dispose()
+            If oComm IsNot Nothing Then oComm.Dispose()
             dtConsulta.Dispose()
-            oAdapter.Dispose()
+            If oAdapter IsNot Nothing Then oAdapter.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -1269,9 +1269,9 @@ Public Class CLS_CONCEPTO
             MessageBox.Show("CLS_CONCEPTO.GetCapturasNomina : " & ex.Message)
         Finally
             oConn.Close()
-            oComm.Dispose()
+            If oComm IsNot Nothing Then oComm.Dispose()
             dtConsulta.Dispose()
-            oAdapter.Dispose()
+            If oAdapter IsNot Nothing Then oAdapter.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -1302,9 +1302,9 @@ Public Class CLS_CONCEPTO
             MessageBox.Show("CLS_CONCEPTO.GetCapturasNominaByTrabajador : " & ex.Message)
         Finally
             oConn.Close()
-            oComm.Dispose()
+            If oComm IsNot Nothing Then oComm.Dispose()
             dtConsulta.Dispose()
-            oAdapter.Dispose()
+            If oAdapter IsNot Nothing Then oAdapter.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -1332,9 +1332,9 @@ Public Class CLS_CONCEPTO
             MessageBox.Show("CLS_CONCEPTO.GetCatalogoConceptosPrestamosTabla : " & ex.Message)
         Finally
             oConn.Close()
-            oComm.Dispose()
+            If oComm IsNot Nothing Then oComm.Dispose()
             dtConsulta.Dispose()
-            oAdapter.Dispose()
+            If oAdapter IsNot Nothing Then oAdapter.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -1366,9 +1366,9 @@ Public Class CLS_CONCEPTO
             MessageBox.Show("CLS_CONCEPTO.GetCatalogoConceptosPrestamosTablaByTrabajador : " & ex.Message)
         Finally
             oConn.Close()
-            oComm.Dispose()
+            If oComm IsNot Nothing Then oComm.Dispose()
             dtConsulta.Dispose()
-            oAdapter.Dispose()
+            If oAdapter IsNot Nothing Then oAdapter.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -1467,7 +1467,7 @@ Public Class CLS_CONCEPTO
             MessageBox.Show("CLS_CONCEPTOS.InsertCatalogoConceptosByConcepto : " & ex.Message)
         Finally
             oConn.Close()
-            oComm.Dispose()
+            If oComm IsNot Nothing Then oComm.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -1513,7 +1513,7 @@ Public Class CLS_CONCEPTO
             MessageBox.Show("InsertIncidencia : " & ex.Message)
         Finally
             oConn.Close()
-            oComm.Dispose()
+            If oComm IsNot Nothing Then oComm.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -1548,7 +1548,7 @@ Public Class CLS_CONCEPTO
             MessageBox.Show("ValidaExisteConcepto : " & ex.Message)
         Finally
             oConn.Close()
-            oComm.Dispose()
+            If oComm IsNot Nothing Then oComm.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -1590,7 +1590,7 @@ Public Class CLS_CONCEPTO
             MessageBox.Show("InsertIncidenciaPorEmpresa : " & ex.Message)
         Finally
             oConn.Close()
-            oComm.Dispose()
+            If oComm IsNot Nothing Then oComm.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -1625,7 +1625,7 @@ Public Class CLS_CONCEPTO
             MessageBox.Show("UpdateIncidencia : " & ex.Message)
         Finally
             oConn.Close()
-            oComm.Dispose()
+            If oComm IsNot Nothing Then oComm.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -1659,7 +1659,7 @@ Public Class CLS_CONCEPTO
             MessageBox.Show("DeleteIncidencia : " & ex.Message)
         Finally
             oConn.Close()
-            oComm.Dispose()
+            If oComm IsNot Nothing Then oComm.Dispose()
             oConn.Dispose()
         End Try
     End Function
@@ -1685,7 +1685,7 @@ Public Class CLS_CONCEPTO
             MessageBox.Show("DeleteIncidencia : " & ex.Message)
         Finally
             oConn.Close()
-            oComm.Dispose()
+            If oComm IsNot Nothing Then oComm.Dispose()
             oConn.Dispose()
         End Try
     End Function
