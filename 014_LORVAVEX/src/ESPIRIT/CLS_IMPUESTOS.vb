@@ -153,11 +153,11 @@ Public Class CLS_IMPUESTOS
         Catch ex As Exception
             MessageBox.Show("CLS_IMPUESTOS.GetTablaImpuestosSegunTabla : " & ex.Message)
         Finally
-            mCxn.Close()
-            mCmd.Dispose()
+            If mCxn IsNot Nothing Then mCxn.Close()
+            If mCmd IsNot Nothing Then mCmd.Dispose()
             mDt.Dispose()
-            mDa.Dispose()
-            mCxn.Dispose()
+            If mDa IsNot Nothing Then mDa.Dispose()
+            If mCxn IsNot Nothing Then mCxn.Dispose()
         End Try
     End Function
     ''' <summary>
