@@ -80,11 +80,13 @@ Partial Public Class CLS_PARAMETROS
 
 
                 dtConceptos2PSN = GetConceptosAplicanPSN()
-                ' GetConceptosAplicanPSN must return at least one row. With no rows, Rows(0)
-                ' throws, the Catch shows the message, and every field below keeps its earlier
-                ' value.
-                drc = dtConceptos2PSN.Rows(0)
-                _conceptos_2pSn = IIf(Not IsDBNull(drc("CONCEPTOS")), drc("CONCEPTOS"), "")
+                ' An empty 2PSN result leaves the concept list empty, as a null CONCEPTOS does.
+                If dtConceptos2PSN.Rows.Count > 0 Then
+                    drc = dtConceptos2PSN.Rows(0)
+                    _conceptos_2pSn = IIf(Not IsDBNull(drc("CONCEPTOS")), drc("CONCEPTOS"), "")
+                Else
+                    _conceptos_2pSn = ""
+                End If
                 ' The concept list comes from the 2PSN query, but its value is read from the main
                 ' parameter row.
                 _2pSn_p = IIf(Not IsDBNull(drp("valor_2pSn")), drp("valor_2pSn"), 0)
@@ -99,10 +101,13 @@ Partial Public Class CLS_PARAMETROS
                 _noPaga_primaDominical_TT = IIf(Not IsDBNull(drp("noPaga_primaDominical_TT")), drp("noPaga_primaDominical_TT"), "")
 
                 dtConceptos = GetConceptosAplicanIETU()
-                ' Same rule as the 2PSN concepts: at least one row is required, or the load stops
-                ' here.
-                drc = dtConceptos.Rows(0)
-                _conceptos_IETU = IIf(Not IsDBNull(drc("CONCEPTOS")), drc("CONCEPTOS"), "")
+                ' Same rule as the 2PSN concepts: an empty result leaves the IETU list empty.
+                If dtConceptos.Rows.Count > 0 Then
+                    drc = dtConceptos.Rows(0)
+                    _conceptos_IETU = IIf(Not IsDBNull(drc("CONCEPTOS")), drc("CONCEPTOS"), "")
+                Else
+                    _conceptos_IETU = ""
+                End If
                 _valor_IETU = IIf(Not IsDBNull(drp("valor_IETU")), drp("valor_IETU"), 0)
                 _tipo_cambio = IIf(Not IsDBNull(drp("tipo_cambio")), drp("tipo_cambio"), 0)
                 _tipo_prima_vacacional = IIf(Not IsDBNull(drp("tipo_prima_vacacional")), drp("tipo_prima_vacacional"), "")
