@@ -89,16 +89,18 @@ Partial Public Class CLS_PARAMETROS
                 Else
                     ds_conceptos = GetConceptosAplicanPSN()
 
-                    ' If the shared list comes back empty, Rows(0) throws and the Catch block
-                    ' handles it. Every field after this point is then left unassigned, while the
-                    ' fields above already hold the new values.
-                    row_c = ds_conceptos.Rows(0)
-                    _conceptos_2pSn = IIf(Not IsDBNull(row_c("CONCEPTOS")), row_c("CONCEPTOS"), "")
+                    ' An empty shared list leaves the concept list empty, as a null CONCEPTOS does.
+                    If ds_conceptos.Rows.Count > 0 Then
+                        row_c = ds_conceptos.Rows(0)
+                        _conceptos_2pSn = IIf(Not IsDBNull(row_c("CONCEPTOS")), row_c("CONCEPTOS"), "")
+                    Else
+                        _conceptos_2pSn = ""
+                    End If
                 End If
 
                 ' The column holds a percentage and the field keeps a fraction, for example 16
                 ' becomes 0.16.
-                _2pSn_p = IIf(Not IsDBNull(row("valor_2pSn")), row("valor_2pSn") / 100, 0)
+                _2pSn_p = If(Not IsDBNull(row("valor_2pSn")), row("valor_2pSn") / 100, 0)
                 _conceptos_prevision = IIf(Not IsDBNull(row("conceptos_prevision")), row("conceptos_prevision"), "")
                 _pago_confianza = IIf(Not IsDBNull(row("pago_confianza")), row("pago_confianza"), False)
                 _pago_sindical = IIf(Not IsDBNull(row("pago_sindical")), row("pago_sindical"), False)
@@ -113,10 +115,13 @@ Partial Public Class CLS_PARAMETROS
                 ' APLICA_CONSN setting is.
                 dsIETU = GetConceptosAplicanIETU()
 
-                ' An empty IETU result throws here, in the same way as the concept list above. The
-                ' remaining fields then keep their earlier values.
-                row_c = dsIETU.Rows(0)
-                _conceptos_IETU = IIf(Not IsDBNull(row_c("CONCEPTOS")), row_c("CONCEPTOS"), "")
+                ' An empty IETU result leaves the IETU list empty, as for the concept list above.
+                If dsIETU.Rows.Count > 0 Then
+                    row_c = dsIETU.Rows(0)
+                    _conceptos_IETU = IIf(Not IsDBNull(row_c("CONCEPTOS")), row_c("CONCEPTOS"), "")
+                Else
+                    _conceptos_IETU = ""
+                End If
                 _valor_IETU = IIf(Not IsDBNull(row("valor_IETU")), row("valor_IETU"), 0)
                 _tipo_cambio = IIf(Not IsDBNull(row("tipo_cambio")), row("tipo_cambio"), 0)
                 _tipo_prima_vacacional = IIf(Not IsDBNull(row("tipo_prima_vacacional")), row("tipo_prima_vacacional"), "")
