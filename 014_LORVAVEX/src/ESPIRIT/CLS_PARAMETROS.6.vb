@@ -90,17 +90,17 @@ Partial Public Class CLS_PARAMETROS
 
                     ds_ConceptosPSN = GetConceptosAplicanPSN()
 
-                    ' Rows(0) is read without checking the row count. If the table is empty, the
-                    ' exception goes to the Catch below. Fields set above this line keep their new
-                    ' values, and every field from here on keeps its previous value, so the object
-                    ' is left partly loaded.
-                    With ds_ConceptosPSN.Rows(0)
-                        _conceptos_2pSn = IIf(Not IsDBNull(.Item("CONCEPTOS")), .Item("CONCEPTOS"), "")
-                        ' valor_2pSn is read from the parameters row, not from the PSN row this
-                        ' With block points at. It is stored as a percentage and kept as a
-                        ' fraction, so 3 becomes 0.03.
-                        _2pSn_p = IIf(Not IsDBNull(ds_Parametros.Rows(0).Item("valor_2pSn")), ds_Parametros.Rows(0).Item("valor_2pSn") / 100, 0)
-                    End With
+                    ' An empty PSN table leaves the concept list empty.
+                    If ds_ConceptosPSN.Rows.Count > 0 Then
+                        With ds_ConceptosPSN.Rows(0)
+                            _conceptos_2pSn = IIf(Not IsDBNull(.Item("CONCEPTOS")), .Item("CONCEPTOS"), "")
+                        End With
+                    Else
+                        _conceptos_2pSn = ""
+                    End If
+                    ' valor_2pSn is read from the parameters row. It is stored as a percentage
+                    ' and kept as a fraction, so 3 becomes 0.03.
+                    _2pSn_p = If(Not IsDBNull(ds_Parametros.Rows(0).Item("valor_2pSn")), ds_Parametros.Rows(0).Item("valor_2pSn") / 100, 0)
 
                     _conceptos_prevision = IIf(Not IsDBNull(.Item("conceptos_prevision")), .Item("conceptos_prevision"), "")
                     _pago_confianza = IIf(Not IsDBNull(.Item("pago_confianza")), .Item("pago_confianza"), False)
@@ -115,14 +115,17 @@ Partial Public Class CLS_PARAMETROS
 
                     ds_ConceptosIETU = GetConceptosAplicanIETU()
 
-                    ' Same as the PSN lookup: an empty IETU table ends the load here, and the
-                    ' fields that follow keep their old values.
-                    With ds_ConceptosIETU.Rows(0)
-                        _conceptos_IETU = IIf(Not IsDBNull(.Item("CONCEPTOS")), .Item("CONCEPTOS"), "")
-                        ' Unlike valor_2pSn, valor_IETU is stored exactly as read and is not
-                        ' divided by 100.
-                        _valor_IETU = IIf(Not IsDBNull(ds_Parametros.Rows(0).Item("valor_IETU")), ds_Parametros.Rows(0).Item("valor_IETU"), 0)
-                    End With
+                    ' Same as the PSN lookup: an empty IETU table leaves the concept list empty.
+                    If ds_ConceptosIETU.Rows.Count > 0 Then
+                        With ds_ConceptosIETU.Rows(0)
+                            _conceptos_IETU = IIf(Not IsDBNull(.Item("CONCEPTOS")), .Item("CONCEPTOS"), "")
+                        End With
+                    Else
+                        _conceptos_IETU = ""
+                    End If
+                    ' Unlike valor_2pSn, valor_IETU is stored exactly as read and is not
+                    ' divided by 100.
+                    _valor_IETU = IIf(Not IsDBNull(ds_Parametros.Rows(0).Item("valor_IETU")), ds_Parametros.Rows(0).Item("valor_IETU"), 0)
 
                     _tipo_cambio = IIf(Not IsDBNull(ds_Parametros.Rows(0).Item("tipo_cambio")), ds_Parametros.Rows(0).Item("tipo_cambio"), 0)
                     _tipo_prima_vacacional = IIf(Not IsDBNull(ds_Parametros.Rows(0).Item("tipo_prima_vacacional")), ds_Parametros.Rows(0).Item("tipo_prima_vacacional"), "")
