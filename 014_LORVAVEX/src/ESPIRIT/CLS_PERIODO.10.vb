@@ -57,7 +57,7 @@ Partial Public Class CLS_PERIODO
 
                     With PER
                         .Clave = IIf(Not IsDBNull(dr("CLAVE_PERIODO")), dr("CLAVE_PERIODO"), "")
-                        .TipoNomina = IIf(Not IsDBNull(dr("CLAVE_NOMINA")), dr("CLAVE_NOMINA"), "")
+                        .TipoNomina = IIf(Not IsDBNull(dr("CLAVE_NOMINA")), dr("CLAVE_NOMINA"), 0)
                         .FechaInicial = IIf(Not IsDBNull(dr("fecha_inicial")), dr("fecha_inicial"), Nothing)
                         .FechaFinal = IIf(Not IsDBNull(dr("fecha_final")), dr("fecha_final"), Nothing)
                         .FechaCorteInicial = IIf(Not IsDBNull(dr("fecha_corte_i")), dr("fecha_corte_i"), Nothing)
@@ -67,7 +67,7 @@ Partial Public Class CLS_PERIODO
                         .IsMesFin = IIf(Not IsDBNull(dr("mes_fin")), dr("mes_fin"), False)
                         .IsBimestreInicio = IIf(Not IsDBNull(dr("bimestre_inicio")), dr("bimestre_inicio"), False)
                         .IsBimestreFin = IIf(Not IsDBNull(dr("bimestre_fin")), dr("bimestre_fin"), False)
-                        .IsAnioInicio = IIf(Not IsDBNull(dr("anio_inicio")), dr("anio_inicio"), "")
+                        .IsAnioInicio = IIf(Not IsDBNull(dr("anio_inicio")), dr("anio_inicio"), False)
                         .IsAnioFin = IIf(Not IsDBNull(dr("anio_fin")), dr("anio_fin"), False)
                         .IsEspecial = IIf(Not IsDBNull(dr("especial1")), dr("especial1"), False)
                         .IsEspecial2 = IIf(Not IsDBNull(dr("especial2")), dr("especial2"), False)
@@ -90,7 +90,7 @@ Partial Public Class CLS_PERIODO
                         .PeriodosBimestre = IIf(Not IsDBNull(dr("periodosbimestre")), dr("periodosbimestre"), 0)
                         ' Gives True only when the column holds the string "SI". Any other string
                         ' gives False.
-                        .IsBisiesto = IIf(dr("bisiesto") = "SI", 1, 0)
+                        .IsBisiesto = IIf(Not IsDBNull(dr("bisiesto")) AndAlso dr("bisiesto") = "SI", 1, 0)
                         .Dias_Bim = IIf(Not IsDBNull(dr("dias_bim")), dr("dias_bim"), 0)
                         ' A NULL table key defaults to "99".
                         .Tabla_Ispt = IIf(Not IsDBNull(dr("Tabla_Ispt")), dr("Tabla_Ispt"), "99")
@@ -141,8 +141,8 @@ Partial Public Class CLS_PERIODO
             MessageBox.Show("CLS_PERIODO.GetPeriodoByFechaEmpresa : " & ex.Message)
         Finally
             cnSist.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
             cnSist.Dispose()
         End Try
@@ -299,7 +299,7 @@ Partial Public Class CLS_PERIODO
             MessageBox.Show("UpdateAcumuladosMensuales : " & ex.Message)
         Finally
             cnSist.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             cnSist.Dispose()
         End Try
 
@@ -333,7 +333,7 @@ Partial Public Class CLS_PERIODO
             MessageBox.Show("UpdateAcumuladosBimestrales : " & ex.Message)
         Finally
             cnSist.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             cnSist.Dispose()
         End Try
 
@@ -367,7 +367,7 @@ Partial Public Class CLS_PERIODO
             MessageBox.Show("UpdateAcumuladosAnuales : " & ex.Message)
         Finally
             cnSist.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             cnSist.Dispose()
         End Try
 
@@ -401,7 +401,7 @@ Partial Public Class CLS_PERIODO
             MessageBox.Show("UpdateSaldosAdeudos : " & ex.Message)
         Finally
             cnSist.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             cnSist.Dispose()
         End Try
 
@@ -435,7 +435,7 @@ Partial Public Class CLS_PERIODO
             MessageBox.Show("UpdateHistoricosNomina : " & ex.Message)
         Finally
             cnSist.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             cnSist.Dispose()
         End Try
 
@@ -469,7 +469,7 @@ Partial Public Class CLS_PERIODO
             MessageBox.Show("UpdateEstatusPeriodo : " & ex.Message)
         Finally
             cnSist.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             cnSist.Dispose()
         End Try
 
