@@ -86,7 +86,7 @@ Partial Public Class CLS_PERIODO
                     .Bimestre = IIf(IsDBNull(RowPeriodo.Item("bimestre")) = False, RowPeriodo.Item("bimestre"), 0)
                     .PeriodosBimestre = IIf(IsDBNull(RowPeriodo.Item("periodosbimestre")) = False, RowPeriodo.Item("periodosbimestre"), 0)
                     ' This is 1 only when the column holds exactly "SI", and 0 otherwise.
-                    .IsBisiesto = IIf(RowPeriodo.Item("bisiesto") = "SI", 1, 0)
+                    .IsBisiesto = IIf(IsDBNull(RowPeriodo.Item("bisiesto")) = False AndAlso RowPeriodo.Item("bisiesto") = "SI", 1, 0)
                     .Dias_Bim = IIf(IsDBNull(RowPeriodo.Item("dias_bim")) = False, RowPeriodo.Item("dias_bim"), 0)
                     .Incluye_Bajas = IIf(IsDBNull(RowPeriodo.Item("incluye_bajas")) = False, RowPeriodo.Item("incluye_bajas"), "NO")
                     .Tabla_Ispt = IIf(IsDBNull(RowPeriodo.Item("tabla_ispt")) = False, RowPeriodo.Item("tabla_ispt"), "99")
