@@ -36,7 +36,7 @@ Partial Public Class CLS_PERIODO
                 rw = dt.Rows(0)
                 With item
                     .Clave = IIf(Not IsDBNull(rw("CLAVE_PERIODO")), rw("CLAVE_PERIODO"), "")
-                    .TipoNomina = IIf(Not IsDBNull(rw("CLAVE_NOMINA")), rw("CLAVE_NOMINA"), "")
+                    .TipoNomina = IIf(Not IsDBNull(rw("CLAVE_NOMINA")), rw("CLAVE_NOMINA"), 0)
                     .FechaInicial = IIf(Not IsDBNull(rw("fecha_inicial")), rw("fecha_inicial"), Nothing)
                     .FechaFinal = IIf(Not IsDBNull(rw("fecha_final")), rw("fecha_final"), Nothing)
                     .FechaCorteInicial = IIf(Not IsDBNull(rw("fecha_corte_i")), rw("fecha_corte_i"), Nothing)
@@ -46,7 +46,7 @@ Partial Public Class CLS_PERIODO
                     .IsMesFin = IIf(Not IsDBNull(rw("mes_fin")), rw("mes_fin"), False)
                     .IsBimestreInicio = IIf(Not IsDBNull(rw("bimestre_inicio")), rw("bimestre_inicio"), False)
                     .IsBimestreFin = IIf(Not IsDBNull(rw("bimestre_fin")), rw("bimestre_fin"), False)
-                    .IsAnioInicio = IIf(Not IsDBNull(rw("anio_inicio")), rw("anio_inicio"), "")
+                    .IsAnioInicio = IIf(Not IsDBNull(rw("anio_inicio")), rw("anio_inicio"), False)
                     .IsAnioFin = IIf(Not IsDBNull(rw("anio_fin")), rw("anio_fin"), False)
                     .IsEspecial = IIf(Not IsDBNull(rw("especial1")), rw("especial1"), False)
                     .IsEspecial2 = IIf(Not IsDBNull(rw("especial2")), rw("especial2"), False)
@@ -64,7 +64,7 @@ Partial Public Class CLS_PERIODO
                     .Bimestre = IIf(Not IsDBNull(rw("bimestre")), rw("bimestre"), 0)
                     .PeriodosBimestre = IIf(Not IsDBNull(rw("periodosbimestre")), rw("periodosbimestre"), 0)
                     ' Only the exact text "SI" counts as a leap year; any other value gives 0.
-                    .IsBisiesto = IIf(rw("bisiesto") = "SI", 1, 0)
+                    .IsBisiesto = IIf(Not IsDBNull(rw("bisiesto")) AndAlso rw("bisiesto") = "SI", 1, 0)
                     .Dias_Bim = IIf(Not IsDBNull(rw("dias_bim")), rw("dias_bim"), 0)
                     .Incluye_Bajas = IIf(Not IsDBNull(rw("incluye_bajas")), rw("incluye_bajas"), "NO")
                     .Tabla_Ispt = IIf(Not IsDBNull(rw("tabla_ispt")), rw("tabla_ispt"), "99")
@@ -75,7 +75,7 @@ Partial Public Class CLS_PERIODO
 
                     .Aplica_Aviso_Ause = IIf(Not IsDBNull(rw("aplica_aviso_ause")), rw("aplica_aviso_ause"), "NO")
                     .Tope_Aviso_Ause = IIf(Not IsDBNull(rw("tope_aviso_ause")), rw("tope_aviso_ause"), 0)
-                    ._Aplica_Subs = IIf(rw("APLICA_SUBS") = "SI", 1, 0)
+                    ._Aplica_Subs = IIf(Not IsDBNull(rw("APLICA_SUBS")) AndAlso rw("APLICA_SUBS") = "SI", 1, 0)
 
                     temp_string = IIf(Not IsDBNull(rw("mes_acumulacion")), rw("mes_acumulacion"), "ENERO")
 
