@@ -684,8 +684,7 @@ Partial Public Class CLS_PERIODO
 
     ''' <summary>
     ''' Runs the procedure for one company, period, worker and concept. The Integer result is 0
-    ''' whether or not the call succeeded, because the Catch path also ends with the Integer default
-    ''' of 0. Failures show up only as the message box.
+    ''' when the call succeeded and -1 when it failed. Failures also show the message box.
     ''' </summary>
     Public Shared Function percdeduc_creadt(ByVal ClaveEmpresa As String,
                                          ByVal ClavePeriodo As String,
@@ -718,6 +717,7 @@ Partial Public Class CLS_PERIODO
 
         Catch ex As Exception
             MessageBox.Show("CLS_PERIODO.percdeduc_creadt : " + ex.Message)
+            Return -1
         Finally
             Connection?.Close()
             Command?.Dispose()
