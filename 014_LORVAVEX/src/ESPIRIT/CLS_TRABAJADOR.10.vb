@@ -51,11 +51,11 @@ Partial Public Class CLS_TRABAJADOR
             ' gets Nothing.
             MessageBox.Show("GetTrabajadoresVigentes : " & ex.Message)
         Finally
-            _Conexion.Close()
-            _Comando.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Close()
+            If _Comando IsNot Nothing Then _Comando.Dispose()
             _Tabla.Dispose()
-            _Adaptador.Dispose()
-            _Conexion.Dispose()
+            If _Adaptador IsNot Nothing Then _Adaptador.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Dispose()
         End Try
     End Function
 
@@ -95,11 +95,11 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("GetTrabajadoresVigentes : " & ex.Message)
         Finally
-            _Conexion.Close()
-            _Comando.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Close()
+            If _Comando IsNot Nothing Then _Comando.Dispose()
             _Tabla.Dispose()
-            _Adaptador.Dispose()
-            _Conexion.Dispose()
+            If _Adaptador IsNot Nothing Then _Adaptador.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Dispose()
         End Try
     End Function
 
@@ -142,11 +142,11 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("GetTrabajadoresFiniquitosMasivos : " & ex.Message)
         Finally
-            _Conexion.Close()
-            _Comando.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Close()
+            If _Comando IsNot Nothing Then _Comando.Dispose()
             _Tabla.Dispose()
-            _Adaptador.Dispose()
-            _Conexion.Dispose()
+            If _Adaptador IsNot Nothing Then _Adaptador.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Dispose()
         End Try
     End Function
 
@@ -175,11 +175,11 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("GetTrabajadoresVigentes : " & ex.Message)
         Finally
-            _Conexion.Close()
-            _Comando.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Close()
+            If _Comando IsNot Nothing Then _Comando.Dispose()
             _Tabla.Dispose()
-            _Adaptador.Dispose()
-            _Conexion.Dispose()
+            If _Adaptador IsNot Nothing Then _Adaptador.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Dispose()
         End Try
     End Function
 
@@ -211,11 +211,11 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("GetTrabajadoresVigentes : " & ex.Message)
         Finally
-            _Conexion.Close()
-            _Comando.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Close()
+            If _Comando IsNot Nothing Then _Comando.Dispose()
             _Tabla.Dispose()
-            _Adaptador.Dispose()
-            _Conexion.Dispose()
+            If _Adaptador IsNot Nothing Then _Adaptador.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Dispose()
         End Try
     End Function
 
@@ -251,11 +251,11 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("GetTrabajadoresVigentes : " & ex.Message)
         Finally
-            _Conexion.Close()
-            _Comando.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Close()
+            If _Comando IsNot Nothing Then _Comando.Dispose()
             _Tabla.Dispose()
-            _Adaptador.Dispose()
-            _Conexion.Dispose()
+            If _Adaptador IsNot Nothing Then _Adaptador.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Dispose()
         End Try
     End Function
 
@@ -288,11 +288,11 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("GetTrabajadoresTodos : " & ex.Message)
         Finally
-            _Conexion.Close()
-            _Comando.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Close()
+            If _Comando IsNot Nothing Then _Comando.Dispose()
             _Tabla.Dispose()
-            _Adaptador.Dispose()
-            _Conexion.Dispose()
+            If _Adaptador IsNot Nothing Then _Adaptador.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Dispose()
         End Try
     End Function
 
@@ -335,11 +335,11 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("GetContratoActivo : " & ex.Message)
         Finally
-            _Conexion.Close()
-            _Comando.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Close()
+            If _Comando IsNot Nothing Then _Comando.Dispose()
             _Tabla.Dispose()
-            _Adaptador.Dispose()
-            _Conexion.Dispose()
+            If _Adaptador IsNot Nothing Then _Adaptador.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Dispose()
         End Try
     End Function
 
@@ -391,11 +391,11 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("ValidaSaldoActivoByConcepto_ : " & ex.Message)
         Finally
-            _Conexion.Close()
-            _Comando.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Close()
+            If _Comando IsNot Nothing Then _Comando.Dispose()
             _Tabla.Dispose()
-            _Adaptador.Dispose()
-            _Conexion.Dispose()
+            If _Adaptador IsNot Nothing Then _Adaptador.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Dispose()
         End Try
     End Function
 
@@ -431,11 +431,11 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("GetBuscar : " & ex.Message)
         Finally
-            _Conexion.Close()
-            _Comando.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Close()
+            If _Comando IsNot Nothing Then _Comando.Dispose()
             _Tabla.Dispose()
-            _Adaptador.Dispose()
-            _Conexion.Dispose()
+            If _Adaptador IsNot Nothing Then _Adaptador.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Dispose()
         End Try
     End Function
 
@@ -474,12 +474,12 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("CargaSucursalesDG : " & ex.Message)
         Finally
-            _Conexion.Close()
+            If _Conexion IsNot Nothing Then _Conexion.Close()
 
-            _Comando.Dispose()
+            If _Comando IsNot Nothing Then _Comando.Dispose()
             _Tabla.Dispose()
-            _Adaptador.Dispose()
-            _Conexion.Dispose()
+            If _Adaptador IsNot Nothing Then _Adaptador.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Dispose()
         End Try
     End Sub
 
@@ -529,12 +529,12 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("ValidaFechaHistorialSDP : " & ex.Message)
         Finally
-            _Conexion.Close()
+            If _Conexion IsNot Nothing Then _Conexion.Close()
 
-            _Comando.Dispose()
+            If _Comando IsNot Nothing Then _Comando.Dispose()
             _Tabla.Dispose()
-            _Adaptador.Dispose()
-            _Conexion.Dispose()
+            If _Adaptador IsNot Nothing Then _Adaptador.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Dispose()
         End Try
     End Function
 
@@ -579,12 +579,12 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("ValidaExisteTrabajador : " & ex.Message)
         Finally
-            _Conexion.Close()
+            If _Conexion IsNot Nothing Then _Conexion.Close()
 
-            _Comando.Dispose()
+            If _Comando IsNot Nothing Then _Comando.Dispose()
             _Tabla.Dispose()
-            _Adaptador.Dispose()
-            _Conexion.Dispose()
+            If _Adaptador IsNot Nothing Then _Adaptador.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Dispose()
         End Try
     End Function
 
@@ -624,12 +624,12 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("BorraTrabajadorKardexNomina : " & ex.Message)
         Finally
-            _Conexion.Close()
+            If _Conexion IsNot Nothing Then _Conexion.Close()
 
-            _Comando.Dispose()
+            If _Comando IsNot Nothing Then _Comando.Dispose()
             _Tabla.Dispose()
-            _Adaptador.Dispose()
-            _Conexion.Dispose()
+            If _Adaptador IsNot Nothing Then _Adaptador.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Dispose()
         End Try
     End Function
 
@@ -669,12 +669,12 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("ValidaFechaHistorialDPS : " & ex.Message)
         Finally
-            _Conexion.Close()
+            If _Conexion IsNot Nothing Then _Conexion.Close()
 
-            _Comando.Dispose()
+            If _Comando IsNot Nothing Then _Comando.Dispose()
             _Tabla.Dispose()
-            _Adaptador.Dispose()
-            _Conexion.Dispose()
+            If _Adaptador IsNot Nothing Then _Adaptador.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Dispose()
         End Try
     End Function
 
@@ -710,12 +710,12 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("CLS_TRABAJADORc.ValidaExisteFiniquito  : " & ex.Message)
         Finally
-            _Conexion.Close()
+            If _Conexion IsNot Nothing Then _Conexion.Close()
 
-            _Comando.Dispose()
+            If _Comando IsNot Nothing Then _Comando.Dispose()
             _Tabla.Dispose()
-            _Adaptador.Dispose()
-            _Conexion.Dispose()
+            If _Adaptador IsNot Nothing Then _Adaptador.Dispose()
+            If _Conexion IsNot Nothing Then _Conexion.Dispose()
         End Try
     End Function
 
