@@ -54,7 +54,7 @@ Partial Public Class CLS_TRABAJADOR
         Finally
             ''-- liberamos los recursos usados
             gConexion.Close()
-            gComando.Dispose()
+            If gComando IsNot Nothing Then gComando.Dispose()
             gConexion.Dispose()
         End Try
     End Function
@@ -96,7 +96,7 @@ Partial Public Class CLS_TRABAJADOR
         Finally
             ''-- liberamos los recursos usados
             gConexion.Close()
-            gComando.Dispose()
+            If gComando IsNot Nothing Then gComando.Dispose()
             gConexion.Dispose()
         End Try
     End Function
@@ -143,7 +143,7 @@ Partial Public Class CLS_TRABAJADOR
         Finally
             ''-- liberamos los recursos usados
             gConexion.Close()
-            gComando.Dispose()
+            If gComando IsNot Nothing Then gComando.Dispose()
             gConexion.Dispose()
         End Try
     End Function
@@ -186,7 +186,7 @@ Partial Public Class CLS_TRABAJADOR
         Finally
             ''-- liberamos los recursos usados
             gConexion.Close()
-            gComando.Dispose()
+            If gComando IsNot Nothing Then gComando.Dispose()
             gConexion.Dispose()
         End Try
     End Function
@@ -229,7 +229,7 @@ Partial Public Class CLS_TRABAJADOR
         Finally
             ''-- liberamos los recursos usados
             gConexion.Close()
-            gComando.Dispose()
+            If gComando IsNot Nothing Then gComando.Dispose()
             gConexion.Dispose()
         End Try
     End Function
@@ -270,7 +270,7 @@ Partial Public Class CLS_TRABAJADOR
         Finally
             ''-- liberamos los recursos usados
             gConexion.Close()
-            gComando.Dispose()
+            If gComando IsNot Nothing Then gComando.Dispose()
             gConexion.Dispose()
         End Try
     End Function
@@ -311,7 +311,7 @@ Partial Public Class CLS_TRABAJADOR
         Finally
             ''-- liberamos los recursos usados
             gConexion.Close()
-            gComando.Dispose()
+            If gComando IsNot Nothing Then gComando.Dispose()
             gConexion.Dispose()
         End Try
     End Function
@@ -319,8 +319,8 @@ Partial Public Class CLS_TRABAJADOR
     Public Function Alta() As Integer
         ' Each step runs in order and, at least in InsertDatosGenerales and InsertDatosRH, opens
         ' its own connection and catches its own errors. A failing step shows a message and the
-        ' next step still runs, and rows written earlier stay written. All "A" movements are dated
-        ' with _fecha_alta.
+        ' next step still runs, except InsertDatosGenerales, whose failure ends the process.
+        ' Rows written earlier stay written. All "A" movements are dated with _fecha_alta.
         Try
             ''-- Proceso de Alta para los Trabajadores
             Me._fecha_ingreso = Nothing
@@ -400,7 +400,7 @@ Partial Public Class CLS_TRABAJADOR
         Finally
             ''-- liberamos los recursos usados
             gConexion.Close()
-            gComando.Dispose()
+            If gComando IsNot Nothing Then gComando.Dispose()
             gConexion.Dispose()
         End Try
     End Function
@@ -442,7 +442,7 @@ Partial Public Class CLS_TRABAJADOR
         Finally
             ''-- liberamos los recursos usados
             gConexion.Close()
-            gComando.Dispose()
+            If gComando IsNot Nothing Then gComando.Dispose()
             gConexion.Dispose()
         End Try
     End Function
@@ -629,7 +629,7 @@ Partial Public Class CLS_TRABAJADOR
         Finally
             ''-- liberamos los recursos usados
             gConexion.Close()
-            gComando.Dispose()
+            If gComando IsNot Nothing Then gComando.Dispose()
             gConexion.Dispose()
         End Try
 
@@ -678,7 +678,7 @@ Partial Public Class CLS_TRABAJADOR
         Finally
             ''-- liberamos los recursos usados
             gConexion.Close()
-            gComando.Dispose()
+            If gComando IsNot Nothing Then gComando.Dispose()
             gConexion.Dispose()
         End Try
     End Function
@@ -736,10 +736,11 @@ Partial Public Class CLS_TRABAJADOR
             End With
         Catch ex As Exception
             MessageBox.Show("InsertDatosGenerales : " & ex.Message)
+            Throw
         Finally
             ''-- liberamos los recursos usados
             gConexion.Close()
-            gComando.Dispose()
+            If gComando IsNot Nothing Then gComando.Dispose()
             gConexion.Dispose()
         End Try
     End Sub
@@ -797,7 +798,7 @@ Partial Public Class CLS_TRABAJADOR
         Finally
             ''-- liberamos los recursos usados
             gConexion.Close()
-            gComando.Dispose()
+            If gComando IsNot Nothing Then gComando.Dispose()
             gConexion.Dispose()
         End Try
     End Sub
