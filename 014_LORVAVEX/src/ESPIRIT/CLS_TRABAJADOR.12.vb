@@ -51,9 +51,9 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("InsertDatosNomina : " & ex.Message)
         Finally
-            ConnText.Close()
-            ComText.Dispose()
-            ConnText.Dispose()
+            If ConnText IsNot Nothing Then ConnText.Close()
+            If ComText IsNot Nothing Then ComText.Dispose()
+            If ConnText IsNot Nothing Then ConnText.Dispose()
         End Try
 
     End Sub
@@ -101,9 +101,9 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("InsertDatosImssInfonavit : " & ex.Message)
         Finally
-            ConnText.Close()
-            ComText.Dispose()
-            ConnText.Dispose()
+            If ConnText IsNot Nothing Then ConnText.Close()
+            If ComText IsNot Nothing Then ComText.Dispose()
+            If ConnText IsNot Nothing Then ConnText.Dispose()
         End Try
 
     End Sub
@@ -164,9 +164,9 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("InsertDatosExtras : " & ex.Message)
         Finally
-            ConnText.Close()
-            ComText.Dispose()
-            ConnText.Dispose()
+            If ConnText IsNot Nothing Then ConnText.Close()
+            If ComText IsNot Nothing Then ComText.Dispose()
+            If ConnText IsNot Nothing Then ConnText.Dispose()
         End Try
 
     End Sub
@@ -203,9 +203,9 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("InsertDatosPension : " & ex.Message)
         Finally
-            ConnText.Close()
-            ComText.Dispose()
-            ConnText.Dispose()
+            If ConnText IsNot Nothing Then ConnText.Close()
+            If ComText IsNot Nothing Then ComText.Dispose()
+            If ConnText IsNot Nothing Then ConnText.Dispose()
         End Try
 
     End Sub
@@ -256,12 +256,12 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("InsertFotografia : " & ex.Message)
 
         Finally
-            ConnText.Close()
-            ComText.Dispose()
-            ConnText.Dispose()
+            If ConnText IsNot Nothing Then ConnText.Close()
+            If ComText IsNot Nothing Then ComText.Dispose()
+            If ConnText IsNot Nothing Then ConnText.Dispose()
             ' The file is deleted after every call, whether or not the upload succeeded. Callers
             ' must pass a file they no longer need.
-            Kill(FileName)
+            If File.Exists(FileName) Then Kill(FileName)
         End Try
 
         ' This returns the function's default value. ReadData is not passed back to the caller.
@@ -314,9 +314,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("InsertDocumentoRequisitos : " & ex.Message)
 
         Finally
-            ConnText.Close()
-            ComText.Dispose()
-            ConnText.Dispose()
+            If ConnText IsNot Nothing Then ConnText.Close()
+            If ComText IsNot Nothing Then ComText.Dispose()
+            If ConnText IsNot Nothing Then ConnText.Dispose()
         End Try
 
     End Function
@@ -352,9 +352,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("BorraDocumentoRequisitos : " & ex.Message)
 
         Finally
-            ConnText.Close()
-            ComText.Dispose()
-            ConnText.Dispose()
+            If ConnText IsNot Nothing Then ConnText.Close()
+            If ComText IsNot Nothing Then ComText.Dispose()
+            If ConnText IsNot Nothing Then ConnText.Dispose()
         End Try
 
     End Function
@@ -403,9 +403,9 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("InsertMovimientoAfiliatorio : " & ex.Message)
         Finally
-            ConnMov.Close()
-            ComMov.Dispose()
-            ConnMov.Dispose()
+            If ConnMov IsNot Nothing Then ConnMov.Close()
+            If ComMov IsNot Nothing Then ComMov.Dispose()
+            If ConnMov IsNot Nothing Then ConnMov.Dispose()
         End Try
 
     End Function
@@ -451,9 +451,9 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("ActualizaMovimientoInfonavit : " & ex.Message)
         Finally
-            ConnMov.Close()
-            ComMov.Dispose()
-            ConnMov.Dispose()
+            If ConnMov IsNot Nothing Then ConnMov.Close()
+            If ComMov IsNot Nothing Then ComMov.Dispose()
+            If ConnMov IsNot Nothing Then ConnMov.Dispose()
         End Try
 
     End Function
@@ -500,9 +500,9 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("ActualizaMovimientoPensiones : " & ex.Message)
         Finally
-            ConnMov.Close()
-            ComMov.Dispose()
-            ConnMov.Dispose()
+            If ConnMov IsNot Nothing Then ConnMov.Close()
+            If ComMov IsNot Nothing Then ComMov.Dispose()
+            If ConnMov IsNot Nothing Then ConnMov.Dispose()
         End Try
 
     End Function
@@ -540,9 +540,9 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("InsertAusentismo : " & ex.Message)
         Finally
-            ConnMov.Close()
-            ComMov.Dispose()
-            ConnMov.Dispose()
+            If ConnMov IsNot Nothing Then ConnMov.Close()
+            If ComMov IsNot Nothing Then ComMov.Dispose()
+            If ConnMov IsNot Nothing Then ConnMov.Dispose()
         End Try
 
     End Function
@@ -601,9 +601,9 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("InsertVacaciones : " & ex.Message)
         Finally
-            ConnText.Close()
-            ComText.Dispose()
-            ConnText.Dispose()
+            If ConnText IsNot Nothing Then ConnText.Close()
+            If ComText IsNot Nothing Then ComText.Dispose()
+            If ConnText IsNot Nothing Then ConnText.Dispose()
         End Try
 
     End Function
