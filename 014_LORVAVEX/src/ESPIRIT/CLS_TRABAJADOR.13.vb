@@ -468,6 +468,7 @@ Partial Public Class CLS_TRABAJADOR
             If conn IsNot Nothing Then conn.Dispose()
         End Try
 
+        Return r
     End Function
 
     Private Sub UpdateDatosGenerales()
