@@ -134,7 +134,7 @@ Partial Public Class CLS_TRABAJADOR
                         _fecha_baja = IIf(Not IsDBNull(.Item("fecha_baja")), .Item("fecha_baja"), Nothing)
                         _tipo_factor = IIf(Not IsDBNull(.Item("tipo_factor")), .Item("tipo_factor"), "")
                         _factor_integracion = IIf(Not IsDBNull(.Item("factor")), .Item("factor"), 0)
-                        _Aplica_Dev_ISR = IIf(.Item("APLICA_DEV_ISR") = "SI", True, False)
+                        _Aplica_Dev_ISR = IIf(Not IsDBNull(.Item("APLICA_DEV_ISR")) AndAlso .Item("APLICA_DEV_ISR") = "SI", True, False)
                         _fecha_antiguedad = IIf(Not IsDBNull(.Item("Fecha_Antiguedad")), .Item("Fecha_Antiguedad"), Nothing)
                         If Not IsDBNull(.Item("vigente")) Then
                             _activo = IIf(UCase(Trim(.Item("vigente"))) = "SI", True, False)
@@ -175,6 +175,7 @@ Partial Public Class CLS_TRABAJADOR
             End If
         Catch ex As Exception
             MessageBox.Show("LoadKardexBasicoByFecha : " + ex.Message)
+            Throw
         Finally
             If cnn IsNot Nothing Then cnn.Close()
             If da IsNot Nothing Then da.Dispose()
