@@ -68,11 +68,11 @@ Partial Public Class CLS_TRABAJADOR
             ' load from an empty one.
             MessageBox.Show("GetTrabajadorDatosExtras : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
 
@@ -152,11 +152,11 @@ Partial Public Class CLS_TRABAJADOR
         Catch ex As Exception
             MessageBox.Show("GetTrabajadorRequisitosContratacion : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
 
