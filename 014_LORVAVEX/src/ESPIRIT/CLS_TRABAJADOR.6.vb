@@ -32,17 +32,25 @@ Partial Public Class CLS_TRABAJADOR
             param = New SqlClient.SqlParameter("@CLAVE_TRABAJADOR", Clave)
             cmd.Parameters.Add(param)
             dr = cmd.ExecuteReader()
-            ' The result of Read is not checked. With no row, the first column access throws, the
-            ' message box is shown, and the pension properties keep the values they held before.
-            dr.Read()
-            ' IIf evaluates both branches, so each column is read twice. DBNull becomes 0 for the
-            ' numeric and type fields and Nothing for the dates.
-            OficioPension = IIf(Not IsDBNull(dr("oficio_pension")), dr("oficio_pension"), 0)
-            FechaInicioPension = IIf(Not IsDBNull(dr("inicio_pension")), dr("inicio_pension"), Nothing)
-            ValorPension = IIf(Not IsDBNull(dr("valor_pension")), dr("valor_pension"), 0)
-            FechaOtorgaPension = IIf(Not IsDBNull(dr("otorga_pension")), dr("otorga_pension"), Nothing)
-            TipoPension = IIf(Not IsDBNull(dr("tipo_pension")), dr("tipo_pension"), 0)
-            TratamientoPension = IIf(Not IsDBNull(dr("tratamiento_pension")), dr("tratamiento_pension"), 0)
+            ' With no row, the pension properties are reset, so values from an earlier worker do
+            ' not remain.
+            If dr.Read() Then
+                ' IIf evaluates both branches, so each column is read twice. DBNull becomes 0 for the
+                ' numeric and type fields and Nothing for the dates.
+                OficioPension = IIf(Not IsDBNull(dr("oficio_pension")), dr("oficio_pension"), 0)
+                FechaInicioPension = IIf(Not IsDBNull(dr("inicio_pension")), dr("inicio_pension"), Nothing)
+                ValorPension = IIf(Not IsDBNull(dr("valor_pension")), dr("valor_pension"), 0)
+                FechaOtorgaPension = IIf(Not IsDBNull(dr("otorga_pension")), dr("otorga_pension"), Nothing)
+                TipoPension = IIf(Not IsDBNull(dr("tipo_pension")), dr("tipo_pension"), 0)
+                TratamientoPension = IIf(Not IsDBNull(dr("tratamiento_pension")), dr("tratamiento_pension"), 0)
+            Else
+                OficioPension = 0
+                FechaInicioPension = Nothing
+                ValorPension = 0
+                FechaOtorgaPension = Nothing
+                TipoPension = 0
+                TratamientoPension = 0
+            End If
             ' Closing again in Finally is allowed, because a closed SqlDataReader accepts further
             ' Close calls.
             dr.Close()
@@ -51,9 +59,9 @@ Partial Public Class CLS_TRABAJADOR
             ' load from a successful one.
             MessageBox.Show("GetTrabajadorDatosPension : " + ex.Message)
         Finally
-            dr.Close()
+            If Not dr Is Nothing Then dr.Close()
             cn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -118,9 +126,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("ValidaCuentas_ : " + ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -149,9 +157,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetCuentasCorreoByTrabajador_ : " + ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -186,9 +194,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetStaffingVigencia : " + ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -216,9 +224,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetConceptosTrab : " + ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -243,9 +251,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetSupervisoresByEmpresa : " + ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -273,9 +281,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetTrabajadorenLinea : " + ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -307,9 +315,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("ExitTrabajadorenLinea : " + ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -337,9 +345,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetFiniquitoenLinea : " + ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -370,9 +378,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("ExitFiniquitoenLinea : " + ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -401,9 +409,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetCodigosPostales : " + ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -431,9 +439,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetTrabajadorDocumentoRequisitosContratacion : " + ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -459,9 +467,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetMovimientoActualInfonavit : " + ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -487,9 +495,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetMovimientosInfonavit : " + ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -519,9 +527,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetMovimientosPensiones : " + ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -551,9 +559,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetMaterialResguardo : " + ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
