@@ -44,9 +44,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetHistorialPuestos : " + ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
 
@@ -76,9 +76,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetHistorialPuestosEmp : " + ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
 
@@ -115,9 +115,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetHistorialPuestosEmp : " + ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
 
@@ -150,9 +150,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetHistorialTurnos : " + ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
 
@@ -208,8 +208,8 @@ Partial Public Class CLS_TRABAJADOR
         Finally
             cn.Close()
             dt.Dispose()
-            da.Dispose()
-            cm.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -239,9 +239,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetTrabajadoresActivos : " + ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
 
@@ -277,9 +277,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetTrabajadoresActivosPorEmpresa : " + ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -313,9 +313,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetTrabajadoresAyuda : " + ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -350,9 +350,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetTrabajadoresActivosPorEmpresaSucursal : " + ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -385,9 +385,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetTrabajadoresActivosPorEmpresaIncBajas : " + ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -421,9 +421,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetTrabajadoresActivosPorEmpresaVacaciones : " + ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -460,9 +460,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetTrabajadoresActivosPorEmpresaVacacionesByNomina : " + ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -497,9 +497,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetTrabajadoresActivosPorEmpresaIncBajasByNomina : " + ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -532,9 +532,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetTrabajadoresTodosPorEmpresa : " + ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -569,9 +569,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetTrabajadoresCalculoNominaPorEmpresa : " + ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -616,9 +616,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetTrabajadoresVigentes : " + ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -654,9 +654,9 @@ Partial Public Class CLS_TRABAJADOR
             MessageBox.Show("GetTrabajadoresVigentes : " + ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
