@@ -86,11 +86,11 @@ Public Class CLS_CONCEPTO_ANUAL
 
         Catch ex As Exception
         Finally
-            mCxn.Close()
-            mCmd.Dispose()
+            If Not mCxn Is Nothing Then mCxn.Close()
+            If Not mCmd Is Nothing Then mCmd.Dispose()
             mDt.Dispose()
-            mDa.Dispose()
-            mCxn.Dispose()
+            If Not mDa Is Nothing Then mDa.Dispose()
+            If Not mCxn Is Nothing Then mCxn.Dispose()
         End Try
 
     End Function
