@@ -77,15 +77,15 @@ Namespace ESPIRIT.DataLayer
                         For Each dr As DataRow In dtHeaders.Rows
                             detalle = New EntityObjects.CLS_AcomulaContratosDETInfo
                             detalle.Clave = IIf(IsDBNull(dr("cve214")), 0, dr("cve214"))
-                            detalle.Paterno = IIf(IsDBNull(dr("txt391")), 0, dr("txt391"))
-                            detalle.Materno = IIf(IsDBNull(dr("txt392")), 0, dr("txt392"))
-                            detalle.Nombre = IIf(IsDBNull(dr("txt393")), 0, dr("txt393"))
+                            detalle.Paterno = IIf(IsDBNull(dr("txt391")), "", dr("txt391"))
+                            detalle.Materno = IIf(IsDBNull(dr("txt392")), "", dr("txt392"))
+                            detalle.Nombre = IIf(IsDBNull(dr("txt393")), "", dr("txt393"))
                             ' A null date column is passed on as Nothing rather than a default
                             ' date.
                             detalle.UltimoContrato = IIf(IsDBNull(dr("fha394")), Nothing, dr("fha394"))
                             detalle.Duracion = IIf(IsDBNull(dr("num214")), 0, dr("num214"))
                             detalle.FechaFin = IIf(IsDBNull(dr("fha395")), Nothing, dr("fha395"))
-                            detalle.Estado = IIf(IsDBNull(dr("txt396")), 0, dr("txt396"))
+                            detalle.Estado = IIf(IsDBNull(dr("txt396")), "", dr("txt396"))
                             detalle.DiasAcomulados = IIf(IsDBNull(dr("num215")), 0, dr("num215"))
                             detalle.FechaUltimoContrato = IIf(IsDBNull(dr("fha397")), Nothing, dr("fha397"))
                             EntityObject.Detalle.Add(detalle)
