@@ -703,8 +703,12 @@ Public Class CLS_ImportarXMLEspiritDAL
             Dim EmpresaRfc As String = IIf(Not IsDBNull(Row.Item("RFCEmpresa")), Row.Item("RFCEmpresa"), CompanyInfo.Rfc.ToUpper.Trim)
             Dim ClaveEmpresa As String = IIf(Not IsDBNull(Row.Item("CLAVE_EMPRESA")), Row.Item("CLAVE_EMPRESA"), "001")
             Dim ClaveTrabajador As String = Row.Item("NumEmpleado")
-            Dim query As String = String.Format("SELECT * FROM dbENC77 WHERE (cve107 = '{0}') AND (cve340 = '{1}')", ClaveTrabajador.Trim, ClaveEmpresa.Trim)
-            Dim tDatos As DataTable
+            Dim query As String = String.Format("SELECT * FROM dbENC77 WHERE (cve107 = '{0}') AND (cve340 = '{1}')", ValorSql(ClaveTrabajador.Trim), ValorSql(ClaveEmpresa.Trim))
+            Dim tDatos As DataTable = SqlHelper.ExecuteDatatable(query, ConnexionEspirit)
+
+            If tDatos IsNot Nothing AndAlso tDatos.Rows.Count > 0 Then
+                Return 0
+            End If
             Dim Departamento As String = IIf(Not IsDBNull(Row.Item("Departamento")), Row.Item("Departamento"), "DEPARTAMENTO UNICO")
             Dim TipoContrato As String = IIf(Not IsDBNull(Row.Item("TipoContrato")), Row.Item("TipoContrato"), "01")
             Dim ind As Integer = 0
