@@ -405,6 +405,7 @@ Partial Public Class CLS_CHKEspiritBAL
             ' "CLS_CHKEspiritBAL.InsertProcessDefault: -- dbUMA -- <message>".
             Dim strMsgError = String.Format("CLS_CHKEspiritBAL.InsertProcessDefault: -- {0} -- {1}", msg, ex.Message)
             Console.WriteLine(strMsgError)
+            DevExpress.XtraSplashScreen.SplashScreenManager.CloseForm(False)
             Throw New Exception(strMsgError)
         End Try
     End Sub
