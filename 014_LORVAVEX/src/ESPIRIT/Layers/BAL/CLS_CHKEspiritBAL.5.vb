@@ -202,7 +202,7 @@ Partial Public Class CLS_CHKEspiritBAL
             Dim RC As CLS_RibbonConfigurationInfo
             Dim DT As DataTable = BR.GetSimpleTable
 
-            If DT.Select("Description = 'Utilerias' and ProgramCode = 'Espirit'").Length > Nothing Then
+            If DT.Select("Description = 'Fiscales' and ProgramCode = 'Espirit'").Length > Nothing Then
                 Exit Sub
             End If
 
@@ -358,15 +358,17 @@ Partial Public Class CLS_CHKEspiritBAL
         Try
 
             Dim destinationTable As String = BookName
-            Dim cnn As New SqlClient.SqlConnection
-            cnn.ConnectionString = EVRERA.GLOBAL.CONFIG.SystemConnectionString
-            cnn.Open()
+            Using cnn As New SqlClient.SqlConnection
+                cnn.ConnectionString = EVRERA.GLOBAL.CONFIG.SystemConnectionString
+                cnn.Open()
 
-            ' The table name is joined into the command text, so BookName must be a plain table
-            ' name.
-            Dim oCommand As New SqlClient.SqlCommand("Truncate table " + destinationTable, cnn)
-            oCommand.ExecuteNonQuery()
-            cnn.Close()
+                ' The table name is joined into the command text, so BookName must be a plain table
+                ' name.
+                Using oCommand As New SqlClient.SqlCommand("Truncate table " + destinationTable, cnn)
+                    oCommand.ExecuteNonQuery()
+                End Using
+                cnn.Close()
+            End Using
         Catch ex As Exception
             Dim Mensaje As String = $"TruncateLista {BookName} : {ex.Message}"
             Console.WriteLine(Mensaje)
