@@ -16,11 +16,11 @@ Partial Public Class CLS_CHKEspiritBAL
         Dim rutaCompleta As String = IO.Path.Combine(Environment.CurrentDirectory, nombreArchivo)
 
         Try
-            ' Cases compare the untrimmed Archivo, while the file name above is trimmed, so "
-            ' dbUMA" gives the path dbUMA.xlsx but matches no case. A name that matches no case
+            ' Cases compare the trimmed Archivo, the same as the file name above, so " dbUMA"
+            ' gives the path dbUMA.xlsx and matches the dbUMA case. A name that matches no case
             ' writes nothing, and the read below then works on whatever file already sits at that
             ' path, if any.
-            Select Case Archivo
+            Select Case Archivo.Trim()
                 Case "dbCAMPOS_MELRETIX"
                     PROCNASA.BusinessLayer.CLS_FileAccess.WriteFile(rutaCompleta, My.Resources.dbCAMPOS_MELRETIX_REG)
                 Case "dbCAT_BANCOS"
