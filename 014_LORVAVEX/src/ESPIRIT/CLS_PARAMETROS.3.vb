@@ -118,10 +118,13 @@ Partial Public Class CLS_PARAMETROS
                 '---------------
                 table_prop = GetConceptosAplicanIETU()
                 Dim dr2 As DataRow
-                ' Rows(0) is read without a count check, so an empty result throws here and goes
-                ' to the Catch, leaving every field from this point on unchanged.
-                dr2 = table_prop.Rows(0)
-                _conceptos_IETU = IIf(Not IsDBNull(dr2("CONCEPTOS")), dr2("CONCEPTOS"), "")
+                ' An empty IETU result leaves the IETU list empty, as a null CONCEPTOS does.
+                If table_prop.Rows.Count > 0 Then
+                    dr2 = table_prop.Rows(0)
+                    _conceptos_IETU = IIf(Not IsDBNull(dr2("CONCEPTOS")), dr2("CONCEPTOS"), "")
+                Else
+                    _conceptos_IETU = ""
+                End If
                 ' The IETU concepts come from the second query, but the IETU value comes from the
                 ' main row dr.
                 _valor_IETU = IIf(Not IsDBNull(dr("valor_IETU")), dr("valor_IETU"), 0)

@@ -156,11 +156,13 @@ Partial Public Class CLS_PARAMETROS
 
                 'Conceptos IETU 
                 dtConceptosIETU = GetConceptosAplicanIETU()
-                ' This requires at least one row. An empty table throws here, the Catch shows the
-                ' message, and every field from _valor_IETU onward keeps its previous value while
-                ' the fields above are already overwritten.
-                Dim fil As DataRow = dtConceptosIETU.Rows(0)
-                _conceptos_IETU = IIf(Not IsDBNull(fil("CONCEPTOS")), fil("CONCEPTOS"), "")
+                ' An empty IETU result leaves the IETU list empty, as a null CONCEPTOS does.
+                If dtConceptosIETU.Rows.Count > 0 Then
+                    Dim fil As DataRow = dtConceptosIETU.Rows(0)
+                    _conceptos_IETU = IIf(Not IsDBNull(fil("CONCEPTOS")), fil("CONCEPTOS"), "")
+                Else
+                    _conceptos_IETU = ""
+                End If
                 ' This value comes from the main parameters row, not from the IETU concepts row
                 ' read just above.
                 _valor_IETU = IIf(Not IsDBNull(dr("valor_IETU")), dr("valor_IETU"), 0)

@@ -143,12 +143,14 @@ Partial Public Class CLS_PARAMETROS
                         IIf(IsDBNull(_Parametros("conceptos_2pSn")) = False, _Parametros("conceptos_2pSn"), "")
                 Else
                     _TableConceptos = GetConceptosAplicanPSN()
-                    ' Reads row 0 without checking the row count. An empty table throws here and
-                    ' jumps to the Catch, so every field after this point keeps its previous
-                    ' value.
-                    Dim _ParametrosConcept As DataRow = _TableConceptos.Rows(0)
-                    _conceptos_2pSn =
-                        IIf(IsDBNull(_ParametrosConcept("CONCEPTOS")) = False, _ParametrosConcept("CONCEPTOS"), "")
+                    ' An empty PSN table leaves the concept list empty, as a null CONCEPTOS does.
+                    If _TableConceptos.Rows.Count > 0 Then
+                        Dim _ParametrosConcept As DataRow = _TableConceptos.Rows(0)
+                        _conceptos_2pSn =
+                            IIf(IsDBNull(_ParametrosConcept("CONCEPTOS")) = False, _ParametrosConcept("CONCEPTOS"), "")
+                    Else
+                        _conceptos_2pSn = ""
+                    End If
                 End If
 
                 ' Uses If rather than IIf because IIf evaluates both branches, and dividing a
@@ -183,10 +185,14 @@ Partial Public Class CLS_PARAMETROS
                 ' The IETU concept list always comes from the helper table, while the IETU rate on
                 ' the next lines still comes from the worker's row.
                 _TableIETU = GetConceptosAplicanIETU()
-                ' Same row 0 rule as the PSN table: an empty result ends the load at this point.
-                Dim _ParametrosIETU As DataRow = _TableIETU.Rows(0)
-                _conceptos_IETU =
+                ' Same rule as the PSN table: an empty result leaves the IETU list empty.
+                If _TableIETU.Rows.Count > 0 Then
+                    Dim _ParametrosIETU As DataRow = _TableIETU.Rows(0)
+                    _conceptos_IETU =
                         IIf(IsDBNull(_ParametrosIETU("CONCEPTOS")) = False, _ParametrosIETU("CONCEPTOS"), "")
+                Else
+                    _conceptos_IETU = ""
+                End If
                 _valor_IETU =
                     CDbl(IIf(IsDBNull(_Parametros("valor_IETU")) = False, _Parametros("valor_IETU"), 0))
 

@@ -42,7 +42,7 @@ Partial Public Class CLS_PERIODO
             ' "NO", and Tabla_Ispt, which becomes "99".
             With value
                 .Clave = IIf(Not IsDBNull(objRead("CLAVE_PERIODO")), objRead("CLAVE_PERIODO"), "")
-                .TipoNomina = IIf(Not IsDBNull(objRead("CLAVE_NOMINA")), objRead("CLAVE_NOMINA"), "")
+                .TipoNomina = IIf(Not IsDBNull(objRead("CLAVE_NOMINA")), objRead("CLAVE_NOMINA"), 0)
                 .FechaInicial = IIf(Not IsDBNull(objRead("fecha_inicial")), objRead("fecha_inicial"), Nothing)
                 .FechaFinal = IIf(Not IsDBNull(objRead("fecha_final")), objRead("fecha_final"), Nothing)
 

@@ -47,7 +47,7 @@ Partial Public Class CLS_PERIODO
                 ' IIf evaluates both branches, so each column is read twice. The Object result is
                 ' converted to the property's type when assigned.
                 .Clave = IIf(Not IsDBNull(Reader.Item("CLAVE_PERIODO")), Reader.Item("CLAVE_PERIODO"), "")
-                .TipoNomina = IIf(Not IsDBNull(Reader.Item("CLAVE_NOMINA")), Reader.Item("CLAVE_NOMINA"), "")
+                .TipoNomina = IIf(Not IsDBNull(Reader.Item("CLAVE_NOMINA")), Reader.Item("CLAVE_NOMINA"), 0)
                 .FechaInicial = IIf(Not IsDBNull(Reader.Item("fecha_inicial")), Reader.Item("fecha_inicial"), Nothing)
                 .FechaFinal = IIf(Not IsDBNull(Reader.Item("fecha_final")), Reader.Item("fecha_final"), Nothing)
                 .FechaCorteInicial = IIf(Not IsDBNull(Reader.Item("fecha_corte_i")), Reader.Item("fecha_corte_i"), Nothing)

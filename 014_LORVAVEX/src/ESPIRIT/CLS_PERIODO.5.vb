@@ -36,7 +36,7 @@ Partial Public Class CLS_PERIODO
             _LECTOR.Read()
             With _PER
                 .Clave = IIf(Not IsDBNull(_LECTOR.Item("CLAVE_PERIODO")), _LECTOR.Item("CLAVE_PERIODO"), "")
-                .TipoNomina = IIf(Not IsDBNull(_LECTOR.Item("CLAVE_NOMINA")), _LECTOR.Item("CLAVE_NOMINA"), "")
+                .TipoNomina = IIf(Not IsDBNull(_LECTOR.Item("CLAVE_NOMINA")), _LECTOR.Item("CLAVE_NOMINA"), 0)
                 .FechaInicial = IIf(Not IsDBNull(_LECTOR.Item("fecha_inicial")), _LECTOR.Item("fecha_inicial"), Nothing)
                 .FechaFinal = IIf(Not IsDBNull(_LECTOR.Item("fecha_final")), _LECTOR.Item("fecha_final"), Nothing)
                 .FechaCorteInicial = IIf(Not IsDBNull(_LECTOR.Item("fecha_corte_i")), _LECTOR.Item("fecha_corte_i"), Nothing)
