@@ -125,6 +125,7 @@ Public Class CAPTURAS_Pantallas_Tests
         Assert.Equal({"Registro Actualizado", "Logo Actualizado"}, avisos2.Distinct().ToArray())
         Assert.Equal("AV JUAREZ 56", Valor("SELECT txt206 FROM dbENC102 WHERE cve153 = @C", "@C", "T56"))
         Assert.True(IO.File.Exists(logo))
+        Assert.Equal(IO.File.ReadAllBytes(logo), CType(Valor("SELECT logo FROM dbCOMPANIA_LOGO WHERE CLAVE_COMPANIA = @C", "@C", "T56"), Byte()))
         ' Fuera la empresa de prueba: cae en el grupo 001 y los prefiltros de reportes la ordenan antes que la 001.
         Valor("DELETE FROM dbENC102 WHERE cve153 = @C", "@C", "T56")
         Valor("DELETE FROM dbCOMPANIA_LOGO WHERE CLAVE_COMPANIA = @C", "@C", "T56")

@@ -342,7 +342,8 @@ Public Class CAPTURAS_Trabajador_Tests
     End Sub
 
     ''' <summary>
-    ''' Historial (btnHistorial abre NC100011): la sucursal y el departamento del alta en sus controles.
+    ''' Historial (btnHistorial abre NC100011): la sucursal y el departamento del alta en sus controles; editar el
+    ''' movimiento de sucursal después de cancelar una alta lo actualiza.
     ''' </summary>
     <Fact>
     Public Sub Historial_MuestraLosMovimientosDelAlta()
@@ -359,12 +360,19 @@ Public Class CAPTURAS_Trabajador_Tests
                             historial.Show()
                             titulo = historial.Text
                             sucursales = CType(historial.Controls.Find("dgHistSucursales", True)(0), DataGrid).DataSource
+                            ' Agregar, Cancelar y luego Editar el movimiento del alta: Grabar lo actualiza, no agrega otro.
+                            Dim sucursal As Control = historial.Controls.Find("dgHistSucursales", True)(0)
+                            Do Until TypeOf sucursal Is CTRL_SUCURSALES : sucursal = sucursal.Parent : Loop
+                            For Each boton As String In {"btnAgregar", "btnCancelar", "btnEditar", "btnGrabar"}
+                                CType(sucursal.Controls.Find(boton, True)(0), Button).PerformClick()
+                            Next
                             Ctl(Of TabControl)(historial, "tabHistorial").SelectedIndex = 1
                             deptos = CType(historial.Controls.Find("dgHistDeptos", True)(0), DataGrid).DataSource
                         End Using
                     End Using
                 End Sub)
-            Assert.Equal({"Registro Agregado Exitosamente."}, mensajes.ToArray)
+            Assert.Equal({"Registro Agregado Exitosamente.", "Movimiento actualizado."}, mensajes.ToArray)
+            Assert.Equal(1, CInt(Escalar("SELECT COUNT(*) FROM dbTRABHISTORIAL WHERE TIPO = 'S' AND CLAVE_TRABAJADOR = @T")))
             Assert.StartsWith("HISTORIAL : " & CLAVE & " RAMIREZ", titulo)
             Assert.Equal("MTY", CStr(sucursales.Rows(0)("CLAVE_SUCURSAL")))
             Assert.Equal("MONTERREY", CStr(sucursales.Rows(0)("nombre_sucursal")))
