@@ -21,11 +21,19 @@ Namespace ESPIRIT.Layers.DAL
             Dim Result As Integer
             Dim Conn As New SqlConnection(ConnectionString)
             Dim Cmd As New SqlCommand(CommandText, Conn)
-            Conn.Open()
-            Result = Cmd.ExecuteNonQuery()
-            Conn.Close()
-            If Conn IsNot Nothing Then Conn.Dispose()
-            If Cmd IsNot Nothing Then Cmd.Dispose()
+            Try
+                If ParamName IsNot Nothing Then
+                    For i As Integer = 0 To ParamName.Length - 1
+                        Cmd.Parameters.AddWithValue(ParamName(i), ParamValues(i))
+                    Next
+                End If
+                Conn.Open()
+                Result = Cmd.ExecuteNonQuery()
+                Conn.Close()
+            Finally
+                If Conn IsNot Nothing Then Conn.Dispose()
+                If Cmd IsNot Nothing Then Cmd.Dispose()
+            End Try
             Return Result
         End Function
 
@@ -36,11 +44,19 @@ Namespace ESPIRIT.Layers.DAL
             Dim Result As Object
             Dim Conn As New SqlConnection(ConnectionString)
             Dim Cmd As New SqlCommand(CommandText, Conn)
-            Conn.Open()
-            Result = Cmd.ExecuteScalar()
-            Conn.Close()
-            If Conn IsNot Nothing Then Conn.Dispose()
-            If Cmd IsNot Nothing Then Cmd.Dispose()
+            Try
+                If ParamNames IsNot Nothing Then
+                    For i As Integer = 0 To ParamNames.Length - 1
+                        Cmd.Parameters.AddWithValue(ParamNames(i), ParamValues(i))
+                    Next
+                End If
+                Conn.Open()
+                Result = Cmd.ExecuteScalar()
+                Conn.Close()
+            Finally
+                If Conn IsNot Nothing Then Conn.Dispose()
+                If Cmd IsNot Nothing Then Cmd.Dispose()
+            End Try
             Return Result
         End Function
 
@@ -52,11 +68,15 @@ Namespace ESPIRIT.Layers.DAL
             Dim Conn As New SqlConnection(ConnectionString)
             Dim Cmd As New SqlCommand(CommandText, Conn)
             Dim Adapter As New SqlDataAdapter(Cmd)
-            Conn.Open()
-            Adapter.Fill(R_Table)
-            Conn.Close()
-            If Conn IsNot Nothing Then Conn.Dispose()
-            If Cmd IsNot Nothing Then Cmd.Dispose()
+            Try
+                Conn.Open()
+                Adapter.Fill(R_Table)
+                Conn.Close()
+            Finally
+                If Conn IsNot Nothing Then Conn.Dispose()
+                If Cmd IsNot Nothing Then Cmd.Dispose()
+                If Adapter IsNot Nothing Then Adapter.Dispose()
+            End Try
             Return R_Table
         End Function
     End Class
