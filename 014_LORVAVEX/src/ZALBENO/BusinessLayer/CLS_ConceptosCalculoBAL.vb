@@ -659,6 +659,7 @@ Public Class CLS_ConceptosCalculoBAL
                 File.Delete(FileNameCalculo)
             End If
             Dim _fs As FileStream = File.Create(FileNameCalculo)
+            Try
             'create a new fileinfo object
             Dim _fileInfoCalculo As FileInfo = New FileInfo(FileNameCalculo)
 
@@ -694,14 +695,19 @@ Public Class CLS_ConceptosCalculoBAL
                     File.Delete(_FileNameSP)
                 End If
                 Dim _fsSP As FileStream = File.Create(_FileNameSP)
+                Try
                 Dim _dataSP As Byte() = New UTF8Encoding(True).GetBytes(_ProceduresDBInfo.StoredProcedure)
                 _fsSP.Write(_dataSP, 0, _dataSP.Length)
+                Finally
                 _fsSP.Close()
                 _fsSP.Dispose()
+                End Try
 
             Next
+            Finally
             _fs.Close()
             _fs.Dispose()
+            End Try
             Return 1
         Catch ex As Exception
             Throw ex
@@ -722,10 +728,13 @@ Public Class CLS_ConceptosCalculoBAL
             dt.WriteXml(_DTString, XmlWriteMode.WriteSchema, False)
 
             Dim _fs As FileStream = File.Create(FileName)
+            Try
             Dim _data As Byte() = New UTF8Encoding(True).GetBytes(_DTString.ToString)
             _fs.Write(_data, 0, _data.Length)
+            Finally
             _fs.Close()
             _fs.Dispose()
+            End Try
 
             Return 1
         Catch ex As Exception
@@ -752,6 +761,7 @@ Public Class CLS_ConceptosCalculoBAL
 
             Dim _fileInfoCalculo As FileInfo = New FileInfo(FileNameCalculo)
             Dim _FileStream As New StreamReader(FileNameCalculo)
+            Try
             Dim _line As String = _FileStream.ReadLine()
             Dim _data As String()
             ' In Visual Basic, comparing a string with Nothing treats Nothing as an empty string,
@@ -779,9 +789,13 @@ Public Class CLS_ConceptosCalculoBAL
                 End If
                 Dim _FileStreamSP As New StreamReader(_FileNameSP)
                 Dim _SqlSP As String = _FileStreamSP.ReadToEnd()
+                _FileStreamSP.Close()
                 _ConceptoCalculoBAL.NewConceptoCalculo(_ConceptoCalculoInfo, _SqlSP)
                 _line = _FileStream.ReadLine()
             End While
+            Finally
+                _FileStream.Close()
+            End Try
             Return True
         Catch ex As Exception
             Throw ex
