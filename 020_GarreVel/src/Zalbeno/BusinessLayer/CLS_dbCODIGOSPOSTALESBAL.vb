@@ -21,7 +21,7 @@ Namespace Global.LORVAVEX.Zalbeno.BusinessLayer
 
         Public Function CreaEstructura() As Boolean
             Try
-                m_EntityObjectDAL.CreaEstructura()
+                Return m_EntityObjectDAL.CreaEstructura()
             Catch __exception As Exception
                 ' Failures are rethrown with this class and method name prefixed, and the original
                 ' stays as InnerException.
