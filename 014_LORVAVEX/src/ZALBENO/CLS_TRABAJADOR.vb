@@ -58,7 +58,7 @@ Partial Public Class CLS_TRABAJADOR
             System.Windows.Forms.MessageBox.Show("UpdateRequisitosContratacion : " & ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             cn.Dispose()
         End Try
     End Sub
@@ -106,7 +106,7 @@ Partial Public Class CLS_TRABAJADOR
             System.Windows.Forms.MessageBox.Show("UpdateDatosNomina : " & ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             cn.Dispose()
         End Try
     End Sub
@@ -152,7 +152,7 @@ Partial Public Class CLS_TRABAJADOR
             System.Windows.Forms.MessageBox.Show("UpdateDatosImssInfonavit : " & ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             cn.Dispose()
         End Try
     End Sub
@@ -210,7 +210,7 @@ Partial Public Class CLS_TRABAJADOR
             System.Windows.Forms.MessageBox.Show("UpdateDatosExtras : " & ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             cn.Dispose()
         End Try
     End Sub
@@ -247,7 +247,7 @@ Partial Public Class CLS_TRABAJADOR
             System.Windows.Forms.MessageBox.Show("UpdateDatosPension : " & ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             cn.Dispose()
         End Try
     End Sub
@@ -278,7 +278,7 @@ Partial Public Class CLS_TRABAJADOR
             System.Windows.Forms.MessageBox.Show("UpdateReiniciaSaldos : " & ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             cn.Dispose()
         End Try
     End Sub
@@ -311,7 +311,7 @@ Partial Public Class CLS_TRABAJADOR
             System.Windows.Forms.MessageBox.Show("UpdateReiniciaSaldos : " & ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             cn.Dispose()
         End Try
     End Sub
@@ -357,7 +357,7 @@ Partial Public Class CLS_TRABAJADOR
             System.Windows.Forms.MessageBox.Show("UpdateMovimientoAfiliatorio : " & ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             cn.Dispose()
         End Try
     End Sub
@@ -391,7 +391,7 @@ Partial Public Class CLS_TRABAJADOR
             System.Windows.Forms.MessageBox.Show("UpdateNota : " & ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             cn.Dispose()
         End Try
     End Sub
@@ -432,7 +432,7 @@ Partial Public Class CLS_TRABAJADOR
             System.Windows.Forms.MessageBox.Show("UpdateMovimientoHistorialPuesto : " & ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -466,7 +466,7 @@ Partial Public Class CLS_TRABAJADOR
             System.Windows.Forms.MessageBox.Show("UpdateMovimientoHistorialDepto : " & ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -500,7 +500,7 @@ Partial Public Class CLS_TRABAJADOR
             System.Windows.Forms.MessageBox.Show("UpdateMovimientoHistorialSucursal : " & ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -528,7 +528,7 @@ Partial Public Class CLS_TRABAJADOR
             System.Windows.Forms.MessageBox.Show("DeleteMovimientoInventarioRH : " & ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             cn.Dispose()
         End Try
     End Sub
@@ -563,7 +563,7 @@ Partial Public Class CLS_TRABAJADOR
             System.Windows.Forms.MessageBox.Show("BorradoFisico : " & ex.Message)
         Finally
             cn.Close()
-            cm.Dispose()
+            If cm IsNot Nothing Then cm.Dispose()
             cn.Dispose()
         End Try
     End Function
