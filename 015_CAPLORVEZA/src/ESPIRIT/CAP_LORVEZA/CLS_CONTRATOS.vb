@@ -127,7 +127,7 @@ Public Class CLS_CONTRATOS
             MessageBox.Show("CLS_CONTRATOS.Insert : " & ex.Message)
         Finally
             cnnCONSOFT.Close()
-            cmdQuery.Dispose()
+            If cmdQuery IsNot Nothing Then cmdQuery.Dispose()
             cnnCONSOFT.Dispose()
         End Try
 
@@ -162,7 +162,7 @@ Public Class CLS_CONTRATOS
             MessageBox.Show("InsertContratosMasivos : " & ex.Message)
         Finally
             cnnCONSOFT.Close()
-            cmdQuery.Dispose()
+            If cmdQuery IsNot Nothing Then cmdQuery.Dispose()
             cnnCONSOFT.Dispose()
         End Try
 
@@ -192,7 +192,7 @@ Public Class CLS_CONTRATOS
             MessageBox.Show("CLS_TRABAJADOR.Delete : " & ex.Message)
         Finally
             cnnCONSOFT.Close()
-            cmdQuery.Dispose()
+            If cmdQuery IsNot Nothing Then cmdQuery.Dispose()
             cnnCONSOFT.Dispose()
         End Try
 
@@ -224,7 +224,7 @@ Public Class CLS_CONTRATOS
             MessageBox.Show("CLS_TRABAJADOR.DeleteMasivos : " & ex.Message)
         Finally
             cnnCONSOFT.Close()
-            cmdQuery.Dispose()
+            If cmdQuery IsNot Nothing Then cmdQuery.Dispose()
             cnnCONSOFT.Dispose()
         End Try
 
@@ -271,9 +271,9 @@ Public Class CLS_CONTRATOS
             MessageBox.Show("GetCatalogoDeContratos : " & ex.Message)
         Finally
             cnnCONSOFT.Close()
-            cmdQuery.Dispose()
+            If cmdQuery IsNot Nothing Then cmdQuery.Dispose()
             tblCatalogo.Dispose()
-            adpDatos.Dispose()
+            If adpDatos IsNot Nothing Then adpDatos.Dispose()
             cnnCONSOFT.Dispose()
         End Try
     End Function
@@ -303,9 +303,9 @@ Public Class CLS_CONTRATOS
             MessageBox.Show("GetCatalogoContratosByTrabajador : " & ex.Message)
         Finally
             cnnCONSOFT.Close()
-            cmdQuery.Dispose()
+            If cmdQuery IsNot Nothing Then cmdQuery.Dispose()
             tblCatalogo.Dispose()
-            adpDatos.Dispose()
+            If adpDatos IsNot Nothing Then adpDatos.Dispose()
             cnnCONSOFT.Dispose()
         End Try
     End Function
@@ -335,9 +335,9 @@ Public Class CLS_CONTRATOS
             MessageBox.Show("GetCatalogoContratosByTrabajador : " & ex.Message)
         Finally
             cnnCONSOFT.Close()
-            cmdQuery.Dispose()
+            If cmdQuery IsNot Nothing Then cmdQuery.Dispose()
             tblCatalogo.Dispose()
-            adpDatos.Dispose()
+            If adpDatos IsNot Nothing Then adpDatos.Dispose()
             cnnCONSOFT.Dispose()
         End Try
     End Function
@@ -371,9 +371,9 @@ Public Class CLS_CONTRATOS
             MessageBox.Show("GetVencimientosContratos : " & ex.Message)
         Finally
             cnnCONSOFT.Close()
-            cmdQuery.Dispose()
+            If cmdQuery IsNot Nothing Then cmdQuery.Dispose()
             tblCatalogo.Dispose()
-            adpDatos.Dispose()
+            If adpDatos IsNot Nothing Then adpDatos.Dispose()
             cnnCONSOFT.Dispose()
         End Try
     End Function
@@ -409,9 +409,9 @@ Public Class CLS_CONTRATOS
             MessageBox.Show("GetHistoricoVencimientos : " & ex.Message)
         Finally
             cnnCONSOFT.Close()
-            cmdQuery.Dispose()
+            If cmdQuery IsNot Nothing Then cmdQuery.Dispose()
             tblCatalogo.Dispose()
-            adpDatos.Dispose()
+            If adpDatos IsNot Nothing Then adpDatos.Dispose()
             cnnCONSOFT.Dispose()
         End Try
     End Function
@@ -449,9 +449,9 @@ Public Class CLS_CONTRATOS
             MessageBox.Show("ActualizaEstatusContratos : " & ex.Message)
         Finally
             cnnCONSOFT.Close()
-            cmdQuery.Dispose()
+            If cmdQuery IsNot Nothing Then cmdQuery.Dispose()
             tblCatalogo.Dispose()
-            adpDatos.Dispose()
+            If adpDatos IsNot Nothing Then adpDatos.Dispose()
             cnnCONSOFT.Dispose()
         End Try
     End Function
@@ -484,9 +484,9 @@ Public Class CLS_CONTRATOS
             MessageBox.Show("ActualizaEstatusContratos : " & ex.Message)
         Finally
             cnnCONSOFT.Close()
-            cmdQuery.Dispose()
+            If cmdQuery IsNot Nothing Then cmdQuery.Dispose()
             tblCatalogo.Dispose()
-            adpDatos.Dispose()
+            If adpDatos IsNot Nothing Then adpDatos.Dispose()
             cnnCONSOFT.Dispose()
         End Try
     End Function
@@ -523,9 +523,9 @@ Public Class CLS_CONTRATOS
             MessageBox.Show("ActualizaDuracionVencimientos : " & ex.Message)
         Finally
             cnnCONSOFT.Close()
-            cmdQuery.Dispose()
+            If cmdQuery IsNot Nothing Then cmdQuery.Dispose()
             tblCatalogo.Dispose()
-            adpDatos.Dispose()
+            If adpDatos IsNot Nothing Then adpDatos.Dispose()
             cnnCONSOFT.Dispose()
         End Try
     End Function
