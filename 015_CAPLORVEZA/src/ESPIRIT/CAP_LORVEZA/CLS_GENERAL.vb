@@ -84,8 +84,8 @@ Public Class CLS_GENERAL
         Finally
             cnnCONSOFT.Close()
             tbl.Dispose()
-            adpDatos.Dispose()
-            cmdQuery.Dispose()
+            If Not adpDatos Is Nothing Then adpDatos.Dispose()
+            If Not cmdQuery Is Nothing Then cmdQuery.Dispose()
             cnnCONSOFT.Dispose()
         End Try
     End Function
@@ -108,7 +108,7 @@ Public Class CLS_GENERAL
                 s = New System.IO.FileStream(file, _
                            FileMode.Open, _
                            FileAccess.Read)
-                ReDim BinaryData(CInt(s.Length))
+                ReDim BinaryData(CInt(s.Length) - 1)
                 Dim read As Integer = s.Read(BinaryData, 0, BinaryData.Length)
                 s.Close()
 
@@ -134,10 +134,10 @@ Public Class CLS_GENERAL
         Catch ex As Exception
             MessageBox.Show("InsertLogo : " & ex.Message)
         Finally
-            cnnCONSOFT.Close()
-            cmdQuery.Dispose()
-            cnnCONSOFT.Dispose()
-            Kill(FileName)
+            If Not cnnCONSOFT Is Nothing Then cnnCONSOFT.Close()
+            If Not cmdQuery Is Nothing Then cmdQuery.Dispose()
+            If Not cnnCONSOFT Is Nothing Then cnnCONSOFT.Dispose()
+            If IO.File.Exists(FileName) Then Kill(FileName)
         End Try
     End Function
 
@@ -167,7 +167,7 @@ Public Class CLS_GENERAL
             MessageBox.Show("UpdateMensajeRecibo : " & ex.Message)
         Finally
             cnnCONSOFT.Close()
-            cmdQuery.Dispose()
+            If Not cmdQuery Is Nothing Then cmdQuery.Dispose()
             cnnCONSOFT.Dispose()
         End Try
     End Function
@@ -197,9 +197,9 @@ Public Class CLS_GENERAL
             MessageBox.Show("GetCatalogoMensajeRecibos : " & ex.Message)
         Finally
             cnnCONSOFT.Close()
-            cmdQuery.Dispose()
+            If Not cmdQuery Is Nothing Then cmdQuery.Dispose()
             tblCatalogo.Dispose()
-            adpDatos.Dispose()
+            If Not adpDatos Is Nothing Then adpDatos.Dispose()
             cnnCONSOFT.Dispose()
         End Try
     End Function
@@ -233,9 +233,9 @@ Public Class CLS_GENERAL
             MessageBox.Show("GetCatalogoCuotasIMSS : " & ex.Message)
         Finally
             cnnCONSOFT.Close()
-            cmdQuery.Dispose()
+            If Not cmdQuery Is Nothing Then cmdQuery.Dispose()
             tblCatalogo.Dispose()
-            adpDatos.Dispose()
+            If Not adpDatos Is Nothing Then adpDatos.Dispose()
             cnnCONSOFT.Dispose()
         End Try
     End Function
