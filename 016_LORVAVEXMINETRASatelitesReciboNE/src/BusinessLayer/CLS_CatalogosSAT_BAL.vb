@@ -135,6 +135,9 @@ Public Class CLS_CatalogosSAT_BAL
         Catch ex As Exception
             ' Only the message is passed on, prefixed with the method name. A failure reads, for
             ' example, "GetCatalogueSAT:Catalogos.Save SATBancos: ...".
+            If _Forms Then
+                DevExpress.XtraSplashScreen.SplashScreenManager.CloseForm(False)
+            End If
             Throw New Exception(String.Format("GetCatalogueSAT:{0}", ex.Message))
         End Try
     End Sub
@@ -148,10 +151,9 @@ Public Class CLS_CatalogosSAT_BAL
 
             ' The book id is looked up by table name and stamped on every row as CVE_BLOQ.
             Dim _BookID = (New COREFoundation.eBOOK.DataLayer.CLS_MAESTRA() With {.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString}).GetBookIdbyTableName(BookName)
-            ' The current culture's short date must match "dd/MM/yyyy", or ParseExact throws
-            ' FormatException and the catalogue is never emptied. The parsed date is then kept as
-            ' text and written to every row as FHA_ALTA.
-            Dim FhaAlta As String = Date.ParseExact(Date.Now.ToShortDateString, "dd/MM/yyyy", System.Globalization.DateTimeFormatInfo.InvariantInfo)
+            ' Today's date at midnight, kept as a date (no text, so no culture is involved), is
+            ' written to every row as FHA_ALTA.
+            Dim FhaAlta As Date = Date.Today
 
             ' The table is emptied before the new rows are built. If an exception is thrown after
             ' this point, nothing in this method puts the old rows back.
@@ -178,7 +180,7 @@ Public Class CLS_CatalogosSAT_BAL
                         ' Source columns are matched to the target by name. A column missing from
                         ' the target structure makes this assignment throw. Empty source values
                         ' are not copied, so the target column keeps its default.
-                        If Not String.IsNullOrEmpty(RowTMP.Item(cl.ColumnName)) Then rwDB(cl.ColumnName) = RowTMP.Item(cl.ColumnName)
+                        If Not IsDBNull(RowTMP.Item(cl.ColumnName)) AndAlso Not String.IsNullOrEmpty(RowTMP.Item(cl.ColumnName)) Then rwDB(cl.ColumnName) = RowTMP.Item(cl.ColumnName)
                     Next
 
                     tdx.Rows.Add(rwDB)
