@@ -83,11 +83,13 @@ Public Class CLS_ComprobanteRecibo_BAL
             Me.CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo() With {.StepCustom = "TOTALRECIBOS", .IntValue = Recibos.Rows.Count})
             For Each row As DataRow In tmp.Rows
                 Dim Rows As DataRow() = Recibos.Select(String.Format("ComprobanteBookId = {0}", row("ComprobanteBookId").ToString()))
-                Dim DT As DataTable = ComprobanteReciboDAL.GetRecibos(Recibos.DefaultView.ToTable())
+                Dim DT As DataTable = ComprobanteReciboDAL.GetRecibos(Rows, row("ComprobanteBookId"))
+                Dim Grupo As New List(Of CLS_ComprobanteInfo)
                 For Each Recibo As DataRow In DT.Rows
-                    Comprobantes.Add(ComprobanteDAO.GetComprobante(Recibo))
+                    Grupo.Add(ComprobanteDAO.GetComprobante(Recibo))
                 Next
-                Params.Add("Comprobantes", Comprobantes)
+                Comprobantes.AddRange(Grupo)
+                Params("Comprobantes") = Grupo
                 ExportPDF2(Params)
                 Me.CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo() With {.StepCustom = "FIN", .MssgDet = Path})
             Next
@@ -176,6 +178,7 @@ Public Class CLS_ComprobanteRecibo_BAL
                 ' One report is loaded and reused for every item. Only its parameters change
                 ' between exports.
                 Dim _rpt As CrystalDecisions.CrystalReports.Engine.ReportDocument = WinForms.eBook.CLS_Report.LoadRPT(fullnameRpt, Nothing)
+                Try
 
                 For Each Item As CLS_ComprobanteInfo In Comprobantes
                     Me.CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo() With {.StepCustom = "PROCESS", .MssgDet = Item.UUID, .IntValue = Control})
@@ -189,6 +192,10 @@ Public Class CLS_ComprobanteRecibo_BAL
                     GenerateRPT_(FullName, i, _rpt)
                     Control += 1
                 Next
+                Finally
+                    _rpt.Close()
+                    _rpt.Dispose()
+                End Try
                 ' Later calls that share this Hashtable continue counting from here.
                 Params("Record") = Control
                 For Each item As CLS_ComprobanteInfo In Comprobantes
@@ -212,15 +219,18 @@ Public Class CLS_ComprobanteRecibo_BAL
             Dim _DiskDestinationOption As New CrystalDecisions.Shared.DiskFileDestinationOptions
             _DiskDestinationOption = New CrystalDecisions.Shared.DiskFileDestinationOptions With {.DiskFileName = String.Format("{0}{1}", Path, FullName)}
             Dim _rpt As CrystalDecisions.CrystalReports.Engine.ReportDocument = WinForms.eBook.CLS_Report.LoadRPT(FullNameRPT, Params, PROCNASA.GLOBAL.Config.SystemConnectionString)
-            _rpt.ExportOptions.ExportDestinationType = CrystalDecisions.Shared.ExportDestinationType.DiskFile
-            _rpt.ExportOptions.ExportFormatType = CrystalDecisions.Shared.ExportFormatType.WordForWindows
-            _rpt.ExportOptions.ExportFormatOptions = New CrystalDecisions.Shared.PdfRtfWordFormatOptions() ' Setting ExportFormatOptions parameter with proper class is mandatory in this case.
-            _rpt.ExportOptions.ExportFormatType = CrystalDecisions.Shared.ExportFormatType.PortableDocFormat
-            _rpt.ExportOptions.DestinationOptions = _DiskDestinationOption
-            _rpt.Export()
-            _DiskDestinationOption = Nothing
-            _rpt.Close()
-            _rpt.Dispose()
+            Try
+                _rpt.ExportOptions.ExportDestinationType = CrystalDecisions.Shared.ExportDestinationType.DiskFile
+                _rpt.ExportOptions.ExportFormatType = CrystalDecisions.Shared.ExportFormatType.WordForWindows
+                _rpt.ExportOptions.ExportFormatOptions = New CrystalDecisions.Shared.PdfRtfWordFormatOptions() ' Setting ExportFormatOptions parameter with proper class is mandatory in this case.
+                _rpt.ExportOptions.ExportFormatType = CrystalDecisions.Shared.ExportFormatType.PortableDocFormat
+                _rpt.ExportOptions.DestinationOptions = _DiskDestinationOption
+                _rpt.Export()
+                _DiskDestinationOption = Nothing
+            Finally
+                _rpt.Close()
+                _rpt.Dispose()
+            End Try
         Catch ex As Exception
             Throw New Exception(ex.Message)
         End Try
@@ -263,15 +273,18 @@ Public Class CLS_ComprobanteRecibo_BAL
             Dim _DiskDestinationOption As New CrystalDecisions.Shared.DiskFileDestinationOptions
             _DiskDestinationOption = New CrystalDecisions.Shared.DiskFileDestinationOptions With {.DiskFileName = String.Format("{0}{1}", Path, fullname)}
             Dim _rpt As CrystalDecisions.CrystalReports.Engine.ReportDocument = WinForms.eBook.CLS_Report.LoadRPT(fullnameRpt, Params, PROCNASA.GLOBAL.Config.SystemConnectionString)
-            _rpt.ExportOptions.ExportDestinationType = CrystalDecisions.Shared.ExportDestinationType.DiskFile
-            _rpt.ExportOptions.ExportFormatType = CrystalDecisions.Shared.ExportFormatType.WordForWindows
-            _rpt.ExportOptions.ExportFormatOptions = New CrystalDecisions.Shared.PdfRtfWordFormatOptions() ' Setting ExportFormatOptions parameter with proper class is mandatory in this case.
-            _rpt.ExportOptions.ExportFormatType = CrystalDecisions.Shared.ExportFormatType.PortableDocFormat
-            _rpt.ExportOptions.DestinationOptions = _DiskDestinationOption
-            _rpt.Export()
-            _DiskDestinationOption = Nothing
-            _rpt.Close()
-            _rpt.Dispose()
+            Try
+                _rpt.ExportOptions.ExportDestinationType = CrystalDecisions.Shared.ExportDestinationType.DiskFile
+                _rpt.ExportOptions.ExportFormatType = CrystalDecisions.Shared.ExportFormatType.WordForWindows
+                _rpt.ExportOptions.ExportFormatOptions = New CrystalDecisions.Shared.PdfRtfWordFormatOptions() ' Setting ExportFormatOptions parameter with proper class is mandatory in this case.
+                _rpt.ExportOptions.ExportFormatType = CrystalDecisions.Shared.ExportFormatType.PortableDocFormat
+                _rpt.ExportOptions.DestinationOptions = _DiskDestinationOption
+                _rpt.Export()
+                _DiskDestinationOption = Nothing
+            Finally
+                _rpt.Close()
+                _rpt.Dispose()
+            End Try
         Catch ex As Exception
             Throw New Exception(ex.Message)
         End Try
@@ -322,6 +335,7 @@ Public Class CLS_ComprobanteRecibo_BAL
             i.Add("@Direction", 0)
             ' Loaded once and disposed only after all employees are processed.
             Dim _rpt As CrystalDecisions.CrystalReports.Engine.ReportDocument = WinForms.eBook.CLS_Report.LoadRPT(fullnameRpt, Nothing)
+            Try
             Dim N As Integer = 1
             ' Items are not trimmed. "12, 13" passes " 13" with its space to the query and into
             ' the file name, and an empty NumTrab yields one empty item.
@@ -383,7 +397,9 @@ Public Class CLS_ComprobanteRecibo_BAL
                 Next
                 N += 1
             Next
-            _rpt.Dispose()
+            Finally
+                _rpt.Dispose()
+            End Try
             ' The listener receives the full employee list in MssgDet.
             CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo() With {.StepCustom = "FINISHED", .MssgDet = NumTrab})
         Catch ex As Exception
