@@ -287,7 +287,7 @@ Partial Public Class CLS_ImportXml2ReciboBAL
                             .ReceptorName = Comprobante.Receptor.nombre
                             .SubTotal = Comprobante.subTotal
                             .TasaIVA = ReciboReglamentaria.TasaIva
-                            .Iva = Comprobante.Impuestos.totalImpuestosTrasladados
+                            If Comprobante.Impuestos IsNot Nothing Then .Iva = Comprobante.Impuestos.totalImpuestosTrasladados
                             .Total = Comprobante.total
                             .Iva = Iva
                             .Moneda = IIf(Comprobante.Moneda IsNot Nothing AndAlso Comprobante.Moneda <> String.Empty, Comprobante.Moneda, "MXN")
