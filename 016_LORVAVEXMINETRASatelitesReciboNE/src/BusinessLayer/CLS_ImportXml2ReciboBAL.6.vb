@@ -174,15 +174,15 @@ Namespace BusinessLayer
                                                     End Select
                                                 Next
                                             End If
-                                            If ChildNode.HasChildNodes Then
-                                                For Each GrandestChildNode As Xml.XmlNode In ChildNode.ChildNodes
-                                                    If GrandChildNode.Attributes.Count > 0 Then
-                                                        For Each ATR As Xml.XmlAttribute In GrandChildNode.Attributes
+                                            If GrandChildNode.HasChildNodes Then
+                                                For Each GrandestChildNode As Xml.XmlNode In GrandChildNode.ChildNodes
+                                                    If GrandestChildNode.Name = "nomina12:SubContratacion" AndAlso GrandestChildNode.Attributes.Count > 0 Then
+                                                        For Each ATR As Xml.XmlAttribute In GrandestChildNode.Attributes
                                                             Select Case ATR.Name.ToLower()
-                                                                Case "subrfclaboral"
-                                                                    Row("SubRFCLabora") = GrandestChildNode.Attributes("RfcPatronOrigen").Value
-                                                                Case "subporcentajetiempo"
-                                                                    Row("SubPorcentajeTiempo") = GrandestChildNode.Attributes("PorcentajeTiempo").Value
+                                                                Case "rfclabora"
+                                                                    Row("SubRFCLabora") = ATR.Value
+                                                                Case "porcentajetiempo"
+                                                                    Row("SubPorcentajeTiempo") = ATR.Value
                                                             End Select
                                                         Next
                                                     End If
