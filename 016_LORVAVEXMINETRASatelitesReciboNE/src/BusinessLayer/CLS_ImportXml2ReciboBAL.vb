@@ -379,8 +379,8 @@ Partial Public Class CLS_ImportXml2ReciboBAL
     End Function
 
     ''' <summary>
-    ''' Any failure while loading or building the list is swallowed, and the function returns
-    ''' Nothing. ImportXML_ then raises its own "could not create" error.
+    ''' Any failure while loading or building the list is raised to the caller with its
+    ''' original message.
     ''' </summary>
     Private Function CreateNominaObject_(ByVal FileName As String) As List(Of CFDLib.Entities.Complementos.Nomina12.NominaEntity)
         Try
@@ -394,7 +394,7 @@ Partial Public Class CLS_ImportXml2ReciboBAL
             Return dls.CreateNomina12Object3_3_List(doc, Comprobante)
 
         Catch ex As Exception
-
+            Throw New Exception(ex.Message)
         End Try
     End Function
     Public Function ImportXML(ByVal FileName As String) As Integer
