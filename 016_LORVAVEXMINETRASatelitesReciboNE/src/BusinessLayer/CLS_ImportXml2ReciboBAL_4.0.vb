@@ -106,8 +106,8 @@ Namespace BusinessLayer
         End Function
 
         ''' <summary>
-        ''' Returns Nothing when reading or deserializing fails, because every exception is
-        ''' swallowed. Callers must check for Nothing before using the list.
+        ''' A failure while reading or deserializing is raised to the caller with its original
+        ''' message.
         ''' </summary>
         Private Function CreateNominaObject_40(FileName As String) As List(Of NominaEntity)
             Dim NominaObject As List(Of NominaEntity) = Nothing
@@ -119,7 +119,7 @@ Namespace BusinessLayer
                 Dim DsCfdi = New DataSet
                 NominaObject = BAL.CreateNomina12Object3_3_List(DsCfdi, Comprobante)
             Catch ex As Exception
-
+                Throw New Exception(ex.Message)
             End Try
 
             Return NominaObject
@@ -194,21 +194,21 @@ Namespace BusinessLayer
                                                         End Select
 
                                                         'Leer los nodos hijos de percepcion
-                                                        If percepcionAtributo.HasChildNodes Then
+                                                        If percepcionNode.HasChildNodes Then
                                                             Dim percepcionChildNode As Xml.XmlNode
-                                                            For Each percepcionChildNode In percepcionAtributo.ChildNodes
+                                                            For Each percepcionChildNode In percepcionNode.ChildNodes
                                                                 If percepcionChildNode.Name = "nomina12:HorasExtra" Then
                                                                     Dim HorasExtraAtributo As Xml.XmlAttribute
                                                                     For Each HorasExtraAtributo In percepcionChildNode.Attributes
-                                                                        Select Case percepcionAtributo.Name.ToLower
+                                                                        Select Case HorasExtraAtributo.Name.ToLower
                                                                             Case "dias"
-                                                                                newPercepcionRow("DiasHorasExtra") = percepcionAtributo.Value
+                                                                                newPercepcionRow("DiasHorasExtra") = HorasExtraAtributo.Value
                                                                             Case "tipohoras"
-                                                                                newPercepcionRow("TipoHorasExtra") = percepcionAtributo.Value
+                                                                                newPercepcionRow("TipoHorasExtra") = HorasExtraAtributo.Value
                                                                             Case "horasextras"
-                                                                                newPercepcionRow("HorasExtra") = percepcionAtributo.Value
+                                                                                newPercepcionRow("HorasExtra") = HorasExtraAtributo.Value
                                                                             Case "importepagado"
-                                                                                newPercepcionRow("ImportePagadoHorasExtra") = percepcionAtributo.Value
+                                                                                newPercepcionRow("ImportePagadoHorasExtra") = HorasExtraAtributo.Value
                                                                         End Select
                                                                     Next
                                                                 End If
@@ -216,11 +216,11 @@ Namespace BusinessLayer
                                                                 If percepcionChildNode.Name = "nomina12:AccionesOTitulos" Then
                                                                     Dim AccionesOTitulosAtributo As Xml.XmlAttribute
                                                                     For Each AccionesOTitulosAtributo In percepcionChildNode.Attributes
-                                                                        Select Case percepcionAtributo.Name.ToLower
+                                                                        Select Case AccionesOTitulosAtributo.Name.ToLower
                                                                             Case "valormercado"
-                                                                                newPercepcionRow("AccionValorMercado") = percepcionAtributo.Value
+                                                                                newPercepcionRow("AccionValorMercado") = AccionesOTitulosAtributo.Value
                                                                             Case "precioalotorgarse"
-                                                                                newPercepcionRow("AccionPrecioAlOtorgarse") = percepcionAtributo.Value
+                                                                                newPercepcionRow("AccionPrecioAlOtorgarse") = AccionesOTitulosAtributo.Value
                                                                         End Select
                                                                     Next
                                                                 End If
@@ -235,9 +235,9 @@ Namespace BusinessLayer
                                                 'Nuevo,....
                                                 If percepcionNode.Name = "nomina12:JubilacionPensionRetiro" Then
                                                     Dim cctoNode As Xml.XmlNode
-                                                    ' Every child node gets its own "J" row, whatever
-                                                    ' its name.
-                                                    For Each cctoNode In percepcionNode.ChildNodes
+                                                    ' The element itself gets one "J" row, read from
+                                                    ' its attributes.
+                                                    For Each cctoNode In New Xml.XmlNode() {percepcionNode}
                                                         Dim newJubRow As DataRow
                                                         newJubRow = m_BookDataSet.HeaderTable.NewRow()
                                                         newJubRow.ItemArray = NewRow.ItemArray
@@ -264,9 +264,9 @@ Namespace BusinessLayer
                                                 'Nuevo,....
                                                 If percepcionNode.Name = "nomina12:SeparacionIndemnizacion" Then
                                                     Dim cctoNode As Xml.XmlNode
-                                                    ' As with retirement, every child node gets a row,
-                                                    ' whatever its name.
-                                                    For Each cctoNode In percepcionNode.ChildNodes
+                                                    ' As with retirement, the element itself gets one
+                                                    ' row, read from its attributes.
+                                                    For Each cctoNode In New Xml.XmlNode() {percepcionNode}
                                                         Dim newSepRow As DataRow
                                                         newSepRow = m_BookDataSet.HeaderTable.NewRow()
                                                         newSepRow.ItemArray = NewRow.ItemArray
@@ -371,12 +371,12 @@ Namespace BusinessLayer
                                         If nominaNode.Name = "nomina12:Incapacidades" Then
                                             'Clave, Concepto, ImporteExento
                                             Dim deduccionNode As Xml.XmlNode
-                                            ' The rows come from the grandchildren of
-                                            ' Incapacidades: one "I" row for each child of each
-                                            ' child node.
+                                            ' The rows come from the children of
+                                            ' Incapacidades: one "I" row for each child node,
+                                            ' read from its attributes.
                                             For Each deduccionNode In nominaNode.ChildNodes
                                                 Dim incNode As Xml.XmlNode
-                                                For Each incNode In deduccionNode.ChildNodes
+                                                For Each incNode In New Xml.XmlNode() {deduccionNode}
                                                     Dim newIncRow As DataRow
                                                     newIncRow = m_BookDataSet.HeaderTable.NewRow()
                                                     newIncRow.ItemArray = NewRow.ItemArray
