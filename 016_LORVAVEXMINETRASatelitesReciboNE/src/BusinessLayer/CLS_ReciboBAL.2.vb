@@ -62,6 +62,8 @@ Partial Public Class CLS_ReciboBAL
 
                         If IsDBNull(rowCliente.Item("Procesado")) Then
                             Processed = 0
+                        Else
+                            Processed = rowCliente.Item("Procesado")
                         End If
 
                         ' TipoMovimiento and ClaveNomina live outside both loops, so a blank cell
@@ -332,11 +334,11 @@ Partial Public Class CLS_ReciboBAL
                                             .TotalGravado += Deduccion.ImporteGravado
                                         End With
                                         TotalDeducciones += Deduccion.ImporteGravado + Deduccion.ImporteExento
-                                        ' Only a deduction typed "002" sets IsrRetenido. If
-                                        ' several have that type, the last one wins. If none does,
-                                        ' IsrRetenido keeps whatever LastOperation already held.
+                                        ' Only deductions typed "002" add to IsrRetenido. If
+                                        ' several have that type, all of them are added. If none
+                                        ' does, IsrRetenido keeps whatever LastOperation already held.
                                         If Deduccion.TipoDeduccion = "002" Then
-                                            LastOperation.IsrRetenido = Deduccion.ImporteGravado + Deduccion.ImporteExento
+                                            LastOperation.IsrRetenido += Deduccion.ImporteGravado + Deduccion.ImporteExento
                                         End If
                                     Next
                                     ' The discount is all deductions minus the withheld amount.
@@ -401,13 +403,15 @@ Partial Public Class CLS_ReciboBAL
                             End If
 
                         Else
-                            ' Any row that fails the check above, for whatever reason, marks every
-                            ' row of its RFC with this message and Procesado = 1. This includes
-                            ' rows already marked OK earlier in the same group.
+                            ' Any unprocessed row that fails the check above marks every row of
+                            ' its RFC with a message. Only a key that already has a receipt sets
+                            ' Procesado = 1; a blank movement type or payroll key leaves the rows
+                            ' open for a later run.
                             If IsDBNull(rowCliente.Item("Procesado")) OrElse rowCliente.Item("Procesado") <> 1 Then
+                                Dim SinDatos As Boolean = String.IsNullOrWhiteSpace(TipoMovimiento) OrElse String.IsNullOrWhiteSpace(ClaveNomina)
                                 For Each dr2 In adeCliente
-                                    dr2.Item("ErrorMessage") = "Este recibo ya fue procesado."
-                                    dr2.Item("Procesado") = 1
+                                    dr2.Item("ErrorMessage") = IIf(SinDatos, "Tipo de movimiento o clave de nómina vacíos.", "Este recibo ya fue procesado.")
+                                    If Not SinDatos Then dr2.Item("Procesado") = 1
                                 Next
                             End If
                         End If
@@ -422,7 +426,8 @@ Partial Public Class CLS_ReciboBAL
                     ' and completion are not written.
                     Try
                         ' Truncates the timestamp to whole seconds.
-                        Bitacora.FechaGeneracion = New DateTime(Now.Year, Now.Month, Now.Day, Now.Hour, Now.Minute, Now.Second)
+                        Dim Ahora As DateTime = Now
+                        Bitacora.FechaGeneracion = New DateTime(Ahora.Year, Ahora.Month, Ahora.Day, Ahora.Hour, Ahora.Minute, Ahora.Second)
                         'Revisamos si ya se completaron todos los archivos
                         If RecibosGeneradosCount = RFCArray.Length Then
                             ' Completo is True only when every entry in RFCArray produced a
