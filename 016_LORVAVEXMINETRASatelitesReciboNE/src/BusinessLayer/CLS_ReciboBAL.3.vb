@@ -96,6 +96,8 @@ Namespace BusinessLayer
 
                             If IsDBNull(dtDeduccionesPercepcionesRow("Procesado")) Then
                                 Procesado = 0
+                            Else
+                                Procesado = CInt(dtDeduccionesPercepcionesRow("Procesado"))
                             End If
 
                             ' StrTipoMovimiento and strLaborSemestre are declared outside the row
@@ -408,6 +410,8 @@ Namespace BusinessLayer
                                             If IsDBNull(dtDeduccionesPercepcionesRow("TipoPercepcion_Deduccion")) = False Then
                                                 ' The Double copies serve only the zero test. The
                                                 ' entity itself takes the Decimal values read below.
+                                                ImporteExento = 0
+                                                ImporteGravado = 0
                                                 If IsDBNull(dtDeduccionesPercepcionesRow("ImporteExento")) = False Then
                                                     ImporteExento = CDbl(dtDeduccionesPercepcionesRow("ImporteExento"))
                                                 End If
@@ -910,6 +914,7 @@ Namespace BusinessLayer
                                         If Cfd.Percepciones Is Nothing Then
                                             'But have not been created yet, add them to the array list  
                                             Cfd.Percepciones = New Nomina12.PercepcionesEntity
+                                            Cfd.Percepciones.Percepciones = New List(Of Nomina12.PercepcionEntity)
                                         End If
 
                                         ' As in the 039 case, each J row replaces the pension
@@ -1056,6 +1061,7 @@ Namespace BusinessLayer
                                             ' The main receipt and the complement, if there is
                                             ' one, go into a single call for the whole key.
                                             Comprobante = CreateCfdWithLorvavexLibrary2(opInfo, cfds)
+                                            If Comprobante Is Nothing Then Throw New Exception("No se pudo generar [CFD] en este momento. Intente nuevamente.")
 
 
                                             If Not Comprobante Is Nothing AndAlso
@@ -1121,11 +1127,12 @@ Namespace BusinessLayer
 
                             ElseIf IsDBNull(dtDeduccionesPercepcionesRow("Procesado")) OrElse dtDeduccionesPercepcionesRow("Procesado") <> 1 Then
                                 ' This runs when a row is rejected and its Procesado is not 1.
-                                ' Every row of this key is then marked processed with the
-                                ' already-processed message, so none of them is picked up again.
+                                ' Only a key that already has a receipt marks every row of the key
+                                ' processed; a blank movement type or key leaves them open.
+                                Dim SinDatos As Boolean = String.IsNullOrWhiteSpace(StrTipoMovimiento) OrElse String.IsNullOrWhiteSpace(strLaborSemestre)
                                 For Each drDeduccionesPercepcionesRow As DataRow In dtOnlySelectByClaveNomina
-                                    drDeduccionesPercepcionesRow("ErrorMessage") = "Este recibo ya fue procesado."
-                                    drDeduccionesPercepcionesRow("Procesado") = 1
+                                    drDeduccionesPercepcionesRow("ErrorMessage") = IIf(SinDatos, "Tipo de movimiento o clave de nómina vacíos.", "Este recibo ya fue procesado.")
+                                    If Not SinDatos Then drDeduccionesPercepcionesRow("Procesado") = 1
                                 Next
 
                             End If
@@ -1145,7 +1152,8 @@ Namespace BusinessLayer
                         Try
                             ' The date is built from Now field by field, so the stored time keeps
                             ' no fraction of a second.
-                            gBitacoraInfo.FechaGeneracion = New Date(Now.Year, Now.Month, Now.Day, Now.Hour, Now.Minute, Now.Second)
+                            Dim Ahora As Date = Now
+                            gBitacoraInfo.FechaGeneracion = New Date(Ahora.Year, Ahora.Month, Ahora.Day, Ahora.Hour, Ahora.Minute, Ahora.Second)
                             ' Completo is set only when every key produced a stamped receipt. For
                             ' example, 10 keys with 9 stamped leaves it False.
                             If cont = claves.Length Then
