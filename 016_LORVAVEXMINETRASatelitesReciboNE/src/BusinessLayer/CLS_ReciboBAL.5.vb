@@ -103,7 +103,7 @@ Partial Public Class CLS_ReciboBAL
                     procesado = procesado + 1
 
                     If IsDBNull(row.Item("Procesado")) Then _
-                    k = 0
+                    k = 0 Else k = row.Item("Procesado")
 
                     ' tipomovimienro and ClaveNomina are declared outside both loops, so a row
                     ' with a blank value reuses the last non-blank value read, even one from a
@@ -118,8 +118,8 @@ Partial Public Class CLS_ReciboBAL
 
 
 
-                    ' k is only ever set to 0, so this branch depends on the movement type, the
-                    ' payroll key and IsValid2Continue. When any of them fails, the Else branch
+                    ' k holds the row's Procesado, so this branch also depends on the movement type,
+                    ' the payroll key and IsValid2Continue. When any of them fails, the Else branch
                     ' below marks every row of the RFC.
                     If k = 0 AndAlso
                         Not String.IsNullOrWhiteSpace(tipomovimienro) AndAlso
@@ -368,8 +368,8 @@ Partial Public Class CLS_ReciboBAL
                                 Dim Deducciones_tot As Decimal = 0
                                 For Each deduccionXXX As DeduccionEntity In nomina_detalle.DeduccionesEntity.DeduccionEntity
                                     ' Deductions of type "002" go to IsrRetenido and stay out of
-                                    ' the discount totals. IsrRetenido is assigned rather than
-                                    ' added, so with several "002" rows only the last one is kept.
+                                    ' the discount totals. IsrRetenido is added up, so with
+                                    ' several "002" rows all of them are kept.
                                     ' Example: "002" gravado 200 plus "001" gravado 300 gives
                                     ' DescuentoImporte 300 and IsrRetenido 200.
                                     If deduccionXXX.TipoDeduccion <> "002" Then
@@ -377,7 +377,7 @@ Partial Public Class CLS_ReciboBAL
                                         nomina_detalle.DeduccionesEntity.TotalGravado = nomina_detalle.DeduccionesEntity.TotalGravado + deduccionXXX.ImporteGravado
                                         Deducciones_tot = Deducciones_tot + deduccionXXX.ImporteGravado + deduccionXXX.ImporteExento
                                     Else
-                                        operacionInfo.IsrRetenido = deduccionXXX.ImporteGravado + deduccionXXX.ImporteExento
+                                        operacionInfo.IsrRetenido = operacionInfo.IsrRetenido + deduccionXXX.ImporteGravado + deduccionXXX.ImporteExento
                                     End If
                                 Next
 
@@ -452,12 +452,14 @@ Partial Public Class CLS_ReciboBAL
                     Else
 
                         ' Rows already at Procesado = 1 are left untouched. Otherwise all rows of
-                        ' the RFC, not just this one, get the message and Procesado = 1.
+                        ' the RFC, not just this one, get the message; only a key that already
+                        ' has a receipt sets Procesado = 1, a blank movement type or key does not.
                         If IsDBNull(row.Item("Procesado")) OrElse row.Item("Procesado") <> 1 Then
 
+                            Dim SinDatos As Boolean = String.IsNullOrWhiteSpace(tipomovimienro) OrElse String.IsNullOrWhiteSpace(ClaveNomina)
                             For Each row_det As DataRow In Rows
-                                row_det.Item("ErrorMessage") = "Este recibo ya fue procesado."
-                                row_det.Item("Procesado") = 1
+                                row_det.Item("ErrorMessage") = IIf(SinDatos, "Tipo de movimiento o clave de nómina vacíos.", "Este recibo ya fue procesado.")
+                                If Not SinDatos Then row_det.Item("Procesado") = 1
                             Next
 
                         End If
@@ -473,7 +475,8 @@ Partial Public Class CLS_ReciboBAL
                 'Paso a grabar la bitacora
                 Try
                     ' The generation time is stored to whole seconds; milliseconds are dropped.
-                    BitacoraInfo.FechaGeneracion = New DateTime(Now.Year, Now.Month, Now.Day, Now.Hour, Now.Minute, Now.Second)
+                    Dim Ahora As DateTime = Now
+                    BitacoraInfo.FechaGeneracion = New DateTime(Ahora.Year, Ahora.Month, Ahora.Day, Ahora.Hour, Ahora.Minute, Ahora.Second)
                     ' The batch is complete only when exactly one voucher was generated per RFC. A
                     ' single failed RFC leaves Completo False.
                     If NumGenerados = RFCs.Length Then
