@@ -138,9 +138,9 @@ Namespace BusinessLayer
 
                         If m_ReciboInfo.Id > 0 Then
                             m_ReciboDAL.Update(m_ReciboInfo)
-                            count += m_ReciboInfo.Id
+                            count += 1
                         Else
-                            count += m_ReciboDAL.Insert(m_ReciboInfo)
+                            If m_ReciboDAL.Insert(m_ReciboInfo) > 0 Then count += 1
                         End If
 
                     End If
@@ -208,9 +208,9 @@ Namespace BusinessLayer
                 SQL.AppendLine("Select NumEmpleado, Series_Folios, Total, ComprobanteId,")
                 SQL.AppendLine("ComprobanteBookId ,ConceptoPago,  IsInGuardata, IsCanceled , ClaveNomina")
                 SQL.AppendLine(String.Format("from eRecibos  where YEAR(FechaPago) = '{2}' and MONTH (FechaPago) = '{1}' and DAY (FechaPago) = '{0}'  ", Dia, Mes, Año))
-                SQL.AppendLine("and (comprobanteid is not null or comprobanteid >  0) ")
-                SQL.AppendLine("and (comprobantebookid is not null or comprobantebookid > 0) ")
-                SQL.AppendLine("and (procesado is not null or Procesado = 1) ")
+                SQL.AppendLine("and (comprobanteid is not null and comprobanteid >  0) ")
+                SQL.AppendLine("and (comprobantebookid is not null and comprobantebookid > 0) ")
+                SQL.AppendLine("and (procesado is not null and Procesado = 1) ")
                 SQL.AppendLine("and (NUM_DOC > 0)  group by NumEmpleado, Series_Folios, Total, ComprobanteId, ")
                 SQL.AppendLine("ComprobanteBookId, ConceptoPago,  IsInGuardata, IsCanceled, ClaveNomina")
 
