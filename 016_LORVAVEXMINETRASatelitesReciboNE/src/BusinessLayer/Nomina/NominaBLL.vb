@@ -1,3 +1,4 @@
+Imports System.Linq
 Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
 Imports CFDLib.Entities.Complementos.Nomina12
@@ -26,6 +27,7 @@ Namespace BusinessLayer.Nomina
             End Get
             Set(value As String)
                 m_ReciboDAL.ConnectionString = value
+                TimbreNomina.ConnectionString = value
             End Set
         End Property
         Public Const m_BookName As String = "eRecibos"
@@ -60,9 +62,11 @@ Namespace BusinessLayer.Nomina
                         ' A fresh operation per key makes the RFC comparison below start a new
                         ' header on the first row of every group.
                         oOperationInfo = New CLS_OperacionInfo()
-                        ' Apostrophes in the key are doubled so that a key containing one does not
-                        ' break the filter expression.
-                        Dim _rows As DataRow() = BookDataSet.HeaderTable.Select($"ClaveNomina = '{ClaveNominaGrupo.Replace("'", "''")}' ", "ClaveNomina", DataViewRowState.CurrentRows)
+                        ' A blank key must not take the previous group's key.
+                        ClaveNomina = ""
+                        ' Keys are compared trimmed, the same way GetClaveNomina builds them, so a
+                        ' key with surrounding spaces or a null key still finds its rows.
+                        Dim _rows As DataRow() = BookDataSet.HeaderTable.Select("", "ClaveNomina", DataViewRowState.CurrentRows).Where(Function(r) r("ClaveNomina").ToString.Trim = ClaveNominaGrupo).ToArray()
                         Dim ListaNominas As New List(Of NominaEntity)
                         Dim oNomina12 As New NominaEntity
                         Dim oNomina12Otros As New NominaEntity
@@ -275,6 +279,8 @@ Namespace BusinessLayer.Nomina
                                         ' no Percepcion, but the empty Percepciones container
                                         ' above is still created.
                                         If Not IsDBNull(row.Item("TipoPercepcion_Deduccion")) Then
+                                            Exento = 0
+                                            Gravado = 0
                                             If Not IsDBNull(row.Item("ImporteExento")) Then
                                                 Exento = row.Item("ImporteExento")
                                             End If
@@ -616,6 +622,7 @@ Namespace BusinessLayer.Nomina
 
                                         If oNomina12.Percepciones Is Nothing Then
                                             oNomina12.Percepciones = New PercepcionesEntity
+                                            oNomina12.Percepciones.Percepciones = New List(Of PercepcionEntity)
                                         End If
 
                                         ' Each "J" row replaces the whole node, so the last row's
@@ -790,11 +797,13 @@ Namespace BusinessLayer.Nomina
                             Else
                                 ' Any row of a group that fails the gate marks every row of the
                                 ' group. Rows that already have Procesado = 1 are left as they
-                                ' are.
+                                ' are. Only a key that already has a receipt sets Procesado = 1; a
+                                ' blank movement type or key leaves the rows open.
                                 If IsDBNull(row("Procesado")) OrElse row("Procesado") <> 1 Then
+                                    Dim SinDatos As Boolean = String.IsNullOrWhiteSpace(TipoMovimiento) OrElse String.IsNullOrWhiteSpace(ClaveNomina)
                                     For Each row2 As DataRow In _rows
-                                        row2("ErrorMessage") = "Este recibo ya fue procesado."
-                                        row2("Procesado") = 1
+                                        row2("ErrorMessage") = If(SinDatos, "Tipo de movimiento o clave de nómina vacíos.", "Este recibo ya fue procesado.")
+                                        If Not SinDatos Then row2("Procesado") = 1
                                     Next
                                 End If
                             End If
@@ -810,7 +819,8 @@ Namespace BusinessLayer.Nomina
                         Try
                             ' This rebuilds the current time with whole seconds, dropping
                             ' milliseconds.
-                            oBitacoraInfo.FechaGeneracion = New DateTime(Now.Year, Now.Month, Now.Day, Now.Hour, Now.Minute, Now.Second)
+                            Dim Ahora As DateTime = Now
+                            oBitacoraInfo.FechaGeneracion = New DateTime(Ahora.Year, Ahora.Month, Ahora.Day, Ahora.Hour, Ahora.Minute, Ahora.Second)
                             If RecibosGenerados = ClavesNomina.Length Then
                                 oBitacoraInfo.Completo = True
                             Else
@@ -1043,11 +1053,11 @@ Namespace BusinessLayer.Nomina
             oOperation.Sucursal = oSurcursalInfo
             oOperation.ExpedidoEn = oSurcursalInfo
 
-            oOperation.Subtotal = CDec(IIf(Not IsDBNull(Row.Item("Subtotal")) AndAlso Not String.IsNullOrWhiteSpace(Row.Item("Subtotal")), CDec(Row.Item("Subtotal")), Nothing))
+            oOperation.Subtotal = CDec(If(Not IsDBNull(Row.Item("Subtotal")) AndAlso Not String.IsNullOrWhiteSpace(Row.Item("Subtotal")), CDec(Row.Item("Subtotal")), Nothing))
             oOperation.DescuentoImporte = CDec("0")
             oOperation.TasaIva = CDec("0")
-            oOperation.TotalIva = CDec(IIf(Not IsDBNull(Row.Item("IVAimporte")) AndAlso Not String.IsNullOrWhiteSpace(Row.Item("IVAimporte")), CInt(Row.Item("IVAimporte")), 0))
-            oOperation.TotalImporte = CDec(IIf(Not IsDBNull(Row.Item("Total")) AndAlso Not String.IsNullOrWhiteSpace(Row.Item("Total")), CDec(Row.Item("Total")), Nothing))
+            oOperation.TotalIva = CDec(If(Not IsDBNull(Row.Item("IVAimporte")) AndAlso Not String.IsNullOrWhiteSpace(Row.Item("IVAimporte")), CDec(Row.Item("IVAimporte")), 0D))
+            oOperation.TotalImporte = CDec(If(Not IsDBNull(Row.Item("Total")) AndAlso Not String.IsNullOrWhiteSpace(Row.Item("Total")), CDec(Row.Item("Total")), Nothing))
             ' A related CFDI is set only when both TipoRelacion and UUID are present.
             If Not IsDBNull(Row.Item("TipoRelacion")) AndAlso Not IsDBNull(Row.Item("UUID")) Then
                 oOperation.TipoRelacionCFDIRelacionado = CStr(Row.Item("TipoRelacion"))
