@@ -46,9 +46,6 @@ Namespace DataLayer
                 Dim cont As Integer = 0
                 sql.AppendLine("INSERT INTO #TMP VALUES ")
                 For Each Recibo As DataRow In Recibos.Rows
-                    sql.AppendFormat("{0}", IIf(cont = 0, "", ","))
-                    sql.AppendFormat("({0})", Recibo("ComprobanteId"))
-                    cont += 1
                     ' Each INSERT takes at most 89 value rows, and then a new INSERT statement
                     ' starts. This keeps every VALUES list well below SQL Server's limit of 1000
                     ' rows.
@@ -56,6 +53,9 @@ Namespace DataLayer
                         sql.AppendLine("INSERT INTO #TMP VALUES ")
                         cont = 0
                     End If
+                    sql.AppendFormat("{0}", IIf(cont = 0, "", ","))
+                    sql.AppendFormat("({0})", Recibo("ComprobanteId"))
+                    cont += 1
                 Next
 
                 ' The book is taken from the first row only, so all ids are looked up in that one
@@ -464,14 +464,14 @@ Namespace DataLayer
                 Dim cont As Integer = 0
                 sql.AppendLine("INSERT INTO #TMP VALUES ")
                 For Each Recibo As DataRow In Recibos
-                    sql.AppendFormat("{0}", IIf(cont = 0, "", ","))
-                    sql.AppendFormat("({0})", Recibo("ComprobanteId"))
-                    cont += 1
                     ' This restarts the INSERT every 89 rows, as in the other overload.
                     If cont = 89 Then
                         sql.AppendLine("INSERT INTO #TMP VALUES ")
                         cont = 0
                     End If
+                    sql.AppendFormat("{0}", IIf(cont = 0, "", ","))
+                    sql.AppendFormat("({0})", Recibo("ComprobanteId"))
+                    cont += 1
                 Next
                 Dim compBookTableName As String = New CLS_MAESTRA With {.ConnectionString = CONFIG.SystemConnectionString
                                    }.GetHeaderTableName(Convert.ToInt32(ComprobanteBookId))
