@@ -75,6 +75,7 @@ Public Class CLS_ReciboDAL
             strSQL.AppendFormat("AND {0} = 'OK' ", "ErrorMessage")
             strSQL.AppendFormat("AND {0} = 1 ", "Procesado")
             strSQL.AppendFormat("AND ISNULL({0},0) = 0 ", "IsCanceled")
+            strSQL.AppendFormat("AND {0} > 0 ", "NUM_DOC")
 
             strSQL.AppendLine("SELECT ")
             strSQL.AppendFormat("MONTH({0}) AS MES, ", "FechaPago")
@@ -125,10 +126,11 @@ Public Class CLS_ReciboDAL
             strSQL.AppendFormat("AND {0} = 'OK' ", "ErrorMessage")
             strSQL.AppendFormat("AND {0} = 1 ", "Procesado")
             strSQL.AppendFormat("AND ISNULL({0},0) = 0 ", "IsCanceled")
+            strSQL.AppendFormat("AND {0} > 0 ", "NUM_DOC")
 
-            ' #TMP_D holds the deductions with claves 02A to 02H, summed per employee, month and
-            ' clave and made negative. For example, a 500 deduction becomes IMPORTE -500.
-            strSQL.AppendFormat("SELECT {0},MONTH({1}) AS MES,{2},(SUM({3})+SUM({4}))*-1 AS IMPORTE INTO #TMP_D FROM #TMP_ERECIBOS WHERE {5}='D' AND {2} IN('02A','02B','02C','02D','02E','02F','02G','02H') GROUP BY {0},MONTH({1}),{2} ", "NumEmpleado", "FechaPago", "Clave", "ImporteExento", "ImporteGravado", "TipoMovimiento")
+            ' #TMP_D holds the deductions with claves 02A to 02H, summed per employee and month
+            ' and made negative. For example, a 500 deduction becomes IMPORTE -500.
+            strSQL.AppendFormat("SELECT {0},MONTH({1}) AS MES,(SUM({3})+SUM({4}))*-1 AS IMPORTE INTO #TMP_D FROM #TMP_ERECIBOS WHERE {5}='D' AND {2} IN('02A','02B','02C','02D','02E','02F','02G','02H') GROUP BY {0},MONTH({1}) ", "NumEmpleado", "FechaPago", "Clave", "ImporteExento", "ImporteGravado", "TipoMovimiento")
             strSQL.AppendLine("SELECT ")
             strSQL.AppendFormat("MONTH({0}) AS MES, ", "FechaPago")
             strSQL.AppendFormat("{0},", "NumEmpleado")
@@ -191,10 +193,9 @@ Public Class CLS_ReciboDAL
     ''' <param name="FechaFinal"> LA Fecha Final.</param>
     ''' <returns></returns>
     Public Function CreateQrCodesxDates(FechaInicial As Date, FechaFinal As Date) As Boolean
-        ' CStr formats the dates with the current culture, and that text is placed in a SQL
-        ' literal. How it is read therefore depends on both the client culture and the server's
-        ' date settings.
-        Dim ObjcomprobanteList As List(Of CLS_ComprobanteInfo) = Me.GetComprobantesInfoList(CStr(FechaInicial), CStr(FechaFinal))
+        ' The dates are formatted as yyyyMMdd HH:mm:ss with the invariant culture, and that text
+        ' is placed in a SQL literal, which the server reads the same way under any date settings.
+        Dim ObjcomprobanteList As List(Of CLS_ComprobanteInfo) = Me.GetComprobantesInfoList(FechaInicial.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture), FechaFinal.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture))
         Dim Success As Boolean
         If ObjcomprobanteList IsNot Nothing AndAlso ObjcomprobanteList.Count > 0 Then
             For Each objComprobante As CLS_ComprobanteInfo In ObjcomprobanteList
@@ -270,7 +271,7 @@ Public Class CLS_ReciboDAL
     Public Function DepurateTable() As Boolean
         ' The matching rows are read before the delete because they are needed afterwards.
         ' IdBitacora values and per-bitácora counts are taken from this snapshot.
-        Dim strSQL As String = "select * from erecibos  where comprobanteid is null or comprobanteid = 0 and comprobantebookid is null or comprobantebookid = 0 and procesado is null or procesado = 0"
+        Dim strSQL As String = "select * from erecibos  where (comprobanteid is null or comprobanteid = 0) and (comprobantebookid is null or comprobantebookid = 0) and (procesado is null or procesado = 0)"
         Using ObjTrans As New DataAccess.CLS_SqlCommandWithTransaction(ConnectionString)
 
             Try
@@ -279,7 +280,7 @@ Public Class CLS_ReciboDAL
                 Dim rows As DataTable = SqlHelper.ExecuteDatatable(strSQL, ConnectionString)
                 If rows IsNot Nothing AndAlso rows.Rows.Count > 0 Then
                     Dim IdBitacora As Integer
-                    strSQL = "delete from erecibos  where comprobanteid is null or comprobanteid = 0 and comprobantebookid is null or comprobantebookid = 0 and procesado is null or procesado = 0"
+                    strSQL = "delete from erecibos  where (comprobanteid is null or comprobanteid = 0) and (comprobantebookid is null or comprobantebookid = 0) and (procesado is null or procesado = 0)"
                     ObjTrans.ExecuteNonQuery(strSQL)
                     ObjTrans.CommitTransaction()
                     ObjTrans.Dispose()
@@ -1090,11 +1091,11 @@ Public Class CLS_ReciboDAL
     Public Function SetCancelledRecibo(ComprobanteId As Integer, ComprobanteBookId As Integer, RFC As String) As Integer
         Try
             ' Also clears ClaveNomina, so a later ClaveNominaExists check for that clave no longer
-            ' finds the cancelled receipt. Any exception is swallowed and 0 returned, so 0 means
-            ' either no matching row or a failure.
+            ' finds the cancelled receipt. A failure is raised as an exception, so 0 means no
+            ' matching row.
             Return SqlHelper.ExecuteScalar(String.Format("Update eRecibos Set IsCanceled = 1, ClaveNomina = '', IsCancelledInGuardata = 1 where ComprobanteId = {0} and ComprobanteBookId = {1} and RFC = '{2}' and num_Doc >0 select @@RowCount", ComprobanteId, ComprobanteBookId, If(RFC, "").Replace("'", "''")), ConnectionString)
         Catch ex As Exception
-            Return 0
+            Throw New Exception(ex.Message)
         End Try
     End Function
     ''' <summary>
