@@ -31,10 +31,10 @@ Namespace DataLayer
 
             Dim SqlString As New StringBuilder
             If TablaTipoPercepcion IsNot Nothing AndAlso TablaTipoPercepcion.Rows.Count > 0 Then
-                ' Runs as its own batch, so the table is empty before the inserts are sent.
+                ' Runs in one transaction with the inserts, so a failure leaves the table as it was.
+                SqlString.AppendLine("set xact_abort on")
+                SqlString.AppendLine("begin transaction")
                 SqlString.AppendLine(String.Format("truncate table {0}", m_BookName))
-                DataAccess.SqlHelper.ExecuteNonQuery(SqlString.ToString(), Me.ConnectionString)
-                SqlString = New StringBuilder
 
                 For Each Row As DataRow In TablaTipoPercepcion.Rows
                     ' After truncation this check only drops keys repeated in the input.
@@ -50,6 +50,7 @@ Namespace DataLayer
                 SqlString.AppendLine(String.Format("select @NextFolio = Max(num_doc) from {0} ", m_BookName))
                 ' The folio is the highest number plus one: 12 gives 13.
                 SqlString.AppendLine(String.Format("update dbconf_bloq set fol_act = @NextFolio + 1 where des_bloq = '{0}'", m_BookName))
+                SqlString.AppendLine("commit transaction")
             End If
 
             DataAccess.SqlHelper.ExecuteNonQuery(SqlString.ToString(), Me.ConnectionString)
