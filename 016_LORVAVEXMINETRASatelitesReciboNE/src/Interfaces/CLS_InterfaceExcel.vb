@@ -52,11 +52,11 @@ Namespace Interfaces
                     If IdBitacora > 0 Then
                         Dim BookDataset = New CLS_BookDataset("eRecibos", "1>2")
                         For Each Row As DataRow In dt.Rows
+                            ' Starts at 1 and is raised before the row is processed, so the
+                            ' first data row is reported as row 2.
+                            CurrentIndex = CurrentIndex + 1
                             If ValidateRow(Row) Then
                                 Dim NewRowDataSet As DataRow = BookDataset.HeaderTable.NewRow()
-                                ' Starts at 1 and is raised before the row is processed, so the
-                                ' first data row is reported as row 2.
-                                CurrentIndex = CurrentIndex + 1
                                 ' Runs before the column loop so that the ClaveNomina it writes
                                 ' into the source row is copied along with the other columns.
                                 CreateClaveNomina(Row)
@@ -100,6 +100,8 @@ Namespace Interfaces
                                                 ' date surfaces in the catch with the current column
                                                 ' and row.
                                                 NewRowDataSet(Column.ColumnName) = CLS_DateTime.ParseExact(NewValue)
+                                            ElseIf Column.ColumnName = "ErrorMessage" AndAlso Not IsDBNull(NewRowDataSet(Column.ColumnName)) Then
+                                                NewRowDataSet(Column.ColumnName) = String.Format("{0} {1}", NewRowDataSet(Column.ColumnName), NewValue.Trim())
                                             Else
                                                 NewRowDataSet(Column.ColumnName) = NewValue.Trim()
                                             End If
