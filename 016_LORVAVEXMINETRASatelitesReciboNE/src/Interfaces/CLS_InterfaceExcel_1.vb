@@ -48,8 +48,8 @@ Namespace Interfaces
 
         Private Function LoadExcelFile(ByRef dt As DataTable, FileName As String) As CLS_BookDataset
             Dim columnName As String = String.Empty
-            ' Incremented only for rows that pass ValidateRow, so the first accepted row is
-            ' reported as 2 and skipped blank rows do not advance it.
+            ' Incremented for every row, blank ones included, so the first data row is
+            ' reported as 2.
             Dim rowNumber As Integer = 1
             Try
                 If dt IsNot Nothing Then
@@ -65,10 +65,10 @@ Namespace Interfaces
                         If IdBitacora > 0 Then
                             Dim HeaderDS = New CLS_BookDataset("eRecibos", "1>2")
                             For Each row As DataRow In dt.Rows
+                                rowNumber = rowNumber + 1
                                 '*** We need to verify the valid rows from row file
                                 If ValidateRow(row) Then
                                     Dim NewRow As DataRow = HeaderDS.HeaderTable.NewRow
-                                    rowNumber = rowNumber + 1
                                     ' Runs before the column loop so the generated ClaveNomina is
                                     ' already on the source row when its column is copied.
                                     CreateClaveNomina(row)
@@ -114,7 +114,11 @@ Namespace Interfaces
                                                     ' number.
                                                     NewRow(column.ColumnName) = CLS_DateTime.ParseExact(str_value)
                                                 Else
-                                                    NewRow(column.ColumnName) = str_value.Trim
+                                                    If column.ColumnName = "ErrorMessage" AndAlso Not IsDBNull(NewRow("ErrorMessage")) Then
+                                                        NewRow(column.ColumnName) = CType(NewRow("ErrorMessage"), String) & " " & str_value.Trim
+                                                    Else
+                                                        NewRow(column.ColumnName) = str_value.Trim
+                                                    End If
                                                 End If
                                             End If
                                         ElseIf Not IsDBNull(row(column.ColumnName)) Then
