@@ -56,11 +56,11 @@ Namespace Interfaces
                 Dim DataTable As DataTable = CType(CLS_Excel.GetDataOfExcel(ExcelPath), DataSet).Tables(0)
                 '' Verifica si en el Excel existe la columna EMISORRFC que es opcional, en caso de que exista debe coincidir
                 ''' con los datos de la empresa
-                If DataTable.Columns.Contains("EMISORRFC") Then
+                If DataTable.Columns.Contains("EMISORRFC") AndAlso DataTable.Rows.Count > 0 Then
                     ' Only the first data row's EMISORRFC is compared, and a blank value there
                     ' skips the check. The lookup runs before SetAndVerifyColumnNameAtFileInput,
                     ' so the column must already be written without spaces in the sheet.
-                    If Not String.IsNullOrWhiteSpace(DataTable.Rows.Item(0)("EMISORRFC")) Then
+                    If Not String.IsNullOrWhiteSpace(DataTable.Rows.Item(0)("EMISORRFC").ToString()) Then
                         ' Object.Equals needs an equal value of the same type. The company RFC
                         ' must therefore match the cell exactly, including case and surrounding
                         ' spaces.
@@ -153,18 +153,18 @@ Namespace Interfaces
 
                     '' Agrega datos al DATASET BOOK
                     For Each DataRow As DataRow In dt.Rows
+                        ' The count covers every row, blank ones included, and starts at 2 for
+                        ' the first one, so it follows the sheet row number.
+                        iContador = iContador + 1
                         '' Serializa la información para agregar los datos a CFDI
                         If (Me.ValidateRow(DataRow)) Then
 
                             Dim nBookRow As DataRow = BookDataSet.HeaderTable.NewRow
 
-                            ' The count covers only non-blank rows and starts at 2 for the first
-                            ' one, so it drifts from the sheet row number once a blank row has
-                            ' been skipped. ClaveNomina is built next, before the column loop, so
-                            ' its value is present when the loop reaches the ClaveNomina column. A
-                            ' date that cannot be parsed there aborts the whole load instead of
-                            ' becoming a row error.
-                            iContador = iContador + 1
+                            ' ClaveNomina is built next, before the column loop, so its value is
+                            ' present when the loop reaches the ClaveNomina column. A date that
+                            ' cannot be parsed there aborts the whole load instead of becoming a
+                            ' row error.
                             '' Clave de Nomina 
                             CreateClaveNomina(DataRow)
 
@@ -259,6 +259,8 @@ Namespace Interfaces
                                         ' rewritten to yyyy-MM-dd by validateFields.
                                         If GetType(DateTime).Equals(nBookRow.Table.Columns(col.ColumnName).DataType) Then
                                             nBookRow.Item(col.ColumnName) = CLS_DateTime.ParseExact(passtext)
+                                        ElseIf col.ColumnName.ToUpper = "ERRORMESSAGE" AndAlso Not IsDBNull(nBookRow.Item(col.ColumnName)) Then
+                                            nBookRow.Item(col.ColumnName) = String.Format("{0} {1}", nBookRow.Item(col.ColumnName), passtext.Trim)
                                         Else
                                             nBookRow.Item(col.ColumnName) = passtext.Trim
                                         End If
@@ -768,7 +770,7 @@ Namespace Interfaces
 
                     Dim FechaInicioRelLaboral = CType(Row("FechaInicioRelLaboral"), String)
                     Dim Re As New Regex(Exp)
-                    If Re.IsMatch(FechaInicioRelLaboral) Then
+                    If Re.IsMatch(FechaInicioRelLaboral) AndAlso Me.EsFechaValida(FechaInicioRelLaboral) Then
                         Row("FechaInicioRelLaboral") = GetFechaForma(Row("FechaInicioRelLaboral").ToString)
                     Else
                         CadenaError = "Verificar el campo FechaInicialRelLaboral del NumEmpleado [" + Row("NumEmpleado").ToString().Trim() + "] el valor " & Row("FechaInicioRelLaboral") & " formato no valido, Solo se permite con formato [dd/MM/yyyy] ejemplo: " + DateTime.Now.ToString("dd/MM/yyyy")
@@ -780,11 +782,11 @@ Namespace Interfaces
                     If Not IsDBNull(Row("FechaPago")) AndAlso Not String.IsNullOrWhiteSpace(Row("FechaPago")) Then
                         Dim FechaPago = CType(Row("FechaPago"), String)
                         Dim Re As New Regex(Exp)
-                        If Re.IsMatch(FechaPago) Then
+                        If Re.IsMatch(FechaPago) AndAlso Me.EsFechaValida(FechaPago) Then
                             Row("FechaPago") = Me.GetFechaForma(Row("FechaPago").ToString)
                             ' FechaPago may not be earlier than FechaInicialPago; the same day
                             ' passes.
-                            If Convert.ToDateTime(Row("FechaPago").ToString) < Convert.ToDateTime(Me.GetFechaForma(Row("FechaInicialPago").ToString)) Then
+                            If Convert.ToDateTime(Row("FechaPago").ToString) < Convert.ToDateTime(If(Re.IsMatch(Row("FechaInicialPago").ToString), Me.GetFechaForma(Row("FechaInicialPago").ToString), Row("FechaInicialPago").ToString)) Then
                                 CadenaError = " Verificar el campo FechaPago del NumEmpleado [" + Row("NumEmpleado").ToString().Trim() + "] el valor " & Row("FechaPago") & " Debe de ser mayor que FechaInicialPago  [" & Row("FechaInicialPago").ToString.Trim & "]"
                                 If IsDBNull(Row("ErrorMessage")) Then Row("ErrorMessage") = CadenaError Else If Not CType(Row("ErrorMessage"), String).Contains(CadenaError) Then Row("ErrorMessage") += CadenaError
                             End If
@@ -932,15 +934,24 @@ Namespace Interfaces
             If tipo Then
                 ' Splitting on a space drops any time part, so "05/03/2024 00:00:00" still gives a
                 ' year of 2024. New DateTime throws ArgumentOutOfRangeException for a day the
-                ' month lacks, such as 31/02/2024, which Exp lets through. That exception is not
-                ' caught in validateFields, so it ends the whole load through the catch in
-                ' LoadExcelFile.
+                ' month lacks, such as 31/02/2024, which Exp lets through. validateFields tests
+                ' FechaPago and FechaInicioRelLaboral with EsFechaValida first and reports such a
+                ' value on the row.
                 fecha = New DateTime(CInt(array(2).Split(" "c)(0)), CInt(array(1).Split(" "c)(0)), CInt(array(0).Split(" "c)(0)))
 
             Else
                 fecha = New DateTime(CInt(array(2).Split(" "c)(0)), CInt(array(0).Split(" "c)(0)), CInt(array(1).Split(" "c)(0)))
             End If
             Return fecha.ToString(Formato)
+        End Function
+
+        Private Function EsFechaValida(ByVal val As String) As Boolean
+            Try
+                Me.GetFechaForma(val)
+                Return True
+            Catch ex As ArgumentOutOfRangeException
+                Return False
+            End Try
         End Function
 
     End Class
