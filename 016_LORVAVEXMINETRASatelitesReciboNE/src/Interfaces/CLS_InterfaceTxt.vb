@@ -27,7 +27,7 @@ Namespace Interfaces
 
                 ' Encoding.Default is the system ANSI code page on .NET Framework, so the file
                 ' must be written in that code page.
-                Dim sr As New StreamReader(txtPath, Encoding.Default)
+                Using sr As New StreamReader(txtPath, Encoding.Default)
                 ' The caller's dataset is replaced before any line is read. If the import fails,
                 ' the caller still holds the new, partly filled dataset.
                 BookDataSet = New CoreFoundation.eBook.BusinessLayer.CLS_BookDataset("eRecibos", "1>2")
@@ -423,6 +423,7 @@ Namespace Interfaces
                     End If
 
                 End If
+                End Using
 
             Catch ex As Exception
                 ' The rethrown message names the last line read, the RFC of the last FE and the
@@ -524,9 +525,9 @@ Namespace Interfaces
         Private Function GetDate(Fecha As String) As Date
             If Not String.IsNullOrEmpty(Fecha) Then
                 Dim dt As Date = CDate(Fecha)
-                ' "/" in a custom format is the culture's date separator. The Split assumes that
-                ' separator is a slash.
-                Dim Substring As String() = dt.ToString("yyyy/MM/dd").Split("/")
+                ' "/" in a custom format is the culture's date separator. The invariant culture
+                ' is used so that separator is always a slash.
+                Dim Substring As String() = dt.ToString("yyyy/MM/dd", System.Globalization.CultureInfo.InvariantCulture).Split("/")
                 dt = New Date(CInt(Substring(0)), CInt(Substring(1)), CInt(Substring(2)))
                 Return dt
             Else
