@@ -33,7 +33,7 @@ Public Class CLS_InterfaceTxt_1
         Try
             ' Encoding.Default is the system ANSI code page, so accented text reads correctly only
             ' if the file was saved in that encoding.
-            Dim sr As System.IO.StreamReader = New System.IO.StreamReader(txtPath, System.Text.Encoding.Default)
+            Using sr As System.IO.StreamReader = New System.IO.StreamReader(txtPath, System.Text.Encoding.Default)
             BookDataSet = New CLS_BookDataset("eRecibos", "1>2")
             Dim myRow As DataRow
             NameFile = txtPath.Split("\"c).Last
@@ -283,9 +283,9 @@ Public Class CLS_InterfaceTxt_1
                     Case "DE"
                         RowIdentifier = Split(0)
                         ' Validatelength accepts a DE line of any length, yet this block reads up
-                        ' to Split(20). A DE line therefore needs the tag plus 20 fields, or the
-                        ' index error aborts the import.
+                        ' to Split(20). Missing trailing fields are treated as blank.
                         If Not Validatelength(Split, GroupCounter, LineCounter) Then Continue While
+                        Split = PadFields(Split, 21)
                         If IsValid(Split(1)) Then
                             Cabecera.Add("EncExtraNumerico1", Val(Split(1)))
                         End If
@@ -352,9 +352,9 @@ Public Class CLS_InterfaceTxt_1
                     Case "DP"
                         RowIdentifier = Split(0)
                         ' Validatelength only requires the tag plus 5 fields, but this block reads
-                        ' up to Split(25). A DP line shorter than the tag plus 25 fields ends in
-                        ' an index error that aborts the import.
+                        ' up to Split(25). Missing trailing fields are treated as blank.
                         If Not Validatelength(Split, GroupCounter, LineCounter) Then Continue While
+                        Split = PadFields(Split, 26)
                         ' Each DP, DD, DI and DH line becomes its own row carrying a full copy of
                         ' the group's header fields.
                         myRow = BookDataSet.HeaderTable.NewRow()
@@ -447,9 +447,10 @@ Public Class CLS_InterfaceTxt_1
                         Detalles = New Hashtable
                     Case "DD"
                         RowIdentifier = Split(0)
-                        ' Same rule as DP: the check allows the tag plus 5 fields, but the reads
-                        ' below go up to Split(25).
+                        ' Same rule as DP: the check allows the tag plus 5 fields, and missing
+                        ' fields up to Split(25) are treated as blank.
                         If Not Validatelength(Split, GroupCounter, LineCounter) Then Continue While
+                        Split = PadFields(Split, 26)
 
                         myRow = BookDataSet.HeaderTable.NewRow()
 
@@ -604,6 +605,7 @@ Public Class CLS_InterfaceTxt_1
 
                 End If
             End If
+            End Using
 
         Catch ex As Exception
             ' The original exception type is lost; its message and stack trace are folded into the
@@ -733,7 +735,7 @@ Public Class CLS_InterfaceTxt_1
             Dim myDate As Date = CDate(Fecha)
             Dim parts() As String
             Dim newDate As String
-            newDate = myDate.ToString("yyyy/MM/dd")
+            newDate = myDate.ToString("yyyy/MM/dd", System.Globalization.CultureInfo.InvariantCulture)
             parts = newDate.Split("/"c)
             myDate = New Date(CInt(parts(0)), CInt(parts(1)), CInt(parts(2)))
             Return myDate
@@ -844,6 +846,15 @@ Public Class CLS_InterfaceTxt_1
         End If
 
         Return autocompleted
+    End Function
+
+    Private Function PadFields(Fields() As String, Count As Integer) As String()
+        If Fields.Length >= Count Then Return Fields
+        Dim padded(Count - 1) As String
+        For i As Integer = 0 To Count - 1
+            padded(i) = If(i < Fields.Length, Fields(i), String.Empty)
+        Next
+        Return padded
     End Function
     ''' <summary>
     ''' Counts include the tag, so FE needs 25 elements for its 24 fields. Known tags return True or
