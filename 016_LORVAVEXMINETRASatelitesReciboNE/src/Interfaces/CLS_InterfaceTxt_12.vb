@@ -135,7 +135,7 @@ Namespace Interfaces
                 ' Encoding.Default decodes with the machine's ANSI code page rather than UTF-8.
                 ' Accented characters in a UTF-8 file therefore arrive as other characters before
                 ' the cleaning below.
-                Dim sr As New StreamReader(txtPath, Encoding.Default)
+                Using sr As New StreamReader(txtPath, Encoding.Default)
 
                 ' Whatever dataset the caller passed in is replaced here, and the caller gets the
                 ' new dataset through the ByRef parameter.
@@ -413,6 +413,7 @@ Namespace Interfaces
                             RegistroDetalle = Split(0)
 
                             If Not Validatelength(Split, GroupCounter, LineCounter) Then Continue While
+                            Split = PadFields(Split, 28)
 
                             ' Each detail row is a new row of the same table and takes every
                             ' header value of the current group through FillRow.
@@ -474,6 +475,7 @@ Namespace Interfaces
 
                             Row = BookDataSet.HeaderTable.NewRow()
                             If Split.Length > 5 Then
+                                Split = PadFields(Split, 25)
 
                                 ' Unlike DP, the DD extras are kept as text here; FillRow converts
                                 ' them with Val when it writes the row.
@@ -520,6 +522,7 @@ Namespace Interfaces
                             RegistroDetalle = Split(0)
 
                             If Not Validatelength(Split, GroupCounter, LineCounter) Then Continue While
+                            Split = PadFields(Split, 32)
 
 
                             Row = BookDataSet.HeaderTable.NewRow()
@@ -557,7 +560,7 @@ Namespace Interfaces
 
                             End If
 
-                            FillRow(Row, Hashtable, unCorteId)
+                            FillRow(Row, Hashtable, HashTableDetalle, unCorteId)
                             Row("DiasHorasExtra") = IIf(String.IsNullOrWhiteSpace(Split(28).Trim()), DBNull.Value, Split(28))
                             ' The overtime type is padded to two digits and checked against its
                             ' catalog. Hours and days are stored as raw text; only the paid amount
@@ -566,6 +569,7 @@ Namespace Interfaces
                             Row("HorasExtra") = IIf(String.IsNullOrWhiteSpace(Split(30).Trim()), DBNull.Value, Split(30))
                             Row("ImportePagadoHorasExtra") = IIf(String.IsNullOrWhiteSpace(Split(31).Trim()), DBNull.Value, Val(Split(31)))
                             BookDataSet.HeaderTable.Rows.Add(Row)
+                            HashTableDetalle = New Hashtable
 
                         Case "DI"
 
@@ -576,6 +580,7 @@ Namespace Interfaces
 
                             Row = BookDataSet.HeaderTable.NewRow()
                             If Split.Length > 5 Then
+                                Split = PadFields(Split, 31)
 
                                 '-- Validar y Agregar el campo TipoPercepcion_Deduccion
                                 If (IsValid(Split(1))) Then : Row("TipoPercepcion_Deduccion") = IIf(Split(1) = "014", ValidateField(Split(1).Trim, "TipoPercepcion", Split), ValidateField(Split(1).Trim, "TipoDeduccion", Split)) : Else : ErroMessage = $"{ErroMessage} (El campo TipoPercepcion_Deduccion del RFC {RFC} en el grupo {GroupCounter} es obligatorio)" & vbCrLf : End If
@@ -611,13 +616,13 @@ Namespace Interfaces
 
                                 End If
 
-                                FillRow(Row, Hashtable, unCorteId)
+                                FillRow(Row, Hashtable, HashTableDetalle, unCorteId)
 
                                 ' In the long layout, fields 28 to 30 hold the days, type and
                                 ' discount, each checked against this row's type code.
-                                Row("DiasIncapacidad") = ValidateField(Split(28).Trim, "DiasIncapacidad", Split, Row("TipoPercepcion_Deduccion"))
-                                Row("TipoIncapacidad") = ValidateField(Split(29).Trim, "TipoIncapacidad", Split, Row("TipoPercepcion_Deduccion"))
-                                Row("DescuentoIncapacidad") = ValidateField(Split(30).Trim, "DescuentoIncapacidad", Split, Row("TipoPercepcion_Deduccion"))
+                                Row("DiasIncapacidad") = ValidateField(Split(28).Trim, "DiasIncapacidad", Split, Row("TipoPercepcion_Deduccion").ToString())
+                                Row("TipoIncapacidad") = ValidateField(Split(29).Trim, "TipoIncapacidad", Split, Row("TipoPercepcion_Deduccion").ToString())
+                                Row("DescuentoIncapacidad") = ValidateField(Split(30).Trim, "DescuentoIncapacidad", Split, Row("TipoPercepcion_Deduccion").ToString())
 
                             Else
 
@@ -629,13 +634,14 @@ Namespace Interfaces
                                 Row("Concepto") = "INCAPACIDAD"
                                 Row("ImporteExento") = IIf(String.IsNullOrWhiteSpace(Split(4).Trim()), DBNull.Value, Val(Split(4)))
                                 Row("TipoMovimiento") = "I"
-                                Row("DiasIncapacidad") = ValidateField(Split(2).Trim, "DiasIncapacidad", Split, Row("TipoPercepcion_Deduccion"))
-                                Row("TipoIncapacidad") = ValidateField(Split(3).Trim, "TipoIncapacidad", Split, Row("TipoPercepcion_Deduccion"))
-                                Row("DescuentoIncapacidad") = ValidateField(Split(4).Trim, "DescuentoIncapacidad", Split, Row("TipoPercepcion_Deduccion"))
+                                Row("DiasIncapacidad") = ValidateField(Split(2).Trim, "DiasIncapacidad", Split, Row("TipoPercepcion_Deduccion").ToString())
+                                Row("TipoIncapacidad") = ValidateField(Split(3).Trim, "TipoIncapacidad", Split, Row("TipoPercepcion_Deduccion").ToString())
+                                Row("DescuentoIncapacidad") = ValidateField(Split(4).Trim, "DescuentoIncapacidad", Split, Row("TipoPercepcion_Deduccion").ToString())
                                 FillRow(Row, Hashtable, unCorteId)
 
                             End If
                             BookDataSet.HeaderTable.Rows.Add(Row)
+                            HashTableDetalle = New Hashtable
 
                         Case "DS"
 
@@ -648,6 +654,7 @@ Namespace Interfaces
                             ' fields 1 to 5, Det* values in 8 to 27, and separation amounts in 28
                             ' to 32.
                             If Split.Length > 6 Then
+                                Split = PadFields(Split, 33)
                                 If IsValid(Split(1)) Then : Row("TipoPercepcion_Deduccion") = ValidateField(Split(1).Trim, "TipoPercepcion", Split) : Else : ErroMessage = $"{ErroMessage} (El campo TipoPercepcion_Deduccion del RFC {RFC} en el grupo {GroupCounter} es obligatorio)" & vbCrLf : End If
                                 Row("Clave") = ValidateField(Split(2).Trim, "Clave", Split)
                                 Row("Concepto") = Split(3).Trim()
@@ -682,7 +689,7 @@ Namespace Interfaces
 
                                 End If
 
-                                FillRow(Row, Hashtable, unCorteId)
+                                FillRow(Row, Hashtable, HashTableDetalle, unCorteId)
 
                                 Row("SepTotalPagado") = IIf(String.IsNullOrWhiteSpace(Split(28).Trim()), DBNull.Value, Val(Split(28)))
                                 Row("SepNumAniosServicio") = IIf(String.IsNullOrWhiteSpace(Split(29).Trim()), DBNull.Value, Val(Split(29)))
@@ -704,6 +711,7 @@ Namespace Interfaces
                             End If
 
                             BookDataSet.HeaderTable.Rows.Add(Row)
+                            HashTableDetalle = New Hashtable
 
                         Case "DJ"
 
@@ -737,11 +745,11 @@ Namespace Interfaces
                             ' TipoOtroPago as context, so a type of "2" is compared as "002".
                             Row("TipoOtroPago") = ValidateField(Split(1).Trim, "TipoOtroPago", Split)
                             Row("OtroPagoClave") = ValidateField(Split(2).Trim, "OtroPagoClave", Split)
-                            Row("OtroPagoConcepto") = ValidateField(Split(3).Trim, "OtroPagoConcepto", Split, Row("TipoOtroPago"))
-                            Row("OtroPagoImporte") = ValidateField(Split(4).Trim, "OtroPagoImporte", Split, Row("TipoOtroPago"))
-                            Row("OtroPagoSubsidioCausado") = ValidateField(Split(5).Trim, "OtroPagoSubsidioCausado", Split, Row("TipoOtroPago"))
-                            Row("CompensacionSaldoAFavor") = ValidateField(Split(6).Trim, "CompensacionSaldoAFavor", Split, Row("TipoOtroPago"))
-                            Row("CompensacionAnio") = ValidateField(Split(7).Trim, "CompensacionAnio", Split, Row("TipoOtroPago"))
+                            Row("OtroPagoConcepto") = ValidateField(Split(3).Trim, "OtroPagoConcepto", Split, Row("TipoOtroPago").ToString())
+                            Row("OtroPagoImporte") = ValidateField(Split(4).Trim, "OtroPagoImporte", Split, Row("TipoOtroPago").ToString())
+                            Row("OtroPagoSubsidioCausado") = ValidateField(Split(5).Trim, "OtroPagoSubsidioCausado", Split, Row("TipoOtroPago").ToString())
+                            Row("CompensacionSaldoAFavor") = ValidateField(Split(6).Trim, "CompensacionSaldoAFavor", Split, Row("TipoOtroPago").ToString())
+                            Row("CompensacionAnio") = ValidateField(Split(7).Trim, "CompensacionAnio", Split, Row("TipoOtroPago").ToString())
                             Row("CompensacionRemanenteSalFav") = IIf(String.IsNullOrWhiteSpace(Split(8).Trim()), DBNull.Value, Val(Split(8)))
                             Row("TipoMovimiento") = "O"
                             BookDataSet.HeaderTable.Rows.Add(Row)
@@ -805,6 +813,7 @@ Namespace Interfaces
 
                 End If
 
+                End Using
 
             Catch ex As Exception
 
@@ -983,13 +992,26 @@ Namespace Interfaces
 
             If (Not String.IsNullOrEmpty(Fecha)) Then
                 Dim dateFormat As DateTime = CDate(Fecha)
-                Dim fcha As String() = dateFormat.ToString("yyyy/MM/dd").Split("/"c)
+                Dim fcha As String() = dateFormat.ToString("yyyy/MM/dd", System.Globalization.CultureInfo.InvariantCulture).Split("/"c)
                 dateFormat = New DateTime(CInt(fcha(0)), CInt(fcha(1)), CInt(fcha(2)))
 
 
                 Return dateFormat
             End If
             Return Nothing
+        End Function
+
+        ''' <summary>
+        ''' Returns the fields padded with empty strings up to Count, so absent trailing fields
+        ''' read as blank.
+        ''' </summary>
+        Private Function PadFields(ByVal Fields() As String, ByVal Count As Integer) As String()
+            If Fields.Length >= Count Then Return Fields
+            Dim padded(Count - 1) As String
+            For i As Integer = 0 To Count - 1
+                padded(i) = If(i < Fields.Length, Fields(i), String.Empty)
+            Next
+            Return padded
         End Function
 
         ''' <summary>
@@ -1374,16 +1396,15 @@ Namespace Interfaces
                         If Value.Length < 10 Then
                             Return AjustaCaracteres(Value, 11)
                         ElseIf Value.Length = 10 OrElse Value.Length = 11 OrElse Value.Length = 15 OrElse Value.Length = 16 OrElse Value.Length = 18 Then
+                            If Value.ToString().Trim().Length = 18 AndAlso Not (New CLS_Banco().EsDigitoVerificadorClabeCorrecto(Value.ToString().Trim().ToCharArray())) Then
+
+                                ErroMessage = $"{ErroMessage} (Verificar el campo CuentaBancaria del NumEmpleado [" & NumEmpleado & "] el dígito de control de la CLABE es incorrecto.)" & vbCrLf & " "
+
+                            End If
                             Return Value
                         Else
                             ErroMessage = $"{ErroMessage} (Verificar el campo CuentaBancaria del NumEmpleado [" & NumEmpleado & "] la longitud del valor " & Value & " debe ser de 11, 15, 16 o 18 digitos.)" & vbCrLf & " "
                         End If
-                    End If
-
-                    If Value.ToString().Trim().Length = 18 AndAlso Not (New CLS_Banco().EsDigitoVerificadorClabeCorrecto(Value.ToString().Trim().ToCharArray())) Then
-
-                        ErroMessage = "Verificar el campo CuentaBancaria del NumEmpleado [" & NumEmpleado & "] el dígito de control de la CLABE es incorrecto. "
-
                     End If
 
                 Case "CLABE"
