@@ -169,15 +169,17 @@ Namespace Interfaces
 
                 Row("Rfc") = Comprobante.Receptor.rfc
                 Row("RazonSocial") = Comprobante.Receptor.nombre
-                Row("Calle") = Comprobante.Receptor.Domicilio.calle
-                Row("NoExterior") = Comprobante.Receptor.Domicilio.noExterior
-                Row("NoInterior") = Comprobante.Receptor.Domicilio.noInterior
-                Row("Referencia") = Comprobante.Receptor.Domicilio.referencia
-                Row("Colonia") = Comprobante.Receptor.Domicilio.colonia
-                Row("Localidad") = Comprobante.Receptor.Domicilio.localidad
-                Row("Estado") = Comprobante.Receptor.Domicilio.estado
-                Row("Pais") = Comprobante.Receptor.Domicilio.pais
-                Row("CodigoPostal") = Comprobante.Receptor.Domicilio.codigoPostal
+                If Not Comprobante.Receptor.Domicilio Is Nothing Then
+                    Row("Calle") = Comprobante.Receptor.Domicilio.calle
+                    Row("NoExterior") = Comprobante.Receptor.Domicilio.noExterior
+                    Row("NoInterior") = Comprobante.Receptor.Domicilio.noInterior
+                    Row("Referencia") = Comprobante.Receptor.Domicilio.referencia
+                    Row("Colonia") = Comprobante.Receptor.Domicilio.colonia
+                    Row("Localidad") = Comprobante.Receptor.Domicilio.localidad
+                    Row("Estado") = Comprobante.Receptor.Domicilio.estado
+                    Row("Pais") = Comprobante.Receptor.Domicilio.pais
+                    Row("CodigoPostal") = Comprobante.Receptor.Domicilio.codigoPostal
+                End If
                 Row("Email") = ""
 
                 Row("Subtotal") = Comprobante.subTotal
@@ -188,21 +190,31 @@ Namespace Interfaces
                 ' Only the first Nomina row is read, so every concept row of a receipt carries the
                 ' same employee data. Attributes read here without a Columns.Contains check must
                 ' be present in the XML, or the indexer throws.
-                Row("RegistroPatronal") = Me.GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("RegistroPatronal"))
+                If ComprobanteDataset.Tables("Nomina").Columns.Contains("RegistroPatronal") Then
+                    Row("RegistroPatronal") = Me.GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("RegistroPatronal"))
+                End If
                 Row("NumEmpleado") = Me.GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("NumEmpleado"))
                 Row("CURP") = Me.GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("CURP"))
                 Row("TipoRegimen") = Me.GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("TipoRegimen"))
-                Row("NumSeguridadSocial") = Me.GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("NumSeguridadSocial"))
+                If ComprobanteDataset.Tables("Nomina").Columns.Contains("NumSeguridadSocial") Then
+                    Row("NumSeguridadSocial") = Me.GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("NumSeguridadSocial"))
+                End If
                 Row("FechaPago") = Me.GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("FechaPago"))
                 Row("FechaInicialPago") = Me.GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("FechaInicialPago"))
                 Row("FechaFinalPago") = Me.GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("FechaFinalPago"))
                 Row("NumDiasPagados") = Me.GetDecimalValue(ComprobanteDataset.Tables("Nomina").Rows(0)("NumDiasPagados"))
-                Row("Departamento") = Me.GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("Departamento"))
+                If ComprobanteDataset.Tables("Nomina").Columns.Contains("Departamento") Then
+                    Row("Departamento") = Me.GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("Departamento"))
+                End If
                 Row("CLABE") = ""
                 Row("Banco") = ""
-                Row("FechaInicioRelLaboral") = Me.GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("FechaInicioRelLaboral"))
+                If ComprobanteDataset.Tables("Nomina").Columns.Contains("FechaInicioRelLaboral") Then
+                    Row("FechaInicioRelLaboral") = Me.GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("FechaInicioRelLaboral"))
+                End If
                 Row("Antiguedad") = 0
-                Row("Puesto") = Me.GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("Puesto"))
+                If ComprobanteDataset.Tables("Nomina").Columns.Contains("Puesto") Then
+                    Row("Puesto") = Me.GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("Puesto"))
+                End If
                 If ComprobanteDataset.Tables("Nomina").Columns.Contains("TipoContrato") Then
                     Row("TipoContrato") = Me.GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("TipoContrato"))
                 End If
@@ -311,6 +323,10 @@ Namespace Interfaces
                     If BitacoraId > 0 Then
                         Dim oDatasetBook As New CLS_BookDataset("eRecibos", "1>2")
 
+                        If Not dt.Columns.Contains("ErrorMessage") Then
+                            dt.Columns.Add("ErrorMessage", GetType(String)).SetOrdinal(0)
+                        End If
+
                         For Each Row As DataRow In dt.Rows
                             If Me.ValidateRow(Row) Then
                                 Dim BookRow As DataRow = oDatasetBook.HeaderTable.NewRow
@@ -380,7 +396,11 @@ Namespace Interfaces
 
                                             ' validateFields can rewrite the value, for example by
                                             ' padding, so it must run before the copy below.
+                                            Dim strErrorPrevio As String = Row("ErrorMessage").ToString
                                             validateFields(Row, Column.ColumnName)
+                                            If Row("ErrorMessage").ToString.Length > strErrorPrevio.Length Then
+                                                BookRow.Item("ErrorMessage") = String.Format("{0}{1}", BookRow.Item("ErrorMessage"), Row("ErrorMessage").ToString.Substring(strErrorPrevio.Length))
+                                            End If
 
                                         End If
 
