@@ -110,10 +110,12 @@ Public Class Form2
 
         'Function que sube información a la tabla Conceptos Adicionales (dbTRABNOMI_ACT) ó Control y Respaldo de la Nómina (dtREVERSA_NOM)
 
+        Dim Data As CLS_CapaDeDatos = Nothing
+
         Try
             Me.Cursor = Cursors.WaitCursor
 
-            Dim Data As New CLS_CapaDeDatos(Application.StartupPath & "\Config.xml")
+            Data = New CLS_CapaDeDatos(Application.StartupPath & "\Config.xml")
             Dim dsTR As New DataSet("ds")
             Dim dtTrab As DataTable
             Dim Fila, FilaC As DataRow
@@ -340,6 +342,9 @@ Public Class Form2
 
         Catch ex As Exception
             MessageBox.Show("Error función btnexportar_Click: " & ex.Message, "Error", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Hand)
+            If Data IsNot Nothing AndAlso Data.Connection IsNot Nothing Then
+                Data.Connection.Close()
+            End If
         End Try
 
         ' This runs on both paths, so the wait cursor is always restored.
