@@ -149,8 +149,8 @@ Public Class Form22
                     rowsTrabNomi = dtTrabNomi.Select("CLAVE_TRABAJADOR = '" & rowTrab("Clave").ToString.Trim & "' AND CLAVE_CONCEPTO = '" & row("ClaveConcepto").ToString.Trim & "' AND clave_empresa = '" & CveEmpresa.Trim & "' and clave_periodo = '" & Periodo.Trim & "'")
                     If rowsTrabNomi.Length > 0 Then
 
-                        _scrip = "UPDATE " & TablaDestino.Trim & " SET calculado = '" & _Capturado & "', cap1 = " & row("Cap1") & ", cap2 = " & row("Cap2") & ", cap3 = " & row("Cap3") & ", total = " & row("Total") & ", capturado = 1, estatus = '', saldo = 0, id_prestamo = 0 " & _
-                                 "WHERE CLAVE_TRABAJADOR = '" & rowTrab("Clave").trim & "' AND CLAVE_CONCEPTO = '" & row("ClaveConcepto").trim & "' AND clave_empresa = '" & CveEmpresa.Trim & "' and clave_periodo = '" & Periodo.Trim & "'"
+                        _scrip = "UPDATE " & TablaDestino.Trim & " SET calculado = '" & _Capturado & "', cap1 = " & SqlNum(row("Cap1")) & ", cap2 = " & SqlNum(row("Cap2")) & ", cap3 = " & SqlNum(row("Cap3")) & ", total = " & SqlNum(row("Total")) & ", capturado = 1, estatus = '', saldo = 0, id_prestamo = 0 " & _
+                                 "WHERE CLAVE_TRABAJADOR = '" & SqlTxt(rowTrab("Clave")) & "' AND CLAVE_CONCEPTO = '" & SqlTxt(row("ClaveConcepto")) & "' AND clave_empresa = '" & CveEmpresa.Trim & "' and clave_periodo = '" & Periodo.Trim & "'"
 
                         _descripcion = "MIGRACION PERCDEDUC, Operacion: ACTUALIZAR "
 
@@ -158,10 +158,10 @@ Public Class Form22
 
                         If TablaDestino.Trim = "dtREVERSA_NOM" Then
                             _scrip = "INSERT INTO " & TablaDestino.Trim & " (CLAVE_PERIODO, CLAVE_TRABAJADOR, CLAVE_CONCEPTO, cap1, cap2, cap3, total, capturado, estatus, saldo, id_prestamo, clave_empresa, exento) " & _
-                                     "VALUES ('" & Periodo.Trim & "', '" & rowTrab("Clave").trim & "', '" & row("ClaveConcepto").trim & "', " & row("Cap1") & ", " & row("Cap2") & ", " & row("Cap3") & ", " & row("Total") & ", 1, '', 0, 0, '" & CveEmpresa.Trim & "',0)"
+                                     "VALUES ('" & Periodo.Trim & "', '" & SqlTxt(rowTrab("Clave")) & "', '" & SqlTxt(row("ClaveConcepto")) & "', " & SqlNum(row("Cap1")) & ", " & SqlNum(row("Cap2")) & ", " & SqlNum(row("Cap3")) & ", " & SqlNum(row("Total")) & ", 1, '', 0, 0, '" & CveEmpresa.Trim & "',0)"
                         Else
                             _scrip = "INSERT INTO " & TablaDestino.Trim & " (CLAVE_PERIODO, CLAVE_TRABAJADOR, CLAVE_CONCEPTO, cap1, cap2, cap3, total, capturado, estatus, saldo, id_prestamo, clave_empresa, calculado, exento) " & _
-                                     "VALUES ('" & Periodo.Trim & "', '" & rowTrab("Clave").trim & "', '" & row("ClaveConcepto").trim & "', " & row("Cap1") & ", " & row("Cap2") & ", " & row("Cap3") & ", " & row("Total") & ", 1, '', 0, 0, '" & CveEmpresa.Trim & "','" & _Capturado & "',0)"
+                                     "VALUES ('" & Periodo.Trim & "', '" & SqlTxt(rowTrab("Clave")) & "', '" & SqlTxt(row("ClaveConcepto")) & "', " & SqlNum(row("Cap1")) & ", " & SqlNum(row("Cap2")) & ", " & SqlNum(row("Cap3")) & ", " & SqlNum(row("Total")) & ", 1, '', 0, 0, '" & CveEmpresa.Trim & "','" & _Capturado & "',0)"
                         End If
 
                         _descripcion = "MIGRACION PERCDEDUC, Operacion: INSERTAR "
@@ -198,12 +198,12 @@ Public Class Form22
 
                         If rowsConFijos.Length > 0 Then
                             _descripcion = "MIGRACION PERCDEDUC, Conceptos Fijos: ACTUALIZA "
-                            _scrip = "UPDATE dbNOMCAPTURAS SET CAP1 = " & row("Cap1") & ", CAP2 = " & row("Cap2") & ", CAP3 = " & row("Cap3") & _
-                                     " WHERE (CLAVE_EMPRESA = '" & CveEmpresa.Trim & "') AND (CLAVE_TRABAJADOR = '" & rowTrab("Clave").trim & "') AND (CLAVE_CONCEPTO = '" & row("ClaveConcepto").trim & "')"
+                            _scrip = "UPDATE dbNOMCAPTURAS SET CAP1 = " & SqlNum(row("Cap1")) & ", CAP2 = " & SqlNum(row("Cap2")) & ", CAP3 = " & SqlNum(row("Cap3")) & _
+                                     " WHERE (CLAVE_EMPRESA = '" & CveEmpresa.Trim & "') AND (CLAVE_TRABAJADOR = '" & SqlTxt(rowTrab("Clave")) & "') AND (CLAVE_CONCEPTO = '" & SqlTxt(row("ClaveConcepto")) & "')"
                         Else
                             _descripcion = "MIGRACION PERCDEDUC, Conceptos Fijos: INSERTAR "
                             _scrip = "INSERT INTO dbNOMCAPTURAS (CLAVE_EMPRESA, CLAVE_TRABAJADOR, CLAVE_CONCEPTO, cap1, cap2, cap3) " & _
-                                      "VALUES ('" & CveEmpresa.Trim & "', '" & rowTrab("Clave").trim & "', '" & row("ClaveConcepto").trim & "', " & row("Cap1") & ", " & row("Cap2") & ", " & row("Cap3") & ")"
+                                      "VALUES ('" & CveEmpresa.Trim & "', '" & SqlTxt(rowTrab("Clave")) & "', '" & SqlTxt(row("ClaveConcepto")) & "', " & SqlNum(row("Cap1")) & ", " & SqlNum(row("Cap2")) & ", " & SqlNum(row("Cap3")) & ")"
                         End If
                         LORVAVEX.ESPIRIT.CLS_CATALOGOS.AfectaCargaMPD(_scrip.Trim)
 
@@ -262,6 +262,14 @@ Public Class Form22
 
         Return dtEnviar
 
+    End Function
+
+    Private Function SqlTxt(ByVal valor As Object) As String
+        Return Convert.ToString(valor).Trim.Replace("'", "''")
+    End Function
+
+    Private Function SqlNum(ByVal valor As Object) As String
+        Return Convert.ToDecimal(valor).ToString(System.Globalization.CultureInfo.InvariantCulture)
     End Function
 
     Private Sub CreaBitacora()
