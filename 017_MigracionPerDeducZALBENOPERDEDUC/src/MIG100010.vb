@@ -180,6 +180,7 @@ Public Class MIG100010
     End Sub
 
     Private Sub btnexportar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnexportar.Click
+        Try
         If dtE.Rows.Count > 0 Then
             If MessageBox.Show("Existen errores en la captura ¿Desea continuar?", "Error", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = DialogResult.Yes Then
                 Exportar()
@@ -191,6 +192,9 @@ Public Class MIG100010
         Else
             Exportar()
         End If
+        Catch ex As Exception
+            MessageBox.Show(ex.Message)
+        End Try
 
     End Sub
 
