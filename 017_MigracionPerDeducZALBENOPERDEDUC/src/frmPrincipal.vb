@@ -83,6 +83,7 @@ Partial Public Class frmPrincipal
             ' one.
             dt.Clear()
             dtE.Clear()
+            inactivos = 0
 
             BD = New CLS_CapaDeDatos(Application.StartupPath & "\Config.xml")
 
@@ -226,7 +227,7 @@ Partial Public Class frmPrincipal
                                 If dr.Item(2) > CDbl(_TopeCap1) Then
                                     lExiste = True
                                     drE = dtE.NewRow
-                                    drE.Item("Clave Empleado") = drMA(0).Item("cve107")
+                                    drE.Item("Clave Empleado") = dtR.Item("ClaveEmpleado")
                                     drE.Item("Clave Concepto") = dr.Item(1)
                                     drE.Item("Error") = "Valor rebasa el tope permitido"
                                     dtE.Rows.Add(drE)
@@ -236,7 +237,7 @@ Partial Public Class frmPrincipal
                                 If dr.Item(3) > CDbl(_TopeCap2) Then
                                     lExiste = True
                                     drE = dtE.NewRow
-                                    drE.Item("Clave Empleado") = drMA(0).Item("cve107")
+                                    drE.Item("Clave Empleado") = dtR.Item("ClaveEmpleado")
                                     drE.Item("Clave Concepto") = dr.Item(1)
                                     drE.Item("Error") = "Valor rebasa el tope permitido"
                                     dtE.Rows.Add(drE)
@@ -246,7 +247,7 @@ Partial Public Class frmPrincipal
                                 If dr.Item(4) > CDbl(_TopeCap3) Then
                                     lExiste = True
                                     drE = dtE.NewRow
-                                    drE.Item("Clave Empleado") = drMA(0).Item("cve107")
+                                    drE.Item("Clave Empleado") = dtR.Item("ClaveEmpleado")
                                     drE.Item("Clave Concepto") = dr.Item(1)
                                     drE.Item("Error") = "Valor rebasa el tope permitido"
                                     dtE.Rows.Add(drE)
@@ -256,7 +257,7 @@ Partial Public Class frmPrincipal
                         Else
                             lExiste = True
                             drE = dtE.NewRow
-                            drE.Item("Clave Empleado") = drMA(0).Item("cve107")
+                            drE.Item("Clave Empleado") = dtR.Item("ClaveEmpleado")
                             drE.Item("Clave Concepto") = dr.Item(1)
                             drE.Item("Error") = "No existe el concepto o no esta vigente"
                             dtE.Rows.Add(drE)
@@ -275,7 +276,11 @@ Partial Public Class frmPrincipal
                                 lExiste = True
                                 drE = dtE.NewRow
                                 drE.Item("Clave Empleado") = dr.Item(0)
-                                drE.Item("Clave Concepto") = drCO(0).Item("cve93")
+                                If drCO.Length > 0 Then
+                                    drE.Item("Clave Concepto") = drCO(0).Item("cve93")
+                                Else
+                                    drE.Item("Clave Concepto") = dr.Item(1)
+                                End If
                                 drE.Item("Error") = "Total debe ser diferente de Cero"
                                 dtE.Rows.Add(drE)
                             End If
@@ -321,6 +326,7 @@ Partial Public Class frmPrincipal
                 Dim f3 As New Form3
                 f3.dtE = dtE
                 f3.ShowDialog()
+                f3.Dispose()
             Else
                 btnexportar.Enabled = True
 
@@ -687,7 +693,7 @@ Partial Public Class frmPrincipal
         txtarchivo.Enabled = Not Valor
         btnbuscar.Enabled = Not Valor
         btnAceptar.Enabled = Not Valor
-        btnexportar.Enabled = Not Valor
+        btnexportar.Enabled = False
         If Valor Then
             MessageBox.Show("Pantalla Bloqueada por el Administrador.", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End If
