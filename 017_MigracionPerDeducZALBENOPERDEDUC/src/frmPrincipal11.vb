@@ -18,8 +18,8 @@ Public Class frmPrincipal11
 
     Private TableStyle1 As New DataGridTableStyle
     ''' <summary>
-    ''' Counts rows for workers flagged "NO" in cve343 during a regular "Nomina" process. Nothing
-    ''' here resets it, so the count builds up across every file opened while the form is alive.
+    ''' Counts rows for workers flagged "NO" in cve343 during a regular "Nomina" process. It is
+    ''' reset at the start of each load, so it only counts rows of the file last opened.
     ''' </summary>
     Private inactivos As Integer = 0
 
@@ -98,6 +98,7 @@ Public Class frmPrincipal11
                 ' processed.
                 dt.Clear()
                 dtE.Clear()
+                inactivos = 0
 
                 dtdbENC49 = LORVAVEX.ESPIRIT.CLS_CATALOGOS.GetCatalogoConceptosMPD 'CATALOGO DE CONCEPTOS MPD
                 If chkActivos.Checked = True Then
@@ -164,14 +165,9 @@ Public Class frmPrincipal11
                                     'Concepto Duplicado
                                     '********************
                                     cargo = False
-                                    ' When the pair already exists, the sheet amounts are added to
-                                    ' the row already in dt. For example, Cap1 100 plus 50 gives
-                                    ' 150. The same pair is also logged to dtE below, and no new
-                                    ' row is added.
-                                    drTrab2(0)("Cap1") += drExcel.Item(2)
-                                    drTrab2(0)("Cap2") += drExcel.Item(3)
-                                    drTrab2(0)("Cap3") += drExcel.Item(4)
-                                    drTrab2(0)("Total") += drExcel.Item(5)
+                                    ' When the pair already exists, the row already in dt is kept
+                                    ' as it is. The same pair is also logged to dtE below, and no
+                                    ' new row is added.
                                 End If
                                 drTrab3 = dt.Select("ClaveConcepto = '" & drC(0).Item("cve93").ToString.Trim & "' AND ClaveTrabajador = '" & drTrab(0).Item("cve107").ToString.Trim & "'")
                                 If drTrab3.Length > 0 Then
@@ -222,7 +218,7 @@ Public Class frmPrincipal11
                                         If drExcel.Item(2) > _TopeCap1 Then
                                             bErr = True
                                             dr = dtE.NewRow
-                                            dr("Clave Empleado") = drTrab(0).Item("cve107")
+                                            dr("Clave Empleado") = drT("ClaveTrabajador")
                                             ' Limit errors report the concept exactly as typed in
                                             ' the sheet, which may be the cross reference, not
                                             ' cve93.
@@ -235,7 +231,7 @@ Public Class frmPrincipal11
                                         If drExcel.Item(3) > _TopeCap2 Then
                                             bErr = True
                                             dr = dtE.NewRow
-                                            dr("Clave Empleado") = drTrab(0).Item("cve107")
+                                            dr("Clave Empleado") = drT("ClaveTrabajador")
                                             dr("Clave Concepto") = drExcel.Item(1)
                                             dr("Error") = "Valor rebasa el tope permitido"
                                             dtE.Rows.Add(dr)
@@ -245,7 +241,7 @@ Public Class frmPrincipal11
                                         If drExcel.Item(4) > _TopeCap3 Then
                                             bErr = True
                                             dr = dtE.NewRow
-                                            dr("Clave Empleado") = drTrab(0).Item("cve107")
+                                            dr("Clave Empleado") = drT("ClaveTrabajador")
                                             dr("Clave Concepto") = drExcel.Item(1)
                                             dr("Error") = "Valor rebasa el tope permitido"
                                             dtE.Rows.Add(dr)
@@ -254,7 +250,7 @@ Public Class frmPrincipal11
                                 Else
                                     bErr = True
                                     dr = dtE.NewRow
-                                    dr("Clave Empleado") = drTrab(0).Item("cve107")
+                                    dr("Clave Empleado") = drT("ClaveTrabajador")
                                     dr("Clave Concepto") = drExcel.Item(1)
                                     dr("Error") = "No existe el concepto o no esta vigente"
                                     dtE.Rows.Add(dr)
@@ -277,7 +273,7 @@ Public Class frmPrincipal11
                                         bErr = True
                                         dr = dtE.NewRow
                                         dr("Clave Empleado") = drExcel.Item(0)
-                                        dr("Clave Concepto") = drC(0).Item("cve93")
+                                        dr("Clave Concepto") = If(drC.Length > 0, drC(0).Item("cve93"), drExcel.Item(1))
                                         dr("Error") = "Total debe ser diferente de Cero"
                                         dtE.Rows.Add(dr)
                                     End If
@@ -324,6 +320,7 @@ Public Class frmPrincipal11
                     Dim frm As New Form3
                     frm.dtE = dtE
                     frm.ShowDialog()
+                    frm.Dispose()
                 Else
                     btnexportar.Enabled = True
                 End If
@@ -662,7 +659,7 @@ Public Class frmPrincipal11
         Me.txtarchivo.Enabled = Not isBlock
         Me.btnbuscar.Enabled = Not isBlock
         Me.btnAceptar.Enabled = Not isBlock
-        Me.btnexportar.Enabled = Not isBlock
+        Me.btnexportar.Enabled = False
 
         If isBlock Then
             MessageBox.Show("Pantalla Bloqueada por el Administrador.", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
