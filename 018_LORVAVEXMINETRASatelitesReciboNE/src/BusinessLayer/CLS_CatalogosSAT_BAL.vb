@@ -127,6 +127,7 @@ Public Class CLS_CatalogosSAT_BAL
             SaveCatalogue("SATRiesgoPuesto", TRiesgoPuestoSAT.GetData())
 
         Catch ex As Exception
+            If _Forms Then DevExpress.XtraSplashScreen.SplashScreenManager.CloseForm(False)
             ' Only the message is kept; the inner exception's type and stack trace are not passed
             ' on.
             Throw New Exception(String.Format("GetCatalogueSAT:{0}", ex.Message))
@@ -144,9 +145,9 @@ Public Class CLS_CatalogosSAT_BAL
             }
 
             Dim CVE_BLOQ = dalMAESTRA.GetBookIdbyTableName(BookName)
-            ' The short date string must read as dd/MM/yyyy, or ParseExact throws. That exception
-            ' happens before truncation, so the table is left untouched.
-            Dim FHA_ALTA As String = Date.ParseExact(Date.Now.ToShortDateString, "dd/MM/yyyy", System.Globalization.DateTimeFormatInfo.InvariantInfo)
+            ' Today's date at midnight, kept as a date (no text, so no culture is involved). This
+            ' happens before truncation.
+            Dim FHA_ALTA As Date = Date.Today
 
             ' The book id and the date are computed before this call, so any failure in them
             ' happens while the old rows are still in place.
