@@ -11,6 +11,9 @@ Namespace BusinessLayer
     ''' </summary>
     Public Class CLS_ImportXml2ReciboBAL
 
+        Private lastComprobante33 As Facturak.EntityObjects.cfdv3_3.Comprobante
+        Private lastCFDI33 As Facturak.CLS_ComprobanteInfo
+
 
 #Region " Import.XML_ "
         'Realiza una igualación 3.3---------
@@ -83,7 +86,11 @@ Namespace BusinessLayer
 
                 ' Every row below carries this document's ComprobanteBookId and Id, so the
                 ' document must be saved before the rows are built.
-                Dim CFDI As Facturak.CLS_ComprobanteInfo = CreateComprobante33(Comprobante, FilePath)
+                If Comprobante IsNot lastComprobante33 Then
+                    lastCFDI33 = CreateComprobante33(Comprobante, FilePath)
+                    lastComprobante33 = Comprobante
+                End If
+                Dim CFDI As Facturak.CLS_ComprobanteInfo = lastCFDI33
 
                 If Nomina.Deducciones IsNot Nothing AndAlso Nomina.Deducciones.Deducciones.Count > 0 Then
                     'Agrega las deduciones
@@ -1713,7 +1720,7 @@ Namespace BusinessLayer
 
                             .SubTotal = Comprobante.SubTotal
                             .TasaIVA = Operacion.TasaIva
-                            .Iva = Comprobante.Impuestos.TotalImpuestosTrasladados
+                            If Comprobante.Impuestos IsNot Nothing Then .Iva = Comprobante.Impuestos.TotalImpuestosTrasladados
                             .Total = Comprobante.Total
                             ' This replaces the value assigned two lines up, so Iva holds the
                             ' summed transfer amounts.
