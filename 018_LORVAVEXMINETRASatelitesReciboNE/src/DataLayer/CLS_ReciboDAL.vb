@@ -182,10 +182,10 @@ Namespace DataLayer
                 SqlScms.AppendFormat("AND {0} = 1 ", "Procesado")
                 SqlScms.AppendFormat("AND ISNULL({0},0) = 0 ", "IsCanceled")
 
-                ' #TMP_D holds one row per employee, month and Clave, with the sum negated.
-                ' Example: deductions of 120 and 80 under one Clave give IMPORTE -200, so adding
+                ' #TMP_D holds one row per employee and month, with the sum over all listed Claves
+                ' negated. Example: deductions of 120 and 80 give IMPORTE -200, so adding
                 ' IMPORTE later subtracts.
-                SqlScms.AppendFormat("SELECT {0},MONTH({1}) AS MES,{2},(SUM({3})+SUM({4}))*-1 AS IMPORTE INTO {5} FROM {6} WHERE {7}='D' AND {2} IN('02A','02B','02C','02D','02E','02F','02G','02H') GROUP BY {0},MONTH({1}),{2} ",
+                SqlScms.AppendFormat("SELECT {0},MONTH({1}) AS MES,(SUM({3})+SUM({4}))*-1 AS IMPORTE INTO {5} FROM {6} WHERE {7}='D' AND {2} IN('02A','02B','02C','02D','02E','02F','02G','02H') GROUP BY {0},MONTH({1}) ",
                                      "NumEmpleado",
                                      "FechaPago",
                                      "Clave",
@@ -288,9 +288,10 @@ Namespace DataLayer
         ''' ends the loop and leaves codes already stored in place.
         ''' </summary>
         Public Function CreateQrCodesxDates(FechaInicial As Date, FechaFinal As Date) As Boolean
-            ' The dates are turned into text with CStr, which follows the current culture, and are
-            ' placed into the SQL between quotes.
-            Dim ListCompInfo As List(Of CLS_ComprobanteInfo) = Me.GetComprobantesInfoList(CStr(FechaInicial), CStr(FechaFinal))
+            ' The dates are formatted as yyyyMMdd HH:mm:ss with the invariant culture and are
+            ' placed into the SQL between quotes, which the server reads the same way under any
+            ' date settings.
+            Dim ListCompInfo As List(Of CLS_ComprobanteInfo) = Me.GetComprobantesInfoList(FechaInicial.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture), FechaFinal.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture))
             If ListCompInfo IsNot Nothing AndAlso ListCompInfo.Count > 0 Then
                 For Each compInfo As CLS_ComprobanteInfo In ListCompInfo
                     Dim objQRCodeBAL As New CLS_QRCodeBAL
@@ -360,15 +361,15 @@ Namespace DataLayer
                     ' into dt are the rows removed. Change both together, or the bitacora counts
                     ' adjusted later stop matching what was deleted.
                     Dim SqlScms As String = "select * from erecibos " & _
-                                            " where comprobanteid is null or comprobanteid = 0 " & _
-                                            "and comprobantebookid is null or comprobantebookid = 0 " & _
-                                            "and procesado is null or procesado = 0"
+                                            " where (comprobanteid is null or comprobanteid = 0) " & _
+                                            "and (comprobantebookid is null or comprobantebookid = 0) " & _
+                                            "and (procesado is null or procesado = 0)"
                     Dim dt As DataTable = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(SqlScms, Me.ConnectionString)
                     If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
                         Dim SqlDeleted As String = "delete from erecibos " & _
-                                            " where comprobanteid is null or comprobanteid = 0 " & _
-                                            "and comprobantebookid is null or comprobantebookid = 0 " & _
-                                            "and procesado is null or procesado = 0"
+                                            " where (comprobanteid is null or comprobanteid = 0) " & _
+                                            "and (comprobantebookid is null or comprobantebookid = 0) " & _
+                                            "and (procesado is null or procesado = 0)"
                         ' Only this delete runs inside the transaction. The folio and bitacora
                         ' updates after the commit use their own connections, so a failure past
                         ' this point leaves the rows deleted.
@@ -811,8 +812,6 @@ Namespace DataLayer
                         L_FV.Add(New CLS_FieldValues("DiasHorasExtra", .DiasHorasExtra, FieldType.NumericType))
                         L_FV.Add(New CLS_FieldValues("DiasIncapacidad", .DiasIncapacidad, FieldType.NumericType))
 
-                        L_FV.Add(New CLS_FieldValues("DiasHorasExtra", .DiasHorasExtra, FieldType.NumericType))
-                        L_FV.Add(New CLS_FieldValues("DiasIncapacidad", .DiasIncapacidad, FieldType.NumericType))
                         L_FV.Add(New CLS_FieldValues("Email", .Email))
                         L_FV.Add(New CLS_FieldValues("Estado", .Estado))
                         L_FV.Add(New CLS_FieldValues("FechaFinalPago", .FechaFinalPago, FieldType.DateType))
