@@ -25,12 +25,11 @@ Namespace DataLayer
         Public Function VerifyData(TablaTipoPercepcion As DataTable) As Boolean
             Dim sSQL As New StringBuilder
             If TablaTipoPercepcion IsNot Nothing AndAlso TablaTipoPercepcion.Rows.Count > 0 Then
-                ' The truncate runs as its own call before the inserts, so if the insert batch
-                ' fails the table is left empty.
+                ' The truncate runs in the same transaction as the inserts, so if the insert batch
+                ' fails the previous rows are kept.
+                sSQL.AppendLine("set xact_abort on")
+                sSQL.AppendLine("begin tran")
                 sSQL.AppendLine(String.Format("truncate table {0}", m_BookName))
-
-                SqlHelper.ExecuteNonQuery(sSQL.ToString, ConnectionString)
-                sSQL = New StringBuilder
 
                 For Each R As DataRow In TablaTipoPercepcion.Rows
                     ' After the truncate, this only skips a Clave repeated in the input; the first
@@ -48,6 +47,7 @@ Namespace DataLayer
                 ' The folio becomes one past the max. For example, 50 gives 51.
                 sSQL.AppendLine(String.Format("select @NextFolio = Max(num_doc) from {0} ", m_BookName))
                 sSQL.AppendLine(String.Format("update dbconf_bloq set fol_act = @NextFolio + 1 where des_bloq = '{0}'", m_BookName))
+                sSQL.AppendLine("commit tran")
             End If
             SqlHelper.ExecuteNonQuery(sSQL.ToString, ConnectionString)
             Return True
