@@ -43,8 +43,8 @@ Namespace Interfaces
 
         Private Function LoadExcelFile(ByRef dt As DataTable, FileName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookDataset
             Dim ColumnName As String = String.Empty
-            ' Starts at 1 and is advanced before each non-blank row, so the first data row is
-            ' reported as 2. Rows skipped as blank do not advance the count.
+            ' Starts at 1 and is advanced before each row, blank or not, so the first data row is
+            ' reported as 2.
             Dim rowNumber As Integer = 1
             Try
 
@@ -64,10 +64,10 @@ Namespace Interfaces
 
                         Dim oBookDataSet As New CoreFoundation.eBook.BusinessLayer.CLS_BookDataset("eRecibos", "1>2")
                         For Each dr As DataRow In dt.Rows
+                            rowNumber += 1
                             ' Rows where every cell is blank are skipped entirely.
                             If ValidateRow(dr) Then
                                 Dim drHeader As DataRow = oBookDataSet.HeaderTable.NewRow
-                                rowNumber += 1
                                 ' The key is built before the column loop so the ClaveNomina
                                 ' column, which was appended to the sheet table, is filled by the
                                 ' time the loop copies it.
@@ -118,6 +118,8 @@ Namespace Interfaces
                                                 ' stored trimmed.
                                                 If GetType(DateTime).Equals(drHeader.Table.Columns(dc.ColumnName).DataType) Then
                                                     drHeader(dc.ColumnName) = CLS_DateTime.ParseExact(strValue)
+                                                ElseIf dc.ColumnName.ToUpper() = "ERRORMESSAGE" AndAlso Not IsDBNull(drHeader(dc.ColumnName)) Then
+                                                    drHeader(dc.ColumnName) = String.Format("{0} {1}", drHeader(dc.ColumnName), strValue.Trim())
                                                 Else
                                                     drHeader(dc.ColumnName) = strValue.Trim()
                                                 End If
