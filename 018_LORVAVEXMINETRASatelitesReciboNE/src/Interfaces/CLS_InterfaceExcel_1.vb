@@ -95,12 +95,12 @@ Namespace Interfaces
                 Dim BookDataset As New CLS_BookDataset("eRecibos", "1>2")
 
                 For Each row In dt.Rows
+                    ' iRow starts at 1 and is raised for every row, blank or not, so the first
+                    ' row is reported as number 2.
+                    iRow = iRow + 1
                     '---- Acción que verifica si existe algún valor a validar en el registro
                     If ValidateRow(row) Then
                         Dim nRow As DataRow = BookDataset.HeaderTable.NewRow
-                        ' iRow starts at 1 and is raised before the row is processed, so the first
-                        ' processed row is reported as number 2.
-                        iRow = iRow + 1
                         ' The key must be built before the column loop, so the ClaveNomina column
                         ' already holds it when the loop copies it.
                         CreateClaveNomina(row)
@@ -150,7 +150,11 @@ Namespace Interfaces
                                         ' handler reports this column and row number.
                                         nRow(col.ColumnName) = CLS_DateTime.ParseExact(strValue)
                                     Else
-                                        nRow(col.ColumnName) = strValue.Trim()
+                                        If col.ColumnName.ToUpper() = "ERRORMESSAGE" AndAlso Not IsDBNull(nRow(col.ColumnName)) Then
+                                            nRow(col.ColumnName) = String.Format("{0} {1}", nRow(col.ColumnName), strValue.Trim())
+                                        Else
+                                            nRow(col.ColumnName) = strValue.Trim()
+                                        End If
                                     End If
 
                                 End If
