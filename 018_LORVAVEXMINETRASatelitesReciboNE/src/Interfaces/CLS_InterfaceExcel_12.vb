@@ -53,7 +53,7 @@ Namespace Interfaces
 
                 If dt.Columns.Contains("EMISORRFC") Then
                     ' An empty sheet makes Rows(0) throw here.
-                    If Not String.IsNullOrWhiteSpace(dt.Rows(0).Item("EMISORRFC")) Then
+                    If Not String.IsNullOrWhiteSpace(dt.Rows(0).Item("EMISORRFC").ToString) Then
                         If Not Object.Equals(DatosEmpresa.Rfc, dt.Rows(0).Item("EMISORRFC")) Then
                             Throw New Exception("No corresponde a datos de la Empresa")
                         End If
@@ -118,15 +118,14 @@ Namespace Interfaces
                         Dim BookDataSet As New CLS_BookDataset("eRecibos", "1>2")
 
                         For Each row As DataRow In dt.Rows
-                            ' Rows with no non-blank cell are skipped entirely: no header row, no
-                            ' ClaveNomina and no counter step.
+                            ' The counter starts at 1 and advances before each row, blank or not,
+                            ' so the first row reports 2.
+                            contador += 1
+                            ' Rows with no non-blank cell are skipped entirely: no header row and
+                            ' no ClaveNomina.
                             If ValidateRow(row) Then
                                 Dim newRow As DataRow
                                 newRow = BookDataSet.HeaderTable.NewRow()
-                                ' The counter starts at 1 and advances before each processed row,
-                                ' so the first processed row reports 2. Skipped blank rows do not
-                                ' count.
-                                contador += 1
                                 ' CreateClaveNomina runs before the column loop, so it parses
                                 ' FechaInicialPago and FechaFinalPago as they came from the sheet.
                                 ' validateFields rewrites those columns to yyyy-MM-dd later in the
@@ -156,7 +155,8 @@ Namespace Interfaces
 
                                     ' DataColumnCollection.Contains ignores case. Only sheet
                                     ' columns that also exist in the header table are validated
-                                    ' and copied. DBNull cells are neither validated nor copied.
+                                    ' and copied. DBNull cells are not copied, and only Banco,
+                                    ' TipoRelacion and UUID are validated when DBNull.
                                     If newRow.Table.Columns.Contains(column.ColumnName) AndAlso Not IsDBNull(row(column.ColumnName)) Then
 
                                         If visible Then
@@ -182,6 +182,8 @@ Namespace Interfaces
                                                 ' date columns that is yyyy-MM-dd, e.g.
                                                 ' "2024-03-15".
                                                 newRow(column.ColumnName) = CLS_DateTime.ParseExact(ColumnValue)
+                                            ElseIf column.ColumnName.ToUpper = "ERRORMESSAGE" AndAlso Not IsDBNull(newRow(column.ColumnName)) Then
+                                                newRow(column.ColumnName) = String.Format("{0} {1}", newRow(column.ColumnName), ColumnValue.Trim)
                                             Else
                                                 newRow(column.ColumnName) = ColumnValue.Trim
                                             End If
@@ -198,6 +200,8 @@ Namespace Interfaces
                                                 Case "METODODEPAGO"
                                                     newRow("MetodoPago") = row(column.ColumnName)
                                             End Select
+                                        ElseIf newRow.Table.Columns.Contains(column.ColumnName) AndAlso ((column.ColumnName.ToUpper = "BANCO" AndAlso dt.Columns.Contains("CuentaBancaria")) OrElse ({"TIPORELACION", "UUID"}.Contains(column.ColumnName.ToUpper) AndAlso dt.Columns.Contains("TipoRelacion") AndAlso dt.Columns.Contains("UUID"))) Then
+                                            validateFields(row, column.ColumnName)
                                         End If
                                     End If
                                 Next
@@ -277,7 +281,7 @@ Namespace Interfaces
 
             Select Case ColumnName.Trim.ToUpper
                 Case "BANCO"
-                    If Not String.IsNullOrWhiteSpace(Row("Banco")) Then
+                    If Not String.IsNullOrWhiteSpace(Row("Banco").ToString) Then
                         ' A bank key is forced to 3 characters before lookup, so "2" becomes "002"
                         ' and "1234" becomes "234".
                         Row("Banco") = AjustaCaracteres(Row("Banco").ToString, 3)
@@ -302,7 +306,7 @@ Namespace Interfaces
                         ' Reached only when Banco is blank. Account lengths 11, 15 and 16 require
                         ' a bank key, while 10 and 18 do not. A Banco of only spaces is not
                         ' IsNullOrEmpty, so it raises no message here.
-                        If String.IsNullOrEmpty(Row("Banco")) AndAlso Not String.IsNullOrEmpty(Row("CuentaBancaria").ToString.Trim) AndAlso (Row("CuentaBancaria").ToString.Trim.Length = 11 OrElse Row("CuentaBancaria").ToString.Trim.Length = 15 OrElse Row("CuentaBancaria").ToString.Trim.Length = 16) Then
+                        If String.IsNullOrEmpty(Row("Banco").ToString) AndAlso Not String.IsNullOrEmpty(Row("CuentaBancaria").ToString.Trim) AndAlso (Row("CuentaBancaria").ToString.Trim.Length = 11 OrElse Row("CuentaBancaria").ToString.Trim.Length = 15 OrElse Row("CuentaBancaria").ToString.Trim.Length = 16) Then
                             message = "Verificar el campo Banco del NumEmpleado [" + Row("NumEmpleado").ToString.Trim + "] el campo banco está vacio y especificó una cuenta bancaria. Debe existir una clave de banco. "
                             If IsDBNull(Row("ErrorMessage")) Then
                                 Row("ErrorMessage") = message
@@ -1018,7 +1022,7 @@ Namespace Interfaces
                             Row("FechaPago") = GetFechaForma(Row("FechaPago").ToString)
                             ' Reports a FechaPago earlier than FechaInicialPago. The same day
                             ' passes because only a negative comparison counts.
-                            If DateTime.Compare(Convert.ToDateTime(Row("FechaPago").ToString), Convert.ToDateTime(GetFechaForma(Row("FechaInicialPago").ToString))) < 0 Then
+                            If DateTime.Compare(Convert.ToDateTime(Row("FechaPago").ToString), Convert.ToDateTime(If(regex.IsMatch(Row("FechaInicialPago").ToString), GetFechaForma(Row("FechaInicialPago").ToString), Row("FechaInicialPago").ToString))) < 0 Then
                                 message = " " & "Verificar el campo FechaPago del NumEmpleado [" + Row("NumEmpleado").ToString.Trim + "] el valor " & Row("FechaPago") & " Debe de ser mayor que FechaInicialPago  [" & Row("FechaInicialPago").ToString.Trim & "]"
                                 If IsDBNull(Row("ErrorMessage")) Then
                                     Row("ErrorMessage") = message
@@ -1044,7 +1048,7 @@ Namespace Interfaces
                 Case "TipoRelacion".ToUpper
                     ' Only 04 is accepted, compared after padding. A valid value is left as typed,
                     ' so "4" passes without being rewritten.
-                    If Not String.IsNullOrWhiteSpace(Row("TipoRelacion".ToUpper)) Then
+                    If Not String.IsNullOrWhiteSpace(Row("TipoRelacion".ToUpper).ToString) Then
                         If Not AjustaCaracteres(Row("TipoRelacion".ToUpper).ToString, 2).ToString.Equals("04") Then
                             Row("TipoRelacion".ToUpper) = AjustaCaracteres(Row("TipoRelacion".ToUpper).ToString, 2)
 
@@ -1063,7 +1067,7 @@ Namespace Interfaces
                     If Not IsDBNull(Row("UUID".ToUpper)) _
                         AndAlso Not String.IsNullOrWhiteSpace(Row("UUID".ToUpper)) Then
 
-                        If String.IsNullOrWhiteSpace(Row("TipoRelacion".ToUpper)) AndAlso Not AjustaCaracteres(Row("TipoRelacion".ToUpper).ToString, 2).ToString.Equals("04") Then
+                        If String.IsNullOrWhiteSpace(Row("TipoRelacion".ToUpper).ToString) AndAlso Not AjustaCaracteres(Row("TipoRelacion".ToUpper).ToString, 2).ToString.Equals("04") Then
                             message = String.Format("Verifica el campo [{0}]  del empleado [{1}] no es valido, si el campo [{2}] esta vacio o diferencte a 04.", "UUID".ToUpper, Row("NumEmpleado".ToUpper).ToString.Trim, "TipoRelacion".ToUpper)
                             If IsDBNull(Row("ErrorMessage")) Then
                                 Row("ErrorMessage") = message
@@ -1079,8 +1083,7 @@ Namespace Interfaces
                 Case "UUID".ToUpper
                     If Not IsDBNull(Row("TipoRelacion".ToUpper)) _
                         AndAlso Not String.IsNullOrWhiteSpace(Row("TipoRelacion".ToUpper)) _
-                        AndAlso Not AjustaCaracteres(Row("TipoRelacion".ToUpper).ToString, 2).ToString.Equals("04") _
-                        AndAlso Not String.IsNullOrWhiteSpace(Row("UUID".ToUpper)) AndAlso Row("UUID".ToUpper).ToString.Length < 36 Then
+                        AndAlso Not String.IsNullOrWhiteSpace(Row("UUID".ToUpper).ToString) AndAlso Row("UUID".ToUpper).ToString.Length < 36 Then
 
                         message = String.Format("Verifica el campo [{0}]  del empleado [{1}] el valor [{2}] no es valido.", "UUID".ToUpper, Row("NumEmpleado".ToUpper).ToString.Trim, Row("UUID".ToUpper).ToString)
                         If IsDBNull(Row("ErrorMessage")) Then
@@ -1097,9 +1100,9 @@ Namespace Interfaces
                     ' A UUID is required whenever TipoRelacion is filled.
                     If Not IsDBNull(Row("TipoRelacion".ToUpper)) _
                         AndAlso Not String.IsNullOrWhiteSpace(Row("TipoRelacion".ToUpper)) _
-                        AndAlso String.IsNullOrWhiteSpace(Row("UUID".ToUpper)) Then
+                        AndAlso String.IsNullOrWhiteSpace(Row("UUID".ToUpper).ToString) Then
 
-                        message = String.Format("Verifica el campo [{0}]  del empleado [{1}] es requerido, cuando el campo {2} no esta vacio. ", "UUID".ToUpper, Row("NumEmpleado".ToUpper).ToString.Trim, Row("UUID".ToUpper).ToString, "TipoRelacion".ToUpper)
+                        message = String.Format("Verifica el campo [{0}]  del empleado [{1}] es requerido, cuando el campo {2} no esta vacio. ", "UUID".ToUpper, Row("NumEmpleado".ToUpper).ToString.Trim, "TipoRelacion".ToUpper)
                         If IsDBNull(Row("ErrorMessage")) Then
                             Row("ErrorMessage") = message
                         Else
