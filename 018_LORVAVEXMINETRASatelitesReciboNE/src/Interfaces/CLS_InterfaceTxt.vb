@@ -32,7 +32,7 @@ Namespace Interfaces
 
 			Try
 
-				Dim fileStreamReader As New StreamReader(txtPath, System.Text.Encoding.Default)
+				Using fileStreamReader As New StreamReader(txtPath, System.Text.Encoding.Default)
 
 				BookDataSet = New CLS_BookDataset("eRecibos", "1>2")
 				NameFile = txtPath.Split("\").Last
@@ -439,6 +439,7 @@ Namespace Interfaces
 						End If
 					End If
 				End If
+				End Using
 
 			Catch ex As Exception
 				' Callers receive a plain Exception. Its message holds the line number, the last
@@ -533,7 +534,7 @@ Namespace Interfaces
 		Private Function GetDate(Fecha As String) As Date
 			If Not String.IsNullOrEmpty(Fecha) Then
 				Dim FechaValue As Date = CDate(Fecha)
-				Dim FechaS() As String = FechaValue.ToString("yyyy/MM/dd").Split("/")
+				Dim FechaS() As String = FechaValue.ToString("yyyy/MM/dd", System.Globalization.CultureInfo.InvariantCulture).Split("/")
 
 				FechaValue = New Date(FechaS(0), FechaS(1), FechaS(2))
 
