@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Linq
 Imports System.Text
 Imports System.Text.RegularExpressions
 Imports LORVAVEX.PROCNASA.BusinessLayer.CLS_DateTime
@@ -52,7 +53,7 @@ Public Class CLS_InterfaceTxt_1
 
             ' Encoding.Default is the machine's ANSI code page in .NET Framework, so the file is
             ' read in that encoding.
-            Dim read As StreamReader = New StreamReader(txtPath, System.Text.Encoding.Default)
+            Using read As StreamReader = New StreamReader(txtPath, System.Text.Encoding.Default)
 
             ' Replaces whatever dataset the caller passed in.
             BookDataSet = New eBook.BusinessLayer.CLS_BookDataset("eRecibos", "1>2")
@@ -342,6 +343,8 @@ Public Class CLS_InterfaceTxt_1
 
                         If Validatelength(Split, Group, lineCounter) = True Then
 
+                            Split = PadFields(Split, 21)
+
                             If IsValid(Split(1)) Then
                                 Header.Add("EncExtraNumerico1", Val(Split(1)))
                             End If
@@ -429,6 +432,8 @@ Public Class CLS_InterfaceTxt_1
                             ' A new row for each movement; FillRow copies the group's header
                             ' values into it.
                             Row = BookDataSet.HeaderTable.NewRow()
+
+                            Split = PadFields(Split, 26)
 
                             If IsValid(Split(6)) Then
                                 Detail.Add("DetExtraNumerico1", Val(Split(6)))
@@ -542,6 +547,8 @@ Public Class CLS_InterfaceTxt_1
                         If Validatelength(Split, Group, lineCounter) = True Then
 
                             Row = BookDataSet.HeaderTable.NewRow()
+
+                            Split = PadFields(Split, 26)
 
                             If IsValid(Split(6)) Then
                                 ' Unlike the DP branch, the extras here are kept as text; FillRow
@@ -752,6 +759,8 @@ Public Class CLS_InterfaceTxt_1
 
             End If
 
+            End Using
+
         Catch ex As Exception
 
             ' Wraps any failure with the line number, group, RFC and section tag. The original
@@ -903,7 +912,7 @@ Public Class CLS_InterfaceTxt_1
         If String.IsNullOrEmpty(Fecha) = False Then
 
             Dim Date1 As Date = CDate(Fecha)
-            Dim DateS() As String = Date1.ToString("yyyy/MM/dd").Split("/")
+            Dim DateS() As String = Date1.ToString("yyyy/MM/dd", System.Globalization.CultureInfo.InvariantCulture).Split("/")
             Date1 = New Date(CInt(DateS(0)), CInt(DateS(1)), CInt(DateS(2)))
             Return Date1
 
@@ -1050,6 +1059,20 @@ Public Class CLS_InterfaceTxt_1
         End If
 
         Return Returns
+
+    End Function
+
+    ''' <summary>
+    ''' Returns the elements padded with empty strings up to Size, so absent trailing fields read
+    ''' as blank.
+    ''' </summary>
+    Private Function PadFields(ByVal Fields() As String, ByVal Size As Integer) As String()
+
+        If Fields.Length >= Size Then
+            Return Fields
+        End If
+
+        Return Fields.Concat(Enumerable.Repeat(String.Empty, Size - Fields.Length)).ToArray()
 
     End Function
 
