@@ -79,6 +79,7 @@ Namespace Interfaces
             Dim GroupCounter As Integer = 0
             Dim GroupName As String = String.Empty
             Dim LineCounter As Integer = 0
+            Dim reader As StreamReader = Nothing
             Try
                 Dim ColumnArray(0) As String
                 Dim columns As String = ""
@@ -111,7 +112,7 @@ Namespace Interfaces
 
                 ColumnArray = columns.Split("|"c)
                 'creando lector
-                Dim reader As New StreamReader(txtPath, System.Text.Encoding.Default)
+                reader = New StreamReader(txtPath, System.Text.Encoding.Default)
                 ' BookDataSet is passed ByRef, so from here on the caller's variable points at
                 ' this new dataset, even if the import later throws.
                 BookDataSet = New CLS_BookDataset("eRecibos", "1>2")
@@ -588,6 +589,7 @@ Namespace Interfaces
                         Case "DP"
                             GroupName = array(0)
                             If Validatelength(array, GroupCounter, LineCounter) Then
+                                array = PadFields(array, 28)
                                 Drow = BookDataSet.HeaderTable.NewRow
                                 ' Fields 8 to 17 go to DetExtraNumerico1 to 10, and fields 18 to
                                 ' 27 go to DetObservaciones1 to 10. DH, DI and DS use the same
@@ -730,6 +732,7 @@ Namespace Interfaces
                         Case "DD"
                             GroupName = array(0)
                             If Validatelength(array, GroupCounter, LineCounter) Then
+                                If array.Length > 5 Then array = PadFields(array, 25)
                                 Drow = BookDataSet.HeaderTable.NewRow
 
                                 ' DD places its extras three positions earlier than DP. Fields 5
@@ -848,6 +851,7 @@ Namespace Interfaces
                         Case "DH"
                             GroupName = array(0)
                             If Validatelength(array, GroupCounter, LineCounter) Then
+                                array = PadFields(array, 32)
                                 Drow = BookDataSet.HeaderTable.NewRow
                                 If Me.IsValid(array(1)) Then
                                     Drow.Item("TipoPercepcion_Deduccion") = Me.ValidateField(array(1).Trim, "TipoPercepcion", array)
@@ -962,7 +966,8 @@ Namespace Interfaces
                                         HashTableDetalle.Add("DetObservaciones10", array(27))
                                     End If
                                 End If
-                                Me.FillRow(Drow, HashtableRead, idbitacora)
+                                Me.FillRow(Drow, HashtableRead, HashTableDetalle, idbitacora)
+                                HashTableDetalle = New Hashtable
                                 ' Overtime days and hours are stored as the text given, the paid
                                 ' amount as a number, and blanks as DBNull.
                                 Drow.Item("DiasHorasExtra") = IIf(String.IsNullOrWhiteSpace(array(28).Trim), DBNull.Value, array(28))
@@ -977,11 +982,12 @@ Namespace Interfaces
                             If Validatelength(array, GroupCounter, LineCounter) Then
                                 Drow = BookDataSet.HeaderTable.NewRow
                                 If array.Length > 5 Then
+                                    array = PadFields(array, 31)
                                     If Me.IsValid(array(1)) Then
                                         ' Only the exact text 014 is looked up in the perception
                                         ' catalog. Any other code, 14 included, goes to the
                                         ' deduction catalog.
-                                        Drow.Item("TipoPercepcion_Deduccion") = IIf(array(1) = "014", Me.ValidateField(array(1).Trim, "TipoPercepcion", array), Me.ValidateField(array(1).Trim, "TipoDeduccion", array))
+                                        Drow.Item("TipoPercepcion_Deduccion") = If(array(1) = "014", Me.ValidateField(array(1).Trim, "TipoPercepcion", array), Me.ValidateField(array(1).Trim, "TipoDeduccion", array))
                                     Else
                                         ErroMessage = String.Format("{0} (El campo TipoPercepcion_Deduccion del RFC {1} en el grupo {2} es obligatorio)" & vbNewLine, ErroMessage, RFC, GroupCounter)
                                     End If
@@ -1093,18 +1099,19 @@ Namespace Interfaces
                                             HashTableDetalle.Add("DetObservaciones10", array(27))
                                         End If
                                     End If
-                                    Me.FillRow(Drow, HashtableRead, idbitacora)
+                                    Me.FillRow(Drow, HashtableRead, HashTableDetalle, idbitacora)
+                                    HashTableDetalle = New Hashtable
                                     ' The incapacity rules depend on TipoPercepcion_Deduccion,
                                     ' which is read back from the row, so that column has to be
                                     ' filled before these lines.
-                                    Drow.Item("DiasIncapacidad") = Me.ValidateField(array(28).Trim, "DiasIncapacidad", array, CStr(Drow.Item("TipoPercepcion_Deduccion")))
-                                    Drow.Item("TipoIncapacidad") = Me.ValidateField(array(29).Trim, "TipoIncapacidad", array, CStr(Drow.Item("TipoPercepcion_Deduccion")))
-                                    Drow.Item("DescuentoIncapacidad") = Me.ValidateField(array(30).Trim, "DescuentoIncapacidad", array, CStr(Drow.Item("TipoPercepcion_Deduccion")))
+                                    Drow.Item("DiasIncapacidad") = Me.ValidateField(array(28).Trim, "DiasIncapacidad", array, Drow.Item("TipoPercepcion_Deduccion").ToString)
+                                    Drow.Item("TipoIncapacidad") = Me.ValidateField(array(29).Trim, "TipoIncapacidad", array, Drow.Item("TipoPercepcion_Deduccion").ToString)
+                                    Drow.Item("DescuentoIncapacidad") = Me.ValidateField(array(30).Trim, "DescuentoIncapacidad", array, Drow.Item("TipoPercepcion_Deduccion").ToString)
 
                                 Else
                                     'INCAPACIDAD
                                     If Me.IsValid(array(1)) Then
-                                        Drow.Item("TipoPercepcion_Deduccion") = IIf(array(1) = "014", Me.ValidateField(array(1).Trim, "TipoPercepcion", array), Me.ValidateField(array(1).Trim, "TipoDeduccion", array))
+                                        Drow.Item("TipoPercepcion_Deduccion") = If(array(1) = "014", Me.ValidateField(array(1).Trim, "TipoPercepcion", array), Me.ValidateField(array(1).Trim, "TipoDeduccion", array))
                                     Else
                                         ErroMessage = String.Format("{0} (El campo TipoPercepcion_Deduccion del RFC {1} en el grupo {2} es obligatorio)" & vbNewLine, ErroMessage, RFC, GroupCounter)
                                     End If
@@ -1114,9 +1121,9 @@ Namespace Interfaces
                                     Drow.Item("Concepto") = "INCAPACIDAD"
                                     Drow.Item("ImporteExento") = IIf(String.IsNullOrWhiteSpace(array(4).Trim), DBNull.Value, Val(array(4)))
                                     Drow.Item("TipoMovimiento") = "I"
-                                    Drow.Item("DiasIncapacidad") = Me.ValidateField(array(2).Trim, "DiasIncapacidad", array, CStr(Drow.Item("TipoPercepcion_Deduccion")))
-                                    Drow.Item("TipoIncapacidad") = Me.ValidateField(array(3).Trim, "TipoIncapacidad", array, CStr(Drow.Item("TipoPercepcion_Deduccion")))
-                                    Drow.Item("DescuentoIncapacidad") = Me.ValidateField(array(4).Trim, "DescuentoIncapacidad", array, CStr(Drow.Item("TipoPercepcion_Deduccion")))
+                                    Drow.Item("DiasIncapacidad") = Me.ValidateField(array(2).Trim, "DiasIncapacidad", array, Drow.Item("TipoPercepcion_Deduccion").ToString)
+                                    Drow.Item("TipoIncapacidad") = Me.ValidateField(array(3).Trim, "TipoIncapacidad", array, Drow.Item("TipoPercepcion_Deduccion").ToString)
+                                    Drow.Item("DescuentoIncapacidad") = Me.ValidateField(array(4).Trim, "DescuentoIncapacidad", array, Drow.Item("TipoPercepcion_Deduccion").ToString)
                                     Me.FillRow(Drow, HashtableRead, idbitacora)
 
                                 End If
@@ -1131,6 +1138,7 @@ Namespace Interfaces
                                 ' record. Exactly six fields is the short form, whose five values
                                 ' are all separation amounts.
                                 If array.Length > 6 Then
+                                    array = PadFields(array, 33)
                                     If Me.IsValid(array(1)) Then
                                         Drow.Item("TipoPercepcion_Deduccion") = Me.ValidateField(array(1).Trim, "TipoPercepcion", array)
                                     Else
@@ -1244,7 +1252,8 @@ Namespace Interfaces
                                             HashTableDetalle.Add("DetObservaciones10", array(27))
                                         End If
                                     End If
-                                    Me.FillRow(Drow, HashtableRead, idbitacora)
+                                    Me.FillRow(Drow, HashtableRead, HashTableDetalle, idbitacora)
+                                    HashTableDetalle = New Hashtable
 
                                     Drow.Item("SepTotalPagado") = IIf(String.IsNullOrWhiteSpace(array(28).Trim), DBNull.Value, Val(array(28)))
                                     Drow.Item("SepNumAniosServicio") =
@@ -1304,15 +1313,15 @@ Namespace Interfaces
                                 ' of 0 or blank yields Nothing, with no message.
                                 Drow.Item("TipoOtroPago") = Me.ValidateField(array(1).Trim, "TipoOtroPago", array)
                                 Drow.Item("OtroPagoClave") = Me.ValidateField(array(2).Trim, "OtroPagoClave", array)
-                                Drow.Item("OtroPagoConcepto") = Me.ValidateField(array(3).Trim, "OtroPagoConcepto", array, CStr(Drow.Item("TipoOtroPago")))
-                                Drow.Item("OtroPagoImporte") = Me.ValidateField(array(4).Trim, "OtroPagoImporte", array, CStr(Drow.Item("TipoOtroPago")))
+                                Drow.Item("OtroPagoConcepto") = Me.ValidateField(array(3).Trim, "OtroPagoConcepto", array, Drow.Item("TipoOtroPago").ToString)
+                                Drow.Item("OtroPagoImporte") = Me.ValidateField(array(4).Trim, "OtroPagoImporte", array, Drow.Item("TipoOtroPago").ToString)
                                 ' CInt rounds, so 0.40 counts as zero and passes. Any positive
                                 ' subsidy is accepted only when TipoOtroPago is 002.
-                                Drow.Item("OtroPagoSubsidioCausado") = Me.ValidateField(array(5).Trim, "OtroPagoSubsidioCausado", array, CStr(Drow.Item("TipoOtroPago")))
+                                Drow.Item("OtroPagoSubsidioCausado") = Me.ValidateField(array(5).Trim, "OtroPagoSubsidioCausado", array, Drow.Item("TipoOtroPago").ToString)
                                 ' A zero balance is reported only for TipoOtroPago 004; a blank
                                 ' balance is not checked.
-                                Drow.Item("CompensacionSaldoAFavor") = Me.ValidateField(array(6).Trim, "CompensacionSaldoAFavor", array, CStr(Drow.Item("TipoOtroPago")))
-                                Drow.Item("CompensacionAnio") = Me.ValidateField(array(7).Trim, "CompensacionAnio", array, CStr(Drow.Item("TipoOtroPago")))
+                                Drow.Item("CompensacionSaldoAFavor") = Me.ValidateField(array(6).Trim, "CompensacionSaldoAFavor", array, Drow.Item("TipoOtroPago").ToString)
+                                Drow.Item("CompensacionAnio") = Me.ValidateField(array(7).Trim, "CompensacionAnio", array, Drow.Item("TipoOtroPago").ToString)
                                 Drow.Item("CompensacionRemanenteSalFav") =
                                     IIf(String.IsNullOrWhiteSpace(array(8).Trim), DBNull.Value, Val(array(8)))
                                 Drow.Item("TipoMovimiento") = "O"
@@ -1372,6 +1381,8 @@ Namespace Interfaces
                 ' message and stack text are kept.
                 Dim msg As String = String.Format("El error fue en la linea " & LineCounter & " del grupo: " & GroupCounter & " en el RFC " & RFC & " el registro {0}{1} ", GroupName, vbNewLine)
                 Throw New Exception(msg & ex.Message & vbNewLine & ex.StackTrace)
+            Finally
+                If reader IsNot Nothing Then reader.Close()
             End Try
 
             ' The function always returns Nothing. The data come back through BookDataSet and the
@@ -1539,6 +1550,19 @@ Namespace Interfaces
             Row.Item("DetObservaciones10") = Hashtable("DetObservaciones10")
         End Sub
 
+        ''' <summary>
+        ''' Returns the fields padded with empty strings up to Count, so absent trailing fields
+        ''' read as blank.
+        ''' </summary>
+        Private Function PadFields(ByVal Fields() As String, ByVal Count As Integer) As String()
+            If Fields.Length >= Count Then Return Fields
+            Dim padded(Count - 1) As String
+            For i As Integer = 0 To Count - 1
+                padded(i) = If(i < Fields.Length, Fields(i), String.Empty)
+            Next
+            Return padded
+        End Function
+
         '<summary>
         'Metodo para verificiar que el campo contenga datos
         '</summary>
@@ -1567,7 +1591,7 @@ Namespace Interfaces
         Private Function GetDate(ByVal Fecha As String) As Date
             If (Not String.IsNullOrEmpty(Fecha)) Then
                 Dim d As Date = CDate(Fecha)
-                Dim sD As String() = d.ToString("yyyy/MM/dd").Split("/"c)
+                Dim sD As String() = d.ToString("yyyy/MM/dd", System.Globalization.CultureInfo.InvariantCulture).Split("/"c)
                 d = New Date(CInt(sD(0)), CInt(sD(1)), CInt(sD(2)))
                 Return d
             End If
@@ -1952,9 +1976,9 @@ Namespace Interfaces
                         Else
 
                             '11, 15 o 16 o 18
-                            If Not (Value.Length <> 10 AndAlso Value.Length <> 11 AndAlso Value.Length <> 15 AndAlso Value.Length <> 16) OrElse Value.Length = 18 Then
+                            If Not (Value.Length <> 10 AndAlso Value.Length <> 11 AndAlso Value.Length <> 15 AndAlso Value.Length <> 16) Then
                                 Return Value
-                            Else
+                            ElseIf Value.Length <> 18 Then
                                 ErroMessage =
                                     String.Format(
                                         "{0} (Verificar el campo CuentaBancaria del NumEmpleado [" & NumEmpleado & "] la longitud del valor " &
@@ -1970,9 +1994,10 @@ Namespace Interfaces
 
                         'Validamos que el dígito verificador sea correcto si existe problema mostrara el mensaje de error
                         If Not ClsBanco.EsDigitoVerificadorClabeCorrecto(Value.ToString.Trim.ToCharArray) Then
-                            ErroMessage = "Verificar el campo CuentaBancaria del NumEmpleado [" & NumEmpleado &
-                                          "] el dígito de control de la CLABE es incorrecto. "
+                            ErroMessage = String.Format("{0} (Verificar el campo CuentaBancaria del NumEmpleado [" & NumEmpleado &
+                                          "] el dígito de control de la CLABE es incorrecto.)" & vbNewLine & " ", ErroMessage)
                         End If
+                        Return Value
                     End If
                 Case "CLABE"
                     If Not String.IsNullOrWhiteSpace(Value) Then
