@@ -180,17 +180,19 @@ Namespace Interfaces
             Row("Rfc") = Comprobante.Receptor.rfc
             Row("RazonSocial") = Comprobante.Receptor.nombre
 
-            ' The receiver must carry a Domicilio element; otherwise this line throws and the
-            ' file's import fails.
-            Row("Calle") = Comprobante.Receptor.Domicilio.calle
-            Row("NoExterior") = Comprobante.Receptor.Domicilio.noExterior
-            Row("NoInterior") = Comprobante.Receptor.Domicilio.noInterior
-            Row("Referencia") = Comprobante.Receptor.Domicilio.referencia
-            Row("Colonia") = Comprobante.Receptor.Domicilio.colonia
-            Row("Localidad") = Comprobante.Receptor.Domicilio.localidad
-            Row("Estado") = Comprobante.Receptor.Domicilio.estado
-            Row("Pais") = Comprobante.Receptor.Domicilio.pais
-            Row("CodigoPostal") = Comprobante.Receptor.Domicilio.codigoPostal
+            ' A receiver without a Domicilio element leaves the address columns at their
+            ' defaults.
+            If Comprobante.Receptor.Domicilio IsNot Nothing Then
+                Row("Calle") = Comprobante.Receptor.Domicilio.calle
+                Row("NoExterior") = Comprobante.Receptor.Domicilio.noExterior
+                Row("NoInterior") = Comprobante.Receptor.Domicilio.noInterior
+                Row("Referencia") = Comprobante.Receptor.Domicilio.referencia
+                Row("Colonia") = Comprobante.Receptor.Domicilio.colonia
+                Row("Localidad") = Comprobante.Receptor.Domicilio.localidad
+                Row("Estado") = Comprobante.Receptor.Domicilio.estado
+                Row("Pais") = Comprobante.Receptor.Domicilio.pais
+                Row("CodigoPostal") = Comprobante.Receptor.Domicilio.codigoPostal
+            End If
 
             Row("Email") = ""
             Row("Subtotal") = Comprobante.subTotal
@@ -200,25 +202,34 @@ Namespace Interfaces
 
             ' Only the first Nomina row is read, and every item row of the receipt repeats these
             ' employee values.
-            Row("RegistroPatronal") = GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("RegistroPatronal"))
+            If ComprobanteDataset.Tables("Nomina").Columns.Contains("RegistroPatronal") Then
+                Row("RegistroPatronal") = GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("RegistroPatronal"))
+            End If
             Row("NumEmpleado") = GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("NumEmpleado"))
             Row("CURP") = GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("CURP"))
             Row("TipoRegimen") = GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("TipoRegimen"))
-            Row("NumSeguridadSocial") = GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("NumSeguridadSocial"))
+            If ComprobanteDataset.Tables("Nomina").Columns.Contains("NumSeguridadSocial") Then
+                Row("NumSeguridadSocial") = GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("NumSeguridadSocial"))
+            End If
             Row("FechaPago") = GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("FechaPago"))
             Row("FechaInicialPago") = GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("FechaInicialPago"))
             Row("FechaFinalPago") = GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("FechaFinalPago"))
             Row("NumDiasPagados") = GetDecimalValue(ComprobanteDataset.Tables("Nomina").Rows(0)("NumDiasPagados"))
 
-            Row("Departamento") = GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("Departamento"))
+            If ComprobanteDataset.Tables("Nomina").Columns.Contains("Departamento") Then
+                Row("Departamento") = GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("Departamento"))
+            End If
             Row("CLABE") = ""
             Row("Banco") = ""
-            Row("FechaInicioRelLaboral") = GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("FechaInicioRelLaboral"))
+            If ComprobanteDataset.Tables("Nomina").Columns.Contains("FechaInicioRelLaboral") Then
+                Row("FechaInicioRelLaboral") = GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("FechaInicioRelLaboral"))
+            End If
             Row("Antiguedad") = 0
-            Row("Puesto") = GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("Puesto"))
+            If ComprobanteDataset.Tables("Nomina").Columns.Contains("Puesto") Then
+                Row("Puesto") = GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("Puesto"))
+            End If
             ' ReadXml creates columns only for attributes present in the file, so optional
-            ' attributes are checked before reading. Departamento, Puesto and the other unchecked
-            ' ones must exist in the file.
+            ' attributes are checked before reading. The unchecked ones must exist in the file.
             If ComprobanteDataset.Tables("Nomina").Columns.Contains("TipoContrato") Then
                 Row("TipoContrato") = GetStringValue(ComprobanteDataset.Tables("Nomina").Rows(0)("TipoContrato"))
             End If
@@ -313,18 +324,14 @@ Namespace Interfaces
                     If IdCargaGrupal > 0 Then
 
                         Dim NewBookDataSet As New CLS_BookDataset("eRecibos", "1>2")
+                        If Not dt.Columns.Contains("ErrorMessage") Then dt.Columns.Add("ErrorMessage", GetType(String))
                         For Each row As DataRow In dt.Rows
                             ' Rows whose cells are all null or blank are skipped. CurrentRowNumber
-                            ' counts only non-blank rows and starts at 2, matching a sheet with
-                            ' headers in row 1.
+                            ' counts every row, blank or not, and starts at 2, matching a sheet
+                            ' with headers in row 1.
+                            CurrentRowNumber += 1
                             If ValidateRow(row) Then
                                 Dim RowComprobante As DataRow = NewBookDataSet.HeaderTable.NewRow()
-                                CurrentRowNumber += 1
-                                ' The key is built on the source row before the column loop.
-                                ' CLAVENOMINA is an optional column, so the loop then copies the
-                                ' new key to the header row like any other value. This only works
-                                ' if the spreadsheet table has a ClaveNomina column.
-                                CreateClaveNomina(row)
                                 For Each column As DataColumn In dt.Columns
                                     CurrentColumn = column.ColumnName
                                     ' Columns outside this list, except names containing
@@ -351,14 +358,15 @@ Namespace Interfaces
                                     End If
 
                                     'Si existe la columna en el rowComprobante existe
-                                    If RowComprobante.Table.Columns.Contains(column.ColumnName) AndAlso Not (IsDBNull(row(column.ColumnName))) Then
+                                    ' ErrorMessage is appended to the new row after this loop
+                                    ' instead of being copied here.
+                                    If RowComprobante.Table.Columns.Contains(column.ColumnName) AndAlso Not (IsDBNull(row(column.ColumnName))) AndAlso String.Compare(column.ColumnName, "ErrorMessage", True) <> 0 Then
 
                                         ' validateFields works on the source row, so the padded
                                         ' codes and Dobles/Triples spellings it writes there are
                                         ' what the copy below picks up. Its catalog errors also
-                                        ' land on the source row's ErrorMessage, which reaches the
-                                        ' new row only if that column is copied after them in this
-                                        ' loop.
+                                        ' land on the source row's ErrorMessage, which is appended
+                                        ' to the new row after this loop.
                                         If ValidarCampos Then validateFields(row, column.ColumnName)
 
                                         ' Blank cells are skipped, so the header row keeps its
@@ -394,6 +402,11 @@ Namespace Interfaces
                                     End If
                                 Next
 
+                                If Not IsDBNull(row("ErrorMessage")) Then RowComprobante("ErrorMessage") = String.Format("{0}{1}", RowComprobante("ErrorMessage"), row("ErrorMessage"))
+                                ' The key is built on the header row once all values are copied;
+                                ' a key already taken from the sheet is kept.
+                                CurrentColumn = "ClaveNomina"
+                                CreateClaveNomina(RowComprobante)
                                 RowComprobante("Version") = "2"
                                 RowComprobante("IdBitacora") = IdCargaGrupal
                                 NewBookDataSet.HeaderTable.Rows.Add(RowComprobante)
