@@ -267,7 +267,8 @@ Namespace BusinessLayer
                     Else
                         TabEst.Field1 = "cve107"
                         TabEst.Header1 = "cve107"
-                        TabEst.Header1 = "txt93"
+                        TabEst.Field2 = "txt93"
+                        TabEst.Header2 = "txt93"
                         TabEst.TableName = BookInfoTemp.HeaderTableName
                         ' For a book Id of 12 the code is "AF4-12".
                         TabEst.Code = "AF4-" & BookInfoTemp.Id.ToString()
