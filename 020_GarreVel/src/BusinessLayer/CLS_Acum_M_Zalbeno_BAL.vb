@@ -364,9 +364,7 @@ Namespace BusinessLayer
 
             Try
 
-                Dim ObjectDAL As New CLS_Acum_M_Zalbeno_DAL
-
-                Return ObjectDAL.GetEntityObject(Id)
+                Return Me.m_EntityObjectDAL.GetEntityObject(Id)
 
             Catch ex As Exception
                 Dim ErrMsg As String
