@@ -367,7 +367,7 @@ Namespace BusinessLayer
 
             Try
 
-                Dim ObjectDAL As New CLS_AcumuladosMensualDAL
+                Dim ObjectDAL As CLS_AcumuladosMensualDAL = Me.m_EntityObjectDAL
 
                 Return ObjectDAL.GetEntityObject(Id)
 
