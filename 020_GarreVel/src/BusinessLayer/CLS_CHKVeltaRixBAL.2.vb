@@ -354,6 +354,7 @@ Namespace BusinessLayer
                 ' ERROR.txt is resolved against the current working directory. Messages are
                 ' appended with no separator between them.
                 File.AppendAllText("ERROR.txt", ex.Message)
+                SplashScreenManager.CloseForm(False)
                 Dim ss As String = $"CLS_CHKEspiritBAL.InsertProcessDefault: -- {oDbg} -- {ex.Message}"
                 Console.WriteLine(ss)
                 ' The rethrown message carries the step name from oDbg, so the caller sees which
@@ -366,20 +367,23 @@ Namespace BusinessLayer
         ''' <summary>
         ''' Splits a script into batches at every CRLF followed by "GO", recursing once per batch,
         ''' and appends each batch to Scripts, which is also the list returned. Scripts saved with
-        ''' bare LF line endings never match and run as one batch. Any line that starts with the
-        ''' letters GO also counts as a separator.
+        ''' bare LF line endings never match and run as one batch. A line counts as a separator
+        ''' only when its GO is followed by whitespace or ends the script.
         ''' </summary>
         Private Function SplitGO(ByVal oScript As String, ByVal Scripts As List(Of String)) As List(Of String)
 
             Dim GO As String = $"{vbCrLf}GO"
-            If InStr(oScript, GO) = 0 Then
+            Dim pos As Integer = InStr(oScript, GO)
+            Do While pos > 0 AndAlso pos + 3 < oScript.Length AndAlso Not Char.IsWhiteSpace(oScript(pos + 3))
+                pos = InStr(pos + 1, oScript, GO)
+            Loop
+            If pos = 0 Then
 
                 Scripts.Add(oScript)
             Else
                 ' InStr is 1-based, so pos is one past the 0-based index of the CR. For "A" &
-                ' vbCrLf & "GOB", pos is 2, the batch is Substring(0, 1) = "A", and the rest is
-                ' Substring(5) = "B".
-                Dim pos As Integer = InStr(oScript, GO)
+                ' vbCrLf & "GO B", pos is 2, the batch is Substring(0, 1) = "A", and the rest is
+                ' Substring(5) = " B".
                 If pos > 0 Then
                     Dim oScript2 As String = oScript.Substring(0, pos - 1)
                     oScript2 = oScript2.Trim()
@@ -450,9 +454,9 @@ Namespace BusinessLayer
             Dim objRibbonConfigurationBAL As New CLS_RibbonConfiguration()
             Dim dataTableRibbonConfigurationItems As DataTable = objRibbonConfigurationBAL.GetSimpleTable()
             Try
-                ' Builds this group only when no 'Recursos Humanos' row with ProgramCode 'Espirit'
+                ' Builds this group only when no 'Recursos Humanos' row with ProgramCode 'VELTARIX'
                 ' exists. The rows inserted below use ProgramCode "VELTARIX".
-                Dim row() As DataRow = dataTableRibbonConfigurationItems.Select("Description = 'Recursos Humanos' and ProgramCode = 'Espirit'")
+                Dim row() As DataRow = dataTableRibbonConfigurationItems.Select("Description = 'Recursos Humanos' and ProgramCode = 'VELTARIX'")
                 If row.Length <= 0 Then
                     Dim id As Integer
                     Dim nuevoItem As New CLS_RibbonConfigurationInfo()
