@@ -696,7 +696,7 @@ Public Class CLS_ConceptosCalculoBAL
             End If
             ' The index stream stays open through the loop and is closed only after the last
             ' concept is written.
-            Dim oIndice As FileStream = File.Create(ArchivoIndice)
+            Using oIndice As FileStream = File.Create(ArchivoIndice)
             'Get All Data
             Dim IFInfo As New FileInfo(ArchivoIndice)
 
@@ -725,17 +725,19 @@ Public Class CLS_ConceptosCalculoBAL
                         IO.File.Delete(ArchivoDatos)
                     End If
 
-                    Dim oDatos As FileStream = File.Create(ArchivoDatos)
+                    Using oDatos As FileStream = File.Create(ArchivoDatos)
                     Dim ContenidoSP As String = SPInfo.StoredProcedure
                     Dim infoSP As Byte() = New UTF8Encoding(True).GetBytes(ContenidoSP)
                     oDatos.Write(infoSP, 0, infoSP.Length)
 
                     oDatos.Close()
                     oDatos.Dispose()
+                    End Using
                 End With
             Next
             oIndice.Close()
             oIndice.Dispose()
+            End Using
             Return 1
         Catch ex As Exception
             Throw ex
@@ -751,11 +753,12 @@ Public Class CLS_ConceptosCalculoBAL
             Dim oStreamWriter As New StringWriter()
             Datos.WriteXml(oStreamWriter, XmlWriteMode.WriteSchema, False)
             ' File.Create replaces any existing file of the same name.
-            Dim oDatos As FileStream = File.Create(FileName)
+            Using oDatos As FileStream = File.Create(FileName)
             Dim infoDatos As Byte() = New UTF8Encoding(True).GetBytes(oStreamWriter.ToString)
             oDatos.Write(infoDatos, 0, infoDatos.Length)
             oDatos.Close()
             oDatos.Dispose()
+            End Using
             Return 1
         Catch ex As Exception
             Throw ex
@@ -768,20 +771,21 @@ Public Class CLS_ConceptosCalculoBAL
             Dim ConceptoBAL As New CLS_ConceptosCalculoBAL
             Dim ConceptosLst As New List(Of EntityObjects.CLS_ConceptosCalculoInfo)
 
+            ' Windows file names are case-insensitive, so this path finds the Calculo.txt written
+            ' by Exporta.
+            Dim ArchivoIndice As String = String.Format("{0}\CALCULO.txt", Directorio)
+            Dim IFInfo As New FileInfo(ArchivoIndice)
+            Using oFileReader As New StreamReader(ArchivoIndice)
+
             ConceptosLst = ConceptoBAL.GetConceptosCalculo(0)
             For Each oConcepto As EntityObjects.CLS_ConceptosCalculoInfo In ConceptosLst
-                ' Existing concepts are removed before the index file is opened. If CALCULO.txt is
-                ' missing or a line fails to parse, the module keeps only the concepts imported up
+                ' Existing concepts are removed after the index file is opened. If a line fails
+                ' to parse, the module keeps only the concepts imported up
                 ' to that point. Each call passes the concept's IdProcedimiento to Delete, which
                 ' uses that one Id for both the concept row and the procedure.
                 ConceptoBAL.Delete(oConcepto.IdProcedimiento)
             Next
 
-            ' Windows file names are case-insensitive, so this path finds the Calculo.txt written
-            ' by Exporta.
-            Dim ArchivoIndice As String = String.Format("{0}\CALCULO.txt", Directorio)
-            Dim IFInfo As New FileInfo(ArchivoIndice)
-            Dim oFileReader As New StreamReader(ArchivoIndice)
             Dim Linea As String = oFileReader.ReadLine
             'Entidades
             Do While Linea <> Nothing
@@ -807,6 +811,7 @@ Public Class CLS_ConceptosCalculoBAL
                 Linea = oFileReader.ReadLine
             Loop
             oFileReader.Close()
+            End Using
             Return True
 
 
