@@ -99,7 +99,7 @@ Namespace BusinessLayer
                     Dim config As CLS_NorberiaConfig_INFO = ConfigBal.GetConfig
 
                     Data = ds.Tables(0)
-                    Dim dtValida As String() = New String() {"CLAVE_TRABAJADOR", "", "RFC_TRABAJADOR", "EMPRESA", "ANIO", "CLAVE_CONCEPTO", "TIPO", "ENERO", "FEBRERO", "MARZO", "ABRIL", "MAYO", "JUNIO", "JULIO", "AGOSTO", "SEPTIEMBRE", "OCTUBRE", "NOVIEMBRE", "DICIEMBRE"}
+                    Dim dtValida As String() = New String() {"CLAVE_TRABAJADOR", "RFC_TRABAJADOR", "EMPRESA", "ANIO", "CLAVE_CONCEPTO", "TIPO", "ENERO", "FEBRERO", "MARZO", "ABRIL", "MAYO", "JUNIO", "JULIO", "AGOSTO", "SEPTIEMBRE", "OCTUBRE", "NOVIEMBRE", "DICIEMBRE"}
                     ' The sheet must have at least as many columns as the expected list, and each
                     ' listed name must be present.
                     If Data.Columns.Count < dtValida.Length Then
@@ -392,7 +392,7 @@ Namespace BusinessLayer
                         rowAcum("SEPTIEMBRE") = decValor
                     End If
                     decValor = ConvertValue(Data.Rows(i)("OCTUBRE"))
-                    If Tipo = "D" Then
+                    If Not Tipo.Equals("C") Then
                         If decValor < 0 Then
                             negativos += 1
                             rowAcumNeg("OCTUBRE") = decValor * -1
