@@ -183,7 +183,7 @@ Public Class CLS_ImportNomiva_BAL
                     Row("Folio") = Comprobante.Folio
                     Row("Fecha") = Comprobante.Fecha
                     Row("UUID") = XMLDataSet.Tables("TimbreFiscalDigital").Rows(0)("UUID").ToString
-                    Row("SATSello") = Comprobante.Serie
+                    Row("SATSello") = Comprobante.Sello
                     Row("NoCertificado") = Comprobante.NoCertificado
                     Row("FechaTimbrado") = XMLDataSet.Tables("TimbreFiscalDigital").Rows(0)("FechaTimbrado").ToString
                     Row("Subtotal") = Comprobante.SubTotal
@@ -353,7 +353,7 @@ Public Class CLS_ImportNomiva_BAL
                     If Not String.IsNullOrWhiteSpace(dtFiles.Rows(irw)("FECHACANCELADO").ToString()) Then
                         Dim CancelDate As DateTime = System.DateTime.Now
                         DateTime.TryParse(CStr(dtFiles.Rows(irw)("FECHACANCELADO")), CancelDate)
-                        Row("FechaCancelacion") = CancelDate.ToString("yyyy-MM-dd HH:mm")
+                        RowXML("FechaCancelacion") = CancelDate.ToString("yyyy-MM-dd HH:mm")
                     End If
                     NewStructureXML.AddRow(RowXML)
                 End If
@@ -384,7 +384,7 @@ Public Class CLS_ImportNomiva_BAL
                     Row("Folio") = Comprobante.Folio
                     Row("Fecha") = Comprobante.Fecha
                     Row("UUID") = XMLDataSet.Tables("TimbreFiscalDigital").Rows(0)("UUID").ToString
-                    Row("SATSello") = Comprobante.Serie
+                    Row("SATSello") = Comprobante.Sello
                     Row("NoCertificado") = Comprobante.NoCertificado
                     Row("FechaTimbrado") = XMLDataSet.Tables("TimbreFiscalDigital").Rows(0)("FechaTimbrado").ToString
                     Row("Subtotal") = Comprobante.SubTotal
@@ -456,6 +456,7 @@ Public Class CLS_ImportNomiva_BAL
                                     Case "totalotrospagos"
                                         RowComplemento("TotalOtrosPagos") = nodeAtt.Value
                                 End Select
+                            Next
 
                                 If node.HasChildNodes Then
 
@@ -675,7 +676,6 @@ Public Class CLS_ImportNomiva_BAL
                                     Next
 
                                 End If
-                            Next
 
                             NewStructureComplementoNomina.AddRow(RowComplemento)
 
@@ -701,7 +701,7 @@ Public Class CLS_ImportNomiva_BAL
                     If Not String.IsNullOrWhiteSpace(dtFiles.Rows(irw)("FECHACANCELADO").ToString()) Then
                         Dim CancelDate As DateTime = System.DateTime.Now
                         DateTime.TryParse(CStr(dtFiles.Rows(irw)("FECHACANCELADO")), CancelDate)
-                        Row("FechaCancelacion") = CancelDate.ToString("yyyy-MM-dd HH:mm")
+                        RowXML("FechaCancelacion") = CancelDate.ToString("yyyy-MM-dd HH:mm")
                     End If
                     NewStructureXML.AddRow(RowXML)
 
@@ -983,10 +983,15 @@ Public Class CLS_ImportNomiva_BAL
             End If
             i += 1
         Loop
-        ' With no "$" marker, "$X" is appended so the "M" slice has an end point. L is recomputed
-        ' to cover the longer string.
+        ' With no "$" marker but a "%" marker, "$" is placed right after "%", so "M" is empty and
+        ' "N" takes the rest. With no "%" either, "$X" is appended so the "M" slice has an end
+        ' point. L is recomputed to cover the longer string.
         If Band4 = False Then
-            Cadena = Cadena.Trim + "$X"
+            If Band3 = True Then
+                Cadena = Cadena.Trim.Replace("%", "%$")
+            Else
+                Cadena = Cadena.Trim + "$X"
+            End If
             L = Len(Cadena.Trim)
         End If
         Try
