@@ -68,6 +68,7 @@ Namespace BusinessLayer
                     l_ABCP_Per.CreateSystemPermission(l_CLS_SystemId, 46, "Reportes de Contabilidad", True)
                     l_ABCP_Per.CreateSystemPermission(l_CLS_SystemId, 47, "Reportes de Seguro Social", True)
                 End If
+                Return l_CLS_SystemId > 0
 
             Catch ex As Exception
                 ' Errors are written to the console and rethrown as a new exception whose message
@@ -86,7 +87,7 @@ Namespace BusinessLayer
         Public Function VerifyEstuderPermissions() As Boolean
             Try
                 Dim l_ABCPBAL_System As New LORVAVEX.MINETRA.CoreFoundation.ABCP.BusinessLayer.CLS_System
-                Dim l_CLS_SystemInfo As LORVAVEX.MINETRA.CoreFoundation.ABCP.EntityObjects.CLS_SystemInfo = l_ABCPBAL_System.GetEntityObject("ESTUDER")
+                Dim l_CLS_SystemInfo As LORVAVEX.MINETRA.CoreFoundation.ABCP.EntityObjects.CLS_SystemInfo = l_ABCPBAL_System.GetEntityObject("ESTUDE")
                 Dim l_CLS_SystemId As Integer = 0
 
                 'Si el objeto del sistema es nulo lo crea
@@ -121,6 +122,7 @@ Namespace BusinessLayer
                     l_ABCP_Per.CreateSystemPermission(l_CLS_SystemId, 20, "Permisos Jefes Departamentales", True)
 
                 End If
+                Return l_CLS_SystemId > 0
 
             Catch ex As Exception
                 ' Errors are written to the console and rethrown as a new exception whose message
