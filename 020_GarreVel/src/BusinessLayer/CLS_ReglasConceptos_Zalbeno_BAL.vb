@@ -295,6 +295,7 @@ Namespace BusinessLayer
                 success = True
             Catch ex As Exception
             End Try
+            webclient.Dispose()
 
             If Not success Then
                 LORVAVEX.PROCNASA.BusinessLayer.CLS_FileAccess.WriteFile(PathFile, My.Resources.ReglasConceptosEspirit)
@@ -320,11 +321,8 @@ Namespace BusinessLayer
                 ' constructors.
                 Dim idBook As Integer = _Maestra.GetBookIdbyTableName(DataBAj.GetNameTableHeader())
                 Dim dateToday = DateTime.Now.ToShortDateString()
-                ' ParseExact requires the current culture's short date to read as
-                ' day/month/four-digit year. Any other pattern throws here and aborts the whole
-                ' load. CStr then turns the parsed date back into text in the current culture,
-                ' without a time part.
-                Dim DateTD As String = CStr(Date.ParseExact(dateToday, "dd/MM/yyyy", System.Globalization.DateTimeFormatInfo.InvariantInfo))
+                ' CStr turns today's date into text in the current culture, without a time part.
+                Dim DateTD As String = CStr(DateTime.Now.Date)
 
                 Dim dtMaestraDev As DataTable = Data.Tables(0)
                 ' Section 1 is the header schema and 2 the detail schema. Rows are added to these
@@ -332,9 +330,6 @@ Namespace BusinessLayer
                 Dim dtSchemaENC As DataTable = BalBook.GetStructure(CLS_ReglasConceptos_Zalbeno_BAL.BookName, 1)
                 Dim dtSchemaDET As DataTable = BalBook.GetStructure(CLS_ReglasConceptos_Zalbeno_BAL.BookName, 2)
                 If dtMaestraDev IsNot Nothing AndAlso dtMaestraDev.Rows.Count > 0 Then
-                    ' Runs only when the sheet has rows, and before any row is built or inserted.
-                    ' An exception anywhere below leaves the book as TrucateBook left it.
-                    DataBAj.TrucateBook()
                     Dim numDoc As Integer = 1
                     ' Only rows with a key and an empty PADRE become headers, and NUM_DOC counts
                     ' them in sheet order. With rows A, B (PADRE A) and C, header A gets 1 and C
@@ -357,12 +352,12 @@ Namespace BusinessLayer
                                 ' A blank cell leaves the column unset. Otherwise the cell must
                                 ' hold an integer: 0 gives False and any other integer gives True.
                                 ' Non-numeric text throws.
-                                If Not String.IsNullOrWhiteSpace(CStr(row("EXISTECONCEPTO"))) Then
+                                If Not String.IsNullOrWhiteSpace(row("EXISTECONCEPTO").ToString()) Then
                                     rowENC("EXISTECONCEPTO") = Convert.ToBoolean(Convert.ToInt32(row("EXISTECONCEPTO")))
                                 End If
                                 rowENC("EXCLUSIVO_TRABAJADOR") = row("EXCLUSIVO_TRABAJADOR").ToString.Trim()
                                 rowENC("DOBLE_REFERENCIA") = row("DOBLE_REFERENCIA").ToString.Trim()
-                                If Not String.IsNullOrWhiteSpace(CStr(row("CONSERVARTODO"))) Then
+                                If Not String.IsNullOrWhiteSpace(row("CONSERVARTODO").ToString()) Then
                                     rowENC("CONSERVARTODO") = Convert.ToBoolean(Convert.ToInt32(row("CONSERVARTODO")))
                                 End If
                                 rowENC("CATALOGO") = row("CATALOGO").ToString.Trim()
@@ -392,7 +387,7 @@ Namespace BusinessLayer
                             End If
                             rowDET("CVE_BLOQ") = idBook
                             ' Throws IndexOutOfRangeException when no header matched, which aborts
-                            ' the load after TrucateBook has already run.
+                            ' the load before TrucateBook runs.
                             rowDET("NUM_DOC") = Convert.ToInt32(dataRows(0)("NUm_DOC"))
                             rowDET("FHA_ALTA") = DateTD
                             rowDET("USUARIO") = LORVAVEX.PROCNASA.GLOBAL.gUsuario.Login
@@ -403,8 +398,8 @@ Namespace BusinessLayer
 
                             ' Unlike the other SINO columns, a blank OPERACION is stored as False
                             ' rather than left unset.
-                            rowDET("OPERACION") = (Not String.IsNullOrEmpty(CStr(row("OPERACION"))) AndAlso Convert.ToBoolean(Convert.ToInt32(row("OPERACION"))))
-                            If Not String.IsNullOrWhiteSpace(CStr(row("CONSERVAR"))) Then
+                            rowDET("OPERACION") = (Not String.IsNullOrEmpty(row("OPERACION").ToString()) AndAlso Convert.ToBoolean(Convert.ToInt32(row("OPERACION"))))
+                            If Not String.IsNullOrWhiteSpace(row("CONSERVAR").ToString()) Then
                                 rowDET("CONSERVAR") = Convert.ToBoolean(Convert.ToInt32(row("CONSERVAR")))
                             End If
                             ' Copied as read, without trimming or conversion.
@@ -416,6 +411,9 @@ Namespace BusinessLayer
 
                         End If
                     Next
+                    ' Runs only when the sheet has rows, after every row is built and before any
+                    ' is inserted. An exception while building leaves the book untouched.
+                    DataBAj.TrucateBook()
                 End If
                 'Guardando el Book
                 Dim AllNames As New List(Of String)
