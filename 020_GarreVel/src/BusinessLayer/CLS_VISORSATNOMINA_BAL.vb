@@ -560,7 +560,7 @@ Public Class CLS_VISORSATNOMINA_BAL
 
             For Each row As DataRow In dtExcel.Rows
                 count += 1
-                If Not String.IsNullOrWhiteSpace(row("Concepto")) Then
+                If Not String.IsNullOrWhiteSpace(row("Concepto").ToString) Then
                     Dim InfoRow As DataRow = Book.Data.NewRow
                     Dim sub_InfoRow As DataRow = BookConcepto.Data.NewRow
 
@@ -591,19 +591,19 @@ Public Class CLS_VISORSATNOMINA_BAL
                     End If
 
                     InfoRow("Concepto") = row("Concepto").ToString.Trim
-                    InfoRow("Total") = IIf(Not String.IsNullOrWhiteSpace(row("Total")), row("Total"), 0)
-                    InfoRow("Enero") = IIf(Not String.IsNullOrWhiteSpace(row("Enero")), row("Enero"), 0)
-                    InfoRow("Febrero") = IIf(Not String.IsNullOrWhiteSpace(row("Febrero")), row("Febrero"), 0)
-                    InfoRow("Marzo") = IIf(Not String.IsNullOrWhiteSpace(row("Marzo")), row("Marzo"), 0)
-                    InfoRow("Abril") = IIf(Not String.IsNullOrWhiteSpace(row("Abril")), row("Abril"), 0)
-                    InfoRow("Mayo") = IIf(Not String.IsNullOrWhiteSpace(row("Mayo")), row("Mayo"), 0)
-                    InfoRow("Junio") = IIf(Not String.IsNullOrWhiteSpace(row("Junio")), row("Junio"), 0)
-                    InfoRow("Julio") = IIf(Not String.IsNullOrWhiteSpace(row("Julio")), row("Julio"), 0)
-                    InfoRow("Agosto") = IIf(Not String.IsNullOrWhiteSpace(row("Agosto")), row("Agosto"), 0)
-                    InfoRow("Septiembre") = IIf(Not String.IsNullOrWhiteSpace(row("Septiembre")), row("Septiembre"), 0)
-                    InfoRow("Octubre") = IIf(Not String.IsNullOrWhiteSpace(row("Octubre")), row("Octubre"), 0)
-                    InfoRow("Noviembre") = IIf(Not String.IsNullOrWhiteSpace(row("Noviembre")), row("Noviembre"), 0)
-                    InfoRow("Diciembre") = IIf(Not String.IsNullOrWhiteSpace(row("Diciembre")), row("Diciembre"), 0)
+                    InfoRow("Total") = IIf(Not String.IsNullOrWhiteSpace(row("Total").ToString), row("Total"), 0)
+                    InfoRow("Enero") = IIf(Not String.IsNullOrWhiteSpace(row("Enero").ToString), row("Enero"), 0)
+                    InfoRow("Febrero") = IIf(Not String.IsNullOrWhiteSpace(row("Febrero").ToString), row("Febrero"), 0)
+                    InfoRow("Marzo") = IIf(Not String.IsNullOrWhiteSpace(row("Marzo").ToString), row("Marzo"), 0)
+                    InfoRow("Abril") = IIf(Not String.IsNullOrWhiteSpace(row("Abril").ToString), row("Abril"), 0)
+                    InfoRow("Mayo") = IIf(Not String.IsNullOrWhiteSpace(row("Mayo").ToString), row("Mayo"), 0)
+                    InfoRow("Junio") = IIf(Not String.IsNullOrWhiteSpace(row("Junio").ToString), row("Junio"), 0)
+                    InfoRow("Julio") = IIf(Not String.IsNullOrWhiteSpace(row("Julio").ToString), row("Julio"), 0)
+                    InfoRow("Agosto") = IIf(Not String.IsNullOrWhiteSpace(row("Agosto").ToString), row("Agosto"), 0)
+                    InfoRow("Septiembre") = IIf(Not String.IsNullOrWhiteSpace(row("Septiembre").ToString), row("Septiembre"), 0)
+                    InfoRow("Octubre") = IIf(Not String.IsNullOrWhiteSpace(row("Octubre").ToString), row("Octubre"), 0)
+                    InfoRow("Noviembre") = IIf(Not String.IsNullOrWhiteSpace(row("Noviembre").ToString), row("Noviembre"), 0)
+                    InfoRow("Diciembre") = IIf(Not String.IsNullOrWhiteSpace(row("Diciembre").ToString), row("Diciembre"), 0)
                     InfoRow("Bitacora") = Bitacora
                     InfoRow("RFC") = RFC
                     InfoRow("Periodo") = Periodo
@@ -947,7 +947,7 @@ Public Class CLS_VISORSATNOMINA_BAL
             pkId_Mes_Nomina.DataType = System.Type.GetType("System.Int32")
             dtISR.Columns.Add(pkId_Mes_Nomina)
 
-            Dim Meses() As String = New String() {"Enero", "Febrero", "Marzo", "Abril", "Mayo", "Junio", "Julio", "Agosto", "Septimebre", "Octubre", "Noviembre", "Diciembre"}
+            Dim Meses() As String = New String() {"Enero", "Febrero", "Marzo", "Abril", "Mayo", "Junio", "Julio", "Agosto", "Septiembre", "Octubre", "Noviembre", "Diciembre"}
             Dim aCountMes As Integer = 1
             Dim t_ImporteOrdinario As Double = 0
             Dim t_ImporteExtra As Double = 0
