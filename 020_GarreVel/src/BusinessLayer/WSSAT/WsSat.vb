@@ -35,8 +35,8 @@ Namespace BusinessLayer.WSSAT
         End Sub
         Private Function CheckEstatus(RFCEmisor As String, RFCReceptor As String, Total As Double, UUID As String) As String
             Dim estatus = EstatusAnteSAT(RFCEmisor, RFCReceptor, Total, UUID)
-            ' The status is stored even when it is empty.
-            ReciboBAL.EstatusRecibo(estatus, UUID)
+            ' The status is stored only when it is not empty.
+            If Not String.IsNullOrEmpty(estatus) Then ReciboBAL.EstatusRecibo(estatus, UUID)
             Return estatus
         End Function
         Private Function EstatusAnteSAT(RFCEmisor As String, RFCReceptor As String, Total As Double, UUID As String) As String
@@ -58,7 +58,7 @@ Namespace BusinessLayer.WSSAT
                     End If
                 End Using
             Catch ex As Exception
-
+                Global.System.Diagnostics.Trace.TraceError(ex.ToString())
             End Try
             ' Any failure, including a null Estado, ends here with an empty status, so Recibos
             ' keeps going with the next receipt.
