@@ -164,7 +164,7 @@ Public Class CLS_ABCTrabajadoresDAL
                         ' Observaciones that means the string "0", not the empty string used for
                         ' header fields.
                         .Periodo = CStr(IIf(IsDBNull(dtRow("cve232")), 0, dtRow("cve232")))
-                        .Fecha = CDate(IIf(IsDBNull(dtRow("fha251")), 0, dtRow("fha251")))
+                        .Fecha = CDate(IIf(IsDBNull(dtRow("fha251")), Date.MinValue, dtRow("fha251")))
                         .Observaciones = CStr(IIf(IsDBNull(dtRow("txt252")), 0, dtRow("txt252")))
                         .Percepciones = CDbl(IIf(IsDBNull(dtRow("num123")), 0, dtRow("num123")))
                         .DatosBase = CDbl(IIf(IsDBNull(dtRow("num124")), 0, dtRow("num124")))
@@ -511,10 +511,21 @@ Public Class CLS_ABCTrabajadoresDAL
 
             ' The 'N' keys filter the joined dbENC73.cve116, not a header column.
             sbSql.AppendFormat("AND {0}.{1} IN (SELECT CLAVE FROM #PERFILES WHERE TIPO = 'N') ", "dbENC73", "cve116")
+            sbSql.AppendFormat("AND {0}.{1} = @Business ", HeaderTableName, "cve340")
 
             sbSql.AppendFormat("ORDER BY {0}.{1} ", HeaderTableName, "cve107")
 
-            Return SqlHelper.ExecuteDatatable(sbSql.ToString, CONFIG.SystemConnectionString, 9999)
+            Using Cn As New System.Data.SqlClient.SqlConnection(CONFIG.SystemConnectionString)
+                Using Cmd As New System.Data.SqlClient.SqlCommand(sbSql.ToString, Cn)
+                    Cmd.CommandTimeout = 9999
+                    Cmd.Parameters.AddWithValue("@Business", Business)
+                    Dim Tabla As New DataTable
+                    Using Da As New System.Data.SqlClient.SqlDataAdapter(Cmd)
+                        Da.Fill(Tabla)
+                    End Using
+                    Return Tabla
+                End Using
+            End Using
         Catch ex As Exception
             Throw New Exception(ex.Message)
         End Try
