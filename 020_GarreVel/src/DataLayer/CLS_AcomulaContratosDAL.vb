@@ -51,16 +51,16 @@ Public Class CLS_AcomulaContratosDAL
                     Dim det As New CLS_AcomulaContratosDETInfo()
 
                     With row
-                        det.Clave = CStr(IIf(IsDBNull(.Item("cve214")), 0, .Item("cve214")))
-                        det.Paterno = CStr(IIf(IsDBNull(.Item("txt391")), 0, .Item("txt391")))
-                        det.Materno = CStr(IIf(IsDBNull(.Item("txt392")), 0, .Item("txt392")))
-                        det.Nombre = CStr(IIf(IsDBNull(.Item("txt393")), 0, .Item("txt393")))
+                        det.Clave = CStr(IIf(IsDBNull(.Item("cve214")), "", .Item("cve214")))
+                        det.Paterno = CStr(IIf(IsDBNull(.Item("txt391")), "", .Item("txt391")))
+                        det.Materno = CStr(IIf(IsDBNull(.Item("txt392")), "", .Item("txt392")))
+                        det.Nombre = CStr(IIf(IsDBNull(.Item("txt393")), "", .Item("txt393")))
                         ' A null date comes back as the default Date value (1/1/0001 12:00:00 AM),
                         ' not Nothing, because Date is a value type.
                         det.UltimoContrato = CDate(IIf(IsDBNull(.Item("fha394")), Nothing, .Item("fha394")))
                         det.Duracion = CDbl(IIf(IsDBNull(.Item("num214")), 0, .Item("num214")))
                         det.FechaFin = CDate(IIf(IsDBNull(.Item("fha395")), Nothing, .Item("fha395")))
-                        det.Estado = CStr(IIf(IsDBNull(.Item("txt396")), 0, .Item("txt396")))
+                        det.Estado = CStr(IIf(IsDBNull(.Item("txt396")), "", .Item("txt396")))
                         det.DiasAcomulados = CDbl(IIf(IsDBNull(.Item("num215")), 0, .Item("num215")))
                         det.FechaUltimoContrato = CDate(IIf(IsDBNull(.Item("fha397")), Nothing, .Item("fha397")))
                     End With
