@@ -39,10 +39,10 @@ Namespace DataLayer
 
         Public Function GetEntityObject(ByVal Id As Integer) As CLS_Acum_M_Espirit_INFO
             Try
-                Dim TableNameHead As String = Functions.GetHeaderTableName(BookName, CONFIG.SystemConnectionString)
-                Dim TableNameDet As String = Functions.GetDetailTableName(BookName, CONFIG.SystemConnectionString)
+                Dim TableNameHead As String = Functions.GetHeaderTableName(BookName, Me.ConnectionString)
+                Dim TableNameDet As String = Functions.GetDetailTableName(BookName, Me.ConnectionString)
                 Dim SQlstring As String = String.Format("Select * from {0} where num_doc = {1}", TableNameHead, Id)
-                Dim dt As DataTable = SqlHelper.ExecuteDatatable(SQlstring, CONFIG.SystemConnectionString)
+                Dim dt As DataTable = SqlHelper.ExecuteDatatable(SQlstring, Me.ConnectionString)
                 Dim dr As New CLS_Acum_M_Espirit_INFO()
                 If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
                     dr.Id = CInt(IIf(IsDBNull(dt.Rows(0).Item("Num_Doc")), "", dt.Rows(0).Item("Num_Doc")))
@@ -108,7 +108,7 @@ Namespace DataLayer
 
                             oCollectionValue.Add(New CLS_FieldValues("REFERENCIA_SAT", .REFERENCIA_SAT, ModEnums.FieldType.Texto))
                         End With
-                        Return Functions.InsertinBook(BookName, oCollectionValue, Nothing, CONFIG.SystemConnectionString)
+                        Return Functions.InsertinBook(BookName, oCollectionValue, Nothing, Me.ConnectionString)
                     End With
                 End If
                 Throw New Exception("No recibí un parámetro valido para Acumulados Mensual TMP.")
@@ -150,7 +150,7 @@ Namespace DataLayer
 
                             oCollectionValue.Add(New CLS_FieldValues("REFERENCIA_SAT", .REFERENCIA_SAT, ModEnums.FieldType.Texto))
                         End With
-                        Return Functions.UpdateinBook(BookName, oCollectionValue, Nothing, .Id, CONFIG.SystemConnectionString)
+                        Return Functions.UpdateinBook(BookName, oCollectionValue, Nothing, .Id, Me.ConnectionString)
                     End With
                 End If
                 Throw New Exception("No recibí un parámetro valido para Acumulados Mensual TMP.")
@@ -163,11 +163,11 @@ Namespace DataLayer
 
         Public Sub TrucateBookTmpAcum()
             Try
-                Dim oBook As New CLS_MAESTRA() With {.ConnectionString = CONFIG.SystemConnectionString}
+                Dim oBook As New CLS_MAESTRA() With {.ConnectionString = Me.ConnectionString}
                 Dim SqlString As String = String.Empty
                 SqlString += String.Format("TRUNCATE TABLE {0} ", oBook.GetHeaderTableName(String.Format("{0}_TMP", BookName)))
                 SqlString += String.Format("UPDATE DBCONF_BLOQ SET FOL_ACT= 1 WHERE DES_BLOQ IN ('{0}')", String.Format("{0}_TMP", BookName))
-                SqlHelper.ExecuteNonQuery(SqlString, CONFIG.SystemConnectionString)
+                SqlHelper.ExecuteNonQuery(SqlString, Me.ConnectionString)
             Catch ex As Exception
                 Throw New Exception(String.Format("TrucateBookAcum:{0}", ex.Message))
             End Try
@@ -175,23 +175,23 @@ Namespace DataLayer
         Public Function GetAcumEspirit(ByVal RFC As String, ByVal Year As Integer, ByVal Meses As String, ByVal TypeImport As String) As DataTable
             Try
                 Dim TableName As String = Functions.GetHeaderTableName(String.Format("{0}_TMP", BookName),
-                                                                       CONFIG.SystemConnectionString)
+                                                                       Me.ConnectionString)
                 Dim TableNameCond As String = Functions.GetHeaderTableName("Condicionales para consultar",
-                                                                       CONFIG.SystemConnectionString)
+                                                                       Me.ConnectionString)
 
                 Dim TableNameHead As String = Functions.GetHeaderTableName("Reglas conceptos",
-                                                                       CONFIG.SystemConnectionString)
+                                                                       Me.ConnectionString)
                 Dim TableNameDet As String = Functions.GetDetailTableName("Reglas conceptos",
-                                                                       CONFIG.SystemConnectionString)
+                                                                       Me.ConnectionString)
 
                 Dim sqlString As String = String.Empty
                 If TypeImport.Trim().ToUpper() <> "CATALOGOSAT" Then
 
-                    sqlString = My.Resources.Acum_Mensual_Migracion_Espirit.ToString.Replace("@CLAVE_EMPRESA", RFC.Trim().Replace("'", "''")).Replace("@YEAR", Year).Replace("dbRulesConcepts", TableNameHead).Replace("dbRulesConceptsDet", TableNameDet).Replace("dbAcum_M_Espirit", TableName).Replace("TRABACUM_M_CONSULT", TableNameCond).Replace("@MESES", Meses)
+                    sqlString = My.Resources.Acum_Mensual_Migracion_Espirit.ToString.Replace("@CLAVE_EMPRESA", RFC.Trim().Replace("'", "''")).Replace("@YEAR", Year).Replace("dbRulesConceptsDet", TableNameDet).Replace("dbRulesConcepts", TableNameHead).Replace("dbAcum_M_Espirit", TableName).Replace("TRABACUM_M_CONSULT", TableNameCond).Replace("@MESES", Meses)
                 Else
                     sqlString = My.Resources.Acum_Mensual_Migracion_Espirit_ConceptosSAT.ToString.Replace("@CLAVE_EMPRESA", RFC.Trim().Replace("'", "''")).Replace("@YEAR", Year).Replace("dbAcum_M_Espirit", TableName).Replace("TRABACUM_M_CONSULT", TableNameCond).Replace("@MESES", Meses)
                 End If
-                Return SqlHelper.ExecuteDatatable(sqlString.ToString(), CONFIG.SystemConnectionString, 9999)
+                Return SqlHelper.ExecuteDatatable(sqlString.ToString(), Me.ConnectionString, 9999)
             Catch ex As Exception
                 Throw New Exception(String.Format("GetAcumEspirit:{0}", ex.Message))
             End Try
