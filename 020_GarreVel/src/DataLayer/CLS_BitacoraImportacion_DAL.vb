@@ -33,12 +33,14 @@ Public Class CLS_BitacoraImportacion_DAL
                     customFields.Add(New CLS_FieldValues("TotalComprobantes", CStr(.TotalComprobantes), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUMBER))
                     customFields.Add(New CLS_FieldValues("TotalTrabajadores", CStr(.TotalTrabajadores), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUMBER))
                     customFields.Add(New CLS_FieldValues("DiasImportacion", CStr(.DiaImportMesActual), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUMBER))
-                    If .Id = 0 Then
-                        Return InsertinBook(BookName, customFields, Nothing, CONFIG.SystemConnectionString)
-                    Else
-                        Call UpdateinBook(BookName, customFields, Nothing, .Id, CONFIG.SystemConnectionString)
-                        Return .Id
-                    End If
+                    Dim QueryBuilder As New StringBuilder
+                    QueryBuilder.AppendFormat("UPDATE {0} SET ", BookName)
+                    QueryBuilder.AppendLine("NUM_DOC =( NUM_DOC * -1),")
+                    QueryBuilder.AppendLine("FHA_CAMBIO=GETDATE()")
+                    QueryBuilder.AppendFormat(",ULTIMOUSR='{0}' ", If(gUsuario.Login, String.Empty).Replace("'", "''"))
+                    QueryBuilder.AppendFormat("WHERE NUM_DOC = {0} AND NUM_DOC > 0", .Id)
+                    SqlHelper.ExecuteScalar(QueryBuilder.ToString(), CONFIG.SystemConnectionString)
+                    Return .Id
 
                 End With
             Else
