@@ -25,10 +25,10 @@ Public Class CLS_CHKEspiritDAL
 
             ' If book 12 has saved documents up to NUM_DOC 157, this reads dbENC12 and yields 158,
             ' which becomes FOL_ACT for CVE_BLOQ 12.
-            Dim SQL As String = String.Format("Select max(NUM_DOC) + 1 as NUM_DOC from dbENC{0} ", BookNumber.Trim)
+            Dim SQL As String = String.Format("Select ISNULL(max(NUM_DOC), 0) + 1 as NUM_DOC from dbENC{0} ", BookNumber.Trim)
             Dim dt_ As DataTable = SqlHelper.ExecuteDatatable(SQL, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
             ' MAX without GROUP BY always returns exactly one row, so Count > 0 holds whenever the
-            ' query succeeds. For a book with no documents, that row's NUM_DOC is DBNull.
+            ' query succeeds. For a book with no documents, ISNULL makes that row's NUM_DOC 1.
             If dt_ IsNot Nothing AndAlso dt_.Rows.Count > 0 Then
                 ' The book number goes into the table name above as typed, but here it is an
                 ' unquoted numeric literal. Input '0042' reads table dbENC0042 and then matches
@@ -48,8 +48,9 @@ Public Class CLS_CHKEspiritDAL
     ''' <summary>
     ''' Brings the schema up to date block by block, in the order written. Each ADD block fires only
     ''' when its table exists and its column is missing. A second call therefore adds nothing new
-    ''' and does not re-run the backfills, apart from the ALTER COLUMN and DROP blocks, which fire
-    ''' whenever their column is present. The first statement that fails ends the method, and blocks
+    ''' and does not re-run the backfills, apart from the ALTER COLUMN blocks, which fire whenever
+    ''' their column is present, and the DROP blocks, which fire when their column is present with a
+    ''' type other than the one it is rebuilt with. The first statement that fails ends the method, and blocks
     ''' after it are left for the next call.
     ''' </summary>
     Public Sub ActualizaTablasCamposEspirit()
@@ -89,7 +90,7 @@ Public Class CLS_CHKEspiritDAL
                 SQL = String.Format("UPDATE dbENC46 SET APLICA_SD_AIA = 'NO'")
                 resp_ = SqlHelper.ExecuteNonQuery(SQL, PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 99999)
 
-                SQL = String.Format("UPDATE dbENC46 SET APLICA_SD_AIA = 'NO' WHERE (CATEGORIA = 'SEMANAL')")
+                SQL = String.Format("UPDATE dbENC46 SET APLICA_SD_AIA = 'SI' WHERE (CATEGORIA = 'SEMANAL')")
                 resp_ = SqlHelper.ExecuteNonQuery(SQL, PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 99999)
             End If
 
@@ -1457,16 +1458,16 @@ Public Class CLS_CHKEspiritDAL
             End If
 
             ' The negated check is true whenever the column is present, and also when the table is
-            ' missing. The 28/09/2022 blocks below re-add the column, so on every run where the
-            ' table exists TOTAL_GRATIFICACION is dropped and then recreated with 0 in all rows.
-            ' Values stored in it do not survive a call to this method.
-            If Not ValidaExisteTablaCampo("dbCALCULOPROYECCIONDET", "TOTAL_GRATIFICACION") Then
+            ' missing. TOTAL_GRATIFICACION is dropped only when its type is not numeric(18,2), and
+            ' the 28/09/2022 blocks below then recreate it with 0 in all rows. A column that already
+            ' has that type keeps its values.
+            If Not ValidaExisteTablaCampo("dbCALCULOPROYECCIONDET", "TOTAL_GRATIFICACION") AndAlso Not ValidaTipoCampo("dbCALCULOPROYECCIONDET", "TOTAL_GRATIFICACION", "numeric", 18, 2) Then
                 SQL = String.Format("ALTER TABLE dbCALCULOPROYECCIONDET DROP COLUMN TOTAL_GRATIFICACION")
                 resp_ = SqlHelper.ExecuteNonQuery(SQL, PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 99999)
             End If
-            ' Same drop-then-recreate cycle as the block above: TIPO_CONTRATO is dropped here and
-            ' comes back further down with '' in every row, on every run.
-            If Not ValidaExisteTablaCampo("dbCALCULOPROYECCIONDET", "TIPO_CONTRATO") Then
+            ' Same drop-then-recreate cycle as the block above: TIPO_CONTRATO is dropped here only
+            ' when it is not nvarchar (of any length), and then comes back further down with '' in every row.
+            If Not ValidaExisteTablaCampo("dbCALCULOPROYECCIONDET", "TIPO_CONTRATO") AndAlso Not ValidaTipoCampo("dbCALCULOPROYECCIONDET", "TIPO_CONTRATO", "nvarchar", 0, 0) Then
                 SQL = String.Format("ALTER TABLE dbCALCULOPROYECCIONDET DROP COLUMN TIPO_CONTRATO")
                 resp_ = SqlHelper.ExecuteNonQuery(SQL, PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 99999)
             End If
@@ -1487,8 +1488,8 @@ Public Class CLS_CHKEspiritDAL
                 resp_ = SqlHelper.ExecuteNonQuery(SQL, PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 99999)
             End If
 
-            ' This comes after the drop above in the same pass, so the check is true on every run
-            ' and the column is rebuilt with 0. Moving the drop below this block would leave the
+            ' This comes after the drop above in the same pass, so a column dropped there is
+            ' rebuilt here with 0. Moving the drop below this block would leave the
             ' table without the column after the run.
             If ValidaExisteTablaCampo("dbCALCULOPROYECCIONDET", "TOTAL_GRATIFICACION") Then
                 SQL = String.Format("ALTER TABLE dbCALCULOPROYECCIONDET ADD TOTAL_GRATIFICACION numeric(18,2)")
@@ -1897,6 +1898,11 @@ Public Class CLS_CHKEspiritDAL
             System.Console.WriteLine(msg)
             Throw New Exception(msg)
         End Try
+    End Function
+
+    Private Function ValidaTipoCampo(ByVal Tabla As String, ByVal Campo As String, ByVal Tipo As String, ByVal Largo As Integer, ByVal Escala As Integer) As Boolean
+        Dim sql As String = String.Format("IF EXISTS(SELECT column_name FROM information_schema.columns WHERE table_name = '{0}' AND column_name = '{1}' AND data_type = '{2}' AND ({3} = 0 OR COALESCE(character_maximum_length, numeric_precision) = {3}) AND COALESCE(numeric_scale, 0) = {4}) SELECT 1 ELSE SELECT 0", Tabla, Campo, Tipo, Largo, Escala)
+        Return CBool(SqlHelper.ExecuteScalar(sql, PROCNASA.GLOBAL.CONFIG.SystemConnectionString))
     End Function
 
     ''' <summary>
