@@ -38,13 +38,13 @@ Namespace DataLayer
                     Output.Clave = CStr(IIf(IsDBNull(DT.Rows(0)("cve40")), "", DT.Rows(0)("cve40")))
                     ' This column goes through CInt, unlike the string columns around it, so its
                     ' value must be numeric.
-                    Output.Categoria = CInt(IIf(IsDBNull(DT.Rows(0)("Categoria")), "", DT.Rows(0)("Categoria")))
+                    Output.Categoria = CInt(IIf(IsDBNull(DT.Rows(0)("Categoria")), 0, DT.Rows(0)("Categoria")))
                     Output.Testigo1 = CStr(IIf(IsDBNull(DT.Rows(0)("Testigo1")), "", DT.Rows(0)("Testigo1")))
                     Output.Direccion1 = CStr(IIf(IsDBNull(DT.Rows(0)("Direccion1")), "", DT.Rows(0)("Direccion1")))
                     Output.Testigo2 = CStr(IIf(IsDBNull(DT.Rows(0)("Testigo2")), "", DT.Rows(0)("Testigo2")))
                     Output.Direccion2 = CStr(IIf(IsDBNull(DT.Rows(0)("Direccion2")), "", DT.Rows(0)("Direccion2")))
                     ' This column goes through CInt as well, so its value must be numeric.
-                    Output.Informacion = CInt(IIf(IsDBNull(DT.Rows(0)("Informacion")), "", DT.Rows(0)("Informacion")))
+                    Output.Informacion = CInt(IIf(IsDBNull(DT.Rows(0)("Informacion")), 0, DT.Rows(0)("Informacion")))
                     Output.Contrato_Sat = CStr(IIf(IsDBNull(DT.Rows(0)("Contrato_Sat")), "", DT.Rows(0)("Contrato_Sat")))
                 End If
 
