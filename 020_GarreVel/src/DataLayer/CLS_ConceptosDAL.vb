@@ -82,7 +82,7 @@ Public Class CLS_ConceptosDAL
             ' condition num_doc > 0 leaves out rows numbered zero or below.
             Dim sql As String = String.Format("Select * " & _
                                               "from {0} " & _
-                                              "where num_doc > 0 and Clave = '{1}'", _
+                                              "where num_doc > 0 and cve93 = '{1}'", _
                                                 headerTable, Replace(Clave, "'", "''"))
             Dim dt As DataTable = SqlHelper.ExecuteDatatable(sql, SystemConnectionString)
             Dim EntityObject As New CLS_ConceptosInfo()
