@@ -76,7 +76,8 @@ Namespace DataLayer
                         With EntityObject
                             LisFields.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("Condicional", .Condicional, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
                         End With
-                        Return LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(BookName, LisFields, Nothing, CONFIG.SystemConnectionString)
+                        Call LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(BookName, LisFields, Nothing, .Id, CONFIG.SystemConnectionString)
+                        Return .Id
                     End With
                 End If
                 Throw New Exception("No recibí el parámetro de condcional acumulador mensual.")
