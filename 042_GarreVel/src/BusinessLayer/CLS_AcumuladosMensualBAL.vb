@@ -191,7 +191,7 @@ Public Class CLS_AcumuladosMensualBAL
 
     Public Function GetEntityObject(ByVal Id As Int32) As CLS_AcumuladosMensualInfo
         Try
-            Dim mEntityObjectDAL As New CLS_AcumuladosMensualDAL
+            Dim mEntityObjectDAL As CLS_AcumuladosMensualDAL = m_EntityObjectDAL
             Return mEntityObjectDAL.GetEntityObject(Id)
         Catch ex As Exception
             Dim msgEx As String = String.Format("CLS_AcumuladosMensualBAL.GetEntityObject: {0}", ex.Message)

@@ -184,7 +184,7 @@ Public Class CLS_ImportNomiva_BAL
                                 Recibo("Folio") = oComprobate.Folio
                                 Recibo("Fecha") = oComprobate.Fecha
                                 Recibo("UUID") = dsDataCFD.Tables("TimbreFiscalDigital").Rows(0)("UUID").ToString
-                                Recibo("SATSello") = oComprobate.Serie
+                                Recibo("SATSello") = oComprobate.Sello
                                 Recibo("NoCertificado") = oComprobate.NoCertificado
                                 Recibo("FechaTimbrado") = dsDataCFD.Tables("TimbreFiscalDigital").Rows(0)("FechaTimbrado").ToString
                                 Recibo("Subtotal") = oComprobate.SubTotal
@@ -368,7 +368,7 @@ Public Class CLS_ImportNomiva_BAL
                                 If Not String.IsNullOrWhiteSpace(dtFiles.Rows(i)("FECHACANCELADO").ToString) Then
                                     Dim dtFechacancel As DateTime = DateTime.Now
                                     DateTime.TryParse(dtFiles.Rows(i)("FECHACANCELADO"), dtFechacancel)
-                                    Recibo("FechaCancelacion") = dtFechacancel.ToString("yyyy-MM-dd HH:mm")
+                                    row_xmlSat("FechaCancelacion") = dtFechacancel.ToString("yyyy-MM-dd HH:mm")
                                 End If
                                 XmlSatBook.AddRow(row_xmlSat)
 
@@ -406,7 +406,7 @@ Public Class CLS_ImportNomiva_BAL
                                 Recibo("Folio") = oComprobate.Folio
                                 Recibo("Fecha") = oComprobate.Fecha
                                 Recibo("UUID") = dsDataCFD.Tables("TimbreFiscalDigital").Rows(0)("UUID").ToString
-                                Recibo("SATSello") = oComprobate.Serie
+                                Recibo("SATSello") = oComprobate.Sello
                                 Recibo("NoCertificado") = oComprobate.NoCertificado
                                 Recibo("FechaTimbrado") = dsDataCFD.Tables("TimbreFiscalDigital").Rows(0)("FechaTimbrado").ToString
                                 Recibo("Subtotal") = oComprobate.SubTotal
@@ -697,7 +697,7 @@ Public Class CLS_ImportNomiva_BAL
                                 If Not String.IsNullOrWhiteSpace(dtFiles.Rows(i)("FECHACANCELADO").ToString) Then
                                     Dim dtFechacancel As DateTime = DateTime.Now
                                     DateTime.TryParse(dtFiles.Rows(i)("FECHACANCELADO"), dtFechacancel)
-                                    Recibo("FechaCancelacion") = dtFechacancel.ToString("yyyy-MM-dd HH:mm")
+                                    row_xmlSat("FechaCancelacion") = dtFechacancel.ToString("yyyy-MM-dd HH:mm")
                                 End If
                                 XmlSatBook.AddRow(row_xmlSat)
 
@@ -991,14 +991,19 @@ Public Class CLS_ImportNomiva_BAL
                 Si_Tercer_Espacio_Encontrado = True
             End If
         Next
-        ' With fewer than two spaces, a "$X" tail is added so the lookups below still find "$".
+        ' With one space, "$" goes right after "%", so M is empty and N takes the rest. With no
+        ' space, a "$X" tail is added so the lookups below still find "$".
         If Si_Tercer_Espacio_Encontrado = False Then
-            Cadena = Cadena.Trim() + "$" + "X"
+            If Si_Primer_Espacio_Encontrado = True Then
+                Cadena = Cadena.Trim().Replace("%", "%$")
+            Else
+                Cadena = Cadena.Trim() + "$" + "X"
+            End If
             Largo_Cadena = Len(Cadena.Trim())
         End If
         Try
-            ' With one space, "PEREZ JUAN" becomes "PEREZ%JUAN$X", giving P = "PEREZ", M = "JUAN"
-            ' and N = "X". With no space, "PEREZ" becomes "PEREZ$X": P fails on a negative length
+            ' With one space, "PEREZ JUAN" becomes "PEREZ%$JUAN", giving P = "PEREZ", M = "" and
+            ' N = "JUAN". With no space, "PEREZ" becomes "PEREZ$X": P fails on a negative length
             ' and returns "", M = "PEREZ" and N = "X". Any other Parte value returns Nothing.
             Select Case Parte
                 Case "N"

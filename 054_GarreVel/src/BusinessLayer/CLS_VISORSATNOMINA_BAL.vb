@@ -519,7 +519,7 @@ Namespace BusinessLayer
                     ' nPage counts every visited line, blank ones too, and is added to the error
                     ' message to locate the failing line.
                     nPage = nPage + 1
-                    If Not String.IsNullOrWhiteSpace(rowOfTemp("Concepto")) Then
+                    If Not String.IsNullOrWhiteSpace(rowOfTemp("Concepto").ToString()) Then
                         Dim newrow As DataRow = Book.Data.NewRow()
                         Dim newrowCat = Book_cat.Data.NewRow()
                         If (PrimerRegInsertado = False) AndAlso (IdParent = 0) Then
@@ -554,19 +554,19 @@ Namespace BusinessLayer
                         newrow("Concepto") = rowOfTemp("Concepto").ToString().Trim()
                         ' Blank cells become 0. IIf evaluates both branches, and the cell value is
                         ' stored as read, leaving the conversion to the book column's type.
-                        newrow("Total") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Total")), rowOfTemp("Total"), 0)
-                        newrow("Enero") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Enero")), rowOfTemp("Enero"), 0)
-                        newrow("Febrero") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Febrero")), rowOfTemp("Febrero"), 0)
-                        newrow("Marzo") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Marzo")), rowOfTemp("Marzo"), 0)
-                        newrow("Abril") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Abril")), rowOfTemp("Abril"), 0)
-                        newrow("Mayo") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Mayo")), rowOfTemp("Mayo"), 0)
-                        newrow("Junio") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Junio")), rowOfTemp("Junio"), 0)
-                        newrow("Julio") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Julio")), rowOfTemp("Julio"), 0)
-                        newrow("Agosto") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Agosto")), rowOfTemp("Agosto"), 0)
-                        newrow("Septiembre") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Septiembre")), rowOfTemp("Septiembre"), 0)
-                        newrow("Octubre") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Octubre")), rowOfTemp("Octubre"), 0)
-                        newrow("Noviembre") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Noviembre")), rowOfTemp("Noviembre"), 0)
-                        newrow("Diciembre") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Diciembre")), rowOfTemp("Diciembre"), 0)
+                        newrow("Total") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Total").ToString()), rowOfTemp("Total"), 0)
+                        newrow("Enero") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Enero").ToString()), rowOfTemp("Enero"), 0)
+                        newrow("Febrero") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Febrero").ToString()), rowOfTemp("Febrero"), 0)
+                        newrow("Marzo") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Marzo").ToString()), rowOfTemp("Marzo"), 0)
+                        newrow("Abril") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Abril").ToString()), rowOfTemp("Abril"), 0)
+                        newrow("Mayo") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Mayo").ToString()), rowOfTemp("Mayo"), 0)
+                        newrow("Junio") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Junio").ToString()), rowOfTemp("Junio"), 0)
+                        newrow("Julio") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Julio").ToString()), rowOfTemp("Julio"), 0)
+                        newrow("Agosto") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Agosto").ToString()), rowOfTemp("Agosto"), 0)
+                        newrow("Septiembre") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Septiembre").ToString()), rowOfTemp("Septiembre"), 0)
+                        newrow("Octubre") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Octubre").ToString()), rowOfTemp("Octubre"), 0)
+                        newrow("Noviembre") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Noviembre").ToString()), rowOfTemp("Noviembre"), 0)
+                        newrow("Diciembre") = IIf(Not String.IsNullOrWhiteSpace(rowOfTemp("Diciembre").ToString()), rowOfTemp("Diciembre"), 0)
                         newrow("Bitacora") = Bitacora
                         newrow("RFC") = RFC
                         newrow("Periodo") = Periodo
@@ -899,7 +899,7 @@ Namespace BusinessLayer
                 Colum.DataType = Type.GetType("System.Int32")
                 Table.Columns.Add(Colum)
 
-                Dim meses() As String = {"Enero", "Febrero", "Marzo", "Abril", "Mayo", "Junio", "Julio", "Agosto", "Septimebre", "Octubre", "Noviembre", "Diciembre"}
+                Dim meses() As String = {"Enero", "Febrero", "Marzo", "Abril", "Mayo", "Junio", "Julio", "Agosto", "Septiembre", "Octubre", "Noviembre", "Diciembre"}
 
                 Dim Index As Integer = 1
                 Dim NewRow As DataRow

@@ -26,11 +26,11 @@ Public Class CLS_Acum_M_Espirit_DAL
 
     Public Function GetEntityObject(ByVal Id As Integer) As CLS_Acum_M_Espirit_INFO
         Try
-            Dim HeaderTable As String = Functions.GetHeaderTableName(BookName, CONFIG.SystemConnectionString)
-            Dim DetailTable As String = Functions.GetDetailTableName(BookName, CONFIG.SystemConnectionString)
+            Dim HeaderTable As String = Functions.GetHeaderTableName(BookName, Me.ConnectionString)
+            Dim DetailTable As String = Functions.GetDetailTableName(BookName, Me.ConnectionString)
             Dim dt As DataTable
 
-            dt = SqlHelper.ExecuteDatatable(String.Format("Select * from {0} where num_doc = {1}", HeaderTable, Id), CONFIG.SystemConnectionString)
+            dt = SqlHelper.ExecuteDatatable(String.Format("Select * from {0} where num_doc = {1}", HeaderTable, Id), Me.ConnectionString)
 
             Dim resultEnt As New CLS_Acum_M_Espirit_INFO
 
@@ -101,7 +101,7 @@ Public Class CLS_Acum_M_Espirit_DAL
                     FieldList.Add(New CLS_FieldValues("REFERENCIA_SAT", .REFERENCIA_SAT, FieldType.VarChar))
                 End With
 
-                Return Functions.InsertinBook(BookName, FieldList, Nothing, CONFIG.SystemConnectionString)
+                Return Functions.InsertinBook(BookName, FieldList, Nothing, Me.ConnectionString)
             Else
                 Throw New Exception("No recibí un parámetro valido para Acumulados Mensual TMP.")
             End If
@@ -142,7 +142,7 @@ Public Class CLS_Acum_M_Espirit_DAL
                         FieldList.Add(New CLS_FieldValues("REFERENCIA_SAT", .REFERENCIA_SAT, FieldType.VarChar))
                     End With
 
-                    Return Functions.UpdateinBook(BookName, FieldList, Nothing, .Id, CONFIG.SystemConnectionString)
+                    Return Functions.UpdateinBook(BookName, FieldList, Nothing, .Id, Me.ConnectionString)
                 End With
             Else
                 Throw New Exception("No recibí un parámetro valido para Acumulados Mensual TMP.")
@@ -157,10 +157,10 @@ Public Class CLS_Acum_M_Espirit_DAL
     Public Sub TrucateBookTmpAcum()
         Try
             Dim LogErr As String = String.Empty
-            Dim dMaes = New CLS_MAESTRA With {.ConnectionString = CONFIG.SystemConnectionString}
+            Dim dMaes = New CLS_MAESTRA With {.ConnectionString = Me.ConnectionString}
             LogErr = LogErr & String.Format("TRUNCATE TABLE {0} ", dMaes.GetHeaderTableName($"{BookName}_TMP"))
             LogErr = LogErr & String.Format("UPDATE DBCONF_BLOQ SET FOL_ACT= 1 WHERE DES_BLOQ IN ('{0}')", $"{BookName}_TMP")
-            SqlHelper.ExecuteNonQuery(LogErr, CONFIG.SystemConnectionString)
+            SqlHelper.ExecuteNonQuery(LogErr, Me.ConnectionString)
         Catch ex As Exception
             Throw New Exception($"TrucateBookAcum:{ex.Message}")
         End Try
@@ -168,17 +168,17 @@ Public Class CLS_Acum_M_Espirit_DAL
 
     Public Function GetAcumEspirit(ByVal RFC As String, ByVal Year As Integer, ByVal Meses As String, ByVal TypeImport As String) As DataTable
         Try
-            Dim TableAcumMensual As String = Functions.GetHeaderTableName($"{BookName}_TMP", CONFIG.SystemConnectionString)
-            Dim TableConsult As String = Functions.GetHeaderTableName("Condicionales para consultar", CONFIG.SystemConnectionString)
-            Dim Table_RulesConcepts As String = Functions.GetHeaderTableName("Reglas conceptos", CONFIG.SystemConnectionString)
-            Dim TableDet_RulesConcepts As String = Functions.GetDetailTableName("Reglas conceptos", CONFIG.SystemConnectionString)
+            Dim TableAcumMensual As String = Functions.GetHeaderTableName($"{BookName}_TMP", Me.ConnectionString)
+            Dim TableConsult As String = Functions.GetHeaderTableName("Condicionales para consultar", Me.ConnectionString)
+            Dim Table_RulesConcepts As String = Functions.GetHeaderTableName("Reglas conceptos", Me.ConnectionString)
+            Dim TableDet_RulesConcepts As String = Functions.GetDetailTableName("Reglas conceptos", Me.ConnectionString)
             Dim SQLString As String = String.Empty
             If TypeImport.Trim.ToUpper <> "CATALOGOSAT" Then
                 SQLString = My.Resources.Acum_Mensual_Migracion_Espirit.ToString.Replace("@CLAVE_EMPRESA", RFC.Trim.Replace("'", "''")).Replace("@YEAR", Year).Replace("dbRulesConceptsDet", TableDet_RulesConcepts).Replace("dbRulesConcepts", Table_RulesConcepts).Replace("dbAcum_M_Espirit", TableAcumMensual).Replace("TRABACUM_M_CONSULT", TableConsult).Replace("@MESES", Meses)
             Else
                 SQLString = My.Resources.Acum_Mensual_Migracion_Espirit_ConceptosSAT.ToString.Replace("@CLAVE_EMPRESA", RFC.Trim.Replace("'", "''")).Replace("@YEAR", Year).Replace("dbAcum_M_Espirit", TableAcumMensual).Replace("TRABACUM_M_CONSULT", TableConsult).Replace("@MESES", Meses)
             End If
-            Return SqlHelper.ExecuteDatatable(SQLString.ToString(), CONFIG.SystemConnectionString, 9999)
+            Return SqlHelper.ExecuteDatatable(SQLString.ToString(), Me.ConnectionString, 9999)
         Catch ex As Exception
             Throw New Exception($"GetAcumEspirit:{ex.Message}")
         End Try

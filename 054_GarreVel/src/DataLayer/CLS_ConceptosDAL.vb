@@ -77,7 +77,7 @@ Public Class CLS_ConceptosDAL
             ' failing. Single quotes are doubled for the SQL literal, so O'Neil is sent as
             ' 'O''Neil'. Rows with num_doc of zero or less are never returned. If several rows
             ' match, only the first is mapped.
-            Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("Select * from {0} where num_doc > 0 and Clave = '{1}'",
+            Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("Select * from {0} where num_doc > 0 and cve93 = '{1}'",
 TableName, If(Clave, "").Replace("'", "''")), CONFIG.SystemConnectionString)
             Dim entityObject As New CLS_ConceptosInfo
             If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
