@@ -119,6 +119,21 @@ Public Class RECIBONET_Tests
         End Using
     End Sub
 
+    ''' <summary>Un renglón de deducción (DD) con más campos que los cinco del formato corto, aquí uno vacío al final, se
+    ''' importa y se timbra como los demás.</summary>
+    <Fact>
+    Public Sub GeneraRecibos_DeduccionConCamposDeMas()
+        Dim Layout As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".txt")
+        File.WriteAllText(Layout, File.ReadAllText(Path.Combine(Datos, "nomina_2026_12_15.txt")).Replace("ISR|724.03", "ISR|724.03|"))
+        Try
+            For Each Fila As DataRow In Timbra(Layout).Rows
+                Assert.Equal("OK", CStr(Fila("ErrorMessage")))
+            Next
+        Finally
+            File.Delete(Layout)
+        End Try
+    End Sub
+
     ''' <summary>
     ''' VeltaRix con origen RECIBONET y el proyecto 1 de Projects.xml (esta base), como lo carga xINC120010 (AAB): lee de
     ''' eRecibos y del libro de comprobantes los recibos timbrados del mes y los pasa a sus books de paso con su UUID.

@@ -142,6 +142,21 @@ Public Class VELTARIX_Tests
         Assert.Equal(10, CInt(Consulta("SELECT COUNT(*) FROM ReglasConceptosVisor WHERE NUM_DOC > 0 AND NOT Condicion IS NULL").Rows(0)(0)))
     End Sub
 
+    ''' <summary>Verificar tablas otra vez (la actualización de tablas de CHK_NORBERIA) conserva lo que la proyección guardó
+    ''' en el tipo de contrato y el total de gratificación, que ya tienen su tipo.</summary>
+    <Fact>
+    Public Sub VerificarTablas_OtraVezConservaLaProyeccion()
+        Consulta("INSERT INTO dbCALCULOPROYECCIONDET (TIPO_CONTRATO, TOTAL_GRATIFICACION) VALUES ('PLANTA', 1500); SELECT 1")
+        Try
+            Call New CLS_CHKVeltaRixBAL().ActualizaTablasCamposEspirit()
+            Dim fila As DataRow = Consulta("SELECT TIPO_CONTRATO, TOTAL_GRATIFICACION FROM dbCALCULOPROYECCIONDET").Rows(0)
+            Assert.Equal("PLANTA", fila("TIPO_CONTRATO").ToString)
+            Assert.Equal(1500, CDbl(fila("TOTAL_GRATIFICACION")), 2)
+        Finally
+            Consulta("DELETE FROM dbCALCULOPROYECCIONDET; SELECT 1")
+        End Try
+    End Sub
+
     ''' <summary>Los dos recibos de nómina pasan a los books importados con sus totales, percepciones y deducciones.</summary>
     <Fact>
     Public Sub ImportacionXML_PasaLosRecibosALosBooksImportados()
