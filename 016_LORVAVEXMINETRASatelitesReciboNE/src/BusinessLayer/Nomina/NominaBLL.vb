@@ -81,8 +81,9 @@ Namespace BusinessLayer.Nomina
                             If IsDBNull(row("Procesado")) Then
                                 ProcessedDocs = 0
                             End If
-                            ' A blank TipoMovimiento or ClaveNomina keeps the value read from the
-                            ' previous row, even when that row belonged to another group.
+                            ' A blank TipoMovimiento keeps the value read from the previous row,
+                            ' even when that row belonged to another group; a blank ClaveNomina
+                            ' keeps the one read earlier in this group.
                             If Not IsDBNull(row.Item("TipoMovimiento")) AndAlso Not String.IsNullOrWhiteSpace(row.Item("TipoMovimiento")) Then
                                 TipoMovimiento = row.Item("TipoMovimiento")
                             End If
