@@ -1465,8 +1465,8 @@ Public Class CLS_CHKEspiritDAL
                 SQL = String.Format("ALTER TABLE dbCALCULOPROYECCIONDET DROP COLUMN TOTAL_GRATIFICACION")
                 resp_ = SqlHelper.ExecuteNonQuery(SQL, PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 99999)
             End If
-            ' Same drop-then-recreate cycle as the block above: TIPO_CONTRATO is dropped here only
-            ' when it is not nvarchar (of any length), and then comes back further down with '' in every row.
+            ' TIPO_CONTRATO is dropped here only when it is not nvarchar (of any length); the
+            ' 06/09/2022 block above adds it back with '' in every row on the next call.
             If Not ValidaExisteTablaCampo("dbCALCULOPROYECCIONDET", "TIPO_CONTRATO") AndAlso Not ValidaTipoCampo("dbCALCULOPROYECCIONDET", "TIPO_CONTRATO", "nvarchar", 0, 0) Then
                 SQL = String.Format("ALTER TABLE dbCALCULOPROYECCIONDET DROP COLUMN TIPO_CONTRATO")
                 resp_ = SqlHelper.ExecuteNonQuery(SQL, PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 99999)
