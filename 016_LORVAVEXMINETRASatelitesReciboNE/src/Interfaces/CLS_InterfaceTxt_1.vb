@@ -848,7 +848,7 @@ Public Class CLS_InterfaceTxt_1
         Return autocompleted
     End Function
 
-    Private Function PadFields(Fields() As String, Count As Integer) As String()
+    Friend Shared Function PadFields(Fields() As String, Count As Integer) As String()
         If Fields.Length >= Count Then Return Fields
         Dim padded(Count - 1) As String
         For i As Integer = 0 To Count - 1

@@ -413,7 +413,7 @@ Namespace Interfaces
                             RegistroDetalle = Split(0)
 
                             If Not Validatelength(Split, GroupCounter, LineCounter) Then Continue While
-                            Split = PadFields(Split, 28)
+                            Split = CLS_InterfaceTxt_1.PadFields(Split, 28)
 
                             ' Each detail row is a new row of the same table and takes every
                             ' header value of the current group through FillRow.
@@ -475,7 +475,7 @@ Namespace Interfaces
 
                             Row = BookDataSet.HeaderTable.NewRow()
                             If Split.Length > 5 Then
-                                Split = PadFields(Split, 25)
+                                Split = CLS_InterfaceTxt_1.PadFields(Split, 25)
 
                                 ' Unlike DP, the DD extras are kept as text here; FillRow converts
                                 ' them with Val when it writes the row.
@@ -522,7 +522,7 @@ Namespace Interfaces
                             RegistroDetalle = Split(0)
 
                             If Not Validatelength(Split, GroupCounter, LineCounter) Then Continue While
-                            Split = PadFields(Split, 32)
+                            Split = CLS_InterfaceTxt_1.PadFields(Split, 32)
 
 
                             Row = BookDataSet.HeaderTable.NewRow()
@@ -580,7 +580,7 @@ Namespace Interfaces
 
                             Row = BookDataSet.HeaderTable.NewRow()
                             If Split.Length > 5 Then
-                                Split = PadFields(Split, 31)
+                                Split = CLS_InterfaceTxt_1.PadFields(Split, 31)
 
                                 '-- Validar y Agregar el campo TipoPercepcion_Deduccion
                                 If (IsValid(Split(1))) Then : Row("TipoPercepcion_Deduccion") = IIf(Split(1) = "014", ValidateField(Split(1).Trim, "TipoPercepcion", Split), ValidateField(Split(1).Trim, "TipoDeduccion", Split)) : Else : ErroMessage = $"{ErroMessage} (El campo TipoPercepcion_Deduccion del RFC {RFC} en el grupo {GroupCounter} es obligatorio)" & vbCrLf : End If
@@ -654,7 +654,7 @@ Namespace Interfaces
                             ' fields 1 to 5, Det* values in 8 to 27, and separation amounts in 28
                             ' to 32.
                             If Split.Length > 6 Then
-                                Split = PadFields(Split, 33)
+                                Split = CLS_InterfaceTxt_1.PadFields(Split, 33)
                                 If IsValid(Split(1)) Then : Row("TipoPercepcion_Deduccion") = ValidateField(Split(1).Trim, "TipoPercepcion", Split) : Else : ErroMessage = $"{ErroMessage} (El campo TipoPercepcion_Deduccion del RFC {RFC} en el grupo {GroupCounter} es obligatorio)" & vbCrLf : End If
                                 Row("Clave") = ValidateField(Split(2).Trim, "Clave", Split)
                                 Row("Concepto") = Split(3).Trim()
@@ -999,19 +999,6 @@ Namespace Interfaces
                 Return dateFormat
             End If
             Return Nothing
-        End Function
-
-        ''' <summary>
-        ''' Returns the fields padded with empty strings up to Count, so absent trailing fields
-        ''' read as blank.
-        ''' </summary>
-        Private Function PadFields(ByVal Fields() As String, ByVal Count As Integer) As String()
-            If Fields.Length >= Count Then Return Fields
-            Dim padded(Count - 1) As String
-            For i As Integer = 0 To Count - 1
-                padded(i) = If(i < Fields.Length, Fields(i), String.Empty)
-            Next
-            Return padded
         End Function
 
         ''' <summary>

@@ -1066,7 +1066,7 @@ Public Class CLS_InterfaceTxt_1
     ''' Returns the elements padded with empty strings up to Size, so absent trailing fields read
     ''' as blank.
     ''' </summary>
-    Private Function PadFields(ByVal Fields() As String, ByVal Size As Integer) As String()
+    Friend Shared Function PadFields(ByVal Fields() As String, ByVal Size As Integer) As String()
 
         If Fields.Length >= Size Then
             Return Fields

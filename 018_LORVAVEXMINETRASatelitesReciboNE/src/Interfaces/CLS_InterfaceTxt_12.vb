@@ -589,7 +589,7 @@ Namespace Interfaces
                         Case "DP"
                             GroupName = array(0)
                             If Validatelength(array, GroupCounter, LineCounter) Then
-                                array = PadFields(array, 28)
+                                array = CLS_InterfaceTxt_1.PadFields(array, 28)
                                 Drow = BookDataSet.HeaderTable.NewRow
                                 ' Fields 8 to 17 go to DetExtraNumerico1 to 10, and fields 18 to
                                 ' 27 go to DetObservaciones1 to 10. DH, DI and DS use the same
@@ -732,7 +732,7 @@ Namespace Interfaces
                         Case "DD"
                             GroupName = array(0)
                             If Validatelength(array, GroupCounter, LineCounter) Then
-                                If array.Length > 5 Then array = PadFields(array, 25)
+                                If array.Length > 5 Then array = CLS_InterfaceTxt_1.PadFields(array, 25)
                                 Drow = BookDataSet.HeaderTable.NewRow
 
                                 ' DD places its extras three positions earlier than DP. Fields 5
@@ -851,7 +851,7 @@ Namespace Interfaces
                         Case "DH"
                             GroupName = array(0)
                             If Validatelength(array, GroupCounter, LineCounter) Then
-                                array = PadFields(array, 32)
+                                array = CLS_InterfaceTxt_1.PadFields(array, 32)
                                 Drow = BookDataSet.HeaderTable.NewRow
                                 If Me.IsValid(array(1)) Then
                                     Drow.Item("TipoPercepcion_Deduccion") = Me.ValidateField(array(1).Trim, "TipoPercepcion", array)
@@ -982,7 +982,7 @@ Namespace Interfaces
                             If Validatelength(array, GroupCounter, LineCounter) Then
                                 Drow = BookDataSet.HeaderTable.NewRow
                                 If array.Length > 5 Then
-                                    array = PadFields(array, 31)
+                                    array = CLS_InterfaceTxt_1.PadFields(array, 31)
                                     If Me.IsValid(array(1)) Then
                                         ' Only the exact text 014 is looked up in the perception
                                         ' catalog. Any other code, 14 included, goes to the
@@ -1138,7 +1138,7 @@ Namespace Interfaces
                                 ' record. Exactly six fields is the short form, whose five values
                                 ' are all separation amounts.
                                 If array.Length > 6 Then
-                                    array = PadFields(array, 33)
+                                    array = CLS_InterfaceTxt_1.PadFields(array, 33)
                                     If Me.IsValid(array(1)) Then
                                         Drow.Item("TipoPercepcion_Deduccion") = Me.ValidateField(array(1).Trim, "TipoPercepcion", array)
                                     Else
@@ -1549,19 +1549,6 @@ Namespace Interfaces
             Row.Item("DetObservaciones9") = Hashtable("DetObservaciones9")
             Row.Item("DetObservaciones10") = Hashtable("DetObservaciones10")
         End Sub
-
-        ''' <summary>
-        ''' Returns the fields padded with empty strings up to Count, so absent trailing fields
-        ''' read as blank.
-        ''' </summary>
-        Private Function PadFields(ByVal Fields() As String, ByVal Count As Integer) As String()
-            If Fields.Length >= Count Then Return Fields
-            Dim padded(Count - 1) As String
-            For i As Integer = 0 To Count - 1
-                padded(i) = If(i < Fields.Length, Fields(i), String.Empty)
-            Next
-            Return padded
-        End Function
 
         '<summary>
         'Metodo para verificiar que el campo contenga datos
