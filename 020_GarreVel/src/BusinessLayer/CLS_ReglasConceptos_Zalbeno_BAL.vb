@@ -321,8 +321,8 @@ Namespace BusinessLayer
                 ' constructors.
                 Dim idBook As Integer = _Maestra.GetBookIdbyTableName(DataBAj.GetNameTableHeader())
                 Dim dateToday = DateTime.Now.ToShortDateString()
-                ' CStr turns today's date into text in the current culture, without a time part.
-                Dim DateTD As String = CStr(DateTime.Now.Date)
+                ' Today's date as text in the current culture, without a time part.
+                Dim DateTD As String = dateToday
 
                 Dim dtMaestraDev As DataTable = Data.Tables(0)
                 ' Section 1 is the header schema and 2 the detail schema. Rows are added to these
