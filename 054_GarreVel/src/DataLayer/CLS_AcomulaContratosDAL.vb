@@ -46,8 +46,7 @@ Public Class CLS_AcomulaContratosDAL
                     ' requested.
                     For Each Row As DataRow In dt.Rows
                         _Det = New EntityObjects.CLS_AcomulaContratosDETInfo
-                        ' In the text fields, a null column becomes the string "0" because CStr(0)
-                        ' gives "0", not an empty string.
+                        ' In the text fields, a null column becomes an empty string.
                         _Det.Clave = CStr(IIf(IsDBNull(Row("cve214")), "", Row("cve214")))
                         _Det.Paterno = CStr(IIf(IsDBNull(Row("txt391")), "", Row("txt391")))
                         _Det.Materno = CStr(IIf(IsDBNull(Row("txt392")), "", Row("txt392")))
