@@ -11,7 +11,7 @@ Public Class CLS_EmpleadosSubsidio_DAL
         Try
             Dim sSQL As New StringBuilder
             sSQL.Append("SELECT ")
-            sSQL.AppendFormat("{0}.{1},{0}.{2},{0}.{3},{0}.{4},{0}.{5},{6}.{7},{6}.{8},{9}.{10},{6}.{11},{12}.{13},{9}.{14} FROM {0}  ", BooKName, "Ejercicio", "Periodo", "RFCEmisor", "RFCReceptor", "MontosPe", "ComplementoNomina_INV", "NumEmpleado", "TipoRegimen", "ReciboNomina_INV", "UUID", "FechaPago", "TipoRegimenDeduPerc", "Descripcion", "Importe")
+            sSQL.AppendFormat("{0}.{1},{0}.{2},{0}.{3},{0}.{4},{0}.{5},{6}.{7},{6}.{8},{9}.{10},{6}.{11},{12}.{13},{15}.{14} FROM {0}  ", BooKName, "Ejercicio", "Periodo", "RFCEmisor", "RFCReceptor", "MontosPe", "ComplementoNomina_INV", "NumEmpleado", "TipoRegimen", "ReciboNomina_INV", "UUID", "FechaPago", "TipoRegimenDeduPerc", "Descripcion", "Importe", "OtrosPagosNomina_INV")
             sSQL.AppendFormat("INNER JOIN {1} ON {1}.{2}={0}.{3} AND {1}.{4}={0}.{5} ", BooKName, "ReciboNomina_INV", "EmisorRFC", "RFCEmisor", "ReceptorRFC", "RFCReceptor")
             sSQL.AppendFormat("INNER JOIN {0} ON {0}.{2}={1}.{3} AND {4}.{5}=YEAR({7}.{8}) AND {4}.{6}=month({7}.{8})  ", "ComplementoNomina_INV", "ReciboNomina_INV", "IdReciboNomina", "Num_Doc", BooKName, "Ejercicio", "Periodo", "ComplementoNomina_INV", "FechaPago")
             sSQL.AppendFormat("LEFT JOIN {0} ON {0}.{2}={1}.{3} ", "OtrosPagosNomina_INV", "ComplementoNomina_INV", "IdComplementoNomina", "NUM_DOC")
