@@ -70,10 +70,10 @@ Public Class CLS_EvaluacionesDAL
                         ' These column names must stay the same as the ones Insert and Update
                         ' write, or saved lines will not read back into the same properties.
                         EVALUACIONESDETInfo.CveTrabajador = IIf(IsDBNull(Row("cve241")), 0, Row("cve241"))
-                        EVALUACIONESDETInfo.Nombre = IIf(IsDBNull(Row("txt495")), 0, Row("txt495"))
-                        EVALUACIONESDETInfo.Aprobado = IIf(IsDBNull(Row("txt490")), 0, Row("txt490"))
+                        EVALUACIONESDETInfo.Nombre = IIf(IsDBNull(Row("txt495")), "", Row("txt495"))
+                        EVALUACIONESDETInfo.Aprobado = IIf(IsDBNull(Row("txt490")), "", Row("txt490"))
                         EVALUACIONESDETInfo.Calificacion = IIf(IsDBNull(Row("num270")), 0, Row("num270"))
-                        EVALUACIONESDETInfo.Nota = IIf(IsDBNull(Row("txt491")), 0, Row("txt491"))
+                        EVALUACIONESDETInfo.Nota = IIf(IsDBNull(Row("txt491")), "", Row("txt491"))
                         EntityObject.Detalle.Add(EVALUACIONESDETInfo)
                     Next
 
