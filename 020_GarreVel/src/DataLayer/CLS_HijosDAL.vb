@@ -62,10 +62,10 @@ Public Class CLS_HijosDAL
                 For Each oRow As DataRow In dtHijo.Rows
                     Dim oDetalleHijos As New EntityObjects.CLS_hijosDETInfo()
                     With oDetalleHijos
-                        .Nombre = CType(IIf(IsDBNull(oRow("txt466")), 0, oRow("txt466")), String)
+                        .Nombre = CType(IIf(IsDBNull(oRow("txt466")), "", oRow("txt466")), String)
                         ' A null age is read as 0.
                         .Edad = CType(IIf(IsDBNull(oRow("num247")), 0, oRow("num247")), Double)
-                        .FechaNacimiento = CType(IIf(IsDBNull(oRow("fha467")), 0, oRow("fha467")), Date)
+                        .FechaNacimiento = CType(IIf(IsDBNull(oRow("fha467")), Date.MinValue, oRow("fha467")), Date)
                     End With
                     oHijos.Detalle.Add(oDetalleHijos)
                 Next
