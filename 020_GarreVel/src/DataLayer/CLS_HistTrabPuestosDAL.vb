@@ -59,15 +59,15 @@ Public Class CLS_HistTrabPuestosDAL
             If Not dtbDoc Is Nothing AndAlso dtbDoc.Rows.Count > 0 Then
                 For Each row As DataRow In dtbDoc.Rows
                     objDetail = New EO.CLS_HistTrabPuestosDETInfo
-                    ' Null detail columns fall back to 0, not to the empty string used for header
-                    ' columns.
+                    ' Null detail columns fall back to 0, except the text columns, which fall back
+                    ' to the empty string as header columns do.
                     objDetail.ClavePuesto = IIf(IsDBNull(row("cve260")), 0, row("cve260"))
                     objDetail.ClaveCambio = IIf(IsDBNull(row("cve261")), 0, row("cve261"))
                     objDetail.FechaIngreso = IIf(IsDBNull(row("fha521")), 0, row("fha521"))
                     objDetail.FechaFinContrato = IIf(IsDBNull(row("fha522")), 0, row("fha522"))
                     objDetail.Movimiento = IIf(IsDBNull(row("cve262")), 0, row("cve262"))
-                    objDetail.MotivodeCambio = IIf(IsDBNull(row("txt582")), 0, row("txt582"))
-                    objDetail.Descripcion = IIf(IsDBNull(row("descripcion")), 0, row("descripcion"))
+                    objDetail.MotivodeCambio = IIf(IsDBNull(row("txt582")), "", row("txt582"))
+                    objDetail.Descripcion = IIf(IsDBNull(row("descripcion")), "", row("descripcion"))
                     ' Rows are added in whatever order the database returns them, because the
                     ' query has no ORDER BY.
                     _Object.Detalle.Add(objDetail)
