@@ -31,6 +31,7 @@ Public Class CLS_HistorialMinimosDAL
             ' When no row matches, a new object with default fields is returned, never Nothing.
             ' Only the first row is read.
             If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
+                obj.Id = Num_Doc
                 ' A NULL column is mapped to an empty string before it is assigned.
                 obj.Fecha = IIf(IsDBNull(dt.Rows(0).Item("fha17")) = True, "", dt.Rows(0).Item("fha17"))
                 obj.ZonaA = IIf(IsDBNull(dt.Rows(0).Item("num17")) = True, "", dt.Rows(0).Item("num17"))
