@@ -68,13 +68,13 @@ Namespace DataLayer
 
                         Dim IdiomasTrabajadorDET As New CLS_IdiomasTrabajadorDETInfo
 
-                        ' Each null column in a language line becomes 0, and the lines are added
-                        ' in the order the query returns them.
+                        ' A null key column becomes 0 and null text columns become empty, and the
+                        ' lines are added in the order the query returns them.
                         IdiomasTrabajadorDET.ClaveIdioma = IIf(IsDBNull(dr("cve194")), 0, dr("cve194"))
-                        IdiomasTrabajadorDET.Descripcion = IIf(IsDBNull(dr("txt357")), 0, dr("txt357"))
-                        IdiomasTrabajadorDET.Hablado = IIf(IsDBNull(dr("txt358")), 0, dr("txt358"))
-                        IdiomasTrabajadorDET.Leido = IIf(IsDBNull(dr("txt359")), 0, dr("txt359"))
-                        IdiomasTrabajadorDET.Escrito = IIf(IsDBNull(dr("txt360")), 0, dr("txt360"))
+                        IdiomasTrabajadorDET.Descripcion = IIf(IsDBNull(dr("txt357")), "", dr("txt357"))
+                        IdiomasTrabajadorDET.Hablado = IIf(IsDBNull(dr("txt358")), "", dr("txt358"))
+                        IdiomasTrabajadorDET.Leido = IIf(IsDBNull(dr("txt359")), "", dr("txt359"))
+                        IdiomasTrabajadorDET.Escrito = IIf(IsDBNull(dr("txt360")), "", dr("txt360"))
 
                         _cls_IdiomasTrabajaodInfo.Detalle.Add(IdiomasTrabajadorDET)
 
