@@ -56,7 +56,8 @@ Public Class CLS_ImportINomina_DAL
             Sql.AppendFormat("DELETE {0} FROM {0} INNER JOIN #VALIDACOMPLEMENTO ON #VALIDACOMPLEMENTO.NUM_DOC = {0}.{1} ", "PercepcionesNomina", "IdComplementoNomina")
             Sql.AppendFormat("DELETE {0} FROM {0} INNER JOIN #VALIDACOMPLEMENTO ON #VALIDACOMPLEMENTO.NUM_DOC = {0}.{1} ", "DeduccionesNomina", "IdComplementoNomina")
             Sql.AppendFormat("DELETE {0} FROM {0} INNER JOIN #VALIDACOMPLEMENTO ON #VALIDACOMPLEMENTO.NUM_DOC = {0}.{1} ", "OtrosPagosNomina", "IdComplementoNomina")
-            Sql.AppendFormat("DELETE {0} FROM {0} INNER JOIN #VALIDACOMPLEMENTO ON #VALIDACOMPLEMENTO.NUM_DOC = {0}.{1} ", "NominaXml", "IdReciboNomina")
+            Sql.AppendFormat("DELETE {0} FROM {0} INNER JOIN #VALIDACOMPLEMENTO ON #VALIDACOMPLEMENTO.NUM_DOC = {0}.{1} ", "IncapacidadesNomina", "IdComplementoNomina")
+            Sql.AppendFormat("DELETE {0} FROM {0} INNER JOIN #VALIDARECIBO ON #VALIDARECIBO.NUM_DOC = {0}.{1} ", "NominaXml", "IdReciboNomina")
             Sql.AppendFormat("DROP TABLE #VALIDARECIBO ")
             Sql.AppendFormat("DROP TABLE #VALIDACOMPLEMENTO ")
             DataAccess.SqlHelper.ExecuteNonQuery(Sql.ToString, [GLOBAL].CONFIG.SystemConnectionString, 9999)
@@ -633,7 +634,7 @@ Public Class CLS_ImportINomina_DAL
             sblValoresTabla.AppendLine("group by  CLAVE_TRABAJADOR, EMPRESA ")
             ' When more than one TrabAcumuladosNomina row has a non-null TIPO, concepts are
             ' matched on CVE93 and cve94. Otherwise they are matched on CVE93 alone. In both
-            ' paths, "Concepto no existe" rows are written only when more than one missing concept
+            ' paths, "Concepto no existe" rows are written when at least one missing concept
             ' group was found.
             sblValoresTabla.Append(" IF @@ROWCOUNT > 0 BEGIN 
 	                            INSERT INTO #VALIDACAT 
@@ -649,7 +650,7 @@ Public Class CLS_ImportINomina_DAL
 	                            SELECT TrabAcumuladosNomina.CLAVE_CONCEPTO, TrabAcumuladosNomina.TIPO
 	                            from TrabAcumuladosNomina where not exists(select * from dbenc49 where CVE93 = TrabAcumuladosNomina.CLAVE_CONCEPTO AND cve94 =TrabAcumuladosNomina.Tipo ) 
 	                            group by TrabAcumuladosNomina.CLAVE_CONCEPTO, TrabAcumuladosNomina.TIPO
-	                            IF @@ROWCOUNT > 1 BEGIN 
+	                            IF @@ROWCOUNT > 0 BEGIN 
 		                            INSERT INTO #VALIDACAT 
 		                            SELECT '', '',TrabAcumuladosNomina.CLAVE_CONCEPTO,'Concepto','Concepto no existe' 
 		                            from TrabAcumuladosNomina 
@@ -663,7 +664,7 @@ Public Class CLS_ImportINomina_DAL
 	                            SELECT TrabAcumuladosNomina.CLAVE_CONCEPTO , ''
 	                            from TrabAcumuladosNomina where not exists(select * from dbenc49 where CVE93 = TrabAcumuladosNomina.CLAVE_CONCEPTO) 
 	                            group by TrabAcumuladosNomina.CLAVE_CONCEPTO
-	                            IF @@ROWCOUNT > 1 BEGIN 
+	                            IF @@ROWCOUNT > 0 BEGIN 
 		                            INSERT INTO #VALIDACAT 
 		                            SELECT '', '',TrabAcumuladosNomina.CLAVE_CONCEPTO,'Concepto','Concepto no existe' 
 		                            from TrabAcumuladosNomina 
