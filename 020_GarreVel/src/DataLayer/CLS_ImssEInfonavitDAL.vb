@@ -70,12 +70,12 @@ Public Class CLS_ImssEInfonavitDAL
 
             Return obj
         Catch ex As Exception
-            ' Only the message text survives. Callers see a plain Exception whose text starts with
-            ' the class and method name, and the original exception is not attached.
+            ' Callers see a plain Exception whose text starts with the class and method name, and
+            ' the original exception is attached as its inner exception.
             Dim errMsg = $"CLS_ImssEInfonavitDAL.GetEntityObject: {ex.Message}"
 
             Console.WriteLine(errMsg)
-            Throw New Exception(errMsg)
+            Throw New Exception(errMsg, ex)
         End Try
     End Function
 
