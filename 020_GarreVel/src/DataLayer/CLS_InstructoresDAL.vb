@@ -42,6 +42,7 @@ Public Class CLS_InstructoresDAL
             If (Not dt Is Nothing) AndAlso (dt.Rows.Count > 0) Then
                 ' NULL header columns become an empty string. Only the first matching row is read.
                 Obj.Id = IIf(IsDBNull(dt.Rows(0)("Num_Doc")), "", dt.Rows(0)("Num_Doc"))
+                Obj.Descripcion = IIf(IsDBNull(dt.Rows(0)("txt45")), "", dt.Rows(0)("txt45"))
                 Obj.Direccion = IIf(IsDBNull(dt.Rows(0)("txt46")), "", dt.Rows(0)("txt46"))
                 Obj.Telefono = IIf(IsDBNull(dt.Rows(0)("txt47")), "", dt.Rows(0)("txt47"))
                 Obj.NivelAcademico = IIf(IsDBNull(dt.Rows(0)("txt48")), "", dt.Rows(0)("txt48"))
