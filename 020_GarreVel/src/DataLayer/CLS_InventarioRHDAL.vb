@@ -138,7 +138,7 @@ Public Class CLS_InventarioRHDAL
                         lValues.Add(New CLS_FieldValues("num182", .Conocimientos, FieldType.Integer))
 
                     End With
-                    Return Functions.InsertinBook(CLS_InventarioRHDAL.BookName, lValues, ,
+                    Return Functions.UpdateinBook(CLS_InventarioRHDAL.BookName, lValues, , .Id,
                                                   LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                 End With
             Else
