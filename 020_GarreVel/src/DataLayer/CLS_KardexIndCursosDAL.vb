@@ -63,15 +63,15 @@ Namespace DataLayer
                 If DataTable IsNot Nothing AndAlso DataTable.Rows.Count > 0 Then
                     For Each Row As DataRow In DataTable.Rows
                         Dim DetailEntity As New CLS_KardexIndCursosDETInfo
-                        ' Every null detail column falls back to 0, whatever kind of data the
-                        ' column holds.
+                        ' Null detail columns fall back to 0, except the description, approval and
+                        ' note text, which fall back to "".
                         DetailEntity.Estado = IIf(IsDBNull(Row("txt408")), 0, Row("txt408"))
                         DetailEntity.ClaveCurso = IIf(IsDBNull(Row("cve219")), 0, Row("cve219"))
-                        DetailEntity.Descripcion = IIf(IsDBNull(Row("txt409")), 0, Row("txt409"))
+                        DetailEntity.Descripcion = IIf(IsDBNull(Row("txt409")), "", Row("txt409"))
                         DetailEntity.Fecha1 = IIf(IsDBNull(Row("fha410")), 0, Row("fha410"))
-                        DetailEntity.Aprobado = IIf(IsDBNull(Row("txt411")), 0, Row("txt411"))
+                        DetailEntity.Aprobado = IIf(IsDBNull(Row("txt411")), "", Row("txt411"))
                         DetailEntity.Calificacion = IIf(IsDBNull(Row("num218")), 0, Row("num218"))
-                        DetailEntity.Nota = IIf(IsDBNull(Row("txt412")), 0, Row("txt412"))
+                        DetailEntity.Nota = IIf(IsDBNull(Row("txt412")), "", Row("txt412"))
                         EntityObject.Detalle.Add(DetailEntity)
                     Next
                 End If
