@@ -59,15 +59,15 @@ Public Class CLS_ListadoContratosDAL
                 If dt.Rows.Count > 0 Then
                     For Each dr As DataRow In dt.Rows
                         insert = New EntityObjects.CLS_ListadoContratosDETInfo
-                        ' Null text columns here fall back to 0, unlike the header fields, which
-                        ' fall back to empty text.
-                        insert.ClavedeContrato = IIf(IsDBNull(dr.Item("txt485")), 0, dr.Item("txt485"))
-                        insert.Descripcion = IIf(IsDBNull(dr.Item("txt482")), 0, dr.Item("txt482"))
+                        ' Null text columns here fall back to empty text, like the header fields;
+                        ' null numeric columns fall back to 0.
+                        insert.ClavedeContrato = IIf(IsDBNull(dr.Item("txt485")), "", dr.Item("txt485"))
+                        insert.Descripcion = IIf(IsDBNull(dr.Item("txt482")), "", dr.Item("txt482"))
                         ' Null dates are passed on as Nothing rather than 0.
                         insert.FechaInicial = IIf(IsDBNull(dr.Item("fha481")), Nothing, dr.Item("fha481"))
                         insert.Duracion = IIf(IsDBNull(dr.Item("num268")), 0, dr.Item("num268"))
                         insert.FindeContrato = IIf(IsDBNull(dr.Item("fha483")), Nothing, dr.Item("fha483"))
-                        insert.TipodeContrato = IIf(IsDBNull(dr.Item("txt486")), 0, dr.Item("txt486"))
+                        insert.TipodeContrato = IIf(IsDBNull(dr.Item("txt486")), "", dr.Item("txt486"))
                         insert.Contrato = IIf(IsDBNull(dr.Item("num269")), 0, dr.Item("num269"))
                         ' Lines keep the order the query returns them in; the query has no ORDER
                         ' BY, so that order is not fixed.
