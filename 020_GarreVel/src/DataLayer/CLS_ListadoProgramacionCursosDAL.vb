@@ -61,16 +61,16 @@ Namespace DataLayer
                     ' returns.
                     For Each row As DataRow In dt_Result.Rows
                         Dim ob_entity As New EntityObjects.CLS_ListadoProgramacionCursosDETInfo
-                        ' Every null detail column, including the text and date ones, falls back
-                        ' to 0 rather than an empty value. Each column-to-property pairing here
+                        ' Null numeric and date columns fall back to 0, and null text columns
+                        ' to an empty string. Each column-to-property pairing here
                         ' must match the field lists in Insert and Update.
                         ob_entity.ClavedeCurso = IIf(IsDBNull(row("cve233")), 0, row("cve233"))
                         ob_entity.Curso = IIf(IsDBNull(row("num248")), 0, row("num248"))
                         ob_entity.FechaInicio = IIf(IsDBNull(row("fha469")), 0, row("fha469"))
-                        ob_entity.Estatus = IIf(IsDBNull(row("txt475")), 0, row("txt475"))
-                        ob_entity.Descripcion = IIf(IsDBNull(row("txt470")), 0, row("txt470"))
+                        ob_entity.Estatus = IIf(IsDBNull(row("txt475")), "", row("txt475"))
+                        ob_entity.Descripcion = IIf(IsDBNull(row("txt470")), "", row("txt470"))
                         ob_entity.ClaveInstructor = IIf(IsDBNull(row("cve234")), 0, row("cve234"))
-                        ob_entity.Nombre = IIf(IsDBNull(row("txt471")), 0, row("txt471"))
+                        ob_entity.Nombre = IIf(IsDBNull(row("txt471")), "", row("txt471"))
                         ob_entity.FechaTermino = IIf(IsDBNull(row("fha472")), 0, row("fha472"))
                         ob_entity.DurHoras = IIf(IsDBNull(row("num249")), 0, row("num249"))
                         ob_entity.DurDias = IIf(IsDBNull(row("num250")), 0, row("num250"))
@@ -78,7 +78,7 @@ Namespace DataLayer
                         ob_entity.CupoMaximo = IIf(IsDBNull(row("num252")), 0, row("num252"))
                         ob_entity.CostoInstructor = IIf(IsDBNull(row("num253")), 0, row("num253"))
                         ob_entity.CostoxPersona = IIf(IsDBNull(row("num254")), 0, row("num254"))
-                        ob_entity.Lugar = IIf(IsDBNull(row("txt474")), 0, row("txt474"))
+                        ob_entity.Lugar = IIf(IsDBNull(row("txt474")), "", row("txt474"))
                         ob_entity.Gastos = IIf(IsDBNull(row("num255")), 0, row("num255"))
                         ' Rows go into o_Result.Detalle, not into the local oDetail list.
                         o_Result.Detalle.Add(ob_entity)
