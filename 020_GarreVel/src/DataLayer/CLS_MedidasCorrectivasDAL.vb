@@ -91,7 +91,7 @@ Namespace DataLayer
                             fields.Add(New CLS_FieldValues("txt21", .Descripcion, eBOOK.DataLayer.ModEnums.FieldType.FT_STRING))
                             fields.Add(New CLS_FieldValues("cve31", .Origen, eBOOK.DataLayer.ModEnums.FieldType.FT_CATALOG))
                         End With
-                        Return Functions.InsertinBook(BookName, fields, Nothing, [GLOBAL].CONFIG.SystemConnectionString)
+                        Return Functions.UpdateinBook(BookName, fields, Nothing, .Id, [GLOBAL].CONFIG.SystemConnectionString)
                     End With
                 Else
                     Throw New Exception("No recibí el parámetro de MedidasCorrectivas.")
