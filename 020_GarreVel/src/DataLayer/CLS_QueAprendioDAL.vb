@@ -48,7 +48,7 @@ Public Class CLS_QueAprendioDAL
           For Each Registro As DataRow In Dt.Rows
             e = New CLS_QueAprendioDETInfo
             e.Clave = Iif(IsDBNull(Registro.Item("cve51")), 0, Registro.Item("cve51"))
-            e.Descripcion = Iif(IsDBNull(Registro.Item("txt41")), 0, Registro.Item("txt41"))
+            e.Descripcion = Iif(IsDBNull(Registro.Item("txt41")), "", Registro.Item("txt41"))
             ' Lines are added straight to the returned object's Detalle, so Detalle must already
             ' exist once the object is constructed.
             GetEntityObject.Detalle.Add(e)
@@ -114,7 +114,7 @@ Public Class CLS_QueAprendioDAL
             fvListDetail = New List(Of CLS_FieldValues)
             With Detail
               fvListDetail.Add(New CLS_FieldValues("cve51", .Clave, FieldType.Key))
-              fvListDetail.Add(New CLS_FieldValues("txt41", .Descripcion, FieldType.Text))
+              fvListDetail.Add(New CLS_FieldValues("txt41", .Descripcion, FieldType.Memo))
             End With
             fvListList.Add(fvListDetail)
           Next
