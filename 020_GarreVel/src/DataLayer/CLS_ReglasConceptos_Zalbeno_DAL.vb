@@ -294,14 +294,15 @@ Public Class CLS_ReglasConceptos_Zalbeno_DAL
                 Dim StrQuery As String = String.Format(
                     "IF EXISTS (SELECT * FROM INFORMATION_SCHEMA.Columns WHERE TABLE_NAME = '{0}' AND COLUMN_NAME = 'CLAVE_CONCEPTO')  
                     BEGIN  
-                    EXEC sp_RENAME 'dbRulesConceptsDet.CLAVE_CONCEPTO' , 'CLAVE_CONCEPTO_DET', 'COLUMN'
-                    EXEC sp_RENAME 'dbRulesConceptsDet.CONCEPTO' , 'CONCEPTO_DET', 'COLUMN'
-                    EXEC sp_RENAME 'dbRulesConceptsDet.TIPO' , 'TIPO_DET', 'COLUMN'
-                    EXEC sp_RENAME 'dbRulesConceptsDet.CATALOGO' , 'CATALOGO_DET', 'COLUMN' 
+                    EXEC sp_RENAME '{0}.CLAVE_CONCEPTO' , 'CLAVE_CONCEPTO_DET', 'COLUMN'
+                    EXEC sp_RENAME '{0}.CONCEPTO' , 'CONCEPTO_DET', 'COLUMN'
+                    EXEC sp_RENAME '{0}.TIPO' , 'TIPO_DET', 'COLUMN'
+                    EXEC sp_RENAME '{0}.CATALOGO' , 'CATALOGO_DET', 'COLUMN' 
                    END ", strTabla)
                 PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(StrQuery, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
             End If
         Catch ex As Exception
+            Throw New Exception(String.Format("AlterColumns:{0}", ex.Message))
         End Try
     End Sub
 End Class
