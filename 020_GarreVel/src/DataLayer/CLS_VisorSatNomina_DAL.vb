@@ -109,7 +109,7 @@ Public Class CLS_VisorSatNomina_DAL
             ' The LEFT JOIN keeps payroll rows with no SAT row for the same Clave, RFC and
             ' Periodo. Their _SAT and _DIF columns come back NULL, because NULL minus a number
             ' stays NULL.
-            Query.AppendFormat("LEFT JOIN {0} ON {0}.{1} = {2}.{1} AND {0}.{3} = {2}.{3}  AND {0}.{4} = {2}.{4} ", BooKName, "Clave", BooKNameNomina, "RFC", "Periodo")
+            Query.AppendFormat("LEFT JOIN {0} ON {0}.{1} = {2}.{1} AND {0}.{3} = {2}.{3}  AND {0}.{4} = {2}.{4} AND {0}.NUM_DOC > 0 ", BooKName, "Clave", BooKNameNomina, "RFC", "Periodo")
             Query.AppendLine("WHERE ")
             ' NUM_DOC > 0 excludes rows cleared by DeleteFrom. The RFC and Periodo filters apply
             ' to the payroll table only.
@@ -240,7 +240,7 @@ Public Class CLS_VisorSatNomina_DAL
             Query.AppendFormat("{0} = {1}", ReglasConceptosVisor.Clave.ToString, Clave)
             Return SqlHelper.ExecuteDatatable(Query.ToString, CONFIG.SystemConnectionString)
         Catch ex As Exception
-
+            Throw New Exception(String.Format("GetCondicion:{0}", ex.Message))
         End Try
     End Function
     ''' <summary>
@@ -282,9 +282,9 @@ Public Class CLS_VisorSatNomina_DAL
     Public Function GetDeduccionV2(ByVal RFC As String, Periodo As Integer) As DataTable
         Try
             Dim Query As New Text.StringBuilder
-            ' This receipt list is filtered only by RFC.
+            ' This receipt list is filtered by RFC and excludes cancelled receipts.
             Query.AppendLine($"SELECT NUM_DOC INTO #RECIBO 
-                                FROM ReciboNomina_INV WHERE EmisorRFC = '{SqlText(RFC)}' ")
+                                FROM ReciboNomina_INV WHERE EmisorRFC = '{SqlText(RFC)}' AND Cancelado = 0 ")
             Query.AppendLine($"SELECT C.NUM_DOC, DATEPART(MONTH,C.FECHAPAGO) [FECHAPAGO], TipoRegimen INTO #COMPLEMENTO FROM ComplementoNomina_INV C 
                                 JOIN #RECIBO R ON R.NUM_DOC = C.IdReciboNomina
                                 WHERE DATEPART(YEAR,C.FECHAPAGO) = {Periodo} ")
@@ -641,9 +641,10 @@ Public Class CLS_VisorSatNomina_DAL
             ' Busco el reporte
             Dim Procedure As String = My.Resources.DETALLE_VISOR
             Dim lObjBal As New CLS_ReportBAL
-            Dim lObjRemuneracion As CLS_ReportInfo = lObjBal.GetReport("IMPORTNOMINAMAX")
+            Dim lObjRemuneracion As CLS_ReportInfo = lObjBal.GetReport("REPDETALLEVISOR")
             If lObjRemuneracion Is Nothing Then
                 lObjRemuneracion = New CLS_ReportInfo
+                lObjRemuneracion.ActualizarPorChk = True
 
             End If
             lObjRemuneracion.Name = "REPDETALLEVISOR"
