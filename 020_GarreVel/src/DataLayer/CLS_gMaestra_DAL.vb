@@ -46,7 +46,11 @@ Public Class CLS_gMaestra_DAL
             If type.Equals("RECIBONET") = True Then
                 _QueryRecibonet = String.Empty
                 Dim _book As New List(Of Integer)
-                Dim comprobante As DataTable = GETComprobantesRecibonet(Year, Month, ConnectionString)
+                Dim comprobante As DataTable = Nothing
+                For Each _m As String In Month.Split(","c)
+                    Dim _part As DataTable = GETComprobantesRecibonet(Year, CInt(_m.Trim()), ConnectionString)
+                    If comprobante Is Nothing Then comprobante = _part Else comprobante.Merge(_part)
+                Next
                 If comprobante.Rows.Count > 0 Then
                     ' Passing True to ToTable removes duplicates, so each book gets one SELECT
                     ' even when it holds many receipts.
