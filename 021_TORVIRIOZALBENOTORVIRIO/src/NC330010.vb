@@ -28,6 +28,7 @@ Public Class NC330010
     Private fecha_final_contrato_activo As New DateTime
     Private lContinua As Boolean = True
     Private lContinua2 As Boolean = True
+    Private lInicioAjustado As Boolean = False
 
     Private Sub NC330010_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' System parameters are loaded first; btnImprimir reads ClaveFormulario from them.
@@ -52,6 +53,7 @@ Public Class NC330010
     Private Sub btnNuevo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNuevo.Click
         txtDocumento.Text = ""
         lblDocumento.Text = ""
+        lInicioAjustado = False
         ' Index 1 is the second row of the document-type catalog. The indexes used here and in
         ' txtDocumento_LostFocus depend on that catalog's row order.
         cmbTipoDoc.SelectedIndex = 1
@@ -200,7 +202,7 @@ Public Class NC330010
                 dgContratos.Item(currentCell.RowNumber, 9) = True
                 ID = CInt(dgContratos.Item(dgContratos.CurrentRowIndex, 0))
                 ' ClaveUntCheck is the ID of the row that was active before the click, or 0 if no
-                ' visible row was checked.
+                ' row was checked.
                 CLS_CONTRATOS.ActualizaEstatusContratos(txtClave.Text.Trim, ClaveUntCheck, ID)
                 btnNuevo.Enabled = True
             End If
@@ -292,6 +294,7 @@ Public Class NC330010
                 lblClaveCentro.Text = .ClaveCentroDeCosto.Trim
                 lblClaveDepto.Text = .ClaveDepartamento.Trim
                 lblClavePuesto.Text = .ClavePuesto.Trim
+                lblFechaIngreso.Text = ""
                 If .FechaIngreso <> Nothing Then lblFechaIngreso.Text = _
                 Format(.FechaIngreso, "dd/MM/yyyy")
                 ' With no FechaAlta, the ingreso date is shown as the alta date and the ingreso
@@ -336,13 +339,14 @@ Public Class NC330010
             dgContratos.Select(0)
             btnImprimir.Enabled = True
             btnBorrar.Enabled = True
-            ' The "active" end date is taken from the first row returned. It is set only when rows
-            ' exist; the Else branch leaves the previous value.
+            ' The "active" end date is taken from the first row returned. It is set from that row
+            ' when rows exist; the Else branch resets it.
             fecha_final_contrato_activo = CDate(dtContratos.Rows(0)("fecha_final"))
         Else
             btnNuevo.Enabled = True
             btnImprimir.Enabled = False
             btnBorrar.Enabled = False
+            fecha_final_contrato_activo = Nothing
         End If
     End Sub
 
@@ -557,7 +561,10 @@ Public Class NC330010
                                 ' For "01" the start moves one day back from its current value,
                                 ' which undoes the +1 from btnNuevo. This fires ValueChanged,
                                 ' which recomputes the final date with the old duration.
-                                dtpFechaInicial.Value = dtpFechaInicial.Value.AddDays(-1)
+                                If Not lInicioAjustado Then
+                                    dtpFechaInicial.Value = dtpFechaInicial.Value.AddDays(-1)
+                                    lInicioAjustado = True
+                                End If
                             ElseIf txtDocumento.Text.Trim = "02" Then
                                 cmbTipoDoc.SelectedIndex = 1
                             End If
@@ -716,14 +723,14 @@ Public Class NC330010
     End Function
 
     ''' <summary>
-    ''' Clears the Activo check on every visible row and returns the ID of the last row that was
-    ''' checked, or 0 when none was. Only rows counted by VisibleRowCount are scanned. Leaves
+    ''' Clears the Activo check on every row and returns the ID of the last row that was
+    ''' checked, or 0 when none was. All rows of the bound table are scanned. Leaves
     ''' lContinua2 False; the caller must set it back to True.
     ''' </summary>
     Public Function UnCheckDataGrid() As Integer
         lContinua2 = False
         Dim ClaveUnCheck As Integer
-        For i As Integer = 0 To dgContratos.VisibleRowCount - 1
+        For i As Integer = 0 To CType(dgContratos.DataSource, DataTable).DefaultView.Count - 1
             If dgContratos.Item(i, 9) = True Then
                 dgContratos.Item(i, 9) = False
                 ClaveUnCheck = CInt(dgContratos.Item(i, 0))
