@@ -187,6 +187,7 @@ Public Class NC430010
                 ' query with 1.
                 If Me.txtDuracion.Text = String.Empty Then
                     Me.txtDuracion.Text = "1"
+                    Me.txtDuracion.SelectAll()
                 End If
 
                 Call GetCatalogoVencimientos()
@@ -236,10 +237,12 @@ Public Class NC430010
 
     Private Sub btnEditar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEditar.Click
         Try
-            ' Locking the filter duration keeps the grid from reloading under an open edit,
+            ' Locking the filter duration and dates keeps the grid from reloading under an open edit,
             ' which would leave nID and the panel pointing at a row that is no longer current.
-            ' LimpiaCampos_ unlocks it again.
+            ' LimpiaCampos_ unlocks them again.
             Me.txtDuracion.Enabled = False
+            Me.dtpFechaInicial.Enabled = False
+            Me.dtpFechaFinal.Enabled = False
             Me.btnSalir.Enabled = False
             lEditar = True
 
@@ -268,6 +271,7 @@ Public Class NC430010
 
         Catch ex As Exception
             MessageBox.Show("btnEditar_Click : " & ex.Message)
+            Call LimpiaCampos_()
         End Try
 
     End Sub
@@ -304,6 +308,9 @@ Public Class NC430010
                     visor.crvVisor.ReportSource = reporte
 
                     visor.ShowDialog()
+                    visor.Dispose()
+                    reporte.Close()
+                    reporte.Dispose()
 
                     ' Both grids are reloaded after the viewer closes so they show the state
                     ' after the batch.
@@ -391,6 +398,9 @@ Public Class NC430010
             visor.crvVisor.ReportSource = reporte
 
             visor.ShowDialog()
+            visor.Dispose()
+            reporte.Close()
+            reporte.Dispose()
 
         Catch ex As Exception
             MessageBox.Show("btnReporte_Click : " & ex.Message)
@@ -702,6 +712,8 @@ Public Class NC430010
         Me.txtEditarDuracion.Text = "1"
         Me.lblFechaFinal.Text = ""
         Me.txtDuracion.Enabled = True
+        Me.dtpFechaInicial.Enabled = True
+        Me.dtpFechaFinal.Enabled = True
         Me.btnSalir.Enabled = True
     End Sub
 
