@@ -101,7 +101,7 @@ Module SUB_MAIN
             End Try
 
             Try
-                conn = New System.Data.SqlClient.SqlConnection(gCONFIG.SystemConnectionString)
+                conn = New System.Data.SqlClient.SqlConnection(gCONFIG.PassConnectionString)
                 conn.Open()
                 conn.Close()
             Catch ex As Exception
