@@ -137,10 +137,10 @@ Public Class NA100010
     ''' Keeps the category list in step with the absences. Only the absence keyed "I" switches it on
     ''' or off by its own check state.
     ''' </summary>
-    Private Sub clbAusentismos_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles clbAusentismos.SelectedIndexChanged
+    Private Sub clbAusentismos_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles clbAusentismos.SelectedIndexChanged, clbAusentismos.MouseUp, clbAusentismos.KeyUp
         If cargado Then
 
-            If clbAusentismos.SelectedValue.ToString.Trim = "I" Then
+            If clbAusentismos.SelectedValue IsNot Nothing AndAlso clbAusentismos.SelectedValue.ToString.Trim = "I" Then
                 If clbAusentismos.CheckedIndices.Contains(clbAusentismos.SelectedIndex) Then
                     Label5.Enabled = True
                     clbRamasIMSS.Enabled = True
