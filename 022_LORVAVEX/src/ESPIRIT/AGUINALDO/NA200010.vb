@@ -163,9 +163,10 @@ Partial Public Class NA200010
             sExpr = "CLAVE_TRABAJADOR LIKE '" & txtClave.Text.Replace("'", "''") & "*'"
         End If
 
+        If dtAGUINALDO Is Nothing Then Exit Sub
         dtAGUINALDO.DefaultView.RowFilter = sExpr
         ' Highlights the first row left after the filter is applied.
-        dgDatos.Select(0)
+        If dtAGUINALDO.DefaultView.Count > 0 Then dgDatos.Select(0)
     End Sub
 
     Private Sub btnAfectar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAfectar.Click
