@@ -59,11 +59,11 @@ Public Class CTRL_AFILIATORIOS
     End Sub
 
     Private Sub txtSalario_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles _
-        txtDiario.LostFocus
+        txtDiario.LostFocus, txtVariable.LostFocus, txtIntegrado.LostFocus, txtInfonavit.LostFocus
 
         Dim oTextBox As TextBox = CType(sender, TextBox)
         ' An empty field becomes "0.00" so the Double.Parse in btnGrabar_Click has a number to
-        ' read. Only txtDiario is handled here.
+        ' read. All four salary boxes are handled here.
         If oTextBox.Text.Trim = String.Empty Then
             oTextBox.Text = "0.00"
         End If
