@@ -205,7 +205,9 @@ Public Class CTRL_BAJAS
                         ' catalog for the rest of the session.
                         rowsTrabajadores(0).Delete()
                     End With
-
+                Else
+                    MessageBox.Show("No existe la clave del Trabajador o no se encuentra vigente", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    Exit Sub
                 End If
 
                 ' The form resets for the next entry.
@@ -217,6 +219,12 @@ Public Class CTRL_BAJAS
                 dtpFechaBaja.Value = Date.Now
                 dtpFechaBajaIMSS.Value = Date.Now
                 picFoto.Image = Nothing
+                lblClaveSucursal.Text = ""
+                lblDescSucursal.Text = ""
+                lblClaveDepto.Text = ""
+                lblDescDepto.Text = ""
+                lblClavePuesto.Text = ""
+                lblDescPuesto.Text = ""
 
 
                 txtClave.Text = ""
