@@ -489,8 +489,8 @@ Partial Public Class CLS_DbSTRUCTURE
     End Sub
     ''' <summary>
     ''' Adds an "En curso..." event row, runs the bundled script and then sets the same row to
-    ''' "Correcto". A missing resource, or an error already handled inside ExecuteSqlScript, also
-    ''' ends as "Correcto". Only an exception that reaches this method skips that step.
+    ''' "Correcto". A missing resource also ends as "Correcto". An exception, including a failed
+    ''' batch in ExecuteSqlScript, skips that step.
     ''' </summary>
     Private Sub ActualizaStoreProceduresDatabase(ByVal ScriptName As String, ByVal ConnectionString As String)
         Try
@@ -509,7 +509,11 @@ Partial Public Class CLS_DbSTRUCTURE
             'Cargamos el script SPs
             _sr = LoadSqlScript("LORVAVEX." + ScriptName)
             If (Not _sr Is Nothing) Then
-                ExecuteSqlScript(_sr, ConnectionString)
+                Try
+                    ExecuteSqlScript(_sr, ConnectionString)
+                Finally
+                    _sr.Close()
+                End Try
             End If
             dtr("estado") = "Correcto"
             Application.DoEvents()
@@ -537,7 +541,7 @@ Partial Public Class CLS_DbSTRUCTURE
     ''' <summary>
     ''' Splits a generated SQL Server script into batches and runs them one after another on one
     ''' connection. GO is a client tool separator, not T-SQL, so it cannot be sent to the server.
-    ''' Returns the count from the last batch, or 0 after an error.
+    ''' Returns the count from the last batch. An error is shown and then thrown again.
     ''' </summary>
     Private Function ExecuteSqlScript(ByVal SqlScript As StreamReader, ByVal ConnectionString As String) As Integer
         Dim FilasAfectadas As Integer
@@ -552,6 +556,8 @@ Partial Public Class CLS_DbSTRUCTURE
             ' objects then take the connection's session settings.
             _Sql = Replace(_Sql, "SET ANSI_NULLS ON" & vbCrLf & "GO" & vbCrLf & "SET QUOTED_IDENTIFIER ON" & vbCrLf & "GO", "")
             _Sql = Replace(_Sql, "SET ANSI_NULLS OFF" & vbCrLf & "GO" & vbCrLf & "SET QUOTED_IDENTIFIER OFF" & vbCrLf & "GO", "")
+            _Sql = _Sql.TrimEnd()
+            If _Sql.EndsWith(vbCrLf & "GO", StringComparison.Ordinal) Then _Sql = _Sql.Substring(0, _Sql.Length - 2)
             Dim s As String()
             s = _Sql.Split("ç".ToCharArray())
             'Abrimos conexión
@@ -576,6 +582,7 @@ Partial Public Class CLS_DbSTRUCTURE
             Return Valor
         Catch ex As Exception
             MessageBox.Show("ExecuteSqlScript : " & ex.Message)
+            Throw
         Finally
             ' oConn and oCmd stay Nothing if the error comes before they are created, hence the
             ' checks.
