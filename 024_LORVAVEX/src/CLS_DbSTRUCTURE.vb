@@ -341,7 +341,7 @@ Partial Public Class CLS_DbSTRUCTURE
             ' TableName was set above because AlterTable uses it in the DDL and the event text.
             dtALTERnew.Clear()
             For Each newRow In dtFIND.Rows
-                If newRow.Item("nuevo") Then dtALTERnew.ImportRow(newRow)
+                If newRow.Item("nuevo") AndAlso newRow.Item("campo").ToString.Trim <> String.Empty Then dtALTERnew.ImportRow(newRow)
             Next
             'aqui hace el alter correspondiente:
             AlterTable(dtALTERnew)
@@ -434,6 +434,7 @@ Partial Public Class CLS_DbSTRUCTURE
 
         Catch ex As Exception
             MessageBox.Show("getExisteTabla : " & ex.Message)
+            Throw
         Finally
             If conn IsNot Nothing Then conn.Close()
             If komando IsNot Nothing Then komando.Dispose()
