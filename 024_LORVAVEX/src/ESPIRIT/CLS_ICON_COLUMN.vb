@@ -33,7 +33,7 @@ Public Class CLS_ICON_COLUMN
         ByVal rowNum As Integer, ByVal bounds As Rectangle, _
         ByVal readOnly1 As Boolean, ByVal instantText As String, _
         ByVal cellIsVisible As Boolean)
-        If Me.MappingName Is "ICONO" Then Return
+        If String.Equals(Me.MappingName, "ICONO") Then Return
         MyBase.Edit(source, rowNum, bounds, readOnly1, instantText, cellIsVisible)
     End Sub
 End Class
