@@ -267,12 +267,15 @@ Public Class NC000011
         If txtServidor.Text.Trim = String.Empty Then
             MessageBox.Show("Debe indicar nombre del servidor", "Presione el botón para colntinuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             txtServidor.Focus()
+            Exit Sub
         ElseIf txtLogin.Text.Trim = String.Empty Then
             MessageBox.Show("Debe indicar nombre de usuario", "Presione el botón para colntinuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             txtLogin.Focus()
+            Exit Sub
         ElseIf txtPass.Text.Trim = String.Empty Then
             MessageBox.Show("Debe indicar contraseña de usuario", "Presione el botón para colntinuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             txtPass.Focus()
+            Exit Sub
         End If
 
         lDt = ListaBaseDeDatosOnServer(txtServidor.Text.Trim, txtLogin.Text.Trim, txtPass.Text.Trim)
