@@ -36,6 +36,7 @@ Public Class Calendario
 
         txt.Dispose()
         dtp.Dispose()
+        Return calCalendario.SelectionStart
     End Function
 
     Private Sub calCalendario_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles calCalendario.KeyPress
