@@ -39,6 +39,10 @@ Public Class NC510012
         ' once.
         lContinua = True
         lContinua2 = True
+        AddHandler chkLSucursal.ItemCheck, AddressOf chkLSucursal_ItemCheck
+    End Sub
+    Private Sub chkLSucursal_ItemCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemCheckEventArgs)
+        btnAceptar.Enabled = True
     End Sub
     Private Sub NC510012_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         If e.KeyCode = Keys.Enter Then Me.ProcessTabKey(True)
@@ -72,10 +76,9 @@ Public Class NC510012
                 _sucursales = _sucursales.Replace(")", "")
                 _sucursales = _sucursales.Replace("'", "")
                 _sucursales = _sucursales.Trim
-                _sucursales = Mid(_sucursales, 1, Len(_sucursales) - 1)
-                ' If any rows come back, the run is refused. btnAceptar stays disabled after that,
-                ' because only HabilitaDesa enables it again, and that runs only from
-                ' SetCatalogosGenerales at load.
+                _sucursales = _sucursales.TrimEnd(","c)
+                ' If any rows come back, the run is refused. btnAceptar stays disabled after that
+                ' until the branch selection changes.
                 Dim datossuc = CLS_TRABAJADORc.ValidaParametros(filtroEmpresa.Trim, filtroSucursal.Trim)
                 If Not datossuc Is Nothing Then
                     If datossuc.Rows.Count > 0 Then
@@ -114,8 +117,7 @@ Public Class NC510012
                 Me.lblHoraFin.Text = Format(Now, "HH:mm:ss")
 
                 ' The log entry is written only if the calculation returns. If it throws, the
-                ' catch below shows the message, both buttons stay disabled and pnlProceso stays
-                ' in front.
+                ' catch below shows the message and restores the buttons and the data panel.
                 CreaBitacora()
 
                 btnAceptar.Enabled = True
@@ -127,6 +129,12 @@ Public Class NC510012
             End If
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click : " & ex.Message)
+            btnAceptar.Enabled = True
+            btnCancelar.Enabled = True
+            pnlProceso.SendToBack()
+            pnlDatos.Visible = True
+            pnlDatos.BringToFront()
+            Cursor.Current = Cursors.Default
         End Try
     End Sub
     Private Sub btnCancelar_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCancelar.Click
