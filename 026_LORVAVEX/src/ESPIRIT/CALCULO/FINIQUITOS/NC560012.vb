@@ -514,6 +514,14 @@ Public Class NC560012
                 iExcel.Visible = True
             End With
         Catch ex As Exception
+            ' Excel is still hidden here, so close it without saving before reporting the error.
+            If iExcel IsNot Nothing Then
+                Try
+                    iExcel.DisplayAlerts = False
+                    iExcel.Quit()
+                Catch
+                End Try
+            End If
             MessageBox.Show("ExportaDataGridToExcel : " + ex.Message)
         Finally
             ' This releases only this process's reference. Excel stays open for the user because
