@@ -139,7 +139,9 @@ Namespace ESPIRIT.CALCULO.FINIQUITOS
 
     End If
    Catch ex As Exception
-
+    MessageBox.Show("btnBorrar_Click : " + ex.Message)
+   Finally
+    If Not cnnFiniquitos Is Nothing Then cnnFiniquitos.Dispose()
    End Try
    TomaCatalogo()
   End Sub
@@ -275,11 +277,11 @@ Namespace ESPIRIT.CALCULO.FINIQUITOS
      dgFiniquitos.DataSource = Nothing
     End If
 
-    ' The grid is unbound when the catalog is empty, and then all four buttons are disabled.
-    btnAceptar.Enabled = IIf(Not dgFiniquitos.DataSource Is Nothing, True, False)
+    ' The grid is unbound when the catalog is empty, and then Editar and Borrar are disabled.
+    btnAceptar.Enabled = True
     btnEditar.Enabled = IIf(Not dgFiniquitos.DataSource Is Nothing, True, False)
     btnBorrar.Enabled = IIf(Not dgFiniquitos.DataSource Is Nothing, True, False)
-    btnSalir.Enabled = IIf(Not dgFiniquitos.DataSource Is Nothing, True, False)
+    btnSalir.Enabled = True
 
    Catch ex As Exception
     MessageBox.Show("TomaCatalogo : " + ex.Message)
