@@ -117,9 +117,9 @@ Partial Public Class NC620010_01
     End Sub
 
     Private Sub NC620010_01_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
-        ' The edit lock is released only for a settlement that was opened by Id. A settlement
-        ' created in this session is released by the exit button through mFINIQUITO.Id.
-        If _ID_FINIQUITO > 0 Then
+        ' The edit lock is released for any settlement that already has an Id, whether it was
+        ' opened by Id or created in this session.
+        If Me.mFINIQUITO IsNot Nothing AndAlso Me.mFINIQUITO.Id > 0 Then
             CLS_TRABAJADOR.ExitFiniquitoenLinea(Me.mFINIQUITO.Id, Me.mFINIQUITO.ClaveTrabajador.Trim, gUSUARIO.Login.Trim, "")
         End If
     End Sub
@@ -561,7 +561,7 @@ Partial Public Class NC620010_01
                 dt.AcceptChanges()
 
                 ' Any change to the concepts flags the settlement with NO and turns off printing.
-                CLS_FINIQUITO.MarcaFiniquito(Me._ID_FINIQUITO, "NO")
+                CLS_FINIQUITO.MarcaFiniquito(Me.mFINIQUITO.Id, "NO")
                 btnImprimir1.Enabled = False
                 Label26.Visible = True
 
