@@ -347,8 +347,9 @@ Partial Public Class NC620010_01
 
     Private Function ValidaCalculoNomina_() As Boolean
 
+        Dim cn As SqlClient.SqlConnection = Nothing
         Try
-            Dim cn As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
+            cn = New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
             Dim sql As String
             Dim dt As New DataTable
             Dim cmd As SqlClient.SqlCommand
@@ -417,6 +418,8 @@ Partial Public Class NC620010_01
             ' never stops at this check. Declining the deletion or a failed query still lets the
             ' calculation continue.
             Return True
+        Finally
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
 
     End Function
