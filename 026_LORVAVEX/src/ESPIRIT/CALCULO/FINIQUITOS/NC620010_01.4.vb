@@ -177,7 +177,7 @@ Partial Public Class NC620010_01
                 lblPercepcion.Text = "0.00"
                 lblISPT.Text = "0.00"
                 _Clave = txtClaveTrabajador.Text.Trim
-                drs = dtTRABAJADORES.Select("CLAVE_TRABAJADOR='" & txtClaveTrabajador.Text & "'")
+                drs = dtTRABAJADORES.Select("CLAVE_TRABAJADOR='" & _Clave & "'")
                 ' If the worker is missing from dtTRABAJADORES, drs(0) throws. The catch shows the
                 ' message and the labels stay at "0.00".
                 _tipoNomina = drs(0)("tipo_nomina")
@@ -258,9 +258,9 @@ Partial Public Class NC620010_01
                 txtCheque.Text = .Cheque.ToString
                 dtpFechaPago.Value = .Fecha_Pago
                 lblFolioUUID.Text = .FolioUUID.Trim
-                ' An unset stamping date (the default Date) shows blank. This check relies on its
-                ' short date text being "01/01/0001".
-                lblFecTimbrado.Text = IIf(.Fecha_Timbrado.ToShortDateString = "01/01/0001", "", .Fecha_Timbrado.ToShortDateString)
+                ' An unset stamping date (the default Date) shows blank. This check compares the
+                ' date value itself with Date.MinValue.
+                lblFecTimbrado.Text = IIf(.Fecha_Timbrado = Date.MinValue, "", .Fecha_Timbrado.ToShortDateString)
                 ' FindStringExact returns -1 when there is no match, which leaves the list with no
                 ' selection.
                 cmbCategoria.SelectedIndex = cmbCategoria.FindStringExact(.Categoria.Trim.ToUpper)
