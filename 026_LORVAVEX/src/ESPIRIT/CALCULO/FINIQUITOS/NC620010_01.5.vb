@@ -456,7 +456,7 @@ Partial Public Class NC620010_01
             If Cerrado = "NO" Then
 
                 dt = CLS_FINIQUITO.ValidaNetoPercDedu(Me._ID_FINIQUITO)
-                Dim Existe As String = "SI"
+                Dim Existe As String = dt.Rows(0).Item("EXISTE")
 
                 If Existe = "SI" Then
 
