@@ -93,9 +93,18 @@ Partial Public Class NC620010_01
             End With
 
             ' This releases only this reference. Excel stays open and visible, because Quit is
-            ' never called.
+            ' not called on this path.
             System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcel)
         Catch ex As Exception
+            If Not objExcel Is Nothing Then
+                Try
+                    objExcel.DisplayAlerts = False
+                    objExcel.Quit()
+                Catch
+                End Try
+                System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcel)
+                objExcel = Nothing
+            End If
             MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
         End Try
 
