@@ -236,6 +236,16 @@ Public Class NC630010
 
             Dim dt As DataTable = CLS_FINIQUITO.GetFiniquitosCerradosByTrabajador(ClaveTrabajador.Trim)
 
+            ' Only settlements of the selected company are kept. This list has no company
+            ' column, so the company is read from the closed-settlements catalog by ID.
+            Dim dtCia As DataTable = CLS_FINIQUITO.GetFiniquitosCerrados()
+            For i As Integer = dt.Rows.Count - 1 To 0 Step -1
+                Dim drsCia() As DataRow = dtCia.Select("ID = " & CInt(dt.Rows(i)("ID")))
+                If drsCia.Length = 0 OrElse String.Compare(Convert.ToString(drsCia(0)("CLAVE_COMPANIA")).Trim, Convert.ToString(_FiltroEmpresa).Trim, True) <> 0 Then
+                    dt.Rows.RemoveAt(i)
+                End If
+            Next
+
             dt.TableName = "FINIQUITOS"
             ' No placeholder new row, so CurrentRowIndex always points at a real settlement row.
             dt.DefaultView.AllowNew = False
