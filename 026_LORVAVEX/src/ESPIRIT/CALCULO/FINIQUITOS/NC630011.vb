@@ -69,6 +69,11 @@ Public Class NC630011
                             lblNombreEmp.Text = .Item("nombre")
                             SetCatalogoFiniquitos_(txtClave.Text)
                         End With
+                    Else
+                        dgFiniquitos.DataSource = Nothing
+                        lblNombreEmp.Text = ""
+                        btnConsultar.Enabled = False
+                        btnDesacumular.Enabled = False
                     End If
                 End If
             End If
@@ -338,6 +343,8 @@ Public Class NC630011
         dgFiniquitos.DataSource = Nothing
         txtClave.Text = ""
         lblNombreEmp.Text = ""
+        btnConsultar.Enabled = False
+        btnDesacumular.Enabled = False
         txtClave.Focus()
     End Sub
 
