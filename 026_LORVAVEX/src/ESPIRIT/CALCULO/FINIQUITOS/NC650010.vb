@@ -225,8 +225,8 @@ Public Class NC650010
 
                         Dim dtFactor As DataTable = LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(sSQL, gCONFIG.CONN_STRING_BOOK)
                         ' With no matching bracket, DiasAguinaldo, DiasVacaciones and
-                        ' PorcentajePrima keep whatever mFINIQUITO already held, since the object
-                        ' is shared across the loop. A NULL column becomes 0.
+                        ' PorcentajePrima are set to 0, since the object is shared across the
+                        ' loop. A NULL column also becomes 0.
                         If dtFactor.Rows.Count > 0 Then
                             ' Reusing dr here does not disturb the For Each, which takes each next
                             ' row from its own enumerator.
@@ -234,6 +234,10 @@ Public Class NC650010
                             mFINIQUITO.DiasAguinaldo = CDbl(IIf(Not IsDBNull(dr("dias_aguinaldo")), dr("dias_aguinaldo").ToString, "0"))
                             mFINIQUITO.DiasVacaciones = CDbl(IIf(Not IsDBNull(dr("dias_vacaciones")), dr("dias_vacaciones").ToString, "0"))
                             mFINIQUITO.PorcentajePrima = IIf(Not IsDBNull(dr("porcentaje_prima")), dr("porcentaje_prima"), "0")
+                        Else
+                            mFINIQUITO.DiasAguinaldo = 0
+                            mFINIQUITO.DiasVacaciones = 0
+                            mFINIQUITO.PorcentajePrima = 0
                         End If
 
                         'AGREGA / CALCULA
@@ -293,6 +297,11 @@ Public Class NC650010
             End If
 
         Catch ex As Exception
+            btnAceptar.Enabled = True
+            btnCancelar.Enabled = True
+            pnlProceso.SendToBack()
+            pnlDatos.Visible = True
+            pnlDatos.BringToFront()
             MessageBox.Show("ERROR Calculo Masivo Trabajador : " + _Clave_Trabajador.Trim + "  Error -> " + ex.Message)
         End Try
 
@@ -373,6 +382,11 @@ Public Class NC650010
             End If
 
         Catch ex As Exception
+            btnAceptar.Enabled = True
+            btnCancelar.Enabled = True
+            pnlProceso.SendToBack()
+            pnlDatos.Visible = True
+            pnlDatos.BringToFront()
             MessageBox.Show("ERROR Borrado Masivo Trabajador : " + _Clave_Trabajador.Trim + "  Error -> " + ex.Message)
         End Try
 
@@ -476,6 +490,11 @@ Public Class NC650010
             End If
 
         Catch ex As Exception
+            btnAceptar.Enabled = True
+            btnCancelar.Enabled = True
+            pnlProceso.SendToBack()
+            pnlDatos.Visible = True
+            pnlDatos.BringToFront()
             MessageBox.Show("ERROR Cierre Masivo Trabajador : " + _Clave_Trabajador.Trim + "  Error -> " + ex.Message)
         End Try
 
