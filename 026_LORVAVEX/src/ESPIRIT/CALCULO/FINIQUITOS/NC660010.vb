@@ -38,6 +38,7 @@ Public Class NC660010
             oFrm.ClaveEmpresa = cmbEmpresa.SelectedValue.ToString().Trim()
 
             oFrm.ShowDialog()
+            oFrm.Dispose()
 
             ' Reloads after the dialog closes, whatever its result, so a saved request shows up.
             LoadGridInformation()
@@ -67,6 +68,8 @@ Public Class NC660010
 
                             oFrm.ShowDialog()
                         End Using
+
+                        LoadGridInformation()
                     End If
                 End If
             End If
