@@ -13,6 +13,7 @@ Public Class NC660010_01
     Dim lContinua As Boolean = True
     Dim m_RequisicionFiniquitos As CLS_RequisicionFiniquitoInfo
     Dim m_ClaveEmpresa As String
+    Dim m_ConceptosBorrados As New List(Of Integer)
 
     Public Property RequisicionFiniquitos() As CLS_RequisicionFiniquitoInfo
         Get
@@ -111,6 +112,11 @@ Public Class NC660010_01
 
             If drCon.Length > 0 Then
                 ' Only the first row with that key is removed.
+                Dim idCon As Integer = IIf(IsDBNull(drCon(0)("ID")), 0, drCon(0)("ID"))
+                If idCon > 0 Then
+                    m_RequisicionFiniquitos.zReqResFiniquito.RemoveAll(Function(x) x.ID = idCon)
+                    m_ConceptosBorrados.Add(idCon)
+                End If
                 dt.Rows.Remove(drCon(0))
             End If
         End If
@@ -131,6 +137,7 @@ Public Class NC660010_01
                     'Recuperamos los conceptos
                     Dim bal As New CLS_RequisicionFiniquitosBAL
                     Dim i As Integer = 0
+                    m_RequisicionFiniquitos.zReqResFiniquito.RemoveAll(Function(x) x.ID = 0)
 
                     For Each dr As DataRow In CType(dgDatos.DataSource, DataTable).Rows
                         ' Rows added from the concepts dialog have no ID and are appended as new
@@ -171,6 +178,14 @@ Public Class NC660010_01
                     ' open with no message.
                     i = bal.Save(m_RequisicionFiniquitos)
                     If i > 0 Then
+                        ' Save only inserts and updates lines, so the removed saved lines are deleted here.
+                        For Each idBorrado As Integer In m_ConceptosBorrados
+                            Using cn As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST), cmd As New SqlClient.SqlCommand("DELETE FROM dbREQRESFINIQUITO WHERE ID = @ID", cn)
+                                cmd.Parameters.AddWithValue("@ID", idBorrado)
+                                cn.Open()
+                                cmd.ExecuteNonQuery()
+                            End Using
+                        Next
                         MessageBox.Show("Registros actualizados.", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
                         Me.Close()
@@ -556,8 +571,8 @@ Public Class NC660010_01
     End Sub
 
     Private Sub FillRequisicionFiniquitoObject()
-        ' An existing request is never replaced here, so its ID and concept list survive.
-        If (m_RequisicionFiniquitos Is Nothing) Then
+        ' A saved request (ID > 0) is never replaced here, so its ID and concept list survive.
+        If (m_RequisicionFiniquitos Is Nothing) OrElse (m_RequisicionFiniquitos.ID <= 0) Then
             m_RequisicionFiniquitos = New CLS_RequisicionFiniquitoInfo
 
             With m_RequisicionFiniquitos
@@ -671,10 +686,14 @@ Public Class NC660010_01
         ' This runs while the pickers still hold Now from LimpiaCampos_ (or the worker's own
         ' dates), so the kardex and seniority use those dates. The saved dates are applied only
         ' afterwards.
+        Dim fechaIngreso As Date = m_RequisicionFiniquitos.FECHA_INGRESO
+        Dim fechaBaja As Date = m_RequisicionFiniquitos.FECHA_BAJA
         LoadTrabajadrInformation()
 
-        dtpFechaIngreso.Value = m_RequisicionFiniquitos.FECHA_INGRESO
-        dtpFechaBaja.Value = m_RequisicionFiniquitos.FECHA_BAJA
+        dtpFechaIngreso.Value = fechaIngreso
+        dtpFechaBaja.Value = fechaBaja
+        m_RequisicionFiniquitos.FECHA_INGRESO = fechaIngreso
+        m_RequisicionFiniquitos.FECHA_BAJA = fechaBaja
 
         'Recuperamos los conceptos
         Dim dt As DataTable = TryCast(dgDatos.DataSource, DataTable)
@@ -732,8 +751,7 @@ Public Class NC660010_01
 
                         txtClaveTrabajador.Tag = txtClaveTrabajador.Text.Trim
 
-                        ' This has no effect once a request object exists, whether it was passed
-                        ' in or built for an earlier worker.
+                        ' This has no effect once a saved request (ID > 0) exists.
                         FillRequisicionFiniquitoObject()
                     End If
                 Else
