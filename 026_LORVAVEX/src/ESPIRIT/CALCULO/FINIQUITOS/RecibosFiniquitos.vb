@@ -63,6 +63,8 @@ Public Class RecibosFiniquitos
         visorReporte.ReporteLogon(crReporte)
         visorReporte.crvVisor.ReportSource = crReporte
         visorReporte.ShowDialog()
+        visorReporte.Dispose()
+        crReporte.Dispose()
 
     End Sub
 
