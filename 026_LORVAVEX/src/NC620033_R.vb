@@ -38,7 +38,7 @@ Inherits ReportClass
 
     Public Overrides Property FullResourceName() As String
         Get
-            Return "LORVAVEX.NC620032_R.rpt"
+            Return "LORVAVEX.NC620033_R.rpt"
         End Get
         Set
             'Do nothing
@@ -177,7 +177,7 @@ Public Class CachedNC620033_R
 	''' Each call builds a new report and hands it this component's Site.
 	''' </summary>
 	Public Overridable Function CreateReport() As ReportDocument Implements ICachedReport.CreateReport
-		Dim rpt As NC620032_R = New NC620032_R
+		Dim rpt As NC620033_R = New NC620033_R
         rpt.Site = Site
 		Return rpt
 	End Function
