@@ -30,6 +30,7 @@ Public Class NC610010
             FCAU.DataSetCausas = dsCAUSAS
 
             FCAU.ShowDialog()
+            FCAU.Dispose()
         Catch ex As exception
             MessageBox.Show("btnAceptar_Click : " & ex.Message())
         End Try
@@ -48,6 +49,7 @@ Public Class NC610010
             FCU.DataSetCausas = dsCAUSAS
 
             FCU.ShowDialog()
+            FCU.Dispose()
         Catch ex As exception
             MessageBox.Show("btnEditar_Click : " & ex.Message())
         End Try
