@@ -28,7 +28,7 @@ Module SUB_MAIN
             Dim ls_Cve_User As String
             Dim ls_Password As String
             '-------------------------------------------------------------------------------------
-            If aArrgs.Length > 0 Then
+            If aArrgs.Length > 1 Then
                 ls_Cve_User = aArrgs(0)
                 ls_Password = aArrgs(1)
                 If aArrgs.Length > 2 Then
@@ -87,7 +87,7 @@ Module SUB_MAIN
                     a_FORMA_ACYF650 = New NC650010
                 Case "DESAFINIQUITOS"
                     a_FORMA_ACYF650 = New DESACUMULA_FINIQUITO
-                Case 66
+                Case "66"
                     a_FORMA_ACYF650 = New NC660010
                 Case Else
                     a_FORMA_ACYF650 = New NC620010
