@@ -49,9 +49,9 @@ Public Class CLS_CAPACITACION
             ' Runs after the Return inside the Try as well as after a caught error, so the
             ' connection is closed on both paths.
             connection.Close()
-            command.Dispose()
+            If Not command Is Nothing Then command.Dispose()
             dataTable.Dispose()
-            dataAdapter.Dispose()
+            If Not dataAdapter Is Nothing Then dataAdapter.Dispose()
             connection.Dispose()
         End Try
     End Function
@@ -601,7 +601,7 @@ Public Class CLS_CAPACITACION
             connection.Close()
             command.Dispose()
             dataTable.Dispose()
-            dataAdapter.Dispose()
+            If Not dataAdapter Is Nothing Then dataAdapter.Dispose()
             connection.Dispose()
         End Try
     End Function
@@ -1588,7 +1588,7 @@ Public Class CLS_CAPACITACION
         Catch ex As Exception
             MessageBox.Show("LoadDatosInstructor : " + ex.Message)
         Finally
-            ddr.Close()
+            If Not ddr Is Nothing Then ddr.Close()
             connection.Close()
             command.Dispose()
             connection.Dispose()
@@ -1638,7 +1638,7 @@ Public Class CLS_CAPACITACION
         Catch ex As Exception
             MessageBox.Show("LoadDatosInstructor : " + ex.Message)
         Finally
-            ddr.Close()
+            If Not ddr Is Nothing Then ddr.Close()
             connection.Close()
             command.Dispose()
             connection.Dispose()
@@ -1757,7 +1757,7 @@ Public Class CLS_CAPACITACION
         Catch ex As Exception
             MessageBox.Show("LoadCatalogoCursos : " + ex.Message)
         Finally
-            ddr.Close()
+            If Not ddr Is Nothing Then ddr.Close()
             connection.Close()
             command.Dispose()
             connection.Dispose()
@@ -2011,6 +2011,7 @@ Public Class CLS_CAPACITACION
             command.Parameters.Add("@nombre_idioma", NombreIdioma.Trim)
             command.Parameters.Add("@CLAVE_EMPRESA", CveEmp.Trim)
             flag = command.ExecuteNonQuery()
+            Return True
 
         Catch ex As Exception
             MessageBox.Show("ActualizaCatalogoIdiomas : " + ex.Message)
