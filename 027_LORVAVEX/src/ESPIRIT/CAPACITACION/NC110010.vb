@@ -294,9 +294,9 @@ Public Class NC110010
                     CreaBitacora()
 
                     mCAPACITACION.DeleteCatalogoInstructores(lIdInstructor)
-                    SetCatalogosGenerales()
+                    GetCatalogoInstructores()
                 End If
-                SetCatalogosGenerales()
+                GetCatalogoInstructores()
             End If
 
         Catch ex As Exception
