@@ -16,9 +16,9 @@ Partial Public Class NC120010
         If ValidaRecursos() Then ' Validacion de que se hayan capturado correctamente los datos del recurso.
             With mCAPACITACION
                 .Descripcion = txtNombreRecurso.Text.Trim()
-                .Cantidad = CDbl(txtRecursoCantidad.Text.Trim())
+                .Cantidad = If(IsNumeric(txtRecursoCantidad.Text.Trim()), CDbl(txtRecursoCantidad.Text.Trim()), 0)
                 .XPersona = cmbRecursoxPersona.Text.Trim()
-                .Costo = CDbl(txtRecursoCosto.Text.Trim())
+                .Costo = If(IsNumeric(txtRecursoCosto.Text.Trim()), CDbl(txtRecursoCosto.Text.Trim()), 0)
                 .Nota = txtRecursoNota.Text.Trim()
                 .cveempresa = cveempresa.Trim
                 .InsertCatalogoCursosRecursosByEmpresa()
