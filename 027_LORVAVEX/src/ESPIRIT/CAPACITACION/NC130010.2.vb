@@ -454,7 +454,7 @@ Partial Public Class NC130010
     End Sub
 
     Private Sub btnListaAsistencia_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnListaAsistencia.Click
-        Dim _rpt As NC270010_R
+        Dim _rpt As NC270010_R = Nothing
         Dim _frm As CR_VISOR = Nothing
         Try
             Me.Enabled = False
@@ -477,6 +477,9 @@ Partial Public Class NC130010
             Me.Enabled = True
             If (_frm IsNot Nothing) Then
                 _frm.Dispose()
+            End If
+            If (_rpt IsNot Nothing) Then
+                _rpt.Dispose()
             End If
         End Try
     End Sub
