@@ -139,7 +139,11 @@ Public Class NC150010
         ' calificacion, 7 nota. Reordering those styles changes what is read here. id_trabajador
         ' keeps the row's ID for btnActualizar.
         id_trabajador = dgDatos.Item(dgDatos.CurrentRowIndex, 0)
-        cmbEstatus.SelectedItem = IIf(Not IsDBNull(dgDatos.Item(dgDatos.CurrentRowIndex, 5)), dgDatos.Item(dgDatos.CurrentRowIndex, 5).trim, "Sin Evaluar")
+        If Not IsDBNull(dgDatos.Item(dgDatos.CurrentRowIndex, 5)) Then
+            cmbEstatus.SelectedItem = dgDatos.Item(dgDatos.CurrentRowIndex, 5).trim
+        Else
+            cmbEstatus.SelectedItem = "Sin Evaluar"
+        End If
         ' A null grade shows as 0.0. For example, 8.5 shows as "8.5" and 1234 as "1,234.0".
         txtCalificacion.Text = Format(IIf(Not IsDBNull(dgDatos.Item(dgDatos.CurrentRowIndex, 6)), dgDatos.Item(dgDatos.CurrentRowIndex, 6), 0), "###,##0.0")
         txtNota.Text = IIf(Not IsDBNull(dgDatos.Item(dgDatos.CurrentRowIndex, 7)), dgDatos.Item(dgDatos.CurrentRowIndex, 7), "")
@@ -172,12 +176,13 @@ Public Class NC150010
     Private Sub btnActualizar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnActualizar.Click
         If MessageBox.Show("¿Desea guardar la modificacion?", "Seleccione una opción", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
             ' An empty grade is saved as 0.
-            If CStr(txtCalificacion.Text.Trim) <> String.Empty Then
+            If IsNumeric(txtCalificacion.Text.Trim) Then
                 calificacion = CDbl(txtCalificacion.Text.Trim)
             Else
                 calificacion = 0
             End If
             CLS_CAPACITACION.UpdateEvaluacionByTrabajador_(id_trabajador, Me.cmbEstatus.Text.Trim, calificacion, Me.txtNota.Text.Trim)
+            GetCatalogoTrabajadoresCursos()
             Me.pnlCaptura.SendToBack()
             Me.pnlCaptura.Visible = False
             Me.dgDatos.Focus()
