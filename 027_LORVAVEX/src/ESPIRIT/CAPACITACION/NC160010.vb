@@ -23,8 +23,8 @@ Public Class NC160010
         End Set
     End Property
     Private Sub btnReporte_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReporte.Click
-        Dim Reporte As NC160010_R
-        Dim Visor As CR_VISOR
+        Dim Reporte As NC160010_R = Nothing
+        Dim Visor As CR_VISOR = Nothing
         Try
             ' Both buttons stay disabled while the modal viewer is open, and the Finally block
             ' re-enables them even when the report fails.
@@ -45,6 +45,11 @@ Public Class NC160010
             MessageBox.Show("btnReporte_Click : " & ex.Message)
         Finally
             Cursor.Current = Cursors.Default
+            If Visor IsNot Nothing Then Visor.Dispose()
+            If Reporte IsNot Nothing Then
+                Reporte.Close()
+                Reporte.Dispose()
+            End If
             btnReporte.Enabled = True
             btnCancelar.Enabled = True
         End Try
