@@ -52,6 +52,8 @@ Public Class NC180010
     End Sub
 
     Private Sub btnReporte_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReporte.Click
+        Dim objRepFinal As ReportDocument = Nothing
+        Dim frmvisor As CR_VISOR = Nothing
         Try
             ' Both buttons stay disabled until the modal viewer closes; Finally re-enables them
             ' even after an error.
@@ -59,8 +61,6 @@ Public Class NC180010
             btnCancelar.Enabled = False
 
             Cursor.Current = Cursors.WaitCursor
-
-            Dim objRepFinal As ReportDocument
 
             ' The case order must match the item order of cmbCatalogos in the designer.
             Select Case cmbCatalogos.SelectedIndex
@@ -73,7 +73,7 @@ Public Class NC180010
                 Case 6 : objRepFinal = New NC180030_R
             End Select
 
-            Dim frmvisor As New CR_VISOR
+            frmvisor = New CR_VISOR
             frmvisor.ReporteLogon(objRepFinal)
             objRepFinal.SetParameterValue("@CVEMPRESA", _filtroempresa.Trim)
 
@@ -94,6 +94,11 @@ Public Class NC180010
             System.Windows.Forms.MessageBox.Show("btnAceptar_Click : " + ex.Message)
 
         Finally
+            If frmvisor IsNot Nothing Then frmvisor.Dispose()
+            If objRepFinal IsNot Nothing Then
+                objRepFinal.Close()
+                objRepFinal.Dispose()
+            End If
             Cursor.Current = Cursors.Default
             btnReporte.Enabled = True
             btnCancelar.Enabled = True
