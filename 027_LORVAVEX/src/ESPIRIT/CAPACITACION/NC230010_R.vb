@@ -80,8 +80,8 @@ Partial Public Class NC230010
     End Sub
 
     Private Sub btnReporte_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReporte.Click
-        Dim CR As LORVAVEX.NC230010_R
-        Dim visor As CR_VISOR
+        Dim CR As LORVAVEX.NC230010_R = Nothing
+        Dim visor As CR_VISOR = Nothing
         Dim SF As String = ""
         Try
             ' If validaListas is False, nothing runs and no message is shown here.
@@ -113,6 +113,13 @@ Partial Public Class NC230010
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click : " + ex.Message)
         Finally
+            If visor IsNot Nothing Then
+                visor.Dispose()
+            End If
+            If CR IsNot Nothing Then
+                CR.Close()
+                CR.Dispose()
+            End If
             Cursor.Current = Cursors.Default
             btnReporte.Enabled = True
             btnCancelar.Enabled = True
