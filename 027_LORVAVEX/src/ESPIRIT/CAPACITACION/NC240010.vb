@@ -99,6 +99,9 @@ Public Class NC240010
                 aReporte.SetParameterValue("@ID_PROGRA", cmbCursos.SelectedValue)
                 aVisor.crvVisor.ReportSource = aReporte
                 aVisor.ShowDialog()
+                aVisor.Dispose()
+                aReporte.Close()
+                aReporte.Dispose()
             End If
         Catch Ex As Exception
             MessageBox.Show("btnReporte_Click : " & Ex.Message)
