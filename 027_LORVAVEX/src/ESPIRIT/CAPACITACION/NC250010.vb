@@ -56,8 +56,8 @@ Partial Public Class NC250010
 
 
     Private Sub btnReporte_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReporte.Click
-        Dim report As LORVAVEX.NC250010_R
-        Dim visor As CR_VISOR
+        Dim report As LORVAVEX.NC250010_R = Nothing
+        Dim visor As CR_VISOR = Nothing
         Dim filtro As String = ""
         Try
             If Me.mPREFILTRO.validaListas() Then
@@ -92,6 +92,11 @@ Partial Public Class NC250010
             Cursor.Current = Cursors.Default
             Me.btnReporte.Enabled = True
             Me.btnCancelar.Enabled = True
+            If visor IsNot Nothing Then visor.Dispose()
+            If report IsNot Nothing Then
+                report.Close()
+                report.Dispose()
+            End If
         End Try
     End Sub
 
