@@ -84,8 +84,8 @@ Public Class NC260010
 
     Private Sub btnReporte_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReporte.Click
 
-        Dim lrReporte As LORVAVEX.NC260010_R
-        Dim lrVisor As CR_VISOR
+        Dim lrReporte As LORVAVEX.NC260010_R = Nothing
+        Dim lrVisor As CR_VISOR = Nothing
         Dim lsSelectionFormula As String
 
         lsSelectionFormula = ""
@@ -150,6 +150,12 @@ Public Class NC260010
             ' This runs after the modal viewer closes, after an error, or when validaListas fails.
             ' The buttons are always re-enabled.
             Cursor.Current = Cursors.Default
+
+            If lrVisor IsNot Nothing Then lrVisor.Dispose()
+            If lrReporte IsNot Nothing Then
+                lrReporte.Close()
+                lrReporte.Dispose()
+            End If
 
             btnReporte.Enabled = True
             btnCancelar.Enabled = True
