@@ -28,13 +28,15 @@ Public Class NC280010
     End Sub
 
     Private Sub btnReporte_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReporte.Click
+        Dim creRepor As LORVAVEX.NC280010_R = Nothing
+        Dim cvVisor As CR_VISOR = Nothing
         Try
             Me.btnReporte.Enabled = False
             Me.btnCancelar.Enabled = False
             Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
-            Dim creRepor As New LORVAVEX.NC280010_R()
-            Dim cvVisor As New CR_VISOR()
+            creRepor = New LORVAVEX.NC280010_R()
+            cvVisor = New CR_VISOR()
             cvVisor.ReporteLogon(creRepor)
 
             ' Index 0 is "Numérico" in the list; the report takes the unaccented words.
@@ -55,6 +57,11 @@ Public Class NC280010
         Catch excepcion As Exception
             MessageBox.Show("btnReporte_Click : " + excepcion.Message)
         Finally
+            If cvVisor IsNot Nothing Then cvVisor.Dispose()
+            If creRepor IsNot Nothing Then
+                creRepor.Close()
+                creRepor.Dispose()
+            End If
             Windows.Forms.Cursor.Current = Cursors.Default
             Me.btnReporte.Enabled = True
             Me.btnCancelar.Enabled = True
