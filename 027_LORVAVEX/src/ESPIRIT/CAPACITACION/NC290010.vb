@@ -80,12 +80,14 @@ Public Class NC290010
             btnReporte.Enabled = False
             btnCancelar.Enabled = False
             Cursor.Current = Cursors.WaitCursor
-            Dim reporte As New NC290010_R
-            Dim visor As New CR_VISOR
-            visor.ReporteLogon(reporte)
-            reporte.SetParameterValue("@CLAVE_TRABAJADOR", txtClaveTrabajador.Text.Trim)
-            visor.crvVisor.ReportSource = reporte
-            visor.ShowDialog()
+            Using reporte As New NC290010_R
+                Using visor As New CR_VISOR
+                    visor.ReporteLogon(reporte)
+                    reporte.SetParameterValue("@CLAVE_TRABAJADOR", txtClaveTrabajador.Text.Trim)
+                    visor.crvVisor.ReportSource = reporte
+                    visor.ShowDialog()
+                End Using
+            End Using
         Catch ex As Exception
             MessageBox.Show("btnReporte_Click : " + ex.Message)
         Finally
