@@ -357,7 +357,7 @@ Public Class NC320010
                 campo = "REG_PATRONAL"
             End If
 
-            If cmbAgrupar.SelectedIndex = 0 Or cmbAgrupar.SelectedIndex = 1 Or cmbAgrupar.SelectedIndex = 2 Then
+            If cmbAgrupar.SelectedIndex = 0 Or cmbAgrupar.SelectedIndex = 1 Or cmbAgrupar.SelectedIndex = 2 Or cmbAgrupar.SelectedIndex = 5 Then
                 chk = chkAgrupado.CheckedItems
                 If chk.Count > 0 Then
                     CadenaAgrupado = " (" & campo & " IN ("
@@ -421,7 +421,7 @@ Public Class NC320010
             cmbCursos.DataSource = dtCursos
             cmbCursos.DisplayMember = "nombre_curso"
             cmbCursos.ValueMember = "CLAVE_CURSO"
-            cmbCursos.SelectedIndex = 0
+            If cmbCursos.Items.Count > 0 Then cmbCursos.SelectedIndex = 0
 
             cmbPersonal.SelectedIndex = 2
             ' If the index is already 0, no SelectedIndexChanged is raised. The block below
