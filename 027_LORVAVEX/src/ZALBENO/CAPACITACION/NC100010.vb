@@ -157,9 +157,8 @@ Partial Public Class NC100010
                     CreaBitacora()
 
                     CLS_CAPACITACION.DeleteCatalogoConocimientos(Id)
-                    ' Rebinding puts the combo back on the first company unless origen_operacion
-                    ' is "C", then reloads that company's list.
-                    SetCatalogosGenerales()
+                    ' Reloads the list for the company currently selected in the combo.
+                    filtraporempresa()
                 End If
 
 
@@ -183,7 +182,7 @@ Partial Public Class NC100010
 
             ' Add and edit use the same call, keyed by clave and company rather than by Id.
             CLS_CAPACITACION.ActualizaCatalogoConocimientos(txtClave.Text.Trim, txtDescripcion.Text.Trim, cveempresa.Trim)
-            SetCatalogosGenerales()
+            filtraporempresa()
             pnlCaptura.SendToBack()
             pnlCaptura.Visible = False
             dgDatos.Height = 240
