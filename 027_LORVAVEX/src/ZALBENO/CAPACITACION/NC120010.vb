@@ -325,14 +325,14 @@ Partial Public Class NC120010
                 .Obligatorio = cmbObligatorio.Text.Trim
                 .Requisitos = txtRequisitos.Text.Trim
                 ' Both this text and txtCostoInstructor must hold numbers here. ValidaCampos is
-                ' not run on this path, so empty text makes the conversion throw.
-                .ValorCurricular = CType(txtValorCurricular.Text.Trim, Double)
+                ' not run on this path, so empty text is read as 0.
+                .ValorCurricular = CType(IIf(txtValorCurricular.Text.Trim = String.Empty, "0", txtValorCurricular.Text.Trim), Double)
                 .CupoMinimo = Convert.ToInt32(nudCupoMinimo.Value)
                 .CupoMaximo = Convert.ToInt32(nudCupoMaximo.Value)
                 .Observaciones = txtObservaciones.Text.Trim
                 .Dirigido = txtDirigido.Text.Trim
                 .Temario = txtTemario.Text.Trim
-                .CostoInstructor = CDbl(txtCostoInstructor.Text.Trim)
+                .CostoInstructor = CDbl(IIf(txtCostoInstructor.Text.Trim = String.Empty, "0", txtCostoInstructor.Text.Trim))
                 .cveempresa = cveempresa.Trim
                 .CveSTPStematica = cmbTematica.SelectedValue
                 ' Index plus one gives the stored key, so index 0 saves as 1. This must match the
