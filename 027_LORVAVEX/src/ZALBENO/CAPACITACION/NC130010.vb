@@ -58,8 +58,8 @@ Partial Public Class NC130010
       _descripcionBITA += ", Inscritos: " & Me.lblInscritos1.Text.Trim
       _descripcionBITA += ", Dias: " & Me.nudDias.Value
       _descripcionBITA += ", Horas: " & Me.nudHoras.Value
-      _descripcionBITA += ", Fecha Inicio: " & Me.dtpFechaInicial.ToString.Trim
-      _descripcionBITA += ", Fecha Final: " & Me.dtpFechaFinal.ToString.Trim
+      _descripcionBITA += ", Fecha Inicio: " & Me.dtpFechaInicial.Value.ToShortDateString.Trim
+      _descripcionBITA += ", Fecha Final: " & Me.dtpFechaFinal.Value.ToShortDateString.Trim
 
 
       'SE CREA EL REGISTRO ------------------------------------------>
