@@ -46,6 +46,8 @@ Public Class NC170010
                 ' The dialog blocks until the viewer closes, so the cursor and buttons are
                 ' restored only after that.
                 visor.ShowDialog()
+                visor.Dispose()
+                cryRpt.Dispose()
             End If
         Catch ex As Exception
             MessageBox.Show("btnReporte_Click : " & ex.Message)
@@ -63,7 +65,7 @@ Public Class NC170010
 
     ''' <summary>
     ''' Only year digits can be typed: the first must be 1 or 2, then "19" allows 7-9 and "20"
-    ''' allows 0 or 1, so typed years run 1970-2019. Any other current text leaves vld empty, so
+    ''' allows any digit, so typed years run 1970-2099. Any other current text leaves vld empty, so
     ''' only backspace passes.
     ''' </summary>
     Private Sub txtAnio_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtAnio.KeyPress
@@ -82,7 +84,7 @@ Public Class NC170010
                 If Me.txtAnio.Text = "19" Then
                     vld = "789"
                 ElseIf Me.txtAnio.Text.Length = 2 And Me.txtAnio.Text = "20" Then
-                    vld = "10"
+                    vld = "1234567890"
                 End If
             Case Is = 3
                 vld = "1234567890"
