@@ -56,14 +56,16 @@ Public Class NC300010
             btnCancelar.Enabled = False
             Cursor.Current = Cursors.WaitCursor
 
-            Dim rptReporte As New LORVAVEX.NC300010_R
-            Dim VisorReporte As New CR_VISOR
+            Using rptReporte As New LORVAVEX.NC300010_R
+            Using VisorReporte As New CR_VISOR
             VisorReporte.ReporteLogon(rptReporte)
             rptReporte.SetParameterValue("@fecha_inicial", dtpFechaInicial.Value)
             rptReporte.SetParameterValue("@fecha_final", dtpFechaFinal.Value)
             VisorReporte.crvVisor.ReportSource = rptReporte
             ' ShowDialog blocks until the viewer closes, so the buttons stay disabled until then.
             VisorReporte.ShowDialog()
+            End Using
+            End Using
         Catch ex As Exception
             MessageBox.Show("btnReporte_Click : " & ex.Message)
         Finally
