@@ -123,14 +123,19 @@ Public Class NC310010
 
     Private Sub btnGuardar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGuardar.Click
         If ValidaCampos() = True Then
+            Try
+                ' Add and edit use the same call; _operacion only changes the log text and the
+                ' duplicate check.
+                If CLS_CAPACITACION.ActualizaCatalogoIdiomas(txtClave.Text.Trim, txtDescripcion.Text.Trim, cveempresa.Trim) Is Nothing Then Exit Sub
+            Catch ex As Exception
+                MessageBox.Show("btnGuardar_Click : " & ex.Message)
+                Exit Sub
+            End Try
             _descripcionBITA = "CATALOGO DE IDIOMAS, Operacion: GRABAR, Operacion: " & IIf(_operacion.Trim = "A", "ALTA", "EDITAR")
             _descripcionBITA &= ", Empresa: " & cveempresa.Trim
             _descripcionBITA &= ", Clave: " & txtClave.Text.Trim
             _descripcionBITA &= ", Descripcion: " & txtDescripcion.Text.Trim
             CreaBitacora()
-            ' Add and edit use the same call; _operacion only changes the log text and the
-            ' duplicate check.
-            CLS_CAPACITACION.ActualizaCatalogoIdiomas(txtClave.Text.Trim, txtDescripcion.Text.Trim, cveempresa.Trim)
             SetCatalogosGenerales()
 
 
