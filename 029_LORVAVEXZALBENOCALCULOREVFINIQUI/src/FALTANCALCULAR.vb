@@ -40,7 +40,7 @@ Public Class FALTANCALCULAR
     Private Sub SetTableStyle_()
         Try
             With dgFaltanCalcular.TableStyles(0)
-                .MappingName = "FINIQUITOS"
+                .MappingName = "TRABAJADORES"
                 Dim ColAux As DataGridTextBoxColumn
                 ColAux = New DataGridTextBoxColumn
                 With ColAux
