@@ -26,7 +26,7 @@ Module SUB_MAIN
             [GLOBAL].CONFIG.CLAVE_SISTEMA = "ESTUDER"
 
             ' Expects a login and a password. An optional third argument chooses the form.
-            If aArrgs.Length > 0 Then
+            If aArrgs.Length > 1 Then
 
                 Dim login As String = aArrgs(0)
                 Dim password As String = aArrgs(1)
@@ -110,7 +110,7 @@ Module SUB_MAIN
                 End Try
 
             Finally
-                cnn.Dispose()
+                If cnn IsNot Nothing Then cnn.Dispose()
             End Try
 
             Try
