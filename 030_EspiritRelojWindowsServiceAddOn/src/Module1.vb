@@ -53,10 +53,14 @@ Module Module1
         ' the file.
         If i.ToUpper = "S" Then
             ' OutputType 1 turns on per-row console progress and the console summary.
-            GetAndProccessTransactions(_DATA_PATH, _DATA_FILE, 1)
+            Dim _OK As Boolean = GetAndProccessTransactions(_DATA_PATH, _DATA_FILE, 1)
 
             Console.WriteLine()
-            Console.WriteLine("Transacciones procesadas correctamente.")
+            If _OK Then
+                Console.WriteLine("Transacciones procesadas correctamente.")
+            Else
+                Console.WriteLine("Error al procesar transacciones.")
+            End If
             Console.ReadLine()
         End If
     End Sub
@@ -150,7 +154,7 @@ Module Module1
 
     ''' <summary>
     ''' Builds one row per non-empty pipe-separated line. A line that throws while being split is
-    ''' counted in i_ROWS_Error and dropped. Returns Nothing if the file cannot be read.
+    ''' counted in i_ROWS_Error, logged and dropped. Rethrows if the file cannot be read.
     ''' </summary>
     Private Function ReadAndSortTransactionsFile(FileName As String) As DataTable
         Dim dt_TABLE As DataTable
@@ -203,6 +207,7 @@ Module Module1
                 Catch ex2 As Exception
                     ' error al leer fila
                     i_ROWS_Error += 1
+                    Utilities.MyErrorLogger.WriteToEventLog($"[ReadAndSortTransactionsFile] linea {i_ROWS_Total}: {ex2.Message}", "Espirit.AddOn", EventLogEntryType.Warning, "Application")
                 End Try
 
             Loop
@@ -213,7 +218,7 @@ Module Module1
 
             Return dt_TABLE
         Catch ex As Exception
-            Return Nothing
+            Throw
         End Try
     End Function
 
@@ -225,7 +230,7 @@ Module Module1
         Try
             Dim _CLAVE_TRABAJADOR As String = row("CLAVE_TRABAJADOR")
             Dim _CLAVE_RELOJ As String = row("CLAVE_RELOJ")
-            Dim _FECHA_TEXT As String() = {row("FECHA").Substring(0, 4), row("FECHA").Substring(4, 2), row("FECHA").Substring(6, 2), row("hora").Substring(0, 2), row("hora").Substring(3, 2)}
+            Dim _FECHA_TEXT As String() = {row("FECHA").Replace("/", "").Substring(0, 4), row("FECHA").Replace("/", "").Substring(4, 2), row("FECHA").Replace("/", "").Substring(6, 2), row("hora").Substring(0, 2), row("hora").Substring(3, 2)}
             ' Seconds are always set to 00, so "17:32:54" is recorded as 17:32:00.
             Dim _dt_FECHA As DateTime = DateTime.Parse($"{_FECHA_TEXT(0)}-{_FECHA_TEXT(1)}-{_FECHA_TEXT(2)} {_FECHA_TEXT(3)}:{_FECHA_TEXT(4)}:00")
             Dim _TIPO As String = row("tipo")
