@@ -19,7 +19,7 @@ Public Class BloqueoMasivoSupervisor
     Private Sub cmbEstatus_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbEstatus.SelectedIndexChanged
         ' The whole handler is skipped while the form is loading; see the end of the Load handler.
         If lContinua Then
-            GetSupervisores(_filtrocveempresa.Trim, cmbEstatus.SelectedIndex)
+            If _filtrocveempresa IsNot Nothing Then GetSupervisores(_filtrocveempresa.Trim, cmbEstatus.SelectedIndex)
             ' Index 1 is "Bloqueados" and index 0 is "Activos". The index is also passed as Tipo,
             ' and only the button that applies to the listed status is enabled.
             If cmbEstatus.SelectedIndex = 1 Then
@@ -51,8 +51,8 @@ Public Class BloqueoMasivoSupervisor
         SetCatalogosGenerales_()
 
         ' Set only after the catalogs are loaded. Setting cmbEstatus.SelectedIndex and binding
-        ' cmbEmpresa above both raise SelectedIndexChanged, and while _filtrocveempresa is still
-        ' Nothing the estatus handler's Trim call would throw.
+        ' cmbEmpresa above both raise SelectedIndexChanged, and the handlers must not reload the
+        ' list before the catalogs are loaded.
         lContinua = True
     End Sub
 
