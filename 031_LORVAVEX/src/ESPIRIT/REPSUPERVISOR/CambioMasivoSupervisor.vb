@@ -236,6 +236,10 @@ Public Class CambioMasivoSupervisor
 
         Catch ex As Exception
             MessageBox.Show(" : " & ex.Message)
+        Finally
+            If conn IsNot Nothing Then
+                conn.Dispose()
+            End If
         End Try
     End Sub
 
