@@ -35,10 +35,11 @@ Namespace ESPIRIT.REPSUPERVISOR
 
         Private Sub btnCatProductos_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCatProductos.Click
             dtCATPRODUCTOS = ZALBENO.REPSUPERVISOR.CLS_CATALOGOS.GetCatalogoOpcionesMenu(gCONFIG.DbSystem, gCONFIG.DbPass, gCONFIG.DbEstuder)
-            ' Each click replaces the table. The new DefaultView starts unfiltered even if the
-            ' login box still holds text.
+            ' Each click replaces the table. The new DefaultView starts unfiltered, so the text
+            ' in the login box is applied to it again.
             dtCATPRODUCTOS.DefaultView.AllowNew = False
             dgDatos.DataSource = dtCATPRODUCTOS
+            Call txtFClave_TextChanged(txtFClave, EventArgs.Empty)
         End Sub
 
         Private Sub SetTableStyle_()
@@ -131,9 +132,10 @@ Namespace ESPIRIT.REPSUPERVISOR
                     End If
                 End If
                 ' The grid shows the table's DefaultView, so the filter applies without rebinding.
-                ' Before the catalogue button is clicked the table is Nothing, and the exception
-                ' ends up in the Catch message.
-                dtCATPRODUCTOS.DefaultView.RowFilter = wStr
+                ' Before the catalogue button is clicked the table is Nothing, and no filter is set.
+                If dtCATPRODUCTOS IsNot Nothing Then
+                    dtCATPRODUCTOS.DefaultView.RowFilter = wStr
+                End If
             Catch EX As Exception
                 MessageBox.Show("txtFClave_TextChanged_ : " & EX.Message)
             End Try
@@ -182,9 +184,10 @@ Namespace ESPIRIT.REPSUPERVISOR
                         .Cells(fila, I + 1).Value = Columna(I)
                     Next I
                     fila = fila + 1
-                    ' This walks the table's Rows, not the filtered view, so every loaded row is
-                    ' exported whatever filter is shown.
-                    For Each F In CType(Datos.DataSource, DataTable).Rows
+                    ' This walks the table's DefaultView, so only the rows the grid shows are
+                    ' exported.
+                    For Each RV As DataRowView In CType(Datos.DataSource, DataTable).DefaultView
+                        F = RV.Row
                         I = 1 : Y = 0
                         For I = 0 To J - 1
                             ' Each value costs one COM call, so 100 rows by 8 columns makes 800
@@ -192,7 +195,7 @@ Namespace ESPIRIT.REPSUPERVISOR
                             .Cells(fila, I + 1).Value = F.Item(Campos(I))
                         Next
                         fila = fila + 1
-                    Next F
+                    Next RV
                     ' Excel stays hidden until every cell is filled. Releasing the reference in
                     ' Finally leaves the workbook open for the user.
                     Excel.Visible = True
