@@ -59,6 +59,8 @@ Namespace ESPIRIT.REPSUPERVISOR
                 chkSupervisores.DisplayMember = "Nombre"
                 chkSupervisores.ValueMember = "clave_trabajador"
                 HabilitaDesa(True)
+                btnExcel.Enabled = False
+                btnReporte.Enabled = False
             Else
                 HabilitaDesa(False)
             End If
