@@ -27,7 +27,7 @@ Module SUB_MAIN
             Dim password As String
 
             ' Arguments are login, password, then an optional screen code.
-            If aArrgs.Length > 0 Then
+            If aArrgs.Length > 1 Then
 
                 login = aArrgs(0)
                 password = aArrgs(1)
