@@ -329,6 +329,10 @@ Partial Module MOD_DTSX
             ' Any failure while writing, launching or deleting ends up here. It is shown to the
             ' user and not rethrown, so the caller cannot tell whether the package was written or
             ' run.
+            Try
+                instancia.Close()
+            Catch
+            End Try
             MessageBox.Show("MOD_DTSX.AcumuladosDTSX :" & ex.Message.ToString)
         End Try
     End Sub
