@@ -55,6 +55,9 @@ Public Class NR9T0010
                 _Report.SetParameterValue("@tipoause", cmbAusentismos.SelectedIndex)
                 _Visor.crvVisor.ReportSource = _Report
                 _Visor.ShowDialog()
+                _Visor.Dispose()
+                _Report.Close()
+                _Report.Dispose()
             End If
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click : " & ex.Message)
