@@ -97,7 +97,7 @@ Module SUB_MAIN
             End Try
 
             Try
-                lConSist = New System.Data.SqlClient.SqlConnection(gCONFIG.SystemConnectionString)
+                lConSist = New System.Data.SqlClient.SqlConnection(gCONFIG.PassConnectionString)
                 lConSist.Open()
                 lConSist.Close()
             Catch ex As Exception
