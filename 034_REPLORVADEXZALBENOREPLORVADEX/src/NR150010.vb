@@ -67,6 +67,7 @@ Public Class NR150010
             dtpfechaf.Focus()
         Else
             Try
+                Cursor.Current = Cursors.WaitCursor
 
                 ' The same checked concepts are built three times with different prefixes, e.g. "
                 ' AND (E.CLAVE_CONCEPTO IN ('01','02'))" and " (E.CLAVE_CONCEPTO IN ('01','02'))".
@@ -129,7 +130,6 @@ Public Class NR150010
                 End If
 
 
-                Cursor.Current = Cursors.WaitCursor
             Catch ex As Exception
                 MessageBox.Show("btnGenerar_Click : " & ex.Message)
             Finally
@@ -416,9 +416,9 @@ Public Class NR150010
         Finally
 
             conn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dtResultado.Dispose()
-            Adapter.Dispose()
+            If Not Adapter Is Nothing Then Adapter.Dispose()
             conn.Dispose()
         End Try
     End Function
