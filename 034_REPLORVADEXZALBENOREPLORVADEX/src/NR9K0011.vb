@@ -11,8 +11,8 @@ Public Class NR9K0011
     Private row As DataRow
 
     Private Sub btnAceptar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
-        Dim rep As ReportDocument
-        Dim vis As CR_VISOR
+        Dim rep As ReportDocument = Nothing
+        Dim vis As CR_VISOR = Nothing
         Try
             ' The key is looked up in the database before the empty-field check runs, so the
             ' lookup message can appear first.
@@ -76,6 +76,13 @@ Public Class NR9K0011
             Cursor.Current = Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
+            If Not vis Is Nothing Then
+                vis.Dispose()
+            End If
+            If Not rep Is Nothing Then
+                rep.Close()
+                rep.Dispose()
+            End If
         End Try
     End Sub
 
