@@ -92,7 +92,7 @@ Module SUB_MAIN
 
 
             Try 'Checa seguridad
-                sqlcnSistema = New SqlConnection(gCONFIG.SystemConnectionString)
+                sqlcnSistema = New SqlConnection(gCONFIG.PassConnectionString)
                 sqlcnSistema.Open()
                 sqlcnSistema.Close()
 
