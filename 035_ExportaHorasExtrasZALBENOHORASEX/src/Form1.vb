@@ -463,8 +463,8 @@ Public Class Form1
 
                         For Each dtrow In drp
                             daL.Command.CommandText = "INSERT INTO dbDET196 (CVE_BLOQ, CVE_ENC, NUM_DOC, FHA_ALTA, num303, num304, num314, num315, ejercicio, extra_fijos) VALUES (" & _
-                            "196, " & ds.Tables("CVE_ENC").Rows(0)("CVE_ENC") & ", " & num_doc & ", '" & Date.Now.ToString("MM/dd/yyyy") & "', " & dtrow("Semana") & ", " & dtrow("TiempoExtra") & ", " & _
-                            dtrow("Descansos") & ", " & dtrow("Festivos") & ", " & lblEjercicio.Text & ", " & dtrow("HorasNoc") & ")"
+                            "196, " & ds.Tables("CVE_ENC").Rows(0)("CVE_ENC") & ", " & num_doc & ", '" & Date.Now.ToString("MM/dd/yyyy") & "', " & dtrow("Semana") & ", " & SqlNumero(dtrow("TiempoExtra")) & ", " & _
+                            SqlNumero(dtrow("Descansos")) & ", " & SqlNumero(dtrow("Festivos")) & ", " & lblEjercicio.Text & ", " & SqlNumero(dtrow("HorasNoc")) & ")"
                             daL.Command.ExecuteNonQuery()
                         Next
 
@@ -507,8 +507,8 @@ Public Class Form1
 
                         For Each dtrow In drp
                             daL.Command.CommandText = "INSERT INTO dbDET196 (CVE_BLOQ, CVE_ENC, NUM_DOC, FHA_ALTA, num303, num304, num314, num315, ejercicio, extra_fijos) VALUES (" & _
-                             "196, " & ds.Tables("NUM3").Rows(0)("CVE_ENC") & ", " & num_doc & ", '" & Date.Now.ToString("MM/dd/yyyy") & "', " & dtrow("Semana") & ", " & dtrow("TiempoExtra") & ", " & _
-                            dtrow("Descansos") & ", " & dtrow("Festivos") & ", " & lblEjercicio.Text & ", " & dtrow("HorasNoc") & ")"
+                             "196, " & ds.Tables("NUM3").Rows(0)("CVE_ENC") & ", " & num_doc & ", '" & Date.Now.ToString("MM/dd/yyyy") & "', " & dtrow("Semana") & ", " & SqlNumero(dtrow("TiempoExtra")) & ", " & _
+                            SqlNumero(dtrow("Descansos")) & ", " & SqlNumero(dtrow("Festivos")) & ", " & lblEjercicio.Text & ", " & SqlNumero(dtrow("HorasNoc")) & ")"
                             daL.Command.ExecuteNonQuery()
 
                         Next
@@ -543,6 +543,7 @@ Public Class Form1
             MessageBox.Show("Exportación Finalizada", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         Catch ex As Exception
+            If Not daL Is Nothing AndAlso Not daL.Connection Is Nothing Then daL.Connection.Close()
             MessageBox.Show("Error: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
         lblcargando.Visible = False
@@ -614,29 +615,29 @@ Public Class Form1
             For Each drRow In dt_144.Tables("Excel").Rows
                 Clave = drRow(0)
                 i = i + 1
-                Campo = "INSERT INTO dtCargaTemporal (ID, PERIODO, CLAVE_TRABAJADOR, SEMANA, TIEMPO, DESCANSO, FESTIVO, HORASNOC) VALUES (" & i & "," & lblperiodo.Text.Trim & ",'" & SqlTexto(Clave) & "',"
+                Campo = "INSERT INTO dtCargaTemporal (ID, PERIODO, CLAVE_TRABAJADOR, SEMANA, TIEMPO, DESCANSO, FESTIVO, HORASNOC) VALUES (" & i & ",'" & SqlTexto(lblperiodo.Text.Trim) & "','" & SqlTexto(Clave) & "',"
                 Try
                     Campo += SqlNumero(drRow(1)) & ","
 
-                    If Not CDbl(drRow(2)) = 0 Then
+                    If Not IsDBNull(drRow(2)) AndAlso Not CDbl(drRow(2)) = 0 Then
                         Campo += SqlNumero(drRow(2)) & ","
                     Else
                         Campo += "0,"
                     End If
 
-                    If Not CDbl(drRow(3)) = 0 Then
+                    If Not IsDBNull(drRow(3)) AndAlso Not CDbl(drRow(3)) = 0 Then
                         Campo += SqlNumero(drRow(3)) & ","
                     Else
                         Campo += "0,"
                     End If
 
-                    If Not CDbl(drRow(4)) = 0 Then
+                    If Not IsDBNull(drRow(4)) AndAlso Not CDbl(drRow(4)) = 0 Then
                         Campo += SqlNumero(drRow(4)) & ","
                     Else
                         Campo += "0,"
                     End If
 
-                    If Not CDbl(drRow(5)) = 0 Then
+                    If Not IsDBNull(drRow(5)) AndAlso Not CDbl(drRow(5)) = 0 Then
                         Campo += SqlNumero(drRow(5)) & ")"
                     Else
                         Campo += "0)"
@@ -667,6 +668,8 @@ Public Class Form1
 
         Catch ex As Exception
             MessageBox.Show("CargaTemporal: " + ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+        Finally
+            If Not DaEx.Connection Is Nothing Then DaEx.Connection.Close()
         End Try
 
     End Function
@@ -725,6 +728,10 @@ Public Class Form1
         If ds.Tables("Periodo").Rows.Count > 0 Then
             lblperiodo.Text = ds.Tables("Periodo").Rows(0)("CLAVE_PERIODO")
             lblEjercicio.Text = ds.Tables("Periodo").Rows(0)("ejercicio")
+        Else
+            lblperiodo.Text = ""
+            lblEjercicio.Text = ""
+            btnexportar.Enabled = False
         End If
 
     End Sub
@@ -791,7 +798,7 @@ Public Class Form1
         txtarchivo.Enabled = Valor
         btnbuscar.Enabled = Valor
         btnAceptar.Enabled = Valor
-        btnexportar.Enabled = Valor
+        btnexportar.Enabled = False
         lblperiodo.Text = ""
         lblEjercicio.Text = ""
 
@@ -807,7 +814,7 @@ Public Class Form1
         txtarchivo.Enabled = Not bloqueo
         btnbuscar.Enabled = Not bloqueo
         btnAceptar.Enabled = Not bloqueo
-        btnexportar.Enabled = Not bloqueo
+        btnexportar.Enabled = False
         lblperiodo.Enabled = Not bloqueo
         lblEjercicio.Enabled = Not bloqueo
 
