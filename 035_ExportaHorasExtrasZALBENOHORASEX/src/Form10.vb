@@ -221,7 +221,7 @@ Public Class Form10
 
                     ' Column 0 must hold the company and column 1 the worker. Only the chosen
                     ' company was loaded, so a row naming another company never matches here.
-                    foundr = ds.Tables("dbENC77").Select("(cve107 = '" & row(1) & "') AND (cve340 = '" & row(0) & "')")
+                    foundr = ds.Tables("dbENC77").Select("(cve107 = '" & row(1) & "') AND (cve340 = '" & row(0) & "') AND (ISNULL(cve343, '') <> 'NO')")
 
                     If foundr.Length > 0 Then
                         ldatos = False
@@ -277,14 +277,17 @@ Public Class Form10
                             rowerror("Nombre") = ""
                             rowerror("Error") = "Trabajador no Existe en Empresa"
                         Else
-                            ' If the worker exists and is not flagged NO, for example when the
-                            ' sheet names another company, the error row is added with no Nombre
-                            ' and no Error text.
+                            ' If the worker exists and is not flagged NO, the sheet names
+                            ' another company, and the error row says so.
                             foundr = ds.Tables("dbENC77").Select("cve107 = '" & row(1) & "' AND (cve343 = 'NO')")
 
                             If foundr.Length > 0 Then
                                 rowerror("Nombre") = foundr(0)("txt93").trim & " " & foundr(0)("txt91").trim & " " & foundr(0)("txt92").trim
                                 rowerror("Error") = "El Trabajador no está Activo"
+                            Else
+                                foundr = ds.Tables("dbENC77").Select("cve107 = '" & row(1) & "'")
+                                rowerror("Nombre") = foundr(0)("txt93").trim & " " & foundr(0)("txt91").trim & " " & foundr(0)("txt92").trim
+                                rowerror("Error") = "La Empresa del archivo no corresponde a la Empresa seleccionada"
                             End If
                         End If
 
@@ -318,6 +321,7 @@ Public Class Form10
 
 
             Catch ex As Exception
+                Me.btnexportar.Enabled = False
                 MessageBox.Show("Error en el archivo de Excel: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         Else
@@ -336,11 +340,12 @@ Public Class Form10
     End Sub
 
     Private Sub Exporta()
+        Dim da As CLS_CapaDeDatos = Nothing
         Try
             lblcargando.Visible = True
             pbar.Visible = True
             Application.DoEvents()
-            Dim da As New CLS_CapaDeDatos(Application.StartupPath & "\Config.xml")
+            da = New CLS_CapaDeDatos(Application.StartupPath & "\Config.xml")
             Dim dsPerson As New DataSet("ds")
             Dim foundm() As DataRow
 
@@ -482,6 +487,9 @@ Public Class Form10
 
             MessageBox.Show("Exportación Finalizada", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
         Catch ex As Exception
+            If Not da Is Nothing AndAlso Not da.Command Is Nothing AndAlso Not da.Command.Connection Is Nothing AndAlso da.Command.Connection.State = ConnectionState.Open Then
+                da.Command.Connection.Close()
+            End If
             MessageBox.Show("Error: " + ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
