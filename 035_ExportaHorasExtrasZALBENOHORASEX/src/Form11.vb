@@ -224,6 +224,10 @@ Public Class Form11
             dtE.Clear()
             dtTotales.Clear()
             dtTotalesError.Clear()
+            dtTrabajadores.Clear()
+            dtTrabajadoresError.Clear()
+            dtSemanas.Clear()
+            dtTotalesTrabNoExisten.Clear()
             Dim rows() As DataRow
             Dim dHorasDobles_SI, dHorasTriples_SI, dTurnosDobles_SI, dDescansos_SI, dFestivos_SI, dExtfijas_SI As Double
             GroupByTrabajadores(dtExcel)
@@ -292,6 +296,7 @@ Public Class Form11
             For Each dr In dtTrabajadores.Rows
                 rows = dtdbENC77.Select("cve107 = '" & dr(0) & "' AND (cve343 = 'SI')")
                 If rows.Length > 0 Then
+                    gPARAMS02.LoadParametrosByTrabajador(dr(0).ToString.Trim, FiltroEmpresa.Trim)
                     For Each r In dtSemanas.Rows
                         Dim rowsEx As DataRow() = dtExcel.Select("clave ='" & dr("Clave") & "' AND semana = '" & r("Semana") & "'")
                         Dim dHorasDobles As Double = 0
@@ -308,9 +313,9 @@ Public Class Form11
                             dDescansos += IIf(IsDBNull(rr.Item(4)), 0, rr.Item(4))
                             dFestivos += IIf(IsDBNull(rr.Item(5)), 0, rr.Item(5))
                         Next
-                        ' gPARAMS02 is not reloaded in this loop, so ClaveFormulario is whatever
-                        ' LoadParametrosByTrabajador last loaded in the row loop above, and that
-                        ' one value picks the branch for every worker.
+                        ' gPARAMS02 is reloaded for each worker above, so ClaveFormulario is the
+                        ' value LoadParametrosByTrabajador loaded for this worker, and it picks
+                        ' the branch for this worker.
                         If gPARAMS02.ClaveFormulario.ToUpper.Trim = "GFX" Then 'GFX
                             ' Overtime per worker per week is capped at 9 hours as dobles. Only
                             ' the excess moves on, e.g. 12 hours gives 9 dobles and 3 triples.
@@ -431,6 +436,7 @@ Public Class Form11
             frm.dtEGeneral = dtE
             ' Modal, so the progress controls stay visible until Form3 is closed.
             frm.ShowDialog()
+            frm.Dispose()
             lblcargando.Visible = False
             pbar.Visible = False
         Catch ex As Exception
@@ -474,9 +480,9 @@ Public Class Form11
                     CLS_CATALOGOS.AfectaCargaIHE(cmbEmpresa.SelectedValue.ToString.Trim, r("Clave").Trim, lblperiodo.Text.Trim, r("Semana"), lblEjercicio.Text.Trim, r("TiempoExtra"), r("Descansos"), r("Festivos"), r("ExtFijas"))
                 End If
 
-                ' The log entry is written for every grid row, skipped or not. _descripcion keeps
-                ' growing across rows, and CreaBitacora cuts it to 2000 characters.
-                _descripcion &= ", Empresa : " & cmbEmpresa.SelectedValue.ToString.Trim
+                ' The log entry is written for every grid row, skipped or not. _descripcion is
+                ' rebuilt for each row, and CreaBitacora cuts it to 2000 characters.
+                _descripcion = "Empresa : " & cmbEmpresa.SelectedValue.ToString.Trim
                 _descripcion &= ", Trabajador : " & r("Clave").Trim
                 _descripcion &= ", NUM_DOC : " & num_doc
                 _descripcion &= ", Periodo : " & lblperiodo.Text.Trim
@@ -495,6 +501,7 @@ Public Class Form11
             ' After this, Exporta can run again only once a file is reopened, because it reads
             ' from this data source.
             DataGrid1.DataSource = Nothing
+            btnexportar.Enabled = False
             txtarchivo.Text = ""
             MessageBox.Show("Exportación Finalizada", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Catch ex As Exception
@@ -525,7 +532,7 @@ Public Class Form11
                 Dim cTrabajador As String
                 Dim sKardex As String
                 For Each dr In dtExcel.Rows 'Validamos que exista el Trabajador
-                    If CType(dr(0), String) <> String.Empty Then
+                    If dr(0).ToString <> String.Empty Then
                         cTrabajador = CType(dr(0), String)
                         ' ID counts only rows with a non-empty key, starting at 1.
                         id += 1
@@ -538,27 +545,27 @@ Public Class Form11
                             sKardex = "INSERT INTO dtCargaTemporal (ID, PERIODO, CLAVE_TRABAJADOR, SEMANA, TIEMPO, DESCANSO, FESTIVO, HORASNOC) " &
                                       "VALUES (" & id & "," & lblperiodo.Text.Trim & ",'" & cTrabajador.Replace("'", "''") & "'," & LiteralNumerico(dr(1)) & ","
 
-                            ' CDbl throws on an empty or non-numeric cell. The Catch then ends the
-                            ' function, which returns the Boolean default False.
-                            If CDbl(dr(2)) <> 0 Then
+                            ' An empty cell counts as 0. CDbl throws on a non-numeric cell. The
+                            ' Catch then ends the function, which returns the Boolean default False.
+                            If Not IsDBNull(dr(2)) AndAlso CDbl(dr(2)) <> 0 Then
                                 sKardex &= LiteralNumerico(dr(2)) & ","
                             Else
                                 sKardex &= "0,"
                             End If
 
-                            If CDbl(dr(3)) <> 0 Then
+                            If Not IsDBNull(dr(3)) AndAlso CDbl(dr(3)) <> 0 Then
                                 sKardex &= LiteralNumerico(dr(3)) & ","
                             Else
                                 sKardex &= "0,"
                             End If
 
-                            If CDbl(dr(4)) <> 0 Then
+                            If Not IsDBNull(dr(4)) AndAlso CDbl(dr(4)) <> 0 Then
                                 sKardex &= LiteralNumerico(dr(4)) & ","
                             Else
                                 sKardex &= "0,"
                             End If
 
-                            If CDbl(dr(5)) <> 0 Then
+                            If Not IsDBNull(dr(5)) AndAlso CDbl(dr(5)) <> 0 Then
                                 sKardex &= LiteralNumerico(dr(5)) & ")"
                             Else
                                 sKardex &= "0)"
@@ -574,6 +581,7 @@ Public Class Form11
                     End If
                 Next
             Else
+                Errores = True
                 MessageBox.Show("Error al Inicializar", "Validacion Archivo", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
             If Not Errores Then
@@ -646,6 +654,7 @@ Public Class Form11
 
     Private Sub cmbNomina_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbNomina.SelectedIndexChanged
         If lcontinua Then
+            btnexportar.Enabled = False
             FiltraPeriodo2()
         End If
     End Sub
@@ -666,6 +675,7 @@ Public Class Form11
 
     Private Sub cmbEmpresa_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbEmpresa.SelectedIndexChanged
         If lcontinua Then
+            btnexportar.Enabled = False
             FiltraporEmpresa()
         End If
     End Sub
