@@ -154,6 +154,7 @@ Partial Public Class Form12
             dtE.Clear()
             dtTotales.Clear()
             dtTotalesError.Clear()
+            dtTrabajadores.Clear()
             ' Collects the distinct worker keys by the column header CLAVE_TRABAJADOR, while
             ' validation reads by position. The sheet needs that header for this step.
             GroupByTrabajadores(dtexcel)
@@ -223,8 +224,10 @@ Partial Public Class Form12
                             drError("Nombre") = ""
                             drError("Error") = "Trabajador no Existe en Empresa"
                         Else
-                            ' If the worker is found but is neither missing nor marked inactive,
-                            ' the error row is still added with Nombre and Error left unset.
+                            ' A worker found under another company key is reported as such, unless
+                            ' marked inactive.
+                            drError("Nombre") = Registros(0)("txt93").trim & " " & Registros(0)("txt91").trim & " " & Registros(0)("txt92").trim
+                            drError("Error") = "Clave de Empresa no corresponde al Trabajador"
                             Registros = dtdbENC77.Select("cve107 = '" & dr(1) & "' AND (cve343 = 'NO')")
                             If Registros.Length > 0 Then
                                 drError("Nombre") = Registros(0)("txt93").trim & " " & Registros(0)("txt91").trim & " " & Registros(0)("txt92").trim
@@ -329,13 +332,13 @@ Partial Public Class Form12
                         Case 0
                             ' Only bank account and bank card (cases 0 and 1) also store the Banco
                             ' column. The other cases ignore it.
-                            _scrip = "UPDATE N SET N.BANCO = '" & SqlTexto(drU(0)("Banco").trim) _
+                            _scrip = "UPDATE N SET N.BANCO = '" & SqlTexto(drU(0)("Banco")).Trim _
                                 & "', N.txt125 = '" & SqlTexto(drU(0)("Cuenta").trim) _
                                 & "' FROM dbENC77 T INNER JOIN dbENC73 N ON T.num75 = N.NUM_DOC" _
                                 & " WHERE (T.cve340 = '" & SqlTexto(FiltroEmpresa.Trim) & "')" _
                                 & " AND (T.cve107 = '" & SqlTexto(drU(0)("Clave_Trabajador").trim) & "')"
                         Case 1
-                            _scrip = "UPDATE N SET N.BANCO = '" & SqlTexto(drU(0)("Banco").trim) _
+                            _scrip = "UPDATE N SET N.BANCO = '" & SqlTexto(drU(0)("Banco")).Trim _
                                 & "', N.numero_tarjeta = '" & SqlTexto(drU(0)("Cuenta").trim) _
                                 & "' FROM dbENC77 T INNER JOIN dbENC73 N ON T.num75 = N.NUM_DOC" _
                                 & " WHERE (T.cve340 = '" & SqlTexto(FiltroEmpresa.Trim) & "')" _
@@ -399,6 +402,7 @@ Partial Public Class Form12
         Dim Registros() As DataRow
 
         For Each dr As DataRow In Tabla.Rows
+            If IsDBNull(dr("CLAVE_TRABAJADOR")) Then Continue For
             Registros = dtTrabajadores.Select("CLAVE_TRABAJADOR = '" & dr("CLAVE_TRABAJADOR").trim & "'")
             If Registros.Length = 0 Then
                 drTrabajador = dtTrabajadores.NewRow
