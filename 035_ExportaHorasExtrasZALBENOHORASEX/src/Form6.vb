@@ -181,6 +181,7 @@ Partial Public Class Form6
             dtE.Clear()
             dtTotales.Clear()
             dtTotalesError.Clear()
+            dtTrabajadores.Clear()
 
             Dim da1 As New CLS_CapaDeDatos(Application.StartupPath & "\Config.xml")
             Dim ds As New DataSet("ds")
@@ -363,6 +364,7 @@ Partial Public Class Form6
 
         Dim tDr() As DataRow
         Dim Dr As DataRow
+        Dim da As CLS_CapaDeDatos = Nothing
 
         Try
 
@@ -370,7 +372,7 @@ Partial Public Class Form6
             pbar.Visible = True
             Application.DoEvents()
 
-            Dim da As New CLS_CapaDeDatos(Application.StartupPath & "\Config.xml")
+            da = New CLS_CapaDeDatos(Application.StartupPath & "\Config.xml")
             Dim ds As New DataSet("ds")
 
             da.SetConnection()
@@ -389,6 +391,7 @@ Partial Public Class Form6
                 tDr = dt.Select("(Clave_Maestro = '" & Dr("Clave_Maestro").trim & "') AND (clave_clase = '" & Dr("clave_clase").trim & "')")
 
                 If tDr.Length > 0 Then
+                    da.Command.Transaction = da.Connection.BeginTransaction()
                     da.Command.CommandText = "DELETE FROM dbMAESTROSHRS" _
                                            & " WHERE (CLAVE_PERIODO = '" & SqlTexto(lblperiodo.Text.Trim) & "') AND" _
                                            & " (CLAVE_EMPRESA = '" & SqlTexto(FiltroEmpresa.Trim) & "') AND" _
@@ -398,20 +401,27 @@ Partial Public Class Form6
                     da.Command.ExecuteNonQuery()
 
                     ' INSERTAMOS EN dbMAESTROSHRS
+                    Dim horas As Double = 0
+                    Dim total As Double = 0
+                    For Each tR As DataRow In tDr
+                        horas += CDbl(tR("Horas"))
+                        total += CDbl(tR("Total"))
+                    Next
                     da.Command.CommandText = "INSERT INTO dbMAESTROSHRS(CLAVE_PERIODO,CLAVE_EMPRESA,CLAVE_MAESTRO,CLAVE_CLASE,NUM_HORAS,COSTO,TOTAL)" _
                                            & " VALUES ('" & SqlTexto(lblperiodo.Text.Trim) & "','" & SqlTexto(FiltroEmpresa.Trim) & "','" & SqlTexto(tDr(0)("Clave_Maestro").trim) & "','" & SqlTexto(tDr(0)("clave_clase").trim) & "', " _
-                                           & tDr(0)("Horas") & ", " & tDr(0)("Costo") & ", " & tDr(0)("Total") & ")"
+                                           & horas.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & CDbl(tDr(0)("Costo")).ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & total.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
 
                     da.Command.ExecuteNonQuery()
+                    da.Command.Transaction.Commit()
 
                     _descripcion = "MIGRACION MAESTROS - HORAS, Operacion: ACTUALIZAR "
                     _descripcion &= ", Empresa : " & FiltroEmpresa.Trim
                     _descripcion &= ", Periodo : " & lblperiodo.Text.Trim
                     _descripcion &= ", Maestro : " & tDr(0)("Clave_Maestro").trim
                     _descripcion &= ", Clase : " & tDr(0)("clave_clase").trim
-                    _descripcion &= ", Horas : " & tDr(0)("Horas")
+                    _descripcion &= ", Horas : " & horas
                     _descripcion &= ", Costo : " & tDr(0)("Costo")
-                    _descripcion &= ", Total : " & tDr(0)("Total")
+                    _descripcion &= ", Total : " & total
 
                     CreaBitacora()
 
@@ -431,6 +441,9 @@ Partial Public Class Form6
             MessageBox.Show("Exportación Finalizada", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         Catch ex As Exception
+            If da IsNot Nothing AndAlso da.Connection IsNot Nothing AndAlso da.Connection.State <> System.Data.ConnectionState.Closed Then
+                da.Connection.Close()
+            End If
             MessageBox.Show("Error: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
@@ -512,6 +525,10 @@ Partial Public Class Form6
         If dts.Tables("Periodo").Rows.Count > 0 Then
             lblperiodo.Text = dts.Tables("Periodo").Rows(0)("CLAVE_PERIODO")
             lblEjercicio.Text = dts.Tables("Periodo").Rows(0)("ejercicio")
+        Else
+            lblperiodo.Text = ""
+            lblEjercicio.Text = ""
+            btnexportar.Enabled = False
         End If
 
     End Sub
