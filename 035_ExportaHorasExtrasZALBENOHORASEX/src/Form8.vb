@@ -189,7 +189,7 @@ Public Class Form8
                 ' Both the worker key and the sheet's company key must match. dbENC77 was loaded
                 ' only for FiltroEmpresa, so a row naming another company never matches and goes
                 ' to dtE.
-                dRows = ds.Tables("dbENC77").Select("(cve107 = '" & Comillas(drr(1)) & "') AND (cve340 = '" & Comillas(drr(0)) & "')")
+                dRows = ds.Tables("dbENC77").Select("(cve107 = '" & Comillas(drr(1)) & "') AND (cve340 = '" & Comillas(drr(0)) & "') AND (ISNULL(cve343, '') <> 'NO')")
                 If dRows.Length > 0 Then
                     RowCasted_Error = False
                     drrR = dt.NewRow()
@@ -238,13 +238,17 @@ Public Class Form8
                         drrR("Nombre") = ""
                         drrR("Error") = "Trabajador no Existe en Empresa"
                     Else
-                        ' Reached when the worker exists for the selected company but the sheet
-                        ' names a different company. cve343 was uppercased in the query, so 'no'
-                        ' also matches.
+                        ' Reached when the worker exists for the selected company but is inactive
+                        ' or the sheet names a different company. cve343 was uppercased in the
+                        ' query, so 'no' also matches.
                         dRows = ds.Tables("dbENC77").Select("cve107 = '" & Comillas(drr(1)) & "' AND (cve343 = 'NO')")
                         If dRows.Length > 0 Then
                             drrR("Nombre") = dRows(0)("txt93").trim & " " & dRows(0)("txt91").trim & " " & dRows(0)("txt92").trim
                             drrR("Error") = "El Trabajador no está Activo"
+                        Else
+                            dRows = ds.Tables("dbENC77").Select("cve107 = '" & Comillas(drr(1)) & "'")
+                            drrR("Nombre") = dRows(0)("txt93").trim & " " & dRows(0)("txt91").trim & " " & dRows(0)("txt92").trim
+                            drrR("Error") = "La Empresa del archivo no corresponde al Trabajador"
                         End If
                     End If
                     dtE.Rows.Add(drrR)
@@ -286,12 +290,13 @@ Public Class Form8
     End Sub
 
     Private Sub Exporta()
+        Dim elda As CLS_CapaDeDatos = Nothing
         Try
             Me.lblcargando.Visible = True
             Me.pbar.Visible = True
             Application.DoEvents()
 
-            Dim elda As New CLS_CapaDeDatos(Application.StartupPath & "\Config.xml")
+            elda = New CLS_CapaDeDatos(Application.StartupPath & "\Config.xml")
             Dim elds As New DataSet("ds")
 
             elda.SetConnection()
@@ -367,6 +372,7 @@ Public Class Form8
             Me.txtarchivo.Text = ""
             MessageBox.Show("Exportación Finalizada", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Catch ex As Exception
+            If elda IsNot Nothing AndAlso elda.Connection IsNot Nothing Then elda.Connection.Close()
             MessageBox.Show("Error: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
@@ -386,7 +392,7 @@ Public Class Form8
         Dim dRows() As DataRow
         Dim drrNew As DataRow
         For Each drr In Tabla.Rows
-            dRows = dtTrabajadores.Select("CLAVE_TRABAJADOR = '" & Comillas(drr("CLAVE_TRABAJADOR").trim) & "'")
+            dRows = dtTrabajadores.Select("CLAVE_TRABAJADOR = '" & Comillas(drr("CLAVE_TRABAJADOR")).Trim & "'")
             If dRows.Length = 0 Then
                 drrNew = dtTrabajadores.NewRow
                 drrNew("CLAVE_TRABAJADOR") = drr("CLAVE_TRABAJADOR")
@@ -413,7 +419,10 @@ Public Class Form8
     Private Sub cmbEmpresa_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbEmpresa.SelectedIndexChanged
         ' Setting DataSource in Load raises this event before ValueMember is set. lcontinua skips
         ' those early calls.
-        If lcontinua Then FiltraporEmpresa()
+        If lcontinua Then
+            FiltraporEmpresa()
+            Me.btnexportar.Enabled = False
+        End If
     End Sub
 
     Private Sub CreaBitacora()
