@@ -96,7 +96,7 @@ Module SUB_MAIN
                 MessageBox.Show("No se encuentra disponible la Base de Datos del Sistema. Consulte con su administrador de sistemas", "Presione el boton para continuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Return False
             Finally
-                mmConn.Dispose()
+                If mmConn IsNot Nothing Then mmConn.Dispose()
             End Try
             Try
 
