@@ -247,10 +247,13 @@ Namespace Business
                         End If
                     Catch ex As Exception
                         iErrors += 1
+                        MyErrorLogger.WriteToEventLog($"[ReadAndSortTransactionsFile]: Linea {iLine} invalida: {ex.Message}", EventLogEntryType.Warning)
                     End Try
                 Loop
                 ' Close the file.
                 sTextReader.Close()
+
+                If iErrors > 0 Then MyErrorLogger.WriteToEventLog($"[ReadAndSortTransactionsFile]: Lineas con error: {iErrors}", EventLogEntryType.Warning)
 
                 MyNewTable.DefaultView.Sort = "FECHA asc, hora asc"
 
