@@ -31,6 +31,8 @@ Public Class CLS_EstructuraBusinessObject
             EstructuraInfo = GetTableAcumuladosStructure(2011)
             returnInt = CheckDataEstructure(EstructuraInfo)
 
+            Return returnInt
+
         Catch ex As System.Exception
             ' The method name is joined to the message with no separator. A failure raised inside
             ' CheckDataEstructure therefore reads "CheckNominaDataStructuresCheckDataEstructure"
@@ -71,6 +73,8 @@ Public Class CLS_EstructuraBusinessObject
             Else
                 returnInt = m_EstructuraDAO.UpdateStructure(EstructuraInfo)
             End If
+
+            Return returnInt
 
         Catch ex As System.Exception
             Throw New System.Exception("CheckDataEstructure" & ex.Message)
