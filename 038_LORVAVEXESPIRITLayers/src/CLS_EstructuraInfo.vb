@@ -56,7 +56,7 @@ Public Class CLS_EstructuraInfo
                 Return m_allowNull
             End Get
             Set(ByVal Value As Boolean)
-                m_allowNull = False
+                m_allowNull = Value
             End Set
         End Property
         Public Property IsIdentity() As Boolean
