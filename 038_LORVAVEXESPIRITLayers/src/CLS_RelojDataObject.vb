@@ -10,7 +10,7 @@ Imports LORVAVEX.PROCNASA
 Public Class CLS_RelojDataObject
     Inherits CLS_BaseDataLayer
     Public Function GetFechasRelojHistorico() As DataTable
-        Dim connection As SqlConnection
+        Dim connection As SqlConnection = Nothing
         Dim command As SqlCommand
         Dim adapter As SqlDataAdapter
         Dim result As New DataTable
@@ -34,6 +34,7 @@ Public Class CLS_RelojDataObject
         Catch ex As Exception
             ' Only the message text is carried over, prefixed with the method name; the original
             ' exception type is not kept.
+            If connection IsNot Nothing Then connection.Dispose()
             Throw New Exception("GetFechasRelojHistorico : " & ex.Message)
         End Try
     End Function
@@ -417,6 +418,7 @@ Public Class CLS_RelojDataObject
                     .Origen_Operacion = dr("ORIGEN_OPERACION")
                     .Transfer_auto = dr("TRANSFER_AUTO")
                     .Transfer_Horas = dr("TRANSFER_HORAS")
+                    .Horario_Nocturno = dr("HORARIO_NOCTURNO")
                 End With
             End If
             Return col
@@ -894,7 +896,7 @@ Public Class CLS_RelojDataObject
     ''' and passes both values on.
     ''' </summary>
     Public Function GetMovimientosDiaRelojChecador(ByVal ClaveReloj As String, ByVal MostrarRegistros As Integer) As DataTable
-        Dim connection As SqlConnection
+        Dim connection As SqlConnection = Nothing
         Dim command As SqlCommand
         Dim adapter As SqlDataAdapter
         Dim result As New DataTable
@@ -916,6 +918,7 @@ Public Class CLS_RelojDataObject
             command.Dispose()
             Return result
         Catch ex As Exception
+            If connection IsNot Nothing Then connection.Dispose()
             Throw New Exception("GetMovimientosDiaRelojChecador : " & ex.Message)
         End Try
     End Function
