@@ -75,9 +75,9 @@ Public Class CLS_CONTABILIDAD
             MessageBox.Show("CLS_CONTABILIDAD.GeneraPolizaElectronica : " + ex.Message)
         Finally
             cnNOM.Close()
-            cmdNOM.Dispose()
+            If Not cmdNOM Is Nothing Then cmdNOM.Dispose()
             tbNOM.Dispose()
-            adpNOM.Dispose()
+            If Not adpNOM Is Nothing Then adpNOM.Dispose()
             cnNOM.Dispose()
         End Try
 
@@ -435,7 +435,7 @@ Public Class CLS_CONTABILIDAD
             MessageBox.Show("CLS_CONTABILIDAD.GeneraPolizaToSinfNominaDbf : " + ex.Message)
         Finally
             cnnOleAerolite.Close()
-            cnNOM.Close()
+            If Not cnNOM Is Nothing Then cnNOM.Close()
         End Try
 
     End Sub
@@ -517,7 +517,7 @@ Public Class CLS_CONTABILIDAD
             MessageBox.Show("CLS_CONTABILIDAD.GeneraPolizaToSinfFiniquitosDbf : " + ex.Message)
         Finally
             cnnOleAerolite.Close()
-            cnNOM.Close()
+            If Not cnNOM Is Nothing Then cnNOM.Close()
         End Try
 
     End Sub
@@ -608,6 +608,7 @@ Public Class CLS_CONTABILIDAD
         Catch ex As Exception
             MessageBox.Show("CLS_CONTABILIDAD.GeneraPolizaToSinfNominaTxt : " + ex.Message)
         Finally
+            If Not myStream Is Nothing Then myStream.Close()
             cnNOM.Close()
             cmdNOM.Dispose()
             cnNOM.Dispose()
@@ -687,6 +688,7 @@ Public Class CLS_CONTABILIDAD
         Catch ex As Exception
             MessageBox.Show("CLS_CONTABILIDAD.GeneraPolizaToSinfFiniquitosTxt : " + ex.Message)
         Finally
+            If Not myStream Is Nothing Then myStream.Close()
             cnNOM.Close()
             cmdNOM.Dispose()
             cnNOM.Dispose()
@@ -796,8 +798,9 @@ Public Class CLS_CONTABILIDAD
         Catch ex As Exception
             MessageBox.Show("CLS_CONTABILIDAD.GeneraPolizaNominaToTxt : " + ex.Message)
         Finally
-            tbNOM.Dispose()
-            tbNOMRows.Dispose()
+            If Not myStream Is Nothing Then myStream.Close()
+            If Not tbNOM Is Nothing Then tbNOM.Dispose()
+            If Not tbNOMRows Is Nothing Then tbNOMRows.Dispose()
         End Try
 
     End Sub
@@ -924,9 +927,9 @@ Public Class CLS_CONTABILIDAD
             MessageBox.Show("CLS_CONTABILIDAD.GetPolizaNomina : " + ex.Message)
         Finally
             cnNOM.Close()
-            cmdNOM.Dispose()
+            If Not cmdNOM Is Nothing Then cmdNOM.Dispose()
             tbNOM.Dispose()
-            adpNOM.Dispose()
+            If Not adpNOM Is Nothing Then adpNOM.Dispose()
             cnNOM.Dispose()
         End Try
     End Function
@@ -1255,7 +1258,7 @@ Public Class CLS_CONTABILIDAD
             MessageBox.Show("CLS_CONTABILIDAD.GeneraPolizaToDalvobex : " + ex.Message)
         Finally
             cnnOleAerolite.Close()
-            cnNOM.Close()
+            If Not cnNOM Is Nothing Then cnNOM.Close()
         End Try
 
     End Sub
