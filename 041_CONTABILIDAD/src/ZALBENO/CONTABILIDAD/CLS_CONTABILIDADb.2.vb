@@ -60,11 +60,11 @@ Namespace ZALBENO.CONTABILIDAD
             Catch ex As Exception
                 MessageBox.Show("CLS_CONTABILIDAD.GetPolizaNominaIxbeFenCALVILIA : " & ex.Message)
             Finally
-                cn.Close()
-                cm.Dispose()
+                If cn IsNot Nothing Then cn.Close()
+                If cm IsNot Nothing Then cm.Dispose()
                 dt.Dispose()
-                da.Dispose()
-                cn.Dispose()
+                If da IsNot Nothing Then da.Dispose()
+                If cn IsNot Nothing Then cn.Dispose()
             End Try
 
         End Function
@@ -268,6 +268,8 @@ Namespace ZALBENO.CONTABILIDAD
 
             Catch ex As Exception
                 MessageBox.Show("CLS_CONTABILIDAD.ExportaPolizaCalviliaIxbeFenTXT : " & ex.Message)
+            Finally
+                swTXT.Close()
             End Try
 
         End Sub
@@ -383,11 +385,11 @@ Namespace ZALBENO.CONTABILIDAD
             Catch ex As Exception
                 MessageBox.Show("CLS_CONTABILIDAD.GetPolizaNominaZenraNorCALVILIA : " & ex.Message)
             Finally
-                cn.Close()
-                cm.Dispose()
+                If cn IsNot Nothing Then cn.Close()
+                If cm IsNot Nothing Then cm.Dispose()
                 dt.Dispose()
-                da.Dispose()
-                cn.Dispose()
+                If da IsNot Nothing Then da.Dispose()
+                If cn IsNot Nothing Then cn.Dispose()
             End Try
 
         End Function
@@ -422,11 +424,11 @@ Namespace ZALBENO.CONTABILIDAD
             Catch ex As Exception
                 MessageBox.Show("CLS_CONTABILIDAD.GetPolizaMovsZenraNorCALVILIA : " & ex.Message)
             Finally
-                cn.Close()
-                cm.Dispose()
+                If cn IsNot Nothing Then cn.Close()
+                If cm IsNot Nothing Then cm.Dispose()
                 dt.Dispose()
-                da.Dispose()
-                cn.Dispose()
+                If da IsNot Nothing Then da.Dispose()
+                If cn IsNot Nothing Then cn.Dispose()
             End Try
 
         End Function
@@ -681,11 +683,11 @@ Namespace ZALBENO.CONTABILIDAD
             Catch ex As Exception
                 MessageBox.Show("sp_CLS_CONTABILIDAD_GetPolizaNominaZenraNor_ : " & ex.Message)
             Finally
-                cn.Close()
-                cm.Dispose()
+                If cn IsNot Nothing Then cn.Close()
+                If cm IsNot Nothing Then cm.Dispose()
                 dt.Dispose()
-                da.Dispose()
-                cn.Dispose()
+                If da IsNot Nothing Then da.Dispose()
+                If cn IsNot Nothing Then cn.Dispose()
             End Try
 
         End Function
