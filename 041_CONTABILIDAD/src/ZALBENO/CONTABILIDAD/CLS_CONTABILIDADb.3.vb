@@ -117,7 +117,7 @@ Partial Public Class CLS_CONTABILIDADb
                 ' Text columns are quoted and cargo, credito and referencia_n are not, so those
                 ' three must convert to numeric literals. Their text comes from the current
                 ' culture's formatting of each value.
-                lcStrs = "INSERT INTO " & lcNomArchDst & "(fecha,cuenta,cargos,creditos,depto,origen,referc,refern) VALUES('" & drPolizaNomina.Item("fecha") & "','" & drPolizaNomina.Item("cuenta") & "'," & drPolizaNomina.Item("cargo") & "," & drPolizaNomina.Item("credito") & ",'" & drPolizaNomina.Item("CLAVE_CENTRO") & "','" & drPolizaNomina.Item("diario") & "','" & drPolizaNomina.Item("descripcion") & "'," & drPolizaNomina.Item("referencia_n") & ")"
+                lcStrs = "INSERT INTO " & lcNomArchDst & "(fecha,cuenta,cargos,creditos,depto,origen,referc,refern) VALUES('" & drPolizaNomina.Item("fecha") & "','" & TextoSql(drPolizaNomina.Item("cuenta")) & "'," & NumeroSql(drPolizaNomina.Item("cargo")) & "," & NumeroSql(drPolizaNomina.Item("credito")) & ",'" & TextoSql(drPolizaNomina.Item("CLAVE_CENTRO")) & "','" & TextoSql(drPolizaNomina.Item("diario")) & "','" & TextoSql(drPolizaNomina.Item("descripcion")) & "'," & NumeroSql(drPolizaNomina.Item("referencia_n")) & ")"
                 '
                 lcmdOledb.CommandText = lcStrs
                 lcmdOledb.ExecuteNonQuery()
@@ -134,6 +134,16 @@ Partial Public Class CLS_CONTABILIDADb
         End Try
 
     End Sub
+
+    Private Function TextoSql(ByVal Valor As Object) As String
+        If Valor Is Nothing OrElse IsDBNull(Valor) Then Return ""
+        Return CStr(Valor).Replace("'", "''")
+    End Function
+
+    Private Function NumeroSql(ByVal Valor As Object) As String
+        If Valor Is Nothing OrElse IsDBNull(Valor) Then Return "NULL"
+        Return CStr(Valor)
+    End Function
     ''' <summary>
     ''' On error this shows the procedure name with the message and returns Nothing.
     ''' </summary>
@@ -169,11 +179,11 @@ Partial Public Class CLS_CONTABILIDADb
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show("sp_CLS_CONTABILIDAD_GetPolizaNominaRSA_ : " & ex.Message)
         Finally
-            SqlConnection.Close()
-            sqlCommand.Dispose()
+            If SqlConnection IsNot Nothing Then SqlConnection.Close()
+            If sqlCommand IsNot Nothing Then sqlCommand.Dispose()
             Table.Dispose()
-            adapter.Dispose()
-            SqlConnection.Dispose()
+            If adapter IsNot Nothing Then adapter.Dispose()
+            If SqlConnection IsNot Nothing Then SqlConnection.Dispose()
         End Try
     End Function
 #End Region
@@ -246,13 +256,14 @@ Partial Public Class CLS_CONTABILIDADb
 
         Dim lcDataRows() As DataRow
         Dim drData As DataRow
+        Dim lcFlujo As StreamWriter
         Try
             '
             lcPath = mod_path_(FileName)
             lcFileNameFin = lcPath & "nomina.txt"
             ' Creamos el texto donde se almacenare el archivo
             Dim lcFileStream As New FileStream(lcFileNameFin, FileMode.Create)
-            Dim lcFlujo As New StreamWriter(lcFileStream, System.Text.Encoding.ASCII)
+            lcFlujo = New StreamWriter(lcFileStream, System.Text.Encoding.ASCII)
             '
             ' Obtiene totales de Nomina o Finiquitos Brisavan Cancun
             '
@@ -337,8 +348,9 @@ Partial Public Class CLS_CONTABILIDADb
         Catch ex As Exception
             MessageBox.Show("CLS_CONTABILIDAD.GeneraPolizaBrisavanCancun : " & ex.Message)
         Finally
-            lcTable.Dispose()
-            lcTableFilter.Dispose()
+            If lcFlujo IsNot Nothing Then lcFlujo.Close()
+            If lcTable IsNot Nothing Then lcTable.Dispose()
+            If lcTableFilter IsNot Nothing Then lcTableFilter.Dispose()
         End Try
 
     End Sub
@@ -372,11 +384,11 @@ Partial Public Class CLS_CONTABILIDADb
         Catch ex As Exception
             MessageBox.Show("CLS_CONTABILIDAD.GetPolizaNominaBrisavanCancun : " & ex.Message)
         Finally
-            SqlConnection.Close()
-            sqlCommand.Dispose()
+            If SqlConnection IsNot Nothing Then SqlConnection.Close()
+            If sqlCommand IsNot Nothing Then sqlCommand.Dispose()
             Table.Dispose()
-            adapter.Dispose()
-            SqlConnection.Dispose()
+            If adapter IsNot Nothing Then adapter.Dispose()
+            If SqlConnection IsNot Nothing Then SqlConnection.Dispose()
         End Try
     End Function
 
@@ -409,11 +421,11 @@ Partial Public Class CLS_CONTABILIDADb
         Catch ex As Exception
             MessageBox.Show("CLS_CONTABILIDAD.GetPolizaFiniquitosBrisavanCancun : " & ex.Message)
         Finally
-            SqlConnection.Close()
-            sqlCommand.Dispose()
+            If SqlConnection IsNot Nothing Then SqlConnection.Close()
+            If sqlCommand IsNot Nothing Then sqlCommand.Dispose()
             Table.Dispose()
-            adapter.Dispose()
-            SqlConnection.Dispose()
+            If adapter IsNot Nothing Then adapter.Dispose()
+            If SqlConnection IsNot Nothing Then SqlConnection.Dispose()
         End Try
     End Function
 
@@ -498,7 +510,7 @@ Partial Public Class CLS_CONTABILIDADb
                         & drPolizaNomina.Item("credito") & ",'" _
                         & lcCentro.Trim & "','" _
                         & drPolizaNomina.Item("diario") & "','" _
-                        & lcDescrip.Trim & "'," _
+                        & lcDescrip.Trim.Replace("'", "''") & "'," _
                         & drPolizaNomina.Item("referencia_n") & ")"
                 '
                 lcmdOledb.CommandText = lcStrs
@@ -550,11 +562,11 @@ Partial Public Class CLS_CONTABILIDADb
         Catch ex As Exception
             MessageBox.Show("CLS_CONTABILIDAD.GetPolizaNominaDALVOBEX : " & ex.Message)
         Finally
-            SqlConnection.Close()
-            sqlCommand.Dispose()
+            If SqlConnection IsNot Nothing Then SqlConnection.Close()
+            If sqlCommand IsNot Nothing Then sqlCommand.Dispose()
             Table.Dispose()
-            adapter.Dispose()
-            SqlConnection.Dispose()
+            If adapter IsNot Nothing Then adapter.Dispose()
+            If SqlConnection IsNot Nothing Then SqlConnection.Dispose()
         End Try
     End Function
 #End If
