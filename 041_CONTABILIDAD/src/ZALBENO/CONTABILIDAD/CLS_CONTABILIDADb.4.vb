@@ -37,11 +37,11 @@ Partial Public Class CLS_CONTABILIDADb
         Catch ex As Exception
             MessageBox.Show("CLS_CONTABILIDAD.GetPolizaNominaDALVOBEX : " & ex.Message)
         Finally
-            cnx.Close()
-            cms.Dispose()
+            If cnx IsNot Nothing Then cnx.Close()
+            If cms IsNot Nothing Then cms.Dispose()
             oDt.Dispose()
-            dta.Dispose()
-            cnx.Dispose()
+            If dta IsNot Nothing Then dta.Dispose()
+            If cnx IsNot Nothing Then cnx.Dispose()
         End Try
     End Function
 
@@ -224,6 +224,7 @@ Partial Public Class CLS_CONTABILIDADb
 
             'Obtiene Datos
             dt = GetPolizaNominaMELRIVAN(ClavePeriodo, FechaInicio, FechaFin)
+            If dt Is Nothing Then Exit Sub
 
             'Prepara Comandos de Insert
             cms_enl = New OleDb.OleDbCommand
@@ -304,11 +305,11 @@ Partial Public Class CLS_CONTABILIDADb
         Catch ex As Exception
             MessageBox.Show("CLS_CONTABILIDAD.GetPolizaNominaMelrivan : " & ex.Message)
         Finally
-            cnx.Close()
-            cms.Dispose()
+            If cnx IsNot Nothing Then cnx.Close()
+            If cms IsNot Nothing Then cms.Dispose()
             oDt.Dispose()
-            dta.Dispose()
-            cnx.Dispose()
+            If dta IsNot Nothing Then dta.Dispose()
+            If cnx IsNot Nothing Then cnx.Dispose()
         End Try
     End Function
 
@@ -537,11 +538,11 @@ Partial Public Class CLS_CONTABILIDADb
         Catch ex As Exception
             MessageBox.Show("CLS_CONTABILIDAD.GetPolizaNominaRALMEDOR : " & ex.Message)
         Finally
-            cnx.Close()
-            cms.Dispose()
+            If cnx IsNot Nothing Then cnx.Close()
+            If cms IsNot Nothing Then cms.Dispose()
             oDt.Dispose()
-            dta.Dispose()
-            cnx.Dispose()
+            If dta IsNot Nothing Then dta.Dispose()
+            If cnx IsNot Nothing Then cnx.Dispose()
         End Try
     End Function
 #End Region
