@@ -178,11 +178,11 @@ Partial Public Class CLS_CONTABILIDADb
                 ' different spacing, falls to the last branch.
                 If filtroSucursal = "CLAVE_SUCURSAL in ('25')" Then
                     opcion = "JALSAVEL"
-                    If filterNomina = "origen='N'" Then
+                    If (drPolizaData("origen") & "") = "N" Or (drPolizaData("origen") & "") = "F" Then
                         Folio = "PNXN"
 
                     End If
-                    If filterProv = "origen='NP'" Then
+                    If (drPolizaData("origen") & "") = "NP" Or (drPolizaData("origen") & "") = "FP" Then
                         Folio = "PRXN"
                     End If
                 ElseIf filtroSucursal = "CLAVE_SUCURSAL in ('21')" Then
@@ -253,8 +253,13 @@ Partial Public Class CLS_CONTABILIDADb
         Catch ex As Exception
             MessageBox.Show("CLS_CONTABILIDAD.GeneraPolizaNorberex : " & ex.Message)
         Finally
-            dtPoliza.Dispose()
-            dtPolizas.Dispose()
+            If TXTDATA IsNot Nothing Then
+                TXTDATA.Close()
+            ElseIf TXT IsNot Nothing Then
+                TXT.Close()
+            End If
+            If dtPoliza IsNot Nothing Then dtPoliza.Dispose()
+            If dtPolizas IsNot Nothing Then dtPolizas.Dispose()
         End Try
     End Sub
 
@@ -294,11 +299,11 @@ Partial Public Class CLS_CONTABILIDADb
         Catch ex As Exception
             MessageBox.Show("CLS_CONTABILIDAD.GetPolizaNominaNorberex : " & ex.Message)
         Finally
-            ConnectionSQL.Close()
-            cmdSQL.Dispose()
+            If ConnectionSQL IsNot Nothing Then ConnectionSQL.Close()
+            If cmdSQL IsNot Nothing Then cmdSQL.Dispose()
             dtNomina.Dispose()
-            daNomina.Dispose()
-            ConnectionSQL.Dispose()
+            If daNomina IsNot Nothing Then daNomina.Dispose()
+            If ConnectionSQL IsNot Nothing Then ConnectionSQL.Dispose()
         End Try
     End Function
 
@@ -336,11 +341,11 @@ Partial Public Class CLS_CONTABILIDADb
         Catch ex As Exception
             MessageBox.Show("CLS_CONTABILIDAD.GetPolizaFiniquitosNorberex : " & ex.Message)
         Finally
-            ConnectionSQL.Close()
-            cmdSQL.Dispose()
+            If ConnectionSQL IsNot Nothing Then ConnectionSQL.Close()
+            If cmdSQL IsNot Nothing Then cmdSQL.Dispose()
             dtNomina.Dispose()
-            daNomina.Dispose()
-            ConnectionSQL.Dispose()
+            If daNomina IsNot Nothing Then daNomina.Dispose()
+            If ConnectionSQL IsNot Nothing Then ConnectionSQL.Dispose()
         End Try
     End Function
 
@@ -410,6 +415,7 @@ Partial Public Class CLS_CONTABILIDADb
 
             ' Only one set of rows is exported: nomina rows if WithNomina, else provision rows if
             ' WithProvisiones. With neither flag set, nomina rows are still exported.
+            If dtPoliza Is Nothing Then Return
             dtPolizas = dtPoliza.Clone()
             If WithNomina Then
                 drFilter = dtPoliza.Select(filterNomina)
@@ -450,8 +456,9 @@ Partial Public Class CLS_CONTABILIDADb
         Catch ex As Exception
             MessageBox.Show("CLS_CONTABILIDAD.GeneraPolizaIxraLio : " & ex.Message)
         Finally
-            dtPoliza.Dispose()
-            dtPolizas.Dispose()
+            If ConnectionOLE IsNot Nothing Then ConnectionOLE.Close()
+            If dtPoliza IsNot Nothing Then dtPoliza.Dispose()
+            If dtPolizas IsNot Nothing Then dtPolizas.Dispose()
         End Try
     End Sub
 
@@ -485,11 +492,11 @@ Partial Public Class CLS_CONTABILIDADb
         Catch ex As Exception
             MessageBox.Show("CLS_CONTABILIDAD.GetPolizaNominaIxraLio : " & ex.Message)
         Finally
-            ConnectionSQL.Close()
-            cmdSQL.Dispose()
+            If ConnectionSQL IsNot Nothing Then ConnectionSQL.Close()
+            If cmdSQL IsNot Nothing Then cmdSQL.Dispose()
             dtNomina.Dispose()
-            daNomina.Dispose()
-            ConnectionSQL.Dispose()
+            If daNomina IsNot Nothing Then daNomina.Dispose()
+            If ConnectionSQL IsNot Nothing Then ConnectionSQL.Dispose()
         End Try
     End Function
 
@@ -526,11 +533,11 @@ Partial Public Class CLS_CONTABILIDADb
         Catch ex As Exception
             MessageBox.Show("CLS_CONTABILIDAD.GetPolizaFiniquitosIxraLio : " & ex.Message)
         Finally
-            ConnectionSQL.Close()
-            cmdSQL.Dispose()
+            If ConnectionSQL IsNot Nothing Then ConnectionSQL.Close()
+            If cmdSQL IsNot Nothing Then cmdSQL.Dispose()
             dtNomina.Dispose()
-            daNomina.Dispose()
-            ConnectionSQL.Dispose()
+            If daNomina IsNot Nothing Then daNomina.Dispose()
+            If ConnectionSQL IsNot Nothing Then ConnectionSQL.Dispose()
         End Try
     End Function
 
@@ -560,11 +567,11 @@ Partial Public Class CLS_CONTABILIDADb
         Catch ex As Exception
             MessageBox.Show("CLS_CONTABILIDAD.GetPolizaSindicalizadosIxraLio : " & ex.Message)
         Finally
-            ConnectionSQL.Close()
-            cmdSQL.Dispose()
+            If ConnectionSQL IsNot Nothing Then ConnectionSQL.Close()
+            If cmdSQL IsNot Nothing Then cmdSQL.Dispose()
             dtNomina.Dispose()
-            daNomina.Dispose()
-            ConnectionSQL.Dispose()
+            If daNomina IsNot Nothing Then daNomina.Dispose()
+            If ConnectionSQL IsNot Nothing Then ConnectionSQL.Dispose()
         End Try
     End Function
 
