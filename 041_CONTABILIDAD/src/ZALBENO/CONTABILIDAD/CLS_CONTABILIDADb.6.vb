@@ -29,7 +29,7 @@ Namespace ZALBENO.CONTABILIDAD
                             "Extended Properties=dBASE IV;" & _
                             "User ID=Admin;" & _
                             "Password=;"
-                Dim sqlConn As New OleDbConnection(sConn)
+                Using sqlConn As New OleDbConnection(sConn)
                 sqlConn.Open()
 
                 If File.Exists(rutaDBF & nombreTabla0 & ".dbf") Then
@@ -89,7 +89,7 @@ Namespace ZALBENO.CONTABILIDAD
                     Next
                 End If
 
-                Dim oCmd As New OleDbCommand
+                Using oCmd As New OleDbCommand
                 oCmd.Connection = sqlConn
                 oCmd.CommandType = CommandType.Text
 
@@ -117,6 +117,8 @@ Namespace ZALBENO.CONTABILIDAD
                     oCmd.Parameters.AddWithValue("@referc", drPoliza("descripcion").ToString())
                     oCmd.ExecuteNonQuery()
                 Next
+                End Using
+                End Using
 
             Catch ex As Exception
                 MessageBox.Show("CLS_CONTABILIDAD.GeneraPolizaPeldador : " & ex.Message)
@@ -163,11 +165,11 @@ Namespace ZALBENO.CONTABILIDAD
             Catch ex As Exception
                 MessageBox.Show("CLS_CONTABILIDAD.GetPolizaNominaPeldador : " & ex.Message)
             Finally
-                sqlCnn.Close()
-                sqlCmd.Dispose()
+                If sqlCnn IsNot Nothing Then sqlCnn.Close()
+                If sqlCmd IsNot Nothing Then sqlCmd.Dispose()
                 dt.Dispose()
-                sqlDA.Dispose()
-                sqlCnn.Dispose()
+                If sqlDA IsNot Nothing Then sqlDA.Dispose()
+                If sqlCnn IsNot Nothing Then sqlCnn.Dispose()
             End Try
         End Function
 
@@ -210,11 +212,11 @@ Namespace ZALBENO.CONTABILIDAD
             Catch ex As Exception
                 MessageBox.Show("CLS_CONTABILIDAD.GetPolizaFiniquitosPeldador : " & ex.Message)
             Finally
-                sqlCnn.Close()
-                sqlCmd.Dispose()
+                If sqlCnn IsNot Nothing Then sqlCnn.Close()
+                If sqlCmd IsNot Nothing Then sqlCmd.Dispose()
                 dt.Dispose()
-                sqlDA.Dispose()
-                sqlCnn.Dispose()
+                If sqlDA IsNot Nothing Then sqlDA.Dispose()
+                If sqlCnn IsNot Nothing Then sqlCnn.Dispose()
             End Try
         End Function
 
@@ -254,11 +256,11 @@ Namespace ZALBENO.CONTABILIDAD
             Catch ex As Exception
                 MessageBox.Show("CLS_CONTABILIDAD.GetPolizaSindicalizadosPeldador : " & ex.Message)
             Finally
-                sqlCnn.Close()
-                sqlCmd.Dispose()
+                If sqlCnn IsNot Nothing Then sqlCnn.Close()
+                If sqlCmd IsNot Nothing Then sqlCmd.Dispose()
                 dt.Dispose()
-                sqlDA.Dispose()
-                sqlCnn.Dispose()
+                If sqlDA IsNot Nothing Then sqlDA.Dispose()
+                If sqlCnn IsNot Nothing Then sqlCnn.Dispose()
             End Try
         End Function
 
@@ -269,13 +271,14 @@ Namespace ZALBENO.CONTABILIDAD
         Private Sub GeneraPolizaObberenVallarta(ByVal TipoPoliza As MOD_GENERAL.PolizaContableType, ByVal ClavePeriodo As String, ByVal FechaInicio As Date, ByVal FechaFin As Date, ByVal FileName As String, ByVal WithNomina As Boolean, ByVal WithProvisiones As Boolean, ByVal CveEmpresa As String)
             Dim dtPoliza As DataTable
             Dim dtNueva As DataTable
+            Dim sw As StreamWriter
             Try
                 Dim rutaDBF As String = mod_path_(FileName)
                 Dim NOMBRE_TMP As String = rutaDBF & "nomina.txt"
                 ' FileMode.Create truncates an existing nomina.txt. The ASCII encoding writes any
                 ' non-ASCII character in a description as '?'.
                 Dim fs As New FileStream(NOMBRE_TMP, FileMode.Create)
-                Dim sw As New StreamWriter(fs, Encoding.ASCII)
+                sw = New StreamWriter(fs, Encoding.ASCII)
                 Dim FiltroNomina As String
                 Dim FiltroProvisiones As String
                 Dim vLinea As String = ""
@@ -355,6 +358,7 @@ Namespace ZALBENO.CONTABILIDAD
             Catch ex As Exception
                 MessageBox.Show("CLS_CONTABILIDAD.GeneraPolizaObberenVallarta : " & ex.Message)
             Finally
+                If sw IsNot Nothing Then sw.Close()
                 If dtPoliza IsNot Nothing Then dtPoliza.Dispose()
                 If dtNueva IsNot Nothing Then dtNueva.Dispose()
             End Try
@@ -398,11 +402,11 @@ Namespace ZALBENO.CONTABILIDAD
             Catch ex As Exception
                 MessageBox.Show("CLS_CONTABILIDAD.GetPolizaNominaObberenVallarta : " & ex.Message)
             Finally
-                sqlCnn.Close()
-                sqlCmd.Dispose()
+                If sqlCnn IsNot Nothing Then sqlCnn.Close()
+                If sqlCmd IsNot Nothing Then sqlCmd.Dispose()
                 dt.Dispose()
-                sqlDA.Dispose()
-                sqlCnn.Dispose()
+                If sqlDA IsNot Nothing Then sqlDA.Dispose()
+                If sqlCnn IsNot Nothing Then sqlCnn.Dispose()
             End Try
         End Function
 
@@ -444,11 +448,11 @@ Namespace ZALBENO.CONTABILIDAD
             Catch ex As Exception
                 MessageBox.Show("CLS_CONTABILIDAD.GetPolizaFiniquitosObberenVallarta : " & ex.Message)
             Finally
-                sqlCnn.Close()
-                sqlCmd.Dispose()
+                If sqlCnn IsNot Nothing Then sqlCnn.Close()
+                If sqlCmd IsNot Nothing Then sqlCmd.Dispose()
                 dt.Dispose()
-                sqlDA.Dispose()
-                sqlCnn.Dispose()
+                If sqlDA IsNot Nothing Then sqlDA.Dispose()
+                If sqlCnn IsNot Nothing Then sqlCnn.Dispose()
             End Try
         End Function
 
@@ -536,11 +540,11 @@ Namespace ZALBENO.CONTABILIDAD
             Catch ex As Exception
                 MessageBox.Show("CLS_CONTABILIDAD.GetPolizaNominaOccidental_SAP : " & ex.Message)
             Finally
-                sqlCnn.Close()
-                sqlCmd.Dispose()
+                If sqlCnn IsNot Nothing Then sqlCnn.Close()
+                If sqlCmd IsNot Nothing Then sqlCmd.Dispose()
                 dt.Dispose()
-                sqlDA.Dispose()
-                sqlCnn.Dispose()
+                If sqlDA IsNot Nothing Then sqlDA.Dispose()
+                If sqlCnn IsNot Nothing Then sqlCnn.Dispose()
             End Try
         End Function
 
