@@ -428,6 +428,11 @@ Partial Public Class CLS_CONTABILIDADb
         Catch ex As Exception
             MessageBox.Show("CLS_CONTABILIDAD.GeneraPolizaGardazo : " & ex.Message)
         Finally
+            If sw IsNot Nothing Then
+                sw.Close()
+            ElseIf fs IsNot Nothing Then
+                fs.Close()
+            End If
             If dtPoliza IsNot Nothing Then dtPoliza.Dispose()
         End Try
     End Sub
