@@ -140,7 +140,9 @@ Namespace ZALBENO.CONTABILIDAD
                 ' failure.
                 MessageBox.Show("CLS_CONTABILIDAD.GeneraPolizaVelnotro : " & ex.Message)
             Finally
-                dtPoliza.Dispose()
+                If cmd IsNot Nothing Then cmd.Dispose()
+                If con IsNot Nothing Then con.Dispose()
+                If dtPoliza IsNot Nothing Then dtPoliza.Dispose()
             End Try
         End Sub
 
@@ -177,11 +179,11 @@ Namespace ZALBENO.CONTABILIDAD
             Catch ex As Exception
                 MessageBox.Show("CLS_CONTABILIDAD.GetPolizaNominaVelnoTro : " & ex.Message)
             Finally
-                con.Close()
-                cmd.Dispose()
+                If con IsNot Nothing Then con.Close()
+                If cmd IsNot Nothing Then cmd.Dispose()
                 dt.Dispose()
-                da.Dispose()
-                con.Dispose()
+                If da IsNot Nothing Then da.Dispose()
+                If con IsNot Nothing Then con.Dispose()
             End Try
         End Function
 
@@ -357,11 +359,11 @@ Namespace ZALBENO.CONTABILIDAD
             Catch ex As Exception
                 MessageBox.Show("GetPeriodosByTipoNominaEmpresa : " & ex.Message)
             Finally
-                con.Close()
-                cmd.Dispose()
+                If con IsNot Nothing Then con.Close()
+                If cmd IsNot Nothing Then cmd.Dispose()
                 dt.Dispose()
-                da.Dispose()
-                con.Dispose()
+                If da IsNot Nothing Then da.Dispose()
+                If con IsNot Nothing Then con.Dispose()
             End Try
         End Function
 
@@ -390,11 +392,11 @@ Namespace ZALBENO.CONTABILIDAD
             Catch ex As Exception
                 MessageBox.Show("GetConceptosPeriodoActual : " & ex.Message)
             Finally
-                con.Close()
-                cmd.Dispose()
+                If con IsNot Nothing Then con.Close()
+                If cmd IsNot Nothing Then cmd.Dispose()
                 dt.Dispose()
-                da.Dispose()
-                con.Dispose()
+                If da IsNot Nothing Then da.Dispose()
+                If con IsNot Nothing Then con.Dispose()
             End Try
         End Function
 
@@ -424,11 +426,11 @@ Namespace ZALBENO.CONTABILIDAD
             Catch ex As Exception
                 MessageBox.Show("CLS_CONTABILIDAD.TomaRuta : " & ex.Message)
             Finally
-                con.Close()
-                cmd.Dispose()
+                If con IsNot Nothing Then con.Close()
+                If cmd IsNot Nothing Then cmd.Dispose()
                 dt.Dispose()
-                da.Dispose()
-                con.Dispose()
+                If da IsNot Nothing Then da.Dispose()
+                If con IsNot Nothing Then con.Dispose()
             End Try
         End Function
 
@@ -460,11 +462,11 @@ Namespace ZALBENO.CONTABILIDAD
             Catch ex As Exception
                 MessageBox.Show("CLS_CONTABILIDAD.TomaRuta : " & ex.Message)
             Finally
-                con.Close()
-                cmd.Dispose()
+                If con IsNot Nothing Then con.Close()
+                If cmd IsNot Nothing Then cmd.Dispose()
                 dt.Dispose()
-                da.Dispose()
-                con.Dispose()
+                If da IsNot Nothing Then da.Dispose()
+                If con IsNot Nothing Then con.Dispose()
             End Try
         End Function
 
@@ -500,11 +502,11 @@ Namespace ZALBENO.CONTABILIDAD
             Catch ex As Exception
                 MessageBox.Show("CLS_CONTABILIDAD.ValidaPeriodo : " & ex.Message)
             Finally
-                con.Close()
-                cmd.Dispose()
+                If con IsNot Nothing Then con.Close()
+                If cmd IsNot Nothing Then cmd.Dispose()
                 dt.Dispose()
-                da.Dispose()
-                con.Dispose()
+                If da IsNot Nothing Then da.Dispose()
+                If con IsNot Nothing Then con.Dispose()
             End Try
         End Function
 
@@ -539,11 +541,11 @@ Namespace ZALBENO.CONTABILIDAD
             Catch ex As Exception
                 MessageBox.Show("CLS_CONTABILIDAD.ValidaCuentas : " & ex.Message)
             Finally
-                con.Close()
-                cmd.Dispose()
+                If con IsNot Nothing Then con.Close()
+                If cmd IsNot Nothing Then cmd.Dispose()
                 dt.Dispose()
-                da.Dispose()
-                con.Dispose()
+                If da IsNot Nothing Then da.Dispose()
+                If con IsNot Nothing Then con.Dispose()
             End Try
         End Function
 
