@@ -51,6 +51,7 @@ Partial Public Class CLS_CONTABILIDADb
                 .Worksheets(1).Columns(2).ColumnWidth = 10
                 .Worksheets(1).Columns(3).ColumnWidth = 10
                 .Worksheets(1).Columns(4).ColumnWidth = 15
+                .DisplayAlerts = False
 
                 ' DataSource must be a DataTable; any other source fails this cast and ends in the
                 ' Catch message.
@@ -85,6 +86,13 @@ Partial Public Class CLS_CONTABILIDADb
 
         Catch ex As Exception
             MessageBox.Show("ExportaDatosToExcel : " & ex.Message)
+            If ObjXls IsNot Nothing Then
+                Try
+                    ObjXls.DisplayAlerts = False
+                    ObjXls.Quit()
+                Catch
+                End Try
+            End If
         Finally
             If ObjXls IsNot Nothing Then
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(ObjXls)
@@ -97,8 +105,8 @@ Partial Public Class CLS_CONTABILIDADb
     ''' uses every column of the table.
     ''' </summary>
     Public Sub ExportaDataGridToExcel(ByVal Tabla As DataTable, ByVal Campos() As String, ByVal NomArchivoXLS As String)
+        Dim cont As Integer, Filas As DataRow, Columnas As DataColumn, ObjXls As Object
         Try
-            Dim cont As Integer, Filas As DataRow, Columnas As DataColumn, ObjXls As Object
             Dim x As Integer, z As Integer, MSTStyle As DataGridTableStyle, MSCStyle As DataGridColumnStyle
             Dim ArrCaption(20) As String, ArrMapping(20) As String, wtot As Long, ncampos As Integer
 
@@ -182,6 +190,14 @@ Partial Public Class CLS_CONTABILIDADb
             System.Runtime.InteropServices.Marshal.ReleaseComObject(ObjXls)
         Catch ex As Exception
             MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
+            If ObjXls IsNot Nothing Then
+                Try
+                    ObjXls.DisplayAlerts = False
+                    ObjXls.Quit()
+                Catch
+                End Try
+                System.Runtime.InteropServices.Marshal.ReleaseComObject(ObjXls)
+            End If
         End Try
     End Sub
 
@@ -193,6 +209,7 @@ Partial Public Class CLS_CONTABILIDADb
         Dim cont As Integer, Filas As DataRow, Dcolumnas As DataColumn, ObjXls As Object
         Dim x As Integer, y As Integer, MSTStyle As DataGridTableStyle, MSCStyle As DataGridColumnStyle
         Dim ArrCaption(99) As String, ArrMapping(99) As String, wcont As Integer
+        Dim CulturaAnt As CultureInfo = Thread.CurrentThread.CurrentCulture
         Try
 
             If Datos.DataSource Is Nothing Then
@@ -214,7 +231,7 @@ Partial Public Class CLS_CONTABILIDADb
 
             ''Muestra Excell
             ObjXls = CreateObject("Excel.Application")
-            ' This stays in effect on the calling thread after the routine returns.
+            ' The previous culture is restored in the Finally block.
             Thread.CurrentThread.CurrentCulture = New CultureInfo("en-US")
             With ObjXls
                 .SheetsInNewWorkbook = 1
@@ -241,6 +258,7 @@ Partial Public Class CLS_CONTABILIDADb
         Catch ex As Exception
             MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
         Finally
+            Thread.CurrentThread.CurrentCulture = CulturaAnt
             If ObjXls IsNot Nothing Then
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(ObjXls)
             End If
