@@ -122,9 +122,9 @@ Namespace ZALBENO.CONTABILIDAD
                 MessageBox.Show("CLS_CONTABILIDAD.GetDetallePolizaNomina : " & ex.Message)
             Finally
                 cn.Close()
-                cmd.Dispose()
+                If cmd IsNot Nothing Then cmd.Dispose()
                 dt.Dispose()
-                da.Dispose()
+                If da IsNot Nothing Then da.Dispose()
                 cn.Dispose()
             End Try
         End Function
@@ -254,9 +254,9 @@ Namespace ZALBENO.CONTABILIDAD
                 MessageBox.Show("CLS_CONTABILIDAD.GetPolizaNominaEstandar : " & ex.Message)
             Finally
                 cn.Close()
-                cmd.Dispose()
+                If cmd IsNot Nothing Then cmd.Dispose()
                 dt.Dispose()
-                da.Dispose()
+                If da IsNot Nothing Then da.Dispose()
                 cn.Dispose()
             End Try
         End Function
