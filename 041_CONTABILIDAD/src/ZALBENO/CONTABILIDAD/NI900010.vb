@@ -185,12 +185,13 @@ Public Class NI900010
                 lNomina = chkPolizaNomina.Checked
                 lProvisiones = chkPolizaNominaPro.Checked
                 If chkAplicar.Checked Then
-                    ' Text that will not convert gives a commission of 0 instead of stopping the
-                    ' run.
+                    ' A blank box gives a commission of 0. Other text that will not convert stops
+                    ' the run and ends in the outer Catch message.
                     Try
                         _porcComision = CDbl(txtPorcentaje.Text.Trim)
                     Catch ex As Exception
                         _porcComision = 0.0
+                        If txtPorcentaje.Text.Trim <> "" Then Throw New Exception("Porcentaje de comision no valido: " & txtPorcentaje.Text.Trim, ex)
                     End Try
                 End If
 
@@ -260,6 +261,9 @@ Public Class NI900010
             If cmbPoliza.SelectedIndex = 0 Or cmbPoliza.SelectedIndex = 1 Then GeneraReporteSINF()
 
         Catch ex As Exception
+            pnlProceso.SendToBack()
+            Me.btnReporte.Enabled = True
+            Me.btnArchivo.Enabled = True
             MessageBox.Show("btnArchivo_Click : " & ex.Message)
         End Try
     End Sub
@@ -435,15 +439,15 @@ Public Class NI900010
 
 
             If cmbPoliza.SelectedIndex = 0 Then
-                ' The detail always uses the period held in mPERIODO, which ValoresPeriodo or
+                ' The Nomina detail uses the period held in mPERIODO, which ValoresPeriodo or
                 ' GeneraReporteSINF last loaded.
                 dtDetallePoliza = mCONTA.GetDetallePolizaNomina(mPERIODO.Clave, _
                                                                 mPERIODO.FechaInicial, _
                                                                 mPERIODO.FechaFinal)
             Else
                 dtDetallePoliza = mCONTA.GetDetallePolizaNomina(mPERIODO.Clave, _
-                                                                mPERIODO.FechaInicial, _
-                                                                mPERIODO.FechaFinal)
+                                                                _FechaI, _
+                                                                _FechaF)
             End If
 
 
@@ -674,14 +678,14 @@ Public Class NI900010
             Dim rpt_estandar As RPT_INTERFASE_SINFESTANDAR
             Dim rpt_sinfprissman As RPT_INTERFASE_SINFGVELRARIASA
             Dim nombrePoliza As String
-            Dim fecha_actual As String = Date.Now.Year.ToString
+            Dim fecha_actual As String = CStr(IIf(cmbPoliza.SelectedIndex = 2, Ejercicio2, Ejercicio))
             nombrePoliza = cmbPoliza.Text.Trim
 
             If cmbPoliza.SelectedIndex = 0 Then
                 m_periodo = cmbPeriodos.Text.Trim
-                ' This lookup is by period and company only. It overwrites m_fechaI and m_fechaF
-                ' with the date part of the period bounds.
-                Me.mPERIODO = CLS_PERIODO.GetPeriodoByClaveEmpresa(m_periodo, Me.FiltroEmpresa.Trim)
+                ' This lookup is by period, company and payroll type. It overwrites m_fechaI and
+                ' m_fechaF with the date part of the period bounds.
+                Me.mPERIODO = CLS_PERIODO.GetPeriodoByClaveEmpresaTN(m_periodo, Me.FiltroEmpresa.Trim, Me._CveTipoNomina.Trim)
 
                 m_fechaI = CDate(mPERIODO.FechaInicial.ToShortDateString)
                 m_fechaF = CDate(mPERIODO.FechaFinal.ToShortDateString)
@@ -863,6 +867,13 @@ Public Class NI900010
                     m_fechaF = "31/12/" & fecha_actual
                 End If
 
+                ' The month combos hold "Enero".."Diciembre", so the upper-case tests above never
+                ' match. The month dates are taken as btnArchivo_Click takes them: cmbMes for
+                ' Finiquito, cmbMes2 for Sindicalizados, in the fiscal year held in fecha_actual.
+                Dim mesR As Integer = CInt(IIf(cmbPoliza.SelectedIndex = 2, cmbMes2.SelectedIndex, cmbMes.SelectedIndex)) + 1
+                m_fechaI = New Date(CInt(fecha_actual), mesR, 1)
+                m_fechaF = New Date(CInt(fecha_actual), mesR, Date.DaysInMonth(CInt(fecha_actual), mesR))
+
                 Select Case gPARAMS02.ClaveFormulario.Trim
 
                     Case "ZENRANOR"
@@ -941,6 +952,16 @@ Public Class NI900010
 
         Catch ex As Exception
             MessageBox.Show("btnReporte_Click : " & ex.Message)
+        Finally
+            If Not Me.frm Is Nothing Then
+                Dim doc As ReportDocument = TryCast(Me.frm.crvVisor.ReportSource, ReportDocument)
+                If Not doc Is Nothing Then
+                    doc.Close()
+                    doc.Dispose()
+                End If
+                Me.frm.Dispose()
+                Me.frm = Nothing
+            End If
         End Try
 
     End Sub
