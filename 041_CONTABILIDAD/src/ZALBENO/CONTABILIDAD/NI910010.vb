@@ -91,6 +91,9 @@ Public Class NI910010
 
             End If
         Catch ex As Exception
+            pnlProceso.SendToBack()
+            btnReporte.Enabled = True
+            btnArchivo.Enabled = True
             MessageBox.Show("btnArchivo_Click : " & ex.Message)
         End Try
     End Sub
