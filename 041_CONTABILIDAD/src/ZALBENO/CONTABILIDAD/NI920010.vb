@@ -24,6 +24,7 @@ Public Class NI920010
     Dim EstadoFin As Integer
     Dim FecIni, FecFin As Date
     Dim AplicaCom As String
+    Dim lPolizaGenerada As Boolean = False
 #End Region
 
     Private Sub NI920010_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -154,7 +155,7 @@ Public Class NI920010
             dtPERIODOS = CLS_CONTABILIDAD.GetPeriodosByTipoNominaEmpresa(cmbNomina.SelectedValue, FiltroEmpresa.Trim)
             cmbPeriodos.DataSource = dtPERIODOS
             cmbPeriodos.DisplayMember = "CLAVE_PERIODO"
-            cmbPeriodos.SelectedIndex = 0
+            If Not (dtPERIODOS Is Nothing) AndAlso dtPERIODOS.Rows.Count > 0 Then cmbPeriodos.SelectedIndex = 0
         Else
             PnlFiniquitos.Visible = True
         End If
@@ -181,7 +182,7 @@ Public Class NI920010
 
             LayOut()
 
-            If chkGenerar.Checked Then
+            If chkGenerar.Checked AndAlso lPolizaGenerada Then
                 GenerarReporte()
             End If
         Catch ex As Exception
@@ -217,8 +218,8 @@ Public Class NI920010
         Catch ex As Exception
             MessageBox.Show("GenerarReporte : " & ex.Message)
         Finally
-            RPT.Dispose()
-            frmVisor.Dispose()
+            If Not (RPT Is Nothing) Then RPT.Dispose()
+            If Not (frmVisor Is Nothing) Then frmVisor.Dispose()
         End Try
 
     End Sub
@@ -228,6 +229,7 @@ Public Class NI920010
         Dim strLinea As String
         Dim objWriter As New System.IO.StreamWriter(NomArchivoTXT)
 
+        lPolizaGenerada = False
         Try
 
             ' LayOut stores these filters in form fields, and GenerarReporte reads them. So the
@@ -255,6 +257,7 @@ Public Class NI920010
             End If
 
             objWriter.Close()
+            lPolizaGenerada = True
 
             MessageBox.Show("La poliza se genero correctamente", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
             System.Diagnostics.Process.Start(NomArchivoTXT)
