@@ -75,9 +75,10 @@ Public Class NI930010
             cmbNomina.DataSource = LORVAVEX.ESPIRIT.CLS_CATALOGOS.GetCatalogoTiposNominaPfl(LORVAVEX.ESPIRIT.MOD_GLOBAL.gUSUARIO.Login, FiltroEmpresa)
             cmbNomina.DisplayMember = "descripcion"
             cmbNomina.ValueMember = "CLAVE_NOMINA"
-            ' An empty payroll list makes this throw. The catch then skips the branch check and
-            ' the period reload.
-            cmbNomina.SelectedIndex = 0
+            ' With an empty payroll list no index is set, and the branches and periods still reload.
+            If cmbNomina.Items.Count > 0 Then
+                cmbNomina.SelectedIndex = 0
+            End If
 
             CheckListItems_(chkSucursales)
             FiltraPeriodos()
@@ -89,7 +90,9 @@ Public Class NI930010
         Try
             dtPERIODOS = Nothing
             cmbPeriodos.DataSource = Nothing
-            dtPERIODOS = LORVAVEX.ESPIRIT.CLS_PERIODO.GetFrecuenciasPeriodosCerradosTimbrado(FiltroEmpresa.Trim, cmbNomina.SelectedValue)
+            If Not cmbNomina.SelectedValue Is Nothing Then
+                dtPERIODOS = LORVAVEX.ESPIRIT.CLS_PERIODO.GetFrecuenciasPeriodosCerradosTimbrado(FiltroEmpresa.Trim, cmbNomina.SelectedValue)
+            End If
             ' The period list is enabled only when closed periods exist for this company and
             ' payroll type.
             cmbPeriodos.Enabled = IIf(Not dtPERIODOS Is Nothing AndAlso dtPERIODOS.Rows.Count > 0, True, False)
@@ -254,6 +257,9 @@ Public Class NI930010
     Private Sub SelFechas()
         ' Each value has its single quotes doubled so it stays one SQL string literal. The period
         ' is matched on cmbPeriodos.Text, its display value.
+        If cmbNomina.SelectedValue Is Nothing Then
+            Exit Sub
+        End If
         dt = LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable("SELECT D.fha64 AS FECINI, D.fha65 AS FECFIN, D.FECHA_PAGO FROM dbENC46 E INNER JOIN dbDET46 D ON E.NUM_DOC = D.NUM_DOC WHERE (E.cve63 = '" & cmbNomina.SelectedValue.ToString.Trim.Replace("'", "''") & "') AND (E.CLAVE_EMPRESA = '" & FiltroEmpresa.Trim.Replace("'", "''") & "') AND (D.cve64 = '" & cmbPeriodos.Text.Trim.Replace("'", "''") & "')", LORVAVEX.ESPIRIT.MOD_GLOBAL.gCONFIG.CONN_STRING_BOOK)
         ' If no row matches, the period and payment dates from the last match stay as they were,
         ' and dtpFechaPoliza keeps its value.
