@@ -342,7 +342,7 @@ Namespace ZALBENO.CONTABILIDAD
         Private Sub btnArchivo_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnArchivo.Click
             Dim result As DialogResult = Me.SaveFileDialog1.ShowDialog()     ' Show the dialog.
 
-            If (result <> DialogResult.None) Then
+            If (result = DialogResult.OK) Then
                 txtRutaArchivo.Text = SaveFileDialog1.FileName
             End If
 
@@ -481,6 +481,14 @@ Namespace ZALBENO.CONTABILIDAD
                 HabilitaGenerando(False)
 
             Catch ex As Exception
+                HabilitaGenerando(False)
+                If objXL IsNot Nothing Then
+                    Try
+                        objXL.DisplayAlerts = False
+                        objXL.Quit()
+                    Catch
+                    End Try
+                End If
                 MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
             Finally
                 ' objXL stays Nothing if CreateObject fails, so nothing is released then.
