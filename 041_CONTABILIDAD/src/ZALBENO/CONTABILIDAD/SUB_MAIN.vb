@@ -20,7 +20,7 @@ Module SUB_MAIN
             System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("en-US")
             LORVAVEX.PROCNASA.GLOBAL.CONFIG.CLAVE_SISTEMA = "ESTUDER"
             ' Arguments are read by position: user, password, then an optional version code.
-            If aArrgs.Length > 0 Then
+            If aArrgs.Length > 1 Then
                 Usuario = aArrgs(0)
                 Password = aArrgs(1)
                 If aArrgs.Length > 2 Then
@@ -55,7 +55,9 @@ Module SUB_MAIN
                 'Case "94"
                 '    frm = New NI930012
             End Select
-            frm.ShowDialog()
+            If frm IsNot Nothing Then
+                frm.ShowDialog()
+            End If
         Catch ex As Exception
             MessageBox.Show("Main : " & ex.Message)
         Finally
