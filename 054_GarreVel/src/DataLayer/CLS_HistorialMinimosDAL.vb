@@ -28,6 +28,7 @@ Public Class CLS_HistorialMinimosDAL
             ' null check cannot detect a missing record.
             If Not dtData Is Nothing AndAlso dtData.Rows.Count > 0 Then
                 With oEntityObject
+                    .Id = Num_Doc
                     .Fecha = IIf(IsDBNull(dtData.Rows(0).Item("fha17")), "", dtData.Rows(0).Item("fha17"))
                     .ZonaA = IIf(IsDBNull(dtData.Rows(0).Item("num17")), "", dtData.Rows(0).Item("num17"))
                     .ZonaB = IIf(IsDBNull(dtData.Rows(0).Item("num18")), "", dtData.Rows(0).Item("num18"))

@@ -48,6 +48,7 @@ Namespace DataLayer
                ' The same IIf rule applies here: both branches are evaluated, so the raw column is
                ' always read.
                CLS_InstructoresInfo.Id = IIf(IsDBNull(dt.Rows(0)("Num_Doc")), "", dt.Rows(0)("Num_Doc"))
+               CLS_InstructoresInfo.Descripcion = IIf(IsDBNull(dt.Rows(0)("txt45")), "", dt.Rows(0)("txt45"))
                CLS_InstructoresInfo.Direccion = IIf(IsDBNull(dt.Rows(0)("txt46")), "", dt.Rows(0)("txt46"))
                CLS_InstructoresInfo.Telefono = IIf(IsDBNull(dt.Rows(0)("txt47")), "", dt.Rows(0)("txt47"))
                CLS_InstructoresInfo.NivelAcademico = IIf(IsDBNull(dt.Rows(0)("txt48")), "", dt.Rows(0)("txt48"))

@@ -52,15 +52,15 @@ Public Class CLS_ListadoProgramacionCursosDAL
             If dtDetail IsNot Nothing AndAlso dtDetail.Rows.Count > 0 Then
                 For Each row As DataRow In dtDetail.Rows
                     Dim ObjectD As New CLS_ListadoProgramacionCursosDETInfo
-                    ' Every null detail column maps to 0 here, text and date columns included. The
-                    ' header maps null to an empty string instead.
+                    ' Null numeric and date detail columns map to 0 here; null text columns map to
+                    ' an empty string, as in the header.
                     ObjectD.ClavedeCurso = IIf(IsDBNull(row("cve233")), 0, row("cve233"))
                     ObjectD.Curso = IIf(IsDBNull(row("num248")), 0, row("num248"))
                     ObjectD.FechaInicio = IIf(IsDBNull(row("fha469")), 0, row("fha469"))
-                    ObjectD.Estatus = IIf(IsDBNull(row("txt475")), 0, row("txt475"))
-                    ObjectD.Descripcion = IIf(IsDBNull(row("txt470")), 0, row("txt470"))
+                    ObjectD.Estatus = IIf(IsDBNull(row("txt475")), "", row("txt475"))
+                    ObjectD.Descripcion = IIf(IsDBNull(row("txt470")), "", row("txt470"))
                     ObjectD.ClaveInstructor = IIf(IsDBNull(row("cve234")), 0, row("cve234"))
-                    ObjectD.Nombre = IIf(IsDBNull(row("txt471")), 0, row("txt471"))
+                    ObjectD.Nombre = IIf(IsDBNull(row("txt471")), "", row("txt471"))
                     ObjectD.FechaTermino = IIf(IsDBNull(row("fha472")), 0, row("fha472"))
                     ObjectD.DurHoras = IIf(IsDBNull(row("num249")), 0, row("num249"))
                     ObjectD.DurDias = IIf(IsDBNull(row("num250")), 0, row("num250"))
@@ -68,7 +68,7 @@ Public Class CLS_ListadoProgramacionCursosDAL
                     ObjectD.CupoMaximo = IIf(IsDBNull(row("num252")), 0, row("num252"))
                     ObjectD.CostoInstructor = IIf(IsDBNull(row("num253")), 0, row("num253"))
                     ObjectD.CostoxPersona = IIf(IsDBNull(row("num254")), 0, row("num254"))
-                    ObjectD.Lugar = IIf(IsDBNull(row("txt474")), 0, row("txt474"))
+                    ObjectD.Lugar = IIf(IsDBNull(row("txt474")), "", row("txt474"))
                     ObjectD.Gastos = IIf(IsDBNull(row("num255")), 0, row("num255"))
                     ' Rows are added in the order the query returns them. The query has no ORDER
                     ' BY.

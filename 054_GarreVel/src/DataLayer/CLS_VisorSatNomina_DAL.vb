@@ -95,7 +95,7 @@ Public Class CLS_VisorSatNomina_DAL
             ' The LEFT JOIN keeps payroll concepts that have no SAT row for the same Clave, RFC
             ' and Periodo. For those, every _SAT column is NULL and so is every _DIF, since NULL
             ' minus a number is NULL.
-            Query.AppendFormat("LEFT JOIN {0} ON {0}.{1} = {2}.{1} AND {0}.{3} = {2}.{3}  AND {0}.{4} = {2}.{4} ", BooKName, "Clave", BooKNameNomina, "RFC", "Periodo")
+            Query.AppendFormat("LEFT JOIN {0} ON {0}.{1} = {2}.{1} AND {0}.{3} = {2}.{3}  AND {0}.{4} = {2}.{4} AND {0}.NUM_DOC > 0 ", BooKName, "Clave", BooKNameNomina, "RFC", "Periodo")
             Query.AppendLine("WHERE ")
             ' Only rows with a positive NUM_DOC count as live. Rows voided by DeleteFrom carry a
             ' negative NUM_DOC and drop out here.
@@ -219,7 +219,7 @@ Public Class CLS_VisorSatNomina_DAL
 
     End Function
     ''' <summary>
-    ''' Any error is caught and Nothing is returned. Callers must handle Nothing, and also an empty
+    ''' Any error is rethrown with the method name in front. Callers must also handle an empty
     ''' table when no rule has the given Clave.
     ''' </summary>
     Public Function GetCondicion(ByVal Clave As Integer) As DataTable
@@ -234,7 +234,7 @@ Public Class CLS_VisorSatNomina_DAL
 
             Return SqlHelper.ExecuteDatatable(Query.ToString, CONFIG.SystemConnectionString)
         Catch ex As Exception
-
+            Throw New Exception(String.Format("GetCondicion:{0}", ex.Message))
         End Try
         Return Nothing
     End Function
@@ -273,7 +273,7 @@ Public Class CLS_VisorSatNomina_DAL
             RFC = Replace(RFC, "'", "''")
             Dim Sql As New StringBuilder
             Sql.AppendLine(String.Format("SELECT NUM_DOC INTO #RECIBO 
-                                FROM ReciboNomina_INV WHERE EmisorRFC = '{0}' ", RFC))
+                                FROM ReciboNomina_INV WHERE EmisorRFC = '{0}' AND Cancelado = 0 ", RFC))
             ' #COMPLEMENTO keeps the month number under the name FECHAPAGO, and the final query
             ' groups by it and returns it as the month.
             Sql.AppendLine(String.Format("SELECT C.NUM_DOC, DATEPART(MONTH,C.FECHAPAGO) [FECHAPAGO], TipoRegimen INTO #COMPLEMENTO FROM ComplementoNomina_INV C 
@@ -654,7 +654,7 @@ Public Class CLS_VisorSatNomina_DAL
         Try
             Dim Sql As String = My.Resources.DETALLE_VISOR
             Dim Res As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL
-            Dim Entity As LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_ReportInfo = Res.GetReport("IMPORTNOMINAMAX")
+            Dim Entity As LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_ReportInfo = Res.GetReport("REPDETALLEVISOR")
             Dim QuestionList As New List(Of LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo)
             ' When the lookup returns Nothing, a new entity is filled in instead.
             If Entity Is Nothing Then Entity = New LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_ReportInfo
