@@ -19,9 +19,8 @@ Module SUB_MAIN
             Dim lsUSUARIO As String
             Dim lsCLAVE As String
 
-            ' At least two arguments are read. With only one, aArrgs(1) throws into the outer
-            ' Catch.
-            If aArrgs.Length > 0 Then
+            ' At least two arguments are read. With fewer, the arguments are invalid.
+            If aArrgs.Length > 1 Then
                 lsUSUARIO = aArrgs(0)
                 lsCLAVE = aArrgs(1)
                 If aArrgs.Length > 2 Then lsINFORME = aArrgs(2)
@@ -90,7 +89,7 @@ Module SUB_MAIN
 
 
             Try
-                conn = New SqlConnection(LORVAVEX.ESPIRIT.MOD_GLOBAL.gCONFIG.SystemConnectionString)
+                conn = New SqlConnection(LORVAVEX.ESPIRIT.MOD_GLOBAL.gCONFIG.PassConnectionString)
                 conn.Open()
                 conn.Close()
             Catch ex As Exception

@@ -23,9 +23,9 @@ Module SUB_MAIN
             If Not GetConfiguracionGeneral() Then End
             ' Set after GetConfiguracionGeneral has assigned CONFIG.
             CONFIG.CLAVE_SISTEMA = "ESTUDER"
-            ' Arguments are user, password and an optional process key. A single argument makes
-            ' aArrgs(1) throw, which the outer Catch reports.
-            If aArrgs.Length > 0 Then
+            ' Arguments are user, password and an optional process key. A single argument gets
+            ' the invalid-arguments message.
+            If aArrgs.Length > 1 Then
                 Dim mmClaveUsuario As String = aArrgs(0)
                 Dim mmClavePass As String = aArrgs(1)
                 If aArrgs.Length > 2 Then

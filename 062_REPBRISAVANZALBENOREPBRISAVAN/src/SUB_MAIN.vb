@@ -83,7 +83,7 @@ Module SUB_MAIN
             End Try
 
             Try
-                lConn = New SqlConnection(gCONFIG.SystemConnectionString)
+                lConn = New SqlConnection(gCONFIG.PassConnectionString)
                 lConn.Open()
                 lConn.Close()
             Catch ex As Exception

@@ -87,7 +87,7 @@ Module SUB_MAIN
 
             'Modificado 2013.03.13
             Try
-                cncBase = New SqlConnection(LORVAVEX.ESPIRIT.MOD_GLOBAL.gCONFIG.SystemConnectionString)
+                cncBase = New SqlConnection(LORVAVEX.ESPIRIT.MOD_GLOBAL.gCONFIG.PassConnectionString)
                 cncBase.Open()
                 cncBase.Close()
             Catch excError As Exception

@@ -114,7 +114,7 @@ Module SUB_MAIN
             End Try
 
             Try
-                psqlConection = New SqlConnection(gCONFIG.SystemConnectionString)
+                psqlConection = New SqlConnection(gCONFIG.PassConnectionString)
                 psqlConection.Open()
                 psqlConection.Close()
 

@@ -23,7 +23,7 @@ Module SUB_MAIN
 
             LORVAVEX.PROCNASA.GLOBAL.CONFIG.CLAVE_SISTEMA = "ESTUDER"
             'Verificación de los datos enviados por la aplicación
-            If aArrgs.Length > 0 Then
+            If aArrgs.Length > 1 Then
 
 
                 Dim nLOGIN As String = aArrgs(0)

@@ -40,11 +40,10 @@ Module SUB_MAIN
             ' object to [GLOBAL].CONFIG. A value set earlier would be lost.
             [GLOBAL].CONFIG.CLAVE_SISTEMA = mCLAVE_SISTEMS
 
-            If aArrgs.Length > 0 Then
+            If aArrgs.Length > 1 Then
 
                 Dim mLOGIN = aArrgs(0)
-                ' Once any argument is given, both login and password are required. A lone
-                ' argument makes this index throw, and the outer Catch shows the message.
+                ' Both login and password are required; a lone argument gets the message below.
                 Dim mPASS = aArrgs(1)
 
                 If aArrgs.Length > 2 Then
