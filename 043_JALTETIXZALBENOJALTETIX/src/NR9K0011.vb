@@ -102,6 +102,9 @@ Public Class NR9K0011
                     Reporte.crvVisor.ReportSource = REP
                     ' ShowDialog blocks, so the buttons stay disabled until the viewer is closed.
                     Reporte.ShowDialog()
+                    Reporte.Dispose()
+                    REP.Close()
+                    REP.Dispose()
                 End If
             End If
 

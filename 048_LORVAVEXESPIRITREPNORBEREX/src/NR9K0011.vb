@@ -134,6 +134,9 @@ Public Class NR9K0011
 
                 crForma.crvVisor.ReportSource = crWorkBook
                 crForma.ShowDialog()
+                crForma.Dispose()
+                crWorkBook.Close()
+                crWorkBook.Dispose()
 
 
             End If

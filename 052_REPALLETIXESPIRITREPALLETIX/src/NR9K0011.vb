@@ -78,6 +78,9 @@ Public Class NR9K0011
                 ' already filled for the chosen worker.
                 vwr.crvVisor.ReportSource = cryRpt
                 vwr.ShowDialog()
+                vwr.Dispose()
+                cryRpt.Close()
+                cryRpt.Dispose()
             End If
         Catch ex As Exception
             ' Any failure while loading, logging on or filling the report ends here, and no viewer

@@ -77,6 +77,9 @@ Public Class NR9K0011
                 ' ShowDialog blocks until the viewer closes, so the buttons stay disabled for that
                 ' whole time.
                 frm.ShowDialog()
+                frm.Dispose()
+                rptDocument.Close()
+                rptDocument.Dispose()
 
             End If
 

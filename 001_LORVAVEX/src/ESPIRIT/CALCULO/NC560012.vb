@@ -339,6 +339,14 @@ Public Class NC560012
 
             libro = Nothing
         Catch ex As Exception
+            ' Excel is still hidden here, so close it without saving before reporting the error.
+            If Not app Is Nothing Then
+                Try
+                    app.DisplayAlerts = False
+                    app.Quit()
+                Catch
+                End Try
+            End If
             MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
         Finally
             If Not app Is Nothing Then

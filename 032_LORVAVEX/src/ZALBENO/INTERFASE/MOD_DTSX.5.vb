@@ -265,6 +265,10 @@ Partial Module MOD_DTSX
             Kill("C:\" & tabla & ".dtsx")
 
         Catch ex As Exception
+            Try
+                file.Close()
+            Catch
+            End Try
             MessageBox.Show("MOD_DTSX.FactoresDetalleDTSX :" & ex.Message)
         End Try
     End Sub

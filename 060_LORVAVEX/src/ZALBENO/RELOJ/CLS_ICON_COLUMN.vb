@@ -30,7 +30,7 @@ Public Class CLS_ICON_COLUMN
 
 
     Protected Overrides Sub Edit(ByVal source As System.Windows.Forms.CurrencyManager, ByVal rowNum As Integer, ByVal bounds As System.Drawing.Rectangle, ByVal readOnly1 As Boolean, ByVal instantText As String, ByVal cellIsVisible As Boolean)
-        If Me.MappingName Is "ICONO" Then
+        If String.Equals(Me.MappingName, "ICONO") Then
             Exit Sub
         End If
         MyBase.Edit(source, rowNum, bounds, readOnly1, instantText, cellIsVisible)

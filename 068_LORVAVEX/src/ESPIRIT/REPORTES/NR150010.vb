@@ -41,6 +41,7 @@ Public Class NR150010
             dtpfechaf.Focus()
         Else
             Try
+                Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
                 ' The same checked concepts give three fragments: with and without a leading AND,
                 ' and one against E.cve93.
                 querencenas = armaCadenaSQL(clbquincenas, " AND (E.CLAVE_CONCEPTO")
@@ -92,7 +93,6 @@ Public Class NR150010
                     dgDatos.DataSource = Nothing
                     btnExportar.Enabled = False
                 End If
-                Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             Catch ex As Exception
                 MessageBox.Show("btnGenerar_Click : " + ex.Message)
             Finally
@@ -371,9 +371,9 @@ Public Class NR150010
             MessageBox.Show("GetAcumuladosXConcepto_DEPTO_PUESTO : " + ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If Not cmd Is Nothing Then cmd.Dispose()
             dt.Dispose()
-            dap.Dispose()
+            If Not dap Is Nothing Then dap.Dispose()
             cn.Dispose()
         End Try
 
