@@ -45,7 +45,9 @@ Public Class PROGRAMAS_B_Tests
             Dim hoja1 = libro.AddWorksheet("Hoja1")
             For r As Integer = 0 To renglones.Length - 1
                 For c As Integer = 0 To renglones(r).Length - 1
-                    If TypeOf renglones(r)(c) Is String Then
+                    If renglones(r)(c) Is Nothing Then
+                        Continue For
+                    ElseIf TypeOf renglones(r)(c) Is String Then
                         hoja1.Cell(r + 1, c + 1).SetValue(CStr(renglones(r)(c)))
                     Else
                         hoja1.Cell(r + 1, c + 1).SetValue(CDbl(renglones(r)(c)))
@@ -342,7 +344,7 @@ Public Class PROGRAMAS_B_Tests
     ' ---------------------------------------------------------------------------------------------- ExportaHorasExtras (035)
 
     ''' <summary>Clave 01: la hoja de horas extra se valida y sus semanas quedan en el book 196 del trabajador y periodo;
-    ''' una segunda carga de la misma semana la reemplaza.</summary>
+    ''' una segunda carga de la misma semana la reemplaza; una celda vacía cuenta como 0.</summary>
     <Fact>
     Public Sub HORASEXTRAS_CargaSemanasEnElBook196()
         Dim archivo As String = Hoja(New Object() {"Clave", "Semana", "TiempoExtra", "Descansos", "Festivos", "HorasNoc"},
@@ -361,10 +363,11 @@ Public Class PROGRAMAS_B_Tests
                 Assert.Equal({"Exportación Finalizada", "Validacion OK"}, textos.Where(Function(t) Not t.StartsWith("Detalle")).Distinct().OrderBy(Function(t) t).ToArray())
                 If horas = 4.0 Then
                     File.Delete(archivo)
-                    archivo = Hoja(New Object() {"Clave", "Semana", "TiempoExtra", "Descansos", "Festivos", "HorasNoc"}, New Object() {"0001", 50.0, 5.0, 0.0, 1.0, 0.0})
+                    archivo = Hoja(New Object() {"Clave", "Semana", "TiempoExtra", "Descansos", "Festivos", "HorasNoc"}, New Object() {"0001", 50.0, 5.0, 0.0, 1.0, 0.0},
+                                   New Object() {"0001", 52.0, 2.0, Nothing, Nothing, Nothing})
                 End If
             Next
-            Assert.Equal("50:5:1,51:6:0", Valor("SELECT string_agg(d.num303 || ':' || d.num304 || ':' || d.num315, ',' ORDER BY d.num303) FROM dbENC196 e JOIN dbDET196 d ON d.NUM_DOC = e.NUM_DOC WHERE e.cve312 = '0001' AND e.cve313 = '202624'"))
+            Assert.Equal("50:5:1,51:6:0,52:2:0", Valor("SELECT string_agg(d.num303 || ':' || d.num304 || ':' || d.num315, ',' ORDER BY d.num303) FROM dbENC196 e JOIN dbDET196 d ON d.NUM_DOC = e.NUM_DOC WHERE e.cve312 = '0001' AND e.cve313 = '202624'"))
         Finally
             File.Delete(archivo)
             Valor("DELETE FROM dbDET196 WHERE NUM_DOC IN (SELECT NUM_DOC FROM dbENC196 WHERE cve312 = '0001' AND cve313 = '202624')")

@@ -340,6 +340,10 @@ Public Class RELOJ_Tests
             Assert.Equal("07:58:00", CStr(Ejecuta("SELECT hora FROM dbTBCHECA WHERE CLAVE_TRABAJADOR = '00000003' AND tipo = 1 AND CLAVE_RELOJ = '5' AND clave_empresa = '001' AND autoriza = 'LORVAVEX/I2'")))
             Assert.Equal("16:40:00", CStr(Ejecuta("SELECT hora FROM dbTBCHECA WHERE CLAVE_TRABAJADOR = '00000003' AND tipo = 2")))
             Assert.Equal(2, Cuenta("SELECT count(*) FROM dbTBCHECA WHERE CLAVE_TRABAJADOR = '00000003'"))
+            ' La fecha también puede venir como AAAA/MM/DD, la forma del ejemplo del cargador.
+            File.WriteAllLines(Path.Combine(carga, "PUNCH.DAT"), {"5|00000003|2026/01/08|07:59:30|1|0"})
+            Assert.True(CBool(procesa.Invoke(Nothing, New Object() {carga, "PUNCH.DAT", 0})))
+            Assert.Equal(3, Cuenta("SELECT count(*) FROM dbTBCHECA WHERE CLAVE_TRABAJADOR = '00000003'"))
         Finally
             BorraChecadas("00000003")
             If Directory.Exists(dir) Then Directory.Delete(dir, True)
