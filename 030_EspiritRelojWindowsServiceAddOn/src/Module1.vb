@@ -230,7 +230,8 @@ Module Module1
         Try
             Dim _CLAVE_TRABAJADOR As String = row("CLAVE_TRABAJADOR")
             Dim _CLAVE_RELOJ As String = row("CLAVE_RELOJ")
-            Dim _FECHA_TEXT As String() = {row("FECHA").Replace("/", "").Substring(0, 4), row("FECHA").Replace("/", "").Substring(4, 2), row("FECHA").Replace("/", "").Substring(6, 2), row("hora").Substring(0, 2), row("hora").Substring(3, 2)}
+            Dim _FECHA As String = row("FECHA").Replace("/", "")
+            Dim _FECHA_TEXT As String() = {_FECHA.Substring(0, 4), _FECHA.Substring(4, 2), _FECHA.Substring(6, 2), row("hora").Substring(0, 2), row("hora").Substring(3, 2)}
             ' Seconds are always set to 00, so "17:32:54" is recorded as 17:32:00.
             Dim _dt_FECHA As DateTime = DateTime.Parse($"{_FECHA_TEXT(0)}-{_FECHA_TEXT(1)}-{_FECHA_TEXT(2)} {_FECHA_TEXT(3)}:{_FECHA_TEXT(4)}:00")
             Dim _TIPO As String = row("tipo")
