@@ -72,7 +72,7 @@ Public Class ImportacionM
                         End If
 
 
-                        If BitacoraINFO.Estatus.Equals("OK") OrElse BitacoraINFO.Estatus.Equals("En proceso") Then
+                        If BitacoraINFO.Estatus.Equals("OK") OrElse (BitacoraINFO.Estatus.Equals("En proceso") AndAlso BitacoraINFO.Origen.Equals("XML")) Then
                             Dim MES As Integer = 0
                             If Not BitacoraINFO.Origen.Equals("XML") Then
                                 ' When the configured year is earlier than the logged year, the
@@ -168,6 +168,7 @@ Public Class ImportacionM
 
                 If ConfigNorberiaInfo.Origin.Equals("XML") AndAlso Directory.GetDirectories(DirectoryPath).Count = 0 AndAlso Directory.GetFiles(DirectoryPath).Length = 0 Then
                     CanceThread()
+                    Exit Sub
                 End If
 
                 If BitacoraBAL.GetBitacoraCI() = True Then
@@ -313,7 +314,7 @@ Public Class ImportacionM
             Dim num As Integer = 1
 
             Dim Directorio As String = Path.Combine(ConfigNorberiaInfo.OutputPath, keyDirectorio)
-            If fileInfos.Length > 0 AndAlso Not Directory.Exists(Directorio) Then
+            If fileInfos.Length > 0 Then
                 Directory.CreateDirectory(Directorio)
                 Directory.CreateDirectory(Path.Combine(Directorio, 1))
                 Directorio = Path.Combine(Directorio, num)
@@ -323,10 +324,11 @@ Public Class ImportacionM
                 ' Files are moved, not copied, so the input folder is emptied as batches are
                 ' built.
                 File.Move(fileInfos(i).FullName, Path.Combine(Directorio, fileInfos(i).Name))
-                ' A new batch folder is opened after every 2000th file: at i = 1999, (i + 1) Mod
-                ' 2000 = 0, so file 2001 goes to folder 2. 4500 files give folders 1, 2 and 3 with
-                ' 2000, 2000 and 500 files; exactly 4000 files also create an empty folder 3.
-                If i > 0 AndAlso (i + 1) Mod 2000 = 0 Then
+                ' A new batch folder is opened after every 2000th file that is not the last one:
+                ' at i = 1999, (i + 1) Mod 2000 = 0, so file 2001 goes to folder 2. 4500 files give
+                ' folders 1, 2 and 3 with 2000, 2000 and 500 files; exactly 4000 files give only
+                ' folders 1 and 2.
+                If i > 0 AndAlso (i + 1) Mod 2000 = 0 AndAlso i < fileInfos.Count - 1 Then
                     num += 1
                     Directory.CreateDirectory(Path.Combine(Path.Combine(ConfigNorberiaInfo.OutputPath, keyDirectorio), num))
                     Directorio = Path.Combine(Path.Combine(ConfigNorberiaInfo.OutputPath, keyDirectorio), num)
