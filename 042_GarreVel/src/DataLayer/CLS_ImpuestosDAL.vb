@@ -79,6 +79,7 @@ Public Class CLS_ImpuestosDAL
             Return impuesto
         Catch ex As Exception
             MessageBox.Show("CLS_IMPUESTOS.CalculoImpuestoSegunTabla : " & ex.Message)
+            Throw
         End Try
     End Function
     ''' <summary>
