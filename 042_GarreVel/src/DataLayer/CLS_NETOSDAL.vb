@@ -108,12 +108,13 @@ Public Class CLS_NETOSDAL
             GetAjusteAnual = dt
         Catch ex As Exception
             MessageBox.Show("GetAjusteAnual : " & ex.Message)
+            Throw
         Finally
-            cnx.Close()
-            comand.Dispose()
+            If cnx IsNot Nothing Then cnx.Close()
+            If comand IsNot Nothing Then comand.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cnx.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cnx IsNot Nothing Then cnx.Dispose()
         End Try
     End Function
 
