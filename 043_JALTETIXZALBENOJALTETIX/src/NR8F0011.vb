@@ -18,10 +18,10 @@ Public Class NR8F0011
                 btnAceptar.Enabled = False
                 btnCancelar.Enabled = False
                 Cursor.Current = Cursors.WaitCursor
-                Dim objRPT As New NR8F0010_R
+                Using objRPT As New NR8F0010_R
 
                 '** Crear instancia de clase para visualizar el reporte
-                Dim objVisor As New CR_VISOR
+                Using objVisor As New CR_VISOR
                 ' The viewer's logon is applied to the report before any parameter or source is
                 ' set on it.
                 objVisor.ReporteLogon(objRPT)   '** Aplicamos uso y seguridad en reportes
@@ -38,6 +38,9 @@ Public Class NR8F0011
                 '** Enviar instuycción para visor de reportes
                 objVisor.crvVisor.ReportSource = objRPT
                 objVisor.ShowDialog()
+                objRPT.Close()
+                End Using
+                End Using
             End If
 
         Catch ex As Exception
