@@ -73,6 +73,9 @@ Public Class NR8M0010
             v_.crvVisor.ReportSource = rd_LIST_EMPLEADOS
 
             v_.ShowDialog()
+            v_.Dispose()
+            rd_LIST_EMPLEADOS.Close()
+            rd_LIST_EMPLEADOS.Dispose()
 
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click : " & ex.Message)
