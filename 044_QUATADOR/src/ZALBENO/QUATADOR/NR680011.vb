@@ -13,6 +13,8 @@ Public Class NR680011
 
     Private Sub btnAceptar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
         Dim tmpSQL As String = ""
+        Dim rptReporte As NR680011_R = Nothing
+        Dim oCRVisor As CR_VISOR = Nothing
 
         Try
 
@@ -25,10 +27,10 @@ Public Class NR680011
                 Cursor.Current = Cursors.WaitCursor
 
                 'Creamos la instancia de la clase del reporte
-                Dim rptReporte As New NR680011_R
+                rptReporte = New NR680011_R
 
                 'Creamos la instancia del visor de reportes
-                Dim oCRVisor As New CR_VISOR
+                oCRVisor = New CR_VISOR
                 oCRVisor.ReporteLogon(rptReporte)
 
                 'Checamos si pasamos parámetros al reporte
@@ -71,6 +73,12 @@ Public Class NR680011
             Cursor.Current = Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
+
+            If oCRVisor IsNot Nothing Then oCRVisor.Dispose()
+            If rptReporte IsNot Nothing Then
+                rptReporte.Close()
+                rptReporte.Dispose()
+            End If
 
         End Try
 
