@@ -47,7 +47,7 @@ Public Class xINC100010
     End Sub
     Private Sub ComboBoxEditOrigin_SelectedValueChanged(sender As Object, e As EventArgs) Handles ComboBoxEditOrigin.SelectedValueChanged
         Try
-            Dim Tipo As String = DirectCast(sender, ComboBoxEdit).SelectedText
+            Dim Tipo As String = DirectCast(sender, ComboBoxEdit).Text
             CheckEditProcessAutomatic.Enabled = True
             If Tipo.Equals("XML") Then
                 ButtonEditIdProyect.Enabled = False
@@ -89,11 +89,12 @@ Public Class xINC100010
         Try
             Dim btnE As DevExpress.XtraEditors.ButtonEdit = CType(sender, DevExpress.XtraEditors.ButtonEdit)
 
-            Dim FileFolder As New FolderBrowserDialog
+            Using FileFolder As New FolderBrowserDialog
 
-            If FileFolder.ShowDialog = DialogResult.OK Then
-                btnE.Text = FileFolder.SelectedPath
-            End If
+                If FileFolder.ShowDialog = DialogResult.OK Then
+                    btnE.Text = FileFolder.SelectedPath
+                End If
+            End Using
 
         Catch ex As Exception
             MessageBox.Show(String.Format("ButtonEditIn_ButtonClick:{0}", ex.Message))
@@ -104,11 +105,12 @@ Public Class xINC100010
         Try
             Dim btnE As DevExpress.XtraEditors.ButtonEdit = CType(sender, DevExpress.XtraEditors.ButtonEdit)
 
-            Dim FileFolder As New FolderBrowserDialog
+            Using FileFolder As New FolderBrowserDialog
 
-            If FileFolder.ShowDialog = DialogResult.OK Then
-                btnE.Text = FileFolder.SelectedPath
-            End If
+                If FileFolder.ShowDialog = DialogResult.OK Then
+                    btnE.Text = FileFolder.SelectedPath
+                End If
+            End Using
         Catch ex As Exception
             MessageBox.Show(String.Format("ButtonEditOut_ButtonClick:{0}", ex.Message))
         End Try
@@ -118,10 +120,11 @@ Public Class xINC100010
         Try
             Dim btnE As DevExpress.XtraEditors.ButtonEdit
             btnE = CType(sender, DevExpress.XtraEditors.ButtonEdit)
-            Dim FileFolder As New FolderBrowserDialog
-            If FileFolder.ShowDialog = DialogResult.OK Then
-                btnE.Text = FileFolder.SelectedPath
-            End If
+            Using FileFolder As New FolderBrowserDialog
+                If FileFolder.ShowDialog = DialogResult.OK Then
+                    btnE.Text = FileFolder.SelectedPath
+                End If
+            End Using
 
         Catch ex As Exception
             MessageBox.Show(String.Format("ButtonEditPathComprobante_ButtonClick:{0}", ex.Message))
@@ -276,13 +279,13 @@ Public Class xINC100010
                 EnableCtlAutomatic()
 
             Else
-                ButtonEditIdProyect.Text = "Debe de ingresa un proyecto"
+                ButtonEditIdProyect.Text = "Ingrese un proyecto"
                 RadioGroupTypeImport.SelectedIndex = 0
                 CheckEditMove.Checked = True
                 CheckEditProcessAutomatic.Checked = False
                 CheckEditProcessAutomatic.Enabled = False
-                RadioGroupMonth.SelectedIndex = 1 'Mes actual
                 ComboBoxEditYear.EditValue = Now.Year
+                RadioGroupMonth.SelectedIndex = 1 'Mes actual
                 ButtonEditPathComprobante.Text = PathFile
             End If
 
@@ -406,7 +409,7 @@ Public Class xINC100010
                 ComboBoxEditYear.Properties.Items.Add(Now.Year - i)
             Next
         Catch ex As Exception
-            MessageBox.Show("ListYear:{0}", ex.Message)
+            MessageBox.Show(String.Format("ListYear:{0}", ex.Message))
         End Try
     End Sub
 
