@@ -30,7 +30,7 @@ Public Class xINC100011
     ''' </summary>
     Private Sub ComboBoxEditOrigin_SelectedValueChanged(sender As Object, e As EventArgs) Handles ComboBoxEditOrigin.SelectedValueChanged
         Try
-            If DirectCast(sender, DevExpress.XtraEditors.ComboBoxEdit).SelectedText.Equals("XML") Then
+            If DirectCast(sender, DevExpress.XtraEditors.ComboBoxEdit).Text.Equals("XML") Then
                 TextEditProyect.Enabled = False
 
                 ButtonEditIn.Enabled = True
