@@ -305,7 +305,7 @@ Public Class xINC120010
                     Else
                         Bitacora.TipoImportacion = "CO"
                     End If
-                    Bitacora.Anio = YearCF
+                    Bitacora.Anio = monthCf("Anio")
                     Bitacora.Meses = monthCf("Mes")
                     If ConfigNorberiaInfo.Origin.Equals("XML") Then
                         Bitacora.Progreso = 100
@@ -334,7 +334,7 @@ Public Class xINC120010
             Next
 
         Catch ex As Exception
-            MessageBox.Show("ListYear:{0}", ex.Message)
+            MessageBox.Show(String.Format("ListYear:{0}", ex.Message))
         End Try
     End Sub
     Private Sub CallBack_GralCallBack(sender As Object, e As BackgroundTask.CLS_BackgroundResponse)
