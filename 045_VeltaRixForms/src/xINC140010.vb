@@ -132,7 +132,6 @@ Public Class xINC140010
                     SplashI.Hide()
 
                 Case "OPENSPLASPROSS"
-                    MessageBox.Show(String.Format("{0}", e.Response.MssgError))
                     Splash.SetProgressValue(0)
                     Splash.Show("Procesando", "Cargando...")
                 Case "COUNTTOTAL"
