@@ -86,8 +86,9 @@ Public Class xINC190010
             Dim EntEmp As EntityObjects.CLS_DatosEmpresasInfo = EmpresaBall.GetEntity(EMP)
             ' The RFC and year are read on the UI thread before the thread starts, so the
             ' background work touches no control.
+            Dim YearNum As Integer = CInt(Year)
             CallBack.RunMethod(New System.Threading.Thread(Sub()
-                                                               P.LoadDetalleVisorNomina(EntEmp.RFC, CInt(Year))
+                                                               P.LoadDetalleVisorNomina(EntEmp.RFC, YearNum)
                                                            End Sub))
         Catch ex As Exception
             MessageBox.Show(ex.Message)
