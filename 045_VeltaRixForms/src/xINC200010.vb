@@ -57,8 +57,8 @@ Public Class xINC200010
                 End If
             Next
 
-            ' Setting the index can raise SelectedIndexChanged and run Filter, which binds DataTa
-            ' directly. GetData binds the sorted view after this call, so LoadTitle must stay
+            ' Setting the index can raise SelectedIndexChanged and run Filter, which binds a sorted
+            ' view of DataTa. GetData binds the sorted view after this call, so LoadTitle must stay
             ' before that binding.
             ComboBoxEdit3.SelectedIndex = 0
         Catch ex As Exception
@@ -69,7 +69,7 @@ Public Class xINC200010
     Public Sub Filter()
         Try
             If Me.ComboBoxEdit3.SelectedIndex <> 0 Then
-                Dim RowsSel As DataRow() = Me.DataTa.Select(String.Format("{0}='{1}'", "Concepto", Me.ComboBoxEdit3.Text))
+                Dim RowsSel As DataRow() = Me.DataTa.Select(String.Format("{0}='{1}'", "Concepto", Me.ComboBoxEdit3.Text.Replace("'", "''")))
                 ' Choosing a group shows the rows whose Dependencia equals the group's Clave. If
                 ' the group has no such rows, the group row itself is shown. Both results are
                 ' copies, not the sorted view.
@@ -80,7 +80,7 @@ Public Class xINC200010
                     Me.GridControl1.DataSource = RowsSel.CopyToDataTable
                 End If
             Else
-                Me.GridControl1.DataSource = Me.DataTa
+                Me.GridControl1.DataSource = New DataView(Me.DataTa, "", "CLAVE ASC", DataViewRowState.CurrentRows)
                 Me.GridViewAnual.BestFitColumns()
                 Me.GridViewMensual.BestFitColumns()
 
@@ -149,7 +149,7 @@ Public Class xINC200010
             xINC240010.Clave = CStr(RowVisor("Clave"))
             xINC240010.ShowDialog()
         Catch ex As Exception
-
+            MessageBox.Show(String.Format("{0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
