@@ -100,9 +100,9 @@ Public Class xINC210010
         Dim Estructura As String = String.Empty
         Dim year As Integer
 
-        ' CInt throws on any non-numeric text, including the placeholder added when a company has
-        ' no import years.
-        year = CInt(ComboBoxEditYear.Text)
+        ' Non-numeric text, including the placeholder added when a company has no import years,
+        ' ends the action here.
+        If Not Integer.TryParse(ComboBoxEditYear.Text, year) Then Return
         ' The company key is the text before the first hyphen, so this relies on the "key - name"
         ' format built in LoadEmpresas.
         Dim Empresariales As String = ComboBoxEditBusiness.Text.Split("-"c)(0).Trim
