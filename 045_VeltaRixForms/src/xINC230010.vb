@@ -52,7 +52,11 @@ Public Class xINC230010
             CallBack.RunMethod(New System.Threading.Thread(Sub() RegimenDeduPercBAL.GetValidaXML(CallBack, EmpresaInfo.RFC, intYear)))
 
         Catch ex As Exception
-
+            MessageBox.Show(
+                $"GetData:{ex.Message}",
+                "Información",
+                MessageBoxButtons.OK,
+                MessageBoxIcon.Error)
         End Try
     End Sub
 
