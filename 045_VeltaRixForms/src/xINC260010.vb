@@ -36,7 +36,8 @@ Public Class xINC260010
             Dim mDTTrab As DataTable = AcumMensualBAL.GetNumTrab(m_BusinessActive, Anio)
             CallBack.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "LOADTRAB", .TableValue = mDTTrab})
         Catch ex As Exception
-
+            CallBack.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "LOADTRAB", .TableValue = New DataTable()})
+            CallBack.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "ERROR", .MssgDet = ex.Message})
         End Try
 
     End Sub
@@ -181,9 +182,10 @@ Public Class xINC260010
             ' Before any query, or after a company or year change, the grid has no source and
             ' DataAcum receives Nothing.
             Dim dtAcum As DataTable = CType(GridControl1.DataSource, DataTable)
-            Dim frm As New xINC140010()
-            frm.DataAcum = dtAcum
-            frm.ShowDialog()
+            Using frm As New xINC140010()
+                frm.DataAcum = dtAcum
+                frm.ShowDialog()
+            End Using
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
@@ -217,11 +219,11 @@ Public Class xINC260010
     End Sub
 
     Private Sub ComboBoxEditBusiness_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBoxEditBusiness.SelectedIndexChanged
-        ChangeBusiness()
         ' This refills the years for the new company and selects the first one. That can raise
         ' SelectedValueChanged and reload the workers for that year. The ChangeBusiness call just
-        ' before it still used the year text that was showing.
+        ' after it uses the year that is now selected.
         GetYearsOfProyect()
+        ChangeBusiness()
     End Sub
 
     Private Sub ComboBoxEditYear_SelectedValueChanged(sender As Object, e As EventArgs) Handles ComboBoxEditYear.SelectedValueChanged
