@@ -35,6 +35,8 @@ Public Class xINC300010
     Private IdBitacora As Integer = -1
     Private EstatusBitacora As String = String.Empty
 
+    Private TimerIntervalNormal As Integer = 0
+
     Private BitacoraINFO As CLS_BitacoraImportacion_INFO
     Private BitacoraBAL As CLS_BitacoraImportacion_BAL
 
@@ -203,17 +205,17 @@ Public Class xINC300010
 
 
                                 Dim TimeInterval As TimeSpan
-                                ' Now minus the next midnight is negative. Its Hours part, taken
-                                ' as an absolute value, is the whole hours left in the day. At
-                                ' 21:30 the span is -2:30, so Hours is -2 and the interval is 2 *
-                                ' 3,600,000 = 7,200,000 ms.
+                                ' Now minus the next midnight is negative. Its total
+                                ' milliseconds, taken as an absolute value, is the time left in
+                                ' the day. At 21:30 the span is -2:30, so the interval is
+                                ' 9,000,000 ms.
                                 TimeInterval = Now.Subtract(Now.Date().AddDays(1))
                                 ' The month just advanced from is the current month, and it was
                                 ' already imported today. So the run is cancelled and the timer
                                 ' waits until about midnight.
                                 If (BitacoraINFO.Anio = Now.Year AndAlso OldMes = Now.Month) AndAlso BitacoraINFO.DiaImportMesActual > 0 AndAlso BitacoraINFO.DiaImportMesActual = Now.Day Then
 
-                                    TimerProcess.Interval = Math.Abs(TimeInterval.Hours) * 60 * 60 * 1000
+                                    TimerProcess.Interval = CInt(Math.Ceiling(Math.Abs(TimeInterval.TotalMilliseconds)))
                                     CanceThread()
 
                                 End If
@@ -269,6 +271,9 @@ Public Class xINC300010
 
     Sub InitData()
         Try
+
+            EstatusBitacora = String.Empty
+            IdBitacora = -1
 
             VerifyBitacora()
 
@@ -441,7 +446,11 @@ Public Class xINC300010
                 BitacoraINFO.Id = IdBitacora
                 BitacoraINFO.Estatus = "Proceso cancelado por el usuario"
                 BitacoraBAL.Save(BitacoraINFO)
-                GridControlImportAutomatic.DataSource = BitacoraBAL.GetBitacoraAll()
+                If GridControlImportAutomatic.InvokeRequired Then
+                    GridControlImportAutomatic.BeginInvoke(New Action(Sub() GridControlImportAutomatic.DataSource = BitacoraBAL.GetBitacoraAll()))
+                Else
+                    GridControlImportAutomatic.DataSource = BitacoraBAL.GetBitacoraAll()
+                End If
 
             End If
         End If
@@ -549,6 +558,7 @@ Public Class xINC300010
         If bEnableEvents Then
 
             bEnableEvents = False
+            TimerIntervalNormal = TimerProcess.Interval
             Dim IsValidation As Boolean = False
             Me.Cursor = Cursors.WaitCursor
             Me.SetProgramMessage("Obteniendo informacion inicial...")
@@ -653,6 +663,9 @@ Public Class xINC300010
     ''' one month's run after another.
     ''' </summary>
     Private Sub TimerProcess_Tick(sender As Object, e As EventArgs) Handles TimerProcess.Tick
+        If TimerIntervalNormal > 0 AndAlso TimerProcess.Interval <> TimerIntervalNormal Then
+            TimerProcess.Interval = TimerIntervalNormal
+        End If
         If Processing Then
 
             ProcessInit()
