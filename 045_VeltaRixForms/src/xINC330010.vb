@@ -131,7 +131,7 @@ Public Class xINC330010
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show("Cargar: " & ex.Message)
         End Try
     End Sub
 
