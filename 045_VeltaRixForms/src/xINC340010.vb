@@ -81,7 +81,7 @@ Public Class xINC340010
             CallBack.RunMethod(New System.Threading.Thread(Sub() ReciboBAL.GetRecibosDuplicados(Ejercicio, EmpresaEntity.RFC, IsCancelled)))
 
         Catch ex As Exception
-            Throw ex
+            MessageBox.Show(String.Format("{0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -129,7 +129,7 @@ Public Class xINC340010
                         Dim Path As String
                         Dim RecibosSelect As DataTable
 
-                        Dim FolderBrowserDialog1 As New FolderBrowserDialog
+                        Using FolderBrowserDialog1 As New FolderBrowserDialog
                         ' Show the FolderBrowserDialog.
                         FolderBrowserDialog1.ShowDialog()
 
@@ -162,6 +162,7 @@ Public Class xINC340010
                         ' exported. Finally runs as soon as the thread is started, not when the
                         ' export ends.
                         CallBack.RunMethod(New System.Threading.Thread(Sub() Me.Descargar(Uuids, Origen, Path, RecibosSelect)))
+                        End Using
 
                     End If
                 End If
@@ -199,7 +200,7 @@ Public Class xINC340010
                 Uuids += String.Format("'{0}'", item("UUID"))
                 If contador = 2000 Then
                     DescargarXML(Uuids, m_Origen, Path, Repeticiones, RecibosSelect.Rows.Count)
-                    Repeticiones = 1
+                    Repeticiones += 1
                     contador = 0
                     Uuids = String.Empty
                 End If
