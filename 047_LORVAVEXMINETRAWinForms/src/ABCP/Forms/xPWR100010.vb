@@ -40,6 +40,7 @@ Public Class xPWR100010
     End Sub
 
     Private Sub FlagsGridView_FocusedRowChanged(sender As Object, e As DevExpress.XtraGrid.Views.Base.FocusedRowChangedEventArgs) Handles FlagsGridView.FocusedRowChanged
+        Dim xOwnsGuard = Me.bEnableEvents
         Try
             ' GetFocusedRow yields Nothing when the grid is empty or nothing is focused, which
             ' clears the header labels.
@@ -57,9 +58,11 @@ Public Class xPWR100010
         Catch ex As Exception
             MessageBox.Show(ex.Message)
         Finally
-            Me.SetProgramMessage("")
-            Me.Cursor = Cursors.Default
-            Me.bEnableEvents = True
+            If xOwnsGuard Then
+                Me.SetProgramMessage("")
+                Me.Cursor = Cursors.Default
+                Me.bEnableEvents = True
+            End If
         End Try
     End Sub
 
