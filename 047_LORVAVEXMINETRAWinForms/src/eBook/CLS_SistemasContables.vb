@@ -95,8 +95,8 @@ Public Class CLS_SistemasContables
                 End With
 
                 SplashScreenManager.SetWaitFormDescription("Publicando Balanza Comprobación...")
-                ' CreateNewRpt returns Nothing when it fails. It reports the error itself instead
-                ' of throwing, so this method keeps going with that Nothing path.
+                ' CreateNewRpt returns Nothing only for an empty path. Other errors are shown by
+                ' it and rethrown, and the Catch below handles them.
                 Dim NewFilePath As String = CreateNewRpt(RPTFilePath, ReportParameters, RptInfo.StoredProcedure)
                 ' StoredProcedure must be at least 8 characters long, or Substring(8) throws. The
                 ' attachment name matches the file name that CreateNewRpt saves. For example, a
@@ -655,16 +655,17 @@ Public Class CLS_SistemasContables
     ''' Loads the template at FilePath, points every table of the report and its subreports at the
     ''' configured server and database, and saves the result as RPT\&lt;Stp_name without its first 8
     ''' characters&gt;.rpt under the program folder. Returns that path, or Nothing after showing a
-    ''' message.
+    ''' message when FilePath is empty. Any other error is shown and then rethrown.
     ''' </summary>
     Public Function CreateNewRpt(FilePath As String, ReportParameters As Hashtable, Stp_name As String) As String
-        ' Nothing is the result whenever FilePath is empty or any step below throws.
+        ' Nothing is the result when FilePath is empty. Errors below are shown and rethrown.
         CreateNewRpt = Nothing
+        Dim CR_rptNew As CrystalDecisions.CrystalReports.Engine.ReportDocument = Nothing
 
         Try
             ' A null, empty or all-blank path is rejected with a message and no exception.
             If Not FilePath Is Nothing AndAlso FilePath.Trim <> "" Then
-                Dim CR_rptNew As New CrystalDecisions.CrystalReports.Engine.ReportDocument
+                CR_rptNew = New CrystalDecisions.CrystalReports.Engine.ReportDocument
 
                 ' The template is opened through a temporary copy, and SaveAs below writes to a
                 ' different path.
@@ -737,8 +738,14 @@ Public Class CLS_SistemasContables
                 MessageBox.Show("LoadRPT: No recibí los parámetros completos.")
             End If
         Catch ex As Exception
-            ' Errors are shown and not rethrown, so callers must handle a Nothing result.
+            ' Errors are shown and then rethrown, so callers receive the original exception.
             MessageBox.Show($"ModFunciones.LoadRPT: {ex.Message}")
+            Throw
+        Finally
+            If CR_rptNew IsNot Nothing Then
+                CR_rptNew.Close()
+                CR_rptNew.Dispose()
+            End If
         End Try
     End Function
 End Class
