@@ -20,7 +20,10 @@ Public Class xEBC210012
         If OpcionesComboBoxEdit.SelectedIndex = 2 Then
             ' A range needs Dato strictly below Valor: 5 and 10 pass, while 10 and 10 are
             ' rejected.
-            If Double.Parse(Dato1TextEdit.Text) >= Double.Parse(Dato2TextEdit.Text) Then
+            Dim d1, d2 As Double
+            If Not Double.TryParse(Dato1TextEdit.Text, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, d1) _
+                OrElse Not Double.TryParse(Dato2TextEdit.Text, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, d2) _
+                OrElse d1 >= d2 Then
                 MessageBox.Show("El campo Dato debe ser menor al campo Valor", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Sub
             End If
