@@ -327,6 +327,7 @@ Public Class xEBC360011
         Catch ex As Exception
             MessageBox.Show("Error en la función btnArbol_Click(" & ex.TargetSite.Name & "): " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
+            xForm.Dispose()
             Cursor = Cursors.Default
         End Try
     End Sub
