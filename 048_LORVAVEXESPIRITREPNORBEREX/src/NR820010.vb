@@ -27,6 +27,7 @@ Partial Public Class NR820010
                 Dim mRep As New LORVAVEX.NR820010_R
 
                 Dim mVisor As New CR_VISOR
+                Try
                 mVisor.ReporteLogon(mRep)
 
                 ' The prefilter formula is extended with " AND ..." clauses, so it must be a
@@ -64,6 +65,11 @@ Partial Public Class NR820010
                 mVisor.crvVisor.ReportSource = mRep
 
                 mVisor.ShowDialog()
+                Finally
+                    mVisor.Dispose()
+                    mRep.Close()
+                    mRep.Dispose()
+                End Try
             End If
 
         Catch ex As Exception
