@@ -12,6 +12,8 @@ Public Class NR9K0011
     Dim row As DataRow
 
     Private Sub btnAceptar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
+        Dim crWorkBook As CrystalDecisions.CrystalReports.Engine.ReportDocument = Nothing
+        Dim crForma As CR_VISOR = Nothing
         Try
             If ValidaEmpleado() Then
                 ' Both buttons are disabled while the report loads; the Finally block re-enables
@@ -21,7 +23,6 @@ Public Class NR9K0011
                 Cursor.Current = Cursors.WaitCursor
 
                 Dim ruta As String
-                Dim crWorkBook As CrystalDecisions.CrystalReports.Engine.ReportDocument
 
                 ' Report files are read from a "reportes" folder beside the executable, and each
                 ' file name below must match exactly, including the double space in the vacation
@@ -125,7 +126,7 @@ Public Class NR9K0011
                 End Select
 
 
-                Dim crForma As New CR_VISOR
+                crForma = New CR_VISOR
                 crForma.ReporteLogon(crWorkBook)
 
                 ' The parameter gets the same trimmed key that ValidaEmpleado just checked.
@@ -134,9 +135,6 @@ Public Class NR9K0011
 
                 crForma.crvVisor.ReportSource = crWorkBook
                 crForma.ShowDialog()
-                crForma.Dispose()
-                crWorkBook.Close()
-                crWorkBook.Dispose()
 
 
             End If
@@ -146,6 +144,11 @@ Public Class NR9K0011
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click : " & ex.Message)
         Finally
+            If crForma IsNot Nothing Then crForma.Dispose()
+            If crWorkBook IsNot Nothing Then
+                crWorkBook.Close()
+                crWorkBook.Dispose()
+            End If
             Cursor.Current = Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
