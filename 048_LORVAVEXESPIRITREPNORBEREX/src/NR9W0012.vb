@@ -160,7 +160,7 @@ Public Class NR9W0012
     ''' <summary>
     ''' Allowed digits depend only on how many characters are already typed, not on the caret
     ''' position. The first must be 1 or 2, then 9 after "1" or 0 after "2", then 7-9 after "19" or
-    ''' 0-1 after "20", then any digit. Typed years therefore run from 1970 to 2019, and once four
+    ''' any digit after "20", then any digit. Typed years therefore run from 1970 to 2099, and once four
     ''' characters are present only backspace gets through.
     ''' </summary>
     Private Sub txtAnio_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtAnio.KeyPress
@@ -180,7 +180,7 @@ Public Class NR9W0012
                 If txtAnio.Text = "19" Then
                     ano = "789"
                 ElseIf txtAnio.Text.Length = 2 And txtAnio.Text = "20" Then
-                    ano = "10"
+                    ano = "1234567890"
                 End If
             Case 3
                 ano = "1234567890"
@@ -458,6 +458,13 @@ Public Class NR9W0012
             End With
         Catch ex As Exception
             MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
+            If Hoja IsNot Nothing Then
+                Try
+                    Hoja.DisplayAlerts = False
+                    Hoja.Quit()
+                Catch
+                End Try
+            End If
         Finally
             If Hoja IsNot Nothing Then
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(Hoja)
@@ -562,12 +569,13 @@ Public Class NR9W0012
             Return dtDataTable
         Catch ex As Exception
             MessageBox.Show("GetAcumuladosXConcepto : " & ex.Message)
+            Return New DataTable
         Finally
-            cnConnection.Close()
-            cmdCommand.Dispose()
+            If cnConnection IsNot Nothing Then cnConnection.Close()
+            If cmdCommand IsNot Nothing Then cmdCommand.Dispose()
             dtDataTable.Dispose()
-            daDataAdapter.Dispose()
-            cnConnection.Dispose()
+            If daDataAdapter IsNot Nothing Then daDataAdapter.Dispose()
+            If cnConnection IsNot Nothing Then cnConnection.Dispose()
         End Try
     End Function
 
@@ -597,12 +605,13 @@ Public Class NR9W0012
             Return dtDataTable
         Catch ex As Exception
             MessageBox.Show("GetAcumuladosXMesBimAnio : " & ex.Message)
+            Return New DataTable
         Finally
-            cnConnection.Close()
-            cmdCommand.Dispose()
+            If cnConnection IsNot Nothing Then cnConnection.Close()
+            If cmdCommand IsNot Nothing Then cmdCommand.Dispose()
             dtDataTable.Dispose()
-            daDataAdapter.Dispose()
-            cnConnection.Dispose()
+            If daDataAdapter IsNot Nothing Then daDataAdapter.Dispose()
+            If cnConnection IsNot Nothing Then cnConnection.Dispose()
         End Try
     End Function
 
