@@ -4,6 +4,8 @@
 ''' </summary>
 Public Class INTDAT
 
+    Private HuboError As Boolean
+
     ''' <summary>
     ''' Picks the input file. A chosen path locks the text box and enables the import button. Cancel
     ''' disables the import button but leaves the text box as it was.
@@ -241,6 +243,7 @@ Public Class INTDAT
         ' file order.
         Dim I As Integer
         I = 0
+        HuboError = False
 
         Try
 
@@ -532,9 +535,10 @@ Public Class INTDAT
         Catch ex As Exception
             sr.Close()
             MessageBox.Show("Leer : " + ex.Message)
+            HuboError = True
 
         Finally
-            MessageBox.Show("Interfase Realizada Satisfactoriamente")
+            If Not HuboError Then MessageBox.Show("Interfase Realizada Satisfactoriamente")
             sr.Close()
 
         End Try
@@ -626,10 +630,11 @@ Public Class INTDAT
         Catch ex As Exception
             ' The error is shown and not rethrown, so Leer goes on with the next line.
             MessageBox.Show("InsertaSQL : " + ex.Message)
+            HuboError = True
         Finally
-            conn.Close()
-            comm.Dispose()
-            conn.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If comm IsNot Nothing Then comm.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
 
     End Sub
@@ -719,10 +724,11 @@ Public Class INTDAT
 
         Catch ex As Exception
             MessageBox.Show("InsertaSQL_B : " + ex.Message)
+            HuboError = True
         Finally
-            conn.Close()
-            comm.Dispose()
-            conn.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If comm IsNot Nothing Then comm.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
 
     End Sub
@@ -752,9 +758,9 @@ Public Class INTDAT
         Catch ex As Exception
             MessageBox.Show("LimpiaTablasSQL : " + ex.Message)
         Finally
-            conn.Close()
-            comm.Dispose()
-            conn.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If comm IsNot Nothing Then comm.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
 
     End Sub
@@ -849,10 +855,11 @@ Public Class INTDAT
 
         Catch ex As Exception
             MessageBox.Show("InsertaSQL_C : " + ex.Message)
+            HuboError = True
         Finally
-            conn.Close()
-            comm.Dispose()
-            conn.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If comm IsNot Nothing Then comm.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
 
     End Sub
@@ -903,10 +910,11 @@ Public Class INTDAT
 
         Catch ex As Exception
             MessageBox.Show("InsertaSQL_L : " + ex.Message)
+            HuboError = True
         Finally
-            conn.Close()
-            comm.Dispose()
-            conn.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If comm IsNot Nothing Then comm.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
 
     End Sub
@@ -943,10 +951,11 @@ Public Class INTDAT
 
         Catch ex As Exception
             MessageBox.Show("InsertaSQL_CHECKING : " + ex.Message)
+            HuboError = True
         Finally
-            conn.Close()
-            comm.Dispose()
-            conn.Dispose()
+            If conn IsNot Nothing Then conn.Close()
+            If comm IsNot Nothing Then comm.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Sub
     ''' <summary>
