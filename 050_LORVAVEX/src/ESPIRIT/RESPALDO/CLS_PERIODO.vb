@@ -283,9 +283,13 @@ Public Class CLS_PERIODO
                 "dbo.dbDET46.num48 AS dias, dbo.dbDET46.fha538 AS fecha_corte_i, dbo.dbDET46.fha539 AS fecha_corte_f " & _
                 "FROM dbo.dbENC46 INNER JOIN dbo.dbDET46 " & _
                 "ON dbo.dbENC46.NUM_DOC = dbo.dbDET46.NUM_DOC AND dbo.dbENC46.txt61 = dbo.dbDET46.cve64 " & _
-                "WHERE(dbo.dbENC46.NUM_DOC > 0) "
+                "WHERE(dbo.dbENC46.NUM_DOC > 0) AND (dbo.dbENC46.cve63=@TIPO_NOMINA) "
 
-            Dim dt_ As DataTable = SqlHelper.ExecuteDatatable(sql_, gCONFIG.CONN_STRING_BOOK)
+            Dim dt_ As New DataTable
+            Using da As New SqlDataAdapter(sql_, gCONFIG.CONN_STRING_BOOK)
+                da.SelectCommand.Parameters.AddWithValue("@TIPO_NOMINA", TipoNomina.Trim)
+                da.Fill(dt_)
+            End Using
             If dt_ IsNot Nothing Then
                 If dt_.Rows.Count > 0 Then
                     Dim row As DataRow = dt_.Rows(0)
@@ -319,7 +323,7 @@ Public Class CLS_PERIODO
                 "(CASE WHEN UPPER(RTRIM(cve68))='SI' OR UPPER(RTRIM(cve68))='S' THEN 1 ELSE 0 END) AS anio_final," & _
                 "(CASE WHEN UPPER(RTRIM(cve71))='SI' OR UPPER(RTRIM(cve71))='S' THEN 1 ELSE 0 END) AS especial,D.fha538 AS fecha_corte_i, D.fha539 AS fecha_corte_f, P.cve73 AS mes_acumulacion FROM dbo.dbDET46 D INNER JOIN dbo.dbENC45 P ON D.num49 = P.NUM_DOC WHERE(D.NUM_DOC > 0) AND (D.cve64='" & ClavePeriodo.Trim.Replace("'", "''") & "')"
 
-            Dim dt_ As DataTable = SqlHelper.ExecuteDatatable(gCONFIG.CONN_STRING_BOOK, sql_)
+            Dim dt_ As DataTable = SqlHelper.ExecuteDatatable(sql_, gCONFIG.CONN_STRING_BOOK)
 
             If dt_ IsNot Nothing Then
                 If dt_.Rows.Count > 0 Then
@@ -384,7 +388,7 @@ Public Class CLS_PERIODO
                 "AND (LEN(RTRIM(D.cve64))>3)"
 
 
-            Dim dt_ As DataTable = SqlHelper.ExecuteDatatable(gCONFIG.CONN_STRING_BOOK, sql_)
+            Dim dt_ As DataTable = SqlHelper.ExecuteDatatable(sql_, gCONFIG.CONN_STRING_BOOK)
 
             If dt_ IsNot Nothing Then
                 If dt_.Rows.Count > 0 Then
