@@ -177,7 +177,7 @@ Public Class NR100030
                     drRowSeleccionado = CType(currencyManager1.Current, DataRowView).Row
 
                     CveResp = CStr(drRowSeleccionado("CLAVE"))
-                    _desRespa = CStr(drRowSeleccionado("DESCRIPCION"))
+                    _desRespa = Convert.ToString(drRowSeleccionado("DESCRIPCION"))
                     _Activado = CStr(drRowSeleccionado("ACTIVADO"))
 
                 End If
@@ -211,6 +211,7 @@ Public Class NR100030
     ''' </summary>
     Private Sub btnEditar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEditar.Click, dgDatos.DoubleClick
         TomaValor()
+        If Not btnEditar.Enabled OrElse CveResp Is Nothing Then Exit Sub
         Operacion = "E"
         Dim f As New NR100040
         f.Operacion = Operacion.Trim
@@ -230,6 +231,7 @@ Public Class NR100030
         Dim Cnn As SqlConnection
         Dim Comm As SqlCommand
         Dim da As SqlDataAdapter
+        Dim tran As SqlTransaction
 
         Dim dt As New DataTable
         Dim RowsBusqueda() As DataRow
@@ -237,17 +239,19 @@ Public Class NR100030
 
         Try
             TomaValor()
-            ' The catalog row is deleted before its dependent rows in dbrespaldos. Each delete
-            ' runs on its own connection with no shared transaction, so if the second fails, the
-            ' first stays committed.
+            ' The catalog row is deleted before its dependent rows in dbrespaldos. Both deletes
+            ' run on one connection inside one transaction, so if the second fails, the
+            ' first is not committed.
             _sql = "delete from dbCATRESPALDOS where (clave = @clave)"
 
             'conexion a la base
             Cnn = New SqlConnection(gCONFIG.CONN_STRING_SIST)
             Cnn.Open()
+            tran = Cnn.BeginTransaction()
 
             Comm = New SqlCommand()
             Comm.Connection = Cnn
+            Comm.Transaction = tran
             Comm.CommandTimeout = 180
             Comm.CommandType = CommandType.Text
             Comm.CommandText = _sql
@@ -257,20 +261,15 @@ Public Class NR100030
             ' Fill is only used here to execute the DELETE. It returns no rows, so dt stays empty.
             da.Fill(dt)
 
-            Cnn.Close()
             Comm.Dispose()
             dt.Dispose()
             da.Dispose()
-            Cnn.Dispose()
 
             _sql = "delete from dbrespaldos where (clave_respaldo = @clave)"
 
-            'conexion a la base
-            Cnn = New SqlConnection(gCONFIG.CONN_STRING_SIST)
-            Cnn.Open()
-
             Comm = New SqlCommand()
             Comm.Connection = Cnn
+            Comm.Transaction = tran
             Comm.CommandTimeout = 180
             Comm.CommandType = CommandType.Text
             Comm.CommandText = _sql
@@ -278,6 +277,7 @@ Public Class NR100030
 
             da = New SqlDataAdapter(Comm)
             da.Fill(dt)
+            tran.Commit()
 
             Cnn.Close()
             Comm.Dispose()
@@ -303,9 +303,9 @@ Public Class NR100030
         Finally
 
             Cnn.Close()
-            Comm.Dispose()
+            If Comm IsNot Nothing Then Comm.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             Cnn.Dispose()
 
         End Try
