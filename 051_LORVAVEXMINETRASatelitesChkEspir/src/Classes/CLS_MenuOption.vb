@@ -110,6 +110,7 @@ Namespace Classes
                     myForm.Show()
                 Else
                     myForm.ShowDialog()
+                    myForm.Dispose()
                 End If
 
             Catch ex As Exception
@@ -236,6 +237,7 @@ Namespace Classes
                     myForm.Show()
                 Else
                     myForm.ShowDialog()
+                    myForm.Dispose()
                 End If
             Catch ex As Exception
                 MessageBox.Show("ConceptoOrdenar: " & ex.Message)
