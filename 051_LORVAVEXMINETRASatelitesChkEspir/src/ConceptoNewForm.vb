@@ -17,7 +17,8 @@ Public Class ConceptoNewForm
         Me.ConceptosLookUpEdit.Properties.ValueMember = "Descripcion"
 
         Dim oBL3 As New CLS_ConceptosCalculoBAL
-        Me.OrdenSpinEdit.Value = oBL3.GetMaxOrden(OrdenSpinEdit.Text) + 1
+        ' With no type chosen yet the order keeps its default; EditValueChanged sets it once a type is picked.
+        If IsNumeric(TipoCalculoLookUpEdit.Text) Then Me.OrdenSpinEdit.Value = oBL3.GetMaxOrden(TipoCalculoLookUpEdit.Text.ToString()) + 1
     End Sub
     Private Sub BarButtonItemGuardar_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItemGuardar.ItemClick
         ' The flag blocks a second click while a save is running, and the Finally block always
