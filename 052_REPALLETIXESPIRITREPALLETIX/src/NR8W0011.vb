@@ -21,7 +21,7 @@ Public Class NR8W0011
                 btnCancelar.Enabled = False
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
                 tmpInFiltro = mPREFILTRO.Filtro
-                tmpInFiltro = tmpInFiltro + " And "
+                If cmbtrab.SelectedIndex = 0 OrElse cmbtrab.SelectedIndex = 1 Then tmpInFiltro = tmpInFiltro + " And "
                 ' Indexes follow the items of cmbtrab: 0 "Activos" tests for 'SI', 1 "Inactivos"
                 ' for 'NO', and 2 "Ambos" adds no condition on active state.
                 If cmbtrab.SelectedIndex = 0 Then
