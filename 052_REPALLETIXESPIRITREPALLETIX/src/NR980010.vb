@@ -3,7 +3,7 @@ Imports CrystalDecisions.CrystalReports.Engine
 Public Class NR980010
     Inherits System.Windows.Forms.Form
     Private WithEvents mPREFILTRO As CTRL_PREFILTRO
-    Dim dt As DataTable
+    Dim dt As New DataTable
     Dim lSeleccionado As Boolean = False
 
 #Region " Windows Form Designer generated code "
@@ -50,6 +50,9 @@ Public Class NR980010
                         rptVisor.ReporteLogon(rptDoc)
                         rptVisor.crvVisor.ReportSource = rptDoc
                         rptVisor.ShowDialog()
+                        rptVisor.Dispose()
+                        rptDoc.Close()
+                        rptDoc.Dispose()
                     End If
                 End If
             End If
