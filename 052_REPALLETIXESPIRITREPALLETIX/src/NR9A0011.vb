@@ -76,8 +76,8 @@ Public Class NR9A0011
 
                     Cursor.Current = Cursors.WaitCursor
 
-                    Dim rReporte As New NR9A0011_R_CHECADAS
-                    Dim visor As New CR_VISOR
+                    Using rReporte As New NR9A0011_R_CHECADAS
+                    Using visor As New CR_VISOR
 
                     visor.ReporteLogon(rReporte)
                     rReporte.RecordSelectionFormula = mPREFILTRO.Filtro
@@ -90,6 +90,8 @@ Public Class NR9A0011
                     ' ShowDialog blocks until the viewer closes, so Finally re-enables the buttons
                     ' only afterwards, and also on refusal or error.
                     visor.ShowDialog()
+                    End Using
+                    End Using
                 End If
             End If
         Catch ex As Exception
