@@ -188,14 +188,14 @@ Public Class REPORTES_Tests
         Assert.Equal(12757.5, CDbl(datos.Select("clave = 'GER'")(0)("importe")), 2)
     End Sub
 
-    ''' <summary>REP_ALLETIX 35 (052 RC350010): el reporte se carga de una ruta fija C:\ que aquí no existe; el sustituto
-    ''' lo toma por su ruta como lo hace con un reporte incrustado.</summary>
+    ''' <summary>REP_ALLETIX 35 (052 RC350010): el reporte se carga de la carpeta reportes del programa, no de una ruta
+    ''' fija C:\; el sustituto lo toma por su ruta como lo hace con un reporte incrustado.</summary>
     <Fact>
-    Public Sub REP_ALLETIX_ListaDeAsistencia_CargaElReporteDeRutaFija()
+    Public Sub REP_ALLETIX_ListaDeAsistencia_CargaElReporteDeLaCarpetaDelPrograma()
         Dim forma As New Global.REP_ALLETIX.ESPIRIT.REP_ALLETIX.RC350010
         Dim r As Resultado = Corre(forma, Sub() Oprime(forma, "btnReporte"))
         Assert.True(r.Avisos.Count = 0, String.Join(" | ", r.Avisos))
-        Assert.Contains("Reporte: C:\LorvavexNET\ESPIRIT\UTILS\REP_ALLETIX\Reportes\listado_asistencia.rpt", r.Reporte)
+        Assert.Contains("Reporte: " & Application.StartupPath & "\reportes\listado_asistencia.rpt", r.Reporte)
         Assert.Contains("{sp_REL_ListaDeAsistenciaReloj_;1.CLAVE_COMPANIA} in ['001']", r.Reporte)
     End Sub
 

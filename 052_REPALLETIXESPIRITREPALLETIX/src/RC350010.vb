@@ -96,10 +96,10 @@ Public Class RC350010
                     Cursor.Current = Cursors.WaitCursor
                     Me.Enabled = False
 
-                    Dim rptReporteAsist As New CrystalDecisions.CrystalReports.Engine.ReportDocument
+                    Using rptReporteAsist As New CrystalDecisions.CrystalReports.Engine.ReportDocument
 
                     ' Loading a temporary copy leaves the .rpt file itself unlocked.
-                    rptReporteAsist.Load("C:\LorvavexNET\ESPIRIT\UTILS\REP_ALLETIX\Reportes\listado_asistencia.rpt", CrystalDecisions.Shared.OpenReportMethod.OpenReportByTempCopy)
+                    rptReporteAsist.Load(crReportPath & "listado_asistencia.rpt", CrystalDecisions.Shared.OpenReportMethod.OpenReportByTempCopy)
 
                     '//***Formula para ausentismos*****\\
                     strFormulae = armaCadenaSQL(clbAusentismos, "{sp_REL_ListaDeAsistenciaReloj_;1.tipo}")
@@ -129,6 +129,9 @@ Public Class RC350010
                     ' This blocks until the viewer closes, so Finally re-enables the form only
                     ' afterwards.
                     oCRV.ShowDialog()
+                    oCRV.Dispose()
+
+                    End Using
 
                 End If
             End If
