@@ -181,8 +181,7 @@ Namespace BusinessLayer
             ' Errors are written to the console and rethrown with the class and method name as
             ' prefix, carrying only the message text.
             Try
-                Dim oCLS_Acum_M_Zalbeno_DAL As New CLS_Acum_M_Zalbeno_DAL
-                Return oCLS_Acum_M_Zalbeno_DAL.GetEntityObject(Id)
+                Return m_EntityObjectDAL.GetEntityObject(Id)
             Catch ex As Exception
                 Dim sMsg As String = String.Format("CLS_Acum_M_Zalbeno_BAL.GetEntityObject: {0}", ex.Message)
                 Console.WriteLine(sMsg)
