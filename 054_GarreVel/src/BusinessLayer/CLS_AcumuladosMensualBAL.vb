@@ -198,7 +198,7 @@ Namespace BusinessLayer
         ''' <returns>CLS_AcumuladosMensualInfo</returns>
         Public Function GetEntityObject(Id As Integer) As CLS_AcumuladosMensualInfo
             Try
-                Dim oCLS_AcumuladosMensualDAL As New CLS_AcumuladosMensualDAL
+                Dim oCLS_AcumuladosMensualDAL As CLS_AcumuladosMensualDAL = m_EntityObjectDAL
                 Return oCLS_AcumuladosMensualDAL.GetEntityObject(Id)
             Catch ex As Exception
                 Dim sMsg As String = String.Format("CLS_AcumuladosMensualBAL.GetEntityObject: {0}", ex.Message)
@@ -267,6 +267,8 @@ Namespace BusinessLayer
                     Else
                         If Not Config.RestarMontosPerc Then
                             Return m_EntityObjectDAL.ConfrontaNomina(Empresa, Anio, Mes, Concepts, False, Operation, Value)
+                        Else
+                            Return m_EntityObjectDAL.ConfrontaInvertvsNomina(Empresa, Anio, Mes, Concepts, BySat, Operation, Value)
                         End If
                     End If
                 End If
