@@ -28,6 +28,7 @@ Partial Public Class CLS_CHKVeltaRixBAL
     ''' </summary>
     Private Sub InsertProcessDefault()
         Dim op_step As String = Nothing
+        Dim waitParent As Form = Nothing
 
         Try
             Dim neoCondicionales As New CLS_CondicionalesAcum_M_Espirit_BAL
@@ -52,7 +53,8 @@ Partial Public Class CLS_CHKVeltaRixBAL
 
             ' Every later SetWaitFormDescription call goes through SplashScreenManager.Default,
             ' which refers to the form opened here, so this call must stay ahead of them.
-            SplashScreenManager.ShowForm(New Form, GetType(WaitForm1), True, True, False)
+            waitParent = New Form
+            SplashScreenManager.ShowForm(waitParent, GetType(WaitForm1), True, True, False)
 
             SplashScreenManager.Default.SetWaitFormDescription("VeltaRix Tablas Fijas con Registros.")
 
@@ -435,6 +437,8 @@ Partial Public Class CLS_CHKVeltaRixBAL
             SplashScreenManager.CloseForm()
 
         Catch ex As Exception
+            SplashScreenManager.CloseForm(False)
+            If waitParent IsNot Nothing Then waitParent.Dispose()
             ' ERROR.txt is resolved against the current directory and receives only the message
             ' text.
             File.AppendAllText("ERROR.txt", ex.Message)
@@ -548,7 +552,7 @@ Partial Public Class CLS_CHKVeltaRixBAL
 
         Try
             '------------ RECURSOS HUMANOS
-            If rowRibbon.Select("Description = 'Recursos Humanos' and ProgramCode = 'Espirit'").Length > 0 Then
+            If rowRibbon.Select("Description = 'Recursos Humanos' and ProgramCode = 'VELTARIX'").Length > 0 Then
                 Return
             End If
 
@@ -684,6 +688,25 @@ Partial Public Class CLS_CHKVeltaRixBAL
                 Return
             End If
 
+            arrOptionText.Clear()
+            arrOptionText.Add("Captura Ausentismos")
+            arrOptionText.Add("Captura Incapacidade")
+            arrOptionText.Add("Captura Vacaciones")
+            arrOptionText.Add("Captura Hrs. Extra")
+            arrOptionText.Add("Ausentismos por Fecha")
+            arrOptionText.Add("Interface Reloj")
+            arrOptionText.Add("Lista de Asistencia")
+
+            Dim rowCaptura As DataTable
+
+            rowCaptura = objRibbon.GetOptionMenu()
+
+            For Each OptionName As String In arrOptionText
+                If rowCaptura.Select(String.Format("Opcion = '{0}'", OptionName)).Length = 0 Then
+                    Throw New Exception(String.Format("No existe la opcion '{0}'.", OptionName))
+                End If
+            Next
+
             objRibbonItem = New CLS_RibbonConfigurationInfo
             objRibbonItem.Descripcion = "Incidencias"
             objRibbonItem.ParentId = 0
@@ -703,19 +726,6 @@ Partial Public Class CLS_CHKVeltaRixBAL
             objRibbonItem.ProgramCode = "Espirit"
 
             idParent2 = objRibbon.InsertParent(objRibbonItem)
-
-            arrOptionText.Clear()
-            arrOptionText.Add("Captura Ausentismos")
-            arrOptionText.Add("Captura Incapacidade")
-            arrOptionText.Add("Captura Vacaciones")
-            arrOptionText.Add("Captura Hrs. Extra")
-            arrOptionText.Add("Ausentismos por Fecha")
-            arrOptionText.Add("Interface Reloj")
-            arrOptionText.Add("Lista de Asistencia")
-
-            Dim rowCaptura As DataTable
-
-            rowCaptura = objRibbon.GetOptionMenu()
 
             For Each OptionName As String In arrOptionText
                 Dim idOption As Integer
