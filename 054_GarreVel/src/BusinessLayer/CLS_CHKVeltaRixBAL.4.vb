@@ -57,12 +57,14 @@ Partial Public Class CLS_CHKVeltaRixBAL
                 Throw New ArgumentException("Nombre de tabla no valido")
             End If
 
-            Dim MyConnection As New SqlClient.SqlConnection
-            MyConnection.ConnectionString = CONFIG.SystemConnectionString
-            MyConnection.Open()
-            Dim Command As New SqlClient.SqlCommand("Truncate table " + StrSQL, MyConnection)
-            Command.ExecuteNonQuery()
-            MyConnection.Close()
+            Using MyConnection As New SqlClient.SqlConnection
+                MyConnection.ConnectionString = CONFIG.SystemConnectionString
+                MyConnection.Open()
+                Using Command As New SqlClient.SqlCommand("Truncate table " + StrSQL, MyConnection)
+                    Command.ExecuteNonQuery()
+                End Using
+                MyConnection.Close()
+            End Using
 
         Catch ex As Exception
             Dim ErrorMessage As String = String.Format("TruncateLista {0} : {1}", BookName, ex.Message)
