@@ -645,6 +645,7 @@ Public Class CLS_ConceptosCalculoBAL
                 IO.File.Delete(FileName)
             End If
             Dim mFile As IO.FileStream = IO.File.Create(FileName)
+            Try
             Dim mFileInfo As New IO.FileInfo(FileName)
 
             Dim Line As String = ""
@@ -679,15 +680,19 @@ Public Class CLS_ConceptosCalculoBAL
                         IO.File.Delete(SPNewFileName)
                     End If
                     Dim mFileSP As IO.FileStream = IO.File.Create(SPNewFileName)
+                    Try
                     Dim StoredProc() As Byte = New System.Text.UTF8Encoding(True).GetBytes(oProcedimiento.StoredProcedure)
                     mFileSP.Write(StoredProc, 0, StoredProc.Length)
+                    Finally
                     mFileSP.Close()
                     mFileSP.Dispose()
+                    End Try
                 End With
             Next
-
+            Finally
             mFile.Close()
             mFile.Dispose()
+            End Try
 
             ' Returns 1 on success; any failure is thrown, never returned.
             Return 1
@@ -737,6 +742,7 @@ Public Class CLS_ConceptosCalculoBAL
             Dim FileName As String = String.Format("{0}\CALCULO.txt", Directorio)
             Dim FileInfo As New IO.FileInfo(FileName)
             Dim mFile As New IO.StreamReader(FileName)
+            Try
             Dim Line As String
             Line = mFile.ReadLine
 
@@ -767,7 +773,9 @@ Public Class CLS_ConceptosCalculoBAL
 
                 Line = mFile.ReadLine
             Loop
+            Finally
             mFile.Close()
+            End Try
 
             Return True
         Catch ex As Exception
