@@ -145,6 +145,7 @@ Namespace BusinessLayer
                 CallBack.FireEvent(New CLS_BackgroundResponseInfo() With {.StepCustom = "FINISHED", .TableValue = tabla, .MssgDet = "Preparación terminada"})
 
             Catch ex As Exception
+                If ex.Data.Contains("IndexError") Then codeError = CInt(ex.Data("IndexError"))
                 CallBack.FireEvent(New CLS_BackgroundResponseInfo() With {.StepCustom = "ERROR", .MssgError = String.Format("Error el Recorrido {0}:{1}", codeError, ex.Message)})
             End Try
         End Sub
@@ -239,7 +240,7 @@ Namespace BusinessLayer
                             ' P maps to D, and every other type maps to P. The exception below
                             ' keeps "O" for concept 51A, so that pair does not become P.
                             RowTrabAcumAnt("TIPO") = IIf(TipoConcepto.Equals("P"), "D", "P")
-                            If Data.Rows(index)("CLAVE_CONCEPTO").ToString.Trim.ToUpper.Equals("51A") And Data.Rows(index)("TIPO").ToString.Trim.ToUpper.Equals("O") Then
+                            If Data.Rows(index)("CLAVE_CONCEPTO").ToString.Trim.ToUpper.Equals("51A") And TipoConcepto.Equals("O") Then
                                 RowTrabAcumAnt("TIPO") = "O"
                             End If
 
@@ -468,7 +469,9 @@ Namespace BusinessLayer
                 ' count of staged rows.
                 Return IndexError
             Catch ex As Exception
-                Throw New Exception(ex.Message)
+                Dim exRow As New Exception(ex.Message)
+                exRow.Data("IndexError") = IndexError
+                Throw exRow
             End Try
         End Function
 
