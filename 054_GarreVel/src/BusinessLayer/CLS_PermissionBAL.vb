@@ -60,6 +60,7 @@ Namespace BusinessLayer
                     permissions_bal.CreateSystemPermission(SystemId, 46, "Reportes de Contabilidad", True)
                     permissions_bal.CreateSystemPermission(SystemId, 47, "Reportes de Seguro Social", True)
                 End If
+                Return SystemId > 0
             Catch ex As Exception
                 Dim msg As String = String.Format("CLS_PermisionBAL.VerifyEspiritPermissions: {0}", ex.Message)
                 Console.WriteLine(msg)
@@ -104,6 +105,7 @@ Namespace BusinessLayer
                     permissions_bal.CreateSystemPermission(SystemId, 10, "Para Ejecutar Reporte Uno", True)
                     permissions_bal.CreateSystemPermission(SystemId, 20, "Permisos Jefes Departamentales", True)
                 End If
+                Return SystemId > 0
             Catch ex As Exception
                 Dim msg As String = String.Format("CLS_PermisionBAL.VerifyEstuderPermissions: {0}", ex.Message)
                 Console.WriteLine(msg)
