@@ -348,21 +348,6 @@ Public Class CLS_ReciboNomina_BAL
             TempField = New CLS_Template_Fields()
             TempField.Coord_X = 5
             TempField.Coord_Y = Coord_Y
-            TempField.Description = "LugarExpedicion"
-            TempField.FieldName = "LugarExpedicion"
-            TempField.FieldType = "TEXTO"
-            TempField.Length = 50
-            TempField.Read_Only = False
-            TempField.SectionType = "E"c
-            TempField.TabIndex = TabIndex
-            TempField.Width = 112
-            Coll.Add(TempField)
-
-            Coord_Y += Ancho
-            TabIndex += SumTabindex
-            TempField = New CLS_Template_Fields()
-            TempField.Coord_X = 5
-            TempField.Coord_Y = Coord_Y
             TempField.Description = "EmisorRFC"
             TempField.FieldName = "EmisorRFC"
             TempField.FieldType = "TEXTO"
