@@ -246,6 +246,7 @@ Namespace BusinessLayer
             Catch ex As Exception
 
             End Try
+            mClient.Dispose()
             If Not mDownload Then
                 CLS_FileAccess.WriteFile(mFilePath, My.Resources.ReglasConceptosEspirit)
             End If
@@ -276,7 +277,7 @@ Namespace BusinessLayer
                 Dim intCveBloq As Integer = objStruct.GetBookIdbyTableName(ReglasDAL.GetNameTableHeader())
                 Dim strFhaActual As DateTime = Date.Now
                 ' The date string is parsed with a fixed day/month/year pattern.
-                Dim FhaActual As String = DateTime.ParseExact(strFhaActual.ToShortDateString(), "dd/MM/yyyy", System.Globalization.DateTimeFormatInfo.InvariantInfo)
+                Dim FhaActual As String = DateTime.ParseExact(strFhaActual.ToString("dd/MM/yyyy", System.Globalization.DateTimeFormatInfo.InvariantInfo), "dd/MM/yyyy", System.Globalization.DateTimeFormatInfo.InvariantInfo)
                 Dim mDatatable As DataTable = Data.Tables(0)
                 Dim mHeader As DataTable = mBookBD.GetStructure(BookName, 1)
                 Dim mDetail As DataTable = mBookBD.GetStructure(BookName, 2)
@@ -299,10 +300,10 @@ Namespace BusinessLayer
                             drNewrowHeader("TIPO") = drRow("TIPO").ToString().Trim()
                             ' A blank cell leaves the column unset. Any other value must convert
                             ' to an integer, and nonzero is stored as true.
-                            If Not String.IsNullOrWhiteSpace(drRow("EXISTECONCEPTO")) Then drNewrowHeader("EXISTECONCEPTO") = CType(Convert.ToInt32(drRow("EXISTECONCEPTO")), Boolean)
+                            If Not String.IsNullOrWhiteSpace(drRow("EXISTECONCEPTO").ToString()) Then drNewrowHeader("EXISTECONCEPTO") = CType(Convert.ToInt32(drRow("EXISTECONCEPTO")), Boolean)
                             drNewrowHeader("EXCLUSIVO_TRABAJADOR") = drRow("EXCLUSIVO_TRABAJADOR").ToString().Trim()
                             drNewrowHeader("DOBLE_REFERENCIA") = drRow("DOBLE_REFERENCIA").ToString().Trim()
-                            If Not String.IsNullOrWhiteSpace(drRow("CONSERVARTODO")) Then drNewrowHeader("CONSERVARTODO") = CType(Convert.ToInt32(drRow("CONSERVARTODO")), Boolean)
+                            If Not String.IsNullOrWhiteSpace(drRow("CONSERVARTODO").ToString()) Then drNewrowHeader("CONSERVARTODO") = CType(Convert.ToInt32(drRow("CONSERVARTODO")), Boolean)
                             drNewrowHeader("CATALOGO") = drRow("CATALOGO").ToString().Trim()
                             mHeader.Rows.Add(drNewrowHeader)
                             intNumDoc += 1
@@ -335,8 +336,8 @@ Namespace BusinessLayer
                             drNewRowDet("TIPO_DET") = drRow("TIPO").ToString().Trim()
                             ' Unlike the neighbouring flags, an empty OPERACION is stored as false
                             ' rather than left unset.
-                            drNewRowDet("OPERACION") = Not String.IsNullOrEmpty(drRow("OPERACION")) AndAlso Convert.ToBoolean(Convert.ToInt32(drRow("OPERACION")))
-                            If Not String.IsNullOrWhiteSpace(drRow("CONSERVAR")) Then drNewRowDet("CONSERVAR") = CType(Convert.ToInt32(drRow("CONSERVAR")), Boolean)
+                            drNewRowDet("OPERACION") = Not String.IsNullOrEmpty(drRow("OPERACION").ToString()) AndAlso Convert.ToBoolean(Convert.ToInt32(drRow("OPERACION")))
+                            If Not String.IsNullOrWhiteSpace(drRow("CONSERVAR").ToString()) Then drNewRowDet("CONSERVAR") = CType(Convert.ToInt32(drRow("CONSERVAR")), Boolean)
                             drNewRowDet("EXISTCONCEPTO") = drRow("EXISTCONCEPTO")
                             drNewRowDet("CATALOGO_DET") = drRow("CATALOGO").ToString().Trim()
                             mDetail.Rows.Add(drNewRowDet)
