@@ -33,9 +33,11 @@ Namespace BusinessLayer.WSSAT
                 Dim Estatus As String = CheckEstatus(ReciboWSSAT.RFCEmisor, ReciboWSSAT.RFCReceptor, CDbl(ReciboWSSAT.Total), ReciboWSSAT.UUID)
 
                 ' Here IntValue carries the receipt's row, not a percentage.
-                Callback.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "PROCESWSUPDATE",
-                                                                                        .MssgDet = Estatus,
-                                                                                        .IntValue = ReciboWSSAT.Row})
+                If Not String.IsNullOrEmpty(Estatus) Then
+                    Callback.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "PROCESWSUPDATE",
+                                                                                            .MssgDet = Estatus,
+                                                                                            .IntValue = ReciboWSSAT.Row})
+                End If
 
                 i += 1
             Next
@@ -46,14 +48,16 @@ Namespace BusinessLayer.WSSAT
 
         Private Function CheckEstatus(ByVal RFCEmisor As String, ByVal RFCReceptor As String, ByVal Total As Double, ByVal UUID As String) As String
             Dim EstatusSAT As String = EstatusAnteSAT(RFCEmisor, RFCReceptor, Total, UUID)
-            ReciboBAL.EstatusRecibo(EstatusSAT, UUID)
+            If Not String.IsNullOrEmpty(EstatusSAT) Then
+                ReciboBAL.EstatusRecibo(EstatusSAT, UUID)
+            End If
             Return EstatusSAT
         End Function
 
         Private Function EstatusAnteSAT(ByVal RFCEmisor As String, ByVal RFCReceptor As String, ByVal Total As Double, ByVal UUID As String) As String
 
-            ' Any exception or null reply leaves this empty, and CheckEstatus still saves and
-            ' reports it.
+            ' Any exception or null reply leaves this empty, and CheckEstatus then neither saves
+            ' nor reports it.
             Dim status As String = ""
 
             Try
@@ -69,7 +73,7 @@ Namespace BusinessLayer.WSSAT
 
                     If ResultadoSAT IsNot Nothing Then
 
-                        status = ResultadoSAT.Estado.Trim.ToUpper
+                        status = If(ResultadoSAT.Estado, "").Trim.ToUpper
                     End If
 
                 End Using
