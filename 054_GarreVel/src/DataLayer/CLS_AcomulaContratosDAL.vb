@@ -51,13 +51,13 @@ Public Class CLS_AcomulaContratosDAL
                         _Det.Paterno = CStr(IIf(IsDBNull(Row("txt391")), "", Row("txt391")))
                         _Det.Materno = CStr(IIf(IsDBNull(Row("txt392")), "", Row("txt392")))
                         _Det.Nombre = CStr(IIf(IsDBNull(Row("txt393")), "", Row("txt393")))
-                        _Det.UltimoContrato = CDate(IIf(IsDBNull(Row("fha394")), 0, Row("fha394")))
+                        _Det.UltimoContrato = CDate(IIf(IsDBNull(Row("fha394")), Date.MinValue, Row("fha394")))
                         ' In the number fields, a null Duracion or DiasAcomulados becomes 0.
                         _Det.Duracion = CDbl(IIf(IsDBNull(Row("num214")), 0, Row("num214")))
-                        _Det.FechaFin = CDate(IIf(IsDBNull(Row("fha395")), 0, Row("fha395")))
+                        _Det.FechaFin = CDate(IIf(IsDBNull(Row("fha395")), Date.MinValue, Row("fha395")))
                         _Det.Estado = CStr(IIf(IsDBNull(Row("txt396")), "", Row("txt396")))
                         _Det.DiasAcomulados = CDbl(IIf(IsDBNull(Row("num215")), 0, Row("num215")))
-                        _Det.FechaUltimoContrato = CDate(IIf(IsDBNull(Row("fha397")), 0, Row("fha397")))
+                        _Det.FechaUltimoContrato = CDate(IIf(IsDBNull(Row("fha397")), Date.MinValue, Row("fha397")))
                         _Entity.Detalle.Add(_Det)
                     Next
                 End If
