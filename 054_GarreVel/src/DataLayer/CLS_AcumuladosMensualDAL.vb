@@ -957,7 +957,7 @@ Public Class CLS_AcumuladosMensualDAL
                         sb.AppendFormat("{0}.{1} AS IMPORTE ", HeaderTableNameNomina, Mes)
                         sb.AppendLine("INTO #EXENTOP_NOMINA ")
                         sb.AppendFormat("FROM {0} ", HeaderTableNameNomina)
-                        sb.AppendFormat("INNER JOIN {0} ON {0}.{2} = REPLACE({1}.{3},'EX','') ", "dbENC49", HeaderTableNameNomina, "cve93", "CLAVE_CONCEPTO")
+                        sb.AppendFormat("INNER JOIN {0} ON {0}.{2} = REPLACE({1}.{3},'EX','') AND {0}.{4} = 'P' ", "dbENC49", HeaderTableNameNomina, "cve93", "CLAVE_CONCEPTO", "cve94")
                         sb.AppendFormat("INNER JOIN {0} ON {0}.{2} = {1}.{3} AND {0}.{4} = {1}.{5} ", "dbPERCDEDUSAT", "dbENC49", "Clave", "REFERENCIA_SAT", "Tipo", "cve94")
                         sb.AppendFormat("WHERE ")
 
