@@ -39,12 +39,11 @@ Namespace DataLayer
                         FieldValuesList.Add(New CLS_FieldValues("TotalComprobantes", CStr(.TotalComprobantes), ModEnums.FieldType.Int))
                         FieldValuesList.Add(New CLS_FieldValues("TotalTrabajadores", CStr(.TotalTrabajadores), ModEnums.FieldType.Int))
                         FieldValuesList.Add(New CLS_FieldValues("DiasImportacion", CStr(.DiaImportMesActual), ModEnums.FieldType.Int))
-                        If .Id = 0 Then
-                            Return Functions.InsertinBook(BookName, FieldValuesList, Nothing, [GLOBAL].CONFIG.SystemConnectionString)
-                        Else
-                            Functions.UpdateinBook(BookName, FieldValuesList, Nothing, .Id, [GLOBAL].CONFIG.SystemConnectionString)
-                            Return .Id
-                        End If
+                        Dim _SQL As New StringBuilder
+                        _SQL.AppendFormat("UPDATE {0} SET NUM_DOC =( NUM_DOC * -1), FHA_CAMBIO=GETDATE(), ULTIMOUSR='{1}' ", BookName, Replace([GLOBAL].gUsuario.Login, "'", "''"))
+                        _SQL.AppendFormat("WHERE NUM_DOC = {0} AND NUM_DOC > 0", .Id)
+                        SqlHelper.ExecuteScalar(_SQL.ToString, [GLOBAL].CONFIG.SystemConnectionString)
+                        Return .Id
 
                     End With
 
