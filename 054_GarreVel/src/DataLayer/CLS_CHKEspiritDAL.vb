@@ -32,9 +32,9 @@ Namespace DataLayer
                 If Not BookNumber.Trim.All(AddressOf Char.IsLetterOrDigit) Then
                     Throw New ArgumentException("BookNumber")
                 End If
-                ' MAX over a table with no rows still returns one row, holding NULL. So the
-                ' row-count check below passes even when dbENC<BookNumber> is empty.
-                Dim DT As DataTable = SqlHelper.ExecuteDatatable(String.Format("Select max(NUM_DOC) + 1 as NUM_DOC from dbENC{0} ", BookNumber.Trim), CONFIG.SystemConnectionString)
+                ' MAX over a table with no rows still returns one row, and ISNULL makes its
+                ' NUM_DOC 1. So the row-count check below passes even when dbENC<BookNumber> is empty.
+                Dim DT As DataTable = SqlHelper.ExecuteDatatable(String.Format("Select ISNULL(max(NUM_DOC), 0) + 1 as NUM_DOC from dbENC{0} ", BookNumber.Trim), CONFIG.SystemConnectionString)
                 If DT IsNot Nothing AndAlso DT.Rows.Count > 0 Then
                     SqlHelper.ExecuteNonQuery(String.Format("Update dbCONF_BLOQ set FOL_ACT = {0} where (CVE_BLOQ = {1})",
                                                              DT.Rows(0).Item("NUM_DOC"),
@@ -98,7 +98,7 @@ Namespace DataLayer
                     SqlHelper.ExecuteNonQuery(String.Format("UPDATE dbENC46 SET APLICA_SD_AIA = 'NO'"),
                                               CONFIG.SystemConnectionString,
                                               99999)
-                    SqlHelper.ExecuteNonQuery(String.Format("UPDATE dbENC46 SET APLICA_SD_AIA = 'NO' WHERE (CATEGORIA = 'SEMANAL')"),
+                    SqlHelper.ExecuteNonQuery(String.Format("UPDATE dbENC46 SET APLICA_SD_AIA = 'SI' WHERE (CATEGORIA = 'SEMANAL')"),
                                               CONFIG.SystemConnectionString,
                                               99999)
                 End If
@@ -725,7 +725,7 @@ Namespace DataLayer
                 ' Runs whenever TIPREPORTE already exists, so the type is reasserted on every
                 ' start. If any stored value is longer than 60 characters, the ALTER fails, and
                 ' all later steps are skipped for this run.
-                If Not ValidaExisteTablaCampo("dbTMP_ENCABEZADO", "TIPREPORTE") Then
+                If ExisteTablaCampo("dbTMP_ENCABEZADO", "TIPREPORTE") Then
                     SqlHelper.ExecuteNonQuery(String.Format("ALTER TABLE dbTMP_ENCABEZADO ALTER COLUMN TIPREPORTE nvarchar(60)"),
                                               CONFIG.SystemConnectionString,
                                               99999)
@@ -733,7 +733,7 @@ Namespace DataLayer
 
                 ' Reasserts nvarchar(20) on every start once cve260 exists. A stored value longer
                 ' than 20 characters makes the ALTER fail and stops the remaining steps.
-                If Not ValidaExisteTablaCampo("dbDET122", "cve260") Then
+                If ExisteTablaCampo("dbDET122", "cve260") Then
                     SqlHelper.ExecuteNonQuery(String.Format("ALTER TABLE dbDET122 ALTER COLUMN cve260 nvarchar(20)"),
                                               CONFIG.SystemConnectionString,
                                               99999)
@@ -1972,7 +1972,7 @@ Namespace DataLayer
                                               99999)
                     ' If dbENC102 has no rows, the subquery yields NULL and every CLAVE_EMPRESA
                     ' here stays NULL.
-                    SqlHelper.ExecuteNonQuery(String.Format("UPDATE dbTITULOSRE SET CLAVE_EMPRESA = (SELECT TOP 1 cve153 FROM dbENC102)"),
+                    SqlHelper.ExecuteNonQuery(String.Format("UPDATE dbTITULOSRE SET CLAVE_EMPRESA = (SELECT TOP 1 cve153 FROM dbENC102 ORDER BY cve153)"),
                                               CONFIG.SystemConnectionString,
                                               99999)
                 End If
@@ -2069,6 +2069,14 @@ Namespace DataLayer
                 Console.WriteLine(msg)
                 Throw New Exception(msg)
             End Try
+        End Function
+
+        ''' <summary>
+        ''' Returns True only when the table exists and already has the column.
+        ''' </summary>
+        Private Function ExisteTablaCampo(ByVal Tabla As String, ByVal Campo As String) As Boolean
+            Return CBool(SqlHelper.ExecuteScalar(String.Format("IF EXISTS(SELECT column_name FROM information_schema.columns WHERE table_name = '{0}' AND column_name = '{1}') SELECT 1 ELSE SELECT 0", Tabla, Campo),
+                                                 CONFIG.SystemConnectionString))
         End Function
 
         ''' <summary>
