@@ -67,7 +67,8 @@ Public Class CLS_CondicionalesAcum_M_Espirit_DAL
                 With EntityObject
                     NewVals.Add(New CLS_FieldValues("Condicional", .Condicional))
                 End With
-                Return Functions.InsertinBook(BookName, NewVals,, CONFIG.SystemConnectionString)
+                Functions.UpdateinBook(BookName, NewVals,, EntityObject.Id, CONFIG.SystemConnectionString)
+                Return EntityObject.Id
             End If
         Catch ex As Exception
             Dim msgEx As String = $"CLS_CondicionalesAcum_M_Espirit_DAL.Update: {ex.Message}"
