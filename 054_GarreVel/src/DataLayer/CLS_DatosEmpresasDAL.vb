@@ -343,7 +343,7 @@ Public Class CLS_DatosEmpresasDAL
                     arrValues.Add(New CLS_FieldValues(FieldKeys.APLICA_UMA, .AplicaUMA))
                 End With
                 'Guarda información en libro electrónico.
-                Reg = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(BookName, arrValues, Nothing, CONFIG.SystemConnectionString)
+                Reg = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(BookName, arrValues, Nothing, ConnectionString)
             Else
                 Throw New System.Exception("No recibí el parámetro de DatosEmpresas.")
             End If
@@ -436,7 +436,7 @@ Public Class CLS_DatosEmpresasDAL
                     arrValues.Add(New CLS_FieldValues(FieldKeys.APLICA_UMA, .AplicaUMA))
                 End With
                 'Guarda información en libro electrónico.
-                Reg = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(BookName, arrValues, Nothing, CONFIG.SystemConnectionString)
+                Reg = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(BookName, arrValues, Nothing, ConnectionString)
             Else
                 Throw New System.Exception("No recibí el parámetro de DatosEmpresas.")
             End If
