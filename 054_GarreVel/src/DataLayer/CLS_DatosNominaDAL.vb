@@ -56,7 +56,7 @@ Namespace DataLayer
                     NomI.Banco = CType(IIf(IsDBNull(dt.Rows(0)("banco")), "", dt.Rows(0)("banco")), String)
                     NomI.NumeroTarjeta = CType(IIf(IsDBNull(dt.Rows(0)("numero_tarjeta")), "", dt.Rows(0)("numero_tarjeta")), String)
                     NomI.Clave = CType(IIf(IsDBNull(dt.Rows(0)("CLABE")), "", dt.Rows(0)("CLABE")), String)
-                    NomI.RegimenCont = CType(IIf(IsDBNull(dt.Rows(0)("REGIMEN_CONT")), "", dt.Rows(0)("REGIMEN_CONT")), Integer)
+                    NomI.RegimenCont = CType(IIf(IsDBNull(dt.Rows(0)("REGIMEN_CONT")), 0, dt.Rows(0)("REGIMEN_CONT")), Integer)
                     NomI.TurnoActual = CType(IIf(IsDBNull(dt.Rows(0)("TURNO_ACTUAL")), "", dt.Rows(0)("TURNO_ACTUAL")), String)
                 End If
                 Return NomI
