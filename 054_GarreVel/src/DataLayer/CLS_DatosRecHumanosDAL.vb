@@ -148,8 +148,8 @@ Namespace DataLayer
 		End Function
 
 		''' <summary>
-		''' Builds the same column list as Insert and makes the same InsertinBook call with the same
-		''' arguments.
+		''' Builds the same column list as Insert and writes it through UpdateinBook to the existing
+		''' record chosen by EntityObject.Id.
 		''' </summary>
 		Public Function Update(ByVal EntityObject As CLS_DatosRecHumanosInfo) As Integer
 			Try
@@ -182,7 +182,7 @@ Namespace DataLayer
 						FieldValues.Add(New CLS_FieldValues("estadonivel", .EstadoNivel, ModEnums.FieldType.TypeNumeric))
 					End With
 
-					Return Functions.InsertinBook(BookName, FieldValues, Nothing, GLOBAL.CONFIG.SystemConnectionString)
+					Return Functions.UpdateinBook(BookName, FieldValues, Nothing, EntityObject.Id, GLOBAL.CONFIG.SystemConnectionString)
 				Else
 					Throw New Exception("No recibí el parámetro de DatosRecHumanos.")
 				End If
