@@ -35,6 +35,7 @@ Public Class CLS_DiasInhabilesDAL
 				With EntityObject
 					' Null columns become an empty string, so the header never raises a DBNull
 					' cast error.
+					.Id = Id
 					.Descripcion = IIf(IsDBNull(dt.Rows(0)("txt31")), "", dt.Rows(0)("txt31"))
 					.TipoEvento = IIf(IsDBNull(dt.Rows(0)("cve42")), "", dt.Rows(0)("cve42"))
 				End With
@@ -105,7 +106,7 @@ Public Class CLS_DiasInhabilesDAL
 
 	''' <summary>
 	''' Keep this field mapping in step with Insert. The record is chosen by EntityObject.Id, which
-	''' GetEntityObject does not fill in.
+	''' GetEntityObject fills in when the header row is found.
 	''' </summary>
 	Public Function Update(ByVal EntityObject As CLS_DiasInhabilesInfo) As Integer
 		Try
