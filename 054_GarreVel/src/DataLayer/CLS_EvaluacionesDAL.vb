@@ -55,11 +55,11 @@ Public Class CLS_EvaluacionesDAL
                 For Each _myrow As DataRow In myDataTable.Rows
                     item = New CLS_EvaluacionesDETInfo
                     item.CveTrabajador = IIf(IsDBNull(_myrow("cve241")), 0, _myrow("cve241"))
-                    item.Nombre = IIf(IsDBNull(_myrow("txt495")), 0, _myrow("txt495"))
+                    item.Nombre = IIf(IsDBNull(_myrow("txt495")), "", _myrow("txt495"))
 
-                    item.Aprobado = IIf(IsDBNull(_myrow("txt490")), 0, _myrow("txt490"))
+                    item.Aprobado = IIf(IsDBNull(_myrow("txt490")), "", _myrow("txt490"))
                     item.Calificacion = IIf(IsDBNull(_myrow("num270")), 0, _myrow("num270"))
-                    item.Nota = IIf(IsDBNull(_myrow("txt491")), 0, _myrow("txt491"))
+                    item.Nota = IIf(IsDBNull(_myrow("txt491")), "", _myrow("txt491"))
                     entity.Detalle.Add(item)
                 Next
             End If
