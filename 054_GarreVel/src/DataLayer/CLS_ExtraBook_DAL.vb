@@ -148,9 +148,9 @@ Public Class CLS_ExtraBook_DAL
             ' que existan libros creados antes de que este cambio se haya realizado. En esa caso el prefijo no aplica y
             ' se debe usar el que venga como parámetro.
             Dim tableName As String
-            ' Registered books use their header table name. Anything else is treated as a physical
-            ' table name as given.
-            If CheckExistBook(iBookName) Then tableName = Functions.GetHeaderTableName(iBookName, CONFIG.SystemConnectionString) Else tableName = iBookName
+            ' A physical table with the given name is used as given. Otherwise the book's header
+            ' table name is resolved.
+            If SqlHelper.TableExists(iBookName, CONFIG.SystemConnectionString) Then tableName = iBookName Else tableName = Functions.GetHeaderTableName(iBookName, CONFIG.SystemConnectionString)
             Dim sb As New StringBuilder
             ' IF NOT EXISTS makes repeated calls do nothing once the column exists. The lookup
             ' matches on table name only, not schema.
@@ -201,7 +201,7 @@ Public Class CLS_ExtraBook_DAL
                 ' que existan libros creados antes de que este cambio se haya realizado. En esa caso el prefijo no aplica y
                 ' se debe usar el que venga como parámetro.
                 Dim TableName As String = String.Empty
-                If CheckExistBook(BookName) Then TableName = Functions.GetHeaderTableName(BookName, CONFIG.SystemConnectionString) Else TableName = BookName
+                If SqlHelper.TableExists(BookName, CONFIG.SystemConnectionString) Then TableName = BookName Else TableName = Functions.GetHeaderTableName(BookName, CONFIG.SystemConnectionString)
                 oConnection = New SqlClient.SqlConnection(CONFIG.SystemConnectionString)
                 oConnection.Open()
                 oCommand = New SqlClient.SqlCommand()
