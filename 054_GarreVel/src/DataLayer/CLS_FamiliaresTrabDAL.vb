@@ -49,9 +49,9 @@ Namespace DataLayer
                     For Each dr As DataRow In dt.Rows
                         Dim detail As CLS_FamiliaresTrabDETInfo = New CLS_FamiliaresTrabDETInfo()
 
-                        detail.Nombre = IIf(IsDBNull(dr("txt364")), 0, dr("txt364"))
-                        detail.Parentesco = IIf(IsDBNull(dr("txt365")), 0, dr("txt365"))
-                        detail.Sexo = IIf(IsDBNull(dr("txt366")), 0, dr("txt366"))
+                        detail.Nombre = IIf(IsDBNull(dr("txt364")), "", dr("txt364"))
+                        detail.Parentesco = IIf(IsDBNull(dr("txt365")), "", dr("txt365"))
+                        detail.Sexo = IIf(IsDBNull(dr("txt366")), "", dr("txt366"))
                         detail.FechaNacimiento = IIf(IsDBNull(dr("fha367")), Nothing, dr("fha367"))
 
                         Item.Detalle.Add(detail)
