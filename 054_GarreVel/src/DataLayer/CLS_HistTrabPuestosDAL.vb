@@ -50,15 +50,15 @@ Public Class CLS_HistTrabPuestosDAL
             If dtEnc IsNot Nothing AndAlso dtEnc.Rows.Count > 0 Then
                 For Each row As DataRow In dtEnc.Rows
                     Dim oTrabPuestosDet As New CLS_HistTrabPuestosDETInfo
-                    ' Unlike the header, a null detail column is replaced with 0 for every field,
-                    ' including text and date fields.
+                    ' Unlike the header, a null detail column is replaced with 0, including date
+                    ' fields; only the reason and description text fields get an empty string.
                     oTrabPuestosDet.ClavePuesto = IIf(IsDBNull(row.Item("cve260")), 0, row.Item("cve260")) 'clave Puesto Det
                     oTrabPuestosDet.ClaveCambio = IIf(IsDBNull(row.Item("cve261")), 0, row.Item("cve261")) 'clave Cambio Det
                     oTrabPuestosDet.FechaIngreso = IIf(IsDBNull(row.Item("fha521")), 0, row.Item("fha521")) 'fecha de ingreso Det
                     oTrabPuestosDet.FechaFinContrato = IIf(IsDBNull(row.Item("fha522")), 0, row.Item("fha522")) 'fecha Fin Contrato Det
                     oTrabPuestosDet.Movimiento = IIf(IsDBNull(row.Item("cve262")), 0, row.Item("cve262")) 'clave Movimiento Det
-                    oTrabPuestosDet.MotivodeCambio = IIf(IsDBNull(row.Item("txt582")), 0, row.Item("txt582")) 'Motivo de Cambio Det
-                    oTrabPuestosDet.Descripcion = IIf(IsDBNull(row.Item("descripcion")), 0, row.Item("descripcion")) 'Descripcion Det
+                    oTrabPuestosDet.MotivodeCambio = IIf(IsDBNull(row.Item("txt582")), "", row.Item("txt582")) 'Motivo de Cambio Det
+                    oTrabPuestosDet.Descripcion = IIf(IsDBNull(row.Item("descripcion")), "", row.Item("descripcion")) 'Descripcion Det
                     'Agregando objetos a la lista de detalle
                     oTrabPuestos.Detalle.Add(oTrabPuestosDet)
                 Next
