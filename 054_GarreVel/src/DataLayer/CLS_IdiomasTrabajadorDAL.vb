@@ -47,12 +47,12 @@ Public Class CLS_IdiomasTrabajadorDAL
                 For Each dr As DataRow In dtRECEPDETINFO.Rows
                     Dim Idiomas As New EntityObjects.CLS_IdiomasTrabajadorDETInfo
                     With Idiomas
-                        ' A NULL column becomes 0 instead of failing on DBNull.
+                        ' A NULL numeric column becomes 0 and a NULL text column becomes empty instead of failing on DBNull.
                         .ClaveIdioma = IIf(IsDBNull(dr.Item("cve194")), 0, dr.Item("cve194"))
-                        .Descripcion = IIf(IsDBNull(dr.Item("txt357")), 0, dr.Item("txt357"))
-                        .Hablado = IIf(IsDBNull(dr.Item("txt358")), 0, dr.Item("txt358"))
-                        .Leido = IIf(IsDBNull(dr.Item("txt359")), 0, dr.Item("txt359"))
-                        .Escrito = IIf(IsDBNull(dr.Item("txt360")), 0, dr.Item("txt360"))
+                        .Descripcion = IIf(IsDBNull(dr.Item("txt357")), "", dr.Item("txt357"))
+                        .Hablado = IIf(IsDBNull(dr.Item("txt358")), "", dr.Item("txt358"))
+                        .Leido = IIf(IsDBNull(dr.Item("txt359")), "", dr.Item("txt359"))
+                        .Escrito = IIf(IsDBNull(dr.Item("txt360")), "", dr.Item("txt360"))
                     End With
                     IdiomasTrabajadorInfo.Detalle.Add(Idiomas)
                 Next
