@@ -53,15 +53,15 @@ Public Class CLS_IncapacidadesDAL
                     Dim IncapacidadesDETInfo_X_Obj As CLS_IncapacidadesDETInfo
                     IncapacidadesDETInfo_X_Obj = New CLS_IncapacidadesDETInfo
 
-                    ' Null detail columns become 0 here, while null header columns become "", so
-                    ' the two levels do not share one empty value.
-                    IncapacidadesDETInfo_X_Obj.FoliodeIncapacidad = IIf(IsDBNull(row("txt530")) = True, 0, row("txt530"))
+                    ' Null detail text columns become "" here, as in the header; other null detail
+                    ' columns become 0.
+                    IncapacidadesDETInfo_X_Obj.FoliodeIncapacidad = IIf(IsDBNull(row("txt530")) = True, "", row("txt530"))
                     IncapacidadesDETInfo_X_Obj.TipoIncapacidad = IIf(IsDBNull(row("cve267")) = True, 0, row("cve267"))
                     IncapacidadesDETInfo_X_Obj.Clasificacion = IIf(IsDBNull(row("cve268")) = True, 0, row("cve268"))
-                    IncapacidadesDETInfo_X_Obj.txt201 = IIf(IsDBNull(row("txt201")) = True, 0, row("txt201"))
+                    IncapacidadesDETInfo_X_Obj.txt201 = IIf(IsDBNull(row("txt201")) = True, "", row("txt201"))
                     IncapacidadesDETInfo_X_Obj.fha200 = IIf(IsDBNull(row("fha200")) = True, 0, row("fha200"))
                     IncapacidadesDETInfo_X_Obj.fha325 = IIf(IsDBNull(row("fha325")) = True, 0, row("fha325"))
-                    IncapacidadesDETInfo_X_Obj.txt202 = IIf(IsDBNull(row("txt202")) = True, 0, row("txt202"))
+                    IncapacidadesDETInfo_X_Obj.txt202 = IIf(IsDBNull(row("txt202")) = True, "", row("txt202"))
                     IncapacidadesDETInfo_X_Obj.num107 = IIf(IsDBNull(row("num107")) = True, 0, row("num107"))
                     IncapacidadesInfo.Detalle.Add(IncapacidadesDETInfo_X_Obj)
 
