@@ -62,12 +62,12 @@ Namespace DataLayer
                 If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
                     For Each row As DataRow In dt.Rows
                         registro = New CLS_MovAfiliatoriosDETInfo
-                        ' Every null detail column falls back to 0, whatever the property's type.
+                        ' Every null detail column falls back to 0, except the description text, which falls back to empty.
                         registro.Fecha = IIf(IsDBNull(row("fha188")), 0, row("fha188"))
                         registro.FechaIMSS = IIf(IsDBNull(row("fha189")), 0, row("fha189"))
                         registro.Movimiento = IIf(IsDBNull(row("cve144")), 0, row("cve144"))
                         registro.Baja = IIf(IsDBNull(row("cve145")), 0, row("cve145"))
-                        registro.DescripcionBaja = IIf(IsDBNull(row("txt190")), 0, row("txt190"))
+                        registro.DescripcionBaja = IIf(IsDBNull(row("txt190")), "", row("txt190"))
                         registro.Diario = IIf(IsDBNull(row("num102")), 0, row("num102"))
                         registro.Variable = IIf(IsDBNull(row("num103")), 0, row("num103"))
                         registro.Integrado = IIf(IsDBNull(row("num104")), 0, row("num104"))
