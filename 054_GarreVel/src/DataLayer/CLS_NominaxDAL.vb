@@ -94,8 +94,8 @@ Namespace DataLayer
                         fieldValues.Add(New Common.DataLayer.CLS_FieldValues("txt224", .SalidaReportes, ModEnums.FieldType.cadena))
 
                     End With
-                    ' insertar
-                    Return Functions.InsertinBook(BookName, fieldValues, Nothing, CONFIG.SystemConnectionString)
+                    ' actualizar
+                    Return Functions.UpdateinBook(BookName, fieldValues, Nothing, EntityObject.Id, CONFIG.SystemConnectionString)
 
                 Else
                     Throw New Exception("No recibí el parámetro de RutaArchivos.")
