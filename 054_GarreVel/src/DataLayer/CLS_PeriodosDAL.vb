@@ -43,7 +43,7 @@ Public Class CLS_PeriodosDAL
                 entity.Periodo = IIf(IsDBNull(Tabla.Rows(0).Item("cve174")), "", Tabla.Rows(0).Item("cve174"))
                 entity.TipoNomina = IIf(IsDBNull(Tabla.Rows(0).Item("cve170")), "", Tabla.Rows(0).Item("cve170"))
                 entity.Descripcion = IIf(IsDBNull(Tabla.Rows(0).Item("txt270")), "", Tabla.Rows(0).Item("txt270"))
-                entity.Status = IIf(IsDBNull(Tabla.Rows(0).Item("txt270")), "", Tabla.Rows(0).Item("txt270"))
+                entity.Status = IIf(IsDBNull(Tabla.Rows(0).Item("txt271")), "", Tabla.Rows(0).Item("txt271"))
                 entity.FechaInicio = IIf(IsDBNull(Tabla.Rows(0).Item("fha272")), "", Tabla.Rows(0).Item("fha272"))
                 entity.FechaFinal = IIf(IsDBNull(Tabla.Rows(0).Item("fha273")), "", Tabla.Rows(0).Item("fha273"))
                 entity.Dias = IIf(IsDBNull(Tabla.Rows(0).Item("num130")), "", Tabla.Rows(0).Item("num130"))
@@ -82,7 +82,7 @@ Public Class CLS_PeriodosDAL
                     Fields.Add(New CLS_FieldValues("cve174", .Periodo, ModEnums.FieldType.eCatalog))
                     Fields.Add(New CLS_FieldValues("cve170", .TipoNomina, ModEnums.FieldType.eCatalog))
                     Fields.Add(New CLS_FieldValues("txt270", .Descripcion, ModEnums.FieldType.eText))
-                    Fields.Add(New CLS_FieldValues("txt270", .Status, ModEnums.FieldType.eText))
+                    Fields.Add(New CLS_FieldValues("txt271", .Status, ModEnums.FieldType.eText))
                     ' CStr turns the dates and the day count into text using the current culture,
                     ' so that text depends on the regional settings of the process.
                     Fields.Add(New CLS_FieldValues("fha272", CStr(.FechaInicio), ModEnums.FieldType.eDate))
@@ -128,7 +128,7 @@ Public Class CLS_PeriodosDAL
                     Fields.Add(New CLS_FieldValues("cve174", .Periodo, ModEnums.FieldType.eCatalog))
                     Fields.Add(New CLS_FieldValues("cve170", .TipoNomina, ModEnums.FieldType.eCatalog))
                     Fields.Add(New CLS_FieldValues("txt270", .Descripcion, ModEnums.FieldType.eText))
-                    Fields.Add(New CLS_FieldValues("txt270", .Status, ModEnums.FieldType.eText))
+                    Fields.Add(New CLS_FieldValues("txt271", .Status, ModEnums.FieldType.eText))
                     Fields.Add(New CLS_FieldValues("fha272", CStr(.FechaInicio), ModEnums.FieldType.eDate))
                     Fields.Add(New CLS_FieldValues("fha273", CStr(.FechaFinal), ModEnums.FieldType.eDate))
                     Fields.Add(New CLS_FieldValues("num130", CStr(.Dias), ModEnums.FieldType.eNumber))
