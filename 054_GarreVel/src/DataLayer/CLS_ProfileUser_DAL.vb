@@ -102,13 +102,13 @@ Public Class CLS_ProfileUser_DAL
         Try
             Dim Query As New System.Text.StringBuilder
             Query.AppendLine("SELECT ")
-            Query.AppendFormat("{0}.{1},", TableName.dbENC102.ToString, tblPuestos.cve153.ToString)
-            Query.AppendFormat("{0}.{1} ", TableName.dbENC102.ToString, tblPuestos.txt204.ToString)
+            Query.AppendFormat("{0}.{1},", TableName.dbENC5.ToString, tblPuestos.cve10.ToString)
+            Query.AppendFormat("{0}.{1} ", TableName.dbENC5.ToString, tblPuestos.txt6.ToString)
             Query.AppendFormat("FROM {0} ", HeaderTableName)
             Query.AppendFormat("INNER JOIN {0} ON {0}.{1} = {2}.{3} ", TableName.dbPERFILES_DET.ToString, tblPerfiles.Clave_Perfil.ToString, HeaderTableName, tblPerfiles.Clave_Perfil.ToString)
-            Query.AppendFormat("INNER JOIN {0} ON {0}.{1} = {2}.{3} ", TableName.dbENC102.ToString, tblPuestos.cve153.ToString, TableName.dbPERFILES_DET.ToString, tblPerfiles.Clave_Dato.ToString)
+            Query.AppendFormat("INNER JOIN {0} ON {0}.{1} = {2}.{3} ", TableName.dbENC5.ToString, tblPuestos.cve10.ToString, TableName.dbPERFILES_DET.ToString, tblPerfiles.Clave_Dato.ToString)
             Query.AppendLine("WHERE ")
-            Query.AppendFormat("{0}.{1} = 'D'", TableName.dbPERFILES_DET.ToString, tblPerfiles.TipoDato.ToString)
+            Query.AppendFormat("{0}.{1} = 'P'", TableName.dbPERFILES_DET.ToString, tblPerfiles.TipoDato.ToString)
             Query.AppendFormat("AND {0}.{1} = 1 ", TableName.dbPERFILES_DET.ToString, tblPerfiles.permiso.ToString)
             Query.AppendFormat("AND {0}.{1} = '{2}'", HeaderTableName, tblPerfilesUsuario.Clave_usuario.ToString, SqlText(Login))
             If Not String.IsNullOrWhiteSpace(Business) Then
