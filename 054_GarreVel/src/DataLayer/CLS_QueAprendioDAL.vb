@@ -62,7 +62,7 @@ Namespace DataLayer
                     For Each DR As DataRow In DT.Rows
                         DetalleInfo = New CLS_QueAprendioDETInfo
                         DetalleInfo.Clave = IIf(IsDBNull(DR("cve51")), 0, DR("cve51"))
-                        DetalleInfo.Descripcion = IIf(IsDBNull(DR("txt41")), 0, DR("txt41"))
+                        DetalleInfo.Descripcion = IIf(IsDBNull(DR("txt41")), "", DR("txt41"))
                         ' Lines are appended in the order the query returns them, and no ORDER BY
                         ' is given.
                         HeaderInfo.Detalle.Add(DetalleInfo)
@@ -148,7 +148,7 @@ Namespace DataLayer
 
                             With det
                                 fieldValuesDet.Add(New CLS_FieldValues("cve51", .Clave, eBOOK.DataLayer.ModEnums.FieldType.catalog))
-                                fieldValuesDet.Add(New CLS_FieldValues("txt41", .Descripcion))
+                                fieldValuesDet.Add(New CLS_FieldValues("txt41", .Descripcion, eBOOK.DataLayer.ModEnums.FieldType.memo))
                             End With
 
                             list.Add(fieldValuesDet)
