@@ -17,7 +17,7 @@ Public Class CLS_ReglasConceptos_Zalbeno_DAL
     Public Const SubSetName As String = "SubSet-" & BookName
     Public Const HeaderTableName As String = "dbRulesConcepts"
     ''' <summary>
-    ''' AlterColumns uses this same name literally inside its rename statements.
+    ''' AlterColumns renames the columns of the detail table registered for the book it is given.
     ''' </summary>
     Public Const DetailTableName As String = "dbRulesConceptsDet"
     Private m_ConnectionString As String
@@ -49,7 +49,7 @@ Public Class CLS_ReglasConceptos_Zalbeno_DAL
             Dim dt As DataTable
             Dim Obj As CLS_ReglasConceptos_Zalbeno_INFO
 
-            dt = SqlHelper.ExecuteDatatable(String.Format("Select * from {0} where num_doc = {1}", Header, Id), [GLOBAL].CONFIG.SystemConnectionString)
+            dt = SqlHelper.ExecuteDatatable(String.Format("Select * from {0} where num_doc = {1}", Header, Id), m_ConnectionString)
             Obj = New CLS_ReglasConceptos_Zalbeno_INFO
             ' If no header row matches Id, the object keeps its defaults, but any matching detail
             ' lines are still added.
@@ -68,7 +68,7 @@ Public Class CLS_ReglasConceptos_Zalbeno_DAL
 
             ' Detail lines are linked to the header by num_doc. Lines with num_doc zero or below
             ' are never loaded.
-            dt = SqlHelper.ExecuteDatatable(String.Format("select * from {0} where (num_doc>0)and(num_doc={1})", Det, Id), [GLOBAL].CONFIG.SystemConnectionString)
+            dt = SqlHelper.ExecuteDatatable(String.Format("select * from {0} where (num_doc>0)and(num_doc={1})", Det, Id), m_ConnectionString)
             Dim lista = New List(Of CLS_ReglasConceptos_Zalbeno_Det_INFO)
             Dim o As CLS_ReglasConceptos_Zalbeno_Det_INFO
             If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
@@ -134,7 +134,7 @@ Public Class CLS_ReglasConceptos_Zalbeno_DAL
                     Detail.Add(dt)
                 Next
                 ' The header fields and every detail row go to the book together in a single call.
-                Return LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(BookName, Header, Detail, [GLOBAL].CONFIG.SystemConnectionString)
+                Return LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(BookName, Header, Detail, m_ConnectionString)
             Else
                 ' A null entity raises here, and the catch below adds the method prefix.
                 Throw New Exception("No recibí el parámetro de Reglas Conceptos")
@@ -181,7 +181,7 @@ Public Class CLS_ReglasConceptos_Zalbeno_DAL
                     Next
                     ' The record to change is picked by the entity's Id. Header and detail are
                     ' built in full from the object.
-                    Return LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(BookName, Header, Detail, .Id, [GLOBAL].CONFIG.SystemConnectionString)
+                    Return LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(BookName, Header, Detail, .Id, m_ConnectionString)
                 End With
             Else
                 Throw New Exception("No recibí el parámetro de Reglas Conceptos.")
@@ -264,14 +264,15 @@ Public Class CLS_ReglasConceptos_Zalbeno_DAL
                 SqlHelper.ExecuteNonQuery(String.Format(
                     "IF EXISTS (SELECT * FROM INFORMATION_SCHEMA.Columns WHERE TABLE_NAME = '{0}' AND COLUMN_NAME = 'CLAVE_CONCEPTO')  
                     BEGIN  
-                    EXEC sp_RENAME 'dbRulesConceptsDet.CLAVE_CONCEPTO' , 'CLAVE_CONCEPTO_DET', 'COLUMN'
-                    EXEC sp_RENAME 'dbRulesConceptsDet.CONCEPTO' , 'CONCEPTO_DET', 'COLUMN'
-                    EXEC sp_RENAME 'dbRulesConceptsDet.TIPO' , 'TIPO_DET', 'COLUMN'
-                    EXEC sp_RENAME 'dbRulesConceptsDet.CATALOGO' , 'CATALOGO_DET', 'COLUMN' 
+                    EXEC sp_RENAME '{0}.CLAVE_CONCEPTO' , 'CLAVE_CONCEPTO_DET', 'COLUMN'
+                    EXEC sp_RENAME '{0}.CONCEPTO' , 'CONCEPTO_DET', 'COLUMN'
+                    EXEC sp_RENAME '{0}.TIPO' , 'TIPO_DET', 'COLUMN'
+                    EXEC sp_RENAME '{0}.CATALOGO' , 'CATALOGO_DET', 'COLUMN' 
                    END ",
             TableName), [GLOBAL].CONFIG.SystemConnectionString)
             End If
         Catch ex As Exception
+            Throw New Exception(String.Format("AlterColumns:{0}", ex.Message))
 
         End Try
     End Sub
