@@ -117,10 +117,10 @@ Namespace DataLayer
                 SBQuery.AppendFormat("FROM {0} ", "ComplementoNomina_INV")
                 SBQuery.AppendFormat("INNER JOIN {0} ON {0}.{1}= {2}.{3}  ", "ReciboNomina_INV", "Num_Doc", "ComplementoNomina_INV", "IdReciboNomina")
                 SBQuery.AppendFormat("INNER JOIN {0} ON {0}.{1} = {2}.{3} ", "PercepcionesNomina_INV", "IdComplementoNomina", "ComplementoNomina_INV", "NUM_DOC")
-                ' This query has no Cancelado condition and no join to dbPERCDEDUSAT. Every
-                ' receipt of the issuer and year is summed, including concepts that have no
-                ' catalog row.
+                ' This query has no join to dbPERCDEDUSAT. Every receipt of the issuer and year
+                ' with Cancelado = 0 is summed, including concepts that have no catalog row.
                 SBQuery.AppendLine("WHERE ")
+                SBQuery.AppendFormat("{0} = 0 AND ", "Cancelado")
                 SBQuery.AppendFormat("{0}='{1}' AND YEAR({2}.{3})='{4}' ", "EmisorRFC", RFCSql, "ComplementoNomina_INV", "FechaPago", Fecha)
                 ' The group is Clave, Concepto and catalog type together. The same Clave with two
                 ' different Concepto texts gives two rows.
@@ -139,6 +139,7 @@ Namespace DataLayer
                 SBQuery.AppendFormat("INNER JOIN {0} ON {0}.{1}= {2}.{3}  ", "ReciboNomina_INV", "Num_Doc", "ComplementoNomina_INV", "IdReciboNomina")
                 SBQuery.AppendFormat("INNER JOIN {0} ON {0}.{1} = {2}.{3} ", "DeduccionesNomina_INV", "IdComplementoNomina", "ComplementoNomina_INV", "NUM_DOC")
                 SBQuery.AppendLine("WHERE ")
+                SBQuery.AppendFormat("{0} = 0 AND ", "Cancelado")
                 SBQuery.AppendFormat("{0}='{1}' AND YEAR({2}.{3})='{4}' ", "EmisorRFC", RFCSql, "ComplementoNomina_INV", "FechaPago", Fecha)
                 SBQuery.AppendFormat("GROUP BY {0}.{1},{0}.{2},{0}.{3} ", "DeduccionesNomina_INV", "Clave", "Concepto", "TipoDeduccion")
 
@@ -155,6 +156,7 @@ Namespace DataLayer
                 SBQuery.AppendFormat("INNER JOIN {0} ON {0}.{1}= {2}.{3}  ", "ReciboNomina_INV", "Num_Doc", "ComplementoNomina_INV", "IdReciboNomina")
                 SBQuery.AppendFormat("INNER JOIN {0} ON {0}.{1} = {2}.{3} ", "OtrosPagosNomina_INV", "IdComplementoNomina", "ComplementoNomina_INV", "NUM_DOC")
                 SBQuery.AppendLine("WHERE ")
+                SBQuery.AppendFormat("{0} = 0 AND ", "Cancelado")
                 SBQuery.AppendFormat("{0}='{1}' AND YEAR({2}.{3})='{4}' ", "EmisorRFC", RFCSql, "ComplementoNomina_INV", "FechaPago", Fecha)
                 SBQuery.AppendFormat("GROUP BY {0}.{1},{0}.{2},{0}.{3} ", "OtrosPagosNomina_INV", "Clave", "Concepto", "TipoOtroPago")
 
