@@ -60,7 +60,7 @@ Namespace DataLayer
 					_Entity.Id = CInt(IIf(IsDBNull(_dt.Rows(0).Item("Num_Doc")), "", _dt.Rows(0).Item("Num_Doc")))
 					_Entity.Descripcion = CStr(IIf(IsDBNull(_dt.Rows(0).Item("txt68")), "", _dt.Rows(0).Item("txt68")))
 					_Entity.Clave = CStr(IIf(IsDBNull(_dt.Rows(0).Item("cve75")), "", _dt.Rows(0).Item("cve75")))
-					_Entity.Subsidio = CDbl(IIf(IsDBNull(_dt.Rows(0).Item("num51")), "", _dt.Rows(0).Item("num51")))
+					_Entity.Subsidio = CDbl(IIf(IsDBNull(_dt.Rows(0).Item("num51")), 0, _dt.Rows(0).Item("num51")))
 
 				End If
 
