@@ -52,6 +52,7 @@ Public Class CLS_dbPERCDEDUSATDAL
 
             Return SqlHelper.ExecuteDatatable(_Sql.ToString, CONFIG.SystemConnectionString)
         Catch ex As Exception
+            System.Diagnostics.Trace.TraceError($"CLS_dbPERCDEDUSATDAL.GetConcetpOfType: {ex}")
         End Try
         Return Nothing
     End Function
