@@ -49,7 +49,11 @@ Public Class CLS_gMaestra_DAL
             If type.Equals("RECIBONET") Then
                 Dim comprobantes As String = String.Empty
                 Dim recibos As New List(Of Integer)
-                Dim comprobantesrecibos As DataTable = GETComprobantesRecibonet(Year, Month, ConnectionString, False)
+                Dim comprobantesrecibos As DataTable = Nothing
+                For Each mes As String In ToMonthList(Month).Split(","c)
+                    Dim parcial As DataTable = GETComprobantesRecibonet(Year, Integer.Parse(mes, Globalization.CultureInfo.InvariantCulture), ConnectionString, False)
+                    If comprobantesrecibos Is Nothing Then comprobantesrecibos = parcial Else comprobantesrecibos.Merge(parcial)
+                Next
                 If comprobantesrecibos.Rows.Count > 0 Then
 
                     ' Distinct book ids, so each book adds one SELECT however many receipts it
@@ -123,7 +127,7 @@ Public Class CLS_gMaestra_DAL
                 script.AppendFormat("AND Year({0}) = {1} AND  Month({0}) IN ({2}) ", fechaTimbrado, Year, ToMonthList(Month))
                 ' 36 characters is the length of a hyphenated GUID, so only rows with a full stamp
                 ' UUID are returned.
-                script.AppendLine("AND LEN(UUIDSAT)=36")
+                script.AppendLine(String.Format("AND LEN({0})=36", Uuid))
             End If
 
 
