@@ -177,6 +177,8 @@ Public Class CLS_LAYOUTxp
 
         Catch ex As Exception
             MessageBox.Show("CreateFilePagoBanorte : " & ex.Message)
+        Finally
+            Escritor.Close()
         End Try
 
 
@@ -223,7 +225,7 @@ Public Class CLS_LAYOUTxp
     Private Function GetDatosToTransferBancosBanorte(ByVal ClaveNomina As String, ByVal FiltroCompania As String, ByVal FiltroSucursal As String, ByVal FiltroNomina As String) As DataTable
         Dim dtResultado As New DataTable
         Try
-            Dim oconx As New SqlConnection(ESPIRIT.gCONFIG.SystemConnectionString)
+            Using oconx As New SqlConnection(ESPIRIT.gCONFIG.SystemConnectionString)
             oconx.Open()
 
             Dim cmd As SqlCommand = New SqlCommand
@@ -240,6 +242,7 @@ Public Class CLS_LAYOUTxp
             Dim da As SqlDataAdapter = New SqlDataAdapter(cmd)
 
             da.Fill(dtResultado)
+            End Using
 
 
             Return dtResultado
