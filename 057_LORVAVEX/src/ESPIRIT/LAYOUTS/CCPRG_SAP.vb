@@ -48,7 +48,7 @@ Public Class CCPRG_SAP
             NomArchivoXLS = txtPath2.Text.Trim
             ' File.Delete does nothing when the file is absent. A bad path throws, skipping the
             ' data load.
-            System.IO.File.Delete(NomArchivoXLS)
+            If NomArchivoXLS <> "" Then System.IO.File.Delete(NomArchivoXLS)
             btnAceptar.Enabled = False
             btnExportar.Enabled = False
             btnSalir.Enabled = False
@@ -83,18 +83,23 @@ Public Class CCPRG_SAP
         btnAceptar.Enabled = False
         btnExportar.Enabled = False
         btnSalir.Enabled = False
-        NomArchivoXLS = txtPath2.Text.Trim
-        ' The old file is removed before export, so SaveAs never finds a file at this path. No Try
-        ' here, so a bad path ends the handler with the buttons disabled.
-        System.IO.File.Delete(NomArchivoXLS)
-        Me.ExportaDataGridToExcel(dgDatos)
-        btnAceptar.Enabled = True
-        btnExportar.Enabled = True
-        btnSalir.Enabled = True
+        Try
+            NomArchivoXLS = txtPath2.Text.Trim
+            ' The old file is removed before export, so SaveAs never finds a file at this path. A
+            ' bad path is reported and the buttons are enabled again.
+            System.IO.File.Delete(NomArchivoXLS)
+            Me.ExportaDataGridToExcel(dgDatos)
+        Catch ex As Exception
+            MessageBox.Show("btnExportar_Click : " & ex.Message)
+        Finally
+            btnAceptar.Enabled = True
+            btnExportar.Enabled = True
+            btnSalir.Enabled = True
+        End Try
 
     End Sub
     Sub ExportaDataGridToExcel(ByVal Datos As DataGrid)
-        Dim Objeto As Object
+        Dim Objeto As Object = Nothing
         Dim x As Integer
         Dim tmpRow As DataRow
         Try
@@ -160,11 +165,15 @@ Public Class CCPRG_SAP
 
             Objeto.ActiveWorkbook.SaveAs(Filename:=NomArchivoXLS, FileFormat:=xlFileFormats, Password:="", WriteResPassword:="", ReadOnlyRecommended:=False, CreateBackup:=False)
             Objeto.ActiveWorkbook.Close(True)
-            Objeto.Quit()
             MessageBox.Show("El archivo " & NomArchivoXLS & " se genero satisfactoriamente")
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(Objeto)
         Catch ex As Exception
             MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
+        Finally
+            If Objeto IsNot Nothing Then
+                Objeto.DisplayAlerts = False
+                Objeto.Quit()
+                System.Runtime.InteropServices.Marshal.ReleaseComObject(Objeto)
+            End If
         End Try
     End Sub
     Sub ExportaDatosToExcel(ByVal Datos As DataGrid)
