@@ -51,11 +51,11 @@ Public Class CLS_LAYOUTS
         Finally
             ' Close runs first in Finally, so the connection is released on success and failure
             ' alike before the other objects are disposed.
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -95,11 +95,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("ValidaExistePeriodoPolizaContpaq : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return isExiste
     End Function
@@ -132,11 +132,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("ValidaExistenErroresContpaq : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return isExiste
     End Function
@@ -164,11 +164,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetPeriodosByTipoNomina : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -198,11 +198,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetPeriodosByTipoNominaEmpresa : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -239,11 +239,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataTramitanet : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -279,11 +279,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataLevicom  : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -315,11 +315,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("AfectaGeneraIDSE : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -349,11 +349,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("SelTrabGeneraIDSE : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -387,11 +387,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataBancos_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -420,11 +420,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataBancosPrepago_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -455,11 +455,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataAltaTrab_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -489,11 +489,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataAltaTrab_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -522,11 +522,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataMovimientosSua_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -563,11 +563,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataIncapSua_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -603,11 +603,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataAusenSua_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -636,11 +636,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataCredInfoSua_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -669,11 +669,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataDatosAfiliaSua_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -707,11 +707,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataAltasSerfin_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -740,11 +740,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetPagoBancomer_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -769,11 +769,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetPagoBancomerPre_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -809,11 +809,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetPagoBancomerDep_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -846,11 +846,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetPagoBancomerAltas_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -881,11 +881,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataBancomerAltas2_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -923,11 +923,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetTrabajadoresSIVALEAltas_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -955,11 +955,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetTrabajadoresSIVALEAltas_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -993,11 +993,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataOPAMValesAltas_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -1023,11 +1023,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataOPAMValesAltas_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -1067,11 +1067,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataACCORvalesDep_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -1102,11 +1102,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetCCPRG_SAP_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -1146,11 +1146,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataACTINVER_FAhorro_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -1188,11 +1188,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataACTINVER_Dispersion_ : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -1222,11 +1222,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetPagoScotiaBank_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -1255,11 +1255,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataValesDespensa_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -1288,11 +1288,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataValesDespensa_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -1323,11 +1323,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataValesDespensa_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -1355,11 +1355,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataBanamex_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -1388,11 +1388,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataSantanderPrepago_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -1421,11 +1421,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataBanamex_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -1454,11 +1454,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetDataBanamexD_ : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -1501,11 +1501,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetLayoutInnsist_CDMM_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -1540,11 +1540,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetLayoutInnsist_REEF_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -1582,11 +1582,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetLayoutInnsist_ :" & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            da.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             dt.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -1619,11 +1619,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetCatalogoDeclaracionRenglones : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -1650,11 +1650,11 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("GetCatalogoDeclaracionConfiguracion : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return tabla
     End Function
@@ -1681,9 +1681,9 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("InsertDeclaracionRenglon : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return result
     End Function
@@ -1710,9 +1710,9 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("InsertDeclaracionConfiguracion : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return result
     End Function
@@ -1734,9 +1734,9 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("DeleteDeclaracionRenglon : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return result
     End Function
@@ -1758,9 +1758,9 @@ Public Class CLS_LAYOUTS
         Catch ex As Exception
             MessageBox.Show("DeleteDeclaracionConfiguracion : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
-            cn.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
         Return result
     End Function
@@ -1942,11 +1942,11 @@ Public Class CLS_LAYOUTS
             If Len(valor) > LenCaracteres Then
                 Dif = Len(valor) - LenCaracteres
                 If Len(Ama.Trim) > Dif Then
-                    Ama = Mid(Ama.Trim, 1, Dif)
+                    Ama = Mid(Ama.Trim, 1, Len(Ama.Trim) - Dif)
                 Else
                     Dif = Dif - Len(Ama.Trim)
                     Ama = ""
-                    Apa = Mid(Apa.Trim, 1, Dif)
+                    Apa = Mid(Apa.Trim, 1, Math.Max(0, Len(Apa.Trim) - Dif))
                 End If
             End If
         End If
