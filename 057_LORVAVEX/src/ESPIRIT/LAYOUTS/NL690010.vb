@@ -246,8 +246,9 @@ Public Class NL690010
         ' catalog calls all filter on FiltroEmpresa.
         FiltroEmpresa = cmbEmpresa.SelectedValue
         dtSUCURSALES = CLS_CATALOGOS.GetCatalogoSucursalesPfl(gUSUARIO.Login.Trim, FiltroEmpresa.Trim)
-        ' The branch list is rebound only when the company has at least one branch. Otherwise it
-        ' keeps its previous contents.
+        ' The branch list is cleared first and rebound only when the company has at least one
+        ' branch. Otherwise it stays empty.
+        chkLSucursal.DataSource = Nothing
         If Not dtSUCURSALES Is Nothing Then
             If dtSUCURSALES.Rows.Count > 0 Then
                 chkLSucursal.DataSource = dtSUCURSALES
@@ -284,6 +285,10 @@ Public Class NL690010
         Dim PERCEPCIONES, DEDUCCIONES, CHEQUES, TOTAL As Double, TRABAJADORES As Integer
         Dim sucursales As String = ""
         sucursales = armaCadenaSQL(chkLSucursal, "(t.cve111 IN (", "'")
+        If sucursales.Trim = "" Then
+            System.Windows.Forms.MessageBox.Show("Seleccione al menos una sucursal", "Presione el botón para continuar", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
+            Exit Sub
+        End If
         sucursales = sucursales & "))"
 
         dtNOMINA = CLS_CATALOGOS.GetNominaFENRAREX(FiltroEmpresa.Trim, cmbNomina.SelectedValue, _
@@ -410,10 +415,17 @@ Public Class NL690010
             End With
         Catch ex As Exception
             MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
+            If ExcelApp IsNot Nothing Then
+                Try
+                    ExcelApp.DisplayAlerts = False
+                    ExcelApp.Quit()
+                Catch
+                End Try
+            End If
         Finally
             If ExcelApp IsNot Nothing Then
-                ' This releases this process's reference to Excel. The visible Excel instance
-                ' stays open for the user.
+                ' This releases this process's reference to Excel. After a successful export the
+                ' visible Excel instance stays open for the user.
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(ExcelApp)
             End If
         End Try
