@@ -118,6 +118,7 @@ Public Class NL700010
         Dim Renglon1 As String = ""
         Dim Renglon2 As String = ""
         Dim Renglon3 As String = ""
+        Dim escrito As Boolean = False
 
         Try
             dtConsulta = CLS_LAYOUTS.GetDataSantanderPrepago_(cmbNomina.SelectedValue)
@@ -218,12 +219,18 @@ Public Class NL700010
             sw.WriteLine(Renglon3)
 
             sw.Close()
+            escrito = True
             MessageBox.Show("El archivo se ha generado exitosamente.")
             Process.Start(txtPath.Text)
 
         Catch ex As Exception
             ' strTrabajador holds the last employee key reached, to help find the row that failed.
             MessageBox.Show("LayOut_ :" & ex.Message & "            " & strTrabajador)
+            ' Only a file left unfinished stops the caller's report; a failure to open the
+            ' finished file does not.
+            If Not escrito Then Throw
+        Finally
+            sw.Close()
         End Try
     End Sub
 #End Region
