@@ -123,11 +123,11 @@ Public Class NL710010
     End Sub
 
     ''' <summary>
-    ''' An empty catalog disables every selector and the file browser, so no new file can be chosen
-    ''' until a catalog returns rows.
+    ''' An empty catalog disables the selectors and the file browser, so no new file can be chosen
+    ''' until a catalog returns rows. The company selector stays enabled while companies exist.
     ''' </summary>
     Private Sub HabilitaDesa(ByVal Valor As Boolean)
-        cmbEmpresa.Enabled = Valor
+        cmbEmpresa.Enabled = Valor OrElse (Not dtEMPRESAS Is Nothing AndAlso dtEMPRESAS.Rows.Count > 0)
         cmbNomina.Enabled = Valor
         cmbPeriodos.Enabled = Valor
         cmbOrigen.Enabled = Valor
@@ -352,7 +352,7 @@ Public Class NL710010
             Next tampo
 
             verleidos(dtCARGA)
-            btnAceptar.Enabled = True
+            btnAceptar.Enabled = dtCARGA.Rows.Count > 0
             btnOtra.Enabled = True
         Catch ex As Exception
             MessageBox.Show("Cargar_Innsist: " & ex.Message)
@@ -369,7 +369,11 @@ Public Class NL710010
         Dim drCARGA As DataRow
         Dim oCli As New CLS_CATALOGOS
         Dim _linea As Integer
+        Dim _terminado As Boolean = False
         Try
+            btnAceptar.Enabled = False
+            btnCargar.Enabled = False
+            btnOtra.Enabled = False
             Label6.Visible = True
             Label8.Visible = True
 
@@ -415,14 +419,17 @@ Public Class NL710010
                             End If
                         End If
                     Else
-                        ' isfirst and issecon are cleared only after an employee is posted. Two
-                        ' blank rows with no keyed row between them leave both flags set, so later
-                        ' blank rows change nothing.
+                        ' isfirst and issecon are cleared after an employee is posted, or when a
+                        ' block closes with no keyed row in it.
                         If isfirst = False And issecon = False Then
                             isfirst = True
                             .CveTrabajador = ""
                         ElseIf isfirst = True And issecon = False Then
                             issecon = True
+                            If .CveTrabajador.Trim = "" Then
+                                isfirst = False
+                                issecon = False
+                            End If
                         End If
                         If isfirst And issecon And Not .CveTrabajador.Trim = "" Then
 
@@ -457,6 +464,7 @@ Public Class NL710010
 
             Label3.Visible = False
             btnAceptar.Enabled = False
+            _terminado = True
             MessageBox.Show("Carga Terminada", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Catch ex As Exception
             Label3.Visible = True
@@ -464,6 +472,10 @@ Public Class NL710010
             ' being processed.
             Label3.Text = "Error Linea : " & _linea
             MessageBox.Show("ERROR: Proceso Abortado", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            btnAceptar.Enabled = Not _terminado
+            btnCargar.Enabled = True
+            btnOtra.Enabled = True
         End Try
     End Sub
 #End Region
