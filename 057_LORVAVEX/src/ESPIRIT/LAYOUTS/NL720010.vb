@@ -156,8 +156,8 @@ Public Class NL720010
                 'bitacora
                 _descripcionBITA = ""
                 _descripcionBITA = "POLIZA CONTABLE CONTPAQ"
-                _descripcionBITA += ", Empresa: " & _filtroempresa.Trim()
-                _descripcionBITA += ", Nomina: " & _filtrotiponomina.Trim()
+                _descripcionBITA += ", Empresa: " & Trim(_filtroempresa)
+                _descripcionBITA += ", Nomina: " & Trim(_filtrotiponomina)
                 _descripcionBITA += ", Periodo : " & cmbPeriodos.Text.Trim()
                 _descripcionBITA += ", No Existe calculo en periodo seleccionado"
                 CreaBitacora()
@@ -211,8 +211,8 @@ Public Class NL720010
             'bitacora
             _descripcionBITA = ""
             _descripcionBITA = "POLIZA CONTABLE CONTPAQ"
-            _descripcionBITA += ", Empresa: " & _filtroempresa.Trim()
-            _descripcionBITA += ", Nomina: " & _filtrotiponomina.Trim()
+            _descripcionBITA += ", Empresa: " & Trim(_filtroempresa)
+            _descripcionBITA += ", Nomina: " & Trim(_filtrotiponomina)
             _descripcionBITA += ", Periodo : " & cmbPeriodos.Text.Trim()
             _descripcionBITA += ", Tipo Poliza : " & cmbTipoPoliza.Text.Trim()
             _descripcionBITA += ", Del : " & dtpDel.Value.ToShortDateString()
@@ -229,8 +229,8 @@ Public Class NL720010
             'bitacora
             _descripcionBITA = ""
             _descripcionBITA = "POLIZA CONTABLE CONTPAQ"
-            _descripcionBITA += ", Empresa: " & _filtroempresa.Trim()
-            _descripcionBITA += ", Nomina: " & _filtrotiponomina.Trim()
+            _descripcionBITA += ", Empresa: " & Trim(_filtroempresa)
+            _descripcionBITA += ", Nomina: " & Trim(_filtrotiponomina)
             _descripcionBITA += ", Periodo : " & cmbPeriodos.Text.Trim()
             _descripcionBITA += ", Tipo Poliza : " & cmbTipoPoliza.Text.Trim()
             _descripcionBITA += ", Del : " & dtpDel.Value.ToShortDateString()
