@@ -222,6 +222,7 @@ Public Class NL730010
                 ERRORSeleccion = False
             Catch ex As Exception
                 ERRORSeleccion = True
+                SqlConn.Dispose()
                 LineaLog("ERROR en Seleccion de Registros")
                 LineaLog("Proceso ABORTADO")
                 Return
