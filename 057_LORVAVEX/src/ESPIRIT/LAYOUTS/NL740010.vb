@@ -77,10 +77,17 @@ Public Class NL740010
 
                 FiltraPeriodos()
 
+            Else
+
+                ' No payroll types: the previous company's years and periods no longer apply.
+                dtEJERCICIOS = Nothing
+                chklPeriodos.DataSource = Nothing
+
             End If
 
-            ' These enable states follow the fiscal-year table loaded by FiltraEjercicios.
-            cmbNomina.Enabled = IIf(dtEJERCICIOS IsNot Nothing AndAlso dtEJERCICIOS.Rows.Count > 0, True, False)
+            ' The payroll combo follows the payroll-type table; the rest follow the fiscal-year
+            ' table loaded by FiltraEjercicios.
+            cmbNomina.Enabled = IIf(dtTIPONOMINA IsNot Nothing AndAlso dtTIPONOMINA.Rows.Count > 0, True, False)
             cmbEjercicios.Enabled = IIf(dtEJERCICIOS IsNot Nothing AndAlso dtEJERCICIOS.Rows.Count > 0, True, False)
 
             btnConsulta.Enabled = IIf(dtEJERCICIOS IsNot Nothing AndAlso dtEJERCICIOS.Rows.Count > 0, True, False)
@@ -352,6 +359,7 @@ Public Class NL740010
         Dim formato As Long
         Dim linea As DataRow
         Dim datcol As DataColumn
+        Dim miApp As Object = Nothing
 
         Try
 
@@ -359,7 +367,6 @@ Public Class NL740010
             columna = 0
             inicio = 0
 
-            Dim miApp As Object
             miApp = CreateObject("Excel.Application")
             With miApp
                 .SheetsInNewWorkbook = 1
@@ -396,6 +403,14 @@ Public Class NL740010
         Catch ex As Exception
 
             MessageBox.Show("ExportaPercDeducToExcel : " & ex.Message)
+
+            If miApp IsNot Nothing Then
+                Try
+                    If miApp.ActiveWorkbook IsNot Nothing Then miApp.ActiveWorkbook.Close(False)
+                Finally
+                    miApp.Quit()
+                End Try
+            End If
 
         End Try
     End Sub
