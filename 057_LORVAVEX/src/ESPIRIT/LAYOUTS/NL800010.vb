@@ -37,6 +37,7 @@ Public Class NL800010
     Private _anio As String
     Private _descripcionBITA As String
     Private _ModoOperacion As String
+    Private _UltimaCorrida As String
     ''' <summary>
     ''' "M" means manual and "A" means automatic. Load reads this value, so it must be set before
     ''' the form is shown.
@@ -179,10 +180,11 @@ Public Class NL800010
                 txtInterTabla.Text = InterTabla.Trim
                 txtInterEmpresa.Text = InterEmpresa.Trim
 
-                ' Start stays disabled only when server, database and table are all blank.
+                ' Start is disabled when server, database and table are all blank. Otherwise it is
+                ' enabled, except in automatic mode, where the screen stays locked.
                 If InterServidor.Trim = String.Empty And InterBase.Trim = String.Empty And InterTabla.Trim = String.Empty Then
                     btnAceptar.Enabled = False
-                Else
+                ElseIf _ModoOperacion <> "A" Then
                     btnAceptar.Enabled = True
                 End If
 
@@ -325,6 +327,9 @@ Public Class NL800010
             Catch ex As Exception
                 Label5.Text = "ERROR Tabla : " + tablaRegistros
                 Label5.ForeColor = Color.Red
+            Finally
+                If SQLcmd IsNot Nothing Then SQLcmd.Dispose()
+                SQLconn.Dispose()
             End Try
         End If
     End Sub
@@ -392,9 +397,8 @@ Public Class NL800010
         If ERRORConexion = False Then
 
             Try
-                ' The logged dates come from CDate, which reads _fecdel and _fecal using the
-                ' current culture.
-                LineaLog("Seleccionando Registros de la Empresa " & InterEmpresa.Trim & "   Del: " & CDate(_fecdel) & " Al " & CDate(_fecal))
+                ' The logged dates are read from _fecdel and _fecal as month/day/year.
+                LineaLog("Seleccionando Registros de la Empresa " & InterEmpresa.Trim & "   Del: " & FechaMDY(_fecdel) & " Al " & FechaMDY(_fecal))
                 ' The dates and the company are passed as parameters. Only the table name goes
                 ' through NombreTabla.
                 query = "SELECT *" & _
@@ -405,8 +409,8 @@ Public Class NL800010
                 SQLcmd.CommandTimeout = 30000
                 SQLcmd.CommandType = CommandType.Text
                 SQLcmd.CommandText = query.Trim
-                SQLcmd.Parameters.AddWithValue("@fecdel", CStr(CDate(_fecdel)))
-                SQLcmd.Parameters.AddWithValue("@fecal", CStr(CDate(_fecal)))
+                SQLcmd.Parameters.AddWithValue("@fecdel", FechaMDY(_fecdel))
+                SQLcmd.Parameters.AddWithValue("@fecal", FechaMDY(_fecal))
                 SQLcmd.Parameters.AddWithValue("@empresa", InterEmpresa.Trim)
                 SQLcmd.ExecuteNonQuery()
                 SQLadapter = New SqlDataAdapter(SQLcmd)
@@ -418,6 +422,7 @@ Public Class NL800010
                 LineaLog("Seleccion de Registros Terminada")
                 ERRORSeleccion = False
             Catch ex As Exception
+                SQLconn.Dispose()
                 ERRORSeleccion = True
                 LineaLog("ERROR en Seleccion de Registros")
                 LineaLog("Proceso ABORTADO")
@@ -524,6 +529,10 @@ Public Class NL800010
         End Using
     End Function
 
+    Private Function FechaMDY(ByVal fecha As String) As Date
+        Return Date.ParseExact(fecha, "MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture)
+    End Function
+
     ''' <summary>
     ''' A blank spacer line is added before each entry. Selecting the last item scrolls it into
     ''' view.
@@ -536,7 +545,7 @@ Public Class NL800010
     End Sub
 
     ''' <summary>
-    ''' Set only from LoadPropiedades, right after SelectedIndex is set to 0.
+    ''' Set from LoadPropiedades and again before each integration, so it follows cmbEmpresa.
     ''' </summary>
     Private Sub FiltraPorEmpresa()
         FiltroEmpresa = CStr(cmbEmpresa.SelectedValue)
@@ -545,6 +554,7 @@ Public Class NL800010
     Private Sub IntegrarRegistrosPuntual()
         Dim [myclass] As CLS_CATALOGOS = New CLS_CATALOGOS
         LineaLog("Integra Registros a ESPIRIT")
+        FiltraPorEmpresa()
         ' A False result from IntegraRegistrosPuntual means success. FiltroEmpresa is the target
         ' company chosen in cmbEmpresa, and InterEmpresa is the source company key.
         If [myclass].IntegraRegistrosPuntual(dtpDel.Value, dtpAl.Value, FiltroEmpresa.Trim, InterEmpresa.Trim) = False Then
@@ -698,7 +708,8 @@ Public Class NL800010
         End If
 
         If procesar = True Then
-            If Hora1.Trim = Hora2.Trim Then
+            If Hora1.Trim = Hora2.Trim And _UltimaCorrida <> Date.Today.ToShortDateString & " " & Hora2.Trim Then
+                _UltimaCorrida = Date.Today.ToShortDateString & " " & Hora2.Trim
                 ' The timer is stopped while the import runs so that no tick fires in the middle
                 ' of it. It is restarted afterwards.
                 Timer1.Enabled = False
