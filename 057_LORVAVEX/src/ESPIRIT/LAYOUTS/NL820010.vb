@@ -402,8 +402,8 @@ Public Class NL820010
                     nombre = row("nombre")
                     nombre = nombre.Replace("Ñ", "#")
 
-                    ' Mid only shortens. It does not pad, so shorter names are written at their
-                    ' own length.
+                    ' Mid only shortens. It does not pad, so the names are padded to 27
+                    ' characters below.
                     paterno = Mid(paterno, 1, 27)
                     materno = Mid(materno, 1, 27)
                     nombre = Mid(nombre, 1, 27)
@@ -414,6 +414,9 @@ Public Class NL820010
                         paterno = materno
                         materno = "                           "
                     End If
+                    paterno = paterno.PadRight(27)
+                    materno = materno.PadRight(27)
+                    nombre = nombre.PadRight(27)
 
                     salario_integrado = row("salario_integrado")
                     ' Converted to whole cents, e.g. 123.45 becomes 12345, then zero-filled.
@@ -541,6 +544,8 @@ Public Class NL820010
             System.Diagnostics.Process.Start(txtPath.Text)
         Catch ex As Exception
             MessageBox.Show("WriteLayout_:" & ex.Message)
+        Finally
+            file.Close()
         End Try
     End Sub
 
