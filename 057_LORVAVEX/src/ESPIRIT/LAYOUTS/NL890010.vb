@@ -285,9 +285,9 @@ Public Class NL890010
                 ' Both branches differ only in a 5-character constant ("51422" or "5142 "), so the
                 ' record length is the same either way.
                 If MOD_GLOBAL.gPARAMS02.ClaveFormulario.ToUpper.Trim = "REEF" Then
-                    FileWriter.WriteLine(2 & li_cantCI & li_id_patronal & li_depto & li_paterno & li_materno & li_nombre & li_rfc_aux1 & "   " & li_sexo & li_nacionalidad & li_estado_civil & li_ape_nombre & li_calle_no & li_colonia & li_poblacion & li_cp_clave & li_nss & li_telefono & Format(li_fecha_ingreso, "ddMMyyyy") & "51422" & calleHotel & coloniaHotel & Municipio & Ciudad & CP_Empresa & "MEXI" & Prefijo_Empresa & Tel_Empresa & Ext_Empresa & li_ImpSalDiario & "                           ")
+                    FileWriter.WriteLine(2 & li_cantCI & li_id_patronal & li_depto & li_paterno & li_materno & li_nombre & li_rfc_aux1 & "   " & li_sexo & li_nacionalidad & li_estado_civil & li_ape_nombre & li_calle_no & li_colonia & li_poblacion & li_cp_clave & li_nss & li_telefono & Format(li_fecha_ingreso, "ddMMyyyy") & "51422" & calleHotel & coloniaHotel & Municipio & Ciudad & Format(CP_Empresa, "00000") & "MEXI" & Prefijo_Empresa & Tel_Empresa & Ext_Empresa & li_ImpSalDiario & "                           ")
                 Else
-                    FileWriter.WriteLine(2 & li_cantCI & li_id_patronal & li_depto & li_paterno & li_materno & li_nombre & li_rfc_aux1 & "   " & li_sexo & li_nacionalidad & li_estado_civil & li_ape_nombre & li_calle_no & li_colonia & li_poblacion & li_cp_clave & li_nss & li_telefono & Format(li_fecha_ingreso, "ddMMyyyy") & "5142 " & calleHotel & coloniaHotel & Municipio & Ciudad & CP_Empresa & "MEXI" & Prefijo_Empresa & Tel_Empresa & Ext_Empresa & li_ImpSalDiario & "                           ")
+                    FileWriter.WriteLine(2 & li_cantCI & li_id_patronal & li_depto & li_paterno & li_materno & li_nombre & li_rfc_aux1 & "   " & li_sexo & li_nacionalidad & li_estado_civil & li_ape_nombre & li_calle_no & li_colonia & li_poblacion & li_cp_clave & li_nss & li_telefono & Format(li_fecha_ingreso, "ddMMyyyy") & "5142 " & calleHotel & coloniaHotel & Municipio & Ciudad & Format(CP_Empresa, "00000") & "MEXI" & Prefijo_Empresa & Tel_Empresa & Ext_Empresa & li_ImpSalDiario & "                           ")
                 End If
             Next emp
             ' Trailer numbering: with 3 employees CI ends at 4, the trailer is numbered 5 (CI +
@@ -302,6 +302,8 @@ Public Class NL890010
             System.Diagnostics.Process.Start(txtPath.Text)
         Catch ex As Exception
             MessageBox.Show("writeLayout_ : " & ex.Message)
+        Finally
+            FileWriter.Close()
         End Try
 
     End Sub
