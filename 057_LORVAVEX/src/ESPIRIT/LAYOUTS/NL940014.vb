@@ -328,6 +328,8 @@ Public Class NL940014
 
         Catch ex As Exception
             MessageBox.Show("LayOut_ :" & ex.Message)
+        Finally
+            sw.Close()
         End Try
     End Sub
 
