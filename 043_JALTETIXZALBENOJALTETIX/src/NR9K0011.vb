@@ -26,12 +26,13 @@ Public Class NR9K0011
 #End Region
 
     Private Sub btnAceptar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
+        Dim REP As CrystalDecisions.CrystalReports.Engine.ReportDocument = Nothing
+        Dim Reporte As CR_VISOR = Nothing
         Try
             ' ValidaEmpleado runs first and queries the database even when a key box is blank.
             ' ValidaCamposVacios only runs once both lookups have found a row.
             If ValidaEmpleado() Then
                 If ValidaCamposVacios() Then
-                    Dim REP As CrystalDecisions.CrystalReports.Engine.ReportDocument
                     ' Both buttons stay disabled until Finally, which also runs when validation
                     ' fails or an exception is raised, so they are always re-enabled.
                     btnAceptar.Enabled = False
@@ -88,7 +89,7 @@ Public Class NR9K0011
                             REP = New ACUERDO_DE_CONFIDENCIALIDAD
                     End Select
 
-                    Dim Reporte As New CR_VISOR
+                    Reporte = New CR_VISOR
                     Reporte.ReporteLogon(REP)
                     REP.SetParameterValue("@CLAVE_TRABAJADOR", txtTrabajador.Text.Trim)
                     ' Indexes 13, 6, 4 and 17 are the documents that take a representative. This
@@ -102,15 +103,17 @@ Public Class NR9K0011
                     Reporte.crvVisor.ReportSource = REP
                     ' ShowDialog blocks, so the buttons stay disabled until the viewer is closed.
                     Reporte.ShowDialog()
-                    Reporte.Dispose()
-                    REP.Close()
-                    REP.Dispose()
                 End If
             End If
 
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click : " & ex.Message)
         Finally
+            If Reporte IsNot Nothing Then Reporte.Dispose()
+            If REP IsNot Nothing Then
+                REP.Close()
+                REP.Dispose()
+            End If
             Cursor.Current = Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True

@@ -18,6 +18,8 @@ Public Class NR9K0011
 
 #End Region
     Private Sub btnAceptar_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
+        Dim cryRpt As CrystalDecisions.CrystalReports.Engine.ReportDocument = Nothing
+        Dim vwr As CR_VISOR = Nothing
         Try
             If ValidaEmpleado() Then
                 ' Both buttons stay disabled while the report loads and shows. Finally re-enables
@@ -26,7 +28,7 @@ Public Class NR9K0011
                 btnCancelar.Enabled = False
                 Cursor.Current = Cursors.WaitCursor
                 Dim pathR As String = Application.StartupPath & "\reportes\"
-                Dim cryRpt As New CrystalDecisions.CrystalReports.Engine.ReportDocument
+                cryRpt = New CrystalDecisions.CrystalReports.Engine.ReportDocument
                 ' Each index is a position in the item list of cmbTipoDocumento set in the
                 ' designer. Inserting, removing or reordering items there silently pairs a
                 ' document with the wrong .rpt file. For example, index 19, "Inventario Recursos
@@ -53,7 +55,7 @@ Public Class NR9K0011
                     Case 18 : cryRpt.Load(pathR & "carrer_profile.rpt", CrystalDecisions.Shared.OpenReportMethod.OpenReportByTempCopy)
                     Case 19 : cryRpt.Load(pathR & "master_data_sheet.rpt", CrystalDecisions.Shared.OpenReportMethod.OpenReportByTempCopy)
                 End Select
-                Dim vwr As New CR_VISOR
+                vwr = New CR_VISOR
                 vwr.ReporteLogon(cryRpt)
 
                 cryRpt.SetParameterValue("@CLAVE_TRABAJADOR", txtTrabajador.Text.Trim)
@@ -78,15 +80,17 @@ Public Class NR9K0011
                 ' already filled for the chosen worker.
                 vwr.crvVisor.ReportSource = cryRpt
                 vwr.ShowDialog()
-                vwr.Dispose()
-                cryRpt.Close()
-                cryRpt.Dispose()
             End If
         Catch ex As Exception
             ' Any failure while loading, logging on or filling the report ends here, and no viewer
             ' is shown.
             MessageBox.Show("btnAceptar_Click : " & ex.Message)
         Finally
+            If vwr IsNot Nothing Then vwr.Dispose()
+            If cryRpt IsNot Nothing Then
+                cryRpt.Close()
+                cryRpt.Dispose()
+            End If
             Cursor.Current = Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True

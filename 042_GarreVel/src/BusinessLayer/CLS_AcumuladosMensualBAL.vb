@@ -338,9 +338,12 @@ Public Class CLS_AcumuladosMensualBAL
                     Return m_EntityObjectDAL.ConfrontaNomina(Empresa, Anio, Mes, Concepts, True, Operation, Value)
                 End If
             Else
-                ' With ClavesAT off, ConfrontaNomina runs with its flag False.
+                ' With ClavesAT off, RestarMontosPerc again picks the full comparison. Without it,
+                ' ConfrontaNomina runs with its flag False.
                 If Not config.RestarMontosPerc Then
                     Return m_EntityObjectDAL.ConfrontaNomina(Empresa, Anio, Mes, Concepts, False, Operation, Value)
+                Else
+                    Return m_EntityObjectDAL.ConfrontaInvertvsNomina(Empresa, Anio, Mes, Concepts, BySat, Operation, Value)
                 End If
             End If
 

@@ -686,7 +686,6 @@ Public Class CLS_ImportNomiva_BAL
                                     DateTime.TryParse(dtFiles.Rows(i)("FECHACANCELADO"), dtFechacancel)
                                     Recibo("FechaCancelacion") = dtFechacancel.ToString("yyyy-MM-dd HH:mm")
                                 End If
-                                ReciboBook.AddRow(Recibo)
                                 CLS_EventLog.AppendToLogFile("funcion getRecibos: guardabamos xml tmp nominaxml", System.IO.Path.Combine(Environment.CurrentDirectory, "logs", "f"))
                                 Dim row_xmlSat As DataRow = XmlSatBook.Data.NewRow
                                 row_xmlSat("IdReciboNomina") = ReciboBook.Fol_Act
@@ -700,6 +699,7 @@ Public Class CLS_ImportNomiva_BAL
                                     row_xmlSat("FechaCancelacion") = dtFechacancel.ToString("yyyy-MM-dd HH:mm")
                                 End If
                                 XmlSatBook.AddRow(row_xmlSat)
+                                ReciboBook.AddRow(Recibo)
 
                         End Select
 

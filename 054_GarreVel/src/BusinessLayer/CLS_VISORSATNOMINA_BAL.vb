@@ -477,9 +477,9 @@ Namespace BusinessLayer
             End Try
         End Function
         ''' <summary>
-        ''' Imports one sheet. Existing rows for the sheet's RFC and period are deleted first. Every
-        ''' non-blank concept line then becomes one row in the detail book and one in the concept
-        ''' book, all tagged with a new Bitacora number.
+        ''' Imports one sheet. Every non-blank concept line becomes one row in the detail book and
+        ''' one in the concept book, all tagged with a new Bitacora number. Existing rows for the
+        ''' sheet's RFC and period are deleted once every line has been read, just before the insert.
         ''' </summary>
         Public Sub GetDataExcel(FullName As String)
             Dim nPage = 0
@@ -505,10 +505,6 @@ Namespace BusinessLayer
                 Dim Bitacora As Integer = GetIdBitacora()
                 Dim RFC As String = CStr(dtInfo.Tables("INFO").Rows(0)("RFC"))
                 Dim Periodo As Integer = CInt(dtInfo.Tables("INFO").Rows(0)("Periodo"))
-                ' Runs before any row is built, so importing the same RFC and period again
-                ' replaces the earlier data. If a later step throws, this method does not restore
-                ' what was deleted.
-                DeleteFrom(RFC, Periodo)
 
                 Dim PrimerRegInsertado As Boolean = False
                 Dim IdParent As Integer = 0
@@ -528,10 +524,10 @@ Namespace BusinessLayer
                             ' is written to each later line of the same group.
                             IdParent = Book_cat.Fol_Act
                             PrimerRegInsertado = True
-                            ' The concept text is placed inside a quoted filter literal, so it
-                            ' must not contain a single quote. Only the first match is used; with
+                            ' The concept text is placed inside a quoted filter literal, so any
+                            ' single quote in it is doubled. Only the first match is used; with
                             ' no match, Clave and Dependencia stay unset.
-                            rowsChild = dtCatParent.Select($"Concepto ='{rowOfTemp("Concepto").ToString().Trim()}'")
+                            rowsChild = dtCatParent.Select($"Concepto ='{rowOfTemp("Concepto").ToString().Trim().Replace("'", "''")}'")
                             If rowsChild.Length > 0 Then
                                 newrow("Clave") = rowsChild(0)("Clave").ToString()
 
@@ -542,7 +538,7 @@ Namespace BusinessLayer
                         Else
                             newrowCat("Concepto") = rowOfTemp("Concepto").ToString().Trim()
                             newrowCat("Dependecia") = IdParent
-                            rowsChild = dtCatChild.Select($"Concepto ='{rowOfTemp("Concepto").ToString().Trim()}'")
+                            rowsChild = dtCatChild.Select($"Concepto ='{rowOfTemp("Concepto").ToString().Trim().Replace("'", "''")}'")
                             If rowsChild.Length > 0 Then
                                 newrow("Clave") = rowsChild(0)("Clave").ToString()
                                 If Not String.IsNullOrWhiteSpace(rowsChild(0)("Padre").ToString()) Then
@@ -598,6 +594,10 @@ Namespace BusinessLayer
                     End If
 
                 Next
+                ' Runs after every line has been read, so importing the same RFC and period again
+                ' replaces the earlier data. If InsertBook throws, this method does not restore
+                ' what was deleted.
+                DeleteFrom(RFC, Periodo)
                 Dim vn_BARs As New CLS_StructureBook_BAL
                 ' Both books go to InsertBook together, once every line has been read.
                 vn_BARs.InsertBook(LS_Bookstruct)
