@@ -489,6 +489,7 @@ Namespace BusinessLayer
 
                         ' Los datos se retornan sin Agrupar, mas los datos del Sat(Sin agrupar como NORBERIA)
                         If NORBERIA_CONFIG.RestarMontosPerc Then
+                            Return m_EntityObjectDAL.ConfrontaInvertvsNomina(Empresa, Anio, Mes, Concepts, BySat, Operation, Value)
                         Else
                             ' Here BySat is also False, and rows come back ungrouped.
                             Return m_EntityObjectDAL.ConfrontaNomina(Empresa, Anio, Mes, Concepts, False, Operation, Value)

@@ -197,14 +197,16 @@ Namespace BusinessLayer
             Try
 
                 Dim TABLA_SQL As String = BookName
-                Dim conn As New SqlClient.SqlConnection
+                Using conn As New SqlClient.SqlConnection
 
                 conn.ConnectionString = LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString
                 conn.Open()
                 ' SQL Server refuses TRUNCATE on a table referenced by a foreign key.
-                Dim cmd As New SqlClient.SqlCommand("Truncate table " + TABLA_SQL, conn)
+                Using cmd As New SqlClient.SqlCommand("Truncate table " + TABLA_SQL, conn)
                 cmd.ExecuteNonQuery()
+                End Using
                 conn.Close()
+                End Using
 
             Catch ex As Exception
                 Dim MsjEx As String = String.Format("TruncateLista {0} : {1}", BookName, ex.Message)

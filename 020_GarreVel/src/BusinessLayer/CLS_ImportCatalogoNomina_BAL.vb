@@ -133,8 +133,8 @@ Namespace BusinessLayer
                                     .MssgDet = "Preparación terminada"
                 })
             Catch ex As Exception
-                ' i is assigned only after InsertAcumMaxivo returns, so a failure inside it
-                ' reports 0 here.
+                ' A failure inside InsertAcumMaxivo carries the row index it reached in ex.Data.
+                If ex.Data.Contains("IndexError") Then i = CInt(ex.Data("IndexError"))
                 CallBack.FireEvent(New CLS_BackgroundResponseInfo With {
                                   .StepCustom = "ERROR",
                                   .MssgError = String.Format("Error el Recorrido {0}:{1}", i, ex.Message)
@@ -148,8 +148,8 @@ Namespace BusinessLayer
         ''' of the last row visited, not a count of rows inserted.
         ''' </summary>
         Public Function InsertAcumMaxivo(CallBack As CLS_BackgroundCallBack, Data As DataTable) As Integer
+            Dim recorrido As Integer = 0
             Try
-                Dim recorrido As Integer = 0
 
                 ' Clears rows left from an earlier run so they are not validated or imported
                 ' again.
@@ -243,7 +243,7 @@ Namespace BusinessLayer
                         rowAcumNeg("TIPO") = IIf(Tipo.Equals("P"), "D", "P")
                         ' Concept "51A" with type "O" keeps "O" on its offsetting row instead of
                         ' switching type.
-                        If Data.Rows(i)("CLAVE_CONCEPTO").ToString.Trim.ToUpper.Equals("51A") And Data.Rows(i)("TIPO").ToString.Trim.ToUpper.Equals("O") Then
+                        If Data.Rows(i)("CLAVE_CONCEPTO").ToString.Trim.ToUpper.Equals("51A") And Tipo.Equals("O") Then
                             rowAcumNeg("TIPO") = "O"
                         End If
                         rowAcumNeg("CLAVE_TRABAJADOR") = Data.Rows(i)("CLAVE_TRABAJADOR").ToString.Trim.ToUpper
@@ -444,7 +444,9 @@ Namespace BusinessLayer
                 strBook.InsertBook(lstEstructura)
                 Return recorrido
             Catch ex As Exception
-                Throw New Exception(ex.Message)
+                Dim exRow As New Exception(ex.Message)
+                exRow.Data("IndexError") = recorrido
+                Throw exRow
             End Try
         End Function
         ''' <summary>

@@ -233,7 +233,7 @@ Public Class CLS_ImportNomiva_BAL
                         RowComplemento = NewStructureComplementoNomina.Data.NewRow()
                         ' Child rows read Fol_Act before their parent row is added. The receipt
                         ' row is added only after all its complements, and each complement only
-                        ' after its detail rows. The XML row below reads Fol_Act after the
+                        ' after its detail rows. The XML row below also reads Fol_Act before the
                         ' receipt's AddRow.
                         RowComplemento("IdReciboNomina") = NewStructureReciboNomina.Fol_Act
                         RowComplemento("Version") = item.Version
@@ -341,7 +341,6 @@ Public Class CLS_ImportNomiva_BAL
                         DateTime.TryParse(CStr(dtFiles.Rows(irw)("FECHACANCELADO")), CancelDate)
                         Row("FechaCancelacion") = CancelDate.ToString("yyyy-MM-dd HH:mm")
                     End If
-                    NewStructureReciboNomina.AddRow(Row)
 
                     RowXML = NewStructureXML.Data.NewRow
                     RowXML("IdReciboNomina") = NewStructureReciboNomina.Fol_Act
@@ -356,6 +355,7 @@ Public Class CLS_ImportNomiva_BAL
                         RowXML("FechaCancelacion") = CancelDate.ToString("yyyy-MM-dd HH:mm")
                     End If
                     NewStructureXML.AddRow(RowXML)
+                    NewStructureReciboNomina.AddRow(Row)
                 End If
 
                 If XMLDataSet.Tables("Comprobante").Rows(0)("Version").ToString = "4.0" Then
@@ -690,7 +690,6 @@ Public Class CLS_ImportNomiva_BAL
                         Row("FechaCancelacion") = CancelDate.ToString("yyyy-MM-dd HH:mm")
                     End If
 
-                    NewStructureReciboNomina.AddRow(Row)
                     RowXML = NewStructureXML.Data.NewRow
                     RowXML("IdReciboNomina") = NewStructureReciboNomina.Fol_Act
                     RowXML("EmisorRFC") = Comprobante.Emisor.Rfc
@@ -704,6 +703,7 @@ Public Class CLS_ImportNomiva_BAL
                         RowXML("FechaCancelacion") = CancelDate.ToString("yyyy-MM-dd HH:mm")
                     End If
                     NewStructureXML.AddRow(RowXML)
+                    NewStructureReciboNomina.AddRow(Row)
 
                 End If
 

@@ -554,7 +554,6 @@ Public Class CLS_VISORSATNOMINA_BAL
             Bitacora = GetIdBitacora()
             RFC = data.Tables("INFO").Rows(0)("RFC")
             Periodo = data.Tables("INFO").Rows(0)("Periodo")
-            DeleteFrom(RFC, Periodo)
             UseConcepto = False
             ConFolio = 0
 
@@ -634,6 +633,7 @@ Public Class CLS_VISORSATNOMINA_BAL
                 End If
             Next
 
+            DeleteFrom(RFC, Periodo)
             StructureBookBAL = New CLS_StructureBook_BAL
             StructureBookBAL.InsertBook(ListBook)
 

@@ -856,7 +856,7 @@ Namespace DataLayer
                             Sql.AppendFormat("{0}.{1} AS IMPORTE ", HeaderTableNameNomina, Mes)
                             Sql.AppendLine("INTO #EXENTOP_NOMINA ")
                             Sql.AppendFormat("FROM {0} ", HeaderTableNameNomina)
-                            Sql.AppendFormat("INNER JOIN {0} ON {0}.{2} = REPLACE({1}.{3},'EX','') ", "dbENC49", HeaderTableNameNomina, "cve93", "CLAVE_CONCEPTO")
+                            Sql.AppendFormat("INNER JOIN {0} ON {0}.{2} = REPLACE({1}.{3},'EX','') AND {0}.{4} = 'P' ", "dbENC49", HeaderTableNameNomina, "cve93", "CLAVE_CONCEPTO", "cve94")
                             Sql.AppendFormat("INNER JOIN {0} ON {0}.{2} = {1}.{3} AND {0}.{4} = {1}.{5} ", "dbPERCDEDUSAT", "dbENC49", "Clave", "REFERENCIA_SAT", "Tipo", "cve94")
                             Sql.AppendFormat("WHERE ")
                             Sql.AppendFormat("{0}.{1} > 0 AND ", HeaderTableNameNomina, "Num_Doc", 0)

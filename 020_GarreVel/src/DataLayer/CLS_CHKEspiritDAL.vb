@@ -710,8 +710,8 @@ Public Class CLS_CHKEspiritDAL
 
 
             '26/7/2022
-            If Not ValidaExisteTablaCampo("dbTMP_ENCABEZADO", "TIPREPORTE") Then
-                ' The negated check is true whenever the column exists, so this resize runs on
+            If ExisteTablaCampo("dbTMP_ENCABEZADO", "TIPREPORTE") Then
+                ' The check is true whenever the column exists, so this resize runs on
                 ' every call. Repeating it with nvarchar(60) leaves the column as it is. If a
                 ' stored value is longer than the new size, SQL Server rejects the change with a
                 ' truncation error, and that error ends the method before the later blocks.
@@ -720,7 +720,7 @@ Public Class CLS_CHKEspiritDAL
             End If
 
             '21/7/2022
-            If Not ValidaExisteTablaCampo("dbDET122", "cve260") Then
+            If ExisteTablaCampo("dbDET122", "cve260") Then
                 ' Runs on every call while cve260 exists. Text longer than 20 characters in any
                 ' row makes the ALTER fail and stops the remaining blocks.
                 SQL = String.Format("ALTER TABLE dbDET122 ALTER COLUMN cve260 nvarchar(20)")
@@ -1801,10 +1801,9 @@ Public Class CLS_CHKEspiritDAL
                 SQL = String.Format("ALTER TABLE dbTITULOSRE ADD CLAVE_EMPRESA nvarchar(20)")
                 resp_ = SqlHelper.ExecuteNonQuery(SQL, PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 99999)
 
-                ' No ORDER BY is given, so which cve153 TOP 1 returns is up to the server. The
-                ' dbENC23 backfill above takes the smallest one instead. An empty dbENC102 leaves
-                ' every CLAVE_EMPRESA as NULL.
-                SQL = String.Format("UPDATE dbTITULOSRE SET CLAVE_EMPRESA = (SELECT TOP 1 cve153 FROM dbENC102)")
+                ' Like the dbENC23 backfill above, this takes the smallest cve153. An empty
+                ' dbENC102 leaves every CLAVE_EMPRESA as NULL.
+                SQL = String.Format("UPDATE dbTITULOSRE SET CLAVE_EMPRESA = (SELECT TOP 1 cve153 FROM dbENC102 ORDER BY cve153)")
                 resp_ = SqlHelper.ExecuteNonQuery(SQL, PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 99999)
             End If
 
@@ -1898,6 +1897,14 @@ Public Class CLS_CHKEspiritDAL
             System.Console.WriteLine(msg)
             Throw New Exception(msg)
         End Try
+    End Function
+
+    ''' <summary>
+    ''' Returns True only when the table exists and already has the column.
+    ''' </summary>
+    Private Function ExisteTablaCampo(ByVal Tabla As String, ByVal Campo As String) As Boolean
+        Dim sql As String = String.Format("IF EXISTS(SELECT column_name FROM information_schema.columns WHERE table_name = '{0}' AND column_name = '{1}') SELECT 1 ELSE SELECT 0", Tabla, Campo)
+        Return CBool(SqlHelper.ExecuteScalar(sql, PROCNASA.GLOBAL.CONFIG.SystemConnectionString))
     End Function
 
     Private Function ValidaTipoCampo(ByVal Tabla As String, ByVal Campo As String, ByVal Tipo As String, ByVal Largo As Integer, ByVal Escala As Integer) As Boolean

@@ -29,8 +29,7 @@ Public Class CLS_DatosEmpresasDAL
 
     Private m_ConnectionString As String
     ''' <summary>
-    ''' Connection used by the reads in this class. Insert and Update always send the system
-    ''' connection string to InsertinBook instead of this one.
+    ''' Connection used by the reads and by Insert and Update in this class.
     ''' </summary>
     Public Property ConnectionString As String
         Get
@@ -332,9 +331,7 @@ Public Class CLS_DatosEmpresasDAL
                         FieldsValuesEnc.Add(New CLS_FieldValues("APLICA_UMA", .AplicaUMA))
                     End With
 
-                    ' This call uses the system connection string, not Me.ConnectionString, so an
-                    ' instance built with another connection still saves to the system database.
-                    Return eBook.DataLayer.Functions.InsertinBook(CLS_DatosEmpresasDAL.BookName, FieldsValuesEnc, Nothing, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+                    Return eBook.DataLayer.Functions.InsertinBook(CLS_DatosEmpresasDAL.BookName, FieldsValuesEnc, Nothing, Me.ConnectionString)
                 End With
             Else
                 ' This message is wrapped again by the Catch, so callers see it with the
@@ -427,7 +424,7 @@ Public Class CLS_DatosEmpresasDAL
                         FieldsValuesEnc.Add(New CLS_FieldValues("APLICA_UMA", .AplicaUMA))
                     End With
 
-                    Return eBook.DataLayer.Functions.InsertinBook(CLS_DatosEmpresasDAL.BookName, FieldsValuesEnc, Nothing, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+                    Return eBook.DataLayer.Functions.InsertinBook(CLS_DatosEmpresasDAL.BookName, FieldsValuesEnc, Nothing, Me.ConnectionString)
                 End With
             Else
                 Throw New Exception("No recibí el parámetro de DatosEmpresas.")

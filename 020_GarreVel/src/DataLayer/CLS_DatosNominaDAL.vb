@@ -72,9 +72,8 @@ Namespace DataLayer
                     eobj.NumeroTarjeta = IIf(IsDBNull(DTable.Rows(0)("numero_tarjeta")) = True, "", DTable.Rows(0)("numero_tarjeta"))
                     eobj.Clave = IIf(IsDBNull(DTable.Rows(0)("CLABE")) = True, "", DTable.Rows(0)("CLABE"))
 
-                    ' REGIMEN_CONT is written as Numerico but is read here like the text columns,
-                    ' with "" for DBNull.
-                    eobj.RegimenCont = IIf(IsDBNull(DTable.Rows(0)("REGIMEN_CONT")) = True, "", DTable.Rows(0)("REGIMEN_CONT"))
+                    ' REGIMEN_CONT is written as Numerico, so DBNull reads as 0.
+                    eobj.RegimenCont = IIf(IsDBNull(DTable.Rows(0)("REGIMEN_CONT")) = True, 0, DTable.Rows(0)("REGIMEN_CONT"))
                     eobj.TurnoActual = IIf(IsDBNull(DTable.Rows(0)("TURNO_ACTUAL")) = True, "", DTable.Rows(0)("TURNO_ACTUAL"))
 
                 End If

@@ -132,8 +132,8 @@ Public Class CLS_DatosRecHumanosDAL
     End Function
 
     ''' <summary>
-    ''' The list here matches Insert pair for pair and goes to the same InsertinBook call. Only the
-    ''' method name in the error text differs.
+    ''' The list here matches Insert pair for pair and goes to UpdateinBook for the record chosen
+    ''' by .Id.
     ''' </summary>
     Public Function Update(ByVal EntityObject As CLS_DatosRecHumanosInfo) As Integer
         Try
@@ -166,7 +166,7 @@ Public Class CLS_DatosRecHumanosDAL
                         FieldValuesCollection.Add(New CLS_FieldValues("cve_instituto", .ClaveInstituto, FieldType.Catalogic))
                         FieldValuesCollection.Add(New CLS_FieldValues("estadonivel", .EstadoNivel, FieldType.Numeric))
                     End With
-                    Return eBOOK.DataLayer.Functions.InsertinBook(BookName, FieldValuesCollection,, CONFIG.SystemConnectionString)
+                    Return eBOOK.DataLayer.Functions.UpdateinBook(BookName, FieldValuesCollection, Nothing, .Id, CONFIG.SystemConnectionString)
                 End With
             Else
                 Throw New Exception("No recibí el parámetro de DatosRecHumanos.")

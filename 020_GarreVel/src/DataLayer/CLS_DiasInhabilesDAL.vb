@@ -68,6 +68,7 @@ Namespace DataLayer
                 ' When no header row exists, the header fields keep their defaults, but detail
                 ' rows are still read for the same Id.
                 If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
+                    EntityObject.Id = Id
                     EntityObject.Descripcion = IIf(IsDBNull(dt.Rows(0)("txt31")), "", dt.Rows(0)("txt31"))
                     EntityObject.TipoEvento = IIf(IsDBNull(dt.Rows(0)("cve42")), "", dt.Rows(0)("cve42"))
 

@@ -97,7 +97,7 @@ Public Class CLS_ExtraBook_DAL
     Sub AddColumnImage(iColumnName As String, iBookName As String)
         Try
             Dim sTabEnc As String
-            If CheckExistBook(iBookName) Then sTabEnc = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(iBookName, CONFIG.SystemConnectionString) Else sTabEnc = iBookName
+            If SqlHelper.TableExists(iBookName, CONFIG.SystemConnectionString) Then sTabEnc = iBookName Else sTabEnc = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(iBookName, CONFIG.SystemConnectionString)
             Dim s As New StringBuilder
             s.AppendFormat("IF NOT EXISTS (SELECT column_name FROM information_schema.columns WHERE table_name = '{0}' AND column_name = '{1}') ", sTabEnc, iColumnName)
             s.AppendFormat(" ALTER TABLE {0} ADD {1} IMAGE", sTabEnc, iColumnName)
@@ -126,7 +126,7 @@ Public Class CLS_ExtraBook_DAL
                 Next
 
                 Dim sTabHeader As String = String.Empty
-                If CheckExistBook(BookName) Then sTabHeader = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(BookName, CONFIG.SystemConnectionString) Else sTabHeader = BookName
+                If SqlHelper.TableExists(BookName, CONFIG.SystemConnectionString) Then sTabHeader = BookName Else sTabHeader = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(BookName, CONFIG.SystemConnectionString)
                 SqlConnection = New SqlConnection(CONFIG.SystemConnectionString)
                 SqlConnection.Open()
                 SqlCommand = New SqlCommand

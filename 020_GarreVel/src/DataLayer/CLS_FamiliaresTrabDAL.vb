@@ -55,11 +55,11 @@ Public Class CLS_FamiliaresTrabDAL
             If Not _dt Is Nothing AndAlso _dt.Rows.Count > 0 Then
                 For Each _dr As DataRow In _dt.Rows
                     Dim _det As New CLS_FamiliaresTrabDETInfo
-                    ' Null detail columns fall back to 0, unlike the header, which falls back to
-                    ' an empty string.
-                    _det.Nombre = IIf(IsDBNull(_dr("txt364")), 0, _dr("txt364"))
-                    _det.Parentesco = IIf(IsDBNull(_dr("txt365")), 0, _dr("txt365"))
-                    _det.Sexo = IIf(IsDBNull(_dr("txt366")), 0, _dr("txt366"))
+                    ' Null detail text columns fall back to an empty string, as in the header;
+                    ' a null date falls back to 0.
+                    _det.Nombre = IIf(IsDBNull(_dr("txt364")), "", _dr("txt364"))
+                    _det.Parentesco = IIf(IsDBNull(_dr("txt365")), "", _dr("txt365"))
+                    _det.Sexo = IIf(IsDBNull(_dr("txt366")), "", _dr("txt366"))
                     _det.FechaNacimiento = IIf(IsDBNull(_dr("fha367")), 0, _dr("fha367"))
                     ' Each returned row becomes one entry in Detalle, in the order the query
                     ' returns them.

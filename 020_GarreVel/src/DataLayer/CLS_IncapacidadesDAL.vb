@@ -75,17 +75,17 @@ Namespace DataLayer
                     For Each row As DataRow In TableSQL.Rows
                         Dim itemDet As New CLS_IncapacidadesDETInfo
                         With itemDet
-                            ' A null detail column becomes 0 here, unlike the header, where it
-                            ' becomes an empty string.
-                            .FoliodeIncapacidad = IIf(IsDBNull(row("txt530")) = True, 0, row("txt530"))
+                            ' A null detail text column becomes an empty string, as in the header;
+                            ' other null detail columns become 0.
+                            .FoliodeIncapacidad = IIf(IsDBNull(row("txt530")) = True, "", row("txt530"))
                             .TipoIncapacidad = IIf(IsDBNull(row("cve267")) = True, 0, row("cve267"))
                             .Clasificacion = IIf(IsDBNull(row("cve268")) = True, 0, row("cve268"))
                             ' The detail table reuses the header column names txt201, fha200,
                             ' fha325, txt202 and num107, so a rename must be made in both places.
-                            .txt201 = IIf(IsDBNull(row("txt201")) = True, 0, row("txt201"))
+                            .txt201 = IIf(IsDBNull(row("txt201")) = True, "", row("txt201"))
                             .fha200 = IIf(IsDBNull(row("fha200")) = True, 0, row("fha200"))
                             .fha325 = IIf(IsDBNull(row("fha325")) = True, 0, row("fha325"))
-                            .txt202 = IIf(IsDBNull(row("txt202")) = True, 0, row("txt202"))
+                            .txt202 = IIf(IsDBNull(row("txt202")) = True, "", row("txt202"))
                             .num107 = IIf(IsDBNull(row("num107")) = True, 0, row("num107"))
                         End With
                         ClsEO.Detalle.Add(itemDet)

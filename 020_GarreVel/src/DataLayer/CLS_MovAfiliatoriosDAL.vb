@@ -61,14 +61,14 @@ Namespace DataLayer
                     For Each Row As DataRow In DT.Rows
                         DETInfo = New CLS_MovAfiliatoriosDETInfo
 
-                        ' Any null detail column becomes 0, including text columns such as txt190.
+                        ' Any null detail column becomes 0, except the text column txt190, which becomes "".
                         ' Dates are written as cLong in Insert and Update, so a missing date reads
                         ' back as 0.
                         DETInfo.Fecha = IIf(IsDBNull(Row.Item("fha188")), 0, Row.Item("fha188"))
                         DETInfo.FechaIMSS = IIf(IsDBNull(Row.Item("fha189")), 0, Row.Item("fha189"))
                         DETInfo.Movimiento = IIf(IsDBNull(Row.Item("cve144")), 0, Row.Item("cve144"))
                         DETInfo.Baja = IIf(IsDBNull(Row.Item("cve145")), 0, Row.Item("cve145"))
-                        DETInfo.DescripcionBaja = IIf(IsDBNull(Row.Item("txt190")), 0, Row.Item("txt190"))
+                        DETInfo.DescripcionBaja = IIf(IsDBNull(Row.Item("txt190")), "", Row.Item("txt190"))
                         DETInfo.Diario = IIf(IsDBNull(Row.Item("num102")), 0, Row.Item("num102"))
                         DETInfo.Variable = IIf(IsDBNull(Row.Item("num103")), 0, Row.Item("num103"))
                         DETInfo.Integrado = IIf(IsDBNull(Row.Item("num104")), 0, Row.Item("num104"))

@@ -105,13 +105,13 @@ Public Class CLS_ProfileUser_DAL
         Try
             Dim str_Sql As New StringBuilder
             str_Sql.AppendLine("SELECT ")
-            str_Sql.AppendFormat("{0}.{1},", "dbENC102", "cve153")
-            str_Sql.AppendFormat("{0}.{1} ", "dbENC102", "txt204")
+            str_Sql.AppendFormat("{0}.{1},", "dbENC5", "cve10")
+            str_Sql.AppendFormat("{0}.{1} ", "dbENC5", "txt6")
             str_Sql.AppendFormat("FROM {0} ", HeaderTableName)
             str_Sql.AppendFormat("INNER JOIN {0} ON {0}.{1} = {2}.{3} ", "dbPERFILES_DET", "Clave_Perfil", HeaderTableName, "Clave_Perfil")
-            str_Sql.AppendFormat("INNER JOIN {0} ON {0}.{1} = {2}.{3} ", "dbENC102", "cve153", "dbPERFILES_DET", "Clave_Dato")
+            str_Sql.AppendFormat("INNER JOIN {0} ON {0}.{1} = {2}.{3} ", "dbENC5", "cve10", "dbPERFILES_DET", "Clave_Dato")
             str_Sql.AppendLine("WHERE ")
-            str_Sql.AppendFormat("{0}.{1} = 'D'", "dbPERFILES_DET", "TipoDato")
+            str_Sql.AppendFormat("{0}.{1} = 'P'", "dbPERFILES_DET", "TipoDato")
             str_Sql.AppendFormat("AND {0}.{1} = 1 ", "dbPERFILES_DET", "permiso")
             str_Sql.AppendFormat("AND {0}.{1} = '{2}'", HeaderTableName, "Clave_usuario", Replace(Login, "'", "''"))
 

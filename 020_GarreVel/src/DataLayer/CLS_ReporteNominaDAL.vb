@@ -110,7 +110,7 @@ Public Class CLS_ReporteNominaDAL
 
     ''' <summary>
     ''' Same three-block layout as GetImportCatalog, but grouped by payroll Clave and Concepto under
-    ''' each SAT key, with no catalog join. No Cancelado condition is applied in this query.
+    ''' each SAT key, with no catalog join. Like GetImportCatalog, it counts only Cancelado = 0.
     ''' </summary>
     Public Function GetImportCatalogDetal(ByVal RFC As String, ByVal Fecha As Integer) As DataTable
         Try
@@ -134,6 +134,7 @@ Public Class CLS_ReporteNominaDAL
 
             Cadena.AppendLine("WHERE ")
 
+            Cadena.AppendFormat("{0} = 0 AND ", "Cancelado")
             Cadena.AppendFormat("{0}='{1}' AND YEAR({2}.{3})='{4}' ", "EmisorRFC", RFC, "ComplementoNomina_INV", "FechaPago", Fecha)
             ' Concepto is part of the grouping, so one Clave with two different Concepto texts
             ' produces two rows.
@@ -157,6 +158,7 @@ Public Class CLS_ReporteNominaDAL
 
             Cadena.AppendLine("WHERE ")
 
+            Cadena.AppendFormat("{0} = 0 AND ", "Cancelado")
             Cadena.AppendFormat("{0}='{1}' AND YEAR({2}.{3})='{4}' ", "EmisorRFC", RFC, "ComplementoNomina_INV", "FechaPago", Fecha)
             Cadena.AppendFormat("GROUP BY {0}.{1},{0}.{2},{0}.{3} ", "DeduccionesNomina_INV", "Clave", "Concepto", "TipoDeduccion")
 
@@ -178,6 +180,7 @@ Public Class CLS_ReporteNominaDAL
 
             Cadena.AppendLine("WHERE ")
 
+            Cadena.AppendFormat("{0} = 0 AND ", "Cancelado")
             Cadena.AppendFormat("{0}='{1}' AND YEAR({2}.{3})='{4}' ", "EmisorRFC", RFC, "ComplementoNomina_INV", "FechaPago", Fecha)
             Cadena.AppendFormat("GROUP BY {0}.{1},{0}.{2},{0}.{3} ", "OtrosPagosNomina_INV", "Clave", "Concepto", "TipoOtroPago")
 

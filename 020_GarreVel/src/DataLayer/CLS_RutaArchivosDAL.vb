@@ -157,7 +157,7 @@ Public Class CLS_RutaArchivosDAL
 
                  End With
                    
-                Return LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(BookName, lstFields, Nothing, SystemConnectionString) 
+                Return LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(BookName, lstFields, Nothing, EntityObject.Id, SystemConnectionString) 
 
                 End With
 

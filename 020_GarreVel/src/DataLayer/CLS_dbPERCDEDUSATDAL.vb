@@ -50,7 +50,7 @@ Public Class CLS_dbPERCDEDUSATDAL
             sd.AppendFormat("ORDER BY {0} ASC", "Clave")
             Return DataAccess.SqlHelper.ExecuteDatatable(sd.ToString, [GLOBAL].CONFIG.SystemConnectionString)
         Catch ex As Exception
-
+            Global.System.Diagnostics.Trace.TraceError(ex.ToString())
         End Try
     End Function
 End Class

@@ -25,9 +25,9 @@ Namespace BusinessLayer.WSSAT
                 End With
                 Callback.FireEvent(AvanceSnd)
                 Dim EstatusFinSat = CheckEstatus(Recibo.RFCEmisor, Recibo.RFCReceptor, Recibo.Total, Recibo.UUID)
-                ' In this step IntValue carries the receipt's row, not a percentage. MssgDet may
-                ' be empty when the query failed.
-                Callback.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "PROCESWSUPDATE", .MssgDet = EstatusFinSat, .IntValue = Recibo.Row})
+                ' In this step IntValue carries the receipt's row, not a percentage. A failed query
+                ' (empty status) is not reported, so the row keeps the status it showed.
+                If Not String.IsNullOrEmpty(EstatusFinSat) Then Callback.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "PROCESWSUPDATE", .MssgDet = EstatusFinSat, .IntValue = Recibo.Row})
                 i += 1
                 Continue For
             Next
