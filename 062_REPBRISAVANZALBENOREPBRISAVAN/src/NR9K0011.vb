@@ -6,8 +6,8 @@ Public Class NR9K0011
     Private row As DataRow
 
     Private Sub btnAceptar_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
-        Dim frm As CR_VISOR
-        Dim rptDocument As CrystalDecisions.CrystalReports.Engine.ReportDocument
+        Dim frm As CR_VISOR = Nothing
+        Dim rptDocument As CrystalDecisions.CrystalReports.Engine.ReportDocument = Nothing
 
         Try
             ' The report is built only when the key exists in dbenc77. The check also refills
@@ -77,9 +77,6 @@ Public Class NR9K0011
                 ' ShowDialog blocks until the viewer closes, so the buttons stay disabled for that
                 ' whole time.
                 frm.ShowDialog()
-                frm.Dispose()
-                rptDocument.Close()
-                rptDocument.Dispose()
 
             End If
 
@@ -87,6 +84,11 @@ Public Class NR9K0011
             MessageBox.Show("btnAceptar_Click : " & ex.Message)
 
         Finally
+            If frm IsNot Nothing Then frm.Dispose()
+            If rptDocument IsNot Nothing Then
+                rptDocument.Close()
+                rptDocument.Dispose()
+            End If
             Cursor.Current = Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True

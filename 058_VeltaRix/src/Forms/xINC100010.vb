@@ -49,7 +49,7 @@ Public Class xINC100010
 
         Try
             Dim EditValue As String
-            EditValue = DirectCast(sender, ComboBoxEdit).SelectedText
+            EditValue = DirectCast(sender, ComboBoxEdit).Text
             CheckEditProcessAutomatic.Enabled = True
             ' The comparison is exact and case-sensitive, while Valida upper-cases the origin
             ' before comparing.
@@ -95,13 +95,14 @@ Public Class xINC100010
 
             Dim ButtonEditBrowsers As ButtonEdit = DirectCast(sender, ButtonEdit)
 
-            Dim dlg As New FolderBrowserDialog
+            Using dlg As New FolderBrowserDialog
 
-            If dlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If dlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
 
-                ButtonEditBrowsers.Text = dlg.SelectedPath
+                    ButtonEditBrowsers.Text = dlg.SelectedPath
 
-            End If
+                End If
+            End Using
 
         Catch ex As Exception
             MessageBox.Show(String.Format("ButtonEditIn_ButtonClick:{0}", ex.Message))
@@ -114,13 +115,14 @@ Public Class xINC100010
         Try
             Dim ButtonEditBrowsers As ButtonEdit = DirectCast(sender, ButtonEdit)
 
-            Dim dlg As New FolderBrowserDialog
+            Using dlg As New FolderBrowserDialog
 
-            If dlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If dlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
 
-                ButtonEditBrowsers.Text = dlg.SelectedPath
+                    ButtonEditBrowsers.Text = dlg.SelectedPath
 
-            End If
+                End If
+            End Using
 
         Catch ex As Exception
             MessageBox.Show(String.Format("ButtonEditOut_ButtonClick:{0}", ex.Message))
@@ -135,13 +137,14 @@ Public Class xINC100010
 
             Dim ButtonEditBrowsers As ButtonEdit = DirectCast(sender, ButtonEdit)
 
-            Dim dlg As New FolderBrowserDialog
+            Using dlg As New FolderBrowserDialog
 
-            If dlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If dlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
 
-                ButtonEditBrowsers.Text = dlg.SelectedPath
+                    ButtonEditBrowsers.Text = dlg.SelectedPath
 
-            End If
+                End If
+            End Using
 
         Catch ex As Exception
             MessageBox.Show(String.Format("ButtonEditPathComprobante_ButtonClick:{0}", ex.Message))
@@ -302,15 +305,15 @@ Public Class xINC100010
                 EnableCtlAutomatic()
 
             Else
-                ButtonEditIdProyect.Text = "Debe de ingresa un proyecto"
+                ButtonEditIdProyect.Text = "Ingrese un proyecto"
                 RadioGroupTypeImport.SelectedIndex = 0
                 CheckEditMove.Checked = True
                 CheckEditProcessAutomatic.Checked = False
                 ' Automatic import stays disabled until an origin is picked.
                 ' ComboBoxEditOrigin_SelectedValueChanged enables it again.
                 CheckEditProcessAutomatic.Enabled = False
-                RadioGroupMonth.SelectedIndex = 1
                 ComboBoxEditYear.EditValue = Now.Year
+                RadioGroupMonth.SelectedIndex = 1
                 ButtonEditPathComprobante.Text = PathFile
 
             End If
@@ -466,7 +469,7 @@ Public Class xINC100010
                 ComboBoxEditYear.Properties.Items.Add(Now.Year - i)
             Next
         Catch ex As Exception
-            MessageBox.Show("ListYear:{0}", ex.Message)
+            MessageBox.Show(String.Format("ListYear:{0}", ex.Message))
         End Try
     End Sub
 

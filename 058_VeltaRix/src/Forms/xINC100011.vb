@@ -43,7 +43,7 @@ Public Class xINC100011
 
         Try
 
-            If (CType(sender, ComboBoxEdit).SelectedText.Equals("XML")) Then
+            If (CType(sender, ComboBoxEdit).Text.Equals("XML")) Then
 
                 TextEditProyect.Enabled = False
                 ButtonEditIn.Enabled = True

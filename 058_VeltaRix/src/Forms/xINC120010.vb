@@ -327,7 +327,7 @@ Public Class xINC120010
             Dim tmpYear As Integer = 0
             If tableMonths.Rows.Count > 0 Then
                 ' One log record is saved per year/month row, all from the same Bitacora object.
-                ' The year comes from the first row only. Any row after the first forces the type
+                ' Each record takes its own row's year. Any row after the first forces the type
                 ' to "CO", even when this run started as "CI".
                 For Each Row As DataRow In tableMonths.Rows
                     If tmpYear = 0 Then
@@ -335,7 +335,7 @@ Public Class xINC120010
                     Else
                         Bitacora.TipoImportacion = "CO"
                     End If
-                    Bitacora.Anio = tmpYear
+                    Bitacora.Anio = Row("Anio")
                     Bitacora.Meses = Row("Mes")
                     If ConfigNorberiaInfo.Origin.Equals("XML") Then
                         Bitacora.Progreso = 100
@@ -358,7 +358,7 @@ Public Class xINC120010
                 ComboBoxEditYear.Properties.Items.Add(Now.Year - i)
             Next
         Catch ex As Exception
-            MessageBox.Show("ListYear:{0}", ex.Message)
+            MessageBox.Show(String.Format("ListYear:{0}", ex.Message))
         End Try
     End Sub
 

@@ -317,16 +317,15 @@ Public Class xINC120010back
             Dim AnioComprobante As Integer = 0
             If tblMonth.Rows.Count > 0 Then
                 For Each row As DataRow In tblMonth.Rows
-                    ' AnioComprobante = 0 marks the first row. Only that row sets the year and may
-                    ' keep "CI". Later rows are logged as "CO" with the first row's year, so rows
-                    ' 2023/12 and 2024/1 are both saved with Anio 2023.
+                    ' AnioComprobante = 0 marks the first row. Only that row may keep "CI". Later
+                    ' rows are logged as "CO". Each row is saved with its own year.
                     If (AnioComprobante = 0) Then
                         anio = row("Anio")
                         AnioComprobante = anio
                     Else
                         Bitacora.TipoImportacion = "CO"
                     End If
-                    Bitacora.Anio = anio
+                    Bitacora.Anio = row("Anio")
                     Bitacora.Meses = row("Mes")
                     If ConfigNorberiaInfo.Origin.Equals("XML") Then
                         Bitacora.Progreso = 100
@@ -347,7 +346,7 @@ Public Class xINC120010back
                 ComboBoxEditYear.Properties.Items.Add(Now().Year - i)
             Next
         Catch ex As Exception
-            Call MessageBox.Show("ListYear:{0}", ex.Message)
+            Call MessageBox.Show(String.Format("ListYear:{0}", ex.Message))
         End Try
     End Sub
 

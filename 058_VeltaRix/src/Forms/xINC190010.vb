@@ -70,7 +70,8 @@ Public Class xINC190010
             Dim Empresa As CLS_DatosEmpresasInfo = Me.EmpresaBall.GetEntity(NumEmp)
             ' The calculation runs on its own thread and reports progress only through CallBack
             ' events.
-            CallBack.RunMethod(New Thread(Sub() ConceptosVSBAL.LoadDetalleVisorNomina(Empresa.RFC, Year)))
+            Dim YearNum As Integer = CInt(Year)
+            CallBack.RunMethod(New Thread(Sub() ConceptosVSBAL.LoadDetalleVisorNomina(Empresa.RFC, YearNum)))
         Catch ex As Exception
             MessageBox.Show(ex.Message)
         End Try

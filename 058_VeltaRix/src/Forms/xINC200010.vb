@@ -88,7 +88,7 @@ Public Class xINC200010
                     GridControl1.DataSource = DataR.CopyToDataTable()
                 End If
             Else
-                GridControl1.DataSource = DataTa
+                GridControl1.DataSource = New DataView(DataTa, "", "CLAVE ASC", DataViewRowState.CurrentRows)
                 GridViewAnual.BestFitColumns()
                 GridViewMensual.BestFitColumns()
             End If
@@ -162,6 +162,7 @@ Public Class xINC200010
             frmxINC240010 = New xINC240010 With {.RFC = Empresa.RFC, .Proceso = ComboBoxEditAnio.Text, .Clave = CStr(row("Clave"))}
             frmxINC240010.ShowDialog()
         Catch ex As Exception
+            MessageBox.Show(String.Format("{0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 

@@ -89,9 +89,9 @@ Public Class xINC210010
         Dim fechaini As String = String.Empty
         Dim fechafin As String = String.Empty
         Dim Periodo As Integer
-        ' The year text is converted implicitly to Integer, so it must hold a number such as
-        ' "2023".
-        Periodo = Me.ComboBoxEditYear.Text
+        ' Non-numeric text, including the placeholder added when a company has no import years,
+        ' ends the action here.
+        If Not Integer.TryParse(Me.ComboBoxEditYear.Text, Periodo) Then Return
         ' Takes the text before the first hyphen, which is the company code, because entries are
         ' built as "code - name" in LoadEmpresas.
         Dim Empresa As String = Me.ComboBoxEditBusiness.Text.Split("-")(0).Trim

@@ -86,7 +86,7 @@ Public Class xINC230010
             ' FINISHED or ERROR steps.
             CallBack.RunMethod(New Thread(Sub() RegimendeduPerc.GetValidaXML(CallBack, DatosEmpresaInfo.RFC, AnioSel)))
         Catch ex As Exception
-
+            MessageBox.Show(String.Format("GetData:{0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 

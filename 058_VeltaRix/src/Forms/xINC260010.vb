@@ -32,7 +32,7 @@ Public Class xINC260010
     Private Sub LoadTrab(CallBack As CLS_BackgroundCallBack, m_BusinessActive As String, Anio As Integer, ConnectionString As String)
         Try
             ' The splash shown by this step is hidden by the LOADTRAB step. If the query throws,
-            ' the exception is swallowed and no LOADTRAB step is sent.
+            ' an empty LOADTRAB clears the list and an ERROR step shows the message.
             CallBack.FireEvent(
                 New CLS_BackgroundResponseInfo With {.StepCustom = "MESSAGER",
                                                      .MssgGral = "Actualizando trabajadores",
@@ -44,7 +44,8 @@ Public Class xINC260010
             Dim dtTRABAJADORES = AcumMensualBAL.GetNumTrab(m_BusinessActive, Anio)
             CallBack.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "LOADTRAB", .TableValue = dtTRABAJADORES})
         Catch ex As Exception
-
+            CallBack.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "LOADTRAB", .TableValue = New DataTable()})
+            CallBack.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "ERROR", .MssgDet = ex.Message})
         End Try
     End Sub
     Private dtAnios As DataTable
@@ -219,8 +220,9 @@ Public Class xINC260010
             ' This is Nothing until a query has loaded data. In that case the dialog receives no
             ' table.
             Dim dtAcums As DataTable = GridControl1.DataSource
-            Dim DataAcum As New xINC140010() With {.DataAcum = dtAcums}
-            DataAcum.ShowDialog()
+            Using DataAcum As New xINC140010() With {.DataAcum = dtAcums}
+                DataAcum.ShowDialog()
+            End Using
 
         Catch ex As Exception
             MessageBox.Show(ex.Message())
@@ -263,11 +265,10 @@ Public Class xINC260010
     End Sub
 
     Private Sub ComboBoxEditBusiness_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBoxEditBusiness.SelectedIndexChanged
-        ' This runs with the old year still in the box. Setting SelectedIndex in GetYearsOfProyect
-        ' then raises SelectedValueChanged, which calls ChangeBusiness again when the year value
-        ' changes.
-        ChangeBusiness()
+        ' Setting SelectedIndex in GetYearsOfProyect can raise SelectedValueChanged, which calls
+        ' ChangeBusiness. The ChangeBusiness call after it uses the year that is now selected.
         GetYearsOfProyect()
+        ChangeBusiness()
     End Sub
 
     Private Sub ComboBoxEditYear_SelectedValueChanged(sender As Object, e As EventArgs) Handles ComboBoxEditYear.SelectedValueChanged

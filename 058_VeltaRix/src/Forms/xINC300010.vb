@@ -25,6 +25,7 @@ Public Class xINC300010
     ''' </summary>
     Private IdBitacora As Integer = -1
     Private EstatusBitacora As String = String.Empty
+    Private TimerIntervalNormal As Integer = 0
     Private BitacoraINFO As CLS_BitacoraImportacion_INFO
     Private BitacoraBAL As CLS_BitacoraImportacion_BAL
     Private ImportNominaBAL As CLS_ImportNomiva_BAL
@@ -163,14 +164,14 @@ Public Class xINC300010
                                     BitacoraINFO.Meses = Convert.ToInt32(BitacoraINFO.Meses) + 1
                                 End If
                                 ' Subtracting tomorrow's midnight gives a negative span, so its
-                                ' Hours are the whole hours left in the day, truncated. At 21:30
-                                ' the span is -2:30, Hours is -2, and the timer interval becomes 2
-                                ' * 3,600,000 = 7,200,000 ms.
+                                ' total milliseconds, taken as an absolute value, are the time
+                                ' left in the day. At 21:30 the span is -2:30 and the timer
+                                ' interval becomes 9,000,000 ms.
                                 Dim diff = Now.Subtract(Now.Date.AddDays(1))
                                 If BitacoraINFO.Anio = Now.Year AndAlso Meses = Now.Month AndAlso BitacoraINFO.DiaImportMesActual > 0 AndAlso BitacoraINFO.DiaImportMesActual = Now.Day Then
-                                    ' The interval stays at this value afterwards, because nothing
-                                    ' in this class sets it back to the designer's 10000 ms.
-                                    TimerProcess.Interval = Math.Abs(diff.Hours) * 60 * 60 * 1000
+                                    ' The next tick sets the interval back to the one the form
+                                    ' loaded with.
+                                    TimerProcess.Interval = CInt(Math.Ceiling(Math.Abs(diff.TotalMilliseconds)))
                                     CanceThread()
                                 End If
                                 ' If the last logged month was 12, Meses becomes 13 and the run
@@ -211,6 +212,8 @@ Public Class xINC300010
 
     Public Sub InitData()
         Try
+            EstatusBitacora = String.Empty
+            IdBitacora = -1
             VerifyBitacora()
             If Not CallBack.CancellationPending Then
                 Dim ImportBLL As New CLS_ImportNomiva_BAL()
@@ -242,6 +245,7 @@ Public Class xINC300010
                     If Directory.GetDirectories(ConfigNorberiaINFO.InputPath).Count() = 0 Then
                         If Directory.GetFiles(ConfigNorberiaINFO.InputPath).Length = 0 Then
                             CanceThread()
+                            Exit Sub
                         End If
                     ElseIf String.IsNullOrEmpty(PathTemp) Then
                         PathTemp = ConfigNorberiaINFO.InputPath
@@ -336,7 +340,11 @@ Public Class xINC300010
                 BitacoraINFO.Id = IdBitacora
                 BitacoraINFO.Estatus = "Proceso cancelado por el usuario"
                 BitacoraBAL.Save(BitacoraINFO)
-                GridControlImportAutomatic.DataSource = BitacoraBAL.GetBitacoraALL()
+                If GridControlImportAutomatic.InvokeRequired Then
+                    GridControlImportAutomatic.BeginInvoke(New Action(Sub() GridControlImportAutomatic.DataSource = BitacoraBAL.GetBitacoraALL()))
+                Else
+                    GridControlImportAutomatic.DataSource = BitacoraBAL.GetBitacoraALL()
+                End If
             End If
         End If
     End Sub
@@ -428,6 +436,7 @@ Public Class xINC300010
             Exit Sub
         End If
         bEnableEvents = False
+        TimerIntervalNormal = TimerProcess.Interval
         Dim CierraFrm = False
         Cursor = Cursors.WaitCursor
 
@@ -511,6 +520,9 @@ Public Class xINC300010
         End Try
     End Sub
     Private Sub TimerProcess_Tick(sender As Object, e As EventArgs) Handles TimerProcess.Tick
+        If TimerIntervalNormal > 0 AndAlso TimerProcess.Interval <> TimerIntervalNormal Then
+            TimerProcess.Interval = TimerIntervalNormal
+        End If
         If Processing Then
             ProcessInit()
         End If

@@ -27,6 +27,7 @@ Public Class xINC300011
     Private ConfigNorberiaBAL As CLS_NorberiaConfig_BAL
     Private IdBitacora As Integer = -1
     Private EstatusBitacora As String = String.Empty
+    Private TimerIntervalNormal As Integer = 0
     Private BitacoraINFO As CLS_BitacoraImportacion_INFO
     Private BitacoraBAL As CLS_BitacoraImportacion_BAL
     Private ImportNominaBAL As CLS_ImportNomiva_BAL
@@ -171,8 +172,9 @@ Public Class xINC300011
                                 End If
 
                                 ' The span from tomorrow's midnight back to now is negative, and
-                                ' its Hours part is the whole hours left today, truncated. At
-                                ' 21:30 it is -2:30, so the next tick waits 2 hours, 7,200,000 ms.
+                                ' its total milliseconds, taken as an absolute value, are the time
+                                ' left today. At 21:30 it is -2:30, so the next tick waits
+                                ' 2.5 hours, 9,000,000 ms.
                                 Dim tsHorasRes = Now.Subtract(Now.Date.AddDays(1))
                                 ' Reached when the month just logged is the current month and its
                                 ' last import day is today. The timer is pushed toward midnight
@@ -181,7 +183,7 @@ Public Class xINC300011
                                     PrevMonth = Now.Month AndAlso
                                     BitacoraINFO.DiaImportMesActual > 0 AndAlso
                                     BitacoraINFO.DiaImportMesActual = Now.Day Then
-                                    TimerProcess.Interval = Math.Abs(tsHorasRes.Hours) * 60 * 60 * 1000
+                                    TimerProcess.Interval = CInt(Math.Ceiling(Math.Abs(tsHorasRes.TotalMilliseconds)))
                                     CanceThread()
                                 End If
 
@@ -267,9 +269,8 @@ Public Class xINC300011
                     Dim RutaOrigen = System.IO.Directory.GetDirectories(ConfigNorberia.InputPath)
                     If RutaOrigen.Count = 0 Then
                         If System.IO.Directory.GetFiles(ConfigNorberia.InputPath).Length = 0 Then
-                            ' CanceThread does not leave this method, so the steps below keep
-                            ' running after it.
                             CanceThread()
+                            Exit Sub
                         End If
                     Else
                         ' A folder with subdirectories is processed only by the first run that
@@ -506,6 +507,7 @@ Public Class xINC300011
         ' are shown as plain messages and close the form in Finally.
         If bEnableEvents Then
             bEnableEvents = False
+            TimerIntervalNormal = TimerProcess.Interval
             Dim Exeption = False
             Cursor = Cursors.WaitCursor
             SetProgramMessage("Obteniendo informacion inicial...")
@@ -615,6 +617,9 @@ Public Class xINC300011
     End Sub
 
     Private Sub TimerProcess_Tick(sender As Object, e As EventArgs) Handles TimerProcess.Tick
+        If TimerIntervalNormal > 0 AndAlso TimerProcess.Interval <> TimerIntervalNormal Then
+            TimerProcess.Interval = TimerIntervalNormal
+        End If
         ' The designer enables this 10-second timer at startup, but ticks start runs only after
         ' Start sets Processing. CanceThread clears it.
         If Processing Then

@@ -117,7 +117,7 @@ Public Class xINC340010
             CallBack.RunMethod(New Thread(Sub() ReciboBAL.GetRecibosDuplicados(iEjercicio, datos.RFC, mostrarCancelados)))
 
         Catch ex As Exception
-            Throw ex
+            MessageBox.Show(String.Format("{0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -179,7 +179,7 @@ Public Class xINC340010
                     Dim Uuids, Path As String
                     Dim RecibosSelect As System.Data.DataTable
 
-                    Dim fd As New FolderBrowserDialog
+                    Using fd As New FolderBrowserDialog
                     fd.ShowDialog()
 
                     ' The dialog result is not checked. An empty path is what stops the export
@@ -205,6 +205,7 @@ Public Class xINC340010
                     ' grid selection. The export then runs on its own thread while the form
                     ' becomes usable again.
                     CallBack.RunMethod(New Thread(Sub() Descargar(Uuids, CStr(m_Origen), Path, RecibosSelect)))
+                    End Using
                 End If
             End If
         Catch ex As Exception
@@ -245,7 +246,7 @@ Public Class xINC340010
                 Uudis = Uudis + String.Format("'{0}'", row("UUID"))
                 If cont = 2000 Then
                     DescargarXML(Uudis, m_Origen, Path, cont2, RecibosSelect.Rows.Count)
-                    cont2 = 1
+                    cont2 += 1
                     cont = 0
                     Uudis = String.Empty
                 End If

@@ -285,6 +285,8 @@ Partial Public Class NL9I0010
 
         Catch ex As Exception
             MessageBox.Show("LayOut_Altas_Banorte : " + ex.Message)
+        Finally
+            objstream.Close()
         End Try
 
     End Function
@@ -352,6 +354,8 @@ Partial Public Class NL9I0010
             Process.Start(archivo)
         Catch ex As Exception
             MessageBox.Show("Layout_Banorte : " + ex.Message)
+        Finally
+            objstream.Close()
         End Try
 
     End Function
@@ -467,6 +471,8 @@ Partial Public Class NL9I0010
             Process.Start(archivo)
         Catch ex As Exception
             MessageBox.Show("Layout_FA_Banorte : " + ex.Message)
+        Finally
+            objstream.Close()
         End Try
 
     End Function

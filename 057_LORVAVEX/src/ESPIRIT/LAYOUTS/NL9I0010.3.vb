@@ -159,6 +159,8 @@ Partial Public Class NL9I0010
             ' Clabe holds the last key read, which points to the row that failed.
             MessageBox.Show("LayOut_BanamexTefB :" & exc.Message & "            " & Clabe)
 
+        Finally
+            str.Close()
         End Try
 
 
@@ -307,6 +309,8 @@ Partial Public Class NL9I0010
 
             MessageBox.Show("LayOut_BanamexTefC :" & exc.Message & "            " & Clabe)
 
+        Finally
+            str.Close()
         End Try
 
 
@@ -508,6 +512,8 @@ Partial Public Class NL9I0010
 
             MessageBox.Show("LayOut_BanamexTefD :" & exc.Message & "            " & Clabe)
 
+        Finally
+            str.Close()
         End Try
 
     End Function

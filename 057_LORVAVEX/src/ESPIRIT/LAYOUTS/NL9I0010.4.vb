@@ -195,6 +195,8 @@ Partial Public Class NL9I0010
             ' Trabajador holds the padded key of the last row reached, so the message points at
             ' the row that failed; before the detail loop it is still Nothing and shows as empty.
             MessageBox.Show("LayOut_BanamexTefD_Altalix :" + ex.Message + "            " + Trabajador)
+        Finally
+            sw.Close()
         End Try
     End Function
 #End Region
@@ -350,6 +352,8 @@ Partial Public Class NL9I0010
             ' Trabajador shows the padded key of the last row reached, or nothing before the
             ' detail loop.
             MessageBox.Show("LayOut_BanamexTefD_Dalmemex :" + ex.Message + "            " + Trabajador)
+        Finally
+            sw.Close()
         End Try
     End Function
 #End Region
@@ -505,6 +509,8 @@ Partial Public Class NL9I0010
             ' Trabajador shows the padded key of the last row reached, or nothing before the
             ' detail loop.
             MessageBox.Show("LayOut_BanamexTefD_Promotora :" + ex.Message + "            " + Trabajador)
+        Finally
+            sw.Close()
         End Try
     End Function
 #End Region

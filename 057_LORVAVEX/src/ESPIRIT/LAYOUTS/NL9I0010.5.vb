@@ -142,6 +142,8 @@ Partial Public Class NL9I0010
         Catch ex As Exception
             ' Any failure is only shown to the user, and the file may already be partly written.
             MessageBox.Show("LayOut_Santander :" & ex.Message)
+        Finally
+            sw.Close()
         End Try
 
     End Function
@@ -243,6 +245,8 @@ Partial Public Class NL9I0010
 
         Catch ex As Exception
             MessageBox.Show("LayOut_Bancomer :" & ex.Message)
+        Finally
+            sw.Close()
         End Try
 
 
@@ -302,6 +306,8 @@ Partial Public Class NL9I0010
 
         Catch ex As Exception
             MessageBox.Show("LayOut_Bancomer_I :" & ex.Message)
+        Finally
+            sw.Close()
         End Try
 
     End Function
@@ -372,6 +378,8 @@ Partial Public Class NL9I0010
 
         Catch ex As Exception
             MessageBox.Show("LayOut_Bancomer_II : " & ex.Message)
+        Finally
+            sw.Close()
         End Try
 
     End Function
@@ -451,6 +459,8 @@ Partial Public Class NL9I0010
 
         Catch ex As Exception
             MessageBox.Show("LayOut_Bancomer_III :" & ex.Message)
+        Finally
+            sw.Close()
         End Try
 
 

@@ -145,6 +145,8 @@ Partial Public Class NL9I0010
 
         Catch ex As Exception
             MessageBox.Show("LayOut_Scotiabank :" + ex.Message)
+        Finally
+            SW.Close()
         End Try
     End Function
 
@@ -233,6 +235,8 @@ Partial Public Class NL9I0010
             Process.Start(archivo)
         Catch ex As Exception
             MessageBox.Show("LayOut_Bancomer_Net_Cash : " + ex.Message)
+        Finally
+            SW.Close()
         End Try
     End Function
 

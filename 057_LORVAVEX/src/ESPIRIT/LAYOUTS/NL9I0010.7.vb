@@ -283,6 +283,8 @@ Partial Public Class NL9I0010
             Process.Start(archivo)
         Catch ex As Exception
             MessageBox.Show("LayOut_Altas_Bancomer_Net_Cash : " & ex.Message)
+        Finally
+            Salidas.Close()
         End Try
     End Function
 
@@ -375,6 +377,8 @@ Partial Public Class NL9I0010
             Process.Start(archivo)
         Catch ex As Exception
             MessageBox.Show("LayOut_Bancomer_Net_Cash_232POS : " & ex.Message)
+        Finally
+            Salidas.Close()
         End Try
     End Function
 

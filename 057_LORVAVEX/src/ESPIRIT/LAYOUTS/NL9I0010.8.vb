@@ -52,6 +52,8 @@ Partial Public Class NL9I0010
 
         Catch ex As Exception
             MessageBox.Show("Layout_Hsbc : " & ex.Message)
+        Finally
+            writer.Close()
         End Try
     End Function
     ''' <summary>
@@ -119,6 +121,8 @@ Partial Public Class NL9I0010
             Process.Start(archivo)
         Catch ex As Exception
             MessageBox.Show("LayOut_Banregio : " & ex.Message)
+        Finally
+            writer.Close()
         End Try
     End Function
     ''' <summary>

@@ -150,8 +150,6 @@ Public Class NR9W0012
             End If
         End If
 
-        ' After a failed query, dtACUMULADOS is Nothing and this line throws. btnReporte_Click
-        ' catches and shows the error.
         If dtACUMULADOS.Rows.Count > 0 Then
 
             dgDatos.DataSource = dtACUMULADOS
@@ -360,6 +358,13 @@ Public Class NR9W0012
 
         Catch ex As Exception
             MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
+            If xlxApp IsNot Nothing Then
+                Try
+                    xlxApp.DisplayAlerts = False
+                    xlxApp.Quit()
+                Catch
+                End Try
+            End If
         Finally
             If xlxApp IsNot Nothing Then
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(xlxApp)
@@ -506,12 +511,13 @@ Public Class NR9W0012
 
         Catch ex As Exception
             MessageBox.Show("GetAcumuladosXConcepto : " & ex.Message)
+            Return New DataTable
         Finally
-            cn.Close()
-            cm.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
 
         End Try
 
@@ -551,12 +557,13 @@ Public Class NR9W0012
 
         Catch ex As Exception
             MessageBox.Show("GetAcumuladosXConcepto : " & ex.Message)
+            Return New DataTable
         Finally
-            cn.Close()
-            cm.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
 
         End Try
 

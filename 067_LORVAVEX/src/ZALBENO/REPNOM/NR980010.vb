@@ -180,6 +180,9 @@ Public Class NR980010
                 objRpt.ReporteLogon(rp980012)
                 objRpt.crvVisor.ReportSource = rp980012
                 objRpt.ShowDialog()
+                objRpt.Dispose()
+                rp980012.Close()
+                rp980012.Dispose()
 
             Else
 
@@ -196,6 +199,9 @@ Public Class NR980010
                 objRpt.ReporteLogon(rp980012)
                 objRpt.crvVisor.ReportSource = rp980012
                 objRpt.ShowDialog()
+                objRpt.Dispose()
+                rp980012.Close()
+                rp980012.Dispose()
 
             End If
 

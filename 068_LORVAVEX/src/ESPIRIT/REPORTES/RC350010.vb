@@ -131,6 +131,9 @@ Public Class RC350010
                     ' ShowDialog blocks, so this form stays disabled until the viewer closes. The
                     ' Finally block re-enables it, even after an error.
                     objVisor.ShowDialog()
+                    objVisor.Dispose()
+                    oReporte.Close()
+                    oReporte.Dispose()
                 End If
             End If
 
