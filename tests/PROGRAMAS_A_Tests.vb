@@ -294,6 +294,16 @@ Public Class PROGRAMAS_A_Tests
     End Sub
 
     ''' <summary>
+    ''' El layout OPAM (NL9F0010) corta el nombre completo a un largo: si con el primer nombre aún sobra, el apellido
+    ''' materno (o, sin él, el paterno) pierde sólo lo que sobra (antes se quedaba con ese número de letras).
+    ''' </summary>
+    <Fact>
+    Public Sub Layouts_OPAM_CortaElApellidoPorLoQueSobra()
+        Assert.Equal("GONZAL", CLS_LAYOUTS.CortaNombreOPAM("JUAN CARLOS", "PEREZ", "GONZALEZ", 17, 3))
+        Assert.Equal("MARTIN", CLS_LAYOUTS.CortaNombreOPAM("JUAN", "MARTINEZ", "DE", 12, 2))
+    End Sub
+
+    ''' <summary>
     ''' Clave 811: la modificación de salario de 0001 del 1 de enero de 2026 sale como renglón de 168 posiciones del lote
     ''' de IDSE; ya enviada, no vuelve a salir salvo que se pidan también las generadas.
     ''' </summary>

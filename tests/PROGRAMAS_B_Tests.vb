@@ -194,6 +194,7 @@ Public Class PROGRAMAS_B_Tests
                                 End Using
                             End Sub)
             Assert.Contains(textos, Function(t) t.Contains("El control del archivo dice 00000009 registros y se cargaron 5"))
+            Assert.DoesNotContain("Interfase Realizada Satisfactoriamente", textos)
         Finally
             File.Delete(archivo)
         End Try

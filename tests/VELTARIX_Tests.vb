@@ -172,6 +172,8 @@ Public Class VELTARIX_Tests
         Assert.Equal(2014.07, CDbl(recibos.Rows(1)("TotalDeducciones")), 2)
         Dim isr As DataTable = Consulta("SELECT Importe FROM DeduccionesNomina_INV WHERE IdComplementoNomina = @P0 AND TipoDeduccion = '002'", recibos.Rows(1)("COMPLEMENTO"))
         Assert.Equal(1703.82, CDbl(isr.Rows(0)(0)), 2)
+        Assert.Equal(2, CInt(Consulta("SELECT COUNT(*) FROM NominaXml_INV X JOIN ReciboNomina_INV R ON R.NUM_DOC = X.IdReciboNomina AND R.UUID = X.UUID " &
+                                      "WHERE R.UUID IN (@P0, @P1)", "6A1B2C3D-0001-4E5F-8A9B-000000000001", "6A1B2C3D-0002-4E5F-8A9B-000000000002").Rows(0)(0)))
         Assert.Equal(0, CInt(Consulta("SELECT COUNT(*) FROM ReciboNomina").Rows(0)(0)))
     End Sub
 
