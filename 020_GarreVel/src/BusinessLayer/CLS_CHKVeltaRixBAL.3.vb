@@ -56,9 +56,28 @@ Partial Public Class CLS_CHKVeltaRixBAL
             ' must equal the Descripcion inserted below, or the group is added again on every run.
             Dim resultsController As Array = tableSample.Select("Description = 'Incidencias' and ProgramCode = 'Espirit'")
 
-            ' Only the top-level row is checked. Once it exists nothing below it is added again,
-            ' even if an earlier run stopped partway through.
+            ' Only the top-level row is checked. Every option is looked up before anything is
+            ' inserted, so a missing option leaves no partial group for later runs to skip.
             If resultsController.Length <= 0 Then
+
+                ribbonIncidenciasOptions.Clear()
+
+                ' Each text must equal an Opcion value in the option menu exactly, accents and
+                ' spelling included. It must not contain a single quote, because it is placed
+                ' inside a quoted filter expression.
+                ribbonIncidenciasOptions.Add("Captura Ausentismos")
+                ribbonIncidenciasOptions.Add("Captura Incapacidade")
+                ribbonIncidenciasOptions.Add("Captura Vacaciones")
+                ribbonIncidenciasOptions.Add("Captura Hrs. Extra")
+                ribbonIncidenciasOptions.Add("Ausentismos por Fecha")
+                ribbonIncidenciasOptions.Add("Interface Reloj")
+                ribbonIncidenciasOptions.Add("Lista de Asistencia")
+                Dim optionsMenu = configuration.GetOptionMenu()
+                For Each [option] In ribbonIncidenciasOptions
+                    If optionsMenu.Select($"Opcion = '{[option]}'").Length = 0 Then
+                        Throw New Exception(String.Format("No existe la opcion '{0}'.", [option]))
+                    End If
+                Next
 
                 itemInfo = New CLS_RibbonConfigurationInfo()
                 With itemInfo
@@ -85,27 +104,10 @@ Partial Public Class CLS_CHKVeltaRixBAL
                 ' processIds is the parent of the options inserted by the following loop.
                 processIds = configuration.InsertParent(itemInfo)
 
-
-                ribbonIncidenciasOptions.Clear()
-
-                ' Each text must equal an Opcion value in the option menu exactly, accents and
-                ' spelling included. It must not contain a single quote, because it is placed
-                ' inside a quoted filter expression.
-                ribbonIncidenciasOptions.Add("Captura Ausentismos")
-                ribbonIncidenciasOptions.Add("Captura Incapacidade")
-                ribbonIncidenciasOptions.Add("Captura Vacaciones")
-                ribbonIncidenciasOptions.Add("Captura Hrs. Extra")
-                ribbonIncidenciasOptions.Add("Ausentismos por Fecha")
-                ribbonIncidenciasOptions.Add("Interface Reloj")
-                ribbonIncidenciasOptions.Add("Lista de Asistencia")
-                Dim optionsMenu = configuration.GetOptionMenu()
-
                 For Each [option] In ribbonIncidenciasOptions
                     itemInfo = New CLS_RibbonConfigurationInfo()
 
-                    ' An option with no match gives an empty array, and GetValue(0) throws. The
-                    ' catch then shows the message, and the remaining options and sub-groups of
-                    ' this method are skipped.
+                    ' Every option was found above, so GetValue(0) has a row.
                     Dim s = optionsMenu.Select($"Opcion = '{[option]}'")
                     Dim dr As DataRow = DirectCast(s.GetValue(0), DataRow)
 

@@ -1457,17 +1457,16 @@ Public Class CLS_CHKEspiritDAL
                 resp_ = SqlHelper.ExecuteNonQuery(SQL, PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 99999)
             End If
 
-            ' The negated check is true whenever the column is present, and also when the table is
-            ' missing. TOTAL_GRATIFICACION is dropped only when its type is not numeric(18,2), and
-            ' the 28/09/2022 blocks below then recreate it with 0 in all rows. A column that already
-            ' has that type keeps its values.
-            If Not ValidaExisteTablaCampo("dbCALCULOPROYECCIONDET", "TOTAL_GRATIFICACION") AndAlso Not ValidaTipoCampo("dbCALCULOPROYECCIONDET", "TOTAL_GRATIFICACION", "numeric", 18, 2) Then
+            ' The check is true whenever the column is present. TOTAL_GRATIFICACION is dropped only
+            ' when its type is not numeric(18,2), and the 28/09/2022 blocks below then recreate it
+            ' with 0 in all rows. A column that already has that type keeps its values.
+            If ExisteTablaCampo("dbCALCULOPROYECCIONDET", "TOTAL_GRATIFICACION") AndAlso Not ValidaTipoCampo("dbCALCULOPROYECCIONDET", "TOTAL_GRATIFICACION", "numeric", 18, 2) Then
                 SQL = String.Format("ALTER TABLE dbCALCULOPROYECCIONDET DROP COLUMN TOTAL_GRATIFICACION")
                 resp_ = SqlHelper.ExecuteNonQuery(SQL, PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 99999)
             End If
             ' TIPO_CONTRATO is dropped here only when it is not nvarchar (of any length); the
             ' 06/09/2022 block above adds it back with '' in every row on the next call.
-            If Not ValidaExisteTablaCampo("dbCALCULOPROYECCIONDET", "TIPO_CONTRATO") AndAlso Not ValidaTipoCampo("dbCALCULOPROYECCIONDET", "TIPO_CONTRATO", "nvarchar", 0, 0) Then
+            If ExisteTablaCampo("dbCALCULOPROYECCIONDET", "TIPO_CONTRATO") AndAlso Not ValidaTipoCampo("dbCALCULOPROYECCIONDET", "TIPO_CONTRATO", "nvarchar", 0, 0) Then
                 SQL = String.Format("ALTER TABLE dbCALCULOPROYECCIONDET DROP COLUMN TIPO_CONTRATO")
                 resp_ = SqlHelper.ExecuteNonQuery(SQL, PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 99999)
             End If
@@ -1725,7 +1724,7 @@ Public Class CLS_CHKEspiritDAL
 
             ' APLICA_STAFFING is never added by this method. This block only resizes it where it
             ' already exists, and runs each time it does.
-            If Not ValidaExisteTablaCampo("dbCALCULOPROYECCIONDET", "APLICA_STAFFING") Then
+            If ExisteTablaCampo("dbCALCULOPROYECCIONDET", "APLICA_STAFFING") Then
                 SQL = String.Format("ALTER TABLE dbCALCULOPROYECCIONDET ALTER COLUMN APLICA_STAFFING nvarchar(2)")
                 resp_ = SqlHelper.ExecuteNonQuery(SQL, PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 99999)
             End If

@@ -1555,10 +1555,10 @@ Namespace DataLayer
                 End If
 
 
-                ' Runs when the column is present or the table is absent. The block above has just
+                ' Runs when the column is present. The block above has just
                 ' added TOTAL_GRATIFICACION whenever the table exists, so this drop runs on every
                 ' start for an existing table.
-                If Not ValidaExisteTablaCampo("dbCALCULOPROYECCIONDET", "TOTAL_GRATIFICACION") Then
+                If ExisteTablaCampo("dbCALCULOPROYECCIONDET", "TOTAL_GRATIFICACION") Then
                     SqlHelper.ExecuteNonQuery(String.Format("ALTER TABLE dbCALCULOPROYECCIONDET DROP COLUMN TOTAL_GRATIFICACION"),
                                               CONFIG.SystemConnectionString,
                                               99999)
@@ -1566,7 +1566,7 @@ Namespace DataLayer
 
                 ' Same rule as the drop above. TIPO_CONTRATO was just ensured to exist, so this
                 ' drop runs on every start while the table exists.
-                If Not ValidaExisteTablaCampo("dbCALCULOPROYECCIONDET", "TIPO_CONTRATO") Then
+                If ExisteTablaCampo("dbCALCULOPROYECCIONDET", "TIPO_CONTRATO") Then
                     SqlHelper.ExecuteNonQuery(String.Format("ALTER TABLE dbCALCULOPROYECCIONDET DROP COLUMN TIPO_CONTRATO"),
                                               CONFIG.SystemConnectionString,
                                               99999)
@@ -1885,7 +1885,7 @@ Namespace DataLayer
                 ' Reasserts nvarchar(2) on every start once APLICA_STAFFING exists. Any stored
                 ' value longer than two characters makes this fail and ends the method before the
                 ' blocks below.
-                If Not ValidaExisteTablaCampo("dbCALCULOPROYECCIONDET", "APLICA_STAFFING") Then
+                If ExisteTablaCampo("dbCALCULOPROYECCIONDET", "APLICA_STAFFING") Then
                     SqlHelper.ExecuteNonQuery(String.Format("ALTER TABLE dbCALCULOPROYECCIONDET ALTER COLUMN APLICA_STAFFING nvarchar(2)"),
                                               CONFIG.SystemConnectionString,
                                               99999)
