@@ -710,8 +710,8 @@ Public Class CLS_CHKEspiritDAL
 
 
             '26/7/2022
-            If Not ValidaExisteTablaCampo("dbTMP_ENCABEZADO", "TIPREPORTE") Then
-                ' The negated check is true whenever the column exists, so this resize runs on
+            If ExisteTablaCampo("dbTMP_ENCABEZADO", "TIPREPORTE") Then
+                ' The check is true whenever the column exists, so this resize runs on
                 ' every call. Repeating it with nvarchar(60) leaves the column as it is. If a
                 ' stored value is longer than the new size, SQL Server rejects the change with a
                 ' truncation error, and that error ends the method before the later blocks.
@@ -720,7 +720,7 @@ Public Class CLS_CHKEspiritDAL
             End If
 
             '21/7/2022
-            If Not ValidaExisteTablaCampo("dbDET122", "cve260") Then
+            If ExisteTablaCampo("dbDET122", "cve260") Then
                 ' Runs on every call while cve260 exists. Text longer than 20 characters in any
                 ' row makes the ALTER fail and stops the remaining blocks.
                 SQL = String.Format("ALTER TABLE dbDET122 ALTER COLUMN cve260 nvarchar(20)")
@@ -1457,17 +1457,16 @@ Public Class CLS_CHKEspiritDAL
                 resp_ = SqlHelper.ExecuteNonQuery(SQL, PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 99999)
             End If
 
-            ' The negated check is true whenever the column is present, and also when the table is
-            ' missing. TOTAL_GRATIFICACION is dropped only when its type is not numeric(18,2), and
-            ' the 28/09/2022 blocks below then recreate it with 0 in all rows. A column that already
-            ' has that type keeps its values.
-            If Not ValidaExisteTablaCampo("dbCALCULOPROYECCIONDET", "TOTAL_GRATIFICACION") AndAlso Not ValidaTipoCampo("dbCALCULOPROYECCIONDET", "TOTAL_GRATIFICACION", "numeric", 18, 2) Then
+            ' The check is true whenever the column is present. TOTAL_GRATIFICACION is dropped only
+            ' when its type is not numeric(18,2), and the 28/09/2022 blocks below then recreate it
+            ' with 0 in all rows. A column that already has that type keeps its values.
+            If ExisteTablaCampo("dbCALCULOPROYECCIONDET", "TOTAL_GRATIFICACION") AndAlso Not ValidaTipoCampo("dbCALCULOPROYECCIONDET", "TOTAL_GRATIFICACION", "numeric", 18, 2) Then
                 SQL = String.Format("ALTER TABLE dbCALCULOPROYECCIONDET DROP COLUMN TOTAL_GRATIFICACION")
                 resp_ = SqlHelper.ExecuteNonQuery(SQL, PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 99999)
             End If
             ' TIPO_CONTRATO is dropped here only when it is not nvarchar (of any length); the
             ' 06/09/2022 block above adds it back with '' in every row on the next call.
-            If Not ValidaExisteTablaCampo("dbCALCULOPROYECCIONDET", "TIPO_CONTRATO") AndAlso Not ValidaTipoCampo("dbCALCULOPROYECCIONDET", "TIPO_CONTRATO", "nvarchar", 0, 0) Then
+            If ExisteTablaCampo("dbCALCULOPROYECCIONDET", "TIPO_CONTRATO") AndAlso Not ValidaTipoCampo("dbCALCULOPROYECCIONDET", "TIPO_CONTRATO", "nvarchar", 0, 0) Then
                 SQL = String.Format("ALTER TABLE dbCALCULOPROYECCIONDET DROP COLUMN TIPO_CONTRATO")
                 resp_ = SqlHelper.ExecuteNonQuery(SQL, PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 99999)
             End If
@@ -1725,7 +1724,7 @@ Public Class CLS_CHKEspiritDAL
 
             ' APLICA_STAFFING is never added by this method. This block only resizes it where it
             ' already exists, and runs each time it does.
-            If Not ValidaExisteTablaCampo("dbCALCULOPROYECCIONDET", "APLICA_STAFFING") Then
+            If ExisteTablaCampo("dbCALCULOPROYECCIONDET", "APLICA_STAFFING") Then
                 SQL = String.Format("ALTER TABLE dbCALCULOPROYECCIONDET ALTER COLUMN APLICA_STAFFING nvarchar(2)")
                 resp_ = SqlHelper.ExecuteNonQuery(SQL, PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 99999)
             End If
@@ -1801,10 +1800,9 @@ Public Class CLS_CHKEspiritDAL
                 SQL = String.Format("ALTER TABLE dbTITULOSRE ADD CLAVE_EMPRESA nvarchar(20)")
                 resp_ = SqlHelper.ExecuteNonQuery(SQL, PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 99999)
 
-                ' No ORDER BY is given, so which cve153 TOP 1 returns is up to the server. The
-                ' dbENC23 backfill above takes the smallest one instead. An empty dbENC102 leaves
-                ' every CLAVE_EMPRESA as NULL.
-                SQL = String.Format("UPDATE dbTITULOSRE SET CLAVE_EMPRESA = (SELECT TOP 1 cve153 FROM dbENC102)")
+                ' Like the dbENC23 backfill above, this takes the smallest cve153. An empty
+                ' dbENC102 leaves every CLAVE_EMPRESA as NULL.
+                SQL = String.Format("UPDATE dbTITULOSRE SET CLAVE_EMPRESA = (SELECT TOP 1 cve153 FROM dbENC102 ORDER BY cve153)")
                 resp_ = SqlHelper.ExecuteNonQuery(SQL, PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 99999)
             End If
 
@@ -1898,6 +1896,14 @@ Public Class CLS_CHKEspiritDAL
             System.Console.WriteLine(msg)
             Throw New Exception(msg)
         End Try
+    End Function
+
+    ''' <summary>
+    ''' Returns True only when the table exists and already has the column.
+    ''' </summary>
+    Private Function ExisteTablaCampo(ByVal Tabla As String, ByVal Campo As String) As Boolean
+        Dim sql As String = String.Format("IF EXISTS(SELECT column_name FROM information_schema.columns WHERE table_name = '{0}' AND column_name = '{1}') SELECT 1 ELSE SELECT 0", Tabla, Campo)
+        Return CBool(SqlHelper.ExecuteScalar(sql, PROCNASA.GLOBAL.CONFIG.SystemConnectionString))
     End Function
 
     Private Function ValidaTipoCampo(ByVal Tabla As String, ByVal Campo As String, ByVal Tipo As String, ByVal Largo As Integer, ByVal Escala As Integer) As Boolean
