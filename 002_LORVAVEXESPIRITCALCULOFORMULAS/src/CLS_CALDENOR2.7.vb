@@ -114,10 +114,11 @@ Partial Public Class CLS_CALDENOR2
                                         ' Monthly top-up to 69. Ordinary periods charge 34.5, and
                                         ' the month-end period charges whatever is missing, e.g.
                                         ' 69 − 34.5 already accumulated = 34.5. If the month has
-                                        ' already reached 69, the month-end period falls to the
-                                        ' else branch and charges 34.5.
+                                        ' already reached 69, the month-end period charges 0.
                                         If mPERIODO.IsMesFin And mANUALES.Item("58A").AcumuladoMensual < 69 Then
                                             mCONCEPTOS.Item("58A").Total = 69 - mANUALES.Item("58A").AcumuladoMensual
+                                        ElseIf mPERIODO.IsMesFin Then
+                                            mCONCEPTOS.Item("58A").Total = 0
                                         Else
                                             mCONCEPTOS.Item("58A").Total = 34.5
                                         End If
@@ -150,6 +151,8 @@ Partial Public Class CLS_CALDENOR2
                                         ' ordinary period, the missing remainder at month end.
                                         If mPERIODO.IsMesFin And mANUALES.Item("58B").AcumuladoMensual < 5 Then
                                             mCONCEPTOS.Item("58B").Total = 5 - mANUALES.Item("58B").AcumuladoMensual
+                                        ElseIf mPERIODO.IsMesFin Then
+                                            mCONCEPTOS.Item("58B").Total = 0
                                         Else
                                             mCONCEPTOS.Item("58B").Total = 2.5
                                         End If
