@@ -162,9 +162,9 @@ Partial Public Class CLS_CALDENOR2
 
                         If .Item("31").Total <> 0 Then
                             ' Example: unit 100 → 1600; item 31 at 1200 gives 400. An item 31
-                            ' total of zero leaves 08A at 0, and one above 1600 gives a negative
-                            ' amount.
+                            ' total of zero leaves 08A at 0, and one above 1600 gives 0.
                             .Item("08A").Total = Importe16Megas - .Item("31").Total
+                            If .Item("08A").Total < 0 Then .Item("08A").Total = 0
                         End If
                     End If
                 End If
@@ -327,10 +327,11 @@ Partial Public Class CLS_CALDENOR2
                                 'SE AGREGO '...\\ "AND Sem.FestivoActual > 0"
                                 If MontoAcum02 >= wTriplesSem Or (wTriplesSem > 0 And .Item("17").Total <> 0 And Sem.FestivoActual > 0) Then
                                     If wTriplesSem > 0 Then
-                                        .Item("EX17").Total += wFestivos(1)
-                                        .Item("17").Exento += wFestivos(1)
+                                        If MontoAcum02 > wTriplesSem Then MontoAcum02 = wTriplesSem
+                                        .Item("EX17").Total += MontoAcum02
+                                        .Item("17").Exento += MontoAcum02
                                         .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
-                                        wTriplesSem = 0
+                                        wTriplesSem -= MontoAcum02
                                     Else
                                         If .Item("17").Total <> 0 And MontoAcum02 > 0 Then
                                             ' Adds nothing exempt. It only refreshes Gravado from
