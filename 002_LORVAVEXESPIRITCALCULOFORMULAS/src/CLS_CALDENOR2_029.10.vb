@@ -523,11 +523,11 @@ Partial Public Class CLS_CALDENOR2_029 : Implements I_FORMULARIO
             LSuma = LSalarioSMxDia * LI
             LSuma = Decimal.Truncate(LSuma)
             For Each oConcepto As CLS_CONCEPTO In mCONCEPTOS
-                ' A trailing comma is appended to the key before the search, so every key in
-                ' ConceptosPrevisionSocial must end with a comma, including the last one.
-                Dim texto As String = oConcepto.Clave.Trim + ","
+                ' Commas are put on both sides of the key and of the list, blanks removed, so
+                ' only a whole key in ConceptosPrevisionSocial matches.
+                Dim texto As String = "," + oConcepto.Clave.Trim + ","
                 ' Only concepts of type "P" are added.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, texto) And oConcepto.TipoConcepto.Trim = "P" Then
+                If InStr("," + Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") + ",", texto) And oConcepto.TipoConcepto.Trim = "P" Then
                     ' Amounts are added to whatever 49 already holds; the total is not reset here.
                     CONCEPTOS("49").Total += oConcepto.Total
                 End If
