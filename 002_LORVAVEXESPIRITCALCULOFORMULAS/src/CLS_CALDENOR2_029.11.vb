@@ -205,7 +205,7 @@ Partial Public Class CLS_CALDENOR2_029
                 ' comma-separated list in Conceptos2pSn.
                 tmpClave = Concepto.Clave.Trim & ","
 
-                If InStr(gPARAMS02.Conceptos2pSn, tmpClave) And
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & tmpClave) And
                        Concepto.TipoConcepto.Trim = "P" And
                        Concepto.Total <> 0 And
                        Concepto.Totaliza Then
@@ -216,9 +216,9 @@ Partial Public Class CLS_CALDENOR2_029
                     mCONCEPTOS.Item("B2%N").Total += Concepto.Total
                 End If
 
-                ' The IETU base matches the key without a comma, and it ignores type, total
-                ' and Totaliza.
-                If InStr(gPARAMS02.ConceptosIETU, Concepto.Clave.Trim) Then
+                ' The IETU base also matches the whole key, and it ignores type, total and
+                ' Totaliza.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & tmpClave) Then
                     mCONCEPTOS.Item("BIETU").Total += Concepto.Total
                 End If
 
@@ -294,9 +294,10 @@ Partial Public Class CLS_CALDENOR2_029
                                 .Item("61").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
 
+                            ' Cap1 keeps the amount before CHEQ, and each run subtracts CHEQ
+                            ' from it into Total.
                             If .Item("50").Cap1 <> 0 Then
-                                .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             ElseIf .Item("50").Cap2 <> 0 Then
@@ -306,8 +307,8 @@ Partial Public Class CLS_CALDENOR2_029
                             Else
                                 ' Example: 61 at 4000 and CHEQ at 2500 leave 1500. CHEQ must
                                 ' be calculated before this runs.
-                                .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                .Item("50").Cap1 = .Item("61").Total
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
@@ -472,9 +473,9 @@ Partial Public Class CLS_CALDENOR2_029
         End If
 
 
-        ' The string is day/month/year, so Convert.ToDateTime relies on the current culture
-        ' reading dates in that order.
-        UltimoAniversario = Convert.ToDateTime(FechaString)
+        ' The string is day/month/year, and it is parsed in that order whatever the current
+        ' culture.
+        UltimoAniversario = DateTime.ParseExact(FechaString, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         NumDias = DateDiff(DateInterval.Day, UltimoAniversario, DateTime.Now)
 
         ' NumDias counts whole days, so an anniversary that is later this year or is today
@@ -495,7 +496,7 @@ Partial Public Class CLS_CALDENOR2_029
             End If
 
 
-            fnUltimoAniversario = Convert.ToDateTime(FechaString)
+            fnUltimoAniversario = DateTime.ParseExact(FechaString, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
         End If
 
