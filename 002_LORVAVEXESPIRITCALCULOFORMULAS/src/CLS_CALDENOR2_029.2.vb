@@ -66,7 +66,7 @@ Partial Public Class CLS_CALDENOR2_029
                                     .Item("05").Total =
                                         .Item("DPEND").Total * mTRABAJADOR.SueldoDiario
                                 End If
-                            ElseIf mTRABAJADOR.PercPeriodoAnt = 0 And mTRABAJADOR.UltimoMovimiento.Trim() = "" Then
+                            ElseIf mTRABAJADOR.PercPeriodoAnt = 0 And Trim(mTRABAJADOR.UltimoMovimiento) = "" Then
                                 'si no tuvo movimientos anteriores tomamos la fecha de ingreso
                                 If mTRABAJADOR.FechaIngreso >= mTRABAJADOR.FechaInicialPeriodoAnt And
                                     mTRABAJADOR.FechaIngreso <= mTRABAJADOR.FechaFinalPeriodoAnt Then
@@ -180,13 +180,14 @@ Partial Public Class CLS_CALDENOR2_029
                         ' por ahora solo el 31 
                         If mTRABAJADOR.Activo And mTRABAJADOR.CategoriaFactor = "S" Then
                             ' A base of 200 gives PrimaAnual 3,200, and with 31 totalling
-                            ' 1,200 the compensation is 2,000. It is 0 when 31 is 0 and
-                            ' negative when 31 exceeds 16 days of the base, so 31 must already
+                            ' 1,200 the compensation is 2,000. It is 0 when 31 is 0 or
+                            ' exceeds 16 days of the base, so 31 must already
                             ' be calculated.
                             Dim sm As Double = IIf(.Item("08A").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                             PrimaAnual = sm * 16
                             If Not .Item("31").Total = 0 Then
                                 .Item("08A").Total = PrimaAnual - .Item("31").Total  ''prima vacacional, comision?bonos
+                                If .Item("08A").Total < 0 Then .Item("08A").Total = 0
                             End If
                         End If
                     Else
@@ -427,7 +428,7 @@ Partial Public Class CLS_CALDENOR2_029
                                     Else
                                         ' This branch exempts nothing. It only recomputes
                                         ' Gravado and closes the cap.
-                                        If Not .Item("18").Total = 0 And topdble >= 0 Then
+                                        If Not DE_04(0) = 0 And topdble >= 0 Then
                                             .Item("EX18").Total += 0
                                             .Item("18").Exento += 0
                                             .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
