@@ -236,10 +236,9 @@ Partial Public Class CLS_CALDENOR2_029 : Implements I_FORMULARIO
                     Dim Factor As Integer
                     Dim Dias_Aguinaldo As Double
 
-                    ' DateDiff by year counts calendar-year boundaries, not completed years.
-                    ' Someone hired in December with the period ending the next January gets 1 + 1
-                    ' = 2.
-                    mAñosAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    ' Completed years plus one. Someone hired in December with the period ending
+                    ' the next January gets 0 + 1 = 1.
+                    mAñosAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                     ' Single quotes in the worker type are doubled so the DataTable.Select filter
                     ' stays valid. The seniority value is compared as a quoted literal.
                     rowsR = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" + mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") + "' AND antiguedad = '" & mAñosAntiguedad & "'")
