@@ -457,9 +457,9 @@ Partial Public Class CLS_CALDENOR2_029
                         ' and PSGR. It is 0 when there are no worked days.
                         pgr1Proyectado = IIf(Diastrab > 0, (mANU("PGR1").AcumuladoMensual + .Item("PGR1").Total + mANU("PSGR").AcumuladoMensual + .Item("PSGR").Total), 0)
                     Else
-                        ' Otherwise the income is divided by this period's worked days and scaled
+                        ' Otherwise the income is divided by the month's accumulated worked days and scaled
                         ' to FactorProyecta days. For example, 6000 / 15 × 30.4 = 12160.
-                        pgr1Proyectado = IIf(Diastrab > 0, ((mANU("PGR1").AcumuladoMensual + .Item("PGR1").Total + mANU("PSGR").AcumuladoMensual + .Item("PSGR").Total) / Diastrab) * FactorProyecta, 0)
+                        pgr1Proyectado = IIf(Diastrab > 0 And DiasTrabTotal > 0, ((mANU("PGR1").AcumuladoMensual + .Item("PGR1").Total + mANU("PSGR").AcumuladoMensual + .Item("PSGR").Total) / DiasTrabTotal) * FactorProyecta, 0)
                     End If
 
                     ' A captured PGR1 replaces both the period total and the projected base,
