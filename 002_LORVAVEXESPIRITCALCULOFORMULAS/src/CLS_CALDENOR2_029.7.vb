@@ -73,6 +73,10 @@ Partial Public Class CLS_CALDENOR2_029
             End If
 
 
+            If mTotalNominas = 0 Then
+                mIsptCalculado = 0
+            End If
+
             'ISPT TABLA 113
             Dim oIsptQuincena As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(mIsptCalculado)
             'Cálculo del subsidio SOLO CUN2
@@ -88,8 +92,8 @@ Partial Public Class CLS_CALDENOR2_029
             ' Scales the projected tax back by the same ratio used to build mIsptCalculado.
             ' For example, PGR1 = 6000 over DNOM + DPEND = 15 gives 6000 / 15 * 30.4166 =
             ' 12166.64 for the tables, and the table tax is then multiplied by 15 / 30.4166.
-            ' When DNOM + DPEND total zero, the Double division gives Infinity or NaN rather
-            ' than an exception.
+            ' When DNOM + DPEND total zero, the projected amount is taken as 0, so the scaled
+            ' results are 0.
             mCONCs("IMP1").Total = (mIspt / mDias) * mTotalNominas
             If mCONCs("IMP1").Capturado Then
                 If mCONCs("IMP1").Cap1 <> 0 Then
