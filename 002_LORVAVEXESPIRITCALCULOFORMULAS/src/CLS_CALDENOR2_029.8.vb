@@ -152,9 +152,8 @@ Partial Public Class CLS_CALDENOR2_029
                     EXCPT = (COL("10").Total + COL("19").Total + COL("18").Total + COL("17").Total + COL("45").Total) / DPagadosMes
                     GMP = TR.SueldoIntegrado
 
-                    ' Takes the newest rate row dated on or before the current moment, not on or
-                    ' before the period date.
-                    rows1 = dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+                    ' Takes the newest rate row dated on or before the period start date.
+                    rows1 = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                     ' When no rate row is found, every rate stays 0, and both 52 and 52A end up as
                     ' 0.
