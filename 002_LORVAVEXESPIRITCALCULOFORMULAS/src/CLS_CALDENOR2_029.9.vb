@@ -150,6 +150,8 @@ Partial Public Class CLS_CALDENOR2_029 : Implements I_FORMULARIO
                             ' accumulated the charge is 69.
                             If mPERIODO.IsMesFin And mANUALES.Item("58A").AcumuladoMensual < 69 Then
                                 .Item("58A").Total = 69 - mANUALES.Item("58A").AcumuladoMensual
+                            ElseIf mPERIODO.IsMesFin Then
+                                .Item("58A").Total = 0
                             Else
                                 .Item("58A").Total = 34.5
                             End If
@@ -180,6 +182,8 @@ Partial Public Class CLS_CALDENOR2_029 : Implements I_FORMULARIO
                             ' example, with 2.5 accumulated, 5 − 2.5 = 2.5.
                             If mPERIODO.IsMesFin And mANUALES.Item("58B").AcumuladoMensual < 5 Then
                                 .Item("58B").Total = 5 - mANUALES.Item("58B").AcumuladoMensual
+                            ElseIf mPERIODO.IsMesFin Then
+                                .Item("58B").Total = 0
                             Else
                                 .Item("58B").Total = 2.5
                             End If
