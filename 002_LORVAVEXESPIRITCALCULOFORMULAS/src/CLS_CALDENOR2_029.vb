@@ -521,7 +521,7 @@ Partial Public Class CLS_CALDENOR2_029
                 If .Capturado Then
                     If .Cap1 <> 0 Then
                         mCONCEPTOS("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1D
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     Else
                         If .Cap2 <> 0 Then
                             .Total = .Cap2
