@@ -336,11 +336,10 @@ Public Class CLS_CALDENOR2_029_fin
 
                         Dim DiasVacFact As Double = 0
                         ' The factor table is read for this company and year count, and only
-                        ' its first row is used. If it returns Nothing the days stay 0. If it
-                        ' returns a table with no rows, Rows(0) throws and the catch below
-                        ' reports it, leaving 20A as it was before.
+                        ' its first row is used. If it returns Nothing or a table with no
+                        ' rows, the days stay 0.
                         Dim dtFactoresDif As DataTable = mFINIQUITO.FactoresDiferentes(mFINIQUITO.ClaveCompania, "SAE", "SA", DiasDifIngreso)
-                        If Not dtFactoresDif Is Nothing Then
+                        If Not dtFactoresDif Is Nothing AndAlso dtFactoresDif.Rows.Count > 0 Then
                             Dim rowFactoresDif As DataRow = dtFactoresDif.Rows(0)
                             ' A DBNull factor counts as 0 days.
                             DiasVacFact = IIf(Not IsDBNull(rowFactoresDif("VACACIONES_DIF")), rowFactoresDif("VACACIONES_DIF"), 0)
@@ -481,10 +480,8 @@ Public Class CLS_CALDENOR2_029_fin
             Else
                 If mFINIQUITO.ClaveFiniquito.Trim() <> "F09" Then
                     Dim dtFechaBaja As Date
-                    ' The aguinaldo window starts on 1 January of the current clock year, not
-                    ' of the period or the termination year. The day and month are both 01, so
-                    ' the text parses the same whichever order the culture expects.
-                    dtFechaBaja = CDate("01/01/" + Date.Now.Year.ToString())
+                    ' The aguinaldo window starts on 1 January of the termination year.
+                    dtFechaBaja = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
                     Dim dtFechaIngreso As Date = mFINIQUITO.FechaIngreso
                     ' Someone hired on or after that 1 January accrues from the hire date
@@ -539,7 +536,7 @@ Public Class CLS_CALDENOR2_029_fin
                         ' rounded on assignment.
                         Dim DiasAguinaldoFact As Integer = 0
                         Dim dtFactoresDif As DataTable = mFINIQUITO.FactoresDiferentes(mFINIQUITO.ClaveCompania, "SAE", "SA", DiasDif)
-                        If Not dtFactoresDif Is Nothing Then
+                        If Not dtFactoresDif Is Nothing AndAlso dtFactoresDif.Rows.Count > 0 Then
                             Dim rowFactoresDif As DataRow = dtFactoresDif.Rows(0)
                             DiasAguinaldoFact = IIf(Not IsDBNull(rowFactoresDif("AGUINALDO_DIF")), rowFactoresDif("AGUINALDO_DIF"), 0)
                         End If
@@ -563,7 +560,7 @@ Public Class CLS_CALDENOR2_029_fin
                 CONCEPTOS.item("EX30").Total = ConExenAgui
                 CONCEPTOS.item("30").Exento = ConExenAgui
                 CONCEPTOS.item("30").Gravado = CONCEPTOS.item("30").Total - CONCEPTOS.item("30").Exento
-            ElseIf CONCEPTOS.item("30").Total < ConExenAgui And ConExenAgui > 0 Then
+            ElseIf CONCEPTOS.item("30").Total <= ConExenAgui And ConExenAgui > 0 Then
                 CONCEPTOS.item("EX30").Total = CONCEPTOS.item("30").Total
                 CONCEPTOS.item("30").Exento = CONCEPTOS.item("30").Total
                 CONCEPTOS.item("30").Gravado = CONCEPTOS.item("30").Total - CONCEPTOS.item("30").Exento
@@ -610,8 +607,8 @@ Public Class CLS_CALDENOR2_029_fin
                         CONCEPTO.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         CONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        CONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        CONCEPTO.Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                        CONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        CONCEPTO.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         CONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                         CONCEPTO.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -626,8 +623,8 @@ Public Class CLS_CALDENOR2_029_fin
                         CONCEPTO.Cap1 = mFINIQUITO.AntiguedadMonto / CONCEPTO.Cap3
                         CONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        CONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        CONCEPTO.Total = (mFINIQUITO.AntiguedadMeses * 30) * CONCEPTO.Cap3
+                        CONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        CONCEPTO.Total = (mFINIQUITO.IndemnizacionMeses * 30) * CONCEPTO.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         CONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                         CONCEPTO.Total = mFINIQUITO.IndeminizacionDias * CONCEPTO.Cap3
@@ -1204,7 +1201,7 @@ Public Class CLS_CALDENOR2_029_fin
                     CONCEPTO.Total = 0
                 End If
             Else
-                If mSALDOS.item("49Y") IsNot Nothing Then
+                If mSALDOS.item("64") IsNot Nothing Then
                     CONCEPTO.Total = mSALDOS.item("64").Saldo
                 End If
             End If
