@@ -409,10 +409,9 @@ Partial Public Class CLS_CALDENOR_034
 
             Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim mResult() As DataRow
-            ' DateDiff by year counts the calendar-year boundaries crossed, not completed
-            ' years. A worker hired late in one year and paid early in the next already looks
-            ' up seniority 2.
-            Dim AnoSig As Integer = (DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)) + 1
+            ' Completed years plus one: a worker hired late in one year and paid early in the
+            ' next looks up seniority 1.
+            Dim AnoSig As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim DiasAguinaldo As Integer
             Dim Monto_aguinaldo As Double
 
@@ -447,7 +446,7 @@ Partial Public Class CLS_CALDENOR_034
             Dim mResult() As DataRow
             Dim Dias As Integer = DateTime.DaysInMonth(Year(mPeriodoActual.FechaInicial), Month(mPeriodoActual.FechaInicial))
             Dim DiasAvanzar As Integer = 0
-            Dim AnoSig As Integer = (DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)) + 1
+            Dim AnoSig As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim DiasAguinaldo As Integer
             Dim Monto_aguinaldo As Double
 
@@ -486,7 +485,7 @@ Partial Public Class CLS_CALDENOR_034
             Dim mResult() As DataRow
             Dim Dias As Integer = DateTime.DaysInMonth(Year(mPeriodoActual.FechaInicial), Month(mPeriodoActual.FechaInicial))
             Dim DiasAvanzar As Integer = 0
-            Dim AnoSig As Integer = (DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)) + 1
+            Dim AnoSig As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim DiasVacaciones As Integer
             Dim Monto_Vacaciones As Double
 
@@ -520,7 +519,7 @@ Partial Public Class CLS_CALDENOR_034
 
             Dim mCONCEPTO As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim mResult() As DataRow
-            Dim AnoSig As Integer = (DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)) + 1
+            Dim AnoSig As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim DiasVacaciones As Integer
             Dim PorcentajeVacaciones As Double
             Dim Monto_Vacaciones As Double
