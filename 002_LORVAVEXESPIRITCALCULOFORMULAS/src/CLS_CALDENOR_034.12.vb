@@ -169,17 +169,17 @@ Partial Public Class CLS_CALDENOR_034
             Dim mCONCEPTO As String
             For Each XCONCEPTO In mCONCEPTOS
                 mCONCEPTO = XCONCEPTO.Clave.Trim & ","
-                ' Each key is matched with a trailing comma, so every entry in Conceptos2pSn
-                ' must end with a comma.
-                If InStr(gPARAMS02.Conceptos2pSn, mCONCEPTO) And (XCONCEPTO.TipoConcepto.Trim = "P") And (XCONCEPTO.Total <> 0) And (XCONCEPTO.Totaliza) Then
+                ' The list is wrapped in commas and the key searched as ",key,", so only a
+                ' whole key in Conceptos2pSn matches, first and last included.
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & mCONCEPTO) And (XCONCEPTO.TipoConcepto.Trim = "P") And (XCONCEPTO.Total <> 0) And (XCONCEPTO.Totaliza) Then
                     ' The rate is used as a multiplier without dividing by 100, unlike
                     ' FactorSubcidio.
                     mCONCEPTOS("2%SN").Total += XCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
                     mCONCEPTOS("B2%N").Total += XCONCEPTO.Total
                 End If
-                ' BIETU matches the bare key, with no type or Totaliza filter, so deductions
-                ' listed there are added too.
-                If InStr(gPARAMS02.ConceptosIETU, XCONCEPTO.Clave.Trim) Then
+                ' BIETU matches the whole key within the comma-separated list, with no type or
+                ' Totaliza filter, so deductions listed there are added too.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & XCONCEPTO.Clave.Trim & ",") Then
                     mCONCEPTOS("BIETU").Total += XCONCEPTO.Total
                 End If
             Next
@@ -211,14 +211,17 @@ Partial Public Class CLS_CALDENOR_034
                         Dim mSueldoQuinc As Double = .Item("50").Total
                         Dim mDesAusentismo As Double
                         Dim mSueldoMensual As Double
-                        ' A capture only in Cap2 passes this test but matches neither branch
-                        ' below, leaving 01A unset and mSueldoMensual at 0.
+                        ' A capture in any of Cap1, Cap2 or Cap3 sets 01A and mSueldoMensual
+                        ' below.
                         If .Item("01A").Cap1 <> 0 Or .Item("01A").Cap2 <> 0 Or .Item("01A").Cap3 <> 0 Then
                             If .Item("01A").Cap1 <> 0 Then
-                                ' Cap1 is multiplied by the exchange rate; Cap3 is taken as
-                                ' is. Example: Cap1 1000 at rate 20 gives 01A 20000 and
+                                ' Cap1 is multiplied by the exchange rate; Cap2 and Cap3 are
+                                ' taken as is. Example: Cap1 1000 at rate 20 gives 01A 20000 and
                                 ' mSueldoMensual 10000.
                                 .Item("01A").Total = .Item("01A").Cap1 * gPARAMS02.TipoCambio
+                                mSueldoMensual = .Item("01A").Total / 2
+                            ElseIf .Item("01A").Cap2 <> 0 Then
+                                .Item("01A").Total = .Item("01A").Cap2
                                 mSueldoMensual = .Item("01A").Total / 2
                             ElseIf .Item("01A").Cap3 <> 0 Then
                                 .Item("01A").Total = .Item("01A").Cap3
@@ -238,12 +241,11 @@ Partial Public Class CLS_CALDENOR_034
                                 .Item("61").Capturado = True
                                 .Item("61").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
-                            ' Cap1 is overwritten with itself minus CHEQ, so each pass
-                            ' subtracts the current CHEQ again from what the previous pass
-                            ' left.
+                            ' Cap1 holds the amount before CHEQ (the default below stores 61
+                            ' there) and the total is Cap1 minus the current CHEQ, so a rerun
+                            ' subtracts CHEQ once.
                             If .Item("50").Cap1 <> 0 Then
-                                .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             ElseIf .Item("50").Cap2 <> 0 Then
@@ -251,8 +253,8 @@ Partial Public Class CLS_CALDENOR_034
                             ElseIf .Item("50").Cap3 <> 0 Then
                                 .Item("50").Total = .Item("50").Cap3
                             Else
-                                .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                .Item("50").Cap1 = .Item("61").Total
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
@@ -382,9 +384,9 @@ Partial Public Class CLS_CALDENOR_034
         Else
             mFechaEvaluar = mIngresoDay & "/" & mIngresoMonth & "/" & Date.Now.Year.ToString
         End If
-        ' The text is day/month/year and is parsed with the current culture, so it reads
-        ' correctly only where that culture puts the day first.
-        mFechaAniversario = Convert.ToDateTime(mFechaEvaluar)
+        ' The text is day/month/year and is parsed with that exact pattern, whatever the
+        ' current culture.
+        mFechaAniversario = DateTime.ParseExact(mFechaEvaluar, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         mDias = DateDiff(DateInterval.Day, mFechaAniversario, DateTime.Now)
         ' DateDiff counts day boundaries from midnight, so an anniversary dated today gives 0
         ' and takes the previous-year branch.
@@ -400,7 +402,7 @@ Partial Public Class CLS_CALDENOR_034
             Else
                 mFechaEvaluar = mIngresoDay & "/" & mIngresoMonth & "/" & (Date.Now.Year - 1)
             End If
-            mFechaAniversario = Convert.ToDateTime(mFechaEvaluar)
+            mFechaAniversario = DateTime.ParseExact(mFechaEvaluar, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
             Return mFechaAniversario
         End If
     End Function
