@@ -177,7 +177,9 @@ Partial Public Class CLS_CALDENOR_034
                             'EXENTOS AUMA------10>10C+17+18-------
                             SumExentos = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
                             If SumExentos > Sal_Minimo Then
-                                .Item("10C").Exento = Sal_Minimo - SumExentos : End If
+                                .Item("10C").Exento = 0
+                                .Item("10C").Gravado = .Item("10C").Total
+                            End If
                         End If
                         '*************************************************************
                         .Item("EX10").Total += .Item("10C").Exento
@@ -264,8 +266,8 @@ Partial Public Class CLS_CALDENOR_034
 
                             '*****************PROYECCION DE DIAS********************************************
                             ''------------modificacion nueva 20/nov/09 
-                            If InStr(gPARAMS02.NoPagaFondoDepto, mTRABAJADOR.ClaveDepartamento.Trim) <> 0 Then Exit Function
-                            If InStr(gPARAMS02.NoPagaFondoPuesto, mTRABAJADOR.ClavePuesto.Trim) <> 0 Then Exit Function
+                            If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                            If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then Exit Function
                             'dias vigencia 
                             DiasPagados = mCONCEPTOS("DVIG").Total + mCONCEPTOS("DVAC").Total + mCONCEPTOS("SEPD").Total ' dias vigencia calculado por arriba por formula ppc+ dias desSUMA DE DIAS DE VACACIONES EN CASO DE 10 Y 11 
                             DPAG = mCONCEPTOS("DVAC").Total + mCONCEPTOS("DIASC").Total + mCONCEPTOS("DPEND").Total
