@@ -73,10 +73,10 @@ Partial Public Class CLS_CALDENOR_034
                             MesQuincenaDoble = 1
                         End If
 
-                        ' DateDiff by year counts calendar-year boundaries crossed, not completed
-                        ' years. For example, a December hire with a period ending in January
-                        ' gives 1 + 1 = 2. The result is matched against the antiguedad column.
-                        DiasMes = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                        ' Completed years plus one. For example, a December hire with a period
+                        ' ending in January gives 0 + 1 = 1. The result is matched against the
+                        ' antiguedad column.
+                        DiasMes = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                         ' Single quotes in the worker type are doubled so the DataTable.Select
                         ' filter still parses. If no row matches, every factor stays zero and
                         ' concept 20A comes out as zero.
@@ -266,7 +266,7 @@ Partial Public Class CLS_CALDENOR_034
                             Else
                                 ' Without annual accumulated figures, the full cap is applied to
                                 ' this period alone.
-                                If EXENTOS > mCONCEPTOS.Item("21").Total And mCONCEPTOS.Item("21").Total > 0 Then
+                                If EXENTOS > mCONCEPTOS.Item("21").Total Then
                                     mCONCEPTOS.Item("EX21").Total = mCONCEPTOS.Item("21").Total
                                     mCONCEPTOS.Item("PGR1").Total += (mCONCEPTOS.Item("21").Total - EXENTOS)
                                     mCONCEPTOS.Item("21").Exento = mCONCEPTOS.Item("21").Total
@@ -376,7 +376,7 @@ Partial Public Class CLS_CALDENOR_034
 
                                 If mTRABAJADOR.ClaveCompania.Trim = "009" Then
                                     mCONCEPTOS.Item("21").Cap3 = mCONCEPTOS.Item("21").Total / 365
-                                    ResultadoAuxAntG = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(FechaBase.Day.ToString & "/" & FechaBase.Month.ToString & "/" & DateTime.Now.Year)) And (mPERIODO.FechaFinal >= CDate(FechaBase.Day.ToString & "/" & FechaBase.Month.ToString & "/" & DateTime.Now.Year))
+                                    ResultadoAuxAntG = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(FechaBaseString)) And (mPERIODO.FechaFinal >= CDate(FechaBaseString))
                                     mCONCEPTOS.Item("21").Total = mCONCEPTOS.Item("21").Cap3 * ResultadoAuxAntG
                                 End If
 
@@ -411,14 +411,14 @@ Partial Public Class CLS_CALDENOR_034
                                         mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
                                     End If
                                 Else
-                                    If EXENTOS > mCONCEPTOS.Item("21").Total And mCONCEPTOS.Item("21").Total > 0 Then
+                                    If EXENTOS > mCONCEPTOS.Item("21").Total Then
+                                        mCONCEPTOS.Item("EX21").Total = mCONCEPTOS.Item("21").Total
+                                        mCONCEPTOS.Item("21").Exento = mCONCEPTOS.Item("21").Total
+                                        mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
+                                    Else
                                         mCONCEPTOS.Item("EX21").Total = EXENTOS
                                         mCONCEPTOS.Item("PGR1").Total += (mCONCEPTOS.Item("21").Total - EXENTOS)
                                         mCONCEPTOS.Item("21").Exento = EXENTOS
-                                        mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
-                                    Else
-                                        mCONCEPTOS.Item("EX21").Total = mCONCEPTOS.Item("21").Total
-                                        mCONCEPTOS.Item("21").Exento = mCONCEPTOS.Item("21").Total
                                         mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
                                     End If
                                 End If
@@ -488,7 +488,7 @@ Partial Public Class CLS_CALDENOR_034
                                     mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
                                 End If
                             Else
-                                If EXENTOS > mCONCEPTOS.Item("21").Total And mCONCEPTOS.Item("21").Total > 0 Then
+                                If EXENTOS > mCONCEPTOS.Item("21").Total Then
                                     mCONCEPTOS.Item("EX21").Total = mCONCEPTOS.Item("21").Total
                                     mCONCEPTOS.Item("PGR1").Total += (mCONCEPTOS.Item("21").Total - EXENTOS)
                                     mCONCEPTOS.Item("21").Exento = mCONCEPTOS.Item("21").Total
