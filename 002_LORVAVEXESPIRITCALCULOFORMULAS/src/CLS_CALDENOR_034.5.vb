@@ -215,9 +215,10 @@ Partial Public Class CLS_CALDENOR_034
             With mCONCEPTOS
 
                 Dim mEXENTO As Double = IIf(.Item("30").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
-                ' The cap here is the full 30 days and is not reduced by what has already been
-                ' accumulated this year, unlike p_30_AGUINALDO_.
-                Dim cExentoAno As Double = mEXENTO * 30
+                ' The cap here is the full 30 days reduced by what has already been accumulated
+                ' this year, as in p_30_AGUINALDO_.
+                Dim cExentoAno As Double = mEXENTO * 30 - mANUALES.Item("EX30").AcumuladoAnual
+                cExentoAno = IIf(cExentoAno <= 0, 0, cExentoAno)
                 ' This is the number of days in the month the period starts in, not the length of
                 ' the period.
                 Dim diasPeriodo As Integer = Date.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
@@ -253,10 +254,9 @@ Partial Public Class CLS_CALDENOR_034
                     Dim ValAguinaldo As Integer
                     Dim mFactor As Double
 
-                    ' DateDiff with DateInterval.Year counts calendar-year boundaries crossed, not
-                    ' completed years. A worker hired late in one year therefore falls in
-                    ' seniority 2 from the first day of the next year.
-                    cAntiguedad = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+                    ' Completed years plus one. A worker hired late in one year stays in
+                    ' seniority 1 until the first anniversary.
+                    cAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                     ' Single quotes in the worker type are doubled so the DataTable filter stays
                     ' well formed. Seniority is compared as quoted text.
