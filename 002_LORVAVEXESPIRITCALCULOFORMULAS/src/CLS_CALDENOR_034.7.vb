@@ -586,10 +586,11 @@ Partial Public Class CLS_CALDENOR_034
                     ' period) goes into the monthly table.
                     mBaseGravada = IIf(mDiasT > 0, cMan("PGR1").AcumuladoMensual + cCon("PGR1").Total + cMan("PSGR").AcumuladoMensual + cCon("PSGR").Total, 0)
                 Else
-                    ' Outside month end the taxable base is projected to a monthly figure. For
-                    ' example, 6000 earned over 15 days with DiasProyecta 30.4 gives 6000 / 15
-                    ' * 30.4 = 12160. When the period has no days the base is 0.
-                    mBaseGravada = IIf(mDiasT > 0, ((cMan("PGR1").AcumuladoMensual + cCon("PGR1").Total + cMan("PSGR").AcumuladoMensual + cCon("PSGR").Total) / mDiasT) * FactorIMSSReal, 0)
+                    ' Outside month end the month-to-date taxable base is projected to a monthly
+                    ' figure over the month-to-date days. For example, 6000 earned over 15 days
+                    ' with DiasProyecta 30.4 gives 6000 / 15 * 30.4 = 12160. When the period has
+                    ' no days the base is 0.
+                    mBaseGravada = IIf(mDiasT > 0 And mDiasAcumulado > 0, ((cMan("PGR1").AcumuladoMensual + cCon("PGR1").Total + cMan("PSGR").AcumuladoMensual + cCon("PSGR").Total) / mDiasAcumulado) * FactorIMSSReal, 0)
                 End If
 
                 ' A captured PGR1 replaces the computed base as is, with no projection, and
