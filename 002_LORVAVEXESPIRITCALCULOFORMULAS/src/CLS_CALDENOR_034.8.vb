@@ -413,7 +413,7 @@ Partial Public Class CLS_CALDENOR_034
             Dim vDIAS_MES_AYUDA As Integer = 0
             ' Same extra-day rule as in d_52_Imss but without the operation check. CategoriaFactor
             ' is not trimmed here.
-            If vDIAS_MES = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And mTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza = True Then
+            If Date.DaysInMonth(mPERIODO.FechaInicial.Year, mPERIODO.FechaInicial.Month) = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And mTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza = True Then
                 vDIAS_MES_AYUDA = 1
             End If
             With mCONCEPTOS.Item("56")
