@@ -139,6 +139,8 @@ Partial Public Class CLS_CALDENOR_034
                                     ' gives the full 69.
                                     If mPERIODO.IsMesFin And mANUALES.Item("58A").AcumuladoMensual < 69 Then
                                         mCONCEPTOS.Item("58A").Total = 69 - mANUALES.Item("58A").AcumuladoMensual
+                                    ElseIf mPERIODO.IsMesFin Then
+                                        mCONCEPTOS.Item("58A").Total = 0
                                     Else
                                         mCONCEPTOS.Item("58A").Total = 34.5
                                     End If
