@@ -400,8 +400,8 @@ Partial Public Class CLS_CALDENOR_034
         End Try
     End Function
     ''' <summary>
-    ''' Paid medical leave for concept 02I. Captured Cap1 days are negated. Days taken from
-    ''' DIASC are not negated, so 2 days at 300 give +600 on this path.
+    ''' Paid medical leave for concept 02I. Captured Cap1 days and days taken from DIASC are
+    ''' both paid positive (DIASC is taken out of the worked days), so 2 days at 300 give +600.
     ''' </summary>
     Public Function p_02I_PermisoCSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As LORVAVEX.ESPIRIT.CLS_PERIODO, ByVal mCONCEPTOS As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As LORVAVEX.ESPIRIT.CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements LORVAVEX.ESPIRIT.I_FORMULARIO.p_02I_PermisoCSueldo
         '--> Permiso Medico con Sueldo
@@ -410,7 +410,7 @@ Partial Public Class CLS_CALDENOR_034
             If (oCONCEPTO.Capturado = True) Then
                 If oCONCEPTO.Cap1 <> 0 Then
                     mCONCEPTOS("DIASC").Total = oCONCEPTO.Cap1
-                    oCONCEPTO.Total = oCONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario * -1
+                    oCONCEPTO.Total = oCONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario
                 ElseIf Not (oCONCEPTO.Cap2 = 0) Then
                     oCONCEPTO.Total = oCONCEPTO.Cap2
                 ElseIf Not (oCONCEPTO.Cap3 = 0) Then
