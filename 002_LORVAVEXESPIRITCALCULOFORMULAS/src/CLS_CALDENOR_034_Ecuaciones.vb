@@ -697,8 +697,9 @@ Partial Public Class CLS_CALDENOR_034 : Implements I_FORMULARIO
                 End If
             Next
 
-            ' EX49 takes the final 49 total.
+            ' EX49 takes the final 49 total, up to the daily limit times the payable days.
             oCONCEPTOS("EX49").Total = oCONCEPTOS("49").Total
+            If oCONCEPTOS("EX49").Total > vImporteConceptoPrevision Then oCONCEPTOS("EX49").Total = vImporteConceptoPrevision
 
         Catch ex As Exception
             MessageBox.Show("c_49_PREVISION_SOCIAL_ : " & ex.Message)
