@@ -187,19 +187,19 @@ Public Class CLS_CALDENOR_034_fin : Inherits LORVAVEX.ESPIRIT.CALCULO.FORMULAS.C
                             .Item("19").Gravado = .Item("19").Total - .Item("19").Exento
                         End If
                     ElseIf .Item("19").Cap1 <> 0 Then
-                        ' InStr matches any substring of the parameter list, so a code contained
-                        ' in a longer listed code also counts as excluded.
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalTT, mTRABAJADOR.TipoTrabajador.Trim) Then
+                        ' The key and the parameter lists are wrapped in commas, so only a whole
+                        ' listed code counts as excluded; a blank code never does.
+                        If mTRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then
                             ' Returning here leaves the concept uncaptured and its Total
                             ' unchanged.
                             .Item("19").Capturado = False
                             Exit Function
                         End If
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, mTRABAJADOR.ClaveDepartamento.Trim) Then
+                        If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
                             .Item("19").Capturado = False
                             Exit Function
                         End If
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, mTRABAJADOR.ClavePuesto.Trim) Then
+                        If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                             .Item("19").Capturado = False
                             Exit Function
                         End If
@@ -437,9 +437,9 @@ SiEsLaboral:
                     End If
                 Else
                     If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
-                        ' The start is January 1 of the year the calculation runs, taken from the
-                        ' clock and not from FechaBaja. A later hire date replaces it.
-                        f = "01/01/" & Date.Now.Year.ToString
+                        ' The start is January 1 of the year of FechaBaja. A later hire date
+                        ' replaces it.
+                        f = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                         If mFINIQUITO.FechaIngreso >= f Then
                             f = mFINIQUITO.FechaIngreso
                         End If
@@ -551,8 +551,8 @@ SiEsLaboral:
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
                             ' Months are converted at 30 days each. For example, 3 months gives 90
                             ' days, which at 400 a day is 36000.
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = (mFINIQUITO.IndeminizacionDias) * mTRABAJADOR.SueldoDiario
@@ -565,8 +565,8 @@ SiEsLaboral:
                             .Cap1 = mFINIQUITO.AntiguedadMonto / .Cap3
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = (mFINIQUITO.AntiguedadMeses * 30) * .Cap3
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = (mFINIQUITO.IndemnizacionMeses * 30) * .Cap3
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = (mFINIQUITO.IndeminizacionDias) * .Cap3
@@ -1064,7 +1064,7 @@ SiEsLaboral:
                         .Total = 0
                     End If
                 Else
-                    If mSALDOS.Item("49Y") IsNot Nothing Then
+                    If mSALDOS.Item("64") IsNot Nothing Then
                         .Total = mSALDOS.Item("64").Saldo
                     End If
                 End If
