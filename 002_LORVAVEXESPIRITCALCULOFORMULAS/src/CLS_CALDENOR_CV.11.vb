@@ -631,8 +631,9 @@ Partial Public Class CLS_CALDENOR_CV
                 End If
             Next
 
-            ' EX49 receives the whole of the 49 total.
+            ' EX49 receives the 49 total, up to the base times the payable days.
             _CONCEPTOS("EX49").Total = _CONCEPTOS("49").Total
+            If _CONCEPTOS("EX49").Total > _Importe Then _CONCEPTOS("EX49").Total = _Importe
 
         Catch ex As Exception
             MessageBox.Show("c_49_PREVISION_SOCIAL_ : " & ex.Message)
