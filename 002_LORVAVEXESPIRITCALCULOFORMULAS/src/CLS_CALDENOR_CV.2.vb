@@ -47,6 +47,7 @@ Partial Public Class CLS_CALDENOR_CV
                 If AcumEx + MONTO_SUELDO_FESTIVOTRABAJADO(3) > TopeSMG_DESCANSO Then
                     MONTO_SUELDO_FESTIVOTRABAJADO(1) = TopeSMG_DESCANSO - AcumEx
                     If MONTO_SUELDO_FESTIVOTRABAJADO(1) < 0 Then MONTO_SUELDO_FESTIVOTRABAJADO(1) = 0
+                    MONTO_SUELDO_FESTIVOTRABAJADO(2) = MONTO_SUELDO_FESTIVOTRABAJADO(0) - MONTO_SUELDO_FESTIVOTRABAJADO(1)
                     MONTO_SUELDO_FESTIVOTRABAJADO(3) = TopeSMG_DESCANSO
                 Else
                     MONTO_SUELDO_FESTIVOTRABAJADO(3) = AcumEx + MONTO_SUELDO_FESTIVOTRABAJADO(3)
@@ -96,6 +97,7 @@ Partial Public Class CLS_CALDENOR_CV
                 If AcumEx + MONTO_SUELDO_FESTIVOTRABAJADO(3) > TopeSMG_DESCANSO Then
                     MONTO_SUELDO_FESTIVOTRABAJADO(1) = TopeSMG_DESCANSO - AcumEx
                     If MONTO_SUELDO_FESTIVOTRABAJADO(1) < 0 Then MONTO_SUELDO_FESTIVOTRABAJADO(1) = 0
+                    MONTO_SUELDO_FESTIVOTRABAJADO(2) = MONTO_SUELDO_FESTIVOTRABAJADO(0) - MONTO_SUELDO_FESTIVOTRABAJADO(1)
                     MONTO_SUELDO_FESTIVOTRABAJADO(3) = TopeSMG_DESCANSO
                 Else
                     MONTO_SUELDO_FESTIVOTRABAJADO(3) = AcumEx + MONTO_SUELDO_FESTIVOTRABAJADO(3)
@@ -171,7 +173,10 @@ Partial Public Class CLS_CALDENOR_CV
                             ' Reads the exempt amounts of concepts 10, 17 and 18, so those must
                             ' already be calculated for this worker. This check runs only when the
                             ' daily wage is above the reference.
-                            If (Limpio18) > TopeISPTExento Then .Item("10C").Exento = TopeISPTExento - (Limpio18)
+                            If (Limpio18 + .Item("10C").Exento) > TopeISPTExento Then
+                                .Item("10C").Exento = Max(0, TopeISPTExento - (Limpio18))
+                                .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
+                            End If
                         End If
                         .Item("EX10").Total += .Item("10C").Exento
                         .Item("EXEN").Total += .Item("10C").Exento
