@@ -91,10 +91,9 @@ Partial Public Class CLS_CALDENOR_CV
                     bGQ = 1
                 End If
 
-                ' DateDiff by year counts calendar-year boundaries crossed, not completed years. A
-                ' December hire moves to the next antiquity row in January, and the +1 makes the
-                ' first year row 1.
-                cDFILQ = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Completed years plus one, so the first year is row 1: hired in December with a
+                ' period ending the next January gives 0 + 1 = 1.
+                cDFILQ = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 dsFac = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & cDFILQ & "'")
                 DiasVac = 0
@@ -110,12 +109,12 @@ Partial Public Class CLS_CALDENOR_CV
                     inte = DiasVac / 365
                 End If
 
-                ' Marking 21 as captured with this daily rate makes a later call to
+                ' Marking 21 as captured with the vacation days accrued in the period makes a later call to
                 ' p_21_PRIMA_VACACIONAL_ take its captured branch (Cap1 × SueldoDiario × f_pvaca /
                 ' 100) instead of routing by company or TipoPrimaVacacional. This only takes
                 ' effect if this runs before concept 21. When inte is 0, that branch falls through
                 ' to Cap2.
-                .Item("21").Cap1 = inte
+                .Item("21").Cap1 = inte * (.Item("DNOM").Total + .Item("DPEND").Total + bGQ)
                 .Item("21").Capturado = True
                 .Item("20A").Cap1 = inte
                 ' Days paid in the period, plus the extra day when bGQ is set, times the daily
@@ -309,8 +308,8 @@ Partial Public Class CLS_CALDENOR_CV
                         .Item("21").Exento = .Item("21").Total
                         .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                     Else
-                        .Item("EX21").Total = Importe
-                        .Item("21").Exento = Importe
+                        .Item("EX21").Total = Math.Min(Importe, .Item("21").Total)
+                        .Item("21").Exento = .Item("EX21").Total
                         .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                     End If
 
@@ -469,8 +468,8 @@ Partial Public Class CLS_CALDENOR_CV
                                 .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
 
                             Else
-                                .Item("EX21").Total = Importe
-                                .Item("21").Exento = Importe
+                                .Item("EX21").Total = Math.Min(Importe, .Item("21").Total)
+                                .Item("21").Exento = .Item("EX21").Total
                                 .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                             End If
 
@@ -557,8 +556,8 @@ Partial Public Class CLS_CALDENOR_CV
                         .Item("21").Exento = .Item("21").Total
                         .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                     Else
-                        .Item("EX21").Total = Importe
-                        .Item("21").Exento = Importe
+                        .Item("EX21").Total = Math.Min(Importe, .Item("21").Total)
+                        .Item("21").Exento = .Item("EX21").Total
                         .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                     End If
 
