@@ -449,10 +449,10 @@ Partial Public Class CLS_CALDENOR_CV
                                 mCONCEPTOS("EX42").Total = mCONCEPTOS("42").Exento
 
                                 'GRAVABLE SUBSIDIO (Item("SUBSIDIO")).Total
-                                mCONCEPTOS("PSGR").Total += mCONCEPTOS("42").Total - mCONCEPTOS("EX42").Total
+                                If mPERIODO.TipoNomina <> 6 Then mCONCEPTOS("PSGR").Total += mCONCEPTOS("42").Total - mCONCEPTOS("EX42").Total
 
-                                ' This runs after PSGR has been increased, so for payroll type 6
-                                ' the taxable part already added there stays.
+                                ' PSGR is not increased for payroll type 6, since the fund is
+                                ' zeroed below.
                                 If mPERIODO.TipoNomina = 6 Then
                                     mCONCEPTOS("42").Total = 0
                                     mCONCEPTOS("EX42").Total = 0
