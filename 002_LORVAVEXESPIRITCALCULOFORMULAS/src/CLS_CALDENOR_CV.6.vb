@@ -82,6 +82,11 @@ Partial Public Class CLS_CALDENOR_CV
                 Else
                     vValesExentos = vValesCapturados
                 End If
+                vCONCEPTOs("45").Total = vValesCapturados
+                vCONCEPTOs("45").Exento = vValesExentos
+                vCONCEPTOs("49").Total = vValesExentos
+                vCONCEPTOs("EX49").Total = vValesExentos
+                vCONCEPTOs("PSGR").Total += vCONCEPTOs("45").Total - vCONCEPTOs("45").Exento
 
             Else
 
@@ -524,7 +529,7 @@ Partial Public Class CLS_CALDENOR_CV
                     ' a base of 0, which also avoids dividing by zero.
                     vBaseGravable = IIf(vDiasPeriodo > 0, vMANUALES("PGR1").AcumuladoMensual + vCONCEPTOs("PGR1").total + vMANUALES("PSGR").AcumuladoMensual + vCONCEPTOs("PSGR").total, 0)
                 Else
-                    vBaseGravable = IIf(vDiasPeriodo > 0, ((vMANUALES("PGR1").AcumuladoMensual + vCONCEPTOs("PGR1").total + vMANUALES("PSGR").AcumuladoMensual + vCONCEPTOs("PSGR").total) / vDiasPeriodo) * vDiasProyecta, 0)
+                    vBaseGravable = IIf(vDiasPeriodo > 0, ((vMANUALES("PGR1").AcumuladoMensual + vCONCEPTOs("PGR1").total + vMANUALES("PSGR").AcumuladoMensual + vCONCEPTOs("PSGR").total) / vDiasMesBaseTotal) * vDiasProyecta, 0)
                 End If
 
                 ' A captured PGR1 replaces both PGR1's total and the base, with no projection. The
