@@ -52,9 +52,8 @@ Partial Public Class CLS_CALDENOR_CV
             Dim PGR1A As Double
 
             ' Period pay is turned into a monthly amount over 30.4166 days (365 / 12).
-            ' Example: 1500 for 15 paid days gives 1500 / 15 * 30.4166 = 3041.66. Because this
-            ' is Double division, zero paid days gives Infinity or NaN instead of an
-            ' exception.
+            ' Example: 1500 for 15 paid days gives 1500 / 15 * 30.4166 = 3041.66. Zero paid
+            ' days give Infinity or NaN here; the projection is set to 0 before the tables.
             PGR1A = (PGR1 / DIASPAGADOS) * DiasProyecta
 
             ' A nonzero manual amount replaces period pay: Cap1 wins over Cap2, and Cap2 over
@@ -76,6 +75,7 @@ Partial Public Class CLS_CALDENOR_CV
             '********************************************************************************************************************************************
             ' 38 130.52  ISR
             '********************************************************************************************************************************************
+            If DIASPAGADOS = 0 Then PGR1A = 0
             Dim TablaIsr113 As CLS_TABLAS_IMPUESTOS
             ' All three tables are looked up with the same projected monthly amount: 113 for
             ' tax, 114 for the subsidy and 115 for the credit.
@@ -381,8 +381,8 @@ Partial Public Class CLS_CALDENOR_CV
 
                 ' Effective rate is monthly tax / monthly salary. Example: a daily wage of 200
                 ' over 31 days gives 6200. A tax of 620 gives a rate of 0.10, and a PGR3 total
-                ' of 1500 gives 150. A zero daily wage makes the rate NaN.
-                ISR = impuestoAMes_.ISPT / Salario_SalMin
+                ' of 1500 gives 150. A zero daily wage leaves the rate at 0.
+                If Salario_SalMin <> 0 Then ISR = impuestoAMes_.ISPT / Salario_SalMin
                 DiasTrab_SalMin = mCONCEPTOS("PGR3").Total
                 ImpuestoAPagar = DiasTrab_SalMin * ISR
 
