@@ -413,7 +413,7 @@ Partial Public Class CLS_CALDENOR_CV
             vDiasMes = IIf(cTRABAJADOR.CategoriaFactor.Trim = "C", 30, DateTime.DaysInMonth(cPERIODO.FechaInicial.Year, cPERIODO.FechaInicial.Month))
             Dim comparaConf As Double = 0
 
-            If vDiasMes = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And cTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
+            If DateTime.DaysInMonth(cPERIODO.FechaInicial.Year, cPERIODO.FechaInicial.Month) = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And cTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
                 comparaConf = 1
             End If
 
