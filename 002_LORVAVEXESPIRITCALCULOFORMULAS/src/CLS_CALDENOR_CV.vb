@@ -410,7 +410,7 @@ Partial Public Class CLS_CALDENOR_CV
                     If .Cap1 <> 0 Then
 
                         mCONCEPTOS.Item("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2 'Asignamos el valor de conta
                     ElseIf .Cap3 <> 0 Then
