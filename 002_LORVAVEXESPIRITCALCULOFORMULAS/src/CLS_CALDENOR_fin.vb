@@ -410,17 +410,12 @@ Public Class CLS_CALDENOR_fin
                         Dim mlDiasCOMPLETOS As Integer = 0
                         Dim mlAguinaldoFINIQUITOS As Double = 0
                         Dim FechaDesdeSeguro As Date
-                        Dim FechaDesdeSeguroString As String
                         Dim mlTotalPagoAguinaldoFINIQUITO As Double = 0
-                        ' The year comes from the system clock, not from the period or the
-                        ' leaving date. Day and month are both 01, so the text parses the same
-                        ' under either day-month order. A leaving date in a year before the
-                        ' clock's year gives 0 days below.
-                        FechaDesdeSeguroString = "01/01/" & Now.Year.ToString
+                        ' The window starts on 1 January of the leaving year.
+                        FechaDesdeSeguro = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                         '7.2.2  Se pagara el aguinaldo proporcionalmente a los das trabajados del Ejercicio
                         '7.2.3  Se pagara el aguinaldo proporcionalmente desde su ingreso del Ejercicio, ya que ingresaron a la empresa durante el mismo
                         '7.3  Se pagara la Parte Proporcional de los das laborados que aparecen en el Sistema de Tiempo Extra dentro del Ejercicio Fiscal
-                        FechaDesdeSeguro = CDate(FechaDesdeSeguroString)
                         ' Workers hired during the year count from their hire date.
                         If mFINIQUITO.FechaIngreso >= FechaDesdeSeguro Then
                             FechaDesdeSeguro = mFINIQUITO.FechaIngreso
@@ -535,8 +530,8 @@ Public Class CLS_CALDENOR_fin
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
                         ' Months are converted at 30 days each: 3 months become 90 days, and
                         ' 90 * 400 = 36000.
-                        .Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                        .Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                        .Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                        .Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         .Cap1 = mFINIQUITO.IndeminizacionDias
                         .Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -551,8 +546,8 @@ Public Class CLS_CALDENOR_fin
                         .Cap1 = (mFINIQUITO.AntiguedadMonto / (.Cap3))
                         .Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        .Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                        .Total = (mFINIQUITO.AntiguedadMeses * 30) * (.Cap3)
+                        .Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                        .Total = (mFINIQUITO.IndemnizacionMeses * 30) * (.Cap3)
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         .Cap1 = mFINIQUITO.IndeminizacionDias
                         .Total = mFINIQUITO.IndeminizacionDias * (.Cap3)
@@ -885,8 +880,8 @@ Public Class CLS_CALDENOR_fin
 
     ''' <summary>
     ''' Food vouchers: daily wage times voucher days times a factor. The exempt part is limited
-    ''' to one minimum wage per voucher day for the month. The taxable rest goes to PGR1, and
-    ''' EX49 feeds EXEN.
+    ''' to one minimum wage per voucher day for the month. The split goes on 45: its taxable rest
+    ''' reaches PGR1 and its exempt part EXEN.
     ''' </summary>
     Public Function p_45_ValesDespensa_FIN(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         ' This is declared outside Try so the catch can name the worker.
@@ -955,13 +950,14 @@ Public Class CLS_CALDENOR_fin
                 End If
                 ' The whole voucher amount is exempt when it, plus this month's earlier
                 ' vouchers, fits the ceiling: 600 + 500 is within 1500, so 600 is exempt and
-                ' nothing goes to PGR1. Otherwise the exempt part is the full ceiling.
-                mlCz = IIf(((mlConceptos.Item("45").Total) + mlAnuales.Item("45").AcumuladoMensual <= mLimiteSalarioMinimoMeTrabajador), mlConceptos.Item("45").Total, mLimiteSalarioMinimoMeTrabajador)
+                ' nothing goes to PGR1. Otherwise the exempt part is what the ceiling leaves
+                ' after this month's earlier vouchers, never below 0.
+                mlCz = IIf(((mlConceptos.Item("45").Total) + mlAnuales.Item("45").AcumuladoMensual <= mLimiteSalarioMinimoMeTrabajador), mlConceptos.Item("45").Total, Math.Max(0, mLimiteSalarioMinimoMeTrabajador - mlAnuales.Item("45").AcumuladoMensual))
                 mlConceptos.Item("EX49").Total = mlCz
                 mlConceptos.Item("EXEN").Total += mlConceptos.Item("EX49").Total
                 mlConceptos.Item("PGR1").Total += (mlConceptos.Item("45").Total - mlConceptos.Item("EX49").Total)
-                mlConceptos.Item("49").Exento = mlCz
-                mlConceptos.Item("49").Gravado = mlConceptos.Item("49").Total - mlConceptos.Item("49").Exento
+                mlConceptos.Item("45").Exento = mlCz
+                mlConceptos.Item("45").Gravado = mlConceptos.Item("45").Total - mlConceptos.Item("45").Exento
             End If
 
         Catch ex As Exception
@@ -1044,7 +1040,7 @@ Public Class CLS_CALDENOR_fin
                         .Total = 0
                     End If
                 Else
-                    If Not mSALDOS("49Y") Is Nothing Then
+                    If Not mSALDOS("64") Is Nothing Then
                         .Total = mSALDOS("64").Saldo
                     End If
                 End If
@@ -1222,7 +1218,9 @@ Public Class CLS_CALDENOR_fin
                     End If
                 Else
                     If Not mSALDOS("54") Is Nothing Then
-                        .Total = mSALDOS("54").Saldo + mSALDOS("54A").Saldo + (mCONCEPTOS.Item("42").Total * 2) - tmpAcumuladoAnual
+                        Dim mlSaldo54A As Double = 0
+                        If Not mSALDOS("54A") Is Nothing Then mlSaldo54A = mSALDOS("54A").Saldo
+                        .Total = mSALDOS("54").Saldo + mlSaldo54A + (mCONCEPTOS.Item("42").Total * 2) - tmpAcumuladoAnual
                     End If
                 End If
             End With
