@@ -60,7 +60,7 @@ Partial Public Class CLS_CRYSTAL
                         ' Any absence not offset by DIASO days, or any DIASR days, cancels the
                         ' whole bonus. For example, DAUS 1 with DIASO 1 still pays.
                         DifDAUS = .Item("DAUS").Total - .Item("DIASO").Total
-                        If DifDAUS <> 0 Or .Item("DIASR").Total <> 0 Then
+                        If DifDAUS > 0 Or .Item("DIASR").Total <> 0 Then
                             .Item("41C").Total = 0
                         End If
                         .Item("40B").Total = .Item("41C").Total
@@ -528,8 +528,8 @@ Partial Public Class CLS_CRYSTAL
                 .Item("EXEN").Total += .Item("EX49").Total
 
                 .Item("PGR1").Total += .Item("45").Total - .Item("EX49").Total
-                .Item("49").Exento = Valor2018
-                .Item("49").Gravado = (.Item("49").Total - .Item("49").Exento)
+                .Item("45").Exento = Valor2018
+                .Item("45").Gravado = (.Item("45").Total - .Item("45").Exento)
             End With
         Catch ex As Exception
             MessageBox.Show("p_45_VALES_DESPENSA_ (" & mtr.Clave.Trim & "): " & ex.Message)
