@@ -300,25 +300,24 @@ Partial Public Class CLS_CRYSTAL
 
             wDiasMes = 30.4166
 
-            ' This sum must be nonzero. Double division by zero yields Infinity or NaN rather than
-            ' raising an error.
+            ' When this sum is zero, the projected monthly income is taken as zero.
             wDiasLaborados = wConceptos("DNOM").Total + wConceptos("DPEND").Total
 
 
             ' For example, 1,500 over 15 days gives 1,500 / 15 × 30.4166 = 3,041.66 as monthly
             ' income.
-            wIngresoOrdinario = wConceptos("PGR1").Total / wDiasLaborados * wDiasMes
+            wIngresoOrdinario = If(wDiasLaborados = 0, 0, wConceptos("PGR1").Total / wDiasLaborados * wDiasMes)
             ' The first nonzero Cap replaces PGR1 even when Capturado is false, and income is
             ' projected again from it.
             If wConceptos("PGR1").Cap1 <> 0 Then
                 wConceptos("PGR1").Total = wConceptos("PGR1").Cap1
-                wIngresoOrdinario = wConceptos("PGR1").Total / wDiasLaborados * wDiasMes
+                wIngresoOrdinario = If(wDiasLaborados = 0, 0, wConceptos("PGR1").Total / wDiasLaborados * wDiasMes)
             ElseIf wConceptos("PGR1").Cap2 <> 0 Then
                 wConceptos("PGR1").Total = wConceptos("PGR1").Cap2
-                wIngresoOrdinario = wConceptos("PGR1").Total / wDiasLaborados * wDiasMes
+                wIngresoOrdinario = If(wDiasLaborados = 0, 0, wConceptos("PGR1").Total / wDiasLaborados * wDiasMes)
             ElseIf wConceptos("PGR1").Cap3 <> 0 Then
                 wConceptos("PGR1").Total = wConceptos("PGR1").Cap3
-                wIngresoOrdinario = wConceptos("PGR1").Total / wDiasLaborados * wDiasMes
+                wIngresoOrdinario = If(wDiasLaborados = 0, 0, wConceptos("PGR1").Total / wDiasLaborados * wDiasMes)
             End If
             ws = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(wIngresoOrdinario)
             wsIMSS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(wIngresoOrdinario)
