@@ -291,11 +291,11 @@ Partial Public Class CLS_CRYSTAL
             mCONCEPTOS.Item("B2%N").Total = 0
             mCONCEPTOS.Item("BIETU").Total = 0
             For Each Concepto In mCONCEPTOS
-                ' The trailing comma means the key must be followed by a comma in
-                ' Conceptos2pSn. A key that only matches the start of a longer entry does not
-                ' count.
+                ' The key wrapped in commas is searched for in Conceptos2pSn, also wrapped in
+                ' commas with its spaces removed, so only a whole key matches and the last entry
+                ' needs no comma of its own.
                 clave_c = Concepto.Clave.Trim & ","
-                If InStr(gPARAMS02.Conceptos2pSn, clave_c) And Concepto.TipoConcepto.Trim = "P" And Concepto.Total <> 0 And Concepto.Totaliza Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & clave_c) And Concepto.TipoConcepto.Trim = "P" And Concepto.Total <> 0 And Concepto.Totaliza Then
                     With mCONCEPTOS.Item("2%SN")
                         ' Example: a rate of 0.02 and a concept total of 5000 add 100 to 2%SN
                         ' and 5000 to B2%N.
@@ -306,10 +306,9 @@ Partial Public Class CLS_CRYSTAL
                     End With
                 End If
 
-                ' This test has no trailing comma, so any occurrence of the key inside
-                ' ConceptosIETU counts. Concepts of any type and with Totaliza off are
-                ' included.
-                If InStr(gPARAMS02.ConceptosIETU, Concepto.Clave.Trim) Then
+                ' The key must match a whole entry of ConceptosIETU, as above. Concepts of any
+                ' type and with Totaliza off are included.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & Concepto.Clave.Trim & ",") Then
                     With mCONCEPTOS.Item("BIETU")
                         .Total = .Total + Concepto.Total
                     End With
@@ -387,10 +386,9 @@ Partial Public Class CLS_CRYSTAL
                 End If
 
                 If conceptos.Item("50").Cap1 <> 0 Then
-                    ' Cap1 is written back, so it holds the amount after CHEQ is taken off.
+                    ' Cap1 holds the amount before CHEQ is taken off, so a rerun gives the same total.
                     ' CHEQ must already be computed for this period.
-                    conceptos.Item("50").Cap1 = conceptos.Item("50").Cap1 - conceptos.Item("CHEQ").Total
-                    conceptos.Item("50").Total = conceptos.Item("50").Cap1
+                    conceptos.Item("50").Total = conceptos.Item("50").Cap1 - conceptos.Item("CHEQ").Total
                     conceptos.Item("50").Capturado = True
                     conceptos.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                 Else
@@ -402,8 +400,8 @@ Partial Public Class CLS_CRYSTAL
                         Else
                             ' Depends on 61 being set above in this same run. The order of the
                             ' 61 and 50 blocks matters.
-                            conceptos.Item("50").Cap1 = conceptos.Item("61").Total - conceptos.Item("CHEQ").Total
-                            conceptos.Item("50").Total = conceptos.Item("50").Cap1
+                            conceptos.Item("50").Cap1 = conceptos.Item("61").Total
+                            conceptos.Item("50").Total = conceptos.Item("50").Cap1 - conceptos.Item("CHEQ").Total
                             conceptos.Item("50").Capturado = True
                             conceptos.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                         End If
@@ -524,13 +522,13 @@ Partial Public Class CLS_CRYSTAL
 
         If change Then
             ' Example: hired 29/02/2004 and the current year is not a leap year gives 28/02 of
-            ' this year. The string is day/month/year and is parsed by Convert.ToDateTime.
+            ' this year. The string is day/month/year and is parsed in that exact order.
             strFecha = (dia - 1) & "/" & mes & "/" & DateTime.Now.Year.ToString
 
         Else
             strFecha = dia & "/" & mes & "/" & DateTime.Now.Year.ToString
         End If
-        primeraFecha = Convert.ToDateTime(strFecha)
+        primeraFecha = DateTime.ParseExact(strFecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         diferencia = DateDiff(DateInterval.Day, primeraFecha, Date.Now)
 
         ' DateDiff in days is 0 when today is the anniversary date itself, so only a date
@@ -549,7 +547,7 @@ Partial Public Class CLS_CRYSTAL
         Else
             strFecha = dia & "/" & mes & "/" & (DateTime.Now.Year - 1)
         End If
-        Return Convert.ToDateTime(strFecha)
+        Return DateTime.ParseExact(strFecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
     End Function
 End Class
