@@ -317,8 +317,8 @@ Partial Public Class CLS_CRYSTAL
                 '
                 If mTHA.Semana <> mSemanaAnterior Then
                     ' mTGR is the week's running exempt total. It is passed to each helper as
-                    ' AcumEx and grows by each helper's index 3, and it starts again from zero
-                    ' when the week changes.
+                    ' AcumEx and then takes that helper's index 3, which already includes AcumEx.
+                    ' It starts again from zero when the week changes.
                     mTGR = 0
                 End If
                 '
@@ -348,7 +348,7 @@ Partial Public Class CLS_CRYSTAL
                     ' Helper results: index 0 is the gross amount, 1 the exempt part, 2 the
                     ' taxable part, and 3 the week's exempt total including this item.
                     mC("10").Total = mC("10").Total + mHEDyTS(0)
-                    mTGR = mTGR + mHEDyTS(3)
+                    mTGR = mHEDyTS(3)
                     mTOTAL = mHEDyTS(1)
                     '
                     If mTOTAL >= mMontoExento Then
@@ -391,7 +391,7 @@ Partial Public Class CLS_CRYSTAL
                     ' Holidays draw on the same weekly budget after double hours. The order double
                     ' hours, holidays, rest days decides which concept gets the exemption first.
                     mC("17").Total = mC("17").Total + mFESTIVO(0)
-                    mTGR = mTGR + mFESTIVO(3)
+                    If mTHA.FestivoActual > 0 Then mTGR = mFESTIVO(3)
                     mTOTAL = mFESTIVO(1)
                     '
                     If mTOTAL >= mMontoExento Then
@@ -415,7 +415,7 @@ Partial Public Class CLS_CRYSTAL
                     '
                     mC("18").Cap1 = mC("18").Cap1 + mTHA.DescansoActuales
                     mC("18").Total = mC("18").Total + mDESCANSO(0)
-                    mTGR = mTGR + mDESCANSO(3)
+                    If mTHA.DescansoActuales > 0 Then mTGR = mDESCANSO(3)
                     mTOTAL = mDESCANSO(1)
                     '
                     If mTOTAL >= mMontoExento Then
@@ -445,7 +445,7 @@ Partial Public Class CLS_CRYSTAL
                     mC("PGR1").Total = mC("PGR1").Total + mHEFyTS(2)
                     mC("10C").Exento = mC("10C").Exento + (mHEFyTS(1))
                     mC("10C").Gravado = mC("10C").Total - mC("10C").Exento
-                    mTGR = mTGR + mHEFyTS(3)
+                    If mTHA.HorasExtra_fijas > 0 Then mTGR = mHEFyTS(3)
                     '
                     '--------------------------------------------------------------------
                     '
@@ -548,6 +548,7 @@ Partial Public Class CLS_CRYSTAL
                     ' left of it, never negative. The running total is pinned at the cap.
                     hedc(1) = vDiaria - AcumEx
                     If hedc(1) < 0 Then hedc(1) = 0
+                    hedc(2) = hedc(0) - hedc(1)
                     hedc(3) = vDiaria
                 Else
                     hedc(3) = AcumEx + hedc(3)
@@ -607,6 +608,7 @@ Partial Public Class CLS_CRYSTAL
                 If AcumEx + hedc(3) > vDiaria Then
                     hedc(1) = vDiaria - AcumEx
                     If hedc(1) < 0 Then hedc(1) = 0
+                    hedc(2) = hedc(0) - hedc(1)
                     hedc(3) = vDiaria
                 Else
                     hedc(3) = AcumEx + hedc(3)
@@ -667,6 +669,7 @@ Partial Public Class CLS_CRYSTAL
                 If AcumEx + dc(3) > vDiaria Then
                     dc(1) = vDiaria - AcumEx
                     If dc(1) < 0 Then dc(1) = 0
+                    dc(2) = dc(0) - dc(1)
                     dc(3) = vDiaria
                 Else
                     dc(3) = AcumEx + dc(3)
@@ -727,6 +730,7 @@ Partial Public Class CLS_CRYSTAL
                 If AcumEx + dc(3) > vDiaria Then
                     dc(1) = vDiaria - AcumEx
                     If dc(1) < 0 Then dc(1) = 0
+                    dc(2) = dc(0) - dc(1)
                     dc(3) = vDiaria
                 Else
                     dc(3) = AcumEx + dc(3)
