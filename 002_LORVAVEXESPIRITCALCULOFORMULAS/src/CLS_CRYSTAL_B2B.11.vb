@@ -598,12 +598,12 @@ Partial Public Class CLS_CRYSTAL_B2B : Implements I_FORMULARIO
             miSalMinQuincenal = salMin * miPeriodosPS
             miSalMinQuincenal = Decimal.Truncate(miSalMinQuincenal)
             For Each objConcepto In mCONCEPTOS
-                strClaveConcepto = objConcepto.Clave.Trim & ","
-                ' InStr gives the position of the key followed by a comma. And-ing it with the
+                strClaveConcepto = "," & objConcepto.Clave.Trim & ","
+                ' InStr gives the position of the key between commas, with the list wrapped in
+                ' commas and its spaces dropped, so only whole keys match. And-ing it with the
                 ' Boolean turns True into -1 and False into 0, so any match on a concept of
-                ' type "P" counts as True. Every key in ConceptosPrevisionSocial must be
-                ' followed by a comma, the last one too, or it is never matched.
-                bResult = InStr(gPARAMS02.ConceptosPrevisionSocial, strClaveConcepto) And
+                ' type "P" counts as True.
+                bResult = InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", strClaveConcepto) And
                           objConcepto.TipoConcepto.Trim = "P"
                 If bResult Then
                     ' The sum is added onto whatever "49" already holds, so it has to start at
