@@ -205,13 +205,13 @@ Partial Public Class CLS_CRYSTAL_B2B
         Try
             mCONCEPTOS("2%SN").Total = 0 : mCONCEPTOS("B2%N").Total = 0 : mCONCEPTOS("BIETU").Total = 0
             For Each mCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
-                ' A trailing comma is appended so that a whole key in the comma-separated list is
-                ' matched, and the list's last key must also end with a comma.
+                ' The key and the list are wrapped in commas, so only a whole key in the
+                ' comma-separated list is matched.
                 Dim mgcon As String = mCONCEPTO.Clave.Trim + ","
                 ' InStr gives a position, with 0 for no match, and a nonzero position counts as
                 ' True here. With the factor stored as a fraction, 0.02 on a total of 1000 adds
                 ' 20.
-                If InStr(gPARAMS02.Conceptos2pSn, mgcon) And mCONCEPTO.TipoConcepto.Trim = "P" And _
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & mgcon) And mCONCEPTO.TipoConcepto.Trim = "P" And _
                 mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
                     With mCONCEPTOS("2%SN")
                         .Total = .Total + mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
@@ -221,9 +221,9 @@ Partial Public Class CLS_CRYSTAL_B2B
                         .Total = .Total + mCONCEPTO.Total
                     End With
                 End If
-                ' This test uses the bare key with no comma, and it adds to BIETU whatever the
-                ' concept's type, total or Totaliza flag.
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
+                ' This test matches the whole key, and it adds to BIETU whatever the concept's
+                ' type, total or Totaliza flag.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim & ",") Then
                     With mCONCEPTOS("BIETU")
                         .Total = .Total + mCONCEPTO.Total
                     End With
@@ -258,13 +258,15 @@ Partial Public Class CLS_CRYSTAL_B2B
             Dim MdiasPerido As Double
             With mCONCEPTOS
                 Dim NetoaCobrar As Double = .Item("50").Total
-                ' If only Cap2 is nonzero, neither branch sets 01A's total, and MdiasPerido stays
-                ' 0.
+                ' Cap1 is converted at the exchange rate, and Cap2 or Cap3 is taken as it is.
                 If .Item("01A").Cap1 <> 0 Or .Item("01A").Cap2 <> 0 Or .Item("01A").Cap3 <> 0 Then
                     If .Item("01A").Cap1 <> 0 Then
                         .Item("01A").Total = .Item("01A").Cap1 * gPARAMS02.TipoCambio
                         ' Half of the converted amount. Example: Cap1 500 at an exchange rate of
                         ' 20 gives a total of 10000 and a half of 5000.
+                        MdiasPerido = .Item("01A").Total / 2
+                    ElseIf .Item("01A").Cap2 <> 0 Then
+                        .Item("01A").Total = .Item("01A").Cap2
                         MdiasPerido = .Item("01A").Total / 2
                     ElseIf .Item("01A").Cap3 <> 0 Then
                         .Item("01A").Total = .Item("01A").Cap3
@@ -285,10 +287,9 @@ Partial Public Class CLS_CRYSTAL_B2B
                         .Item("61").InsertIncidencia(mTRABAJADOR.Clave)
                     End If
                     If .Item("50").Cap1 <> 0 Then
-                        ' Cap1 itself is overwritten with the amount net of CHEQ before it is
-                        ' recorded as an incidence.
-                        .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                        .Item("50").Total = .Item("50").Cap1
+                        ' Cap1 is kept as captured and the total is the amount net of CHEQ before
+                        ' it is recorded as an incidence.
+                        .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                         .Item("50").Capturado = True
                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                     ElseIf .Item("50").Cap2 <> 0 Then
@@ -297,9 +298,9 @@ Partial Public Class CLS_CRYSTAL_B2B
                         .Item("50").Total = .Item("50").Cap3
                     Else
                         ' This needs CHEQ already worked out. Example: 3800 less a CHEQ of 1000
-                        ' gives 2800, which is also stored as Cap1.
-                        .Item("50").Cap1 = (.Item("61").Total - .Item("CHEQ").Total)
-                        .Item("50").Total = .Item("50").Cap1
+                        ' gives 2800, and 3800 is stored as Cap1.
+                        .Item("50").Cap1 = .Item("61").Total
+                        .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                         .Item("50").Capturado = True
                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                     End If
@@ -439,9 +440,9 @@ Partial Public Class CLS_CRYSTAL_B2B
 
         Dim mDIAS As Integer = DateDiff(DateInterval.Day, result, Date.Now)
         ' Date.Now carries a time and result is midnight, so on the anniversary itself the day
-        ' difference is 0 and the previous year's date is returned. Example: hired 15/3, today
+        ' difference is 0 and this year's date is returned. Example: hired 15/3, today
         ' 10/2, so this year's 15/3 is ahead and last year's 15/3 is returned.
-        If mDIAS > 0 Then
+        If mDIAS >= 0 Then
             Return result
         Else
             If cMes = 2 And cDia = 29 And Not Date.IsLeapYear(Date.Now.Year - 1) Then
