@@ -115,9 +115,10 @@ Partial Public Class CLS_CRYSTAL_B2B
                     ' The monthly base is taken as 16 times the zone minimum. Example: minimum
                     ' 100 gives 1600.
                     SalarioMensual_ = SalarioZona_ * 16
-                    ' Depends on concept 31 being computed before this call. The result goes
-                    ' negative when 31 exceeds the monthly base.
+                    ' Depends on concept 31 being computed before this call. The result is
+                    ' floored at 0 when 31 exceeds the monthly base.
                     If .Item("31").Total <> 0 Then .Item("08A").Total = SalarioMensual_ - .Item("31").Total
+                    If .Item("08A").Total < 0 Then .Item("08A").Total = 0
                 End If
                 ' This compensation is added to PGR2, unlike the others, which go to PGR1.
                 .Item("PGR2").Total += .Item("08A").Total
@@ -278,6 +279,8 @@ Partial Public Class CLS_CRYSTAL_B2B
                                 End If
                             End If
                         End If
+                        ' Also set when no exempt part was left, so the whole holiday pay is taxed.
+                        .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
 
 
                         Dim Descanso As Double() = SUB_DESCANSO_(mTRABAJADOR, mPERIODO, oTIEMPoEXTRA.DescansoActuales, 0, expensivo3, cont)
@@ -391,11 +394,12 @@ Partial Public Class CLS_CRYSTAL_B2B
                     ' Caps the exempt part across calls. AcumEx carries the exempt amount
                     ' already granted this week. Once the running total would pass the cap,
                     ' this call's exempt part is cut to what is left, floored at 0, and
-                    ' element 3 is pinned at the cap. The taxable element 2 is not raised when
-                    ' this happens. Callers therefore rebuild Gravado as Total minus Exento.
+                    ' element 3 is pinned at the cap. The taxable element 2 is raised to the
+                    ' rest of the pay when this happens. Callers rebuild Gravado as Total minus Exento.
                     If AcumEx + TEMPo(3) > SalarioMinimoDiario_ Then
                         TEMPo(1) = SalarioMinimoDiario_ - AcumEx
                         If TEMPo(1) < 0 Then TEMPo(1) = 0
+                        TEMPo(2) = TEMPo(0) - TEMPo(1)
                         TEMPo(3) = SalarioMinimoDiario_
                     Else
                         TEMPo(3) = AcumEx + TEMPo(3)
@@ -442,6 +446,7 @@ Partial Public Class CLS_CRYSTAL_B2B
                     If AcumEx + TEMPo(3) > SalarioMinimoDiario_ Then
                         TEMPo(1) = SalarioMinimoDiario_ - AcumEx
                         If TEMPo(1) < 0 Then TEMPo(1) = 0
+                        TEMPo(2) = TEMPo(0) - TEMPo(1)
                         TEMPo(3) = SalarioMinimoDiario_
                     Else
                         TEMPo(3) = AcumEx + TEMPo(3)
@@ -494,6 +499,7 @@ Partial Public Class CLS_CRYSTAL_B2B
                     If AcumEx + TEMPo(3) > SalarioMinimoDiario_ Then
                         TEMPo(1) = SalarioMinimoDiario_ - AcumEx
                         If TEMPo(1) < 0 Then TEMPo(1) = 0
+                        TEMPo(2) = TEMPo(0) - TEMPo(1)
                         TEMPo(3) = SalarioMinimoDiario_
                     Else
                         TEMPo(3) = AcumEx + TEMPo(3)
@@ -540,6 +546,7 @@ ByVal Dias As Double, ByVal MontoAnterior As Double, ByVal nExentos As Double, B
                     If AcumEx + TEMPo(3) > SalarioMinimoDiario_ Then
                         TEMPo(1) = SalarioMinimoDiario_ - AcumEx
                         If TEMPo(1) < 0 Then TEMPo(1) = 0
+                        TEMPo(2) = TEMPo(0) - TEMPo(1)
                         TEMPo(3) = SalarioMinimoDiario_
                     Else
                         TEMPo(3) = AcumEx + TEMPo(3)
