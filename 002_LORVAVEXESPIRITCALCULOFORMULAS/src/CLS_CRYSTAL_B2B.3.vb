@@ -68,7 +68,8 @@ Partial Public Class CLS_CRYSTAL_B2B
                         mtotalsueldosgrav = mCONCEPTOS_("10").Exento + mCONCEPTOS_("17").Exento + mCONCEPTOS_("18").Exento
 
                         If mtotalsueldosgrav > mLimit_inf Then
-                            mCONCEPTOS_("10C").Exento = mLimit_inf - mtotalsueldosgrav
+                            mCONCEPTOS_("10C").Exento = 0
+                            mCONCEPTOS_("10C").Gravado = mCONCEPTOS_("10C").Total
                         End If
                     End If
 
@@ -192,9 +193,9 @@ Partial Public Class CLS_CRYSTAL_B2B
 
                     If pagoConfianza Then
 
-                        If InStr(gPARAMS02.NoPagaFondoDepto, oTRABAJADOR.ClaveDepartamento.Trim) Then
+                        If oTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & oTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
                             Exit Function
-                        ElseIf InStr(gPARAMS02.NoPagaFondoPuesto, oTRABAJADOR.ClavePuesto.Trim) Then
+                        ElseIf oTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & oTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                             Exit Function
                         Else
 
@@ -592,20 +593,19 @@ Partial Public Class CLS_CRYSTAL_B2B
                         Else
                             If mCONCEPTOS("19").Cap1 <> 0 Then
 
-                                ' The key is wrapped in commas. The parameter lists must therefore
-                                ' have a comma before the first entry and after the last for those
-                                ' entries to match.
-                                If InStr(gPARAMS02.NoPagaPrimaDominicalTT, "," & oTRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then
+                                ' The key and the parameter lists are wrapped in commas, so only a
+                                ' whole key matches.
+                                If oTRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & oTRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then
                                     ' Leaving here skips the EXEN update at the end, and concept
                                     ' 19 keeps its previous values.
                                     Exit Function
                                 End If
 
-                                If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, "," & oTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
+                                If oTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & oTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
                                     Exit Function
                                 End If
 
-                                If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, "," & oTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
+                                If oTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & oTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                                     Exit Function
                                 End If
 
