@@ -150,9 +150,9 @@ Partial Public Class CLS_CRYSTAL_B2B
                         End If
                     End With
                 Else
-                    ' Without annual data only the per-period cap applies. A total of zero or less
-                    ' takes the else branch.
-                    If lExentoMaximo > lKxCONCEPTO.Item("21").Total And lKxCONCEPTO.Item("21").Total > 0 Then
+                    ' Without annual data only the per-period cap applies. A total below the cap,
+                    ' zero included, is fully exempt.
+                    If lExentoMaximo > lKxCONCEPTO.Item("21").Total Then
                         lKxCONCEPTO.Item("EX21").Total = lKxCONCEPTO.Item("21").Total
                         lKxCONCEPTO.Item("PGR1").Total += lKxCONCEPTO.Item("21").Total - lExentoMaximo
                         lKxCONCEPTO.Item("21").Exento = lKxCONCEPTO.Item("21").Total
@@ -302,7 +302,7 @@ Partial Public Class CLS_CRYSTAL_B2B
                             End If
                         End With
                     Else
-                        If lExentoMaximo > lKxCONCEPTO.Item("21").Total And lKxCONCEPTO.Item("21").Total > 0 Then
+                        If lExentoMaximo <= lKxCONCEPTO.Item("21").Total Then
                             lKxCONCEPTO.Item("EX21").Total = lExentoMaximo
                             lKxCONCEPTO.Item("PGR1").Total += lKxCONCEPTO.Item("21").Total - lExentoMaximo
                             lKxCONCEPTO.Item("21").Exento = lExentoMaximo
@@ -376,7 +376,7 @@ Partial Public Class CLS_CRYSTAL_B2B
 
                     End With
                 Else
-                    If lExentoMaximo > lKxCONCEPTO.Item("21").Total And lKxCONCEPTO.Item("21").Total > 0 Then
+                    If lExentoMaximo > lKxCONCEPTO.Item("21").Total Then
                         lKxCONCEPTO.Item("EX21").Total = lKxCONCEPTO.Item("21").Total
                         lKxCONCEPTO.Item("PGR1").Total += lKxCONCEPTO.Item("21").Total - lExentoMaximo
                         lKxCONCEPTO.Item("21").Exento = lKxCONCEPTO.Item("21").Total
