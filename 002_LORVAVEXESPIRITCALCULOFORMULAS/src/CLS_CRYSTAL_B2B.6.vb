@@ -188,11 +188,10 @@ Partial Public Class CLS_CRYSTAL_B2B : Implements I_FORMULARIO
 
                         Else
 
-                            ' The lists must start and end with a comma, or their first and
-                            ' last codes never match. The jump skips every write, so 42, EX42
-                            ' and EXEN keep whatever they held before.
-                            If InStr(gPARAMS02.NoPagaFondoDepto, "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") Then GoTo SAL_FUNCION
-                            If InStr(gPARAMS02.NoPagaFondoPuesto, "," & mTRABAJADOR.ClavePuesto.Trim & ",") Then GoTo SAL_FUNCION
+                            ' The lists are matched by whole key. The jump skips every write, so
+                            ' 42, EX42 and EXEN keep whatever they held before.
+                            If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then GoTo SAL_FUNCION
+                            If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then GoTo SAL_FUNCION
                             Dim mDIAS_FONDO As Double
                             mPolitica_1 = .Item("DVIG").Total + mDIAS_VACA + .Item("SEPD").Total + .Item("DPEND").Total
 
