@@ -425,9 +425,9 @@ Partial Public Class CLS_CRYSTAL_B2B
             With mCONCEPTOS
                 If .Item("51E").Cap1 <> 0 Then
                     .Item("51E").Total = .Item("51E").Cap1
-                ElseIf .Item("56C").Cap2 <> 0 Then
+                ElseIf .Item("51E").Cap2 <> 0 Then
                     .Item("51E").Total = .Item("51E").Cap2
-                ElseIf .Item("56C").Cap3 <> 0 Then
+                ElseIf .Item("51E").Cap3 <> 0 Then
                     .Item("51E").Total = .Item("51E").Cap3
                 End If
             End With
