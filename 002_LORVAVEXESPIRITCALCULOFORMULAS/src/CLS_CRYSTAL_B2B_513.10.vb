@@ -475,11 +475,9 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                         For Each concepto As CLS_CONCEPTO In mCONCEPTOS
                             Dim vConcepto As String
                             vConcepto = concepto.Clave.Trim & ","
-                            ' Each key is matched with a trailing comma, so the list must end
-                            ' every key with a comma, including the last one. The match is a
-                            ' substring test: a key that is the tail of a listed key, as 9 is of
-                            ' 49, also matches.
-                            If (InStr(gPARAMS02.ConceptosPrevisionSocial, vConcepto)) And (concepto.TipoConcepto.Trim = "P") Then
+                            ' The key and the list are both bounded by commas, so only a whole
+                            ' listed key matches, the last one included: 9 does not match 49.
+                            If (InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & vConcepto)) And (concepto.TipoConcepto.Trim = "P") Then
                                 ' Only perception-type concepts ("P") count. The amount is added
                                 ' onto the current Total of 49, which is not cleared here, so
                                 ' calling this twice in one run adds the amounts twice.
@@ -487,8 +485,8 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                             End If
 
                         Next
-                        ' EX49 mirrors the full 49 total.
-                        .Item("EX49").Total = .Item("49").Total
+                        ' EX49 is the 49 total, capped at the daily base times the payable days.
+                        .Item("EX49").Total = IIf(.Item("49").Total > vTotal, vTotal, .Item("49").Total)
                     End With
                 End With
             End With
