@@ -123,7 +123,7 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                 mDiaExtra = 0
 
                 'PORCENTAJES DEL IMSS
-                gRows = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                gRows = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                 If gRows.Length > 0 Then
                     gPROV_M_IMSS = gRows(0)
                     'DATOS
