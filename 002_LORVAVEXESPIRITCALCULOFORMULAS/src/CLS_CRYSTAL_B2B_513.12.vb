@@ -122,9 +122,9 @@ Partial Public Class CLS_CRYSTAL_B2B_513
             For Each mCONCEPTO In mCONCEPTOS
                 nClaveConcepto = (mCONCEPTO.Clave.Trim & ",")
                 ' InStr returns a position, and And with the Boolean tests turns any nonzero
-                ' position into true. The trailing comma means Conceptos2pSn lists keys each
-                ' followed by a comma.
-                If InStr(gPARAMS02.Conceptos2pSn, nClaveConcepto) _
+                ' position into true. The key and the list are both bounded by commas, so only
+                ' a whole listed key matches, the last one included.
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & nClaveConcepto) _
                         And (mCONCEPTO.TipoConcepto.Trim = "P") _
                         And (mCONCEPTO.Total <> 0) _
                                 And mCONCEPTO.Totaliza Then
@@ -135,7 +135,7 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                 End If
 
                 ' The IETU base takes the full Total of every listed concept, whatever its type.
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) <> 0 Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & nClaveConcepto) <> 0 Then
                     mCONCEPTOS.Item("BIETU").Total += (mCONCEPTO.Total)
                 End If
 
@@ -217,10 +217,9 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                     nCONC.Item("61").InsertIncidencia(mTRABAJADOR.Clave)
                 End If
                 If nCONC.Item("50").Cap1 <> 0 Then
-                    ' Cap1 is overwritten with Cap1 minus CHEQ and kept as a capture, so each
-                    ' further call for the same worker subtracts CHEQ again.
-                    nCONC.Item("50").Cap1 = nCONC.Item("50").Cap1 - nCONC.Item("CHEQ").Total
-                    nCONC.Item("50").Total = nCONC.Item("50").Cap1
+                    ' Cap1 is kept as captured and Total is Cap1 minus CHEQ, so each further call
+                    ' for the same worker gives the same result.
+                    nCONC.Item("50").Total = nCONC.Item("50").Cap1 - nCONC.Item("CHEQ").Total
                     nCONC.Item("50").Capturado = True
                     nCONC.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                 ElseIf nCONC.Item("50").Cap2 <> 0 Then
@@ -229,8 +228,8 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                     nCONC.Item("50").Total = nCONC.Item("50").Cap3
                 Else
                     ' 61 is settled above first because 50 is derived from it.
-                    nCONC.Item("50").Cap1 = nCONC.Item("61").Total - nCONC.Item("CHEQ").Total
-                    nCONC.Item("50").Total = nCONC.Item("50").Cap1
+                    nCONC.Item("50").Cap1 = nCONC.Item("61").Total
+                    nCONC.Item("50").Total = nCONC.Item("50").Cap1 - nCONC.Item("CHEQ").Total
                     nCONC.Item("50").Capturado = True
                     nCONC.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                 End If
