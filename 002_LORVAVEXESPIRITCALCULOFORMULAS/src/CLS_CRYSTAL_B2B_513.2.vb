@@ -139,6 +139,7 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                         ' a total: 16 * 100 - 1,200 = 400. Otherwise it stays zero.
                         If .Item("31").Total <> 0 Then
                             .Item("08A").Total = SUCC - .Item("31").Total
+                            If .Item("08A").Total < 0 Then .Item("08A").Total = 0
                         End If
                     End If
                     ' This item goes to PGR2, not PGR1, and is fully taxable.
@@ -232,7 +233,7 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                                 DD = SUB_HORAS_EXTRAS_DOBLES_P_(mTRABAJADOR, mPERIODO, Horas2.HorasExtraDobles, 0, nExentos, MontoX, .Item("10").Exento_UMA)
                                 .Item("10").Cap1 += Horas2.HorasExtraDobles
                                 .Item("10").Total += DD(0)
-                                MontoX = MontoX + DD(3)
+                                MontoX = MontoX + DD(1)
                                 Dim ConceptoRegaCalculoX = DD(1)
                                 ' Once the doubles' exempt part reaches the remaining cap, only
                                 ' the cap is exempt and nothing is left for the items after them.
@@ -349,7 +350,7 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                                         .Item("EX10").Total += DD2(1)
                                         .Item("10C").Exento += DD2(1)
                                         .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
-                                        MontoDobles3 = MontoDobles3 - DD1(1)
+                                        MontoDobles3 = MontoDobles3 - DD2(1)
                                         MontoDobles3 = IIf(MontoDobles3 <= 0, 0, MontoDobles3)
                                     Else
                                         If .Item("10C").Total <> 0 And ConceptoRegaCalculoExtraFij >= 0 Then
@@ -434,6 +435,7 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                         If AcumEx + Resultado(3) > ExentoHoras Then
                             Resultado(1) = ExentoHoras - AcumEx
                             If Resultado(1) < 0 Then Resultado(1) = 0
+                            Resultado(2) = Resultado(0) - Resultado(1)
                             Resultado(3) = ExentoHoras
                         Else
                             Resultado(3) = AcumEx + Resultado(3)
