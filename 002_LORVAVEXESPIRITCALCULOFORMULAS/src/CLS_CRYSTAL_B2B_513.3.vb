@@ -47,11 +47,12 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                 End If
 
                 ' Clamps against exemptions already taken this period (AcumEx). When the sum would
-                ' pass the cap, only the remaining room is exempt, floored at 0, and the
-                ' accumulated value is capped. Montos(2) is left as computed above.
+                ' pass the cap, only the remaining room is exempt, floored at 0, the rest is
+                ' taxable, and the accumulated value is capped.
                 If AcumEx + Montos(3) > EXE_DESCANSO Then
                     Montos(1) = EXE_DESCANSO - AcumEx
                     If Montos(1) < 0 Then Montos(1) = 0
+                    Montos(2) = Montos(0) - Montos(1)
                     Montos(3) = EXE_DESCANSO
                 Else
                     Montos(3) = AcumEx + Montos(3)
@@ -108,6 +109,7 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                 If AcumEx + Montos(3) > EXE_DESCANSO Then
                     Montos(1) = EXE_DESCANSO - AcumEx
                     If Montos(1) < 0 Then Montos(1) = 0
+                    Montos(2) = Montos(0) - Montos(1)
                     Montos(3) = EXE_DESCANSO
                 Else
                     Montos(3) = AcumEx + Montos(3)
@@ -172,7 +174,8 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                                 TxT = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
 
                                 If TxT > EXE_DIAS Then
-                                    .Item("10C").Exento = EXE_DIAS - TxT
+                                    .Item("10C").Exento = 0
+                                    .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
                                 End If
                             End If
                             ' EX10 and EXEN accumulate with +=, so running this twice in one
@@ -259,10 +262,10 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                                 If CompEjecutivaTR Then
                                     ' These exits happen before Exento and Gravado are set below,
                                     ' so only Total is reset.
-                                    If InStr(gPARAMS02.NoPagaFondoDepto, mTRABAJADOR.ClaveDepartamento.Trim) <> 0 Then
+                                    If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
                                         Exit Function
                                     End If
-                                    If InStr(gPARAMS02.NoPagaFondoPuesto, mTRABAJADOR.ClavePuesto.Trim) <> 0 Then
+                                    If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                                         Exit Function
                                     End If
                                     PGR1Dms = .Item("DVIG").Total + .Item("DVAC").Total + .Item("SEPD").Total
