@@ -456,10 +456,10 @@ Partial Public Class CLS_CRYSTAL_B2B_513 : Implements I_FORMULARIO
                                     Mensual = IIf(DiasTrabajados > 0, mANUALES("PGR1").AcumuladoMensual + mCONCEPTOS("PGR1").Total + mANUALES("PSGR").AcumuladoMensual + mCONCEPTOS("PSGR").Total, 0)
                                 Else
                                     ' In other periods, the month's income so far is divided by
-                                    ' this period's days and projected to gParams DiasProyecta.
+                                    ' the month's days so far and projected to gParams DiasProyecta.
                                     ' For example, 6000 over 15 days with 30.4 days projected
                                     ' gives 12160. No days worked gives zero.
-                                    Mensual = IIf(DiasTrabajados > 0, (mANUALES("PGR1").AcumuladoMensual + mCONCEPTOS("PGR1").Total + mANUALES("PSGR").AcumuladoMensual + mCONCEPTOS("PSGR").Total) / DiasTrabajados * DiasTrabajadosProyecta, 0)
+                                    Mensual = IIf(DiasTrabajados > 0 And DiasTrabajadosAcum > 0, (mANUALES("PGR1").AcumuladoMensual + mCONCEPTOS("PGR1").Total + mANUALES("PSGR").AcumuladoMensual + mCONCEPTOS("PSGR").Total) / DiasTrabajadosAcum * DiasTrabajadosProyecta, 0)
                                 End If
 
                                 ' A captured PGR1 (first nonzero of Cap1..Cap3) replaces both the
