@@ -148,9 +148,9 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                         Dim SueldoDiarioIntegrado_900 As Double
                         SueldoDiarioIntegrado_900 = lTRABAJADOR.SueldoIntegrado
                         ' The rates come from the newest dbPORCIMSS row whose FECHA is not later
-                        ' than now. If no row matches, every rate and cap stays zero, and "52"
-                        ' comes out zero.
-                        dr = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                        ' than the period's start. If no row matches, every rate and cap stays
+                        ' zero, and "52" comes out zero.
+                        dr = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                         If dr.Length > 0 Then
                             rw = dr(0)
                             ' A null column counts as zero rather than raising an error.
@@ -450,7 +450,7 @@ Partial Public Class CLS_CRYSTAL_B2B_513
 
             ' This is the same extra-day rule as the IMSS one, except that it has no operacion
             ' check.
-            If Dias_Mes = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin = True And lTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza = True Then
+            If DateTime.DaysInMonth(lPERIODO.FechaInicial.Year, lPERIODO.FechaInicial.Month) = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin = True And lTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza = True Then
                 SumarDiasPrimaDominical = 1
             End If
 
