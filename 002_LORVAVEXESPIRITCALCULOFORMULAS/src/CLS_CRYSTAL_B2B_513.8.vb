@@ -76,10 +76,13 @@ Partial Public Class CLS_CRYSTAL_B2B_513 : Implements I_FORMULARIO
                                         ' month end the period charges only what the month still
                                         ' lacks. Example: 34.5 accumulated gives 69 - 34.5 = 34.5,
                                         ' and 0 accumulated gives the full 69. If the month has
-                                        ' already reached 69, the period falls to the Else and
-                                        ' takes 34.5.
-                                        If mPERIODO.IsMesFin And mANUALES.Item("58A").AcumuladoMensual < 69.0 Then
-                                            mCONCEPTOS.Item("58A").Total = 69 - mANUALES.Item("58A").AcumuladoMensual
+                                        ' already reached 69, the period charges 0.
+                                        If mPERIODO.IsMesFin Then
+                                            If mANUALES.Item("58A").AcumuladoMensual < 69.0 Then
+                                                mCONCEPTOS.Item("58A").Total = 69 - mANUALES.Item("58A").AcumuladoMensual
+                                            Else
+                                                mCONCEPTOS.Item("58A").Total = 0
+                                            End If
                                         Else
                                             mCONCEPTOS.Item("58A").Total = 34.5
                                         End If
@@ -110,8 +113,12 @@ Partial Public Class CLS_CRYSTAL_B2B_513 : Implements I_FORMULARIO
                                     Else
                                         ' This follows the same month-end rule as 58A, with a
                                         ' monthly target of 5 and 2.5 per period.
-                                        If mPERIODO.IsMesFin And mANUALES.Item("58B").AcumuladoMensual < 5.0 Then
-                                            mCONCEPTOS.Item("58B").Total = 5 - mANUALES.Item("58B").AcumuladoMensual
+                                        If mPERIODO.IsMesFin Then
+                                            If mANUALES.Item("58B").AcumuladoMensual < 5.0 Then
+                                                mCONCEPTOS.Item("58B").Total = 5 - mANUALES.Item("58B").AcumuladoMensual
+                                            Else
+                                                mCONCEPTOS.Item("58B").Total = 0
+                                            End If
                                         Else
                                             mCONCEPTOS.Item("58B").Total = 2.5
                                         End If
