@@ -437,7 +437,7 @@ Partial Public Class CLS_CRYSTAL_B2B_513
                     If .Cap1<>0 Then
                         ' The day count goes to DIASC, which the uncaptured path reads back.
                         mCONCEPTOS.Item("DIASC").Total = .Cap1               
-                        .Total = (.Cap1) * mTRABAJADOR.SueldoDiario * -1
+                        .Total = (.Cap1) * mTRABAJADOR.SueldoDiario
                     ElseIf .Cap2<>0 Then
                         .Total = .Cap2
                     ElseIf .Cap3<>0 Then
