@@ -183,16 +183,15 @@ Public Class CLS_CRYSTAL_B2B_513_fin
                             .Item("19").Gravado = .Item("19").Total - .Item("19").Exento
                         End If
                     ElseIf .Item("19").Cap1 <> 0 Then
-                        ' InStr tests substring containment, so a code listed anywhere inside the
-                        ' parameter text excludes the worker. Leaving early clears Capturado and
-                        ' leaves Total untouched.
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalTT, TRABAJADOR.TipoTrabajador.Trim) <> 0 Then
+                        ' Only a whole listed code excludes the worker; a blank code never does.
+                        ' Leaving early clears Capturado and leaves Total untouched.
+                        If TRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & TRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then
                             .Item("19").Capturado = 0 : Exit Function
                         Else
-                            If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, TRABAJADOR.ClaveDepartamento.Trim) <> 0 Then
+                            If TRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & TRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
                                 .Item("19").Capturado = 0 : Exit Function
                             Else
-                                If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, TRABAJADOR.ClavePuesto.Trim) <> 0 Then
+                                If TRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & TRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                                     .Item("19").Capturado = 0 : Exit Function
                                 Else
                                     ' Workers who rest on Sunday get no premium.
@@ -289,9 +288,8 @@ Public Class CLS_CRYSTAL_B2B_513_fin
 
                         Dim AniosTrabajados As Integer
                         AniosTrabajados = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        ' Assigning the quotient to an Integer rounds to the nearest whole number
-                        ' with ties to even, so 548 days gives 2 years.
-                        AniosTrabajados = AniosTrabajados / 365
+                        ' Integer division drops the fraction, so 548 days gives 1 year.
+                        AniosTrabajados = AniosTrabajados \ 365
                         AniosTrabajados = Convert.ToInt32(Decimal.Truncate(AniosTrabajados))
                         ' The years never drop below 1, so the factor lookup always gets a
                         ' positive seniority.
@@ -342,7 +340,7 @@ Public Class CLS_CRYSTAL_B2B_513_fin
                 Dim FINIQUITO As CLS_FINIQUITO = mFINIQUITO
 
                 Dim r() As DataRow
-                Dim Saldo_Vacaciones As Integer = 0
+                Dim Saldo_Vacaciones As Double = 0
                 Dim Prestcion_Vacaciones As Integer = 0
                 Dim Duracion_Vacaciones As Integer = 0
 
@@ -355,9 +353,8 @@ Public Class CLS_CRYSTAL_B2B_513_fin
                         ' Only the first matching row is read.
                         r = gdtVACACIONESSALDOS.Select("CLAVE_TRABAJADOR = '" & Replace(FINIQUITO.ClaveTrabajador, "'", "''") & "'")
                         If r.Length > 0 Then
-                            ' The balance is held as an Integer, so fractional days round to the
-                            ' nearest whole day.
-                            Saldo_Vacaciones = r(0)("SALDO")
+                            ' CInt rounds the stored balance to the nearest whole day.
+                            Saldo_Vacaciones = CInt(r(0)("SALDO"))
                             Prestcion_Vacaciones = r(0)("PRESTACION")
                             Duracion_Vacaciones = r(0)("DURACION")
                             CONCEPTOS.Item("20B").Cap1 = Saldo_Vacaciones
@@ -423,9 +420,8 @@ Public Class CLS_CRYSTAL_B2B_513_fin
                     ' CALCULAR AGUINALDO PROPORCIONAL
                     ' ===================================================
                     If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
-                        ' Both day and month are 01, so the string parses the same under any date
-                        ' order. The year comes from the system clock, not the termination date.
-                        Dim Fecha As Date = "01/01/" & Date.Now.Year.ToString
+                        ' The count starts on 1 January of the termination year.
+                        Dim Fecha As Date = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                         Dim TotalDias As Integer
                         Dim DiasAguinaldo As Double, DiascA As Integer = 0, DiascSinSueldo As Integer = 0
                         Dim MontoAguinaldo As Double
@@ -461,7 +457,7 @@ Public Class CLS_CRYSTAL_B2B_513_fin
                     ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                         Dim AniosTrabajados As Integer
                         AniosTrabajados = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        AniosTrabajados = AniosTrabajados / 365
+                        AniosTrabajados = AniosTrabajados \ 365
                         AniosTrabajados = Convert.ToInt32(Decimal.Truncate(AniosTrabajados))
                         AniosTrabajados = IIf(AniosTrabajados <= 0, 1, AniosTrabajados)
 
@@ -529,10 +525,10 @@ Public Class CLS_CRYSTAL_B2B_513_fin
                         concepto.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         concepto.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        concepto.Cap1 = mFINIQUITO.AntiguedadMeses * 30
+                        concepto.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
                         ' Months count as 30 days. Example: 3 months is 90 days, which at 400 is
                         ' 36,000.
-                        concepto.Total = ((mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario)
+                        concepto.Total = ((mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario)
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         concepto.Cap1 = mFINIQUITO.IndeminizacionDias
                         concepto.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -546,8 +542,8 @@ Public Class CLS_CRYSTAL_B2B_513_fin
                         concepto.Cap1 = mFINIQUITO.AntiguedadMonto / concepto.Cap3
                         concepto.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        concepto.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        concepto.Total = ((mFINIQUITO.AntiguedadMeses * 30) * concepto.Cap3)
+                        concepto.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        concepto.Total = ((mFINIQUITO.IndemnizacionMeses * 30) * concepto.Cap3)
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         concepto.Cap1 = mFINIQUITO.IndeminizacionDias
                         concepto.Total = mFINIQUITO.IndeminizacionDias * concepto.Cap3
@@ -957,7 +953,7 @@ Public Class CLS_CRYSTAL_B2B_513_fin
                         .Total = 0
                     End If
                 Else
-                    If mSALDOS("49Y") IsNot Nothing Then
+                    If mSALDOS("64") IsNot Nothing Then
                         ' Captured values take precedence in Cap1, Cap2, Cap3 order.
                         .Total = mSALDOS("64").Saldo
                     End If
@@ -1043,7 +1039,7 @@ Public Class CLS_CRYSTAL_B2B_513_fin
                     If mSALDOS("54") IsNot Nothing Then
                         ' Both balances, plus twice the period contribution, minus what was
                         ' already returned this year. Example: 5000 + 5000 + 2 * 300 - 0 = 10,600.
-                        .Total = (mSALDOS("54").Saldo + mSALDOS("54A").Saldo + CONCEPTOS.Item("42").Total * 2) - mMonto_Anual_Dev
+                        .Total = (mSALDOS("54").Saldo + If(mSALDOS("54A") IsNot Nothing, mSALDOS("54A").Saldo, 0) + CONCEPTOS.Item("42").Total * 2) - mMonto_Anual_Dev
                     End If
                 End If
             End With
