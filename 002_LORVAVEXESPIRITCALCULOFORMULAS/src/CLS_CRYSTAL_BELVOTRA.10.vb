@@ -478,15 +478,14 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA : Implements I_FORMULARIO
             ' Decimal.Truncate drops the fraction toward zero. Example: 1234.99 becomes 1234.
             DOBLE_SALARIO_MIN = Convert.ToDouble(Decimal.Truncate(CDec(DOBLE_SALARIO_MIN)))
             For Each tmpce In mCONCEPTOS
-                ' The trailing comma lets a key match only when it is followed by a comma in
-                ' ConceptosPrevisionSocial. The last key in that list needs its own trailing comma
-                ' to be found. The match is a plain substring search, so key "9" is also found
-                ' inside "49,".
-                LCON = tmpce.Clave.Trim & ","
+                ' The key is wrapped in commas and searched in the comma-wrapped list without
+                ' spaces, so only a whole key matches, the last one included. Key "9" is not
+                ' found inside "49,".
+                LCON = "," & tmpce.Clave.Trim & ","
                 ' Under Option Strict Off, InStr's position is combined with the Boolean by
                 ' bitwise And, and True acts as -1. Example: position 5 And True gives 5, which is
                 ' nonzero and so true. A missing key gives 0, which is false.
-                If (InStr(gPARAMS02.ConceptosPrevisionSocial, LCON) And tmpce.TipoConcepto.Trim = "P") Then
+                If (InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", LCON) And tmpce.TipoConcepto.Trim = "P") Then
                     With COLCON("49")
                         ' The concept's total is added to what 49 already holds. Running this
                         ' twice in one calculation counts each concept twice.
