@@ -141,7 +141,7 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
                             ' Both ends are inclusive. Dates use the MM/dd/yyyy form that
                             ' DataTable filter #...# literals expect, whatever the machine's
                             ' culture.
-                            Dim Filter As String = "(fecha_ausentismo>=#" & Format(.FechaInicial, "MM/dd/yyyy") & "#) AND (fecha_ausentismo<=#" & Format(.FechaFinal, "MM/dd/yyyy") & "#) AND (tipo_ausentismo IN ('PE'))"
+                            Dim Filter As String = "(fecha_ausentismo>=#" & Format(.FechaInicial, "MM\/dd\/yyyy") & "#) AND (fecha_ausentismo<=#" & Format(.FechaFinal, "MM\/dd\/yyyy") & "#) AND (tipo_ausentismo IN ('PE'))"
                             Dim rows() As DataRow
                             rows = ausentismos.Select(Filter)
                             ' This counts matching records, not distinct dates, so two PE records
@@ -358,9 +358,9 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
         Dim gAntiguedad As Integer
         Try
             With mCONCEPTOS
-                ' DateDiff by year counts calendar-year changes, not completed years. Someone
-                ' hired in December whose period ends the next January gets 1 + 1 = 2.
-                gAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Seniority counts completed years. Someone hired in December whose period
+                ' ends the next January gets 0 + 1 = 1.
+                gAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim gDiasAguinaldo As Integer = 0
                 Dim gProvAguinaldo As Double = 0
 
@@ -401,7 +401,7 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
                             gCorrecionDias = 1
                         End If
 
-                        gAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                        gAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                         Dim rows() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & gAntiguedad & "'")
 
@@ -439,7 +439,7 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
                             gCorrecionDias = 1
                         End If
 
-                        gAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                        gAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                         Dim rows() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & gAntiguedad & "'")
                         If rows.Length > 0 Then
                             gDiasVacaciones = rows(0)("dias_vacaciones")
@@ -465,7 +465,7 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
         Try
             With mCONCEPTOS
 
-                gAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                gAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim rows() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & gAntiguedad & "'")
                 If rows.Length > 0 Then
                     gDiasVacaciones = rows(0)("dias_vacaciones")
