@@ -247,10 +247,9 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
 
             For Each mCONCEPTO In mCONCEPTOS
                 mClaveConcepto = mCONCEPTO.Clave.Trim() & ","
-                ' The key gets a trailing comma before being searched in the list, so each key in
-                ' Conceptos2pSn must be followed by a comma. A nonzero InStr position counts as a
-                ' match.
-                If InStr(gPARAMS02.Conceptos2pSn, mClaveConcepto) And _
+                ' The key, wrapped in commas, is searched in the comma-wrapped list without
+                ' spaces, so only a whole key matches, the last one included.
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & mClaveConcepto) > 0 And _
                     mCONCEPTO.TipoConcepto.Trim() = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
                     ' The rate is used as a plain multiplier, unlike FactorSubcidio, which is
                     ' divided by 100.
@@ -258,9 +257,9 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
                     mCONCEPTOS.Item("B2%N").Total += mCONCEPTO.Total
                 End If
 
-                ' This is a substring match without the comma delimiter, and it ignores type and
+                ' The key is matched as a whole comma-delimited entry, and it ignores type and
                 ' Totaliza.
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim()) Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim() & ",") > 0 Then
                     mCONCEPTOS.Item("BIETU").Total += mCONCEPTO.Total
                 End If
             Next
@@ -301,16 +300,19 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
 
                 Dim mTotalNomina As Double = .Item("50").Total
 
-                ' If only Cap2 is set, neither branch below assigns 01A.Total and mTotal61 stays
-                ' 0. Then an uncaptured 61 becomes minus 65A.
+                ' Cap1 takes precedence over Cap2, and Cap2 over Cap3, when setting 01A.Total and
+                ' mTotal61.
                 If .Item("01A").Cap1 <> 0 Or .Item("01A").Cap2 <> 0 Or _
                    .Item("01A").Cap3 <> 0 Then
 
                     If .Item("01A").Cap1 <> 0 Then
-                        ' Only Cap1 is multiplied by the exchange rate; Cap3 is taken as an amount
-                        ' already converted. For example, Cap1 100 with TipoCambio 20 gives 2000,
+                        ' Only Cap1 is multiplied by the exchange rate; Cap2 or Cap3 is taken as an
+                        ' amount already converted. For example, Cap1 100 with TipoCambio 20 gives 2000,
                         ' and mTotal61 is 1000.
                         .Item("01A").Total = .Item("01A").Cap1 * gPARAMS02.TipoCambio
+                        mTotal61 = .Item("01A").Total / 2
+                    ElseIf .Item("01A").Cap2 <> 0 Then
+                        .Item("01A").Total = .Item("01A").Cap2
                         mTotal61 = .Item("01A").Total / 2
                     ElseIf .Item("01A").Cap3 <> 0 Then
                         .Item("01A").Total = .Item("01A").Cap3
@@ -333,11 +335,10 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
                     End If
 
                     If .Item("50").Cap1 <> 0 Then
-                        ' The captured amount is reduced in place and saved back as an incidence,
-                        ' so the carried-forward Cap1 already excludes CHEQ. CHEQ must be computed
-                        ' before this runs.
-                        .Item("50").Cap1 -= .Item("CHEQ").Total
-                        .Item("50").Total = .Item("50").Cap1
+                        ' Cap1 holds the amount before CHEQ (the default below stores 61 there)
+                        ' and the total is Cap1 minus CHEQ, so a rerun subtracts CHEQ once. CHEQ
+                        ' must be computed before this runs.
+                        .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                         .Item("50").Capturado = True
                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                     ElseIf .Item("50").Cap2 <> 0 Then
@@ -345,9 +346,9 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
                     ElseIf .Item("50").Cap3 <> 0 Then
                         .Item("50").Total = .Item("50").Cap3
                     Else
-                        ' For example, 61 at 1000 and CHEQ at 300 store 700 in 50.
-                        .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                        .Item("50").Total = .Item("50").Cap1
+                        ' For example, 61 at 1000 and CHEQ at 300 give 50 as 700.
+                        .Item("50").Cap1 = .Item("61").Total
+                        .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                         .Item("50").Capturado = True
                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                     End If
@@ -493,8 +494,8 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
         Else
             mFechaCompleta = mDia & "/" & mMes & "/" & Date.Now.Year.ToString
         End If
-        ' The string is parsed with the current culture, so this assumes a day-first date format.
-        mUltimoAniversario = Convert.ToDateTime(mFechaCompleta)
+        ' The string is parsed as day/month/year whatever the current culture.
+        mUltimoAniversario = DateTime.ParseExact(mFechaCompleta, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
         Dias = DateDiff(DateInterval.Day, mUltimoAniversario, Date.Now)
 
@@ -510,7 +511,7 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
             Else
                 mFechaCompleta = mDia & "/" & mMes & "/" & (Date.Now.Year - 1)
             End If
-            Return Convert.ToDateTime(mFechaCompleta)
+            Return DateTime.ParseExact(mFechaCompleta, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
     End Function
 
