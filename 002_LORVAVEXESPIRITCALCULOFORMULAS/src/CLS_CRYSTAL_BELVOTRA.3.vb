@@ -41,6 +41,11 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
                     mCONCEPTONOM("21").Total = 0
                 End If
 
+                If Not mCONCEPTOSANU Is Nothing AndAlso Not mPER.IsAnioInicio Then
+                    mSALARIO = mSALARIO - mCONCEPTOSANU("EX21").AcumuladoAnual
+                    If mSALARIO < 0 Then mSALARIO = 0
+                End If
+
                 ' A zero total leaves EX21, Exento and Gravado with whatever values they
                 ' already held.
                 If mCONCEPTONOM("21").Total <> 0 Then
@@ -196,8 +201,8 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
 
                 Else
 
-                    mCONCEPTONOM("EX21").Total = mSALARIO
-                    mCONCEPTONOM("21").Exento = mSALARIO
+                    mCONCEPTONOM("EX21").Total = Math.Max(0, Math.Min(mSALARIO, mCONCEPTONOM("21").Total))
+                    mCONCEPTONOM("21").Exento = mCONCEPTONOM("EX21").Total
                     mCONCEPTONOM("21").Gravado = mCONCEPTONOM("21").Total - mCONCEPTONOM("21").Exento
                 End If
             End If
@@ -289,8 +294,8 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
                         mCONCEPTONOM("21").Cap3 = mCONCEPTONOM("21").Total / 365 'AÑO
 
                         ' fecha de corte
-                        Dim fechacorte As Long = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(fechaalta.Day.ToString & "/" & fechaalta.Month.ToString & "/" & Date.Now.Year))
-                        veces_gratif = (fechacorte And (mPER.FechaFinal >= CDate(fechaalta.Day.ToString & "/" & fechaalta.Month.ToString & "/" & Date.Now.Year)))
+                        Dim fechacorte As Long = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(fechaalta.Day.ToString & "/" & fechaalta.Month.ToString & "/" & mPER.Ejercicio.ToString.Trim))
+                        veces_gratif = (fechacorte And (mPER.FechaFinal >= CDate(fechaalta.Day.ToString & "/" & fechaalta.Month.ToString & "/" & mPER.Ejercicio.ToString.Trim)))
                         mCONCEPTONOM("21").Total = (mCONCEPTONOM("21").Cap3 * veces_gratif)
                     End If
 
@@ -332,13 +337,12 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
                     Else
                         If mSALARIO > mCONCEPTONOM("21").Total And (mCONCEPTONOM("21").Total > 0) Then
 
-                            mCONCEPTONOM("EX21").Total = mSALARIO
-                            mCONCEPTONOM("PGR1").Total += mCONCEPTONOM("21").Total - mSALARIO
-                            mCONCEPTONOM("21").Exento = mSALARIO
-                            mCONCEPTONOM("21").Gravado = mCONCEPTONOM("21").Total - mCONCEPTONOM("21").Exento
-                        Else
                             mCONCEPTONOM("EX21").Total = mCONCEPTONOM("21").Total
                             mCONCEPTONOM("21").Exento = mCONCEPTONOM("21").Total
+                            mCONCEPTONOM("21").Gravado = mCONCEPTONOM("21").Total - mCONCEPTONOM("21").Exento
+                        Else
+                            mCONCEPTONOM("EX21").Total = Math.Max(0, Math.Min(mSALARIO, mCONCEPTONOM("21").Total))
+                            mCONCEPTONOM("21").Exento = mCONCEPTONOM("EX21").Total
                             mCONCEPTONOM("21").Gravado = mCONCEPTONOM("21").Total - mCONCEPTONOM("21").Exento
                         End If
                     End If
@@ -428,8 +432,8 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
 
                 Else
 
-                    mCONCEPTONOM("EX21").Total = mSALARIO
-                    mCONCEPTONOM("21").Exento = mSALARIO
+                    mCONCEPTONOM("EX21").Total = Math.Max(0, Math.Min(mSALARIO, mCONCEPTONOM("21").Total))
+                    mCONCEPTONOM("21").Exento = mCONCEPTONOM("EX21").Total
                     mCONCEPTONOM("21").Gravado = mCONCEPTONOM("21").Total - mCONCEPTONOM("21").Exento
                 End If
             End If
