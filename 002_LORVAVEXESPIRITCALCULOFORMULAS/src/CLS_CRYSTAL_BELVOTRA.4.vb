@@ -197,9 +197,9 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
 
                 'DETERMINACION DE LOS MONTOS EXENTOS DE ISR
                 Dim lSalMinDf As Double = gPARAMS02.SalarioMinimoZona
-                ' This exemption is a flat 30 zone minimum wages. Earlier EX30 amounts for the
-                ' year are not subtracted, and nothing is added to a gross total here.
-                Dim lExentoISR As Double = lSalMinDf * 30
+                ' This exemption is 30 zone minimum wages less the EX30 amounts already exempted
+                ' this year. Nothing is added to a gross total here.
+                Dim lExentoISR As Double = Max(lSalMinDf * 30 - mANUALES.Item("EX30").AcumuladoAnual, 0)
 
                 Dim lDiasMes As Integer = DateTime.DaysInMonth(Year(mPERIODO_.FechaInicial), Month(mPERIODO_.FechaInicial))
 
@@ -230,11 +230,10 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
                         lDiasBono = 1
                     End If
 
-                    ' DateDiff by year counts calendar-year boundaries crossed, not full years
-                    ' served. Hired in December with a period ending the next January gives 1, so
-                    ' lAntiguedad is 2. The +1 makes the first year 1, to match the antiguedad
-                    ' column.
-                    Dim lAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    ' Seniority counts completed years. Hired in December with a period ending the
+                    ' next January gives 0, so lAntiguedad is 1. The +1 makes the first year 1, to
+                    ' match the antiguedad column.
+                    Dim lAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
 
                     Dim lDias As DataRow() = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & lAntiguedad & "'")
