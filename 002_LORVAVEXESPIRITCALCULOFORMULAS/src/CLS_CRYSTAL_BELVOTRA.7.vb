@@ -23,8 +23,8 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
 
             DNOM = colCpto.Item("DNOM").Total + colCpto.Item("DPEND").Total
             ' Projects the period's taxable income to a month. Example: PGR1 = 1500 over DNOM = 15
-            ' gives 1500 / 15 * 30.4166 = 3041.66. With DNOM = 0 the Double division does not
-            ' throw; it gives Infinity or NaN.
+            ' gives 1500 / 15 * 30.4166 = 3041.66. With DNOM = 0 the division gives Infinity or
+            ' NaN, so D is set to 0 after the captures below.
             D = colCpto.Item("PGR1").Total / DNOM * DNOMISRSUBS
 
 
@@ -37,6 +37,7 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
             ElseIf colCpto.Item("PGR1").Cap3 <> 0 Then
                 colCpto.Item("PGR1").Total = colCpto.Item("PGR1").Cap3 : D = colCpto.Item("PGR1").Total / DNOM * DNOMISRSUBS
             End If
+            If DNOM = 0 Then D = 0
 
 
             Dim TablaFactorExce As CLS_TABLAS_IMPUESTOS
@@ -495,7 +496,7 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
                             mSALDO_DIFERENCIA = mACUMULADO.Saldo - mACUMULADO.Descuento
                             With mCONCEPTOS.Item("51C")
                                 .Total += IIf(mSALDO_DIFERENCIA > 0, mACUMULADO.Descuento, mACUMULADO.Saldo)
-                                mCONCEPTOS.Item("51C").Saldo = IIf(mSALDO_DIFERENCIA > 0, mSALDO_DIFERENCIA, 0)
+                                mCONCEPTOS.Item("51C").Saldo += IIf(mSALDO_DIFERENCIA > 0, mSALDO_DIFERENCIA, 0)
                             End With
                         End If
                     Next
