@@ -169,11 +169,12 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
                         nSal_Minimo = gPARAMS02.SalarioMinimoZona
                         ' The ceiling is 16 minimum wages, and 08A makes up the difference to
                         ' it from concept 31, which must already be computed. Minimum 100
-                        ' gives 1600, and a 31 of 1200 gives 400. Nothing floors the result,
-                        ' so a 31 above 1600 makes 08A negative; a zero 31 leaves 08A at 0.
+                        ' gives 1600, and a 31 of 1200 gives 400. A 31 above 1600 leaves 08A
+                        ' at 0; a zero 31 leaves 08A at 0.
                         nSueldoMaximo = nSal_Minimo * 16
 
                         If .Item("31").Total <> 0 Then .Item("08A").Total = nSueldoMaximo - .Item("31").Total
+                        If .Item("08A").Total < 0 Then .Item("08A").Total = 0
 
                     End If
 
