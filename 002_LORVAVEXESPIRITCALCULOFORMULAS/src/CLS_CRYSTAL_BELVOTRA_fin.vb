@@ -255,13 +255,11 @@ Public Class CLS_CRYSTAL_BELVOTRA_fin
 
                     ElseIf .Item("19").Cap1 <> 0 Then
 
-                        ' InStr returns a position, and any nonzero position exits. Matching
-                        ' is by substring, so a short key also matches inside a longer entry
-                        ' in the exclusion list. These early exits skip the EXEN update at the
-                        ' end as well.
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalTT, mTRAB.TipoTrabajador.Trim) Then Exit Function
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, mTRAB.ClaveDepartamento.Trim) Then Exit Function
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, mTRAB.ClavePuesto.Trim) Then Exit Function
+                        ' Only a whole key of the exclusion list exits; a blank key never
+                        ' does. These early exits skip the EXEN update at the end as well.
+                        If mTRAB.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTRAB.TipoTrabajador.Trim & ",") <> 0 Then Exit Function
+                        If mTRAB.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTRAB.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                        If mTRAB.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTRAB.ClavePuesto.Trim & ",") <> 0 Then Exit Function
 
 
                         ' A worker whose rest day is Sunday gets no premium. The method exits
@@ -399,7 +397,7 @@ Public Class CLS_CRYSTAL_BELVOTRA_fin
 
                         'factores a FONACOTA
                         intDiasPend = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        intDiasPend = intDiasPend / 365
+                        intDiasPend = intDiasPend \ 365
                         intDiasPend = Convert.ToInt32(Decimal.Truncate(intDiasPend))
 
                         intDiasPend = IIf(intDiasPend <= 0, 1, intDiasPend)
@@ -538,10 +536,8 @@ Public Class CLS_CRYSTAL_BELVOTRA_fin
                 Else
                     If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
                         Dim mFchAuxiliar As DateTime
-                        ' The day and month are both 01, so the string parses to 1 January
-                        ' whether the culture puts the day or the month first. The year comes
-                        ' from the machine clock, not from FechaBaja.
-                        mFchAuxiliar = "01/01/" & Now.Year.ToString
+                        ' The count starts on 1 January of the leaving year.
+                        mFchAuxiliar = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                         ' Workers hired during the year count from their hire date instead of
                         ' 1 January.
                         If mFINIQUITO.FechaIngreso >= mFchAuxiliar Then mFchAuxiliar = mFINIQUITO.FechaIngreso
@@ -586,7 +582,7 @@ Public Class CLS_CRYSTAL_BELVOTRA_fin
                         .Item("30").Total = mAguinaldo
                     ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                         intDiasPend = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        intDiasPend = intDiasPend / 365
+                        intDiasPend = intDiasPend \ 365
                         intDiasPend = Convert.ToInt32(Decimal.Truncate(intDiasPend))
 
                         intDiasPend = IIf(intDiasPend <= 0, 1, intDiasPend)
@@ -678,8 +674,8 @@ Public Class CLS_CRYSTAL_BELVOTRA_fin
                         .Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         .Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then 'meses
-                        .Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                        .Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                        .Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                        .Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then 'dias
                         .Cap1 = mFINIQUITO.IndeminizacionDias
                         .Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -695,8 +691,8 @@ Public Class CLS_CRYSTAL_BELVOTRA_fin
                         .Cap1 = mFINIQUITO.AntiguedadMonto / .Cap3
                         .Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then 'meses
-                        .Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                        .Total = (mFINIQUITO.AntiguedadMeses * 30) * .Cap3
+                        .Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                        .Total = (mFINIQUITO.IndemnizacionMeses * 30) * .Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then 'dias
                         .Cap1 = mFINIQUITO.IndeminizacionDias
                         .Total = mFINIQUITO.IndeminizacionDias * .Cap3
@@ -1184,7 +1180,7 @@ Public Class CLS_CRYSTAL_BELVOTRA_fin
                         mFON_AHO.Total = 0
                     End If
                     mFON_AHO.Exento = mFON_AHO.Total
-                    .Item("EX44").Total = mFON_AHO.Exento
+                    .Item("EX44").Total += mFON_AHO.Exento
                 Else
                     If mSALDOS("54A") IsNot Nothing Then
                         mFON_AHO.Total = mSALDOS("54A").Saldo
@@ -1330,17 +1326,17 @@ Public Class CLS_CRYSTAL_BELVOTRA_fin
                 End If
 
                 'EXENTO..............
-                MontoMax = IIf((mCptos("45").Total + mANUALES("45").AcumuladoMensual) <= vales_max, mCptos("45").Total, vales_max)
+                MontoMax = IIf((mCptos("45").Total + mANUALES("45").AcumuladoMensual) <= vales_max, mCptos("45").Total, Math.Max(vales_max - mANUALES("45").AcumuladoMensual, 0))
                 'EXENTO..............
                 mCptos("EX49").Total = MontoMax
                 ' Exempt is 45.Total while it plus the vouchers already given this month fits
-                ' under the limit. Otherwise the exempt part is the whole limit. Example: a
-                ' limit of 1500, 1200 already given and 600 now give an exempt 1500, and
-                ' 45.Total − 1500 goes to PGR1.
+                ' under the limit. Otherwise the exempt part is what is left of the limit after
+                ' this month's earlier vouchers. Example: a limit of 1500, 1200 already given
+                ' and 600 now give an exempt 300, and 45.Total − 300 goes to PGR1.
                 mCptos("EXEN").Total += mCptos("EX49").Total
                 mCptos("PGR1").Total += mCptos("45").Total - mCptos("EX49").Total
-                mCptos("49").Exento = MontoMax
-                mCptos("49").Gravado = mCptos("49").Total - mCptos("49").Exento
+                mCptos("45").Exento = MontoMax
+                mCptos("45").Gravado = mCptos("45").Total - mCptos("45").Exento
 
                 '--------------------------------------------------
 
@@ -1468,7 +1464,7 @@ Public Class CLS_CRYSTAL_BELVOTRA_fin
                     End If
 
                 Else
-                    If mSALDOS("49Y") IsNot Nothing Then
+                    If mSALDOS("64") IsNot Nothing Then
                         mCAJ_AHO.Total = mSALDOS("64").Saldo
                     End If
 
@@ -2237,8 +2233,8 @@ Public Class CLS_CRYSTAL_BELVOTRA_fin
                 ANO = ANO - 1
             End If
 
-            FchD = CDate("23/" & MESD & "/" & ANO)
-            FchH = CDate("22/" & mPERI.FechaCorteFinal.Month.ToString & "/" & mPERI.FechaCorteFinal.Year.ToString)
+            FchD = New DateTime(ANO, MESD, 23)
+            FchH = New DateTime(mPERI.FechaCorteFinal.Year, mPERI.FechaCorteFinal.Month, 22)
 
             dtDiasTot = mTRAB.GetAusentismos
             If Not (dtDiasTot Is Nothing) Then
