@@ -285,6 +285,8 @@ Partial Public Class CLS_CRYSTAL_CIS
                         ' was already deducted, 34.5 is charged. Other periods charge half, 34.5.
                         If vcDAT.IsMesFin And vcl.Item("58A").AcumuladoMensual < 69 Then
                             vc.Item("58A").Total = 69 - vcl.Item("58A").AcumuladoMensual
+                        ElseIf vcDAT.IsMesFin Then
+                            vc.Item("58A").Total = 0
                         Else
                             vc.Item("58A").Total = 69 / 2
                         End If
@@ -314,6 +316,8 @@ Partial Public Class CLS_CRYSTAL_CIS
                         ' remainder up to 5, and other periods charge 2.5.
                         If vcDAT.IsMesFin And vcl.Item("58B").AcumuladoMensual < 5 Then
                             vc.Item("58B").Total = 5 - vcl.Item("58B").AcumuladoMensual
+                        ElseIf vcDAT.IsMesFin Then
+                            vc.Item("58B").Total = 0
                         Else
                             vc.Item("58B").Total = 5 / 2
                         End If
