@@ -285,12 +285,11 @@ Partial Public Class CLS_CRYSTAL_CIS
             dDiasVac = Decimal.Truncate(dDiasVac)
 
             For Each cConcepto1 In mCONCEPTOS
-                vValorInsert = cConcepto1.Clave.Trim & ","
+                vValorInsert = "," & cConcepto1.Clave.Trim & ","
 
-                ' InStr returns a position, and And with True keeps it nonzero, so this is a
-                ' substring test. Every key in ConceptosPrevisionSocial must be followed by a
-                ' comma, including the last one. Only perception concepts (type P) are added.
-                If (InStr(gPARAMS02.ConceptosPrevisionSocial, vValorInsert) And (cConcepto1.TipoConcepto.Trim = "P")) Then
+                ' The list is wrapped in commas and loses its blanks, so a key matches only as a
+                ' whole entry, the last one included. Only perception concepts (type P) are added.
+                If (InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", vValorInsert) And (cConcepto1.TipoConcepto.Trim = "P")) Then
                     ' This adds onto whatever 49 already holds; it is never reset here.
                     mC.Item("49").Total += cConcepto1.Total
                 End If
@@ -538,9 +537,9 @@ Partial Public Class CLS_CRYSTAL_CIS
             Dim pTRAB As DataRow
             Dim rqy As DataRow()
 
-            ' This takes the most recent rate row dated on or before now. With no row, every rate
-            ' stays 0 and all contributions come out 0.
-            rqy = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' This takes the most recent rate row dated on or before the period's start. With no
+            ' row, every rate stays 0 and all contributions come out 0.
+            rqy = dbPORCIMSS.Select("FECHA<=#" & mP.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
             If rqy.Length > 0 Then
                 pTRAB = rqy(0)
