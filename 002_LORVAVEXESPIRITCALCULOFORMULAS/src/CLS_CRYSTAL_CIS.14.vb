@@ -103,11 +103,9 @@ Partial Public Class CLS_CRYSTAL_CIS
                                 mCONCEPTOS("61").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
                             If mCONCEPTOS("50").Cap1 <> 0 Then
-                                ' Cap1 is overwritten with the amount after CHEQ is
-                                ' subtracted, and then saved. On a later run, CHEQ is
-                                ' subtracted again from the stored value.
-                                mCONCEPTOS("50").Cap1 = mCONCEPTOS("50").Cap1 - mCONCEPTOS("CHEQ").Total
-                                mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap1
+                                ' Cap1 keeps the amount before CHEQ is subtracted, and the
+                                ' Total is the amount after CHEQ is subtracted.
+                                mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap1 - mCONCEPTOS("CHEQ").Total
                                 mCONCEPTOS("50").Capturado = True
                                 mCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                             ElseIf mCONCEPTOS("50").Cap2 <> 0 Then
@@ -115,8 +113,8 @@ Partial Public Class CLS_CRYSTAL_CIS
                             ElseIf mCONCEPTOS("50").Cap3 <> 0 Then
                                 mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap3
                             Else
-                                mCONCEPTOS("50").Cap1 = mCONCEPTOS("61").Total - mCONCEPTOS("CHEQ").Total
-                                mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap1
+                                mCONCEPTOS("50").Cap1 = mCONCEPTOS("61").Total
+                                mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap1 - mCONCEPTOS("CHEQ").Total
                                 mCONCEPTOS("50").Capturado = True
                                 mCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
@@ -246,9 +244,9 @@ Partial Public Class CLS_CRYSTAL_CIS
         Dias = CInt(DateDiff(DateInterval.Day, Fecha, DateTime.Now))
 
         ' DateDiff counts day boundaries from midnight, so an anniversary falling today gives
-        ' 0 and the previous year is returned. For example, hired 15/3/2010 and today
+        ' 0 and is returned. For example, hired 15/3/2010 and today
         ' 10/3/2024, 15/3/2024 has not passed, so 15/3/2023 is returned.
-        If Dias > 0 Then
+        If Dias >= 0 Then
             Return Fecha
         Else
             ' The leap-year check is repeated for the previous year, since it may differ from
