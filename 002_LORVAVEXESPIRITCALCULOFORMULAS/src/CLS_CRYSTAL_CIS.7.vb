@@ -491,7 +491,7 @@ Partial Public Class CLS_CRYSTAL_CIS
 
             If vconceptos("PGR1").Total > 0 Then
                 ' At month end, tax is computed on actual monthly income. In other periods, income
-                ' is projected to a month: (previous + current) / Dias * DiasPromedio. For
+                ' is projected to a month: (previous + current) / Total_ * DiasPromedio. For
                 ' example, 0 + 7500 over 15 days at 30.4 gives 15200. When Dias is zero the base
                 ' is 0, which avoids a division by zero.
                 If vPERIODO.IsMesFin = True Then
@@ -499,7 +499,7 @@ Partial Public Class CLS_CRYSTAL_CIS
                     Total = IIf(Dias > 0, vmanuales("PGR1").AcumuladoMensual + vconceptos("PGR1").Total, 0)
                 Else
                     '!-----  CALCULO DEL SUELDO PROYECTADO PARA EL ISR
-                    Total = IIf(Dias > 0, ((mTRABAJADOR.PGR1_anterior) + vconceptos("PGR1").Total) / Dias * DiasPromedio, 0)
+                    Total = IIf(Dias > 0, ((mTRABAJADOR.PGR1_anterior) + vconceptos("PGR1").Total) / Total_ * DiasPromedio, 0)
                 End If '!---------------------------------------------------------------------------------------------------
 
                 ' A captured PGR1 overrides both the stored base and the projected or monthly
