@@ -220,10 +220,9 @@ Partial Public Class CLS_CRYSTAL_CIS : Implements I_FORMULARIO
                         PROMEDIO_VARIABLE_DIARIO = (mCONCEPTOS("10").Total + mCONCEPTOS("19").Total + mCONCEPTOS("18").Total + mCONCEPTOS("17").Total + mCONCEPTOS("45").Total) / TOTALespeciedinero
                         SBC = mTRABAJADOR1.SueldoIntegrado
 
-                        ' This takes the newest rate row dated no later than the moment the
-                        ' calculation runs. With no such row every rate stays 0, and all five
-                        ' parts come out 0.
-                        filasIMSS = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                        ' This takes the newest rate row dated no later than the period's start.
+                        ' With no such row every rate stays 0, and all five parts come out 0.
+                        filasIMSS = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                         If filasIMSS.Length > 0 Then
                             filaIMSS = filasIMSS(0)
