@@ -533,19 +533,18 @@ Partial Public Class CLS_CRYSTAL_CIS_506 : Implements I_FORMULARIO
             Dim Clave As String
 
             ' Adds the Totals of perception concepts (TipoConcepto "P") whose key appears in
-            ' ConceptosPrevisionSocial. A comma is appended to each key before the lookup, so
-            ' every key in that list needs a trailing comma, the last one included. For
-            ' example, "A1,B2," matches B2, but "A1,B2" does not.
+            ' ConceptosPrevisionSocial. The key and the list are wrapped in commas, so a key
+            ' matches only as a whole entry. For example, "A1,B2" matches B2 but not 2.
             For Each Concepto In mCONCEPTOS
-                Clave = Concepto.Clave.Trim + ","
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, Clave) And Concepto.TipoConcepto.Trim = "P" Then
+                Clave = "," & Concepto.Clave.Trim + ","
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", Clave) And Concepto.TipoConcepto.Trim = "P" Then
                     ' Amounts are added onto concept 49's current Total, which is not reset in
                     ' this method.
                     pCONCEPTOS("49").Total += Concepto.Total
                 End If
             Next
-            ' EX49 takes the full amount of 49.
-            pCONCEPTOS("EX49").Total = pCONCEPTOS("49").Total
+            ' EX49 takes the amount of 49, up to the daily value times the days paid.
+            pCONCEPTOS("EX49").Total = Math.Min(CDbl(pCONCEPTOS("49").Total), Total)
         Catch ex As Exception
             MessageBox.Show("c_49_PREVISION_SOCIAL_ : " & ex.Message)
         End Try
