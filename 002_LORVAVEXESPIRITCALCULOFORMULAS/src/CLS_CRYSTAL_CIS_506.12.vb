@@ -183,8 +183,8 @@ Partial Public Class CLS_CRYSTAL_CIS_506
 
 
             '============================================================================
-            mROWS_PORCIMSS = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
-            ' Uses the newest rate row dated no later than now. With no rows every rate stays 0
+            mROWS_PORCIMSS = dbPORCIMSS.Select("FECHA<=#" & xPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
+            ' Uses the newest rate row dated no later than the period's start. With no rows every rate stays 0
             ' and all provisions come out 0. Only retiro, cvp and APINF are mapped from DBNull to
             ' 0.
             If mROWS_PORCIMSS.Length > 0 Then
@@ -312,9 +312,9 @@ Partial Public Class CLS_CRYSTAL_CIS_506
     Public Function c_PROAG_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim xCONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            ' DateDiff by year counts calendar-year boundaries, not completed years. A December
-            ' hire in a period ending the next January gets 1 + 1 = 2.
-            Dim mANTIGUEDAD As Integer = (DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)) + 1
+            ' Completed years plus one. A December hire in a period ending the next January
+            ' gets 0 + 1 = 1.
+            Dim mANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' Seniority is compared as text against antiguedad. With no matching row the provision
             ' is 0.
             Dim mROWS() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")
@@ -346,7 +346,7 @@ Partial Public Class CLS_CRYSTAL_CIS_506
                 mINTEGRACION = 1
             End If
 
-            Dim mANTIGUEDAD As Integer = (DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)) + 1
+            Dim mANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim mROWS() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")
             Dim mDIAS As Integer
             Dim mTOTAL As Double
@@ -374,7 +374,7 @@ Partial Public Class CLS_CRYSTAL_CIS_506
                 mINTEGRACION = 1
             End If
 
-            Dim mANTIGUEDAD As Integer = (DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)) + 1
+            Dim mANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim mROWS() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")
             Dim mDIAS As Integer
             Dim mTOTAL As Double
@@ -394,7 +394,7 @@ Partial Public Class CLS_CRYSTAL_CIS_506
     Public Function c_PROPV_PROVISION_PRIMA_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim xCONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim mANTIGUEDAD As Integer = (DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)) + 1
+            Dim mANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim mROWS() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")
             Dim mDIAS As Integer
             Dim mTOTAL As Double
