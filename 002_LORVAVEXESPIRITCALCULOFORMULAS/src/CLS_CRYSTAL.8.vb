@@ -322,13 +322,13 @@ Partial Public Class CLS_CRYSTAL
             Dim mLIMITE_SUP As Double = mUMA * 3
             Dim mROWS_PORC_IMSS() As DataRow
 
-            ' Rates come from the newest dbPORCIMSS row dated at or before the current clock time,
-            ' not the period dates, so recalculating an old period uses today's rates. With no
-            ' row, every rate stays 0.
+            ' Rates come from the newest dbPORCIMSS row dated at or before the period's start, so
+            ' recalculating an old period uses that period's rates. With no row, every rate stays
+            ' 0.
             Dim mDIAS_MES As Integer = DateTime.DaysInMonth(Year(mPER.FechaInicial), Month(mPER.FechaInicial))
             Dim mDIAS_ADIC As Integer = 0
 
-            mROWS_PORC_IMSS = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            mROWS_PORC_IMSS = dbPORCIMSS.Select("FECHA<=#" & mPER.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If mROWS_PORC_IMSS.Length > 0 Then
                 With mROWS_PORC_IMSS(0)
                     mFACTOR_CF = .Item("cfp")

@@ -58,7 +58,11 @@ Partial Public Class CLS_CRYSTAL_CIS
                         ' rule runs, so the order of the calls changes the result.
                         Dim gEx As Double : gEx = (mCeptos.Item("10").Exento + mCeptos.Item("17").Exento + mCeptos.Item("18").Exento)
 
-                        If gEx > e5VECES Then mCeptos.Item("10C").Exento = e5VECES - gEx
+                        If gEx > e5VECES Then
+                            ' 10, 17 and 18 already take the whole cap, so none of 10C is exempt.
+                            mCeptos.Item("10C").Exento = 0
+                            mCeptos.Item("10C").Gravado = mCeptos.Item("10C").Total
+                        End If
 
                     End If
 
@@ -177,11 +181,10 @@ Partial Public Class CLS_CRYSTAL_CIS
 
                     If IsEjecutivo Then
 
-                        ' InStr matches any substring here, without the comma delimiters used
-                        ' by p_19_PRIMA_DOMINICAL_. A key that appears inside a longer key
-                        ' also exits.
-                        If InStr(gPARAMS02.NoPagaFondoDepto, Tr.ClaveDepartamento.Trim) Then Exit Function
-                        If InStr(gPARAMS02.NoPagaFondoPuesto, Tr.ClavePuesto.Trim) Then Exit Function
+                        ' Whole keys of the comma-separated lists are matched; an empty key
+                        ' never matches.
+                        If Tr.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & Tr.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                        If Tr.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & Tr.ClavePuesto.Trim & ",") <> 0 Then Exit Function
 
                         Dim mDIAS As Double
                         Dim PrimaVacas As Double

@@ -156,8 +156,8 @@ Partial Public Class CLS_CRYSTAL_CIS
         End Try
     End Function
     ''' <summary>
-    ''' Unlike p_30_AGUINALDO_, this method takes the full 30-minimum-wage cap on every call and
-    ''' never reads mANUALES. It updates 30 and EX30 but no PGR total.
+    ''' Like p_30_AGUINALDO_, this method takes the 30-minimum-wage cap less the year's EX30
+    ''' accumulation from mANUALES, floored at 0. It updates 30 and EX30 but no PGR total.
     ''' </summary>
     Public Overridable Function p_30_AGUINALDONOM_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                                   ByVal mPERIODO As CLS_PERIODO, _
@@ -167,7 +167,8 @@ Partial Public Class CLS_CRYSTAL_CIS
         Dim EXENTOACUMULADO As Double, SMINIMO As Double
         Try
             CONCEPTOS = mCONCEPTOS : mTRA = mTRABAJADOR : mPRD = mPERIODO
-            SMINIMO = gPARAMS02.SalarioMinimoZona : EXENTOACUMULADO = SMINIMO * 30
+            SMINIMO = gPARAMS02.SalarioMinimoZona : EXENTOACUMULADO = SMINIMO * 30 - mANUALES("EX30").AcumuladoAnual
+            If EXENTOACUMULADO < 0 Then EXENTOACUMULADO = 0
             MESDIAS = Date.DaysInMonth(Year(mPRD.FechaInicial), Month(mPRD.FechaInicial))
             ' BIRMES DIC FIN DE MES PARA TC
             If CONCEPTOS("30").Capturado = True Then
