@@ -376,4 +376,11 @@ Public Class CALCULO_Formularios_Tests
         Assert.Equal(15 / 365 * 318 * 410, AguinaldoDeFiniquitoDeUnAnioAnterior("8571", "VELEZ NOTARIO RAUL", "VENR860707AB7", "857", 410, 428.66), 2)
     End Sub
 
+    ''' <summary>El mismo finiquito de un año anterior en CALDENOR (CLS_CALDENOR_fin): 318 días de los 15 de
+    ''' aguinaldo al sueldo de 520.</summary>
+    <Fact>
+    Public Sub Caldenor_FiniquitoDeUnAnioAnterior_PagaElAguinaldoDeEseAnio()
+        Assert.Equal(15 / 365 * 318 * 520, AguinaldoDeFiniquitoDeUnAnioAnterior("8561", "CALDERA NORIEGA ELENA", "CANE850606AB6", "856", 520, 543.66), 2)
+    End Sub
+
 End Class
