@@ -122,9 +122,10 @@ Partial Public Class CLS_CALDENOR
                             ' Example: a zone minimum of 100 gives 1600.
                             salMinO = salMin * 16
                             ' Concept 31 must be calculated before this method. When it is 0
-                            ' nothing is paid. The difference is not clamped, so a 31 above 16
-                            ' minimum wages yields a negative amount.
+                            ' nothing is paid. The difference is floored at 0, so a 31 above 16
+                            ' minimum wages pays nothing.
                             If Not mCONCEPTOS.Item("31").Total = 0 Then mCONCEPTOS.Item("08A").Total = salMinO - mCONCEPTOS.Item("31").Total
+                            If mCONCEPTOS.Item("08A").Total < 0 Then mCONCEPTOS.Item("08A").Total = 0
 
                         End If
                     End If

@@ -124,10 +124,11 @@ Partial Public Class CLS_CALDENOR_CV
                             Dim mmonto = mtobillete * 16
 
                             ' Concept 31 must already be calculated, since the amount paid here is
-                            ' what 31 leaves of the 16 days. If 31 is zero, nothing is paid. There
-                            ' is no floor, so a 31 above 1600 gives a negative total.
+                            ' what 31 leaves of the 16 days. If 31 is zero, nothing is paid, and
+                            ' a 31 above 1600 gives 0.
                             If mCONCEPTOS.Item("31").Total <> 0 Then
                                 mCONCEPTOS.Item("08A").Total = mmonto - mCONCEPTOS.Item("31").Total
+                                If mCONCEPTOS.Item("08A").Total < 0 Then mCONCEPTOS.Item("08A").Total = 0
                             End If
 
                         End If

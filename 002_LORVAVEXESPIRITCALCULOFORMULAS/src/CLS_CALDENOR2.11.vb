@@ -168,9 +168,9 @@ Partial Public Class CLS_CALDENOR2
             For Each xCLS_CONCEPTO In mCONCEPTOS
                 mStringConcepto = xCLS_CONCEPTO.Clave.Trim + ","
                 ' InStr returns a position, which counts as true when nonzero. All four terms are
-                ' evaluated, since And does not short-circuit. The trailing comma keeps the key
-                ' from matching only the start of a longer list entry.
-                If InStr(gPARAMS02.Conceptos2pSn, mStringConcepto) And xCLS_CONCEPTO.TipoConcepto.Trim = "P" And xCLS_CONCEPTO.Total <> 0 And xCLS_CONCEPTO.Totaliza Then
+                ' evaluated, since And does not short-circuit. The list is wrapped in commas and
+                ' the key searched as ",key,", so only a whole key matches, first and last included.
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & mStringConcepto) And xCLS_CONCEPTO.TipoConcepto.Trim = "P" And xCLS_CONCEPTO.Total <> 0 And xCLS_CONCEPTO.Totaliza Then
                     mCONCEPTOS.Item("2%SN").Total += xCLS_CONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
                     mCONCEPTOS("B2%N").Total += xCLS_CONCEPTO.Total
                 End If
@@ -236,10 +236,9 @@ Partial Public Class CLS_CALDENOR2
                                 .Item("61").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
                             If .Item("50").Cap1 <> 0 Then
-                                ' The stored Cap1 is overwritten with the amount net of CHEQ and
-                                ' saved as an incidence.
-                                .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                ' Cap1 keeps the amount before CHEQ, and each run subtracts CHEQ
+                                ' from it into Total.
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             ElseIf .Item("50").Cap2 <> 0 Then
@@ -249,8 +248,8 @@ Partial Public Class CLS_CALDENOR2
                             Else
                                 ' This default reads 61's total, so 61 has to be settled above
                                 ' before 50.
-                                .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                .Item("50").Cap1 = .Item("61").Total
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             End If

@@ -72,9 +72,9 @@ Partial Public Class CLS_CALDENOR2_029
                 MesTrab = 1
             End If
 
-            ' DateDiff by year counts calendar-year boundaries, not completed anniversaries. A
-            ' hire in December with a period ending the next January gives 1 + 1 = 2.
-            Dim Antig As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years plus one. A hire in December with a period ending the next
+            ' January gives 0 + 1 = 1.
+            Dim Antig As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             ' Quotes are doubled for the DataTable.Select filter syntax, and antiguedad is
             ' compared as a quoted literal.

@@ -167,11 +167,12 @@ Partial Public Class CLS_CALDENOR_034
                     ' IIf evaluates both arguments. Only the exact text "SI" picks the UMA.
                     Dim vVal1 As Double = IIf(.Item("08A").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                     ' Example: a base of 100 gives 1600. With a concept 31 total of 1200 the
-                    ' result is 400, and a 31 total above 1600 gives a negative amount.
+                    ' result is 400, and a 31 total above 1600 gives 0.
                     Dim Aguinaldo As Double = vVal1 * 16
                     ' When concept 31 is zero, 08A stays at zero.
                     If Not .Item("31").Total = 0 Then
                         .Item("08A").Total = Aguinaldo - .Item("31").Total
+                        If .Item("08A").Total < 0 Then .Item("08A").Total = 0
                     End If
                 End If
                 ' Added into PGR2, which is not reset here.

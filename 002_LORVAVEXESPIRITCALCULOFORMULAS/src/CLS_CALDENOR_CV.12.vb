@@ -407,11 +407,10 @@ Partial Public Class CLS_CALDENOR_CV
             Dim Aguinaldo As Double
             Dim AntigUEDAD As Integer
             CONS = mCONCEPTOS
-            ' DateDiff by year counts calendar-year changes, not completed anniversaries, and
-            ' then one is added. A worker hired in December with a period ending the next
-            ' January gets 2. The value must match an antiguedad row for the worker's type in
-            ' dbTIPOSINTEGRACION; otherwise the provision is written as 0.
-            AntigUEDAD = Int(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            ' Completed years plus one: a worker hired in December with a period ending the
+            ' next January gets 0 + 1 = 1. The value must match an antiguedad row for the
+            ' worker's type in dbTIPOSINTEGRACION; otherwise the provision is written as 0.
+            AntigUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             rows = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & AntigUEDAD & "'")
             If rows.Length > 0 Then
                 Dim DiasAguinaldo As Integer = rows(0)("dias_aguinaldo")
@@ -457,7 +456,7 @@ Partial Public Class CLS_CALDENOR_CV
                 CORRECCION = 1
             End If
 
-            mANTIGUEDAD = Int(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             mROWS = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")
 
@@ -499,7 +498,7 @@ Partial Public Class CLS_CALDENOR_CV
                 CORRECCION = 1
             End If
 
-            mANTIGUEDAD = Int(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             mROWS = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")
             If mROWS.Length > 0 Then
@@ -529,7 +528,7 @@ Partial Public Class CLS_CALDENOR_CV
             Dim PrimaVAcaciones As Double
             Dim AntigUEDAD As Integer
             CONS = mCONCEPTOS
-            AntigUEDAD = Int(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            AntigUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             rows = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & AntigUEDAD & "'")
             If rows.Length > 0 Then
                 DiasVacaciones = rows(0)("dias_vacaciones")

@@ -266,12 +266,12 @@ Partial Public Class CLS_CALDENOR_CV
 
             For Each oCONCEPTO In mCONCEPTOS
 
-                ' A comma is appended to the key, so the list in Conceptos2pSn must end every key
-                ' with a comma. This stops "5" from matching inside "50,".
+                ' The key is searched as ",key," in the list wrapped in commas, so only a whole
+                ' key matches, first and last included. This stops "5" from matching inside "50".
                 iPaso = oCONCEPTO.Clave.Trim & ","
 
                 ' InStr returns a position, and any non-zero position counts as a match.
-                If InStr(gPARAMS02.Conceptos2pSn, iPaso, CompareMethod.Binary) And _
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & iPaso, CompareMethod.Binary) And _
                 oCONCEPTO.TipoConcepto.Trim = "P" And Not oCONCEPTO.Total = 0 And _
                 oCONCEPTO.Totaliza = True Then
                     ' The rate multiplies the total directly. With a rate of 0.02, a total of 5000
@@ -280,9 +280,9 @@ Partial Public Class CLS_CALDENOR_CV
                     mCONCEPTOS("B2%N").Total = mCONCEPTOS("B2%N").Total + (oCONCEPTO.Total)
                 End If
 
-                ' The IETU base takes every concept whose key appears in ConceptosIETU. It has no
-                ' type, Totaliza or non-zero filter and no comma separator.
-                If InStr(gPARAMS02.ConceptosIETU, oCONCEPTO.Clave.Trim, CompareMethod.Binary) Then
+                ' The IETU base takes every concept whose whole key appears in ConceptosIETU. It
+                ' has no type, Totaliza or non-zero filter.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & iPaso, CompareMethod.Binary) Then
                     mCONCEPTOS("BIETU").Total = mCONCEPTOS("BIETU").Total + oCONCEPTO.Total
                 End If
 
@@ -384,10 +384,9 @@ Partial Public Class CLS_CALDENOR_CV
 
                 ' CHEQ must already be calculated, because concept 50 is derived from it.
                 If oCONCEPTOS.Item("50").Cap1 <> 0 Then
-                    ' Cap1 is overwritten with Cap1 minus CHEQ, then recorded as a captured
-                    ' incidence.
-                    oCONCEPTOS.Item("50").Cap1 = oCONCEPTOS.Item("50").Cap1 - oCONCEPTOS.Item("CHEQ").Total
-                    oCONCEPTOS.Item("50").Total = oCONCEPTOS.Item("50").Cap1
+                    ' Cap1 keeps the amount before CHEQ, and each run subtracts CHEQ from it into
+                    ' Total; then it is recorded as a captured incidence.
+                    oCONCEPTOS.Item("50").Total = oCONCEPTOS.Item("50").Cap1 - oCONCEPTOS.Item("CHEQ").Total
                     oCONCEPTOS.Item("50").Capturado = True
                     oCONCEPTOS.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                 Else
@@ -398,9 +397,9 @@ Partial Public Class CLS_CALDENOR_CV
                             oCONCEPTOS.Item("50").Total = oCONCEPTOS.Item("50").Cap3
                         Else
                             ' Without a capture, 50 is 61 minus CHEQ. With 800 and 300, that gives
-                            ' 500. This relies on 61 having been set above.
-                            oCONCEPTOS.Item("50").Cap1 = oCONCEPTOS.Item("61").Total - oCONCEPTOS.Item("CHEQ").Total
-                            oCONCEPTOS.Item("50").Total = oCONCEPTOS.Item("50").Cap1
+                            ' 500, and Cap1 keeps the 800. This relies on 61 having been set above.
+                            oCONCEPTOS.Item("50").Cap1 = oCONCEPTOS.Item("61").Total
+                            oCONCEPTOS.Item("50").Total = oCONCEPTOS.Item("50").Cap1 - oCONCEPTOS.Item("CHEQ").Total
                             oCONCEPTOS.Item("50").Capturado = True
                             oCONCEPTOS.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                         End If

@@ -306,12 +306,10 @@ Partial Public Class CLS_CALDENOR_CV
                                 mesfin = 1
                             End If
 
-                            ' DateDiff with DateInterval.Year counts calendar-year boundaries
-                            ' crossed, not completed years, and 1 is added. A hire late in one
-                            ' year with a period ending early two calendar years later gives 3,
-                            ' and that number must match the antiguedad column of the integration
-                            ' table.
-                            dias_ag = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1)
+                            ' Completed years plus one: a hire late in one year with a period
+                            ' ending early two calendar years later gives 1 + 1 = 2, and that
+                            ' number must match the antiguedad column of the integration table.
+                            dias_ag = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
 
                             ' The worker type has single quotes doubled so it can sit inside the

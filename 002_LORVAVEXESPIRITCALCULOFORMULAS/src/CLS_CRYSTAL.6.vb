@@ -141,9 +141,9 @@ Partial Public Class CLS_CRYSTAL
 
                 Dim lRowImss As DataRow()
                 Dim lRowData As DataRow
-                ' This takes the newest rate row dated on or before the current clock time, not
-                ' the period dates. If no row matches, every rate and cap stays 0.
-                lRowImss = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                ' This takes the newest rate row dated on or before the period's start. If no row
+                ' matches, every rate and cap stays 0.
+                lRowImss = dbPORCIMSS.Select("FECHA<=#" & mPERIODOXX.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                 Dim lCuotaPTSPD As Double = 0 'Prestaciones en dinero
                 Dim lCuotaPTSPE As Double = 0 'Prestaciones en especie
                 Dim lCuotaPENASSN As Double = 0

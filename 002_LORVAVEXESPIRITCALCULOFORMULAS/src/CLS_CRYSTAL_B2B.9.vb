@@ -89,9 +89,13 @@ Partial Public Class CLS_CRYSTAL_B2B
                             ' And does not short-circuit, so mANU.Item("58A") is looked up even
                             ' outside month end. At month end the charge tops the month up to 69.
                             ' Example: 34.50 already accumulated gives 34.50, and nothing
-                            ' accumulated gives the full 69.
+                            ' accumulated gives the full 69. A month that already reached 69
+                            ' is charged 0.
                             If Bimestre.IsMesFin And mANU.Item("58A").AcumuladoMensual < 69 Then
                                 .Item("58A").Total = 69 - mANU.Item("58A").AcumuladoMensual
+
+                            ElseIf Bimestre.IsMesFin Then
+                                .Item("58A").Total = 0
 
                             Else
                                 .Item("58A").Total = 34.50
@@ -131,6 +135,8 @@ Partial Public Class CLS_CRYSTAL_B2B
                             ' Example: 2.5 accumulated at month end gives 2.5.
                             If Bimestre.IsMesFin And mANU.Item("58B").AcumuladoMensual < 5 Then
                                 .Item("58B").Total = 5 - mANU.Item("58B").AcumuladoMensual
+                            ElseIf Bimestre.IsMesFin Then
+                                .Item("58B").Total = 0
                             Else
                                 .Item("58B").Total = 2.5
                             End If

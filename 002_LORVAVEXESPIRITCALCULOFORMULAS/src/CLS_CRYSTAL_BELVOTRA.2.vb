@@ -705,9 +705,9 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
                 Dias_24_31 = 1
             End If
 
-            ' DateDiff with Year counts calendar-year changes, not completed years. Hiring in
-            ' December with a period ending the following January gives 1 + 1 = 2.
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Seniority counts completed years. Hiring in December with a period ending the
+            ' following January gives 0 + 1 = 1.
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             ' Seniority is compared as a quoted text value. With no matching row, the factor stays
             ' 0, so 20A and 21.Cap1 both become 0.

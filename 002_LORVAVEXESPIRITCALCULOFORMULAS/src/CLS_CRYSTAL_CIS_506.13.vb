@@ -168,19 +168,18 @@ Partial Public Class CLS_CRYSTAL_CIS_506
                 .Item("BIETU").Total = 0
 
                 For Each mCONCEPTO In mCONCEPTOS
-                    CADENA_CONCEPTO = mCONCEPTO.Clave.Trim + ","
-                    ' The key is searched with a trailing comma, so it only matches where it ends
-                    ' an entry in Conceptos2pSn. Only P concepts with Totaliza set and a nonzero
-                    ' total count.
-                    If InStr(gPARAMS02.Conceptos2pSn, CADENA_CONCEPTO) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
+                    CADENA_CONCEPTO = "," & mCONCEPTO.Clave.Trim + ","
+                    ' The key and the list are wrapped in commas, so it only matches a whole entry
+                    ' of Conceptos2pSn. Only P concepts with Totaliza set and a nonzero total
+                    ' count.
+                    If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", CADENA_CONCEPTO) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
                         ' The rate is used as stored, with no division by 100, unlike
                         ' FactorSubcidio. B2%N keeps the untaxed base.
                         .Item("2%SN").Total += mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
                         .Item("B2%N").Total += mCONCEPTO.Total
                     End If
-                    ' This test uses the bare key with no comma and does not depend on the concept
-                    ' type.
-                    If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
+                    ' This test matches the whole key and does not depend on the concept type.
+                    If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", CADENA_CONCEPTO) Then
                         .Item("BIETU").Total += mCONCEPTO.Total
                     End If
                 Next
@@ -251,10 +250,10 @@ Partial Public Class CLS_CRYSTAL_CIS_506
 
 
                             If .Item("50").Cap1 <> 0 Then
-                                ' Cap1 is overwritten with Cap1 minus CHEQ, so the stored capture
-                                ' no longer holds the amount first entered.
-                                .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                ' Cap1 holds the amount before CHEQ (the default below stores 61
+                                ' there) and the total is Cap1 minus CHEQ, so a rerun subtracts
+                                ' CHEQ once.
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave) 'PARA INSERTAR LA INCIDENCIA
                             ElseIf .Item("50").Cap2 <> 0 Then
@@ -263,8 +262,8 @@ Partial Public Class CLS_CRYSTAL_CIS_506
                                 .Item("50").Total = .Item("50").Cap3
                             Else
                                 ' For example, 61 at 4200 and CHEQ at 3000 give 50 as 1200.
-                                .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                .Item("50").Cap1 = .Item("61").Total
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave) 'PARA INSERTAR LA INCIDENCIA
 
@@ -404,11 +403,11 @@ Partial Public Class CLS_CRYSTAL_CIS_506
             mFormatFechaMesDia = mMesIngreso & "/" & mDiaIngreso & "/" & Date.Now.Year.ToString
         End If
         mAniv = Convert.ToDateTime(mFormatFechaMesDia)
-        ' DateDiff counts day boundaries, so on the anniversary day itself the result is 0 and the
-        ' previous year's anniversary is returned.
+        ' DateDiff counts day boundaries, so on the anniversary day itself the result is 0 and that
+        ' day's anniversary is returned.
         mDifDias = DateDiff(DateInterval.Day, mAniv, Date.Now)
         '-------------------------------------------------
-        If mDifDias > 0 Then
+        If mDifDias >= 0 Then
             Return mAniv
         Else
             If mDiaIngreso = 2 And mMesIngreso = 29 Then

@@ -62,9 +62,9 @@ Partial Public Class CLS_CRYSTAL_CIS_506
                 nBisiIncremento = 1
             End If
 
-            ' DateDiff by year counts calendar-year boundaries crossed, not completed years. A
-            ' December hire reaches antiguedad 2 in the following January.
-            nAntig = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years plus one. A December hire has antiguedad 1 in the following
+            ' January.
+            nAntig = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' When no row matches the type and seniority, the factor stays 0 and 20A comes out as
             ' 0.
             oResultados = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & nAntig & "'")

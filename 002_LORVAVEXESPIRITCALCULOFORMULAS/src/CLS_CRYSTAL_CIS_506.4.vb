@@ -436,10 +436,8 @@ Partial Public Class CLS_CRYSTAL_CIS_506
                     If numdiasmes = 31 And Mid(dPeriodo.Categoria, 1, 1) = "Q" And dPeriodo.IsMesFin = True _
                         And Mid(dxTrabajador.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then adicional = 1
 
-                    ' DateDiff by year counts calendar-year boundaries, not completed years,
-                    ' so seniority rises at each new calendar year after hire. The +1 makes
-                    ' the first year 1.
-                    numanios = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    ' Completed years of service; the +1 makes the first year 1.
+                    numanios = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                     Dim ConceptosInfo() As DataRow
 

@@ -122,13 +122,15 @@ Partial Public Class CLS_CRYSTAL_CIS_506
                                     Else
                                         ' Tops the month up to a total of 69. With 34.5 already
                                         ' accumulated, the last period charges 34.5. With nothing
-                                        ' accumulated, it charges the full 69. The accumulated
-                                        ' figure is read from mANUALES.
+                                        ' accumulated, it charges the full 69, and with 69 reached,
+                                        ' 0. The accumulated figure is read from mANUALES.
                                         If (mPERIODO.IsMesFin And mANUALES.Item("58A").AcumuladoMensual < 69) Then
                                             mCONCEPTOS.Item("58A").Total = 69 - mANUALES.Item("58A").AcumuladoMensual
+                                        ElseIf mPERIODO.IsMesFin Then
+                                            mCONCEPTOS.Item("58A").Total = 0
                                         Else
-                                            ' This is the per-period amount when the month-end
-                                            ' top-up does not apply.
+                                            ' This is the per-period amount in periods other than
+                                            ' month end.
                                             mCONCEPTOS.Item("58A").Total = 34.5
                                         End If
                                     End If
@@ -158,6 +160,8 @@ Partial Public Class CLS_CRYSTAL_CIS_506
                                         ' period. With 2.5 accumulated, month end charges 2.5.
                                         If (mPERIODO.IsMesFin And mANUALES.Item("58B").AcumuladoMensual < 5) Then
                                             mCONCEPTOS.Item("58B").Total = 5 - mANUALES.Item("58B").AcumuladoMensual
+                                        ElseIf mPERIODO.IsMesFin Then
+                                            mCONCEPTOS.Item("58B").Total = 0
                                         Else
                                             mCONCEPTOS.Item("58B").Total = 2.5
                                         End If

@@ -244,19 +244,19 @@ Public Class CLS_CRYSTAL_CIS_506_fin
 
                     'Si pertenece a la lista de trabajadores que NO deben pagar prima dominical, se anula el doble pago
                     'y se paga solamente lo que le corresponde como día normal trabajado.
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalTT, miTrabajador.TipoTrabajador.Trim) Then
+                    If miTrabajador.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & miTrabajador.TipoTrabajador.Trim & ",") <> 0 Then
                         ' Switching Capturado off and leaving stops the premium. Total, Exento and
                         ' EX19 keep whatever they held before.
                         miConceptos.Item("19").Capturado = False
                         Exit Function
                     End If
 
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, miTrabajador.ClaveDepartamento.Trim) Then
+                    If miTrabajador.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & miTrabajador.ClaveDepartamento.Trim & ",") <> 0 Then
                         miConceptos.Item("19").Capturado = False
                         Exit Function
                     End If
 
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, miTrabajador.ClavePuesto.Trim) Then
+                    If miTrabajador.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & miTrabajador.ClavePuesto.Trim & ",") <> 0 Then
                         miConceptos.Item("19").Capturado = False
                         Exit Function
                     End If
@@ -539,10 +539,8 @@ Public Class CLS_CRYSTAL_CIS_506_fin
             Else 'No captura manual del concepto 30 ---------------------
                 If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
                     Dim miFechaAguinaldo As Date
-                    ' The year comes from the machine clock, not from the period or the
-                    ' termination date. 01/01 reads the same in day-first and month-first
-                    ' cultures.
-                    miFechaAguinaldo = CDate("01/01/" & Date.Now.Year.ToString)
+                    ' The count starts on 1 January of the termination year.
+                    miFechaAguinaldo = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                     If mFINIQUITO.FechaIngreso >= miFechaAguinaldo Then
                         miFechaAguinaldo = mFINIQUITO.FechaIngreso
                     End If
@@ -692,8 +690,8 @@ Public Class CLS_CRYSTAL_CIS_506_fin
                         miConcepto.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         miConcepto.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        miConcepto.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        miConcepto.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                        miConcepto.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        miConcepto.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         miConcepto.Cap1 = mFINIQUITO.IndeminizacionDias
                         ' Example: 90 indemnity days at 400 daily give 36,000.
@@ -709,8 +707,8 @@ Public Class CLS_CRYSTAL_CIS_506_fin
                         miConcepto.Cap1 = mFINIQUITO.AntiguedadMonto / miConcepto.Cap3
                         miConcepto.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        miConcepto.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        miConcepto.Total = mFINIQUITO.AntiguedadMeses * 30 * miConcepto.Cap3
+                        miConcepto.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        miConcepto.Total = mFINIQUITO.IndemnizacionMeses * 30 * miConcepto.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         miConcepto.Cap1 = mFINIQUITO.IndeminizacionDias
                         miConcepto.Total = mFINIQUITO.IndeminizacionDias * miConcepto.Cap3

@@ -234,11 +234,10 @@ Public Class CLS_CRYSTAL_fin
 
                     If COLLECTION.Item("19").Cap1 <> 0 Then
 
-                        ' InStr does a substring match, so a key contained anywhere in the list
-                        ' string counts as excluded.
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalTT, TRABAJADOR.TipoTrabajador.Trim()) <> 0 Then GoTo Terminar
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, TRABAJADOR.ClaveDepartamento.Trim()) <> 0 Then GoTo Terminar
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, TRABAJADOR.ClavePuesto.Trim()) <> 0 Then GoTo Terminar
+                        ' Only a whole listed key counts as excluded, and a blank key never does.
+                        If TRABAJADOR.TipoTrabajador.Trim() <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & TRABAJADOR.TipoTrabajador.Trim() & ",") <> 0 Then GoTo Terminar
+                        If TRABAJADOR.ClaveDepartamento.Trim() <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & TRABAJADOR.ClaveDepartamento.Trim() & ",") <> 0 Then GoTo Terminar
+                        If TRABAJADOR.ClavePuesto.Trim() <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & TRABAJADOR.ClavePuesto.Trim() & ",") <> 0 Then GoTo Terminar
 
                         ' These exits, and a Sunday rest day, jump past the step that adds EX19 to
                         ' EXEN.
@@ -455,10 +454,8 @@ Terminar:
 
             ElseIf mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
 
-                ' The year comes from the system clock, not from the leaving date. A leaving date
-                ' before this Jan 1 gives d = 0 below. "01/01" parses the same in day-first and
-                ' month-first cultures.
-                FechaPrimerDiaAño = "01/01/" & Date.Now.Year.ToString
+                ' The window starts on 1 January of the leaving year.
+                FechaPrimerDiaAño = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
                 If mFINIQUITO.FechaIngreso >= FechaPrimerDiaAño Then
                     FechaPrimerDiaAño = mFINIQUITO.FechaIngreso
@@ -1028,18 +1025,17 @@ Terminar:
                 End If
 
                 ' If the vouchers plus the amount already paid this month fit under the limit, all
-                ' of 45 is exempt. Otherwise the exempt part is the full limit, with the
-                ' accumulated amount not subtracted. Example: limit 1500 and total 1800 give 1500
-                ' exempt and 300 to PGR1.
-                PAGOVALESDESPENSAS = IIf(CONCEPTOS.Item("45").Total + AcumuladoAnterior.Item("45").AcumuladoMensual <= slimiteauxiliar, CONCEPTOS.Item("45").Total, slimiteauxiliar)
+                ' of 45 is exempt. Otherwise the exempt part is what the limit leaves after this
+                ' month's earlier vouchers, never below 0. Example: limit 1500 and total 1800 with
+                ' nothing earlier give 1500 exempt and 300 to PGR1.
+                PAGOVALESDESPENSAS = IIf(CONCEPTOS.Item("45").Total + AcumuladoAnterior.Item("45").AcumuladoMensual <= slimiteauxiliar, CONCEPTOS.Item("45").Total, Math.Max(0, slimiteauxiliar - AcumuladoAnterior.Item("45").AcumuladoMensual))
 
-                ' The exempt part is booked under EX49 and concept 49, while the amount itself
-                ' stays on 45.
+                ' The exempt part is booked under EX49, and the exempt/taxable split goes on 45.
                 CONCEPTOS.Item("EX49").Total = PAGOVALESDESPENSAS
                 CONCEPTOS.Item("EXEN").Total += CONCEPTOS.Item("EX49").Total
                 CONCEPTOS.Item("PGR1").Total += (CONCEPTOS.Item("45").Total - CONCEPTOS.Item("EX49").Total)
-                CONCEPTOS.Item("49").Exento = PAGOVALESDESPENSAS
-                CONCEPTOS.Item("49").Gravado = CONCEPTOS.Item("49").Total - CONCEPTOS.Item("49").Exento
+                CONCEPTOS.Item("45").Exento = PAGOVALESDESPENSAS
+                CONCEPTOS.Item("45").Gravado = CONCEPTOS.Item("45").Total - CONCEPTOS.Item("45").Exento
 
             End If
 

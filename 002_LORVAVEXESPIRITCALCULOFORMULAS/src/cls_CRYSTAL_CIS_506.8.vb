@@ -119,9 +119,9 @@ Partial Public Class CLS_CRYSTAL_CIS_506
 
 
                     ' Rows are sorted newest first, so row 0 is the latest rate set dated no later
-                    ' than now. If no row matches, every rate and cap stays 0 and each part of the
-                    ' contribution below comes out 0.
-                    drwPORCIMSS = dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+                    ' than the period's start. If no row matches, every rate and cap stays 0 and
+                    ' each part of the contribution below comes out 0.
+                    drwPORCIMSS = dbPORCIMSS.Select("FECHA<=#" & XPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If drwPORCIMSS.Length > 0 Then
                         drw = drwPORCIMSS(0)
                         pat = IIf(Not IsDBNull(drw!cpt), drw!cpt, 0) ' Cuota Patronal

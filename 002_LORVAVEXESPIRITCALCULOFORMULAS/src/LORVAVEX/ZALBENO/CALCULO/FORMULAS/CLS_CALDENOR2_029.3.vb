@@ -302,9 +302,9 @@ Partial Public Class CLS_CALDENOR2_029
             Dim ll_dias As Integer = Date.DaysInMonth(Year(lPeriodo.FechaInicial), Month(lPeriodo.FechaInicial))
 
             ii = 0
-            ' The newest rate row dated up to today is used, not the one in force on the period
-            ' date. With no row, every rate stays 0.
-            dtRows = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' The newest rate row dated on or before the period start is used. With no row,
+            ' every rate stays 0.
+            dtRows = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & lPeriodo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
             If dtRows.Length > 0 Then
                 drRow = dtRows(0)
@@ -449,9 +449,9 @@ Partial Public Class CLS_CALDENOR2_029
             Dim ld_ProvAguinaldo As Double = 0
             lConceptos = mCONCEPTOS
 
-            ' DateDiff counts year boundaries crossed, not full anniversaries. Someone hired in
-            ' December, with a period ending the next January, gets seniority 2.
-            Dim Dp As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years plus one. Someone hired in December, with a period ending the
+            ' next January, gets seniority 1.
+            Dim Dp As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Dim dtTI() As DataRow
             Dim dr As DataRow
@@ -499,7 +499,7 @@ Partial Public Class CLS_CALDENOR2_029
                 dia = 1
             End If
 
-            Dim Dp As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim Dp As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
 
             Dim dtTI() As DataRow
@@ -547,7 +547,7 @@ Partial Public Class CLS_CALDENOR2_029
             End If
 
             'VACACIONES **********************************
-            Dim Dp As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim Dp As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Dim dtTI() As DataRow
             Dim dr As DataRow
@@ -582,7 +582,7 @@ Partial Public Class CLS_CALDENOR2_029
             Dim ld_ProvPrima As Double = 0
             lConceptos = mCONCEPTOS
 
-            Dim Dp As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim Dp As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Dim dtTI() As DataRow
             Dim dr As DataRow

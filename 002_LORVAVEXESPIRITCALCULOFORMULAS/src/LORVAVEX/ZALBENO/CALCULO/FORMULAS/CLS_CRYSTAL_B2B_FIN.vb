@@ -238,11 +238,11 @@ Public Class CLS_CRYSTAL_B2B_fin
 
                         'Días
                     ElseIf .Item("19").Cap1 <> 0 Then
-                        ' InStr returns a position, so any nonzero result counts as a match. These
-                        ' exits skip the EXEN addition at the end.
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalTT, T.TipoTrabajador.Trim) Then Exit Function
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, T.ClaveDepartamento.Trim) Then Exit Function
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, T.ClavePuesto.Trim) Then Exit Function
+                        ' Only a whole listed key matches, and a blank key never does. These exits
+                        ' skip the EXEN addition at the end.
+                        If T.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & T.TipoTrabajador.Trim & ",") <> 0 Then Exit Function
+                        If T.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & T.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                        If T.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & T.ClavePuesto.Trim & ",") <> 0 Then Exit Function
                         ' Workers whose rest day is Sunday get no premium on this path.
                         If T.Descanso1.Trim = "DOMINGO" Or T.Descanso2.Trim = "DOMINGO" Then Exit Function
                         .Item("19").Total = .Item("19").Cap1 * T.SueldoDiario * gPARAMS02.PrimaDominical

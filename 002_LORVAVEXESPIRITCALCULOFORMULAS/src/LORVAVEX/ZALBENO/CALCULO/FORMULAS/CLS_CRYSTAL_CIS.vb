@@ -428,13 +428,12 @@ Partial Public Class CLS_CRYSTAL_CIS : Implements I_FORMULARIO
             mCONCEPTOS("BIETU").Total = 0
 
             For Each wCONCEPTO_ As CLS_CONCEPTO In mCONCEPTOS
-                ' The trailing comma keeps a key from matching the start of a longer key in the
-                ' list, so every key in Conceptos2pSn, including the last, must be followed by a
-                ' comma.
-                wCONCEPTO = wCONCEPTO_.Clave.Trim & ","
+                ' The key and the list are wrapped in commas, so a key matches only as a whole
+                ' entry of Conceptos2pSn, the last one included.
+                wCONCEPTO = "," & wCONCEPTO_.Clave.Trim & ","
 
                 ' InStr returns a position, and any nonzero position counts as a match.
-                If InStr(gPARAMS02.Conceptos2pSn, wCONCEPTO) And wCONCEPTO_.TipoConcepto.Trim = "P" And wCONCEPTO_.Total <> 0 And wCONCEPTO_.Totaliza Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", wCONCEPTO) And wCONCEPTO_.TipoConcepto.Trim = "P" And wCONCEPTO_.Total <> 0 And wCONCEPTO_.Totaliza Then
                     ' The rate multiplies the total directly; a concept of 1000 with a rate of
                     ' 0.02 adds 20.
                     mCONCEPTOS("2%SN").Total += (wCONCEPTO_.Total * gPARAMS02._2PorcientoSobreNomina)

@@ -326,11 +326,11 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
 
                                         ' Calculo de Dias sobre los cuales se paga este concepto
-                                        If InStr(gPARAMS02.NoPagaFondoDepto, mTRABAJADOR.ClaveDepartamento.Trim) <> 0 Then Exit Function
-                                        ' Both checks use InStr without delimiters, so a key found
-                                        ' anywhere inside the parameter text matches. Exiting here
-                                        ' leaves Total at 0 and Exento and Gravado unchanged.
-                                        If InStr(gPARAMS02.NoPagaFondoPuesto, mTRABAJADOR.ClavePuesto.Trim) <> 0 Then Exit Function
+                                        ' Whole keys of the comma-separated lists are matched; an
+                                        ' empty key never matches. Exiting here leaves Total at 0
+                                        ' and Exento and Gravado unchanged.
+                                        If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                                        If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then Exit Function
 
                                         mDiasGastosCiudad = .Item("DVIG").Total + .Item("DVAC").Total + .Item("SEPD").Total
 
