@@ -2210,11 +2210,6 @@ Public Class CLS_CRYSTAL_BELVOTRA_fin
             Dim ANOD As Integer
 
 
-            Dim ANO As Integer
-            Dim MESD As Integer
-
-            Dim FchD As DateTime
-            Dim FchH As DateTime
             Dim mDiasOtros As Integer
             Dim drDiasFac As DataRow()
             Dim dtDiasTot As DataTable
@@ -2223,18 +2218,6 @@ Public Class CLS_CRYSTAL_BELVOTRA_fin
             Dim mTRAB As CLS_TRABAJADORc = mTRABAJADOR
 
             Dim SQL As String
-
-            MESD = CInt((mPERI.FechaCorteFinal.Month.ToString)) - 1
-
-            ANO = CInt((mPERI.FechaCorteFinal.Year.ToString))
-
-            If (MESD <= 0) Then
-                MESD = 12
-                ANO = ANO - 1
-            End If
-
-            FchD = New DateTime(ANO, MESD, 23)
-            FchH = New DateTime(mPERI.FechaCorteFinal.Year, mPERI.FechaCorteFinal.Month, 22)
 
             dtDiasTot = mTRAB.GetAusentismos
             If Not (dtDiasTot Is Nothing) Then
