@@ -97,7 +97,7 @@ Public Class NL940015
         dtPERIODOS = CLS_LAYOUTS.GetPeriodosByTipoNominaEmpresa(cmbNomina.SelectedValue, FiltroEmpresa.Trim)
         cmbPeriodos.DataSource = dtPERIODOS
         cmbPeriodos.DisplayMember = "CLAVE_PERIODO"
-        cmbPeriodos.SelectedIndex = 0
+        If cmbPeriodos.Items.Count > 0 Then cmbPeriodos.SelectedIndex = 0
 
     End Sub
     Public Function infoLstconceptos(ByVal clb As CheckedListBox, ByVal dt As DataTable, ByVal display As String, ByVal value As String)
@@ -257,14 +257,14 @@ Public Class NL940015
 
                     ' A null field becomes an empty string and is then padded with spaces to its
                     ' fixed width.
-                    NomFiscal = IIf(Not IsDBNull(row("CLAVE_TRABAJADOR")), row("CLAVE_TRABAJADOR").trim, "")
+                    NomFiscal = If(Not IsDBNull(row("CLAVE_TRABAJADOR")), row("CLAVE_TRABAJADOR").trim, "")
                     NomFiscal = NomFiscal.Trim & EspaciosOuputs
                     ' Worker key: cut or padded to 10 characters.
                     NomFiscal = Mid(NomFiscal, 1, 10)
 
-                    Nombre = IIf(Not IsDBNull(row("NOMBRE")), row("NOMBRE").trim, "")
-                    APaterno = IIf(Not IsDBNull(row("AP_PATERNO")), row("AP_PATERNO").trim, "")
-                    AMaterno = IIf(Not IsDBNull(row("AP_MATERNO")), row("AP_MATERNO").trim, "")
+                    Nombre = If(Not IsDBNull(row("NOMBRE")), row("NOMBRE").trim, "")
+                    APaterno = If(Not IsDBNull(row("AP_PATERNO")), row("AP_PATERNO").trim, "")
+                    AMaterno = If(Not IsDBNull(row("AP_MATERNO")), row("AP_MATERNO").trim, "")
 
 
                     ' Accented vowels and Ñ become plain capitals, and apostrophes become spaces.
@@ -279,7 +279,7 @@ Public Class NL940015
                     ' Full name: "Nombre APaterno AMaterno" cut or padded to 24 characters.
                     NombreCompleto = Mid(NombreCompleto, 1, 24)
 
-                    NumTar = IIf(Not IsDBNull(row("NUM_TARJETA")), row("NUM_TARJETA").trim, "")
+                    NumTar = If(Not IsDBNull(row("NUM_TARJETA")), row("NUM_TARJETA").trim, "")
                     NumTar = NumTar.Trim & EspaciosOuputs
                     NumTar = Mid(NumTar, 1, 16)
 
@@ -295,25 +295,25 @@ Public Class NL940015
                     AMaterno = Mid(AMaterno, 1, 30)
 
 
-                    RFC = IIf(Not IsDBNull(row("RFC")), row("RFC").trim, "")
+                    RFC = If(Not IsDBNull(row("RFC")), row("RFC").trim, "")
                     RFC = RFC.Trim & EspaciosOuputs
                     RFC = Mid(RFC, 1, 13)
 
-                    CURP = IIf(Not IsDBNull(row("CURP")), row("CURP").trim, "")
+                    CURP = If(Not IsDBNull(row("CURP")), row("CURP").trim, "")
                     CURP = CURP.Trim & EspaciosOuputs
                     CURP = Mid(CURP, 1, 18)
 
-                    IMSS = IIf(Not IsDBNull(row("IMSS")), row("IMSS").trim, "")
+                    IMSS = If(Not IsDBNull(row("IMSS")), row("IMSS").trim, "")
                     IMSS = IMSS.Trim & EspaciosOuputs
                     IMSS = Mid(IMSS, 1, 11)
 
-                    TelCelular = IIf(Not IsDBNull(row("TEL_CELULAR")), row("TEL_CELULAR").trim, "")
+                    TelCelular = If(Not IsDBNull(row("TEL_CELULAR")), row("TEL_CELULAR").trim, "")
                     TelCelular = TelCelular.Trim & CeroOutputs
                     ' The phone is padded with zeros on the right, not the left. For example,
                     ' "5512345" becomes "5512345000".
                     TelCelular = Mid(TelCelular, 1, 10)
 
-                    CorreoElect = IIf(Not IsDBNull(row("CORREO_ELECTRONICO")), row("CORREO_ELECTRONICO").trim, "")
+                    CorreoElect = If(Not IsDBNull(row("CORREO_ELECTRONICO")), row("CORREO_ELECTRONICO").trim, "")
                     CorreoElect = CorreoElect.Trim & EspaciosOuputs
                     CorreoElect = Mid(CorreoElect, 1, 50)
 
@@ -344,6 +344,7 @@ Public Class NL940015
 
         Catch ex As Exception
             MessageBox.Show("LayOut_ :" & ex.Message)
+            sw.Close()
         End Try
 
     End Sub
@@ -470,8 +471,8 @@ Public Class NL940015
                 Label6.Text = "SubTotal: 0"
                 dgDatos.DataSource = Nothing
             End If
-            btnExcel.Enabled = IIf(dtSIVALE.Rows.Count > 0, True, False)
-            Label7.Text = "Registros : " & dtSIVALE.Rows.Count
+            btnExcel.Enabled = Not dtSIVALE Is Nothing AndAlso dtSIVALE.Rows.Count > 0
+            Label7.Text = "Registros : " & If(dtSIVALE Is Nothing, 0, dtSIVALE.Rows.Count)
 
 
         Catch ex As Exception
@@ -491,6 +492,7 @@ Public Class NL940015
     Public Function QuitaCaracteres(ByVal Cadena As String) As String
 
         Cadena = Cadena.Replace("Ñ", "N")
+        Cadena = Cadena.Replace("ñ", "N")
         Cadena = Cadena.Replace("ä", "A")
         Cadena = Cadena.Replace("Ä", "A")
         Cadena = Cadena.Replace("ë", "E")
@@ -524,7 +526,7 @@ Public Class NL940015
     ''' </summary>
     Public Sub ExportaDataGridToExcel(ByVal Datos As DataGrid)
 
-        Dim objExcel As Object
+        Dim objExcel As Object = Nothing
         Dim SalvarLibro As Long
         Dim strCelda As String
         Dim i As Integer
@@ -577,7 +579,7 @@ Public Class NL940015
                     Columna = 1
                     j = 0
                     For Columna = 0 To i - 1
-                        strCelda = rowTmp.Item(ArregloNombreCampo(Columna))
+                        strCelda = If(IsDBNull(rowTmp.Item(ArregloNombreCampo(Columna))), "", rowTmp.Item(ArregloNombreCampo(Columna)))
                         strCelda = QuitaCaracteres(strCelda)
                         .Cells(Fila, Columna + 1).Value = "'" & strCelda 'para que no efectue un redondeo
                     Next
@@ -595,6 +597,14 @@ Public Class NL940015
             System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcel)
         Catch ex As Exception
             MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
+            If Not objExcel Is Nothing Then
+                Try
+                    objExcel.DisplayAlerts = False
+                    objExcel.Quit()
+                    System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcel)
+                Catch
+                End Try
+            End If
         End Try
 
     End Sub
