@@ -111,10 +111,13 @@ Public Class NL9A0010
                         .FiltroSucursal = sucursales
                         .FiltroNomina = nomina
                         .FechaAplicacion = dtpFechaApli.Value
-                        ' The path passed here is fileName, built from Emisora and Consecutivo;
-                        ' txtPath.Text is not read.
-                        reporte = .CreateFilePagoBanorte(fileName.Trim, txtBanco.Text.Trim, txtEmisora.Text.Trim, txtConsecutivo.Text.Trim)
+                        ' The path passed here is txtPath.Text; when it is empty, the name is built
+                        ' from Emisora and Consecutivo.
+                        Dim ruta As String = txtPath.Text.Trim
+                        If ruta = "" Then ruta = "C:\NI" & txtEmisora.Text.Trim & txtConsecutivo.Text.Trim & ".PAG"
+                        reporte = .CreateFilePagoBanorte(ruta, txtBanco.Text.Trim, txtEmisora.Text.Trim, txtConsecutivo.Text.Trim)
                     End With
+                    MessageBox.Show("Archivo Generado")
 
                     Dim reporteFinal As New NL9A0010_R()
                     Dim viewReporte As New CR_VISOR()
@@ -133,7 +136,6 @@ Public Class NL9A0010
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click : " & ex.Message)
         Finally
-            MessageBox.Show("Archivo Generado")
             ' Finally runs on every path, so the buttons come back even after an exception or a
             ' failed list check.
             btnAceptar.Enabled = True
