@@ -152,7 +152,7 @@ Public Class NL9E0010
 
                     'linea del detalle-----------------------------------------------------------------------------------------
                     lote = CLS_LAYOUTS.InsertaCerosEnNumero(loteGral, 9, 0)
-                    vbeneficiario = IIf(Not (IsDBNull(dtrRow.Item("NUMERO_TARJETA"))), dtrRow.Item("NUMERO_TARJETA").trim, "")
+                    vbeneficiario = If(Not (IsDBNull(dtrRow.Item("NUMERO_TARJETA"))), dtrRow.Item("NUMERO_TARJETA").trim, "")
                     ' Padding with 50 spaces and cutting to 20 keeps the field fixed: short or
                     ' null card numbers are space-filled, long ones truncated.
                     vbeneficiario = vbeneficiario & Espacios
@@ -162,17 +162,17 @@ Public Class NL9E0010
                     ' 123456.
                     vimporte = vimporte * 100 'convertir a centavos
                     loteimporte = CLS_LAYOUTS.InsertaCerosEnNumero(vimporte, 15, 0)
-                    vpatafi = IIf(Not IsDBNull(dtrRow.Item("NOMBRE_EMP")), dtrRow.Item("NOMBRE_EMP").trim, "")
+                    vpatafi = If(Not IsDBNull(dtrRow.Item("NOMBRE_EMP")), dtrRow.Item("NOMBRE_EMP").trim, "")
                     vpatafi = vpatafi.Replace("Ñ", "N")
-                    vmatafi = IIf(Not IsDBNull(dtrRow.Item("PATERNO_EMP")), dtrRow.Item("PATERNO_EMP").trim, "")
+                    vmatafi = If(Not IsDBNull(dtrRow.Item("PATERNO_EMP")), dtrRow.Item("PATERNO_EMP").trim, "")
                     vmatafi = vmatafi.Replace("Ñ", "N")
-                    vnombre = IIf(Not IsDBNull(dtrRow.Item("MATERNO_EMP")), dtrRow.Item("MATERNO_EMP").trim, "")
+                    vnombre = If(Not IsDBNull(dtrRow.Item("MATERNO_EMP")), dtrRow.Item("MATERNO_EMP").trim, "")
                     vnombre = vnombre.Replace("Ñ", "N")
                     ' Name order is NOMBRE_EMP, PATERNO_EMP, MATERNO_EMP, cut to 40 characters.
                     vnombre = vpatafi & " " & vmatafi & " " & vnombre
                     vnombre = vnombre & Espacios
                     vnombre = Mid(vnombre, 1, 40)
-                    qSubProducto = IIf(Not IsDBNull(dtrRow.Item("SUBPRODUCTO")), dtrRow.Item("SUBPRODUCTO").trim, "")
+                    qSubProducto = If(Not IsDBNull(dtrRow.Item("SUBPRODUCTO")), dtrRow.Item("SUBPRODUCTO").trim, "")
                     ' Subproduct "0230" maps to code 99; any other value, including null or empty,
                     ' maps to 97.
                     If (qSubProducto.Trim = "0230") Then
@@ -196,6 +196,7 @@ Public Class NL9E0010
             Process.Start(txtPath.Text)
 
         Catch ex As Exception
+            series.Close()
             MessageBox.Show("LayOut_ :" & ex.Message)
         End Try
 
