@@ -125,7 +125,7 @@ Public Class NL9H0010
                 For Each drwTitulo In dtbLy.Select(sFiltro)
                     ' The header date ends up as the period end of the last selected row.
                     Fecha = drwTitulo.Item("fecha_fin_periodo")
-                    If NumeroComp = 1 Then
+                    If NumeroComp = 0 Then
                         mNombreTitulo = If(Not IsDBNull(drwTitulo.Item("nombre_compania")), drwTitulo.Item("nombre_compania").trim, "")
                     End If
                     ' A null total counts as zero, both in this sum and in its detail line.
@@ -223,6 +223,7 @@ Public Class NL9H0010
             MessageBox.Show("El archivo se ha generado exitosamente.")
             System.Diagnostics.Process.Start(txtPath.Text)
         Catch ex As Exception
+            sw.Close()
             MessageBox.Show("LayOut_ :" + ex.Message + "            " + IdTrabajador)
         End Try
 
