@@ -47,7 +47,7 @@ Partial Public Class NL9I0010
                 For Each dr In DatosDetalleNomina.Rows
 
                     If Registros_Traba = 1 Then
-                        emp = IIf(Not IsDBNull(dr("nombre_compania")), dr("nombre_compania").trim, "")
+                        emp = If(Not IsDBNull(dr("nombre_compania")), dr("nombre_compania").trim, "")
                     End If
                     ' A null total adds 0, so the sum covers every row but a null row is still
                     ' paid as 0.
@@ -107,13 +107,13 @@ Partial Public Class NL9I0010
                     Importe = IIf(Not IsDBNull(dr("total")), dr("total"), 0.0)
                     Importe = Importe * 100
                     ImportePatronDetalle = CLS_LAYOUTS.InsertaCerosEnNumero(Importe, 18, 0)
-                    cuenta = IIf(Not IsDBNull(dr("cuenta")), dr("cuenta").trim, "")
+                    cuenta = If(Not IsDBNull(dr("cuenta")), dr("cuenta").trim, "")
                     ' The account is padded with blanks and cut to 16, unlike TefC and TefD, which
                     ' zero-fill it to 20.
                     cuenta = cuenta & "                "
                     cuenta = Mid(cuenta, 1, 16)
 
-                    Clabe = IIf(Not IsDBNull(dr("CLAVE_TRABAJADOR")), dr("CLAVE_TRABAJADOR").trim, "")
+                    Clabe = If(Not IsDBNull(dr("CLAVE_TRABAJADOR")), dr("CLAVE_TRABAJADOR").trim, "")
                     ' A blank or non-numeric CLAVE_TRABAJADOR makes CDbl throw. The Catch then
                     ' shows that raw key, and the lines written so far stay in the file.
                     Clabe = CLS_LAYOUTS.InsertaCerosEnNumero(CDbl(Clabe), 10, 0)
@@ -206,7 +206,7 @@ Partial Public Class NL9I0010
                 For Each dr In DatosDetalleNomina.Rows
 
                     If Registros_Traba = 1 Then
-                        emp = IIf(Not IsDBNull(dr("nombre_compania")), dr("nombre_compania").trim, "")
+                        emp = If(Not IsDBNull(dr("nombre_compania")), dr("nombre_compania").trim, "")
                     End If
                     Importe = Importe + IIf(Not IsDBNull(dr("total")), dr("total"), 0.0)
                     Registros_Traba = Registros_Traba + 1
@@ -233,9 +233,9 @@ Partial Public Class NL9I0010
             Crear_EOF = Crear_EOF & "0"
             str.WriteLine(Crear_EOF)
 
-            ' The header total here is rounded to 2 decimals and is not multiplied by 100, while
-            ' each detail amount below is.
-            Importe = Math.Round(Importe, 2)
+            ' The header total here is multiplied by 100 like each detail amount below, and
+            ' rounded to 2 decimals.
+            Importe = Math.Round(Importe * 100, 2)
 
             'Encabezado 
             ImportePatron = CLS_LAYOUTS.InsertaCerosEnNumero(Importe, 18, 0)
@@ -256,11 +256,11 @@ Partial Public Class NL9I0010
                     Importe = IIf(Not IsDBNull(dr("total")), dr("total"), 0.0)
                     Importe = Importe * 100
                     ImportePatronDetalle = CLS_LAYOUTS.InsertaCerosEnNumero(Importe, 18, 0)
-                    cuenta = IIf(Not IsDBNull(dr("cuenta")), dr("cuenta").trim, "")
+                    cuenta = If(Not IsDBNull(dr("cuenta")), dr("cuenta").trim, "")
                     ' The employee key goes into a 10-character field here; TefD uses 16.
-                    Clabe = IIf(Not IsDBNull(dr("CLAVE_TRABAJADOR")), dr("CLAVE_TRABAJADOR").trim, "")
+                    Clabe = If(Not IsDBNull(dr("CLAVE_TRABAJADOR")), dr("CLAVE_TRABAJADOR").trim, "")
                     Clabe = CLS_LAYOUTS.InsertaCerosEnNumero(CDbl(Clabe), 10, 0)
-                    Nombre = IIf(Not IsDBNull(dr("Nombre_completo")), dr("Nombre_completo").trim, "")
+                    Nombre = If(Not IsDBNull(dr("Nombre_completo")), dr("Nombre_completo").trim, "")
                     ' StreamWriter(path) writes UTF-8, where Ñ takes two bytes. Replacing it keeps
                     ' each character to one byte, so positions in the fixed-width line do not
                     ' shift.
@@ -381,7 +381,7 @@ Partial Public Class NL9I0010
                 For Each dr In DatosDetalleNomina.Rows
 
                     If Registros_Traba = 1 Then
-                        emp = IIf(Not IsDBNull(dr("nombre_compania")), dr("nombre_compania").trim, "")
+                        emp = If(Not IsDBNull(dr("nombre_compania")), dr("nombre_compania").trim, "")
                     End If
                     Importe = Importe + IIf(Not IsDBNull(dr("total")), dr("total"), 0.0)
                     Registros_Traba = Registros_Traba + 1
@@ -433,11 +433,11 @@ Partial Public Class NL9I0010
                     Importe = IIf(Not IsDBNull(dr("total")), dr("total"), 0.0)
                     Importe = Importe * 100
                     ImportePatronDetalle = CLS_LAYOUTS.InsertaCerosEnNumero(Importe, 18, 0)
-                    cuenta = IIf(Not IsDBNull(dr("cuenta")), dr("cuenta").trim, "")
-                    Clabe = IIf(Not IsDBNull(dr("CLAVE_TRABAJADOR")), dr("CLAVE_TRABAJADOR").trim, "")
+                    cuenta = If(Not IsDBNull(dr("cuenta")), dr("cuenta").trim, "")
+                    Clabe = If(Not IsDBNull(dr("CLAVE_TRABAJADOR")), dr("CLAVE_TRABAJADOR").trim, "")
                     ' The key is 16 characters here, against 10 in TefB and TefC.
                     Clabe = CLS_LAYOUTS.InsertaCerosEnNumero(CDbl(Clabe), 16, 0)
-                    Nombre = IIf(Not IsDBNull(dr("Nombre_completo")), dr("Nombre_completo").trim, "")
+                    Nombre = If(Not IsDBNull(dr("Nombre_completo")), dr("Nombre_completo").trim, "")
                     Nombre = Nombre.Replace("Ñ", "N")
                     Nombre = Nombre.Replace("#", "N")
 
