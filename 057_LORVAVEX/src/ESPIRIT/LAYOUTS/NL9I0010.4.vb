@@ -57,7 +57,7 @@ Partial Public Class NL9I0010
             If DatosDetalleNomina.Rows IsNot Nothing Then
                 For Each rowDetalle In DatosDetalleNomina.Rows
                     If contador = 1 Then
-                        Compania = IIf(Not IsDBNull(rowDetalle("nombre_compania")), rowDetalle("nombre_compania").trim, "")
+                        Compania = If(Not IsDBNull(rowDetalle("nombre_compania")), rowDetalle("nombre_compania").trim, "")
                     End If
                     Total += IIf(Not IsDBNull(rowDetalle("total")), rowDetalle("total"), 0.0)
                     contador += 1
@@ -118,12 +118,12 @@ Partial Public Class NL9I0010
                     Total = IIf(Not IsDBNull(rowDetalle("total")), rowDetalle("total"), 0.0)
                     Total = Total * 100
                     ImporteConv = InsertaCerosEnNumero(Total, 18, 0)
-                    Cuenta = IIf(Not IsDBNull(rowDetalle("cuenta")), rowDetalle("cuenta").trim, "")
-                    Trabajador = IIf(Not IsDBNull(rowDetalle("CLAVE_TRABAJADOR")), rowDetalle("CLAVE_TRABAJADOR").trim, "")
+                    Cuenta = If(Not IsDBNull(rowDetalle("cuenta")), rowDetalle("cuenta").trim, "")
+                    Trabajador = If(Not IsDBNull(rowDetalle("CLAVE_TRABAJADOR")), rowDetalle("CLAVE_TRABAJADOR").trim, "")
                     Trabajador = InsertaCerosEnNumero(Trabajador, 16, 0)
-                    NombreTrabajadorConv = IIf(Not IsDBNull(rowDetalle("nombre")), rowDetalle("nombre").trim, "")
-                    ApellidoPatConv = IIf(Not IsDBNull(rowDetalle("paterno")), rowDetalle("paterno").trim, "")
-                    ApellidoMatConv = IIf(Not IsDBNull(rowDetalle("materno")), rowDetalle("materno").trim, "")
+                    NombreTrabajadorConv = If(Not IsDBNull(rowDetalle("nombre")), rowDetalle("nombre").trim, "")
+                    ApellidoPatConv = If(Not IsDBNull(rowDetalle("paterno")), rowDetalle("paterno").trim, "")
+                    ApellidoMatConv = If(Not IsDBNull(rowDetalle("materno")), rowDetalle("materno").trim, "")
                     ' The name goes out as nombre,paterno/materno, for example A,B/C; the comma
                     ' and slash stay even when a part is empty.
                     NombreEmpOSoc = NombreTrabajadorConv.Trim + "," + ApellidoPatConv.Trim + "/" + ApellidoMatConv.Trim
@@ -243,7 +243,7 @@ Partial Public Class NL9I0010
             If DatosDetalleNomina.Rows IsNot Nothing Then
                 For Each rowDetalle In DatosDetalleNomina.Rows
                     If contador = 1 Then
-                        Compania = IIf(Not IsDBNull(rowDetalle("nombre_compania")), rowDetalle("nombre_compania").trim, "")
+                        Compania = If(Not IsDBNull(rowDetalle("nombre_compania")), rowDetalle("nombre_compania").trim, "")
                     End If
                     Total += IIf(Not IsDBNull(rowDetalle("total")), rowDetalle("total"), 0.0)
                     contador += 1
@@ -290,12 +290,12 @@ Partial Public Class NL9I0010
                     Total = IIf(Not IsDBNull(rowDetalle("total")), rowDetalle("total"), 0.0)
                     Total = Total * 100
                     ImporteConv = InsertaCerosEnNumero(Total, 18, 0)
-                    Cuenta = IIf(Not IsDBNull(rowDetalle("cuenta")), rowDetalle("cuenta").trim, "")
-                    Trabajador = IIf(Not IsDBNull(rowDetalle("CLAVE_TRABAJADOR")), rowDetalle("CLAVE_TRABAJADOR").trim, "")
+                    Cuenta = If(Not IsDBNull(rowDetalle("cuenta")), rowDetalle("cuenta").trim, "")
+                    Trabajador = If(Not IsDBNull(rowDetalle("CLAVE_TRABAJADOR")), rowDetalle("CLAVE_TRABAJADOR").trim, "")
                     Trabajador = InsertaCerosEnNumero(Trabajador, 16, 0)
-                    NombreTrabajadorConv = IIf(Not IsDBNull(rowDetalle("nombre")), rowDetalle("nombre").trim, "")
-                    ApellidoPatConv = IIf(Not IsDBNull(rowDetalle("paterno")), rowDetalle("paterno").trim, "")
-                    ApellidoMatConv = IIf(Not IsDBNull(rowDetalle("materno")), rowDetalle("materno").trim, "")
+                    NombreTrabajadorConv = If(Not IsDBNull(rowDetalle("nombre")), rowDetalle("nombre").trim, "")
+                    ApellidoPatConv = If(Not IsDBNull(rowDetalle("paterno")), rowDetalle("paterno").trim, "")
+                    ApellidoMatConv = If(Not IsDBNull(rowDetalle("materno")), rowDetalle("materno").trim, "")
                     NombreEmpOSoc = NombreTrabajadorConv.Trim + "," + ApellidoPatConv.Trim + "/" + ApellidoMatConv.Trim
                     NombreEmpOSoc = NombreEmpOSoc.Replace("Ñ", "N")
                     NombreEmpOSoc = NombreEmpOSoc.Replace("#", "N")
@@ -400,7 +400,7 @@ Partial Public Class NL9I0010
             If DatosDetalleNomina.Rows IsNot Nothing Then
                 For Each rowDetalle In DatosDetalleNomina.Rows
                     If contador = 1 Then
-                        Compania = IIf(Not IsDBNull(rowDetalle("nombre_compania")), rowDetalle("nombre_compania").trim, "")
+                        Compania = If(Not IsDBNull(rowDetalle("nombre_compania")), rowDetalle("nombre_compania").trim, "")
                     End If
                     Total += IIf(Not IsDBNull(rowDetalle("total")), rowDetalle("total"), 0.0)
                     contador += 1
@@ -447,12 +447,12 @@ Partial Public Class NL9I0010
                     Total = IIf(Not IsDBNull(rowDetalle("total")), rowDetalle("total"), 0.0)
                     Total = Total * 100
                     ImporteConv = InsertaCerosEnNumero(Total, 18, 0)
-                    Cuenta = IIf(Not IsDBNull(rowDetalle("cuenta")), rowDetalle("cuenta").trim, "")
-                    Trabajador = IIf(Not IsDBNull(rowDetalle("CLAVE_TRABAJADOR")), rowDetalle("CLAVE_TRABAJADOR").trim, "")
+                    Cuenta = If(Not IsDBNull(rowDetalle("cuenta")), rowDetalle("cuenta").trim, "")
+                    Trabajador = If(Not IsDBNull(rowDetalle("CLAVE_TRABAJADOR")), rowDetalle("CLAVE_TRABAJADOR").trim, "")
                     Trabajador = InsertaCerosEnNumero(Trabajador, 16, 0)
-                    NombreTrabajadorConv = IIf(Not IsDBNull(rowDetalle("nombre")), rowDetalle("nombre").trim, "")
-                    ApellidoPatConv = IIf(Not IsDBNull(rowDetalle("paterno")), rowDetalle("paterno").trim, "")
-                    ApellidoMatConv = IIf(Not IsDBNull(rowDetalle("materno")), rowDetalle("materno").trim, "")
+                    NombreTrabajadorConv = If(Not IsDBNull(rowDetalle("nombre")), rowDetalle("nombre").trim, "")
+                    ApellidoPatConv = If(Not IsDBNull(rowDetalle("paterno")), rowDetalle("paterno").trim, "")
+                    ApellidoMatConv = If(Not IsDBNull(rowDetalle("materno")), rowDetalle("materno").trim, "")
                     NombreEmpOSoc = NombreTrabajadorConv.Trim + "," + ApellidoPatConv.Trim + "/" + ApellidoMatConv.Trim
                     NombreEmpOSoc = NombreEmpOSoc.Replace("Ñ", "N")
                     NombreEmpOSoc = NombreEmpOSoc.Replace("#", "N")
