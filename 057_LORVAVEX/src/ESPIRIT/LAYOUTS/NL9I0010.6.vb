@@ -85,7 +85,7 @@ Partial Public Class NL9I0010
 
             For Each Registro In DatosDetalleNomina.Rows
 
-                rfc_trabajador = IIf(IsDBNull(Registro("RFC")) = False, Registro("RFC").trim, "")
+                rfc_trabajador = If(IsDBNull(Registro("RFC")) = False, Registro("RFC").trim, "")
                 rfc_trabajador = rfc_trabajador + "                                        "
                 ' The RFC is padded with spaces or truncated to exactly 13 characters. A null RFC
                 ' becomes 13 spaces.
@@ -94,7 +94,7 @@ Partial Public Class NL9I0010
                 Departamento = Departamento + "   "
                 Departamento = Mid(Departamento, 1, 3)
 
-                Cuenta = IIf(IsDBNull(Registro("cuenta")) = False, Registro("cuenta").trim, "")
+                Cuenta = If(IsDBNull(Registro("cuenta")) = False, Registro("cuenta").trim, "")
                 Cuenta = CLS_LAYOUTS.InsertaCerosEnNumero(Cuenta, 20, 0)
                 Imp_Pago = IIf(IsDBNull(Registro("total")) = False, Registro("total"), 0.0)
                 ' The amount is in cents, so 1234.56 becomes 123456. Total_Importe adds up these
@@ -102,11 +102,11 @@ Partial Public Class NL9I0010
                 Imp_Pago = Imp_Pago * 100
                 Importe = CLS_LAYOUTS.InsertaCerosEnNumero(Imp_Pago, 15, 0)
                 Total_Importe = Total_Importe + Imp_Pago
-                Nombre = IIf(IsDBNull(Registro("CLAVE_TRABAJADOR")) = False, Registro("CLAVE_TRABAJADOR").trim, "")
+                Nombre = If(IsDBNull(Registro("CLAVE_TRABAJADOR")) = False, Registro("CLAVE_TRABAJADOR").trim, "")
                 Nombre = Nombre + "                                        "
                 Nombre = Mid(Nombre, 1, 20)
 
-                Nombre_Completo = IIf(IsDBNull(Registro("nombre_completo")) = False, Registro("nombre_completo").trim, "")
+                Nombre_Completo = If(IsDBNull(Registro("nombre_completo")) = False, Registro("nombre_completo").trim, "")
                 ' Ñ and # are both replaced by N before the name is padded or cut to 40.
                 Nombre_Completo = Nombre_Completo.Replace("Ñ", "N")
                 Nombre_Completo = Nombre_Completo.Replace("#", "N")
@@ -190,7 +190,7 @@ Partial Public Class NL9I0010
                 Secuencia_pago = CLS_LAYOUTS.InsertaCerosEnNumero(Secuencia_pago, 9, 0)
 
                 ' A null RFC becomes 16 zeros. Any other value is padded or cut to 16.
-                Rfc = IIf(IsDBNull(Registro("rfc")) = False, Registro("rfc").trim, "0000000000000000")
+                Rfc = If(IsDBNull(Registro("rfc")) = False, Registro("rfc").trim, "0000000000000000")
                 Rfc = Rfc + "                "
                 Rfc = Mid(Rfc, 1, 16)
 
@@ -198,7 +198,7 @@ Partial Public Class NL9I0010
                 ' values are two digits wide.
                 ClaveProducto = IIf(Producto = "NOMINA", "99", "97")
 
-                Numero_Cuenta = IIf(IsDBNull(Registro("cuenta")) = False, Registro("cuenta").trim, "")
+                Numero_Cuenta = If(IsDBNull(Registro("cuenta")) = False, Registro("cuenta").trim, "")
                 ' Empty or not, the account ends up as 20 characters padded with spaces.
                 If Numero_Cuenta = "" Then
                     Numero_Cuenta = Numero_Cuenta + "                                        "
@@ -211,9 +211,9 @@ Partial Public Class NL9I0010
                 Total = IIf(IsDBNull(Registro("total")) = False, Registro("total"), 0.0)
                 Total = Total * 100
                 Sec_Nom = CLS_LAYOUTS.InsertaCerosEnNumero(Total, 15, 0)
-                Nombre = IIf(IsDBNull(Registro("CLAVE_TRABAJADOR")) = False, Registro("CLAVE_TRABAJADOR").trim, "")
+                Nombre = If(IsDBNull(Registro("CLAVE_TRABAJADOR")) = False, Registro("CLAVE_TRABAJADOR").trim, "")
 
-                Descripcion_pago = IIf(IsDBNull(Registro("nombre_completo")) = False, Registro("nombre_completo").trim, "")
+                Descripcion_pago = If(IsDBNull(Registro("nombre_completo")) = False, Registro("nombre_completo").trim, "")
                 Descripcion_pago = QuitaEspeciales(Descripcion_pago.Trim())
                 Descripcion_pago = Descripcion_pago + "                                        "
                 Descripcion_pago = Mid(Descripcion_pago, 1, 40)
