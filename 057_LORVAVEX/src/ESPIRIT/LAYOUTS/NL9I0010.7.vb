@@ -16,7 +16,7 @@ Partial Public Class NL9I0010
             ' This pass only counts rows for the header. Rfc_company keeps the value from the last
             ' row, or 13 blanks when that row's value is null.
             For Each RowPagos In DatosAlta.Rows
-                Rfc_company = IIf(Not IsDBNull(RowPagos("rfc_compania")), RowPagos("rfc_compania").trim, "             ")
+                Rfc_company = If(Not IsDBNull(RowPagos("rfc_compania")), RowPagos("rfc_compania").trim, "             ")
                 counter += 1
             Next
             Dim cadena As String = ""
@@ -40,9 +40,9 @@ Partial Public Class NL9I0010
 
             Rfc_company = Rfc_company & "                                                  "
 
-            Rfc_company = Mid(Rfc_company.Trim, 1, 13)
+            Rfc_company = Mid(Rfc_company, 1, 13)
 
-            cadena = cadena & " " & Rfc_company.Trim
+            cadena = cadena & " " & Rfc_company
 
             cadena = cadena & Mid(SucursalKit.Trim + "                                                  ", 1, 4)
 
@@ -116,7 +116,7 @@ Partial Public Class NL9I0010
                 Contador = InsertaCerosEnNumero(CDbl(Contador), 9, 0)
 
 
-                nombre = IIf(Not IsDBNull(RowPagos("nombre")), RowPagos("nombre").trim, "")
+                nombre = If(Not IsDBNull(RowPagos("nombre")), RowPagos("nombre").trim, "")
                 ' Ñ and # are replaced before padding so the 20-character cut still counts the
                 ' final characters.
                 nombre = nombre.Replace("Ñ", "N")
@@ -128,75 +128,75 @@ Partial Public Class NL9I0010
                 nombre = Mid(nombre, 1, 20)
 
 
-                paterno = IIf(Not IsDBNull(RowPagos("paterno")), RowPagos("paterno").trim, "")
+                paterno = If(Not IsDBNull(RowPagos("paterno")), RowPagos("paterno").trim, "")
                 paterno = paterno.Replace("Ñ", "N")
                 paterno = paterno.Replace("#", "N")
                 paterno += "                                                  "
                 paterno = Mid(paterno, 1, 20)
 
 
-                materno = IIf(Not IsDBNull(RowPagos("materno")), RowPagos("materno").trim, "")
+                materno = If(Not IsDBNull(RowPagos("materno")), RowPagos("materno").trim, "")
                 materno = materno.Replace("Ñ", "N")
                 materno = materno.Replace("#", "N")
                 materno += "                                                  "
                 materno = Mid(materno, 1, 20)
 
-                curp = IIf(Not IsDBNull(RowPagos("curp")), RowPagos("curp").trim, "")
+                curp = If(Not IsDBNull(RowPagos("curp")), RowPagos("curp").trim, "")
                 curp += "                                                  "
                 curp = Mid(curp, 1, 18)
 
-                calle = IIf(Not IsDBNull(RowPagos("calle")), RowPagos("calle").trim, "")
+                calle = If(Not IsDBNull(RowPagos("calle")), RowPagos("calle").trim, "")
                 calle += "                                                  "
                 calle = Mid(calle, 1, 50)
 
-                numExt = IIf(Not IsDBNull(RowPagos("numero_exterior")), RowPagos("numero_exterior").trim, "")
+                numExt = If(Not IsDBNull(RowPagos("numero_exterior")), RowPagos("numero_exterior").trim, "")
                 numExt += "                                                  "
                 numExt = Mid(numExt, 1, 8)
 
-                numInt = IIf(Not IsDBNull(RowPagos("numero_interior")), RowPagos("numero_interior").trim, "")
+                numInt = If(Not IsDBNull(RowPagos("numero_interior")), RowPagos("numero_interior").trim, "")
                 numInt += "                                                  "
                 numInt = Mid(numInt, 1, 8)
 
                 ' CP holds the colonia column, padded to 30.
-                CP = IIf(Not IsDBNull(RowPagos("colonia")), RowPagos("colonia").trim, "")
+                CP = If(Not IsDBNull(RowPagos("colonia")), RowPagos("colonia").trim, "")
                 CP += "                                                  "
                 CP = Mid(CP, 1, 30)
 
-                ' poblacion holds cod_postal at width 5. CInt throws on a null here, which aborts
-                ' the file.
-                poblacion = InsertaCerosEnNumero(CInt(RowPagos("cod_postal")), 5, 0)
+                ' poblacion holds cod_postal at width 5. A null is written as five blanks.
+                poblacion = If(IsDBNull(RowPagos("cod_postal")), "     ", InsertaCerosEnNumero(CInt(RowPagos("cod_postal")), 5, 0))
 
                 ' PaisI holds the poblacion column, padded to 30.
-                PaisI = IIf(Not IsDBNull(RowPagos("poblacion")), RowPagos("poblacion").trim, "")
+                PaisI = If(Not IsDBNull(RowPagos("poblacion")), RowPagos("poblacion").trim, "")
                 PaisI += "                                                  "
                 PaisI = Mid(PaisI, 1, 30)
 
-                estado = IIf(Not IsDBNull(RowPagos("estado")), RowPagos("estado").trim, "")
+                estado = If(Not IsDBNull(RowPagos("estado")), RowPagos("estado").trim, "")
                 estado += "                                                  "
                 estado = Mid(estado, 1, 25)
 
 
-                TelFijo = IIf(Not IsDBNull(RowPagos("tel_particular")), RowPagos("tel_particular").trim, "")
+                TelFijo = If(Not IsDBNull(RowPagos("tel_particular")), RowPagos("tel_particular").trim, "")
                 TelFijo += "                                                  "
                 TelFijo = Mid(TelFijo, 1, 10)
 
-                TelOfic = IIf(Not IsDBNull(RowPagos("tel_oficina")), RowPagos("tel_oficina").trim, "")
+                TelOfic = If(Not IsDBNull(RowPagos("tel_oficina")), RowPagos("tel_oficina").trim, "")
                 TelOfic += "                                                  "
                 TelOfic = Mid(TelOfic, 1, 10)
 
-                ExtOfic = IIf(Not IsDBNull(RowPagos("ext_oficina")), RowPagos("ext_oficina").trim, "")
+                ExtOfic = If(Not IsDBNull(RowPagos("ext_oficina")), RowPagos("ext_oficina").trim, "")
+                ExtOfic += "                                                  "
                 ExtOfic = Mid(ExtOfic, 1, 4)
 
 
-                ActEmp = IIf(Not IsDBNull(RowPagos("actividad_empresa")), RowPagos("actividad_empresa").trim, "")
+                ActEmp = If(Not IsDBNull(RowPagos("actividad_empresa")), RowPagos("actividad_empresa").trim, "")
                 ActEmp += "                                                  "
                 ActEmp = Mid(ActEmp, 1, 11)
 
-                CodError = IIf(Not IsDBNull(RowPagos("codigo_error")), RowPagos("codigo_error").trim, "")
+                CodError = If(Not IsDBNull(RowPagos("codigo_error")), RowPagos("codigo_error").trim, "")
                 CodError += "                                                  "
                 CodError = Mid(CodError, 1, 7)
 
-                DesError = IIf(Not IsDBNull(RowPagos("descripcion_error")), RowPagos("descripcion_error").trim, "")
+                DesError = If(Not IsDBNull(RowPagos("descripcion_error")), RowPagos("descripcion_error").trim, "")
                 DesError += "                                                  "
                 DesError = Mid(DesError, 1, 40)
                 Lote = RowPagos("monto_disperciones")
@@ -209,22 +209,22 @@ Partial Public Class NL9I0010
                 fecha_nacimmiento = Format(RowPagos("fecha_nacimiento"), "yyyy-MM-dd")
 
 
-                Estado_civil = IIf(Not IsDBNull(RowPagos("estado_civil")), RowPagos("estado_civil").trim, "")
-                SexoBCO = IIf(Not IsDBNull(RowPagos("sexo")), RowPagos("sexo").trim, "")
-                Nacionalidad = IIf(Not IsDBNull(RowPagos("nacionalidad")), RowPagos("nacionalidad").trim, "")
-                Pais = IIf(Not IsDBNull(RowPagos("pais")), RowPagos("pais").trim, "")
-                Ocupacion = IIf(Not IsDBNull(RowPagos("ocupacion")), RowPagos("ocupacion").trim, "")
+                Estado_civil = If(Not IsDBNull(RowPagos("estado_civil")), RowPagos("estado_civil").trim, "")
+                SexoBCO = If(Not IsDBNull(RowPagos("sexo")), RowPagos("sexo").trim, "")
+                Nacionalidad = If(Not IsDBNull(RowPagos("nacionalidad")), RowPagos("nacionalidad").trim, "")
+                Pais = If(Not IsDBNull(RowPagos("pais")), RowPagos("pais").trim, "")
+                Ocupacion = If(Not IsDBNull(RowPagos("ocupacion")), RowPagos("ocupacion").trim, "")
                 fecha_alta = Format(RowPagos("fecha_alta"), "yyyy-MM-dd")
-                tipoCliente = IIf(Not IsDBNull(RowPagos("tipo_cliente")), RowPagos("tipo_cliente").trim, "")
-                telefonos = IIf(Not IsDBNull(RowPagos("numero_disperciones")), RowPagos("numero_disperciones").trim, "")
+                tipoCliente = If(Not IsDBNull(RowPagos("tipo_cliente")), RowPagos("tipo_cliente").trim, "")
+                telefonos = If(Not IsDBNull(RowPagos("numero_disperciones")), RowPagos("numero_disperciones").trim, "")
                 ' Zeros are appended on the right and the result is cut to 10. For example,
                 ' "12345" becomes "1234500000", and a null becomes ten zeros.
-                tarjeta = IIf(Not IsDBNull(RowPagos("numero_cuenta")), RowPagos("numero_cuenta").trim, "0000000000")
+                tarjeta = If(Not IsDBNull(RowPagos("numero_cuenta")), RowPagos("numero_cuenta").trim, "0000000000")
                 tarjeta = tarjeta.Trim & "0000000000"
                 tarjeta = Mid(tarjeta, 1, 10)
 
-                Producton = IIf(Not IsDBNull(RowPagos("producto")), RowPagos("producto").trim, "")
-                SubProducto = IIf(Not IsDBNull(RowPagos("subproducto")), RowPagos("subproducto").trim, "")
+                Producton = If(Not IsDBNull(RowPagos("producto")), RowPagos("producto").trim, "")
+                SubProducto = If(Not IsDBNull(RowPagos("subproducto")), RowPagos("subproducto").trim, "")
 
 
                 ' The order of these appends is the field order of the record.
@@ -232,16 +232,16 @@ Partial Public Class NL9I0010
                 cadena += nombre
                 cadena += paterno
                 cadena += materno
-                ' CStr of a Date follows the current culture's short date format, so this text
-                ' depends on the machine's regional settings.
-                cadena += CStr(fecha_nacimmiento)
+                ' The birth and hire dates are written as yyyy-MM-dd, independent of the machine's
+                ' regional settings.
+                cadena += Format(fecha_nacimmiento, "yyyy-MM-dd")
                 cadena += Estado_civil.Trim
                 cadena += curp
                 cadena += SexoBCO.Trim
                 cadena += Nacionalidad
                 cadena += Pais
                 cadena += Ocupacion
-                cadena += CStr(fecha_alta)
+                cadena += Format(fecha_alta, "yyyy-MM-dd")
                 cadena += calle
                 cadena += numExt
                 cadena += numInt
@@ -282,6 +282,10 @@ Partial Public Class NL9I0010
             MessageBox.Show("Interface creada satisfactoriamente en : " & archivo, "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Process.Start(archivo)
         Catch ex As Exception
+            If Salidas.BaseStream IsNot Nothing Then
+                Salidas.Close()
+                System.IO.File.Delete(archivo.Trim)
+            End If
             MessageBox.Show("LayOut_Altas_Bancomer_Net_Cash : " & ex.Message)
         Finally
             Salidas.Close()
@@ -339,14 +343,14 @@ Partial Public Class NL9I0010
             For Each RowPagos In DatosDetalleNomina.Rows
                 cadena = "3"
                 cadena += "0000000"
-                NumCuenta = IIf(Not IsDBNull(RowPagos("curp")), RowPagos("curp").trim, "")
+                NumCuenta = If(Not IsDBNull(RowPagos("curp")), RowPagos("curp").trim, "")
                 NumCuenta += blancos
                 NumCuenta = Mid(NumCuenta, 1, 18)
                 cadena += NumCuenta
                 cadena += "01"
                 cadena += "012"
                 cadena += "000"
-                SubConsecutivo = IIf(Not IsDBNull(RowPagos("cuenta")), RowPagos("cuenta").trim, "")
+                SubConsecutivo = If(Not IsDBNull(RowPagos("cuenta")), RowPagos("cuenta").trim, "")
                 ' cuenta is filled with "0" up to 16 characters.
                 cadena += InsertaCaracterEnCadena(SubConsecutivo.Trim, 16, 0, "0")
                 importe = IIf(Not IsDBNull(RowPagos("total")), RowPagos("total"), 0.0)
@@ -354,14 +358,14 @@ Partial Public Class NL9I0010
                 cadena += InsertaCaracterEnCadena(importe.ToString.Trim, 15, 0, "0")
                 cadena += "0000000"
                 cadena += "                                                                                "
-                Nombre = IIf(Not IsDBNull(RowPagos("nombre_completo")), RowPagos("nombre_completo").trim, "")
+                Nombre = If(Not IsDBNull(RowPagos("nombre_completo")), RowPagos("nombre_completo").trim, "")
                 ' Special characters are removed before padding so the 40-character cut applies to
                 ' the cleaned name.
                 Nombre = QuitaEspeciales(Nombre.Trim)
                 Nombre += "                                        "
                 Nombre = Mid(Nombre, 1, 40)
                 cadena += Nombre
-                monto = IIf(Not IsDBNull(RowPagos("CLAVE_TRABAJADOR")), RowPagos("CLAVE_TRABAJADOR").trim, "")
+                monto = If(Not IsDBNull(RowPagos("CLAVE_TRABAJADOR")), RowPagos("CLAVE_TRABAJADOR").trim, "")
                 ' The text "  NOMINA DEL " is 13 characters and the date adds 6, so a worker key
                 ' longer than 21 characters pushes part of the date past the 40-character cut.
                 monto = monto & "  NOMINA DEL " & Format(FechaAplica, "ddMMyy") & "                                                                                "
