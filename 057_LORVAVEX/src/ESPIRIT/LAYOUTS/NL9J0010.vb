@@ -82,9 +82,9 @@ Public Class NL9J0010
     ''' btnAfectar ends up reflecting the last step reached.
     ''' </summary>
     Private Sub CargarArchivo()
-        ' The reader is opened before the Try, so an open failure is not handled by the Catch at
-        ' the end.
-        Dim ArchivoLeer As New StreamReader(txtPath.Text.Trim)
+        ' The reader is opened inside the Try, so an open failure is handled by the Catch at the
+        ' end.
+        Dim ArchivoLeer As StreamReader
         Dim Cadena As String = ""
         Dim i As Integer
         Dim k As Integer                    'Guarda la posicion del punto del sueldo
@@ -97,6 +97,7 @@ Public Class NL9J0010
         Dim ArchivoAnterior As String = System.Windows.Forms.Application.StartupPath.Trim + "\carga_idse.txt"
 
         Try
+            ArchivoLeer = New StreamReader(txtPath.Text.Trim)
             'Se borra archivo anterior
             If File.Exists(ArchivoAnterior) Then
                 ' Removes the trace file from the previous load so it cannot be taken for this
@@ -257,14 +258,14 @@ Public Class NL9J0010
                                 Catch ex As Exception
                                     ' The load stops at the first worker row whose key, name or
                                     ' affiliation number cannot be read as text.
-                                    System.Windows.Forms.MessageBox.Show("Error en Trabajador : " + cveTrab, "Cargando Archivo", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                    System.Windows.Forms.MessageBox.Show("Error en Trabajador : " + Convert.ToString(CurrentRow.Item("CLAVE_TRABAJADOR")).Trim(), "Cargando Archivo", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                     btnAfectar.Enabled = False
                                     Exit Sub
                                 End Try
 
                                 ' This is a substring match, so every worker whose affiliation
                                 ' number appears in the line stores a row for it.
-                                If InStr(Cadena.Trim, afiliacion.Trim) <> 0 Then
+                                If afiliacion.Trim <> "" AndAlso InStr(Cadena.Trim, afiliacion.Trim) <> 0 Then
                                     ' The movement type is the first character of the trimmed
                                     ' line.
                                     movimiento = Mid(Cadena.Trim, 1, 1)
@@ -277,11 +278,11 @@ Public Class NL9J0010
                                     codigobaja = Mid(Cadena.Trim, Posicion + 11, 1)
 
                                     ' The salary runs from just after the first "$" through two
-                                    ' digits past the first "." in the whole line. For example,
-                                    ' "$" at 60 and "." at 65 give characters 61–67. Any earlier
-                                    ' period in the line shifts this end point.
+                                    ' digits past the first "." after it. For example,
+                                    ' "$" at 60 and "." at 65 give characters 61–67. Periods
+                                    ' before the "$" do not shift this end point.
                                     Posicion = InStr(Cadena.Trim, "$") + 1
-                                    k = InStr(Cadena.Trim, ".") + 3
+                                    k = InStr(Posicion, Cadena.Trim, ".") + 3
                                     sueldo = Mid(Cadena.Trim, Posicion, k - Posicion)
 
                                     ' CDate and CDbl parse with the current culture. If either
@@ -307,6 +308,10 @@ Public Class NL9J0010
             End If
 
         Catch ex As Exception
+            btnAfectar.Enabled = False
+            If _encontradoTrab = True Then
+                Call CLS_CATALOGOS.BorraCargaTrabajadoresIDSE(FiltroEmpresa.Trim, _cveRegPat.Trim, txtFolio.Text.Trim)
+            End If
             System.Windows.Forms.MessageBox.Show("LayOut_ :" & ex.Message)
         End Try
     End Sub
