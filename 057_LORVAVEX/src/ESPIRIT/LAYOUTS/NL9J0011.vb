@@ -226,6 +226,9 @@ Partial Public Class NL9J0011
             Cursor.Current = Cursors.Default
             vstPreview.crvVisor.ReportSource = rpt
             vstPreview.ShowDialog()
+            vstPreview.Dispose()
+            rpt.Close()
+            rpt.Dispose()
         Catch ex As Exception
             MessageBox.Show("btnImprimir_Click :" & ex.Message)
         End Try
