@@ -88,7 +88,7 @@ Partial Public Class NL9J0012
     ''' succeeded, and btnAfectar follows the result of the last stage that ran.
     ''' </summary>
     Private Sub CargarArchivo()
-        Dim filein As New System.IO.StreamReader(txtPath.Text.Trim)
+        Dim filein As System.IO.StreamReader
         Dim sLine As String
         Dim sarrayList As System.Collections.ArrayList
         sarrayList = New System.Collections.ArrayList
@@ -103,6 +103,7 @@ Partial Public Class NL9J0012
 
         sLine = ""
         Try
+            filein = New System.IO.StreamReader(txtPath.Text.Trim)
             ' Removes the trace file left by the previous load.
             If System.IO.File.Exists(ArchiveSalida2) Then
                 System.IO.File.Delete(ArchiveSalida2)
@@ -237,11 +238,11 @@ Partial Public Class NL9J0012
                                     nomtra = dr.Item("NOMBRE")
                                     noma1 = dr.Item("NUMERO_AFILIACION")
                                 Catch ex As Exception
-                                    MessageBox.Show("Error en Trabajador : " & cvetra.Trim(), "Cargando Archivo", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                    MessageBox.Show("Error en Trabajador : " & Convert.ToString(dr.Item("CLAVE_TRABAJADOR")).Trim(), "Cargando Archivo", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                     btnAfectar.Enabled = False
                                     Exit Sub
                                 End Try
-                                If InStr(sLine.Trim(), noma1.Trim()) <> 0 Then
+                                If noma1.Trim() <> "" AndAlso InStr(sLine.Trim(), noma1.Trim()) <> 0 Then
 
                                     ' The movement line layout is positional. The first character
                                     ' is the movement type, and the date is the 10 characters
@@ -253,15 +254,13 @@ Partial Public Class NL9J0012
                                     fcha = Mid(sLine.Trim(), pos - 2, 10)
                                     Supervisor = Mid(sLine.Trim(), pos + 11, 1)
                                     ' The salary runs from just after the first "$" to two
-                                    ' characters past the first "." in the line, so that "." must
-                                    ' be the salary's decimal point. For example, "$" at 40 and
-                                    ' "." at 44 give Mid(line, 41, 6) = "350.75".
+                                    ' characters past the first "." after it. For example, "$" at
+                                    ' 40 and "." at 44 give Mid(line, 41, 6) = "350.75".
                                     pos = InStr(sLine.Trim(), "$") + 1
-                                    pos2 = InStr(sLine.Trim, ".") + 3
+                                    pos2 = InStr(pos, sLine.Trim, ".") + 3
                                     noma2 = Mid(sLine.Trim(), pos, (pos2 - pos))
                                     ' If CDate or CDbl cannot parse the text, the outer Catch ends
-                                    ' the whole load. Rows already stored for earlier lines stay
-                                    ' in place.
+                                    ' the whole load and deletes the rows already stored.
                                     CLS_CATALOGOS.CargaTrabajadoresIDSE(FiltroEmpresa.Trim, _cveRegPat.Trim, cvetra.Trim, nomtra.Trim, noma1, txtFolio.Text.Trim, txtFecha.Text.Trim, afimov.Trim(), CDate(fcha.Trim()), Supervisor.Trim, CDbl(noma2.Trim))
                                     _encontradoTrab = True
                                 End If
@@ -282,6 +281,10 @@ Partial Public Class NL9J0012
             End If
 
         Catch Exc As Exception
+            btnAfectar.Enabled = False
+            If _encontradoTrab = True Then
+                CLS_CATALOGOS.BorraCargaTrabajadoresIDSE(FiltroEmpresa.Trim, _cveRegPat.Trim, txtFolio.Text.Trim)
+            End If
             MessageBox.Show("LayOut_ :" & Exc.Message)
         End Try
     End Sub
@@ -297,6 +300,7 @@ Partial Public Class NL9J0012
     Private Sub FiltraPorEmpresa()
         txtPath.Text = ""
         txtRegPat.Text = ""
+        btnAfectar.Enabled = False
 
         FiltroEmpresa = CStr(cmbEmpresa.SelectedValue)
         dtREGISTROPAT = LORVAVEX.ESPIRIT.CLS_CATALOGOS.GetCatalogoSucursalesRegPatronalPfl(gUSUARIO.Login.Trim, FiltroEmpresa.Trim)
@@ -435,6 +439,8 @@ Partial Public Class NL9J0012
 
             CR.crvVisor.ReportSource = report
             CR.ShowDialog()
+            CR.Dispose()
+            report.Dispose()
         Catch ex As Exception
             MessageBox.Show("btnImprimir_Click :" & ex.Message)
         End Try
@@ -483,6 +489,7 @@ Partial Public Class NL9J0012
         sFileName = sDirectory & "\" & sFileName & ".txt"
 
         For page As Integer = 1 To reader.NumberOfPages
+            strategy = New SimpleTextExtractionStrategy()
             sText += PdfTextExtractor.GetTextFromPage(reader, page, strategy)
         Next
 
