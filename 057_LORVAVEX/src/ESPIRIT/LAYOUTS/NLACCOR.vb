@@ -51,10 +51,13 @@ Public Class NLACCOR
     Private Sub btnAceptar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
         Try
             NomArchivoXLS = txtPath2.Text.Trim
-            ' This deletes the file at the name currently shown, before GeneraDatos_ replaces that
-            ' name with a new one. A missing file is not an error for File.Delete, but an empty or
-            ' invalid path throws and skips loading.
-            System.IO.File.Delete(NomArchivoXLS)
+            ' This deletes the file at the name currently shown, after the user confirms, before
+            ' GeneraDatos_ replaces that name with a new one. An empty, invalid or missing path
+            ' is skipped.
+            If NomArchivoXLS <> "" AndAlso System.IO.File.Exists(NomArchivoXLS) AndAlso _
+               MessageBox.Show("¿Desea eliminar el archivo " & NomArchivoXLS & "?", "Confirmar", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+                System.IO.File.Delete(NomArchivoXLS)
+            End If
             btnAceptar.Enabled = False
             btnSalir.Enabled = False
             Cursor.Current = Cursors.WaitCursor
@@ -137,12 +140,12 @@ Public Class NLACCOR
             If (Not dtBANCOMER.Rows Is Nothing) Then
                 dr = dtBANCOMER.Select(filtro)
                 For Each row In dr
-                    valor = IIf(Not IsDBNull(row("NUMCLIENTE")), row("NUMCLIENTE").trim, "")
+                    valor = IIf(Not IsDBNull(row("NUMCLIENTE")), Convert.ToString(row("NUMCLIENTE")).Trim, "")
                     ' Each text field is padded with 50 spaces and cut to 10, so longer values are
                     ' truncated and every line has fixed columns.
                     valor = valor + espacio_blanco
                     valor = Mid(valor, 1, 10)
-                    valor1 = IIf(Not IsDBNull(row("CLAVE_TRABAJADOR")), row("CLAVE_TRABAJADOR").trim, "")
+                    valor1 = IIf(Not IsDBNull(row("CLAVE_TRABAJADOR")), Convert.ToString(row("CLAVE_TRABAJADOR")).Trim, "")
                     valor1 = valor1 + espacio_blanco
                     valor1 = Mid(valor1, 1, 10)
 
@@ -150,7 +153,7 @@ Public Class NLACCOR
                     valordbl = IIf(Not IsDBNull(row("total")), row("total"), 0)
                     Dim TotalDep As String = CLS_LAYOUTS.InsertaCaracterEnNumero(valordbl, 12, 1, " ")
                     Dim DESCRIPCION As String
-                    DESCRIPCION = IIf(Not IsDBNull(row("DES_PRODUCTO")), row("DES_PRODUCTO").trim, "")
+                    DESCRIPCION = IIf(Not IsDBNull(row("DES_PRODUCTO")), Convert.ToString(row("DES_PRODUCTO")).Trim, "")
                     DESCRIPCION = DESCRIPCION + espacio_blanco
                     DESCRIPCION = Mid(DESCRIPCION, 1, 10)
                     sw.WriteLine(valor + valor1 + TotalDep + DESCRIPCION)
@@ -160,18 +163,24 @@ Public Class NLACCOR
             MessageBox.Show("El archivo " & NomArchivoTXT & " se ha generado exitosamente.")
         Catch ex As Exception
             MessageBox.Show("LayOut_ :" & ex.Message)
+            sw.Close()
         End Try
     End Sub
 
     Private Sub btnExportar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExportar.Click
         btnAceptar.Enabled = False
         btnSalir.Enabled = False
-        NomArchivoXLS = txtPath2.Text.Trim
-        ' Clears the target so SaveAs does not meet an existing file at that path.
-        System.IO.File.Delete(NomArchivoXLS)
-        ExportaDataGridToExcel(dgDatos)
-        btnAceptar.Enabled = True
-        btnSalir.Enabled = True
+        Try
+            NomArchivoXLS = txtPath2.Text.Trim
+            ' Clears the target so SaveAs does not meet an existing file at that path.
+            System.IO.File.Delete(NomArchivoXLS)
+            ExportaDataGridToExcel(dgDatos)
+        Catch ex As Exception
+            MessageBox.Show("btnExportar_Click : " & ex.Message)
+        Finally
+            btnAceptar.Enabled = True
+            btnSalir.Enabled = True
+        End Try
     End Sub
 
     Public Sub ExportaDataGridToExcel(ByVal Datos As DataGrid)
@@ -242,6 +251,11 @@ Public Class NLACCOR
             End If
         Catch ex As Exception
             MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
+            If Not classEXCEL Is Nothing Then
+                classEXCEL.DisplayAlerts = False
+                classEXCEL.Quit()
+                System.Runtime.InteropServices.Marshal.ReleaseComObject(classEXCEL)
+            End If
         End Try
     End Sub
 
@@ -321,6 +335,10 @@ Public Class NLACCOR
             End If
         Catch ex As Exception
             MessageBox.Show("ExportaDatosToExcel : " & ex.Message)
+            If Not classEXCEL Is Nothing Then
+                classEXCEL.DisplayAlerts = False
+                classEXCEL.Quit()
+            End If
         Finally
             'liberamos el objeto
             If Not classEXCEL Is Nothing Then
