@@ -475,18 +475,22 @@ Public Class CINICIAL_ACTINVER
         btnAceptar.Enabled = False
         btnSalir.Enabled = False
 
-        NomArchivoXLS = txtPath2.Text.Trim
-        ' This delete is outside any Try, so an invalid path raises an exception that this handler
-        ' does not catch.
-        File.Delete(NomArchivoXLS)
-        If cmbOpciones.SelectedIndex = 0 Then
-            ExportaDataGridToExcel(dgDatos)
-        Else
-            ExportaDataGridToExcel(dgdatos2)
-        End If
-
-        btnAceptar.Enabled = True
-        btnSalir.Enabled = True
+        Try
+            NomArchivoXLS = txtPath2.Text.Trim
+            ' An invalid path makes this delete raise an exception, which the Catch below
+            ' reports.
+            File.Delete(NomArchivoXLS)
+            If cmbOpciones.SelectedIndex = 0 Then
+                ExportaDataGridToExcel(dgDatos)
+            Else
+                ExportaDataGridToExcel(dgdatos2)
+            End If
+        Catch ex As Exception
+            MessageBox.Show("btnExportar_Click : " & ex.Message)
+        Finally
+            btnAceptar.Enabled = True
+            btnSalir.Enabled = True
+        End Try
 
     End Sub
 
