@@ -232,6 +232,7 @@ Public Class NL960010
             ' contador_reg holds the worker key of the last row that got that far, which points to
             ' the failing record.
             MessageBox.Show("LayOut_ :" & ex.Message & "            " & contador_reg)
+            archivoLayOut.Close()
 
         End Try
 
