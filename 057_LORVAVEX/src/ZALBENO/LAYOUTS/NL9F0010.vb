@@ -145,7 +145,8 @@ Public Class NL9F0010
             mFiltro = mFiltro.Replace("{sp_LAY_OPAMValesAltas_;1.CLAVE_SUCURSAL}", "CLAVE_SUCURSAL")
             mFiltro = mFiltro.Replace("[", "(")
             mFiltro = mFiltro.Replace("]", ")")
-            dtBANCOMER.Select(mFiltro)
+            dtBANCOMER.DefaultView.RowFilter = mFiltro
+            dtBANCOMER = dtBANCOMER.DefaultView.ToTable()
 
             dgDatos.DataSource = dtBANCOMER
 
@@ -198,6 +199,10 @@ Public Class NL9F0010
                 ' DataTable.Select with an empty expression returns every row, so an empty
                 ' prefilter writes all employees.
                 For Each row In dtBANCOMER.Select(mFiltro)
+                    Cliente = Mid(pos_llena, 1, 10)
+                    Trabajador = Mid(pos_llena, 1, 10)
+                    RFC = Mid(pos_llena, 1, 16)
+                    Producto = Mid(pos_llena, 1, 10)
 
 
                     Try
@@ -284,6 +289,7 @@ Public Class NL9F0010
             ' Nombre_Comp holds the worker key of the last row read, which points to the row where
             ' the failure happened.
             MessageBox.Show("LayOut_ :" & ex.Message & "            " & Nombre_Comp)
+            sw.Close()
         End Try
     End Sub
 
@@ -497,7 +503,6 @@ Public Class NL9F0010
                 ' stays disabled until Aceptar has run.
                 .ActiveWorkbook.SaveAs(Filename:=NomArchivoXLS, FileFormat:=OptionalValue, Password:="", WriteResPassword:="", ReadOnlyRecommended:=False, CreateBackup:=False)
                 .ActiveWorkbook.Close(False)
-                .Quit()
             End With
             MessageBox.Show("El archivo " & NomArchivoXLS & " se genero satisfactoriamente")
 
@@ -505,8 +510,13 @@ Public Class NL9F0010
             MessageBox.Show("ExportaDatosToExcel : " & ex.Message)
         Finally
             If xlApp IsNot Nothing Then
-                ' The COM reference is released even when the export fails.
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(xlApp)
+                ' Excel is closed and the COM reference is released even when the export fails.
+                Try
+                    xlApp.DisplayAlerts = False
+                    xlApp.Quit()
+                    System.Runtime.InteropServices.Marshal.ReleaseComObject(xlApp)
+                Catch
+                End Try
             End If
         End Try
 
