@@ -106,7 +106,11 @@ Public Class NL9G0010
             ' parentheses for IN lists.
             filtro = filtro.Replace("[", "(")
             filtro = filtro.Replace("]", ")")
-            dtBANCOMER.Select(filtro)
+            Dim dtFiltrado As DataTable = dtBANCOMER.Clone()
+            For Each rowFiltro As DataRow In dtBANCOMER.Select(filtro)
+                dtFiltrado.ImportRow(rowFiltro)
+            Next
+            dtBANCOMER = dtFiltrado
             dgDatos.DataSource = dtBANCOMER
             Label7.Text = "Registros : " & dtBANCOMER.Rows.Count
             MessageBox.Show("Informacion seleccionada exitosamente.")
@@ -140,17 +144,17 @@ Public Class NL9G0010
             If Not dtBANCOMER.Rows Is Nothing Then
                 ' row is the class-level field, so it keeps the last written row after the loop.
                 For Each row In dtBANCOMER.Select(filtro)
-                    cte = IIf(Not IsDBNull(row("NUMCLIENTE")), row("NUMCLIENTE").trim, "")
+                    cte = IIf(Not IsDBNull(row("NUMCLIENTE")), row("NUMCLIENTE").ToString.Trim, "")
                     ' Appending the 50 spaces and cutting to 10 gives a fixed 10-character field.
                     ' For example, "1234" becomes "1234" plus six spaces. Longer values are cut at
                     ' 10.
                     cte &= renglonTXT : cte = Mid(cte, 1, 10)
-                    clav = IIf(Not IsDBNull(row("CLAVE_TRABAJADOR")), row("CLAVE_TRABAJADOR").trim, "") 'clave = num emp OPAM
+                    clav = IIf(Not IsDBNull(row("CLAVE_TRABAJADOR")), row("CLAVE_TRABAJADOR").ToString.Trim, "") 'clave = num emp OPAM
                     clav &= renglonTXT : clav = Mid(clav, 1, 10)
                     ' A null total is written as 0.
                     i = IIf(Not IsDBNull(row("total")), row("total"), 0.0)
                     importe = CLS_LAYOUTS.InsertaCaracterEnNumero(i, 12, 1, " ")
-                    prod = IIf(Not IsDBNull(row("DES_PRODUCTO")), row("DES_PRODUCTO").trim, "")
+                    prod = IIf(Not IsDBNull(row("DES_PRODUCTO")), row("DES_PRODUCTO").ToString.Trim, "")
                     prod &= renglonTXT : prod = Mid(prod, 1, 10)
                     ' Each line is cliente(10) + clave(10) + importe + producto(10), with no
                     ' separators, so field widths define the layout.
@@ -161,6 +165,7 @@ Public Class NL9G0010
             MessageBox.Show("El archivo " & NomArchivoTXT & " se ha generado exitosamente.")
         Catch ex As Exception
             MessageBox.Show("LayOut_ :" & ex.Message)
+            streamWR.Close()
         End Try
     End Sub
 
@@ -326,6 +331,13 @@ Public Class NL9G0010
 
         Catch ex As Exception
             MessageBox.Show("ExportaDatosToExcel : " & ex.Message)
+            If Not appExcel Is Nothing Then
+                Try
+                    appExcel.DisplayAlerts = False
+                    appExcel.Quit()
+                Catch
+                End Try
+            End If
         Finally
             ' The COM object is released even on failure so the Excel instance is not held by this
             ' process. If CreateObject failed, appExcel is Nothing and nothing is released.
