@@ -513,6 +513,8 @@ Partial Public Class NL9I0010
             ' On any failure the message is shown and the function returns Nothing, so callers
             ' must check the result.
             MessageBox.Show("AfectaFechaAplicacionPeriodo : " & ex.Message)
+        Finally
+            If connection IsNot Nothing Then connection.Dispose()
         End Try
     End Function
 
@@ -563,6 +565,8 @@ Partial Public Class NL9I0010
             GetDatosToBancosGeneral = data
         Catch ex As Exception
             MessageBox.Show("GetDatosToTransferBancos : " & ex.Message)
+        Finally
+            If connection IsNot Nothing Then connection.Dispose()
         End Try
     End Function
 #End Region
