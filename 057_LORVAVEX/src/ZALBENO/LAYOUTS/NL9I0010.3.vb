@@ -32,9 +32,9 @@ Partial Public Class NL9I0010
         Catch ex As Exception
             MessageBox.Show("CargaTrab : " & ex.Message)
         Finally
-            SQLConnection1.Close()
-            SQLCommand1.Dispose()
-            SQLConnection1.Dispose()
+            If Not SQLConnection1 Is Nothing Then SQLConnection1.Close()
+            If Not SQLCommand1 Is Nothing Then SQLCommand1.Dispose()
+            If Not SQLConnection1 Is Nothing Then SQLConnection1.Dispose()
         End Try
 
     End Sub
@@ -80,6 +80,8 @@ Partial Public Class NL9I0010
         Catch ex As Exception
             MessageBox.Show("SelEmpleados : " & ex.Message)
             Exit Function
+        Finally
+            If Not SQLConnection1 Is Nothing Then SQLConnection1.Dispose()
         End Try
 
     End Function
@@ -127,6 +129,8 @@ Partial Public Class NL9I0010
         Catch ex As Exception
             MessageBox.Show("GetDatosAltasGeneral : " & ex.Message)
             Exit Function
+        Finally
+            If Not SQLConnection1 Is Nothing Then SQLConnection1.Dispose()
         End Try
 
     End Function
@@ -272,7 +276,7 @@ Partial Public Class NL9I0010
 
                 curp = Microsoft.VisualBasic.IIf(Not IsDBNull(dr("curp")), dr("curp").trim, "")
 
-                curp = Mid(curp, 1, 18)
+                curp = Mid(curp & XB, 1, 18)
 
                 TarjetaNueva = CLS_LAYOUTS.InsertaCerosEnCaracter(dr("numero_tarjeta").trim, 16, 0, "0")
 
@@ -376,6 +380,7 @@ Partial Public Class NL9I0010
             ' Opens the file with whatever program Windows associates with its extension.
             Process.Start(archivo)
         Catch ex As Exception
+            ArchivoSalida.Close()
             MessageBox.Show("LayOut_Altas_Banorte : " & ex.Message)
         End Try
     End Function
