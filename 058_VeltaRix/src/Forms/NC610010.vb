@@ -166,7 +166,7 @@ Public Class NC610010
         Me.cmbNomina.DataSource = Calculo.GetCatalogoTiposNominaPfl(gUsuario.Login.Trim, Me._CveEmpresa.Trim)
         Me.cmbNomina.DisplayMember = "descripcion"
         Me.cmbNomina.ValueMember = "CLAVE_NOMINA"
-        Me.cmbNomina.SelectedIndex = 0
+        If Me.cmbNomina.Items.Count > 0 Then Me.cmbNomina.SelectedIndex = 0
         dtAUSENTISMOS = Calculo.GetCatalogoTipoAusentismosEmpresa(_CveEmpresa.Trim)
         dtRAMASIMSS = Calculo.GetCatalogoRamaImss
     End Sub
@@ -215,7 +215,7 @@ Public Class NC610010
     End Sub
 
     ''' <summary>
-    ''' Days and income are only checked for being non-empty. These checks run for monthly runs too.
+    ''' Days and income are only checked for being non-empty. These checks run for the yearly run only.
     ''' </summary>
     Function validaCampos() As Boolean
 
@@ -234,7 +234,7 @@ Public Class NC610010
 
 
         '''''' DÍAS
-        If txtDiasMayor.Text = String.Empty Then
+        If cmbOperacion.SelectedIndex = 0 AndAlso txtDiasMayor.Text = String.Empty Then
             txtDiasMayor.Focus()
             MessageBox.Show("Se necesita capturar el Mínimo de Días a considerar", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Return False
@@ -242,7 +242,7 @@ Public Class NC610010
 
 
         '''''''' INGRESOS
-        If txtIngresoMayor.Text = String.Empty Then
+        If cmbOperacion.SelectedIndex = 0 AndAlso txtIngresoMayor.Text = String.Empty Then
             txtIngresoMayor.Focus()
             MessageBox.Show("Se necesita capturar el Ingreso Mayor a considerar", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Return False
