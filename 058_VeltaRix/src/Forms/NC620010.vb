@@ -166,8 +166,8 @@ Partial Public Class NC620010
                 Me.Enabled = False
 
                 ' Runs before AfectaAjusteAnualEnNomina so the per-employee differences stored are
-                ' the ones shown in this grid. This method shows and catches its own errors, so
-                ' execution continues to the next step either way.
+                ' the ones shown in this grid. This method shows its own error and rethrows it, so
+                ' a failure stops before the next step.
                 ActualizaAjusteImpuestos()
 
                 'Actualizamos el proceso en la nomina de Nómina
@@ -197,7 +197,7 @@ Partial Public Class NC620010
         ' SetTableStyle_. CurrentRowIndex counts rows of the filtered view.
         clave = dgDatos(dgDatos.CurrentRowIndex, 1)
         nombre = dgDatos(dgDatos.CurrentRowIndex, 2)
-        ajuste = dgDatos(dgDatos.CurrentRowIndex, 28)
+        ajuste = dgDatos(dgDatos.CurrentRowIndex, 41).ToString
 
         mAJUSTE.IDTrabajador = nID
 
@@ -218,7 +218,7 @@ Partial Public Class NC620010
     End Sub
 
     Private Sub btnActualizar_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnActualizar.Click
-        mAJUSTE.UpdateTrabajadorAjusteEstatus_(CInt(txtClave.Text.Trim), cmbAjuste.Text.Trim)
+        mAJUSTE.UpdateTrabajadorAjusteEstatus_(nID, cmbAjuste.Text.Trim)
 
         ' Reloads and recalculates so the grid shows the saved flag before the panel is closed.
         GetAjusteAnual_()
@@ -814,6 +814,7 @@ Partial Public Class NC620010
             End If
         Catch ex As Exception
             MessageBox.Show("ActualizaAjusteImpuestos : " & ex.Message)
+            Throw
         End Try
     End Sub
 
