@@ -244,7 +244,7 @@ Partial Class NC620012
         'Label4
         '
         Me.Label4.AutoSize = True
-        Me.Label4.Location = New System.Drawing.Point(12, 626)
+        Me.Label4.Location = New System.Drawing.Point(12, 500)
         Me.Label4.Name = "Label4"
         Me.Label4.Size = New System.Drawing.Size(92, 16)
         Me.Label4.TabIndex = 101
@@ -253,7 +253,7 @@ Partial Class NC620012
         'Label7
         '
         Me.Label7.AutoSize = True
-        Me.Label7.Location = New System.Drawing.Point(391, 630)
+        Me.Label7.Location = New System.Drawing.Point(391, 500)
         Me.Label7.Name = "Label7"
         Me.Label7.Size = New System.Drawing.Size(105, 16)
         Me.Label7.TabIndex = 102
@@ -262,7 +262,7 @@ Partial Class NC620012
         '
         'ProgressBar1
         '
-        Me.ProgressBar1.Location = New System.Drawing.Point(393, 652)
+        Me.ProgressBar1.Location = New System.Drawing.Point(393, 522)
         Me.ProgressBar1.Name = "ProgressBar1"
         Me.ProgressBar1.Size = New System.Drawing.Size(188, 15)
         Me.ProgressBar1.TabIndex = 103
