@@ -158,9 +158,14 @@ Public Class NC620012
         End If
 
         ' Assigning RowFilter replaces the whole filter, including the one MostrarFiltro set from
-        ' the combos; that filter applies again only when a combo changes.
-        dtAJUSTE.DefaultView.RowFilter = strValue
-        dgDatos.Select(0)
+        ' the combos; that filter applies again when a combo changes or the key is cleared.
+        If strValue = "" Then
+            MostrarFiltro()
+        Else
+            dtAJUSTE.DefaultView.RowFilter = strValue
+            ContaReg()
+        End If
+        If dtAJUSTE.DefaultView.Count > 0 Then dgDatos.Select(0)
     End Sub
     Private Sub btnExportar_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnExportar.Click
         ExportaDataGridToExcel(dgDatos)
@@ -567,6 +572,13 @@ Public Class NC620012
             MessageBox.Show("Exportacion Terminada", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Catch ex As Exception
             MessageBox.Show("ExportaDataGridToExcel : " + ex.Message)
+            If oExcel IsNot Nothing Then
+                Try
+                    oExcel.DisplayAlerts = False
+                    oExcel.Quit()
+                Catch
+                End Try
+            End If
         Finally
             btnExportar.Enabled = True
             btnSalir.Enabled = True
@@ -574,6 +586,9 @@ Public Class NC620012
                 ' This releases only this process's reference; the visible Excel instance stays
                 ' open.
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(oExcel)
+                oExcel = Nothing
+                GC.Collect()
+                GC.WaitForPendingFinalizers()
             End If
         End Try
     End Sub
@@ -581,6 +596,7 @@ Public Class NC620012
         If _Continua Then MostrarFiltro()
     End Sub
     Private Sub MostrarFiltro()
+        If dtAJUSTE Is Nothing Then Exit Sub
         If cmbIngresos.SelectedIndex = 0 And cmbMostrar.SelectedIndex = 0 Then 'Todos
             dtAJUSTE.DefaultView.RowFilter = ""
         ElseIf cmbIngresos.SelectedIndex = 0 And cmbMostrar.SelectedIndex = 1 Then
