@@ -106,6 +106,9 @@ Public Class xINC140010
                     Me.Splash.Hide()
                     Me.SplashI.Hide()
                     Me.BarButtonItemPreparar.Enabled = True
+                Case "ERRORIMPORT"
+                    ' The staged rows are kept after a failed import, so it may be run again.
+                    Me.BarButtonItemImport.Enabled = True
                 Case "OPENSPLASIMA"
                     Me.SplashI.Show(e.Response.MssgGral, e.Response.MssgDet)
                 Case "CLOSESPLASIMA"
@@ -175,6 +178,7 @@ Public Class xINC140010
 
     Private Sub BarButtonItemImport_ItemClick(sender As Object, e As ItemClickEventArgs) Handles BarButtonItemImport.ItemClick
         Try
+            Me.BarButtonItemImport.Enabled = False
             Dim oBalImport As New GarreVel.BusinessLayer.CLS_ImportCatalogoNomina_BAL
             oBalImport.CallBack = Me.CallBack
             ' SelectedIndex 0 ("Carga Inicial") converts to False, so the payroll totals are
@@ -188,6 +192,7 @@ Public Class xINC140010
             If (Me.RadioGroup1.SelectedIndex = 2) Then
                 If (Not oBalImport.SustituirAcum()) Then
                     MessageBox.Show("Error en acumulados Trab")
+                    Me.BarButtonItemImport.Enabled = True
                     Exit Sub
                 End If
             End If
@@ -204,6 +209,7 @@ Public Class xINC140010
             Me.CallBack.RunMethod(New Threading.Thread(Sub() oBalImport.ExectStoredMigration(ByRFC, cancel)))
         Catch ex As Exception
             MessageBox.Show(String.Format("BarButtonItemImport_ItemClick:{0}", ex.Message))
+            Me.BarButtonItemImport.Enabled = True
         End Try
     End Sub
 
