@@ -113,7 +113,6 @@ Public Class xINC140011
                     SplashI.Hide()
 
                 Case "OPENSPLASPROSS"
-                    MessageBox.Show($"{e.Response.MssgError}")
                     Splash.SetProgressValue(0)
                     Splash.Show("Procesando", "Cargando...")
 
