@@ -58,11 +58,12 @@ Public Class xINC140012
     Private Sub ButtonEditFile_ButtonClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles ButtonEditFile.ButtonClick
         Try
             Dim CtrlIdx As DevExpress.XtraEditors.ButtonEdit = CType(sender, DevExpress.XtraEditors.ButtonEdit)
-            Dim DialogToFile As New OpenFileDialog()
-            DialogToFile.Filter = ("TXT files|*.txt")
-            If DialogToFile.ShowDialog = Windows.Forms.DialogResult.OK Then
-                CtrlIdx.Text = DialogToFile.FileName
-            End If
+            Using DialogToFile As New OpenFileDialog()
+                DialogToFile.Filter = ("TXT files|*.txt")
+                If DialogToFile.ShowDialog = Windows.Forms.DialogResult.OK Then
+                    CtrlIdx.Text = DialogToFile.FileName
+                End If
+            End Using
         Catch ex As Exception
             MessageBox.Show(String.Format("ButtonEditFile_ButtonClick:{0}", ex.Message))
         End Try
@@ -149,7 +150,7 @@ Public Class xINC140012
                 Case "CLOSESPLASIMA"
                     SplashI.Hide()
                 Case "OPENSPLASPROSS"
-                    MessageBox.Show(String.Format("{0}", e.Response.MssgError))
+                    If Not String.IsNullOrWhiteSpace(e.Response.MssgError) Then MessageBox.Show(String.Format("{0}", e.Response.MssgError))
                     Splash.SetProgressValue(0)
                     Splash.Show("Procesando", "Cargando...")
                 Case "COUNTTOTAL"
