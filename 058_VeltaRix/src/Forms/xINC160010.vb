@@ -105,10 +105,10 @@ Public Class xINC160010
         Dim dt As DataTable
         Try
             dt = AcumuladosMesBAL.GetAniosProcesos(m_BusinessActive.Trim())
+            ' The list and selection are cleared before the new business's years are added.
+            ComboBoxEditYear.Properties.Items.Clear()
+            ComboBoxEditYear.EditValue = Nothing
             If dt.Rows.Count > 0 Then
-                ' The list is cleared only when the new business has years. Otherwise the previous
-                ' years and selection remain.
-                ComboBoxEditYear.Properties.Items.Clear()
                 For Each dr As DataRow In dt.Rows
                     ComboBoxEditYear.Properties.Items.Add(dr.Item("anio"))
                 Next
@@ -198,13 +198,13 @@ Public Class xINC160010
             TrabTd = TrabBal.GetTrabDataBasic(TextEdit1NumEmpleado.Text.ToString.Trim)
             If TrabTd.Rows.Count > 0 Then
                 TextEditName.Text = String.Format("{0} {1} {2}", TrabTd.Rows(0).Item("txt93"), TrabTd.Rows(0).Item("txt91"), TrabTd.Rows(0).Item("txt92"))
-                TextEditDateInit.Text = IIf(String.IsNullOrWhiteSpace(TrabTd.Rows(0).Item("fha569").ToString), String.Empty, Convert.ToDateTime(TrabTd.Rows(0).Item("fha569")).ToString("yyyy-MM-dd"))
-                TextEditDateReset.Text = IIf(String.IsNullOrWhiteSpace(TrabTd.Rows(0).Item("fha90").ToString), String.Empty, Convert.ToDateTime(TrabTd.Rows(0).Item("fha90")).ToString("yyyy-MM-dd"))
+                TextEditDateInit.Text = If(String.IsNullOrWhiteSpace(TrabTd.Rows(0).Item("fha569").ToString), String.Empty, Convert.ToDateTime(TrabTd.Rows(0).Item("fha569")).ToString("yyyy-MM-dd"))
+                TextEditDateReset.Text = If(String.IsNullOrWhiteSpace(TrabTd.Rows(0).Item("fha90").ToString), String.Empty, Convert.ToDateTime(TrabTd.Rows(0).Item("fha90")).ToString("yyyy-MM-dd"))
 
-                TextEditCompani.Text = String.Format("{0} - {1}", IIf(String.IsNullOrWhiteSpace(TrabTd.Rows(0).Item("cve340")), String.Empty, TrabTd.Rows(0).Item("cve340").ToString), IIf(String.IsNullOrWhiteSpace(TrabTd.Rows(0).Item("txt204")), String.Empty, TrabTd.Rows(0).Item("txt204").ToString))
-                TextEditSucursal.Text = String.Format("{0} - {1}", IIf(String.IsNullOrWhiteSpace(TrabTd.Rows(0).Item("cve111")), String.Empty, TrabTd.Rows(0).Item("cve111").ToString), IIf(String.IsNullOrWhiteSpace(TrabTd.Rows(0).Item("txt576")), String.Empty, TrabTd.Rows(0).Item("txt576").ToString))
-                TextEditDepartament.Text = String.Format("{0} - {1}", IIf(String.IsNullOrWhiteSpace(TrabTd.Rows(0).Item("cve109")), String.Empty, TrabTd.Rows(0).Item("cve109").ToString), IIf(String.IsNullOrWhiteSpace(TrabTd.Rows(0).Item("txt2")), String.Empty, TrabTd.Rows(0).Item("txt2").ToString))
-                TextEditJob.Text = String.Format("{0} - {1}", IIf(String.IsNullOrWhiteSpace(TrabTd.Rows(0).Item("cve110")), String.Empty, TrabTd.Rows(0).Item("cve110").ToString), IIf(String.IsNullOrWhiteSpace(TrabTd.Rows(0).Item("txt6")), String.Empty, TrabTd.Rows(0).Item("txt6").ToString))
+                TextEditCompani.Text = String.Format("{0} - {1}", IIf(String.IsNullOrWhiteSpace(TrabTd.Rows(0).Item("cve340").ToString), String.Empty, TrabTd.Rows(0).Item("cve340").ToString), IIf(String.IsNullOrWhiteSpace(TrabTd.Rows(0).Item("txt204").ToString), String.Empty, TrabTd.Rows(0).Item("txt204").ToString))
+                TextEditSucursal.Text = String.Format("{0} - {1}", IIf(String.IsNullOrWhiteSpace(TrabTd.Rows(0).Item("cve111").ToString), String.Empty, TrabTd.Rows(0).Item("cve111").ToString), IIf(String.IsNullOrWhiteSpace(TrabTd.Rows(0).Item("txt576").ToString), String.Empty, TrabTd.Rows(0).Item("txt576").ToString))
+                TextEditDepartament.Text = String.Format("{0} - {1}", IIf(String.IsNullOrWhiteSpace(TrabTd.Rows(0).Item("cve109").ToString), String.Empty, TrabTd.Rows(0).Item("cve109").ToString), IIf(String.IsNullOrWhiteSpace(TrabTd.Rows(0).Item("txt2").ToString), String.Empty, TrabTd.Rows(0).Item("txt2").ToString))
+                TextEditJob.Text = String.Format("{0} - {1}", IIf(String.IsNullOrWhiteSpace(TrabTd.Rows(0).Item("cve110").ToString), String.Empty, TrabTd.Rows(0).Item("cve110").ToString), IIf(String.IsNullOrWhiteSpace(TrabTd.Rows(0).Item("txt6").ToString), String.Empty, TrabTd.Rows(0).Item("txt6").ToString))
             Else
                 ' An unknown number clears the number field and the grid. TrabTd is left as an
                 ' empty table, so a later LoadAcum returns without querying.
@@ -280,6 +280,7 @@ Public Class xINC160010
     Private Sub RadioGroupType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles RadioGroupType.SelectedIndexChanged
         ' A view change reloads only when an employee number is present.
         If String.IsNullOrWhiteSpace(TextEdit1NumEmpleado.Text) = False Then
+            LoadTrab()
             LoadAcum()
         End If
     End Sub
@@ -291,8 +292,12 @@ Public Class xINC160010
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub ComboBoxEditType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBoxEditType.SelectedIndexChanged
-        ' The employee is not checked here. LoadAcum's TrabTd guard covers that case.
+        ' The worker is reloaded from the number box when present. LoadAcum's TrabTd guard
+        ' covers a missing employee.
         If String.IsNullOrWhiteSpace(ComboBoxEditYear.Text) = False AndAlso String.IsNullOrWhiteSpace(ComboBoxEditBusiness.Text) = False Then
+            If String.IsNullOrWhiteSpace(TextEdit1NumEmpleado.Text) = False Then
+                LoadTrab()
+            End If
             LoadAcum()
         End If
     End Sub
