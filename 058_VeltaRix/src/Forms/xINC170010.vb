@@ -115,7 +115,7 @@ Public Class xINC170010
             CallBack.RunMethod(New System.Threading.Thread(Sub() ReciboBAL.GetRecibosFecha(CallBack, cYear, cMonth, SelectedFilter, Empresa, IsCancelledVisible, cOrigen)))
 
         Catch ex As Exception
-            Throw ex
+            MessageBox.Show(String.Format("SimpleButtonBuscar_Click:{0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -246,9 +246,9 @@ Public Class xINC170010
                 ' 2000.
                 If Top = 2000 Then
                     DescargarXML(Uuids2, m_Origen, Path, Contador, RecibosSelect.Rows.Count)
-                    ' Repet is only ever 0 or 1, so DescargarXML offsets progress by 0 for the
-                    ' first batch and by 2000 for every later one.
-                    Contador = 1
+                    ' Repet counts the batches already sent, so DescargarXML offsets progress by
+                    ' 2000 for each of them.
+                    Contador += 1
                     Top = 0
                     Uuids2 = String.Empty
                 End If
