@@ -150,17 +150,18 @@ Public Class xINC200010
 
         Try
             row = Nothing
-            ' Both views are checked and the annual one is checked last, so its row wins when each
-            ' has one selected row.
-            If GridViewMensual.SelectedRowsCount = 1 Then
+            ' Only the view currently shown in the grid is read, so a row left selected in the
+            ' hidden view is ignored.
+            If GridControl1.MainView Is GridViewMensual AndAlso GridViewMensual.SelectedRowsCount = 1 Then
                 row = GridViewMensual.GetDataRow(GridViewMensual.FocusedRowHandle)
             End If
-            If GridViewAnual.SelectedRowsCount = 1 Then
+            If GridControl1.MainView Is GridViewAnual AndAlso GridViewAnual.SelectedRowsCount = 1 Then
                 row = GridViewAnual.GetDataRow(GridViewAnual.FocusedRowHandle)
             End If
             VisorSatNominaBLL = New GarreVel.DataLayer.CLS_VisorSatNomina_DAL
             frmxINC240010 = New xINC240010 With {.RFC = Empresa.RFC, .Proceso = ComboBoxEditAnio.Text, .Clave = CStr(row("Clave"))}
             frmxINC240010.ShowDialog()
+            frmxINC240010.Dispose()
         Catch ex As Exception
             MessageBox.Show(String.Format("{0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
