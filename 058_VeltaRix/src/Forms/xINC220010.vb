@@ -19,6 +19,7 @@ Public Class xINC220010
     Private Splash As LORVAVEX.PROCNASA.Controls.CTRL_LoadingSplash
     Private DataTa As DataTable
     Private Empresa As CLS_DatosEmpresasInfo
+    Private YearQuery As String
 #End Region
 
 #Region "Methods"
@@ -56,6 +57,7 @@ Public Class xINC220010
             ' so a key containing a hyphen would be cut short.
             Dim KeyBusiness = ComboBoxEditBusiness.Text.Split("-")(0).Trim()
             Empresa = EmpresaBall.GetEntity(KeyBusiness)
+            YearQuery = ComboBoxEditYear.Text
 
             Dim VisorNominaBLL = New CLS_VISORSATNOMINA_BAL
 
@@ -144,8 +146,8 @@ Public Class xINC220010
                 Dim row As DataRow = GridView1.GetDataRow(selectedRows(0))
 
 
-                ' Empresa is the company last looked up by a selection change or a query.
-                Dim frm As New xINC240010 With {.RFC = Empresa.RFC, .Proceso = ComboBoxEditYear.Text, .Clave = row("Mes")}
+                ' Empresa is the company last looked up by a query.
+                Dim frm As New xINC240010 With {.RFC = Empresa.RFC, .Proceso = YearQuery, .Clave = row("Mes")}
                 frm.ShowDialog()
 
             End If
@@ -162,7 +164,7 @@ Public Class xINC220010
             Dim Id153 = String.Empty
 
             Dim KeyBusiness = ComboBoxEditBusiness.Text.Split("-")(0).Trim()
-            Empresa = EmpresaBall.GetEntity(KeyBusiness)
+            Dim Empresa = EmpresaBall.GetEntity(KeyBusiness)
 
 
             Dim cfdidal = New CLS_ReciboNomina_BAL()
