@@ -28,7 +28,7 @@ Public Class xINC240010
                     Splash.Hide()
 
                 Case "INIT"
-                    ' While bEnableEvents is False, the detail export ignores clicks; FINISHED
+                    ' While bEnableEvents is False, the detail export ignores clicks; LOADDATA
                     ' sets it back to True.
                     bEnableEvents = False
                     GridControl1.DataSource = Nothing
@@ -39,6 +39,7 @@ Public Class xINC240010
                     ' DataSource is left unset.
                     If e.Response.TableValue.Rows.Count = 0 Then Me.Close() : Exit Sub
                     GridControl1.DataSource = e.Response.TableValue
+                    bEnableEvents = True
 
                 Case "FINISHED"
                     Splash.Show(e.Response.MssgGral, e.Response.MssgDet)
@@ -89,10 +90,11 @@ Public Class xINC240010
     End Sub
 
     Private Sub BarButtonItem1_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem1.ItemClick
+        Dim bStarted As Boolean = False
         Try
             ' The flag also stops a second click while an export is running.
             If bEnableEvents = True Then
-                bEnableEvents = False : Cursor = Cursors.WaitCursor
+                bEnableEvents = False : bStarted = True : Cursor = Cursors.WaitCursor
                 If GridViewHeader.RowCount > 0 Then
                     ' Passing both views exports the detail rows along with the header rows.
                     LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(GridControl1, GridViewHeader, GridViewDetalle)
@@ -103,7 +105,7 @@ Public Class xINC240010
         Catch ex As Exception
             MessageBox.Show(String.Format("BarButtonItemExportExcelDetail_ItemClick: {0}", ex.Message), "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Finally
-            bEnableEvents = True : Cursor = Cursors.Default
+            If bStarted Then bEnableEvents = True : Cursor = Cursors.Default
         End Try
     End Sub
 End Class
