@@ -498,9 +498,10 @@ Partial Class xINC250010
         Me.GridColumn16.Caption = "Otros Pagos"
         Me.GridColumn16.DisplayFormat.FormatString = "{0:c2}"
         Me.GridColumn16.DisplayFormat.FormatType = DevExpress.Utils.FormatType.Numeric
+        Me.GridColumn16.FieldName = "OtrosPagos"
         Me.GridColumn16.Name = "GridColumn16"
         Me.GridColumn16.OptionsColumn.ReadOnly = True
-        Me.GridColumn16.Summary.AddRange(New DevExpress.XtraGrid.GridSummaryItem() {New DevExpress.XtraGrid.GridColumnSummaryItem(DevExpress.Data.SummaryItemType.Sum, "{0:c2}", "{0:c2}")})
+        Me.GridColumn16.Summary.AddRange(New DevExpress.XtraGrid.GridSummaryItem() {New DevExpress.XtraGrid.GridColumnSummaryItem(DevExpress.Data.SummaryItemType.Sum, "OtrosPagos", "{0:c2}")})
         Me.GridColumn16.Visible = True
         Me.GridColumn16.VisibleIndex = 7
         '
