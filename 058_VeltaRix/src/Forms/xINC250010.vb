@@ -99,7 +99,7 @@ Public Class xINC250010
             CallBack.RunMethod(New Threading.Thread(Sub() reciboNomina.GetImportCatalog(CallBack, EntityEmpresa.RFC, year)))
 
         Catch ex As Exception
-
+            MessageBox.Show($"GetData:{ex.Message}", "Información", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
