@@ -81,7 +81,7 @@ Public Class xINC270010
                                           End Sub)
             CallBack.RunMethod(thread)
         Catch ex As Exception
-
+            Call MessageBox.Show(String.Format("GetData:{0}", ex.Message))
         End Try
     End Sub
     Private Sub xINC270010_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -111,6 +111,7 @@ Public Class xINC270010
         GetData()
     End Sub
     Private Sub BarButtonItemExportarExcel_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItemExportarExcel.ItemClick
+        If Not bEnableEvents Then Exit Sub
         Try
             ' A click is ignored while a query is loading or another action is running.
             If bEnableEvents Then
@@ -130,6 +131,7 @@ Public Class xINC270010
         End Try
     End Sub
     Private Sub BarButtonItemVerxml_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItemVerxml.ItemClick
+        If Not bEnableEvents Then Exit Sub
         Try
 
             If bEnableEvents Then
