@@ -133,7 +133,11 @@ Public Class xINC290010
                         GridControl1.MainView = GridViewGroup
                     End If
                     GridControl1.DataSource = e.Response.TableValue
-                    GridViewAcum.BestFitColumns()
+                    If e.Response.BoolValue Then
+                        GridViewAcum.BestFitColumns()
+                    Else
+                        GridViewGroup.BestFitColumns()
+                    End If
 
                 Case "FINISHED"
                     bEnableEvents = True
@@ -157,10 +161,12 @@ Public Class xINC290010
             Dim bEspirit As New BusinessLayer.MigrateEspirit_BAL
             ' This is Nothing until a query has loaded data, and INIT resets it to Nothing.
             Dim dtAcum As DataTable = CType(GridControl1.DataSource, DataTable)
-            With New xINC140010
-                .DataAcum = dtAcum
-                .ShowDialog()
-            End With
+            Using frm As New xINC140010
+                With frm
+                    .DataAcum = dtAcum
+                    .ShowDialog()
+                End With
+            End Using
         Catch ex As Exception
             MessageBox.Show(ex.Message)
         End Try
