@@ -99,6 +99,7 @@ Public Class xINC310010
             Dim ThreadSearch As New Threading.Thread(Sub() reporteAnaliticoBall.GetCatalogoSatORCatalogoN(CallBack, EMPRESAInfo.RFC, dtInicio, dtFin, tipoReporte))
             CallBack.RunMethod(ThreadSearch)
         Catch ex As Exception
+            MessageBox.Show($"GetData: {ex.Message}", "Información", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             bEnableEvents = True
             Cursor = Cursors.Default
@@ -220,10 +221,10 @@ Public Class xINC310010
                 DivisionNumber += 1
             Next
             CallBack.FireEvent(New CLS_BackgroundResponseInfo() With {.StepCustom = "FINISHED"})
-        Catch ex As Exception
-            Throw New Exception($"GetAndSaveDataByLimit: {ex.Message}")
-        Finally
             MessageBox.Show("Proceso finalizado")
+        Catch ex As Exception
+            CallBack.FireEvent(New CLS_BackgroundResponseInfo() With {.StepCustom = "ERROR", .MssgError = $"GetAndSaveDataByLimit: {ex.Message}"})
+            CallBack.FireEvent(New CLS_BackgroundResponseInfo() With {.StepCustom = "FINISHED"})
         End Try
     End Sub
 
@@ -232,7 +233,7 @@ Public Class xINC310010
             Using workbook = New Workbook()
 
                 Dim sheet = workbook.Worksheets(0)
-                sheet.Name = dt.TableName
+                sheet.Name = If(dt.TableName.Length > 31, dt.TableName.Substring(0, 31), dt.TableName)
                 ' The header goes in row 1, so the used range includes it, and Tables.Add treats
                 ' that row as headers.
                 sheet.Import(dt, True, 0, 0)
