@@ -79,7 +79,7 @@ Public Class xINC350010
             Dim ReciboNominaBall As GarreVel.BusinessLayer.CLS_ReciboNomina_BAL
 
             ' If the year list holds only the placeholder text, this conversion throws and the
-            ' empty Catch ends the call without any message.
+            ' Catch shows the error message.
             _Year = ComboBoxEditProcessYear.Text
             _Mes = ComboBoxEditMes.Text
 
@@ -97,7 +97,8 @@ Public Class xINC350010
             ' this moment.
             CallBack.RunMethod(New Threading.Thread(Sub() ReciboNominaBall.GetOnlyImpuestos(_Year, _Mes, RegEmpresa.RFC)))
         Catch ex As Exception
-            'No hacemos nada en el manejo de errores de momento.
+            'Mostramos el error al usuario.
+            MessageBox.Show($"GetData:{ex.Message}", "Información", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
     End Sub
@@ -132,10 +133,12 @@ Public Class xINC350010
     End Sub
 
     Private Sub BarButtonItemExportExcel_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItemExportExcel.ItemClick
+        Dim bExporting As Boolean = False
         Try
             ' Ignores the click while a load or another export is in progress.
             If bEnableEvents Then
                 bEnableEvents = False
+                bExporting = True
                 Cursor = Cursors.WaitCursor
                 'Llamos al metodo para exportar  el archivo a excel
                 If GridViewNomina.RowCount > 0 Then
@@ -147,7 +150,7 @@ Public Class xINC350010
         Catch ex As Exception
             MessageBox.Show($"BarButtonItemExportExcel_ItemClick: {ex.Message}", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Finally
-            bEnableEvents = True
+            If bExporting Then bEnableEvents = True
             Cursor = Cursors.Default
         End Try
     End Sub
