@@ -338,11 +338,12 @@ Public Class xINC360010
     Private Sub ButtonEditIn_ButtonClick(sender As Object, e As ButtonPressedEventArgs) Handles ButtonEditIn.ButtonClick
         Try
             Dim buttoeinFNE As ButtonEdit = CType(sender, ButtonEdit)
-            Dim fbd As New FolderBrowserDialog
-            ' Cancelling the dialog leaves the previous folder text in place.
-            If fbd.ShowDialog = DialogResult.OK Then
-                buttoeinFNE.Text = fbd.SelectedPath
-            End If
+            Using fbd As New FolderBrowserDialog
+                ' Cancelling the dialog leaves the previous folder text in place.
+                If fbd.ShowDialog = DialogResult.OK Then
+                    buttoeinFNE.Text = fbd.SelectedPath
+                End If
+            End Using
         Catch ex As Exception
             MessageBox.Show(String.Format("ButtonEditIn_ButtonClick:{0}", ex.Message))
         End Try
