@@ -19,6 +19,17 @@ Public Class xINV100010
 
 #Region " Atributos "
 
+    Private m_ArchivoTMP As String = String.Empty
+
+    Private Sub xINV100010_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+        If String.IsNullOrEmpty(m_ArchivoTMP) Then Return
+        Try
+            ' A failed delete is ignored, so the file can stay in TMP.
+            File.Delete(m_ArchivoTMP)
+        Catch exx As Exception
+        End Try
+    End Sub
+
     Private m_Data As DataTable
     Public Property Data As DataTable
         Get
@@ -55,12 +66,7 @@ Public Class xINV100010
             dcmDocumento.Save(strDirectorioTMP)
 
 			WebBrowser1.Navigate(strDirectorioTMP)
-
-            Try
-                ' A failed delete is ignored, so the file can stay in TMP.
-                File.Delete(strDirectorioTMP)
-            Catch exx As Exception
-            End Try
+			m_ArchivoTMP = strDirectorioTMP
 
         Catch ex As Exception
             Throw New Exception(ex.Message)
