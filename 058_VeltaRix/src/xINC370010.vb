@@ -129,6 +129,7 @@ Public Class xINC370010
                     oCLS_report.connectionString = LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString
                     oCLS_report.PerformReport(ReportInfo.Id, MyParameters, 0)
                 Catch ex As Exception
+                    MessageBox.Show(String.Format("No ha sido posible generar el reporte.{0}{1}", vbCrLf, ex.Message), "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
             Else
                 MessageBox.Show(String.Format("No ha sido posible crear el reporte.{0}No se realizará ninguna acción.", vbCrLf), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
