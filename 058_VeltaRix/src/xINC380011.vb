@@ -74,7 +74,7 @@ Public Class xINC380011
             ' Nothing is written and False comes back when the DataSet is Nothing or the file name
             ' is blank. The caller then gets no file and no message.
             If (dsXls IsNot Nothing) And Not String.IsNullOrWhiteSpace(FileName) Then
-                Dim libro As New ClosedXML.Excel.XLWorkbook
+                Using libro As New ClosedXML.Excel.XLWorkbook
                 For Each dt As DataTable In dsXls.Tables
                     Dim hoja As ClosedXML.Excel.IXLWorksheet
                     ' Each sheet takes the DataTable's TableName, so the export button names the
@@ -98,7 +98,7 @@ Public Class xINC380011
                 Next
 
                 libro.SaveAs(FileName)
-                libro.Dispose()
+                End Using
 
                 If AbrArchs = True Then
                     ' This opens the saved file with whatever program Windows links to .xlsx.
@@ -452,7 +452,7 @@ Public Class xINC380011
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(String.Format("GridViewResumen_DoubleClick: {0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
@@ -496,8 +496,8 @@ Public Class xINC380011
                     Dim Dia As New SaveFileDialog
                     Dia.Filter = "Archivos Excel (*.xlsx*)|*.xlsx"
                     If Dia.ShowDialog = Windows.Forms.DialogResult.OK Then
-                        ' An export error ends up in the Catch below, which only restores the
-                        ' guard and the cursor.
+                        ' An export error ends up in the Catch below, which restores the
+                        ' guard and the cursor and shows the message.
                         Call ExportarExcel(ds, Dia.FileName, True)
                     End If
                     DatosResumen = Nothing
@@ -510,6 +510,7 @@ Public Class xINC380011
             End If
         Catch ex As Exception
             ds.Dispose()
+            MessageBox.Show(String.Format("BarButtonItem3_ItemClick: {0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.bEnableEvents = True
             Me.Cursor = Cursors.Default
         End Try
