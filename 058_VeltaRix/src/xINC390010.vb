@@ -72,6 +72,7 @@ Public Class xINC390010
                 End If
             End If
         Catch ex As Exception
+            MessageBox.Show(String.Format("loadxml: {0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         End Try
 
