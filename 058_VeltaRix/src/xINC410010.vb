@@ -51,6 +51,7 @@ Public Class xINC410010
                     form.Mes = Me.Mes
                     form.dtRes = e.Response.TableValue
                     form.ShowDialog()
+                    form.Dispose()
                 Case "INITWS"
                     Me.Splash.Show("Consultado Recibos.", "Este proceso puede demorar varios minutos ...")
                 Case "PROCESWS"
@@ -68,8 +69,8 @@ Public Class xINC410010
 #End Region
 
     ''' <summary>
-    ''' dtRes, Anio and Mes must be set before the form is shown. Any error here is swallowed,
-    ''' leaving the form partly set up.
+    ''' dtRes, Anio and Mes must be set before the form is shown. Any error here is shown in a
+    ''' message, and the form may be left partly set up.
     ''' </summary>
     Private Sub xINC410010_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
@@ -83,7 +84,7 @@ Public Class xINC410010
             ' Mes is used as a zero-based index into the twelve month items, where 0 is Enero.
             ComboBoxEditMes.SelectedIndex = Mes
         Catch ex As Exception
-
+            MessageBox.Show(String.Format("xINC410010_Load: {0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
