@@ -38,6 +38,7 @@ Public Class xINC420010
     End Sub
 
     Private Sub BarButtonItem1_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem1.ItemClick
+        If Not bEnableEvents Then Exit Sub
         Try
             ' Blocks a second export while one is still running; Finally turns events back on.
             If bEnableEvents Then
