@@ -45,11 +45,11 @@ Public Class xINC430010
             ComboBoxEditMes.SelectedIndex = Mes
 
             GridViewDetTimb.BestFitColumns()
-            ' The footer shows the receipt count, and the "n2" format prints it with decimals, so
-            ' 5 appears as "5.00".
+            ' The footer shows the receipt count, and the "n0" format prints it without decimals, so
+            ' 5 appears as "5".
             GridViewDetTimb.Columns("Serie").SummaryItem.SummaryType = DevExpress.Data.SummaryItemType.Count
             GridViewDetTimb.Columns("Serie").SummaryItem.FieldName = "Serie"
-            GridViewDetTimb.Columns("Serie").SummaryItem.DisplayFormat = "{0:n2}"
+            GridViewDetTimb.Columns("Serie").SummaryItem.DisplayFormat = "{0:n0}"
 
             GridViewDetTimb.Columns("TotalPercepciones").DisplayFormat.FormatType = DevExpress.Utils.FormatType.Numeric
             ' "c2" shows the current culture's currency with two decimals.
