@@ -35,12 +35,15 @@ Public Class xINC440010
 
                 End If
 
-                Dim xform = New xINC470010 With {.xmlString = xmlstring, .UUIDString = xStrUUIDString}
-                xform.ShowDialog()
+                Using xform = New xINC470010 With {.xmlString = xmlstring, .UUIDString = xStrUUIDString}
+                    xform.ShowDialog()
+                End Using
 
             End If
 
         Catch ex As Exception
+
+            MessageBox.Show($"loadxml: {ex.Message}", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         End Try
     End Sub
