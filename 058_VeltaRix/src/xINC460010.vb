@@ -106,6 +106,7 @@ Public Class xINC460010
                     rc.Anio = Anio
                     rc.TipoConcepto = -1
                     rc.ShowDialog()
+                    rc.Dispose()
 
                 Case "INITWS"
                     Splash.Show("Consultado Recibos.", "Este proceso puede demorar varios minutos ...")
@@ -240,6 +241,7 @@ Public Class xINC460010
                 End If
             End If
         Catch ex As Exception
+            MessageBox.Show(String.Format("GridViewTopNomDet_DoubleClick: {0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         End Try
     End Sub
@@ -286,6 +288,7 @@ Public Class xINC460010
                                                         End Sub))
             End If
         Catch ex As Exception
+            MessageBox.Show(String.Format("BarButtonItem2_ItemClick: {0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         End Try
     End Sub
