@@ -46,22 +46,24 @@ Public Class xINC470010
 
             WebBrowserXML.Navigate(FileName)
 
-            Try
-                ' A failed delete is ignored, so the form still opens and the copy may stay in
-                ' eFactTMP.
-                IO.File.Delete(FileName)
-            Catch ex As Exception
-
-            End Try
-
         Catch ex As Exception
             MessageBox.Show($"xINC470010_Load: {ex.Message}")
         End Try
     End Sub
 
+    Private Sub xINC470010_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+        Try
+            ' A failed delete is ignored, so the form still closes and the copy may stay in
+            ' eFactTMP.
+            If Not String.IsNullOrEmpty(FileName) Then IO.File.Delete(FileName)
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
     Private Sub BarButtonItem1_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem1.ItemClick
         Try
-            Dim SaveFileDialog1 As New SaveFileDialog()
+            Using SaveFileDialog1 As New SaveFileDialog()
             SaveFileDialog1.AddExtension = True
             SaveFileDialog1.DefaultExt = "xml"
             SaveFileDialog1.Filter = "(*.xml)|*.xml"
@@ -78,7 +80,7 @@ Public Class xINC470010
                 LORVAVEX.PROCNASA.BusinessLayer.CLS_FileAccess.WriteFile(SaveFileDialog1.FileName, New System.Text.UTF8Encoding().GetBytes(xmlString))
                 MessageBox.Show("Archivo XML guardado correctamente.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
-            SaveFileDialog1 = Nothing
+            End Using
         Catch ex As Exception
             MessageBox.Show($"BarButtonItem1_ItemClick: {ex.Message}")
         End Try
