@@ -44,6 +44,7 @@ Public Class xINC480010
                 End If
             Next
         Catch ex As Exception
+            MessageBox.Show($"xINC480010_Load: {ex.Message}", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
