@@ -21,8 +21,8 @@ Public Class RC400010
                 If odt.Rows.Count > 0 Then
                     For Each odr In odt.Rows
 
-                        lvid = Trim(odr.Item("id"))
-                        lvclave = Trim(odr.Item("clave_trabajador"))
+                        lvid = Trim(odr.Item("id").ToString())
+                        lvclave = Trim(odr.Item("clave_trabajador").ToString())
                         Try
                             ' Dots and dashes become X so keys like 1.5 or -3 cannot convert.
                             lvclave = lvclave.Replace(".", "X")
