@@ -100,11 +100,15 @@ Public Class RC410010
         Dim recContador As Integer
         Dim ClaveTrabajador, ClaveReloj As String
         Dim FechaMovimiento As DateTime
+        Dim borrarHabilitado As Boolean = btnBorrarReg.Enabled
 
         Try
             If MessageBox.Show("¿Desea realizar la afectación de registros?", "Seleccione una opción", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
 
                 Me.Cursor = Cursors.WaitCursor
+
+                habilita(False)
+                btnBorrarReg.Enabled = False
 
                 lblProgress.Visible = True
                 lblProgress.Text = String.Format("{0} / {1}", "0", dtCHECADAS.Rows.Count)
@@ -167,6 +171,8 @@ Public Class RC410010
         Catch ex As Exception
             MessageBox.Show("btnAfectar_Click: " & ex.Message)
         Finally
+            habilita(True)
+            btnBorrarReg.Enabled = borrarHabilitado
             Me.Cursor = Cursors.Default
         End Try
     End Sub
@@ -494,6 +500,7 @@ Public Class RC410010
             End If
 
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
