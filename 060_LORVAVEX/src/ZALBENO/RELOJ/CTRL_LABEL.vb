@@ -31,9 +31,11 @@ Public Class CTRL_LABEL
 
         ' Draws the shadow 3 px up and left of the centred text. With a 100 px wide label and 40
         ' px of text, x = 50 - 20 - 3 = 27.
-        g.DrawString(Text, Font, New SolidBrush(_shadowColor),
-                     0 + Width / 2 - size.Width / 2 - 3,
-                     0 + Height / 2 - size.Height / 2 - 3)
+        Using shadowBrush As New SolidBrush(_shadowColor)
+            g.DrawString(Text, Font, shadowBrush,
+                         0 + Width / 2 - size.Width / 2 - 3,
+                         0 + Height / 2 - size.Height / 2 - 3)
+        End Using
 
     End Sub
 
