@@ -37,7 +37,7 @@ Public Class CTRL_MENSAJES
             rtxtMensaje.BackColor = Yellow
             stream.Close()
             'reemplazo del valor
-            rtxtMensaje.Rtf = rtxtMensaje.Rtf.Replace("[mensaje]", Mensaje.Trim())
+            rtxtMensaje.Rtf = rtxtMensaje.Rtf.Replace("[mensaje]", Mensaje.Trim().Replace("\", "\\").Replace("{", "\{").Replace("}", "\}"))
 
         Catch ex As Exception
             ' Errors are shown on screen and never reach the caller.
