@@ -57,9 +57,10 @@ Public Class RC120000
     ''' A double-click on the grid takes the same path as the Seleccionar button.
     ''' </summary>
     Private Sub btnEditar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEditar.Click, dgDatos.DoubleClick
+        If Not btnEditar.Enabled Then Exit Sub
         Call TomaDatos()
         ' The key reaches RelojSeleccionado only in the FormClosed handler, not here.
-        Dispose(True)
+        Me.Close()
     End Sub
 
     Private Sub TomaDatos()
