@@ -62,6 +62,9 @@ Public Class ETIQUETASBASICAS
                 ' until the viewer is closed.
                 frm.crvVisor.ReportSource = rpt
                 frm.ShowDialog()
+                frm.Dispose()
+                rpt.Close()
+                rpt.Dispose()
             End If
         Catch ex As Exception
             ' Errors are shown with the handler name, and this form stays open.
