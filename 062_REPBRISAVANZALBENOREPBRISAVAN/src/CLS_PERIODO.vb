@@ -312,7 +312,7 @@ Public Class CLS_PERIODO
     End Function
 
     ''' <summary>
-    ''' Reads the first period row and returns its full detail through GetPeriodoByClaveFromBook_,
+    ''' Reads the period row of the given payroll type and returns its full detail through GetPeriodoByClaveFromBook_,
     ''' so the result carries flags and MesAcumula. TipoNomina is not set on it, and the result is
     ''' Nothing when there are no rows.
     ''' </summary>
@@ -321,8 +321,12 @@ Public Class CLS_PERIODO
             Dim strSQL = "SELECT dbo.dbENC46.cve63 AS CLAVE_TIPO_NOMINA, dbo.dbDET46.cve64 AS CLAVE_PERIODO, dbo.dbDET46.fha64 AS fecha_inicial, dbo.dbDET46.fha65 AS fecha_final, dbo.dbDET46.num48 AS dias, " &
             "dbo.dbDET46.fha538 AS fecha_corte_i, dbo.dbDET46.fha539 AS fecha_corte_f " &
             "FROM dbo.dbENC46 INNER JOIN dbo.dbDET46 ON dbo.dbENC46.NUM_DOC = dbo.dbDET46.NUM_DOC AND dbo.dbENC46.txt61 = dbo.dbDET46.cve64 " &
-            "WHERE(dbo.dbENC46.NUM_DOC > 0) "
-            Dim DT As DataTable = SqlHelper.ExecuteDatatable(strSQL, gCONFIG.CONN_STRING_BOOK)
+            "WHERE(dbo.dbENC46.NUM_DOC > 0) AND (dbo.dbENC46.cve63=@TIPO_NOMINA) "
+            Dim DT As New DataTable
+            Using da As New SqlDataAdapter(strSQL, gCONFIG.CONN_STRING_BOOK)
+                da.SelectCommand.Parameters.AddWithValue("@TIPO_NOMINA", TipoNomina.Trim)
+                da.Fill(DT)
+            End Using
             Dim DTROW As DataRow
             Dim strPeriodo As String
             If Not (DT Is Nothing) Then
@@ -430,7 +434,7 @@ Public Class CLS_PERIODO
                     "(CASE WHEN UPPER(RTRIM(cve71))='SI' OR UPPER(RTRIM(cve71))='S' THEN 1 ELSE 0 END) AS especial," &
                     "D.fha538 AS fecha_corte_i, D.fha539 AS fecha_corte_f, P.cve73 AS mes_acumulacion " &
                     "FROM dbo.dbDET46 D INNER JOIN dbo.dbENC45 P ON D.num49 = P.NUM_DOC WHERE(D.NUM_DOC > 0) " &
-                    "AND (D.fha64<='" & Format(Fecha, "MM/dd/yyyy") & "') AND (D.fha65>='" & Format(Fecha, "MM/dd/yyyy") & "') AND (LEN(RTRIM(D.cve64))>3)"
+                    "AND (D.fha64<='" & Format(Fecha, "yyyyMMdd") & "') AND (D.fha65>='" & Format(Fecha, "yyyyMMdd") & "') AND (LEN(RTRIM(D.cve64))>3)"
 
             Dim DT As DataTable = SqlHelper.ExecuteDatatable(strSQL, gCONFIG.CONN_STRING_BOOK)
             Dim CLS As New CLS_PERIODO
