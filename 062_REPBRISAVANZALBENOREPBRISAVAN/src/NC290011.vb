@@ -77,6 +77,8 @@ Public Class NC290011
     End Sub
 
     Private Sub btnReporte_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReporte.Click
+        Dim lReporte As NC290011_R = Nothing
+        Dim lForma As CR_VISOR = Nothing
         Try
             ' Both buttons stay disabled and the wait cursor shows until the viewer closes. The
             ' Finally block restores them even if the report fails.
@@ -84,8 +86,8 @@ Public Class NC290011
             btnCancelar.Enabled = False
             Cursor.Current = Cursors.WaitCursor
 
-            Dim lReporte As New NC290011_R
-            Dim lForma As New CR_VISOR
+            lReporte = New NC290011_R
+            lForma = New CR_VISOR
             lForma.ReporteLogon(lReporte)
             ' The report parameter takes the trimmed key text as typed.
             lReporte.SetParameterValue("@CLAVE_TRABAJADOR", txtClaveTrabajador.Text.Trim)
@@ -99,6 +101,11 @@ Public Class NC290011
             Cursor.Current = Cursors.Default
             btnReporte.Enabled = True
             btnCancelar.Enabled = True
+            If Not lForma Is Nothing Then lForma.Dispose()
+            If Not lReporte Is Nothing Then
+                lReporte.Close()
+                lReporte.Dispose()
+            End If
         End Try
     End Sub
 
