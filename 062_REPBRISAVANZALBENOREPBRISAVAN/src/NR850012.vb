@@ -93,6 +93,9 @@ Public Class NR850012
                     ' until then. Finally then re-enables them, and it also does so when
                     ' validation fails.
                     VISOR.ShowDialog()
+                    VISOR.Dispose()
+                    reporte.Close()
+                    reporte.Dispose()
                 End If
             End If
 
@@ -219,6 +222,7 @@ Public Class NR850012
         ElseIf sender Is txtAl Then
             ' Leaving txtDel for txtAl checks that the Del employee exists under the checked
             ' units, payment type and total filter. If it does not, txtDel is cleared.
+            If Not validaCampos_(1) Then Exit Sub
             Dim str_where As String = cadenaAyuda("", "", "(", ")", 1)
 
             If txtDel.Text = "" Then
@@ -238,6 +242,7 @@ Public Class NR850012
         ElseIf sender Is btnAceptar Then
 
             ' Moving focus to Aceptar performs the same existence check for the Al employee.
+            If Not validaCampos_(1) Then Exit Sub
             Dim strTipoPago As String
             strTipoPago = cadenaAyuda("", "", "(", ")", 1)
 
@@ -248,9 +253,9 @@ Public Class NR850012
                 If validaTrab() Then
                     dt = LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable("select dbTRABNOMI_ACT.CLAVE_TRABAJADOR, dbENC77.txt91, dbENC77.txt92 from dbTRABNOMI_ACT INNER JOIN dbENC77 ON dbTRABNOMI_ACT.CLAVE_TRABAJADOR = dbENC77.cve107 where dbTRABNOMI_ACT.CLAVE_PERIODO <> '' and dbTRABNOMI_ACT.CLAVE_TRABAJADOR = '" & txtAl.Text.Replace("'", "''") & "' and " & strTipoPago & tipoPago & total & " GROUP BY dbTRABNOMI_ACT.CLAVE_TRABAJADOR, dbENC77.txt91,dbENC77.txt92 ORDER BY dbTRABNOMI_ACT.CLAVE_TRABAJADOR", gCONFIG.CONN_STRING_BOOK)
                     If dt.Rows.Count = 0 Then
-                        txtDel.Focus()
+                        txtAl.Focus()
                         MessageBox.Show("Las opciones seleccionadas no presentan algún trabajador", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                        txtDel.Text = ""
+                        txtAl.Text = ""
                     End If
                 End If
             End If
@@ -344,6 +349,9 @@ Public Class NR850012
     Public Function Ayuda(ByVal opcion As Integer)
         ' Only employees whose estatus is not 'C' are offered. The help needs at least one checked
         ' unit to build the IN list.
+        If Not validaCampos_(1) Then
+            Exit Function
+        End If
         Dim str_where As String = cadenaAyuda("", "", "(", ")", 1)
 
         dt = LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable("select dbTRABNOMI_ACT.CLAVE_TRABAJADOR, dbENC77.txt91, dbENC77.txt92 from dbTRABNOMI_ACT INNER JOIN dbENC77 ON dbTRABNOMI_ACT.CLAVE_TRABAJADOR = dbENC77.cve107 where dbTRABNOMI_ACT.CLAVE_PERIODO <> '' and dbTRABNOMI_ACT.estatus <> 'C' and " & str_where & tipoPago & total & " GROUP BY dbTRABNOMI_ACT.CLAVE_TRABAJADOR, dbENC77.txt91,dbENC77.txt92 ORDER BY dbTRABNOMI_ACT.CLAVE_TRABAJADOR", gCONFIG.CONN_STRING_BOOK)
