@@ -82,6 +82,9 @@ Public Class NR850013
 salir:
                     frm.crvVisor.ReportSource = rep
                     frm.ShowDialog()
+                    frm.Dispose()
+                    rep.Close()
+                    rep.Dispose()
                 End If
             End If
 
@@ -209,6 +212,7 @@ salir:
                             If sender Is txtAl Then
                                 ' When txtAl gets focus, this confirms that txtDel matches a
                                 ' worker under the current filters. If not, txtDel is cleared.
+                                If Not validaCampos_(1) Then Exit Sub
                                 Dim lugar, char1, char2, char3 As String
 
                                 lugar = cadenaAyuda("", "", "(", ")", 1)
@@ -236,6 +240,7 @@ salir:
                                     ' When Aceptar gets focus, this confirms that the txtAl worker
                                     ' exists under the same filters as the F4 list, except for the
                                     ' estatus clause.
+                                    If Not validaCampos_(1) Then Exit Sub
                                     Dim lugar, char1, char2, char3 As String
 
                                     lugar = cadenaAyuda("", "", "(", ")", 1)
@@ -252,9 +257,9 @@ salir:
                                             'lo contrario mandar aviso
 
                                             If dt.Rows.Count = 0 Then
-                                                txtDel.Focus()
+                                                txtAl.Focus()
                                                 MessageBox.Show("Las opciones seleccionadas no presentan algún trabajador", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                                                txtDel.Text = ""
+                                                txtAl.Text = ""
                                             End If
 
                                         End If
@@ -341,6 +346,7 @@ salir:
     ''' Aceptar. Each focus change triggers the checks in Campos_GotFocus.
     ''' </summary>
     Public Function Ayuda(ByVal opcion As Integer)
+        If Not validaCampos_(1) Then Exit Function
         Dim lugar As String
         lugar = cadenaAyuda("", "", "(", ")", 1)
 
