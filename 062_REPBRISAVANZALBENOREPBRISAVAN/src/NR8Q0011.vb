@@ -39,6 +39,9 @@ Public Class NR8Q0011
                 FormNR8Q0011_R.SetParameterValue("@Estatus", cmbtrab.Text)
                 VisualizadorRec.crvVisor.ReportSource = FormNR8Q0011_R
                 VisualizadorRec.ShowDialog()
+                VisualizadorRec.Dispose()
+                FormNR8Q0011_R.Close()
+                FormNR8Q0011_R.Dispose()
             End If
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click : " & ex.Message)
