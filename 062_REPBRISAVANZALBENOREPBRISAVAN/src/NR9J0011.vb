@@ -27,7 +27,9 @@ Partial Public Class NR9J0011
                 Cursor.Current = Cursors.WaitCursor
 
                 Reporte = New NR9J0012_R
-                With New CR_VISOR
+                Using Reporte
+                Using visor As New CR_VISOR
+                With visor
                     .ReporteLogon(Reporte)
                     sFiltros = mPREFILTRO.Filtro
 
@@ -48,6 +50,8 @@ Partial Public Class NR9J0011
                     .crvVisor.ReportSource = Reporte
                     .ShowDialog()
                 End With
+                End Using
+                End Using
             End If
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click : " & ex.Message)
