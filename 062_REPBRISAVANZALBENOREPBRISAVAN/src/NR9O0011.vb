@@ -104,6 +104,9 @@ Public Class NR9O0011
                     visor.crvVisor.ReportSource = frm
                     ' ShowDialog blocks until the viewer is closed.
                     visor.ShowDialog()
+                    visor.Dispose()
+                    frm.Close()
+                    frm.Dispose()
 
                 End If
             End If
