@@ -48,7 +48,7 @@ Public Class NR9P0011
                         If cmbtipo.SelectedIndex = 0 Then
                             condicion = condicion + "{sp_RPT_ReciboEmpPerAntMatriz_;1.estatus} = '' AND "
                         ElseIf cmbtipo.SelectedIndex = 1 Then
-                            condicion = condicion + "UPPER {sp_RPT_ReciboEmpPerAntMatriz_;1.estatus} = 'C' AND "
+                            condicion = condicion + "UpperCase({sp_RPT_ReciboEmpPerAntMatriz_;1.estatus}) = 'C' AND "
                         End If
                         ' 'TOTA' goes with "Efectivo" and 'CHEQ' with "Electrónico". Index 2
                         ' ("Ambos") adds no concept filter.
@@ -68,6 +68,9 @@ Public Class NR9P0011
 
                         visor.crvVisor.ReportSource = report
                         visor.ShowDialog()
+                        visor.Dispose()
+                        report.Close()
+                        report.Dispose()
                     End If
                 End If
             End If
@@ -182,6 +185,7 @@ Public Class NR9P0011
         ElseIf sender Is Me.txtAl Then
             ' On leaving Del, checks that the Del employee has a positive total in this period
             ' under the current grouping, payment and status filters. If not, Del is cleared.
+            If Not validaCampos_(1) Then Exit Sub
             Dim condicion As String
             condicion = cadenaAyuda("", "", "(", ")", 1)
 
@@ -203,6 +207,7 @@ Public Class NR9P0011
         ElseIf sender Is Me.btnAceptar Then
             ' Same check for the Al employee, made when focus reaches Aceptar. If it fails, both
             ' ends of the range are cleared.
+            If Not validaCampos_(1) Then Exit Sub
             Dim condicion As String
             condicion = cadenaAyuda("", "", "(", ")", 1)
 
@@ -307,6 +312,7 @@ Public Class NR9P0011
             End If
         Else
             Dim condicion As String
+            If Not validaCampos_(1) Then Exit Function
             condicion = cadenaAyuda("", "", "(", ")", 1)
 
             ' Lists only employees with a positive total in the period who match the checked
