@@ -168,8 +168,8 @@ Public Class NR9W0010
 
     ''' <summary>
     ''' Allows the next digit by the current text length, assuming typing at the end. The first
-    ''' digit is 1 or 2, then 9 after "1" and 0 after "2", then 7–9 after "19" and 0–1 after "20",
-    ''' then any digit. Typed years are therefore 1970–2019. At 4 or more characters, or on an
+    ''' digit is 1 or 2, then 9 after "1" and 0 after "2", then 7–9 after "19" and any digit after "20",
+    ''' then any digit. Typed years are therefore 1970–2099. At 4 or more characters, or on an
     ''' unlisted prefix, intercalar stays Nothing and only backspace is accepted.
     ''' </summary>
     Private Sub txtAnio_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtAnio.KeyPress
@@ -187,7 +187,7 @@ Public Class NR9W0010
                 If txtAnio.Text = "19" Then
                     intercalar = "789"
                 ElseIf txtAnio.Text.Length = 2 And txtAnio.Text = "20" Then
-                    intercalar = "10"
+                    intercalar = "1234567890"
                 End If
             Case 3
                 intercalar = "1234567890"
@@ -297,8 +297,8 @@ Public Class NR9W0010
                 ' The typed year and bimester number go as given. Only the cutoff date uses the
                 ' adjusted year.
                 dt = CLS_CATALOGOS.GetConceptosVariabilidad(txtAnio.Text.Trim, cmbBimestre.Text.Trim, anoAux & fecha)
-                ' For bimester 6 the heading shows the following year, not the one typed.
-                objwrite.WriteLine("Año: " & anoAux & ", Bimestre: " & cmbBimestre.Text.Trim)
+                ' The heading shows the year as typed, for every bimester.
+                objwrite.WriteLine("Año: " & txtAnio.Text.Trim & ", Bimestre: " & cmbBimestre.Text.Trim)
             End If
 
             objwrite.WriteLine(" CLAVE       NOMBRE EMPLEADO                 DVIG      DVAC    01           03        04        05       10        11        12        15        16        17        18        19        20        21        22        27        29        30       40        41        42        45       PRESTA    T. PERC   IMPTOS    SSOCIAL   ALIMENTOS  S.VIDA    FONACOT   F.EMP     F.TRAB    VALES     65         70       O DEDUC   T DEDUC     NETO ")
@@ -350,7 +350,7 @@ Public Class NR9W0010
                     COMPLEMENTO_CUOTA_INBURSA = " " & rellenaNumero_(row.Item("64"), 9)
                     COMPLEMENTO_FERRARI = " " & rellenaNumero_(row.Item("67"), 9)
                     COMPLEMENTO_CRUZUL = " " & rellenaNumero_(row.Item("67A"), 9)
-                    PRESTAM_PERS_INBURSA_EXPLOSIVOS = rellenaNumero_(row.Item("68"), 9)
+                    PRESTAM_PERS_INBURSA_EXPLOSIVOS = " " & rellenaNumero_(row.Item("68"), 9)
                     DEVOLUCION_CREDITOS_INFONAVIT = " " & rellenaNumero_(row.Item("65"), 9)
                     PTU = " " & rellenaNumero_(row.Item("70"), 9)
                     ODEDUC = " " & rellenaNumero_(row.Item("ODEDUC"), 9)
@@ -374,6 +374,7 @@ Public Class NR9W0010
             Process.Start(txtPath.Text)
 
         Catch ex As Exception
+            objWrite.Close()
             MessageBox.Show("writeRpt_ : " & ex.Message)
         End Try
     End Sub
