@@ -34,6 +34,9 @@ Public Class NR9X0010
 
                 vrBrowse.crvVisor.ReportSource = obj
                 vrBrowse.ShowDialog()
+                vrBrowse.Dispose()
+                obj.Close()
+                obj.Dispose()
             End If
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click : " + ex.Message)
@@ -97,8 +100,12 @@ Public Class NR9X0010
 
     Private Sub txtTrabajador_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtTrabajador.LostFocus
         If lContinua = True Then
-            ' An empty code is not checked and leaves Aceptar as it was.
-            If Me.txtTrabajador.Text = String.Empty Then Exit Sub
+            ' An empty code is not checked; it clears the name and disables Aceptar.
+            If Me.txtTrabajador.Text = String.Empty Then
+                Me.lblTrabajador.Text = ""
+                btnAceptar.Enabled = False
+                Exit Sub
+            End If
 
             Dim at() As DataRow
             ' Quotes are doubled so a code containing an apostrophe cannot break the
