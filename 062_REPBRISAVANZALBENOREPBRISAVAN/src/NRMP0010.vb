@@ -88,6 +88,9 @@ Public Class NRMP0010
                     oVisor.crvVisor.ReportSource = oReporte
                     ' The viewer is modal, so the buttons stay disabled until it is closed.
                     oVisor.ShowDialog()
+                    oVisor.Dispose()
+                    oReporte.Close()
+                    oReporte.Dispose()
 
                 End If
             End If
@@ -149,6 +152,10 @@ Public Class NRMP0010
             MessageBox.Show("La Clave del Trabajador no existe", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Return False
         Else
+            If Not IsNumeric(txttrabajador2.Text) Then
+                MessageBox.Show("Seleccione la Clave del Trabajador", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Return False
+            End If
             ' Keys are compared as integers, not text, so "9" to "10" passes (9 < 10) even though
             ' "9" sorts after "10" as a string.
             If CInt(txtTrabajador.Text) > CInt(txttrabajador2.Text) Then
