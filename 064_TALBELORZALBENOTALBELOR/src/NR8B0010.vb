@@ -46,6 +46,9 @@ Public Class NR8B0010
 
                     frm.crvVisor.ReportSource = rpt
                     frm.ShowDialog()
+                    frm.Dispose()
+                    rpt.Close()
+                    rpt.Dispose()
 
                 Else
                     Exit Sub
