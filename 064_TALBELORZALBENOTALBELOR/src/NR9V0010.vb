@@ -8,14 +8,14 @@ Public Class NR9V0010
 
     Private Sub btnAceptar_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
         Dim Filtro As String = ""
+        Dim rpt As NR9V0010_R = Nothing
+        Dim vista As CR_VISOR = Nothing
         Try
             If mPREFILTRO.validaListas Then
                 ' ShowDialog below blocks, so the buttons stay disabled while the viewer is open.
                 btnAceptar.Enabled = False
                 btnCancelar.Enabled = False
                 Cursor.Current = Cursors.WaitCursor
-                Dim rpt As NR9V0010_R
-                Dim vista As CR_VISOR
                 rpt = New NR9V0010_R()
                 vista = New CR_VISOR
                 vista.ReporteLogon(rpt)
@@ -67,6 +67,13 @@ Public Class NR9V0010
             Cursor.Current = Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
+            If vista IsNot Nothing Then
+                vista.Dispose()
+            End If
+            If rpt IsNot Nothing Then
+                rpt.Close()
+                rpt.Dispose()
+            End If
         End Try
 
     End Sub
