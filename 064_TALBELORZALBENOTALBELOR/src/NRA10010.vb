@@ -28,7 +28,9 @@ Public Class NRA10010
     Private Sub btnAceptar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
         Try
             Cursor.Current = Cursors.WaitCursor
-            ' The year comes from the text box, and editing it does not refresh the dates.
+            ' The year comes from the text box; if it no longer matches the dates, they are recomputed
+            ' from it and the month. Dates the user set within that year are kept.
+            If dtpFechaI.Value.Year <> CInt(Val(txtAnio.Text)) Then cmbMes_SelectedIndexChanged(cmbMes, EventArgs.Empty)
             Dim frm As New NRA20010(CInt(Val(txtAnio.Text)), dtpFechaI.Value, dtpFechaF.Value)
             frm.ShowDialog(Me)
         Catch ex As Exception
