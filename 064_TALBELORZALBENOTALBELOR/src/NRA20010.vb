@@ -418,7 +418,7 @@ Public Class NRA20010
         Dim dt As New DataTable
 
         Try
-            Dim cn As New SqlConnection(gCONFIG.SystemConnectionString)
+            Using cn As New SqlConnection(gCONFIG.SystemConnectionString)
             cn.Open()
 
             Dim cm As New SqlCommand
@@ -438,6 +438,7 @@ Public Class NRA20010
             ' opened above, so it stays open after the fill.
             da.Fill(dt)
             Return dt
+            End Using
 
         Catch ex As Exception
             MessageBox.Show("GetReportData : " & ex.Message)
