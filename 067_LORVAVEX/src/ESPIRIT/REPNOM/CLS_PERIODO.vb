@@ -1106,9 +1106,9 @@ Public Class CLS_PERIODO
             MessageBox.Show("CreaTablaInterfaceReciboNet_ : " & ex.Message)
         Finally
             Conn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
             Conn.Dispose()
         End Try
     End Sub
@@ -1249,9 +1249,9 @@ Public Class CLS_PERIODO
             MessageBox.Show("CreaTablaInterfaceReciboNet_ : " & ex.Message)
         Finally
             Conn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
             Conn.Dispose()
         End Try
 
@@ -1289,9 +1289,9 @@ Public Class CLS_PERIODO
             MessageBox.Show("GetConsultaTimbradoDetalle : " & ex.Message)
         Finally
             Conn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
             Conn.Dispose()
         End Try
     End Function
@@ -1324,9 +1324,9 @@ Public Class CLS_PERIODO
             MessageBox.Show("GetConsultaTimbradoConfronta : " & ex.Message)
         Finally
             Conn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
             Conn.Dispose()
         End Try
     End Function
@@ -1357,9 +1357,9 @@ Public Class CLS_PERIODO
             MessageBox.Show("GetAcumuladoTimbrado : " & ex.Message)
         Finally
             Conn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
             Conn.Dispose()
         End Try
     End Function
@@ -1386,9 +1386,9 @@ Public Class CLS_PERIODO
             MessageBox.Show("GetTrabNoExisten : " & ex.Message)
         Finally
             Conn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
             Conn.Dispose()
         End Try
     End Function
@@ -1420,9 +1420,9 @@ Public Class CLS_PERIODO
             MessageBox.Show("GetManifiestoDetalle : " & ex.Message)
         Finally
             Conn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
             Conn.Dispose()
         End Try
     End Function
@@ -1454,9 +1454,9 @@ Public Class CLS_PERIODO
             MessageBox.Show("GetCaratulaNominaDetalle : " & ex.Message)
         Finally
             Conn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
             Conn.Dispose()
         End Try
     End Function
@@ -1501,9 +1501,9 @@ Public Class CLS_PERIODO
             MessageBox.Show("GeneraConciliacionMensual : " & ex.Message)
         Finally
             Conn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
             Conn.Dispose()
         End Try
     End Function
@@ -1530,9 +1530,9 @@ Public Class CLS_PERIODO
             MessageBox.Show("GetConciliacionMensual : " & ex.Message)
         Finally
             Conn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
             Conn.Dispose()
         End Try
     End Function
@@ -1564,9 +1564,9 @@ Public Class CLS_PERIODO
             MessageBox.Show("GetConceptosNoCalculados : " & ex.Message)
         Finally
             Conn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
             Conn.Dispose()
         End Try
     End Function
@@ -1594,9 +1594,9 @@ Public Class CLS_PERIODO
             MessageBox.Show("GetPeriodosNoCalculados : " & ex.Message)
         Finally
             Conn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
             Conn.Dispose()
         End Try
     End Function
@@ -1623,9 +1623,9 @@ Public Class CLS_PERIODO
             MessageBox.Show("GetConceptosNoCalculados : " & ex.Message)
         Finally
             Conn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
             Conn.Dispose()
         End Try
     End Function
@@ -1815,9 +1815,13 @@ Public Class CLS_PERIODO
             str = "SELECT dbo.dbENC46.cve63 AS CLAVE_TIPO_NOMINA, dbo.dbDET46.cve64 AS CLAVE_PERIODO, dbo.dbDET46.fha64 AS fecha_inicial, dbo.dbDET46.fha65 AS fecha_final, " & _
                   "dbo.dbDET46.num48 AS dias, dbo.dbDET46.fha538 AS fecha_corte_i, dbo.dbDET46.fha539 AS fecha_corte_f " & _
                   "FROM dbo.dbENC46 INNER JOIN dbo.dbDET46 ON dbo.dbENC46.NUM_DOC = dbo.dbDET46.NUM_DOC AND dbo.dbENC46.txt61 = dbo.dbDET46.cve64 " & _
-                  "WHERE(dbo.dbENC46.NUM_DOC > 0) "
+                  "WHERE(dbo.dbENC46.NUM_DOC > 0) AND (dbo.dbENC46.cve63=@TIPO_NOMINA) "
 
-            tb = DataAccess.SqlHelper.ExecuteDatatable(str, MOD_GLOBAL.gCONFIG.CONN_STRING_BOOK)
+            tb = New DataTable
+            Using da As New SqlDataAdapter(str, MOD_GLOBAL.gCONFIG.CONN_STRING_BOOK)
+                da.SelectCommand.Parameters.AddWithValue("@TIPO_NOMINA", Trim(TipoNomina))
+                da.Fill(tb)
+            End Using
             If tb IsNot Nothing Then
                 If tb.Rows.Count > 0 Then
                     Dim dr As DataRow = tb.Rows(0)
@@ -1916,8 +1920,8 @@ Public Class CLS_PERIODO
         Dim str As String
         Dim tb As DataTable
         Try
-            ' The date is written into the SQL text in MM/dd/yyyy form, so the server must read
-            ' that literal month-first, and any time of day is dropped. Both bounds are inclusive,
+            ' The date is written into the SQL text in yyyyMMdd form, which the server reads the
+            ' same under any language setting, and any time of day is dropped. Both bounds are inclusive,
             ' so a date equal to a period's first or last day matches that period. Periods whose
             ' trimmed key is 3 characters or fewer are excluded. If periods overlap, the first row
             ' returned is used.
@@ -1931,7 +1935,7 @@ Public Class CLS_PERIODO
             "(CASE WHEN UPPER(RTRIM(cve71))='SI' OR UPPER(RTRIM(cve71))='S' THEN 1 ELSE 0 END) AS especial," & _
             "D.fha538 AS fecha_corte_i, D.fha539 AS fecha_corte_f, P.cve73 AS mes_acumulacion " & _
             "FROM dbo.dbDET46 D INNER JOIN dbo.dbENC45 P ON D.num49 = P.NUM_DOC" & _
-            " WHERE(D.NUM_DOC > 0) AND (D.fha64<='" & Format(Fecha, "MM/dd/yyyy") & "') AND (D.fha65>='" & Format(Fecha, "MM/dd/yyyy") & "') AND (LEN(RTRIM(D.cve64))>3)"
+            " WHERE(D.NUM_DOC > 0) AND (D.fha64<='" & Format(Fecha, "yyyyMMdd") & "') AND (D.fha65>='" & Format(Fecha, "yyyyMMdd") & "') AND (LEN(RTRIM(D.cve64))>3)"
 
             tb = DataAccess.SqlHelper.ExecuteDatatable(str, MOD_GLOBAL.gCONFIG.CONN_STRING_BOOK)
             If tb IsNot Nothing Then
@@ -2013,9 +2017,9 @@ Public Class CLS_PERIODO
             MessageBox.Show("GetConceptosPeriodoActual : " & ex.Message)
         Finally
             Conn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
             Conn.Dispose()
         End Try
     End Function
@@ -2043,9 +2047,9 @@ Public Class CLS_PERIODO
             MessageBox.Show("GetPeriodosByTipoNominaEmpresa : " & ex.Message)
         Finally
             Conn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
             Conn.Dispose()
         End Try
     End Function
@@ -2073,9 +2077,9 @@ Public Class CLS_PERIODO
             MessageBox.Show("GetPeriodosByTipoNominaEmpresaUltimo : " & ex.Message)
         Finally
             Conn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            adp.Dispose()
+            If adp IsNot Nothing Then adp.Dispose()
             Conn.Dispose()
         End Try
     End Function
