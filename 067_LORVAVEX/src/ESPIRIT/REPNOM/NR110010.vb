@@ -15,8 +15,8 @@ Public Class NR110010
 #Region " Código del Formulario "
 
     Private Sub btnAceptar_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
-        Dim rpt As LORVAVEX.NR110010_R
-        Dim vr As CR_VISOR
+        Dim rpt As LORVAVEX.NR110010_R = Nothing
+        Dim vr As CR_VISOR = Nothing
         Dim msg As String = ""
         Dim percepciones As String = armaCadenaSQL(Me.clbpercepciones, " AND (E.CLAVE_CONCEPTO")
         Dim deducciones As String = armaCadenaSQL(Me.clbdeducciones, " AND (E.CLAVE_CONCEPTO")
@@ -46,6 +46,11 @@ Public Class NR110010
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click : " & ex.Message)
         Finally
+            If Not vr Is Nothing Then vr.Dispose()
+            If Not rpt Is Nothing Then
+                rpt.Close()
+                rpt.Dispose()
+            End If
             Cursor.Current = Cursors.Default
             Me.btnAceptar.Enabled = True
             Me.btnCancelar.Enabled = True
