@@ -72,6 +72,11 @@ Public Class NR710010
             ' The periods must be resolved before the report parameters are set, because the
             ' parameters use their keys.
             SetPeriodos_()
+            If mPERIODO_ACT Is Nothing Then Exit Sub
+            If mPERIODO_ANT Is Nothing Then
+                MessageBox.Show("btnAceptar_Click : No existe el periodo anterior")
+                Exit Sub
+            End If
 
             Dim r As New NR710011_R
             Dim v As New CR_VISOR
@@ -82,6 +87,9 @@ Public Class NR710010
             r.SetParameterValue("@CVEEMPRESA", FiltroEmpresa.Trim)
             v.crvVisor.ReportSource = r
             v.ShowDialog()
+            v.Dispose()
+            r.Close()
+            r.Dispose()
 
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click : " & ex.Message)
@@ -105,7 +113,7 @@ Public Class NR710010
 
 
             Dim SQL As String = "" & _
-            "SELECT E.cve63 AS CLAVE_NOMINA, E.txt60 AS descripcion, E.txt61 AS CLAVE_PERIODO, D.fha64 AS fecha_inicial, D.fha65 AS fecha_final, D.num48 AS dias,D .txt388 AS estado FROM dbo.dbENC46 E INNER JOIN dbo.dbDET46 D ON E.NUM_DOC = D.NUM_DOC AND E.txt61 = D.cve64 where (E.clave_empresa = '" & FiltroEmpresa.Trim.Replace("'", "''") & "')"
+            "SELECT E.cve63 AS CLAVE_NOMINA, E.txt60 AS descripcion, E.txt61 AS CLAVE_PERIODO, D.fha64 AS fecha_inicial, D.fha65 AS fecha_final, D.num48 AS dias,D .txt388 AS estado, E.CATEGORIA AS categoria FROM dbo.dbENC46 E INNER JOIN dbo.dbDET46 D ON E.NUM_DOC = D.NUM_DOC AND E.txt61 = D.cve64 where (E.clave_empresa = '" & FiltroEmpresa.Trim.Replace("'", "''") & "')"
 
             Dim dtNomina As DataTable = SqlHelper.ExecuteDatatable(SQL, gCONFIG.CONN_STRING_BOOK)
 
@@ -135,6 +143,7 @@ Public Class NR710010
             mPERIODO_ACT = CLS_CATALOGOS.GetPeriodoByClaveFromBookEmpresa_(cmbNomina.SelectedValue, Me.lblPeriodo.Text.Trim, FiltroEmpresa.Trim)
 
             mPERIODO_ACT.TipoNomina = cmbNomina.SelectedValue
+            mPERIODO_ACT.categoria = CType(cmbNomina.SelectedItem, DataRowView)("categoria").ToString.Trim
 
             Dim codeejerci, codeper, clpa As String, anterior As Integer
             If mPERIODO_ACT.AnioInicio Then
@@ -151,10 +160,9 @@ Public Class NR710010
                     Case "MENSUAL"
                         codeper = 12
                 End Select
-                ' The previous key is the current key as an integer minus one, for example "2405"
-                ' gives "2404". Both branches derive it the same way.
-                anterior = CInt(mPERIODO_ACT.Clave.Trim) - 1
-                clpa = anterior
+                ' The previous key is the last period of the previous year, for example "202601"
+                ' on a biweekly payroll gives "202524".
+                clpa = CStr(CInt(Mid(mPERIODO_ACT.Clave.Trim, 1, Len(mPERIODO_ACT.Clave.Trim) - 2)) - 1) & Format(CInt(codeper), "00")
             Else
                 anterior = CInt(mPERIODO_ACT.Clave.Trim) - 1
                 clpa = anterior
@@ -164,6 +172,8 @@ Public Class NR710010
 
 
         Catch ex As Exception
+            mPERIODO_ACT = Nothing
+            mPERIODO_ANT = Nothing
             MessageBox.Show(" : " & ex.Message)
             Exit Sub
         End Try
