@@ -99,7 +99,9 @@ Public Class NR730010
         cmbPeriodos.DataSource = dtPERIODOS
         cmbPeriodos.DisplayMember = "CLAVE_PERIODO"
         cmbPeriodos.ValueMember = "CLAVE_PERIODO"
-        cmbPeriodos.SelectedIndex = 0
+        If Not dtPERIODOS Is Nothing AndAlso dtPERIODOS.Rows.Count > 0 Then
+            cmbPeriodos.SelectedIndex = 0
+        End If
     End Sub
 
 #End Region
@@ -549,9 +551,9 @@ Public Class NR730010
                     c = 1
                     r = 0
                     For c = 0 To contCols - 1
-                        ' The cell is converted to String. A DBNull value makes the conversion
-                        ' throw, which ends the detail export at that row and skips the summary.
-                        Ecabezado2 = row(columnMap(c).Trim())
+                        ' The cell is converted to String. A DBNull value becomes an empty
+                        ' string.
+                        Ecabezado2 = row(columnMap(c).Trim()).ToString()
                         ' A cell reading TOTALES moves the row down by one, leaving a blank line.
                         ' Totales then stays on for the rest of the export, so every later amount
                         ' cell is bold. Cells of that row written before the match stay on the row
