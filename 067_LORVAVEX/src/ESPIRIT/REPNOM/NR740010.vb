@@ -88,6 +88,7 @@ Public Class NR740010
             cmbEmpresa.ValueMember = "CLAVE_COMPANIA"
             cmbEmpresa.SelectedIndex = 0
             cmbNomina.Enabled = True
+            btnGenerar.Enabled = True
             FiltraPorEmpresa()
             ' Set after the first cascade, so later user selections are handled by the
             ' SelectedIndexChanged handlers.
@@ -96,6 +97,8 @@ Public Class NR740010
             cmbEmpresa.Enabled = False
             cmbNomina.Enabled = False
             btnAceptar.Enabled = False
+            btnGenerar.Enabled = False
+            lContinua = True
         End If
     End Sub
     Private Sub FiltraPorEmpresa()
@@ -731,7 +734,7 @@ Public Class NR740010
                     c = 1
                     n = 0
                     For c = 0 To nTotales - 1
-                        Col_a_Llanar = (Fila.Item(Nombres(c).Trim))
+                        Col_a_Llanar = Fila.Item(Nombres(c).Trim).ToString()
                         ' A TOTALES cell moves the cursor down one row first, leaving a blank row
                         ' above the totals. The flag is never reset, so every later row is bold
                         ' too. Cells already written for this row stay on the row above, so
