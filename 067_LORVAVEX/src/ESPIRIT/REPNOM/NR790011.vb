@@ -35,8 +35,8 @@ Partial Public Class NR790011
     End Sub
 
     Private Sub btnAceptar_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
-        Dim mReporte As NR790011_R
-        Dim mVisor As CR_VISOR
+        Dim mReporte As NR790011_R = Nothing
+        Dim mVisor As CR_VISOR = Nothing
         Dim mFiltro As String = ""
         Try
             ' If no payroll type is selected, this is Nothing and the Trim below throws. The Catch
@@ -105,6 +105,8 @@ Partial Public Class NR790011
             Cursor.Current = Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
+            If mVisor IsNot Nothing Then mVisor.Dispose()
+            If mReporte IsNot Nothing Then mReporte.Dispose()
         End Try
 
     End Sub
