@@ -27,7 +27,7 @@ Public Class NR840010
                 Dim reporteSeleccionado As New RPT_RECIBO_ClaveTrabajador
                 Dim objeto As New CR_VISOR
                 objeto.ReporteLogon(reporteSeleccionado)
-                reporteSeleccionado.RecordSelectionFormula = "{dbENC77.cve107}='" & txtTrabajador.Text & "'"
+                reporteSeleccionado.RecordSelectionFormula = "{dbENC77.cve107}='" & txtTrabajador.Text.Trim() & "'"
                 objeto.crvVisor.ReportSource = reporteSeleccionado
                 ' ShowDialog blocks until the viewer closes, so both buttons stay disabled while
                 ' the report is open.
