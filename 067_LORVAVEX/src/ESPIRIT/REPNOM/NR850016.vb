@@ -291,6 +291,10 @@ Public Class NR850016
                 frm.Dispose()
                 frm.Close()
             End If
+            If myReporte IsNot Nothing Then
+                myReporte.Close()
+                myReporte.Dispose()
+            End If
             Cursor.Current = Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
@@ -596,7 +600,7 @@ Public Class NR850016
 
         ' PROCESO DE TIPO DE RECIBO POR IMPORTE 
         If cmbTipoRecibo.SelectedIndex = 0 Then  'todos 
-            CadenaFiltro2 = " (importe <> 0) or (importe = 0)"
+            CadenaFiltro2 = " ((importe <> 0) or (importe = 0))"
         ElseIf cmbTipoRecibo.SelectedIndex = 1 Then ' positivos
             CadenaFiltro2 = " (importe > 0) "
         ElseIf cmbTipoRecibo.SelectedIndex = 2 Then ' cero
@@ -805,7 +809,7 @@ Public Class NR850016
             btnAceptar.Enabled = False
             MessageBox.Show("En este periodo existen conceptos sin calcular" & vbCrLf & "debe realizar un calculo general o individual", "Proceso Abortado", MessageBoxButtons.OK, MessageBoxIcon.Stop)
         Else
-            btnAceptar.Enabled = True
+            btnAceptar.Enabled = (Trim(_RECIBO_ORIGINAL) <> "" AndAlso Trim(_RECIBO_COPIA) <> "")
         End If
     End Sub
 
@@ -813,6 +817,7 @@ Public Class NR850016
         Dim x As NR850017
         x = New NR850017
         x.ShowDialog()
+        x.Dispose()
         ' Layouts are read again after the configuration dialog closes, so its changes apply to
         ' the next print.
         TomaValoresRecibos()
