@@ -647,7 +647,7 @@ Public Class NR850018
             'PRIMERO SE DEBE DE TRAER IMPORTE 0 O POS Y NEG, OBTENER EL CAMPO IMPORTE Y CON ESE VALOR SE VA A FILTRAR
             If Me.cmbTipoRecibo.SelectedIndex = 0 Then
                 'todos los importes positivos, negativos y 0
-                CadenaFiltro2 = " (importe <> 0) or (importe = 0)"
+                CadenaFiltro2 = " ((importe <> 0) or (importe = 0)) "
             ElseIf Me.cmbTipoRecibo.SelectedIndex = 1 Then
                 'importes positivos
                 CadenaFiltro2 = " (importe > 0) "
