@@ -544,7 +544,7 @@ Namespace ESPIRIT.REPNOM
 
 
                 If cmbTipoRecibo.SelectedIndex = 0 Then 'Todos
-                    CadenaFiltro2 = " (importe <> 0) or (importe = 0)"
+                    CadenaFiltro2 = " ((importe <> 0) or (importe = 0))"
                 ElseIf cmbTipoRecibo.SelectedIndex = 1 Then 'Netos a Pagar
                     CadenaFiltro2 = " (importe > 0) "
                 ElseIf cmbTipoRecibo.SelectedIndex = 2 Then 'En cero
@@ -1398,7 +1398,6 @@ Namespace ESPIRIT.REPNOM
                                             smtp_Client.Port = CInt(SmtpPort.Trim)
                                             smtp_Client.EnableSsl = SmtpSSL
 
-                                            correo.To.Add(_correo)
                                             correo.From = New MailAddress(AdminEmail, "Administrador Nomina", System.Text.Encoding.UTF8)
                                             correo.Subject = _Subject.Trim
                                             correo.SubjectEncoding = System.Text.Encoding.UTF8
@@ -1408,12 +1407,15 @@ Namespace ESPIRIT.REPNOM
                                             correo.Priority = MailPriority.Normal
                                             correo.IsBodyHtml = False
 
-                                            ' Only SmtpException is caught here, so a failed send
-                                            ' reports the worker and the loop moves on to the next
+                                            ' A malformed address or a failed send reports the
+                                            ' worker and the loop moves on to the next
                                             ' one.
                                             Try
+                                                correo.To.Add(_correo)
                                                 smtp_Client.Send(correo)
                                             Catch nex As SmtpException
+                                                MessageBox.Show("No se envio correo de trabajador : " & Clave_Trabajador.Trim, "Proceso Abortado", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                            Catch fex As FormatException
                                                 MessageBox.Show("No se envio correo de trabajador : " & Clave_Trabajador.Trim, "Proceso Abortado", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                             End Try
                                             correo.Dispose()
@@ -1426,16 +1428,14 @@ Namespace ESPIRIT.REPNOM
                                 rptVisor.Close()
                                 objREPORT.Dispose()
                                 rptVisor.Dispose()
+                                objREPORT = Nothing
+                                rptVisor = Nothing
 
                             Next
 
                         Else
                             MessageBox.Show("No Existe el reporte : " & _RECIBO_ORIGINAL.Trim, "Proceso Abortado", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         End If
-
-                        conn1.Close()
-                        cmd1.Dispose()
-                        conn1.Dispose()
 
                     End If
 
@@ -1447,6 +1447,11 @@ Namespace ESPIRIT.REPNOM
                 ' Because this is in Finally, the message appears whether the run finished, failed
                 ' or never started. Any error is reported by the earlier message box.
                 MessageBox.Show("Recibos PDF Generados." & vbNewLine & ruta_Archivo.Trim, "Recibos PDF", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                If objREPORT IsNot Nothing Then objREPORT.Dispose()
+                If rptVisor IsNot Nothing Then rptVisor.Dispose()
+                If conn1 IsNot Nothing Then conn1.Close()
+                If cmd1 IsNot Nothing Then cmd1.Dispose()
+                If conn1 IsNot Nothing Then conn1.Dispose()
                 Cursor.Current = Cursors.Default
                 btnAceptar.Enabled = True
                 btnCancelar.Enabled = True
@@ -1520,11 +1525,11 @@ Namespace ESPIRIT.REPNOM
             Catch exp As Exception
                 MessageBox.Show("CargaConfigEmail : " & exp.Message)
             Finally
-                Conn.Close()
-                Command.Dispose()
+                If Conn IsNot Nothing Then Conn.Close()
+                If Command IsNot Nothing Then Command.Dispose()
                 DT.Dispose()
-                DataAdapt.Dispose()
-                Conn.Dispose()
+                If DataAdapt IsNot Nothing Then DataAdapt.Dispose()
+                If Conn IsNot Nothing Then Conn.Dispose()
             End Try
         End Function
 
