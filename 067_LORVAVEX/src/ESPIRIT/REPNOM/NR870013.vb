@@ -281,6 +281,8 @@ Public Class NR870013
                 cr.crvVisor.ReportSource = r
                 ' ShowDialog is modal, so P3 in Finally runs only after the viewer is closed.
                 cr.ShowDialog()
+                cr.Dispose()
+                r.Dispose()
             End If
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click : " & ex.Message)
@@ -292,9 +294,14 @@ Public Class NR870013
             ' P3 runs only if the command was created, whether the report succeeded or an error
             ' occurred after that point.
             If Not cmd Is Nothing Then
-                cmd.CommandType = CommandType.StoredProcedure
-                cmd.CommandText = "sp_rpt_ReciboCreaDatosGeneralesP3_"
-                INI = cmd.ExecuteNonQuery
+                Try
+                    cmd.Parameters.Clear()
+                    cmd.CommandType = CommandType.StoredProcedure
+                    cmd.CommandText = "sp_rpt_ReciboCreaDatosGeneralesP3_"
+                    INI = cmd.ExecuteNonQuery
+                Catch ex As Exception
+                    MessageBox.Show("btnAceptar_Click : " & ex.Message)
+                End Try
             End If
             If Not cn Is Nothing Then cn.Close()
             If Not cmd Is Nothing Then cmd.Dispose()
@@ -387,7 +394,9 @@ Public Class NR870013
             Dim strSql As String
             strSql = "SELECT txt61 from dbENC46 where (cve63 = '" & Replace(Me.txtTipoNomina.Text, "'", "''") & "')"
             dt = SqlHelper.ExecuteDatatable(strSql, gCONFIG.CONN_STRING_BOOK)
-            Me.txtCvePeriodo.Text = dt.Rows(0).Item("txt61").TRIM
+            If dt.Rows.Count > 0 Then
+                Me.txtCvePeriodo.Text = dt.Rows(0).Item("txt61").TRIM
+            End If
         Else
             Me.txtCvePeriodo.Text = ""
         End If
