@@ -121,6 +121,7 @@ Public Class NR87A013
             lContinua = True
         Else
             HabilitaDesa(False)
+            cmbGrupo.Enabled = True
         End If
     End Sub
 
@@ -155,6 +156,7 @@ Public Class NR87A013
         Dim cTrabajador As String
         Dim cNumeroProveedor As String
         Dim row As DataRow
+        Dim lPaso1 As Boolean = True
 
         Try
             cSoloResumen = CStr(IIf(chkbSoloResumen.Checked, "SI", "NO"))
@@ -218,10 +220,12 @@ Public Class NR87A013
             Next
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click (Paso 1)  : " & ex.Message)
+            lPaso1 = False
         End Try
 
         ' Step 2 reuses the connection and command opened in step 1.
         Try
+            If Not lPaso1 Then Exit Try
             Sql_Cmd.CommandType = CommandType.StoredProcedure
             Sql_Cmd.CommandText = "sp_rpt_ReciboCreaDatosGeneralesP1_"
 
@@ -296,7 +300,7 @@ Public Class NR87A013
 
         Dim ejer As Integer
         ' cmbEjercicio must hold a year; an empty or non-numeric text makes CInt throw. When no
-        ' periods come back, cmbPeriodos keeps its previous list.
+        ' periods come back, cmbPeriodos is left empty.
         ejer = CInt(cmbEjercicio.Text.Trim)
         dtPERIODOS = CLS_CATALOGOS.GetPeriodosByTipoNominaEmpresaByGrupoEjercicio(CStr(cmbNomina.SelectedValue), FiltroEmpresa.Trim, FiltroGrupo.Trim, ejer)
         If Not dtPERIODOS Is Nothing AndAlso dtPERIODOS.Rows.Count > 0 Then
@@ -304,6 +308,9 @@ Public Class NR87A013
             ' Only DisplayMember is set; the period key is read back through cmbPeriodos.Text.
             cmbPeriodos.DisplayMember = "CLAVE_PERIODO"
             cmbPeriodos.SelectedIndex = 0
+        Else
+            cmbPeriodos.DataSource = Nothing
+            cmbPeriodos.Text = ""
         End If
     End Sub
 
@@ -656,10 +663,10 @@ Public Class NR87A013
             "N",
             FiltroGrupo.Trim,
             cmbFechaFin.SelectedIndex)
-        dtTrabajadores2.DefaultView.Sort = "CLAVE_TRABAJADOR"
-        dtTrabajadores2.DefaultView.AllowNew = False
 
         If Not dtTrabajadores2 Is Nothing AndAlso dtTrabajadores2.Rows.Count > 0 Then
+            dtTrabajadores2.DefaultView.Sort = "CLAVE_TRABAJADOR"
+            dtTrabajadores2.DefaultView.AllowNew = False
             ' Clone copies only the schema, so dtgTrab1 starts empty and every fetched worker
             ' starts in dtgTrab2.
             dtTrabajadores = dtTrabajadores2.Clone
