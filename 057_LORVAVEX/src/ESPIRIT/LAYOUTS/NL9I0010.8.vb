@@ -37,7 +37,6 @@ Partial Public Class NL9I0010
         Dim detalleRow As DataRow
         Dim strNo_Cuenta As String
         Dim strclave_de_empleado As String
-        Dim writer As New StreamWriter(archivo)
         Dim w_consecutivo As Integer
         Dim w_razon_social As String
         Dim w_n_cuenta As String
@@ -52,8 +51,6 @@ Partial Public Class NL9I0010
 
         Catch ex As Exception
             MessageBox.Show("Layout_Hsbc : " & ex.Message)
-        Finally
-            writer.Close()
         End Try
     End Function
     ''' <summary>
@@ -92,9 +89,9 @@ Partial Public Class NL9I0010
             lineanomina = lineanomina & """" & Me.txtCliente.Text.Trim & ""","
             lineanomina = lineanomina & """" & Me.txtCtaCargo.Text.Trim & ""","
             lineanomina = lineanomina & """" & InsertaCaracterEnCadena(NumRegistros.ToString.Trim, 6, 0, "0") & ""","
-            ' Double.ToString follows the current culture. The decimal separator in this unquoted
-            ' field therefore depends on the machine's regional settings.
-            lineanomina = lineanomina & Total.ToString.Trim
+            ' The amount is formatted with the invariant culture, so the decimal separator in this
+            ' unquoted field does not depend on the machine's regional settings.
+            lineanomina = lineanomina & Total.ToString(System.Globalization.CultureInfo.InvariantCulture).Trim
             writer.WriteLine(lineanomina)
             ' The detail sequence restarts at 1 and does not depend on the header count.
             NumRegistros = 1
@@ -106,7 +103,7 @@ Partial Public Class NL9I0010
                 lineanomina = lineanomina & """" & Me.txtSucursal.Text.Trim & ""","
                 lineanomina = lineanomina & """" & Me.txtCtaCargo.Text.Trim & ""","
                 Total = IIf(Not IsDBNull(detalleRow!total), detalleRow!total, 0)
-                lineanomina = lineanomina & Total.ToString.Trim & ","
+                lineanomina = lineanomina & Total.ToString(System.Globalization.CultureInfo.InvariantCulture).Trim & ","
                 sinruta = If(Not IsDBNull(detalleRow!cuenta), detalleRow!cuenta.Trim, "")
                 lineanomina = lineanomina & """" & InsertaCaracterEnCadena(sinruta.Trim, 12, 0, "0") & ""","
                 strclave_de_empleado = If(Not IsDBNull(detalleRow!CLAVE_TRABAJADOR), detalleRow!CLAVE_TRABAJADOR.Trim, "")
@@ -248,7 +245,7 @@ ByVal FormaPago As String, ByVal Producto As String) As Integer
                 MessageBox.Show("No hay datos para ser exportados", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Sub
             End If
-            ' strArchivo is assigned here but not passed to any Excel call in this method.
+            ' strArchivo is the file format passed to SaveAs below.
             strArchivo = -4143
 
             nfil = 1
@@ -290,13 +287,22 @@ ByVal FormaPago As String, ByVal Producto As String) As Integer
                     nfil += 1
                 Next
                 excel.Visible = True
+                excel.ActiveWorkbook.SaveAs(fileName:=archivo, FileFormat:=strArchivo, Password:="", WriteResPassword:="", ReadOnlyRecommended:=False, CreateBackup:=False)
+                excel.ActiveWorkbook.Close(True)
                 excel.Quit()
             End With
             MessageBox.Show("El archivo " & archivo & " se genero satisfactoriamente")
             Marshal.ReleaseComObject(excel)
+            excel = Nothing
 
         Catch ex As Exception
+            If Not excel Is Nothing Then
+                excel.DisplayAlerts = False
+                excel.Quit()
+                Marshal.ReleaseComObject(excel)
+            End If
             MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
+            Throw
         End Try
 
     End Sub
@@ -355,7 +361,7 @@ ByVal FormaPago As String, ByVal Producto As String) As Integer
                         ' The other columns keep their native values, so Excel can treat amounts
                         ' as numbers.
                         If i = 0 Then
-                            valor = row(MappingColumn(i))
+                            valor = row(MappingColumn(i)).ToString()
                             .Cells(nfil, i + 1).Value = "'" & valor.Trim
                         ElseIf i = 2 Then
                             .Cells(nfil, i + 1).Value = "'" & row(MappingColumn(i))
@@ -373,8 +379,15 @@ ByVal FormaPago As String, ByVal Producto As String) As Integer
             End With
 
             Marshal.ReleaseComObject(excel)
+            excel = Nothing
         Catch ex As Exception
+            If Not excel Is Nothing Then
+                excel.DisplayAlerts = False
+                excel.Quit()
+                Marshal.ReleaseComObject(excel)
+            End If
             MessageBox.Show("ExportaDataGridToExcelBanregio : " & ex.Message)
+            Throw
         End Try
 
     End Sub
@@ -384,6 +397,7 @@ ByVal FormaPago As String, ByVal Producto As String) As Integer
         Dim lcStl As DataGridBoolColumn
         Try
             ts = Me.tsDatos
+            ts.GridColumnStyles.Clear()
             tc = New DataGridTextBoxColumn
             tc.MappingName = "cuenta"
             tc.HeaderText = "cuenta"
