@@ -285,6 +285,7 @@ Public Class xINC100010
 
                 ButtonEditIn.Text = NorberiaConfigInfo.InputPath
                 ButtonEditOut.Text = NorberiaConfigInfo.OutputPath
+                CheckEditMove.Checked = NorberiaConfigInfo.MoveFile
                 If NorberiaConfigInfo.Origin.Equals("XML") Then
                     ButtonEditIdProyect.Enabled = False
                     ButtonEditIn.Enabled = True
