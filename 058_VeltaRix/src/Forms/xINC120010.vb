@@ -516,7 +516,7 @@ Public Class xINC120010
 
     Private Sub ComboBoxEditVersionCFDI_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBoxEditVersionCFDI.SelectedIndexChanged
         CallBack.RunMethod(New Threading.Thread(Sub()
-                                                    GenerateDays(ComboBoxEditYear.EditValue.ToString().Replace("'", ""), ComboBoxEditMonth.EditValue.ToString().Replace("'", ""))
+                                                    GenerateDays(ComboBoxEditYear.EditValue.ToString().Replace("'", ""), ComboBoxEditMonth.EditValue.ToString().Replace("'", ""), ComboBoxEditVersionCFDI.Text.Replace("'", ""))
                                                 End Sub))
 
     End Sub
