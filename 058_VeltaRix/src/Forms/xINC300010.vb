@@ -36,6 +36,7 @@ Public Class xINC300010
     Public Property RowsPerPage As Integer
 
     Public Sub ShowForm()
+        Me.ShowInTaskbar = True
         Me.Show()
         Me.WindowState = FormWindowState.Normal
         Me.Size = MeSiza
@@ -51,8 +52,8 @@ Public Class xINC300010
             Me.Hide()
             NotifyIconImport.BalloonTipTitle = Me.Text
             NotifyIconImport.BalloonTipText = "La aplicación seguirá ejecutandose en segundo plano."
-            NotifyIconImport.ShowBalloonTip(2000)
             NotifyIconImport.Visible = True
+            NotifyIconImport.ShowBalloonTip(2000)
         End If
     End Sub
 
@@ -132,8 +133,8 @@ Public Class xINC300010
                     Else
                         ' DBNull columns become 0 or an empty string.
                         BitacoraINFO.Id = IIf(IsDBNull(DataBitacora("NUM_DOC")), 0, DataBitacora("NUM_DOC"))
-                        BitacoraINFO.Idproyecto = IIf(IsDBNull(DataBitacora("IdProyecto")), "", DataBitacora("IdProyecto"))
-                        BitacoraINFO.Anio = IIf(IsDBNull(DataBitacora("anio")), "", DataBitacora("anio"))
+                        BitacoraINFO.Idproyecto = IIf(IsDBNull(DataBitacora("IdProyecto")), 0, DataBitacora("IdProyecto"))
+                        BitacoraINFO.Anio = IIf(IsDBNull(DataBitacora("anio")), 0, DataBitacora("anio"))
                         BitacoraINFO.Meses = IIf(IsDBNull(DataBitacora("Meses")), "", DataBitacora("Meses"))
                         BitacoraINFO.Estatus = IIf(IsDBNull(DataBitacora("Estatus")), "", DataBitacora("Estatus"))
                         BitacoraINFO.Origen = IIf(IsDBNull(DataBitacora("OrigenDato")), "", DataBitacora("OrigenDato"))
@@ -498,7 +499,9 @@ Public Class xINC300010
     End Sub
     Private Sub xINC300010_Activated(sender As Object, e As EventArgs) Handles Me.Activated
         Try
-            ShowForm()
+            If NotifyIconImport.Visible Then
+                ShowForm()
+            End If
         Catch ex As Exception
             MessageBox.Show(String.Format("xINC300010_Activated:{0}", ex.Message))
         End Try

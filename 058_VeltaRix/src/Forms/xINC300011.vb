@@ -35,6 +35,7 @@ Public Class xINC300011
 
 #Region "Monitor"
     Public Sub ShowForm()
+        Me.ShowInTaskbar = True
         Me.Show()
         Me.WindowState = FormWindowState.Normal
         Me.Size = MeSiza
@@ -52,8 +53,8 @@ Public Class xINC300011
             Me.Hide()
             Me.NotifyIconImport.BalloonTipTitle = Me.Text
             Me.NotifyIconImport.BalloonTipText = "La aplicación seguirá ejecutandose en segundo plano."
-            Me.NotifyIconImport.ShowBalloonTip(2000)
             Me.NotifyIconImport.Visible = True
+            Me.NotifyIconImport.ShowBalloonTip(2000)
         End If
     End Sub
 
@@ -137,8 +138,8 @@ Public Class xINC300011
                         BitacoraINFO.Proceso = "Automatico"
                     Else
                         BitacoraINFO.Id = CInt(IIf(IsDBNull(dtRow("NUM_DOC")), 0, dtRow("NUM_DOC")))
-                        BitacoraINFO.Idproyecto = CInt(IIf(IsDBNull(dtRow("IdProyecto")), String.Empty, dtRow("IdProyecto")))
-                        BitacoraINFO.Anio = CInt(IIf(IsDBNull(dtRow("anio")), String.Empty, dtRow("anio")))
+                        BitacoraINFO.Idproyecto = CInt(IIf(IsDBNull(dtRow("IdProyecto")), 0, dtRow("IdProyecto")))
+                        BitacoraINFO.Anio = CInt(IIf(IsDBNull(dtRow("anio")), 0, dtRow("anio")))
                         BitacoraINFO.Meses = IIf(IsDBNull(dtRow("Meses")), String.Empty, dtRow("Meses"))
                         BitacoraINFO.Estatus = IIf(IsDBNull(dtRow("Estatus")), String.Empty, dtRow("Estatus"))
                         BitacoraINFO.Origen = IIf(IsDBNull(dtRow("OrigenDato")), String.Empty, dtRow("OrigenDato"))
@@ -230,6 +231,8 @@ Public Class xINC300011
 
         Try
 
+            EstatusBitacora = String.Empty
+            IdBitacora = -1
             VerifyBitacora()
 
             If Not CallBack.CancellationPending Then
@@ -410,7 +413,11 @@ Public Class xINC300011
                 BitacoraINFO.Id = IdBitacora
                 BitacoraINFO.Estatus = "Proceso cancelado por el usuario"
                 BitacoraBAL.Save(BitacoraINFO)
-                GridControlImportAutomatic.DataSource = BitacoraBAL.GetBitacoraALL()
+                If GridControlImportAutomatic.InvokeRequired Then
+                    GridControlImportAutomatic.BeginInvoke(New Action(Sub() GridControlImportAutomatic.DataSource = BitacoraBAL.GetBitacoraALL()))
+                Else
+                    GridControlImportAutomatic.DataSource = BitacoraBAL.GetBitacoraALL()
+                End If
             End If
 
         End If
@@ -431,7 +438,7 @@ Public Class xINC300011
             Dim Processing = (100 * Percentage) / Math.Max(1, CountRows)
             RowDoc.BeginEdit()
             RowDoc("Progreso") = Convert.ToInt32(Math.Round(Processing))
-            RowDoc.BeginEdit()
+            RowDoc.EndEdit()
             BitacoraINFO.Id = IdBitacora
             ' The grid shows the rounded value, but the unrounded one is saved. Any exception in
             ' here is swallowed, so a progress update cannot end the import.
@@ -586,7 +593,9 @@ Public Class xINC300011
 
     Private Sub xINC300011_Activated(sender As Object, e As EventArgs) Handles MyBase.Activated
         Try
-            ShowForm()
+            If Me.NotifyIconImport.Visible Then
+                ShowForm()
+            End If
 
         Catch ex As Exception
             MessageBox.Show(String.Format("xINC300011_Activated:{0}", ex.Message))
