@@ -42,7 +42,7 @@ Module SUB_MAIN
                     lForma = New NRMP0010
                 Case Else
             End Select
-            lForma.ShowDialog()
+            If Not lForma Is Nothing Then lForma.ShowDialog()
         Catch ex As Exception
             MessageBox.Show("Main : " & ex.Message)
         Finally

@@ -82,7 +82,9 @@ Module SUB_MAIN
                 MessageBox.Show("No se encuentra disponible la Base de Datos del Sistema. Consulte con su administrador de sistemas", "Presione el boton para continuar", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Return False
             Finally
-                cncBase.Dispose()
+                If Not cncBase Is Nothing Then
+                    cncBase.Dispose()
+                End If
             End Try
 
             'Modificado 2013.03.13

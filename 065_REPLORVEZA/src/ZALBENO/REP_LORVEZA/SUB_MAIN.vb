@@ -70,7 +70,7 @@ Module SUB_MAIN
             End Select
 
             ' ShowDialog blocks until the report form closes; the form is disposed in Finally.
-            frm.ShowDialog()
+            If Not (frm Is Nothing) Then frm.ShowDialog()
 
             Exit Sub
         Catch err As Exception
@@ -110,7 +110,7 @@ Module SUB_MAIN
                 MessageBox.Show("No se encuentra disponible la Base de Datos del Sistema. Consulte con su administrador de sistemas", "Presione el boton para continuar", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Return False
             Finally
-                psqlConection.Dispose()
+                If Not psqlConection Is Nothing Then psqlConection.Dispose()
             End Try
 
             Try
