@@ -260,6 +260,7 @@ Public Class xINC100010
                 If NorberiaConfigInfo.IdProject > 0 Then ButtonEditIdProyect.Text = If(String.IsNullOrEmpty(NorberiaConfigInfo.IdProject), "Ingrese un proyecto", NorberiaConfigInfo.IdProject)
                 ButtonEditIn.Text = NorberiaConfigInfo.InputPath
                 ButtonEditOut.Text = NorberiaConfigInfo.OutputPath
+                CheckEditMove.Checked = NorberiaConfigInfo.MoveFile
 
                 If NorberiaConfigInfo.Origin.Equals("XML") Then
                     ButtonEditIdProyect.Enabled = False

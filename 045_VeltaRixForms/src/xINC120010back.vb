@@ -315,9 +315,8 @@ Public Class xINC120010back
             End If
 
 
-            ' One log row is saved per year/month row returned. The year is taken from the first
-            ' row only, and every row after the first is forced to "CO". If no rows come back,
-            ' nothing is saved.
+            ' One log row is saved per year/month row returned, each with its own year. Every
+            ' row after the first is forced to "CO". If no rows come back, nothing is saved.
             Dim dtmonths As DataTable = BitacoraBLL.GetmonthsComprobante()
             Dim sTipImp As String = String.Empty
             Dim iAño As Int32 = 0
@@ -332,7 +331,7 @@ Public Class xINC120010back
 
                     ' The same Bitacora object is saved on every pass, with only Anio, Meses and
                     ' TipoImportacion changing between saves.
-                    Bitacora.Anio = iAño
+                    Bitacora.Anio = CInt(dr("Anio"))
                     Bitacora.Meses = CStr(dr("Mes"))
 
                     If ConfigNorberiaInfo.Origin.Equals("XML") Then

@@ -126,6 +126,9 @@ Public Class xINC140010
                     Splash.Hide()
                     SplashI.Hide()
                     BarButtonItemPreparar.Enabled = True
+                Case "ERRORIMPORT"
+                    ' The staged rows are kept after a failed import, so it may be run again.
+                    BarButtonItemImport.Enabled = True
                 Case "OPENSPLASIMA"
                     SplashI.Show(e.Response.MssgGral, e.Response.MssgDet)
                 Case "CLOSESPLASIMA"
@@ -234,6 +237,7 @@ Public Class xINC140010
     ''' </remarks>
     Private Sub BarButtonItemImport_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItemImport.ItemClick
         Try
+            BarButtonItemImport.Enabled = False
             Dim Migration As CLS_ImportCatalogoNomina_BAL
             Migration = New CLS_ImportCatalogoNomina_BAL
 
@@ -249,6 +253,7 @@ Public Class xINC140010
             If RadioGroup1.SelectedIndex = 2 Then
                 If Migration.SustituirAcum() = False Then
                     MessageBox.Show("Error en acumulados Trab")
+                    BarButtonItemImport.Enabled = True
                     Exit Sub
                 End If
             End If
@@ -264,6 +269,7 @@ Public Class xINC140010
             CallBack.RunMethod(New Threading.Thread(Sub() Migration.ExectStoredMigration(ByRFCValue, Cancelar)))
         Catch ex As Exception
             MessageBox.Show(String.Format("BarButtonItemImport_ItemClick:{0}", ex.Message))
+            BarButtonItemImport.Enabled = True
         End Try
     End Sub
 

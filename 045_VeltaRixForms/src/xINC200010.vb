@@ -138,16 +138,17 @@ Public Class xINC200010
     Private Sub BarButtonItemDetalle_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItemDetalle.ItemClick
         Try
             Dim RowVisor As DataRow = Nothing
-            If GridViewMensual.SelectedRowsCount = 1 Then RowVisor = GridViewMensual.GetDataRow(GridViewMensual.FocusedRowHandle)
-            ' The annual view is checked second, so it wins when both views report one selected
-            ' row.
-            If GridViewAnual.SelectedRowsCount = 1 Then RowVisor = GridViewAnual.GetDataRow(GridViewAnual.FocusedRowHandle)
+            ' Only the view currently shown in the grid is read, so a row left selected in the
+            ' hidden view is ignored.
+            If GridControl1.MainView Is GridViewMensual AndAlso GridViewMensual.SelectedRowsCount = 1 Then RowVisor = GridViewMensual.GetDataRow(GridViewMensual.FocusedRowHandle)
+            If GridControl1.MainView Is GridViewAnual AndAlso GridViewAnual.SelectedRowsCount = 1 Then RowVisor = GridViewAnual.GetDataRow(GridViewAnual.FocusedRowHandle)
             Dim _BLL As New CLS_VisorSatNomina_DAL
             Dim xINC240010 As xINC240010 = New xINC240010()
             xINC240010.RFC = Empresa.RFC
             xINC240010.Proceso = Me.ComboBoxEditAnio.Text
             xINC240010.Clave = CStr(RowVisor("Clave"))
             xINC240010.ShowDialog()
+            xINC240010.Dispose()
         Catch ex As Exception
             MessageBox.Show(String.Format("{0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try

@@ -47,6 +47,7 @@ Public Class xINC300010
 #Region "Process Incon"
 
     Public Sub ShowForm()
+        Me.ShowInTaskbar = True
         Me.Show()
         Me.WindowState = FormWindowState.Normal
         Me.Size = MeSiza
@@ -65,8 +66,8 @@ Public Class xINC300010
             Me.Hide()
             NotifyIconImport.BalloonTipTitle = Me.Text
             NotifyIconImport.BalloonTipText = "La aplicación seguirá ejecutandose en segundo plano."
-            NotifyIconImport.ShowBalloonTip(2000)
             NotifyIconImport.Visible = True
+            NotifyIconImport.ShowBalloonTip(2000)
         End If
     End Sub
 
@@ -163,8 +164,8 @@ Public Class xINC300010
                         ' DBNull values fall back to 0 or an empty string so the assignments below
                         ' do not fail.
                         BitacoraINFO.Id = IIf(IsDBNull(BitacoraRows("NUM_DOC")), 0, BitacoraRows("NUM_DOC"))
-                        BitacoraINFO.Idproyecto = IIf(IsDBNull(BitacoraRows("IdProyecto")), "", BitacoraRows("IdProyecto"))
-                        BitacoraINFO.Anio = IIf(IsDBNull(BitacoraRows("anio")), "", BitacoraRows("anio"))
+                        BitacoraINFO.Idproyecto = IIf(IsDBNull(BitacoraRows("IdProyecto")), 0, BitacoraRows("IdProyecto"))
+                        BitacoraINFO.Anio = IIf(IsDBNull(BitacoraRows("anio")), 0, BitacoraRows("anio"))
                         BitacoraINFO.Meses = IIf(IsDBNull(BitacoraRows("Meses")), "", BitacoraRows("Meses"))
                         BitacoraINFO.Estatus = IIf(IsDBNull(BitacoraRows("Estatus")), "", BitacoraRows("Estatus"))
                         BitacoraINFO.Origen = IIf(IsDBNull(BitacoraRows("OrigenDato")), "", BitacoraRows("OrigenDato"))
@@ -634,7 +635,9 @@ Public Class xINC300010
 
     Private Sub xINC300010_Activated(sender As Object, e As EventArgs) Handles MyBase.Activated
         Try
-            ShowForm()
+            If NotifyIconImport.Visible Then
+                ShowForm()
+            End If
         Catch ex As Exception
             MessageBox.Show($"xINC300010_Activated:{ex.Message}")
         End Try

@@ -73,7 +73,7 @@ Public Class xINC380010
         Try
 
             If dsXls IsNot Nothing And Not String.IsNullOrWhiteSpace(FileName) Then
-                Dim wb As New XLWorkbook
+                Using wb As New XLWorkbook
                 For Each Tab As DataTable In dsXls.Tables
                     Dim wsA As IXLWorksheet = wb.Worksheets.Add(Tab.TableName)
                     wsA.Range(1, 1, 1, Tab.Columns.Count)
@@ -88,7 +88,7 @@ Public Class xINC380010
                     wsA.Worksheet.Columns().AdjustToContents()
                 Next
                 wb.SaveAs(FileName)
-                wb.Dispose()
+                End Using
                 ' Opens the saved file with the application associated with .xlsx.
                 If AbrArchs Then System.Diagnostics.Process.Start(FileName)
                 Return True
@@ -335,7 +335,7 @@ Public Class xINC380010
                 ' CveConcepto comes from the second dash part of CATALOGO SAT, with its first two
                 ' characters removed. For example, "A-BC123" gives nCveSAT "A" and CveConcepto
                 ' "123". A value with no dash, or a second part shorter than two characters,
-                ' throws, and the empty Catch ignores it.
+                ' throws, and the Catch shows the message.
                 CveConcepto = aKeys(1)
                 nCveSAT = aKeys(0)
                 ' NomConcepto keeps only the text before the first dash of Concepto.
@@ -407,7 +407,10 @@ Public Class xINC380010
                 End If
             End If
         Catch ex As Exception
-
+            MessageBox.Show(String.Format("GridViewResumen_DoubleClick: {0}", ex.Message),
+                            "Información",
+                            MessageBoxButtons.OK,
+                            MessageBoxIcon.Information)
         End Try
     End Sub
     Private Sub BarButtonItemTotTimbrados_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItemTotTimbrados.ItemClick
@@ -457,8 +460,8 @@ Public Class xINC380010
                     Dim saveFile As SaveFileDialog = New SaveFileDialog()
                     saveFile.Filter = "Archivos Excel (*.xlsx*)|*.xlsx"
                     If (saveFile.ShowDialog() = DialogResult.OK) Then
-                        ' The Boolean result is ignored. Any export error only restores the cursor
-                        ' and flag in the Catch, with no message.
+                        ' The Boolean result is ignored. Any export error restores the cursor and
+                        ' flag in the Catch and shows the message.
                         ExportarExcel(ds, saveFile.FileName, True)
                     End If
                     tbl = Nothing
@@ -472,6 +475,10 @@ Public Class xINC380010
             End If
         Catch ex As Exception
             ds.Dispose()
+            MessageBox.Show(String.Format("BarButtonItem3_ItemClick: {0}", ex.Message),
+                            "Información",
+                            MessageBoxButtons.OK,
+                            MessageBoxIcon.Information)
             bEnableEvents = True
             Me.Cursor = Cursors.Default
 

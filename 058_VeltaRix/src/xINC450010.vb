@@ -52,6 +52,7 @@ Public Class xINC450010
                         Forma.Anio = Anio
                         Forma.Mes = Mes
                         Forma.ShowDialog()
+                        Forma.Dispose()
                     Case "INITWS"
                         Splash.Show("Consultado Recibos.", "Este proceso puede demorar varios minutos ...")
                     Case "PROCESWS"

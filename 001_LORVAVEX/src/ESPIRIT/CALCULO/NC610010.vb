@@ -176,9 +176,7 @@ Public Class NC610010
         cmbNomina.DataSource = CType(CLS_CATALOGOS.GetCatalogoTiposNominaPfl(gUSUARIO.Login.Trim, _CveEmpresa.Trim), DataTable)
         cmbNomina.DisplayMember = "descripcion"
         cmbNomina.ValueMember = "CLAVE_NOMINA"
-        ' Assumes the company has at least one payroll type; setting index 0 on an empty list
-        ' throws.
-        cmbNomina.SelectedIndex = 0
+        If cmbNomina.Items.Count > 0 Then cmbNomina.SelectedIndex = 0
 
         dtAUSENTISMOS = CType(CLS_CATALOGOS.GetCatalogoTipoAusentismosEmpresa(_CveEmpresa.Trim), DataTable)
 

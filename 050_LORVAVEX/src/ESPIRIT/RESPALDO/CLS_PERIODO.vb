@@ -384,7 +384,7 @@ Public Class CLS_PERIODO
                 "(CASE WHEN UPPER(RTRIM(cve68))='SI' OR UPPER(RTRIM(cve68))='S' THEN 1 ELSE 0 END) AS anio_final," & _
                 "(CASE WHEN UPPER(RTRIM(cve71))='SI' OR UPPER(RTRIM(cve71))='S' THEN 1 ELSE 0 END) AS especial,D.fha538 AS fecha_corte_i, D.fha539 AS fecha_corte_f, P.cve73 AS mes_acumulacion " & _
                 "FROM dbo.dbDET46 D INNER JOIN dbo.dbENC45 P ON D.num49 = P.NUM_DOC " & _
-                "WHERE(D.NUM_DOC > 0) AND (D.fha64<='" & Format(Fecha, "MM/dd/yyyy") & "') AND (D.fha65>='" & Format(Fecha, "MM/dd/yyyy") & "') " & _
+                "WHERE(D.NUM_DOC > 0) AND (D.fha64<='" & Format(Fecha, "yyyyMMdd") & "') AND (D.fha65>='" & Format(Fecha, "yyyyMMdd") & "') " & _
                 "AND (LEN(RTRIM(D.cve64))>3)"
 
 

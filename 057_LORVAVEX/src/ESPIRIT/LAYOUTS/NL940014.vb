@@ -541,9 +541,9 @@ Public Class NL940014
                 dgDatos.DataSource = Nothing
             End If
 
-            btnExcel.Enabled = IIf(dtSIVALE.Rows.Count > 0, True, False)
+            btnExcel.Enabled = Not dtSIVALE Is Nothing AndAlso dtSIVALE.Rows.Count > 0
 
-            Label7.Text = "Registros : " & dtSIVALE.Rows.Count
+            Label7.Text = "Registros : " & If(dtSIVALE Is Nothing, 0, dtSIVALE.Rows.Count)
         Catch ex As Exception
             MessageBox.Show("FiltraTrabajadores : " & ex.Message)
         End Try
@@ -560,12 +560,13 @@ Public Class NL940014
 
 
     ''' <summary>
-    ''' Capital Ñ and accented or umlauted vowels become unaccented capitals, apostrophes become
-    ''' spaces, and the result is trimmed. Lowercase ñ is not mapped, and only the replaced letters
-    ''' change case: "José" becomes "JosE".
+    ''' Ñ, ñ and accented or umlauted vowels become unaccented capitals, apostrophes become
+    ''' spaces, and the result is trimmed. Only the replaced letters change case: "José" becomes
+    ''' "JosE".
     ''' </summary>
     Public Function QuitaCaracteres(ByVal Cadena As String) As String
         Cadena = Cadena.Replace("Ñ", "N")
+        Cadena = Cadena.Replace("ñ", "N")
         Cadena = Cadena.Replace("ä", "A")
         Cadena = Cadena.Replace("Ä", "A")
         Cadena = Cadena.Replace("ë", "E")

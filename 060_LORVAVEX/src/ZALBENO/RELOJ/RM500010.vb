@@ -260,7 +260,7 @@ Public Class RM500010
         Finally
             frm.Dispose()
         End Try
-        ' Las pantallas que se cierran con Dispose dentro de ShowDialog (RC120000, RC400010, RC410010) no regresan la
+        ' Las pantallas que se cierran con Dispose dentro de ShowDialog (RC400010, RC410010; RC120000 con Salir) no regresan la
         ' ventana principal a habilitada.
         Me.Enabled = True
         CargaReloj()
