@@ -396,6 +396,15 @@ Public Class PROGRAMAS_A_Tests
             Assert.StartsWith("HNE123420261214" & "01" & "000001" & centavos, lineas(0))
             Assert.StartsWith("D202612140000000001", lineas(1))
             Assert.Contains(centavos & "072010000001234567890120", lineas(1))
+
+            ' Banamex TEF C con el mismo renglón: el importe del encabezado 2 va en centavos, como el del renglón 3.
+            Dim tefc As String = Carpeta() & "TEFC.txt"
+            Using forma As New NL9I0010
+                Avisos(Sub() forma.LayOut_BanamexTefC(dt, tefc, "002", "0123", "C", "1234", "1", #12/14/2026#, "1234567", "ELECTRONICA"))
+            End Using
+            Dim tef As String() = File.ReadAllLines(tefc)
+            Assert.StartsWith("21001" & centavos.PadLeft(18, "0"c), tef(1))
+            Assert.StartsWith("30001" & centavos.PadLeft(18, "0"c), tef(2))
         Finally
             Ejecuta("UPDATE dbTRABNOMI_ACT SET TOTAL = 0 WHERE id = 1")
             Ejecuta("UPDATE dbENC77 SET num75 = @P0 WHERE cve107 = '0001' AND cve340 = '001'", If(num75, DBNull.Value))

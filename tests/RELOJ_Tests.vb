@@ -127,6 +127,20 @@ Public Class RELOJ_Tests
         End Try
     End Sub
 
+    ''' <summary>Selección de reloj (RC120000, clave 12): Seleccionar regresa la clave del reloj 01 a quien la abrió.</summary>
+    <Fact>
+    Public Sub SeleccionReloj_RegresaElRelojElegido()
+        Dim frm As New LORVAVEX.ZALBENO.RELOJ.RC120000
+        Dim textos As List(Of String) = Avisos(
+            Sub()
+                frm.Show()
+                Application.DoEvents()
+                Control(Of Button)(frm, "btnEditar").PerformClick()
+            End Sub)
+        Assert.True(textos.Count = 0, String.Join(" | ", textos))
+        Assert.Equal("01", frm.RelojSeleccionado)
+    End Sub
+
     ''' <summary>
     ''' Mensajes Personales (RC130000, clave 13): el mensaje capturado para 0001 queda en dbTRAMENSA, se ve en
     ''' CTRL_MENSAJES y es el que la pantalla de checadas lee hoy; sin texto no se graba nada.

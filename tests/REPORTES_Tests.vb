@@ -315,6 +315,18 @@ Public Class REPORTES_Tests
         Dim vigentes As DataTable = Global.LORVAVEX.ESPIRIT.REPNOM.CLS_CATALOGOS.GetTrabajadoresByPeriodo("202646", "(T.cve343 <> '')", " (cancelada = 'NO') ", "N", 0, Now, Now, "004", "4", "N")
         Assert.Equal({"4003"}, cancelados.AsEnumerable().Select(Function(f) CStr(f("CLAVE_TRABAJADOR"))).ToArray())
         Assert.Equal({"4001", "4002"}, vigentes.AsEnumerable().Select(Function(f) CStr(f("CLAVE_TRABAJADOR"))).ToArray())
+        ' La pantalla de recibos (NR850016) con "Todos" los importes, cancelados "No" y personal activo e inactivo, lista lo mismo.
+        Dim forma As New Global.LORVAVEX.ESPIRIT.REPNOM.NR850016 With {.Operacion_Origen = "N"}
+        Dim lista As DataTable = Nothing
+        Corre(forma, Sub()
+                         Control(Of ComboBox)(forma, "cmbEmpresa").SelectedValue = "004"
+                         Control(Of ComboBox)(forma, "cmbNomina").SelectedValue = "4"
+                         Dim periodos As ComboBox = Control(Of ComboBox)(forma, "cmbPeriodos")
+                         periodos.SelectedIndex = periodos.FindStringExact("202646")
+                         Control(Of ComboBox)(forma, "cmbPersonal").SelectedIndex = 2
+                         lista = CType(Control(Of DataGrid)(forma, "dtgTrab2").DataSource, DataTable)
+                     End Sub)
+        Assert.Equal({"4001", "4002"}, lista.AsEnumerable().Select(Function(f) CStr(f("CLAVE_TRABAJADOR"))).OrderBy(Function(c) c).ToArray())
         ' 202647 de la nómina 4 está calculada; una captura sin calcular lo detiene.
         Assert.True(Global.LORVAVEX.ESPIRIT.REPNOM.CLS_CATALOGOS.GetCalculoPendienteByPeriodo("4", "202647", "004"))
         Try
