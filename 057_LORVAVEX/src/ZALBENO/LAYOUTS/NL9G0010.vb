@@ -106,11 +106,8 @@ Public Class NL9G0010
             ' parentheses for IN lists.
             filtro = filtro.Replace("[", "(")
             filtro = filtro.Replace("]", ")")
-            Dim dtFiltrado As DataTable = dtBANCOMER.Clone()
-            For Each rowFiltro As DataRow In dtBANCOMER.Select(filtro)
-                dtFiltrado.ImportRow(rowFiltro)
-            Next
-            dtBANCOMER = dtFiltrado
+            dtBANCOMER.DefaultView.RowFilter = filtro
+            dtBANCOMER = dtBANCOMER.DefaultView.ToTable()
             dgDatos.DataSource = dtBANCOMER
             Label7.Text = "Registros : " & dtBANCOMER.Rows.Count
             MessageBox.Show("Informacion seleccionada exitosamente.")
