@@ -62,7 +62,7 @@ Public Class NR880010
             MessageBox.Show("btnAceptar_Click : " & ex.Message)
         Finally
             Cursor.Current = Cursors.Default
-            btnAceptar.Enabled = True
+            btnAceptar.Enabled = dgDatos.DataSource IsNot Nothing
             btnCancelar.Enabled = True
         End Try
 
@@ -97,15 +97,24 @@ Public Class NR880010
         Me.cmbNomina.DataSource = dtTIPOSNOMINA
         Me.cmbNomina.DisplayMember = "descripcion"
         Me.cmbNomina.ValueMember = "CLAVE_NOMINA"
-        Me.cmbNomina.SelectedIndex = 0
-        FiltraPeriodos()
+        If dtTIPOSNOMINA IsNot Nothing AndAlso dtTIPOSNOMINA.Rows.Count > 0 Then
+            Me.cmbNomina.SelectedIndex = 0
+            FiltraPeriodos()
+        Else
+            btnConsultar.Visible = False
+            cmbPeriodos.DataSource = Nothing
+            dgDatos.DataSource = Nothing
+            btnAceptar.Enabled = False
+            cmbPeriodos.Visible = False
+            Label4.Visible = False
+        End If
     End Sub
     Private Sub cmbEmpresa_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbEmpresa.SelectedIndexChanged
         If lcontinua Then FiltraPorEmpresa()
     End Sub
 
     Private Sub cmbNomina_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbNomina.SelectedIndexChanged
-        If lcontinua Then FiltraPeriodos()
+        If lcontinua AndAlso cmbNomina.SelectedIndex >= 0 Then FiltraPeriodos()
     End Sub
 
     Private Sub FiltraPeriodos()
@@ -259,6 +268,7 @@ Public Class NR880010
     End Sub
     Private Sub dgDatos_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgDatos.Click
         Dim Celda As DataGridCell
+        If dgDatos.CurrentRowIndex < 0 Then Exit Sub
         Celda.RowNumber = dgDatos.CurrentRowIndex
         Celda.ColumnNumber = 10
 
