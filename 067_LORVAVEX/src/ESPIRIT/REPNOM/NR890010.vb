@@ -96,7 +96,7 @@ Public Class NR890010
             btnCancelar.Enabled = False
             Cursor.Current = Cursors.WaitCursor
 
-            Dim Conn2 As New SqlConnection(gCONFIG.CONN_STRING_SIST)
+            Using Conn2 As New SqlConnection(gCONFIG.CONN_STRING_SIST)
             Dim oCommand2 As SqlCommand
             Dim retval2 As Integer
 
@@ -137,9 +137,8 @@ Public Class NR890010
                 End With
             Next
 
-            Conn2.Close()
             oCommand2.Dispose()
-            Conn2.Dispose()
+            End Using
             Dim rptFiscales As LORVAVEX.NR890010_R
             rptFiscales = New NR890010_R
             rptFiscales.SetParameterValue("@CampoAgrupacion", cmbOpcionSeleccionada)
@@ -161,6 +160,8 @@ Public Class NR890010
             visor3.ReporteLogon(rptFiscales)       'ejecuta el procedimiento de logon en el visor
             visor3.crvVisor.ReportSource = rptFiscales       'manda el reporte al visor
             visor3.ShowDialog()
+            visor3.Dispose()
+            rptFiscales.Dispose()
 
 
         Catch ex As Exception
@@ -226,19 +227,19 @@ Public Class NR890010
         If cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
@@ -592,7 +593,7 @@ Public Class NR890010
 
 
         CheckListItems_(chkAgrupado)
-        btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+        btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
         ' This block repeats cmbAgrupar_SelectedIndexChanged on purpose. When the new company's
         ' grouping index is already 0, setting it again raises no SelectedIndexChanged. Without
         ' this block, chkAgrupado would stay bound to the previous company's departments, cost
@@ -600,19 +601,19 @@ Public Class NR890010
         If cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
@@ -676,18 +677,26 @@ Public Class NR890010
     ''' loses focus.
     ''' </summary>
     Private Sub chkSucursales_LostFocus(sender As Object, e As EventArgs) Handles chkSucursales.LostFocus
-        FiltraTrabajadores()
+        If lContinua Then
+            FiltraTrabajadores()
+        End If
     End Sub
 
     Private Sub chkAgrupado_LostFocus(sender As Object, e As EventArgs) Handles chkAgrupado.LostFocus
-        FiltraTrabajadores()
+        If lContinua Then
+            FiltraTrabajadores()
+        End If
     End Sub
 
     Private Sub chkConceptos_LostFocus(sender As Object, e As EventArgs) Handles chkConceptos.LostFocus
-        FiltraTrabajadores()
+        If lContinua Then
+            FiltraTrabajadores()
+        End If
     End Sub
     Private Sub chkTipoTrabajador_LostFocus(sender As Object, e As EventArgs) Handles chkTipoTrabajador.LostFocus
-        FiltraTrabajadores()
+        If lContinua Then
+            FiltraTrabajadores()
+        End If
     End Sub
     Private Sub cmbNomina_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbNomina.SelectedIndexChanged
         If lContinua Then
