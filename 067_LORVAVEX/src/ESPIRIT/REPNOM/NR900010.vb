@@ -77,12 +77,13 @@ Public Class NR900010
         End If
     End Sub
     Private Sub btnAceptar_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
+        Dim cnn As SqlConnection = Nothing
         Try
             btnAceptar.Enabled = False
             btnCancelar.Enabled = False
             Cursor.Current = Cursors.WaitCursor
 
-            Dim cnn As New SqlConnection(gCONFIG.CONN_STRING_SIST)
+            cnn = New SqlConnection(gCONFIG.CONN_STRING_SIST)
             cnn.Open()
 
             ' Parameters.Add appends to the collection, so the parameters are cleared after each
@@ -121,7 +122,6 @@ Public Class NR900010
 
             cnn.Close()
             cmd.Dispose()
-            cnn.Dispose()
 
             Dim doc As New NR900010_R()
             doc.SetParameterValue("@CampoAgrupacion", cmbOpcionSeleccionada)
@@ -146,9 +146,12 @@ Public Class NR900010
             v.ReporteLogon(doc)
             v.crvVisor.ReportSource = doc
             v.ShowDialog()
+            v.Dispose()
+            doc.Dispose()
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click  : " & ex.Message)
         Finally
+            If cnn IsNot Nothing Then cnn.Dispose()
             Cursor.Current = Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
@@ -208,19 +211,19 @@ Public Class NR900010
         If cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
@@ -518,7 +521,7 @@ Public Class NR900010
         selecdeselec(chkAgrupado, btnSeleccion4, 1)
 
         CheckListItems_(chkAgrupado)
-        btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+        btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
 
         ' cmbAgrupar.SelectedIndex = 0 raises SelectedIndexChanged only when the index actually
         ' changes. On a later company change the handler may not run, so this block repeats its
@@ -526,19 +529,19 @@ Public Class NR900010
         If cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
@@ -603,13 +606,19 @@ Public Class NR900010
     ''' Checks made in a list take effect only when focus leaves it.
     ''' </summary>
     Private Sub chkSucursales_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkSucursales.LostFocus
-        FiltraTrabajadores()
+        If lContinua Then
+            FiltraTrabajadores()
+        End If
     End Sub
     Private Sub chkAgrupado_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkAgrupado.LostFocus
-        FiltraTrabajadores()
+        If lContinua Then
+            FiltraTrabajadores()
+        End If
     End Sub
     Private Sub chkTipoTrabajador_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkTipoTrabajador.LostFocus
-        FiltraTrabajadores()
+        If lContinua Then
+            FiltraTrabajadores()
+        End If
     End Sub
     Private Sub cmbNomina_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbNomina.SelectedIndexChanged
         If lContinua Then
