@@ -83,6 +83,9 @@ Partial Public Class NR910010
             NomRepor.ReporteLogon(rptTrab)
             NomRepor.crvVisor.ReportSource = rptTrab
             NomRepor.ShowDialog()
+            NomRepor.Dispose()
+            rptTrab.Close()
+            rptTrab.Dispose()
 
         Catch exc As Exception
             MessageBox.Show("btnAceptar_Click  : " & exc.Message)
@@ -146,19 +149,19 @@ Partial Public Class NR910010
         If cmbAgrupar.Text = "Departamento" Then
             Call infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             Call CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             Call infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             Call CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             Call infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             Call CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
@@ -303,8 +306,8 @@ Partial Public Class NR910010
         cmbNomina.DataSource = CLS_CATALOGOS.GetCatalogoTiposNominaNomiExcelPfl(gUsuario.Login.Trim, FiltroEmpresa.Trim, "T")
         cmbNomina.DisplayMember = "descripcion"
         cmbNomina.ValueMember = "CLAVE_NOMINA"
-        ' A payroll-type catalog with no rows makes this assignment throw.
-        cmbNomina.SelectedIndex = 0
+        ' A payroll-type catalog with no rows leaves nothing selected.
+        If cmbNomina.Items.Count > 0 Then cmbNomina.SelectedIndex = 0
 
         ' Defaults are Ambos for staff status and Departamento for grouping.
         cmbPersonal.SelectedIndex = 2
@@ -316,26 +319,26 @@ Partial Public Class NR910010
         Call selecdeselec(chkTipoTrabajador, btnSeleccion3, 1)
         Call selecdeselec(chkAgrupado, btnSeleccion4, 1)
         Call CheckListItems_(chkAgrupado)
-        btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+        btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
         ' Setting SelectedIndex to 0 raises SelectedIndexChanged only when the index actually
         ' changes, so this block repeats the handler's work for a company switch where the
         ' grouping was already 0.
         If cmbAgrupar.Text = "Departamento" Then
             Call infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             Call CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             Call infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             Call CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             Call infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             Call CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
