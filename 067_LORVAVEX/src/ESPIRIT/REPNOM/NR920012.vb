@@ -66,7 +66,7 @@ Public Class NR920012
         Else
             HabilitaDesa(False)
         End If
-        FiltraTrabajadores()
+        If Not FiltroEmpresa Is Nothing Then FiltraTrabajadores()
     End Sub
 
     Private Sub NR920012_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
@@ -79,12 +79,13 @@ Public Class NR920012
     Private Sub btnAceptar_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
 
         Dim Frm As NR920013
+        Dim conn As SqlClient.SqlConnection
         Try
             btnAceptar.Enabled = False
             btnCancelar.Enabled = False
             Cursor.Current = Cursors.WaitCursor
 
-            Dim conn As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
+            conn = New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
             conn.Open()
             Dim cmd As New SqlCommand
             cmd.Connection = conn
@@ -143,6 +144,9 @@ Public Class NR920012
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click  : " & ex.Message)
         Finally
+            If Not conn Is Nothing Then
+                conn.Dispose()
+            End If
             Me.Enabled = True
             If Not Frm Is Nothing Then
                 Frm.Dispose()
@@ -215,19 +219,19 @@ Public Class NR920012
         If cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(Me.chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(Me.chkAgrupado)
-            Me.btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            Me.btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             Me.chkAgrupado.Enabled = True
             Me.btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(Me.chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(Me.chkAgrupado)
-            Me.btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            Me.btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             Me.chkAgrupado.Enabled = True
             Me.btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(Me.chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(Me.chkAgrupado)
-            Me.btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            Me.btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             Me.chkAgrupado.Enabled = True
             Me.btnSeleccion4.Enabled = True
         Else
@@ -405,6 +409,7 @@ Public Class NR920012
         ' catalogs are ready. The flag holds this reload off until that first load completes.
         If lContinua Then
             FiltraPorEmpresa()
+            FiltraTrabajadores()
         End If
     End Sub
 
@@ -516,7 +521,7 @@ Public Class NR920012
         End If
 
         If Me.cmbAgrupar.SelectedIndex = 0 Or Me.cmbAgrupar.SelectedIndex = 1 Or _
-            Me.cmbAgrupar.SelectedIndex = 2 Or Me.cmbAgrupar.SelectedIndex = 3 Or Me.cmbAgrupar.SelectedIndex = 6 Then
+            Me.cmbAgrupar.SelectedIndex = 2 Or Me.cmbAgrupar.SelectedIndex = 6 Then
             Dim chkAG As CheckedListBox.CheckedItemCollection
             chkAG = Me.chkAgrupado.CheckedItems
             If chkAG.Count > 0 Then
@@ -533,7 +538,7 @@ Public Class NR920012
             Else
                 lCadenaAgrupado = "(" & lvalor1 & " in ('')" & ")"
             End If
-        ElseIf Me.cmbAgrupar.SelectedIndex = 4 Then
+        ElseIf Me.cmbAgrupar.SelectedIndex = 3 Or Me.cmbAgrupar.SelectedIndex = 4 Then
             lCadenaAgrupado = "(" & lvalor1 & " <> '')"
         ElseIf Me.cmbAgrupar.SelectedIndex = 5 Then
             lCadenaAgrupado = "(" & lvalor1 & " <> '')"
