@@ -105,7 +105,7 @@ Public Class NR930010
 
     Private Sub btnAceptar_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
 
-        Dim rptCAP48 As NR930010_R
+        Dim rptCAP48 As NR930010_R = Nothing
 
         Try
 
@@ -136,18 +136,20 @@ Public Class NR930010
             ' Only the first letter is sent: "D" for Detallado, "R" for Resumen.
             rptCAP48.SetParameterValue("@formato", Mid(cmbFormato.Text.ToUpper.Trim, 1, 1))
 
-            Dim frm As New CR_VISOR
+            Using frm As New CR_VISOR
 
-            frm.ReporteLogon(rptCAP48)
+                frm.ReporteLogon(rptCAP48)
 
-            frm.crvVisor.ReportSource = rptCAP48
+                frm.crvVisor.ReportSource = rptCAP48
 
-            frm.ShowDialog()
+                frm.ShowDialog()
+            End Using
 
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click  : " & ex.Message)
         Finally
             Cursor.Current = Cursors.Default
+            If rptCAP48 IsNot Nothing Then rptCAP48.Dispose()
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
 
@@ -208,7 +210,7 @@ Public Class NR930010
 
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
 
@@ -217,14 +219,14 @@ Public Class NR930010
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
 
         ElseIf cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
 
@@ -384,27 +386,27 @@ Public Class NR930010
         selecdeselec(chkTipoTrabajador, btnSeleccion3, 1)
         selecdeselec(chkAgrupado, btnSeleccion4, 1)
         CheckListItems_(chkAgrupado)
-        btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+        btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
 
         If cmbAgrupar.Text = "Departamento" Then
 
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
 
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
 
         ElseIf cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
 
