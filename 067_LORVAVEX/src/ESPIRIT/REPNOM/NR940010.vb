@@ -233,9 +233,11 @@ Partial Public Class NR940010
 
         Me.cmbPeriodos.DataSource = dtPERIODOS
         Me.cmbPeriodos.DisplayMember = "CLAVE_PERIODO"
-        ' This assumes at least one period row; SelectedIndex = 0 on an empty list throws
-        ' ArgumentOutOfRangeException. The period's display text is what later calls pass on.
-        Me.cmbPeriodos.SelectedIndex = 0
+        ' The first period is selected only when there is at least one period row. The period's
+        ' display text is what later calls pass on.
+        If Not dtPERIODOS Is Nothing AndAlso dtPERIODOS.Rows.Count > 0 Then
+            Me.cmbPeriodos.SelectedIndex = 0
+        End If
 
     End Sub
 
@@ -306,19 +308,19 @@ Partial Public Class NR940010
         If Me.cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             Call CheckListItems_(Me.chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf Me.cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             Call CheckListItems_(Me.chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf Me.cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             Call CheckListItems_(Me.chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
@@ -516,6 +518,11 @@ Partial Public Class NR940010
             ' Label11 always counts the right-grid rows.
             Label11.Text = "Empleados: " & DtTemp.Rows.Count
             _vacio = False
+            ValidaCalculo()
+        Else
+            dtgTrab1.DataSource = Nothing
+            dtgTrab2.DataSource = Nothing
+            Label11.Text = "Empleados: 0"
             ValidaCalculo()
         End If
 
@@ -745,26 +752,26 @@ Partial Public Class NR940010
         selecdeselec(Me.chkTipoTrabajador, btnSeleccion3, 1)
         selecdeselec(Me.chkAgrupado, btnSeleccion4, 1)
         Call CheckListItems_(Me.chkAgrupado)
-        btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+        btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
 
         ' This repeats the rebinding in cmbAgrupar_SelectedIndexChanged, which the assignment
         ' above has already triggered. Keep the two in step.
         If Me.cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             Call CheckListItems_(Me.chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf Me.cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             Call CheckListItems_(Me.chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf Me.cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             Call CheckListItems_(Me.chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
