@@ -84,6 +84,8 @@ Partial Public Class NR950010
     End Sub
 
     Private Sub GeneraReporte()
+        Dim rdoc As NR950010_R = Nothing
+        Dim f As CR_VISOR = Nothing
         Try
             ' Both buttons stay disabled while the modal viewer is open. The Finally block
             ' re-enables them even when building the report fails.
@@ -91,7 +93,7 @@ Partial Public Class NR950010
             btnCancelar.Enabled = False
             Cursor.Current = Cursors.WaitCursor
 
-            Dim rdoc As New NR950010_R
+            rdoc = New NR950010_R
 
             '' 2 ) Definir valor del Parametro
             CType(rdoc, CrystalDecisions.CrystalReports.Engine.ReportDocument).SetParameterValue("@CampoAgrupacion", cmbOpcionSeleccionada)
@@ -107,7 +109,7 @@ Partial Public Class NR950010
             ' This is always 0, because GeneraReporte only runs when "Reporte" is chosen.
             CType(rdoc, CrystalDecisions.CrystalReports.Engine.ReportDocument).SetParameterValue("@salidaen", cmbSalida.SelectedIndex)
 
-            Dim f As New CR_VISOR
+            f = New CR_VISOR
             f.ReporteLogon(rdoc)
             f.crvVisor.ReportSource = rdoc
             f.ShowDialog()
@@ -115,6 +117,13 @@ Partial Public Class NR950010
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click  : " & ex.Message)
         Finally
+            If Not f Is Nothing Then
+                f.Dispose()
+            End If
+            If Not rdoc Is Nothing Then
+                rdoc.Close()
+                rdoc.Dispose()
+            End If
             Cursor.Current = Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
@@ -203,19 +212,19 @@ Partial Public Class NR950010
         If cmbAgrupar.Text = "Departamento" Then
             Me.infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             Me.infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             Me.infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
@@ -371,23 +380,23 @@ Partial Public Class NR950010
         ' J ) Marcar todas las concideraciones a leer
         selecdeselec(chkAgrupado, btnSeleccion4, 1)
         CheckListItems_(chkAgrupado)
-        btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+        btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
         If cmbAgrupar.Text = "Departamento" Then
             Me.infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             Me.infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             Me.infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
