@@ -95,6 +95,7 @@ Partial Public Class NR950011
         ' Holds at most 100 columns. A longer table style overflows the arrays, and the Catch
         ' reports the error.
         Dim arNombres(99), arFields(99) As String
+        Dim culturaOriginal As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
 
         Try
             If Datos.DataSource Is Nothing Then
@@ -115,8 +116,8 @@ Partial Public Class NR950011
             End If
 
             objExcel = CreateObject("Excel.Application")
-            ' Switches this thread to en-US before the Excel calls and never switches back, so all
-            ' later formatting on this thread uses en-US too.
+            ' Switches this thread to en-US for the Excel calls; the original culture is restored
+            ' in Finally.
             System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("en-US")
             With objExcel
                 .SheetsInNewWorkbook = 1
@@ -135,8 +136,15 @@ Partial Public Class NR950011
                 .Visible = True
             End With
         Catch ex As Exception
+            If objExcel IsNot Nothing Then
+                Try
+                    objExcel.DisplayAlerts = False : objExcel.Quit()
+                Catch
+                End Try
+            End If
             MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
         Finally
+            System.Threading.Thread.CurrentThread.CurrentCulture = culturaOriginal
             If objExcel IsNot Nothing Then System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcel)
         End Try
     End Sub
