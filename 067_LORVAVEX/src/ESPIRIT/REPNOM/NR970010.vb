@@ -358,7 +358,7 @@ Public Class NR970010
         If Me.cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(Me.chkAgrupado, Me.dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             Me.CheckListItems_(Me.chkAgrupado)
-            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("Des", "S")
+            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("S", "Des")
             Me.chkAgrupado.Enabled = True
             Me.btnSeleccion4.Enabled = True
 
@@ -366,14 +366,14 @@ Public Class NR970010
             ' The cost center catalog exposes its columns as txt1 and cve1.
             infoLstconceptos(Me.chkAgrupado, Me.dtCENTROCOSTO, "txt1", "cve1")
             Me.CheckListItems_(Me.chkAgrupado)
-            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("Des", "S")
+            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("S", "Des")
             Me.chkAgrupado.Enabled = True
             Me.btnSeleccion4.Enabled = True
 
         ElseIf Me.cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(Me.chkAgrupado, Me.dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             Me.CheckListItems_(Me.chkAgrupado)
-            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("Des", "S")
+            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("S", "Des")
             Me.chkAgrupado.Enabled = True
             Me.btnSeleccion4.Enabled = True
 
@@ -558,6 +558,14 @@ Public Class NR970010
         ' The payroll entry * means every payroll type; any other entry limits to the chosen
         ' CLAVE_NOMINA.
         FiltroNomina = IIf(Me.cmbNomina.SelectedValue = "*", "(CLAVE_NOMINA <> '')", "(CLAVE_NOMINA = '" & Me.cmbNomina.SelectedValue.TRIM & "')")
+
+        ' A company with no accumulated years leaves no year to query, so both lists are emptied.
+        If Me.cmbEjercicio.Text.Trim() = "" Then
+            Me.dtgTrab1.DataSource = Nothing
+            Me.dtgTrab2.DataSource = Nothing
+            Me.Label11.Text = "Empleados: 0"
+            Exit Sub
+        End If
         '-------------------------------------------------------------------------
         '-------------------------------------------------------------------------
         '-------------------------------------------------------------------------
@@ -799,7 +807,7 @@ Public Class NR970010
 
         selecdeselec(chkAgrupado, Me.btnSeleccion4, 1)
         Me.CheckListItems_(Me.chkAgrupado)
-        Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("Des", "S")
+        Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("S", "Des")
 
         ' This repeats the cmbAgrupar_SelectedIndexChanged branches because setting SelectedIndex
         ' to 0 raises no event when it is already 0. The group list must still be rebound to the
@@ -807,21 +815,21 @@ Public Class NR970010
         If Me.cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(Me.chkAgrupado, Me.dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             Me.CheckListItems_(Me.chkAgrupado)
-            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("Des", "S")
+            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("S", "Des")
             Me.chkAgrupado.Enabled = True
             Me.btnSeleccion4.Enabled = True
 
         ElseIf Me.cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(Me.chkAgrupado, Me.dtCENTROCOSTO, "txt1", "cve1")
             Me.CheckListItems_(Me.chkAgrupado)
-            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("Des", "S")
+            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("S", "Des")
             Me.chkAgrupado.Enabled = True
             Me.btnSeleccion4.Enabled = True
 
         ElseIf Me.cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(Me.chkAgrupado, Me.dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             Me.CheckListItems_(Me.chkAgrupado)
-            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("Des", "S")
+            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("S", "Des")
             Me.chkAgrupado.Enabled = True
             Me.btnSeleccion4.Enabled = True
 
@@ -878,7 +886,9 @@ Public Class NR970010
     ''' one per click.
     ''' </summary>
     Private Sub chkSucursales_LostFocus(sender As Object, e As EventArgs) Handles chkSucursales.LostFocus, chkTipoTrabajador.LostFocus, chkAgrupado.LostFocus
-        FiltraTrabajadores()
+        If lContinua = True Then
+            FiltraTrabajadores()
+        End If
 
     End Sub
     Private Sub ValidaEsNorberia()
