@@ -1434,6 +1434,7 @@ Public Class NR990011
 
         Catch ex As Exception
                 System.Windows.Forms.MessageBox.Show("btnExportar_Click  : " & ex.Message)
+                Call Deshabilita_barra()
         End Try
     End Sub
     ''' <summary>
@@ -1795,7 +1796,9 @@ Public Class NR990011
         Dim emp As String = ""
         Dim pri As Boolean = True
         Dim conreg As Integer = 0
+        Dim ant As DataRow = Nothing
 
+        Try
         dt = CType(Datos.DataSource, DataTable)
 
         For Each dw In dt.Rows
@@ -1809,11 +1812,11 @@ Public Class NR990011
                 ' Nothing is closed before the first employee. For every later one, FR ends the
                 ' previous receipt.
                 If Not pri Then
-                    If CInt(dw("DIASINCAPACIDAD").ToString()) <> 0 Then
+                    If CInt(ant("DIASINCAPACIDAD").ToString()) <> 0 Then
                         cadena = "DI" & "|"
-                        cadena = cadena & RTrim(dw("DIASINCAPACIDAD").ToString()) & "|"
-                        cadena = cadena & RTrim(dw("TIPOINCAPACIDAD").ToString()) & "|"
-                        cadena = cadena & RTrim(dw("DESCUENTOINCAPACIDAD").ToString())
+                        cadena = cadena & RTrim(ant("DIASINCAPACIDAD").ToString()) & "|"
+                        cadena = cadena & RTrim(ant("TIPOINCAPACIDAD").ToString()) & "|"
+                        cadena = cadena & RTrim(ant("DESCUENTOINCAPACIDAD").ToString())
                         sw.WriteLine(cadena)
                     End If
                     cadena = "FR"
@@ -1907,14 +1910,23 @@ Public Class NR990011
                 sw.WriteLine(cadena)
             End If
 
-
+            ant = dw
         Next
 
+        If Not ant Is Nothing AndAlso CInt(ant("DIASINCAPACIDAD").ToString()) <> 0 Then
+            cadena = "DI" & "|"
+            cadena = cadena & RTrim(ant("DIASINCAPACIDAD").ToString()) & "|"
+            cadena = cadena & RTrim(ant("TIPOINCAPACIDAD").ToString()) & "|"
+            cadena = cadena & RTrim(ant("DESCUENTOINCAPACIDAD").ToString())
+            sw.WriteLine(cadena)
+        End If
         ' The loop closes receipts only when a new employee starts, so this FR closes the last
         ' one. For a table with no rows, the file holds just this line.
         cadena = "FR"
         sw.WriteLine(cadena)
-        sw.Close()
+        Finally
+            sw.Close()
+        End Try
         ' The writer is closed first so the file is complete and unlocked before the shell opens
         ' it with its associated program.
         System.Diagnostics.Process.Start(txtRuta.Text.Trim)
@@ -1942,6 +1954,7 @@ Public Class NR990011
         Dim totaldeducciones As Double
 
 
+        Try
         dt = CType(Datos.DataSource, DataTable)
 
         For Each dw In dt.Rows
@@ -1949,10 +1962,6 @@ Public Class NR990011
             ' Counts 1 to the row count, within the Maximum set in Habilita_barra.
             ProgressBar1.Value = conreg
             Label5.Text = "Empleado : " & RTrim(dw("NUMEMPLEADO").ToString()) & "   Registro : " & Format(ProgressBar1.Value, "###,##0")
-            c_espirit_empresa = dw("ESPIRIT_EMPRESA").ToString()
-            c_espirit_sucursal = dw("ESPIRIT_SUCURSAL").ToString
-            c_espirit_periodo = dw("ESPIRIT_PERIODO").ToString
-            c_espirit_tiponomina = dw("ESPIRIT_TIPONOMINA").ToString
             ' Rows must arrive grouped by NUMEMPLEADO. Each change of value closes the previous
             ' receipt with XX and FR and opens a new FE block. An employee whose rows are split by
             ' another employee's therefore gets two receipts. RTrim means trailing spaces alone do
@@ -2050,6 +2059,11 @@ Public Class NR990011
                 sw.WriteLine(cadena)
 
             End If
+
+            c_espirit_empresa = dw("ESPIRIT_EMPRESA").ToString()
+            c_espirit_sucursal = dw("ESPIRIT_SUCURSAL").ToString
+            c_espirit_periodo = dw("ESPIRIT_PERIODO").ToString
+            c_espirit_tiponomina = dw("ESPIRIT_TIPONOMINA").ToString
 
             ' Rows of type S pass this test, but none of the branches inside write a line for
             ' them. Their separation line comes from the SEPTOTALPAGADO check further down. Every
@@ -2273,7 +2287,9 @@ Public Class NR990011
 
         cadena = "FR"
         sw.WriteLine(cadena)
-        sw.Close()
+        Finally
+            sw.Close()
+        End Try
         ' Close comes first for the same reason: the shell must get a flushed, unlocked file.
         System.Diagnostics.Process.Start(txtRuta.Text.Trim)
 
@@ -2296,6 +2312,7 @@ Public Class NR990011
         Dim MappingName(500) As String
         Dim dateValue As DateTime
 
+        Try
         k = 0
         ' Only the header comes from the table style. The data line below is built in a fixed
         ' order.
@@ -2445,7 +2462,9 @@ Public Class NR990011
 
         Next
 
-        sw.Close()
+        Finally
+            sw.Close()
+        End Try
         ' Opened only after Close, so the program that shows the file sees every line.
         System.Diagnostics.Process.Start(txtRuta.Text.Trim)
     End Sub
