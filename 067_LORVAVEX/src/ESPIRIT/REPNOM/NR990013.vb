@@ -117,7 +117,9 @@ Public Class NR990013
         cmbNomina.DataSource = CLS_CATALOGOS.GetCatalogoTiposNominaFideicomisosPfl(gUSUARIO.Login.Trim, FiltroEmpresa.Trim)
         cmbNomina.DisplayMember = "descripcion"
         cmbNomina.ValueMember = "CLAVE_NOMINA"
-        cmbNomina.SelectedIndex = 0
+        If cmbNomina.Items.Count > 0 Then
+            cmbNomina.SelectedIndex = 0
+        End If
 
         FiltraPeriodos()
 
@@ -249,6 +251,10 @@ Public Class NR990013
     End Function
     Private Sub FiltraPeriodos()
         Dim Valor As String = cmbNomina.SelectedValue
+        If Valor Is Nothing Then
+            cmbPeriodos.DataSource = Nothing
+            Return
+        End If
         ' "F" is the settlement payroll type. It has no period list and shows the status and date
         ' panel instead.
         If Valor.Trim <> "F" Then
@@ -256,7 +262,9 @@ Public Class NR990013
             dtPERIODOS = CLS_PERIODO.GetPeriodosByTipoNominaEmpresa(cmbNomina.SelectedValue, FiltroEmpresa.Trim)
             cmbPeriodos.DataSource = dtPERIODOS
             cmbPeriodos.DisplayMember = "CLAVE_PERIODO"
-            cmbPeriodos.SelectedIndex = 0
+            If cmbPeriodos.Items.Count > 0 Then
+                cmbPeriodos.SelectedIndex = 0
+            End If
         Else
             PnlFiniquitos.Visible = True
         End If
