@@ -555,6 +555,15 @@ Public Class NR990014
             End With
 
         Catch ex As Exception
+            If ExcelApp IsNot Nothing Then
+                Try
+                    If Not CBool(ExcelApp.Visible) Then
+                        ExcelApp.DisplayAlerts = False
+                        ExcelApp.Quit()
+                    End If
+                Catch
+                End Try
+            End If
             MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
         Finally
             'cierra conexión al Excel 
@@ -575,16 +584,16 @@ Public Class NR990014
 
         Select Case I
             Case 0
-                Label1.Text = "Registros : " & Format(Me.dtFLUJONOMINA.Rows.Count, "#,##0")
+                Label1.Text = "Registros : " & Format(If(Me.dtFLUJONOMINA Is Nothing, 0, Me.dtFLUJONOMINA.Rows.Count), "#,##0")
                 ' The initial selection of tab 0 does not raise SelectedIndexChanged, so this rule
                 ' applies only after the first tab change. Until then the export relies on its own
                 ' DataSource check.
                 btnExportar.Enabled = CBool(IIf(dtFLUJONOMINA IsNot Nothing AndAlso dtFLUJONOMINA.Rows.Count > 0, True, False))
             Case 1
-                Label1.Text = "Registros : " & Format(Me.dtFLUJORELATIVOS.Rows.Count, "#,##0")
+                Label1.Text = "Registros : " & Format(If(Me.dtFLUJORELATIVOS Is Nothing, 0, Me.dtFLUJORELATIVOS.Rows.Count), "#,##0")
                 btnExportar.Enabled = CBool(IIf(dtFLUJORELATIVOS IsNot Nothing AndAlso dtFLUJORELATIVOS.Rows.Count > 0, True, False))
             Case 2
-                Label1.Text = "Registros : " & Format(Me.dtFUSIONADOS.Rows.Count, "#,##0")
+                Label1.Text = "Registros : " & Format(If(Me.dtFUSIONADOS Is Nothing, 0, Me.dtFUSIONADOS.Rows.Count), "#,##0")
                 btnExportar.Enabled = CBool(IIf(dtFUSIONADOS IsNot Nothing AndAlso dtFUSIONADOS.Rows.Count > 0, True, False))
         End Select
     End Sub
