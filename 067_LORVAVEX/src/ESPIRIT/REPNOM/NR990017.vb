@@ -65,7 +65,9 @@ Public Class NR990017
         cmbEjercicio.ValueMember = "ejercicio"
         ' Selects the first year the query returns for this company. FiltroEmpresa holds the
         ' CLAVE_COMPANIA value.
-        cmbEjercicio.SelectedIndex = 0
+        If Not dtEJERCICIOS Is Nothing AndAlso dtEJERCICIOS.Rows.Count > 0 Then
+            cmbEjercicio.SelectedIndex = 0
+        End If
 
     End Sub
 
@@ -80,11 +82,13 @@ Public Class NR990017
     Private Sub btnAceptar_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
 
         Try
+            Cursor.Current = Cursors.WaitCursor
             dtACUMULADO = CLS_PERIODO.GetAcumuladoTimbrado(FiltroEmpresa.Trim, CInt(cmbEjercicio.Text.Trim))
             ' Takes no company or year and runs right after the totals query.
             dtTRABNOEXISTE = CLS_PERIODO.GetTrabNoExisten
-            ' On a Nothing or empty result, the grid and btnDetalle keep whatever an earlier
-            ' search set.
+            ' On a Nothing or empty result, the grid is cleared and btnDetalle stays disabled.
+            dtgTrab1.DataSource = Nothing
+            btnDetalle.Enabled = False
             If Not dtACUMULADO Is Nothing Then
                 If dtACUMULADO.Rows.Count > 0 Then
                     dtgTrab1.DataSource = dtACUMULADO
@@ -99,8 +103,6 @@ Public Class NR990017
                     Label2.Text = "Registros : " & Format(dtTRABNOEXISTE.Rows.Count, "#,###")
                 End If
             End If
-
-            Cursor.Current = Cursors.WaitCursor
 
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click  : " + ex.Message)
