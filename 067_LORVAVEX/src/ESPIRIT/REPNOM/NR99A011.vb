@@ -18,6 +18,7 @@ Public Class NR99A011
     Dim dtDETRECIBOS As DataTable
     Dim dtSUCURSALESUUID As DataTable
     Dim lcontinua As Boolean = False
+    Dim lRutaAceptada As Boolean = False
 
     Dim _cveemp As String
     Dim _TipoNomina As String
@@ -278,13 +279,14 @@ Public Class NR99A011
             ElseIf cmbFormato.SelectedIndex = 1 Then
                 ' LeeCarpeta fills txtRuta, the path the text export writes to.
                 LeeCarpeta()
-                ExportaDataGridToTexto12(dgDatos)
+                If lRutaAceptada Then ExportaDataGridToTexto12(dgDatos)
             ElseIf cmbFormato.SelectedIndex = 2 Then
                 ExportaReciboNET()
             End If
-            Deshabilita_barra()
         Catch ex As Exception
             MessageBox.Show("btnExportar_Click  : " & ex.Message)
+        Finally
+            Deshabilita_barra()
         End Try
     End Sub
     ''' <summary>
@@ -332,20 +334,22 @@ Public Class NR99A011
         Dim Empleado As String = ""
         Dim PrimerEmpleado As Boolean = True
         Dim con As Integer = 0
+        Dim ant As DataRow = Nothing
 
         dtTable = Datos.DataSource
 
+        Try
         For Each row In dtTable.Rows
             Label5.Text = "Exportando ... " & RTrim(row("NUMEMPLEADO").ToString) & " Registro : " & ProgressBar1.Value
             con = con + 1
             ProgressBar1.Value = con
             If RTrim(row("NUMEMPLEADO").ToString) <> Empleado Then
                 If Not PrimerEmpleado Then
-                    If CInt(row("DIASINCAPACIDAD").ToString) <> 0 Then
+                    If CInt(ant("DIASINCAPACIDAD").ToString) <> 0 Then
                         salida = "DI|"
-                        salida = salida & RTrim(row("DIASINCAPACIDAD").ToString) & "|"
-                        salida = salida & RTrim(row("TIPOINCAPACIDAD").ToString) & "|"
-                        salida = salida & RTrim(row("DESCUENTOINCAPACIDAD").ToString)
+                        salida = salida & RTrim(ant("DIASINCAPACIDAD").ToString) & "|"
+                        salida = salida & RTrim(ant("TIPOINCAPACIDAD").ToString) & "|"
+                        salida = salida & RTrim(ant("DESCUENTOINCAPACIDAD").ToString)
                         fso.WriteLine(salida)
                     End If
 
@@ -433,11 +437,21 @@ Public Class NR99A011
                 salida = salida & RTrim(row("IMPORTEPAGADOHORASEXTRA").ToString)
                 fso.WriteLine(salida)
             End If
+            ant = row
         Next
 
+        If Not ant Is Nothing AndAlso CInt(ant("DIASINCAPACIDAD").ToString) <> 0 Then
+            salida = "DI|"
+            salida = salida & RTrim(ant("DIASINCAPACIDAD").ToString) & "|"
+            salida = salida & RTrim(ant("TIPOINCAPACIDAD").ToString) & "|"
+            salida = salida & RTrim(ant("DESCUENTOINCAPACIDAD").ToString)
+            fso.WriteLine(salida)
+        End If
         salida = "FR"
         fso.WriteLine(salida)
-        fso.Close()
+        Finally
+            fso.Close()
+        End Try
         System.Diagnostics.Process.Start(txtRuta.Text.Trim)
     End Sub
     ''' <summary>
@@ -461,6 +475,7 @@ Public Class NR99A011
 
         dtTable = Datos.DataSource
 
+        Try
         ' This walks every row of the table, not the filtered DefaultView, so the search box does
         ' not limit what is exported. Habilita_barra set ProgressBar1.Maximum to this same row
         ' count, so con never passes it.
@@ -468,10 +483,6 @@ Public Class NR99A011
             con += 1
             ProgressBar1.Value = con
             Label5.Text = "Empleado : " & RTrim(row("NUMEMPLEADO").ToString) & "   Registro : " & Format(ProgressBar1.Value, "###,##0")
-            CveEmpresa = row("ESPIRIT_EMPRESA").ToString
-            CveSucursal = row("ESPIRIT_SUCURSAL").ToString
-            CvePeriodo = row("ESPIRIT_PERIODO").ToString
-            CveTipoNomina = row("ESPIRIT_TIPONOMINA").ToString
 
             ' A new block starts whenever the right-trimmed NUMEMPLEADO differs from the previous
             ' row's, so rows must arrive grouped by employee; an employee whose rows are split by
@@ -563,6 +574,10 @@ Public Class NR99A011
                 salida = salida & RTrim(row("SUBPORCENTAJETIEMPO").ToString)
                 fso.WriteLine(salida)
             End If
+            CveEmpresa = row("ESPIRIT_EMPRESA").ToString
+            CveSucursal = row("ESPIRIT_SUCURSAL").ToString
+            CvePeriodo = row("ESPIRIT_PERIODO").ToString
+            CveTipoNomina = row("ESPIRIT_TIPONOMINA").ToString
             If (RTrim(row("TIPOMOVIMIENTO").ToString) = "P" Or RTrim(row("TIPOMOVIMIENTO").ToString) = "D" Or RTrim(row("TIPOMOVIMIENTO").ToString) = "H" Or RTrim(row("TIPOMOVIMIENTO").ToString) = "S") Then
                 ' A "P" row writes DP only while HORASEXTRA is zero, so a "P" row with hours
                 ' writes nothing in this block. Overtime lines come only from "H" rows with
@@ -772,7 +787,9 @@ Public Class NR99A011
         fso.WriteLine(salida)
         salida = "FR"
         fso.WriteLine(salida)
-        fso.Close()
+        Finally
+            fso.Close()
+        End Try
         ' Opens the written file with the program associated with its extension.
         System.Diagnostics.Process.Start(txtRuta.Text.Trim)
     End Sub
@@ -796,6 +813,7 @@ Public Class NR99A011
         Dim colectioneria As DataGridColumnStyle
         Dim Fecha As Date
 
+        Try
         If Not Datos.TableStyles(0) Is Nothing Then
             tablaective = Datos.TableStyles(0)
 
@@ -930,7 +948,9 @@ Public Class NR99A011
             fso.WriteLine(salida)
         Next
 
-        fso.Close()
+        Finally
+            fso.Close()
+        End Try
         System.Diagnostics.Process.Start(txtRuta.Text.Trim)
     End Sub
 
@@ -943,6 +963,7 @@ Public Class NR99A011
     Private Sub LeeCarpeta()
         'Se obtienen las propiedades del archivo que se va a exportar 
         Try
+            lRutaAceptada = False
             SaveFileDialog1.FileName = fileName.Trim
             SaveFileDialog1.Filter = FiltroFiles
             SaveFileDialog1.FilterIndex = 1
@@ -950,6 +971,7 @@ Public Class NR99A011
 
             If SaveFileDialog1.ShowDialog() = DialogResult.OK Then
                 fileName = SaveFileDialog1.FileName
+                lRutaAceptada = True
             End If
             ' On cancel fileName keeps its earlier value, so txtRuta is refreshed with either the
             ' chosen name or the earlier one.
