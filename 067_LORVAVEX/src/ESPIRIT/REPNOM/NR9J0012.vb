@@ -61,7 +61,7 @@ Public Class NR9J0012
                 ' SelectedIndex picks the amount sign: 1 positive, 2 zero, 3 negative. With no
                 ' selection (-1), no amount condition is added.
                 If importes = 0 Then
-                    filter &= " and (importe <> 0) or (importe = 0)"
+                    filter &= " and ((importe <> 0) or (importe = 0))"
                 ElseIf importes = 1 Then
                     filter &= " and (importe > 0) "
                 ElseIf importes = 2 Then
@@ -90,8 +90,6 @@ Public Class NR9J0012
                 End With
 
                 conn.Close()
-                cmd.Dispose()
-                conn.Dispose()
 
                 report.RecordSelectionFormula = filt
 
@@ -129,6 +127,10 @@ Public Class NR9J0012
         Finally
             ' This runs even when validation fails or an error is shown, so the form is never left
             ' locked.
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
+            cmd = Nothing
+            conn = Nothing
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
