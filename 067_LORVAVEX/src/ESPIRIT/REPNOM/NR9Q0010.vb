@@ -43,6 +43,8 @@ Public Class NR9Q0010
 
                     oVisor.crvVisor.ReportSource = oRep
                     oVisor.ShowDialog()
+                    oVisor.Dispose()
+                    oRep.Dispose()
                 End If
 
             End If
