@@ -115,6 +115,9 @@ Public Class NR9S0010
                 mReporte.SetParameterValue("@CVEEMPRESA", lcCIA.Trim)
                 Visor.crvVisor.ReportSource = mReporte
                 Visor.ShowDialog()
+                Visor.Dispose()
+                mReporte.Close()
+                mReporte.Dispose()
             End If
 
 
