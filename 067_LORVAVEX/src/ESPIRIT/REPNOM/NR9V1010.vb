@@ -12,8 +12,8 @@ Public Class NR9V1010
     Private mPREFILTRO As CTRL_PREFILTRO2
 
     Private Sub btnAceptar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
-        Dim mREPORTE As LORVAVEX.NR9V1010_R
-        Dim mVISOR As CR_VISOR
+        Dim mREPORTE As LORVAVEX.NR9V1010_R = Nothing
+        Dim mVISOR As CR_VISOR = Nothing
         Dim mFORMULA As String = ""
 
         Try
@@ -67,6 +67,13 @@ Public Class NR9V1010
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click : " & ex.Message)
         Finally
+            If mVISOR IsNot Nothing Then
+                mVISOR.Dispose()
+            End If
+            If mREPORTE IsNot Nothing Then
+                mREPORTE.Close()
+                mREPORTE.Dispose()
+            End If
             Cursor.Current = Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
