@@ -189,6 +189,8 @@ Public Class NR9W0011
             chkLSucursal.ValueMember = "CLAVE_SUCURSAL"
 
             CheckAllListItems(chkLSucursal)
+        Else
+            chkLSucursal.DataSource = Nothing
         End If
     End Sub
     ''' <summary>
@@ -433,7 +435,7 @@ Public Class NR9W0011
 
         ' Resets the count to every row in the table. The export uses it as the progress bar
         ' maximum and steps the bar once per row, so the last step needs the full count.
-        _registrosTotal = dtACUMULADOS.Rows.Count
+        If Not dtACUMULADOS Is Nothing Then _registrosTotal = dtACUMULADOS.Rows.Count
         MessageBox.Show("Consulta Realiza Satisfactoriamente", "Realizando Consulta", MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub
     ''' <summary>
@@ -717,6 +719,13 @@ Public Class NR9W0011
 
         Catch ex As Exception
             MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
+            If Not oExcel Is Nothing Then
+                Try
+                    oExcel.DisplayAlerts = False
+                    oExcel.Quit()
+                Catch
+                End Try
+            End If
         Finally
             MessageBox.Show("Exportacion a Excel terminadad Satisfactoriamente", "Realizando Consulta", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
@@ -927,11 +936,11 @@ Public Class NR9W0011
             MessageBox.Show("GetAcumuladosXConcepto : " & ex.Message)
         Finally
             cn.Close()
-            cmm.Dispose()
+            If Not cmm Is Nothing Then cmm.Dispose()
             ' Disposing a DataTable does not clear its rows, so the caller still receives the
             ' filled table.
             dt.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -964,9 +973,9 @@ Public Class NR9W0011
             MessageBox.Show("GetAcumuladosMELRETIX : " & ex.Message)
         Finally
             cn.Close()
-            cmm.Dispose()
+            If Not cmm Is Nothing Then cmm.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -1003,9 +1012,9 @@ Public Class NR9W0011
             MessageBox.Show("GetAcumuladosXConceptoResPeriodo : " & ex.Message)
         Finally
             cn.Close()
-            cmm.Dispose()
+            If Not cmm Is Nothing Then cmm.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -1044,9 +1053,9 @@ Public Class NR9W0011
             MessageBox.Show("GetAcumuladosXMesBimAnio : " & ex.Message)
         Finally
             cn.Close()
-            cmm.Dispose()
+            If Not cmm Is Nothing Then cmm.Dispose()
             dt.Dispose()
-            da.Dispose()
+            If Not da Is Nothing Then da.Dispose()
             cn.Dispose()
         End Try
     End Function
@@ -1116,7 +1125,7 @@ Public Class NR9W0011
             Catch ex As Exception
                 cn.Close()
 
-                SelectCmm.Dispose()
+                If Not SelectCmm Is Nothing Then SelectCmm.Dispose()
                 cn.Dispose()
 
                 MessageBox.Show("No existe calculo del periodo: " + Periodo.Trim)
@@ -1334,8 +1343,8 @@ Public Class NR9W0011
             cmbPeriodos.DataSource = dtPERIODOS
             cmbPeriodos.DisplayMember = "CLAVE_PERIODO"
 
-            ' Needs at least one period row, because SelectedIndex = 0 on an empty list throws.
-            cmbPeriodos.SelectedIndex = 0
+            ' SelectedIndex = 0 on an empty list throws, so it is set only when a period row exists.
+            If dtPERIODOS IsNot Nothing AndAlso dtPERIODOS.Rows.Count > 0 Then cmbPeriodos.SelectedIndex = 0
             DesabilitaConsulta()
         End If
     End Sub
