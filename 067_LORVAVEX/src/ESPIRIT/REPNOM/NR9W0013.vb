@@ -377,6 +377,7 @@ Public Class NR9W0013
             End If
 
         Catch ex As Exception
+            btnReporte.Enabled = True
             MessageBox.Show("btnReporte_Click : " & ex.Message)
         Finally
 
@@ -971,11 +972,11 @@ Public Class NR9W0013
 
         Finally
 
-            cnx.Close()
-            cmm.Dispose()
+            If cnx IsNot Nothing Then cnx.Close()
+            If cmm IsNot Nothing Then cmm.Dispose()
             Tabla.Dispose()
-            da.Dispose()
-            cnx.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cnx IsNot Nothing Then cnx.Dispose()
 
         End Try
 
@@ -1020,11 +1021,11 @@ Public Class NR9W0013
 
         Finally
 
-            cnx.Close()
-            cmm.Dispose()
+            If cnx IsNot Nothing Then cnx.Close()
+            If cmm IsNot Nothing Then cmm.Dispose()
             Tabla.Dispose()
-            da.Dispose()
-            cnx.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cnx IsNot Nothing Then cnx.Dispose()
 
         End Try
 
@@ -1069,11 +1070,11 @@ Public Class NR9W0013
 
         Finally
 
-            cnx.Close()
-            cmm.Dispose()
+            If cnx IsNot Nothing Then cnx.Close()
+            If cmm IsNot Nothing Then cmm.Dispose()
             Tabla.Dispose()
-            da.Dispose()
-            cnx.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cnx IsNot Nothing Then cnx.Dispose()
 
         End Try
 
@@ -1120,11 +1121,11 @@ Public Class NR9W0013
 
         Finally
 
-            cnx.Close()
-            cmm.Dispose()
+            If cnx IsNot Nothing Then cnx.Close()
+            If cmm IsNot Nothing Then cmm.Dispose()
             Tabla.Dispose()
-            da.Dispose()
-            cnx.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cnx IsNot Nothing Then cnx.Dispose()
 
         End Try
 
@@ -1211,9 +1212,9 @@ Public Class NR9W0013
 
             Catch ex As Exception
 
-                cnn.Close()
-                cmd.Dispose()
-                cnn.Dispose()
+                If cnn IsNot Nothing Then cnn.Close()
+                If cmd IsNot Nothing Then cmd.Dispose()
+                If cnn IsNot Nothing Then cnn.Dispose()
 
                 MessageBox.Show("No existe calculo del periodo: " & nombre_tabla.Trim)
                 Return False
@@ -1447,7 +1448,7 @@ Public Class NR9W0013
             cmbPeriodos.DisplayMember = "CLAVE_PERIODO"
             ' Setting the index fires cmbPeriodos_SelectedIndexChanged, which rechecks the
             ' calculation when in current period mode.
-            cmbPeriodos.SelectedIndex = 0
+            If dtPERIODOS IsNot Nothing AndAlso dtPERIODOS.Rows.Count > 0 Then cmbPeriodos.SelectedIndex = 0
             DesabilitaConsulta()
 
         End If
