@@ -63,6 +63,13 @@ Public Class NR9Z0010
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click : " & ex.Message)
         Finally
+            If frm IsNot Nothing Then
+                frm.Dispose()
+            End If
+            If rpt IsNot Nothing Then
+                rpt.Close()
+                rpt.Dispose()
+            End If
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
