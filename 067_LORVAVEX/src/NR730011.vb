@@ -188,6 +188,20 @@ Public Class NR730011
             ' loads branches and payroll types.
             LookUpEditEmpresa.ItemIndex = 0
         Else
+            ' The old company key is dropped without its handler, so a later group whose first
+            ' company has the same key raises EditValueChanged and loads its lists again.
+            RemoveHandler LookUpEditEmpresa.EditValueChanged, AddressOf LookUpEditEmpresa_EditValueChanged
+            LookUpEditEmpresa.EditValue = Nothing
+            AddHandler LookUpEditEmpresa.EditValueChanged, AddressOf LookUpEditEmpresa_EditValueChanged
+            dtCOMPANIAS.Clear()
+            LookUpEditEmpresa.Enabled = False
+            ChkListBoxSucursales.Enabled = False
+            ChkListBoxSucursales.DataSource = Nothing
+            LookUpEditTipoNomina.Enabled = False
+            LookUpEditTipoNomina.Properties.DataSource = Nothing
+            LookUpEditPeriodo.Enabled = False
+            LookUpEditPeriodo.Properties.DataSource = Nothing
+            ValidaBotonGenerar()
             btnAceptar.Enabled = False
         End If
     End Sub
@@ -325,12 +339,12 @@ Public Class NR730011
                     ' reported under step 4.
                     claveCompania = Mid(Claves, 1, InStr(Claves, "|") - 1)
                     compania = Mid(Claves, InStr(Claves, "|") + 1, Len(Claves))
-                    ' A key is skipped when InStr finds it anywhere in the list so far. A key that
-                    ' is a substring of one already listed is therefore not added again.
-                    If InStr(ClavesSucursales, claveCompania) = 0 Then
+                    ' A key is skipped when InStr finds it as a whole comma-delimited entry in the
+                    ' list so far.
+                    If InStr("," & ClavesSucursales, "," & claveCompania & ",") = 0 Then
                         ClavesSucursales = ClavesSucursales & claveCompania & ","
                     End If
-                    If InStr(Companias, compania) = 0 Then
+                    If InStr("," & Companias, "," & compania & ",") = 0 Then
                         Companias = Companias & compania & ","
                     End If
 
@@ -343,8 +357,8 @@ Public Class NR730011
             Companias = Mid(Companias, 1, Len(Companias) - 1)
             _Paso = "5"
             ' Manifiesto is also set by a checked branch alone. In that case P1 is empty and
-            ' Remove(-1) raises an error, reported under step 5.
-            If Manifiesto Then
+            ' the no-concept message is shown.
+            If Manifiesto AndAlso P1.Length > 0 Then
                 P1 = P1.Remove(P1.Length - 1)
                 P2 = P2.Remove(P2.Length - 1)
                 Conceptos = Conceptos.Remove(Conceptos.Length - 1)
@@ -410,10 +424,10 @@ Public Class NR730011
             dtEncabezado = m_CLS_ManifiestoBAL.CalculaManifiesto(Me.LookUpEditGrupo.EditValue, ClavesEmpresas.Trim, Me.LookUpEditTipoNomina.EditValue, Me.LookUpEditPeriodo.EditValue, "E", P1, P2, P3, P4, P5, P6, P7, filtro, ClavesSucursales.Trim())
             _Paso = "4"
             ' The caption joins TITULO from the first two header rows. A header with only one row
-            ' raises an error, reported as step 4.
+            ' shows only that title.
             If dtEncabezado IsNot Nothing AndAlso dtEncabezado.Rows.Count <> 0 Then
                 GridView1.OptionsView.ShowViewCaption = True
-                GridView1.ViewCaption = dtEncabezado.Rows(0)("TITULO") + vbCrLf + dtEncabezado.Rows(1)("TITULO")
+                GridView1.ViewCaption = dtEncabezado.Rows(0)("TITULO") + If(dtEncabezado.Rows.Count > 1, vbCrLf + dtEncabezado.Rows(1)("TITULO"), "")
             Else
                 GridView1.OptionsView.ShowViewCaption = False
                 GridView1.ViewCaption = String.Empty
