@@ -44,6 +44,9 @@ Public Class NR800010
             frm.crvVisor.ReportSource = rpt
             ' ShowDialog blocks until the viewer is closed.
             frm.ShowDialog()
+            frm.Dispose()
+            rpt.Close()
+            rpt.Dispose()
 
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click : " & ex.Message)
