@@ -113,6 +113,7 @@ Public Class NR850015
 
         '--
         FiltraTrabajadores()
+        SelFechaPago()
 
     End Sub
 
@@ -138,12 +139,12 @@ Public Class NR850015
                 ' Maps the column names used in the grid query to the names used by the report
                 ' stored procedure. Only these four prefixes are mapped; the others pass through
                 ' as written.
-                CadenaFiltro = CadenaFiltro.Replace("T.cve340", "CLAVE_COMPANIA")
-                CadenaFiltro = CadenaFiltro.Replace("T.cve111", "CLAVE_SUCURSAL")
-                CadenaFiltro = CadenaFiltro.Replace("T.cve329", "CLAVE_FACTOR")
-                CadenaFiltro = CadenaFiltro.Replace("T.cve109", "CLAVE_DEPTO")
-                CadenaFiltro = CadenaFiltro.Replace("N.cve118", "/")
-                CadenaFiltro = Mid(CadenaFiltro, 1, InStr(CadenaFiltro, "/") - 6)
+                Dim cFiltroRT As String = CadenaFiltro.Replace("T.cve340", "CLAVE_COMPANIA")
+                cFiltroRT = cFiltroRT.Replace("T.cve111", "CLAVE_SUCURSAL")
+                cFiltroRT = cFiltroRT.Replace("T.cve329", "CLAVE_FACTOR")
+                cFiltroRT = cFiltroRT.Replace("T.cve109", "CLAVE_DEPTO")
+                cFiltroRT = cFiltroRT.Replace("N.cve118", "/")
+                cFiltroRT = Mid(cFiltroRT, 1, InStr(cFiltroRT, "/") - 6)
 
 
                 sqlConn = New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
@@ -211,7 +212,7 @@ Public Class NR850015
                 sqlCmd.Parameters.Add("@FECHA_F", Now.Date)
                 ' Sends only the first letter: "E" for Empresa or "S" for Sucursal.
                 sqlCmd.Parameters.Add("@VEREMPSUC", Mid(cmbMostrarDatos.Text.Trim, 1, 1))
-                sqlCmd.Parameters.Add("@FILTRORT", CadenaFiltro.Trim)
+                sqlCmd.Parameters.Add("@FILTRORT", cFiltroRT.Trim)
                 '--
                 iTotRecords = sqlCmd.ExecuteNonQuery()
                 sqlCmd.Parameters.Clear()
@@ -232,6 +233,9 @@ Public Class NR850015
                 frm1.ReporteLogon(objRpt)
                 frm1.crvVisor.ReportSource = objRpt
                 frm1.ShowDialog()
+                frm1.Dispose()
+                objRpt.Close()
+                objRpt.Dispose()
 
             End If
 
@@ -678,7 +682,7 @@ Public Class NR850015
 
         '----
         If cmbTipoRecibo.SelectedIndex = 0 Then
-            CadenaFiltro2 = " (importe <> 0) or (importe = 0)"
+            CadenaFiltro2 = " ((importe <> 0) or (importe = 0))"
         ElseIf cmbTipoRecibo.SelectedIndex = 1 Then
             CadenaFiltro2 = " (importe <> 0) "
         ElseIf cmbTipoRecibo.SelectedIndex = 2 Then
@@ -981,7 +985,7 @@ Public Class NR850015
             dtSep = CType(dtgTrab1.DataSource, DataTable)
             ' Shows only the keys that begin with the typed text and highlights the first match,
             ' so btnCargaUno takes that row.
-            dtSep.DefaultView.RowFilter = "CLAVE_TRABAJADOR like '" + txtClave.Text + "%'"
+            dtSep.DefaultView.RowFilter = "CLAVE_TRABAJADOR like '" + txtClave.Text.Replace("'", "''") + "%'"
 
             'Observar si se ha filtrado un renglon o deshabilitar el datagrid 
             filas = dtSep.DefaultView.Count
