@@ -192,6 +192,8 @@ Public Class NR8D0011
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click : " & ex.Message)
         Finally
+            If Not visREPORTE Is Nothing Then visREPORTE.Dispose()
+            If Not rptREPORTE Is Nothing Then rptREPORTE.Dispose()
             Me.btnAceptar.Enabled = True
             Me.btnCancelar.Enabled = True
             Cursor.Current = Cursors.Default
@@ -264,17 +266,17 @@ Public Class NR8D0011
     End Sub
 
     Function validaEmpleado() As Boolean
-        If txtDel.Text = String.Empty Then
+        If txtDel.Text.Trim = String.Empty Then
             MessageBox.Show("Debe capturar el campo Del Trabajador", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             txtDel.Focus()
             Return False
-        ElseIf txtAl.Text = String.Empty Then
+        ElseIf txtAl.Text.Trim = String.Empty Then
 
             MessageBox.Show("Debe capturar el campo Al Trabajador", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             txtAl.Focus()
             Return False
 
-        ElseIf txtDel.Text > txtAl.Text Then
+        ElseIf txtDel.Text.Trim > txtAl.Text.Trim Then
 
             MessageBox.Show("El campo Del trabajador no puede ser mayor que Al Trabajador", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             txtAl.Text = ""
