@@ -1718,6 +1718,7 @@ Public Class NR920011
         ' and 1234. Single quotes are doubled so the typed text cannot close the literal early. An
         ' empty or blank box clears the filter and shows all rows again. The box takes at most 10
         ' characters and upper-cases them.
+        If dtCostosDET Is Nothing Then Exit Sub
         FiltroBusca_ = IIf(txtClaveDet.Text.Trim = "", "", "CLAVE_TRABAJADOR LIKE '" & txtClaveDet.Text.Replace("'", "''") & "*'")
         dtCostosDET.DefaultView.RowFilter = FiltroBusca_
         ' With no key typed, the count is again one less than the visible rows, matching the label
@@ -1738,6 +1739,7 @@ Public Class NR920011
     Private Sub txtClaveRes_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtClaveRes.TextChanged
         Dim FiltroBusca_ As String
         ' Same prefix filter as the detail tab, applied to the summary table.
+        If dtCostosRES Is Nothing Then Exit Sub
         FiltroBusca_ = IIf(txtClaveRes.Text.Trim = "", "", "CLAVE_TRABAJADOR LIKE '" & txtClaveRes.Text.Replace("'", "''") & "*'")
         dtCostosRES.DefaultView.RowFilter = FiltroBusca_
         ' Same counting rule as the detail label: one less than the rows when unfiltered, the full
