@@ -224,7 +224,7 @@ Public Class NR920013
 
         If Not dtProyeccionTOTRES Is Nothing AndAlso dtProyeccionTOTRES.Rows.Count > 0 Then
             dtProyeccionTOTRES.DefaultView.AllowNew = False
-            dgDatosTotRes.DataSource = dtProyeccionTOT
+            dgDatosTotRes.DataSource = dtProyeccionTOTRES
             dgDatosTotRes.Select(0)
 
             btnExportar4.Enabled = True
@@ -1619,7 +1619,7 @@ Public Class NR920013
         ' Setting RowFilter on DefaultView changes what the bound grid shows without removing rows
         ' from the table.
         dtProyeccionDET.DefaultView.RowFilter = lFiltro
-        Label4.Text = "Trabajadores: " & IIf(txtClaveDet.Text.Trim = "", CStr(dtProyeccionDET.DefaultView.Count - 1), CStr(dtProyeccionDET.DefaultView.Count))
+        Label4.Text = "Trabajadores: " & IIf(txtClaveDet.Text.Trim = "", CStr(dtProyeccionDET.DefaultView.Count), CStr(dtProyeccionDET.DefaultView.Count))
         ' The export button follows the filtered view. A filter that matches no codes disables it.
         btnExportar1.Enabled = IIf(dtProyeccionDET.DefaultView.Count > 0, True, False)
 
@@ -1636,7 +1636,7 @@ Public Class NR920013
     Private Sub txtClaveRes_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtClaveRes.TextChanged
         Dim lFiltro As String = IIf(txtClaveRes.Text.Trim = "", "", "CLAVE_TRABAJADOR LIKE '" & txtClaveRes.Text.Replace("'", "''") & "*'")
         dtProyeccionRES.DefaultView.RowFilter = lFiltro
-        Label5.Text = "Trabajadores: " & IIf(txtClaveRes.Text.Trim = "", CStr(dtProyeccionRES.DefaultView.Count - 1), CStr(dtProyeccionRES.DefaultView.Count))
+        Label5.Text = "Trabajadores: " & IIf(txtClaveRes.Text.Trim = "", CStr(dtProyeccionRES.DefaultView.Count), CStr(dtProyeccionRES.DefaultView.Count))
         btnExportar2.Enabled = IIf(dtProyeccionRES.DefaultView.Count > 0, True, False)
 
         If Not dtProyeccionRES Is Nothing AndAlso dtProyeccionRES.DefaultView.Count > 0 Then
@@ -1739,7 +1739,8 @@ Public Class NR920013
                     Fila = Fila + 1
                     ' The DataSource is cast to DataTable, which holds for every grid this form
                     ' binds.
-                    For Each Renglon In CType(Datos.DataSource, DataTable).Rows
+                    For Each RenglonVista As DataRowView In CType(Datos.DataSource, DataTable).DefaultView
+                        Renglon = RenglonVista.Row
                         Columnas = 1
                         Dim Indice As Integer = 0
                         For Columnas = 0 To idx - 1
@@ -1757,12 +1758,19 @@ Public Class NR920013
                 End With
 
             Catch ex As Exception
+                If Not MiExcel Is Nothing Then
+                    Try
+                        MiExcel.DisplayAlerts = False
+                        MiExcel.Quit()
+                    Catch
+                    End Try
+                End If
                 MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
             End Try
         Finally
             If Not MiExcel Is Nothing Then
-                ' Releases only this process's reference to the Excel object. Excel itself stays
-                ' open with the workbook visible for the user.
+                ' Releases only this process's reference to the Excel object. After a successful
+                ' export Excel stays open with the workbook visible for the user.
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(MiExcel)
             End If
         End Try
