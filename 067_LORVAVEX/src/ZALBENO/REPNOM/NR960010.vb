@@ -97,13 +97,13 @@ Public Class NR960010
         cmbNomina.DataSource = dtTIPONOMINA
         cmbNomina.DisplayMember = "descripcion"
         cmbNomina.ValueMember = "CLAVE_NOMINA"
-        cmbNomina.SelectedIndex = 0
+        If cmbNomina.Items.Count > 0 Then cmbNomina.SelectedIndex = 0
 
         dtEJERCICIOS = CLS_CATALOGOS.GetEjerciciosAcumuladosEmpresa(FiltroEmpresa.Trim)
         cmbEjercicio.DataSource = dtEJERCICIOS
         cmbEjercicio.DisplayMember = "ejercicio"
         cmbEjercicio.ValueMember = "ejercicio"
-        cmbEjercicio.SelectedIndex = 0
+        If cmbEjercicio.Items.Count > 0 Then cmbEjercicio.SelectedIndex = 0
 
     End Sub
 
@@ -116,6 +116,7 @@ Public Class NR960010
 #End Region
 
     Private Sub btnAceptar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
+        If IsNothing(FiltroEmpresa) OrElse cmbEjercicio.SelectedIndex < 0 Then Exit Sub
         Conciliacion()
     End Sub
 
@@ -567,6 +568,13 @@ Public Class NR960010
             End With
         Catch ex As Exception
             MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
+            If Not IsNothing(XL) Then
+                Try
+                    XL.DisplayAlerts = False
+                    XL.Quit()
+                Catch
+                End Try
+            End If
         Finally
             If Not IsNothing(XL) Then
                 ' Only the interop reference is released here. After a successful export the
