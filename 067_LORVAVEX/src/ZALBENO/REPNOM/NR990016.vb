@@ -546,11 +546,16 @@ Public Class NR990016
             End With
 
         Catch ex As Exception
+            If Not xlLibro Is Nothing Then
+                ' The hidden instance is closed without saving so no Excel process is left running.
+                xlLibro.DisplayAlerts = False
+                xlLibro.Quit()
+            End If
             MessageBox.Show("ExportaDataGridToExcel : " + ex.Message)
         Finally
             If Not xlLibro Is Nothing Then
-                ' Releases this process's reference only. Excel stays open and visible for the
-                ' user.
+                ' Releases this process's reference only. After a successful export Excel stays
+                ' open and visible for the user.
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(xlLibro)
             End If
 
