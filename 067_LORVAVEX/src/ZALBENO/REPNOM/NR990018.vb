@@ -89,7 +89,7 @@ Public Class NR990018
         If Me.dtCONFRONTA IsNot Nothing Then
             If Me.dtCONFRONTA.Rows.Count > 0 Then Me.dtgConfronta.DataSource = Me.dtCONFRONTA
         End If
-        Call sumatotales(Me.dtMOVIMIENTOS, Me.dtCONFRONTA)
+        Call sumatotales(If(Me.dtMOVIMIENTOS, New DataTable), If(Me.dtCONFRONTA, New DataTable))
     End Sub
 
     Private Sub NR990018_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
@@ -374,6 +374,13 @@ Public Class NR990018
             End With
 
         Catch ex As Exception
+            If xApp IsNot Nothing Then
+                Try
+                    xApp.DisplayAlerts = False
+                    xApp.Quit()
+                Catch
+                End Try
+            End If
             MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
         Finally
             ' Quitar de la memoria la instancia del libro de 
