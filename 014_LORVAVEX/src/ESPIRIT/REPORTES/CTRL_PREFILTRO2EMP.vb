@@ -340,7 +340,7 @@ Public Class CTRL_PREFILTRO2EMP
             ' Only one company stays checked. The item at the previous index is unchecked, and the
             ' new index is remembered. chklcompapun starts at 0.
             If chklcompapun <> chklCompanias.SelectedIndex Then
-                chklCompanias.SetItemChecked(chklcompapun, False)
+                If chklcompapun < chklCompanias.Items.Count Then chklCompanias.SetItemChecked(chklcompapun, False)
                 chklcompapun = chklCompanias.SelectedIndex
             End If
             If chklCompanias.CheckedItems.Count > 0 Then
@@ -463,7 +463,10 @@ Public Class CTRL_PREFILTRO2EMP
     End Sub
 
     Private Sub cmbEmpresa_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbEmpresa.SelectedIndexChanged
-        If lcontinua Then FiltraPorEmpresa()
+        If lcontinua Then
+            FiltraPorEmpresa()
+            cmbAgrupacion_SelectedIndexChanged(cmbAgrupacion, System.EventArgs.Empty)
+        End If
     End Sub
 End Class
 End Namespace
