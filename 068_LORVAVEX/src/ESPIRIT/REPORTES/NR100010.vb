@@ -10,8 +10,8 @@ Public Class NR100010
 #End Region
 
     Private Sub btnAceptar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
-        Dim eReporte As NR100011_R
-        Dim eVisor As CR_VISOR
+        Dim eReporte As NR100011_R = Nothing
+        Dim eVisor As CR_VISOR = Nothing
         Dim lsFiltroReporte As String = ""
         Try
             If mPREFILTRO.validaListas = True Then
@@ -85,6 +85,13 @@ Public Class NR100010
             System.Windows.Forms.Cursor.Current = Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
+            If eVisor IsNot Nothing Then
+                eVisor.Dispose()
+            End If
+            If eReporte IsNot Nothing Then
+                eReporte.Close()
+                eReporte.Dispose()
+            End If
         End Try
     End Sub
 
@@ -162,8 +169,8 @@ Public Class NR100010
     End Sub
 
     ''' <summary>
-    ''' Allows only digits that can form a year from 1970 to 2019: first 1 or 2, then 9 after 1 or 0
-    ''' after 2, then 7–9 after 19 or 0–1 after 20, then any digit. Backspace always passes.
+    ''' Allows only digits that can form a year from 1970 to 2099: first 1 or 2, then 9 after 1 or 0
+    ''' after 2, then 7–9 after 19 or any digit after 20, then any digit. Backspace always passes.
     ''' </summary>
     Private Sub txtAno_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtAno.KeyPress
         Dim texto As String
@@ -181,7 +188,7 @@ Public Class NR100010
                 If txtAno.Text = "19" Then
                     texto = "789"
                 ElseIf txtAno.Text.Length = 2 And txtAno.Text = "20" Then
-                    texto = "10"
+                    texto = "1234567890"
                 End If
             Case 3
                 texto = "1234567890"
