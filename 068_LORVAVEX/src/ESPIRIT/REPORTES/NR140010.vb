@@ -35,8 +35,8 @@ Public Class NR140010
 
 #Region "Eventos"
     Private Sub btnAceptar_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
-        Dim objeto As PAGOPROPIEDAD_Q1_Detalle
-        Dim visor As CR_VISOR
+        Dim objeto As PAGOPROPIEDAD_Q1_Detalle = Nothing
+        Dim visor As CR_VISOR = Nothing
         Dim Q1 As String = ""
         Dim QuincenasSeleccionadas As String
         Dim Finiquitos As String
@@ -139,6 +139,11 @@ Public Class NR140010
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click : " & ex.Message)
         Finally
+            If Not visor Is Nothing Then visor.Dispose()
+            If Not objeto Is Nothing Then
+                objeto.Close()
+                objeto.Dispose()
+            End If
             Cursor.Current = Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
