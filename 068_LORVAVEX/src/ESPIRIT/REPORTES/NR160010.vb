@@ -50,11 +50,12 @@ Public Class NR160010
         Me.btnExportar.Enabled = False
         Me.btnCancelar.Enabled = False
         Me.dgDatos.TableStyles.Clear()
+        Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         Try
             lcCadena = armaCadenaSQL(clbCampos, "")
             Label2.Enabled = False
             dtREPCAMPOS = GetCamposReporte(lcCadena, Me.cmbestatus.Text, Me.FiltroEmpresa.Trim)
-            If dtREPCAMPOS.Rows.Count > 0 Then
+            If Not dtREPCAMPOS Is Nothing AndAlso dtREPCAMPOS.Rows.Count > 0 Then
                 Label5.Text = dtREPCAMPOS.Rows.Count
                 Me.dgDatos.DataSource = dtREPCAMPOS
                 Me.btnExportar.Enabled = True
@@ -70,8 +71,9 @@ Public Class NR160010
             Else
                 Me.dgDatos.DataSource = Nothing
                 Me.btnExportar.Enabled = False
+                Label2.Text = "Consulta sin registros..."
+                Label2.Enabled = True
             End If
-            Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         Catch ex As Exception
             MessageBox.Show("btnGenerar_Click : " & ex.Message)
         Finally
@@ -259,6 +261,7 @@ Public Class NR160010
         ' These arrays hold indexes 0 to 300, so at most 301 grid columns can be exported.
         Dim ColHeaderTxt(300) As String
         Dim ColMapName(300) As String
+        Dim ciAnterior As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
         Try
             If Datos.DataSource Is Nothing = True Then
                 MessageBox.Show("No hay datos para ser exportados", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -276,7 +279,7 @@ Public Class NR160010
                     K += 1
                 Next
             End If
-            ' Excel calls run under en-US. The culture is not restored, so it stays on this thread
+            ' Excel calls run under en-US. The previous culture is restored on this thread
             ' after the export.
             Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.CreateSpecificCulture("en-US")
             oExcel = CreateObject("Excel.Application")
@@ -307,6 +310,7 @@ Public Class NR160010
             MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
         Finally
             If Not oExcel Is Nothing Then System.Runtime.InteropServices.Marshal.ReleaseComObject(oExcel)
+            If Not ciAnterior Is Nothing Then Threading.Thread.CurrentThread.CurrentCulture = ciAnterior
         End Try
     End Sub
 
