@@ -7,8 +7,8 @@ Public Class NR7C0010
     Dim mPREFILTRO As CTRL_PREFILTRO2
 
     Private Sub btnAceptar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
-        Dim myReportDocument As CrystalDecisions.CrystalReports.Engine.ReportDocument
-        Dim rCrystalReportViewer As CR_VISOR
+        Dim myReportDocument As CrystalDecisions.CrystalReports.Engine.ReportDocument = Nothing
+        Dim rCrystalReportViewer As CR_VISOR = Nothing
         Dim strFormula As String
 
         strFormula = ""
@@ -61,6 +61,13 @@ Public Class NR7C0010
             Cursor.Current = Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
+            If Not rCrystalReportViewer Is Nothing Then
+                rCrystalReportViewer.Dispose()
+            End If
+            If Not myReportDocument Is Nothing Then
+                myReportDocument.Close()
+                myReportDocument.Dispose()
+            End If
         End Try
 
     End Sub
