@@ -89,8 +89,8 @@ Public Class RC350010
     End Sub
 
     Private Sub btnReporte_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReporte.Click
-        Dim oReporte As ReportDocument
-        Dim objVisor As CR_VISOR
+        Dim oReporte As ReportDocument = Nothing
+        Dim objVisor As CR_VISOR = Nothing
         Dim strRuta As String
         Dim cad As String = ""
 
@@ -131,15 +131,17 @@ Public Class RC350010
                     ' ShowDialog blocks, so this form stays disabled until the viewer closes. The
                     ' Finally block re-enables it, even after an error.
                     objVisor.ShowDialog()
-                    objVisor.Dispose()
-                    oReporte.Close()
-                    oReporte.Dispose()
                 End If
             End If
 
         Catch strEx As Exception
             MessageBox.Show("btnReporte_Click : " + strEx.Message)
         Finally
+            If objVisor IsNot Nothing Then objVisor.Dispose()
+            If oReporte IsNot Nothing Then
+                oReporte.Close()
+                oReporte.Dispose()
+            End If
             Cursor.Current = Cursors.Default
             Me.Enabled = True
         End Try
