@@ -68,10 +68,10 @@ Public Class CTRL_PREFILTRO_TN
 
     Public Property campoTipoNomina() As String
         Get
-            Return NominaActual
+            Return Tipo_Nomina
         End Get
         Set(value As String)
-            NominaActual = value
+            Tipo_Nomina = value
         End Set
     End Property
 
@@ -243,6 +243,7 @@ Public Class CTRL_PREFILTRO_TN
             cargado = True
             Return filtroSQL
         Catch ex As Exception
+            cargado = True
             MessageBox.Show("setFiltroSQL :" & ex.Message)
         End Try
 
@@ -433,8 +434,8 @@ Public Class CTRL_PREFILTRO_TN
 
     Private Sub FiltraPeriodos()
 
-        cmbPeriodos.DataSource = CLS_CATALOGOS.GetPeriodosByTipoNomina(cmbTipoNomina.SelectedValue)
         cmbPeriodos.DisplayMember = "CLAVE_PERIODO"
+        cmbPeriodos.DataSource = CLS_CATALOGOS.GetPeriodosByTipoNomina(cmbTipoNomina.SelectedValue)
         ' The period list for the chosen payroll type must not be empty, or setting index 0
         ' throws.
         cmbPeriodos.SelectedIndex = 0
