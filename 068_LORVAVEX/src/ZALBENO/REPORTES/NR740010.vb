@@ -34,6 +34,7 @@ Public Class NR740010
                     mPREFILTRO.campoCia = "{NVNETOS_A_PAGAR_ACTUAL.CEMPRESA}"
                     mPREFILTRO.campoSuc = "{NVNETOS_A_PAGAR_ACTUAL.CSucursal}"
                     mPREFILTRO.campoDepto = "{NVNETOS_A_PAGAR_ACTUAL.CDepto}"
+                    mPREFILTRO.campoTipoNomina = ""
 
                     Dim tiponomina_filtro As String
                     ' Index 0 is "Calculada" and index 1 is "Cancelada". Any other index,
@@ -73,6 +74,9 @@ Public Class NR740010
                 ' ShowDialog blocks until the viewer closes, so the Finally block re-enables the
                 ' buttons only after that.
                 mRep.ShowDialog()
+                mRep.Dispose()
+                rdoReporte.Close()
+                rdoReporte.Dispose()
 
             End If
         Catch ex As Exception
