@@ -198,11 +198,11 @@ Partial Public Class CLS_CATALOGOS
         Finally
             ' Finally also runs after Return dt, so the connection is closed on both the success
             ' and the error path.
-            cn.Close()
-            cm.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
 
         End Try
 
@@ -250,11 +250,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("CLS_CATALOGOS.GetTableroControl : " & ex.Message)
         Finally
-            cn.Close()
-            cm.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
 
         End Try
 
@@ -293,11 +293,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("CLS_GENERAL.GetCatDepartamentos : " & ex.Message)
         Finally
-            cn.Close()
-            cm.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
 
         End Try
 
@@ -345,11 +345,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("CLS_CATALOGOS.GetTrabajadoresCursosST : " & ex.Message)
         Finally
-            cn.Close()
-            cm.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
 
         End Try
 
@@ -390,11 +390,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("CLS_CATALOGOS.GetTrabajadoresCursosSTPS : " & ex.Message)
         Finally
-            cn.Close()
-            cm.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
 
         End Try
 
@@ -440,11 +440,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("CLS_CATALOGOS.GetTrabajadoresResguardo : " & ex.Message)
         Finally
-            cn.Close()
-            cm.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
 
         End Try
 
@@ -480,11 +480,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetSupervisoresCatalogo : " & ex.Message)
         Finally
-            cn.Close()
-            cm.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
 
         End Try
 
@@ -525,11 +525,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetSupervisoresCatalogoByTipo : " & ex.Message)
         Finally
-            cn.Close()
-            cm.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
 
         End Try
 
@@ -571,11 +571,11 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("ExportaFrecuenciaPago : " & ex.Message)
             Return dt
         Finally
-            cn.Close()
-            cm.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
 
         End Try
 
@@ -646,11 +646,11 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("ImportaFrecuenciaPago : Registro -> " & Format(_linea, "#,##0") & " : " & ex.Message)
             Return True
         Finally
-            cn.Close()
-            cm.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
 
         End Try
 
@@ -730,11 +730,11 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("CLS_CATALOGOS.ValidaIntegridadCatalogos : " & ex.Message)
             Return True
         Finally
-            cn.Close()
-            cm.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
 
     End Function
@@ -776,11 +776,11 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("ImportaCatGrupos : Registro -> " & Format(_linea, "#,##0") & " : " & ex.Message)
             Return True
         Finally
-            cn.Close()
-            cm.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
 
         End Try
 
