@@ -41,11 +41,11 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("ExportaCatPuestos : " & ex.Message)
             Return dt
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cnn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -80,11 +80,11 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("ExportaCatTurnos : " & ex.Message)
             Return dt
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cnn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 #End Region
@@ -144,11 +144,11 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("ImportaMovimientosAfiliatorios : Registro -> " & Format(_linea, "#,##0") & " : " & ex.Message)
             Return True
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cnn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -179,11 +179,11 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("ExportaMovimientosAfiliatorios : " & ex.Message)
             Return dt
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cnn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -229,11 +229,11 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("ImportaRegistroAusentismos : Registro -> " & Format(_linea, "#,##0") & " : " & ex.Message)
             Return True
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cnn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -264,11 +264,11 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("ExportaRegistroAusentismos : " & ex.Message)
             Return dt
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cnn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -317,11 +317,11 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("ImportaRegistroIncapacidades : Registro -> " & Format(_linea, "#,##0") & " : " & ex.Message)
             Return True
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cnn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -352,11 +352,11 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("ExportaRegistroIncapacidades : " & ex.Message)
             Return dt
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cnn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -411,11 +411,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             Return True
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cnn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -446,11 +446,11 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("ExportaRegistroVacaciones : " & ex.Message)
             Return dt
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cnn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -499,11 +499,11 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("ImportaHistInfonavit : Registro -> " & Format(_linea, "#,##0") & " : " & ex.Message)
             Return True
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cnn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -533,11 +533,11 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("ExportaHistInfonavit : " & ex.Message)
             Return dt
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cnn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -591,11 +591,11 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("ImportaSaldos : Registro -> " & Format(_linea, "#,##0") & " : " & ex.Message)
             Return True
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cnn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
@@ -626,11 +626,11 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("ExportaSaldos : " & ex.Message)
             Return dt
         Finally
-            cnn.Close()
-            cmd.Dispose()
+            If cnn IsNot Nothing Then cnn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cnn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 
