@@ -68,11 +68,11 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("ImportaCatalogoCursos : Registro -> " & Format(Me._linea, "#,##0") & " : " & ex.Message)
             Return True
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
 
@@ -110,11 +110,11 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("ImportaCatalogoInstructores : Registro -> " & Format(Me._linea, "#,##0") & " : " & ex.Message)
             Return True
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -148,11 +148,11 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("ImportaRelacionInstCurso : Registro -> " & Format(Me._linea, "#,##0") & " : " & ex.Message)
             Return True
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -202,11 +202,11 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("ImportaProgramacionCursos : Registro -> " & Format(Me._linea, "#,##0") & " : " & ex.Message)
             Return True
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
 
@@ -245,11 +245,11 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("ImportaRelacionProgTrabajadores : Registro -> " & Format(Me._linea, "#,##0") & " : " & ex.Message)
             Return True
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
 
@@ -284,11 +284,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetCatEmpresas : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
 
@@ -318,11 +318,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("CLS_CATALOGOS.GetCatCentroCosto : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
 
@@ -348,11 +348,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetEjerciciosAcumulados : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
 
@@ -380,11 +380,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetEjerciciosAcumuladosEmpresa : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
 
@@ -410,11 +410,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetRecibos : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
 
@@ -447,11 +447,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("ActualizaRecibos : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
 
@@ -479,11 +479,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetCatalogoTiposNomina2 : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
 
@@ -510,11 +510,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetCatalogoTiposPago2 : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
 
@@ -551,11 +551,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetCalculoPendienteByPeriodo : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
 
@@ -585,11 +585,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetPeriodosByTipoNomina : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
 
@@ -620,11 +620,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetPeriodoActualSiNo : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
 
@@ -650,11 +650,11 @@ Partial Public Class CLS_CATALOGOS
         Catch ex As Exception
             MessageBox.Show("GetCatalogoEstados : " & ex.Message)
         Finally
-            cn.Close()
-            cmd.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
 End Class
