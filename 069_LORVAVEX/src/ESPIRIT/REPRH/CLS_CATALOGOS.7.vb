@@ -41,9 +41,9 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("GetTrabajadoresActivos : " & ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             Tabla.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
 
@@ -87,9 +87,9 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("GetCatalogoContratosByTrabajador : " & ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             Tabla.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
 
@@ -134,9 +134,9 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("GetConceptosVariabilidad : " & ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             Tabla.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
 
@@ -175,9 +175,9 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("GetConceptosByPeriodo : " & ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             Tabla.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
 
@@ -215,9 +215,9 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("GetConceptosPeriodoActual : " & ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             Tabla.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
 
@@ -257,9 +257,9 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("GetCatalogoTipoAusentismos : " & ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             Tabla.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
 
@@ -299,9 +299,9 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("GetCatalogoCamposTrabajador : " & ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             Tabla.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
 
@@ -350,9 +350,9 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("GetTrabajadoresByPeriodo : " & ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             Tabla.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
 
@@ -396,9 +396,9 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("GetTrabajadoresByAusentismos : " & ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             Tabla.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
 
@@ -444,9 +444,9 @@ Partial Public Class CLS_CATALOGOS
             MessageBox.Show("GetRHClaveTrabajadores : " & ex.Message)
         Finally
             cn.Close()
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             Tabla.Dispose()
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cn.Dispose()
         End Try
 
