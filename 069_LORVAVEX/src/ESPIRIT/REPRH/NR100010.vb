@@ -140,9 +140,9 @@ Public Class NR100010
             btnCancelar.Enabled = False
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
-            Dim cnConexion As New SqlConnection(MOD_GLOBAL.gCONFIG.CONN_STRING_SIST)
+            Using cnConexion As New SqlConnection(MOD_GLOBAL.gCONFIG.CONN_STRING_SIST)
             cnConexion.Open()
-            Dim cmdComando As New SqlCommand
+            Using cmdComando As New SqlCommand
             cmdComando.Connection = cnConexion
             ' The timeout is in seconds, so 30000 is about 8.3 hours.
             cmdComando.CommandTimeout = 30000
@@ -164,19 +164,20 @@ Public Class NR100010
             ' report is built.
             Dim iLeidos As Integer = cmdComando.ExecuteNonQuery()
             cmdComando.Parameters.Clear()
-            cnConexion.Close()
-            cmdComando.Dispose()
-            cnConexion.Dispose()
+            End Using
+            End Using
 
-            Dim Reporte As New NR100010_R
+            Using Reporte As New NR100010_R
             ' Parameter names must match the ones defined in NR100010_R.
             Reporte.SetParameterValue("@CampoAgrupacion", cmbOpcionSeleccionada)
             Reporte.SetParameterValue("@VERACUM", cmbVerAcumulado.Text.Trim)
-            Dim oVisor As New CR_VISOR()
+            Using oVisor As New CR_VISOR()
 
             oVisor.ReporteLogon(Reporte)
             oVisor.crvVisor.ReportSource = Reporte
             oVisor.ShowDialog()
+            End Using
+            End Using
 
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click  : " & ex.Message)
@@ -245,19 +246,19 @@ Public Class NR100010
         If cmbAgrupar.Text = "Departamento" Then
             Call infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             Call CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             Call infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             Call CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             Call infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             Call CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
@@ -428,24 +429,24 @@ Public Class NR100010
         Call selecdeselec(chkAgrupado, btnSeleccion4, 1)
 
         Call CheckListItems_(chkAgrupado)
-        btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+        btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
 
         If cmbAgrupar.Text = "Departamento" Then
             Call infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             Call CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             Call infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             Call CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             Call infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             Call CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
