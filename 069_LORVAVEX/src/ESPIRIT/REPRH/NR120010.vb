@@ -69,6 +69,8 @@ Public Class NR120010
 			MessageBox.Show("btnAceptar_Click : " & ex.Message)
 
 		Finally
+			If oVisor IsNot Nothing Then oVisor.Dispose()
+			If oRpt IsNot Nothing Then oRpt.Dispose()
 			Cursor.Current = Cursors.Default
 			btnAceptar.Enabled = True
 			btnCancelar.Enabled = True
