@@ -21,8 +21,8 @@ Public Class NR12A010
 #End Region
 
     Private Sub btnAceptar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
-        Dim rreporte As NR12A010_R
-        Dim visor As CR_VISOR
+        Dim rreporte As NR12A010_R = Nothing
+        Dim visor As CR_VISOR = Nothing
         Dim fRecord As String = ""
 
         Try
@@ -71,6 +71,11 @@ Public Class NR12A010
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
+            If visor IsNot Nothing Then visor.Dispose()
+            If rreporte IsNot Nothing Then
+                rreporte.Close()
+                rreporte.Dispose()
+            End If
         End Try
 
     End Sub
