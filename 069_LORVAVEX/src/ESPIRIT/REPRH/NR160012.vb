@@ -145,6 +145,8 @@ Public Class NR160012
             End If
 
         Catch ex As Exception
+            _btnAceptar = False
+            Me.DialogResult = DialogResult.None
             MessageBox.Show("btnExportar_Click : " & ex.Message)
         End Try
     End Sub
