@@ -158,9 +158,9 @@ Public Class NR160013
                 ' Val returns 0 for text that does not start with a number.
                 Id = Val(dr("ID"))
                 Orden = Val(dr("ORDEN"))
-                Campo = dr("CAMPO")
-                Alias_ = dr("ALIAS")
-                FrmTxt = dr("FORMATO_TXT")
+                Campo = dr("CAMPO").ToString()
+                Alias_ = dr("ALIAS").ToString()
+                FrmTxt = dr("FORMATO_TXT").ToString()
             End If
             ' NR160014
             Dim f As New NR160014
