@@ -201,6 +201,8 @@ Public Class NR170010
             visor.ReporteLogon(rpt)
             visor.crvVisor.ReportSource = rpt
             visor.ShowDialog()
+            visor.Dispose()
+            rpt.Dispose()
 
 
         Catch ex As Exception
@@ -210,7 +212,7 @@ Public Class NR170010
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
             sqlConn.Close()
-            sqlCmd.Dispose()
+            If Not sqlCmd Is Nothing Then sqlCmd.Dispose()
             sqlConn.Dispose()
         End Try
 
@@ -283,29 +285,28 @@ Public Class NR170010
     End Sub
 
     ''' <summary>
-    ''' Changing the grouping rebinds chkAgrupado but does not reload the workers. CadenaAgrupado is
-    ''' rebuilt only by the next FiltraTrabajadores call, while cmbOpcionSeleccionada changes at
-    ''' once.
+    ''' Changing the grouping rebinds chkAgrupado and, once loading has ended, reloads the workers,
+    ''' so CadenaAgrupado is rebuilt together with cmbOpcionSeleccionada.
     ''' </summary>
     Private Sub cmbAgrupar_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbAgrupar.SelectedIndexChanged
 
         If cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
 
         ElseIf cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
@@ -315,6 +316,7 @@ Public Class NR170010
             btnSeleccion4.Enabled = False
         End If
         cmbOpcionSeleccionada = cmbAgrupar.Text.Trim()
+        If lContinua Then FiltraTrabajadores()
     End Sub
 
     ''' <summary>
@@ -695,25 +697,25 @@ Public Class NR170010
 
         selecdeselec(chkAgrupado, btnSeleccion4, 1)
         CheckListItems_(chkAgrupado)
-        btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+        btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
         If cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
 
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
 
         ElseIf cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
