@@ -113,6 +113,7 @@ Public Class NR200010
             Dim f As Integer
 
             CnTmp = New System.Data.SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
+            Try
             CnTmp.Open()
 
             CmdTmp = New System.Data.SqlClient.SqlCommand
@@ -137,9 +138,10 @@ Public Class NR200010
             ' The procedure runs before the report object is created.
             f = CmdTmp.ExecuteNonQuery()
             CmdTmp.Parameters.Clear()
-            CnTmp.Close()
-            CmdTmp.Dispose()
-            CnTmp.Dispose()
+            Finally
+                If Not CmdTmp Is Nothing Then CmdTmp.Dispose()
+                CnTmp.Dispose()
+            End Try
 
             Dim rptObj As New LORVAVEX.NR200010_R
             ' Carries the grouping text last stored by cmbAgrupar_SelectedIndexChanged or
@@ -150,7 +152,10 @@ Public Class NR200010
                 .ReporteLogon(rptObj)
                 .crvVisor.ReportSource = rptObj
                 .ShowDialog()
+                .Dispose()
             End With
+            rptObj.Close()
+            rptObj.Dispose()
 
         Catch exc As Exception
             MessageBox.Show("btnAceptar_Click  : " & exc.Message)
@@ -217,19 +222,19 @@ Public Class NR200010
         If cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
@@ -388,26 +393,26 @@ Public Class NR200010
         selecdeselec(chkTipoTrabajador, btnSeleccion3, 1)
         selecdeselec(chkAgrupado, btnSeleccion4, 1)
         CheckListItems_(chkAgrupado)
-        btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+        btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
         ' This repeats the cmbAgrupar handler because setting SelectedIndex to 0 raises no
         ' SelectedIndexChanged when the index is already 0, which is the case on every company
         ' change after the first.
         If cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
