@@ -274,8 +274,8 @@ Public Class NR250010
         ' All branches start checked.
         infoLstconceptos(chkSucursal, dtSUCURSALES, "nombre_sucursal", "CLAVE_SUCURSAL")
         CheckListItems_(chkSucursal)
-        ' Reloading a list checks all of its items and resets the caption to its "S" form.
-        btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+        ' Reloading the branch list checks all of its items, so its caption goes to its "Des" form.
+        btnSeleccion1.Text = btnSeleccion1.Text.Replace("S", "Des")
 
         chkAgrupado.Enabled = True
         btnSeleccion4.Enabled = True
@@ -294,7 +294,7 @@ Public Class NR250010
             ' The date range is passed with the time of day from the pickers; Load sets both to
             ' today's date at midnight.
             dtMOVSTABLERO = CLS_CATALOGOS.GetTableroControl(FiltroEmpresa, cmbAgrupado.SelectedIndex, dtpFecIni.Value, dtpFecFin.Value, FiltroNomina.Trim, FiltroSucursal.Trim, FiltroAgrupado.Trim)
-            dtMOVSTABLERO.DefaultView.AllowNew = False
+            If dtMOVSTABLERO IsNot Nothing Then dtMOVSTABLERO.DefaultView.AllowNew = False
             If dtMOVSTABLERO IsNot Nothing AndAlso dtMOVSTABLERO.Rows.Count > 0 Then
                 dgDatos.DataSource = dtMOVSTABLERO
                 Label3.Text = "Registros : " & Format(dtMOVSTABLERO.Rows.Count - 1, "#,##0")
@@ -323,6 +323,7 @@ Public Class NR250010
     Public Sub ExportaDataGridToExcel(Datos As DataGrid)
 
         Dim wshellObjeto As Object = Nothing
+        Dim culturaOriginal As System.Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
 
         Try
 
@@ -397,6 +398,7 @@ Public Class NR250010
             ' Only the Application reference is released. Excel keeps running with the new
             ' workbook open.
             If wshellObjeto IsNot Nothing Then System.Runtime.InteropServices.Marshal.ReleaseComObject(wshellObjeto)
+            Threading.Thread.CurrentThread.CurrentCulture = culturaOriginal
         End Try
     End Sub
 
@@ -410,25 +412,25 @@ Public Class NR250010
         If cmbAgrupado.Text = "Departamento" Then
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupado.Text = "Factor" Then
             infoLstconceptos(chkAgrupado, dtTIPOTRABAJADOR, "nombre_factor", "CLAVE_FACTOR")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupado.Text = "Centro Costo" Then
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupado.Text = "Puesto" Then
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
