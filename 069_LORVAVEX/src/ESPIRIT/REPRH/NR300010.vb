@@ -175,9 +175,9 @@ Public Class NR300010
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
             Dim iReturnValue As Integer
-            Dim sqlConn As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
+            Using sqlConn As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
             sqlConn.Open()
-            Dim sqlComm As New SqlClient.SqlCommand
+            Using sqlComm As New SqlClient.SqlCommand
             With sqlComm
                 .Connection = sqlConn
                 ' The timeout is in seconds, so 30000 allows about 8 hours 20 minutes before the
@@ -199,8 +199,8 @@ Public Class NR300010
                 .Parameters.Clear()
             End With
             sqlConn.Close()
-            sqlComm.Dispose()
-            sqlConn.Dispose()
+            End Using
+            End Using
 
             'REPORTE
             Dim T_Reporte As New NR300010_R : With T_Reporte
@@ -232,9 +232,9 @@ Public Class NR300010
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
             Dim iReturnValue As Integer
-            Dim sqlConn As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
+            Using sqlConn As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
             sqlConn.Open()
-            Dim sqlComm As New SqlClient.SqlCommand
+            Using sqlComm As New SqlClient.SqlCommand
             With sqlComm
                 .Connection = sqlConn
                 .CommandTimeout = 30000
@@ -252,8 +252,8 @@ Public Class NR300010
                 .Parameters.Clear()
             End With
             sqlConn.Close()
-            sqlComm.Dispose()
-            sqlConn.Dispose()
+            End Using
+            End Using
 
             'REPORTE
             Dim T_Reporte As New NR300011_R : With T_Reporte
@@ -285,9 +285,9 @@ Public Class NR300010
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
             Dim iReturnValue As Integer
-            Dim sqlConn As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
+            Using sqlConn As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
             sqlConn.Open()
-            Dim sqlComm As New SqlClient.SqlCommand
+            Using sqlComm As New SqlClient.SqlCommand
             With sqlComm
                 .Connection = sqlConn
                 .CommandTimeout = 30000
@@ -305,8 +305,8 @@ Public Class NR300010
                 .Parameters.Clear()
             End With
             sqlConn.Close()
-            sqlComm.Dispose()
-            sqlConn.Dispose()
+            End Using
+            End Using
 
             'REPORTE
             Dim T_Reporte As New NR300012_R : With T_Reporte
@@ -338,9 +338,9 @@ Public Class NR300010
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
             Dim iReturnValue As Integer
-            Dim sqlConn As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
+            Using sqlConn As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
             sqlConn.Open()
-            Dim sqlComm As New SqlClient.SqlCommand
+            Using sqlComm As New SqlClient.SqlCommand
             With sqlComm
                 .Connection = sqlConn
                 .CommandTimeout = 30000
@@ -360,8 +360,8 @@ Public Class NR300010
                 .Parameters.Clear()
             End With
             sqlConn.Close()
-            sqlComm.Dispose()
-            sqlConn.Dispose()
+            End Using
+            End Using
 
             'REPORTE
             Dim T_Reporte As New NR300013_R : With T_Reporte
@@ -454,19 +454,19 @@ Public Class NR300010
         If cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
@@ -641,26 +641,26 @@ Public Class NR300010
 
         'INICIALIZA EL LIST DE AGRUPADOS
         CheckListItems_(chkAgrupado)
-        btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+        btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
         ' When the grouping index was already 0, setting it again raises no SelectedIndexChanged.
         ' This block rebinds chkAgrupado anyway, so the group list always holds the newly chosen
         ' company's departments, cost centres or positions.
         If cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
