@@ -191,7 +191,11 @@ Public Class NR400010
         Catch ex As Exception
             MessageBox.Show("RPT_Vigentes  : " & ex.Message)
         Finally
-            visor.Dispose()
+            If visor IsNot Nothing Then visor.Dispose()
+            If reporte IsNot Nothing Then
+                reporte.Close()
+                reporte.Dispose()
+            End If
             Cursor.Current = Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
@@ -226,7 +230,11 @@ Public Class NR400010
         Catch ex As Exception
             MessageBox.Show("RPT_DatosKardex  : " & ex.Message)
         Finally
-            visor.Dispose()
+            If visor IsNot Nothing Then visor.Dispose()
+            If reporte IsNot Nothing Then
+                reporte.Close()
+                reporte.Dispose()
+            End If
             Cursor.Current = Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
@@ -261,7 +269,11 @@ Public Class NR400010
         Catch ex As Exception
             MessageBox.Show("RPT_DatosPersonales  : " & ex.Message)
         Finally
-            visor.Dispose()
+            If visor IsNot Nothing Then visor.Dispose()
+            If reporte IsNot Nothing Then
+                reporte.Close()
+                reporte.Dispose()
+            End If
             Cursor.Current = Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
@@ -296,7 +308,11 @@ Public Class NR400010
         Catch ex As Exception
             MessageBox.Show("RPT_DatosReloj  : " & ex.Message)
         Finally
-            visor.Dispose()
+            If visor IsNot Nothing Then visor.Dispose()
+            If reporte IsNot Nothing Then
+                reporte.Close()
+                reporte.Dispose()
+            End If
             Cursor.Current = Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
@@ -362,25 +378,25 @@ Public Class NR400010
         If cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Registro Patronal" Then
             infoLstconceptos(chkAgrupado, dtRegPatronal, "descripcion_registro", "registro_patronal")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
@@ -476,10 +492,10 @@ Public Class NR400010
             lCampoFiltro = "REG_PATRONAL" '20210910
         End If
 
-        ' Only Departamento, Centro Costo and Puesto filter on the checked list. Sucursal and
-        ' General emit a test on a filled key, and any other index leaves CadenaAgrupado empty
-        ' from the reset above.
-        If cmbAgrupar.SelectedIndex = 0 Or cmbAgrupar.SelectedIndex = 1 Or cmbAgrupar.SelectedIndex = 2 Then
+        ' Only Departamento, Centro Costo, Puesto and Registro Patronal filter on the checked list.
+        ' Sucursal and General emit a test on a filled key, and any other index leaves
+        ' CadenaAgrupado empty from the reset above.
+        If cmbAgrupar.SelectedIndex = 0 Or cmbAgrupar.SelectedIndex = 1 Or cmbAgrupar.SelectedIndex = 2 Or cmbAgrupar.SelectedIndex = 5 Then
             lItems = chkAgrupado.CheckedItems
             If lItems.Count > 0 Then
                 CadenaAgrupado = " and (" & lCampoFiltro & " in ("
@@ -555,30 +571,30 @@ Public Class NR400010
         selecdeselec(chkTipoTrabajador, btnSeleccion3, 1)
         selecdeselec(chkAgrupado, btnSeleccion4, 1)
         CheckListItems_(chkAgrupado)
-        btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+        btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
 
         If cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Registro Patronal" Then
             infoLstconceptos(chkAgrupado, dtRegPatronal, "descripcion_registro", "registro_patronal")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
