@@ -279,9 +279,9 @@ Public Class NR400020
             strNomCampo = "REG_PATRONAL"
         End If
 
-        ' Only indices 0 to 2 turn the checked items into a list. Indices 3 and 4 send a not-empty
+        ' Indices 0 to 2 and 5 turn the checked items into a list. Indices 3 and 4 send a not-empty
         ' condition on the key instead, and any other index leaves CadenaDepto empty.
-        If cmbAgrupar.SelectedIndex = 0 Or cmbAgrupar.SelectedIndex = 1 Or cmbAgrupar.SelectedIndex = 2 Then
+        If cmbAgrupar.SelectedIndex = 0 Or cmbAgrupar.SelectedIndex = 1 Or cmbAgrupar.SelectedIndex = 2 Or cmbAgrupar.SelectedIndex = 5 Then
             ListItemColl = chkAgrupado.CheckedItems
             If ListItemColl.Count > 0 Then
                 CadenaDepto = "(" & strNomCampo & " in ("
