@@ -143,11 +143,14 @@ Public Class NR500010
             objRepTra.SetParameterValue("@TitMes", cmbMeses.Text.Trim)
 
 
-            Dim visorReporte = New CR_VISOR
+            Using visorReporte As New CR_VISOR
 
-            visorReporte.ReporteLogon(objRepTra)
-            visorReporte.crvVisor.ReportSource = objRepTra
-            visorReporte.ShowDialog()
+                visorReporte.ReporteLogon(objRepTra)
+                visorReporte.crvVisor.ReportSource = objRepTra
+                visorReporte.ShowDialog()
+            End Using
+            objRepTra.Close()
+            objRepTra.Dispose()
 
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click_1  : " + ex.Message)
@@ -230,19 +233,19 @@ Public Class NR500010
         If cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
@@ -402,24 +405,24 @@ Public Class NR500010
 
         CheckListItems_(chkAgrupado)
 
-        btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+        btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
 
         If cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
