@@ -116,6 +116,9 @@ Public Class NR600010
             oForma.ReporteLogon(report)
             oForma.crvVisor.ReportSource = report
             oForma.ShowDialog()
+            oForma.Dispose()
+            report.Close()
+            report.Dispose()
         Catch ex As Exception
             ' The message is prefixed with the handler name.
             MessageBox.Show("btnAceptar_Click_1  : " & ex.Message)
@@ -181,19 +184,19 @@ Public Class NR600010
             ' General disable the list, because PreparaFiltro does not read it for those.
             Call infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             Call CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             Call infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             Call CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             Call infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             Call CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
@@ -349,7 +352,7 @@ Public Class NR600010
         Call selecdeselec(chkAgrupado, btnSeleccion4, 1)
         Call CheckListItems_(chkAgrupado)
 
-        btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+        btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
 
 
         ' On a company change cmbAgrupar is already at index 0, so its SelectedIndexChanged does
@@ -358,19 +361,19 @@ Public Class NR600010
         If cmbAgrupar.Text = "Departamento" Then
             Call infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             Call CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             Call infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             Call CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             Call infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             Call CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
