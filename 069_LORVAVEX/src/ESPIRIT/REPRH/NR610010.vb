@@ -56,6 +56,11 @@ Public Class NR610010 : Inherits System.Windows.Forms.Form
             Cursor.Current = Cursors.Default
             Me.btnAceptar.Enabled = True
             Me.btnCancelar.Enabled = True
+            If mVISOR IsNot Nothing Then mVISOR.Dispose()
+            If mREPORTE IsNot Nothing Then
+                mREPORTE.Close()
+                mREPORTE.Dispose()
+            End If
         End Try
     End Sub
 
