@@ -219,8 +219,8 @@ Public Class NR710010
                     dwt("clave_trabajador") = dw(1)
                     dwt("ausentismo") = dw(2)
                     ' The target column is DateTime, so a cell that cannot convert throws here.
-                    ' The error is shown by the catch, and rows copied before it stay in the
-                    ' table.
+                    ' The error is shown by the catch, and rows copied before it are removed
+                    ' from the table.
                     dwt("fecha") = dw(3)
 
                     dt.Rows.Add(dwt)
@@ -252,8 +252,10 @@ Public Class NR710010
 
 
         Catch ex As Exception
-            ' On failure the grid is not rebound, but the import button was already enabled by the
-            ' file check.
+            ' On failure the grid is not rebound, the partly filled table is emptied and the import
+            ' button is disabled.
+            dt.Clear()
+            btnexportar.Enabled = False
             MessageBox.Show("Cargar_RegistroAusentismos: " & ex.Message)
         End Try
     End Sub
@@ -274,7 +276,7 @@ Public Class NR710010
             For Each dwCab In dt.Rows
 
                 With objCatalogo
-                    If chkOmiteEmpresa.Checked Then
+                    If Not dt.Columns.Contains("clave_empresa") Then
                         ' Without a company the key is sent empty, and Omite_Empresa carries "SI"
                         ' so the catalogue can tell the two modes apart.
                         .CveEmpresa = ""
@@ -286,7 +288,7 @@ Public Class NR710010
                     .CveAusentismo = dwCab("ausentismo")
                     .fecha_inicio = dwCab("fecha")
                     .Operacion = "C"
-                    .Omite_Empresa = IIf(chkOmiteEmpresa.Checked, "SI", "NO")
+                    .Omite_Empresa = IIf(dt.Columns.Contains("clave_empresa"), "NO", "SI")
                     .ImportaRegistroAusentismos()
 
                 End With
