@@ -126,26 +126,29 @@ Public Class NR800010
             btnCancelar.Enabled = False
             Cursor.Current = Cursors.WaitCursor
 
-            Dim oNomina = New LORVAVEX.NR800010_R
-            ' Passes the display text, not the index. The report receives the item names exactly
-            ' as written in cmbAgrupar.
-            oNomina.SetParameterValue("@CampoAgrupacion", cmbAgrupar.Text.Trim)
-            oNomina.SetParameterValue("@fecha_inicial", dtpInicio.Value)
-            oNomina.SetParameterValue("@fecha_final", dtpFinal.Value)
-            oNomina.SetParameterValue("@estado", CadenaActivo.Trim)
-            oNomina.SetParameterValue("@CVEEMPRESA", FiltroEmpresa.Trim)
-            oNomina.SetParameterValue("@CVESUCURSALES", CadenaSucursal.Trim)
-            oNomina.SetParameterValue("@TIPONOMINA", CadenaTipoNomina.Trim)
-            oNomina.SetParameterValue("@TIPOFACTORES", CadenaTipoTrabajador.Trim)
-            oNomina.SetParameterValue("@AGRUPAR", CadenaAgrupado.Trim)
-            ' Passes the index: 0 is "En Proporcion" and 1 is "Años Cumplidos". Reordering the
-            ' items changes what the report computes.
-            oNomina.SetParameterValue("@DETERMINAR", cmbDeterminar.SelectedIndex)
+            Using oNomina = New LORVAVEX.NR800010_R
+                ' Passes the display text, not the index. The report receives the item names exactly
+                ' as written in cmbAgrupar.
+                oNomina.SetParameterValue("@CampoAgrupacion", cmbAgrupar.Text.Trim)
+                oNomina.SetParameterValue("@fecha_inicial", dtpInicio.Value)
+                oNomina.SetParameterValue("@fecha_final", dtpFinal.Value)
+                oNomina.SetParameterValue("@estado", CadenaActivo.Trim)
+                oNomina.SetParameterValue("@CVEEMPRESA", FiltroEmpresa.Trim)
+                oNomina.SetParameterValue("@CVESUCURSALES", CadenaSucursal.Trim)
+                oNomina.SetParameterValue("@TIPONOMINA", CadenaTipoNomina.Trim)
+                oNomina.SetParameterValue("@TIPOFACTORES", CadenaTipoTrabajador.Trim)
+                oNomina.SetParameterValue("@AGRUPAR", CadenaAgrupado.Trim)
+                ' Passes the index: 0 is "En Proporcion" and 1 is "Años Cumplidos". Reordering the
+                ' items changes what the report computes.
+                oNomina.SetParameterValue("@DETERMINAR", cmbDeterminar.SelectedIndex)
 
-            Dim ofrmVisor = New CR_VISOR
-            ofrmVisor.ReporteLogon(oNomina)
-            ofrmVisor.crvVisor.ReportSource = oNomina
-            ofrmVisor.ShowDialog()
+                Using ofrmVisor = New CR_VISOR
+                    ofrmVisor.ReporteLogon(oNomina)
+                    ofrmVisor.crvVisor.ReportSource = oNomina
+                    ofrmVisor.ShowDialog()
+                End Using
+                oNomina.Close()
+            End Using
 
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click : " & ex.Message)
@@ -183,17 +186,17 @@ Public Class NR800010
         If cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True : btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True : btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True : btnSeleccion4.Enabled = True
 
         Else
@@ -364,24 +367,24 @@ Public Class NR800010
         selecdeselec(chkTipoTrabajador, btnSeleccion3, 1)
         selecdeselec(chkAgrupado, btnSeleccion4, 1)
         CheckListItems_(chkAgrupado)
-        btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+        btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
 
         ' Same rebinding as cmbAgrupar_SelectedIndexChanged. This keeps the group list matching
         ' the new company's catalogs.
         If cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True : btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True : btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True : btnSeleccion4.Enabled = True
 
         Else
