@@ -134,6 +134,9 @@ Public Class NR8I0011
             frm.crvVisor.ReportSource = rpt
 
             frm.ShowDialog()
+            frm.Dispose()
+            rpt.Close()
+            rpt.Dispose()
 
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click : " & ex.Message)
@@ -205,21 +208,21 @@ Public Class NR8I0011
         If Me.cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(Me.chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             Me.chkAgrupado.Enabled = True
             Me.btnSeleccion4.Enabled = True
 
         ElseIf Me.cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(Me.chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             Me.chkAgrupado.Enabled = True
             Me.btnSeleccion4.Enabled = True
 
         ElseIf Me.cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(Me.chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             Me.chkAgrupado.Enabled = True
             Me.btnSeleccion4.Enabled = True
         Else
@@ -382,24 +385,24 @@ Public Class NR8I0011
 
         'PONER POR DEFAULT AGRUPADO POR DEPTARTAMENTO
         CheckListItems_(chkAgrupado)
-        btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+        btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
 
         If Me.cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(Me.chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             Me.chkAgrupado.Enabled = True
             Me.btnSeleccion4.Enabled = True
         ElseIf Me.cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(Me.chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             Me.chkAgrupado.Enabled = True
             Me.btnSeleccion4.Enabled = True
         ElseIf Me.cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(Me.chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             Me.chkAgrupado.Enabled = True
             Me.btnSeleccion4.Enabled = True
         Else
