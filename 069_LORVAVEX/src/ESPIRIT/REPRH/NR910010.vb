@@ -67,6 +67,13 @@ Public Class NR910010
 
         Finally
             Cursor.Current = Cursors.Default 'cursor en su estado natural
+            If visor IsNot Nothing Then
+                visor.Dispose()
+            End If
+            If Reporte IsNot Nothing Then
+                Reporte.Close()
+                Reporte.Dispose()
+            End If
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
         End Try
