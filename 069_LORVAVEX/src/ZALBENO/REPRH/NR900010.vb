@@ -100,6 +100,8 @@ Public Class NR900010
                     .DataSource = dtSUCURSALES
                     .DisplayMember = "nombre_sucursal"
                     .ValueMember = "CLAVE_SUCURSAL"
+                    .Enabled = True
+                    btnNuevo.Enabled = True
                     .SelectedIndex = 0
                     CveSucursal = cmbSucursales.SelectedValue
                     FiltraCostosHotel()
@@ -107,6 +109,7 @@ Public Class NR900010
             Else
                 dgDatos.DataSource = Nothing
                 cmbSucursales.Enabled = False
+                btnNuevo.Enabled = False
                 btnEditar.Enabled = False
                 btnBorrar.Enabled = False
                 btnExcel.Enabled = False
@@ -351,29 +354,28 @@ Public Class NR900010
                 lstrQuery = "delete from dbCOSTEOHOTEL " & _
                             "where (clave_empresa = @clave_empresa) and (clave_sucursal = @clave_sucursal) " & _
                             "and (clave = @clave)"
-                Dim cnCatalogo As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
-                cnCatalogo.Open()
-                ' Crear instancia de un command
-                Dim cmdCatalogo As New SqlClient.SqlCommand
-                cmdCatalogo.Connection = cnCatalogo
-                ' Value is in seconds: up to 3 minutes before the delete times out.
-                cmdCatalogo.CommandTimeout = 180
-                cmdCatalogo.CommandType = CommandType.Text
-                cmdCatalogo.CommandText = lstrQuery
-                cmdCatalogo.Parameters.AddWithValue("@clave_empresa", CveEmpresa.Trim)
-                cmdCatalogo.Parameters.AddWithValue("@clave_sucursal", CveSucursal.Trim)
-                cmdCatalogo.Parameters.AddWithValue("@clave", CveCosto.Trim)
+                Using cnCatalogo As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
+                    cnCatalogo.Open()
+                    ' Crear instancia de un command
+                    Using cmdCatalogo As New SqlClient.SqlCommand
+                        cmdCatalogo.Connection = cnCatalogo
+                        ' Value is in seconds: up to 3 minutes before the delete times out.
+                        cmdCatalogo.CommandTimeout = 180
+                        cmdCatalogo.CommandType = CommandType.Text
+                        cmdCatalogo.CommandText = lstrQuery
+                        cmdCatalogo.Parameters.AddWithValue("@clave_empresa", CveEmpresa.Trim)
+                        cmdCatalogo.Parameters.AddWithValue("@clave_sucursal", CveSucursal.Trim)
+                        cmdCatalogo.Parameters.AddWithValue("@clave", CveCosto.Trim)
 
-                ' Crear instancia de un DataAdapter
-                Dim daCatalogo As New SqlClient.SqlDataAdapter(cmdCatalogo)
-                ' Fill runs the DELETE statement itself. It returns no result set, so dtsBorrar
-                ' stays empty, and the rows are removed by executing the command.
-                daCatalogo.Fill(dtsBorrar)
-                cnCatalogo.Close()
-                cmdCatalogo.Dispose()
-                dtsBorrar.Dispose()
-                daCatalogo.Dispose()
-                cnCatalogo.Dispose()
+                        ' Crear instancia de un DataAdapter
+                        Using daCatalogo As New SqlClient.SqlDataAdapter(cmdCatalogo)
+                            ' Fill runs the DELETE statement itself. It returns no result set, so dtsBorrar
+                            ' stays empty, and the rows are removed by executing the command.
+                            daCatalogo.Fill(dtsBorrar)
+                            dtsBorrar.Dispose()
+                        End Using
+                    End Using
+                End Using
                 TomaCatalogo()
             Catch ex As Exception
                 MessageBox.Show("btnBorrar_Click  : " & ex.Message)
