@@ -18,8 +18,8 @@ Public Class NR9F0010
     End Sub
 
     Private Sub btnAceptar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
-        Dim oReporte As CrystalDecisions.CrystalReports.Engine.ReportDocument
-        Dim VisorCR As CR_VISOR
+        Dim oReporte As CrystalDecisions.CrystalReports.Engine.ReportDocument = Nothing
+        Dim VisorCR As CR_VISOR = Nothing
 
         Dim strParEmpresa As String
 
@@ -75,6 +75,11 @@ Public Class NR9F0010
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click :" & ex.Message)
         Finally
+            If Not VisorCR Is Nothing Then VisorCR.Dispose()
+            If Not oReporte Is Nothing Then
+                oReporte.Close()
+                oReporte.Dispose()
+            End If
             Cursor.Current = Cursors.Default
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
