@@ -28,6 +28,7 @@ Partial Public Class NR9I0010
 
                 Dim mrptVigentesSinFechNacimientoE As New NR9I0010_R
                 Dim cr As New CR_VISOR
+                Try
 
                 cr.ReporteLogon(mrptVigentesSinFechNacimientoE)
                 mrptVigentesSinFechNacimientoE.RecordSelectionFormula = Me.mPREFILTRO.Filtro
@@ -48,6 +49,11 @@ Partial Public Class NR9I0010
                 mrptVigentesSinFechNacimientoE.SetParameterValue("@fecha_i", dtpFecha.Value)
                 cr.crvVisor.ReportSource = mrptVigentesSinFechNacimientoE
                 cr.ShowDialog()
+                Finally
+                    cr.Dispose()
+                    mrptVigentesSinFechNacimientoE.Close()
+                    mrptVigentesSinFechNacimientoE.Dispose()
+                End Try
             End If
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click : " & ex.Message)
