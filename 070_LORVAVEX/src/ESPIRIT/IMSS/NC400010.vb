@@ -85,6 +85,7 @@ Public Class NC400010
             ' with "A1". A key typed as "A*1" becomes LIKE 'A[*]1*', matching a literal asterisk.
             lsC = "CLAVE_TRABAJADOR LIKE '" & lsValor & "*'"
         End If
+        If dtKARDEX Is Nothing Then Exit Sub
         dtKARDEX.DefaultView.RowFilter = lsC
         lnCount = dtKARDEX.DefaultView.Count
         ' The first match is selected only when the filter leaves at least one row.
