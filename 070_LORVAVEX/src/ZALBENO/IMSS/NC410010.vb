@@ -137,6 +137,12 @@ Public Class NC410010
             ' dates. Bimester 1 selects index 5 (NOV. - DIC.); any other selects index m_bimestre
             ' - 1, so a May start selects index 2.
             cmbBimestre.SelectedIndex = IIf(m_bimestre = 1, 5, (m_bimestre - 1))
+            ' NOV. - DIC. selected from bimester 1 belongs to the previous year.
+            If m_bimestre = 1 Then
+                dtpFechaInicio.Value = dtpFechaInicio.Value.AddYears(-1)
+                dtpFechaFinal.Value = dtpFechaFinal.Value.AddYears(-1)
+                dtpAplicacion.Value = dtpAplicacion.Value.AddYears(-1)
+            End If
         Else
             ' With no current period, the first bimester is selected. The index starts at -1, so
             ' this still raises the change event.
