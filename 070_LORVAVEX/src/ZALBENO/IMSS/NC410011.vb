@@ -72,7 +72,6 @@ Public Class NC410011
                         lAplica = "SI"
                     End If
                 End If
-                lAplica = "SI"
 
                 Dim l_Bajas As String = If(rbSi.Checked, "SI", "NO")
                 ' The same absence list feeds two fragments: every key except "I" for absences,
