@@ -167,11 +167,12 @@ Public Class NC440020
         Else
             ' Prefix match on the key. Quotes are doubled so a key containing ' still forms a
             ' valid filter, e.g. "AB" gives CLAVE_TRABAJADOR LIKE 'AB*'.
-            sFilter = "CLAVE_TRABAJADOR LIKE '" + txtClave.Text.Replace("'", "''") + "*'"
+            sFilter = "CLAVE_TRABAJADOR LIKE '" + EscapaLike_(txtClave.Text) + "*'"
         End If
 
-        ' dtVARIABILIDAD must already be loaded. This runs on every keystroke and also when the
-        ' lookup sets the text.
+        ' Nothing is filtered while dtVARIABILIDAD is not loaded. This runs on every keystroke and
+        ' also when the lookup sets the text.
+        If dtVARIABILIDAD Is Nothing Then Exit Sub
         dtVARIABILIDAD.DefaultView.RowFilter = sFilter
         Dim nFound As Integer = dtVARIABILIDAD.DefaultView.Count
         If nFound > 0 Then
@@ -182,6 +183,19 @@ Public Class NC440020
         End If
 
     End Sub
+    Private Function EscapaLike_(ByVal s As String) As String
+        Dim sb As New System.Text.StringBuilder
+        For Each ch As Char In s
+            If ch = "*"c Or ch = "%"c Or ch = "["c Or ch = "]"c Then
+                sb.Append("[").Append(ch).Append("]")
+            ElseIf ch = "'"c Then
+                sb.Append("''")
+            Else
+                sb.Append(ch)
+            End If
+        Next
+        Return sb.ToString()
+    End Function
     Private Sub btnCancelar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancelar.Click
         ' Esc also ends here, because the form's CancelButton is this button.
         Me.Dispose(True)
@@ -437,6 +451,7 @@ Public Class NC440020
         ' arrays.
         Dim sEncabezado(99) As String
         Dim sColumnas(99) As String
+        Dim culturaOriginal As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
         Try
             ' DataSource is only Nothing when loading failed. An empty table still exports the
             ' header row.
@@ -462,8 +477,7 @@ Public Class NC440020
             'Crea el libro y una hoja de excel
             excel = CreateObject("Excel.Application")
             ' Switches the whole UI thread to en-US before driving Excel through late-bound COM.
-            ' Nothing here switches it back, so number and date formatting in this form and later
-            ' screens use en-US from the first export on.
+            ' The Finally block restores the previous culture once the export ends.
             System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("en-US")
 
             With excel
@@ -507,6 +521,7 @@ Public Class NC440020
         Catch ex As Exception
             MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
         Finally
+            System.Threading.Thread.CurrentThread.CurrentCulture = culturaOriginal
             If Not excel Is Nothing Then
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(excel)
             End If
