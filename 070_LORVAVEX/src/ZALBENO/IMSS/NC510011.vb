@@ -81,6 +81,9 @@ Public Class NC510011
 
     Private Sub NC510011_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
+        ' Afectar stays disabled until the calculation and its validation finish without errors.
+        btnAfectar.Enabled = False
+
         ' Shows and paints the form before the threads start, so the progress panel is visible
         ' while the calculation runs.
         Me.Show()
@@ -168,9 +171,7 @@ Public Class NC510011
         Do
 
             A = 1
-            ProgresoSuperior = proBar.Value + A
-            If ProgresoSuperior > proBar.Maximum Then ProgresoSuperior = proBar.Maximum - 30
-            proBar.Value = ProgresoSuperior
+            Me.Invoke(New System.Windows.Forms.MethodInvoker(AddressOf AvanzaProgreso))
 
             Application.DoEvents()
             System.Threading.Thread.Sleep(1000)
@@ -218,36 +219,62 @@ Public Class NC510011
             ' The progress thread is stopped before the bar is filled. Otherwise its loop could
             ' set the value back to 90 after it reaches Maximum.
             trdProgress.Abort()
-            proBar.Value = proBar.Maximum
+            Me.Invoke(New System.Windows.Forms.MethodInvoker(AddressOf LlenaBarra))
             Application.DoEvents()
 
             ' Leaves the full bar on screen briefly before the panel is hidden.
             System.Threading.Thread.Sleep(300)
             ' The panel sits in front of the grid in z-order, so sending it to the back reveals
             ' the calculated rows.
-            pnlTimer.SendToBack()
+            Me.Invoke(New System.Windows.Forms.MethodInvoker(AddressOf OcultaPanel))
 
             dtERROR = mIMSS.ValidaErroresIncrementos
 
-            ' A missing or empty validation table leaves Afectar enabled. Only a positive ERROR
-            ' value in the first row disables it and shows the error label.
+            ' A missing or empty validation table enables Afectar. Only a positive ERROR
+            ' value in the first row keeps it disabled and shows the error label.
             If dtERROR IsNot Nothing AndAlso dtERROR.Rows.Count > 0 Then
 
                 errores = CInt(dtERROR.Rows(0).Item("ERROR"))
 
-                If errores > 0 Then
-
-                    Label1.Visible = True
-                    btnAfectar.Enabled = False
-
-                End If
-
             End If
 
+            If errores > 0 Then
+                Me.Invoke(New System.Windows.Forms.MethodInvoker(AddressOf MuestraErrores))
+            Else
+                Me.Invoke(New System.Windows.Forms.MethodInvoker(AddressOf HabilitaAfectar))
+            End If
+
+        Catch ex As System.Threading.ThreadAbortException
+            ' Closing the form ends the calculation; nothing to report.
         Catch ex As Exception
+            trdProgress.Abort()
+            Me.BeginInvoke(New System.Windows.Forms.MethodInvoker(AddressOf OcultaPanel))
             MessageBox.Show("CalculaAumentos : " & ex.Message)
         End Try
 
+    End Sub
+
+    Private Sub AvanzaProgreso()
+        Dim ProgresoSuperior As Integer = proBar.Value + 1
+        If ProgresoSuperior > proBar.Maximum Then ProgresoSuperior = proBar.Maximum - 30
+        proBar.Value = ProgresoSuperior
+    End Sub
+
+    Private Sub LlenaBarra()
+        proBar.Value = proBar.Maximum
+    End Sub
+
+    Private Sub OcultaPanel()
+        pnlTimer.SendToBack()
+    End Sub
+
+    Private Sub MuestraErrores()
+        Label1.Visible = True
+        btnAfectar.Enabled = False
+    End Sub
+
+    Private Sub HabilitaAfectar()
+        btnAfectar.Enabled = True
     End Sub
 
     Public Sub DataBindToDataGrid()
