@@ -29,6 +29,8 @@ Public Class NC540010
 
     Dim CallDataBindToDataGrid As New System.Windows.Forms.MethodInvoker(AddressOf DataBindToDataGrid)
 
+    Private Delegate Sub SetProgressDelegate(ByVal valor As Integer)
+
     ''' <summary>
     ''' Set this before the form is shown. Load starts the calculation with it, and a later change
     ''' does not recalculate.
@@ -169,10 +171,14 @@ Public Class NC540010
                 newValue = proBar.Maximum - 30
             End If
 
-            proBar.Value = newValue
+            Me.BeginInvoke(New SetProgressDelegate(AddressOf SetProgressValue), newValue)
             Application.DoEvents()
             Threading.Thread.Sleep(1000)
         End While
+    End Sub
+
+    Private Sub SetProgressValue(ByVal valor As Integer)
+        proBar.Value = valor
     End Sub
 
     Private Sub TimerProgragessFake(ByVal State As Object)
@@ -202,11 +208,14 @@ Public Class NC540010
             ' The progress loop never ends by itself. Stopping it here lets the bar be set to full
             ' before the panel is hidden behind the grid.
             trdProgress.Abort()
-            proBar.Value = proBar.Maximum
+            Me.BeginInvoke(New SetProgressDelegate(AddressOf SetProgressValue), proBar.Maximum)
             Application.DoEvents()
             Threading.Thread.Sleep(300)
-            pnlTimer.SendToBack()
+            Me.BeginInvoke(New System.Windows.Forms.MethodInvoker(AddressOf pnlTimer.SendToBack))
+        Catch ex As System.Threading.ThreadAbortException
         Catch ex As Exception
+            trdProgress.Abort()
+            Me.BeginInvoke(New System.Windows.Forms.MethodInvoker(AddressOf pnlTimer.SendToBack))
             MessageBox.Show("CalculoTrabajadoresAcreditados : " & ex.Message)
         End Try
     End Sub
