@@ -110,7 +110,6 @@ Public Class NC550010
                 _descripcion &= ", Dia Calculo : " & dtpFecDia.Value.ToShortDateString
                 _descripcion &= ", Fecha Aplica : " & dtpAplicacion.Value.ToShortDateString
                 CreaBitacora()
-                btnCalculo.Enabled = True
             End If
         Catch ex As Exception
             MessageBox.Show("btnCalculo_Click : " & ex.Message)
@@ -120,6 +119,7 @@ Public Class NC550010
             If VF IsNot Nothing Then
                 VF.Dispose()
             End If
+            btnCalculo.Enabled = True
         End Try
     End Sub
 
