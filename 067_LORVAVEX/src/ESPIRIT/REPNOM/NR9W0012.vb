@@ -606,11 +606,11 @@ Public Class NR9W0012
         Catch ex As Exception
             MessageBox.Show("GetAcumuladosXMesBimAnio : " & ex.Message)
         Finally
-            cn.Close()
-            cm.Dispose()
+            If cn IsNot Nothing Then cn.Close()
+            If cm IsNot Nothing Then cm.Dispose()
             dt.Dispose()
-            da.Dispose()
-            cn.Dispose()
+            If da IsNot Nothing Then da.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
 
         End Try
 
@@ -685,7 +685,7 @@ Public Class NR9W0012
                 cn.Dispose()
             Catch ex As Exception
                 cn.Close()
-                cmd.Dispose()
+                If cmd IsNot Nothing Then cmd.Dispose()
                 cn.Dispose()
                 MessageBox.Show("No existe calculo del periodo: " & nper.Trim)
                 Return False
@@ -754,14 +754,14 @@ Public Class NR9W0012
     End Sub
 
     ''' <summary>
-    ''' GetPeriodosByTipoNomina must return at least one row. Setting SelectedIndex to 0 throws on
-    ''' an empty list, and otherwise fires ValidaCalculo.
+    ''' Setting SelectedIndex to 0 throws on an empty list, so it is set only when
+    ''' GetPeriodosByTipoNomina returns a row. Setting it fires ValidaCalculo.
     ''' </summary>
     Private Sub FiltraPeriodos()
         dtPERIODOS = CLS_PERIODO.GetPeriodosByTipoNomina(Me.cmbNomina.SelectedValue)
         Me.cmbPeriodos.DataSource = dtPERIODOS
         Me.cmbPeriodos.DisplayMember = "CLAVE_PERIODO"
-        Me.cmbPeriodos.SelectedIndex = 0
+        If dtPERIODOS IsNot Nothing AndAlso dtPERIODOS.Rows.Count > 0 Then Me.cmbPeriodos.SelectedIndex = 0
     End Sub
 
     Private Sub ValidaCalculo()
