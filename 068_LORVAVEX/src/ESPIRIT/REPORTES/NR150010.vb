@@ -78,7 +78,7 @@ Public Class NR150010
                     End If
                 End If
                 ' An empty result clears the grid and keeps export disabled.
-                If dtACUMULADOS.Rows.Count > 0 Then
+                If dtACUMULADOS IsNot Nothing AndAlso dtACUMULADOS.Rows.Count > 0 Then
                     dgDatos.DataSource = dtACUMULADOS
                     btnExportar.Enabled = True
                     dgDatos.Select(0)
