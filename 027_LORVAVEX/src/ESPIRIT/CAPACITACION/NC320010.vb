@@ -248,7 +248,7 @@ Public Class NC320010
             ' start selected.
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
 
@@ -256,21 +256,21 @@ Public Class NC320010
 
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
 
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Registro Patronal" Then
 
             infoLstconceptos(chkAgrupado, dtRegPatronal, "descripcion_registro", "registro_patronal")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
 
@@ -435,15 +435,15 @@ Public Class NC320010
             selecdeselec(Me.chkAgrupado, Me.btnSeleccion4, 1)
 
             CheckListItems_(chkAgrupado)
-            ' This leaves the button label starting with "S". The next click then checks all items
-            ' again rather than clearing them.
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            ' Every item is checked, so the button label starts with "Des" and the next click
+            ' clears them.
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
 
             If cmbAgrupar.Text = "Departamento" Then
 
                 infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
                 CheckListItems_(chkAgrupado)
-                btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+                btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
                 chkAgrupado.Enabled = True
                 btnSeleccion4.Enabled = True
 
@@ -451,14 +451,14 @@ Public Class NC320010
 
                 infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
                 CheckListItems_(chkAgrupado)
-                btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+                btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
                 chkAgrupado.Enabled = True
                 btnSeleccion4.Enabled = True
             ElseIf cmbAgrupar.Text = "Puesto" Then
 
                 infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
                 CheckListItems_(chkAgrupado)
-                btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+                btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
                 chkAgrupado.Enabled = True
                 btnSeleccion4.Enabled = True
 
@@ -466,7 +466,7 @@ Public Class NC320010
 
                 infoLstconceptos(chkAgrupado, dtRegPatronal, "descripcion_registro", "registro_patronal")
                 CheckListItems_(chkAgrupado)
-                btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+                btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
                 chkAgrupado.Enabled = True
                 btnSeleccion4.Enabled = True
             Else

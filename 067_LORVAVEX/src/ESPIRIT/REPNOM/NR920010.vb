@@ -213,7 +213,7 @@ Public Class NR920010
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(Me.chkAgrupado)
 
-            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("Des", "S")
+            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("S", "Des")
             Me.chkAgrupado.Enabled = True
             Me.btnSeleccion4.Enabled = True
 
@@ -221,7 +221,7 @@ Public Class NR920010
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(Me.chkAgrupado)
 
-            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("Des", "S")
+            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("S", "Des")
             Me.chkAgrupado.Enabled = True
             Me.btnSeleccion4.Enabled = True
 
@@ -229,7 +229,7 @@ Public Class NR920010
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(Me.chkAgrupado)
 
-            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("Des", "S")
+            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("S", "Des")
             Me.chkAgrupado.Enabled = True
             Me.btnSeleccion4.Enabled = True
 
@@ -425,7 +425,7 @@ Public Class NR920010
         selecdeselec(chkTipoTrabajador, btnSeleccion3, 1)
         selecdeselec(chkAgrupado, btnSeleccion4, 1)
         CheckListItems_(Me.chkAgrupado)
-        Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("Des", "S")
+        Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("S", "Des")
 
         ' SelectedIndexChanged does not fire when the index was already 0, so the grouping list is
         ' rebound here for the new company.
@@ -433,7 +433,7 @@ Public Class NR920010
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(Me.chkAgrupado)
 
-            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("Des", "S")
+            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("S", "Des")
             Me.chkAgrupado.Enabled = True
             Me.btnSeleccion4.Enabled = True
 
@@ -441,7 +441,7 @@ Public Class NR920010
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(Me.chkAgrupado)
 
-            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("Des", "S")
+            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("S", "Des")
             Me.chkAgrupado.Enabled = True
             Me.btnSeleccion4.Enabled = True
 
@@ -449,7 +449,7 @@ Public Class NR920010
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(Me.chkAgrupado)
 
-            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("Des", "S")
+            Me.btnSeleccion4.Text = Me.btnSeleccion4.Text.Replace("S", "Des")
             Me.chkAgrupado.Enabled = True
             Me.btnSeleccion4.Enabled = True
 

@@ -267,19 +267,19 @@ Public Class NR980010
         If cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
@@ -616,25 +616,25 @@ Public Class NR980010
         Call selecdeselec(chkAgrupado, btnSeleccion4, 1)
 
         CheckListItems_(chkAgrupado)
-        btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+        btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
 
         ' en la posicion actual
         If cmbAgrupar.Text = "Departamento" Then
             infoLstconceptos(chkAgrupado, dtDEPARTAMENTOS, "clave_nombre", "CLAVE_DEPTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Centro Costo" Then
             infoLstconceptos(chkAgrupado, dtCENTROCOSTO, "txt1", "cve1")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         ElseIf cmbAgrupar.Text = "Puesto" Then
             infoLstconceptos(chkAgrupado, dtPUESTO, "clave_nombre", "CLAVE_PUESTO")
             CheckListItems_(chkAgrupado)
-            btnSeleccion4.Text = btnSeleccion4.Text.Replace("Des", "S")
+            btnSeleccion4.Text = btnSeleccion4.Text.Replace("S", "Des")
             chkAgrupado.Enabled = True
             btnSeleccion4.Enabled = True
         Else
