@@ -121,11 +121,13 @@ Public Class NC550011
         If txtClave.Text.Trim = "" Then
             sFil = ""
         Else
-            ' Quotes in the key are doubled so the RowFilter expression stays valid. The trailing
-            ' * makes it a prefix match, so "A1" becomes CLAVE_TRABAJADOR LIKE 'A1*'. An empty box
-            ' clears the filter and shows every row.
-            sFil = "CLAVE_TRABAJADOR LIKE '" + txtClave.Text.Replace("'", "''") + "*'"
+            ' Quotes in the key are doubled and * % [ ] are wrapped in [] so the RowFilter
+            ' expression stays valid. The trailing * makes it a prefix match, so "A1" becomes
+            ' CLAVE_TRABAJADOR LIKE 'A1*'. An empty box clears the filter and shows every row.
+            sFil = "CLAVE_TRABAJADOR LIKE '" + EscapaLike_(txtClave.Text) + "*'"
         End If
+        ' Nothing is filtered while dtSUELDOS is not loaded.
+        If dtSUELDOS Is Nothing Then Exit Sub
         dtSUELDOS.DefaultView.RowFilter = sFil
 
         Dim n As Integer = dtSUELDOS.DefaultView.Count
@@ -134,6 +136,20 @@ Public Class NC550011
         Else
         End If
     End Sub
+
+    Private Function EscapaLike_(ByVal s As String) As String
+        Dim sb As New System.Text.StringBuilder
+        For Each ch As Char In s
+            If ch = "*"c Or ch = "%"c Or ch = "["c Or ch = "]"c Then
+                sb.Append("[").Append(ch).Append("]")
+            ElseIf ch = "'"c Then
+                sb.Append("''")
+            Else
+                sb.Append(ch)
+            End If
+        Next
+        Return sb.ToString()
+    End Function
 
     Private Sub btnCancelar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancelar.Click
         ' btnCancelar is also the form's CancelButton, so Esc closes the form through this

@@ -203,11 +203,14 @@ Public Class NC420010
             filtro = ""
         Else
             ' Prefix match on the key. Single quotes are doubled so the text stays inside the
-            ' DataView string literal. Typing A12 gives CLAVE_TRABAJADOR LIKE 'A12*'.
-            filtro = "CLAVE_TRABAJADOR LIKE '" & txtClave.Text.Replace("'", "''") & "*'"
+            ' DataView string literal, and * % [ ] are wrapped in [] so they match literally.
+            ' Typing A12 gives CLAVE_TRABAJADOR LIKE 'A12*'.
+            filtro = "CLAVE_TRABAJADOR LIKE '" & EscapaLike_(txtClave.Text) & "*'"
         End If
 
-        ' Needs dtVARIABILIDAD, which FiltraMovimientos creates on load.
+        ' Nothing is filtered while dtVARIABILIDAD, which FiltraMovimientos creates on load, is
+        ' not loaded.
+        If dtVARIABILIDAD Is Nothing Then Exit Sub
         dtVARIABILIDAD.DefaultView.RowFilter = filtro
         contador = dtVARIABILIDAD.DefaultView.Count
         If contador > 0 Then
@@ -217,6 +220,20 @@ Public Class NC420010
         End If
 
     End Sub
+
+    Private Function EscapaLike_(ByVal s As String) As String
+        Dim sb As New System.Text.StringBuilder
+        For Each ch As Char In s
+            If ch = "*"c Or ch = "%"c Or ch = "["c Or ch = "]"c Then
+                sb.Append("[").Append(ch).Append("]")
+            ElseIf ch = "'"c Then
+                sb.Append("''")
+            Else
+                sb.Append(ch)
+            End If
+        Next
+        Return sb.ToString()
+    End Function
 
     Private Sub btnCancelar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancelar.Click
         ' btnCancelar is also the form's CancelButton, so Esc reaches this handler too.
