@@ -111,9 +111,9 @@ Public Class NR150010
                     End If
 
                 End If
-                ' If the query fails the function returns Nothing, and reading Rows throws into
-                ' the Catch below.
-                If dtACUMULADOS.Rows.Count > 0 Then
+                ' If the query fails the function returns Nothing, and the grid is cleared as for
+                ' an empty result.
+                If dtACUMULADOS IsNot Nothing AndAlso dtACUMULADOS.Rows.Count > 0 Then
 
                     dgDatos.DataSource = dtACUMULADOS
                     btnExportar.Enabled = True

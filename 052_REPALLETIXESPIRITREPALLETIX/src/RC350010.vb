@@ -89,8 +89,6 @@ Public Class RC350010
                 '//*****Valida que se haya seleccionado por lo menos un ausentismo****\\
                 If ValidaAusentismos_() = True Then
 
-                    Dim oCRV As CR_VISOR
-
                     Dim crReportPath As String = Application.StartupPath & "\reportes\"
 
                     Cursor.Current = Cursors.WaitCursor
@@ -120,7 +118,7 @@ Public Class RC350010
                     rptReporteAsist.SetParameterValue("@fecha_f", dtpFechaFinal.Value)
                     rptReporteAsist.SetParameterValue("@CLAVE_JEFE", "")
 
-                    oCRV = New CR_VISOR
+                    Using oCRV As New CR_VISOR
 
                     oCRV.ReporteLogon(rptReporteAsist)
 
@@ -129,7 +127,8 @@ Public Class RC350010
                     ' This blocks until the viewer closes, so Finally re-enables the form only
                     ' afterwards.
                     oCRV.ShowDialog()
-                    oCRV.Dispose()
+
+                    End Using
 
                     End Using
 

@@ -110,6 +110,8 @@ Public Class NR8D0011
 
     Private Sub btnAceptar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
         Dim cFiltro As String = ""
+        Dim rptReporte As NR8D0011_R = Nothing
+        Dim f As CR_VISOR = Nothing
         Try
             If mPREFILTRO.validaListas Then
                 If validaEmpleado() Then
@@ -118,8 +120,8 @@ Public Class NR8D0011
                     btnAceptar.Enabled = False
                     btnCancelar.Enabled = False
                     Cursor.Current = Cursors.WaitCursor
-                    Dim rptReporte As New NR8D0011_R
-                    Dim f As New CR_VISOR
+                    rptReporte = New NR8D0011_R
+                    f = New CR_VISOR
                     f.ReporteLogon(rptReporte)
                     cFiltro = mPREFILTRO.Filtro
                     ' Single quotes are doubled so a code cannot end the quoted literal early in
@@ -148,6 +150,8 @@ Public Class NR8D0011
         Catch ex As Exception
             MessageBox.Show("btnAceptar_Click : " & ex.Message)
         Finally
+            If Not f Is Nothing Then f.Dispose()
+            If Not rptReporte Is Nothing Then rptReporte.Dispose()
             btnAceptar.Enabled = True
             btnCancelar.Enabled = True
             Cursor.Current = Cursors.Default
@@ -204,15 +208,15 @@ Public Class NR8D0011
     End Sub
 
     Public Function validaEmpleado() As Boolean
-        If txtDel.Text = String.Empty Then
+        If txtDel.Text.Trim = String.Empty Then
             MessageBox.Show("Debe capturar el campo Del Trabajador", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             txtDel.Focus()
             Return False
-        ElseIf txtAl.Text = String.Empty Then
+        ElseIf txtAl.Text.Trim = String.Empty Then
             MessageBox.Show("Debe capturar el campo Al Trabajador", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             txtAl.Focus()
             Return False
-        ElseIf txtDel.Text > txtAl.Text Then
+        ElseIf txtDel.Text.Trim > txtAl.Text.Trim Then
             MessageBox.Show("El campo Del trabajador no puede ser mayor que Al Trabajador", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             txtAl.Text = ""
             txtAl.Focus()
