@@ -111,7 +111,8 @@ Public Class REPNOM_Resto_Tests
     End Sub
 
     ''' <summary>Proyección (922): los elegidos con el aumento de 6 % de los parámetros de 2027 y el año de 365 días; el
-    ''' resumen general pone el sueldo acumulado de 2026 contra el proyectado.</summary>
+    ''' resumen general pone el sueldo acumulado de 2026 contra el proyectado. Agrupados en "General", la lista trae a
+    ''' todos los trabajadores.</summary>
     <Fact>
     Public Sub Proyeccion_AumentoDeParametrosYResumen()
         ' El aumento del renglón de 089 (otras pruebas guardan parámetros de proyección de la 001).
@@ -124,10 +125,12 @@ Public Class REPNOM_Resto_Tests
             Avisos(Sub()
                        forma.Show()
                        Application.DoEvents()
+                       Control(Of ComboBox)(forma, "cmbAgrupar").SelectedIndex = 3
                        Control(Of Button)(forma, "btnCargaTodos").PerformClick()
                        Control(Of ComboBox)(forma, "cmbEjercicioProyecta").SelectedValue = 2027
                        Control(Of ComboBox)(forma, "cmbAcumulado").SelectedIndex = 18
                    End Sub)
+            Assert.Equal("Empleados: 2", Control(Of Label)(forma, "Label11").Text)
             Corre(Of Global.LORVAVEX.ZALBENO.REPNOM.NR920013)(forma, Function(r) True,
                 Sub(r)
                     detalle = Campo(Of DataTable)(r, "dtProyeccionDET")

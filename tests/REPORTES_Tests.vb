@@ -139,7 +139,8 @@ Public Class REPORTES_Tests
     End Sub
 
     ''' <summary>REPORTES 04 (068 NR740010): el prefiltro con tipo de nómina marca la primera empresa al abrir; sin periodo
-    ''' elegido el reporte va a la vista histórica con el periodo vacío.</summary>
+    ''' elegido el reporte va a la vista histórica con el periodo vacío. Elegido el tipo de nómina 4, su periodo más reciente
+    ''' (la clave, no el texto del renglón) y el tipo llegan a la fórmula.</summary>
     <Fact>
     Public Sub REPORTES_NetosAPagar_MarcaLaPrimeraEmpresa()
         Dim forma As New Global.LORVAVEX.ZALBENO.REPORTES.NR740010
@@ -147,6 +148,15 @@ Public Class REPORTES_Tests
         Assert.True(r.Avisos.Count = 0, String.Join(" | ", r.Avisos))
         Assert.Contains("Reporte: NR740010_R.rpt", r.Reporte)
         Assert.Contains("{NVNETOS_A_PAGAR.CLAVE_COMPANIA} in ['001'] And {NVNETOS_A_PAGAR.CLAVE_SUCURSAL} in ['MTY']", r.Reporte)
+
+        forma = New Global.LORVAVEX.ZALBENO.REPORTES.NR740010
+        r = Corre(forma, Sub()
+                             Control(Of ComboBox)(forma, "cmbTipoNomina").SelectedValue = "4"
+                             Oprime(forma, "btnAceptar")
+                         End Sub)
+        Assert.True(r.Avisos.Count = 0, String.Join(" | ", r.Avisos))
+        Assert.Contains("{NVNETOS_A_PAGAR.CLAVE_PERIODO} = '202647'", r.Reporte)
+        Assert.Contains("{NVNETOS_A_PAGAR.TipoNomina} = '4'", r.Reporte)
     End Sub
 
     ''' <summary>GARRINO 9T (033 NR9T0010): productivos por puesto usan el reporte NR9T0011_R y su fórmula pasa a

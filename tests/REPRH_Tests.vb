@@ -181,10 +181,12 @@ Public Class REPRH_Tests
                      Renglones("SELECT SECUENCIA, CLAVE_TRABAJADOR, MOVIMIENTO FROM dbRPT_MOVIMIENTOS ORDER BY 1"))
     End Sub
 
-    ' Clave 25: tablero por departamento de la 002 (sep-dic 2026) en la rejilla y exportado a Excel.
+    ' Clave 25: tablero por departamento de la 002 (sep-dic 2026) en la rejilla y exportado a Excel; la exportación deja la
+    ' cultura es-MX con que arrancó el programa.
     <Fact>
     Public Sub Clave25_Tablero_PorDepartamentoYSuExcel()
         Dim datos As DataTable = Nothing
+        Dim cultura As String = ""
         Corre(Sub()
                   Using frm As New NR250010
                       frm.Show()
@@ -194,9 +196,11 @@ Public Class REPRH_Tests
                       Ctl(Of Button)(frm, "btnConsulta").PerformClick()
                       datos = CType(Ctl(Of DataGrid)(frm, "dgDatos").DataSource, DataTable)
                       Ctl(Of Button)(frm, "btnExportaExcel").PerformClick()
+                      cultura = Thread.CurrentThread.CurrentCulture.Name
                       frm.Close()
                   End Using
               End Sub)
+        Assert.Equal("es-MX", cultura)
         Assert.Equal({"VTA", "TOTAL"}, datos.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("CLAVE_AGRUPADO"))))
         Dim vta As DataRow = datos.Rows(0)
         Assert.Equal({3, 1, 1, 2, 1, 2, 1}, {"UNI_EMP", "ALTAS", "BAJAS", "EVENTUAL", "PLANTA", "MUJERES", "HOMBRES"}.Select(Function(c) CInt(vta(c))))
