@@ -221,20 +221,6 @@ Public Class NC420010
 
     End Sub
 
-    Private Function EscapaLike_(ByVal s As String) As String
-        Dim sb As New System.Text.StringBuilder
-        For Each ch As Char In s
-            If ch = "*"c Or ch = "%"c Or ch = "["c Or ch = "]"c Then
-                sb.Append("[").Append(ch).Append("]")
-            ElseIf ch = "'"c Then
-                sb.Append("''")
-            Else
-                sb.Append(ch)
-            End If
-        Next
-        Return sb.ToString()
-    End Function
-
     Private Sub btnCancelar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancelar.Click
         ' btnCancelar is also the form's CancelButton, so Esc reaches this handler too.
         Me.Dispose(True)

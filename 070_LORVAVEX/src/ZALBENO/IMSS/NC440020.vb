@@ -183,19 +183,6 @@ Public Class NC440020
         End If
 
     End Sub
-    Private Function EscapaLike_(ByVal s As String) As String
-        Dim sb As New System.Text.StringBuilder
-        For Each ch As Char In s
-            If ch = "*"c Or ch = "%"c Or ch = "["c Or ch = "]"c Then
-                sb.Append("[").Append(ch).Append("]")
-            ElseIf ch = "'"c Then
-                sb.Append("''")
-            Else
-                sb.Append(ch)
-            End If
-        Next
-        Return sb.ToString()
-    End Function
     Private Sub btnCancelar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancelar.Click
         ' Esc also ends here, because the form's CancelButton is this button.
         Me.Dispose(True)
