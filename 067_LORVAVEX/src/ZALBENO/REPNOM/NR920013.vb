@@ -1619,7 +1619,7 @@ Public Class NR920013
         ' Setting RowFilter on DefaultView changes what the bound grid shows without removing rows
         ' from the table.
         dtProyeccionDET.DefaultView.RowFilter = lFiltro
-        Label4.Text = "Trabajadores: " & IIf(txtClaveDet.Text.Trim = "", CStr(dtProyeccionDET.DefaultView.Count), CStr(dtProyeccionDET.DefaultView.Count))
+        Label4.Text = "Trabajadores: " & CStr(dtProyeccionDET.DefaultView.Count)
         ' The export button follows the filtered view. A filter that matches no codes disables it.
         btnExportar1.Enabled = IIf(dtProyeccionDET.DefaultView.Count > 0, True, False)
 
@@ -1636,7 +1636,7 @@ Public Class NR920013
     Private Sub txtClaveRes_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtClaveRes.TextChanged
         Dim lFiltro As String = IIf(txtClaveRes.Text.Trim = "", "", "CLAVE_TRABAJADOR LIKE '" & txtClaveRes.Text.Replace("'", "''") & "*'")
         dtProyeccionRES.DefaultView.RowFilter = lFiltro
-        Label5.Text = "Trabajadores: " & IIf(txtClaveRes.Text.Trim = "", CStr(dtProyeccionRES.DefaultView.Count), CStr(dtProyeccionRES.DefaultView.Count))
+        Label5.Text = "Trabajadores: " & CStr(dtProyeccionRES.DefaultView.Count)
         btnExportar2.Enabled = IIf(dtProyeccionRES.DefaultView.Count > 0, True, False)
 
         If Not dtProyeccionRES Is Nothing AndAlso dtProyeccionRES.DefaultView.Count > 0 Then
