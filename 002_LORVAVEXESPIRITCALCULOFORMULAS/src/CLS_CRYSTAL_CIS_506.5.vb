@@ -390,9 +390,10 @@ Partial Public Class CLS_CRYSTAL_CIS_506
                         .Item("PSGR").Total += (.Item("42").Total - .Item("EX42").Total)
 
                         ' Payroll type 6 clears the concept after PSGR has already received
-                        ' its taxable part; this reset does not take that amount back out of
+                        ' its taxable part; this reset takes that amount back out of
                         ' PSGR.
                         If mPERIODO.TipoNomina = 6 Then
+                            .Item("PSGR").Total -= (.Item("42").Total - .Item("EX42").Total)
                             .Item("42").Total = 0
                             .Item("EX42").Total = 0
                             .Item("42").Exento = 0
