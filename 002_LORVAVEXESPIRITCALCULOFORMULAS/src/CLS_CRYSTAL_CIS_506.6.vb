@@ -454,8 +454,8 @@ Partial Public Class CLS_CRYSTAL_CIS_506
             MANUALES = mANUALES
             DiasProyectar = gPARAMS02.DiasProyecta
 
-            ' Days of this period: DVIG, SEPD, DPEND, DVAC and DIASC less DAUS. This is the
-            ' divisor of the projection below.
+            ' Days of this period: DVIG, SEPD, DPEND, DVAC and DIASC less DAUS. Added to the
+            ' accumulated days, it is the divisor of the projection below.
             Meses2_Total = CONCEPTOS("DVIG").Total + CONCEPTOS("SEPD").Total + CONCEPTOS("DPEND").Total + CONCEPTOS("DVAC").Total + CONCEPTOS("DIASC").Total
             Meses2_Total = Meses2_Total - CONCEPTOS("DAUS").Total
             Meses2_Acu = MANUALES("DVIG").AcumuladoMensual + MANUALES("SEPD").AcumuladoMensual + MANUALES("DPEND").AcumuladoMensual + MANUALES("DVAC").AcumuladoMensual + MANUALES("DIASC").AcumuladoMensual
@@ -474,7 +474,7 @@ Partial Public Class CLS_CRYSTAL_CIS_506
                     ' Before month end the month's income so far is projected to DiasProyectar
                     ' days, e.g. 6,000 over 15 days with DiasProyectar 30.4 gives 12,160. When
                     ' the period has no days the base is 0.
-                    PERCEPCIONES_ = IIf(Meses2_Total > 0, (MANUALES("PGR1").AcumuladoMensual + CONCEPTOS("PGR1").Total + MANUALES("PSGR").AcumuladoMensual + CONCEPTOS("PSGR").Total) / Meses2_Total * DiasProyectar, 0)
+                    PERCEPCIONES_ = IIf(Meses2_Total > 0, (MANUALES("PGR1").AcumuladoMensual + CONCEPTOS("PGR1").Total + MANUALES("PSGR").AcumuladoMensual + CONCEPTOS("PSGR").Total) / Meses2 * DiasProyectar, 0)
                 End If
 
                 'Si Tiene Capturado ISR con Capturado
