@@ -26,7 +26,7 @@ Partial Public Class CLS_CRYSTAL_CIS_506
             Dim TotalDepotismo As Double = Concepto("DNOM").Total + Concepto("DPEND").Total
             ' The period income is projected to a month: taxable income over the paid days (DNOM
             ' plus DPEND) times 30.4166. Example: 3000 over 15 days gives 6083.32. With zero days
-            ' the Double division yields Infinity or NaN rather than an exception.
+            ' the base is taken as zero, so the period amounts come out as zero.
             Dim BaseGravable As Double = (Concepto("PGR1").Total) / TotalDepotismo * DiasPeriodos
             ' A hand-entered taxable amount replaces the computed one, trying Cap1, Cap2 and Cap3
             ' in that order, with the first non-zero one used. Total is overwritten too, so later
@@ -41,6 +41,7 @@ Partial Public Class CLS_CRYSTAL_CIS_506
                 Concepto("PGR1").Total = Concepto("PGR1").Cap3
                 BaseGravable = (Concepto("PGR1").Total) / TotalDepotismo * DiasPeriodos
             End If
+            If TotalDepotismo = 0 Then BaseGravable = 0
 
             ' All three tables are looked up with the same monthly base.
             Dim TablaImpuestos As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(BaseGravable)
