@@ -47,7 +47,7 @@ Partial Public Class CLS_CRYSTAL_CIS_506
                                 ' branch other than 005). The second group needs neither the S
                                 ' category nor a nonzero CuotaSindicalMonto. And does not
                                 ' short-circuit, so every Trim here runs on every call.
-                                If (mTRABAJADOR.CategoriaFactor.Trim = "S") And gPARAMS02.CuotaSindicalMonto <> 0 And mTRABAJADOR.ClaveCompania.Trim <> "001" And mTRABAJADOR.ClaveCompania.Trim <> "002" And mTRABAJADOR.ClaveCompania.Trim <> "003" And mTRABAJADOR.ClaveCompania.Trim <> "004" And mTRABAJADOR.ClaveCompania.Trim <> "006" And mTRABAJADOR.ClaveCompania.Trim <> "012" Or (mTRABAJADOR.ClaveCompania.Trim = "005" And mTRABAJADOR.ClaveSucursal.Trim <> "005") Then
+                                If (mTRABAJADOR.CategoriaFactor.Trim = "S") And gPARAMS02.CuotaSindicalMonto <> 0 And mTRABAJADOR.ClaveCompania.Trim <> "001" And mTRABAJADOR.ClaveCompania.Trim <> "002" And mTRABAJADOR.ClaveCompania.Trim <> "003" And mTRABAJADOR.ClaveCompania.Trim <> "004" And mTRABAJADOR.ClaveCompania.Trim <> "005" And mTRABAJADOR.ClaveCompania.Trim <> "006" And mTRABAJADOR.ClaveCompania.Trim <> "012" Or (mTRABAJADOR.ClaveCompania.Trim = "005" And mTRABAJADOR.ClaveSucursal.Trim <> "005") Then
                                     mCONCEPTOS.Item("58").Total = gPARAMS02.CuotaSindicalMonto
                                     ' Leaving here skips all the per-company rules below. This is
                                     ' how company 005 outside branch 005 gets the flat amount on
