@@ -489,9 +489,10 @@ Partial Public Class CLS_CRYSTAL_CIS_506
                 If .Capturado Then
                     ''CANTIDAD NORMAL''
                     If .Cap1 <> 0 Then
-                        ' The captured days are stored in DIASC and become a negative amount.
+                        ' The captured days are stored in DIASC and paid at the daily wage, as
+                        ' in the automatic case.
                         mCONCEPTOS("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2
                     ElseIf .Cap3 <> 0 Then
