@@ -68,8 +68,8 @@ Partial Public Class CLS_CRYSTAL_COL
                             ' At month end this tops up to 69 for the month. If 34.5 was already
                             ' taken it charges 34.5, and if nothing was taken it charges all 69.
                             ' Any other period takes half, 34.5.
-                            If mPERIODO_.IsMesFin And mANUALES_.Item("58A").AcumuladoMensual < 69 Then
-                                .Item("58A").Total = 69 - mANUALES_.Item("58A").AcumuladoMensual
+                            If mPERIODO_.IsMesFin Then
+                                .Item("58A").Total = Max(0.0, 69 - mANUALES_.Item("58A").AcumuladoMensual)
                             Else
                                 .Item("58A").Total = 69 / 2
                             End If
@@ -96,8 +96,8 @@ Partial Public Class CLS_CRYSTAL_COL
                             ' Same top-up rule as 58A with a monthly amount of 5. Other periods
                             ' take 2.5, and the month-end period charges 5 minus what was already
                             ' taken.
-                            If mPERIODO_.IsMesFin And mANUALES_.Item("58B").AcumuladoMensual < 5 Then
-                                .Item("58B").Total = 5 - mANUALES_.Item("58B").AcumuladoMensual
+                            If mPERIODO_.IsMesFin Then
+                                .Item("58B").Total = Max(0.0, 5 - mANUALES_.Item("58B").AcumuladoMensual)
                             Else
                                 .Item("58B").Total = 5 / 2
                             End If
