@@ -448,13 +448,13 @@ Partial Public Class CLS_CRYSTAL_COL : Implements I_FORMULARIO
 				' key is searched with a trailing comma, so ConceptosPrevisionSocial must put a
 				' comma after every key, including the last. Only perception concepts (type "P")
 				' are added.
-				If InStr(gPARAMS02.ConceptosPrevisionSocial, MyString) And cncPevision.TipoConcepto.Trim = "P" Then
+				If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", ""), "," & MyString) And cncPevision.TipoConcepto.Trim = "P" Then
 					' Adds onto whatever 49 already holds; the total is not reset here.
 					oConceptos("49").Total += cncPevision.Total
 				End If
 			Next
-			' EX49 receives the full 49 total.
-			oConceptos("EX49").Total = oConceptos("49").Total
+			' EX49 receives the 49 total, limited to the maximum computed above.
+			oConceptos("EX49").Total = Math.Min(oConceptos("49").Total, mTopeMaximoPrevision)
 		Catch ex As Exception
 			MessageBox.Show("c_49_PREVISION_SOCIAL_ : " & ex.Message)
 		End Try
