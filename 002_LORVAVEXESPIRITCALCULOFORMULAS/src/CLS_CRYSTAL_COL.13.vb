@@ -290,10 +290,9 @@ Partial Public Class CLS_CRYSTAL_COL
             Dim dias_aguinaldo As Integer
             Dim antiguedad As Integer
             Dim valor_aguinaldo As Double
-            ' DateDiff by year counts calendar-year boundaries crossed, not full
-            ' anniversaries. Someone hired in December whose period ends the next January gets
-            ' 1 + 1 = 2.
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years of service plus one. Someone hired in December whose period ends
+            ' the next January gets 0 + 1 = 1.
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' The lookup matches the worker type and that seniority exactly. With no matching
             ' row, the total is 0.
             rows = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
@@ -339,7 +338,7 @@ Partial Public Class CLS_CRYSTAL_COL
                 afectaFinMes = 1
             End If
 
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             rows = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
             If rows.Length > 0 Then
                 dias_aguinaldo = rows(0).Item("dias_aguinaldo")
@@ -384,7 +383,7 @@ Partial Public Class CLS_CRYSTAL_COL
                 afectaFinMes = 1
             End If
 
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             rows = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
             If rows.Length > 0 Then
                 ' In this method, dias_aguinaldo holds the vacation days (dias_vacaciones),
@@ -413,7 +412,7 @@ Partial Public Class CLS_CRYSTAL_COL
             Dim antiguedad As Integer
             Dim porcentaje_prima As Double
             Dim valor_aguinaldo As Double
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             rows = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
             If rows.Length > 0 Then
                 dias_aguinaldo = rows(0).Item("dias_vacaciones")
