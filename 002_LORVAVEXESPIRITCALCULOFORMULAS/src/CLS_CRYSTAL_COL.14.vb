@@ -124,18 +124,18 @@ Partial Public Class CLS_CRYSTAL_COL
                 .Item("BIETU").Total = 0
 
                 For Each Concepto In mCONCEPTOS
-                    ' The trailing comma means each key in Conceptos2pSn must be followed by a
-                    ' comma for it to match.
+                    ' The list is wrapped in commas and searched for ",key,", so only a whole
+                    ' entry of Conceptos2pSn matches, the last one included.
                     ConceptoEncontrado = Concepto.Clave.Trim & ","
 
                     ' 2% de percepciones gravadas
-                    If InStr(gPARAMS02.Conceptos2pSn, ConceptoEncontrado) And (Concepto.TipoConcepto.Trim = "P") And (Concepto.Total <> 0) And Concepto.Totaliza Then
+                    If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & ConceptoEncontrado) And (Concepto.TipoConcepto.Trim = "P") And (Concepto.Total <> 0) And Concepto.Totaliza Then
                         .Item("2%SN").Total += Concepto.Total * gPARAMS02._2PorcientoSobreNomina
                         .Item("B2%N").Total += Concepto.Total
                     End If
 
-                    ' Here the key is searched without a trailing comma.
-                    If InStr(gPARAMS02.ConceptosIETU, Concepto.Clave.Trim) Then
+                    ' Here the key must match a whole comma-separated entry of ConceptosIETU.
+                    If InStr("," & gPARAMS02.ConceptosIETU.Replace(" ", "") & ",", "," & Concepto.Clave.Trim & ",") Then
                         .Item("BIETU").Total += Concepto.Total
                     End If
                 Next
@@ -193,11 +193,12 @@ Partial Public Class CLS_CRYSTAL_COL
             If (Conceptos("01A").Cap1 <> 0 Or Conceptos("01A").Cap2 <> 0 Or Conceptos("01A").Cap3 <> 0) Then
                 'Dolares a Pesos
                 If (Conceptos("01A").Cap1 <> 0) Then
-                    ' Cap1 is multiplied by TipoCambio while Cap3 is taken as is. For example,
-                    ' Cap1 100 and TipoCambio 20 give 01A 2000 and mPercepcion 1000. When only
-                    ' Cap2 is set, neither branch runs, so 01A keeps its total and mPercepcion
-                    ' stays 0.
+                    ' Cap1 is multiplied by TipoCambio while Cap2 or Cap3 is taken as is. For
+                    ' example, Cap1 100 and TipoCambio 20 give 01A 2000 and mPercepcion 1000.
                     Conceptos("01A").Total = Conceptos("01A").Cap1 * gPARAMS02.TipoCambio
+                    mPercepcion = Conceptos("01A").Total / 2
+                ElseIf (Conceptos("01A").Cap2 <> 0) Then
+                    Conceptos("01A").Total = Conceptos("01A").Cap2
                     mPercepcion = Conceptos("01A").Total / 2
                 ElseIf (Conceptos("01A").Cap3 <> 0) Then
                     Conceptos("01A").Total = Conceptos("01A").Cap3
@@ -223,8 +224,7 @@ Partial Public Class CLS_CRYSTAL_COL
 
                 'Subsidio al Empleo
                 If (Conceptos("50").Cap1 <> 0) Then
-                    Conceptos("50").Cap1 = Conceptos("50").Cap1 - Conceptos("CHEQ").Total
-                    Conceptos("50").Total = Conceptos("50").Cap1
+                    Conceptos("50").Total = Conceptos("50").Cap1 - Conceptos("CHEQ").Total
 
                     Conceptos("50").Capturado = True
                     Conceptos("50").InsertIncidencia(mTRABAJADOR.Clave)
@@ -234,8 +234,8 @@ Partial Public Class CLS_CRYSTAL_COL
                     Conceptos("50").Total = Conceptos("50").Cap3
                 Else
                     ' Reads CHEQ, so net pay by cheque must already be computed when this runs.
-                    Conceptos("50").Cap1 = Conceptos("61").Total - Conceptos("CHEQ").Total
-                    Conceptos("50").Total = Conceptos("50").Cap1
+                    Conceptos("50").Cap1 = Conceptos("61").Total
+                    Conceptos("50").Total = Conceptos("50").Cap1 - Conceptos("CHEQ").Total
 
                     Conceptos("50").Capturado = True
                     Conceptos("50").InsertIncidencia(mTRABAJADOR.Clave)
