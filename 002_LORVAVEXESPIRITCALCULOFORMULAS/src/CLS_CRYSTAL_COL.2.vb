@@ -165,9 +165,10 @@ Partial Public Class CLS_CRYSTAL_COL
                     MontoUMA = IIf(.Item("08A").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                     Monto16UMA = MontoUMA * 16
                     ' Item 31 must already be computed. While it is 0 the compensation stays
-                    ' 0, and if it exceeds the 16-unit amount the result is negative.
+                    ' 0, and if it exceeds the 16-unit amount the result is floored at 0.
                     If .Item("31").Total <> 0 Then
                         .Item("08A").Total = Monto16UMA - .Item("31").Total
+                        If .Item("08A").Total < 0 Then .Item("08A").Total = 0
                     End If
                 End If
                 ' This goes to PGR2, not PGR1, and is fully taxable.
@@ -332,10 +333,11 @@ Partial Public Class CLS_CRYSTAL_COL
                                 'FH
                                 If (dpsemanasY >= AcumEX) Or (AcumEX > 0 And .Item("17").Total <> 0 And Hextrapp.FestivoActual > 0) Then
                                     If AcumEX > 0 Then
-                                        .Item("EX17").Total += fes(1)
-                                        .Item("17").Exento += fes(1)
+                                        ExentonuevoF = Math.Min(fes(1), AcumEX)
+                                        .Item("EX17").Total += ExentonuevoF
+                                        .Item("17").Exento += ExentonuevoF
                                         .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
-                                        AcumEX = 0
+                                        AcumEX = AcumEX - ExentonuevoF
                                     Else
                                         If .Item("17").Total <> 0 And dpsemanasY > 0 Then
                                             .Item("EX17").Total += 0
