@@ -197,7 +197,8 @@ Partial Public Class CLS_CRYSTAL_COL : Implements I_FORMULARIO
                             ' check to see them.
                             Dim Extras As Double = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento 'Extras Dobles, Festivo y Descanso
                             If Extras > PLDE Then
-                                .Item("10C").Exento = PLDE - Extras
+                                .Item("10C").Exento = Max(0.0, PLDE - Extras)
+                                .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
                             End If
 
                         End If
@@ -307,10 +308,10 @@ Partial Public Class CLS_CRYSTAL_COL : Implements I_FORMULARIO
                         If DrDatos_Extras = True Then
                             '-NO se pagara  en, lyd, comision, transporte, compligra, dia extra, uniforme, pasan&g, premio de prod, conf, desp, viaticos, de tenerlos
 
-                            If InStr(gPARAMS02.NoPagaFondoDepto, mTRABAJADOR.ClaveDepartamento.Trim) Then Exit Function
+                            If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") > 0 Then Exit Function
                             ' Leaving here, or at the department check just above, keeps the zero
                             ' Total set earlier and skips the Exento and Gravado assignments.
-                            If InStr(gPARAMS02.NoPagaFondoPuesto, mTRABAJADOR.ClavePuesto.Trim) Then Exit Function
+                            If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") > 0 Then Exit Function
 
                             DiasVigentes = .Item("DVIG").Total + .Item("DVAC").Total + .Item("SEPD").Total
                             With mCONCEPTOS
