@@ -52,9 +52,9 @@ Partial Public Class CLS_CRYSTAL_COL
                 cAgre = 1
             End If
             Dim mAntiguedad As Integer
-            ' DateDiff by year counts calendar-year boundaries, not full years of service. A
-            ' December hire reaches 1 + 1 = 2 in the next January's period.
-            mAntiguedad = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            ' Completed years of service plus one. A December hire gets 0 + 1 = 1 in the next
+            ' January's period.
+            mAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             'Procesamos datos Vacaciones
             Dim rCOLUMNAS() As DataRow
             ' Single quotes are doubled so the type key cannot break the DataTable.Select
@@ -259,7 +259,7 @@ Partial Public Class CLS_CRYSTAL_COL
             Dim mCALCULO As Boolean = False
 
             ' Company "003" with category "S" goes through the proportional formula instead.
-            If vTRABAJADOR.ClaveCompania.Trim = "003" And vTRABAJADOR.CategoriaFactor = "S" Then
+            If vTRABAJADOR.ClaveCompania.Trim = "003" And vTRABAJADOR.CategoriaFactor.Trim = "S" Then
                 p_21_PRIMA_VACACIONAL_PROPORCIONAL_(vTRABAJADOR, vPERIODO, vCONCEPTOS, mCONCEPTOS_ANUALES)
             Else
                 mEXENTO = IIf(vCONCEPTOS.item("21").Exento_UMA = True, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
@@ -357,7 +357,7 @@ Partial Public Class CLS_CRYSTAL_COL
                             vCONCEPTOS.item("21").Gravado = vCONCEPTOS.item("21").Total - vCONCEPTOS.item("21").Exento
                         End If
                     Else
-                        If mEXENTO > vCONCEPTOS.item("21").Total And vCONCEPTOS.item("21").Total > 0 Then
+                        If vCONCEPTOS.item("21").Total >= mEXENTO Then
                             vCONCEPTOS.item("EX21").Total = mEXENTO
                             vCONCEPTOS.item("PGR1").Total += vCONCEPTOS.item("21").Total - mEXENTO
                             vCONCEPTOS.item("21").Exento = mEXENTO
