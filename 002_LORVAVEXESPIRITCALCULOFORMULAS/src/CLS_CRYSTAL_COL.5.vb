@@ -233,10 +233,9 @@ Partial Public Class CLS_CRYSTAL_COL
                         mBonoQuiciena = 1
                     End If
 
-                    ' DateDiff by year counts calendar-year boundaries crossed, not full
-                    ' anniversaries. A hire in December with a period ending the next January
-                    ' gives 1, and the +1 makes that year 2. A first-year worker gets 1.
-                    mYear = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    ' Completed years of service plus one. A hire in December with a period
+                    ' ending the next January gives 0 + 1 = 1. A first-year worker gets 1.
+                    mYear = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                     ' The lookup matches the trimmed worker type and the year count as text.
                     ' When no row matches, mFacAgui stays 0, so Total becomes 0 and all of it
                     ' is exempt.
