@@ -169,7 +169,7 @@ Partial Public Class CLS_CRYSTAL_COL
                         .Item("40B").Exento = 0
                         .Item("40B").Gravado = .Item("40B").Total - .Item("40B").Exento
                     Else
-                        If mTRABAJADOR.ClaveCompania.Trim = "002" And mTRABAJADOR.CategoriaFactor = "S" And (mTRABAJADOR.TipoTrabajador.Trim = "SNA" Or mTRABAJADOR.TipoTrabajador.Trim = "SPA") And (mTRABAJADOR.ClaveDepartamento.Trim = "304" Or mTRABAJADOR.ClaveDepartamento.Trim = "1022") Then
+                        If mTRABAJADOR.ClaveCompania.Trim = "002" And mTRABAJADOR.CategoriaFactor.Trim = "S" And (mTRABAJADOR.TipoTrabajador.Trim = "SNA" Or mTRABAJADOR.TipoTrabajador.Trim = "SPA") And (mTRABAJADOR.ClaveDepartamento.Trim = "304" Or mTRABAJADOR.ClaveDepartamento.Trim = "1022") Then
                             .Item("41C").Total = mTRABAJADOR.SueldoDiario
                             ' The one-day bonus is paid only when absences net of DIASO are zero
                             ' and DIASR is zero.
@@ -384,8 +384,9 @@ Es_Capturado:
                         .Item("PSGR").Total += (.Item("42").Total - .Item("EX42").Total)
 
                         ' This runs after PSGR has been increased, so in an extraordinary payroll
-                        ' only concepts 42 and EX42 are cleared.
+                        ' the taxable part is taken back out of PSGR before 42 and EX42 are cleared.
                         If mPERIODO.TipoNomina = TIPO_NOMINA.EXTRAORDINARIA Then
+                            .Item("PSGR").Total -= (.Item("42").Total - .Item("EX42").Total)
                             .Item("42").Total = 0
                             .Item("EX42").Total = 0
                             .Item("42").Exento = 0
