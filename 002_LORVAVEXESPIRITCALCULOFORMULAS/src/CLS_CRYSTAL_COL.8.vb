@@ -48,7 +48,7 @@ Partial Public Class CLS_CRYSTAL_COL
             Dim dJapi As Double
             ' Projects the period's taxable pay to a month. For example, 3,000 over 15 days is
             ' 200 a day, times 30.4166 gives 6,083.32. Double division does not throw, so zero
-            ' days gives Infinity or NaN here rather than reaching the Catch.
+            ' days gives Infinity or NaN here, and the projection is set to zero below.
             dJapi = mCONCEPTOS2.Item("PGR1").Total / dTotalDias * dDiasPeriodo
 
             ' A keyed-in amount replaces PGR1.Total in the shared collection, not only for
@@ -65,6 +65,8 @@ Partial Public Class CLS_CRYSTAL_COL
                 dJapi = mCONCEPTOS2.Item("PGR1").Total / dTotalDias * dDiasPeriodo
 
             End If
+
+            If dTotalDias = 0 Then dJapi = 0
 
             Dim objImpuesto113 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(dJapi)
 
