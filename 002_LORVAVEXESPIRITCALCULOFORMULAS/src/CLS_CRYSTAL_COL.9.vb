@@ -58,6 +58,7 @@ Partial Public Class CLS_CRYSTAL_COL
             dias1Actual1 = dias1Actual1 - (mANU("DINCAP").AcumuladoMensual + mANU("DIASM").AcumuladoMensual + mANU("DIAST").AcumuladoMensual)
 
             Dim diaTRABajoActual1 As Integer
+            diaTRABajoActual1 = dias1Actual1
             If diaTRABajoActual1 >= 7 Then
                 dias1Actual1 = dias1Actual1 - 7
             Else
@@ -81,7 +82,7 @@ Partial Public Class CLS_CRYSTAL_COL
             ' One extra day is added only in a 31-day month, for a Q or M period category, on the
             ' month-end period, for category factor C, with PagoConfianza on, and for operation
             ' "N". For example, 15 valid days become 16.
-            If diasmesCat = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And mTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza And operacion = "N" Then
+            If diasmesCat = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And mTRABAJADOR.CategoriaFactor.Trim = "C" And gPARAMS02.PagoConfianza And operacion = "N" Then
                 Cat7 = 1
             End If
 
@@ -457,7 +458,7 @@ Partial Public Class CLS_CRYSTAL_COL
             Dim actualMAS1 As Integer
             actualMAS1 = 0
             ' This is the same extra-day rule as in d_52_Imss, but without the operation check.
-            If DiasNominaMes = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And mTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
+            If DateTime.DaysInMonth(mPER.FechaInicial.Year, mPER.FechaInicial.Month) = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And mTRABAJADOR.CategoriaFactor.Trim = "C" And gPARAMS02.PagoConfianza Then
                 actualMAS1 = 1
             End If
 
