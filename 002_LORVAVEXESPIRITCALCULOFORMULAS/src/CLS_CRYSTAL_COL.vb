@@ -484,8 +484,8 @@ Partial Public Class CLS_CRYSTAL_COL
         End Try
     End Function
     ''' <summary>
-    ''' Paid permission 02I. A captured Cap1 is a day count and is negated. Cap2 and Cap3 keep
-    ''' their entered sign.
+    ''' Paid permission 02I. A captured Cap1 is a day count paid at SueldoDiario. Cap2 and Cap3
+    ''' keep their entered sign.
     ''' </summary>
     Public Function p_02I_PermisoCSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, _
                                   ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
@@ -497,7 +497,7 @@ Partial Public Class CLS_CRYSTAL_COL
                 If .Capturado Then 'Ira el numero de dias capturados en Cap1
                     If .Cap1 <> 0 Then
                         mCONCEPTOS.Item("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2
                     ElseIf .Cap3 <> 0 Then
@@ -508,8 +508,7 @@ Partial Public Class CLS_CRYSTAL_COL
 
                 Else
                     .Cap1 = mCONCEPTOS.Item("DIASC").Total
-                    ' This path does not negate, so days from DIASC produce a positive amount.
-                    ' A captured day count gives a negative one.
+                    ' Days from DIASC are paid as a positive amount, like a captured day count.
                     .Total = mCONCEPTOS.Item("DIASC").Total * mTRABAJADOR.SueldoDiario
                 End If
                 .Exento = 0
