@@ -819,9 +819,9 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                 CODIGO = CONCEPTO.Clave.Trim + ","
                 ' InStr gives the match position, and And with True (-1) keeps that position, so
                 ' the test passes whenever the code is found and the type is "P". Each key is
-                ' searched with a trailing comma, so every entry in ConceptosPrevisionSocial, the
-                ' last one included, must end in a comma.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, CODIGO) And CONCEPTO.TipoConcepto.Trim = "P" Then
+                ' searched between commas, with a comma put before the list, so every entry in
+                ' ConceptosPrevisionSocial, the last one included, must end in a comma.
+                If InStr("," + gPARAMS02.ConceptosPrevisionSocial.Replace(" ", ""), "," + CODIGO) And CONCEPTO.TipoConcepto.Trim = "P" Then
                     ' This adds onto the existing Total rather than replacing it. The starting
                     ' value of "49" must be set before this runs, and running the function twice
                     ' adds the matching concepts twice.
@@ -829,9 +829,12 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                 End If
             Next
 
-            ' EX49 takes the whole accumulated amount, so the exempt part always equals the
-            ' concept.
-            values03("EX49").Total = values03("49").Total
+            ' EX49 takes the accumulated amount up to the limit of base times days.
+            If values03("49").Total > Valor50 Then
+                values03("EX49").Total = Valor50
+            Else
+                values03("EX49").Total = values03("49").Total
+            End If
 
         Catch ex As Exception
             MessageBox.Show("c_49_PREVISION_SOCIAL_ : " + ex.Message)
