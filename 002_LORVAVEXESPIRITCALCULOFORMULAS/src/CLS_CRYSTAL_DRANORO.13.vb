@@ -257,12 +257,12 @@ Partial Public Class CLS_CRYSTAL_DRANORO
 
             For Each mCONCEPTO In mCONCEPTOS
 
-                ' The trailing comma matches the key together with its separator in Conceptos2pSn.
-                ' The IETU check below matches the bare key.
+                ' The commas match the key together with its separators in Conceptos2pSn.
+                ' The IETU check below also matches the key between commas.
                 Dim CLAVE As String = mCONCEPTO.Clave.Trim & ","
 
                 'Genera 2% sobre nomina para IETU
-                If InStr(gPARAMS02.Conceptos2pSn, CLAVE) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0.0# And mCONCEPTO.Totaliza Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", ""), "," & CLAVE) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0.0# And mCONCEPTO.Totaliza Then
                     ' Tax and base accumulate per concept. 5,000 at a rate of 0.02 adds 100 to
                     ' 2%SN and 5,000 to B2%N.
                     mCONCEPTOS("2%SN").Total += mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
@@ -270,7 +270,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                 End If
 
                 'BASE IETU
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim & ",") Then
                     ' BIETU takes any concept whose key occurs in ConceptosIETU, regardless of
                     ' type, Totaliza or a zero total.
                     mCONCEPTOS("BIETU").Total += mCONCEPTO.Total
