@@ -207,8 +207,9 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                     Montobase = UmaMontoDiario * 16
 
                     ' Concept 31 must be computed first: with 31 at 1200 the payment is 400, with
-                    ' 31 above the base it is negative, and with 31 at 0 nothing is paid.
+                    ' 31 above the base it is 0, and with 31 at 0 nothing is paid.
                     If .Item("31").Total <> 0 Then .Item("08A").Total = Montobase - .Item("31").Total
+                    If .Item("08A").Total < 0 Then .Item("08A").Total = 0
                 End If
                 ' Accumulates into PGR2, unlike 07 and 08.
                 .Item("PGR2").Total += .Item("08A").Total
@@ -371,11 +372,11 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                                 lMontoExHrDoblesSuma = ArrayResult(1)
                                 'VALIDAR LOS MONTOS EXENTOS +Sumandolos a la UMA
                                 If ArrayResult(1) >= lHrsdblsuma Or lHrsdblsuma > 0 And .Item("17").Total <> 0 And oHrs.FestivoActual > 0 Then
-                                    ' With cap left, the whole holiday exempt amount is booked,
-                                    ' even above the remaining cap, and the cap is then used up.
+                                    ' With cap left, the holiday exempt amount is booked up to
+                                    ' the remaining cap, and the cap is then used up.
                                     If lHrsdblsuma > 0 Then
-                                        .Item("EX17").Total += ArrayResult(1)
-                                        .Item("17").Exento += ArrayResult(1)
+                                        .Item("EX17").Total += Math.Min(ArrayResult(1), lHrsdblsuma)
+                                        .Item("17").Exento += Math.Min(ArrayResult(1), lHrsdblsuma)
                                         .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
                                         lHrsdblsuma = 0
                                     Else
