@@ -158,7 +158,8 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                         ' function runs.
                         ExentoAcum = C("10").Exento + C("17").Exento + C("18").Exento
                         If ExentoAcum > ExentoSem Then
-                            C("10C").Exento = ExentoSem - ExentoAcum
+                            C("10C").Exento = Math.Max(0, ExentoSem - ExentoAcum)
+                            C("10C").Gravado = C("10C").Total - C("10C").Exento
                         End If
                     End If
                     C("EX10").Total += C("10C").Exento
