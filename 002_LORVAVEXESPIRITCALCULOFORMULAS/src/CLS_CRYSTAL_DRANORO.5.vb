@@ -234,10 +234,9 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                     Dim vACUMULADO1 As Integer
                     Dim dPROPORCIONAL1 As Double
 
-                    ' DateDiff by year counts calendar-year boundaries crossed, not whole
-                    ' years served. A worker hired in December whose period ends the next
-                    ' January gets 1 + 1 = 2, so the lookup uses row antiguedad 2.
-                    llANIO = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    ' Completed years plus one: a worker hired in December whose period ends
+                    ' the next January gets 0 + 1 = 1, so the lookup uses row antiguedad 1.
+                    llANIO = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                     ' Single quotes in the worker type are doubled so the DataTable.Select
                     ' filter stays well-formed. antiguedad is compared as a quoted string.
                     dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim().Replace("'", "''") & _
