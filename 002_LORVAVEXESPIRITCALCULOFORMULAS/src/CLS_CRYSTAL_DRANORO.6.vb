@@ -109,16 +109,15 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                         End If
 
                         If mTRABAJADOR.ClaveCompania.Trim = "012" Then
-                            ' Here the days include DIASO and the divisor is the period
-                            ' length, not the month length.
-                            vales = gPARAMS02.ValesDespensaSc / miPeriodo.Dias * (imss_nomina + mC("DIASO").Total)
+                            ' The divisor is the period length, not the month length.
+                            vales = gPARAMS02.ValesDespensaSc / miPeriodo.Dias * imss_nomina
                         End If
                         '------------------------06  Servicios
                         If mTRABAJADOR.ClaveCompania.Trim = "006" And miPeriodo.IsMesFin = True Then
                             Const VMensual As Double = 250
                             Dim Diferencia As Double
                             Diferencia = VMensual - mCA("45").AcumuladoMensual
-                            vales = Diferencia / DiasMes * imss_total + (mC("DIASO").Total + mCA("DIASO").AcumuladoMensual)
+                            vales = Diferencia / DiasMes * imss_total
                         End If
 
                         ' Fixed amounts apply only at month end: SPA needs at least 21 days,
@@ -144,7 +143,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO
 
                         Dim V_POR_Cada_Dia As Double
                         V_POR_Cada_Dia = gPARAMS02.ValesDespensaCp
-                        vales = mTRABAJADOR.SueldoDiario * (imss_nomina + mC("DIASO").Total) * V_POR_Cada_Dia
+                        vales = mTRABAJADOR.SueldoDiario * imss_nomina * V_POR_Cada_Dia
 
                     Else
 
@@ -208,7 +207,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO
             Dim imss_total_acumulado As Double
             Dim DiasMes As Double = DateTime.DaysInMonth(p.FechaInicial.Year, p.FechaInicial.Month)
 
-            ' Unlike the voucher day count, this one adds DIASO days.
+            ' Like the voucher day count, this one counts DIASO days.
             imss_total = mC("DVIG").Total + mC("DVAC").Total + mC("SEPD").Total + mC("DPEND").Total
             imss_total -= mC("DAUS").Total
             imss_total += mC("DIASO").Total
