@@ -180,7 +180,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                 Dim ImpuestoFinal As Double
 
                 ' This is Double division, so zero days yields Infinity or NaN instead of raising
-                ' an exception.
+                ' an exception; the base is then set to 0 before the table lookup.
                 d__NOM = .Item("DNOM").Total + .Item("DPEND").Total
 
                 PreTotalAplicar = .Item("PGR1").Total / d__NOM * DIASPP
@@ -196,6 +196,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                     .Item("PGR1").Total = .Item("PGR1").Cap3
                     PreTotalAplicar = .Item("PGR1").Total / d__NOM * DIASPP
                 End If
+                If d__NOM = 0 Then PreTotalAplicar = 0
 
                 TI_ISPT13 = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(PreTotalAplicar)
                 TI_ISPT14 = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(PreTotalAplicar)
@@ -535,15 +536,16 @@ SALTO_SIGUIENTEa:
                 Else
                     Dim oSaldo As CLS_SALDOS
                     Dim d As Double
+                    Dim dSaldo As Double = 0
                     If Not mSALDOS Is Nothing Then
                         For Each oSaldo In mSALDOS
                             If oSaldo.ClaveConcepto = "51C" Then
                                 d = oSaldo.Saldo - oSaldo.Descuento
-                                ' Total accumulates onto its existing value, but Saldo is
-                                ' overwritten on each match, so with several 51C balances only the
-                                ' last remainder is kept.
+                                ' Total accumulates onto its existing value, and Saldo takes the
+                                ' sum of the remainders of all 51C balances.
                                 .Item("51C").Total += IIf(d > 0, oSaldo.Descuento, oSaldo.Saldo)
-                                .Item("51C").Saldo = IIf(d > 0, d, 0)
+                                dSaldo += IIf(d > 0, d, 0)
+                                .Item("51C").Saldo = dSaldo
                             End If
                         Next
                     End If
