@@ -87,12 +87,10 @@ Partial Public Class CLS_CRYSTAL_DRANORO
             DiasTotalesMesAusentimosIMSS4 = IIf(DiasTotalesMesAusentimosIMSS4 < 0, 0, DiasTotalesMesAusentimosIMSS4)
             DiasTotalesMesAusentimosIMSSAC = IIf(DiasTotalesMesAusentimosIMSSAC < 0, 0, DiasTotalesMesAusentimosIMSSAC)
 
-            ' A captured value wins, tried in the order Cap1, Cap2, Cap3, otherwise 0. Only a Cap1
-            ' value is also added to the DNOM total.
+            ' A captured value wins, tried in the order Cap1, Cap2, Cap3, otherwise 0.
             If vLocConcepto.Capturado = True Then
                 If vLocConcepto.Cap1 <> 0 Then
                     vLocConcepto.Total = vLocConcepto.Cap1
-                    mCONCEPTOS("DNOM").Total += vLocConcepto.Cap1
                 ElseIf vLocConcepto.Cap2 <> 0 Then
                     vLocConcepto.Total = vLocConcepto.Cap2
                 ElseIf vLocConcepto.Cap3 <> 0 Then
@@ -443,7 +441,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO
             ' containing FechaInicial.
             vDiasPeriodo = CDbl(IIf(vLocTrabajador.CategoriaFactor.Trim() = "C", 30, DateTime.DaysInMonth(vLocPeriodo.FechaInicial.Year, vLocPeriodo.FechaInicial.Month)))
             Dim factor As Integer = 0
-            If vDiasPeriodo = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin = True And vLocTrabajador.CategoriaFactor = "C" And gPARAMS02.PagoConfianza = True Then
+            If DateTime.DaysInMonth(vLocPeriodo.FechaInicial.Year, vLocPeriodo.FechaInicial.Month) = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin = True And vLocTrabajador.CategoriaFactor = "C" And gPARAMS02.PagoConfianza = True Then
                 factor = 1
             End If
             vLocConcepto = mCONCEPTOS("56")
