@@ -78,18 +78,18 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                 If .Item("58").Capturado = True Then
                     .Item("58").Total = .Item("58").Cap1
                 Else
-                    ' And binds tighter than Or, so this reads as (category S, nonzero flat
-                    ' amount and company outside the listed ones) Or (company 005 outside
-                    ' branch 005). The second alternative alone applies the flat amount,
-                    ' whatever the category or the amount.
+                    ' This reads as category S and nonzero flat amount, and either a company
+                    ' outside the listed ones or company 005 outside branch 005. Only then
+                    ' is the flat amount applied.
                     If mTRABAJADOR.CategoriaFactor.Trim() = "S" And
                         gPARAMS02.CuotaSindicalMonto <> 0 And
-                        (mTRABAJADOR.ClaveCompania.Trim() <> "001" And
+                        ((mTRABAJADOR.ClaveCompania.Trim() <> "001" And
                          mTRABAJADOR.ClaveCompania.Trim() <> "002" And
                          mTRABAJADOR.ClaveCompania.Trim() <> "003" And
                          mTRABAJADOR.ClaveCompania.Trim() <> "004" And
+                         mTRABAJADOR.ClaveCompania.Trim() <> "005" And
                          mTRABAJADOR.ClaveCompania.Trim() <> "006" And
-                         mTRABAJADOR.ClaveCompania.Trim() <> "012") Or (mTRABAJADOR.ClaveCompania.Trim() = "005" And mTRABAJADOR.ClaveSucursal.Trim() <> "005") Then
+                         mTRABAJADOR.ClaveCompania.Trim() <> "012") Or (mTRABAJADOR.ClaveCompania.Trim() = "005" And mTRABAJADOR.ClaveSucursal.Trim() <> "005")) Then
 
                         .Item("58").Total = gPARAMS02.CuotaSindicalMonto
                     Else
@@ -169,13 +169,13 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                         If .Item("58A").Capturado = True Then
                             .Item("58A").Total = .Item("58A").Cap1
                         Else
-                            ' The monthly cap is 69, charged 34.5 per period. In the closing
+                            ' The monthly cap is 69, charged 34.5 per period up to it. In the closing
                             ' period it charges whatever is missing to reach 69. Example: 34.5
                             ' accumulated gives 34.5; nothing accumulated gives 69.
                             If mPERIODO.IsMesFin And mANUALES.Item("58A").AcumuladoMensual < 69 Then
                                 .Item("58A").Total = 69 - mANUALES.Item("58A").AcumuladoMensual
                             Else
-                                .Item("58A").Total = 34.5
+                                .Item("58A").Total = Math.Max(0, Math.Min(34.5, 69 - mANUALES.Item("58A").AcumuladoMensual))
                             End If
                         End If
                     End If
@@ -199,7 +199,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                             If mPERIODO.IsMesFin And mANUALES.Item("58B").AcumuladoMensual < 5 Then
                                 .Item("58B").Total = 5 - mANUALES.Item("58B").AcumuladoMensual
                             Else
-                                .Item("58B").Total = 2.5
+                                .Item("58B").Total = Math.Max(0, Math.Min(2.5, 5 - mANUALES.Item("58B").AcumuladoMensual))
                             End If
                         End If
                     End If
