@@ -504,12 +504,12 @@ Partial Public Class CLS_CRYSTAL_DRANORO : Implements I_FORMULARIO
         Try
             With mCONCEPTOS.Item("02I")
 
-                ' The captured Cap1 path negates the amount. The path computed from DIASC
-                ' below does not.
+                ' Paid leave: the captured Cap1 days and the days computed from DIASC below
+                ' are both paid, positive, at the daily salary.
                 If .Capturado Then
                     If .Cap1 <> 0 Then
                         mCONCEPTOS("DIASC").Total = .Cap1
-                        .Total = (.Cap1 * mTRABAJADOR.SueldoDiario) * -1
+                        .Total = (.Cap1 * mTRABAJADOR.SueldoDiario)
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2
                     ElseIf .Cap3 <> 0 Then
@@ -546,7 +546,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO : Implements I_FORMULARIO
                 If .Capturado Then
                     If .Cap1 <> 0 Then
                         ' cap 1 viene dias ya capturados.
-                        .Total = .Cap1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     Else
                         .Total = 0
                     End If
