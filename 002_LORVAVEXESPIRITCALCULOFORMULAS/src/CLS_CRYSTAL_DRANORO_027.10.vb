@@ -74,14 +74,13 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                 If .Item("58").Capturado Then
                     .Item("58").Total = .Item("58").Cap1
                 Else
-                    ' And binds tighter than Or. This reads as (category S, non-zero flat
-                    ' amount, company outside the listed six) Or (company 005 in a branch
-                    ' other than 005). The second case takes the flat amount whatever the
-                    ' category or amount.
+                    ' This reads as (category S, non-zero flat amount) And (company outside
+                    ' the listed six and 005, Or company 005 in a branch other than 005).
+                    ' Company 005 in branch 005 falls through to its month-end rule below.
                     If ((ptrabajador.CategoriaFactor.Trim = "S") And gPARAMS02.CuotaSindicalMonto <> 0) And
-                        ((ptrabajador.ClaveCompania.Trim <> "001") And (ptrabajador.ClaveCompania.Trim <> "002") And (ptrabajador.ClaveCompania.Trim <> "003") And
-                            (ptrabajador.ClaveCompania.Trim <> "004") And (ptrabajador.ClaveCompania.Trim <> "006") And (ptrabajador.ClaveCompania.Trim <> "012")) Or
-                                ((ptrabajador.ClaveCompania.Trim = "005" And ptrabajador.ClaveSucursal.Trim <> "005")) Then
+                        (((ptrabajador.ClaveCompania.Trim <> "001") And (ptrabajador.ClaveCompania.Trim <> "002") And (ptrabajador.ClaveCompania.Trim <> "003") And
+                            (ptrabajador.ClaveCompania.Trim <> "004") And (ptrabajador.ClaveCompania.Trim <> "006") And (ptrabajador.ClaveCompania.Trim <> "012") And (ptrabajador.ClaveCompania.Trim <> "005")) Or
+                                ((ptrabajador.ClaveCompania.Trim = "005" And ptrabajador.ClaveSucursal.Trim <> "005"))) Then
                         .Item("58").Total = gPARAMS02.CuotaSindicalMonto
                     Else
                         ' Only category S workers reach the per-company rules. Any other
@@ -147,8 +146,8 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                         Else
                             ' At month end this tops up the monthly accumulation to 69.
                             ' Example: 34.5 already taken leaves 69 − 34.5 = 34.5.
-                            If pperiodo.IsMesFin And (pmanuales.Item("58A").AcumuladoMensual < 69) Then
-                                .Item("58A").Total = 69 - pmanuales.Item("58A").AcumuladoMensual
+                            If pperiodo.IsMesFin Then
+                                .Item("58A").Total = Math.Max(69 - pmanuales.Item("58A").AcumuladoMensual, 0)
                             Else
                                 ' In every other case it charges half of 69, which is 34.5.
                                 .Item("58A").Total = 69 / 2
@@ -178,11 +177,11 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                         If .Item("58B").Capturado Then
                             .Item("58B").Total = .Item("58B").Cap1
                         Else
-                            If pperiodo.IsMesFin And (pmanuales.Item("58B").AcumuladoMensual < 5) Then
-                                .Item("58B").Total = 5 - pmanuales.Item("58B").AcumuladoMensual
+                            If pperiodo.IsMesFin Then
+                                .Item("58B").Total = Math.Max(5 - pmanuales.Item("58B").AcumuladoMensual, 0)
                             Else
-                                ' 2.5 per period. At month end, with less than 5 accumulated,
-                                ' the remainder is charged instead.
+                                ' 2.5 per period. At month end the remainder up to 5 is
+                                ' charged instead, or nothing once 5 is reached.
                                 .Item("58B").Total = 5 / 2
                             End If
                         End If
