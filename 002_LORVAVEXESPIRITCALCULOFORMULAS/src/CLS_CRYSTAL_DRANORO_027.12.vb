@@ -610,11 +610,10 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027 : Implements I_FORMULARIO
             For Each foo In mCONCEPTOS
                 cCoden = foo.Clave.Trim & ","
                 ' InStr gives the match position, and And with the Boolean acts as a logical test
-                ' here, so any position above 0 with type P passes. The match is on a substring,
-                ' so each key must be followed by a comma in ConceptosPrevisionSocial, the last
-                ' one included. A short key also matches the tail of a longer one, as '9,' does
-                ' inside '49,'.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, cCoden) And foo.TipoConcepto.Trim = "P" Then
+                ' here, so any position above 0 with type P passes. The list is wrapped in commas
+                ' and the key searched as ",key,", so only a whole listed key matches, the last one
+                ' included: 9 does not match 49.
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & cCoden) And foo.TipoConcepto.Trim = "P" Then
                     ' Each matching total is added to whatever 49 already holds; nothing here
                     ' clears it first.
                     ltConceptos.Item("49").Total += foo.Total
