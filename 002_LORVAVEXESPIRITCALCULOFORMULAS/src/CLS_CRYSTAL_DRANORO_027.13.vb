@@ -315,10 +315,9 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
             Dim dAguinaldo As Integer
             Dim mMonto As Double
 
-            ' DateDiff by year counts calendar-year boundaries, not full anniversaries, and adding
-            ' 1 makes the first year 1. Someone hired in December reaches 2 in the following
-            ' January.
-            Dim mAntiguedad As Integer = DateAndTime.DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
+            ' Seniority counts full anniversaries reached by the period end, and adding 1 makes
+            ' the first year 1. Someone hired in December stays at 1 in the following January.
+            Dim mAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' If no row matches the worker type and seniority, mMonto stays 0 and the provision is
             ' written as 0.
             dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mAntiguedad & "'")
@@ -359,7 +358,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                 MasK = 1
             End If
             'end 18-dic-2012
-            Dim mAntiguedad As Integer = DateAndTime.DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
+            Dim mAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mAntiguedad & "'")
 
             If dr.Length > 0 Then
@@ -394,7 +393,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                 MasK = 1
             End If
             'end 18-dic-2012
-            Dim mAntiguedad As Integer = DateAndTime.DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
+            Dim mAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mAntiguedad & "'")
 
             If dr.Length > 0 Then
@@ -416,7 +415,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
             Dim ObjConceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim dr() As DataRow
             Dim mMonto As Double
-            Dim mAntiguedad As Integer = DateAndTime.DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
+            Dim mAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mAntiguedad & "'")
 
             If dr.Length > 0 Then
