@@ -161,17 +161,16 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
             For Each Concepto In mCONCEPTOS
                ClaveBusqueda = Concepto.Clave.Trim + ","
                ' InStr gives a position, and a nonzero position And-ed with True stays nonzero,
-               ' which If treats as True. The trailing comma means each key in Conceptos2pSn
-               ' must be followed by a comma, the last one included.
-               If (InStr(gPARAMS02.Conceptos2pSn, ClaveBusqueda) And (Concepto.TipoConcepto.Trim = "P") And (Not Concepto.Total = 0) And (Concepto.Totaliza)) Then
+               ' which If treats as True. The list is wrapped in commas and the key searched as
+               ' ",key,", so only a whole listed key matches.
+               If (InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & ClaveBusqueda) And (Concepto.TipoConcepto.Trim = "P") And (Not Concepto.Total = 0) And (Concepto.Totaliza)) Then
                   ' _2PorcientoSobreNomina is applied as a multiplier, not divided by 100 as
                   ' FactorSubcidio is.
                   .Item("2%SN").Total += Concepto.Total * gPARAMS02._2PorcientoSobreNomina
                   .Item("B2%N").Total += Concepto.Total
                End If
-               ' No comma is appended here, so any key whose text occurs inside ConceptosIETU
-               ' matches.
-               If InStr(gPARAMS02.ConceptosIETU, Concepto.Clave.Trim) Then
+               ' Only a whole key listed in ConceptosIETU matches.
+               If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & Concepto.Clave.Trim & ",") Then
                   .Item("BIETU").Total += Concepto.Total
                End If
 
@@ -212,10 +211,13 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                   Dim TotPartirSemestr As Double = .Item("50").Total
                   Dim Partir As Double
                   If .Item("01A").Cap1 <> 0 Or .Item("01A").Cap2 <> 0 Or .Item("01A").Cap3 <> 0 Then
-                     ' Cap1 is converted at TipoCambio and Cap3 is taken as it is. Example:
+                     ' Cap1 is converted at TipoCambio; Cap2 and Cap3 are taken as they are. Example:
                      ' Cap1 500 at a rate of 20 gives 10000, and Partir is 5000.
                      If Not .Item("01A").Cap1 = 0 Then
                         .Item("01A").Total = (.Item("01A").Cap1 * gPARAMS02.TipoCambio)
+                        Partir = .Item("01A").Total / 2
+                     ElseIf Not .Item("01A").Cap2 = 0 Then
+                        .Item("01A").Total = .Item("01A").Cap2
                         Partir = .Item("01A").Total / 2
                      ElseIf Not .Item("01A").Cap3 = 0 Then
                         .Item("01A").Total = .Item("01A").Cap3
@@ -238,11 +240,9 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                      End If
 
                      If Not .Item("50").Cap1 = 0 Then
-                        ' Cap1 is overwritten with the reduced value, so each run subtracts the
-                        ' current CHEQ from what the previous run stored. CHEQ must be computed
-                        ' before this formula.
-                        .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                        .Item("50").Total = .Item("50").Cap1
+                        ' Cap1 keeps the amount before CHEQ, so each run subtracts the current
+                        ' CHEQ from it once. CHEQ must be computed before this formula.
+                        .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                         .Item("50").Capturado = True
                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                      ElseIf Not .Item("50").Cap2 = 0 Then
@@ -250,10 +250,10 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                      ElseIf Not .Item("50").Cap3 = 0 Then
                         .Item("50").Total = .Item("50").Cap3
                      Else
-                        ' The derived amount becomes a captured Cap1 with an incidence.
-                        ' Example: 61 at 4500 and CHEQ at 3000 give 1500.
-                        .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                        .Item("50").Total = .Item("50").Cap1
+                        ' The 61 amount becomes a captured Cap1 with an incidence, and the total
+                        ' is that less CHEQ. Example: 61 at 4500 and CHEQ at 3000 give 1500.
+                        .Item("50").Cap1 = .Item("61").Total
+                        .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                         .Item("50").Capturado = True
                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                      End If
@@ -382,13 +382,13 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
             FechaAniversario = (dia - 1) & "/" & mes & "/" & Date.Now.Year.ToString
          End If
       End If
-      ' Convert.ToDateTime parses with the current culture, so this "day/month/year" text needs
-      ' a day-first culture to read as intended.
-      Aniversario = Convert.ToDateTime(FechaAniversario)
+      ' The "day/month/year" text is parsed with that exact pattern, whatever the current
+      ' culture.
+      Aniversario = Date.ParseExact(FechaAniversario, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
       DifDias = DateDiff(DateInterval.Day, Aniversario, Date.Now)
       ' DateDiff counts whole days from midnight of the anniversary, so on the anniversary day
-      ' itself the result is 0 and the previous year's date is returned.
-      If DifDias > 0 Then
+      ' itself the result is 0 and that date is returned.
+      If DifDias >= 0 Then
          Return Aniversario
       End If
       '-- Si es negativo, es porque aun no llega el aniversario,
@@ -406,7 +406,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
 
       ' Arithmetic binds tighter than &, so Date.Now.Year - 1 is subtracted before being joined
       ' into the string.
-      Return Convert.ToDateTime(FechaAniversario)
+      Return Date.ParseExact(FechaAniversario, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
    End Function
 #End Region
 
