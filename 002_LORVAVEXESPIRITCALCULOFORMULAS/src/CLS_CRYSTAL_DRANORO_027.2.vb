@@ -210,7 +210,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                                 .HorasExtra_fijas += oConceptoHr_Actual.HorasExtra_fijas
                                 .ClavePeriodo = oConceptoHr_Actual.ClavePeriodo
                                 .Semana = oConceptoHr_Actual.Semana
-                                ExtrasSemanales.Add(oConceptoHr_Changes)
+                                If oConceptoHr_Actual.Semana <> Semana Then ExtrasSemanales.Add(oConceptoHr_Changes)
                                 Semana = oConceptoHr_Actual.Semana
 
                             End With
@@ -323,7 +323,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                                 .Item("18").Cap1 += oConceptoHr_Actual.DescansoActuales
                                 .Item("18").Total += ConceptoDescanso(0)
                                 nAcumExDob += ConceptoDescanso(3)
-                                SaldoNDescanso = ConceptoDescanso(3)
+                                SaldoNDescanso = ConceptoDescanso(1)
 
                                 If SaldoNDescanso >= LimExDoble And LimExDoble > 0 Then
                                     .Item("EX18").Total += LimExDoble
@@ -463,6 +463,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                         If AcumEx + Salida(3) > TopeExento Then
                             Salida(1) = TopeExento - AcumEx
                             If Salida(1) < 0 Then Salida(1) = 0
+                            Salida(2) = Salida(0) - Salida(1)
                             Salida(3) = TopeExento
                         Else
                             Salida(3) = AcumEx + Salida(3)
