@@ -54,6 +54,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                 If AcumEx + mTEMP(3) > mTOPEXCENTO Then
                     mTEMP(1) = mTOPEXCENTO - AcumEx
                     If mTEMP(1) < 0 Then mTEMP(1) = 0
+                    mTEMP(2) = mTEMP(0) - mTEMP(1)
                     mTEMP(3) = mTOPEXCENTO
                 Else
                     mTEMP(3) = AcumEx + mTEMP(3)
@@ -113,6 +114,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                 If AcumEx + mTEMP(3) > mTOPEXCENTO Then
                     mTEMP(1) = mTOPEXCENTO - AcumEx
                     If mTEMP(1) < 0 Then mTEMP(1) = 0
+                    mTEMP(2) = mTEMP(0) - mTEMP(1)
                     mTEMP(3) = mTOPEXCENTO
                 Else
                     mTEMP(3) = AcumEx + mTEMP(3)
@@ -192,7 +194,8 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                                     mEXTRAS_EXENTO = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
 
                                     If mEXTRAS_EXENTO > mTOPEXCENTO Then
-                                        .Item("10C").Exento = mTOPEXCENTO - mEXTRAS_EXENTO
+                                        .Item("10C").Exento = 0
+                                        .Item("10C").Gravado = .Item("10C").Total
                                     End If
 
                                 End If
