@@ -56,10 +56,9 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027 : Implements I_FORMULARIO
                                 Aplica_cqna = 1
                             End If
                         End If
-                        ' DateDiff by year counts calendar-year boundaries, not completed
-                        ' anniversaries. Someone hired in December and paid in the following
-                        ' January gets 1 + 1 = 2.
-                        Antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                        ' Completed years plus one. Someone hired in December and paid in the
+                        ' following January gets 0 + 1 = 1.
+                        Antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                         ' Single quotes are doubled so the worker type is a valid string literal
                         ' in the DataTable.Select filter. Antiguedad is compared as text.
                         renglones = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & Antiguedad & "'")
@@ -210,8 +209,8 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027 : Implements I_FORMULARIO
                                 .Item("21").Exento = .Item("21").Total
                                 .Item("21").Gravado = (.Item("21").Total) - .Item("21").Exento
                             Else
-                                .Item("EX21").Total = EXENTO_MONTO
-                                .Item("21").Exento = EXENTO_MONTO
+                                .Item("EX21").Total = Math.Min(EXENTO_MONTO, .Item("21").Total)
+                                .Item("21").Exento = .Item("EX21").Total
                                 .Item("21").Gravado = (.Item("21").Total) - .Item("21").Exento
                             End If
                         End If
@@ -291,7 +290,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027 : Implements I_FORMULARIO
                                     ' For company 009, Cap3 holds the premium for one day of a
                                     ' 365-day year.
                                     .Item("21").Cap3 = .Item("21").Total / 365
-                                    Dias_Antig = (DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(mFecha.Day.ToString & "/" & mFecha.Month.ToString & "/" & Now.Year)) And (mPERIODO.FechaFinal >= CDate(mFecha.Day.ToString & "/" & mFecha.Month.ToString & "/" & Now.Year)))
+                                    Dias_Antig = (DateDiff(DateInterval.Day, New Date(2014, 1, 16), New Date(mPERIODO.Ejercicio, mFecha.Month, mFecha.Day)) And (mPERIODO.FechaFinal >= New Date(mPERIODO.Ejercicio, mFecha.Month, mFecha.Day)))
                                     .Item("21").Total = .Item("21").Cap3 * (Dias_Antig)
                                 End If
                                 ''PRIMA VACACIONAL()
@@ -327,8 +326,8 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027 : Implements I_FORMULARIO
                                         .Item("21").Exento = .Item("21").Total
                                         .Item("21").Gravado = (.Item("21").Total) - .Item("21").Exento
                                     Else
-                                        .Item("EX21").Total = EXENTO_MONTO
-                                        .Item("21").Exento = EXENTO_MONTO
+                                        .Item("EX21").Total = Math.Min(EXENTO_MONTO, .Item("21").Total)
+                                        .Item("21").Exento = .Item("EX21").Total
                                         .Item("21").Gravado = (.Item("21").Total) - .Item("21").Exento
                                     End If
                                 End If
@@ -401,8 +400,8 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027 : Implements I_FORMULARIO
                                 .Item("21").Exento = .Item("21").Total
                                 .Item("21").Gravado = (.Item("21").Total) - .Item("21").Exento
                             Else
-                                .Item("EX21").Total = EXENTO_MONTO
-                                .Item("21").Exento = EXENTO_MONTO
+                                .Item("EX21").Total = Math.Min(EXENTO_MONTO, .Item("21").Total)
+                                .Item("21").Exento = .Item("EX21").Total
                                 .Item("21").Gravado = (.Item("21").Total) - .Item("21").Exento
                             End If
                         End If
