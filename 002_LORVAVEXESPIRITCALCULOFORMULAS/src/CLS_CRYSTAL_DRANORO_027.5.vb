@@ -249,15 +249,16 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                         sueldo_UMA = IIf(mCONCEPTOS.Item("30").Exento_UMA = True, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                         'calcular el aguinaldo de 30 dias x la uma
                         aguinaldo_UMA = sueldo_UMA * 30
+                        aguinaldo_UMA = aguinaldo_UMA - mANUALES.Item("EX30").AcumuladoAnual
+                        If aguinaldo_UMA < 0 Then aguinaldo_UMA = 0
                         _DiasDelMes = DateTime.DaysInMonth(Year(.FechaInicial), Month(.FechaInicial))
 
                         If mCONCEPTOS.Item("30").Capturado Then
                             ' In this variant a captured Cap1 is the amount itself, unlike
                             ' p_30_AGUINALDO_, where Cap1 is days.
                             mCONCEPTOS.Item("30").Total = mCONCEPTOS.Item("30").Cap1
-                            ' The exemption here is a flat 30 days of the base for this payment
-                            ' alone. No annual accumulated amount is subtracted, and PGR2 is not
-                            ' updated.
+                            ' The exemption here is 30 days of the base less the year's
+                            ' accumulated exempt amount.
                             If aguinaldo_UMA > mCONCEPTOS.Item("30").Total Then
                                 mCONCEPTOS.Item("30").Exento = mCONCEPTOS.Item("30").Total
                                 mCONCEPTOS.Item("30").Gravado = 0.0
@@ -274,7 +275,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                             ' worker type starts with C, and PagoConfianza is set.
                             If _DiasDelMes = 31 And Mid$(.Categoria, 1, 1) = "Q" And .IsMesFin And Mid$(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then _bm = 1
                             'calcular la proporcion de dias de aguinaldo, segun antiguedad
-                            Dim _Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                            Dim _Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                             ' Single quotes are doubled so the worker type cannot break the
                             ' DataTable filter. Seniority is compared as a quoted text value.
                             Dim dtAguinaldo() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & _Antiguedad & "'")
