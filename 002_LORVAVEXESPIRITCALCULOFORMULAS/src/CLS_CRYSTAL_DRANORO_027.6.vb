@@ -496,9 +496,9 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                     DEDUCCIONES.Total = 0
                 End If
             Else
-                ' This uses the same formula and the same concepts 54 and 71 as the worker
-                ' settlement.
-                DEDUCCIONES.Total = mCONCEPTOS.Item("54").AcumuladoAnual - (mCONCEPTOS.Item("71").Total / 2)
+                ' This uses the same formula as the worker settlement, with the company concept
+                ' 54A in place of 54 and the same concept 71.
+                DEDUCCIONES.Total = mCONCEPTOS.Item("54A").AcumuladoAnual - (mCONCEPTOS.Item("71").Total / 2)
             End If
         Catch EX As Exception
             MessageBox.Show("p_43A_LiquidacionFondoAhorroEmpresa : " & EX.Message)
