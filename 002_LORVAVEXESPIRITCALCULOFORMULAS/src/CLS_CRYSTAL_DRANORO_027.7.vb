@@ -80,7 +80,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                   nCALCULO_DE_VALES_DESPENSA = 350 / cDIASCALENDARIO * nDIAS_PERIODO
                 End If
                 If .ClaveCompania.Trim = "012" Then
-                  nCALCULO_DE_VALES_DESPENSA = gPARAMS02.ValesDespensaSc / mPERIODO.Dias * (nDIAS_PERIODO + mCONCEPTOS("DIASO").Total)
+                  nCALCULO_DE_VALES_DESPENSA = gPARAMS02.ValesDespensaSc / mPERIODO.Dias * nDIAS_PERIODO
                 End If
                 ' Companies 006, 002 and 003 pay only in the month-end period; elsewhere the
                 ' amount stays 0 and nothing is posted.
@@ -89,7 +89,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                   ' Only what remains of the 250 monthly amount, after vouchers already paid this
                   ' month, is spread over calendar days.
                   nAjuste = 250 - mANUALES("45").AcumuladoMensual
-                  nCALCULO_DE_VALES_DESPENSA = (nAjuste / cDIASCALENDARIO) * nTOTAL_DIAS + (mCONCEPTOS("DIASO").Total + mANUALES("DIASO").AcumuladoMensual)
+                  nCALCULO_DE_VALES_DESPENSA = (nAjuste / cDIASCALENDARIO) * nTOTAL_DIAS
                 End If
                 If .ClaveCompania.Trim = "002" And mPERIODO.IsMesFin And .TipoFactor.Trim = "SPA" And nTOTAL_DIAS >= 21 Then
                   nCALCULO_DE_VALES_DESPENSA = 440
@@ -105,10 +105,9 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
             Else
               If .ClaveCompania.Trim <> "009" Then
                 nFACTOR_VD = gPARAMS02.ValesDespensaCp
-                nCALCULO_DE_VALES_DESPENSA = .SueldoDiario * (nDIAS_PERIODO + mCONCEPTOS("DIASO").Total) * nFACTOR_VD
+                nCALCULO_DE_VALES_DESPENSA = .SueldoDiario * nDIAS_PERIODO * nFACTOR_VD
               Else
-                ' Always true inside this Else. Company 009 gets a fixed 8% of daily wage, and its
-                ' DIASO days are not counted.
+                ' Always true inside this Else. Company 009 gets a fixed 8% of daily wage.
                 If .ClaveCompania.Trim = "009" Then
                   nCALCULO_DE_VALES_DESPENSA = .SueldoDiario * 0.08 * nDIAS_PERIODO
                 End If
@@ -505,9 +504,10 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
             Else
               ' IIf evaluates both branches, so this division runs even when the day count is 0.
               ' On Double it yields Infinity or NaN instead of raising, and the 0 branch is still
-              ' returned. Outside month end, the period's taxable income is averaged per day and
-              ' projected to DiasProyecta days, e.g. 7,500 over 15 days with 30.4 gives 15,200.
-              nISPT_PROYECTADO_A_PAGAR = IIf(nSUELDO_PROYECTADO > 0, ((mANUALES("PGR1").AcumuladoMensual + .Item("PGR1").Total + mANUALES("PSGR").AcumuladoMensual + .Item("PSGR").Total) / nSUELDO_PROYECTADO * nFACTOR), 0)
+              ' returned. Outside month end, the month-to-date taxable income is averaged over the
+              ' month-to-date days and projected to DiasProyecta days, e.g. 7,500 over 15 days with
+              ' 30.4 gives 15,200.
+              nISPT_PROYECTADO_A_PAGAR = IIf(nSUELDO_PROYECTADO > 0, ((mANUALES("PGR1").AcumuladoMensual + .Item("PGR1").Total + mANUALES("PSGR").AcumuladoMensual + .Item("PSGR").Total) / nDIAS_PROYECTADO_ACUM * nFACTOR), 0)
             End If
 
             ' A captured PGR1 becomes the tax base as is, without projection, and replaces the
