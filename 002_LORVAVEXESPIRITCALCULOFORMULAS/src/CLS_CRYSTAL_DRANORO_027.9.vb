@@ -319,7 +319,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
             Dim F_Calculo As Double = IIf(dbTRABAJADOR.CategoriaFactor.Trim = "C", 30, DateTime.DaysInMonth(dbPERIODO.FechaInicial.Year, dbPERIODO.FechaInicial.Month))
             Dim ExcepcionFinConfianza As Integer = 0
             ' Same month-end extra day as in d_52_Imss, but without the operacion check.
-            If (F_Calculo = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M")) And mPERIODO.IsMesFin And dbTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
+            If (DateTime.DaysInMonth(dbPERIODO.FechaInicial.Year, dbPERIODO.FechaInicial.Month) = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M")) And mPERIODO.IsMesFin And dbTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
                 ExcepcionFinConfianza = 1
             End If
             dbCONCEPTO = mCONCEPTOS("56")
