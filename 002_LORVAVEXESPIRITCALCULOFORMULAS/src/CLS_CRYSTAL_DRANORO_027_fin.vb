@@ -616,9 +616,9 @@ Public Class CLS_CRYSTAL_DRANORO_027_fin
 
                     If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
 
-                        ' The period starts on the first of January of the year on the system
-                        ' clock, not the year of FechaBaja.
-                        FechaInicioPeriodo = CDate("01/01/" & Now.Year.ToString)
+                        ' The period starts on the first of January of the year of
+                        ' FechaBaja.
+                        FechaInicioPeriodo = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
                         If mFINIQUITO.FechaIngreso >= FechaInicioPeriodo Then
 
@@ -765,10 +765,10 @@ Public Class CLS_CRYSTAL_DRANORO_027_fin
 
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
                             'INDEMNIZACION MESES TRATADO DE DIAS
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
                             ' Months are paid as 30 days each. For example, 3 months × 30 ×
                             ' 400 = 36000.
-                            .Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                            .Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
 
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
 
@@ -792,8 +792,8 @@ Public Class CLS_CRYSTAL_DRANORO_027_fin
 
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
                             'INDEMNIZACION MESES TRATADO DE DIAS
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = (mFINIQUITO.AntiguedadMeses * 30) * .Cap3
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = (mFINIQUITO.IndemnizacionMeses * 30) * .Cap3
 
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
 
@@ -1534,7 +1534,7 @@ Public Class CLS_CRYSTAL_DRANORO_027_fin
 
                 Else
 
-                    If Not mSALDOS.Item("49Y") Is Nothing Then
+                    If Not mSALDOS.Item("64") Is Nothing Then
 
                         .Total = mSALDOS.Item("64").Saldo
 
@@ -1727,9 +1727,8 @@ Public Class CLS_CRYSTAL_DRANORO_027_fin
                     If CBool(.Item("DVIG").Total <> 0) Then
 
                         ' A fixed amount is charged to category "S" outside the listed
-                        ' companies, and to company "005" outside branch "005" whatever the
-                        ' category.
-                        If (CBool(oTRABAJADOR.CategoriaFactor.Trim = "S") And CBool(gPARAMS02.CuotaSindicalMonto <> 0) And (CBool(oTRABAJADOR.ClaveCompania.Trim <> "001") And CBool(oTRABAJADOR.ClaveCompania.Trim <> "002") And CBool(oTRABAJADOR.ClaveCompania.Trim <> "003") And CBool(oTRABAJADOR.ClaveCompania.Trim <> "004") And CBool(oTRABAJADOR.ClaveCompania.Trim <> "006") And CBool(oTRABAJADOR.ClaveCompania.Trim <> "012") And CBool(oTRABAJADOR.ClaveCompania.Trim <> "009"))) Or (CBool(oTRABAJADOR.ClaveCompania.Trim = "005") And CBool(oTRABAJADOR.ClaveSucursal.Trim <> "005")) Then
+                        ' companies, company "005" in any branch included.
+                        If (CBool(oTRABAJADOR.CategoriaFactor.Trim = "S") And CBool(gPARAMS02.CuotaSindicalMonto <> 0) And (CBool(oTRABAJADOR.ClaveCompania.Trim <> "001") And CBool(oTRABAJADOR.ClaveCompania.Trim <> "002") And CBool(oTRABAJADOR.ClaveCompania.Trim <> "003") And CBool(oTRABAJADOR.ClaveCompania.Trim <> "004") And CBool(oTRABAJADOR.ClaveCompania.Trim <> "006") And CBool(oTRABAJADOR.ClaveCompania.Trim <> "012") And CBool(oTRABAJADOR.ClaveCompania.Trim <> "009"))) Then
 
                             .Item("58").Total = gPARAMS02.CuotaSindicalMonto
 
