@@ -222,7 +222,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                 al = oConcepto.Clave.Trim & ","
                 ' Keys are matched with a trailing comma, so every entry in Conceptos2pSn,
                 ' including the last, must end with a comma.
-                If InStr(gPARAMS02.Conceptos2pSn, al) And _
+                If InStr("," & gPARAMS02.Conceptos2pSn.Replace(" ", ""), "," & al) And _
                     oConcepto.TipoConcepto.Trim = "P" And oConcepto.Total <> 0 And oConcepto.Totaliza = True Then
                     ' The rate is applied as a plain multiplier, with no division by 100 as
                     ' FactorSubcidio gets. BIETU below counts every listed concept, whatever
@@ -231,7 +231,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                     mCONCEPTOS("B2%N").Total += oConcepto.Total
                 End If
 
-                If InStr(gPARAMS02.ConceptosIETU, oConcepto.Clave.Trim) <> 0 Then
+                If InStr("," & gPARAMS02.ConceptosIETU.Replace(" ", "") & ",", "," & oConcepto.Clave.Trim & ",") <> 0 Then
                     mCONCEPTOS("BIETU").Total += oConcepto.Total
                 End If
             Next
@@ -306,8 +306,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                             End If
 
                             If .Item("50").Cap1 <> 0 Then
-                                .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
 
@@ -319,8 +318,8 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
 
                                 ' CHEQ must already hold this run's cheque amount. Continuing
                                 ' the example, with CHEQ at 1000, 50 becomes 3200.
-                                .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                .Item("50").Cap1 = .Item("61").Total
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
