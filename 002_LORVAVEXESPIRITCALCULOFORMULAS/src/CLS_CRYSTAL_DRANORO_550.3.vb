@@ -50,6 +50,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550 : Implements I_FORMULARIO
                 If AcumEx + xPRINCIPALES(3) > MontoEx Then
                     xPRINCIPALES(1) = MontoEx - AcumEx
                     If xPRINCIPALES(1) < 0 Then xPRINCIPALES(1) = 0
+                    xPRINCIPALES(2) = xPRINCIPALES(0) - xPRINCIPALES(1)
                     xPRINCIPALES(3) = MontoEx
                 Else
                     xPRINCIPALES(3) = AcumEx + xPRINCIPALES(3)
@@ -102,6 +103,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550 : Implements I_FORMULARIO
                 If AcumEx + xPRINCIPALES(3) > MontoEx Then
                     xPRINCIPALES(1) = MontoEx - AcumEx
                     If xPRINCIPALES(1) < 0 Then xPRINCIPALES(1) = 0
+                    xPRINCIPALES(2) = xPRINCIPALES(0) - xPRINCIPALES(1)
                     xPRINCIPALES(3) = MontoEx
                 Else
                     xPRINCIPALES(3) = AcumEx + xPRINCIPALES(3)
@@ -171,7 +173,11 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550 : Implements I_FORMULARIO
                                 ' Reads the exempt parts of 10, 17 and 18, so those formulas must
                                 ' already have run for this worker in this pass.
                                 Dim exTe As Double = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
-                                If exTe > MontoEx Then .Item("10C").Exento = MontoEx - exTe
+                                If exTe > MontoEx Then
+                                    ' 10, 17 and 18 already take the whole cap, so none of 10C is exempt.
+                                    .Item("10C").Exento = 0
+                                    .Item("10C").Gravado = .Item("10C").Total
+                                End If
                             End If
                             ' EX10 and EXEN are added to, so they accumulate across concepts.
                             .Item("EX10").Total += .Item("10C").Exento
@@ -257,11 +263,13 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550 : Implements I_FORMULARIO
                         Ejec = IIf(Not IsDBNull(rxc(0)("COMP_EJECUTIVA")), rxc(0)("COMP_EJECUTIVA"), False)
                     End If
                     If Ejec Then
-                        ' InStr returns a position, and any nonzero position counts as True.
-                        ' Exiting here skips the Exento/Gravado assignment below, leaving the
-                        ' values from before this call.
-                        If InStr(gPARAMS02.NoPagaFondoDepto, xTRABAJADOR.ClaveDepartamento.Trim) Then Exit Function
-                        If InStr(gPARAMS02.NoPagaFondoPuesto, xTRABAJADOR.ClavePuesto.Trim) Then Exit Function
+                        ' Only a whole listed key excludes the worker; a blank key never does.
+                        ' Exiting here skips the Exento/Gravado assignment below, so both are
+                        ' cleared first.
+                        mCONCEPTOS.Item("13").Exento = 0
+                        mCONCEPTOS.Item("13").Gravado = 0
+                        If xTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & xTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                        If xTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & xTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then Exit Function
 
                         Dias = mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("DVAC").Total + mCONCEPTOS.Item("SEPD").Total
                         VtsAcum = mCONCEPTOS.Item("DVAC").Total + mCONCEPTOS.Item("DIASC").Total + mCONCEPTOS.Item("DPEND").Total
