@@ -88,10 +88,9 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                 End If
 
 
-                ' DateDiff by year counts calendar year boundaries crossed, not completed years. A
-                ' hire late in one year with a period ending early in the next gives 1, so
-                ' ANTIGUEDAD is 2.
-                ANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
+                ' Completed years plus one. A hire late in one year with a period ending early in
+                ' the next gives 0 + 1 = 1.
+                ANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 ' Uses the first row for the trabajador type and seniority. With no row,
                 ' DIAS_VACACIONES stays 0 and 20A comes out as 0.
                 ROWS_DIAS_VAC = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & ANTIGUEDAD & "'")
@@ -105,7 +104,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                     DIAS_VACACIONES = DIAS_VAC / 365
                 End If
                 '*** GUARDO LOS DIAS CAPTURADOS PARA QUE SE DESPLIEGUE SEGUN DIAS AGUI ***'
-                .Item("21").Cap1 = DIAS_VACACIONES
+                .Item("21").Cap1 = DIAS_VACACIONES * (.Item("DNOM").Total + .Item("DPEND").Total + DIAS_AGUI)
                 .Item("21").Capturado = True
                 '*** LE CALCULO LOS DIAS QUE GANA PROPORCIONALMENTE ***'
                 .Item("20A").Cap1 = DIAS_VACACIONES
@@ -275,7 +274,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                     End If
                 Else
 
-                    If LIMITE_EXCEDENTE > .Item("21").Total And .Item("21").Total > 0 Then
+                    If LIMITE_EXCEDENTE > .Item("21").Total Then
                         .Item("EX21").Total = .Item("21").Total
                         .Item("PGR1").Total += (.Item("21").Total - LIMITE_EXCEDENTE)
                         .Item("21").Exento = .Item("21").Total
@@ -422,7 +421,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                             End If
                         End If
                     Else
-                        If LIMITE_EXCEDENTE > .Item("21").Total And .Item("21").Total > 0 Then
+                        If LIMITE_EXCEDENTE <= .Item("21").Total Then
 
                             .Item("EX21").Total = LIMITE_EXCEDENTE
                             .Item("PGR1").Total += (.Item("21").Total - LIMITE_EXCEDENTE)
@@ -507,7 +506,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                         End If
                     End If
                 Else
-                    If LIMITE_EXCEDENTE > .Item("21").Total And .Item("21").Total > 0 Then
+                    If LIMITE_EXCEDENTE > .Item("21").Total Then
                         .Item("EX21").Total = .Item("21").Total
                         .Item("PGR1").Total += (.Item("21").Total - LIMITE_EXCEDENTE)
                         .Item("21").Exento = .Item("21").Total
