@@ -236,10 +236,9 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                 ' category starting with "Q", the month-end period, a worker type starting with
                 ' "C", and PagoConfianza enabled.
                 If (mDiasMesActual = 31 And Mid(mPER.Categoria, 1, 1) = "Q") And mPER.IsMesFin And (Mid(mTRA.TipoTrabajador.Trim, 1, 1) = "C") And gPARAMS02.PagoConfianza Then mDiasQuincena = 1
-                ' DateDiff by year counts calendar-year boundaries crossed, not completed years. A
-                ' hire in December with a period ending the next January gives 1 + 1 = 2. The +1
-                ' makes the first year 1.
-                Dim mAntiguedadAnio As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Completed years up to the period end, plus one. A hire in December with a period
+                ' ending the next January gives 0 + 1 = 1. The +1 makes the first year 1.
+                Dim mAntiguedadAnio As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 ' Quotes are doubled so the worker type cannot break the Select filter. Seniority
                 ' is compared as text.
                 mROWS = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & mAntiguedadAnio & "'")
