@@ -432,7 +432,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
             Dim faltaConfianza As Integer = 0
             ' Same extra quota day rule as in d_52_Imss, except that operacion is not checked
             ' here.
-            If lDiasMes = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And TRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
+            If DateTime.DaysInMonth(PERIODO.FechaInicial.Year, PERIODO.FechaInicial.Month) = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And TRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
                 faltaConfianza = 1
             End If
 
