@@ -63,7 +63,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                             Else
                                 ' VB gives And precedence over Or, so this reads as (category
                                 ' S with a non-zero flat amount and a company other than
-                                ' 001-004, 006 and 012) Or (company 005 outside branch 005).
+                                ' 001-006 and 012) Or (company 005 outside branch 005).
                                 ' The second part checks neither category nor amount, so those
                                 ' workers get whatever CuotaSindicalMonto holds, zero
                                 ' included. Company 005 branch 005 falls through to the
@@ -73,6 +73,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                                                     mTRABAJADOR.ClaveCompania.Trim <> "002" And
                                                     mTRABAJADOR.ClaveCompania.Trim <> "003" And
                                                     mTRABAJADOR.ClaveCompania.Trim <> "004" And
+                                                    mTRABAJADOR.ClaveCompania.Trim <> "005" And
                                                     mTRABAJADOR.ClaveCompania.Trim <> "006" And
                                                     mTRABAJADOR.ClaveCompania.Trim <> "012") _
                                                     Or (mTRABAJADOR.ClaveCompania.Trim = "005" And
