@@ -747,12 +747,12 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
             'Traer el total obtenido y agregarle todo los conceptos de Deducciones que sean percepciones. Conceptos, listas. Traer a la 99 solo las percepciones 
             'que aplican de pensiones, y sumarlo con lo de arriba
             For Each oConcepto As CLS_CONCEPTO In mCONCEPTOS
-                ' The trailing comma makes a key match only when the configured list also ends
-                ' that key with a comma, including the last entry.
-                Dim sConcepto As String = oConcepto.Clave.Trim & ","
+                ' The surrounding commas make a key match only as a whole entry, so the configured
+                ' list must also end that key with a comma, including the last entry.
+                Dim sConcepto As String = "," & oConcepto.Clave.Trim & ","
                 ' InStr returns 0 when the key is absent, which makes the test false. Only
                 ' concepts of type "P" are added.
-                If (InStr(gPARAMS02.ConceptosPrevisionSocial, sConcepto)) And oConcepto.TipoConcepto.Trim = "P" Then
+                If (InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", ""), sConcepto)) And oConcepto.TipoConcepto.Trim = "P" Then
                     mCON.Item("49").Total += oConcepto.Total
                 End If
             Next
