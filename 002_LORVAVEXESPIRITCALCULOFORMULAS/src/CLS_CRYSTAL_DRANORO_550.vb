@@ -779,7 +779,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
                     If .Cap1 <> 0 Then
                         ' The captured paid-leave days replace DIASC.Total.
                         mCONCEPTOS.Item("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
 
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2
