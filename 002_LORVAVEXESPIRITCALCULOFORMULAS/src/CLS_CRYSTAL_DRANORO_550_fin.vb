@@ -185,21 +185,20 @@ Public Class CLS_CRYSTAL_DRANORO_550_fin
                         Conceptos("19").Gravado = Conceptos("19").Total - Conceptos("19").Exento
                     End If
                 ElseIf Conceptos("19").Cap1 <> 0 Then
-                    ' InStr looks for the trimmed key anywhere inside the parameter list, so a
-                    ' key that appears as part of a longer code in the list also matches.
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalTT, trabajador.TipoTrabajador.Trim) <> 0 Then
+                    ' Only a whole listed key excludes the worker; a blank key never does.
+                    If trabajador.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & trabajador.TipoTrabajador.Trim & ",") <> 0 Then
                         ' An excluded worker gets Capturado cleared and the method ends,
                         ' leaving Total, EX19 and PGR1 as they were on entry.
                         Conceptos("19").Capturado = False
                         Exit Function
                     End If
 
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, trabajador.ClaveDepartamento.Trim) <> 0 Then
+                    If trabajador.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & trabajador.ClaveDepartamento.Trim & ",") <> 0 Then
                         Conceptos("19").Capturado = False
                         Exit Function
                     End If
 
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, trabajador.ClavePuesto.Trim) <> 0 Then
+                    If trabajador.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & trabajador.ClavePuesto.Trim & ",") <> 0 Then
                         Conceptos("19").Capturado = False
                         Exit Function
                     End If
@@ -293,12 +292,11 @@ Public Class CLS_CRYSTAL_DRANORO_550_fin
                     mCONCEPTOS("21").Cap1 = 0
                     mCONCEPTOS("21").Capturado = False
                     Dim AnosTrabajados As Integer = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    ' Assigning the quotient to an Integer rounds it to the nearest whole
-                    ' number, with ties to even, before Fix runs. 547 days give 1.499 and so
-                    ' 1, while 548 days give 1.501 and so 2.
-                    AnosTrabajados = AnosTrabajados / 365
+                    ' The quotient is truncated to whole years before it is assigned. 547 days
+                    ' give 1.499 and so 1, and 548 days give 1.501 and so 1 as well.
+                    AnosTrabajados = Fix(AnosTrabajados / 365)
                     AnosTrabajados = Convert.ToInt32(Fix(CDec(AnosTrabajados)))
-                    ' Under half a year still counts as one year for the factor lookup.
+                    ' Under a full year still counts as one year for the factor lookup.
                     AnosTrabajados = IIf(AnosTrabajados <= 0, 1, AnosTrabajados)
                     Dim DiasDiferentes As Double = 0
 
@@ -445,11 +443,9 @@ Public Class CLS_CRYSTAL_DRANORO_550_fin
                 If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
 
                     'Dias que corresponden al aguinaldo que el trabajador devengó
-                    Dim fecha_aguinaldo As Date = CDate("01/01/" + Date.Now.Year.ToString)
-                    ' The accrual starts on 1 January of the year on the machine clock, not
-                    ' the year of the leaving date, or on the hire date when that is later.
-                    ' The string 01/01 reads the same whether the culture puts the day or the
-                    ' month first.
+                    Dim fecha_aguinaldo As Date = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
+                    ' The accrual starts on 1 January of the year of the leaving date, or on
+                    ' the hire date when that is later.
                     If mFINIQUITO.FechaIngreso >= fecha_aguinaldo Then
                         fecha_aguinaldo = mFINIQUITO.FechaIngreso
                     End If
@@ -481,7 +477,7 @@ Public Class CLS_CRYSTAL_DRANORO_550_fin
 
                 ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                     Dim AnosTrabajados As Integer = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    AnosTrabajados = AnosTrabajados / 365
+                    AnosTrabajados = Fix(AnosTrabajados / 365)
                     AnosTrabajados = Convert.ToInt32(Fix(CDec(AnosTrabajados)))
                     AnosTrabajados = IIf(AnosTrabajados <= 0, 1, AnosTrabajados)
                     ' DiasDiferentes is an Integer here, so a fractional AGUINALDO_DIF is
@@ -556,8 +552,8 @@ Public Class CLS_CRYSTAL_DRANORO_550_fin
                         concepto.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         concepto.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        concepto.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        concepto.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                        concepto.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        concepto.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         concepto.Cap1 = mFINIQUITO.IndeminizacionDias
                         concepto.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -573,8 +569,8 @@ Public Class CLS_CRYSTAL_DRANORO_550_fin
                         concepto.Cap1 = mFINIQUITO.AntiguedadMonto / concepto.Cap3
                         concepto.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        concepto.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        concepto.Total = mFINIQUITO.AntiguedadMeses * 30 * concepto.Cap3
+                        concepto.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        concepto.Total = mFINIQUITO.IndemnizacionMeses * 30 * concepto.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         concepto.Cap1 = mFINIQUITO.IndeminizacionDias
                         concepto.Total = mFINIQUITO.IndeminizacionDias * concepto.Cap3
@@ -623,11 +619,11 @@ Public Class CLS_CRYSTAL_DRANORO_550_fin
                 ' otherwise Cap1 and Total keep their captured or incoming values. When both
                 ' conditions hold, the second block repeats the same result.
                 If mFINIQUITO.ClaveFiniquito = "F03" Then
-                    mCONCEPTOS("32A").Cap1 = días * (mTRABAJADOR.Antiguedad * 365)
+                    mCONCEPTOS("32A").Cap1 = días * 20
                     mCONCEPTOS("32A").Total = mTRABAJADOR.SueldoDiario * mCONCEPTOS("32A").Cap1
                 End If
                 If mTRABAJADOR.Antiguedad >= 15 Then
-                    mCONCEPTOS("32A").Cap1 = días * (mTRABAJADOR.Antiguedad * 365)
+                    mCONCEPTOS("32A").Cap1 = días * 20
                     mCONCEPTOS("32A").Total = mTRABAJADOR.SueldoDiario * mCONCEPTOS("32A").Cap1
                 End If
             End If
@@ -1105,7 +1101,7 @@ Public Class CLS_CRYSTAL_DRANORO_550_fin
                     concepto_Debe.Total = 0
                 End If
             Else
-                If mSALDOS("49Y") Is Nothing = False Then
+                If mSALDOS("64") Is Nothing = False Then
                     concepto_Debe.Total = mSALDOS("64").Saldo
                 End If
             End If
