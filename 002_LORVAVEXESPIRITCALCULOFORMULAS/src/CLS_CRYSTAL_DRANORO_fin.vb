@@ -288,7 +288,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_fin
                         mCONCEPTOS.Item("21").Capturado = False
 
                         Dim xAniversario As Integer = (DateDiff("d", mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja)) + 1
-                        xAniversario /= 365
+                        xAniversario \= 365
                         xAniversario = Convert.ToInt32(Decimal.Truncate(xAniversario))
                         ' At least one year is used for the table lookup, so leaving within the
                         ' first year still looks up a row.
@@ -433,9 +433,8 @@ Partial Public Class CLS_CRYSTAL_DRANORO_fin
                     End If
                 Else
                     If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
-                        ' The year comes from the system clock, not from FechaBaja. The text
-                        ' 01/01/yyyy reads the same in day-first and month-first cultures.
-                        Dim FechaInicioAgui As Date = "01/01/" & Date.Now.Year.ToString
+                        ' The window starts on 1 January of the leaving year.
+                        Dim FechaInicioAgui As Date = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                         If mFINIQUITO.FechaIngreso >= FechaInicioAgui Then
                             FechaInicioAgui = mFINIQUITO.FechaIngreso
                         End If
@@ -469,7 +468,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_fin
 
                         Dim VidaActiva As Integer
                         VidaActiva = (DateDiff("d", mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja)) + 1
-                        VidaActiva /= 365
+                        VidaActiva \= 365
                         VidaActiva = Convert.ToInt32(Decimal.Truncate(VidaActiva))
                         VidaActiva = IIf(VidaActiva <= 0, 1, VidaActiva)
 
@@ -546,8 +545,8 @@ Partial Public Class CLS_CRYSTAL_DRANORO_fin
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
                             ' Example: 3 months give 90 days; at 400 a day that is 36,000.
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -562,8 +561,8 @@ Partial Public Class CLS_CRYSTAL_DRANORO_fin
                             .Cap1 = mFINIQUITO.AntiguedadMonto / .Cap3
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * .Cap3
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * .Cap3
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * .Cap3
@@ -613,12 +612,12 @@ Partial Public Class CLS_CRYSTAL_DRANORO_fin
                 If valdiasaño > 0 Then
                     ' These blocks also overwrite captured values.
                     If mFINIQUITO.ClaveFiniquito = "F03" Then
-                        mCONCEPTOS.Item("32A").Cap1 = valdiasaño * ((mTRABAJADOR.Antiguedad * 365))
+                        mCONCEPTOS.Item("32A").Cap1 = valdiasaño * 20
                         mCONCEPTOS.Item("32A").Total = (mTRABAJADOR.SueldoDiario * (mCONCEPTOS.Item("32A").Cap1))
                     End If
                     ' The same formula again; for F03 with 15 or more years it simply repeats.
                     If mTRABAJADOR.Antiguedad >= 15 Then
-                        mCONCEPTOS.Item("32A").Cap1 = valdiasaño * ((mTRABAJADOR.Antiguedad * 365))
+                        mCONCEPTOS.Item("32A").Cap1 = valdiasaño * 20
                         mCONCEPTOS.Item("32A").Total = (mTRABAJADOR.SueldoDiario * (mCONCEPTOS.Item("32A").Cap1))
                     End If
                 End If
@@ -1081,7 +1080,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_fin
                         .Total = 0
                     End If
                 Else
-                    If Not mSALDOS.Item("49Y") Is Nothing Then
+                    If Not mSALDOS.Item("64") Is Nothing Then
                         .Total = mSALDOS.Item("64").Saldo
                     End If
                 End If
@@ -1220,19 +1219,17 @@ Partial Public Class CLS_CRYSTAL_DRANORO_fin
                     ' above.
                     If .Item("DVIG").Total <> 0 Then
 
-                        ' VB's And binds tighter than Or. So the flat fee also applies to every
-                        ' company 005 worker whose branch is not 005, whatever the category and
-                        ' even when CuotaSindicalMonto is zero. The first group needs category S,
-                        ' a nonzero amount and a company outside the listed keys.
+                        ' The flat fee needs category S and a nonzero amount, and either a
+                        ' company outside the listed keys or company 005 outside branch 005.
                         If mTrab.CategoriaFactor.Trim = "S" And gPARAMS02.CuotaSindicalMonto <> 0 _
-                        And (mTrab.ClaveCompania.Trim <> "001" _
+                        And ((mTrab.ClaveCompania.Trim <> "001" _
                         And mTrab.ClaveCompania.Trim <> "002" _
                         And mTrab.ClaveCompania.Trim <> "003" _
                         And mTrab.ClaveCompania.Trim <> "004" _
                         And mTrab.ClaveCompania.Trim <> "006" _
                         And mTrab.ClaveCompania.Trim <> "012" _
                         And mTrab.ClaveCompania.Trim <> "009") _
-                        Or (mTrab.ClaveCompania.Trim = "005" And mTrab.ClaveSucursal.Trim <> "005") Then
+                        Or (mTrab.ClaveCompania.Trim = "005" And mTrab.ClaveSucursal.Trim <> "005")) Then
 
                             .Item("58").Total = gPARAMS02.CuotaSindicalMonto
                         Else
