@@ -694,8 +694,8 @@ Partial Public Class CLS_CRYSTAL_INS
 #End Region
 
     ''' <summary>
-    ''' This adds every perception listed in ConceptosPrevisionSocial into concept "49" and mirrors
-    ''' the result into EX49.
+    ''' This adds every perception listed in ConceptosPrevisionSocial into concept "49" and copies
+    ''' the result into EX49, up to the computed limit.
     ''' </summary>
     Public Function c_49_PREVISION_SOCIAL_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO,
                                                        mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
@@ -721,7 +721,7 @@ Partial Public Class CLS_CRYSTAL_INS
                             ' False one gives 0. So the condition holds only when the key is
                             ' listed and the concept type is "P". Each listed key must be followed
                             ' by a comma, because the search looks for the key plus a comma.
-                            If CBool(InStr(gPARAMS02.ConceptosPrevisionSocial, mPS) And (mCpto.TipoConcepto.Trim = "P")) Then
+                            If CBool(InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", ""), "," & mPS) And (mCpto.TipoConcepto.Trim = "P")) Then
                                 ' This adds onto whatever concept "49" already holds and never
                                 ' resets it first. Each call therefore accumulates on top of the
                                 ' prior Total.
@@ -729,8 +729,10 @@ Partial Public Class CLS_CRYSTAL_INS
                             End If
                         Next
 
-                        ' EX49 is set equal to the full accumulated "49" total.
+                        ' EX49 takes the accumulated "49" total, limited to the daily amount
+                        ' times the days.
                         .Item("EX49").Total = .Item("49").Total
+                        If .Item("EX49").Total > mMonto2 Then .Item("EX49").Total = mMonto2
 
                     End With
                 End With
