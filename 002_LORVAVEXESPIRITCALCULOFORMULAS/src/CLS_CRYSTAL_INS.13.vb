@@ -217,11 +217,11 @@ Partial Public Class CLS_CRYSTAL_INS
             mCONCEPTOS("BIETU").Total = 0
 
             For Each CONCEPTO In mCONCEPTOS
-                ' The key plus a trailing comma is searched for in the list, so each key in
-                ' Conceptos2pSn is expected to end with a comma.
-                sConceptos = CONCEPTO.Clave.Trim() & ","
+                ' The key wrapped in commas is searched for in the list, also wrapped in commas
+                ' and without blanks, so only a whole key matches.
+                sConceptos = "," & CONCEPTO.Clave.Trim() & ","
 
-                If InStr(gPARAMS02.Conceptos2pSn, sConceptos) _
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", sConceptos) _
                    And CONCEPTO.TipoConcepto.Trim = "P" And CONCEPTO.Total <> 0 _
                    And CONCEPTO.Totaliza = True Then
 
@@ -232,8 +232,9 @@ Partial Public Class CLS_CRYSTAL_INS
 
                 End If
 
-                ' This match uses the bare key and does not check the type, the total or Totaliza.
-                If InStr(gPARAMS02.ConceptosIETU, CONCEPTO.Clave.Trim()) Then
+                ' This match uses the whole comma-delimited key and does not check the type, the
+                ' total or Totaliza.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & CONCEPTO.Clave.Trim() & ",") > 0 Then
 
                     mCONCEPTOS("BIETU").Total += CONCEPTO.Total
                 End If
@@ -283,8 +284,7 @@ Partial Public Class CLS_CRYSTAL_INS
                         Dias = DateTime.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
                         mdias = .Item("50").Total
                         ' Nothing happens unless 01A has a captured amount. If only Cap2 is set,
-                        ' neither branch below runs, 01A.Total is left as it was and mIndemniza
-                        ' stays 0.
+                        ' it is taken as a local-currency amount, as Cap3 is.
                         If .Item("01A").Cap1 <> 0 Or .Item("01A").Cap2 <> 0 Or _
                             .Item("01A").Cap3 <> 0 Then
 
@@ -297,6 +297,9 @@ Partial Public Class CLS_CRYSTAL_INS
                                 mIndemniza = .Item("01A").Total / 2
                             ElseIf .Item("01A").Cap3 <> 0 Then
                                 .Item("01A").Total = .Item("01A").Cap3
+                                mIndemniza = .Item("01A").Total / 2
+                            Else
+                                .Item("01A").Total = .Item("01A").Cap2
                                 mIndemniza = .Item("01A").Total / 2
                             End If
                             If .Item("61").Cap1 <> 0 Then
@@ -314,10 +317,9 @@ Partial Public Class CLS_CRYSTAL_INS
                                 .Item("61").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
                             If .Item("50").Cap1 <> 0 Then
-                                ' Cap1 is overwritten with the amount less CHEQ and stored again,
-                                ' so CHEQ must be final before this runs.
-                                .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                ' Total is Cap1 less CHEQ; Cap1 itself is kept as stored, so CHEQ
+                                ' must be final before this runs.
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             ElseIf .Item("50").Cap2 <> 0 Then
@@ -327,8 +329,8 @@ Partial Public Class CLS_CRYSTAL_INS
                             Else
                                 ' This default depends on 61, which was set just above, so the
                                 ' order of these blocks matters.
-                                .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                .Item("50").Cap1 = .Item("61").Total
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
