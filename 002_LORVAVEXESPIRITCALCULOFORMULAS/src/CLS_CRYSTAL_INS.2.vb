@@ -258,12 +258,12 @@ Partial Public Class CLS_CRYSTAL_INS
                                 DobleExentoAnterior += Horas17(3)
                                 ExceHrExtra = Horas17(1)
                                 ' With budget left and holiday pay present, the helper's exempt
-                                ' part is taken in full and whatever budget remains is dropped for
-                                ' this week.
+                                ' part is taken up to the remaining budget and whatever budget
+                                ' remains is dropped for this week.
                                 If ExceHrExtra >= Hr Or (Hr > 0 And .item("17").Total <> 0 And Hrs.FestivoActual > 0) Then
                                     If Hr > 0 Then
-                                        .item("EX17").Total += Horas17(1)
-                                        .item("17").Exento += Horas17(1)
+                                        .item("EX17").Total += Math.Min(Horas17(1), Hr)
+                                        .item("17").Exento += Math.Min(Horas17(1), Hr)
                                         .item("17").Gravado = .item("17").Total - .item("17").Exento
                                         Hr = 0
                                     Else
