@@ -204,7 +204,9 @@ Partial Public Class CLS_CRYSTAL_INS
                                 ' so those must be calculated before this one.
                                 REFUERZO = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
                                 If REFUERZO > EXENTOSOBRETIEMPO Then
-                                    .Item("10C").Exento = EXENTOSOBRETIEMPO - REFUERZO
+                                    ' 10, 17 and 18 already take the whole cap, so none of 10C is exempt.
+                                    .Item("10C").Exento = 0
+                                    .Item("10C").Gravado = .Item("10C").Total
                                 End If
                             End If
 
