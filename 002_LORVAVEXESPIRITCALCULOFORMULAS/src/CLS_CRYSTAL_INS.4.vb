@@ -71,10 +71,9 @@ Partial Public Class CLS_CRYSTAL_INS
                         End If
                     End If
 
-                    ' DateDiff by year counts calendar-year boundaries, not completed years,
-                    ' plus one. Example: hired in December 2023 with a period ending in
-                    ' January 2024 gives 1 + 1 = 2.
-                    Dim mAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    ' Completed years of service at the period end, plus one. Example: hired in
+                    ' December 2023 with a period ending in January 2024 gives 0 + 1 = 1.
+                    Dim mAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                     ' Doubling single quotes keeps the DataTable.Select filter valid when the
                     ' worker type contains an apostrophe. Seniority is compared as quoted
                     ' text.
@@ -134,6 +133,8 @@ Partial Public Class CLS_CRYSTAL_INS
                             Else
                                 .Item("21").Total = 0
                             End If
+                            If Not mCONCEPTOSANUALES Is Nothing AndAlso Not mPERIODO.IsAnioInicio Then mExento -= mCONCEPTOSANUALES.Item("EX21").AcumuladoAnual
+                            If mExento < 0 Then mExento = 0
                             .Item("EX21").Total = 0
                             If .Item("21").Total <> 0 Then
                                 If mExento > .Item("21").Total Then
@@ -381,7 +382,7 @@ Partial Public Class CLS_CRYSTAL_INS
                         Else
                             '=================
                             'SI EL TOTAL ES SUPERIOR AL EXENTO AL NO QUERER OPTAR POR PERIODO ANUAL
-                            If mExento > .Item("21").Total And .Item("21").Total > 0 Then
+                            If .Item("21").Total > mExento Then
                                 .Item("EX21").Total = mExento
                                 .Item("PGR1").Total += .Item("21").Total - mExento
                                 .Item("21").Exento = mExento
