@@ -342,11 +342,10 @@ Partial Public Class CLS_CRYSTAL_INS
 
                     End If
 
-                    ' DateDiff by year counts calendar-year boundaries crossed, not completed
-                    ' years, and one is added. Someone hired in December and paid in January of
-                    ' the next year gets 2. The value must match the antiguedad column of
-                    ' dbTIPOSINTEGRACION exactly, or no row is found.
-                    Dim ANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    ' Completed years of service as of FechaFinal, plus one. Someone hired in
+                    ' December and paid in January of the next year gets 1. The value must match
+                    ' the antiguedad column of dbTIPOSINTEGRACION exactly, or no row is found.
+                    Dim ANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                     Dim mROW As DataRow()
                     ' Single quotes in the worker type are doubled so the DataTable filter
                     ' expression still parses.
