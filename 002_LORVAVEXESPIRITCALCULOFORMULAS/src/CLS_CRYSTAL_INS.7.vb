@@ -455,8 +455,9 @@ Partial Public Class CLS_CRYSTAL_INS
                     ingresogravadoPTU = ingresogravado + ISPTReglamentoPTU + CONCEPTOS("16A").Total
 
                     IMPUESTOS860309.CalculoReglamento113SinSubsEmp_(ingresogravadoPTU)
+                    IMPUESTOScomplete.CalculoReglamento113SinSubsEmp_(ingresogravado + CONCEPTOS("16A").Total)
 
-                    ISPTDifPTU = IMPUESTOS860309.ISPT - IMPUESTOS8603.ISPT
+                    ISPTDifPTU = IMPUESTOS860309.ISPT - IMPUESTOScomplete.ISPT
 
                     If Not ISPTReglamentoPTU = 0 Then
                         ISPTExPTU = ISPTDifPTU / ISPTReglamentoPTU
@@ -565,7 +566,7 @@ Partial Public Class CLS_CRYSTAL_INS
                     ' 15,200. If there are no days worked, the base is 0.
                     ingresogravadoTotal = IIf(PL_EVENTUAL > 0, ANUALES("PGR1").AcumuladoMensual + CONCEPTOS("PGR1").Total + ANUALES("PSGR").AcumuladoMensual + CONCEPTOS("PSGR").Total, 0)
                 Else
-                    ingresogravadoTotal = IIf(PL_EVENTUAL > 0, ((ANUALES("PGR1").AcumuladoMensual + CONCEPTOS("PGR1").Total + ANUALES("PSGR").AcumuladoMensual + CONCEPTOS("PSGR").Total) / PL_EVENTUAL) * dias_mes, 0)
+                    ingresogravadoTotal = IIf(PL_EVENTUAL > 0, ((ANUALES("PGR1").AcumuladoMensual + CONCEPTOS("PGR1").Total + ANUALES("PSGR").AcumuladoMensual + CONCEPTOS("PSGR").Total) / DIAS_FALTA_Y_VALE_DES) * dias_mes, 0)
                 End If
                 ' A captured PGR1 replaces both the concept total and the tax base, bypassing
                 ' the projection.
