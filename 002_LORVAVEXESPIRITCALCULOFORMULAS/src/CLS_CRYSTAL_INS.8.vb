@@ -54,8 +54,8 @@ Partial Public Class CLS_CRYSTAL_INS
 
             ' BRUTO_DIARIO holds the period gross projected to DIAS_PROYEC days, not a per-day
             ' figure. Example: 7,500 over 15 days becomes 7,500 / 15 * 30.4166 = 15,208.30. When
-            ' DNOM + DPEND is 0, this is a Double division, so it yields Infinity or NaN instead
-            ' of throwing.
+            ' DNOM + DPEND is 0, the projection is set to 0 once the captured values are
+            ' applied.
             BRUTO_DIARIO = bCONCEPTOS("PGR1").Total / DIAS_PERIODO * DIAS_PROYEC
 
             ' The first nonzero of Cap1, Cap2, Cap3 replaces the PGR1 total, whether or not
@@ -70,6 +70,7 @@ Partial Public Class CLS_CRYSTAL_INS
                 bCONCEPTOS("PGR1").Total = bCONCEPTOS("PGR1").Cap3
                 BRUTO_DIARIO = bCONCEPTOS("PGR1").Total / DIAS_PERIODO * DIAS_PROYEC
             End If
+            If DIAS_PERIODO = 0 Then BRUTO_DIARIO = 0
 
             Dim TablaISPT As CLS_TABLAS_IMPUESTOS
             Dim TablaSUBSDIO As CLS_TABLAS_IMPUESTOS
