@@ -457,7 +457,7 @@ Partial Public Class CLS_CRYSTAL_INS
                 If .Capturado Then
                     If Not .Cap1 = 0 Then
                         mCONCEPTOS.Item("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     ElseIf Not .Cap2 = 0 Then
                         .Total = .Cap2
                     ElseIf Not .Cap3 = 0 Then
