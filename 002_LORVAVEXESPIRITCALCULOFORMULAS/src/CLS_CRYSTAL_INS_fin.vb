@@ -273,7 +273,7 @@ Public Class CLS_CRYSTAL_INS_fin
                     mCONCEPTOS.Item("21").Capturado = False
                     Dim Anios As Integer
                     Anios = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    Anios = Anios / 365
+                    Anios = Anios \ 365
                     Anios = Convert.ToInt32(Decimal.Truncate(Anios))
                     ' Less than one year of service is treated as one year for the lookup.
                     Anios = IIf(Anios <= 0, 1, Anios)
@@ -389,10 +389,8 @@ Public Class CLS_CRYSTAL_INS_fin
                     End If
                 Else
                     If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
-                        ' The year start comes from the current system year, not from the year of
-                        ' FechaBaja. Day and month are both 01, so either date order reads the
-                        ' same.
-                        Dim FechaInicial As Date = "01/01/" + Date.Now.Year.ToString
+                        ' The year start is 1 January of the year of FechaBaja.
+                        Dim FechaInicial As Date = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                         ' When the worker was hired this year, accrual starts at the hire date.
                         If mFINIQUITO.FechaIngreso >= FechaInicial = True Then
                             FechaInicial = mFINIQUITO.FechaIngreso
@@ -427,7 +425,7 @@ Public Class CLS_CRYSTAL_INS_fin
                     ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                         Dim Anios As Integer
                         Anios = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        Anios = Anios / 365
+                        Anios = Anios \ 365
                         Anios = Convert.ToInt32(Decimal.Truncate(Anios))
                         Anios = IIf(Anios <= 0, 1, Anios)
 
@@ -455,7 +453,7 @@ Public Class CLS_CRYSTAL_INS_fin
                     .Item("EX30").Total = SalarioTope
                     .Item("30").Exento = SalarioTope
                     .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
-                ElseIf .Item("30").Total < SalarioTope And SalarioTope > 0.0 Then
+                ElseIf .Item("30").Total <= SalarioTope And SalarioTope > 0.0 Then
                     .Item("EX30").Total = .Item("30").Total
                     .Item("30").Exento = .Item("30").Total
                     .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
@@ -494,8 +492,8 @@ Public Class CLS_CRYSTAL_INS_fin
                         Concepto.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         Concepto.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0.0 Then
-                        Concepto.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        Concepto.Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                        Concepto.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        Concepto.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0.0 Then
                         Concepto.Cap1 = mFINIQUITO.IndeminizacionDias
                         Concepto.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -510,8 +508,8 @@ Public Class CLS_CRYSTAL_INS_fin
                         Concepto.Cap1 = mFINIQUITO.AntiguedadMonto / Concepto.Cap3
                         Concepto.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0.0 Then
-                        Concepto.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        Concepto.Total = (mFINIQUITO.AntiguedadMeses * 30) * Concepto.Cap3
+                        Concepto.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        Concepto.Total = (mFINIQUITO.IndemnizacionMeses * 30) * Concepto.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0.0 Then
                         Concepto.Cap1 = mFINIQUITO.IndeminizacionDias
                         Concepto.Total = mFINIQUITO.IndeminizacionDias * Concepto.Cap3
@@ -551,11 +549,11 @@ Public Class CLS_CRYSTAL_INS_fin
                 ' Total.
                 If Anios > 0 Then
                     If mFINIQUITO.ClaveFiniquito = "F03" Then
-                        mCONCEPTOS.Item("32A").Cap1 = Anios * (mTRABAJADOR.Antiguedad * 365)
+                        mCONCEPTOS.Item("32A").Cap1 = Anios * 20
                         mCONCEPTOS.Item("32A").Total = mTRABAJADOR.SueldoDiario * mCONCEPTOS.Item("32A").Cap1
                     End If
                     If mTRABAJADOR.Antiguedad >= 15 Then
-                        mCONCEPTOS.Item("32A").Cap1 = Anios * (mTRABAJADOR.Antiguedad * 365)
+                        mCONCEPTOS.Item("32A").Cap1 = Anios * 20
                         mCONCEPTOS.Item("32A").Total = mTRABAJADOR.SueldoDiario * mCONCEPTOS.Item("32A").Cap1
                     End If
                 End If
@@ -923,7 +921,7 @@ Public Class CLS_CRYSTAL_INS_fin
                         mConceptoTOTA.Total = 0.0
                     End If
                 Else
-                    If Not mSALDOS.Item("49Y") Is Nothing Then
+                    If Not mSALDOS.Item("64") Is Nothing Then
                         mConceptoTOTA.Total = mSALDOS.Item("64").Saldo
                     End If
                 End If
@@ -1002,7 +1000,10 @@ Public Class CLS_CRYSTAL_INS_fin
                         ' The payout is both saved balances plus 42 counted twice, less what 54B
                         ' has already paid this year. Example: 5000 + 5000 + 2 × 200 - 1000 =
                         ' 9400.
-                        mConceptoFactor.Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + (.Item("42").Total * 2) - AcumuladoAnualFaTrabajador
+                        mConceptoFactor.Total = mSALDOS.Item("54").Saldo + (.Item("42").Total * 2) - AcumuladoAnualFaTrabajador
+                        If Not mSALDOS.Item("54A") Is Nothing Then
+                            mConceptoFactor.Total += mSALDOS.Item("54A").Saldo
+                        End If
                     End If
                 End If
             End With
@@ -1043,7 +1044,7 @@ Public Class CLS_CRYSTAL_INS_fin
                                 Conceptos.Item("58").Total = Trabajador.SueldoDiario * 0.03 * Conceptos.Item("DNOM").Total
                             End If
                             If Trabajador.ClaveCompania.Trim = "009" And Conceptos.Item("DNOM").Total > 0 Then
-                                Conceptos.Item("58").Total = (gPARAMS02.CuotaSindicalMonto * 2 - mConceptosA.Item("58A").AcumuladoMensual)
+                                Conceptos.Item("58").Total = (gPARAMS02.CuotaSindicalMonto * 2 - mConceptosA.Item("58").AcumuladoMensual)
                             End If
                         End If
                     End If
