@@ -309,9 +309,9 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
 
          For Each mCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
             Dim sFiltro As String = mCONCEPTO.Clave.Trim & ","
-            ' Membership is a substring test on the key plus a comma, so key "2" also matches a
+            ' Membership is a test on the whole key between commas, so key "2" does not match a
             ' listed "12,". Only concepts of type "P" are added.
-            If InStr(gPARAMS02.ConceptosPrevisionSocial, sFiltro) And mCONCEPTO.TipoConcepto.Trim = "P" Then
+            If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", ""), "," & sFiltro) And mCONCEPTO.TipoConcepto.Trim = "P" Then
                ' This adds onto whatever 49 already holds, and nothing here resets it first.
                ' Running it twice in one calculation adds the amounts twice.
                mCOL.Item("49").Total += mCONCEPTO.Total
@@ -429,8 +429,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
             mCOL.Item("SEPD").Total = 0
          End If
 
-         ' DAUS.Total is replaced here whatever c_DAUS_DiasAusentismos or c_DNOM_DiasDeNomina
-         ' stored in it. Outside "NO" it becomes 7.
+         ' In "NO" mode DAUS.Total is replaced here whatever c_DAUS_DiasAusentismos or
+         ' c_DNOM_DiasDeNomina stored in it. Outside "NO" it is left as stored.
          If gPARAMS02.PagoVigencia = "NO" Then
             mCOL.Item("DAUS").Total =
                  mCOL.Item("DIASF").Total +
@@ -441,8 +441,6 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
                  mCOL.Item("DIASP").Total +
                  mCOL.Item("DIASR").Total +
                  mCOL.Item("DIASS").Total
-         Else
-            mCOL.Item("DAUS").Total = 7
          End If
       Catch ex As Exception
          MessageBox.Show("c_SEPD_SeptimoDia (" & mTRABAJADOR.Clave.Trim & "): " & ex.Message)
