@@ -62,10 +62,9 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
 
             With mCONCEPTOS
                 Dim antig As Integer
-                ' DateDiff by year counts calendar-year boundaries crossed, not completed
-                ' years. The +1 makes the first year 1. A December hire with a period ending
-                ' the next January gets antig 2.
-                antig = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Completed years plus one. A December hire with a period ending the next
+                ' January gets antig 1.
+                antig = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
 
                 Dim elFilter As String
@@ -124,7 +123,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
 
                 End With
 
-                antig = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                antig = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 elFilter = "CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antig & "'"
                 foundrows = dbTIPOSINTEGRACION.Select(elFilter)
@@ -168,7 +167,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
                 End With
 
 
-                antig = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                antig = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 Dim elFilter As String
                 Dim dias_vacaciones As Integer
@@ -203,7 +202,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
 
             With mCONCEPTOS
                 Dim antig As Integer
-                antig = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                antig = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 Dim elFilter As String
                 Dim dias_vacaciones As Integer
@@ -595,7 +594,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
 
                 'Si La clave del CONCEPTO ESTA EN LA RELACION DE CONCEPTOS A LOS QUE SI SE LES APLICA 2%
 
-                If InStr(gPARAMS02.Conceptos2pSn, aux) And El_Con.TipoConcepto.Trim = "P" And Not El_Con.Total = 0 And El_Con.Totaliza Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", ""), "," & aux) And El_Con.TipoConcepto.Trim = "P" And Not El_Con.Total = 0 And El_Con.Totaliza Then
 
                     ' The parameter is applied as a multiplier as is, without dividing by 100,
                     ' unlike FactorSubcidio. B2%N keeps the base the rate is applied to.
@@ -604,9 +603,9 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
 
                 End If
 
-                ' The IETU base matches the key without a comma and has no type, zero or
-                ' Totaliza filter, so deductions listed there are added too.
-                If (InStr(gPARAMS02.ConceptosIETU, El_Con.Clave.Trim) <> 0) Then
+                ' The IETU base matches the whole key in the comma-separated list and has no
+                ' type, zero or Totaliza filter, so deductions listed there are added too.
+                If (InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & El_Con.Clave.Trim & ",") <> 0) Then
                     mCONCEPTOS("BIETU").Total += El_Con.Total
                 End If
 
