@@ -65,7 +65,11 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
                         ' minimum.
                         lTOTAL_10 = lCOL_CONCEPTOS("10").Exento + lCOL_CONCEPTOS("17").Exento + lCOL_CONCEPTOS("18").Exento
                         'LOS TOTALES EXENTOS DE LAS HORAS TRIPLES NO PUEDEN SER MAYORES AL SALARIO MIN DE 5 VECES ELSALARIO MINIMO
-                        If lTOTAL_10 > lDIOSALARIOMIN Then lCOL_CONCEPTOS("10C").Exento = lDIOSALARIOMIN - lTOTAL_10
+                        If lTOTAL_10 > lDIOSALARIOMIN Then
+                            ' 10, 17 and 18 already take the whole cap, so none of 10C is exempt.
+                            lCOL_CONCEPTOS("10C").Exento = 0
+                            lCOL_CONCEPTOS("10C").Gravado = lCOL_CONCEPTOS("10C").Total
+                        End If
                     End If
 
                     ' EX10 and EXEN are running sums across concepts, so they must start from zero
@@ -787,10 +791,9 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
             End If
 
 
-            ' DateDiff by year counts calendar-year boundaries crossed, not completed years, and
-            ' the +1 makes the first year 1. A hire in December and a period ending the next
-            ' January already count as year 2 in the lookup below.
-            aniosdediferencia = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years plus one. A hire in December and a period ending the next January
+            ' count as year 1 in the lookup below.
+            aniosdediferencia = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
 
             ' Antiguedad is compared as a quoted string. Only the first matching row is used.
