@@ -174,7 +174,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
 
             Else
                 '-----------------------------------------------------------
-                If dblsalariominimo > vCONCEPTOS("21").Total And vCONCEPTOS("21").Total > 0 Then
+                If dblsalariominimo > vCONCEPTOS("21").Total Then
                     vCONCEPTOS("EX21").Total = vCONCEPTOS("21").Total
                     vCONCEPTOS("PGR1").Total += (vCONCEPTOS("21").Total - dblsalariominimo)
                     vCONCEPTOS("21").Exento = vCONCEPTOS("21").Total
@@ -347,15 +347,15 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
 
                     Else
 
-                        If dblsalariominimo > vCONCEPTOS("21").Total And vCONCEPTOS("21").Total > 0 Then
-                            vCONCEPTOS("EX21").Total = dblsalariominimo
+                        If dblsalariominimo > vCONCEPTOS("21").Total Then
+                            vCONCEPTOS("EX21").Total = vCONCEPTOS("21").Total
                             vCONCEPTOS("PGR1").Total += (vCONCEPTOS("21").Total - dblsalariominimo)
-                            vCONCEPTOS("21").Exento = dblsalariominimo
+                            vCONCEPTOS("21").Exento = vCONCEPTOS("21").Total
                             vCONCEPTOS("21").Gravado = vCONCEPTOS("21").Total - vCONCEPTOS("21").Exento
                         Else
 
-                            vCONCEPTOS("EX21").Total = vCONCEPTOS("21").Total
-                            vCONCEPTOS("21").Exento = vCONCEPTOS("21").Total
+                            vCONCEPTOS("EX21").Total = dblsalariominimo
+                            vCONCEPTOS("21").Exento = dblsalariominimo
                             vCONCEPTOS("21").Gravado = vCONCEPTOS("21").Total - vCONCEPTOS("21").Exento
 
                         End If
@@ -440,7 +440,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
             Else
 
 
-                If dblsalariominimo > vCONCEPTOS("21").Total And vCONCEPTOS("21").Total > 0 Then
+                If dblsalariominimo > vCONCEPTOS("21").Total Then
                     vCONCEPTOS("EX21").Total = vCONCEPTOS("21").Total
                     vCONCEPTOS("PGR1").Total += (vCONCEPTOS("21").Total - dblsalariominimo)
                     vCONCEPTOS("21").Exento = vCONCEPTOS("21").Total
