@@ -269,7 +269,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
             With CONCEPTOS
                 If .Item("58").Capturado Then
                     .Item("58").Total = .Item("58").Cap1
-                ElseIf Trabajador.CategoriaFactor.Trim = "S" And gPARAMS02.CuotaSindicalMonto <> 0 And (Trabajador.ClaveCompania.Trim <> "001" And Trabajador.ClaveCompania.Trim <> "002" And Trabajador.ClaveCompania.Trim <> "003" And Trabajador.ClaveCompania.Trim <> "004" And Trabajador.ClaveCompania.Trim <> "006" And Trabajador.ClaveCompania.Trim <> "012") Or (Trabajador.ClaveCompania.Trim = "005" And (Trabajador.ClaveSucursal.Trim <> "005")) Then
+                ElseIf Trabajador.CategoriaFactor.Trim = "S" And gPARAMS02.CuotaSindicalMonto <> 0 And (Trabajador.ClaveCompania.Trim <> "001" And Trabajador.ClaveCompania.Trim <> "002" And Trabajador.ClaveCompania.Trim <> "003" And Trabajador.ClaveCompania.Trim <> "004" And Trabajador.ClaveCompania.Trim <> "005" And Trabajador.ClaveCompania.Trim <> "006" And Trabajador.ClaveCompania.Trim <> "012") Or (Trabajador.ClaveCompania.Trim = "005" And (Trabajador.ClaveSucursal.Trim <> "005")) Then
                     .Item("58").Total = gPARAMS02.CuotaSindicalMonto
                 ElseIf Trabajador.CategoriaFactor.Trim = "S" Then
                     ' Excludes every type starting with SM, not just SMA. Example: 300 × 0.03
