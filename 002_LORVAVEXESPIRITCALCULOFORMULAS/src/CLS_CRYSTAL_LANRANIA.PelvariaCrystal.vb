@@ -572,8 +572,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
     End Function
 
     ''' <summary>
-    ''' Captured Cap1 days are written to DIASC and priced negative. Without a capture, DIASC
-    ''' days are priced at SueldoDiario without negation.
+    ''' Captured Cap1 days are written to DIASC and, like the DIASC days without a capture, are
+    ''' paid at SueldoDiario as a positive amount.
     ''' </summary>
     Public Function p_02I_PermisoCSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                          ByVal mPERIODO As CLS_PERIODO,
@@ -588,7 +588,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
                 If Concepto.Capturado Then
                     If Concepto.Cap1 <> 0 Then
                         .Item("DIASC").Total = Concepto.Cap1
-                        Concepto.Total = Concepto.Cap1 * mTRABAJADOR.SueldoDiario * -1
+                        Concepto.Total = Concepto.Cap1 * mTRABAJADOR.SueldoDiario
                     Else
                         If Concepto.Cap2 <> 0 Then
                             Concepto.Total = Concepto.Cap2
