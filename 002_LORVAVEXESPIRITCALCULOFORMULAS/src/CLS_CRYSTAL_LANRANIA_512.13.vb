@@ -34,11 +34,9 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                     Ajuste = 1
                 End If
 
-                ' DateDiff by year counts calendar-year boundaries crossed between hire date
-                ' and period end, not completed anniversaries. Someone hired in December whose
-                ' period ends the next January gets 1 here, so seniority 2. The +1 makes the
+                ' Completed years of service between hire date and period end. The +1 makes the
                 ' first year of service look up row 1.
-                _antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                _antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 _result = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & _antiguedad & "'")
 
                 If _result.Length > 0 Then
@@ -75,7 +73,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                 Dim _dias As Integer
                 Dim _impPROPV As Double
 
-                _antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                _antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 _result = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & _antiguedad & "'")
 
@@ -438,20 +436,19 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
 
             For Each wCONCEPTO In mCONCEPTOS
                 With wCONCEPTO
-                    ' The trailing comma stops a key from matching when it is followed by
-                    ' another digit, so "1," is not found in "10,". It can still match the
-                    ' tail of a longer key, as in "11,".
-                    wClaveConcepto = .Clave.Trim & ","
-                    If (InStr(gPARAMS02.Conceptos2pSn, wClaveConcepto) And .TipoConcepto.Trim = "P" And .Total <> 0 And .Totaliza) Then
+                    ' The leading and trailing commas make the key match only a whole entry
+                    ' of the list, so ",1," is not found in "10," or "11,".
+                    wClaveConcepto = "," & .Clave.Trim & ","
+                    If (InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", ""), wClaveConcepto) And .TipoConcepto.Trim = "P" And .Total <> 0 And .Totaliza) Then
                         ' Example: a 1000 perception at a rate of 0.02 adds 20 to 2%SN and
                         ' 1000 to the base B2%N.
                         mCONCEPTOS("2%SN").Total += (.Total * gPARAMS02._2PorcientoSobreNomina)
                         mCONCEPTOS("B2%N").Total += .Total
                     End If
-                    ' No comma is appended here, so any substring match counts. For example,
-                    ' key "5" matches inside "50". InStr returns a position, and any non-zero
+                    ' Key and list are wrapped in commas, so only a whole entry matches; key
+                    ' "5" does not match "50". InStr returns a position, and any non-zero
                     ' position is treated as True.
-                    If InStr(gPARAMS02.ConceptosIETU, .Clave.Trim) Then
+                    If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & .Clave.Trim & ",") Then
                         mCONCEPTOS("BIETU").Total += .Total
                     End If
                 End With
@@ -501,14 +498,17 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
 
             If wCONCEPTOS("01A").Cap1 <> 0 Or wCONCEPTOS("01A").Cap2 <> 0 Or wCONCEPTOS("01A").Cap3 <> 0 Then
 
-                ' Cap1 is foreign currency and is converted with TipoCambio, while Cap3 is
-                ' already final. Example: Cap1 100 at rate 20 gives 01A 2000 and a half of
-                ' 1000. If only Cap2 is set, 01A is not rewritten and the half stays 0.
+                ' Cap1 is foreign currency and is converted with TipoCambio, while Cap2 and
+                ' Cap3 are already final. Example: Cap1 100 at rate 20 gives 01A 2000 and a
+                ' half of 1000.
                 If wCONCEPTOS("01A").Cap1 <> 0 Then
                     wCONCEPTOS("01A").Total = wCONCEPTOS("01A").Cap1 * gPARAMS02.TipoCambio
 
                     wOtros_mas = wCONCEPTOS("01A").Total / 2
 
+                ElseIf wCONCEPTOS("01A").Cap2 <> 0 Then
+                    wCONCEPTOS("01A").Total = wCONCEPTOS("01A").Cap2
+                    wOtros_mas = wCONCEPTOS("01A").Total / 2
                 ElseIf wCONCEPTOS("01A").Cap3 <> 0 Then
                     wCONCEPTOS("01A").Total = wCONCEPTOS("01A").Cap3
                     wOtros_mas = wCONCEPTOS("01A").Total / 2
