@@ -192,7 +192,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512 : Implements I_FORMULARIO
 
             DIAS = mPER.Dias
 
-            ' A captured amount is not limited by FONDO or EXENTO. It all becomes exempt at 197.
+            ' A captured amount is not limited by FONDO. Its exempt part is limited by EXENTO.
             If (mCONs("42").Capturado()) Then
                 If Not mCONs("42").Cap1 = 0 Then
                     mCONs("42").Total = mCONs("42").Cap1
@@ -212,7 +212,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512 : Implements I_FORMULARIO
                     mCONs("42").Total = DIAS_INABILITACION
                     mCONs("42").Capturado() = False
                 End If
-                mCONs("42").Exento = DIAS_INABILITACION
+                mCONs("42").Exento = IIf(DIAS_INABILITACION > EXENTO, EXENTO, DIAS_INABILITACION)
             Else
                 ' InStr returns a position, so any match counts as True. The list must begin and
                 ' end with commas for whole-key matching, so department 12 does not match ",123,".
@@ -271,12 +271,13 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512 : Implements I_FORMULARIO
 
             mCONs("42").Total = DIAS_INABILITACION
             mCONs("EX42").Total = mCONs("42").Exento
-            ' PSGR receives the taxable part before the payroll type 6 reset below, so that reset
-            ' leaves PSGR unchanged.
+            ' PSGR receives the taxable part here. The payroll type 6 reset below takes it back
+            ' out.
             mCONs("PSGR").Total += mCONs("42").Total - mCONs("EX42").Total
 
             '/*===========================================================================================
             If mPER.TipoNomina = 6 Then
+                mCONs("PSGR").Total -= mCONs("42").Total - mCONs("EX42").Total
                 mCONs("42").Total = 0
                 mCONs("EX42").Total = 0
                 mCONs("42").Exento = 0
@@ -479,8 +480,8 @@ salida:
                     mCON.Total = 0
                 End If
             Else
-                ' This uses the same formula as concept 43, also based on concept 54.
-                mCON.Total = mCONCEPTOS("54").AcumuladoAnual - (mCONCEPTOS("71").Total / 2)
+                ' This uses the same formula as concept 43, but based on concept 54A.
+                mCON.Total = mCONCEPTOS("54A").AcumuladoAnual - (mCONCEPTOS("71").Total / 2)
             End If
 
         Catch EX As Exception
