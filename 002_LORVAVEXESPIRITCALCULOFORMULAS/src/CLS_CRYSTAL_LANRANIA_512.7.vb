@@ -22,8 +22,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
             DiasPeriodo = 30.4166
             Dim PGR1, PGR, DUMMY As Double
             ' Every per-period amount is converted to a 30.4166-day month by dividing by DUMMY.
-            ' When DNOM plus DPEND is zero, the Double division gives NaN or infinity, not an
-            ' exception, and that value flows into every total below.
+            ' When DNOM plus DPEND is zero, the monthly figure is taken as 0, so every total
+            ' below that is scaled by DUMMY comes out as 0.
             DUMMY = oCONCEPTOS("DNOM").Total + oCONCEPTOS("DPEND").Total
             ' For example, a PGR1 total of 1500 over 15 days gives 1500 / 15 * 30.4166 = 3041.66.
             PGR1 = oCONCEPTOS("PGR1").Total / DUMMY * DiasPeriodo
@@ -40,6 +40,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                 oCONCEPTOS("PGR1").Total = oCONCEPTOS("PGR1").Cap3
                 PGR1 = oCONCEPTOS("PGR1").Total / DUMMY * DiasPeriodo
             End If
+            If DUMMY = 0 Then PGR1 = 0
 
             Dim TablaImpuesto As CLS_TABLAS_IMPUESTOS
             ' All three tables are looked up by the monthly figure, so the lookups must come after
@@ -276,8 +277,10 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                 mSueldoDiario = mTRABAJADOR.SueldoDiario * DiasPeriodo
                 impBASE.CalculoReglamento113SinSubsEmp_(mSueldoDiario)
                 ' For example, 300 * 31 = 9300 with a tax of 930 gives a factor of 0.1, so a PGR3
-                ' of 5000 gives 500. A zero SueldoDiario makes the factor NaN or infinity.
-                Factor = impBASE.ISPT / mSueldoDiario
+                ' of 5000 gives 500. A zero SueldoDiario leaves the factor at 0.
+                If mSueldoDiario <> 0 Then
+                    Factor = impBASE.ISPT / mSueldoDiario
+                End If
                 KGR3 = mCONCEPTOS("PGR3").Total
                 ISRNuevo = KGR3 * Factor
                 ' A negative result is moved to 800 as a positive amount, and 51C becomes 0.
