@@ -174,9 +174,9 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512 : Implements I_FORMULARIO
 
                     'toma el sueldo Integrado
                     diciembre = mTRABAJADOR.SueldoIntegrado
-                    ' Takes the newest rate row dated no later than the current clock, not the
-                    ' period date. With no row, every rate stays 0 and so does the fee.
-                    dr = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    ' Takes the newest rate row dated no later than the period's start date.
+                    ' With no row, every rate stays 0 and so does the fee.
+                    dr = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                     If dr.Length > 0 Then
                         campo = dr(0)
