@@ -36,7 +36,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
             Dim mAplicaFaltaMesFin As Integer = 0
             ' A 31-day month-end period of type Q or M adds one day for category C workers when
             ' PagoConfianza is set. Only the non-proportional day count below uses it.
-            If mDiasMes = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And objTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza = True Then
+            If Date.DaysInMonth(objPERIODO.FechaInicial.Year, objPERIODO.FechaInicial.Month) = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And objTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza = True Then
                 mAplicaFaltaMesFin = 1
             End If
             objCONCEPTO = mCONCEPTOS.ITEM("56")
@@ -210,10 +210,9 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                 If .ITEM("58").Capturado Then
                     .ITEM("58").Total = .ITEM("58").Cap1
                 Else
-                    ' And binds tighter than Or here, so the second group (company "005" with a
-                    ' branch other than "005") takes the flat amount whatever the category factor
-                    ' or amount setting.
-                    If mTRABAJADOR.CategoriaFactor.Trim = "S" And gPARAMS02.CuotaSindicalMonto <> Nothing And (mTRABAJADOR.ClaveCompania.Trim <> "001" And mTRABAJADOR.ClaveCompania.Trim <> "002" And mTRABAJADOR.ClaveCompania.Trim <> "003" And mTRABAJADOR.ClaveCompania.Trim <> "004" And mTRABAJADOR.ClaveCompania.Trim <> "006" And mTRABAJADOR.ClaveCompania.Trim <> "012") Or (mTRABAJADOR.ClaveCompania.Trim = "005" And mTRABAJADOR.ClaveSucursal.Trim <> "005") Then
+                    ' Company "005" takes the flat amount here only with a branch other than
+                    ' "005"; branch "005" is handled at month end below.
+                    If mTRABAJADOR.CategoriaFactor.Trim = "S" And gPARAMS02.CuotaSindicalMonto <> Nothing And ((mTRABAJADOR.ClaveCompania.Trim <> "001" And mTRABAJADOR.ClaveCompania.Trim <> "002" And mTRABAJADOR.ClaveCompania.Trim <> "003" And mTRABAJADOR.ClaveCompania.Trim <> "004" And mTRABAJADOR.ClaveCompania.Trim <> "006" And mTRABAJADOR.ClaveCompania.Trim <> "012" And mTRABAJADOR.ClaveCompania.Trim <> "005") Or (mTRABAJADOR.ClaveCompania.Trim = "005" And mTRABAJADOR.ClaveSucursal.Trim <> "005")) Then
                         .ITEM("58").Total = gPARAMS02.CuotaSindicalMonto
                     Else
                         If mTRABAJADOR.CategoriaFactor.Trim = "S" Then
@@ -280,11 +279,13 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                                     Else
                                         ' Month end tops the month up to 69. For example, with
                                         ' 34.5 accumulated it charges 34.5, and with 0 accumulated
-                                        ' it charges 69. At 69 or more accumulated, the else
-                                        ' branch still charges 34.5.
+                                        ' it charges 69. At 69 or more accumulated, month end
+                                        ' charges 0.
                                         If mPERIODO.IsMesFin And mANUALES("58A").AcumuladoMensual < 69 Then
                                             mDADOA = 69 - mANUALES("58A").AcumuladoMensual
                                             mCONCEPTOS("58A").Total = mDADOA
+                                        ElseIf mPERIODO.IsMesFin Then
+                                            mCONCEPTOS("58A").Total = 0
                                         Else
                                             mDADOA = 34.5
                                             mCONCEPTOS("58A").Total = 34.5
@@ -319,6 +320,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                                         If mPERIODO.IsMesFin And mANUALES("58B").AcumuladoMensual < 5 Then
                                             mDADOB = 5 - mANUALES("58B").AcumuladoMensual
                                             mCONCEPTOS("58B").Total = mDADOB
+                                        ElseIf mPERIODO.IsMesFin Then
+                                            mCONCEPTOS("58B").Total = 0
                                         Else
 
                                             mCONCEPTOS("58B").Total = 2.5
