@@ -459,14 +459,14 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                                      ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
                                      'Implements I_FORMULARIO.P_02I_PermisoCSueldo
         ' Paid leave, with DIASC as the day counter. The captured Cap1 path writes the days to
-        ' DIASC and values them negatively.
+        ' DIASC and values them positively at the daily salary.
         Try
             With mCONCEPTOS("02I")
                 If .Capturado Then
                     If .Cap1 <> 0 Then
                         '-- SI EL SUELDO SE CAPTURO
                         mCONCEPTOS("DIASC").Total = .Cap1
-                        .Total = (.Cap1 * mTRABAJADOR.SueldoDiario) * -1
+                        .Total = (.Cap1 * mTRABAJADOR.SueldoDiario)
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2
                     ElseIf .Cap3 <> 0 Then
