@@ -109,8 +109,8 @@ Partial Public Class CLS_CRYSTAL_CIS_506
                                         , gPARAMS02.UMA_Diario * 15 _
                                         , gPARAMS02.SalarioMinimoDf * 15)
 
-            ' The captured path checks the limit against this payment alone, with no yearly
-            ' accumulation, and does not add EX21 into EXEN.
+            ' The captured path takes the EX21 already accumulated this year off the limit. It
+            ' does not add EX21 into EXEN; c_EXEN_EXENTOS_NOMINA_ sums the Exento parts later.
             If oConceptos_("21").Capturado = True Then
                 If oConceptos_("21").Cap1 <> 0.0 Then
                     oConceptos_("21").Total = oConceptos_("21").Cap1 * oTrabajador_.SueldoDiario * (oTrabajador_.f_pvaca / 100)
@@ -120,6 +120,9 @@ Partial Public Class CLS_CRYSTAL_CIS_506
                     oConceptos_("21").Total = 0.0
                 End If
                 oConceptos_("EX21").Total = 0.0
+                If Not oConceptosAnuales_ Is Nothing AndAlso Not oPeriodo_.IsAnioInicio Then
+                    nLimiteExento = Math.Max(0.0, nLimiteExento - oConceptosAnuales_("EX21").AcumuladoAnual)
+                End If
 
                 ' A zero total leaves Exento and Gravado as they were.
                 If oConceptos_("21").Total <> 0 Then
@@ -236,7 +239,7 @@ Partial Public Class CLS_CRYSTAL_CIS_506
                     End If
                 End If
             Else
-                If nLimiteExento > oConceptos_("21").Total And oConceptos_("21").Total > 0 Then
+                If nLimiteExento > oConceptos_("21").Total And oConceptos_("21").Total >= 0 Then
                     oConceptos_("EX21").Total = oConceptos_("21").Total
                     oConceptos_("PGR1").Total += (oConceptos_("21").Total - nLimiteExento)
                     oConceptos_("21").Exento = oConceptos_("21").Total
@@ -349,7 +352,9 @@ Partial Public Class CLS_CRYSTAL_CIS_506
                 If oTrabajador_.ClaveCompania.Trim = "009" Then
                     oConceptos_("21").Cap3 = (oConceptos_("21").Total / 365)
                     '// verificar si ya entro al sistema y cual fue su fecha de ingreso para verificar cuantos dias le voy a calcular 
-                    Dim nDiasLaborados As Integer = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(dFechaBase.Day.ToString() + "/" + dFechaBase.Month.ToString() + "/" & DateTime.Now.Year)) And (mPERIODO.FechaFinal >= CDate(dFechaBase.Day.ToString() + "/" + dFechaBase.Month.ToString() + "/" & DateTime.Now.Year))
+                    ' Days from 16/01/2014 to this period year's anniversary, at most a full year.
+                    Dim dCumple As Date = New Date(mPERIODO.Ejercicio, dFechaBase.Month, dFechaBase.Day)
+                    Dim nDiasLaborados As Integer = Math.Min(365, DateDiff(DateInterval.Day, New Date(2014, 1, 16), dCumple)) And (mPERIODO.FechaFinal >= dCumple)
                     oConceptos_("21").Total = oConceptos_("21").Cap3 * nDiasLaborados
                 End If
 
@@ -385,15 +390,15 @@ Partial Public Class CLS_CRYSTAL_CIS_506
                         oConceptos_("21").Gravado = oConceptos_("21").Total - oConceptos_("21").Exento
                     End If
                 Else
-                    If nLimiteExento > oConceptos_("21").Total And oConceptos_("21").Total > 0 Then
-                        oConceptos_("EX21").Total = nLimiteExento
+                    If nLimiteExento > oConceptos_("21").Total And oConceptos_("21").Total >= 0 Then
+                        oConceptos_("EX21").Total = oConceptos_("21").Total
                         oConceptos_("PGR1").Total += (oConceptos_("21").Total - nLimiteExento)
-                        oConceptos_("21").Exento = nLimiteExento
+                        oConceptos_("21").Exento = oConceptos_("21").Total
                         oConceptos_("21").Gravado = oConceptos_("21").Total - oConceptos_("21").Exento
                     Else
 
-                        oConceptos_("EX21").Total = oConceptos_("21").Total
-                        oConceptos_("21").Exento = oConceptos_("21").Total
+                        oConceptos_("EX21").Total = nLimiteExento
+                        oConceptos_("21").Exento = nLimiteExento
                         oConceptos_("21").Gravado = oConceptos_("21").Total - oConceptos_("21").Exento
 
                     End If
@@ -461,7 +466,7 @@ Partial Public Class CLS_CRYSTAL_CIS_506
                     End If
                 End If
             Else
-                If nLimiteExento > oConceptos_("21").Total And oConceptos_("21").Total > 0 Then
+                If nLimiteExento > oConceptos_("21").Total And oConceptos_("21").Total >= 0 Then
                     oConceptos_("EX21").Total = oConceptos_("21").Total
                     oConceptos_("PGR1").Total += (oConceptos_("21").Total - nLimiteExento)
                     oConceptos_("21").Exento = oConceptos_("21").Total

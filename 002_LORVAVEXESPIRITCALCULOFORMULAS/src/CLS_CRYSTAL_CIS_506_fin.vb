@@ -364,11 +364,9 @@ Public Class CLS_CRYSTAL_CIS_506_fin
                         Dim mDiasAfiliacion As Integer
 
                         mDiasAfiliacion = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        ' The quotient is a Double assigned to an Integer, which rounds to the
-                        ' nearest whole number with halves going to even. The Truncate below
-                        ' therefore receives a value that is already whole. For example, 584 days
-                        ' gives 1.6 years, which is stored as 2, not 1.
-                        mDiasAfiliacion = mDiasAfiliacion / 365
+                        ' Integer division drops the fraction, so 584 days (1.6 years) give 1
+                        ' year.
+                        mDiasAfiliacion = mDiasAfiliacion \ 365
 
                         mDiasAfiliacion = Convert.ToInt32(Decimal.Truncate(mDiasAfiliacion))
                         ' Less than one year of service still counts as one year for the table
@@ -582,9 +580,8 @@ Public Class CLS_CRYSTAL_CIS_506_fin
                 ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                     Dim mDiasTrabajados As Integer
                     mDiasTrabajados = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    ' As in p_20A, the Double quotient is rounded to nearest on assignment to the
-                    ' Integer, so 584 days become 2 years before Truncate sees them.
-                    mDiasTrabajados = mDiasTrabajados / 365
+                    ' As in p_20A, integer division drops the fraction, so 584 days give 1 year.
+                    mDiasTrabajados = mDiasTrabajados \ 365
 
                     mDiasTrabajados = Convert.ToInt32(Decimal.Truncate(mDiasTrabajados))
                     ' Less than one year of service still counts as one year for the table lookup.
@@ -617,9 +614,8 @@ Public Class CLS_CRYSTAL_CIS_506_fin
             miTopeExento30 -= mANUALES.Item("EX30").AcumuladoAnual
 
             ' Flooring matters because the branches below test for a positive limit, and a limit
-            ' of exactly zero sends the whole bonus to taxed. When Total equals a positive
-            ' remaining limit exactly, none of the three branches matches, and EX30, Exento and
-            ' Gravado keep their earlier values.
+            ' of exactly zero sends the whole bonus to taxed. A Total equal to a positive
+            ' remaining limit is wholly exempt.
             miTopeExento30 = IIf(miTopeExento30 < 0, 0, miTopeExento30)
 
             'Verifica si el aguinaldo es mayor al tope exento restante (30 veces la UMA o el salario mínimo diario)
@@ -633,8 +629,8 @@ Public Class CLS_CRYSTAL_CIS_506_fin
                 miConceptos.Item("30").Exento = miTopeExento30
                 ' The taxed part of 30 is kept in Gravado; this routine never adds it to PGR1.
                 miConceptos.Item("30").Gravado = miConceptos.Item("30").Total - miConceptos.Item("30").Exento
-            ElseIf miConceptos.Item("30").Total < miTopeExento30 And miTopeExento30 > 0 Then
-                'Donde el concepto 30 es menor que el tope exento restante, se asigna el monto total del concepto 30
+            ElseIf miConceptos.Item("30").Total <= miTopeExento30 And miTopeExento30 > 0 Then
+                'Donde el concepto 30 es menor o igual que el tope exento restante, se asigna el monto total del concepto 30
                 'como exento.
 
                 miConceptos.Item("EX30").Total = miConceptos.Item("30").Total
@@ -1312,7 +1308,7 @@ Public Class CLS_CRYSTAL_CIS_506_fin
                 End If
             Else
                 'Charge the automatic liquidation of the saving fund.
-                If mSALDOS.Item("49Y") IsNot Nothing Then
+                If mSALDOS.Item("64") IsNot Nothing Then
                     mConcepto.Total = mSALDOS.Item("64").Saldo
                 End If
             End If
