@@ -409,7 +409,7 @@ Partial Public Class CLS_CRYSTAL_COL
                                 ' Only one cap can apply, since the two tests need different
                                 ' first letters of Categoria. The 15-day cap also requires
                                 ' CategoriaFactor "C" and PagoConfianza set.
-                                If Mid(.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
+                                If Mid(.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor.Trim = "C" And gPARAMS02.PagoConfianza Then
                                     If nDIAS > 15 Then
                                         nDIAS = 15
                                     End If
@@ -459,7 +459,7 @@ Partial Public Class CLS_CRYSTAL_COL
                                 If Mid(.Categoria, 1, 1) = "S" And nDIAS > 6 Then
                                     nDIAS = 6
                                 End If
-                                If Mid(.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
+                                If Mid(.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor.Trim = "C" And gPARAMS02.PagoConfianza Then
                                     If nDIAS > 15 Then
                                         nDIAS = 15
                                     End If
@@ -510,7 +510,7 @@ Partial Public Class CLS_CRYSTAL_COL
                                 If Mid(.Categoria, 1, 1) = "S" And nDIAS > 6 Then
                                     nDIAS = 6
                                 End If
-                                If Mid(.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
+                                If Mid(.Categoria, 1, 1) = "Q" And mTRABAJADOR.CategoriaFactor.Trim = "C" And gPARAMS02.PagoConfianza Then
                                     If nDIAS > 15 Then
                                         nDIAS = 15
                                     End If

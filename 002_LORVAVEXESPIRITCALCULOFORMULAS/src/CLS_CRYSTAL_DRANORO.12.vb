@@ -382,10 +382,10 @@ Partial Public Class CLS_CRYSTAL_DRANORO
         Dim ProvAguinaldo As Double
         Try
             CONCEPTOS = mCONCEPTOS
-            ' DateDiff by year counts calendar-year boundaries crossed, not full years. A worker
-            ' hired in December whose period ends the next January gets 1 + 1 = 2. The lookup
-            ' needs a row for that exact antiguedad, or the provision is 0.
-            Antiguedad = DateDiff(DateInterval.Year, mTRABAJADor.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years plus one: a worker hired in December whose period ends the next
+            ' January gets 0 + 1 = 1. The lookup needs a row for that exact antiguedad, or the
+            ' provision is 0.
+            Antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADor.FechaIngreso, mPERIODO.FechaFinal) + 1
             RECTABLE = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADor.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
 
             If RECTABLE.Length > 0 Then
@@ -427,7 +427,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                 Dias_2Mes_Ant_Sueldo = 1
             End If
 
-            Antiguedad = DateDiff(DateInterval.Year, mTRABAJADor.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADor.FechaIngreso, mPERIODO.FechaFinal) + 1
             RECTABLE = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADor.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
 
             If RECTABLE.Length > 0 Then
@@ -469,7 +469,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                 Dias_2Mes_Ant_Sueldo = 1
             End If
 
-            Antiguedad = DateDiff(DateInterval.Year, mTRABAJADor.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADor.FechaIngreso, mPERIODO.FechaFinal) + 1
             RECTABLE = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADor.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
 
             If RECTABLE.Length > 0 Then
@@ -498,7 +498,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO
         Dim PorProvPV As Double
         Try
             CONCEPTOS = mCONCEPTOS
-            Antiguedad = DateDiff(DateInterval.Year, mTRABAJADor.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADor.FechaIngreso, mPERIODO.FechaFinal) + 1
             RECTABLE = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADor.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
 
             If RECTABLE.Length > 0 Then

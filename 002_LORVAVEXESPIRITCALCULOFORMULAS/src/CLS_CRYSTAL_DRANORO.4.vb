@@ -69,9 +69,9 @@ Partial Public Class CLS_CRYSTAL_DRANORO
             If dias_mes_preactual = 31 And Mid(lPERIODO.Categoria, 1, 1) = "Q" And lPERIODO.IsMesFin = True And Mid(lTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then
                 dia_extra = 1
             End If
-            ' DateDiff by year counts calendar-year boundaries crossed, not completed years,
-            ' and one is added. A December hire with a period ending the next January gives 2.
-            lAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, vbSunday, vbFirstJan1) + 1
+            ' Completed years plus one. A December hire with a period ending the next January
+            ' gives 0 + 1 = 1.
+            lAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' Single quotes in the worker type are doubled so the DataTable filter stays well
             ' formed.
             lFactor = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim().Replace("'", "''") & "' AND antiguedad = '" & lAntiguedad & "'")

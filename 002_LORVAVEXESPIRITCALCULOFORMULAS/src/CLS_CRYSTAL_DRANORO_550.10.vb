@@ -403,9 +403,9 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
         Try
 
             mCONCEPTOSc = mCONCEPTOS
-            ' DateDiff by year counts changes of year number, not full anniversaries. An employee
-            ' hired late in one year reaches seniority 2 from the first period of the next year.
-            Dim mAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years plus one. An employee hired late in one year still has seniority 1
+            ' in the first periods of the next year.
+            Dim mAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             ' With no row for this worker type and seniority the provision is 0.
             mDiasAguinaldo = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mAntiguedad & "'")
@@ -447,7 +447,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
             ' which PROAG never does.
             If mCount = 31 And Mid(mPERIODOc.Categoria, 1, 1) = "Q" And mPERIODOc.IsMesFin And Mid(mTRABAJADORc.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then mAguinaldo31dias = 1
 
-            Dim mAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim mAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             mDiasAguinaldo = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mAntiguedad & "'")
 
@@ -486,7 +486,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
             ' Same extra-day rule as the INFONAVIT provision.
             If mCount = 31 And Mid(mPERIODOc.Categoria, 1, 1) = "Q" And mPERIODOc.IsMesFin And Mid(mTRABAJADORc.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then mVacaciones31dias = 1
 
-            Dim mAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim mAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             mDiasAguinaldo = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mAntiguedad & "'")
 
@@ -514,7 +514,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_550
 
             mCONCEPTOSc = mCONCEPTOS
 
-            Dim mAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim mAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             mDiasVacaciones = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mAntiguedad & "'")
 

@@ -372,9 +372,9 @@ Partial Public Class CLS_CRYSTAL_INS
             Dim Dias_Aguinaldo As Integer
             Dim PROV_AGUINALDO As Double
 
-            ' DateDiff by year counts calendar-year changes, not full anniversaries. Someone hired
-            ' in December, with a period ending the next January, gets seniority 2.
-            Antiguedad = DateAndTime.DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years of service at the period end, plus one. Someone hired in December,
+            ' with a period ending the next January, gets seniority 1.
+            Antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
 
             ' The seniority goes into the filter as quoted text. If no row matches, the provision
@@ -418,7 +418,7 @@ Partial Public Class CLS_CRYSTAL_INS
                 DiasMes31_ = 1
             End If
 
-            Antiguedad = DateAndTime.DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
 
             dtTipoIntegracion = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & Replace(mTRABAJADOR.TipoTrabajador.Trim, "'", "''") & "' AND antiguedad = '" & Antiguedad & "'")
@@ -465,7 +465,7 @@ Partial Public Class CLS_CRYSTAL_INS
                 DiasMes31_ = 1
             End If
 
-            Antiguedad = DateAndTime.DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
 
             dtTipoIntegracion = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & Replace(mTRABAJADOR.TipoTrabajador.Trim, "'", "''") & "' AND antiguedad = '" & Antiguedad & "'")
@@ -503,7 +503,7 @@ Partial Public Class CLS_CRYSTAL_INS
 
             Dim Porcentaje_Prima_Vacaciones As Double
 
-            Antiguedad = DateAndTime.DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
 
             dtTipoIntegracion = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & Replace(mTRABAJADOR.TipoTrabajador.Trim, "'", "''") & "' AND antiguedad = '" & Antiguedad & "'")

@@ -189,10 +189,9 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
                     If mTOT_DIAS_MESES = 31 And Mid(pPE.Categoria, 1, 1) = "Q" And pPE.IsMesFin = True And Mid(pTR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then
                         mDIAS_ADIC_DOMINGO = 1
                     End If
-                    ' Seniority is the number of year boundaries between the hire date and the
-                    ' period end, plus one. Someone hired in March and paid in December of the
-                    ' same year counts as 1.
-                    mANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    ' Seniority is the completed years at the period end, plus one. Someone hired
+                    ' in December and paid in January of the next year counts as 1.
+                    mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                     ' When no row matches the factor key and seniority, mIGUAL stays 0 and the
                     ' computed bonus is 0.
                     Dim mROWS() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")

@@ -202,10 +202,10 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                             strCvePrevision = mCONCEPTO.Clave.Trim & ","
                             ' InStr gives the 1-based position or 0. And-ing it with True (-1)
                             ' keeps a non-zero position, so the test passes only when the key
-                            ' is found and the type is "P". The trailing comma added above
-                            ' means every key in the list must end with a comma, the last one
-                            ' included.
-                            If InStr(gPARAMS02.ConceptosPrevisionSocial, strCvePrevision) And (mCONCEPTO.TipoConcepto.Trim = "P") Then
+                            ' is found and the type is "P". The key is searched between commas,
+                            ' so "1" is not found in "11,"; every key in the list must end with
+                            ' a comma, the last one included.
+                            If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", ""), "," & strCvePrevision) And (mCONCEPTO.TipoConcepto.Trim = "P") Then
                                 ' This adds onto 49's existing Total, so 49 has to start at
                                 ' zero for the sum to cover only this pass.
                                 mCONCEPTOS("49").Total += mCONCEPTO.Total
@@ -501,10 +501,10 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                         iDiasMes = Date.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
                         Dim iDiasExtra As Integer = 0
 
-                        ' This takes the most recent rate row dated on or before the current
-                        ' moment, not the period's date. With no row, every rate stays 0 and
-                        ' all IMSS provisions come out 0.
-                        sdItem = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                        ' This takes the most recent rate row dated on or before the period's
+                        ' start date. With no row, every rate stays 0 and all IMSS provisions
+                        ' come out 0.
+                        sdItem = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                         If sdItem.Length > 0 Then
                             drPorcs = sdItem(0)
@@ -637,9 +637,9 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                                           ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_PROAG_PROVISION_AGUINALDO_
         Try
             With mCONCEPTOS
-                ' DateDiff by year counts calendar-year boundaries crossed, not full years of
-                ' service. A hire in December evaluated the next January gives 1 + 1 = 2.
-                Dim iAntiguedad As Integer = (DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+                ' Completed years of service plus one, so the first year of service looks up
+                ' row 1. A hire in December evaluated the next January gives 0 + 1 = 1.
+                Dim iAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 ' Antiguedad is compared as text. With no row for this worker type and
                 ' seniority, the provision stays 0.
                 Dim drTemp() As DataRow = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & iAntiguedad & "'")
@@ -678,7 +678,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                             iDiasExtra = 1
                         End If
 
-                        iAntiguedad = (DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+                        iAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                         drTemp = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & iAntiguedad & "'")
                         If (drTemp.Length > 0) Then
                             iDiasAguinaldo = drTemp(0).Item("dias_aguinaldo")

@@ -64,10 +64,9 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                         ' worker types starting with C, and only when PagoConfianza is on.
                         If dias_mes = 31 And Mid(.Categoria, 1, 1) = "Q" And .IsMesFin And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then DIAgratis = 1
 
-                        ' DateDiff by year counts calendar-year boundaries, not completed years.
-                        ' Someone hired in December 2020 with a period ending in January 2021 gets
-                        ' ano = 2.
-                        ano = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                        ' Completed years of service plus one. Someone hired in December 2020
+                        ' with a period ending in January 2021 gets ano = 1.
+                        ano = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                         ' Single quotes are doubled so the worker type stays inside the filter's
                         ' string literal.

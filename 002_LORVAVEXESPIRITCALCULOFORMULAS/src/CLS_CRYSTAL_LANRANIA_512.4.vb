@@ -269,10 +269,9 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                     If DIASDELMES = 31 And Mid(oPER.Categoria, 1, 1) = "Q" And oPER.IsMesFin = True And Mid(oTRB.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then
                         vBanderaConfianza = 1
                     End If
-                    ' DateDiff by year counts calendar-year boundaries crossed, not completed
-                    ' years, and one is added. The result has to match the antiguedad column
-                    ' of dbTIPOSINTEGRACION exactly or no row is found.
-                    Dim xvegsolper = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+                    ' Completed years of service, and one is added. The result has to match
+                    ' the antiguedad column of dbTIPOSINTEGRACION exactly or no row is found.
+                    Dim xvegsolper = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                     ' The filter is built by concatenating the trimmed worker type and the
                     ' seniority. Only the first matching row is read.
                     Dim drListaint = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & xvegsolper & "'")

@@ -175,21 +175,20 @@ Public Class CLS_CRYSTAL_LANRANIA_512_fin
 						End If
 					Else
 						If .Item("19").Cap1 <> 0 Then
-							' Exclusion lists are matched by substring with InStr, so a key
-							' contained anywhere in the parameter text excludes the worker.
-							' Exit Function leaves the 19 totals as they were and clears
-							' Capturado.
-							If InStr(gPARAMS02.NoPagaPrimaDominicalTT, mTRAB.TipoTrabajador.Trim) <> 0 Then
+							' Exclusion lists are matched by whole entry: the key and the list
+							' are wrapped in commas. Exit Function leaves the 19 totals as they
+							' were and clears Capturado.
+							If mTRAB.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTRAB.TipoTrabajador.Trim & ",") <> 0 Then
 								.Item("19").Capturado = False
 								Exit Function
 							End If
 
-							If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, mTRAB.ClaveDepartamento.Trim) <> 0 Then
+							If mTRAB.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTRAB.ClaveDepartamento.Trim & ",") <> 0 Then
 								.Item("19").Capturado = False
 								Exit Function
 							End If
 
-							If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, mTRAB.ClavePuesto.Trim) <> 0 Then
+							If mTRAB.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTRAB.ClavePuesto.Trim & ",") <> 0 Then
 								.Item("19").Capturado = False
 								Exit Function
 							End If

@@ -207,21 +207,20 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
                     ElseIf mCONCEPTO("19").Cap1 <> 0 Then
 
-                        ' The exclusion lists are matched by substring, so a code also matches
-                        ' when it appears inside a longer entry in the list.
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalTT, Trabajador.TipoTrabajador.Trim) <> 0 Then
+                        ' Only a whole listed key counts as excluded, and a blank key never does.
+                        If Trabajador.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & Trabajador.TipoTrabajador.Trim & ",") <> 0 Then
                             ' Clearing the flag and leaving skips the premium, and Total is not
                             ' touched.
                             mCONCEPTO("19").Capturado = False
                             Exit Function
                         End If
 
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, Trabajador.ClaveDepartamento.Trim) <> 0 Then
+                        If Trabajador.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & Trabajador.ClaveDepartamento.Trim & ",") <> 0 Then
                             mCONCEPTO("19").Capturado = False
                             Exit Function
                         End If
 
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, Trabajador.ClavePuesto.Trim) <> 0 Then
+                        If Trabajador.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & Trabajador.ClavePuesto.Trim & ",") <> 0 Then
                             mCONCEPTO("19").Capturado = False
                             Exit Function
                         End If

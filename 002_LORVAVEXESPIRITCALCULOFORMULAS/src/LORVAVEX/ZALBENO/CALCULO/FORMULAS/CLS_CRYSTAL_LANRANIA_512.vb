@@ -330,10 +330,10 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                         End If
                         If nCOMP_EJECUTIVA Then
                             ' These exits skip the Exento/Gravado assignment below, so those keep
-                            ' their prior values. The test is a plain substring search with no
-                            ' delimiters, so a key matches anywhere inside the parameter string.
-                            If InStr(gPARAMS02.NoPagaFondoDepto, oTRABAJADOR.ClaveDepartamento.Trim, CompareMethod.Binary) <> 0 Then Exit Function
-                            If InStr(gPARAMS02.NoPagaFondoPuesto, oTRABAJADOR.ClavePuesto.Trim, CompareMethod.Binary) <> 0 Then Exit Function
+                            ' their prior values. The key and the list are wrapped in commas, so
+                            ' only a whole entry of the parameter string matches.
+                            If oTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & oTRABAJADOR.ClaveDepartamento.Trim & ",", CompareMethod.Binary) <> 0 Then Exit Function
+                            If oTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & oTRABAJADOR.ClavePuesto.Trim & ",", CompareMethod.Binary) <> 0 Then Exit Function
                             DiasTrabajados = .Item("DVIG").Total + .Item("DVAC").Total + .Item("SEPD").Total
 
                             Vacaciones_Cal = .Item("DVAC").Total + .Item("DIASC").Total + .Item("DPEND").Total
