@@ -1,6 +1,6 @@
 -- Una empresa por cada formulario de cliente que 002 restituye (CLAVE_FORMULARIO de dbPARAMS02 -> la clase de
 -- CLS_CALCULO .2-.7 / CLS_FINIQUITO): 851 LORVEZA, 852 PELDADOR, 853 SOLVER, 854 VALMEVEL, 855 WELMEDEX,
--- 856 CALDENOR, 857 VELNOTRO, 858 BAHIA, 859 BRISAVAN, 860 REEF, 861 SELTERA, 862 RSA. Cada una con su sucursal (dbENC7), su tipo de nómina 3 quincenal (tabla de ISR 55) y
+-- 856 CALDENOR, 857 VELNOTRO, 858 BAHIA, 859 BRISAVAN, 860 REEF, 861 SELTERA, 862 RSA, 863 CRYSTAL_LANRANIA. Cada una con su sucursal (dbENC7), su tipo de nómina 3 quincenal (tabla de ISR 55) y
 -- su periodo abierto 2026NN (1 al 15 de diciembre de 2026, 15 días, parámetros del periodo 23 de dbENC45; NN = 85
 -- + número de empresa - 851), y un trabajador (85N1) con sueldo diario, alta afiliatoria, dos faltas (3 y 4 de
 -- diciembre, tipo F) y un préstamo (concepto 63: 5,000 en abonos de 500, saldo 3,000). Sueldo por día: sueldo_mensual
@@ -86,7 +86,8 @@ INSERT INTO calc_clientes_t VALUES
     (9, '859', 'BRISAVAN', 'EMPRESA FORMULARIO BRISAVAN SA DE CV', 'EFR010101AB9', '8591', 'BRISENO', 'VANEGAS','LUIS',    'BRVL880909AB9', 560, 585.48),
     (10, '860', 'REEF',    'EMPRESA FORMULARIO REEF SA DE CV',     'EFE010101AC0', '8601', 'RIOS',    'ESPINOSA','FERNANDO','RIEF890101AC0', 300, 313.65),
     (11, '861', 'SELTERA', 'EMPRESA FORMULARIO SELTERA SA DE CV',  'EFS010101AC1', '8611', 'SERRANO', 'TERAN',  'ALMA',    'SETA900202AC1', 350, 365.93),
-    (12, '862', 'RSA',     'EMPRESA FORMULARIO RSA SA DE CV',      'EFR010101AC2', '8621', 'RAMOS',   'SALAZAR','ANDRES',  'RASA910303AC2', 400, 418.20);
+    (12, '862', 'RSA',     'EMPRESA FORMULARIO RSA SA DE CV',      'EFR010101AC2', '8621', 'RAMOS',   'SALAZAR','ANDRES',  'RASA910303AC2', 400, 418.20),
+    (13, '863', 'CRYSTAL_LANRANIA', 'EMPRESA FORMULARIO LANRANIA SA DE CV', 'EFL010101AC3', '8631', 'LANDA', 'RANGEL', 'IRMA', 'LARI920404AC3', 420, 439.11);
 
 INSERT INTO dbENC102 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve153, txt204, txt205)
 SELECT 8500 + n, 8500 + n, '2026-01-01', 'ADMIN', empresa, nombre, rfc FROM calc_clientes_t

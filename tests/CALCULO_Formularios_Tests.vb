@@ -119,6 +119,16 @@ Public Class CALCULO_Formularios_Tests
         Assert.Equal(2 * 400.0, Importe("8621", "202696", "02I"), 2)
     End Sub
 
+    ''' <summary>CRYSTAL_LANRANIA: p_02I_PermisoCSueldo paga los días capturados de permiso con goce al sueldo diario,
+    ''' con el mismo signo que los que toma de DIASC.</summary>
+    <Fact>
+    Public Sub CrystalLanrania_PermisoConGoceCapturadoSePaga()
+        Captura("8631", "863", "202697", "02I", 2, 0)
+        Dim avisos As List(Of String) = Calcula("863", "202697")
+        Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
+        Assert.Equal(2 * 420.0, Importe("8631", "202697", "02I"), 2)
+    End Sub
+
     ''' <summary>VALMEVEL: d_51D_AjusteAnualIspt pasa el ajuste anual capturado a favor (-150) al concepto 890Z, que
     ''' suma a las percepciones, y deja 51D en cero.</summary>
     <Fact>
