@@ -219,14 +219,12 @@ Partial Public Class CLS_CALDENOR_034
                                 ' taken as is. Example: Cap1 1000 at rate 20 gives 01A 20000 and
                                 ' mSueldoMensual 10000.
                                 .Item("01A").Total = .Item("01A").Cap1 * gPARAMS02.TipoCambio
-                                mSueldoMensual = .Item("01A").Total / 2
                             ElseIf .Item("01A").Cap2 <> 0 Then
                                 .Item("01A").Total = .Item("01A").Cap2
-                                mSueldoMensual = .Item("01A").Total / 2
                             ElseIf .Item("01A").Cap3 <> 0 Then
                                 .Item("01A").Total = .Item("01A").Cap3
-                                mSueldoMensual = .Item("01A").Total / 2
                             End If
+                            mSueldoMensual = .Item("01A").Total / 2
                             If .Item("61").Cap1 <> 0 Then
                                 .Item("61").Total = .Item("61").Cap1
                             ElseIf .Item("61").Cap2 <> 0 Then

@@ -304,21 +304,17 @@ Partial Public Class CLS_CRYSTAL
             wDiasLaborados = wConceptos("DNOM").Total + wConceptos("DPEND").Total
 
 
-            ' For example, 1,500 over 15 days gives 1,500 / 15 × 30.4166 = 3,041.66 as monthly
-            ' income.
-            wIngresoOrdinario = If(wDiasLaborados = 0, 0, wConceptos("PGR1").Total / wDiasLaborados * wDiasMes)
-            ' The first nonzero Cap replaces PGR1 even when Capturado is false, and income is
-            ' projected again from it.
+            ' The first nonzero Cap replaces PGR1 even when Capturado is false.
             If wConceptos("PGR1").Cap1 <> 0 Then
                 wConceptos("PGR1").Total = wConceptos("PGR1").Cap1
-                wIngresoOrdinario = If(wDiasLaborados = 0, 0, wConceptos("PGR1").Total / wDiasLaborados * wDiasMes)
             ElseIf wConceptos("PGR1").Cap2 <> 0 Then
                 wConceptos("PGR1").Total = wConceptos("PGR1").Cap2
-                wIngresoOrdinario = If(wDiasLaborados = 0, 0, wConceptos("PGR1").Total / wDiasLaborados * wDiasMes)
             ElseIf wConceptos("PGR1").Cap3 <> 0 Then
                 wConceptos("PGR1").Total = wConceptos("PGR1").Cap3
-                wIngresoOrdinario = If(wDiasLaborados = 0, 0, wConceptos("PGR1").Total / wDiasLaborados * wDiasMes)
             End If
+            ' Income is projected from PGR1 after any capture above. For example, 1,500 over
+            ' 15 days gives 1,500 / 15 × 30.4166 = 3,041.66 as monthly income.
+            wIngresoOrdinario = If(wDiasLaborados = 0, 0, wConceptos("PGR1").Total / wDiasLaborados * wDiasMes)
             ws = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(wIngresoOrdinario)
             wsIMSS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(wIngresoOrdinario)
             wdIMSS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos115(wIngresoOrdinario)

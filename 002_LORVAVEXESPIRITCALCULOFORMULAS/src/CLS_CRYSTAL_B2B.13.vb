@@ -262,16 +262,14 @@ Partial Public Class CLS_CRYSTAL_B2B
                 If .Item("01A").Cap1 <> 0 Or .Item("01A").Cap2 <> 0 Or .Item("01A").Cap3 <> 0 Then
                     If .Item("01A").Cap1 <> 0 Then
                         .Item("01A").Total = .Item("01A").Cap1 * gPARAMS02.TipoCambio
-                        ' Half of the converted amount. Example: Cap1 500 at an exchange rate of
-                        ' 20 gives a total of 10000 and a half of 5000.
-                        MdiasPerido = .Item("01A").Total / 2
                     ElseIf .Item("01A").Cap2 <> 0 Then
                         .Item("01A").Total = .Item("01A").Cap2
-                        MdiasPerido = .Item("01A").Total / 2
                     ElseIf .Item("01A").Cap3 <> 0 Then
                         .Item("01A").Total = .Item("01A").Cap3
-                        MdiasPerido = .Item("01A").Total / 2
                     End If
+                    ' Half of the 01A total. Example: Cap1 500 at an exchange rate of 20 gives a
+                    ' total of 10000 and a half of 5000.
+                    MdiasPerido = .Item("01A").Total / 2
                     If .Item("61").Cap1 <> 0 Then
                         .Item("61").Total = .Item("61").Cap1
                     ElseIf .Item("61").Cap2 <> 0 Then

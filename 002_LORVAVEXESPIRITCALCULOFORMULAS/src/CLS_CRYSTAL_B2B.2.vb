@@ -249,14 +249,12 @@ Partial Public Class CLS_CRYSTAL_B2B
                             If expensivo2 > 0 Then
                                 .Item("EX17").Total += expensivo2
                                 .Item("17").Exento += expensivo2
-                                .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
                                 expensivo2 = 0
                             ' With the budget already used up, a positive holiday amount still
                             ' records 0.01 as exempt.
                             ElseIf .Item("17").Total <> 0 And temp > 0 Then
                                 .Item("EX17").Total += 0.01
                                 .Item("17").Exento += 0.01
-                                .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
                                 expensivo2 = 0
                             End If
                         Else
@@ -265,7 +263,6 @@ Partial Public Class CLS_CRYSTAL_B2B
 
                                 .Item("EX17").Total += temp
                                 .Item("17").Exento += temp
-                                .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
                                 expensivo2 -= temp
                                 expensivo2 = IIf(expensivo2 <= 0, 0, expensivo2)
 
@@ -274,12 +271,12 @@ Partial Public Class CLS_CRYSTAL_B2B
                                 If .Item("17").Total <> 0 And temp > 0 Then
                                     .Item("EX17").Total += 0.01
                                     .Item("17").Exento += 0.01
-                                    .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
                                     expensivo2 = 0
                                 End If
                             End If
                         End If
-                        ' Also set when no exempt part was left, so the whole holiday pay is taxed.
+                        ' Set once for every path, including the ones that grant no exempt part,
+                        ' where the whole holiday pay is taxed.
                         .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
 
 

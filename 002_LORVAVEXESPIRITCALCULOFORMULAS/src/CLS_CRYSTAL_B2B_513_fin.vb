@@ -290,7 +290,6 @@ Public Class CLS_CRYSTAL_B2B_513_fin
                         AniosTrabajados = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
                         ' Integer division drops the fraction, so 548 days gives 1 year.
                         AniosTrabajados = AniosTrabajados \ 365
-                        AniosTrabajados = Convert.ToInt32(Decimal.Truncate(AniosTrabajados))
                         ' The years never drop below 1, so the factor lookup always gets a
                         ' positive seniority.
                         AniosTrabajados = IIf(AniosTrabajados <= 0, 1, AniosTrabajados)
@@ -458,7 +457,6 @@ Public Class CLS_CRYSTAL_B2B_513_fin
                         Dim AniosTrabajados As Integer
                         AniosTrabajados = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
                         AniosTrabajados = AniosTrabajados \ 365
-                        AniosTrabajados = Convert.ToInt32(Decimal.Truncate(AniosTrabajados))
                         AniosTrabajados = IIf(AniosTrabajados <= 0, 1, AniosTrabajados)
 
                         Dim DiascA As Integer = 0

@@ -310,14 +310,12 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
                         ' amount already converted. For example, Cap1 100 with TipoCambio 20 gives 2000,
                         ' and mTotal61 is 1000.
                         .Item("01A").Total = .Item("01A").Cap1 * gPARAMS02.TipoCambio
-                        mTotal61 = .Item("01A").Total / 2
                     ElseIf .Item("01A").Cap2 <> 0 Then
                         .Item("01A").Total = .Item("01A").Cap2
-                        mTotal61 = .Item("01A").Total / 2
                     ElseIf .Item("01A").Cap3 <> 0 Then
                         .Item("01A").Total = .Item("01A").Cap3
-                        mTotal61 = .Item("01A").Total / 2
                     End If
+                    mTotal61 = .Item("01A").Total / 2
 
                     If .Item("61").Cap1 <> 0 Then
                         .Item("61").Total = .Item("61").Cap1

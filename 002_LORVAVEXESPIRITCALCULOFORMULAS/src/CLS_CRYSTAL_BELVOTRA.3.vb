@@ -294,8 +294,8 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA
                         mCONCEPTONOM("21").Cap3 = mCONCEPTONOM("21").Total / 365 'AÑO
 
                         ' fecha de corte
-                        Dim fechacorte As Long = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(fechaalta.Day.ToString & "/" & fechaalta.Month.ToString & "/" & mPER.Ejercicio.ToString.Trim))
-                        veces_gratif = (fechacorte And (mPER.FechaFinal >= CDate(fechaalta.Day.ToString & "/" & fechaalta.Month.ToString & "/" & mPER.Ejercicio.ToString.Trim)))
+                        Dim fechacorte As Long = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(dia_mes))
+                        veces_gratif = (fechacorte And (mPER.FechaFinal >= CDate(dia_mes)))
                         mCONCEPTONOM("21").Total = (mCONCEPTONOM("21").Cap3 * veces_gratif)
                     End If
 

@@ -398,7 +398,6 @@ Public Class CLS_CRYSTAL_BELVOTRA_fin
                         'factores a FONACOTA
                         intDiasPend = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
                         intDiasPend = intDiasPend \ 365
-                        intDiasPend = Convert.ToInt32(Decimal.Truncate(intDiasPend))
 
                         intDiasPend = IIf(intDiasPend <= 0, 1, intDiasPend)
 
@@ -583,7 +582,6 @@ Public Class CLS_CRYSTAL_BELVOTRA_fin
                     ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                         intDiasPend = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
                         intDiasPend = intDiasPend \ 365
-                        intDiasPend = Convert.ToInt32(Decimal.Truncate(intDiasPend))
 
                         intDiasPend = IIf(intDiasPend <= 0, 1, intDiasPend)
 

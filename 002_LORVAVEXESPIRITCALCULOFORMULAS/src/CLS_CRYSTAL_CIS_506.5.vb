@@ -387,13 +387,11 @@ Partial Public Class CLS_CRYSTAL_CIS_506
                         .Item("EX42").Total = .Item("42").Exento
 
                         '------------------------------------
-                        .Item("PSGR").Total += (.Item("42").Total - .Item("EX42").Total)
+                        ' Payroll type 6 clears the concept below, so its taxable part is not
+                        ' added to PSGR.
+                        If mPERIODO.TipoNomina <> 6 Then .Item("PSGR").Total += (.Item("42").Total - .Item("EX42").Total)
 
-                        ' Payroll type 6 clears the concept after PSGR has already received
-                        ' its taxable part; this reset takes that amount back out of
-                        ' PSGR.
                         If mPERIODO.TipoNomina = 6 Then
-                            .Item("PSGR").Total -= (.Item("42").Total - .Item("EX42").Total)
                             .Item("42").Total = 0
                             .Item("EX42").Total = 0
                             .Item("42").Exento = 0

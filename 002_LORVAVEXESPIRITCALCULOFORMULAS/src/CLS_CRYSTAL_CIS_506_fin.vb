@@ -368,7 +368,6 @@ Public Class CLS_CRYSTAL_CIS_506_fin
                         ' year.
                         mDiasAfiliacion = mDiasAfiliacion \ 365
 
-                        mDiasAfiliacion = Convert.ToInt32(Decimal.Truncate(mDiasAfiliacion))
                         ' Less than one year of service still counts as one year for the table
                         ' lookup.
                         mDiasAfiliacion = IIf(mDiasAfiliacion <= 0, 1, mDiasAfiliacion)
@@ -583,7 +582,6 @@ Public Class CLS_CRYSTAL_CIS_506_fin
                     ' As in p_20A, integer division drops the fraction, so 584 days give 1 year.
                     mDiasTrabajados = mDiasTrabajados \ 365
 
-                    mDiasTrabajados = Convert.ToInt32(Decimal.Truncate(mDiasTrabajados))
                     ' Less than one year of service still counts as one year for the table lookup.
                     mDiasTrabajados = IIf(mDiasTrabajados <= 0, 1, mDiasTrabajados)
 

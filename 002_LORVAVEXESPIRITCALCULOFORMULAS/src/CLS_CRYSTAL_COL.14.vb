@@ -196,14 +196,12 @@ Partial Public Class CLS_CRYSTAL_COL
                     ' Cap1 is multiplied by TipoCambio while Cap2 or Cap3 is taken as is. For
                     ' example, Cap1 100 and TipoCambio 20 give 01A 2000 and mPercepcion 1000.
                     Conceptos("01A").Total = Conceptos("01A").Cap1 * gPARAMS02.TipoCambio
-                    mPercepcion = Conceptos("01A").Total / 2
                 ElseIf (Conceptos("01A").Cap2 <> 0) Then
                     Conceptos("01A").Total = Conceptos("01A").Cap2
-                    mPercepcion = Conceptos("01A").Total / 2
                 ElseIf (Conceptos("01A").Cap3 <> 0) Then
                     Conceptos("01A").Total = Conceptos("01A").Cap3
-                    mPercepcion = Conceptos("01A").Total / 2
                 End If
+                mPercepcion = Conceptos("01A").Total / 2
 
                 'Pesos a Nomina
                 If (Conceptos("61").Cap1 <> 0) Then

@@ -197,8 +197,9 @@ Partial Public Class CLS_CRYSTAL_COL : Implements I_FORMULARIO
                             ' check to see them.
                             Dim Extras As Double = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento 'Extras Dobles, Festivo y Descanso
                             If Extras > PLDE Then
-                                .Item("10C").Exento = Max(0.0, PLDE - Extras)
-                                .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
+                                ' 10, 17 and 18 already take the whole cap, so none of 10C is exempt.
+                                .Item("10C").Exento = 0
+                                .Item("10C").Gravado = .Item("10C").Total
                             End If
 
                         End If

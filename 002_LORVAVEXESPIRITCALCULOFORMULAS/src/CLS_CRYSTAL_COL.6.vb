@@ -381,12 +381,11 @@ Partial Public Class CLS_CRYSTAL_COL
 Es_Capturado:
                         .Item("42").Total = FondoAhorro
                         .Item("EX42").Total = .Item("42").Exento
-                        .Item("PSGR").Total += (.Item("42").Total - .Item("EX42").Total)
+                        ' An extraordinary payroll clears 42 and EX42 below, so the taxable part
+                        ' is not added to PSGR.
+                        If mPERIODO.TipoNomina <> TIPO_NOMINA.EXTRAORDINARIA Then .Item("PSGR").Total += (.Item("42").Total - .Item("EX42").Total)
 
-                        ' This runs after PSGR has been increased, so in an extraordinary payroll
-                        ' the taxable part is taken back out of PSGR before 42 and EX42 are cleared.
                         If mPERIODO.TipoNomina = TIPO_NOMINA.EXTRAORDINARIA Then
-                            .Item("PSGR").Total -= (.Item("42").Total - .Item("EX42").Total)
                             .Item("42").Total = 0
                             .Item("EX42").Total = 0
                             .Item("42").Exento = 0

@@ -830,11 +830,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO
             Next
 
             ' EX49 takes the accumulated amount up to the limit of base times days.
-            If values03("49").Total > Valor50 Then
-                values03("EX49").Total = Valor50
-            Else
-                values03("EX49").Total = values03("49").Total
-            End If
+            values03("EX49").Total = Math.Min(values03("49").Total, Valor50)
 
         Catch ex As Exception
             MessageBox.Show("c_49_PREVISION_SOCIAL_ : " + ex.Message)

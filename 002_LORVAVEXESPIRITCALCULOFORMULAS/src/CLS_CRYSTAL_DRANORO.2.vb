@@ -375,8 +375,9 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                                     ' With cap left, the holiday exempt amount is booked up to
                                     ' the remaining cap, and the cap is then used up.
                                     If lHrsdblsuma > 0 Then
-                                        .Item("EX17").Total += Math.Min(ArrayResult(1), lHrsdblsuma)
-                                        .Item("17").Exento += Math.Min(ArrayResult(1), lHrsdblsuma)
+                                        Dim ExentonuevoF As Double = Math.Min(ArrayResult(1), lHrsdblsuma)
+                                        .Item("EX17").Total += ExentonuevoF
+                                        .Item("17").Exento += ExentonuevoF
                                         .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
                                         lHrsdblsuma = 0
                                     Else

@@ -158,8 +158,9 @@ Partial Public Class CLS_CRYSTAL_DRANORO
                         ' function runs.
                         ExentoAcum = C("10").Exento + C("17").Exento + C("18").Exento
                         If ExentoAcum > ExentoSem Then
-                            C("10C").Exento = Math.Max(0, ExentoSem - ExentoAcum)
-                            C("10C").Gravado = C("10C").Total - C("10C").Exento
+                            ' 10, 17 and 18 already take the whole cap, so none of 10C is exempt.
+                            C("10C").Exento = 0
+                            C("10C").Gravado = C("10C").Total
                         End If
                     End If
                     C("EX10").Total += C("10C").Exento

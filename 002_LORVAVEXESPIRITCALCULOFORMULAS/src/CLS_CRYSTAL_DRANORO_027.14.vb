@@ -215,14 +215,12 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                      ' Cap1 500 at a rate of 20 gives 10000, and Partir is 5000.
                      If Not .Item("01A").Cap1 = 0 Then
                         .Item("01A").Total = (.Item("01A").Cap1 * gPARAMS02.TipoCambio)
-                        Partir = .Item("01A").Total / 2
                      ElseIf Not .Item("01A").Cap2 = 0 Then
                         .Item("01A").Total = .Item("01A").Cap2
-                        Partir = .Item("01A").Total / 2
                      ElseIf Not .Item("01A").Cap3 = 0 Then
                         .Item("01A").Total = .Item("01A").Cap3
-                        Partir = .Item("01A").Total / 2
                      End If
+                     Partir = .Item("01A").Total / 2
 
                      If Not .Item("61").Cap1 = 0 Then
                         .Item("61").Total = .Item("61").Cap1

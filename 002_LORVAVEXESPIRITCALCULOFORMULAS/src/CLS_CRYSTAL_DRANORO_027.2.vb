@@ -194,6 +194,7 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                             If oConceptoHr_Actual.Semana <> Semana Then
                                 oConceptoHr_Changes = New CLS_TIEMPoEXTRA
                                 oConceptoHr_Changes.ClaveConcepto = oConceptoHr_Actual.Semana.ToString()
+                                ExtrasSemanales.Add(oConceptoHr_Changes)
                             Else
                                 oConceptoHr_Changes = ExtrasSemanales.Item(oConceptoHr_Actual.Semana.ToString())
                             End If
@@ -210,7 +211,6 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027
                                 .HorasExtra_fijas += oConceptoHr_Actual.HorasExtra_fijas
                                 .ClavePeriodo = oConceptoHr_Actual.ClavePeriodo
                                 .Semana = oConceptoHr_Actual.Semana
-                                If oConceptoHr_Actual.Semana <> Semana Then ExtrasSemanales.Add(oConceptoHr_Changes)
                                 Semana = oConceptoHr_Actual.Semana
 
                             End With

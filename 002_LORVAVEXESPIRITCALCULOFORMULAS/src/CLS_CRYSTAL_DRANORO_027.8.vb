@@ -138,21 +138,17 @@ Partial Public Class CLS_CRYSTAL_DRANORO_027 : Implements I_FORMULARIO
             ' Days paid in the period. At zero, the monthly factor is taken as zero, so the
             ' amounts prorated to the days paid come out at zero.
             dlq = mNomina.Item("DNOM").Total + mNomina.Item("DPEND").Total
-            ' Scales the period income to a month of DiasProyecta days. For example, 3,000
-            ' over 15 days gives 3,000 / 15 × 30.4166 = 6,083.32.
-            FactorProyeccion = If(dlq <> 0, mNomina.Item("PGR1").Total / dlq * DiasProyecta, 0)
-            ' Any nonzero capture replaces PGR1, Cap1 first, without checking Capturado, and
-            ' the monthly factor is recomputed from it.
+            ' Any nonzero capture replaces PGR1, Cap1 first, without checking Capturado.
             If mNomina.Item("PGR1").Cap1 <> 0 Then
                 mNomina.Item("PGR1").Total = mNomina.Item("PGR1").Cap1
-                FactorProyeccion = If(dlq <> 0, mNomina.Item("PGR1").Total / dlq * DiasProyecta, 0)
             ElseIf mNomina.Item("PGR1").Cap2 <> 0 Then
                 mNomina.Item("PGR1").Total = mNomina.Item("PGR1").Cap2
-                FactorProyeccion = If(dlq <> 0, mNomina.Item("PGR1").Total / dlq * DiasProyecta, 0)
             ElseIf mNomina.Item("PGR1").Cap3 <> 0 Then
                 mNomina.Item("PGR1").Total = mNomina.Item("PGR1").Cap3
-                FactorProyeccion = If(dlq <> 0, mNomina.Item("PGR1").Total / dlq * DiasProyecta, 0)
             End If
+            ' Scales the period income, after any capture above, to a month of DiasProyecta
+            ' days. For example, 3,000 over 15 days gives 3,000 / 15 × 30.4166 = 6,083.32.
+            FactorProyeccion = If(dlq <> 0, mNomina.Item("PGR1").Total / dlq * DiasProyecta, 0)
             TAB0113 = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(FactorProyeccion)
             TAB0114 = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(FactorProyeccion)
             TAB0115 = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos115(FactorProyeccion)

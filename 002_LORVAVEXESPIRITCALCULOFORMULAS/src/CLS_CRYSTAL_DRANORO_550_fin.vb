@@ -295,7 +295,6 @@ Public Class CLS_CRYSTAL_DRANORO_550_fin
                     ' The quotient is truncated to whole years before it is assigned. 547 days
                     ' give 1.499 and so 1, and 548 days give 1.501 and so 1 as well.
                     AnosTrabajados = Fix(AnosTrabajados / 365)
-                    AnosTrabajados = Convert.ToInt32(Fix(CDec(AnosTrabajados)))
                     ' Under a full year still counts as one year for the factor lookup.
                     AnosTrabajados = IIf(AnosTrabajados <= 0, 1, AnosTrabajados)
                     Dim DiasDiferentes As Double = 0
@@ -478,7 +477,6 @@ Public Class CLS_CRYSTAL_DRANORO_550_fin
                 ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                     Dim AnosTrabajados As Integer = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
                     AnosTrabajados = Fix(AnosTrabajados / 365)
-                    AnosTrabajados = Convert.ToInt32(Fix(CDec(AnosTrabajados)))
                     AnosTrabajados = IIf(AnosTrabajados <= 0, 1, AnosTrabajados)
                     ' DiasDiferentes is an Integer here, so a fractional AGUINALDO_DIF is
                     ' rounded on assignment.

@@ -289,7 +289,6 @@ Partial Public Class CLS_CRYSTAL_DRANORO_fin
 
                         Dim xAniversario As Integer = (DateDiff("d", mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja)) + 1
                         xAniversario \= 365
-                        xAniversario = Convert.ToInt32(Decimal.Truncate(xAniversario))
                         ' At least one year is used for the table lookup, so leaving within the
                         ' first year still looks up a row.
                         xAniversario = IIf(xAniversario <= 0, 1, xAniversario)
@@ -469,7 +468,6 @@ Partial Public Class CLS_CRYSTAL_DRANORO_fin
                         Dim VidaActiva As Integer
                         VidaActiva = (DateDiff("d", mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja)) + 1
                         VidaActiva \= 365
-                        VidaActiva = Convert.ToInt32(Decimal.Truncate(VidaActiva))
                         VidaActiva = IIf(VidaActiva <= 0, 1, VidaActiva)
 
                         Dim DiasAgui As Integer = 0

@@ -293,15 +293,12 @@ Partial Public Class CLS_CRYSTAL_INS
                                 ' example, 1000 at a rate of 20 gives 20000 and an indemnity of
                                 ' 10000. Cap3 is already in local currency.
                                 .Item("01A").Total = .Item("01A").Cap1 * gPARAMS02.TipoCambio
-
-                                mIndemniza = .Item("01A").Total / 2
                             ElseIf .Item("01A").Cap3 <> 0 Then
                                 .Item("01A").Total = .Item("01A").Cap3
-                                mIndemniza = .Item("01A").Total / 2
                             Else
                                 .Item("01A").Total = .Item("01A").Cap2
-                                mIndemniza = .Item("01A").Total / 2
                             End If
+                            mIndemniza = .Item("01A").Total / 2
                             If .Item("61").Cap1 <> 0 Then
                                 .Item("61").Total = .Item("61").Cap1
                             ElseIf .Item("61").Cap2 <> 0 Then

@@ -274,7 +274,6 @@ Public Class CLS_CRYSTAL_INS_fin
                     Dim Anios As Integer
                     Anios = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
                     Anios = Anios \ 365
-                    Anios = Convert.ToInt32(Decimal.Truncate(Anios))
                     ' Less than one year of service is treated as one year for the lookup.
                     Anios = IIf(Anios <= 0, 1, Anios)
 
@@ -426,7 +425,6 @@ Public Class CLS_CRYSTAL_INS_fin
                         Dim Anios As Integer
                         Anios = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
                         Anios = Anios \ 365
-                        Anios = Convert.ToInt32(Decimal.Truncate(Anios))
                         Anios = IIf(Anios <= 0, 1, Anios)
 
                         Dim DiasVacaciones As Integer = 0

@@ -503,16 +503,12 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                 ' half of 1000.
                 If wCONCEPTOS("01A").Cap1 <> 0 Then
                     wCONCEPTOS("01A").Total = wCONCEPTOS("01A").Cap1 * gPARAMS02.TipoCambio
-
-                    wOtros_mas = wCONCEPTOS("01A").Total / 2
-
                 ElseIf wCONCEPTOS("01A").Cap2 <> 0 Then
                     wCONCEPTOS("01A").Total = wCONCEPTOS("01A").Cap2
-                    wOtros_mas = wCONCEPTOS("01A").Total / 2
                 ElseIf wCONCEPTOS("01A").Cap3 <> 0 Then
                     wCONCEPTOS("01A").Total = wCONCEPTOS("01A").Cap3
-                    wOtros_mas = wCONCEPTOS("01A").Total / 2
                 End If
+                wOtros_mas = wCONCEPTOS("01A").Total / 2
 
                 If wCONCEPTOS("61").Cap1 <> 0 Then
                     wCONCEPTOS("61").Total = wCONCEPTOS("61").Cap1
