@@ -38,18 +38,16 @@ Public Class xINC420010
     End Sub
 
     Private Sub BarButtonItem1_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem1.ItemClick
+        ' Blocks a second export while one is still running; Finally turns events back on.
         If Not bEnableEvents Then Exit Sub
         Try
-            ' Blocks a second export while one is still running; Finally turns events back on.
-            If bEnableEvents Then
-                bEnableEvents = False
-                Cursor = Cursors.WaitCursor
-                ' When the grid has no rows, a message is shown instead of exporting.
-                If GridViewLayout.RowCount > 0 Then
-                    LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(GridControlLayout)
-                Else
-                    MessageBox.Show("No se encontraron registros para exportar.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                End If
+            bEnableEvents = False
+            Cursor = Cursors.WaitCursor
+            ' When the grid has no rows, a message is shown instead of exporting.
+            If GridViewLayout.RowCount > 0 Then
+                LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(GridControlLayout)
+            Else
+                MessageBox.Show("No se encontraron registros para exportar.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         Catch ex As Exception
             MessageBox.Show($"BarButtonItem1_ItemClick: {ex.Message}", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)

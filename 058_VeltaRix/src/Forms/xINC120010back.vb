@@ -266,8 +266,6 @@ Public Class xINC120010back
 
     Private Sub Import()
         Try
-            Dim anio As Integer
-
             Bitacora.Fecha = Date.Now
             Bitacora.Origen = ConfigNorberiaInfo.Origin
             Bitacora.UsuarioLogin = LORVAVEX.PROCNASA.GLOBAL.gUsuario.Login
@@ -320,8 +318,7 @@ Public Class xINC120010back
                     ' AnioComprobante = 0 marks the first row. Only that row may keep "CI". Later
                     ' rows are logged as "CO". Each row is saved with its own year.
                     If (AnioComprobante = 0) Then
-                        anio = row("Anio")
-                        AnioComprobante = anio
+                        AnioComprobante = row("Anio")
                     Else
                         Bitacora.TipoImportacion = "CO"
                     End If

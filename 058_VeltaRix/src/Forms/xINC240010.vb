@@ -90,22 +90,20 @@ Public Class xINC240010
     End Sub
 
     Private Sub BarButtonItem1_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem1.ItemClick
-        Dim bStarted As Boolean = False
+        ' The flag also stops a second click while an export is running.
+        If Not bEnableEvents Then Exit Sub
         Try
-            ' The flag also stops a second click while an export is running.
-            If bEnableEvents = True Then
-                bEnableEvents = False : bStarted = True : Cursor = Cursors.WaitCursor
-                If GridViewHeader.RowCount > 0 Then
-                    ' Passing both views exports the detail rows along with the header rows.
-                    LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(GridControl1, GridViewHeader, GridViewDetalle)
-                Else
-                    MessageBox.Show("No hay registro para exportar", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                End If
+            bEnableEvents = False : Cursor = Cursors.WaitCursor
+            If GridViewHeader.RowCount > 0 Then
+                ' Passing both views exports the detail rows along with the header rows.
+                LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(GridControl1, GridViewHeader, GridViewDetalle)
+            Else
+                MessageBox.Show("No hay registro para exportar", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         Catch ex As Exception
             MessageBox.Show(String.Format("BarButtonItemExportExcelDetail_ItemClick: {0}", ex.Message), "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Finally
-            If bStarted Then bEnableEvents = True : Cursor = Cursors.Default
+            bEnableEvents = True : Cursor = Cursors.Default
         End Try
     End Sub
 End Class

@@ -111,17 +111,15 @@ Public Class xINC270010
         GetData()
     End Sub
     Private Sub BarButtonItemExportarExcel_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItemExportarExcel.ItemClick
+        ' A click is ignored while a query is loading or another action is running.
         If Not bEnableEvents Then Exit Sub
         Try
-            ' A click is ignored while a query is loading or another action is running.
-            If bEnableEvents Then
-                bEnableEvents = False
-                Cursor = Cursors.WaitCursor
-                If GridViewSubsidio.RowCount > 0 Then
-                    LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(Me.GridControlSubsidio)
-                Else
-                    MessageBox.Show("No hay registro para exportar", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                End If
+            bEnableEvents = False
+            Cursor = Cursors.WaitCursor
+            If GridViewSubsidio.RowCount > 0 Then
+                LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(Me.GridControlSubsidio)
+            Else
+                MessageBox.Show("No hay registro para exportar", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         Catch ex As Exception
             MessageBox.Show(String.Format("BarButtonItemExportarExcel_ItemClick: {0}", ex.Message), "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -133,38 +131,35 @@ Public Class xINC270010
     Private Sub BarButtonItemVerxml_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItemVerxml.ItemClick
         If Not bEnableEvents Then Exit Sub
         Try
+            bEnableEvents = False
+            Cursor = Cursors.WaitCursor
+            ' Exactly one checked row is required. Select-all is refused even when it would
+            ' cover a single row.
+            If TempGridCheckMarksSelection IsNot Nothing AndAlso TempGridCheckMarksSelection.SelectedCount = 1 AndAlso Not TempGridCheckMarksSelection.IsSelectedAll Then
 
-            If bEnableEvents Then
-                bEnableEvents = False
-                Cursor = Cursors.WaitCursor
-                ' Exactly one checked row is required. Select-all is refused even when it would
-                ' cover a single row.
-                If TempGridCheckMarksSelection IsNot Nothing AndAlso TempGridCheckMarksSelection.SelectedCount = 1 AndAlso Not TempGridCheckMarksSelection.IsSelectedAll Then
+                Using xINV100010 As New xINV100010
+                    Dim oData As New DataTable
+                    oData.Columns.Add("UUID")
+                    oData.Columns.Add("XML")
 
-                    Using xINV100010 As New xINV100010
-                        Dim oData As New DataTable
-                        oData.Columns.Add("UUID")
-                        oData.Columns.Add("XML")
+                    Dim newRow As DataRow
 
-                        Dim newRow As DataRow
+                    newRow = oData.NewRow
+                    Dim recibonomina As New CLS_ReciboNomina_BAL
 
-                        newRow = oData.NewRow
-                        Dim recibonomina As New CLS_ReciboNomina_BAL
+                    newRow("UUID") = TempGridCheckMarksSelection.GetSelectedRow(0).Row("UUID")
+                    newRow("XML") = recibonomina.GetXMLRecibo(CStr(TempGridCheckMarksSelection.GetSelectedRow(0).Row("UUID")), 1)
 
-                        newRow("UUID") = TempGridCheckMarksSelection.GetSelectedRow(0).Row("UUID")
-                        newRow("XML") = recibonomina.GetXMLRecibo(CStr(TempGridCheckMarksSelection.GetSelectedRow(0).Row("UUID")), 1)
+                    oData.Rows.Add(newRow)
+                    If oData.Rows.Count > 0 Then
+                        xINV100010.Data = oData
+                        xINV100010.ShowDialog()
+                    End If
+                    oData.Dispose()
+                End Using
 
-                        oData.Rows.Add(newRow)
-                        If oData.Rows.Count > 0 Then
-                            xINV100010.Data = oData
-                            xINV100010.ShowDialog()
-                        End If
-                        oData.Dispose()
-                    End Using
-
-                Else
-                    MessageBox.Show("Solo debe seleccionar un Xml para poder visualizarlo.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                End If
+            Else
+                MessageBox.Show("Solo debe seleccionar un Xml para poder visualizarlo.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         Catch ex As Exception
             MessageBox.Show(String.Format("BarButtonItemVerxml_ItemClick: {0}", ex.Message), "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)

@@ -1,6 +1,6 @@
 ' MOD_FUNCIONES de LORVAVEX.ZALBENO, que NC510011 nombra así y NC400010/NC540010 sin calificar: la exportación del
 ' grid a Excel es la de 005 (CAP_ALLETIX.ESPIRIT.CAP_ALLETIX.MOD_FUNCIONES); aquí solo se le pasa la llamada.
-' EscapaLike_ es el filtro por clave de NC420010, NC440020 y NC550011.
+' EscapaLike_ es el filtro por clave de NC400010, NC420010, NC440020 y NC550011.
 Namespace ZALBENO
 Public Module MOD_FUNCIONES
     Public Sub ExportaDataGridToExcel(ByVal Datos As DataGrid)
@@ -8,7 +8,7 @@ Public Module MOD_FUNCIONES
     End Sub
 
     ''' <summary>La clave tecleada, lista para un LIKE de DataView: * % [ ] van entre [] para que cuenten
-    ''' literalmente y la comilla se duplica (como lo arma NC400010).</summary>
+    ''' literalmente y la comilla se duplica.</summary>
     Friend Function EscapaLike_(ByVal s As String) As String
         Dim sb As New System.Text.StringBuilder
         For Each ch As Char In s

@@ -310,7 +310,7 @@ Public Class NR160010
             MessageBox.Show("ExportaDataGridToExcel : " & ex.Message)
         Finally
             If Not oExcel Is Nothing Then System.Runtime.InteropServices.Marshal.ReleaseComObject(oExcel)
-            If Not ciAnterior Is Nothing Then Threading.Thread.CurrentThread.CurrentCulture = ciAnterior
+            Threading.Thread.CurrentThread.CurrentCulture = ciAnterior
         End Try
     End Sub
 

@@ -68,22 +68,11 @@ Public Class NC400010
         If txtClave.Text.Trim = "" Then
             lsC = ""
         Else
-            Dim lsValor As String = ""
-            For Each lcCar As Char In txtClave.Text
-                ' In a RowFilter LIKE these characters are wildcards or brackets; wrapping each in
-                ' [] makes it match literally.
-                If lcCar = "["c OrElse lcCar = "]"c OrElse lcCar = "*"c OrElse lcCar = "%"c Then
-                    lsValor &= "[" & lcCar & "]"
-                ElseIf lcCar = "'"c Then
-                    ' A single quote is doubled so it cannot end the quoted filter literal.
-                    lsValor &= "''"
-                Else
-                    lsValor &= lcCar
-                End If
-            Next
+            ' EscapaLike_ (ZALBENO.MOD_FUNCIONES) wraps [ ] * % in [] so they match literally in a
+            ' RowFilter LIKE, and doubles a single quote so it cannot end the quoted filter literal.
             ' The trailing * makes this a prefix match, so typing "A1" shows every key starting
             ' with "A1". A key typed as "A*1" becomes LIKE 'A[*]1*', matching a literal asterisk.
-            lsC = "CLAVE_TRABAJADOR LIKE '" & lsValor & "*'"
+            lsC = "CLAVE_TRABAJADOR LIKE '" & EscapaLike_(txtClave.Text) & "*'"
         End If
         If dtKARDEX Is Nothing Then Exit Sub
         dtKARDEX.DefaultView.RowFilter = lsC

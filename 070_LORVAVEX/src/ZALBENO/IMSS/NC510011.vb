@@ -163,14 +163,10 @@ Public Class NC510011
     ''' </summary>
     Private Sub ThreadTask()
 
-        Dim A As Integer
-        Dim ProgresoSuperior As Integer
-
         Dim rNumber As System.Random = New Random()
 
         Do
 
-            A = 1
             Me.Invoke(New System.Windows.Forms.MethodInvoker(AddressOf AvanzaProgreso))
 
             Application.DoEvents()
