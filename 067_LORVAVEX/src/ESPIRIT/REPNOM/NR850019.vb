@@ -1413,9 +1413,7 @@ Namespace ESPIRIT.REPNOM
                                             Try
                                                 correo.To.Add(_correo)
                                                 smtp_Client.Send(correo)
-                                            Catch nex As SmtpException
-                                                MessageBox.Show("No se envio correo de trabajador : " & Clave_Trabajador.Trim, "Proceso Abortado", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                                            Catch fex As FormatException
+                                            Catch nex As Exception When TypeOf nex Is SmtpException OrElse TypeOf nex Is FormatException
                                                 MessageBox.Show("No se envio correo de trabajador : " & Clave_Trabajador.Trim, "Proceso Abortado", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                             End Try
                                             correo.Dispose()

@@ -1812,13 +1812,7 @@ Public Class NR990011
                 ' Nothing is closed before the first employee. For every later one, FR ends the
                 ' previous receipt.
                 If Not pri Then
-                    If CInt(ant("DIASINCAPACIDAD").ToString()) <> 0 Then
-                        cadena = "DI" & "|"
-                        cadena = cadena & RTrim(ant("DIASINCAPACIDAD").ToString()) & "|"
-                        cadena = cadena & RTrim(ant("TIPOINCAPACIDAD").ToString()) & "|"
-                        cadena = cadena & RTrim(ant("DESCUENTOINCAPACIDAD").ToString())
-                        sw.WriteLine(cadena)
-                    End If
+                    EscribeDI(sw, ant)
                     cadena = "FR"
                     sw.WriteLine(cadena)
                 End If
@@ -1913,13 +1907,7 @@ Public Class NR990011
             ant = dw
         Next
 
-        If Not ant Is Nothing AndAlso CInt(ant("DIASINCAPACIDAD").ToString()) <> 0 Then
-            cadena = "DI" & "|"
-            cadena = cadena & RTrim(ant("DIASINCAPACIDAD").ToString()) & "|"
-            cadena = cadena & RTrim(ant("TIPOINCAPACIDAD").ToString()) & "|"
-            cadena = cadena & RTrim(ant("DESCUENTOINCAPACIDAD").ToString())
-            sw.WriteLine(cadena)
-        End If
+        If Not ant Is Nothing Then EscribeDI(sw, ant)
         ' The loop closes receipts only when a new employee starts, so this FR closes the last
         ' one. For a table with no rows, the file holds just this line.
         cadena = "FR"
@@ -1931,6 +1919,21 @@ Public Class NR990011
         ' it with its associated program.
         System.Diagnostics.Process.Start(txtRuta.Text.Trim)
 
+    End Sub
+
+    ''' <summary>
+    ''' DI line of the 11 text layout, taken from an employee's last row. Nothing is written when
+    ''' DIASINCAPACIDAD is 0.
+    ''' </summary>
+    Private Sub EscribeDI(ByVal sw As StreamWriter, ByVal ant As DataRow)
+        Dim cadena As String
+        If CInt(ant("DIASINCAPACIDAD").ToString()) <> 0 Then
+            cadena = "DI" & "|"
+            cadena = cadena & RTrim(ant("DIASINCAPACIDAD").ToString()) & "|"
+            cadena = cadena & RTrim(ant("TIPOINCAPACIDAD").ToString()) & "|"
+            cadena = cadena & RTrim(ant("DESCUENTOINCAPACIDAD").ToString())
+            sw.WriteLine(cadena)
+        End If
     End Sub
 
     ''' <summary>

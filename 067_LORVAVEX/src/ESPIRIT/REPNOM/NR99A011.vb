@@ -18,7 +18,6 @@ Public Class NR99A011
     Dim dtDETRECIBOS As DataTable
     Dim dtSUCURSALESUUID As DataTable
     Dim lcontinua As Boolean = False
-    Dim lRutaAceptada As Boolean = False
 
     Dim _cveemp As String
     Dim _TipoNomina As String
@@ -277,9 +276,9 @@ Public Class NR99A011
             If cmbFormato.SelectedIndex = 0 Then
                 MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(dgDatos)
             ElseIf cmbFormato.SelectedIndex = 1 Then
-                ' LeeCarpeta fills txtRuta, the path the text export writes to.
-                LeeCarpeta()
-                If lRutaAceptada Then ExportaDataGridToTexto12(dgDatos)
+                ' LeeCarpeta fills txtRuta, the path the text export writes to, and returns True
+                ' only when the dialog was accepted.
+                If LeeCarpeta() Then ExportaDataGridToTexto12(dgDatos)
             ElseIf cmbFormato.SelectedIndex = 2 Then
                 ExportaReciboNET()
             End If
@@ -345,13 +344,7 @@ Public Class NR99A011
             ProgressBar1.Value = con
             If RTrim(row("NUMEMPLEADO").ToString) <> Empleado Then
                 If Not PrimerEmpleado Then
-                    If CInt(ant("DIASINCAPACIDAD").ToString) <> 0 Then
-                        salida = "DI|"
-                        salida = salida & RTrim(ant("DIASINCAPACIDAD").ToString) & "|"
-                        salida = salida & RTrim(ant("TIPOINCAPACIDAD").ToString) & "|"
-                        salida = salida & RTrim(ant("DESCUENTOINCAPACIDAD").ToString)
-                        fso.WriteLine(salida)
-                    End If
+                    EscribeDI(fso, ant)
 
                     salida = "FR"
                     fso.WriteLine(salida)
@@ -440,19 +433,27 @@ Public Class NR99A011
             ant = row
         Next
 
-        If Not ant Is Nothing AndAlso CInt(ant("DIASINCAPACIDAD").ToString) <> 0 Then
-            salida = "DI|"
-            salida = salida & RTrim(ant("DIASINCAPACIDAD").ToString) & "|"
-            salida = salida & RTrim(ant("TIPOINCAPACIDAD").ToString) & "|"
-            salida = salida & RTrim(ant("DESCUENTOINCAPACIDAD").ToString)
-            fso.WriteLine(salida)
-        End If
+        If Not ant Is Nothing Then EscribeDI(fso, ant)
         salida = "FR"
         fso.WriteLine(salida)
         Finally
             fso.Close()
         End Try
         System.Diagnostics.Process.Start(txtRuta.Text.Trim)
+    End Sub
+    ''' <summary>
+    ''' DI record of ExportaDataGridToTexto11, taken from an employee's last row. Nothing is
+    ''' written when DIASINCAPACIDAD is 0.
+    ''' </summary>
+    Private Sub EscribeDI(ByVal fso As System.IO.StreamWriter, ByVal ant As DataRow)
+        Dim salida As String
+        If CInt(ant("DIASINCAPACIDAD").ToString) <> 0 Then
+            salida = "DI|"
+            salida = salida & RTrim(ant("DIASINCAPACIDAD").ToString) & "|"
+            salida = salida & RTrim(ant("TIPOINCAPACIDAD").ToString) & "|"
+            salida = salida & RTrim(ant("DESCUENTOINCAPACIDAD").ToString)
+            fso.WriteLine(salida)
+        End If
     End Sub
     ''' <summary>
     ''' Writes the receipt text layout used for stamping. Each employee gets FE, FD, GR, EM and RE
@@ -958,12 +959,11 @@ Public Class NR99A011
     End Sub
     ''' <summary>
     ''' Shows the save dialog, starting from the default name built in
-    ''' cmbFormato_SelectedIndexChanged.
+    ''' cmbFormato_SelectedIndexChanged. Returns True only when the dialog was accepted.
     ''' </summary>
-    Private Sub LeeCarpeta()
+    Private Function LeeCarpeta() As Boolean
         'Se obtienen las propiedades del archivo que se va a exportar 
         Try
-            lRutaAceptada = False
             SaveFileDialog1.FileName = fileName.Trim
             SaveFileDialog1.Filter = FiltroFiles
             SaveFileDialog1.FilterIndex = 1
@@ -971,7 +971,7 @@ Public Class NR99A011
 
             If SaveFileDialog1.ShowDialog() = DialogResult.OK Then
                 fileName = SaveFileDialog1.FileName
-                lRutaAceptada = True
+                LeeCarpeta = True
             End If
             ' On cancel fileName keeps its earlier value, so txtRuta is refreshed with either the
             ' chosen name or the earlier one.
@@ -979,7 +979,7 @@ Public Class NR99A011
         Catch ex As Exception
             MessageBox.Show("LeeCarpeta  : " & ex.Message)
         End Try
-    End Sub
+    End Function
 
     Private Sub cmbFormato_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbFormato.SelectedIndexChanged
         Try

@@ -198,7 +198,6 @@ Public Class NR300010
                 iReturnValue = .ExecuteNonQuery()
                 .Parameters.Clear()
             End With
-            sqlConn.Close()
             End Using
             End Using
 
@@ -251,7 +250,6 @@ Public Class NR300010
                 iReturnValue = .ExecuteNonQuery()
                 .Parameters.Clear()
             End With
-            sqlConn.Close()
             End Using
             End Using
 
@@ -304,7 +302,6 @@ Public Class NR300010
                 iReturnValue = .ExecuteNonQuery()
                 .Parameters.Clear()
             End With
-            sqlConn.Close()
             End Using
             End Using
 
@@ -359,7 +356,6 @@ Public Class NR300010
                 iReturnValue = .ExecuteNonQuery()
                 .Parameters.Clear()
             End With
-            sqlConn.Close()
             End Using
             End Using
 
