@@ -212,22 +212,7 @@ Public Class CTRL_BAJAS
 
                 ' The form resets for the next entry.
                 MessageBox.Show("Movimiento de BAJA actualizado", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                txtClave.Text = ""
-                lblNombre.Text = ""
-                txtMotivo.Text = ""
-                lblMotivo.Text = ""
-                dtpFechaBaja.Value = Date.Now
-                dtpFechaBajaIMSS.Value = Date.Now
-                picFoto.Image = Nothing
-                lblClaveSucursal.Text = ""
-                lblDescSucursal.Text = ""
-                lblClaveDepto.Text = ""
-                lblDescDepto.Text = ""
-                lblClavePuesto.Text = ""
-                lblDescPuesto.Text = ""
-
-
-                txtClave.Text = ""
+                LimpiaCampos()
                 ' Focus returns to the key field so the next termination can be entered.
                 txtClave.Focus()
             End If

@@ -21,13 +21,12 @@ Public Class NR8W0011
                 btnCancelar.Enabled = False
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
                 tmpInFiltro = mPREFILTRO.Filtro
-                If cmbtrab.SelectedIndex = 0 OrElse cmbtrab.SelectedIndex = 1 Then tmpInFiltro = tmpInFiltro + " And "
                 ' Indexes follow the items of cmbtrab: 0 "Activos" tests for 'SI', 1 "Inactivos"
                 ' for 'NO', and 2 "Ambos" adds no condition on active state.
                 If cmbtrab.SelectedIndex = 0 Then
-                    tmpInFiltro = tmpInFiltro + "{dbENC77.cve343} = " + "'SI'"
+                    tmpInFiltro = tmpInFiltro + " And {dbENC77.cve343} = 'SI'"
                 ElseIf cmbtrab.SelectedIndex = 1 Then
-                    tmpInFiltro = tmpInFiltro + "{dbENC77.cve343} = " + "'NO'"
+                    tmpInFiltro = tmpInFiltro + " And {dbENC77.cve343} = 'NO'"
                 End If
                 ' Dates go in as unpadded Crystal Date (year, month, day) literals, so the time of
                 ' day is dropped and both ends of the range are inclusive.

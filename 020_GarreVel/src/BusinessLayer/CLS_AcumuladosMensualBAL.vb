@@ -469,33 +469,14 @@ Namespace BusinessLayer
 
                 Else
 
-                    ' Retornar Datos dependiendo del Respecto a los datos Agrupados por Clave SAT
-                    If NORBERIA_CONFIG.ClavesAT Then
+                    ' With RestarMontosPerc, whatever ClavesAT is, the caller's BySat flag is
+                    ' passed through as given.
+                    If NORBERIA_CONFIG.RestarMontosPerc Then Return m_EntityObjectDAL.ConfrontaInvertvsNomina(Empresa, Anio, Mes, Concepts, BySat, Operation, Value)
 
-                        ' Se Retornan los datos Agrupados por Clave SAT. Como los datos se seleccionan por Excel, entonces
-                        ' Ya esta implementado el despliegue de la Clave SAT usando la Funzión de Excel "BuscaV"
-                        If NORBERIA_CONFIG.RestarMontosPerc Then
-                            ' The caller's BySat flag is passed through as given.
-                            Return m_EntityObjectDAL.ConfrontaInvertvsNomina(Empresa, Anio, Mes, Concepts, BySat, Operation, Value)
-                        Else
-                            ' This is reached only when BySat is False, because BySat with
-                            ' RestarMontosPerc False is handled above. Grouping is therefore
-                            ' forced on by ClavesAT regardless of the caller's flag.
-                            Return m_EntityObjectDAL.ConfrontaNomina(Empresa, Anio, Mes, Concepts, True, Operation, Value)
-                        End If
-
-
-                    Else
-
-                        ' Los datos se retornan sin Agrupar, mas los datos del Sat(Sin agrupar como NORBERIA)
-                        If NORBERIA_CONFIG.RestarMontosPerc Then
-                            Return m_EntityObjectDAL.ConfrontaInvertvsNomina(Empresa, Anio, Mes, Concepts, BySat, Operation, Value)
-                        Else
-                            ' Here BySat is also False, and rows come back ungrouped.
-                            Return m_EntityObjectDAL.ConfrontaNomina(Empresa, Anio, Mes, Concepts, False, Operation, Value)
-                        End If
-
-                    End If
+                    ' Without it, BySat is False here, because BySat with RestarMontosPerc False is
+                    ' handled above. ClavesAT alone then says whether the rows come back grouped
+                    ' by SAT key (Clave SAT shown through the Excel function "BuscaV") or ungrouped.
+                    Return m_EntityObjectDAL.ConfrontaNomina(Empresa, Anio, Mes, Concepts, NORBERIA_CONFIG.ClavesAT, Operation, Value)
 
 
                 End If

@@ -205,7 +205,6 @@ Namespace BusinessLayer
                 Using cmd As New SqlClient.SqlCommand("Truncate table " + TABLA_SQL, conn)
                 cmd.ExecuteNonQuery()
                 End Using
-                conn.Close()
                 End Using
 
             Catch ex As Exception

@@ -329,23 +329,10 @@ Public Class CLS_AcumuladosMensualBAL
             If BySat AndAlso Not config.RestarMontosPerc Then
                 Return m_EntityObjectDAL.aGRUP_SAT(Empresa, CInt(Anio), Mes, Concepts, Operation, Value)
             End If
-            ' With ClavesAT on, RestarMontosPerc picks the full comparison. Without it,
-            ' ConfrontaNomina runs with its flag forced to True, whatever BySat is.
-            If config.ClavesAT Then
-                If config.RestarMontosPerc Then
-                    Return m_EntityObjectDAL.ConfrontaInvertvsNomina(Empresa, Anio, Mes, Concepts, BySat, Operation, Value)
-                Else
-                    Return m_EntityObjectDAL.ConfrontaNomina(Empresa, Anio, Mes, Concepts, True, Operation, Value)
-                End If
-            Else
-                ' With ClavesAT off, RestarMontosPerc again picks the full comparison. Without it,
-                ' ConfrontaNomina runs with its flag False.
-                If Not config.RestarMontosPerc Then
-                    Return m_EntityObjectDAL.ConfrontaNomina(Empresa, Anio, Mes, Concepts, False, Operation, Value)
-                Else
-                    Return m_EntityObjectDAL.ConfrontaInvertvsNomina(Empresa, Anio, Mes, Concepts, BySat, Operation, Value)
-                End If
-            End If
+            ' RestarMontosPerc picks the full comparison, whatever ClavesAT is. Without it,
+            ' ConfrontaNomina runs with its flag set to ClavesAT, whatever BySat is.
+            If config.RestarMontosPerc Then Return m_EntityObjectDAL.ConfrontaInvertvsNomina(Empresa, Anio, Mes, Concepts, BySat, Operation, Value)
+            Return m_EntityObjectDAL.ConfrontaNomina(Empresa, Anio, Mes, Concepts, config.ClavesAT, Operation, Value)
 
         Catch ex As Exception
             Throw New Exception(String.Format("ConfrontaInvertvsNomina:{0}", ex.Message))

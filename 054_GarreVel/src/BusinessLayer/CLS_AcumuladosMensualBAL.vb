@@ -198,8 +198,7 @@ Namespace BusinessLayer
         ''' <returns>CLS_AcumuladosMensualInfo</returns>
         Public Function GetEntityObject(Id As Integer) As CLS_AcumuladosMensualInfo
             Try
-                Dim oCLS_AcumuladosMensualDAL As CLS_AcumuladosMensualDAL = m_EntityObjectDAL
-                Return oCLS_AcumuladosMensualDAL.GetEntityObject(Id)
+                Return m_EntityObjectDAL.GetEntityObject(Id)
             Catch ex As Exception
                 Dim sMsg As String = String.Format("CLS_AcumuladosMensualBAL.GetEntityObject: {0}", ex.Message)
                 Console.WriteLine(sMsg)
@@ -258,19 +257,10 @@ Namespace BusinessLayer
                 If BySat AndAlso Not Config.RestarMontosPerc Then
                     Return m_EntityObjectDAL.aGRUP_SAT(Empresa, Anio, Mes, Concepts, Operation, Value)
                 Else
-                    If Config.ClavesAT Then
-                        If Config.RestarMontosPerc Then
-                            Return m_EntityObjectDAL.ConfrontaInvertvsNomina(Empresa, Anio, Mes, Concepts, BySat, Operation, Value)
-                        Else
-                            Return m_EntityObjectDAL.ConfrontaNomina(Empresa, Anio, Mes, Concepts, True, Operation, Value)
-                        End If
-                    Else
-                        If Not Config.RestarMontosPerc Then
-                            Return m_EntityObjectDAL.ConfrontaNomina(Empresa, Anio, Mes, Concepts, False, Operation, Value)
-                        Else
-                            Return m_EntityObjectDAL.ConfrontaInvertvsNomina(Empresa, Anio, Mes, Concepts, BySat, Operation, Value)
-                        End If
-                    End If
+                    ' RestarMontosPerc picks the full comparison, whatever ClavesAT is. Without it,
+                    ' ConfrontaNomina runs with its flag set to ClavesAT.
+                    If Config.RestarMontosPerc Then Return m_EntityObjectDAL.ConfrontaInvertvsNomina(Empresa, Anio, Mes, Concepts, BySat, Operation, Value)
+                    Return m_EntityObjectDAL.ConfrontaNomina(Empresa, Anio, Mes, Concepts, Config.ClavesAT, Operation, Value)
                 End If
             Catch ex As Exception
                 Throw New Exception($"ConfrontaInvertvsNomina:{ex.Message}")

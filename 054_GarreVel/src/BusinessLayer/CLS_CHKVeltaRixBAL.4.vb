@@ -63,7 +63,6 @@ Partial Public Class CLS_CHKVeltaRixBAL
                 Using Command As New SqlClient.SqlCommand("Truncate table " + StrSQL, MyConnection)
                     Command.ExecuteNonQuery()
                 End Using
-                MyConnection.Close()
             End Using
 
         Catch ex As Exception

@@ -276,8 +276,8 @@ Namespace BusinessLayer
                 Dim objStruct = New CLS_MAESTRA() With {.ConnectionString = CONFIG.SystemConnectionString}
                 Dim intCveBloq As Integer = objStruct.GetBookIdbyTableName(ReglasDAL.GetNameTableHeader())
                 Dim strFhaActual As DateTime = Date.Now
-                ' The date string is parsed with a fixed day/month/year pattern.
-                Dim FhaActual As String = DateTime.ParseExact(strFhaActual.ToString("dd/MM/yyyy", System.Globalization.DateTimeFormatInfo.InvariantInfo), "dd/MM/yyyy", System.Globalization.DateTimeFormatInfo.InvariantInfo)
+                ' Today's date, without the time.
+                Dim FhaActual As String = strFhaActual.Date
                 Dim mDatatable As DataTable = Data.Tables(0)
                 Dim mHeader As DataTable = mBookBD.GetStructure(BookName, 1)
                 Dim mDetail As DataTable = mBookBD.GetStructure(BookName, 2)

@@ -20,25 +20,6 @@ Namespace DataLayer
                 If Bitacora IsNot Nothing Then
 
                     With Bitacora
-                        Dim FieldValuesList As New List(Of CLS_FieldValues)
-
-                        ' Seconds and fractions are dropped, so two runs saved within the same
-                        ' minute store the same Fecha.
-                        FieldValuesList.Add(New CLS_FieldValues("Fecha", .Fecha.ToString("yyyy-MM-dd HH:mm"), ModEnums.FieldType.DateTime))
-                        FieldValuesList.Add(New CLS_FieldValues("TipoImportacion", .TipoImportacion, ModEnums.FieldType.Varchar))
-                        FieldValuesList.Add(New CLS_FieldValues("OrigenDato", .Origen, ModEnums.FieldType.Varchar))
-                        FieldValuesList.Add(New CLS_FieldValues("Estatus", .Estatus, ModEnums.FieldType.Varchar))
-                        FieldValuesList.Add(New CLS_FieldValues("Meses", .Meses, ModEnums.FieldType.Varchar))
-                        ' Numeric values are passed as text, and the Int field type tells the
-                        ' helper how to treat the column.
-                        FieldValuesList.Add(New CLS_FieldValues("anio", CStr(.Anio), ModEnums.FieldType.Int))
-                        FieldValuesList.Add(New CLS_FieldValues("IdProyecto", CStr(.Idproyecto), ModEnums.FieldType.Int))
-                        FieldValuesList.Add(New CLS_FieldValues("UsuarioLogin", .UsuarioLogin, ModEnums.FieldType.Varchar))
-                        FieldValuesList.Add(New CLS_FieldValues("Proceso", .Proceso, ModEnums.FieldType.Varchar))
-                        FieldValuesList.Add(New CLS_FieldValues("Progreso", CStr(.Progreso), ModEnums.FieldType.Int))
-                        FieldValuesList.Add(New CLS_FieldValues("TotalComprobantes", CStr(.TotalComprobantes), ModEnums.FieldType.Int))
-                        FieldValuesList.Add(New CLS_FieldValues("TotalTrabajadores", CStr(.TotalTrabajadores), ModEnums.FieldType.Int))
-                        FieldValuesList.Add(New CLS_FieldValues("DiasImportacion", CStr(.DiaImportMesActual), ModEnums.FieldType.Int))
                         Dim _SQL As New StringBuilder
                         _SQL.AppendFormat("UPDATE {0} SET NUM_DOC =( NUM_DOC * -1), FHA_CAMBIO=GETDATE(), ULTIMOUSR='{1}' ", BookName, Replace([GLOBAL].gUsuario.Login, "'", "''"))
                         _SQL.AppendFormat("WHERE NUM_DOC = {0} AND NUM_DOC > 0", .Id)
@@ -64,11 +45,15 @@ Namespace DataLayer
                     With Bitacora
                         Dim FieldValuesList As New List(Of CLS_FieldValues)
 
+                        ' Seconds and fractions are dropped, so two runs saved within the same
+                        ' minute store the same Fecha.
                         FieldValuesList.Add(New CLS_FieldValues("Fecha", .Fecha.ToString("yyyy-MM-dd HH:mm"), ModEnums.FieldType.DateTime))
                         FieldValuesList.Add(New CLS_FieldValues("TipoImportacion", .TipoImportacion, ModEnums.FieldType.Varchar))
                         FieldValuesList.Add(New CLS_FieldValues("OrigenDato", .Origen, ModEnums.FieldType.Varchar))
                         FieldValuesList.Add(New CLS_FieldValues("Estatus", .Estatus, ModEnums.FieldType.Varchar))
                         FieldValuesList.Add(New CLS_FieldValues("Meses", .Meses, ModEnums.FieldType.Varchar))
+                        ' Numeric values are passed as text, and the Int field type tells the
+                        ' helper how to treat the column.
                         FieldValuesList.Add(New CLS_FieldValues("anio", CStr(.Anio), ModEnums.FieldType.Int))
                         FieldValuesList.Add(New CLS_FieldValues("IdProyecto", CStr(.Idproyecto), ModEnums.FieldType.Int))
                         FieldValuesList.Add(New CLS_FieldValues("UsuarioLogin", .UsuarioLogin, ModEnums.FieldType.Varchar))

@@ -236,7 +236,6 @@ Public Class CLS_VisorSatNomina_DAL
         Catch ex As Exception
             Throw New Exception(String.Format("GetCondicion:{0}", ex.Message))
         End Try
-        Return Nothing
     End Function
     Public Function GetDeduccion(ByVal RFC As String, ByVal Periodo As Integer) As DataTable
         Try

@@ -294,7 +294,6 @@ Public Class NC110010
                     CreaBitacora()
 
                     mCAPACITACION.DeleteCatalogoInstructores(lIdInstructor)
-                    GetCatalogoInstructores()
                 End If
                 GetCatalogoInstructores()
             End If

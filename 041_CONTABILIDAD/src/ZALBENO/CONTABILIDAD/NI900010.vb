@@ -801,75 +801,8 @@ Public Class NI900010
 
             Else
 
-                If cmbMes.Text.Trim = "ENERO" Then
-                    m_fechaI = "01/01/" & fecha_actual
-                    m_fechaF = "31/01/" & fecha_actual
-                End If
-
-                If cmbMes.Text.Trim = "FEBRERO" Then
-                    m_fechaI = "01/02/" & fecha_actual
-                    Dim resultado As Boolean = System.DateTime.IsLeapYear(fecha_actual)
-                    If resultado = True Then
-                        m_fechaF = "29/02/" & fecha_actual
-                    Else
-                        m_fechaF = "28/02/" & fecha_actual
-                    End If
-
-                End If
-
-                If cmbMes.Text.Trim = "MARZO" Then
-                    m_fechaI = "01/03/" & fecha_actual
-                    m_fechaF = "31/03/" & fecha_actual
-                End If
-
-                If cmbMes.Text.Trim = "ABRIL" Then
-                    m_fechaI = "01/04/" & fecha_actual
-                    m_fechaF = "30/04/" & fecha_actual
-                End If
-
-                If cmbMes.Text.Trim = "MAYO" Then
-                    m_fechaI = "01/05/" & fecha_actual
-                    m_fechaF = "31/05/" & fecha_actual
-                End If
-
-                If cmbMes.Text.Trim = "JUNIO" Then
-                    m_fechaI = "01/06/" & fecha_actual
-                    m_fechaF = "30/06/" & fecha_actual
-                End If
-
-                If cmbMes.Text.Trim = "JULIO" Then
-                    m_fechaI = "01/07/" & fecha_actual
-                    m_fechaF = "31/07/" & fecha_actual
-                End If
-
-                If cmbMes.Text.Trim = "AGOSTO" Then
-                    m_fechaI = "01/08/" & fecha_actual
-                    m_fechaF = "31/08/" & fecha_actual
-                End If
-
-                If cmbMes.Text.Trim = "SEPTIEMBRE" Then
-                    m_fechaI = "01/09/" & fecha_actual
-                    m_fechaF = "30/09/" & fecha_actual
-                End If
-
-                If cmbMes.Text.Trim = "OCTUBRE" Then
-                    m_fechaI = "01/10/" & fecha_actual
-                    m_fechaF = "31/10/" & fecha_actual
-                End If
-
-                If cmbMes.Text.Trim = "NOVIEMBRE" Then
-                    m_fechaI = "01/11/" & fecha_actual
-                    m_fechaF = "30/11/" & fecha_actual
-                End If
-
-                If cmbMes.Text.Trim = "DICIEMBRE" Then
-                    m_fechaI = "01/12/" & fecha_actual
-                    m_fechaF = "31/12/" & fecha_actual
-                End If
-
-                ' The month combos hold "Enero".."Diciembre", so the upper-case tests above never
-                ' match. The month dates are taken as btnArchivo_Click takes them: cmbMes for
-                ' Finiquito, cmbMes2 for Sindicalizados, in the fiscal year held in fecha_actual.
+                ' The month dates are taken as btnArchivo_Click takes them: cmbMes for Finiquito,
+                ' cmbMes2 for Sindicalizados, in the fiscal year held in fecha_actual.
                 Dim mesR As Integer = CInt(IIf(cmbPoliza.SelectedIndex = 2, cmbMes2.SelectedIndex, cmbMes.SelectedIndex)) + 1
                 m_fechaI = New Date(CInt(fecha_actual), mesR, 1)
                 m_fechaF = New Date(CInt(fecha_actual), mesR, Date.DaysInMonth(CInt(fecha_actual), mesR))

@@ -24,7 +24,6 @@ Public Class NI920010
     Dim EstadoFin As Integer
     Dim FecIni, FecFin As Date
     Dim AplicaCom As String
-    Dim lPolizaGenerada As Boolean = False
 #End Region
 
     Private Sub NI920010_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -180,9 +179,9 @@ Public Class NI920010
                 System.IO.File.Delete(NomArchivoTXT)
             End If
 
-            LayOut()
+            Dim generada As Boolean = LayOut()
 
-            If chkGenerar.Checked AndAlso lPolizaGenerada Then
+            If chkGenerar.Checked AndAlso generada Then
                 GenerarReporte()
             End If
         Catch ex As Exception
@@ -224,12 +223,11 @@ Public Class NI920010
 
     End Sub
 
-    Private Sub LayOut()
+    Private Function LayOut() As Boolean
 
         Dim strLinea As String
         Dim objWriter As New System.IO.StreamWriter(NomArchivoTXT)
 
-        lPolizaGenerada = False
         Try
 
             ' LayOut stores these filters in form fields, and GenerarReporte reads them. So the
@@ -257,7 +255,7 @@ Public Class NI920010
             End If
 
             objWriter.Close()
-            lPolizaGenerada = True
+            LayOut = True
 
             MessageBox.Show("La poliza se genero correctamente", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
             System.Diagnostics.Process.Start(NomArchivoTXT)
@@ -268,7 +266,7 @@ Public Class NI920010
             objWriter.Close()
         End Try
 
-    End Sub
+    End Function
 
     Public Event clb_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
     Public Function infoLstconceptos(ByVal clb As System.Windows.Forms.CheckedListBox, ByVal dt As DataTable, ByVal display As String, ByVal value As String)

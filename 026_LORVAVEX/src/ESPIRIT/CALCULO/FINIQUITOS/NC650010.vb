@@ -278,11 +278,7 @@ Public Class NC650010
 
                     MessageBox.Show("Calculo Masivo Terminado", "Finiquitos Masivos", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
-                    btnAceptar.Enabled = True
-                    btnCancelar.Enabled = True
-                    pnlProceso.SendToBack()
-                    pnlDatos.Visible = True
-                    pnlDatos.BringToFront()
+                    MuestraDatos()
 
 
                     lblHoraFin.Text = Format(Date.Now, "HH:mm:ss")
@@ -297,11 +293,7 @@ Public Class NC650010
             End If
 
         Catch ex As Exception
-            btnAceptar.Enabled = True
-            btnCancelar.Enabled = True
-            pnlProceso.SendToBack()
-            pnlDatos.Visible = True
-            pnlDatos.BringToFront()
+            MuestraDatos()
             MessageBox.Show("ERROR Calculo Masivo Trabajador : " + _Clave_Trabajador.Trim + "  Error -> " + ex.Message)
         End Try
 
@@ -367,11 +359,7 @@ Public Class NC650010
 
                     MessageBox.Show("Borrado Masivo Terminado", "Finiquitos Masivos", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
-                    btnAceptar.Enabled = True
-                    btnCancelar.Enabled = True
-                    pnlProceso.SendToBack()
-                    pnlDatos.Visible = True
-                    pnlDatos.BringToFront()
+                    MuestraDatos()
 
                     lblHoraFin.Text = Format(Date.Now, "HH:mm:ss")
 
@@ -382,11 +370,7 @@ Public Class NC650010
             End If
 
         Catch ex As Exception
-            btnAceptar.Enabled = True
-            btnCancelar.Enabled = True
-            pnlProceso.SendToBack()
-            pnlDatos.Visible = True
-            pnlDatos.BringToFront()
+            MuestraDatos()
             MessageBox.Show("ERROR Borrado Masivo Trabajador : " + _Clave_Trabajador.Trim + "  Error -> " + ex.Message)
         End Try
 
@@ -475,11 +459,7 @@ Public Class NC650010
 
                     MessageBox.Show("Cierre Masivo Terminado", "Finiquitos Masivos", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
-                    btnAceptar.Enabled = True
-                    btnCancelar.Enabled = True
-                    pnlProceso.SendToBack()
-                    pnlDatos.Visible = True
-                    pnlDatos.BringToFront()
+                    MuestraDatos()
 
                     lblHoraFin.Text = Format(Date.Now, "HH:mm:ss")
 
@@ -490,11 +470,7 @@ Public Class NC650010
             End If
 
         Catch ex As Exception
-            btnAceptar.Enabled = True
-            btnCancelar.Enabled = True
-            pnlProceso.SendToBack()
-            pnlDatos.Visible = True
-            pnlDatos.BringToFront()
+            MuestraDatos()
             MessageBox.Show("ERROR Cierre Masivo Trabajador : " + _Clave_Trabajador.Trim + "  Error -> " + ex.Message)
         End Try
 
@@ -897,6 +873,18 @@ Public Class NC650010
         btnSelect.Enabled = Valor
         btnBack.Enabled = Valor
         btnAceptar.Enabled = Valor
+    End Sub
+
+    ''' <summary>
+    ''' Brings the data panel back over the progress panel and re-enables Aceptar and Cancelar,
+    ''' after a mass operation ends or fails.
+    ''' </summary>
+    Private Sub MuestraDatos()
+        btnAceptar.Enabled = True
+        btnCancelar.Enabled = True
+        pnlProceso.SendToBack()
+        pnlDatos.Visible = True
+        pnlDatos.BringToFront()
     End Sub
 
     Private Sub btnCargaTodos_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCargaTodos.Click
