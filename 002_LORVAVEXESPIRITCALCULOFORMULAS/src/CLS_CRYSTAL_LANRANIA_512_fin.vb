@@ -441,10 +441,10 @@ Public Class CLS_CRYSTAL_LANRANIA_512_fin
 
 					If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
 
-						' The year start comes from the system clock, not from the period.
+						' The year start is 1 January of the year of the leaving date.
 						' When the hire date falls later in that year, counting starts at
 						' hiring.
-						Dim INICIO_ANIO As Date = CDate("01/01/" & Date.Now().Year().ToString)
+						Dim INICIO_ANIO As Date = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 						If mFINIQUITO.FechaIngreso >= INICIO_ANIO Then INICIO_ANIO = mFINIQUITO.FechaIngreso
 						Dim AUSENCIAS_ As Integer = 0
 						Dim AUSENTISMOS As DataTable = mTRAB.GetAusentismos
@@ -506,7 +506,7 @@ Public Class CLS_CRYSTAL_LANRANIA_512_fin
 					.Item("30").Exento = mMontoExentoAguinaldo
 					.Item("30").Gravado = .Item("30").Total - .Item("30").Exento
 				Else
-					If .Item("30").Total < mMontoExentoAguinaldo And mMontoExentoAguinaldo > 0 Then
+					If .Item("30").Total <= mMontoExentoAguinaldo And mMontoExentoAguinaldo > 0 Then
 						.Item("EX30").Total = .Item("30").Total
 						.Item("30").Exento = .Item("30").Total
 						.Item("30").Gravado = .Item("30").Total - .Item("30").Exento
@@ -562,8 +562,8 @@ Public Class CLS_CRYSTAL_LANRANIA_512_fin
 							If mFINIQUITO.IndemnizacionMeses <> 0 Then
 								' Months are converted at 30 days each. Example: 3 months give
 								' 90 days.
-								.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-								.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+								.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+								.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
 							Else
 								If mFINIQUITO.IndeminizacionDias <> 0 Then
 									.Cap1 = mFINIQUITO.IndeminizacionDias
@@ -585,8 +585,8 @@ Public Class CLS_CRYSTAL_LANRANIA_512_fin
 							.Total = mFINIQUITO.AntiguedadMonto
 						Else
 							If mFINIQUITO.IndemnizacionMeses <> 0 Then
-								.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-								.Total = mFINIQUITO.AntiguedadMeses * 30 * .Cap3
+								.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+								.Total = mFINIQUITO.IndemnizacionMeses * 30 * .Cap3
 							Else
 								If mFINIQUITO.IndeminizacionDias <> 0 Then
 									.Cap1 = mFINIQUITO.IndeminizacionDias
@@ -1058,7 +1058,7 @@ Public Class CLS_CRYSTAL_LANRANIA_512_fin
 					End If
 				End If
 			Else
-				If mSALDOS.Item("49Y") IsNot Nothing Then
+				If mSALDOS.Item("64") IsNot Nothing Then
 					mCONCEPTO.Total = mSALDOS.Item("64").Saldo
 				End If
 			End If
@@ -1213,7 +1213,7 @@ Public Class CLS_CRYSTAL_LANRANIA_512_fin
 									.Item("58").Total = mTrab.SueldoDiario * 0.03 * .Item("DNOM").Total
 								End If
 								If mTrab.ClaveCompania.Trim = "009" And .Item("DNOM").Total > 0 Then
-									.Item("58").Total = gPARAMS02.CuotaSindicalMonto * 2 - mANUALES.Item("58A").AcumuladoMensual
+									.Item("58").Total = gPARAMS02.CuotaSindicalMonto * 2 - mANUALES.Item("58").AcumuladoMensual
 								End If
 							End If
 						End If
