@@ -519,11 +519,10 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_fin
                         'CALCULAMOS SU AGUINALDO PROPORCIONAL A LA FECHA DE BAJA
                         'CALCULO DE DIAS AUSENTIMISMO SOLO EN EL PERIODO DE ENERO A DICIEMBRE
 
-                        mFecha = "01/01/" & Date.Now.Year.ToString
+                        mFecha = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
-                        ' Counting starts on 1 January of the current calendar year by the
-                        ' system clock, or on the hire date if later. Day and month are both
-                        ' 01, so the culture's date order does not change the parsed start.
+                        ' Counting starts on 1 January of the year of the leaving date, or on
+                        ' the hire date if later.
                         If mFINIQUITO.FechaIngreso >= mFecha Then
                             mFecha = mFINIQUITO.FechaIngreso
                         End If
@@ -694,9 +693,9 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_fin
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
 
                         ' Months are converted at 30 days each, so 3 months give 90 days.
-                        mConcepto.Cap1 = mFINIQUITO.AntiguedadMeses * 30
+                        mConcepto.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
 
-                        mConcepto.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                        mConcepto.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
 
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
 
@@ -722,9 +721,9 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_fin
 
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
 
-                        mConcepto.Cap1 = mFINIQUITO.AntiguedadMeses * 30
+                        mConcepto.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
 
-                        mConcepto.Total = mFINIQUITO.AntiguedadMeses * 30 * mConcepto.Cap3
+                        mConcepto.Total = mFINIQUITO.IndemnizacionMeses * 30 * mConcepto.Cap3
 
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
 
@@ -1117,8 +1116,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_fin
     End Function
     ''' <summary>
     ''' Pays out the employer savings fund in 44A, entirely exempt, from saldo 54A plus this
-    ''' period's 42. It runs after p_44, and in the computed branch adds its exemption to the
-    ''' EX44 that p_44 set.
+    ''' period's 42. It runs after p_44, and in both branches adds its exemption to the EX44
+    ''' that p_44 set.
     ''' </summary>
     Function p_44A_LiquidacionFondoAhorroEmpresa(ByVal mTRABAJADOR As CLS_TRABAJADORc _
                                                       , ByVal mPERIODO As CLS_PERIODO _
@@ -1142,7 +1141,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_fin
                 End If
 
                 mConcepto.Exento = mConcepto.Total
-                mCONCEPTOS.Item("EX44").Total = mConcepto.Exento
+                mCONCEPTOS.Item("EX44").Total += mConcepto.Exento
 
             Else
                 If Not mSALDOS.Item("54A") Is Nothing Then
@@ -1153,8 +1152,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_fin
                 mConcepto.Total += mCONCEPTOS.Item("42").Total
                 mConcepto.Exento += mCONCEPTOS.Item("42").Total
 
-                ' In the entered branch above EX44 is assigned, replacing p_44's amount. Here
-                ' it is added.
+                ' As in the entered branch above, this is added to p_44's amount.
                 mCONCEPTOS.Item("EX44").Total += mConcepto.Exento
             End If
 
@@ -1247,8 +1245,9 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_fin
 
 
                 ' The exempt part is the full 45 total when it plus the month's accumulated 45
-                ' stays within mExe, and mExe otherwise.
-                mCompValesSinDespensa = IIf(oConceptos.Item("45").Total + mAcumulados.Item("45").AcumuladoMensual <= mExe, oConceptos.Item("45").Total, mExe)
+                ' stays within mExe, and otherwise what mExe leaves after the month's earlier
+                ' vouchers, never below 0.
+                mCompValesSinDespensa = IIf(oConceptos.Item("45").Total + mAcumulados.Item("45").AcumuladoMensual <= mExe, oConceptos.Item("45").Total, Math.Max(0, mExe - mAcumulados.Item("45").AcumuladoMensual))
 
                 oConceptos.Item("EX49").Total = mCompValesSinDespensa
 
@@ -1351,8 +1350,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_fin
 
     End Function
     ''' <summary>
-    ''' Fills 49Y from entered values (first nonzero of Cap1, Cap2, Cap3), or else from mSALDOS
-    ''' when a 49Y balance exists. Otherwise Total keeps its prior value.
+    ''' Fills 49Y from entered values (first nonzero of Cap1, Cap2, Cap3), or else from the
+    ''' savings-box balance 64 when one exists. Otherwise Total keeps its prior value.
     ''' </summary>
     Function p_49Y_LiquidacionCajaAhorro(ByVal mTRABAJADOR As CLS_TRABAJADORc _
                                                     , ByVal mPERIODO As CLS_PERIODO _
@@ -1381,7 +1380,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_fin
                 End If
 
             Else
-                If Not mSALDOS.Item("49Y") Is Nothing Then
+                If Not mSALDOS.Item("64") Is Nothing Then
                     mConcepto.Total = mSALDOS.Item("64").Saldo
                 End If
             End If
@@ -1613,7 +1612,7 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_fin
                 If Not mSALDOS.Item("54") Is Nothing Then
                     ' For example, 5000 + 5000 + 2 × 200 − 0 gives 10400. Without a saldo 54,
                     ' Total keeps its prior value.
-                    mConcepto.Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + (oConceptos.Item("42").Total * 2) - mFondoMensual
+                    mConcepto.Total = mSALDOS.Item("54").Saldo + If(mSALDOS.Item("54A") Is Nothing, 0, mSALDOS.Item("54A").Saldo) + (oConceptos.Item("42").Total * 2) - mFondoMensual
                 End If
             End If
 
@@ -1678,11 +1677,10 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_fin
                         End If
 
                         ' Company 009 is excluded from the first rule, so it reaches here. The
-                        ' charge is twice the fixed amount less 58A already taken this month,
-                        ' so p_58A must not have run yet in this pass.
+                        ' charge is twice the fixed amount less 58 already taken this month.
                         If oTrabajador.ClaveCompania.Trim = "009" And oConceptos.Item("DNOM").Total > 0 Then
                             'CROC - Quincenal, descontando lo capturado
-                            oConceptos.Item("58").Total = gPARAMS02.CuotaSindicalMonto * 2 - mAcumulados.Item("58A").AcumuladoMensual
+                            oConceptos.Item("58").Total = gPARAMS02.CuotaSindicalMonto * 2 - mAcumulados.Item("58").AcumuladoMensual
                         End If
                     End If
                 End If
