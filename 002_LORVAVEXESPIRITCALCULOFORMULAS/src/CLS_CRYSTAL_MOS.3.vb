@@ -184,7 +184,7 @@ Partial Public Class CLS_CRYSTAL_MOS
                             Else
                                 mCONCEPTOS("EX21").Total = 0.01
                                 mCONCEPTOS("21").Exento = 0.01
-                                mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total
+                                mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
                             End If
 
                         End If
@@ -192,7 +192,7 @@ Partial Public Class CLS_CRYSTAL_MOS
                     Else
                         ' Without annual data, each payment is compared against the full cap
                         ' on its own, so the yearly total is not limited here.
-                        If NUM_SALARIOS_MINIMOS > mCONCEPTOS("21").Total And mCONCEPTOS("21").Total > ZERO Then
+                        If NUM_SALARIOS_MINIMOS > mCONCEPTOS("21").Total And mCONCEPTOS("21").Total >= ZERO Then
                             mCONCEPTOS("EX21").Total = mCONCEPTOS("21").Total
                             mCONCEPTOS("PGR1").Total += mCONCEPTOS("21").Total - NUM_SALARIOS_MINIMOS
                             mCONCEPTOS("21").Exento = mCONCEPTOS("21").Total
@@ -323,9 +323,10 @@ Partial Public Class CLS_CRYSTAL_MOS
                             ' For company "009", Cap3 is reused to hold the premium's daily
                             ' share, the total divided by 365.
                             mCONCEPTOS("21").Cap3 = mCONCEPTOS("21").Total / 365
-                            Dim NUM_DIAS& = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(FECHA_INGRESO.Day.ToString & "/" & FECHA_INGRESO.Month.ToString & "/" & Date.Now.Year))
+                            Dim FECHA_ANIV As Date = New Date(mPERIODO1.Ejercicio, FECHA_INGRESO.Month, FECHA_INGRESO.Day)
+                            Dim NUM_DIAS& = DateDiff(DateInterval.Day, New Date(2014, 1, 16), FECHA_ANIV)
 
-                            Dim NUM_DIAS_CORTE% = NUM_DIAS And (mPERIODO1.FechaFinal >= CDate(FECHA_INGRESO.Day.ToString & "/" & FECHA_INGRESO.Month.ToString & "/" & Date.Now.Year))
+                            Dim NUM_DIAS_CORTE% = NUM_DIAS And (mPERIODO1.FechaFinal >= FECHA_ANIV)
 
                             mCONCEPTOS("21").Total = mCONCEPTOS("21").Cap3 * NUM_DIAS_CORTE
                         End If
@@ -371,17 +372,17 @@ Partial Public Class CLS_CRYSTAL_MOS
 
                             End If
                         Else
-                            If NUM_SALARIOS_MINIMOS > mCONCEPTOS("21").Total And mCONCEPTOS("21").Total > ZERO Then
-                                mCONCEPTOS("EX21").Total = NUM_SALARIOS_MINIMOS
+                            If NUM_SALARIOS_MINIMOS > mCONCEPTOS("21").Total And mCONCEPTOS("21").Total >= ZERO Then
+                                mCONCEPTOS("EX21").Total = mCONCEPTOS("21").Total
                                 Dim PGR1 As CLS_CONCEPTO = mCONCEPTOS("PGR1")
                                 PGR1.Total += mCONCEPTOS("21").Total - NUM_SALARIOS_MINIMOS
-                                mCONCEPTOS("21").Exento = NUM_SALARIOS_MINIMOS
+                                mCONCEPTOS("21").Exento = mCONCEPTOS("21").Total
                                 mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
 
                             Else
 
-                                mCONCEPTOS("EX21").Total = mCONCEPTOS("21").Total
-                                mCONCEPTOS("21").Exento = mCONCEPTOS("21").Total
+                                mCONCEPTOS("EX21").Total = NUM_SALARIOS_MINIMOS
+                                mCONCEPTOS("21").Exento = NUM_SALARIOS_MINIMOS
                                 mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
 
                             End If
@@ -464,7 +465,7 @@ Partial Public Class CLS_CRYSTAL_MOS
                         End If
 
                     Else
-                        If NUM_SALARIOS_MINIMOS > mCONCEPTOS("21").Total And mCONCEPTOS("21").Total > ZERO Then
+                        If NUM_SALARIOS_MINIMOS > mCONCEPTOS("21").Total And mCONCEPTOS("21").Total >= ZERO Then
                             mCONCEPTOS("EX21").Total = mCONCEPTOS("21").Total
                             PVP = mCONCEPTOS("PGR1")
                             PVP.Total += mCONCEPTOS("21").Total - NUM_SALARIOS_MINIMOS
