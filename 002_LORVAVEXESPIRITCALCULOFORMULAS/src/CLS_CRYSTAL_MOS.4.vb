@@ -234,9 +234,9 @@ Partial Public Class CLS_CRYSTAL_MOS
                     If DiasMes = 31 And Mid(PERIODO.Categoria, 1, 1) = "Q" And PERIODO.IsMesFin And Mid(T.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                         DiasExtra = 1
                     End If
-                    ' DateDiff by year counts calendar-year boundaries, not full years worked.
-                    ' Hiring in December with a period ending the next January gives 1 + 1 = 2.
-                    Dim Anios As Integer = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+                    ' Completed years plus one: hired in December with the period ending the next
+                    ' January gives 0 + 1 = 1.
+                    Dim Anios As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                     ' Single quotes are doubled so the worker type cannot break the
                     ' DataTable.Select filter. antiguedad is matched as text.
