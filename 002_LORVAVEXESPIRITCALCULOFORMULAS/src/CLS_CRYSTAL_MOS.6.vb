@@ -107,9 +107,9 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
                         End If
                         '20030907 - VALES DESPENSA ESPECIAL COMPAÑIA 012
                         If mTRABAJADOR_.ClaveCompania.Trim = "012" Then
-                            ' This uses the period's length rather than the calendar month, and
-                            ' adds the DIASO days on top.
-                            mValesDespensaSueldo = gPARAMS02.ValesDespensaSc / mPeriodoTr.Dias * (mDiasEfectivos + mCONCEPTOS_("DIASO").Total)
+                            ' This uses the period's length rather than the calendar month. The
+                            ' DIASO days are already part of the effective days.
+                            mValesDespensaSueldo = gPARAMS02.ValesDespensaSc / mPeriodoTr.Dias * mDiasEfectivos
                         End If
                         '20030907 - VALE DESPENSA CLIENTE ESPECIAL SUBUNIDAD 06
                         If mTRABAJADOR_.ClaveCompania.Trim = "006" And mPeriodoTr.IsMesFin = True Then
@@ -117,7 +117,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
                             ' Whatever is left of 250 after the amount already paid this month,
                             ' prorated over the month's total effective days.
                             mValeDespensa_ = 250 - mANUALES_("45").AcumuladoMensual
-                            mValesDespensaSueldo = ((mValeDespensa_ / mDiasMContables * mTotalEfectivos) + (mCONCEPTOS_("DIASO").Total + mANUALES_("DIASO").AcumuladoMensual))
+                            mValesDespensaSueldo = (mValeDespensa_ / mDiasMContables * mTotalEfectivos)
                         End If
 
                         '20060608 - VALES DESPENSA CLIENTE ESPECIAL CIA. 2 - SUBUNIDAD 7
@@ -147,7 +147,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
                         mValesDespensaCp = gPARAMS02.ValesDespensaCp
                         ' Non-S categories pay daily wage times days, including DIASO, times the
                         ' ValesDespensaCp rate.
-                        mValesDespensaSueldo = mTRABAJADOR_.SueldoDiario * (mDiasEfectivos + mCONCEPTOS_("DIASO").Total) * mValesDespensaCp
+                        mValesDespensaSueldo = mTRABAJADOR_.SueldoDiario * mDiasEfectivos * mValesDespensaCp
                     Else
                         If mTRABAJADOR_.ClaveCompania.Trim = "009" Then
                             ' Company 009 uses 8% of the daily wage and leaves DIASO out.
