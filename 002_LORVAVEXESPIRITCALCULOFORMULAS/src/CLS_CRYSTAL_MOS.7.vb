@@ -300,9 +300,9 @@ Partial Public Class CLS_CRYSTAL_MOS
             End If
             If PERIODO.IsMesFin And CONCEPTOS("51A").Total < 0 Then
                 ' At month end a negative 51A is prorated by days. The divisor is the month's days
-                ' and the multiplier is the accumulated DVIG and SEPD days plus this period's
-                ' days; accumulated DVAC is not included. Example: -100 / 28 * 21 = -75.
-                CONCEPTOS("51A").Total = CONCEPTOS("51A").Total / DiasxMes * (MANUALES("DVIG").AcumuladoMensual + MANUALES("SEPD").AcumuladoMensual + TDDay)
+                ' and the multiplier is the accumulated DVIG, SEPD and DVAC days plus this period's
+                ' days. Example: -100 / 28 * 21 = -75.
+                CONCEPTOS("51A").Total = CONCEPTOS("51A").Total / DiasxMes * (MANUALES("DVIG").AcumuladoMensual + MANUALES("SEPD").AcumuladoMensual + MANUALES("DVAC").AcumuladoMensual + TDDay)
             End If
 
             If CONCEPTOS("51").Capturado Then
@@ -366,6 +366,7 @@ Partial Public Class CLS_CRYSTAL_MOS
                 CONCEPTOS("PGR1").Total = CONCEPTOS("PGR1").Cap3
                 BaseProyectada = CONCEPTOS("PGR1").Total / DiasAProyectar * base30
             End If
+            If DiasAProyectar = 0 Then BaseProyectada = 0
 
             Dim TABLA_113 As CLS_TABLAS_IMPUESTOS, TABLA_114 As CLS_TABLAS_IMPUESTOS, TABLA_115 As CLS_TABLAS_IMPUESTOS
             TABLA_113 = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(BaseProyectada)
@@ -435,14 +436,16 @@ Partial Public Class CLS_CRYSTAL_MOS
                     CONCEPTOS("51").Total = CONCEPTOS("51").Cap3
                 End If
             End If
-            ' Applied without testing Capturado and without clearing 51, so both can end up
-            ' nonzero.
+            ' Applied without testing Capturado; a nonzero capture field clears 51.
             If CONCEPTOS("51A").Cap1 <> 0 Then
                 CONCEPTOS("51A").Total = CONCEPTOS("51A").Cap1
+                CONCEPTOS("51").Total = 0
             ElseIf CONCEPTOS("51A").Cap2 <> 0 Then
                 CONCEPTOS("51A").Total = CONCEPTOS("51A").Cap2
+                CONCEPTOS("51").Total = 0
             ElseIf CONCEPTOS("51A").Cap3 <> 0 Then
                 CONCEPTOS("51A").Total = CONCEPTOS("51A").Cap3
+                CONCEPTOS("51").Total = 0
             End If
         Catch e As Exception
             MessageBox.Show("d_51_ISPT_SA_ (" & TRABAJADOR.Clave.Trim & "): " & e.Message)
