@@ -45,10 +45,9 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 		Try
             With mCONCEPTOS
                 Dim mANTIGUEDAD As Integer
-                ' DateDiff by year counts calendar-year boundaries crossed, not completed years. A
-                ' hire in December with a period ending the next January gives 1, so the lookup
-                ' uses 2.
-                mANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Completed years plus one: a hire in December with a period ending the next
+                ' January gives 0 + 1 = 1.
+                mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim mDiasAguinaldo As Integer
                 Dim mImporteAguinaldo As Double
                 Dim mrows() As DataRow
@@ -87,7 +86,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 
                     End With
                 End With
-                mANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 				mrows = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")
                 If mrows.Length > 0 Then
                     mDiasAguinaldo = CInt(mrows(0).item("dias_aguinaldo"))
@@ -120,7 +119,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
                     End With
                 End With
 
-                mANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 mrows = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")
                 If mrows.Length > 0 Then
                     mDiasVacaciones = CInt(mrows(0).item("dias_vacaciones"))
@@ -137,7 +136,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 		Try
 			With mCONCEPTOS
                 Dim mANTIGUEDAD As Integer
-                mANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim mDiasVacaciones As Integer
                 Dim porcentajePrima As Double
                 Dim mImportePrima As Double
@@ -404,10 +403,10 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 			Dim mcad As String
 			For Each mCON In mCONCEPTOS
 				mcad = mCON.Clave.Trim & ","
-				' InStr returns a position, and any nonzero position counts as True. Each key is
-				' searched with a trailing comma, so every entry in Conceptos2pSn, including the
-				' last, needs a comma after it.
-				If InStr(gPARAMS02.Conceptos2pSn, mcad) And _
+				' InStr returns a position, and any nonzero position counts as True. The list is
+				' wrapped in commas and searched for ",key,", so only a whole entry of
+				' Conceptos2pSn matches, the last one included.
+				If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & mcad) And _
 							mCON.TipoConcepto.Trim = "P" And _
 							Not mCON.Total = 0 And _
 							mCON.Totaliza Then
