@@ -20,11 +20,10 @@ Partial Public Class CLS_CRYSTAL_NAR
 
                         For Each mp As CLS_CONCEPTO In mCONCEPTOS
                             s = mp.Clave.Trim & ","
-                            ' The key gets a trailing comma because the list is matched as
-                            ' comma-terminated keys. This stops key "4" from matching inside the
-                            ' entry "49,". A key that ends another entry, such as "9" inside
-                            ' "49,", still matches. InStr returns 0 when the key is absent.
-                            If InStr(gPARAMS02.ConceptosPrevisionSocial, s) And mp.TipoConcepto.Trim = "P" Then
+                            ' The list is wrapped in commas, spaces removed, and searched for
+                            ' ",key,", so only a whole entry matches: "4" is not found in "49,"
+                            ' and "9" is not found in "49,". InStr returns 0 when the key is absent.
+                            If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & s) > 0 And mp.TipoConcepto.Trim = "P" Then
                                 ' This adds to whatever 49 already holds, because the method never
                                 ' zeroes it first. Running the method twice in one pass counts the
                                 ' perception concepts twice.
@@ -251,10 +250,9 @@ Partial Public Class CLS_CRYSTAL_NAR
                         Dim mGuarderias As Double
                         Dim mProvisionCV As Double
 
-                        ' The rate row is chosen by today's clock, not by the period dates.
-                        ' Recalculating an earlier period therefore uses the newest rates already
-                        ' in force.
-                        Dim mSEL As String = "FECHA<='" & Now & "'"
+                        ' The rate row is the newest one dated on or before the period's start
+                        ' date, written culture-free.
+                        Dim mSEL As String = "FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                         Dim mROW As DataRow
                         Dim mROWS As DataRow() = dbPORCIMSS.Select(mSEL, "FECHA DESC")
                         ' With no matching row every rate stays 0, so every provision below comes
@@ -375,9 +373,9 @@ Partial Public Class CLS_CRYSTAL_NAR
     Public Function c_PROAG_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                ' DateDiff by year counts calendar-year boundaries, not full anniversaries. A hire
-                ' in December with a period ending the next January gives 1 + 1 = 2.
-                Dim mAños As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Completed years of service plus one, so the first year of service looks up
+                ' row 1. A hire in December with a period ending the next January gives 0 + 1 = 1.
+                Dim mAños As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim mDiasAguinaldo As Integer
                 Dim mAguinaldo As Double
                 ' antiguedad is compared as a quoted string. With no matching row the total is
@@ -407,7 +405,7 @@ Partial Public Class CLS_CRYSTAL_NAR
                         If mDiasMes = 31 And Mid(.Categoria, 1, 1) = "Q" And .IsMesFin = True And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then
                             mFactorFinQuincenal = 1
                         End If
-                        Dim mAños As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                        Dim mAños As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                         Dim mDiasAguinaldo As Integer
                         Dim mAguinaldo As Double
                         Dim mROWS As DataRow() = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mAños & "'")
@@ -437,7 +435,7 @@ Partial Public Class CLS_CRYSTAL_NAR
                         If mDiasMes = 31 And Mid(.Categoria, 1, 1) = "Q" And .IsMesFin = True And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then
                             mFactorFinQuincenal = 1
                         End If
-                        Dim mAños As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                        Dim mAños As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                         Dim mDiasVacaciones As Integer
                         Dim mVacaciones As Double
                         Dim mROWS As DataRow() = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mAños & "'")
@@ -458,7 +456,7 @@ Partial Public Class CLS_CRYSTAL_NAR
     Public Function c_PROPV_PROVISION_PRIMA_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                Dim mAños As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim mAños As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim mDiasVacaciones As Integer
                 Dim mPrimaVacaciones As Double
                 Dim mPorcentajePrima As Double
