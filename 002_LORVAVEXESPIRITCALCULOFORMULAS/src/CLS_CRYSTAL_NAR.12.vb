@@ -304,10 +304,10 @@ Partial Public Class CLS_CRYSTAL_NAR
             mCONCEPTOS.Item("BIETU").Total = 0
 
             For Each mCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
-                ' Conceptos2pSn is searched for the key followed by a comma, so every key in
-                ' that list, including the last, needs a trailing comma to be found.
+                ' The key, wrapped in commas, is searched in the comma-wrapped list without
+                ' spaces, so only a whole key of Conceptos2pSn matches, the last one included.
                 _Concepto = mCONCEPTO.Clave.Trim + ","
-                If InStr(gPARAMS02.Conceptos2pSn, _Concepto) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & _Concepto) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
                     ' _2PorcientoSobreNomina is used as a plain multiplier, not divided by 100
                     ' as FactorSubcidio is: a rate of 0.02 on 1000 adds 20 to 2%SN and 1000 to
                     ' the base B2%N.
@@ -317,7 +317,7 @@ Partial Public Class CLS_CRYSTAL_NAR
 
                 ' BIETU matches the bare key with no type, total or Totaliza check, so
                 ' deductions listed in ConceptosIETU are added too.
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim & ",") Then
                     mCONCEPTOS.Item("BIETU").Total += mCONCEPTO.Total
                 End If
             Next
@@ -394,12 +394,11 @@ Partial Public Class CLS_CRYSTAL_NAR
                     _CONCEPTOS.Item("61").InsertIncidencia(mTRABAJADOR.Clave)
                 End If
 
-                ' If 50 already has a Cap1, CHEQ is subtracted and the result is stored back
-                ' into Cap1. Each run therefore takes the current CHEQ away from whatever the
-                ' previous run left there, so CHEQ must be set before this runs.
+                ' Cap1 of 50 holds the amount before CHEQ (the default below stores 61 there)
+                ' and is kept as stored; the total is Cap1 less CHEQ, so a rerun subtracts CHEQ
+                ' once. CHEQ must be set before this runs.
                 If _CONCEPTOS.Item("50").Cap1 <> 0 Then
-                    _CONCEPTOS.Item("50").Cap1 = _CONCEPTOS.Item("50").Cap1 - _CONCEPTOS.Item("CHEQ").Total
-                    _CONCEPTOS.Item("50").Total = _CONCEPTOS.Item("50").Cap1
+                    _CONCEPTOS.Item("50").Total = _CONCEPTOS.Item("50").Cap1 - _CONCEPTOS.Item("CHEQ").Total
                     _CONCEPTOS.Item("50").Capturado = True
                     _CONCEPTOS.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                 ElseIf _CONCEPTOS.Item("50").Cap2 <> 0 Then
@@ -407,10 +406,10 @@ Partial Public Class CLS_CRYSTAL_NAR
                 ElseIf _CONCEPTOS.Item("50").Cap3 <> 0 Then
                     _CONCEPTOS.Item("50").Total = _CONCEPTOS.Item("50").Cap3
                 Else
-                    ' Same pattern for 50: 61 less CHEQ, for example 850 - 300 = 550, stored
-                    ' as Cap1 and recorded as an incidence.
-                    _CONCEPTOS.Item("50").Cap1 = _CONCEPTOS.Item("61").Total - _CONCEPTOS.Item("CHEQ").Total
-                    _CONCEPTOS.Item("50").Total = _CONCEPTOS.Item("50").Cap1
+                    ' Same pattern for 50: 61 is stored as Cap1 and recorded as an incidence,
+                    ' and 50 is 61 less CHEQ, for example 850 - 300 = 550.
+                    _CONCEPTOS.Item("50").Cap1 = _CONCEPTOS.Item("61").Total
+                    _CONCEPTOS.Item("50").Total = _CONCEPTOS.Item("50").Cap1 - _CONCEPTOS.Item("CHEQ").Total
                     _CONCEPTOS.Item("50").Capturado = True
                     _CONCEPTOS.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                 End If
