@@ -139,10 +139,10 @@ Partial Public Class CLS_CRYSTAL_NAR
                             ' InStr returns a position, and any nonzero position counts as True.
                             ' Exiting leaves Total at 0, with Exento and Gravado not set by this
                             ' call.
-                            If InStr(gPARAMS02.NoPagaFondoDepto, lTRABAJADOR.ClaveDepartamento.Trim) Then
+                            If lTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & lTRABAJADOR.ClaveDepartamento.Trim & ",") Then
                                 Exit Function
                             End If
-                            If InStr(gPARAMS02.NoPagaFondoPuesto, lTRABAJADOR.ClavePuesto.Trim) Then
+                            If lTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & lTRABAJADOR.ClavePuesto.Trim & ",") Then
                                 Exit Function
                             End If
                             mTotal = (.Item("DVIG").Total + .Item("DVAC").Total + .Item("SEPD").Total)
@@ -554,10 +554,9 @@ Partial Public Class CLS_CRYSTAL_NAR
             If lDiasFebrero = 31 And Mid(lPERIODO.Categoria, 1, 1) = "Q" And lPERIODO.IsMesFin And Mid(lTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then
                 lDiasVac = 1
             End If
-            ' DateDiff by year counts calendar-year boundaries crossed, not completed years. A
-            ' December start and a January period end give 1, plus 1, so seniority 2. A first-year
-            ' worker gets seniority 1.
-            Dim lAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years plus one. A December start and a January period end give 0, plus
+            ' 1, so seniority 1. A first-year worker gets seniority 1.
+            Dim lAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' Seniority is compared as a quoted string value.
             Dim Drw() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & lAntiguedad & "'")
             Dim lDiasAnuales As Integer = 0
