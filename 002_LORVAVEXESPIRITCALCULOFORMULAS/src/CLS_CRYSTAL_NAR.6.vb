@@ -541,7 +541,7 @@ Partial Public Class CLS_CRYSTAL_NAR
                     ' case.
                     TOTAL_DIAS_PERIODO = IIf(DiasPeriodo > 0, objColConceptosACUM.Item("PGR1").AcumuladoMensual + objColConceptos.Item("PGR1").Total, 0)
                 Else
-                    TOTAL_DIAS_PERIODO = IIf(DiasPeriodo > 0, ((((NewObjTrabajador.PGR1_anterior + objColConceptos.Item("PGR1").Total)) / DiasPeriodo) * DiasMes), 0)
+                    TOTAL_DIAS_PERIODO = IIf(DiasPeriodo > 0, ((((NewObjTrabajador.PGR1_anterior + objColConceptos.Item("PGR1").Total)) / DiasTOT) * DiasMes), 0)
                 End If
 
 
