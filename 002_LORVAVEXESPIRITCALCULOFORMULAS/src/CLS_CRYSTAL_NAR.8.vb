@@ -205,10 +205,10 @@ Partial Public Class CLS_CRYSTAL_NAR
                                 Sdi = mTRABAJADOR.SueldoIntegrado
 
                                 Dim Rows() As DataRow
-                                ' This picks the newest rate row dated on or before the current
-                                ' clock time, not the period dates. If no row matches, every rate
+                                ' This picks the newest rate row dated on or before the period's
+                                ' start date. If no row matches, every rate
                                 ' and cap stays 0 and the computed quota comes out 0.
-                                Rows = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" + CStr(Now) + "'", "FECHA DESC")
+                                Rows = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                                 If Rows.Length > 0 Then
                                     With Rows(0)
