@@ -88,6 +88,7 @@ Partial Public Class CLS_CRYSTAL_NAR
                         .ClaveCompania.Trim <> "002" And _
                         .ClaveCompania.Trim <> "003" And _
                         .ClaveCompania.Trim <> "004" And _
+                        .ClaveCompania.Trim <> "005" And _
                         .ClaveCompania.Trim <> "006" And _
                         .ClaveCompania.Trim <> "012") Or _
                         (.ClaveCompania.Trim = "005" And .ClaveSucursal.Trim <> "005") Then
@@ -95,8 +96,9 @@ Partial Public Class CLS_CRYSTAL_NAR
                             'FÓRMULA CRYSTAL -  LLAVE UNICA!!
                             mCONCEPTOS.Item("58").Total = gPARAMS02.CuotaSindicalMonto
 
-                        ' Reached by category S workers of companies 001, 002, 003, 004, 006 and
-                        ' 012, or of any company when CuotaSindicalMonto is zero. Each company
+                        ' Reached by category S workers of companies 001, 002, 003, 004, 005
+                        ' (branch 005), 006 and 012, or of any company when CuotaSindicalMonto
+                        ' is zero. Each company
                         ' rule below is a separate If, and a worker matching none keeps whatever
                         ' Total 58 already held.
                         ElseIf .CategoriaFactor.Trim = "S" Then
