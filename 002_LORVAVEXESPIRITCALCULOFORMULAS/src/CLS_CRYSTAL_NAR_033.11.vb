@@ -641,7 +641,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
 
     ''' <summary>
     ''' Totals the perception concepts listed in ConceptosPrevisionSocial into concept 49 and
-    ''' mirrors the result into EX49.
+    ''' copies the result into EX49, up to the daily UMA or wage times the days.
     ''' </summary>
     Public Function c_49_PREVISION_SOCIAL_(
        ByVal mTRABAJADOR As CLS_TRABAJADORc,
@@ -678,21 +678,21 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                 wParaPaso = Fix(CDec(wParaPaso))
 
                 For Each Con As CLS_CONCEPTO In mCONCEPTOS
-                    ' The match looks for "key," in the list, so every key in
-                    ' ConceptosPrevisionSocial, the last one included, must be followed by a
-                    ' comma.
-                    Dim WClave As String = Con.Clave.Trim & ","
+                    ' The list is wrapped in commas and loses its blanks, and ",key," is
+                    ' searched in it, so a key matches only as a whole entry, the last one
+                    ' included.
+                    Dim WClave As String = "," & Con.Clave.Trim & ","
                     ' InStr gives the position or 0. And-ing it with the Boolean keeps the
                     ' condition true only for a nonzero position on a concept of type "P".
-                    If InStr(gPARAMS02.ConceptosPrevisionSocial, WClave) And Con.TipoConcepto.Trim = "P" Then
+                    If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", WClave) And Con.TipoConcepto.Trim = "P" Then
                         ' Adds onto the current Total of 49. Nothing here resets it first, so
                         ' running this twice on the same collection doubles the amount.
                         .Item("49").Total += Con.Total
                     End If
                 Next
 
-                ' EX49 receives the full amount of 49.
-                .Item("EX49").Total = .Item("49").Total
+                ' EX49 receives the amount of 49, limited to the daily UMA or wage times the days.
+                .Item("EX49").Total = Min(.Item("49").Total, wParaPaso)
             End With
         Catch ex As Exception
             MessageBox.Show("c_49_PREVISION_SOCIAL_ : " & ex.Message)
