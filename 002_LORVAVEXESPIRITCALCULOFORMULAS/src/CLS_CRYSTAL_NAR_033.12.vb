@@ -415,9 +415,9 @@ Partial Public Class CLS_CRYSTAL_NAR_033
             Dim Antiguedad As Integer
             Dim IMPORTE_AGUINALDO As Double
 
-            ' DateDiff by year counts calendar-year boundaries, not anniversaries. A hire in
-            ' December with a period ending the next January gives 1, so Antiguedad becomes 2.
-            Antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Years are counted by anniversaries, not calendar-year boundaries. A hire in
+            ' December with a period ending the next January has 0 full years, so Antiguedad is 1.
+            Antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Row = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
 
@@ -467,7 +467,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
             End If
 
 
-            Antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Row = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
             If Row.Length > 0 Then
@@ -511,7 +511,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
             End If
 
 
-            Antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Row = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
             If Row.Length > 0 Then
@@ -539,7 +539,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
             Dim PorcentajePrimaVacacional As Double
             Dim IMPORTE_VACACIONES As Double
 
-            Antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Row = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
             If Row.Length > 0 Then
