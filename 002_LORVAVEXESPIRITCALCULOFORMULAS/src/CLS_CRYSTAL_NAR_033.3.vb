@@ -158,7 +158,11 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                                 ' those concepts must be calculated before this one. 17 and 18
                                 ' replace their Exento on every run.
                                 Exento = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
-                                If Exento > Diario Then .Item("10C").Exento = Diario - Exento
+                                If Exento > Diario Then
+                                    ' 10, 17 and 18 already take the whole cap, so none of 10C is exempt.
+                                    .Item("10C").Exento = 0
+                                    .Item("10C").Gravado = .Item("10C").Total
+                                End If
                             End If
                             ' The EX10 and EXEN accumulators only grow when the item is
                             ' captured and its total is non-zero.
