@@ -62,10 +62,9 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                 mBISIESTO = 1
             End If
 
-            ' DateDiff by year counts calendar-year boundaries crossed, not completed years,
-            ' plus one. Hired in December 2020 with the period ending in January 2021 gives 1
-            ' + 1 = 2.
-            Dim wANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years of service plus one. Hired in December 2020 with the period
+            ' ending in January 2021 gives 0 + 1 = 1.
+            Dim wANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' Seniority is matched as text against the antiguedad column. When no row matches,
             ' the days and percentage stay at zero and 20A computes to zero.
             Dim row_tipos_integracion() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & wANTIGUEDAD & "'")
@@ -225,7 +224,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                 End If
             Else
                 ' Without annual totals, the cap applies to this period alone.
-                If wEXENTO_21 > wCONCEPTOS.Item("21").Total And wCONCEPTOS.Item("21").Total > 0 Then
+                If wEXENTO_21 > wCONCEPTOS.Item("21").Total And wCONCEPTOS.Item("21").Total >= 0 Then
                     wCONCEPTOS.Item("EX21").Total = wCONCEPTOS.Item("21").Total
                     wCONCEPTOS.Item("PGR1").Total += wCONCEPTOS.Item("21").Total - wEXENTO_21
                     wCONCEPTOS.Item("21").Exento = wCONCEPTOS.Item("21").Total
@@ -356,14 +355,14 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                         End If
                     End If
                 Else
-                    If wEXENTO_21 > wCONCEPTOS.Item("21").Total And wCONCEPTOS.Item("21").Total > 0 Then
-                        wCONCEPTOS.Item("EX21").Total = wEXENTO_21
+                    If wEXENTO_21 > wCONCEPTOS.Item("21").Total And wCONCEPTOS.Item("21").Total >= 0 Then
+                        wCONCEPTOS.Item("EX21").Total = wCONCEPTOS.Item("21").Total
                         wCONCEPTOS.Item("PGR1").Total += wCONCEPTOS.Item("21").Total - wEXENTO_21
-                        wCONCEPTOS.Item("21").Exento = wEXENTO_21
+                        wCONCEPTOS.Item("21").Exento = wCONCEPTOS.Item("21").Total
                         wCONCEPTOS.Item("21").Gravado = wCONCEPTOS.Item("21").Total - wCONCEPTOS.Item("21").Exento
                     Else
-                        wCONCEPTOS.Item("EX21").Total = wCONCEPTOS.Item("21").Total
-                        wCONCEPTOS.Item("21").Exento = wCONCEPTOS.Item("21").Total
+                        wCONCEPTOS.Item("EX21").Total = wEXENTO_21
+                        wCONCEPTOS.Item("21").Exento = wEXENTO_21
                         wCONCEPTOS.Item("21").Gravado = wCONCEPTOS.Item("21").Total - wCONCEPTOS.Item("21").Exento
                     End If
                 End If
@@ -434,7 +433,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                 End If
             Else
 
-                If wEXENTO_21 > wCONCEPTOS.Item("21").Total And wCONCEPTOS.Item("21").Total > 0 Then
+                If wEXENTO_21 > wCONCEPTOS.Item("21").Total And wCONCEPTOS.Item("21").Total >= 0 Then
                     wCONCEPTOS.Item("EX21").Total = wCONCEPTOS.Item("21").Total
                     wCONCEPTOS.Item("PGR1").Total += wCONCEPTOS.Item("21").Total - wEXENTO_21
                     wCONCEPTOS.Item("21").Exento = wCONCEPTOS.Item("21").Total
