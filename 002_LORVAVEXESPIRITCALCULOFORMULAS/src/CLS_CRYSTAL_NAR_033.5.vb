@@ -277,10 +277,9 @@ Partial Public Class CLS_CRYSTAL_NAR_033 : Implements I_FORMULARIO
                     ' with C, and PagoConfianza on.
                     If mDaysInMonth = 31 And Mid(mPERIODO01.Categoria, 1, 1) = "Q" And mPERIODO01.IsMesFin And Mid(mTRABAJADOR01.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then mVariable = 1
 
-                    ' DateDiff by year counts calendar-year boundaries crossed, not completed
-                    ' years. A hire in December with a period ending the next January gives 1 + 1
-                    ' = 2.
-                    Dim mDATEDIFF As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    ' Seniority is the completed years plus one. A hire in December with a period
+                    ' ending the next January gives 0 + 1 = 1.
+                    Dim mDATEDIFF As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                     ' Only the first matching row is used. With no row for this worker type and
                     ' seniority, the factor stays 0 and the bonus computes to 0.
                     Dim dias As DataRow() = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mDATEDIFF & "'")
