@@ -358,8 +358,8 @@ Partial Public Class CLS_CRYSTAL_NAR_033
 
                     'TOPE DE EXENTO
 
-                    If xPAGADO_FA > xEXENTO_SIN_TOPE_MES Then
-                        xPAGADO_FA = xEXENTO_SIN_TOPE_MES
+                    If xEXENTO_SIN_TOPE_ANO > xEXENTO_SIN_TOPE_MES Then
+                        xEXENTO_SIN_TOPE_ANO = xEXENTO_SIN_TOPE_MES
                     End If
 
                     ' The exempt part is further limited by what remains of the annual allowance;
@@ -371,8 +371,8 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                     End If
 
                 End If
-                ' In the captured path xPAGADO_FA already equals Total, so this only changes Total
-                ' in the calculated path.
+                ' In both paths xPAGADO_FA already equals Total at this point, so Total keeps the
+                ' full contribution.
                 .Item("42").Total = xPAGADO_FA
                 .Item("EX42").Total = .Item("42").Exento
 
