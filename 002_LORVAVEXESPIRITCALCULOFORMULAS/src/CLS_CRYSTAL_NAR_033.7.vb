@@ -547,7 +547,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                     ' base of 0.
                     mMONTO_GRAVADO = IIf(mSUMA_DERECHOS_ACTUAL > 0, (oACUMULADOS("PGR1").AcumuladoMensual + oCONCEPTOS("PGR1").Total + oACUMULADOS("PSGR").AcumuladoMensual + oCONCEPTOS("PSGR").Total), 0)
                 Else
-                    mMONTO_GRAVADO = IIf(mSUMA_DERECHOS_ACTUAL > 0, ((oACUMULADOS("PGR1").AcumuladoMensual + oCONCEPTOS("PGR1").Total + oACUMULADOS("PSGR").AcumuladoMensual + oCONCEPTOS("PSGR").Total) / mSUMA_DERECHOS_ACTUAL * DiasProyecta), 0)
+                    mMONTO_GRAVADO = IIf(mSUMA_DERECHOS_ACTUAL > 0, ((oACUMULADOS("PGR1").AcumuladoMensual + oCONCEPTOS("PGR1").Total + oACUMULADOS("PSGR").AcumuladoMensual + oCONCEPTOS("PSGR").Total) / mSUMA_DERECHOS_TOTAL * DiasProyecta), 0)
                 End If
 
                 ' A captured PGR1 replaces the projected base directly, without projection.
