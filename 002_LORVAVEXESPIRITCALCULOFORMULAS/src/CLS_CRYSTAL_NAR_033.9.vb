@@ -135,9 +135,12 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                         ' The monthly cap is 69. Ordinary periods charge half of it, and at month
                         ' end the charge tops the month up to 69. For example, 34.5 already
                         ' accumulated gives 69 - 34.5 = 34.5. The top-up applies only while the
-                        ' accumulated amount is below 69; otherwise the flat 34.5 is charged.
+                        ' accumulated amount is below 69; at month end with the cap already
+                        ' reached nothing is charged, and ordinary periods charge the flat 34.5.
                         If _PERIODO.IsMesFin And _ANUALES("58A").AcumuladoMensual < 69 Then
                             _CONCEPTOS("58A").Total = 69 - _ANUALES("58A").AcumuladoMensual
+                        ElseIf _PERIODO.IsMesFin Then
+                            _CONCEPTOS("58A").Total = 0
                         Else
                             _CONCEPTOS("58A").Total = 34.5
 
