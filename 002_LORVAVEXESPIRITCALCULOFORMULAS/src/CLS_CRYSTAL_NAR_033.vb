@@ -509,7 +509,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
             If cps.Capturado Then
                 If cps.Cap1 <> 0 Then
                     mCONCEPTOS("DIASC").Total = cps.Cap1
-                    cps.Total = cps.Cap1 * mTRABAJADOR.SueldoDiario * (-1)
+                    cps.Total = cps.Cap1 * mTRABAJADOR.SueldoDiario
                 ElseIf cps.Cap2 <> 0 Then
                     cps.Total = cps.Cap2
                 ElseIf cps.Cap3 <> 0 Then
@@ -519,8 +519,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                 End If
             Else
                 cps.Cap1 = mCONCEPTOS("DIASC").Total
-                ' This branch gives a positive amount, whereas the captured Cap1 branch above
-                ' multiplies by -1.
+                ' This branch gives a positive amount, like the captured Cap1 branch above.
                 cps.Total = mCONCEPTOS("DIASC").Total * mTRABAJADOR.SueldoDiario 'valores positivos
             End If
 
