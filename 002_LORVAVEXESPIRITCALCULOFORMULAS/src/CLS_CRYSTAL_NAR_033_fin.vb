@@ -350,8 +350,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033_fin
                         ' Completed years of service, with a floor of 1, are used as the lookup
                         ' key for FactoresDiferentes. Example: 800 days gives 2.
                         Anio = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        Anio = Anio / 365
-                        Anio = Convert.ToInt32(Decimal.Truncate(Anio))
+                        Anio = Anio \ 365
                         Anio = IIf(Anio <= 0, 1, Anio)
                         DiasV = 0
 
@@ -514,10 +513,9 @@ Partial Public Class CLS_CRYSTAL_NAR_033_fin
                     Dim numAusentismo As Integer
                     Dim rowsMov As DataRow()
                     If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
-                        ' The window starts on 1 January of the current calendar year on the
-                        ' machine clock, not the year of FechaBaja. It starts at FechaIngreso
-                        ' instead when the worker was hired later.
-                        fechaIngreso = "01/01/" & Date.Now.Year.ToString()
+                        ' The window starts on 1 January of the year of FechaBaja. It starts at
+                        ' FechaIngreso instead when the worker was hired later.
+                        fechaIngreso = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
                         If mFINIQUITO.FechaIngreso >= fechaIngreso Then
                             fechaIngreso = mFINIQUITO.FechaIngreso
@@ -549,8 +547,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033_fin
                     ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                         Dim Monto As Double
                         Anio = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        Anio = Anio / 365
-                        Anio = Convert.ToInt32(Decimal.Truncate(Anio))
+                        Anio = Anio \ 365
                         Anio = IIf(Anio <= 0, 1, Anio)
                         Dias = 0
 
@@ -577,7 +574,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033_fin
                     .Item("EX30").Total = UMA_D
                     .Item("30").Exento = UMA_D
                     .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
-                ElseIf (.Item("30").Total < UMA_D) And (UMA_D > 0) Then
+                ElseIf (.Item("30").Total <= UMA_D) And (UMA_D > 0) Then
                     .Item("EX30").Total = .Item("30").Total
                     .Item("30").Exento = .Item("30").Total
                     .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
@@ -622,8 +619,8 @@ Partial Public Class CLS_CRYSTAL_NAR_033_fin
                             .Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -638,8 +635,8 @@ Partial Public Class CLS_CRYSTAL_NAR_033_fin
                             .Cap1 = mFINIQUITO.AntiguedadMonto / .Cap3
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = (mFINIQUITO.AntiguedadMeses * 30) * .Cap3
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = (mFINIQUITO.IndemnizacionMeses * 30) * .Cap3
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * .Cap3
@@ -1133,7 +1130,7 @@ Partial Public Class CLS_CRYSTAL_NAR_033_fin
                         .Total = 0
                     End If
                 Else
-                    If mSALDOS.Item("49Y") IsNot Nothing Then
+                    If mSALDOS.Item("64") IsNot Nothing Then
                         .Total = mSALDOS.Item("64").Saldo
                     End If
                 End If
