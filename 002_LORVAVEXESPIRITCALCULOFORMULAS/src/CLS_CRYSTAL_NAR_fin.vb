@@ -197,12 +197,12 @@ Partial Public Class CLS_CRYSTAL_NAR_fin
                         End If
 
                     ElseIf mCONCEPTO("19").Cap1 <> 0 Then
-                        ' The gPARAMS02 lists are searched by substring, so a code contained in a
-                        ' longer listed code also matches. These exits leave the method before
-                        ' EX19 is added to EXEN.
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalTT, .TipoTrabajador.Trim()) <> 0 Then Exit Function
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, .ClaveDepartamento.Trim()) <> 0 Then Exit Function
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, .ClavePuesto.Trim()) <> 0 Then Exit Function
+                        ' The gPARAMS02 lists are matched by whole entry: the code and the list
+                        ' are wrapped in commas, and a blank code never matches. These exits leave
+                        ' the method before EX19 is added to EXEN.
+                        If .TipoTrabajador.Trim() <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & .TipoTrabajador.Trim() & ",") <> 0 Then Exit Function
+                        If .ClaveDepartamento.Trim() <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & .ClaveDepartamento.Trim() & ",") <> 0 Then Exit Function
+                        If .ClavePuesto.Trim() <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & .ClavePuesto.Trim() & ",") <> 0 Then Exit Function
                         ' Workers whose rest day is Sunday get no premium through Cap1.
                         If .Descanso1.Trim() = "DOMINGO" Or .Descanso2.Trim() = "DOMINGO" Then Exit Function
                         mCONCEPTO("19").Total = mCONCEPTO("19").Cap1 * .SueldoDiario * gPARAMS02.PrimaDominical
@@ -305,8 +305,7 @@ Partial Public Class CLS_CRYSTAL_NAR_fin
                         ' Both end days are counted. Less than a year of service is treated as one
                         ' year for the table lookup.
                         ANOS = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        ANOS = ANOS / 365
-                        ANOS = Decimal.Truncate(ANOS)
+                        ANOS = ANOS \ 365
                         ANOS = IIf(ANOS <= 0, 1, ANOS)
                         DIAS_PROPORCION = 0
                         FACTORES_DIF = mFINIQUITO.FactoresDiferentes(mFINIQUITO.ClaveCompania, "SAE", "SA", ANOS)
@@ -412,7 +411,7 @@ Partial Public Class CLS_CRYSTAL_NAR_fin
                 Else
                     If mFINIQUITO.ClaveFiniquito.Trim() <> "F09" Then ' SI FINIQUITO ES POR RENUNCIA TOME EL VALOR ABSOLUTO
                         ' ESTABLECE FECHA INICIAL DE COMO DESDE ENERO O INGRESO DEL TRABAJADOR
-                        FECHA_INI = "01/01/" & Date.Now().Year.ToString()
+                        FECHA_INI = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                         If mFINIQUITO.FechaIngreso >= FECHA_INI Then
                             ' SI EL TRABAJADOR ENTRO EL AÑO
                             FECHA_INI = mFINIQUITO.FechaIngreso
@@ -457,8 +456,7 @@ Partial Public Class CLS_CRYSTAL_NAR_fin
                         Dim FACTORES_DIF As DataTable
                         Dim dr As DataRow
                         ANOS = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        ANOS = ANOS / 365
-                        ANOS = Decimal.Truncate(ANOS)
+                        ANOS = ANOS \ 365
                         ANOS = IIf(ANOS <= 0, 1, ANOS)
                         DIAS_AGUINALDO = 0
                         FACTORES_DIF = mFINIQUITO.FactoresDiferentes(mFINIQUITO.ClaveCompania, "SAE", "SA", ANOS)
@@ -534,8 +532,8 @@ Partial Public Class CLS_CRYSTAL_NAR_fin
                         mCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         mCONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        mCONCEPTO.Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                        mCONCEPTO.Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                        mCONCEPTO.Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                        mCONCEPTO.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         mCONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                         mCONCEPTO.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -550,8 +548,8 @@ Partial Public Class CLS_CRYSTAL_NAR_fin
                         mCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMonto / mCONCEPTO.Cap3
                         mCONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        mCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        mCONCEPTO.Total = mFINIQUITO.AntiguedadMeses * 30 * mCONCEPTO.Cap3
+                        mCONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        mCONCEPTO.Total = mFINIQUITO.IndemnizacionMeses * 30 * mCONCEPTO.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         mCONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                         mCONCEPTO.Total = mFINIQUITO.IndeminizacionDias * mCONCEPTO.Cap3
@@ -1040,7 +1038,7 @@ Partial Public Class CLS_CRYSTAL_NAR_fin
                     mCONCEPTO.Total = 0
                 End If
             Else
-                If Not mSALDOS("49Y") Is Nothing Then
+                If Not mSALDOS("64") Is Nothing Then
                     mCONCEPTO.Total = mSALDOS("64").Saldo
                 End If
             End If
@@ -1260,7 +1258,7 @@ Partial Public Class CLS_CRYSTAL_NAR_fin
                         ' × 0.03 × 15 = 180.
                         mCONCEPTO("58").Total = (mTRABAJADOR_.SueldoDiario * 0.03) * mCONCEPTO("DNOM").Total
                     ElseIf (mTRABAJADOR_.ClaveCompania.Trim() = "009" And mCONCEPTO("DNOM").Total > 0) Then
-                        mCONCEPTO("58").Total = (gPARAMS02.CuotaSindicalMonto * 2) - mACUMULADOS("58A").AcumuladoMensual
+                        mCONCEPTO("58").Total = (gPARAMS02.CuotaSindicalMonto * 2) - mACUMULADOS("58").AcumuladoMensual
                     End If
                 End If
             End If
