@@ -515,8 +515,9 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
     ''' <summary>
     ''' Adds the Totals of perception-type ("P") concepts whose key appears in
-    ''' ConceptosPrevisionSocial into concept 49. It then adds 49 into EX49. Both are added to, not
-    ''' assigned, so each run builds on the values already there.
+    ''' ConceptosPrevisionSocial into concept 49. It then adds 49, up to the daily value times the
+    ''' days paid, into EX49. Both are added to, not assigned, so each run builds on the values
+    ''' already there.
     ''' </summary>
     Function c_49_PREVISION_SOCIAL_(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) 'Implements I_FORMULARIO.c_49_PREVISION_SOCIAL_
 
@@ -532,16 +533,16 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
             montoPrevision = Decimal.Truncate(montoPrevision)
 
             For Each c As CLS_CONCEPTO In mCONCEPTOS
-                ' The trailing comma means each key in ConceptosPrevisionSocial must be followed
-                ' by a comma to be found, including the last one.
-                Dim clave As String = c.Clave.Trim & ","
+                ' The key and the list are wrapped in commas, so a key matches only as a whole
+                ' entry of ConceptosPrevisionSocial, the last one included.
+                Dim clave As String = "," & c.Clave.Trim & ","
 
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, clave) And (c.TipoConcepto.Trim = "P") Then
+                If InStr("," & gPARAMS02.ConceptosPrevisionSocial.Replace(" ", "") & ",", clave) And (c.TipoConcepto.Trim = "P") Then
                     conceptos("49").Total += c.Total
                 End If
             Next
 
-            conceptos("EX49").Total += conceptos("49").Total
+            conceptos("EX49").Total += Math.Min(CDbl(conceptos("49").Total), montoPrevision)
 
         Catch ex As Exception
             MessageBox.Show("c_49_PREVISION_SOCIAL_ : " & ex.Message)
