@@ -180,17 +180,17 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                 Dim cadena As String
 
                 For Each milecp In mCONCEPTOS
-                    ' The key is looked up with a trailing comma, so Conceptos2pSn entries must
-                    ' end in a comma. ConceptosIETU is matched without one.
+                    ' Conceptos2pSn and ConceptosIETU are wrapped in commas and searched for
+                    ' ",key,", so only a whole entry matches, the last one included.
                     cadena = milecp.Clave.Trim & ","
-                    If InStr(gPARAMS02.Conceptos2pSn, cadena) <> 0 And milecp.TipoConcepto.Trim = "P" And milecp.Total <> 0 And milecp.Totaliza = True Then
+                    If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & cadena) <> 0 And milecp.TipoConcepto.Trim = "P" And milecp.Total <> 0 And milecp.Totaliza = True Then
                         ' The rate is applied as a plain multiplier, unlike FactorSubcidio, which
                         ' is divided by 100.
                         .Item("2%SN").Total += (milecp.Total * gPARAMS02._2PorcientoSobreNomina)
                         .Item("B2%N").Total += (milecp.Total)
                     End If
 
-                    If InStr(gPARAMS02.ConceptosIETU, milecp.Clave.Trim) <> 0 Then
+                    If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & milecp.Clave.Trim & ",") <> 0 Then
                         .Item("BIETU").Total += milecp.Total
                     End If
                 Next
@@ -236,20 +236,21 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
 
                         Dim mPesosEquivalentes As Double
-                        ' Cap2 alone passes this check but sets neither branch below, so 01A keeps
-                        ' its total and mPesosEquivalentes stays 0.
+                        ' Cap2, like Cap3, is taken as is, and half of it goes to
+                        ' mPesosEquivalentes.
                         If .Item("01A").Cap1 <> 0 Or .Item("01A").Cap2 <> 0 Or .Item("01A").Cap3 <> 0 Then
 
                             If .Item("01A").Cap1 <> 0 Then
-                                ' Cap1 is converted by the exchange rate, while Cap3 is taken as
-                                ' is. For example, Cap1 100 and TipoCambio 20 give 2000 in 01A,
-                                ' and half of that, 1000, goes to mPesosEquivalentes.
+                                ' Cap1 is converted by the exchange rate, while Cap2 or Cap3 is
+                                ' taken as is. For example, Cap1 100 and TipoCambio 20 give 2000
+                                ' in 01A, and half of that, 1000, goes to mPesosEquivalentes.
                                 .Item("01A").Total = .Item("01A").Cap1 * gPARAMS02.TipoCambio
-                                mPesosEquivalentes = .Item("01A").Total / 2
+                            ElseIf .Item("01A").Cap2 <> 0 Then
+                                .Item("01A").Total = .Item("01A").Cap2
                             ElseIf .Item("01A").Cap3 <> 0 Then
                                 .Item("01A").Total = .Item("01A").Cap3
-                                mPesosEquivalentes = .Item("01A").Total / 2
                             End If
+                            mPesosEquivalentes = .Item("01A").Total / 2
 
                             If .Item("61").Cap1 <> 0 Then
                                 .Item("61").Total = .Item("61").Cap1
@@ -409,8 +410,8 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
         ' string would not parse.
         If mes = 2 And dia = 29 Then
             If Not DateTime.IsLeapYear(DateTime.Now.Year) Then
-                ' The string is built as day/month/year and read by Convert.ToDateTime, so the
-                ' current culture must read dates day first.
+                ' The string is built as day/month/year and read back with that exact pattern,
+                ' whatever the current culture.
                 mFechaAniversario = CStr(dia - 1) & "/" & CStr(mes) & "/" & DateTime.Now.Year.ToString
             Else
                 mFechaAniversario = CStr(dia) & "/" & CStr(mes) & "/" & DateTime.Now.Year.ToString
@@ -421,7 +422,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
         Dim mFechaAniversarioDate As Date
 
-        mFechaAniversarioDate = Convert.ToDateTime(mFechaAniversario)
+        mFechaAniversarioDate = DateTime.ParseExact(mFechaAniversario, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
         Dim mDias As Integer
         mDias = DateDiff(DateInterval.Day, mFechaAniversarioDate, DateTime.Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1)
@@ -442,7 +443,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                 mFechaAniversario = CStr(dia) & "/" & CStr(mes) & "/" & CStr(DateTime.Now.Year - 1)
             End If
 
-            mFechaAniversarioDate = Convert.ToDateTime(mFechaAniversario)
+            mFechaAniversarioDate = DateTime.ParseExact(mFechaAniversario, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
             Return mFechaAniversarioDate
         End If
 
