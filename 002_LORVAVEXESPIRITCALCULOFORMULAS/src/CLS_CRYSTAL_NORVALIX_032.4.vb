@@ -96,11 +96,11 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
             'Se le suma un dia como extra.
 
             'De los años que lleva el trabajador en empresa buscamos su equivalente en la tabla de tipos de integracion
-            fiprojecnom1 = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            fiprojecnom1 = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
-            ' The antiguedad key is the count of calendar-year boundaries between hire date and
-            ' period end, plus one. A December hire with a period ending the next January gives 1
-            ' + 1 = 2. Only the first matching row is used. With no match, days, fraction and
+            ' The antiguedad key is the number of completed years between hire date and
+            ' period end, plus one. A December hire with a period ending the next January gives 0
+            ' + 1 = 1. Only the first matching row is used. With no match, days, fraction and
             ' premium percentage stay 0.
             vrNOMINALES = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & fiprojecnom1 & "'")
 
@@ -302,9 +302,9 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                     mcCONCEPTOS.Item("21").Exento = mcCONCEPTOS.Item("21").Total
                     mcCONCEPTOS.Item("21").Gravado = mcCONCEPTOS.Item("21").Total - mcCONCEPTOS.Item("21").Exento
                 Else
-                    mcCONCEPTOS.Item("EX21").Total = vvULTIMOSU
+                    mcCONCEPTOS.Item("EX21").Total = If(mcCONCEPTOS.Item("21").Total > 0, vvULTIMOSU, 0)
 
-                    mcCONCEPTOS.Item("21").Exento = vvULTIMOSU
+                    mcCONCEPTOS.Item("21").Exento = mcCONCEPTOS.Item("EX21").Total
                     mcCONCEPTOS.Item("21").Gravado = mcCONCEPTOS.Item("21").Total - mcCONCEPTOS.Item("21").Exento
                 End If
             End If
@@ -466,9 +466,9 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                             mcCONCEPTOS.Item("21").Exento = mcCONCEPTOS.Item("21").Total
                             mcCONCEPTOS.Item("21").Gravado = mcCONCEPTOS.Item("21").Total - mcCONCEPTOS.Item("21").Exento
                         Else
-                            mcCONCEPTOS.Item("EX21").Total = vvULTIMOSU
+                            mcCONCEPTOS.Item("EX21").Total = If(mcCONCEPTOS.Item("21").Total > 0, vvULTIMOSU, 0)
 
-                            mcCONCEPTOS.Item("21").Exento = vvULTIMOSU
+                            mcCONCEPTOS.Item("21").Exento = mcCONCEPTOS.Item("EX21").Total
                             mcCONCEPTOS.Item("21").Gravado = mcCONCEPTOS.Item("21").Total - mcCONCEPTOS.Item("21").Exento
                         End If
                     End If
@@ -557,9 +557,9 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                     mcCONCEPTOS.Item("21").Exento = mcCONCEPTOS.Item("21").Total
                     mcCONCEPTOS.Item("21").Gravado = mcCONCEPTOS.Item("21").Total - mcCONCEPTOS.Item("21").Exento
                 Else
-                    mcCONCEPTOS.Item("EX21").Total = vvULTIMOSU
+                    mcCONCEPTOS.Item("EX21").Total = If(mcCONCEPTOS.Item("21").Total > 0, vvULTIMOSU, 0)
 
-                    mcCONCEPTOS.Item("21").Exento = vvULTIMOSU
+                    mcCONCEPTOS.Item("21").Exento = mcCONCEPTOS.Item("EX21").Total
                     mcCONCEPTOS.Item("21").Gravado = mcCONCEPTOS.Item("21").Total - mcCONCEPTOS.Item("21").Exento
                 End If
             End If
