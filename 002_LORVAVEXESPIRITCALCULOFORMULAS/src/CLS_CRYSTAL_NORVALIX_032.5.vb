@@ -305,9 +305,10 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                 Dim EXENTO As Double = IIf(mCONCEPTOS.Item("30").Exento_UMA,
                                             gPARAMS02.UMA_Diario,
                                             gPARAMS02.SalarioMinimoDf)
-                ' Unlike p_30_AGUINALDO_, this cap is not reduced by EX30's annual accumulation.
-                ' Each call compares against the full 30 days.
-                Dim EXENTO_ANUAL As Double = EXENTO * 30
+                ' As in p_30_AGUINALDO_, this cap is 30 days reduced by EX30's annual accumulation
+                ' and never goes negative.
+                Dim EXENTO_ANUAL As Double = EXENTO * 30 - mANUALES.Item("EX30").AcumuladoAnual
+                EXENTO_ANUAL = IIf(EXENTO_ANUAL <= 0, 0, EXENTO_ANUAL)
                 'DE108988
                 DIAS_MES = Date.DaysInMonth(vPERIODO.FechaInicial.Year, vPERIODO.FechaInicial.Month)
 
@@ -336,10 +337,10 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                         MES_FIN = 1
                     End If
 
-                    ' DateDiff by year counts calendar-year boundaries crossed, not completed
-                    ' years. A December hire with a period ending the next January gets 1 + 1 = 2.
-                    ' The +1 puts the first year at antiguedad 1.
-                    iANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    ' Completed years at FechaFinal are counted, so a December hire with a period
+                    ' ending the next January gets 0 + 1 = 1. The +1 puts the first year at
+                    ' antiguedad 1.
+                    iANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                     ' Single quotes in the worker type are doubled so the DataTable filter stays
                     ' well formed. If no row matches, PROPORCION stays 0 and the computed Total is
                     ' 0.
