@@ -472,8 +472,8 @@ FIN:
                     lConcepto.Total = 0
                 End If
             Else
-                ' Same formula as the worker settlement, based on concept 54.
-                lConcepto.Total = mCONCEPTOS.Item("54").AcumuladoAnual - (mCONCEPTOS.Item("71").Total / 2)
+                ' Same formula as the worker settlement, based on concept 54A.
+                lConcepto.Total = mCONCEPTOS.Item("54A").AcumuladoAnual - (mCONCEPTOS.Item("71").Total / 2)
             End If
         Catch ex As Exception
             MessageBox.Show("p_43A_LiquidacionFondoAhorroEmpresa : " + ex.Message)
