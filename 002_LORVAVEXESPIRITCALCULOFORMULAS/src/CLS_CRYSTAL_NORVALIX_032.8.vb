@@ -580,7 +580,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032 : Implements I_FORMULARIO
             Dim ValorUMA_Infonavit As Double
 
             Dim FactorConfianza As Integer = 0
-            If ValorUMA = 31 And
+            If Date.DaysInMonth(lPERIODO.FechaInicial.Year, lPERIODO.FechaInicial.Month) = 31 And
                 (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And
                 mPERIODO.IsMesFin = True And
                 lTRABAJADOR.CategoriaFactor = "C" And
