@@ -509,7 +509,7 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
             If mPCSUELDO.Capturado Then
                 If mPCSUELDO.Cap1 <> 0 Then
                     mCONCEPTOS("DIASC").Total = mPCSUELDO.Cap1
-                    mPCSUELDO.Total = mPCSUELDO.Cap1 * mTRABAJADOR.SueldoDiario * -1
+                    mPCSUELDO.Total = mPCSUELDO.Cap1 * mTRABAJADOR.SueldoDiario
                 Else
                     If mPCSUELDO.Cap2 <> 0 Then
                         mPCSUELDO.Total = mPCSUELDO.Cap2
