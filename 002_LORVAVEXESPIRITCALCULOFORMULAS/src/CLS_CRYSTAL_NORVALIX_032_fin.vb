@@ -304,8 +304,7 @@ Public Class CLS_CRYSTAL_NORVALIX_032_fin : Inherits CLS_CRYSTAL_NORVALIX_032
                             mCONCEPTOS.Item("21").Cap1 = 0
                             mCONCEPTOS.Item("21").Capturado = False
                             Antiguedad = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                            Antiguedad = Antiguedad / 365
-                            Antiguedad = Convert.ToInt32(Decimal.Truncate(Antiguedad))
+                            Antiguedad = Antiguedad \ 365
                             ' A result of zero years becomes 1, so a first-year leaver still looks
                             ' up a row.
                             Antiguedad = IIf(Antiguedad <= 0, 1, Antiguedad)
@@ -461,7 +460,7 @@ Public Class CLS_CRYSTAL_NORVALIX_032_fin : Inherits CLS_CRYSTAL_NORVALIX_032
                                 Dim AguinaldoTotalDias As Integer
                                 Dim DiasYPesosAguinaldo As Double
                                 ' FECHA INCIO 
-                                fecha_año_inicio = CDate("01/01/" & DateTime.Now.Year.ToString)
+                                fecha_año_inicio = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
                                 If mFINIQUITO.FechaIngreso >= fecha_año_inicio Then
                                     fecha_año_inicio = mFINIQUITO.FechaIngreso
@@ -493,8 +492,7 @@ Public Class CLS_CRYSTAL_NORVALIX_032_fin : Inherits CLS_CRYSTAL_NORVALIX_032
                                 Dim dt As DataTable
                                 Dim dr As DataRow
                                 Antiguedad = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                                Antiguedad = Antiguedad / 365
-                                Antiguedad = Convert.ToInt32(Decimal.Truncate(Antiguedad))
+                                Antiguedad = Antiguedad \ 365
                                 Antiguedad = IIf(Antiguedad <= 0, 1, Antiguedad)
                                 Aguinal = 0
                                 dt = mFINIQUITO.FactoresDiferentes(mFINIQUITO.ClaveCompania, "SAE", "SA", Antiguedad)
@@ -518,7 +516,7 @@ Public Class CLS_CRYSTAL_NORVALIX_032_fin : Inherits CLS_CRYSTAL_NORVALIX_032
                             mCONCEPTOS("EX30").Total = Exento
                             .Item("30").Exento = Exento
                             .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
-                        ElseIf .Item("30").Total < Exento And Exento > 0 Then
+                        ElseIf .Item("30").Total <= Exento And Exento > 0 Then
                             mCONCEPTOS("EX30").Total = mCONCEPTOS.Item("30").Total
                             .Item("30").Exento = mCONCEPTOS.Item("30").Total
                             .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
@@ -564,8 +562,8 @@ Public Class CLS_CRYSTAL_NORVALIX_032_fin : Inherits CLS_CRYSTAL_NORVALIX_032
                             .Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -579,8 +577,8 @@ Public Class CLS_CRYSTAL_NORVALIX_032_fin : Inherits CLS_CRYSTAL_NORVALIX_032
                             .Cap1 = mFINIQUITO.AntiguedadMonto / .Cap3
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * .Cap3
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * .Cap3
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * .Cap3
@@ -1073,7 +1071,7 @@ Public Class CLS_CRYSTAL_NORVALIX_032_fin : Inherits CLS_CRYSTAL_NORVALIX_032
                         End If
                     Else
                         'CAJA DE AHORRO DEL TRABAJADOR
-                        If mSALDOS("49Y") IsNot Nothing Then
+                        If mSALDOS("64") IsNot Nothing Then
                             .Total = mSALDOS("64").Saldo
                         End If
                     End If
@@ -1247,9 +1245,9 @@ Public Class CLS_CRYSTAL_NORVALIX_032_fin : Inherits CLS_CRYSTAL_NORVALIX_032
                                             End If
                                             If mTRABAJADOR.ClaveCompania.Trim = "009" And .Item("DNOM").Total > 0 Then
                                                 ' Company "009" charges twice the monto less this
-                                                ' month's accumulated 58A. Example: monto 100 with
+                                                ' month's accumulated 58. Example: monto 100 with
                                                 ' 30 accumulated gives 170.
-                                                .Item("58").Total = gPARAMS02.CuotaSindicalMonto * 2 - mANUALES.Item("58A").AcumuladoMensual
+                                                .Item("58").Total = gPARAMS02.CuotaSindicalMonto * 2 - mANUALES.Item("58").AcumuladoMensual
                                             End If
                                         End If
                                     End If
