@@ -28,9 +28,9 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                 ' starts with "C" and the parameter is on.
                 If pDiasMes = 31 And Mid(PERIODO.Categoria, 1, 1) = "Q" And PERIODO.IsMesFin And Mid(.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then mDiasConfianza = 1
 
-                ' Total is converted to Integer here, so fractional absence days round to the
-                ' nearest whole number, with halves going to even.
-                Dim DaUS As Integer = CONCEPTOS("DAUS").Total
+                ' Total is kept as Double here, so fractional absence days count at their
+                ' actual value.
+                Dim DaUS As Double = CONCEPTOS("DAUS").Total
                 ' Example: integrated wage 500, 15 period days + 1 extra day - 2 absences = 14
                 ' days, 14 × 500 × 0.05 = 350.
                 CONCEPTOS("PINFP").Total = .SueldoIntegrado * (PERIODO.Dias + mDiasConfianza - DaUS) * 0.05 ' 5 % Fijo
@@ -46,9 +46,9 @@ Partial Public Class CLS_CRYSTAL_SELMERO
         Try
             Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
-            ' DateDiff by year counts calendar-year boundaries crossed, not completed years. A
-            ' worker hired in December with a period ending the next January gets 1 + 1 = 2.
-            Dim mAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Seniority counts completed years of service, plus one. A worker hired in
+            ' December with a period ending the next January gets 0 + 1 = 1.
+            Dim mAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim mDiasAnuales As Integer
 
             Dim mIntegracion As Double
@@ -83,7 +83,7 @@ Partial Public Class CLS_CRYSTAL_SELMERO
 
             End With
 
-            Dim mAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim mAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim mDiasAnuales As Integer
 
             Dim mIntegracion As Double
@@ -116,7 +116,7 @@ Partial Public Class CLS_CRYSTAL_SELMERO
 
             End With
 
-            Dim mAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim mAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim mDiasAnuales As Integer
             Dim mIntegracion As Double
 
@@ -137,7 +137,7 @@ Partial Public Class CLS_CRYSTAL_SELMERO
         Try
             Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
-            Dim mAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim mAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim mDiasAnuales As Integer
             Dim mPorcentajePrima As Double
             Dim mIntegracion As Double
@@ -166,7 +166,7 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                 Dim mDiasConfianza As Integer = 0
                 If pDiasMes = 31 And Mid(PERIODO.Categoria, 1, 1) = "Q" And PERIODO.IsMesFin And Mid(.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then mDiasConfianza = 1
 
-                Dim DaUS As Integer = CONCEPTOS("DAUS").Total
+                Dim DaUS As Double = CONCEPTOS("DAUS").Total
                 ' Same day base as PINFP, at 2 %. Example: 500 × 14 days × 0.02 = 140.
                 Dim mIntegracion As Double = mTRABAJADOR.SueldoIntegrado * (PERIODO.Dias + mDiasConfianza - DaUS) * (2 / 100)
 
@@ -387,11 +387,11 @@ Partial Public Class CLS_CRYSTAL_SELMERO
             mCONCEPTOS("BIETU").Total = 0
 
             For Each concepto As CLS_CONCEPTO In mCONCEPTOS
-                cComas = concepto.Clave.Trim & ","
+                cComas = "," & concepto.Clave.Trim & ","
                 ' InStr returns a position, and any nonzero position counts as True. The key is
-                ' searched with a trailing comma, so every entry in the parameter list must end
-                ' with a comma, including the last one.
-                If InStr(gPARAMS02.Conceptos2pSn, cComas) And concepto.TipoConcepto.Trim = "P" And concepto.Total <> 0 And concepto.Totaliza Then
+                ' searched between commas in the list, also wrapped in commas with its spaces
+                ' removed, so only a whole key matches and the last entry needs no comma.
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", cComas) And concepto.TipoConcepto.Trim = "P" And concepto.Total <> 0 And concepto.Totaliza Then
                     With mCONCEPTOS("2%SN")
                         ' The parameter is used directly as a multiplier and is not divided by
                         ' 100. A value of 0.02 on a total of 5000 adds 100.
@@ -402,9 +402,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                         .Total += concepto.Total
                     End With
                 End If
-                ' This search adds no trailing comma, so a key counts wherever its text appears
-                ' inside the IETU list.
-                If InStr(gPARAMS02.ConceptosIETU, concepto.Clave.Trim) Then
+                ' The IETU list is searched the same way, so only a whole key counts.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", cComas) Then
                     With mCONCEPTOS("BIETU")
                         .Total += concepto.Total
                     End With
