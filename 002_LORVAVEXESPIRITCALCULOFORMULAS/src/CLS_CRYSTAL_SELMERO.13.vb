@@ -2,6 +2,7 @@
 
 Imports System
 Imports System.Data.SqlClient
+Imports System.Globalization
 Imports System.Windows.Forms
 
 #End Region
@@ -48,23 +49,24 @@ Partial Public Class [CLS_CRYSTAL_SELMERO]
 
                         Dim CampoTC As Double = .Item("50").Total
 
-                        ' Cap2 alone enters this block but leaves 01A untouched and TotalAguinaldo
-                        ' at 0, so the default for 61 becomes the negative of 65A.
+                        ' Any captured slot of 01A enters this block and sets the 01A total and
+                        ' TotalAguinaldo.
                         If .Item("01A").Cap1 <> 0 Or .Item("01A").Cap2 <> 0 Or .Item("01A").Cap3 <> 0 Then
 
                             Dim TotalAguinaldo As Double = 0
 
-                            ' Cap1 is converted with the exchange rate, while Cap3 is taken as is.
+                            ' Cap1 is converted with the exchange rate, while Cap2 and Cap3 are taken as is.
                             ' Half of the resulting 01A total becomes the default for 61. Example:
                             ' Cap1 1000 at rate 20 gives 01A = 20000 and TotalAguinaldo = 10000;
                             ' with 65A at 1500, concept 61 becomes 8500.
                             If .Item("01A").Cap1 <> 0 Then
                                 .Item("01A").Total = .Item("01A").Cap1 * gPARAMS02.TipoCambio
-                                TotalAguinaldo = .Item("01A").Total / 2
+                            ElseIf .Item("01A").Cap2 <> 0 Then
+                                .Item("01A").Total = .Item("01A").Cap2
                             ElseIf .Item("01A").Cap3 <> 0 Then
                                 .Item("01A").Total = .Item("01A").Cap3
-                                TotalAguinaldo = .Item("01A").Total / 2
                             End If
+                            TotalAguinaldo = .Item("01A").Total / 2
 
                             ' Concept 61 must be settled before concept 50, because the default
                             ' for 50 uses the total of 61.
@@ -297,7 +299,7 @@ Partial Public Class [CLS_CRYSTAL_SELMERO]
             Fecha = Dia & "/" & Mes & "/" & Date.Now.Year.ToString()
         End If
 
-        FechaConvert = Convert.ToDateTime(Fecha)
+        FechaConvert = DateTime.ParseExact(Fecha, "d/M/yyyy", CultureInfo.InvariantCulture)
 
         ' DateDiff counts day boundaries, so Dias is 0 on the anniversary itself. Only a strictly
         ' earlier date this year is returned; otherwise last year's anniversary is used. Example:
@@ -325,7 +327,7 @@ Partial Public Class [CLS_CRYSTAL_SELMERO]
                 Fecha = Dia & "/" & Mes & "/" & Date.Now.Year - 1
             End If
 
-            Return Convert.ToDateTime(Fecha)
+            Return DateTime.ParseExact(Fecha, "d/M/yyyy", CultureInfo.InvariantCulture)
 
         End If
 
