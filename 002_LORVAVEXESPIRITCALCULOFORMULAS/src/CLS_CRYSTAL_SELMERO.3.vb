@@ -52,7 +52,9 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                         ' exempt parts count against the same five-minimum-wage cap as 10C.
                         DCONC = mCONCE("10").Exento + mCONCE("17").Exento + mCONCE("18").Exento
                         If DCONC > numSMGDF Then
-                            mCONCE("10C").Exento = numSMGDF - DCONC
+                            ' 10, 17 and 18 already take the whole cap, so none of 10C is exempt.
+                            mCONCE("10C").Exento = 0
+                            mCONCE("10C").Gravado = mCONCE("10C").Total
                         End If
                     End If
                     ' These are running sums across concepts. Calling this twice for the same
@@ -159,11 +161,11 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                         EsEjecutivo = IIf(Not IsDBNull(rowsDATOSEXT(0)("COMP_EJECUTIVA")), rowsDATOSEXT(0)("COMP_EJECUTIVA"), False)
                     End If
                     If EsEjecutivo = True Then
-                        ' InStr matches any substring of the parameter list. Leaving here
+                        ' Keys are matched whole within the comma-separated parameter list. Leaving here
                         ' skips the Exento and Gravado assignments below, and Total stays at
                         ' the 0 set above.
-                        If InStr(gPARAMS02.NoPagaFondoDepto, TRAB.ClaveDepartamento.Trim) <> 0 Then Exit Function
-                        If InStr(gPARAMS02.NoPagaFondoPuesto, TRAB.ClavePuesto.Trim) <> 0 Then Exit Function
+                        If TRAB.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & TRAB.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                        If TRAB.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & TRAB.ClavePuesto.Trim & ",") <> 0 Then Exit Function
 
                         DVIG = mCONCE("DVIG").Total + mCONCE("DVAC").Total + mCONCE("SEPD").Total
 
@@ -691,10 +693,9 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                 feb = 1
             End If
 
-            ' DateDiff by year counts calendar-year boundaries crossed, not completed
-            ' anniversaries. Joining in December with a period ending the next January gives 1
-            ' + 1 = 2.
-            anios = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Seniority counts completed anniversaries plus the year in progress. Joining in
+            ' December with a period ending the next January gives 0 + 1 = 1.
+            anios = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             'SE OBTIENEN LOS DIAS PROPORCIONALIDAD
             rowsTIPOINT = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & anios & "'")
