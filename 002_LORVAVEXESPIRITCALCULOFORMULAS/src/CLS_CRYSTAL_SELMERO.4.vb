@@ -138,11 +138,11 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                         lCONCEPTOS("21").Exento = SMGA
                         lCONCEPTOS("21").Gravado = lCONCEPTOS("21").Total - lCONCEPTOS("21").Exento
                     Else
-                        ' With no room left, a token 0.01 is recorded as exempt while the whole
-                        ' total stays taxable.
+                        ' With no room left, a token 0.01 is recorded as exempt and the rest of
+                        ' the total is taxable.
                         lCONCEPTOS("EX21").Total = 0.01
                         lCONCEPTOS("21").Exento = 0.01
-                        lCONCEPTOS("21").Gravado = lCONCEPTOS("21").Total
+                        lCONCEPTOS("21").Gravado = lCONCEPTOS("21").Total - lCONCEPTOS("21").Exento
                     End If
                 End If
             Else
@@ -282,7 +282,7 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                         End If
                     End If
                 Else
-                    If SalarioMinimoPrima > lCONCEPTOS("21").Total And lCONCEPTOS("21").Total > 0 Then
+                    If lCONCEPTOS("21").Total > SalarioMinimoPrima Then
                         lCONCEPTOS("EX21").Total = SalarioMinimoPrima
                         mCONCEPTO = lCONCEPTOS("PGR1")
                         mCONCEPTO.Total += (lCONCEPTOS("21").Total - SalarioMinimoPrima)
