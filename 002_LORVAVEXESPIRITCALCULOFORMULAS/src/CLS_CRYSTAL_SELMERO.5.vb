@@ -253,10 +253,9 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                         MON_EXTRA_ADMINIS = 1
                     End If
 
-                    ' DateDiff by year counts calendar-year boundaries crossed, not completed
-                    ' years. The +1 makes the first year look up antiguedad 1. Someone hired in
-                    ' December with the period ending the next January gets 2.
-                    ANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    ' Completed years of service. The +1 makes the first year look up antiguedad
+                    ' 1. Someone hired in December with the period ending the next January gets 1.
+                    ANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                     ' Single quotes in the worker type are doubled so the filter literal stays
                     ' valid.
                     ROWS_TIPOSINTEGRAC = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim().Replace("'", "''") & "' AND antiguedad = '" & ANTIGUEDAD & "'")
