@@ -179,10 +179,10 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                             SueldoIntegrado = mTRABAJADOR.SueldoIntegrado
                             Dim rows() As DataRow
                             Dim row As DataRow
-                            ' The newest rate row dated up to the current clock time is used, not
-                            ' one tied to the period dates. If no row matches, every rate stays 0
+                            ' The newest rate row dated up to the start of the period is used. If
+                            ' no row matches, every rate stays 0
                             ' and all the quotas below come out 0.
-                            rows = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                            rows = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                             If rows.Length > 0 Then
                                 row = rows(0)
