@@ -435,7 +435,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO
         End Try
     End Function
     ''' <summary>
-    ''' Same capture pattern as p_02A_FaltaInjust, with DIASC as the day counter.
+    ''' Same capture pattern as p_02A_FaltaInjust, with DIASC as the day counter, but the days are
+    ''' paid at SueldoDiario as a positive amount on both paths.
     ''' </summary>
     Public Function p_02I_PermisoCSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object
         Try
@@ -443,7 +444,7 @@ Partial Public Class CLS_CRYSTAL_SELMERO
                 If .Capturado Then
                     If .Cap1 <> 0 Then
                         mCONCEPTOS.Item("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     Else
                         If .Cap2 <> 0 Then
                             .Total = .Cap2
