@@ -209,11 +209,11 @@ Partial Public Class CLS_CRYSTAL_SELMERO_fin
                         End If
 
                     ElseIf .Item("19").Cap1 <> 0 Then
-                        ' Each exclusion is a substring match inside the parameter string. Exit
-                        ' Function here also skips adding EX19 to EXEN.
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalTT, x_Trabajador.TipoTrabajador.Trim) <> 0 Then Exit Function
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, x_Trabajador.ClaveDepartamento.Trim) <> 0 Then Exit Function
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, x_Trabajador.ClavePuesto.Trim) <> 0 Then Exit Function
+                        ' Only a whole key of the exclusion list exits; a blank key never does.
+                        ' Exit Function here also skips adding EX19 to EXEN.
+                        If x_Trabajador.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & x_Trabajador.TipoTrabajador.Trim & ",") <> 0 Then Exit Function
+                        If x_Trabajador.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & x_Trabajador.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                        If x_Trabajador.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & x_Trabajador.ClavePuesto.Trim & ",") <> 0 Then Exit Function
                         If x_Trabajador.Descanso1.Trim = "DOMINGO" Or x_Trabajador.Descanso2.Trim = "DOMINGO" Then Exit Function
 
                         ' With 2 Sundays, a 300 salary and a 0.25 factor the premium is 150.
@@ -320,10 +320,9 @@ Partial Public Class CLS_CRYSTAL_SELMERO_fin
 
                         Dim x_AñosTrabajando As Integer
                         x_Dias = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        ' Assigning the Double quotient to an Integer rounds it, half to even. 548
-                        ' days (1.50 years) gives 2. The year count is never below 1.
-                        x_AñosTrabajando = x_Dias / 365
-                        x_AñosTrabajando = Convert.ToInt32(Decimal.Truncate(x_AñosTrabajando))
+                        ' Integer division drops the fraction of a year: 548 days (1.50 years)
+                        ' gives 1. The year count is never below 1.
+                        x_AñosTrabajando = x_Dias \ 365
                         x_AñosTrabajando = IIf(x_AñosTrabajando <= 0, 1, x_AñosTrabajando)
                         x_VacProp = 0
 
@@ -431,10 +430,8 @@ Partial Public Class CLS_CRYSTAL_SELMERO_fin
 
                     If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then ' no es cambio de patron
 
-                        ' The year is taken from the system clock, not from the termination date.
-                        ' "01/01" converts to the same date under day-first or month-first
-                        ' cultures.
-                        FechaInicio = "01/01/" & Date.Now.Year.ToString
+                        ' The window starts on 1 January of the leaving year.
+                        FechaInicio = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
                         If mFINIQUITO.FechaIngreso >= FechaInicio Then FechaInicio = mFINIQUITO.FechaIngreso
 
@@ -479,8 +476,7 @@ Partial Public Class CLS_CRYSTAL_SELMERO_fin
 
                         Dim x_NoAñosCP As Integer
                         x_DiasPagar = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        x_NoAñosCP = x_DiasPagar / 365
-                        x_NoAñosCP = Convert.ToInt32(Decimal.Truncate(x_NoAñosCP))
+                        x_NoAñosCP = x_DiasPagar \ 365
                         x_NoAñosCP = IIf(x_NoAñosCP <= 0, 1, x_NoAñosCP)
                         x_DiasPagar = 0
 
@@ -573,10 +569,10 @@ Partial Public Class CLS_CRYSTAL_SELMERO_fin
                             .Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                             .Total = mFINIQUITO.AntiguedadMonto
 
-                            'es mas antigueddad meses
+                            'es mas indemnizacion meses
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
 
                             'es mas indemnizacion dias
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
@@ -595,10 +591,10 @@ Partial Public Class CLS_CRYSTAL_SELMERO_fin
                             .Cap1 = mFINIQUITO.AntiguedadMonto / .Cap3
                             .Total = mFINIQUITO.AntiguedadMonto
 
-                            'es mas antigueddad meses
+                            'es mas indemnizacion meses
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = (mFINIQUITO.AntiguedadMeses * 30) * .Cap3
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = (mFINIQUITO.IndemnizacionMeses * 30) * .Cap3
 
                             'es mas indemnizacion dias
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
@@ -1074,14 +1070,15 @@ Partial Public Class CLS_CRYSTAL_SELMERO_fin
                     End If
 
                     ' The whole voucher amount is exempt while it plus this month's accumulation
-                    ' stays within the cap. Otherwise exactly the cap is exempt. The exempt share
-                    ' is booked under 49 and EX49, and the rest of 45 goes to PGR1.
-                    mValeDespensaExcento = IIf(.Item("45").Total + mANUALES.Item("45").AcumuladoMensual <= ValorDia, .Item("45").Total, ValorDia)
+                    ' stays within the cap. Otherwise the exempt part is what the cap leaves after
+                    ' this month's earlier vouchers, never below 0. The exempt share is booked
+                    ' under EX49, and the exempt/taxable split goes on 45 (49 is not set here).
+                    mValeDespensaExcento = IIf(.Item("45").Total + mANUALES.Item("45").AcumuladoMensual <= ValorDia, .Item("45").Total, Math.Max(0, ValorDia - mANUALES.Item("45").AcumuladoMensual))
                     .Item("EX49").Total = mValeDespensaExcento
                     .Item("EXEN").Total = .Item("EXEN").Total + .Item("EX49").Total
                     .Item("PGR1").Total = .Item("PGR1").Total + (.Item("45").Total - .Item("EX49").Total)
-                    .Item("49").Exento = mValeDespensaExcento
-                    .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                    .Item("45").Exento = mValeDespensaExcento
+                    .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
                 End If
 
             End With
@@ -1215,7 +1212,7 @@ Partial Public Class CLS_CRYSTAL_SELMERO_fin
                     End If
                 Else
                     'si tiene captura se queda 
-                    If mSALDOS.Item("49Y") IsNot Nothing Then
+                    If mSALDOS.Item("64") IsNot Nothing Then
 
                         .Total = mSALDOS.Item("64").Saldo
 
@@ -1421,7 +1418,7 @@ Partial Public Class CLS_CRYSTAL_SELMERO_fin
                             ' The refund is both fund balances plus the period contribution
                             ' counted twice, once per side, less what was already refunded this
                             ' year.
-                            .Total = (mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + (mCONCEPTOS.Item("42").Total * 2)) - mAcumuladoAnualFa
+                            .Total = (mSALDOS.Item("54").Saldo + If(mSALDOS.Item("54A") IsNot Nothing, mSALDOS.Item("54A").Saldo, 0) + (mCONCEPTOS.Item("42").Total * 2)) - mAcumuladoAnualFa
 
                         End If
                     End If
