@@ -628,11 +628,11 @@ Partial Public Class CLS_CRYSTAL_SFN
             DNS_MOM = Convert.ToDouble(Decimal.Truncate(New Decimal(DNS_MOM)))
 
             For Each CONCEPTO In mCONCEPTOS
-                CLAVE_CONCEPTO = CONCEPTO.Clave.Trim + ","
-                ' The comma appended to the key means every key in ConceptosPrevisionSocial must
+                CLAVE_CONCEPTO = "," + CONCEPTO.Clave.Trim + ","
+                ' The commas around the key mean every key in ConceptosPrevisionSocial must
                 ' be followed by a comma, the last one included. InStr returns a position and 0
                 ' means not found, so any match makes the And non-zero.
-                If (InStr(gPARAMS02.ConceptosPrevisionSocial, CLAVE_CONCEPTO) And
+                If (InStr("," + Replace(gPARAMS02.ConceptosPrevisionSocial, " ", ""), CLAVE_CONCEPTO) And
                     CONCEPTO.TipoConcepto.Trim() = "P") Then
                     ' Totals are added onto whatever 49 already held, because its Total is not
                     ' reset before the loop. Only perception concepts (TipoConcepto "P") are
@@ -641,8 +641,8 @@ Partial Public Class CLS_CRYSTAL_SFN
                 End If
             Next
 
-            ' EX49 mirrors the full 49 total as it stands after the loop.
-            CONCEPTOS("EX49").Total = CONCEPTOS("49").Total
+            ' EX49 takes the 49 total after the loop, limited to DNS_MOM (daily base times days).
+            CONCEPTOS("EX49").Total = Math.Min(CONCEPTOS("49").Total, DNS_MOM)
 
         Catch ex As Exception
             MessageBox.Show("c_49_PREVISION_SOCIAL_ : " + ex.Message)
