@@ -266,6 +266,7 @@ Partial Public Class CLS_CRYSTAL_SFN
             ' quota then applies only to the part of the integrated salary above 300 per day.
             rTOPE1 = rUMA * 25
             rTOPE2 = rUMA * 3
+            Dim rSBC As Double = Math.Min(mTRABAJADOR.SueldoIntegrado, rTOPE1)
             Dim rDiasdelmes = DateTime.DaysInMonth(Year(rPERIODO.FechaInicial), Month(rPERIODO.FechaInicial))
             ' rDIASI stays 0 in this method, so every "+ rDIASI" term adds nothing.
             rDIASI = 0
@@ -308,23 +309,23 @@ Partial Public Class CLS_CRYSTAL_SFN
             rCUOTA_MP = rUMA * (rPERIODO.Dias + rDIASI - rDSIN_INC) * (rCFP / 100)
             '----------------------------------------------------------------
             If mTRABAJADOR.SueldoIntegrado > rTOPE2 Then
-                rCUOTA_P = (mTRABAJADOR.SueldoIntegrado - rTOPE2) * (rPERIODO.Dias + rDIASI - rDSIN_INC) * (rCPP / 100)
+                rCUOTA_P = (rSBC - rTOPE2) * (rPERIODO.Dias + rDIASI - rDSIN_INC) * (rCPP / 100)
             Else
                 rCUOTA_P = 0
             End If
             '----------------------------------------------------------------
-            rCUOTA_PG = mTRABAJADOR.SueldoIntegrado * (rPERIODO.Dias + rDIASI - rDSIN_INC) * (rPDP / 100)
+            rCUOTA_PG = rSBC * (rPERIODO.Dias + rDIASI - rDSIN_INC) * (rPDP / 100)
             '----------------------------------------------------------------
-            rCUOTA_PCRP = mTRABAJADOR.SueldoIntegrado * (rPERIODO.Dias + rDIASI - rDSIN_INC) * (rCRPP / 100)
+            rCUOTA_PCRP = rSBC * (rPERIODO.Dias + rDIASI - rDSIN_INC) * (rCRPP / 100)
             '----------------------------------------------------------------
-            rCUOTA_RC = mTRABAJADOR.SueldoIntegrado * (rPERIODO.Dias + rDIASI - (rDSIN_INC + rDINC)) * (rRIESGO / 100)
+            rCUOTA_RC = rSBC * (rPERIODO.Dias + rDIASI - (rDSIN_INC + rDINC)) * (rRIESGO / 100)
             '----------------------------------------------------------------
             If mTRABAJADOR.SueldoIntegrado >= rTOPE1 Then
                 rCUOTA_IV = rUMA * rFAC_RC * (rPERIODO.Dias - (rDSIN_INC + rDINC)) * (rIVA / 100)
             Else
                 rCUOTA_IV = mTRABAJADOR.SueldoIntegrado * (rPERIODO.Dias + rDIASI - (rDSIN_INC + rDINC)) * (rIVA / 100)
             End If
-            rCUOTA_GUARD = mTRABAJADOR.SueldoIntegrado * (rPERIODO.Dias + rDIASI - (rDSIN_INC + rDINC)) * (rGUARD / 100)
+            rCUOTA_GUARD = rSBC * (rPERIODO.Dias + rDIASI - (rDSIN_INC + rDINC)) * (rGUARD / 100)
             '*******************************************************************************
             If mTRABAJADOR.SueldoIntegrado >= rTOPE1 Then
                 rCUOTA_IV_RC = rUMA * rFAC_RC * (rPERIODO.Dias + rDIASI - (rDSIN_INC + rDINC)) * (rPCV / 100)
