@@ -187,18 +187,18 @@ Partial Public Class CLS_CRYSTAL_SFN
 
                 CuentaConcepto = X.Clave.Trim & ","
                 ' InStr returns a position. Combined with And, the result is nonzero only when the
-                ' key plus a comma occurs in the list and the other three tests hold. The rate is
+                ' key is a whole entry of the list and the other three tests hold. The rate is
                 ' multiplied as stored, unlike FactorSubcidio, which is divided by 100. Example: a
                 ' base of 10000 at 0.02 adds 200.
-                If InStr(gPARAMS02.Conceptos2pSn, CuentaConcepto) And _
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & CuentaConcepto) And _
                    X.TipoConcepto.Trim = "P" And X.Total <> 0 And X.Totaliza = True Then
                     mCONCEPTOS.Item("2%SN").Total += X.Total * gPARAMS02._2PorcientoSobreNomina
                     mCONCEPTOS.Item("B2%N").Total += X.Total
                 End If
 
                 ' This base takes every concept whose key occurs in the list. It has no type,
-                ' total or Totaliza filter and no trailing comma.
-                If InStr(gPARAMS02.ConceptosIETU, X.Clave.Trim) Then
+                ' total or Totaliza filter, and the key must match a whole comma-delimited entry.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & X.Clave.Trim & ",") Then
                     mCONCEPTOS.Item("BIETU").Total += X.Total
                 End If
 
