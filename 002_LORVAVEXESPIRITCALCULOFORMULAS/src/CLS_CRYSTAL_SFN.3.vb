@@ -238,7 +238,9 @@ Partial Public Class CLS_CRYSTAL_SFN
                                     ' must be calculated before this one.
                                     Dim ExentoAcuMuladoEx As Double = mCONCEPTOS.Item("10").Exento + mCONCEPTOS.Item("17").Exento + mCONCEPTOS.Item("18").Exento
                                     If ExentoAcuMuladoEx > xOperacionUma Then
-                                        mCONCEPTOS.Item("10C").Exento = xOperacionUma - ExentoAcuMuladoEx
+                                        ' 10, 17 and 18 already take the whole cap, so none of 10C is exempt.
+                                        mCONCEPTOS.Item("10C").Exento = 0
+                                        mCONCEPTOS.Item("10C").Gravado = mCONCEPTOS.Item("10C").Total
                                     End If
                                 End If
 
@@ -392,14 +394,14 @@ Partial Public Class CLS_CRYSTAL_SFN
                             If (AutorizoCompEjecutiva) Then
 
 
-                                ' This searches the key anywhere in the parameter string, with no
-                                ' delimiters. Leaving here keeps Total at 0 and does not touch
+                                ' The key must match a whole comma-separated entry of the parameter string;
+                                ' a blank key never matches. Leaving here keeps Total at 0 and does not touch
                                 ' Exento or Gravado.
-                                If InStr(gPARAMS02.NoPagaFondoDepto, mTRABAJADOR.ClaveDepartamento.Trim) Then
+                                If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") Then
                                     Exit Function
                                 End If
 
-                                If InStr(gPARAMS02.NoPagaFondoPuesto, mTRABAJADOR.ClavePuesto.Trim) Then
+                                If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") Then
                                     Exit Function
                                 End If
 
