@@ -514,7 +514,7 @@ Partial Public Class CLS_CRYSTAL_SFN
 
                                                     End If
                                                 Else
-                                                    If EXEN_PRIMA_VACACIONAL > .Item("21").Total And .Item("21").Total > 0 Then
+                                                    If .Item("21").Total > EXEN_PRIMA_VACACIONAL And .Item("21").Total > 0 Then
                                                         .Item("EX21").Total = EXEN_PRIMA_VACACIONAL
 
                                                         .Item("PGR1").Total += .Item("21").Total - EXEN_PRIMA_VACACIONAL
