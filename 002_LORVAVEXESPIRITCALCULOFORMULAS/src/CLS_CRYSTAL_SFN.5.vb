@@ -194,9 +194,10 @@ Partial Public Class CLS_CRYSTAL_SFN
                 Dim mDiasAguinaldo() As DataRow
                 Dim mDias_Aguinaldo As Integer
                 Dim mFactor_Aguinaldo As Double
-                ' The exemption is 30 daily UMA or minimum wages. Unlike p_30_AGUINALDO_, it
-                ' is not reduced by the yearly amount in mANUALES.
-                Dim mEXENTO_AGUINALDO As Double = CDbl(IIf(.Item("30").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)) * 30
+                ' The exemption is 30 daily UMA or minimum wages. As in p_30_AGUINALDO_, it
+                ' is reduced by the yearly amount in mANUALES and never goes below zero.
+                Dim mEXENTO_AGUINALDO As Double = CDbl(IIf(.Item("30").Exento_UMA, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)) * 30 - mANUALES.Item("EX30").AcumuladoAnual
+                If mEXENTO_AGUINALDO < 0 Then mEXENTO_AGUINALDO = 0
                 ' The month length comes from the period's start date.
                 mDias_Del_Mes = DateTime.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
                 If .Item("30").Capturado Then
