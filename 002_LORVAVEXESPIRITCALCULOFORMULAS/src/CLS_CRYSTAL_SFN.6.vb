@@ -634,7 +634,7 @@ Partial Public Class CLS_CRYSTAL_SFN
 						rLiqFA.Total = 0
 					End If
 				Else
-					rLiqFA.Total = .Item("54").AcumuladoAnual - (.Item("71").Total / 2)
+					rLiqFA.Total = .Item("54A").AcumuladoAnual - (.Item("71").Total / 2)
 				End If
 			End With
 		Catch Exc As Exception
