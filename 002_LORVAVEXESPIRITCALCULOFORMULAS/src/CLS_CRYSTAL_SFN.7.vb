@@ -510,7 +510,7 @@ Partial Public Class CLS_CRYSTAL_SFN : Implements I_FORMULARIO
                     ' 12160. With no days worked the base is 0.
                     BaseGravable = IIf(TotalDiasTrabajados > 0, Anterior("PGR1").AcumuladoMensual + Conceptos("PGR1").Total + Anterior("PSGR").AcumuladoMensual + Conceptos("PSGR").Total, 0)
                 Else
-                    BaseGravable = IIf(TotalDiasTrabajados > 0, ((Anterior("PGR1").AcumuladoMensual + Conceptos("PGR1").Total + Anterior("PSGR").AcumuladoMensual + Conceptos("PSGR").Total) / TotalDiasTrabajados) * DiasProyecta, 0)
+                    BaseGravable = IIf(TotalDiasTrabajados > 0, ((Anterior("PGR1").AcumuladoMensual + Conceptos("PGR1").Total + Anterior("PSGR").AcumuladoMensual + Conceptos("PSGR").Total) / DiasTotales) * DiasProyecta, 0)
                 End If
 
                 ' A captured PGR1 replaces the base directly and is not projected. It also
