@@ -78,11 +78,10 @@ Partial Public Class CLS_CRYSTAL_SFN
             dias_imss_Més_Anterior_RESERVAR = IIf(dias_imss_Més_Anterior_RESERVAR < 0, 0, dias_imss_Més_Anterior_RESERVAR)
             dias_imss_Més_Anterior_PAGAR = IIf(dias_imss_Més_Anterior_PAGAR < 0, 0, dias_imss_Més_Anterior_PAGAR)
             ' A hand-entered amount takes precedence, with Cap1 checked first, then Cap2, then
-            ' Cap3. Only Cap1 is also added to the DNOM total.
+            ' Cap3.
             If mC.Capturado Then
                 If mC.Cap1 <> 0 Then
                     mC.Total = mC.Cap1
-                    mCONCEPTOS("DNOM").Total += mC.Cap1
                 ElseIf mC.Cap2 <> 0 Then
                     mC.Total = mC.Cap2
                 ElseIf mC.Cap3 <> 0 Then
@@ -415,7 +414,7 @@ Partial Public Class CLS_CRYSTAL_SFN
             Dim DiasDobleQuincena As Integer = 0
             ' This is the same extra-day rule as in d_52_Imss, but it does not check the
             ' operation type.
-            If UMAPeriod = 31 And ((Mid(mPERIODO.Categoria, 1, 1) = "Q") Or (Mid(mPERIODO.Categoria, 1, 1) = "M")) And mPERIODO.IsMesFin And mTR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
+            If Date.DaysInMonth(mPER.FechaInicial.Year, mPER.FechaInicial.Month) = 31 And ((Mid(mPERIODO.Categoria, 1, 1) = "Q") Or (Mid(mPERIODO.Categoria, 1, 1) = "M")) And mPERIODO.IsMesFin And mTR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
                 DiasDobleQuincena = 1
             End If
             mC = mCONCEPTOS("56")
