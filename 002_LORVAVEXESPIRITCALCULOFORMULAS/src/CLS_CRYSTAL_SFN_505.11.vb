@@ -575,7 +575,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                 ' InStr gives a position, and combining it with And and True (-1) keeps that
                 ' position. Any non-zero position counts as a match. Only TipoConcepto "P" is
                 ' added.
-                If (InStr(gPARAMS02.ConceptosPrevisionSocial, clave) And C.TipoConcepto.Trim = "P") Then
+                If (InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", ""), "," & clave) And C.TipoConcepto.Trim = "P") Then
                     ' Total is added to and not reset here, so the sum starts from whatever
                     ' concept 49 already holds.
                     XCONC("49").Total += C.Total
