@@ -374,9 +374,9 @@ ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_CO
 
             lCONCEPTOS = mCONCEPTOS
 
-            ' DateDiff by year counts calendar-year boundaries, not completed years. Joining
-            ' in December with a period ending the next January gives 1 + 1 = 2.
-            lANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years of service plus one. Joining in December with a period ending
+            ' the next January gives 0 + 1 = 1.
+            lANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' antiguedad is compared as a quoted string. With no matching row the provision
             ' stays 0 and PROAG is set to 0.
             lFILAS = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & lANTIGUEDAD & "'")
@@ -419,7 +419,7 @@ ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_CO
                 lDIAS_AJUSTE_MES = 1
             End If
 
-            lANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            lANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             lFILAS = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & lANTIGUEDAD & "'")
             If lFILAS.Length > 0 Then
                 lDIAS_AGUINALDO = lFILAS(0)("dias_aguinaldo")
@@ -460,7 +460,7 @@ ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_CO
                 lDIAS_AJUSTE_MES = 1
             End If
 
-            lANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            lANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             lFILAS = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & lANTIGUEDAD & "'")
             If lFILAS.Length > 0 Then
                 lDIAS_VACACIONES = lFILAS(0)("dias_vacaciones")
@@ -487,7 +487,7 @@ ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_CO
 
             lCONCEPTOS = mCONCEPTOS
 
-            lANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            lANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             lFILAS = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & lANTIGUEDAD & "'")
             If lFILAS.Length > 0 Then
                 lDIAS_VACACIONES = lFILAS(0)("dias_vacaciones")
