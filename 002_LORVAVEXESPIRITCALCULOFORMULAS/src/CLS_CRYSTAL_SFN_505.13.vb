@@ -183,11 +183,11 @@ Partial Public Class CLS_CRYSTAL_SFN_505
             mCONCEPTOS.Item("BIETU").Total = 0 'INICIALIZA
 
             For Each lobjconcepto In mCONCEPTOS
-                ' The trailing comma means Conceptos2pSn must end every key with a comma, the last
-                ' one included.
+                ' The list is wrapped in commas and searched for ",key,", so only a whole entry
+                ' of Conceptos2pSn matches, the last one included.
                 Dim clave As String = lobjconcepto.Clave.Trim & ","
 
-                If (InStr(gPARAMS02.Conceptos2pSn, clave) And lobjconcepto.TipoConcepto.Trim = "P" And
+                If (InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & clave) And lobjconcepto.TipoConcepto.Trim = "P" And
                         lobjconcepto.Total <> 0 And lobjconcepto.Totaliza = True) Then
 
                     ' This adds the concept total times the rate, and B2%N keeps the matching
@@ -197,9 +197,9 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                     mCONCEPTOS.Item("B2%N").Total += lobjconcepto.Total
                 End If
 
-                ' The IETU base matches the bare key as a substring, with no comma and no type or
-                ' Totaliza check, so any concept whose key appears in the list adds its total.
-                If InStr(gPARAMS02.ConceptosIETU, lobjconcepto.Clave.Trim) Then
+                ' The IETU base matches the whole key within the comma-separated list, with no type
+                ' or Totaliza check, so any concept whose key is listed adds its total.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & lobjconcepto.Clave.Trim & ",") Then
                     mCONCEPTOS.Item("BIETU").Total += lobjconcepto.Total
                 End If
             Next
@@ -246,15 +246,16 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                         If .Item("01A").Cap1 <> 0 Or .Item("01A").Cap2 <> 0 Or .Item("01A").Cap3 <> 0 Then
 
                             If .Item("01A").Cap1 <> 0 Then
-                                ' Cap1 is multiplied by TipoCambio, while Cap3 is taken as is.
+                                ' Cap1 is multiplied by TipoCambio, while Cap2 or Cap3 is taken as is.
                                 ' With Cap1 500 and TipoCambio 20, the total is 10000 and salup is
                                 ' 5000.
                                 .Item("01A").Total = .Item("01A").Cap1 * gPARAMS02.TipoCambio
-                                salup = .Item("01A").Total / 2
+                            ElseIf .Item("01A").Cap2 <> 0 Then
+                                .Item("01A").Total = .Item("01A").Cap2
                             ElseIf .Item("01A").Cap3 <> 0 Then
                                 .Item("01A").Total = .Item("01A").Cap3
-                                salup = .Item("01A").Total / 2
                             End If
+                            salup = .Item("01A").Total / 2
                             If .Item("61").Cap1 <> 0 Then
                                 .Item("61").Total = .Item("61").Cap1
                             ElseIf .Item("61").Cap2 <> 0 Then
@@ -271,8 +272,8 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                                 .Item("61").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
                             If .Item("50").Cap1 <> 0 Then
-                                .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                ' Total is Cap1 less CHEQ; Cap1 itself is kept as stored.
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             ElseIf .Item("50").Cap2 <> 0 Then
@@ -282,8 +283,8 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                             Else
                                 ' This reads CHEQ, so the cheque amount must already be computed
                                 ' before this formula runs.
-                                .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                .Item("50").Cap1 = .Item("61").Total
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
@@ -432,14 +433,13 @@ Partial Public Class CLS_CRYSTAL_SFN_505
         Else
             mDateStr = CStr(mDay) & "/" & CStr(mMonth) & "/" & Date.Now.Year.ToString
         End If
-        ' The string is built day first, so Convert.ToDateTime reads it correctly only under a
-        ' culture whose short date order is day/month/year.
-        mDate = Convert.ToDateTime(mDateStr)
+        ' The string is built day first and is parsed with that exact day/month/year pattern.
+        mDate = Date.ParseExact(mDateStr, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         Dim mDias As Integer
         mDias = DateDiff(DateInterval.Day, mDate, Date.Now)
         ' If this year's anniversary has not passed yet, the previous year's is returned. Example:
         ' hired 15/03/2010 and today 10/01 gives 15/03 of last year.
-        If mDias > 0 Then
+        If mDias >= 0 Then
             Return mDate
         Else
             If mMonth = 2 And mDay = 29 Then
@@ -451,7 +451,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
             Else
                 mDateStr = CStr(mDay) & "/" & CStr(mMonth) & "/" & CStr(Date.Now.Year - 1)
             End If
-            Return Convert.ToDateTime(mDateStr)
+            Return Date.ParseExact(mDateStr, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
     End Function
 #End Region
