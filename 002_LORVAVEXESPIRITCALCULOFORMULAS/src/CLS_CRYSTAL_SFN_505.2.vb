@@ -170,7 +170,9 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                             ' the run.
                             AcumEx = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
                             If AcumEx > TopeExento Then
-                                .Item("10C").Exento = TopeExento - AcumEx
+                                ' 10, 17 and 18 already take the whole cap, so none of 10C is exempt.
+                                .Item("10C").Exento = 0
+                                .Item("10C").Gravado = .Item("10C").Total
                             End If
                         End If
                         ' EX10 and EXEN accumulate, so each call adds again.
@@ -262,8 +264,8 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                         ' InStr gives a position, and nonzero means found. Leaving here skips the
                         ' Exento and Gravado assignments, so they keep their earlier values and
                         ' Total stays zero.
-                        If InStr(gPARAMS02.NoPagaFondoDepto, oTRABAJADOR.ClaveDepartamento.Trim) Then Exit Function
-                        If InStr(gPARAMS02.NoPagaFondoPuesto, oTRABAJADOR.ClavePuesto.Trim) Then Exit Function
+                        If oTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & oTRABAJADOR.ClaveDepartamento.Trim & ",") Then Exit Function
+                        If oTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & oTRABAJADOR.ClavePuesto.Trim & ",") Then Exit Function
 
                         DiasTrab = oCONCEPTOS.Item("DVIG").Total + oCONCEPTOS.Item("DVAC").Total + oCONCEPTOS.Item("SEPD").Total
                         DiasVac = oCONCEPTOS.Item("DVAC").Total + oCONCEPTOS.Item("DIASC").Total + oCONCEPTOS.Item("DPEND").Total
