@@ -275,10 +275,9 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                         And Mid(oTRAB.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                         oORDEN = 1
                     End If
-                    ' DateDiff with DateInterval.Year counts calendar-year boundaries crossed,
-                    ' not completed years. A hire late in one year and a period ending early
-                    ' in the next gives 1 + 1 = 2, so the table row for antiguedad 2 is used.
-                    oDiasAguinaldoProporcionales = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    ' Completed years plus one: a hire late in one year and a period ending
+                    ' early in the next gives 0 + 1 = 1.
+                    oDiasAguinaldoProporcionales = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                     ' Antiguedad is matched as text against the computed year count. When no
                     ' row matches, oDiasAguinaldo and oFactorAguinaldo stay 0, so Total
                     ' becomes 0.
