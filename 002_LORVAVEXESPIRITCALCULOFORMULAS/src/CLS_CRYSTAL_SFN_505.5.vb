@@ -481,8 +481,8 @@ Salida:
 					mCONCEPTO.Total = 0
 				End If
 			Else
-				' This uses the same 54 and 71 formula as concept 43.
-				mCONCEPTO.Total = mCONCEPTOS.Item("54").AcumuladoAnual - mCONCEPTOS.Item("71").Total / 2
+				' This uses the formula of concept 43, with the company accumulation 54A.
+				mCONCEPTO.Total = mCONCEPTOS.Item("54A").AcumuladoAnual - mCONCEPTOS.Item("71").Total / 2
 			End If
 		Catch ex As Exception
 			MessageBox.Show("p_43A_LiquidacionFondoAhorroEmpresa : " & ex.Message)
