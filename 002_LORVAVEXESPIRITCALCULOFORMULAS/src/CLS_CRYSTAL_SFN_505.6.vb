@@ -133,7 +133,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                 If Trabajador.ClaveCompania.Trim = "006" And _
                     Periodo.IsMesFin Then
                     Dim ValeProporcion = 250 - Anteriores("45").AcumuladoMensual
-                    dblValeDespensa = ((ValeProporcion / intdias) * dblTotalPERC) + (Conceptos("DIASO").Total + Anteriores("DIASO").AcumuladoMensual)
+                    dblValeDespensa = (ValeProporcion / intdias) * dblTotalPERC
                 End If
 
                 ' Company 002 pays fixed amounts at month end only. SPA qualifies at 21 days; SNA
@@ -689,12 +689,12 @@ Partial Public Class CLS_CRYSTAL_SFN_505
             If Conceptos("PGR1").Total + Conceptos("PSGR").Total > 0 Then
                 If Periodo.IsMesFin Then
                     ' At month end the base is the actual month-to-date gross. Otherwise it is
-                    ' projected: the combined gross is divided by this period's days only, then
+                    ' projected: the combined gross is divided by the month-to-date days, then
                     ' multiplied by DiasProyecta. Example: 6000 over 15 days at 30.4 gives 12160.
                     ' With no IMSS days the base is 0.
                     dblTablaSueldos = IIf(dblDiasIMSS > 0, Anteriores("PGR1").AcumuladoMensual + Conceptos("PGR1").Total + Anteriores("PSGR").AcumuladoMensual + Conceptos("PSGR").Total, 0)
                 Else
-                    dblTablaSueldos = IIf(dblDiasIMSS > 0, (Anteriores("PGR1").AcumuladoMensual + Conceptos("PGR1").Total + Anteriores("PSGR").AcumuladoMensual + Conceptos("PSGR").Total) / dblDiasIMSS * dblDiasMes, 0)
+                    dblTablaSueldos = IIf(dblDiasIMSS > 0, (Anteriores("PGR1").AcumuladoMensual + Conceptos("PGR1").Total + Anteriores("PSGR").AcumuladoMensual + Conceptos("PSGR").Total) / dblDiasIMSS_Total * dblDiasMes, 0)
                 End If
 
                 ' A captured PGR1 replaces both the concept and the projected base.
