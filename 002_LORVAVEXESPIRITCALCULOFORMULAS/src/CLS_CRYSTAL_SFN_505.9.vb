@@ -82,10 +82,10 @@ Partial Public Class CLS_CRYSTAL_SFN_505 : Implements I_FORMULARIO
                 Else
 
                     ' And binds tighter than Or, so this reads as (category S, a non-zero
-                    ' union amount, and a company outside 001, 002, 003, 004, 006 and 012) or
+                    ' union amount, and a company outside 001, 002, 003, 004, 005, 006 and 012) or
                     ' (company 005 outside branch 005). The second clause needs neither
                     ' category S nor a non-zero amount.
-                    If mTRABAJADOR.CategoriaFactor.Trim = "S" And gPARAMS02.CuotaSindicalMonto <> 0 And (mTRABAJADOR.ClaveCompania.Trim <> "001" And mTRABAJADOR.ClaveCompania.Trim <> "002" And mTRABAJADOR.ClaveCompania.Trim <> "003" And mTRABAJADOR.ClaveCompania.Trim <> "004" And mTRABAJADOR.ClaveCompania.Trim <> "006" And mTRABAJADOR.ClaveCompania.Trim <> "012") _
+                    If mTRABAJADOR.CategoriaFactor.Trim = "S" And gPARAMS02.CuotaSindicalMonto <> 0 And (mTRABAJADOR.ClaveCompania.Trim <> "001" And mTRABAJADOR.ClaveCompania.Trim <> "002" And mTRABAJADOR.ClaveCompania.Trim <> "003" And mTRABAJADOR.ClaveCompania.Trim <> "004" And mTRABAJADOR.ClaveCompania.Trim <> "005" And mTRABAJADOR.ClaveCompania.Trim <> "006" And mTRABAJADOR.ClaveCompania.Trim <> "012") _
                     Or (mTRABAJADOR.ClaveCompania.Trim = "005" And mTRABAJADOR.ClaveSucursal.Trim <> "005") Then
                         .Item("58").Total = gPARAMS02.CuotaSindicalMonto
 
