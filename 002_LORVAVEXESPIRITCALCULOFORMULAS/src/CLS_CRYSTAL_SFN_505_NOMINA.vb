@@ -434,7 +434,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                 If .Capturado = True Then
                     If .Cap1 <> 0 Then
                         mCONCEPTOS("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2
                     ElseIf .Cap3 <> 0 Then
