@@ -252,21 +252,21 @@ Public Class CLS_CRYSTAL_SFN_505_fin
                 ElseIf mCONCEPTOSGLOBAL("19").Cap1 <> 0 Then
 
                     ' InStr returns the position of the key inside the parameter list, and any
-                    ' non-zero position counts as True. The match is by substring, so a key
-                    ' that appears inside a longer listed key also matches.
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalTT, mTRABAJADORGLOBAL.TipoTrabajador.Trim()) Then
+                    ' non-zero position counts as True. Only a whole key of the comma-separated
+                    ' list matches, and a blank key matches none.
+                    If mTRABAJADORGLOBAL.TipoTrabajador.Trim() <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTRABAJADORGLOBAL.TipoTrabajador.Trim() & ",") Then
                         ' Excluded workers lose the concept: Capturado is cleared and the
                         ' method leaves without touching Total.
                         mCONCEPTOSGLOBAL("19").Capturado = False
                         Exit Function
                     End If
 
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, mTRABAJADORGLOBAL.ClaveDepartamento.Trim()) Then
+                    If mTRABAJADORGLOBAL.ClaveDepartamento.Trim() <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTRABAJADORGLOBAL.ClaveDepartamento.Trim() & ",") Then
                         mCONCEPTOSGLOBAL("19").Capturado = False
                         Exit Function
                     End If
 
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, mTRABAJADORGLOBAL.ClavePuesto.Trim()) Then
+                    If mTRABAJADORGLOBAL.ClavePuesto.Trim() <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTRABAJADORGLOBAL.ClavePuesto.Trim() & ",") Then
                         mCONCEPTOSGLOBAL("19").Capturado = False
                         Exit Function
                     End If
@@ -566,9 +566,9 @@ Public Class CLS_CRYSTAL_SFN_505_fin
 
                     Dim mFechaInicioProporcion As Date
 
-                    ' The period starts on 1 January of the year of Date.Now, or on the hire
-                    ' date when that is later.
-                    mFechaInicioProporcion = CDate("01/01/" & Date.Now.Year.ToString())
+                    ' The period starts on 1 January of the year of the leaving date, or on the
+                    ' hire date when that is later.
+                    mFechaInicioProporcion = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
                     If mFINIQUITO.FechaIngreso >= mFechaInicioProporcion Then
                         mFechaInicioProporcion = mFINIQUITO.FechaIngreso
@@ -710,10 +710,10 @@ Public Class CLS_CRYSTAL_SFN_505_fin
                         mCONCEPTOSGLOBAL.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         mCONCEPTOSGLOBAL.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        mCONCEPTOSGLOBAL.Cap1 = mFINIQUITO.AntiguedadMeses * 30
+                        mCONCEPTOSGLOBAL.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
                         ' Each month counts as 30 days. Example: 3 months at wage 400 -> 90
                         ' days -> 36000.
-                        mCONCEPTOSGLOBAL.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                        mCONCEPTOSGLOBAL.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
 
                         mCONCEPTOSGLOBAL.Cap1 = mFINIQUITO.IndeminizacionDias
@@ -732,8 +732,8 @@ Public Class CLS_CRYSTAL_SFN_505_fin
                         mCONCEPTOSGLOBAL.Cap1 = mFINIQUITO.AntiguedadMonto / mCONCEPTOSGLOBAL.Cap3
                         mCONCEPTOSGLOBAL.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        mCONCEPTOSGLOBAL.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        mCONCEPTOSGLOBAL.Total = mFINIQUITO.AntiguedadMeses * 30 * mCONCEPTOsGLOBAL.Cap3
+                        mCONCEPTOSGLOBAL.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        mCONCEPTOSGLOBAL.Total = mFINIQUITO.IndemnizacionMeses * 30 * mCONCEPTOsGLOBAL.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
 
                         mCONCEPTOSGLOBAL.Cap1 = mFINIQUITO.IndeminizacionDias
@@ -1492,7 +1492,11 @@ Public Class CLS_CRYSTAL_SFN_505_fin
                 End If
             Else
                 If Not mSALDOS("54") Is Nothing Then
-                    mCONCEPTO.Total = mSALDOS("54").Saldo + mSALDOS("54A").Saldo + mCONCEPTOSGLOBAL("42").Total * 2 - FondoAnual
+                    Dim mSaldo54A As Double = 0
+                    If Not mSALDOS("54A") Is Nothing Then
+                        mSaldo54A = mSALDOS("54A").Saldo
+                    End If
+                    mCONCEPTO.Total = mSALDOS("54").Saldo + mSaldo54A + mCONCEPTOSGLOBAL("42").Total * 2 - FondoAnual
                 End If
             End If
 
@@ -1544,9 +1548,9 @@ Public Class CLS_CRYSTAL_SFN_505_fin
                                 mCONCEPTOsGLOBAL("58").Total = mTRABAJADORGLOBAL.SueldoDiario * 0.03 * mCONCEPTOsGLOBAL("DNOM").Total
                             End If
                             If mTRABAJADORGLOBAL.ClaveCompania.Trim() = "009" And mCONCEPTOsGLOBAL("DNOM").Total > 0 Then
-                                ' Company "009": twice the fee minus what 58A accumulated this
+                                ' Company "009": twice the fee minus what 58 accumulated this
                                 ' month.
-                                mCONCEPTOsGLOBAL("58").Total = gPARAMS02.CuotaSindicalMonto * 2 - mANUALESGLOBAL("58A").AcumuladoMensual
+                                mCONCEPTOsGLOBAL("58").Total = gPARAMS02.CuotaSindicalMonto * 2 - mANUALESGLOBAL("58").AcumuladoMensual
                             End If
                         End If
                     End If
@@ -1945,9 +1949,9 @@ Public Class CLS_CRYSTAL_SFN_505_fin
                 mAnioCorte = mAnioCorte - 1
             End If
 
-            Dim mFecha1 As Date = CDate("23/" & mMesCorte & "/" & mAnioCorte)
+            Dim mFecha1 As Date = New Date(mAnioCorte, mMesCorte, 23)
 
-            Dim mFecha2 As Date = CDate("22/" & mPERIODOGLOBAL.FechaCorteFinal.Month.ToString() & "/" & mPERIODOGLOBAL.FechaCorteFinal.Year.ToString())
+            Dim mFecha2 As Date = New Date(mPERIODOGLOBAL.FechaCorteFinal.Year, mPERIODOGLOBAL.FechaCorteFinal.Month, 22)
 
             dw = mTRABAJADORGLOBAL.GetAusentismos()
 
