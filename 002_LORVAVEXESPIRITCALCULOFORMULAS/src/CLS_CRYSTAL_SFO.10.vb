@@ -35,7 +35,7 @@ Partial Public Class CLS_CRYSTAL_SFO
                 ' InStr returns 0 when the key is absent. With And, a nonzero position combined
                 ' with True (-1) stays nonzero, so only P-type concepts listed in
                 ' ConceptosPrevisionSocial are added.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, vClave) And gcCONCEPTO.TipoConcepto.Trim = "P" Then
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", ""), "," & vClave) And gcCONCEPTO.TipoConcepto.Trim = "P" Then
                     ' Adds onto whatever 49 already holds, so it must start at 0 before this runs.
                     gcCONCEPTOS.Item("49").Total += gcCONCEPTO.Total
                 End If
@@ -390,9 +390,9 @@ Partial Public Class CLS_CRYSTAL_SFO
 
             gcCONCEPTOS = mCONCEPTOS
 
-            ' DateDiff by year counts calendar-year boundaries, not full anniversaries. Hired in
-            ' December with the period ending the next January gives 1 + 1 = 2.
-            Dim ANT As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years at the period end, plus one. Hired in December with the period
+            ' ending the next January gives 0 + 1 = 1.
+            Dim ANT As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim DIAS_AGUI As Integer
             Dim PROAG As Double
             Dim Tabla As Data.DataTable
@@ -446,7 +446,7 @@ Partial Public Class CLS_CRYSTAL_SFO
             End If
 
 
-            ANT = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ANT = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Tabla = MOD_TABLAS.dbTIPOSINTEGRACION
             FilterString = "CLAVE_FACTOR = '" & Replace(mTRABAJADOR.TipoTrabajador.Trim, "'", "''") & "' AND antiguedad = '" & ANT & "'"
@@ -491,7 +491,7 @@ Partial Public Class CLS_CRYSTAL_SFO
                 DIAS_VIG_CONF = 1
             End If
 
-            ANT = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ANT = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Tabla = MOD_TABLAS.dbTIPOSINTEGRACION
             FilterString = "CLAVE_FACTOR = '" & Replace(mTRABAJADOR.TipoTrabajador.Trim, "'", "''") & "' AND antiguedad = '" & ANT & "'"
@@ -523,7 +523,7 @@ Partial Public Class CLS_CRYSTAL_SFO
             Dim FilterString As String
             Dim rows() As Data.DataRow
 
-            ANT = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ANT = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Tabla = MOD_TABLAS.dbTIPOSINTEGRACION
             FilterString = "CLAVE_FACTOR = '" & Replace(mTRABAJADOR.TipoTrabajador.Trim, "'", "''") & "' AND antiguedad = '" & ANT & "'"
