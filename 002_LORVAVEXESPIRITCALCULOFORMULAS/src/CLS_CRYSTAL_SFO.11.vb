@@ -318,7 +318,8 @@ Partial Public Class CLS_CRYSTAL_SFO
                     mCONCEPTOS("B2%N").Total = mCONCEPTOS("B2%N").Total + mCONCEPTO_AUX.Total
                 End If
 
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO_AUX.Clave.Trim) Then
+                ' Only a whole comma-separated entry of ConceptosIETU matches.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO_AUX.Clave.Trim & ",") Then
                     mCONCEPTOS("BIETU").Total = mCONCEPTOS("BIETU").Total + mCONCEPTO_AUX.Total
                 End If
 
