@@ -55,7 +55,8 @@ Partial Public Class CLS_CRYSTAL_SFO
                         ' those must run before this one.
                         HrExe = CONCEPTOS.Item("10").Exento + CONCEPTOS.Item("17").Exento + CONCEPTOS.Item("18").Exento
                         If HrExe > HrEx Then
-                            CONCEPTOS.Item("10C").Exento = HrEx - HrExe
+                            CONCEPTOS.Item("10C").Exento = 0
+                            CONCEPTOS.Item("10C").Gravado = CONCEPTOS.Item("10C").Total
 
                         End If
                     End If
@@ -162,14 +163,14 @@ Partial Public Class CLS_CRYSTAL_SFO
                 End If
 
                 If bCompEjecutiva Then 'Funcionario
-                    ' InStr looks for the key anywhere in the list text, with no separators
-                    ' around it.
-                    If InStr(gPARAMS02.NoPagaFondoDepto, TRAB.ClaveDepartamento.Trim) Then
+                    ' The key and the list are both wrapped in commas, so only whole entries
+                    ' match, and a blank key never does.
+                    If TRAB.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & TRAB.ClaveDepartamento.Trim & ",") Then
                         ' This exit also skips the Exento and Gravado assignments below. Total
                         ' stays at the 0 set before the company check.
                         GoTo Exitt
                     End If
-                    If InStr(gPARAMS02.NoPagaFondoPuesto, TRAB.ClavePuesto.Trim) Then
+                    If TRAB.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & TRAB.ClavePuesto.Trim & ",") Then
                         GoTo Exitt
                     End If
 
@@ -596,10 +597,10 @@ Exitt:
 
 
 
-            ' DateDiff by year counts calendar-year boundaries, not completed years. Someone
-            ' who joined in December and is paid in January of the next year gets 1 + 1 = 2.
+            ' Completed years at the period end. Someone who joined in December and is paid
+            ' in January of the next year gets 0 + 1 = 1.
             ' The + 1 makes the first year of service 1.
-            Anios = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Anios = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' Apostrophes are doubled so the key cannot break the filter expression. With no
             ' matching row, the factor stays 0 and so does the amount.
             Filas = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & Anios & "'")
