@@ -81,7 +81,8 @@ Partial Public Class CLS_CRYSTAL_SFO
                         If mTRABAJADOR.ClaveCompania.Trim = "006" And Periodo.IsMesFin Then
                             ' Deducts what 45 already paid earlier in the month.
                             ValesDespensaDiarioSP = 250 - mANUALES("45").AcumuladoMensual
-                            ValesDespensa = ValesDespensaDiarioSP / DiasDelMes * DiasEmpresa + (Cpt.Item("DIASO").Total + mANUALES("DIASO").AcumuladoMensual)
+                            ' DiasEmpresa already counts the DIASO days of the period and the month.
+                            ValesDespensa = ValesDespensaDiarioSP / DiasDelMes * DiasEmpresa
                         End If
 
                         If mTRABAJADOR.ClaveCompania.Trim = "002" And Periodo.IsMesFin And mTRABAJADOR.TipoFactor.Trim = "SPA" And DiasEmpresa >= 21 Then ValesDespensa = 440
