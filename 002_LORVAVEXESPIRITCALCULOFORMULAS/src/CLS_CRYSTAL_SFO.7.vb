@@ -161,6 +161,9 @@ Partial Public Class CLS_CRYSTAL_SFO
                         ' At month end, top the monthly accumulation up to 69. For example, 20
                         ' already taken gives 49.
                         .Item("58A").Total = 69 - mANUALES.Item("58A").AcumuladoMensual
+                    ElseIf mPERIODO.IsMesFin Then
+                        ' At 69 or more already taken, month end charges 0.
+                        .Item("58A").Total = 0
                     Else
                         ' Fixed per-period share. Two periods of 34.5 make the monthly 69.
                         .Item("58A").Total = 34.5
@@ -186,6 +189,9 @@ Partial Public Class CLS_CRYSTAL_SFO
                         ' At month end, top the monthly accumulation up to 5. For example, 2.5
                         ' already taken gives 2.5.
                         .Item("58B").Total = 5 - mANUALES.Item("58B").AcumuladoMensual
+                    ElseIf mPERIODO.IsMesFin Then
+                        ' At 5 or more already taken, month end charges 0.
+                        .Item("58B").Total = 0
                     Else
                         ' Fixed per-period share. Two periods of 2.5 make the monthly 5.
                         .Item("58B").Total = 2.5
