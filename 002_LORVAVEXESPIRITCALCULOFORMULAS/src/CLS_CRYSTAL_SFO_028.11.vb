@@ -704,15 +704,15 @@ Partial Public Class CLS_CRYSTAL_SFO_028 : Implements I_FORMULARIO
             nSalarioOp = Decimal.Truncate(nSalarioOp)
 
             ' Adds the Total of every perception ("P") concept whose key, followed by a comma,
-            ' appears in ConceptosPrevisionSocial. Each key in that list, including the last,
-            ' must therefore end with a comma. Example: the list "12,15," with concept 12 at
-            ' 100 and concept 15 at 50 adds 150.
+            ' is a whole entry of ConceptosPrevisionSocial. Each key in that list, including
+            ' the last, must therefore end with a comma. Example: the list "12,15," with
+            ' concept 12 at 100 and concept 15 at 50 adds 150.
             For Each oConcepNom In mCONCEPTOS
                 sConcepto = oConcepNom.Clave.Trim + ","
                 ' InStr returns the match position, which is zero when there is no match. With
                 ' Option Strict Off, And combines it with the Boolean, so the result is
                 ' nonzero only when both conditions hold.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, sConcepto) And
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", ""), "," & sConcepto) And
                     oConcepNom.TipoConcepto.Trim = "P" Then
                     ' This adds to the current 49 Total instead of assigning it, so the Total
                     ' that 49 starts with is part of the result.
