@@ -216,9 +216,9 @@ Partial Public Class CLS_CRYSTAL_SFO_028
                     mCONCEPTOS("B2%N").Total += (mCONCEPTO.Total)
                 End If
 
-                ' This match has no separator, so any key whose text appears anywhere in the list
+                ' The list and the key are wrapped in commas, so only a whole key in the list
                 ' adds to BIETU.
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim & ",") Then
                     mCONCEPTOS("BIETU").Total += (mCONCEPTO.Total)
                 End If
             Next
@@ -294,11 +294,9 @@ Partial Public Class CLS_CRYSTAL_SFO_028
                 End If
 
                 If (mCONCEPTOS1.Item("50").Cap1 <> 0) Then
-                    ' Cap1 is overwritten with the reduced value and marked captured. Each run
-                    ' therefore subtracts CHEQ from the previous result, not from the amount first
-                    ' captured.
-                    mCONCEPTOS1.Item("50").Cap1 = mCONCEPTOS1.Item("50").Cap1 - mCONCEPTOS1.Item("CHEQ").Total
-                    mCONCEPTOS1.Item("50").Total = mCONCEPTOS1.Item("50").Cap1
+                    ' Cap1 keeps the amount captured and is marked captured. Each run subtracts
+                    ' CHEQ from that amount, not from a previous result.
+                    mCONCEPTOS1.Item("50").Total = mCONCEPTOS1.Item("50").Cap1 - mCONCEPTOS1.Item("CHEQ").Total
                     mCONCEPTOS1.Item("50").Capturado = True
                     mCONCEPTOS1.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                 ElseIf (mCONCEPTOS1.Item("50").Cap2 <> 0) Then
@@ -307,9 +305,9 @@ Partial Public Class CLS_CRYSTAL_SFO_028
                     mCONCEPTOS1.Item("50").Total = mCONCEPTOS1.Item("50").Cap3
                 Else
                     ' Uses the 61 total set just above, so 61 must be resolved before 50. For
-                    ' example, 61 at 800 less CHEQ at 300 stores 500.
-                    mCONCEPTOS1.Item("50").Cap1 = mCONCEPTOS1.Item("61").Total - mCONCEPTOS1.Item("CHEQ").Total
-                    mCONCEPTOS1.Item("50").Total = mCONCEPTOS1.Item("50").Cap1
+                    ' example, 61 at 800 less CHEQ at 300 gives 500, while Cap1 keeps 800.
+                    mCONCEPTOS1.Item("50").Cap1 = mCONCEPTOS1.Item("61").Total
+                    mCONCEPTOS1.Item("50").Total = mCONCEPTOS1.Item("50").Cap1 - mCONCEPTOS1.Item("CHEQ").Total
                     mCONCEPTOS1.Item("50").Capturado = True
                     mCONCEPTOS1.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                 End If
@@ -471,14 +469,14 @@ Partial Public Class CLS_CRYSTAL_SFO_028
             mFechastr = mDIA.ToString + "/" + mMES.ToString + "/" + Date.Now.Year.ToString
         End If
 
-        ' Convert.ToDateTime reads the text with the current culture. The text is built
-        ' day/month/year, so this date is correct only where the culture reads the day first.
-        mFecha = Convert.ToDateTime(mFechastr)
-        ' Counts the days from this year's anniversary to now. Only a positive count keeps this
+        ' The text is built day/month/year and is read with that exact pattern, so the
+        ' current culture does not change the date.
+        mFecha = DateTime.ParseExact(mFechastr, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
+        ' Counts the days from this year's anniversary to today. Zero or more keeps this
         ' year's date. Otherwise the same day one year earlier is used. For a hire on 15/3, a run
         ' on 10/6 gives 15/3 this year, and a run on 1/2 gives 15/3 last year.
-        mDias = DateDiff(DateInterval.Day, mFecha, Date.Now)
-        If mDias > 0 Then
+        mDias = DateDiff(DateInterval.Day, mFecha, Date.Today)
+        If mDias >= 0 Then
             Return mFecha
         Else
             If (mMES = 2 And mDIA = 29) And (DateTime.IsLeapYear(Date.Now.Year - 1) = False) Then
@@ -486,7 +484,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
             Else
                 mFechastr = mDIA.ToString + "/" + mMES.ToString + "/" + CInt(Date.Now.Year - 1).ToString
             End If
-            Return Convert.ToDateTime(mFechastr)
+            Return DateTime.ParseExact(mFechastr, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
     End Function
 
