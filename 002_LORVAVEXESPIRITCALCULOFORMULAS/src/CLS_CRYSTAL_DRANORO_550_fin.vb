@@ -617,11 +617,11 @@ Public Class CLS_CRYSTAL_DRANORO_550_fin
                 ' otherwise Cap1 and Total keep their captured or incoming values. When both
                 ' conditions hold, the second block repeats the same result.
                 If mFINIQUITO.ClaveFiniquito = "F03" Then
-                    mCONCEPTOS("32A").Cap1 = días * 20
+                    mCONCEPTOS("32A").Cap1 = días * (mTRABAJADOR.Antiguedad * 365)
                     mCONCEPTOS("32A").Total = mTRABAJADOR.SueldoDiario * mCONCEPTOS("32A").Cap1
                 End If
                 If mTRABAJADOR.Antiguedad >= 15 Then
-                    mCONCEPTOS("32A").Cap1 = días * 20
+                    mCONCEPTOS("32A").Cap1 = días * (mTRABAJADOR.Antiguedad * 365)
                     mCONCEPTOS("32A").Total = mTRABAJADOR.SueldoDiario * mCONCEPTOS("32A").Cap1
                 End If
             End If

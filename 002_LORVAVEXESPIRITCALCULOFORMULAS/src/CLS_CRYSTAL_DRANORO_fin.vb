@@ -610,12 +610,12 @@ Partial Public Class CLS_CRYSTAL_DRANORO_fin
                 If valdiasaño > 0 Then
                     ' These blocks also overwrite captured values.
                     If mFINIQUITO.ClaveFiniquito = "F03" Then
-                        mCONCEPTOS.Item("32A").Cap1 = valdiasaño * 20
+                        mCONCEPTOS.Item("32A").Cap1 = valdiasaño * ((mTRABAJADOR.Antiguedad * 365))
                         mCONCEPTOS.Item("32A").Total = (mTRABAJADOR.SueldoDiario * (mCONCEPTOS.Item("32A").Cap1))
                     End If
                     ' The same formula again; for F03 with 15 or more years it simply repeats.
                     If mTRABAJADOR.Antiguedad >= 15 Then
-                        mCONCEPTOS.Item("32A").Cap1 = valdiasaño * 20
+                        mCONCEPTOS.Item("32A").Cap1 = valdiasaño * ((mTRABAJADOR.Antiguedad * 365))
                         mCONCEPTOS.Item("32A").Total = (mTRABAJADOR.SueldoDiario * (mCONCEPTOS.Item("32A").Cap1))
                     End If
                 End If

@@ -547,11 +547,11 @@ Public Class CLS_CRYSTAL_INS_fin
                 ' Total.
                 If Anios > 0 Then
                     If mFINIQUITO.ClaveFiniquito = "F03" Then
-                        mCONCEPTOS.Item("32A").Cap1 = Anios * 20
+                        mCONCEPTOS.Item("32A").Cap1 = Anios * (mTRABAJADOR.Antiguedad * 365)
                         mCONCEPTOS.Item("32A").Total = mTRABAJADOR.SueldoDiario * mCONCEPTOS.Item("32A").Cap1
                     End If
                     If mTRABAJADOR.Antiguedad >= 15 Then
-                        mCONCEPTOS.Item("32A").Cap1 = Anios * 20
+                        mCONCEPTOS.Item("32A").Cap1 = Anios * (mTRABAJADOR.Antiguedad * 365)
                         mCONCEPTOS.Item("32A").Total = mTRABAJADOR.SueldoDiario * mCONCEPTOS.Item("32A").Cap1
                     End If
                 End If
