@@ -661,11 +661,9 @@ Partial Public Class CLS_CRYSTAL_MOS
                 bl_vaconfianza = 1
             End If
 
-            ' DateDiff by year counts calendar-year boundaries crossed, not full years served, and
-            ' the +1 turns that into the anniversary year being worked. Hired in November and paid
-            ' for a period ending in March five calendar years later gives 6, though only four
-            ' full years have passed.
-            iAniversario = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years plus one gives the anniversary year being worked. Hired in November
+            ' and paid for a period ending in March five calendar years later gives 4 + 1 = 5.
+            iAniversario = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             ' Seniority is compared as text in the filter. Single quotes in the worker type are
             ' doubled so the DataTable filter expression stays valid.

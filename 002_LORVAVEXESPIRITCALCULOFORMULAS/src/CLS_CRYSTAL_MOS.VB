@@ -420,7 +420,7 @@ Partial Public Class CLS_CRYSTAL_MOS
             If mVAC_CONCEPTO.Capturado = True Then
                 If mVAC_CONCEPTO.Cap1 <> 0 Then
                     mCONCEPTOS("DIASC").Total = mVAC_CONCEPTO.Cap1
-                    mVAC_CONCEPTO.Total = mVAC_CONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario * -1
+                    mVAC_CONCEPTO.Total = mVAC_CONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario
                 Else
                     If mVAC_CONCEPTO.Cap2 <> 0 Then
                         mVAC_CONCEPTO.Total = mVAC_CONCEPTO.Cap2

@@ -390,7 +390,7 @@ Public Class CLS_CRYSTAL_MOS_fin
                 End If
             ElseIf mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
                 '== FINIQUITO NORMAL CALCULA PESO A PESO LOS DIAS
-                Dim xFechaAgui As Date = "01/01/" + Date.Now.Year.ToString()
+                Dim xFechaAgui As Date = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                 ' Anyone hired this year accrues from the hire date instead.
                 If mFINIQUITO.FechaIngreso >= xFechaAgui Then xFechaAgui = mFINIQUITO.FechaIngreso
                 Dim xdtAUSENTISMOS As DataTable = XTRABAJADOR.GetAusentismos()
@@ -972,7 +972,7 @@ Public Class CLS_CRYSTAL_MOS_fin
                     XCONCEPTO.Total = 0
                 End If
             Else
-                If Not mSALDOS.Item("49Y") Is Nothing Then
+                If Not mSALDOS.Item("64") Is Nothing Then
                     XCONCEPTO.Total = mSALDOS.Item("64").Saldo
                 End If
             End If
@@ -1194,7 +1194,7 @@ Public Class CLS_CRYSTAL_MOS_fin
                     End If
                     If XTRABAJADOR.ClaveCompania.Trim = "009" And XXCONCEPTOS.Item("DNOM").Total > 0 Then
                         '== SE PAGA MAS EN EL PAGO MENSUAL
-                        XXCONCEPTOS.Item("58").Total = gPARAMS02.CuotaSindicalMonto * 2 - AN58.Item("58A").AcumuladoMensual
+                        XXCONCEPTOS.Item("58").Total = gPARAMS02.CuotaSindicalMonto * 2 - AN58.Item("58").AcumuladoMensual
                     End If
                 End If
             End If

@@ -154,7 +154,7 @@ Partial Public Class CLS_CRYSTAL_NAR
                     mDiasMatrix = 1
                 End If
                 'calcular los meses trabajados
-                mMesesTrabajados = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                mMesesTrabajados = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 'calcular los meses trabajados
 
 

@@ -71,10 +71,9 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                 End If
 
                 Dim anios As Integer
-                ' DateDiff by year counts calendar year boundaries crossed, not full
-                ' anniversaries. A hire in December with a period ending the next January already
-                ' looks up antiguedad 2.
-                anios = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Completed years plus one: a hire in December with a period ending the next
+                ' January looks up antiguedad 1.
+                anios = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 Dim dias_vac_de As Integer = 0
                 Dim perc_vac_de As Double = 0
@@ -309,7 +308,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                 Dim Perc_vac As Integer
                 Dim ValorUMAS As Double
 
-                Dim Actividad As String
+                Dim Actividad As Date
 
                 Dim Fecha_IM As Date
                 Dim Fecha_FM As Date
@@ -329,9 +328,9 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                         End If
                     End If
 
-                    ' The anniversary is built as day/month/fiscal year text. CDate parses it with
-                    ' the current culture, so it reads as day-first only under such a culture.
-                    Actividad = FECHA_A.Day.ToString + "/" + FECHA_A.Month.ToString + "/" + mPERIODOC.Ejercicio.ToString.Trim()
+                    ' The anniversary in the fiscal year, built with New Date so the machine's
+                    ' culture plays no part.
+                    Actividad = New Date(mPERIODOC.Ejercicio, FECHA_A.Month, FECHA_A.Day)
 
 
                     'determinar inicio primasvacacionales sin acumulado	
@@ -345,9 +344,9 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                     End If
                     If gPARAMS02.Frecuencia_PrimaVac.Trim() = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim() = "FM" Then
                         ' The window covers the whole accumulation month. Dias_Mes supplies its
-                        ' last day, and the same day-first parsing applies.
-                        Fecha_IM = CDate("1/" & mPERIODOC.MesAcumula & "/" & mPERIODOC.Ejercicio)
-                        Fecha_FM = CDate(mPERIODOC.Dias_Mes & "/" & mPERIODOC.MesAcumula & "/" & mPERIODOC.Ejercicio)
+                        ' last day.
+                        Fecha_IM = New Date(mPERIODOC.Ejercicio, mPERIODOC.MesAcumula, 1)
+                        Fecha_FM = New Date(mPERIODOC.Ejercicio, mPERIODOC.MesAcumula, mPERIODOC.Dias_Mes)
                         ' With IM the premium is paid only in the month's first period, and with
                         ' FM only in its last.
                         If mPERIODOC.IsMesInicio = True And gPARAMS02.Frecuencia_PrimaVac.Trim() = "IM" Then
@@ -366,7 +365,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                     ' The premium is paid only when the hire date precedes the window and this
                     ' year's anniversary falls inside the window. This limits it to the one period
                     ' holding the anniversary.
-                    If IsAggVacaciones = True And FECHA_A < Fecha_IM And Fecha_IM <= CDate(Actividad) And Fecha_FM >= CDate(Actividad) Then
+                    If IsAggVacaciones = True And FECHA_A < Fecha_IM And Fecha_IM <= Actividad And Fecha_FM >= Actividad Then
                         Ant_Anios = DateDiff(DateInterval.Day, FECHA_A, DateAdd(DateInterval.Month, -2, mPERIODOC.FechaInicial)) / 365
                         Ant_Anios = CDbl(Math.Truncate(CDec(Ant_Anios)))
                         Ant_Anios = Ant_Anios + 1
@@ -377,7 +376,7 @@ Partial Public Class CLS_CRYSTAL_SFN_505
                         If mTRABAJADORC.ClaveCompania.Trim() = "009" Then
                             ' Cap3 keeps the premium's daily share for this company.
                             .Item("21").Cap3 = .Item("21").Total / 365
-                            Dim periodo_empresa As Integer = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(FECHA_A.Day.ToString & "/" & FECHA_A.Month.ToString & "/" & DateTime.Now.Year)) And (mPERIODOC.FechaFinal >= CDate(FECHA_A.Day.ToString & "/" & FECHA_A.Month.ToString & "/" & DateTime.Now.Year))
+                            Dim periodo_empresa As Integer = DateDiff(DateInterval.Day, New Date(2014, 1, 16), New Date(DateTime.Now.Year, FECHA_A.Month, FECHA_A.Day)) And (mPERIODOC.FechaFinal >= New Date(DateTime.Now.Year, FECHA_A.Month, FECHA_A.Day))
                             .Item("21").Total = .Item("21").Cap3 * periodo_empresa
                         End If
 

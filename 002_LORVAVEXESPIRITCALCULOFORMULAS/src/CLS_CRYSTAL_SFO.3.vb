@@ -204,10 +204,10 @@ Partial Public Class CLS_CRYSTAL_SFO
                             If iniAguinaldo = True Then CategoriaFac = 1
 
                             Dim nAntiguedad As Integer
-                            ' DateDiff by year counts calendar-year boundaries crossed, not
-                            ' full years served. Joining in December 2020 with a period ending
-                            ' in January 2021 gives 1, so nAntiguedad is 2.
-                            nAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                            ' Completed years at the period end, plus one. Joining in December
+                            ' 2020 with a period ending in January 2021 gives 0, so nAntiguedad
+                            ' is 1.
+                            nAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                             Dim dvTiposIntegracion As DataRow()
                             dvTiposIntegracion = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & nAntiguedad & "'")
                             ' If no row matches the worker type and seniority, NumFactor stays

@@ -367,7 +367,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
                         Dim P_Vacaciones, P_Prima As Integer
                         Dim Exento_Prima_vaca As Double = 0
                         Dim iDiasExentoAcum As Double
-                        Dim FECHA_ANTG_STR As String
+                        Dim FECHA_ANTG_STR As Date
                         Dim FECHA_INGRESO As DateTime
                         Dim FECHA_INICIO_VACAC As DateTime
                         Dim FECHA_TERMINO_VACAC As DateTime
@@ -385,16 +385,15 @@ Partial Public Class CLS_CRYSTAL_SFO_028
                         FECHA_INGRESO = IIf(mTRABAJADOR.FechaIngreso = Date.MinValue, mTRABAJADOR.FechaAlta, mTRABAJADOR.FechaIngreso)
 
                         ' A 29 February hire moves to 28 February in non-leap periods so the
-                        ' anniversary text parses as a valid date.
+                        ' anniversary is a valid date.
                         If Not mPERIODO.IsBisiesto = True Then
                             If FECHA_INGRESO.Day.ToString = "29" And FECHA_INGRESO.Month.ToString = "2" Then
                                 FECHA_INGRESO = FECHA_INGRESO.AddDays(-1)
                             End If
                         End If
-                        ' The anniversary is built as day/month/year text and parsed with
-                        ' CDate, so the result depends on the current culture reading the day
-                        ' first. The same applies to the month bounds below.
-                        FECHA_ANTG_STR = FECHA_INGRESO.Day.ToString & "/" & FECHA_INGRESO.Month.ToString & "/" & mPERIODO.Ejercicio.ToString.Trim
+                        ' The anniversary and the month bounds below are built as dates from
+                        ' their parts, so they do not depend on the culture's date order.
+                        FECHA_ANTG_STR = New Date(mPERIODO.Ejercicio, FECHA_INGRESO.Month, FECHA_INGRESO.Day)
                         ' "PA" uses the period's own dates as the window. "IM" and "FM" use
                         ' the whole accumulation month but process only in the first or last
                         ' period of that month. Any other value leaves Procesar False.
@@ -404,9 +403,9 @@ Partial Public Class CLS_CRYSTAL_SFO_028
                             Procesar = True
                         End If
                         If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
-                            FECHA_INICIO_VACAC = CDate("1/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio)
+                            FECHA_INICIO_VACAC = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, 1)
                             ' Dias_Mes supplies the last day of the accumulation month.
-                            FECHA_TERMINO_VACAC = CDate(mPERIODO.Dias_Mes & "/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio)
+                            FECHA_TERMINO_VACAC = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, mPERIODO.Dias_Mes)
                             If mPERIODO.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then
                                 Procesar = True
                             End If
@@ -421,7 +420,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
                         'Validar Dias Ajuste
 
 
-                        If (Procesar And FECHA_INGRESO < FECHA_INICIO_VACAC) And (FECHA_INICIO_VACAC <= CDate(FECHA_ANTG_STR) And FECHA_TERMINO_VACAC >= CDate(FECHA_ANTG_STR)) Then
+                        If (Procesar And FECHA_INGRESO < FECHA_INICIO_VACAC) And (FECHA_INICIO_VACAC <= FECHA_ANTG_STR And FECHA_TERMINO_VACAC >= FECHA_ANTG_STR) Then
                             dias_ajuste = DateDiff(DateInterval.Day, FECHA_INGRESO, mPERIODO.FechaInicial.AddMonths(-2)) / 365
                             dias_ajuste = (Decimal.Truncate(CDec(dias_ajuste)))
                             dias_ajuste = dias_ajuste + 1
@@ -433,7 +432,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
                             If mTRABAJADOR.ClaveCompania.Trim = "009" Then
                                 ' Cap3 holds the daily share of the annual premium.
                                 .Item("21").Cap3 = .Item("21").Total / 365
-                                Dim diasp As Integer = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(FECHA_INGRESO.Day.ToString & "/" & FECHA_INGRESO.Month.ToString & "/" & Date.Now.Year)) And (mPERIODO.FechaFinal >= CDate(FECHA_INGRESO.Day.ToString & "/" & FECHA_INGRESO.Month.ToString & "/" & Date.Now.Year))
+                                Dim diasp As Integer = DateDiff(DateInterval.Day, New Date(2014, 1, 16), New Date(Date.Now.Year, FECHA_INGRESO.Month, FECHA_INGRESO.Day)) And (mPERIODO.FechaFinal >= New Date(Date.Now.Year, FECHA_INGRESO.Month, FECHA_INGRESO.Day))
                                 .Item("21").Total = .Item("21").Cap3 * diasp
                             End If
 

@@ -590,9 +590,9 @@ Partial Public Class CLS_CRYSTAL_SELMERO
 
             primaprod = 0
 
-            ' The rates come from the most recent row dated on or before now. If no row qualifies,
-            ' every rate stays 0 and every provision below is 0.
-            dRows = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' The rates come from the most recent row dated on or before the start of the period.
+            ' If no row qualifies, every rate stays 0 and every provision below is 0.
+            dRows = dbPORCIMSS.Select("FECHA<=#" & Periodo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             'Esto es necesario realizarlo para poder actualizar los porcentajes del IMSS
             If dRows.Length > 0 Then
                 dRow = dRows(0)

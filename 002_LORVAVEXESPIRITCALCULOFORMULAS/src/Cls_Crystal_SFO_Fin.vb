@@ -203,11 +203,12 @@ Public Class CLS_CRYSTAL_SFO_fin
                     End If
                 Else
                     If miConcepto("19").Cap1 <> 0 Then
-                        ' InStr matches a substring of the configured list. Leaving by Exit
-                        ' Function also skips the EXEN accumulation at the end.
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalTT, miTrabajador.TipoTrabajador.Trim) <> 0 Then Exit Function
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, miTrabajador.ClaveDepartamento.Trim) <> 0 Then Exit Function
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, miTrabajador.ClavePuesto.Trim) <> 0 Then Exit Function
+                        ' Only a whole entry of the configured list matches, and a blank key
+                        ' never does. Leaving by Exit Function also skips the EXEN accumulation
+                        ' at the end.
+                        If miTrabajador.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & miTrabajador.TipoTrabajador.Trim & ",") <> 0 Then Exit Function
+                        If miTrabajador.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & miTrabajador.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                        If miTrabajador.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & miTrabajador.ClavePuesto.Trim & ",") <> 0 Then Exit Function
                         ' Workers with Sunday as either rest day get no premium on this path.
                         If miTrabajador.Descanso1.Trim = "DOMINGO" Or miTrabajador.Descanso2.Trim = "DOMINGO" Then Exit Function
 

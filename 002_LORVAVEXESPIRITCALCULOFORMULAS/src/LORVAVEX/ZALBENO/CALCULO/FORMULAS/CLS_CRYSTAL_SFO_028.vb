@@ -480,7 +480,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
                                 ' Credits granted on or before that date take the percentage from
                                 ' the discount table by salary multiple. Later credits use
                                 ' ValorCredito directly as the percentage.
-                                If Not System.DateTime.Compare(_TRABAJADOR.FechaOtorgamiento, CDate("30/1/1998")) > 0 Then
+                                If Not System.DateTime.Compare(_TRABAJADOR.FechaOtorgamiento, New Date(1998, 1, 30)) > 0 Then
                                     SMdeUMA = IIf(mCONCEPTOS.Item("56").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                                     ' For example, SueldoIntegrado 450 and SMdeUMA 100 give
                                     ' FactUMA 4.5, which selects the row where the lower bound is
