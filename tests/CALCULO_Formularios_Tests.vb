@@ -129,6 +129,19 @@ Public Class CALCULO_Formularios_Tests
         Assert.Equal(2 * 420.0, Importe("8631", "202697", "02I"), 2)
     End Sub
 
+    ''' <summary>CRYSTAL_NAR y CRYSTAL_SELMERO: p_02I_PermisoCSueldo paga los días capturados de permiso con goce al
+    ''' sueldo diario, con el mismo signo que los que toma de DIASC.</summary>
+    <Fact>
+    Public Sub CrystalNarSelmero_PermisoConGoceCapturadoSePaga()
+        Captura("8641", "864", "202698", "02I", 2, 0)
+        Captura("8651", "865", "202699", "02I", 2, 0)
+        Dim avisos As List(Of String) = Calcula("864", "202698")
+        avisos.AddRange(Calcula("865", "202699"))
+        Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
+        Assert.Equal(2 * 440.0, Importe("8641", "202698", "02I"), 2)
+        Assert.Equal(2 * 460.0, Importe("8651", "202699", "02I"), 2)
+    End Sub
+
     ''' <summary>VALMEVEL: d_51D_AjusteAnualIspt pasa el ajuste anual capturado a favor (-150) al concepto 890Z, que
     ''' suma a las percepciones, y deja 51D en cero.</summary>
     <Fact>
