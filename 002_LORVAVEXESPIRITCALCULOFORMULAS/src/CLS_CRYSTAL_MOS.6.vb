@@ -117,7 +117,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
                             ' Whatever is left of 250 after the amount already paid this month,
                             ' prorated over the month's total effective days.
                             mValeDespensa_ = 250 - mANUALES_("45").AcumuladoMensual
-                            mValesDespensaSueldo = (mValeDespensa_ / mDiasMContables * mTotalEfectivos)
+                            mValesDespensaSueldo = mValeDespensa_ / mDiasMContables * mTotalEfectivos
                         End If
 
                         '20060608 - VALES DESPENSA CLIENTE ESPECIAL CIA. 2 - SUBUNIDAD 7
@@ -150,7 +150,7 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
                         mValesDespensaSueldo = mTRABAJADOR_.SueldoDiario * mDiasEfectivos * mValesDespensaCp
                     Else
                         If mTRABAJADOR_.ClaveCompania.Trim = "009" Then
-                            ' Company 009 uses 8% of the daily wage and leaves DIASO out.
+                            ' Company 009 uses a fixed 8% rate instead of ValesDespensaCp.
                             mValesDespensaSueldo = mTRABAJADOR_.SueldoDiario * 0.08 * mDiasEfectivos
                         End If
                     End If

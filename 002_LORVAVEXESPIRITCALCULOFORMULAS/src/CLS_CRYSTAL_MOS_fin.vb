@@ -391,7 +391,7 @@ Public Class CLS_CRYSTAL_MOS_fin
             ElseIf mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
                 '== FINIQUITO NORMAL CALCULA PESO A PESO LOS DIAS
                 Dim xFechaAgui As Date = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
-                ' Anyone hired this year accrues from the hire date instead.
+                ' Anyone hired in the leaving year accrues from the hire date instead.
                 If mFINIQUITO.FechaIngreso >= xFechaAgui Then xFechaAgui = mFINIQUITO.FechaIngreso
                 Dim xdtAUSENTISMOS As DataTable = XTRABAJADOR.GetAusentismos()
                 Dim XFILTRO As String

@@ -371,9 +371,6 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                     End If
 
                 End If
-                ' In both paths xPAGADO_FA already equals Total at this point, so Total keeps the
-                ' full contribution.
-                .Item("42").Total = xPAGADO_FA
                 .Item("EX42").Total = .Item("42").Exento
 
                 'gravado 

@@ -236,8 +236,6 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
 
 
                         Dim mPesosEquivalentes As Double
-                        ' Cap2, like Cap3, is taken as is, and half of it goes to
-                        ' mPesosEquivalentes.
                         If .Item("01A").Cap1 <> 0 Or .Item("01A").Cap2 <> 0 Or .Item("01A").Cap3 <> 0 Then
 
                             If .Item("01A").Cap1 <> 0 Then

@@ -367,7 +367,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
                         Dim P_Vacaciones, P_Prima As Integer
                         Dim Exento_Prima_vaca As Double = 0
                         Dim iDiasExentoAcum As Double
-                        Dim FECHA_ANTG_STR As Date
+                        Dim FECHA_ANTG As Date
                         Dim FECHA_INGRESO As DateTime
                         Dim FECHA_INICIO_VACAC As DateTime
                         Dim FECHA_TERMINO_VACAC As DateTime
@@ -393,7 +393,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
                         End If
                         ' The anniversary and the month bounds below are built as dates from
                         ' their parts, so they do not depend on the culture's date order.
-                        FECHA_ANTG_STR = New Date(mPERIODO.Ejercicio, FECHA_INGRESO.Month, FECHA_INGRESO.Day)
+                        FECHA_ANTG = New Date(mPERIODO.Ejercicio, FECHA_INGRESO.Month, FECHA_INGRESO.Day)
                         ' "PA" uses the period's own dates as the window. "IM" and "FM" use
                         ' the whole accumulation month but process only in the first or last
                         ' period of that month. Any other value leaves Procesar False.
@@ -420,7 +420,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
                         'Validar Dias Ajuste
 
 
-                        If (Procesar And FECHA_INGRESO < FECHA_INICIO_VACAC) And (FECHA_INICIO_VACAC <= FECHA_ANTG_STR And FECHA_TERMINO_VACAC >= FECHA_ANTG_STR) Then
+                        If (Procesar And FECHA_INGRESO < FECHA_INICIO_VACAC) And (FECHA_INICIO_VACAC <= FECHA_ANTG And FECHA_TERMINO_VACAC >= FECHA_ANTG) Then
                             dias_ajuste = DateDiff(DateInterval.Day, FECHA_INGRESO, mPERIODO.FechaInicial.AddMonths(-2)) / 365
                             dias_ajuste = (Decimal.Truncate(CDec(dias_ajuste)))
                             dias_ajuste = dias_ajuste + 1
