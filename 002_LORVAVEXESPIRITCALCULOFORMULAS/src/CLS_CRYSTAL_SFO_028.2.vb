@@ -409,15 +409,15 @@ Partial Public Class CLS_CRYSTAL_SFO_028
                                 AcumEx = AcumEx + RES_FEST(3)
                                 ' And binds tighter than Or in Visual Basic, so this reads
                                 ' RES_FEST(1) >= cap Or (cap > 0 And 17 total <> 0 And
-                                ' FestivoActual > 0). While any cap is left, the whole
-                                ' RES_FEST(1) is exempted and the cap drops to 0, so rest day
+                                ' FestivoActual > 0). While any cap is left, RES_FEST(1) is
+                                ' exempted up to that cap and the cap drops to 0, so rest day
                                 ' and fixed hours get no exempt share that week.
                                 If RES_FEST(1) >= ExentoMontoHorasExtras Or ExentoMontoHorasExtras > 0 And .Item("17").Total <> 0 And HE_CALC.FestivoActual > 0 Then
 
                                     If ExentoMontoHorasExtras > 0 Then
 
-                                        .Item("EX17").Total += RES_FEST(1)
-                                        .Item("17").Exento += RES_FEST(1)
+                                        .Item("EX17").Total += Min(RES_FEST(1), ExentoMontoHorasExtras)
+                                        .Item("17").Exento += Min(RES_FEST(1), ExentoMontoHorasExtras)
                                         .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
 
                                         ExentoMontoHorasExtras = 0
@@ -468,9 +468,9 @@ Partial Public Class CLS_CRYSTAL_SFO_028
 
                                 AcumEx = AcumEx + RES_DES(3)
 
-                                ' The test uses the accumulated value RES_DES(3), but the
-                                ' partial branch below exempts RES_DES(1).
-                                If RES_DES(3) >= ExentoMontoHorasExtras And ExentoMontoHorasExtras > 0 Then
+                                ' The test uses this call's exempt part RES_DES(1), which the
+                                ' partial branch below exempts.
+                                If RES_DES(1) >= ExentoMontoHorasExtras And ExentoMontoHorasExtras > 0 Then
 
                                     .Item("EX18").Total += ExentoMontoHorasExtras
                                     .Item("18").Exento += ExentoMontoHorasExtras
@@ -483,7 +483,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
 
                                 Else
 
-                                    If RES_DES(3) > 0 And ExentoMontoHorasExtras > 0 And RES_DES(3) < ExentoMontoHorasExtras Then
+                                    If RES_DES(1) > 0 And ExentoMontoHorasExtras > 0 And RES_DES(1) < ExentoMontoHorasExtras Then
                                         .Item("EX18").Total += RES_DES(1)
                                         .Item("18").Exento += RES_DES(1)
                                         .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
