@@ -162,7 +162,9 @@ Partial Public Class CLS_CRYSTAL_SFO_028 : Implements I_FORMULARIO
                             ' already use is checked against the same cap of five daily bases.
                             ExentosFijos = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
                             If ExentosFijos > TopExento Then
-                                .Item("10C").Exento = TopExento - ExentosFijos
+                                ' 10, 17 and 18 already take the whole cap, so none of 10C is exempt.
+                                .Item("10C").Exento = 0
+                                .Item("10C").Gravado = .Item("10C").Total
                             End If
                         End If
                         ' Adds to running accumulators, so this must run only once per worker per
