@@ -79,11 +79,10 @@ Partial Public Class CLS_CRYSTAL_SFO_028
                             iDiasTrab = 1
                         End If
 
-                        ' DateDiff by Year counts calendar-year boundaries crossed, not
-                        ' completed anniversaries, and the +1 makes the first year look up
+                        ' Completed years at the period end, plus 1, so the first year looks up
                         ' antiguedad 1. A hire in December with a period ending the following
-                        ' January already gives 2.
-                        Dim M_Ant As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                        ' January gives 0 + 1 = 1.
+                        Dim M_Ant As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                         ' Single quotes are doubled so a quote in TipoTrabajador cannot break
                         ' the filter expression.
                         Dim row As DataRow() = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad " & "= '" & M_Ant & "'")
@@ -325,8 +324,8 @@ Partial Public Class CLS_CRYSTAL_SFO_028
                                     .Item("21").Exento = .Item("21").Total
                                     .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                                 Else
-                                    .Item("EX21").Total = mEXENTO_21
-                                    .Item("21").Exento = mEXENTO_21
+                                    .Item("EX21").Total = Math.Min(mEXENTO_21, .Item("21").Total)
+                                    .Item("21").Exento = Math.Min(mEXENTO_21, .Item("21").Total)
                                     .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                                 End If
                             End If
@@ -472,13 +471,13 @@ Partial Public Class CLS_CRYSTAL_SFO_028
 
                             Else
                                 If Exento_Prima_vaca > .Item("21").Total And .Item("21").Total > 0 Then
-                                    .Item("EX21").Total = Exento_Prima_vaca
+                                    .Item("EX21").Total = .Item("21").Total
                                     .Item("PGR1").Total += .Item("21").Total - Exento_Prima_vaca
-                                    .Item("21").Exento = Exento_Prima_vaca
+                                    .Item("21").Exento = .Item("21").Total
                                     .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                                 Else
-                                    .Item("EX21").Total = .Item("21").Total
-                                    .Item("21").Exento = .Item("21").Total
+                                    .Item("EX21").Total = Math.Min(Exento_Prima_vaca, .Item("21").Total)
+                                    .Item("21").Exento = Math.Min(Exento_Prima_vaca, .Item("21").Total)
                                     .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
 
                                 End If
@@ -569,8 +568,8 @@ Partial Public Class CLS_CRYSTAL_SFO_028
                                     .Item("21").Exento = .Item("21").Total
                                     .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                                 Else
-                                    .Item("EX21").Total = mEXENTO_21
-                                    .Item("21").Exento = mEXENTO_21
+                                    .Item("EX21").Total = Math.Min(mEXENTO_21, .Item("21").Total)
+                                    .Item("21").Exento = Math.Min(mEXENTO_21, .Item("21").Total)
                                     .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                                 End If
                             End If
