@@ -238,10 +238,9 @@ Partial Public Class CLS_CRYSTAL_SFO_028
                                 dia30Nom = 1
                             End If
 
-                            ' DateDiff by year counts calendar-year changes, not completed years.
-                            ' A start in December and a period ending the next January gives 1 + 1
-                            ' = 2.
-                            Dim AntigueAguinaldo As Integer = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+                            ' Completed years at the period end, plus 1. A start in December and a
+                            ' period ending the next January gives 0 + 1 = 1.
+                            Dim AntigueAguinaldo As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                             Dim DiasAguinaldo30 As Integer
                             Dim FactorAguinaldo As Double
                             Dim filas30 As DataRow() = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & AntigueAguinaldo & "'")
