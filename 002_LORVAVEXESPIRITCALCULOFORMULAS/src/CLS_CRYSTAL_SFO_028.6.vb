@@ -358,9 +358,9 @@ Partial Public Class CLS_CRYSTAL_SFO_028
 
                 .Item("42").Total = mFA
                 .Item("EX42").Total = .Item("42").Exento
-                ' Only the taxable part (total minus exempt) is added to PSGR. The zeroing for
-                ' payroll type 6 runs after this addition and does not undo it.
-                .Item("PSGR").Total += (.Item("42").Total - .Item("EX42").Total)
+                ' Only the taxable part (total minus exempt) is added to PSGR. For payroll type 6
+                ' nothing is added, since the fund is zeroed below.
+                If mPERIODO.TipoNomina <> 6 Then .Item("PSGR").Total += (.Item("42").Total - .Item("EX42").Total)
 
                 ' For payroll type 6 the fund is zeroed after the totals have already been posted.
                 If mPERIODO.TipoNomina = 6 Then
