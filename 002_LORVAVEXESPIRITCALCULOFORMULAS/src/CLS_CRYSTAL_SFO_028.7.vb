@@ -507,9 +507,9 @@ Partial Public Class CLS_CRYSTAL_SFO_028
                         GravadoMensual = IIf(DiasAcumulados > 0, A.Item("PGR1").AcumuladoMensual + .Item("PGR1").Total + A.Item("PSGR").AcumuladoMensual + .Item("PSGR").Total, 0)
                     Else
                         ' IIf evaluates both branches, so this division runs even when
-                        ' DiasAcumulados is 0. With Double it gives Infinity or NaN instead of an
-                        ' error, and the 0 branch is the one kept.
-                        GravadoMensual = IIf(DiasAcumulados > 0, (A.Item("PGR1").AcumuladoMensual + .Item("PGR1").Total + A.Item("PSGR").AcumuladoMensual + .Item("PSGR").Total) / DiasAcumulados * DiasMes, 0)
+                        ' DiasAcumulados is 0. A zero divisor in Double gives Infinity or NaN
+                        ' instead of an error, and the 0 branch is the one kept.
+                        GravadoMensual = IIf(DiasAcumulados > 0, (A.Item("PGR1").AcumuladoMensual + .Item("PGR1").Total + A.Item("PSGR").AcumuladoMensual + .Item("PSGR").Total) / DiasGravados * DiasMes, 0)
                     End If
 
                     ' A captured PGR1 replaces the projected figure and is taken directly as the
