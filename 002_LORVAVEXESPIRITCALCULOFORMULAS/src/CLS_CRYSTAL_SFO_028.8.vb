@@ -59,7 +59,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
 
             MISDIAS = mCONCEPTOSx("DNOM").Total + mCONCEPTOSx("DPEND").Total
             ' MISDIAS is the divisor. If DNOM plus DPEND is 0, Double division gives Infinity
-            ' or NaN instead of throwing, and that value flows into every concept below.
+            ' or NaN instead of throwing, so the projection is set to 0 in that case below.
             ' Example: PGR1 5000 over 15 days projects to 5000 / 15 * 30.4166 = 10138.87.
             INGPROYSUBSC = mCONCEPTOSx("PGR1").Total / MISDIAS * PERIODOENDIAS
 
@@ -76,6 +76,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
                 mCONCEPTOSx("PGR1").Total = mCONCEPTOSx("PGR1").Cap3
                 INGPROYSUBSC = mCONCEPTOSx("PGR1").Total / MISDIAS * PERIODOENDIAS
             End If
+            If MISDIAS = 0 Then INGPROYSUBSC = 0
 
             ' All three tables are looked up by the same projected monthly income: 113
             ' supplies the tax, 114 the subsidy and 115 the credit.
