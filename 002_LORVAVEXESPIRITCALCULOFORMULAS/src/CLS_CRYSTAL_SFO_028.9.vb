@@ -64,10 +64,10 @@ Partial Public Class CLS_CRYSTAL_SFO_028
                     .Item("58").Total = .Item("58").Cap1
                 Else
                     ' VB's And binds tighter than Or, so this reads as (category "S" and nonzero
-                    ' CuotaSindicalMonto and company outside 001, 002, 003, 004, 006, 012) Or
+                    ' CuotaSindicalMonto and company outside 001, 002, 003, 004, 005, 006, 012) Or
                     ' (company 005 on a branch other than 005). The second part alone charges the
                     ' flat amount, whatever the category or the amount.
-                    If mTRABAJADOR.CategoriaFactor.Trim = "S" And gPARAMS02.CuotaSindicalMonto <> 0 And (mTRABAJADOR.ClaveCompania.Trim <> "001" And mTRABAJADOR.ClaveCompania.Trim <> "002" And mTRABAJADOR.ClaveCompania.Trim <> "003" And mTRABAJADOR.ClaveCompania.Trim <> "004" And mTRABAJADOR.ClaveCompania.Trim <> "006" And mTRABAJADOR.ClaveCompania.Trim <> "012") Or (mTRABAJADOR.ClaveCompania.Trim = "005" And mTRABAJADOR.ClaveSucursal.Trim <> "005") Then
+                    If mTRABAJADOR.CategoriaFactor.Trim = "S" And gPARAMS02.CuotaSindicalMonto <> 0 And (mTRABAJADOR.ClaveCompania.Trim <> "001" And mTRABAJADOR.ClaveCompania.Trim <> "002" And mTRABAJADOR.ClaveCompania.Trim <> "003" And mTRABAJADOR.ClaveCompania.Trim <> "004" And mTRABAJADOR.ClaveCompania.Trim <> "005" And mTRABAJADOR.ClaveCompania.Trim <> "006" And mTRABAJADOR.ClaveCompania.Trim <> "012") Or (mTRABAJADOR.ClaveCompania.Trim = "005" And mTRABAJADOR.ClaveSucursal.Trim <> "005") Then
                         .Item("58").Total = gPARAMS02.CuotaSindicalMonto
                     Else
                         If mTRABAJADOR.CategoriaFactor.Trim = "S" Then
