@@ -297,6 +297,7 @@ Partial Public Class CLS_CRYSTAL_SFO
         mCONCEPTOS_("PGR1").Total = mCONCEPTOS_("PGR1").Cap3
         sPERCEPCIONES = (mCONCEPTOS_("PGR1").Total / DiasNomina) * DiasProyecta
       End If
+      If DiasNomina = 0.0 Then sPERCEPCIONES = 0.0
 
       mTablaI113 = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(sPERCEPCIONES) ' ISPT
       mTablaI114 = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(sPERCEPCIONES) ' SUBSIDIO
