@@ -1,5 +1,6 @@
 Imports LorvavexDAL
 Imports System.Windows.Forms
+Imports System.Globalization
 
 Partial Class CLS_CRYSTAL_SFO_504
     Implements I_FORMULARIO
@@ -212,19 +213,19 @@ Partial Class CLS_CRYSTAL_SFO_504
                 .Item("BIETU").Total = 0
 
                 For Each CTO In mCONCEPTOS
-                    ' The trailing comma stops a key matching the start of a longer key in the
-                    ' comma-separated list, so "1," is not found in "10,".
-                    CLAVE = CTO.Clave.Trim() & ","
-                    If InStr(gPARAMS02.Conceptos2pSn, CLAVE) And CTO.TipoConcepto.Trim = "P" And Not CTO.Total = 0 And CTO.Totaliza Then
+                    ' Commas on both sides stop a key matching the start or end of a longer key
+                    ' in the comma-separated list, so ",1," is found in neither ",10," nor ",11,".
+                    CLAVE = "," & CTO.Clave.Trim() & ","
+                    If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", CLAVE) And CTO.TipoConcepto.Trim = "P" And Not CTO.Total = 0 And CTO.Totaliza Then
                         ' The rate is used as a direct multiplier, unlike FactorSubcidio, which is
                         ' divided by 100.
                         .Item("2%SN").Total += CTO.Total * gPARAMS02._2PorcientoSobreNomina
                         .Item("B2%N").Total += CTO.Total
                     End If
 
-                    ' The IETU list is matched on the bare key without a comma, and counts
+                    ' The IETU list is matched the same way, and counts
                     ' concepts of any type.
-                    If InStr(gPARAMS02.ConceptosIETU, CTO.Clave.Trim) <> 0 Then
+                    If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", CLAVE) <> 0 Then
                         .Item("BIETU").Total += CTO.Total
                     End If
                 Next
@@ -311,11 +312,10 @@ Partial Class CLS_CRYSTAL_SFO_504
 
 
                         If Not mCONCEPTOS.Item("50").Cap1 = 0 Then
-                            ' Cap1 itself is reduced by CHEQ and stored as captured. CHEQ must
+                            ' Cap1 holds the full amount and the total is Cap1 less CHEQ. CHEQ must
                             ' already hold this run's cheque amount, and the stored capture keeps
-                            ' the reduced figure.
-                            mCONCEPTOS.Item("50").Cap1 = mCONCEPTOS.Item("50").Cap1 - mCONCEPTOS.Item("CHEQ").Total
-                            mCONCEPTOS.Item("50").Total = mCONCEPTOS.Item("50").Cap1
+                            ' the full figure.
+                            mCONCEPTOS.Item("50").Total = mCONCEPTOS.Item("50").Cap1 - mCONCEPTOS.Item("CHEQ").Total
                             mCONCEPTOS.Item("50").Capturado = True
                             mCONCEPTOS.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                         ElseIf Not mCONCEPTOS.Item("50").Cap2 = 0 Then
@@ -323,8 +323,8 @@ Partial Class CLS_CRYSTAL_SFO_504
                         ElseIf Not mCONCEPTOS.Item("50").Cap3 = 0 Then
                             mCONCEPTOS.Item("50").Total = mCONCEPTOS.Item("50").Cap3
                         Else
-                            mCONCEPTOS.Item("50").Cap1 = mCONCEPTOS.Item("61").Total - mCONCEPTOS.Item("CHEQ").Total
-                            mCONCEPTOS.Item("50").Total = mCONCEPTOS.Item("50").Cap1
+                            mCONCEPTOS.Item("50").Cap1 = mCONCEPTOS.Item("61").Total
+                            mCONCEPTOS.Item("50").Total = mCONCEPTOS.Item("50").Cap1 - mCONCEPTOS.Item("CHEQ").Total
                             mCONCEPTOS.Item("50").Capturado = True
                             mCONCEPTOS.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                         End If
@@ -478,9 +478,8 @@ Partial Class CLS_CRYSTAL_SFO_504
             FechaIng = Day & "/" & mMes & "/" & Date.Now.Year.ToString
         End If
 
-        ' Convert.ToDateTime reads this text with the current culture, so "day/month/year" comes
-        ' out right only where the culture puts the day first.
-        mFecha = Convert.ToDateTime(FechaIng)
+        ' The text is read as "day/month/year" whatever the current culture.
+        mFecha = DateTime.ParseExact(FechaIng, "d/M/yyyy", CultureInfo.InvariantCulture)
 
         Dias = DateDiff(DateInterval.Day, mFecha, Date.Now)
 
@@ -503,7 +502,7 @@ Partial Class CLS_CRYSTAL_SFO_504
                 FechaIng = Day & "/" & mMes & "/" & Date.Now.Year - 1
             End If
 
-            Return Convert.ToDateTime(FechaIng)
+            Return DateTime.ParseExact(FechaIng, "d/M/yyyy", CultureInfo.InvariantCulture)
         End If
     End Function
 #End Region
