@@ -296,8 +296,8 @@ Partial Public Class CLS_CRYSTAL_SFO_504
                             If NoExento >= MontoExento Or (MontoExento > 0 And .Item("17").Total <> 0 And Concepto_Horas.FestivoActual > 0) Then
                                 If MontoExento > 0 Then
 
-                                    .Item("EX17").Total += vVSD(1)
-                                    .Item("17").Exento += vVSD(1)
+                                    .Item("EX17").Total += Math.Min(vVSD(1), MontoExento)
+                                    .Item("17").Exento += Math.Min(vVSD(1), MontoExento)
                                     .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
                                     MontoExento = 0
                                 Else
