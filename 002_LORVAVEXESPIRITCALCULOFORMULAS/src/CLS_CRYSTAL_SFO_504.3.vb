@@ -66,10 +66,10 @@ Partial Public Class CLS_CRYSTAL_SFO_504
                 If mdiasenmes = 31 And Mid(mPERIODO_.Categoria, 1, 1) = "Q" And mPERIODO_.IsMesFin And Mid(mTRABAJADOR_.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                     BISIESTO = 1
                 End If
-                ' DateDiff by year counts calendar-year boundaries crossed, not completed
-                ' years. A hire in December and a period ending the next January give 1 + 1 =
-                ' 2, which is the antiguedad key looked up below.
-                cAntiguedad = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+                ' Completed years at the period end, plus one. A hire in December and a
+                ' period ending the next January give 0 + 1 = 1, which is the antiguedad key
+                ' looked up below.
+                cAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 ' If no row matches this type and antiguedad, days, percent and daily fraction
                 ' all stay at zero. Then 20A and the fraction stored in 21.Cap1 both become
                 ' zero.
@@ -247,8 +247,8 @@ Partial Public Class CLS_CRYSTAL_SFO_504
                         .Item("21").Exento = .Item("21").Total
                         .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                     Else
-                        .Item("EX21").Total = maxExen
-                        .Item("21").Exento = maxExen
+                        .Item("EX21").Total = If(.Item("21").Total > 0, maxExen, 0.0)
+                        .Item("21").Exento = .Item("EX21").Total
                         .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                     End If
                 End If
@@ -369,13 +369,13 @@ Partial Public Class CLS_CRYSTAL_SFO_504
                             End If
                         Else
                             If maxExen > .Item("21").Total And .Item("21").Total > 0 Then
-                                .Item("EX21").Total = maxExen
+                                .Item("EX21").Total = .Item("21").Total
                                 .Item("PGR1").Total += .Item("21").Total - maxExen
-                                .Item("21").Exento = maxExen
+                                .Item("21").Exento = .Item("21").Total
                                 .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                             Else
-                                .Item("EX21").Total = .Item("21").Total
-                                .Item("21").Exento = .Item("21").Total
+                                .Item("EX21").Total = If(.Item("21").Total > 0, maxExen, 0.0)
+                                .Item("21").Exento = .Item("EX21").Total
                                 .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                             End If
                         End If
@@ -442,8 +442,8 @@ Partial Public Class CLS_CRYSTAL_SFO_504
                         .Item("21").Exento = .Item("21").Total
                         .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                     Else
-                        .Item("EX21").Total = maxExen
-                        .Item("21").Exento = maxExen
+                        .Item("EX21").Total = If(.Item("21").Total > 0, maxExen, 0.0)
+                        .Item("21").Exento = .Item("EX21").Total
                         .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                     End If
                 End If
