@@ -265,11 +265,10 @@ Partial Public Class CLS_CRYSTAL_SFO_504
                     End If
 
 
-                    ' DateDiff by year counts calendar-year boundaries, not full
-                    ' anniversaries, and one is added. For example, hired in December 2020
-                    ' with the period ending in January 2021 gives 1 + 1 = 2, the same as a
-                    ' worker hired in January 2020.
-                    antiguedad = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+                    ' Seniority counts full anniversaries reached by the period end, and one
+                    ' is added. For example, hired in December 2020 with the period ending in
+                    ' January 2021 gives 0 + 1 = 1.
+                    antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                     Dim lRow As DataRow()
                     lRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" + mTRABAJADOR.TipoTrabajador.Trim + "' AND antiguedad = '" & antiguedad & "'")
