@@ -36,7 +36,7 @@ Partial Public Class CLS_CRYSTAL_SFO_504
             Dias = 30.4166
 
             ' If DNOM plus DPEND is zero, the Double divisions below do not throw. SueldoMensual
-            ' becomes Infinity or NaN instead.
+            ' is then taken as zero, so the prorated totals are zero.
             Dim DiasTrabajados As Double = mCONCEPTOS2("DNOM").Total + mCONCEPTOS2("DPEND").Total
 
 
@@ -56,6 +56,7 @@ Partial Public Class CLS_CRYSTAL_SFO_504
                 mCONCEPTOS2("PGR1").Total() = mCONCEPTOS2("PGR1").Cap3
                 SueldoMensual = mCONCEPTOS2("PGR1").Total / DiasTrabajados * Dias
             End If
+            If DiasTrabajados = 0 Then SueldoMensual = 0
 
             Dim TI As CLS_TABLAS_IMPUESTOS
             Dim TS As CLS_TABLAS_IMPUESTOS
@@ -283,8 +284,7 @@ Partial Public Class CLS_CRYSTAL_SFO_504
     ''' <summary>
     ''' The average tax rate on a month of salary is applied to PGR3. For example, a daily salary of
     ''' 400 in a 31-day month gives 12,400. A tax of 1,240 on that is a 10% rate, so a PGR3 of 3,000
-    ''' puts 300 in 51C. A zero daily salary makes the rate NaN, because Double division does not
-    ''' throw, and NaN reaches 51C.
+    ''' puts 300 in 51C. A zero daily salary leaves the rate at zero, so 51C gets zero.
     ''' </summary>
     Public Function d_51xx_REGLAMENTO_79_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, _
                                  ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, _
@@ -321,7 +321,7 @@ Partial Public Class CLS_CRYSTAL_SFO_504
             mDiario = mTRABAJADOR.SueldoDiario * DIAS
             mISP79.CalculoReglamento113SinSubsEmp_(mDiario)
             mISPT = mISP79.ISPT
-            TasaPromedio = mISPT / mDiario
+            If mDiario <> 0 Then TasaPromedio = mISPT / mDiario
             mNeto = mCONCEPTOS.Item("PGR3").Total
             mCreditoProporcional = mNeto * TasaPromedio
             ' A negative PGR3 gives a negative amount. Its absolute value goes to 800 and 51C is
