@@ -608,20 +608,20 @@ Partial Public Class CLS_CRYSTAL_SFO_504
                 Dim mCLAVECONCEPTO As String
                 ' The trailing comma is added so a key must match a comma-terminated entry in
                 ' ConceptosPrevisionSocial. Every entry in that list, the last included, needs
-                ' a comma after it. Matching is by substring, so a key such as 9 also matches
-                ' an entry 49,.
+                ' a comma after it. A leading comma is also placed on both sides, so a key
+                ' such as 9 does not match an entry 49,.
                 mCLAVECONCEPTO = mCONCEPTO.Clave.Trim & ","
 
                 ' Only perception concepts, with type "P", are added.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, mCLAVECONCEPTO) And mCONCEPTO.TipoConcepto.Trim() = "P" Then
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", ""), "," & mCLAVECONCEPTO) And mCONCEPTO.TipoConcepto.Trim() = "P" Then
                     ' The amounts add onto the Total that 49 already holds, so that value must
                     ' be its intended starting amount before this runs.
                     CONCEPTOS("49").Total += mCONCEPTO.Total
                 End If
             Next
 
-            ' EX49 always mirrors the final 49 Total.
-            CONCEPTOS("EX49").Total = CONCEPTOS("49").Total
+            ' EX49 takes the final 49 Total, limited to the rate-times-days amount.
+            CONCEPTOS("EX49").Total = IIf(CONCEPTOS("49").Total > mSALARIO, mSALARIO, CONCEPTOS("49").Total)
         Catch ex As Exception
             MessageBox.Show("c_49_PREVISION_SOCIAL_ : " & ex.Message)
         End Try
