@@ -485,7 +485,7 @@ Partial Public Class CLS_CRYSTAL_SFO_504
                 If .Capturado = True Then
                     If .Cap1 <> 0 Then
                         mCONCEPTOS.Item("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     Else
                         If .Cap2 <> 0 Then
                             'calcular por dias trabajados 
