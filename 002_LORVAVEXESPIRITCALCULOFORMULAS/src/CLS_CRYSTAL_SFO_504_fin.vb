@@ -345,7 +345,7 @@ Public Class CLS_CRYSTAL_SFO_504_fin
                     ' For F09 (temporary staff) the whole years of service, never less than 1, are
                     ' the key for the differing-factors table instead of a proration.
                     DiasVigencia = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    DiasVigencia = DiasVigencia / 365
+                    DiasVigencia = DiasVigencia \ 365
                     DiasVigencia = Decimal.Truncate(DiasVigencia)
                     DiasVigencia = IIf(DiasVigencia <= 0, 1, DiasVigencia)
 
@@ -507,9 +507,8 @@ Public Class CLS_CRYSTAL_SFO_504_fin
                 End If
             Else
                 If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
-                    ' The aguinaldo year runs from 1 January of the current system year, not the
-                    ' period year. "01/01" reads the same in day/month and month/day order.
-                    Aniversario = CDate("01/01/" + Date.Now.Year.ToString)
+                    ' The aguinaldo year runs from 1 January of the leaving year.
+                    Aniversario = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                     ' A worker hired this year is only prorated from the hire date.
                     If mFINIQUITO.FechaIngreso >= Aniversario Then
                         Aniversario = mFINIQUITO.FechaIngreso
@@ -544,7 +543,7 @@ Public Class CLS_CRYSTAL_SFO_504_fin
                     oCONCEPTOS.Item("30").Total = MontoProporcion
                 ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                     DiasVigencia = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    DiasVigencia = DiasVigencia / 365
+                    DiasVigencia = DiasVigencia \ 365
                     DiasVigencia = Decimal.Truncate(DiasVigencia)
                     DiasVigencia = IIf(DiasVigencia <= 0, 1, DiasVigencia)
 
@@ -577,7 +576,7 @@ Public Class CLS_CRYSTAL_SFO_504_fin
                 oCONCEPTOS.Item("EX30").Total = MontoExento
                 oCONCEPTOS.Item("30").Exento = MontoExento
                 oCONCEPTOS.Item("30").Gravado = oCONCEPTOS.Item("30").Total - oCONCEPTOS.Item("30").Exento
-            ElseIf oCONCEPTOS.Item("30").Total < MontoExento And MontoExento > 0 Then
+            ElseIf oCONCEPTOS.Item("30").Total <= MontoExento And MontoExento > 0 Then
                 oCONCEPTOS.Item("EX30").Total = oCONCEPTOS.Item("30").Total
                 oCONCEPTOS.Item("30").Exento = oCONCEPTOS.Item("30").Total
                 oCONCEPTOS.Item("30").Gravado = oCONCEPTOS.Item("30").Total - oCONCEPTOS.Item("30").Exento
@@ -624,8 +623,8 @@ Public Class CLS_CRYSTAL_SFO_504_fin
                         oCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         oCONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        oCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        oCONCEPTO.Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                        oCONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        oCONCEPTO.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         oCONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                         oCONCEPTO.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -640,8 +639,8 @@ Public Class CLS_CRYSTAL_SFO_504_fin
                         oCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMonto / oCONCEPTO.Cap3
                         oCONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        oCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        oCONCEPTO.Total = (mFINIQUITO.AntiguedadMeses * 30) * oCONCEPTO.Cap3
+                        oCONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        oCONCEPTO.Total = (mFINIQUITO.IndemnizacionMeses * 30) * oCONCEPTO.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         oCONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                         oCONCEPTO.Total = mFINIQUITO.IndeminizacionDias * oCONCEPTO.Cap3
@@ -1144,7 +1143,7 @@ Public Class CLS_CRYSTAL_SFO_504_fin
                     oCONCEPTOS.Total = 0
                 End If
             Else
-                If mSALDOS.Item("49Y") IsNot Nothing Then
+                If mSALDOS.Item("64") IsNot Nothing Then
                     oCONCEPTOS.Total = mSALDOS.Item("64").Saldo
                 End If
             End If
@@ -1234,7 +1233,7 @@ Public Class CLS_CRYSTAL_SFO_504_fin
                     ' The refund is both fund balances plus twice this run's contribution 42, less
                     ' what was already refunded this year. Example: 5000 + 5000 + 2 * 200 - 0 =
                     ' 10400. With no balance 54 the total is left unchanged.
-                    oCONCEPTOS.Total = ((mSALDOS.Item("54").Saldo) + (mSALDOS.Item("54A").Saldo) + (oCONCEPTOSGENERAL.Item("42").Total * 2)) - (DevAcumuladoAnual)
+                    oCONCEPTOS.Total = ((mSALDOS.Item("54").Saldo) + (If(mSALDOS.Item("54A") IsNot Nothing, mSALDOS.Item("54A").Saldo, 0)) + (oCONCEPTOSGENERAL.Item("42").Total * 2)) - (DevAcumuladoAnual)
                 End If
             End If
 
