@@ -352,9 +352,9 @@ Partial Public Class CLS_CRYSTAL_SHAM
 
             mCONCEPTOS_ = mCONCEPTOS
 
-            ' DateDiff by year counts calendar-year boundaries, not full anniversaries. A worker
-            ' hired in December is in row 2 by the next January (1 + 1).
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Seniority counts full anniversaries reached by the period end, not calendar-year
+            ' boundaries. A worker hired in December stays in row 1 until the next December.
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             ' The seniority is matched as quoted text. If no row matches, the amount stays 0 and
             ' PROAG is written as 0.
@@ -393,7 +393,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
             If mes = 31 And Mid(mPERIODO_.Categoria, 1, 1) = "Q" And mPERIODO_.IsMesFin = True And Mid(mTRABAJADOR_.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then
                 dias_ajuste = 1
             End If
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             dr_t_i = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
             If dr_t_i.Length > 0 Then
                 c_aguinaldo = dr_t_i(0).Item("dias_aguinaldo")
@@ -429,7 +429,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
             If mes = 31 And Mid(mPERIODO_.Categoria, 1, 1) = "Q" And mPERIODO_.IsMesFin = True And Mid(mTRABAJADOR_.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then
                 dias_ajuste = 1
             End If
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             dr_t_i = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
             If dr_t_i.Length > 0 Then
                 c_vacaciones = dr_t_i(0).Item("dias_vacaciones")
@@ -456,7 +456,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
 
             mCONCEPTOS_ = mCONCEPTOS
 
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             dr_t_i = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
             If dr_t_i.Length > 0 Then
                 c_vacaciones = dr_t_i(0).Item("dias_vacaciones")
