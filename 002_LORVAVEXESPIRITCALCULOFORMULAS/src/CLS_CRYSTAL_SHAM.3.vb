@@ -62,7 +62,8 @@ Partial Public Class CLS_CRYSTAL_SHAM
                             TOTAL_EXENTO = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
 
                             If TOTAL_EXENTO > FRACCION2 Then
-                                .Item("10C").Exento = FRACCION2 - TOTAL_EXENTO
+                                .Item("10C").Exento = 0
+                                .Item("10C").Gravado = .Item("10C").Total
                             End If
 
                         End If
@@ -196,10 +197,10 @@ Partial Public Class CLS_CRYSTAL_SHAM
                     If bolCompEjec = True Then
                         ' These exits leave Total at 0 and skip setting Exento and Gravado. Both
                         ' keep their previous values.
-                        If InStr(gPARAMS02.NoPagaFondoDepto, mTRABAJADOR.ClaveDepartamento.Trim) Then
+                        If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
                             Exit Function
                         End If
-                        If InStr(gPARAMS02.NoPagaFondoPuesto, mTRABAJADOR.ClavePuesto.Trim) Then
+                        If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                             Exit Function
                         End If
                         TOT_E1_E5 = (mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("DVAC").Total + mCONCEPTOS.Item("SEPD").Total)
@@ -790,9 +791,9 @@ Partial Public Class CLS_CRYSTAL_SHAM
             End If
 
 
-            ' DateDiff by year counts calendar-year boundaries, not anniversaries. Joining in
-            ' December with a period ending the next January gives 1, so seniority 2.
-            xAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Seniority counts completed anniversaries plus one. Joining in December with a
+            ' period ending the next January gives 0 completed years, so seniority 1.
+            xAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' Single quotes in the key are doubled for the DataTable filter. Seniority is compared
             ' as a quoted string.
             ldrFactorIntegracion = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & xAntiguedad & "'")
