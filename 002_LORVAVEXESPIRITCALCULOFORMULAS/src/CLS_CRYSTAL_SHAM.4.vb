@@ -162,7 +162,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
                     Else
                         lo_CONCEPTOS("EX21").Total = 0.01
                         lo_CONCEPTOS("21").Exento = 0.01
-                        lo_CONCEPTOS("21").Gravado = lo_CONCEPTOS("21").Total
+                        lo_CONCEPTOS("21").Gravado = lo_CONCEPTOS("21").Total - lo_CONCEPTOS("21").Exento
                     End If
                 End If
             Else
@@ -282,7 +282,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
                         lo_CONCEPTOS("21").Cap3 = lo_CONCEPTOS("21").Total / 365
 
                         ' *** Calculo de los días para el pago proporcional de prima vacacional a partir del 16/01/2014 ***
-                        Dim lo_DIAS_PP As Integer = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(lo_F_VAC.Day.ToString & "/" & lo_F_VAC.Month.ToString & "/" & Date.Now.Year), FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) And lo_PERIODO.FechaFinal >= CDate(lo_F_VAC.Day.ToString & "/" & lo_F_VAC.Month.ToString & "/" & Date.Now.Year)
+                        Dim lo_DIAS_PP As Integer = Min(365, DateDiff(DateInterval.Day, New Date(2014, 1, 16), New Date(lo_PERIODO.Ejercicio, lo_F_VAC.Month, lo_F_VAC.Day), FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1)) And lo_PERIODO.FechaFinal >= New Date(lo_PERIODO.Ejercicio, lo_F_VAC.Month, lo_F_VAC.Day)
                         lo_CONCEPTOS("21").Total = lo_CONCEPTOS("21").Cap3 * lo_DIAS_PP
                     End If
 
@@ -321,7 +321,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
 
                     Else
 
-                        If lo_TOPE_EXENTO > lo_CONCEPTOS("21").Total And lo_CONCEPTOS("21").Total > 0 Then '*** 13/06/2014
+                        If lo_CONCEPTOS("21").Total > lo_TOPE_EXENTO Then '*** 13/06/2014
                             lo_CONCEPTOS("EX21").Total = lo_TOPE_EXENTO '*** 13/06/2014
                             lo_CONCEPTO = lo_CONCEPTOS("PGR1")
                             lo_CONCEPTO.Total += (lo_CONCEPTOS("21").Total - lo_TOPE_EXENTO)
