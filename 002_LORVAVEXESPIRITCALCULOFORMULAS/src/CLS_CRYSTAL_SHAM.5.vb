@@ -166,13 +166,14 @@ Partial Public Class CLS_CRYSTAL_SHAM
             Dim Rows() As DataRow
             Dim AguinaldoMin As Double
             VD = gPARAMS02.SalarioMinimoZona
-            AguinaldoMin = VD * 30
+            AguinaldoMin = VD * 30 - mANUALES.Item("EX30").AcumuladoAnual
+            If AguinaldoMin < 0 Then AguinaldoMin = 0
             tDias = Date.DaysInMonth(Year(mPERIODO1.FechaInicial), Month(mPERIODO1.FechaInicial))
             If mCONCEPTOS1.Item("30").Capturado = True Then
                 mCONCEPTOS1.Item("30").Total = mCONCEPTOS1.Item("30").Cap1
 
-                ' In this version the exempt part is capped at 30 zone minimum wages per call. The
-                ' amount already gathered in EX30 is not subtracted, and nothing is added to PGR2.
+                ' In this version the exempt part is capped at 30 zone minimum wages a year, less what
+                ' EX30 has already gathered this year, and nothing is added to PGR2.
                 If AguinaldoMin > mCONCEPTOS1.Item("30").Total Then
                     mCONCEPTOS1.Item("30").Exento = mCONCEPTOS1.Item("30").Total
                     mCONCEPTOS1.Item("30").Gravado = 0
@@ -190,9 +191,9 @@ Partial Public Class CLS_CRYSTAL_SHAM
                     i = 1
                 End If
 
-                ' DateDiff by year counts calendar-year boundaries crossed, not full years served.
-                ' A worker hired in December whose period ends the next January gets 1 + 1 = 2.
-                AG = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Seniority counts full years served, not calendar-year boundaries crossed.
+                ' A worker hired in December whose period ends the next January gets 0 + 1 = 1.
+                AG = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
 
                 '/* aqui buscamos el tipo de intgraciÓn y el calculo del aguinaldo proporcional */
