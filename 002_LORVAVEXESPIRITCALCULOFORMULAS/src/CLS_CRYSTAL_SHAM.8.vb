@@ -474,10 +474,10 @@ Partial Public Class CLS_CRYSTAL_SHAM
 			If CONCEPTOS.Item("51E").Cap1 <> 0 Then
 				CONCEPTOS.Item("51E").Total = CONCEPTOS.Item("51E").Cap1
 			Else
-				If CONCEPTOS.Item("56C").Cap2 <> 0 Then
+				If CONCEPTOS.Item("51E").Cap2 <> 0 Then
 					CONCEPTOS.Item("51E").Total = CONCEPTOS.Item("51E").Cap2
 				Else
-					If CONCEPTOS.Item("56C").Cap3 <> 0 Then
+					If CONCEPTOS.Item("51E").Cap3 <> 0 Then
 						CONCEPTOS.Item("51E").Total = CONCEPTOS.Item("51E").Cap3
 					End If
 				End If
