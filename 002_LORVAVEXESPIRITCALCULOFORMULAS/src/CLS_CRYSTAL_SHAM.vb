@@ -476,7 +476,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
                 If .Capturado = True Then
                     If .Cap1 <> 0 Then
                         mCONCEPTOS.Item("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     Else
                         If .Cap2 <> 0 Then
                             .Total = .Cap2
