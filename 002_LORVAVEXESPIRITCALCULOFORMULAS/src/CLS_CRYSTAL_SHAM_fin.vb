@@ -193,12 +193,12 @@ Partial Public Class CLS_CRYSTAL_SHAM_fin
                         mCONCEPTOSa.Item("19").Gravado = mCONCEPTOSa.Item("19").Total - mCONCEPTOSa.Item("19").Exento
                     End If
                 ElseIf mCONCEPTOSa.Item("19").Cap1 <> 0 Then
-                    ' These exclusions are substring tests. A worker code found anywhere inside
-                    ' the parameter list, even inside a longer code, excludes the worker. GoTo FIN
-                    ' leaves 19 as it came in and skips adding EX19 to EXEN.
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalTT, mTRABAJADORa.TipoTrabajador.Trim) <> 0 Then GoTo FIN
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, mTRABAJADORa.ClaveDepartamento.Trim) <> 0 Then GoTo FIN
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, mTRABAJADORa.ClavePuesto.Trim) <> 0 Then GoTo FIN
+                    ' Only a whole entry of the parameter list excludes the worker, and a blank
+                    ' code never does. GoTo FIN leaves 19 as it came in and skips adding EX19 to
+                    ' EXEN.
+                    If mTRABAJADORa.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTRABAJADORa.TipoTrabajador.Trim & ",") <> 0 Then GoTo FIN
+                    If mTRABAJADORa.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTRABAJADORa.ClaveDepartamento.Trim & ",") <> 0 Then GoTo FIN
+                    If mTRABAJADORa.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTRABAJADORa.ClavePuesto.Trim & ",") <> 0 Then GoTo FIN
                     ' Workers whose rest day is Sunday get no Sunday premium.
                     If mTRABAJADORa.Descanso1.Trim = "DOMINGO" Or mTRABAJADORa.Descanso2.Trim = "DOMINGO" Then GoTo FIN
                     mCONCEPTOSa.Item("19").Total = mCONCEPTOSa.Item("19").Cap1 * mTRABAJADORa.SueldoDiario * gPARAMS02.PrimaDominical
@@ -283,11 +283,10 @@ FIN:
                     mCONCEPTOS.Item("21").Capturado = False
                 ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                     mDIAS_PROPORCIONAL = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    ' mDIAS_PROPORCIONAL is an Integer, so assigning the quotient already rounds
-                    ' it, using banker's rounding, before the Truncate below runs. Example: 547
-                    ' days gives 1.499, stored as 1 year. 548 days gives 1.501, stored as 2 years.
+                    ' Integer division drops the partial year before the Truncate below runs.
+                    ' Example: 547 days and 548 days both give 1 year.
                     ' A result of zero or less is then raised to 1 year.
-                    mDIAS_PROPORCIONAL = mDIAS_PROPORCIONAL / 365
+                    mDIAS_PROPORCIONAL = mDIAS_PROPORCIONAL \ 365
                     mDIAS_PROPORCIONAL = Convert.ToInt32(Decimal.Truncate(mDIAS_PROPORCIONAL))
                     mDIAS_PROPORCIONAL = IIf(mDIAS_PROPORCIONAL <= 0, 1, mDIAS_PROPORCIONAL)
                     mDiasVacacionesDif = 0
@@ -382,10 +381,8 @@ FIN:
                 End If
             Else
                 If Not mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
-                    ' The year comes from the machine clock, not from FechaBaja or the period. Day
-                    ' and month are both 01, so the string becomes 1 January whether the culture
-                    ' reads day-first or month-first.
-                    mINICIO_ANIO = "01/01/" & Date.Now.Year.ToString
+                    ' The count starts on 1 January of the leaving year.
+                    mINICIO_ANIO = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                     If mFINIQUITO.FechaIngreso >= mINICIO_ANIO Then
                         mINICIO_ANIO = mFINIQUITO.FechaIngreso
                     End If
@@ -420,10 +417,10 @@ FIN:
                 Else
 
                     mDIAS_PERIODO = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    ' As in p_20A_VacacionesProporcion, the Integer assignment rounds the year
-                    ' ratio before Truncate. Example: 548 days counts as 2 years. Zero years is
+                    ' As in p_20A_VacacionesProporcion, integer division drops the partial year
+                    ' before Truncate. Example: 548 days counts as 1 year. Zero years is
                     ' raised to 1 before the table lookup.
-                    mDIAS_PERIODO = mDIAS_PERIODO / 365
+                    mDIAS_PERIODO = mDIAS_PERIODO \ 365
                     mDIAS_PERIODO = Convert.ToInt32(Decimal.Truncate(mDIAS_PERIODO))
                     mDIAS_PERIODO = IIf(mDIAS_PERIODO <= 0, 1, mDIAS_PERIODO)
                     mAGUINALDO_DIF = 0
@@ -501,8 +498,8 @@ FIN:
                         mCONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
                         ' Months are turned into days at 30 each.
-                        mCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        mCONCEPTO.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                        mCONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        mCONCEPTO.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         mCONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                         mCONCEPTO.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -517,8 +514,8 @@ FIN:
                         mCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMonto / mCONCEPTO.Cap3
                         mCONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        mCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        mCONCEPTO.Total = mFINIQUITO.AntiguedadMeses * 30 * mCONCEPTO.Cap3
+                        mCONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        mCONCEPTO.Total = mFINIQUITO.IndemnizacionMeses * 30 * mCONCEPTO.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         mCONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                         mCONCEPTO.Total = mFINIQUITO.IndeminizacionDias * mCONCEPTO.Cap3
@@ -943,10 +940,10 @@ FIN:
                 End If
 
                 ' The whole amount is exempt while it plus month-to-date 45 stays within the cap,
-                ' otherwise the cap is exempt. Example: 3500 with nothing paid so far and a cap of
-                ' 3000 gives 3000 exempt and 500 to PGR1.
+                ' otherwise what is left of the cap, never below 0, is exempt. Example: 3500 with
+                ' nothing paid so far and a cap of 3000 gives 3000 exempt and 500 to PGR1.
                 mEXENTO_VD = IIf((mCONCEPTOS.Item("45").Total + mANUALESa.Item("45").AcumuladoMensual) <= mTOPE_DIA, _
-                             mCONCEPTOS.Item("45").Total, mTOPE_DIA)
+                             mCONCEPTOS.Item("45").Total, Math.Max(0, mTOPE_DIA - mANUALESa.Item("45").AcumuladoMensual))
 
 
                 ' The exemption for 45 is recorded under EX49 and concept 49.
@@ -1052,7 +1049,7 @@ FIN:
                     End If
                 End If
             Else
-                If Not mSALDOS.Item("49Y") Is Nothing Then
+                If Not mSALDOS.Item("64") Is Nothing Then
                     mCONCEPTOSa.Total = mSALDOS.Item("64").Saldo
                 End If
             End If
