@@ -408,10 +408,10 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
 
           ss = concepto.Clave.Trim & ","
           ' InStr returns a position. And with the Boolean makes this a bitwise test that is
-          ' nonzero only when the key is found and the type is "P". A key matches only when a
-          ' comma follows it in the list, so every key in the list, the last one included, must
-          ' end with a comma.
-          If (InStr(gPARAMS02.ConceptosPrevisionSocial, ss) And concepto.TipoConcepto.Trim = "P") Then
+          ' nonzero only when the key is found and the type is "P". The list is wrapped in commas
+          ' and loses its blanks, so a key matches only as a whole entry, the last one included,
+          ' and a blank key never matches.
+          If concepto.Clave.Trim <> "" AndAlso (InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & ss) And concepto.TipoConcepto.Trim = "P") Then
             ' Adds onto whatever 49 already holds. Nothing here resets it, so any earlier amount
             ' stays in the result.
             gConceptos.Item("49").Total += concepto.Total
@@ -419,8 +419,10 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
 
         Next
 
-        ' EX49 receives the whole of 49.
-        gConceptos.Item("EX49").Total = gConceptos.Item("49").Total
+        ' EX49 receives 49 up to the limit PS.
+        ps_exento = gConceptos.Item("49").Total
+        If ps_exento > PS Then ps_exento = PS
+        gConceptos.Item("EX49").Total = ps_exento
 
       Catch ex As Exception
         MessageBox.Show("c_49_PREVISION_SOCIAL_ : " & ex.Message)
