@@ -45,10 +45,10 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
             DIAS_MES = (DateTime.DaysInMonth(mperiodo1.FechaInicial.Year, mperiodo1.FechaInicial.Month))
             DIAS_ADI = 0
 
-            ' Rows are sorted newest first, so dts(0) is the rate set in force at the current
-            ' clock time, not at the period dates. With no row, every rate stays 0 and all parts
+            ' Rows are sorted newest first, so dts(0) is the rate set in force at the period's
+            ' start date. With no row, every rate stays 0 and all parts
             ' come out 0.
-            dts = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            dts = dbPORCIMSS.Select("FECHA<=#" & mperiodo1.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             ' Only retiro, cvp and APINF fall back to 0 when null. A null in any other column
             ' fails the conversion and jumps to the catch before any total is written.
             If dts.Length > 0 Then dt = dts(0) : dcCFP = dt!cfp : dcCPP = dt!cpp : dcPDP = dt!pdp : dcCRPP = dt!crpp : dcIVP = dt!ivp : dcGuard = dt!guard : dcIVST = dt!ivst : dcRetiro = IIf(Not IsDBNull(dt!retiro), dt!retiro, 0) : dcCVP = IIf(Not IsDBNull(dt!cvp), dt!cvp, 0) : dcAPINF = IIf(Not IsDBNull(dt!APINF), dt!APINF, 0)
@@ -175,11 +175,11 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
         Dim dcPROAG As Double
         Dim dts() As DataRow
         Try
-            ' DateDiff by year counts calendar-year boundaries crossed, not completed
-            ' anniversaries, and one is added. A hire in late December with a period ending in
-            ' early January of the next year already gives 2. The same seniority rule is repeated
+            ' Seniority is the completed anniversaries at the period's final date, plus one. A
+            ' hire in late December with a period ending in early January of the next year
+            ' gives 1. The same seniority rule is repeated
             ' in the aguinaldo and vacation provisions below.
-            ANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' The seniority is matched as quoted text. If no row fits this worker type and
             ' seniority, dcPROAG stays 0, and 0 is still written to PROAG, replacing any earlier
             ' total.
@@ -212,7 +212,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
             If DIAS_MES = 31 And Mid(mperiodo1.Categoria, 1, 1) = "Q" And mperiodo1.IsMesFin = True And Mid(mtrabajador1.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                 DIAS_ADI = 1
             End If
-            ANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             dts = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & ANTIGUEDAD & "'")
             If dts.Length > 0 Then
                 dias_aguinaldo = dts(0)!dias_aguinaldo
@@ -241,7 +241,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
             If DIAS_MES = 31 And Mid(mperiodo1.Categoria, 1, 1) = "Q" And mperiodo1.IsMesFin = True And Mid(mtrabajador1.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                 DIAS_ADI = 1
             End If
-            ANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             dts = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & ANTIGUEDAD & "'")
             If dts.Length > 0 Then
                 dias_vacaciones = dts(0)!dias_vacaciones
@@ -262,7 +262,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
         Dim dcPROPV As Double
         Dim dts() As DataRow
         Try
-            ANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             dts = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & ANTIGUEDAD & "'")
             If dts.Length > 0 Then
                 dias_vacaciones = dts(0)!dias_vacaciones
