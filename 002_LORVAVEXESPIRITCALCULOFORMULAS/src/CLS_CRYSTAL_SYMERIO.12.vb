@@ -69,9 +69,9 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
             Dim Baja As Double = 0
             Dim Sinclas As Double = 0
             For Each Itera In mCONCEPTOS
-                ' Asc looks only at the first character of Reglamento. It throws on an empty
-                ' string, which ends the loop before any PGR total is set.
-                Select Case Asc(Itera.Reglamento)
+                ' Reglamento is the rule number: 80, 86 and 79 are the codes of "P", "V" and
+                ' "O".
+                Select Case Itera.Reglamento
                     Case Asc("P")
                         Alta = Alta + Itera.Gravado 'A.total - A.exento
                     Case Asc("V")
@@ -102,11 +102,11 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
             With mCONCEPTOS
                 Dim Itera As CLS_CONCEPTO
                 For Each Itera In mCONCEPTOS
-                    ' The trailing comma makes a key match only as a comma-terminated entry, so
-                    ' every entry of Conceptos2pSn, the last one included, must end with a comma.
-                    ConceptoSN = Itera.Clave.Trim & ","
+                    ' The list is wrapped in commas and loses its blanks, so a key matches only as
+                    ' a whole entry, the last one included, and a blank key never matches.
+                    ConceptoSN = "," & Itera.Clave.Trim & ","
                     If _
-                    ((InStr(gPARAMS02.Conceptos2pSn, ConceptoSN, CompareMethod.Binary)) And _
+                    ((Itera.Clave.Trim <> "") And (InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", ConceptoSN, CompareMethod.Binary)) And _
                     (Itera.TipoConcepto.Trim = "P") And _
                     (Itera.Total <> 0) And _
                     (Itera.Totaliza)) Then
@@ -115,10 +115,10 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
                         .Item("2%SN").Total = .Item("2%SN").Total + ((Itera.Total) * gPARAMS02._2PorcientoSobreNomina)
                         .Item("B2%N").Total = .Item("B2%N").Total + (Itera.Total)
                     End If
-                    ' Unlike the test above, no comma is appended, and neither type, nonzero total
-                    ' nor Totaliza is checked, so any concept whose key appears in ConceptosIETU
+                    ' The key is matched the same way, but neither type, nonzero total nor
+                    ' Totaliza is checked, so any concept whose key is an entry of ConceptosIETU
                     ' adds to BIETU.
-                    If InStr(gPARAMS02.ConceptosIETU, Itera.Clave.Trim) Then
+                    If Itera.Clave.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & Itera.Clave.Trim & ",") <> 0 Then
                         .Item("BIETU").Total = .Item("BIETU").Total + (Itera.Total)
                     End If
                 Next
@@ -374,9 +374,9 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
         Else
             mFecha = mDia & "/" & mMes & "/" & Now.Year.ToString
         End If
-        ' The string is built as day/month/year, and Convert.ToDateTime parses it with the current
-        ' culture, so the current culture must read dates day first.
-        Dim Actual As DateTime = Convert.ToDateTime(mFecha)
+        ' The string is built as day/month/year and parsed in that exact order, whatever the
+        ' current culture.
+        Dim Actual As DateTime = DateTime.ParseExact(mFecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         Diferencia = DateDiff(DateInterval.Day, Actual, DateTime.Now)
         ' DateDiff counts day boundaries, so an anniversary that falls today gives 0 and the
         ' previous year's date is returned. Only a date strictly before today counts as this
@@ -388,9 +388,9 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
                     Not DateTime.IsLeapYear(Now.Year - 1) Then
             ' This is the same substitution for the previous year, used when that year is not a
             ' leap year.
-            Return Convert.ToDateTime((mDia - 1) & "/" & mMes & "/" & Now.Year - 1)
+            Return DateTime.ParseExact((mDia - 1) & "/" & mMes & "/" & Now.Year - 1, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         Else
-            Return Convert.ToDateTime(mDia & "/" & mMes & "/" & Now.Year - 1)
+            Return DateTime.ParseExact(mDia & "/" & mMes & "/" & Now.Year - 1, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
     End Function
 End Class
