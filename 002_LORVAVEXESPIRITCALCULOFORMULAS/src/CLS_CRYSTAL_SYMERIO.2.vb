@@ -62,7 +62,8 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
                                 ' computed earlier in the same run.
                                 Dim mLimite2 As Double = mCONCEPTOS_("10").Exento + mCONCEPTOS_("17").Exento + mCONCEPTOS_("18").Exento
                                 If mLimite2 > mLimite Then
-                                    mCONCEPTOS_("10C").Exento = mLimite - mLimite2
+                                    mCONCEPTOS_("10C").Exento = 0
+                                    mCONCEPTOS_("10C").Gravado = mCONCEPTOS_("10C").Total
                                 End If
 
                             End If
@@ -155,12 +156,12 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
                         End If
 
                         If vCOMP_EJECUTIVA = True Then
-                            ' This is a plain substring search on the parameter text, with no
-                            ' delimiters. Returning here leaves Total at zero and Exento and
+                            ' The key is matched as a whole comma-separated entry of the parameter
+                            ' text. Returning here leaves Total at zero and Exento and
                             ' Gravado as they were.
-                            If InStr(gPARAMS02.NoPagaFondoDepto, mTRABAJADOR_.ClaveDepartamento.Trim) Then Return Nothing
+                            If mTRABAJADOR_.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & mTRABAJADOR_.ClaveDepartamento.Trim & ",") <> 0 Then Return Nothing
 
-                            If InStr(gPARAMS02.NoPagaFondoPuesto, mTRABAJADOR_.ClavePuesto.Trim) Then Return Nothing
+                            If mTRABAJADOR_.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & mTRABAJADOR_.ClavePuesto.Trim & ",") <> 0 Then Return Nothing
 
                             mDIASPAGO = mCONCEPTOS("DVIG").Total + mCONCEPTOS("DVAC").Total + mCONCEPTOS("SEPD").Total
 
@@ -602,9 +603,9 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
                 End If
 
 
-                ' DateDiff by year counts calendar-year changes, not completed years. The result
+                ' Completed years up to the period end are counted. The result
                 ' is then offset by one to match the table rows.
-                Dim vAntiguedad As Integer = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+                Dim vAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 ' No matching row leaves the factor at 0, which makes 20A zero.
                 Dim lstDatosFACTOR() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & vAntiguedad & "'")
                 Dim vDiasVac As Integer = 0
