@@ -204,7 +204,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO : Implements I_FORMULARIO
         Dim oConcepto As CLS_CONCEPTO
         Dim lng_SALMIN_ As Double
         Dim intPrimavacacional_ As Integer = 0
-        Dim sFechaProceso_ As String
+        Dim sFechaProceso_ As Date
         Dim blnCalculo_ As Boolean = False
         Dim lng_SM_ANUAL_ As Double
         Dim intDias_ As Integer
@@ -224,17 +224,16 @@ Partial Public Class CLS_CRYSTAL_SYMERIO : Implements I_FORMULARIO
                         dtFechaProceso_ = IIf(mTRABAJADOR.FechaIngreso = Nothing, mTRABAJADOR.FechaAlta, mTRABAJADOR.FechaIngreso)
 
                         ' In a non-leap year a Feb 29 hire date is moved back one day, so the
-                        ' anniversary text built below is a valid date.
+                        ' anniversary built below is a valid date.
                         If mPERIODO.IsBisiesto = False Then
                             If dtFechaProceso_.Day.ToString() = "29" And dtFechaProceso_.Month.ToString() = "2" Then
                                 dtFechaProceso_ = dtFechaProceso_.AddDays(-1)
                             End If
                         End If
 
-                        ' The anniversary is rebuilt as day/month/Ejercicio text and later read
-                        ' back with CDate, so the comparisons assume a day-first culture. Example:
-                        ' day 5, month 3 gives "5/3/" followed by Ejercicio.
-                        sFechaProceso_ = dtFechaProceso_.Day.ToString() & "/" & dtFechaProceso_.Month.ToString() & "/" & mPERIODO.Ejercicio.ToString().Trim()
+                        ' The anniversary in Ejercicio and the month bounds below are built as dates
+                        ' from their parts, so they do not depend on the culture's date order.
+                        sFechaProceso_ = New Date(mPERIODO.Ejercicio, dtFechaProceso_.Month, dtFechaProceso_.Day)
 
                         ' PA uses the period itself as the window and always computes. IM and FM
                         ' use the whole MesAcumula month, but only compute in the first (IM) or
@@ -247,8 +246,8 @@ Partial Public Class CLS_CRYSTAL_SYMERIO : Implements I_FORMULARIO
                         End If
                         If gPARAMS02.Frecuencia_PrimaVac.Trim() = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim() = "FM" Then
 
-                            dtFechaLimite_ = CDate("1" & "/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio)
-                            dtFechaLimite2_ = CDate(mPERIODO.Dias_Mes & "/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio)
+                            dtFechaLimite_ = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, 1)
+                            dtFechaLimite2_ = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, mPERIODO.Dias_Mes)
 
                             If mPERIODO.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim() = "IM" Then blnCalculo_ = True
                             If mPERIODO.IsMesFin And gPARAMS02.Frecuencia_PrimaVac.Trim() = "FM" Then blnCalculo_ = True
@@ -262,7 +261,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO : Implements I_FORMULARIO
                         ' anniversary falls between dtFechaLimite_ and dtFechaLimite2_, both ends
                         ' included. A hire date inside the window itself yields no premium this
                         ' run.
-                        If blnCalculo_ = True And dtFechaProceso_ < dtFechaLimite_ And dtFechaLimite_ <= CDate(sFechaProceso_) And dtFechaLimite2_ >= CDate(sFechaProceso_) Then
+                        If blnCalculo_ = True And dtFechaProceso_ < dtFechaLimite_ And dtFechaLimite_ <= sFechaProceso_ And dtFechaLimite2_ >= sFechaProceso_ Then
 
                             intAnios_ = DateDiff(DateInterval.Day, dtFechaProceso_, mPERIODO.FechaInicial.AddMonths(-2)) / 365
                             intAnios_ = System.Convert.ToDouble(Decimal.Truncate(intAnios_))
@@ -279,10 +278,10 @@ Partial Public Class CLS_CRYSTAL_SYMERIO : Implements I_FORMULARIO
                                 ' from it below.
                                 mCONCEPTOS("21").Cap3 = mCONCEPTOS("21").Total / 365
 
-                                Dim diffDays As Long = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(dtFechaProceso_.Day.ToString() & "/" & dtFechaProceso_.Month.ToString() & "/" & Now.Year))
+                                Dim diffDays As Long = DateDiff(DateInterval.Day, New Date(2014, 1, 16), New Date(Now.Year, dtFechaProceso_.Month, dtFechaProceso_.Day))
                                 Dim dtFechaFinal As Date = mPERIODO.FechaFinal
 
-                                intDias_ = diffDays And (dtFechaFinal >= CDate(dtFechaProceso_.Day.ToString() & "/" & dtFechaProceso_.Month.ToString() & "/" & Now.Year))
+                                intDias_ = diffDays And (dtFechaFinal >= New Date(Now.Year, dtFechaProceso_.Month, dtFechaProceso_.Day))
 
                                 mCONCEPTOS("21").Total = mCONCEPTOS("21").Cap3 * intDias_
 
@@ -319,7 +318,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO : Implements I_FORMULARIO
                                     mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
                                 End If
                             Else
-                                If lng_SALMIN_ > mCONCEPTOS("21").Total And mCONCEPTOS("21").Total > 0 Then
+                                If mCONCEPTOS("21").Total > lng_SALMIN_ Then
                                     mCONCEPTOS("EX21").Total = lng_SALMIN_
                                     oConcepto = mCONCEPTOS("PGR1")
                                     oConcepto.Total += (mCONCEPTOS("21").Total - lng_SALMIN_)
