@@ -315,7 +315,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
                         ' 15,200. IIf evaluates both branches, so the division runs even with
                         ' zero days; as Double it yields Infinity or NaN rather than an
                         ' exception, and 0 is returned.
-                        mBaseGravableImpuesto = IIf(mTRES_ACT_IMSS > 0, ((mTRABAJADOR_.PGR1_anterior + .Item("PGR1").Total) / mTRES_ACT_IMSS * mCATEGORIA_DATASET), 0) ' *** BASE GRAVABLE DEL IMPUESTO
+                        mBaseGravableImpuesto = IIf(mTRES_ACT_IMSS > 0, ((mTRABAJADOR_.PGR1_anterior + .Item("PGR1").Total) / mDIAS_PAGO * mCATEGORIA_DATASET), 0) ' *** BASE GRAVABLE DEL IMPUESTO
                     End If
                     ' A captured PGR1 replaces the base as it stands, with no projection. The
                     ' first nonzero of Cap1, Cap2 and Cap3 wins.
@@ -700,7 +700,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
                 ' At month end a net credit is scaled by the days counted over the month's
                 ' days. Example: -300 with 21 days of 28 gives -225.
                 If mPERIODO.IsMesFin = True And .Item("51A").Total < 0 Then
-                    .Item("51A").Total = (.Item("51A").Total / mBaseImpuestoDivisor) * (mANUALES.Item("DVIG").AcumuladoMensual + mANUALES.Item("SEPD").AcumuladoMensual + mTesone)
+                    .Item("51A").Total = (.Item("51A").Total / mBaseImpuestoDivisor) * (mANUALES.Item("DVIG").AcumuladoMensual + mANUALES.Item("SEPD").AcumuladoMensual + mANUALES.Item("DVAC").AcumuladoMensual + mTesone)
                 End If
                 '----------------------------------------------------------------------------- AJUSTE MANUAL AL SUBSIDIO
                 '51
