@@ -204,8 +204,10 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
                 SueldoMensual = mTRABAJADOR.SueldoDiario * mDiasPeriodo
                 mImpuestos.CalculoReglamento113_(SueldoMensual)
                 ' A zero daily wage makes the divisor zero; Double division then returns NaN or
-                ' Infinity instead of raising, so the catch block never sees it.
-                ImpuestoDiario = mImpuestos.ISPT / SueldoMensual
+                ' Infinity instead of raising, so a zero divisor leaves the rate at 0.
+                If Not SueldoMensual = 0 Then
+                    ImpuestoDiario = mImpuestos.ISPT / SueldoMensual
+                End If
 
                 Dim Pimporte As Double
                 Dim mConceptoAuxiliar79 As Double
@@ -345,10 +347,10 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
                 If .Item("51E").Cap1 <> 0 Then
                     .Item("51E").Total = .Item("51E").Cap1
                 Else
-                    If .Item("56C").Cap2 <> 0 Then
+                    If .Item("51E").Cap2 <> 0 Then
                         .Item("51E").Total = .Item("51E").Cap2
                     Else
-                        If .Item("56C").Cap3 <> 0 Then
+                        If .Item("51E").Cap3 <> 0 Then
                             .Item("51E").Total = .Item("51E").Cap3
                         End If
                     End If
@@ -706,10 +708,10 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
                         'SE VERIFICA EL SUELDO REGISTRADO HISTORICAMENTE AL IMSS PARA CALCULAR LAS PORCENTAJES
                         '==================================================================================='
 
-                        msFiltroSDRegistrado = dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+                        msFiltroSDRegistrado = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
-                        ' Uses the most recent rate row dated up to now. With no row, every rate
-                        ' stays 0 and 52 comes out 0.
+                        ' Uses the most recent rate row dated up to the period's start. With no row,
+                        ' every rate stays 0 and 52 comes out 0.
                         If msFiltroSDRegistrado.Length > 0 Then
 
                             mdrFiltroSDRegistrado = msFiltroSDRegistrado(0)
