@@ -336,7 +336,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
                 ' Credits granted on or before the cutoff look up their percentage in the discount
                 ' table by wage bracket. Later credits use ValorCredito directly as the
                 ' percentage.
-                If mTRABAJADOR.FechaOtorgamiento <= "30/1/1998" Then
+                If mTRABAJADOR.FechaOtorgamiento <= New Date(1998, 1, 30) Then
                   mSALARIO_MINIMO = GetSalarioMinimo_(mTRABAJADOR, mPERIODO)
                   ' This is the integrated wage expressed in minimum wages. Example: 450 / 150 =
                   ' 3. The bracket's lower bound is exclusive and its upper bound inclusive. If no
