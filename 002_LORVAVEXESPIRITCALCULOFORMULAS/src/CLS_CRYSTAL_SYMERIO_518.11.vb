@@ -284,10 +284,10 @@ Partial Public Class CLS_CRYSTAL_SYMERIO_518
             lcSUELDO_IMSS = ldSALARIO * liDIAS
             lcSUELDO_IMSS = Convert.ToDouble(Decimal.Truncate(lcSUELDO_IMSS))
             For Each oCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
-                ' The key is searched with a trailing comma, so every key in the list, the last
-                ' one included, must be followed by a comma. InStr returns a position, and And
-                ' with the Boolean keeps it non-zero only for type "P".
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, oCONCEPTO.Clave.Trim & ",", CompareMethod.Binary) And oCONCEPTO.TipoConcepto.Trim = "P" Then
+                ' The key and the list are wrapped in commas, so only a whole key in the list
+                ' matches. InStr returns a position, and And with the Boolean keeps it non-zero
+                ' only for type "P".
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & oCONCEPTO.Clave.Trim & ",", CompareMethod.Binary) And oCONCEPTO.TipoConcepto.Trim = "P" Then
                     ' The sum is added to whatever 49 already holds; this method does not clear it
                     ' first.
                     fCONCEPTOS.Item("49").Total += oCONCEPTO.Total
