@@ -52,10 +52,9 @@ Partial Public Class CLS_CRYSTAL_SYMERIO_518
             Dim mTOTAL As Double
             Dim mANTIGUEDAD As Integer
             With mCONCEPTOS
-                ' DateDiff by year counts calendar-year changes, not completed anniversaries. A
-                ' December hire with a period ending the next January gives 1, so seniority 2. The
-                ' +1 makes the first year count as 1.
-                mANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Completed years plus one. A December hire with a period ending the next January
+                ' gets 1. The +1 makes the first year count as 1.
+                mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 mRows = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")
                 ' With no matching row for this worker type and seniority, mTOTAL stays 0 and the
                 ' concept is overwritten with 0.
@@ -90,7 +89,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO_518
                         If mNDIAS_MES = 31 And Mid(.Categoria, 1, 1) = "Q" And .IsMesFin And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                             mPAGO_CONFIANZA = 1
                         End If
-                        mANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                        mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                         mRows = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")
                         If mRows.Length > 0 Then
                             mDIAS = mRows(0)!dias_aguinaldo
@@ -125,7 +124,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO_518
                         If mNDIAS_MES = 31 And Mid(.Categoria, 1, 1) = "Q" And .IsMesFin And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                             mPAGO_CONFIANZA = 1
                         End If
-                        mANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                        mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                         mRows = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")
                         If mRows.Length > 0 Then
                             mDIAS = mRows(0)!dias_vacaciones
@@ -153,7 +152,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO_518
             Dim mTOTAL As Double
             Dim mANTIGUEDAD As Integer
             With mCONCEPTOS
-                mANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 mRows = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")
                 If mRows.Length > 0 Then
                     mDIAS = mRows(0)!dias_vacaciones
@@ -419,13 +418,13 @@ Partial Public Class CLS_CRYSTAL_SYMERIO_518
                 For Each vCONCEPTO In mCONCEPTOS
                     Dim COBRO_2_POR_CIENTO As Integer
                     Dim mCADENA As String
-                    ' The trailing comma means every key in Conceptos2pSn must be followed by a
-                    ' comma, including the last one.
+                    ' The key and Conceptos2pSn are wrapped in commas, so only a whole key
+                    ' matches and the last entry needs no comma of its own.
                     mCADENA = vCONCEPTO.Clave.Trim & ","
                     ' InStr returns a position, and the Booleans convert to -1 or 0 for a bitwise
                     ' And. So the result is nonzero only when the key is found and all three tests
                     ' are True.
-                    COBRO_2_POR_CIENTO = InStr(gPARAMS02.Conceptos2pSn, mCADENA) And vCONCEPTO.TipoConcepto.Trim = "P" And Not vCONCEPTO.Total = 0 And vCONCEPTO.Totaliza
+                    COBRO_2_POR_CIENTO = InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & mCADENA) And vCONCEPTO.TipoConcepto.Trim = "P" And Not vCONCEPTO.Total = 0 And vCONCEPTO.Totaliza
                     If COBRO_2_POR_CIENTO Then
                         ' _2PorcientoSobreNomina is used as a multiplier. With 0.02, a concept
                         ' total of 1000 adds 20 to 2%SN and 1000 to B2%N.
