@@ -81,10 +81,10 @@ Partial Public Class CLS_CRYSTAL_SYMERIO_518
             ' PagoConfianza is on.
             If NumDiasMes = 31 And Mid(Periodo.Categoria, 1, 1) = "Q" And Periodo.IsMesFin = True And Mid(Trabajador.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then BonoQinMay31 = 1
 
-            ' DateDiff by year counts calendar-year boundaries, not completed years. A worker
-            ' hired in December has antiguedad 2 by January of the next year. This value must
-            ' match the table's antiguedad column, which the filter compares as text.
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years plus one. A worker hired in December has antiguedad 1 in
+            ' January of the next year. This value must match the table's antiguedad
+            ' column, which the filter compares as text.
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Factor = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
             dias_vacaciones = 0
@@ -401,7 +401,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO_518
                         lCONCEPTOS("21").Gravado = lCONCEPTOS("21").Total - lCONCEPTOS("21").Exento
                     End If
                 Else
-                    If ValorPrimaVacacionalDiarioMINIMO > lCONCEPTOS("21").Total And lCONCEPTOS("21").Total > 0 Then
+                    If ValorPrimaVacacionalDiarioMINIMO < lCONCEPTOS("21").Total And lCONCEPTOS("21").Total > 0 Then
                         lCONCEPTOS("EX21").Total = ValorPrimaVacacionalDiarioMINIMO
                         lCONCEPTOS("PGR1").Total = lCONCEPTOS("PGR1").Total + (lCONCEPTOS("21").Total - ValorPrimaVacacionalDiarioMINIMO)
                         lCONCEPTOS("21").Exento = ValorPrimaVacacionalDiarioMINIMO
