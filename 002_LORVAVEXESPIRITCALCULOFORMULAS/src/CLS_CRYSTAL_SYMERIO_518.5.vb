@@ -238,10 +238,9 @@ Partial Public Class CLS_CRYSTAL_SYMERIO_518
                             If DiasMes = 31 And Mid(mPERIODO.Categoria, 1, 1) = "Q" And mPERIODO.IsMesFin = True And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                                 DiaMasConfianza = 1
                             End If
-                            ' DateDiff by year counts calendar-year boundaries, not completed
-                            ' years. Hired in December with the period ending the next January
-                            ' gives 2.
-                            Dim ano As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                            ' Completed years plus one. Hired in December with the period ending
+                            ' the next January gives 1.
+                            Dim ano As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                             ' Quotes are doubled so that a worker type containing an apostrophe
                             ' does not break the filter expression.
                             Dim sTIPOINT() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & ano & "'")
