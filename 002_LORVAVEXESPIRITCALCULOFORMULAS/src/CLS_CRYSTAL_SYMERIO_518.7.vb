@@ -654,26 +654,26 @@ Partial Public Class CLS_CRYSTAL_SYMERIO_518
 
             Dim DIAS As Double
 
-            ' With DIAS at 0, the Double divisions below produce non-finite values instead of
-            ' raising an exception.
+            ' With DIAS at 0, the base is taken as 0, so the amounts scaled by DIAS below end
+            ' at 0.
             DIAS = CONC("DNOM").Total + CONC("DPEND").Total
 
             ' Scales the period's taxable income to a month. For example, 6000 / 15 × 30.4166
             ' ≈ 12166.64.
-            PPROM = (CONC("PGR1").Total / DIAS) * DIAS_SEMANA
+            PPROM = IIf(DIAS <> 0, (CONC("PGR1").Total / DIAS) * DIAS_SEMANA, 0)
 
 
             If CONC("PGR1").Cap1 <> 0 Then
                 CONC("PGR1").Total = CONC("PGR1").Cap1
-                PPROM = (CONC("PGR1").Total / DIAS) * DIAS_SEMANA
+                PPROM = IIf(DIAS <> 0, (CONC("PGR1").Total / DIAS) * DIAS_SEMANA, 0)
 
             ElseIf CONC("PGR1").Cap2 <> 0 Then
                 CONC("PGR1").Total = CONC("PGR1").Cap2
-                PPROM = (CONC("PGR1").Total / DIAS) * DIAS_SEMANA
+                PPROM = IIf(DIAS <> 0, (CONC("PGR1").Total / DIAS) * DIAS_SEMANA, 0)
 
             ElseIf CONC("PGR1").Cap3 <> 0 Then
                 CONC("PGR1").Total = CONC("PGR1").Cap3
-                PPROM = (CONC("PGR1").Total / DIAS) * DIAS_SEMANA
+                PPROM = IIf(DIAS <> 0, (CONC("PGR1").Total / DIAS) * DIAS_SEMANA, 0)
 
             End If
 
