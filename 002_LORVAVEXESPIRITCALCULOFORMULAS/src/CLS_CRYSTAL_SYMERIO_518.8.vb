@@ -320,7 +320,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO_518
                         ' stays 0 unless every condition below holds.
                         Dim mHISFaltas As Integer = 0
 
-                        If mDiasMes = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And .CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
+                        If Date.DaysInMonth(mPERIODO.FechaInicial.Year, mPERIODO.FechaInicial.Month) = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And .CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
                             mHISFaltas = 1
                         End If
 
