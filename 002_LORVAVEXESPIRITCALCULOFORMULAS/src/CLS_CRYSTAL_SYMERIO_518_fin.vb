@@ -601,7 +601,7 @@ Public Class CLS_CRYSTAL_SYMERIO_518_fin
 
 
                     'calcular el aguinaldo proporcional
-                    fechaParaCalculo = CDate("01/01/" + Date.Now.Year.ToString)
+                    fechaParaCalculo = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
                     ' A worker hired this year counts from the hire date instead of January 1.
                     If mFINIQUITO.FechaIngreso >= fechaParaCalculo Then
@@ -609,7 +609,7 @@ Public Class CLS_CRYSTAL_SYMERIO_518_fin
                     End If
 
 
-                    'calcular el numero de dias trabajados desde la fecha de ingreso o desde 1ro de enero del año actual
+                    'calcular el numero de dias trabajados desde la fecha de ingreso o desde 1ro de enero del año de la baja
                     'hasta la fecha de baja del finiquito
                     '------------------------------------------------------------------------------------------------
 
@@ -770,8 +770,8 @@ Public Class CLS_CRYSTAL_SYMERIO_518_fin
                         mCONCEPTO_32.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         mCONCEPTO_32.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        mCONCEPTO_32.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        mCONCEPTO_32.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                        mCONCEPTO_32.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        mCONCEPTO_32.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         mCONCEPTO_32.Cap1 = mFINIQUITO.IndeminizacionDias
                         mCONCEPTO_32.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -787,8 +787,8 @@ Public Class CLS_CRYSTAL_SYMERIO_518_fin
                         mCONCEPTO_32.Cap1 = mFINIQUITO.AntiguedadMonto / mCONCEPTO_32.Cap3
                         mCONCEPTO_32.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        mCONCEPTO_32.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        mCONCEPTO_32.Total = mFINIQUITO.AntiguedadMeses * 30 * mCONCEPTO_32.Cap3
+                        mCONCEPTO_32.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        mCONCEPTO_32.Total = mFINIQUITO.IndemnizacionMeses * 30 * mCONCEPTO_32.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         mCONCEPTO_32.Cap1 = mFINIQUITO.IndeminizacionDias
                         mCONCEPTO_32.Total = mFINIQUITO.IndeminizacionDias * mCONCEPTO_32.Cap3
@@ -1434,9 +1434,9 @@ Public Class CLS_CRYSTAL_SYMERIO_518_fin
 
                 Else
 
-                    If mSALDOS("49Y") IsNot Nothing Then
+                    If mSALDOS("64") IsNot Nothing Then
                         ' Without a capture, the amount comes from the balance read here, as
-                        ' long as a 49Y balance exists.
+                        ' long as a 64 balance exists.
                         .Total = mSALDOS("64").Saldo      'lo que traiga
                     End If
 
