@@ -200,11 +200,11 @@ Public Class CLS_CRYSTAL_SYMERIO_fin
                                     .Item("19").Gravado = .Item("19").Total - .Item("19").Exento
                                 End If
                             ElseIf .Item("19").Cap1 <> 0 Then
-                                If InStr(gPARAMS02.NoPagaPrimaDominicalTT, mTRABAJADOR.TipoTrabajador.Trim) <> 0 Then
+                                If mTRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then
                                     Exit Function
-                                ElseIf InStr(gPARAMS02.NoPagaPrimaDominicalDepto, mTRABAJADOR.ClaveDepartamento.Trim) <> 0 Then
+                                ElseIf mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
                                     Exit Function
-                                ElseIf InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, mTRABAJADOR.ClavePuesto.Trim) <> 0 Then
+                                ElseIf mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                                     Exit Function
                                 ElseIf mTRABAJADOR.Descanso1.Trim = "DOMINGO" Or mTRABAJADOR.Descanso2.Trim = "DOMINGO" Then
                                     Exit Function
@@ -307,7 +307,7 @@ Public Class CLS_CRYSTAL_SYMERIO_fin
 
                 ' Whole years of service, forced to at least 1, choose the FactoresDiferentes
                 ' row.
-                mAÑO = (mDIA / 365)
+                mAÑO = (mDIA \ 365)
                 mAÑO = Convert.ToInt32(Decimal.Truncate(mAÑO))
                 mAÑO = IIf(mAÑO <= 0, 1, mAÑO)
                 VAC_DIF = 0
@@ -371,7 +371,7 @@ Public Class CLS_CRYSTAL_SYMERIO_fin
     '30
     Function p_30_AguinaldoProporcion(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS, mFINIQUITO As CLS_FINIQUITO)
         ' Proportional year-end bonus (30). A captured Cap1 or Cap2 is an amount, not days.
-        ' Non-F09 settlements accrue from 1 January of the current year, or from the hire date
+        ' Non-F09 settlements accrue from 1 January of the leaving year, or from the hire date
         ' if later, less absences. F09 takes whole days from FactoresDiferentes. Up to 30
         ' minimum wages a year are exempt, and the taxed part goes to PGR2.
         Try
@@ -388,10 +388,8 @@ Public Class CLS_CRYSTAL_SYMERIO_fin
                     End If
                 Else
                     If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
-                        ' The year comes from the machine clock, not from the period or the
-                        ' leave date. 01/01 reads the same in day/month and month/day order,
-                        ' so this parse does not depend on the culture's date order.
-                        Dim mFECHA_AGUINALDO As Date = "01/01/" + DateTime.Now.Year.ToString
+                        ' The window starts on 1 January of the leaving year.
+                        Dim mFECHA_AGUINALDO As Date = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                         If mFINIQUITO.FechaIngreso >= mFECHA_AGUINALDO Then
                             mFECHA_AGUINALDO = mFINIQUITO.FechaIngreso
                         End If
@@ -436,7 +434,7 @@ Public Class CLS_CRYSTAL_SYMERIO_fin
                         Dim i, AGUI_DIF As Integer
                         i = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
 
-                        i = i / 365
+                        i = i \ 365
                         i = Convert.ToInt32(Decimal.Truncate(i))
                         i = IIf(i <= 0, 1, i)
 
@@ -514,8 +512,8 @@ Public Class CLS_CRYSTAL_SYMERIO_fin
                         .Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         .Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        .Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                        .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        .Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         .Cap1 = mFINIQUITO.IndeminizacionDias
                         .Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -530,8 +528,8 @@ Public Class CLS_CRYSTAL_SYMERIO_fin
                         .Cap1 = mFINIQUITO.AntiguedadMonto / .Cap3
                         .Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        .Total = (mFINIQUITO.AntiguedadMeses * 30) * .Cap3
+                        .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        .Total = (mFINIQUITO.IndemnizacionMeses * 30) * .Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         .Cap1 = mFINIQUITO.IndeminizacionDias
                         .Total = mFINIQUITO.IndeminizacionDias * .Cap3
@@ -937,10 +935,11 @@ Public Class CLS_CRYSTAL_SYMERIO_fin
                 End If
 
                 ' The exempt part is 45's total when that total plus the month's accumulated
-                ' vouchers stays within the limit; otherwise it is the whole limit. Example:
+                ' vouchers stays within the limit; otherwise it is what the limit leaves after
+                ' the accumulated vouchers, never below zero. Example:
                 ' limit 1,500, accumulated 500 and total 600 give 1,100, so all 600 are
                 ' exempt.
-                CompExento = IIf(mCONCEPTOS.Item("45").Total + mANUALES.Item("45").AcumuladoMensual <= ValeMinimoMensual, mCONCEPTOS.Item("45").Total, ValeMinimoMensual)
+                CompExento = IIf(mCONCEPTOS.Item("45").Total + mANUALES.Item("45").AcumuladoMensual <= ValeMinimoMensual, mCONCEPTOS.Item("45").Total, Math.Max(0, ValeMinimoMensual - mANUALES.Item("45").AcumuladoMensual))
 
                 mCONCEPTOS.Item("EX49").Total = CompExento
                 mCONCEPTOS.Item("EXEN").Total += mCONCEPTOS.Item("EX49").Total
@@ -1033,7 +1032,7 @@ Public Class CLS_CRYSTAL_SYMERIO_fin
                         .Total = 0
                     End If
                 Else
-                    If mSALDOS.Item("49Y") IsNot Nothing Then .Total = mSALDOS.Item("64").Saldo
+                    If mSALDOS.Item("64") IsNot Nothing Then .Total = mSALDOS.Item("64").Saldo
                 End If
             End With
         Catch ex As Exception
