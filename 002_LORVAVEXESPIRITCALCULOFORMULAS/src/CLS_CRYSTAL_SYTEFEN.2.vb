@@ -304,7 +304,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
                         SalarioXHX = IIf(SalarioXHX <= 0, 0, SalarioXHX)
 
                     Else
-                        If xCONCEPTOS("18").Total <> 0 And cexentoimporte >= 0 Then
+                        If xCONCEPTOS("18").Total <> 0 And cexentoimporte > 0 Then
 
                             xCONCEPTOS("EX18").Total += 0
                             xCONCEPTOS("18").Exento += 0
