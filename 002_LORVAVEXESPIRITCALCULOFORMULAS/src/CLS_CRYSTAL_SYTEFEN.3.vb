@@ -281,7 +281,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
                     End If
                 End If
             Else
-                If mMONTO > mCONS("21").Total And mCONS("21").Total > 0 Then
+                If mMONTO > mCONS("21").Total And mCONS("21").Total >= 0 Then
                     mCONS("EX21").Total = mCONS("21").Total
                     mCONS("PGR1").Total += mCONS("21").Total - mMONTO
                     mCONS("21").Exento = (mCONS("21").Total)
@@ -321,11 +321,11 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
             ' The hire date is used when present; otherwise the registration date is used.
             mANIVER = IIf(mTRA.FechaIngreso = Nothing, mTRA.FechaAlta, mTRA.FechaIngreso)
             ' In a non-leap period year, a 29 February anniversary moves to the 28th. Without
-            ' this, the date text built below would not parse.
+            ' this, the date built below would not be valid.
             If mPER.IsBisiesto = False And mANIVER.Day.ToString = "29" And mANIVER.Month.ToString = "2" Then mANIVER = mANIVER.AddDays(-1)
-            ' The anniversary in the period's year is built as day/month/year text. CDate parses
-            ' it with the current culture, so this depends on day-first date order.
-            Dim mFECHAPAGO As String = CStr(mANIVER.Day.ToString & "/" & mANIVER.Month.ToString & "/" & mPER.Ejercicio.ToString.Trim)
+            ' The anniversary in the period's year, built from year, month and day, so it does
+            ' not depend on the culture's date order.
+            Dim mFECHAPAGO As Date = New Date(mPER.Ejercicio, mANIVER.Month, mANIVER.Day)
             Dim mFECHAINI As Date
             Dim mFECHAFIN As Date
             Dim mBANDERA As Boolean = False
@@ -337,8 +337,8 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
                 mBANDERA = True
             End If
             If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
-                mFECHAINI = "1/" & mPER.MesAcumula & "/" & mPER.Ejercicio
-                mFECHAFIN = mPER.Dias_Mes & "/" & mPER.MesAcumula & "/" & mPER.Ejercicio
+                mFECHAINI = New Date(mPER.Ejercicio, mPER.MesAcumula, 1)
+                mFECHAFIN = New Date(mPER.Ejercicio, mPER.MesAcumula, mPER.Dias_Mes)
                 If mPER.IsMesInicio = True And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then
                     mBANDERA = True
                 End If
@@ -386,14 +386,14 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
                         End If
                     End If
                 Else
-                    If mMONTO > mCONS("21").Total And mCONS("21").Total > 0 Then
+                    If mMONTO > mCONS("21").Total And mCONS("21").Total >= 0 Then
+                        mCONS("EX21").Total = mCONS("21").Total
+                        mCONS("21").Exento = mCONS("21").Total
+                        mCONS("21").Gravado = mCONS("21").Total - mCONS("21").Exento
+                    Else
                         mCONS("EX21").Total = mMONTO
                         mCONS("PGR1").Total += mCONS("21").Total - mMONTO
                         mCONS("21").Exento = (mMONTO)
-                        mCONS("21").Gravado = mCONS("21").Total - mCONS("21").Exento
-                    Else
-                        mCONS("EX21").Total = mCONS("21").Total
-                        mCONS("21").Exento = mCONS("21").Total
                         mCONS("21").Gravado = mCONS("21").Total - mCONS("21").Exento
                     End If
                 End If
@@ -451,7 +451,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
                     End If
                 End If
             Else
-                If mMONTO > mCONS("21").Total And mCONS("21").Total > 0 Then
+                If mMONTO > mCONS("21").Total And mCONS("21").Total >= 0 Then
                     mCONS("EX21").Total = mCONS("21").Total
                     mCONS("21").Exento = (mCONS("21").Total)
                     mCONS("21").Gravado = mCONS("21").Total - mCONS("21").Exento
