@@ -71,10 +71,10 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
                         Else
                             vDIAS_CONSIDERADOS = mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("SEPD").Total + mCONCEPTOS.Item("DPEND").Total
                         End If
-                        ' Only types that InStr finds in "CAR, CES, CJM" get 10% of a daily
+                        ' Only types listed in ",CAR,CES,CJM," get 10% of a daily
                         ' minimum wage per day, so 200 × 0.1 × 15 gives 300. Other types keep
                         ' whatever Total already held.
-                        If InStr("CAR, CES, CJM", mTRABAJADOR.TipoTrabajador.Trim) Then
+                        If InStr(",CAR,CES,CJM,", "," & mTRABAJADOR.TipoTrabajador.Trim & ",") Then
                             .Total = gPARAMS02.SalarioMinimoDf * 0.1 * vDIAS_CONSIDERADOS
                         End If
                         If .Total >= gTope_EX Then .Total = gTope_EX
@@ -120,7 +120,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
                         End If
                         ' Same rule as the punctuality premium: 10% of a daily minimum wage
                         ' per considered day, only for the listed types.
-                        If InStr("CAR, CES, CJM", mTRABAJADOR.TipoTrabajador.Trim) Then
+                        If InStr(",CAR,CES,CJM,", "," & mTRABAJADOR.TipoTrabajador.Trim & ",") Then
                             .Total = gPARAMS02.SalarioMinimoDf * 0.1 * vDIAS_CONSIDERADOS
                         End If
                         If .Total >= gTope_EX Then .Total = gTope_EX
@@ -238,7 +238,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
                 oCON.Item("42").Total = vFA
                 oCON.Item("EX42").Total = oCON.Item("42").Exento
                 ' PSGR is added to, not set, so this adds only the taxable remainder of 42.
-                oCON.Item("PSGR").Total += (oCON.Item("42").Total - oCON.Item("EX42").Total)
+                If .TipoNomina <> 6 Then oCON.Item("PSGR").Total += (oCON.Item("42").Total - oCON.Item("EX42").Total)
                 If .TipoNomina = 6 Then
                     oCON.Item("42").Total = 0
                     oCON.Item("EX42").Total = 0
