@@ -33,7 +33,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
             Dim Percepciones As Double
 
             ' These are the taxable days of this period net of absences. They are used as the
-            ' divisor at 50 and the multiplier at 69 and 81.
+            ' multiplier at 69 and 81, and with the month's earlier days as the divisor at 50.
             Gravable_Act = c("DVIG").Total + c("SEPD").Total + c("DPEND").Total + c("DVAC").Total + c("DIASC").Total
             Gravable_Act -= c("DAUS").Total
             Gravable_Anter = m("DVIG").AcumuladoMensual + m("SEPD").AcumuladoMensual + m("DPEND").AcumuladoMensual + m("DVAC").AcumuladoMensual + m("DIASC").AcumuladoMensual
@@ -49,14 +49,14 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
                 Dim PGravable, SubsidioDevuelto, PGravadoSubsidio As Double
                 If p.IsMesFin Then
                     ' VB's IIf evaluates both branches, so the division at 50 still runs when
-                    ' Gravable_Act is 0. With Double operands that gives Infinity or NaN
-                    ' rather than an exception, and IIf then returns 0.
+                    ' Gravable_Act is 0. With Double operands a zero divisor gives Infinity or
+                    ' NaN rather than an exception, and IIf then returns 0.
                     PGravable = IIf(Gravable_Act > 0, m("PGR1").AcumuladoMensual + c("PGR1").Total + m("PSGR").AcumuladoMensual + c("PSGR").Total, 0)
                 Else
                     ' This projects month-to-date taxable income to a full month. For example,
                     ' 0 accumulated plus 6,000 this period over 15 days, with DiasProyecta
                     ' 30.4, gives 6,000 / 15 * 30.4 = 12,160.
-                    PGravable = IIf(Gravable_Act > 0, (m("PGR1").AcumuladoMensual + c("PGR1").Total + m("PSGR").AcumuladoMensual + c("PSGR").Total) / Gravable_Act * Dias_Lab_Mes, 0)
+                    PGravable = IIf(Gravable_Act > 0, (m("PGR1").AcumuladoMensual + c("PGR1").Total + m("PSGR").AcumuladoMensual + c("PSGR").Total) / Gravable_Integral * Dias_Lab_Mes, 0)
                 End If
                 ' A captured PGR1 replaces both the projected base and the concept total. It
                 ' must come before the table lookups, which use PGravable.
