@@ -164,7 +164,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
                 ' granted on or before the cutoff. Later credits use ValorCredito as the
                 ' percentage.
                 If mTRABAJADOR.TipoCredito = 1 Or mTRABAJADOR.TipoCredito = 4 Then
-                    Dim mFechaOtorgamiento As Date = CDate("30/1/1998")
+                    Dim mFechaOtorgamiento As Date = New Date(1998, 1, 30)
                     If mTRABAJADOR.FechaOtorgamiento <= mFechaOtorgamiento Then
                         mSM = IIf(mCONCEPTOS("56").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                         xSD = mTRABAJADOR.SueldoIntegrado / mSM
@@ -346,9 +346,9 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
                     End If
                 End If
             Else
-                ' InStr matches any piece of the list, so "CES" qualifies, and so does a fragment
-                ' such as "AR".
-                If InStr("CAR, CES, CJM", mWkEmpleado.TipoTrabajador.Trim) Then
+                ' Only a type equal to one of the listed codes qualifies, so "CES" does and a
+                ' fragment such as "AR" does not.
+                If InStr(",CAR,CES,CJM,", "," & mWkEmpleado.TipoTrabajador.Trim & ",") Then
                     ' Concepts 40 and 41 must already be computed before this line.
                     mWkComedor.Total = mWkConceptos("40").Total + mWkConceptos("41").Total
                 End If
