@@ -342,7 +342,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
             ' ConceptosPrevisionSocial must end in a comma, including the last one.
             For Each oCON In mCONCEPTOS
                 cCLAVE = oCON.Clave.Trim & ","
-                If Not (InStr(gPARAMS02.ConceptosPrevisionSocial, cCLAVE) = 0) And oCON.TipoConcepto.Trim = "P" Then
+                If Not (InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", ""), "," & cCLAVE) = 0) And oCON.TipoConcepto.Trim = "P" Then
                     ' Adds to whatever 49 already holds, because it is not reset in this method.
                     ' Running it twice in one calculation doubles the total.
                     cCONCEPTOS.Item("49").Total += oCON.Total 'EXENTOS +PERCEPCIONES GRAVADAS .
