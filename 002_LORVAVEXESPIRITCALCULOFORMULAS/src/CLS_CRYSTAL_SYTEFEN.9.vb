@@ -23,13 +23,13 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
             ' PagoConfianza is set. And does not short-circuit, so TipoTrabajador.Trim() runs even
             ' when an earlier condition is false.
             If mDiasMesCal = 31 And Mid(mPERIODO1.Categoria, 1, 1) = "Q" And mPERIODO1.IsMesFin And Mid(mTRABAJADOR1.TipoTrabajador.Trim(), 1, 1) = "C" And gPARAMS02.PagoConfianza Then mDiasMesInc = 1
-            ' DateDiff by year counts calendar-year boundaries, not full years, and the +1 makes
-            ' the first year 1. For example, hired in December 2020 with FechaFinal in January
-            ' 2021 gives 1 + 1 = 2. The result must match the antiguedad column of
+            ' Completed years of service are counted, and the +1 makes the first year 1. For
+            ' example, hired in December 2020 with FechaFinal in January 2021 gives 0 + 1 = 1.
+            ' The result must match the antiguedad column of
             ' dbTIPOSINTEGRACION.
             Dim mANTIGUEDAD As Integer
             'Variables para  aguinaldo 
-            mANTIGUEDAD = Fix(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1) '' ya no redondear
+            mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1 '' ya no redondear
             'fnBuscaFactoresIntegracion
             Dim mRows = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" + mTRABAJADOR.TipoTrabajador.Trim() + "' " + "AND antiguedad = '" & mANTIGUEDAD & "'")
             Dim iDIAS_AGUINALDO As Integer
@@ -87,7 +87,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
             ' with it.
             If dias_por_mes = 31 And Mid(mPERIODO1.Categoria, 1, 1) = "Q" And mPERIODO1.IsMesFin And Mid(mTRABAJADOR1.TipoTrabajador.Trim(), 1, 1) = "C" And gPARAMS02.PagoConfianza Then dias_para_incapacidadesycreditos = 1
 
-            mANTIGUEDAD = Fix(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Dim mRows = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" + mTRABAJADOR.TipoTrabajador.Trim() + "' " + "AND antiguedad = '" & mANTIGUEDAD & "'")
             dPVAC = 0
@@ -169,7 +169,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
 
             mTrabajaSabado = IIf(Mid(mPERIODO.Categoria, 1, 1) = "S", 1, 0)
             ' MOSTRADO EN EL CALCULO DE PVAC_PRIMA_VACACIONES
-            mANTIGUEDAD = Fix(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             '' ya no redondear
             'fnBuscaFactoresIntegracion
 
@@ -215,17 +215,16 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
 
             For Each mConcepto In mCONCEPTOS
                 mstrCONCEPTO = mConcepto.Clave.Trim + ","
-                ' A key matches only as "KEY," inside Conceptos2pSn, so every key in that list
-                ' must be followed by a comma. InStr returns a position, and And with the Boolean
+                ' A key matches only as a whole entry of Conceptos2pSn, wrapped in commas with its
+                ' spaces removed. InStr returns a position, and And with the Boolean
                 ' terms leaves it nonzero only when all of them are true.
-                If (InStr(gPARAMS02.Conceptos2pSn, mstrCONCEPTO) And (mConcepto.TipoConcepto.Trim = "P") And (Not (mConcepto.Total = 0)) And (mConcepto.Totaliza)) Then
+                If (InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & mstrCONCEPTO) And (mConcepto.TipoConcepto.Trim = "P") And (Not (mConcepto.Total = 0)) And (mConcepto.Totaliza)) Then
                     mCONCEPTOS.Item("2%SN").Total += mConcepto.Total * gPARAMS02._2PorcientoSobreNomina
                     mCONCEPTOS.Item("B2%N").Total += mConcepto.Total
                 End If
 
-                ' This test uses the bare key without a comma, so it matches any occurrence of the
-                ' key text inside ConceptosIETU.
-                If InStr(gPARAMS02.ConceptosIETU, mConcepto.Clave.Trim) Then
+                ' This test compares the key with each comma-separated entry of ConceptosIETU.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mConcepto.Clave.Trim & ",") Then
                     mCONCEPTOS.Item("BIETU").Total += mConcepto.Total
                 End If
             Next
@@ -495,16 +494,15 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
         End If
 
 
-        ' The string is day/month/year, so parsing depends on the current culture reading the day
-        ' first.
-        fechaReferencia = Convert.ToDateTime(mfecha)
+        ' The string is day/month/year and is parsed with that exact layout.
+        fechaReferencia = DateTime.ParseExact(mfecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
         Interval = DateDiff(DateInterval.Day, fechaReferencia, System.DateTime.Now)
 
         ' DateDiff counts midnights crossed, so on the anniversary day itself Interval is 0 and
-        ' the previous year's date is returned. For example, a hire date of 15/03 gives 15/03 of
+        ' this year's date is returned. For example, a hire date of 15/03 gives 15/03 of
         ' this year on 20/06, and 15/03 of last year on 10/01.
-        If (Interval > 0) Then
+        If (Interval >= 0) Then
             Return fechaReferencia
         Else
 
@@ -517,7 +515,7 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
 
             End If
 
-            Return Convert.ToDateTime(mfecha)
+            Return DateTime.ParseExact(mfecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
         End If
 
