@@ -392,13 +392,16 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
                         mCONCEPTOS("DIASS").Total = .Cap1
                         .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
                     ElseIf (.Cap2) <> 0 Then
-                        ' Cap2 and then Cap3 are read as amounts. They are stored with the sign
-                        ' they were entered with, since no sign is forced here.
+                        ' Cap2 and then Cap3 are read as amounts. A positive amount is made
+                        ' negative below, like the other deductions.
                         .Total = .Cap2
                     ElseIf (.Cap3) <> 0 Then
                         .Total = .Cap3
                     Else
                         .Total = 0
+                    End If
+                    If .Total > 0 Then
+                        .Total = .Total * -1
                     End If
                 Else
                     ' The days come from DIASS, and the resulting total is negative.
@@ -425,14 +428,11 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN : Implements I_FORMULARIO
                 If .Capturado Then
                     If (.Cap1) <> 0 Then
                         mCONCEPTOS("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     ElseIf (.Cap2) <> 0 Then
                         .Total = .Cap2
                     Else
                         .Total = 0
-                    End If
-                    If .Total > 0 Then
-                        .Total = .Total * -1
                     End If
                 Else
                     .Cap1 = mCONCEPTOS("DIASC").Total
