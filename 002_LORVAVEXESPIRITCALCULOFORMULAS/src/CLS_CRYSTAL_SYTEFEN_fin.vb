@@ -194,19 +194,19 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN_fin
                                 End If
 
                             ElseIf Not .Item("19").Cap1 = 0 Then
-                                ' InStr matches substrings, so a code that appears inside a
-                                ' longer code in the list also excludes the worker.
-                                If InStr(gPARAMS02.NoPagaPrimaDominicalTT, mTRABAJADOR.TipoTrabajador.Trim) Then
+                                ' Only a whole entry of the list excludes the worker; a blank
+                                ' code excludes no one.
+                                If mTRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then
                                     .Item("19").Capturado = False
                                     ' Leaves without touching Total, and only clears
                                     ' Capturado.
                                     GoTo Termine
                                 End If
-                                If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, mTRABAJADOR.ClaveDepartamento.Trim) Then
+                                If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
                                     .Item("19").Capturado = False
                                     GoTo Termine
                                 End If
-                                If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, mTRABAJADOR.ClavePuesto.Trim) Then
+                                If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                                     .Item("19").Capturado = False
                                     GoTo Termine
                                 End If
@@ -453,11 +453,9 @@ Termine:
                         Else
 
                             If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
-                                ' The year is taken from the system clock, not from the leave
-                                ' date. A leave dated in another calendar year counts from
-                                ' January 1 of the current year. Day and month are both 1, so
-                                ' the string parses the same in any culture.
-                                inicioPeriodoAguinaldo = CDate("01/01/" & Date.Now.Year.ToString)
+                                ' The year is taken from the leave date, so the span starts on
+                                ' January 1 of the year of the leave.
+                                inicioPeriodoAguinaldo = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
                                 If mFINIQUITO.FechaIngreso >= inicioPeriodoAguinaldo Then
                                     inicioPeriodoAguinaldo = mFINIQUITO.FechaIngreso
@@ -515,13 +513,13 @@ Termine:
                         Dim Exento30 As Double = IIf(mCONCEPTOS("30").Exento_UMA, gPARAMS02.UMA_Diario * 30, gPARAMS02.SalarioMinimoDf * 30)
                         Exento30 -= mANUALES("EX30").AcumuladoAnual
                         Exento30 = IIf(Exento30 < 0, 0, Exento30)
-                        ' When the total equals the remaining exemption exactly, no branch
-                        ' runs, and EX30, Exento and Gravado keep their earlier values.
+                        ' When the total equals the remaining exemption exactly, it is fully
+                        ' exempt.
                         If .Item("30").Total > Exento30 And Exento30 > 0 Then
                             .Item("EX30").Total = Exento30
                             .Item("30").Exento = Exento30
                             .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
-                        ElseIf .Item("30").Total < Exento30 And Exento30 > 0 Then
+                        ElseIf .Item("30").Total <= Exento30 And Exento30 > 0 Then
                             .Item("EX30").Total = .Item("30").Total
                             .Item("30").Exento = .Item("30").Total
                             .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
@@ -569,8 +567,8 @@ Termine:
                         ElseIf Not mFINIQUITO.IndemnizacionMeses = 0 Then
                             ' The months branch converts months to days at 30 per month, so 3
                             ' months is 90 days.
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                         ElseIf Not mFINIQUITO.IndeminizacionDias = 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -584,8 +582,8 @@ Termine:
                             .Cap1 = mFINIQUITO.AntiguedadMonto / .Cap3
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf Not mFINIQUITO.IndemnizacionMeses = 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * .Cap3
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * .Cap3
                         ElseIf Not mFINIQUITO.IndeminizacionDias = 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * .Cap3
@@ -1021,7 +1019,7 @@ Termine:
                     If .Capturado Then
                         .Total = .Cap1
                     Else
-                        If Not mSALDOS("49Y") Is Nothing Then
+                        If Not mSALDOS("64") Is Nothing Then
                             .Total = mSALDOS("64").Saldo
                         End If
                     End If
@@ -1087,8 +1085,8 @@ Termine:
 
     ''' <summary>
     ''' Savings fund returned: balances 54 and 54A plus twice 42, less what 54B already returned
-    ''' this year. Balances of 1000 and 1000, 42 = 50 and 200 returned give 1900. Only the 54
-    ''' entry is checked for Nothing.
+    ''' this year. Balances of 1000 and 1000, 42 = 50 and 200 returned give 1900. A missing 54A
+    ''' balance counts as 0.
     ''' </summary>
     Public Function d_54B_DevFondoAhorroTrabajador(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION)
         Try
@@ -1107,7 +1105,7 @@ Termine:
                         End If
                     Else
                         If Not mSALDOS("54") Is Nothing Then
-                            .Total = mSALDOS("54").Saldo + mSALDOS("54A").Saldo + mCONCEPTOS("42").Total * 2 - ANTAHO
+                            .Total = mSALDOS("54").Saldo + If(mSALDOS("54A") Is Nothing, 0, mSALDOS("54A").Saldo) + mCONCEPTOS("42").Total * 2 - ANTAHO
                         End If
                     End If
                 End With
@@ -1431,8 +1429,8 @@ Termine:
                             Ano = Ano - 1
                         End If
 
-                        FI = CDate("23/" & Mes & "/" & Ano)
-                        FF = CDate("22/" & mPERIODO.FechaCorteFinal.Month.ToString & "/" & mPERIODO.FechaCorteFinal.Year.ToString)
+                        FI = New Date(Ano, Mes, 23)
+                        FF = New Date(mPERIODO.FechaCorteFinal.Year, mPERIODO.FechaCorteFinal.Month, 22)
                         Dim mDTAusentismos As DataTable
                         mDTAusentismos = mTRABAJADOR.GetAusentismos
                         If Not mDTAusentismos Is Nothing Then
