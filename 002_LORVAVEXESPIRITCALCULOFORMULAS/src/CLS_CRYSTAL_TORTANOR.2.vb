@@ -40,7 +40,7 @@ Try
     ' Rows merge only when consecutive rows share Semana, so the input must be ordered by week. A
     ' week that reappears later starts a new item.
     For Each mCONCEPTO10 In mCONCEPTOSHrs
-        ' nn counts input rows, not grouped weeks, and every helper receives it as nExentos.
+        ' nn counts input rows, not grouped weeks.
         nn += 1
         If mCONCEPTO10.Semana <> LaSemanaTmp Then
             GLOCONCEPTO = New CLS_TIEMPoEXTRA
@@ -100,7 +100,7 @@ Try
         If mCONCEPTO10.Semana <> LaSemanaTmp Then
             Acumulado = 0
         End If
-        i = nn
+        i = 1
         Dim TOPE_DTs As Integer
         ' Double-pay hours are capped at 18 for categories starting with "Q" and at 9 otherwise.
         TOPE_DTs = IIf(Mid(mPERIODO2.Categoria, 1, 1) = "Q", 18, 9)
@@ -152,8 +152,8 @@ Try
             Dim ResultadoF As Double = Resultado(1)
             If ResultadoF >= MontoRestante Or (MontoRestante > 0 And mCONCEPTOS1("17").Total <> 0 And mCONCEPTO10.FestivoActual > 0) Then
                 If MontoRestante > 0 Then
-                    mCONCEPTOS1("EX17").Total += Resultado(1)
-                    mCONCEPTOS1("17").Exento += Resultado(1)
+                    mCONCEPTOS1("EX17").Total += Math.Min(ResultadoF, MontoRestante)
+                    mCONCEPTOS1("17").Exento += Math.Min(ResultadoF, MontoRestante)
                     mCONCEPTOS1("17").Gravado = mCONCEPTOS1("17").Total - mCONCEPTOS1("17").Exento
                     MontoRestante = 0
                 Else
@@ -202,7 +202,7 @@ Try
                 mCONCEPTOS1("18").Gravado = mCONCEPTOS1("18").Total - mCONCEPTOS1("18").Exento
                 MontoRestante -= Resultado(1)
                 MontoRestante = IIf(MontoRestante <= 0, 0, MontoRestante)
-            ElseIf mCONCEPTOS1("18").Total <> 0 And ResultadoD >= 0 Then
+            ElseIf mCONCEPTOS1("18").Total <> 0 And ResultadoD > 0 Then
                 mCONCEPTOS1("EX18").Total += 0
                 mCONCEPTOS1("18").Exento += 0
                 mCONCEPTOS1("18").Gravado = mCONCEPTOS1("18").Total - mCONCEPTOS1("18").Exento
@@ -404,8 +404,8 @@ Private Function SUB_HORAS_EXTRAS_DOBLES_P_(ByVal mTRABAJADOR As CLS_TRABAJADORc
             If Dias > 0 Then
                 Dim DosQ As Double = IIf(ExentoUMA = True, gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
-                ' The rest-day cap scales with nExentos, which p_10_HORAS_EXTRAS_ passes as the
-                ' input row count nn. With DosQ 100 and 3 rows the cap is 1500. AcumEx is not
+                ' The rest-day cap scales with nExentos, which p_10_HORAS_EXTRAS_ passes as 1,
+                ' one week. With DosQ 100 the cap is 500. AcumEx is not
                 ' applied here, so Resultado(3) holds only this call's exempt share.
                 EX_SEMANAL = DosQ * 5 * nExentos
                 Resultado(0) = (mTRABAJADOR2.SueldoDiario * 2) * Dias
