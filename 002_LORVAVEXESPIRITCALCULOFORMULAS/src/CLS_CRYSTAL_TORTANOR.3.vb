@@ -386,7 +386,7 @@ SALE:
                 End If
             Else
                 ' Without yearly totals, the limit is applied to this payment alone.
-                If mcSMG > xCONCEPTOS.Item("21").Total And xCONCEPTOS.Item("21").Total > 0 Then
+                If mcSMG > xCONCEPTOS.Item("21").Total And xCONCEPTOS.Item("21").Total >= 0 Then
                     xCONCEPTOS.Item("EX21").Total = xCONCEPTOS.Item("21").Total
                     xCONCEPTOS.Item("PGR1").Total += (xCONCEPTOS.Item("21").Total - mcSMG)
                     xCONCEPTOS.Item("21").Exento = xCONCEPTOS.Item("21").Total
@@ -443,15 +443,14 @@ SALE:
             ' FechaAlta is used when FechaIngreso holds Date.MinValue.
             t_fch_ingreso = IIf(CDate(xTRABAJADOR.FechaIngreso) = Date.MinValue, CDate(xTRABAJADOR.FechaAlta), CDate(xTRABAJADOR.FechaIngreso))
             ' A February 29 hire date becomes February 28 in a non-leap year, so the
-            ' anniversary date built below parses as a valid date.
+            ' anniversary date built below is a valid date.
             If xPERIODO.IsBisiesto = False And t_fch_ingreso.Day.ToString = "29" And t_fch_ingreso.Month.ToString = "2" Then
                 t_fch_ingreso = t_fch_ingreso.AddDays(-1)
             End If
-            Dim mFInicialNomina As String
-            ' The anniversary date in the current fiscal year is built as day/month/year text.
-            ' CDate reads it with the current culture, so a day-first date culture is assumed,
-            ' as with the month range below.
-            mFInicialNomina = t_fch_ingreso.Day.ToString & "/" & t_fch_ingreso.Month.ToString & "/" & xPERIODO.Ejercicio.ToString.Trim
+            Dim mFInicialNomina As Date
+            ' The anniversary date in the current fiscal year is built from its numbers, so
+            ' no date culture is involved, as with the month range below.
+            mFInicialNomina = New Date(xPERIODO.Ejercicio, t_fch_ingreso.Month, t_fch_ingreso.Day)
             Dim t_fch_ini As Date
             Dim t_fch_fin As Date
             Dim mValidaAniversario As Boolean = False
@@ -465,8 +464,8 @@ SALE:
                 mValidaAniversario = True
             End If
             If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
-                t_fch_ini = CDate("1/" & xPERIODO.MesAcumula & "/" & xPERIODO.Ejercicio)
-                t_fch_fin = CDate(xPERIODO.Dias_Mes & "/" & xPERIODO.MesAcumula & "/" & xPERIODO.Ejercicio)
+                t_fch_ini = New Date(xPERIODO.Ejercicio, xPERIODO.MesAcumula, 1)
+                t_fch_fin = New Date(xPERIODO.Ejercicio, xPERIODO.MesAcumula, xPERIODO.Dias_Mes)
                 If xPERIODO.IsMesInicio = True And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then
                     mValidaAniversario = True
                 End If
@@ -531,14 +530,14 @@ SALE:
                     End If
 
                 Else
-                    If mcSMG > xCONCEPTOS.Item("21").Total And xCONCEPTOS.Item("21").Total > 0 Then
-                        xCONCEPTOS.Item("EX21").Total = mcSMG
+                    If mcSMG > xCONCEPTOS.Item("21").Total And xCONCEPTOS.Item("21").Total >= 0 Then
+                        xCONCEPTOS.Item("EX21").Total = xCONCEPTOS.Item("21").Total
                         xCONCEPTOS.Item("PGR1").Total += (xCONCEPTOS.Item("21").Total - mcSMG)
-                        xCONCEPTOS.Item("21").Exento = mcSMG
+                        xCONCEPTOS.Item("21").Exento = xCONCEPTOS.Item("21").Total
                         xCONCEPTOS.Item("21").Gravado = xCONCEPTOS.Item("21").Total - xCONCEPTOS.Item("21").Exento
                     Else
-                        xCONCEPTOS.Item("EX21").Total = xCONCEPTOS.Item("21").Total
-                        xCONCEPTOS.Item("21").Exento = xCONCEPTOS.Item("21").Total
+                        xCONCEPTOS.Item("EX21").Total = mcSMG
+                        xCONCEPTOS.Item("21").Exento = mcSMG
                         xCONCEPTOS.Item("21").Gravado = xCONCEPTOS.Item("21").Total - xCONCEPTOS.Item("21").Exento
                     End If
                 End If
@@ -623,7 +622,7 @@ SALE:
                     End If
                 End If
             Else
-                If mcSMG > xCONCEPTOS.Item("21").Total And xCONCEPTOS.Item("21").Total > 0 Then
+                If mcSMG > xCONCEPTOS.Item("21").Total And xCONCEPTOS.Item("21").Total >= 0 Then
                     xCONCEPTOS.Item("EX21").Total = xCONCEPTOS.Item("21").Total
                     xCONCEPTOS.Item("21").Exento = xCONCEPTOS.Item("21").Total
                     xCONCEPTOS.Item("21").Gravado = xCONCEPTOS.Item("21").Total - xCONCEPTOS.Item("21").Exento
