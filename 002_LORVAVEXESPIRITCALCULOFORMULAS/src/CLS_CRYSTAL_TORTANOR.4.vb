@@ -97,7 +97,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR
                             lDiasAsist = mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("SEPD").Total + mCONCEPTOS.Item("DPEND").Total
                         End If
 
-                        If "CAR, CES, CJM".Contains(mTRABAJADOR.TipoTrabajador.Trim) Then
+                        If InStr(",CAR,CES,CJM,", "," & mTRABAJADOR.TipoTrabajador.Trim & ",") Then
                             ' For these types the bonus is 10% of the minimum wage per day, for
                             ' example 200 × 0.1 × 15 = 300. Other types keep their prior Total,
                             ' which is still capped below.
@@ -157,7 +157,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR
                             nDIAS = 7
                         End If
 
-                        If "CAR, CES, CJM".Contains(mTRABAJADOR.TipoTrabajador.Trim) Then
+                        If InStr(",CAR,CES,CJM,", "," & mTRABAJADOR.TipoTrabajador.Trim & ",") Then
                             ' This is 10% of the minimum wage per attendance day, capped like
                             ' concept 40 at the base times the DNOM days.
                             .Total = gPARAMS02.SalarioMinimoDf * 0.1 * lDiasASIS
@@ -253,7 +253,11 @@ Partial Public Class CLS_CRYSTAL_TORTANOR
                                     mCONCEPTOS.Item("42").Total = mMPGO
                                     mCONCEPTOS.Item("42").Capturado = False
                                 End If
-                                mCONCEPTOS.Item("42").Exento = mMPGO
+                                If mMPGO > lLimInfUMA Then
+                                    mCONCEPTOS.Item("42").Exento = lLimInfUMA
+                                Else
+                                    mCONCEPTOS.Item("42").Exento = mMPGO
+                                End If
 
                             Else
                                 If InStr(gPARAMS02.NoPagaFondoDepto, "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
@@ -308,6 +312,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR
 
                             ' For payroll type 6 the concept and its exempt mirror end at zero.
                             If mPERIODO.TipoNomina = 6 Then
+                                mCONCEPTOS.Item("PSGR").Total -= (mCONCEPTOS.Item("42").Total - mCONCEPTOS.Item("EX42").Total)
                                 mCONCEPTOS.Item("42").Total = 0
                                 mCONCEPTOS.Item("EX42").Total = 0
                                 mCONCEPTOS.Item("42").Exento = 0
