@@ -48,10 +48,10 @@ Partial Public Class CLS_CRYSTAL_TORTANOR
                         netoGravable112 = IIf(diasTrabajados > 0, ie.Item("PGR1").AcumuladoMensual + .Item("PGR1").Total + ie.Item("PSGR").AcumuladoMensual + .Item("PSGR").Total, 0)
                     Else
                         ' The accumulated plus current taxable income is divided by the
-                        ' current period's days and scaled to DiasProyecta. For example, 6,000
-                        ' + 6,000 = 12,000, divided by 15 days and multiplied by 30.4, gives
-                        ' 24,320.
-                        netoGravable112 = IIf(diasTrabajados > 0, (((ie.Item("PGR1").AcumuladoMensual + .Item("PGR1").Total + ie.Item("PSGR").AcumuladoMensual + .Item("PSGR").Total)) / diasTrabajados * sueldoDiario), 0)
+                        ' month-to-date days, current period included, and scaled to
+                        ' DiasProyecta. For example, 6,000 + 6,000 = 12,000, divided by 30 days
+                        ' (15 accumulated plus 15 current) and multiplied by 30.4, gives 12,160.
+                        netoGravable112 = IIf(diasTrabajados > 0, (((ie.Item("PGR1").AcumuladoMensual + .Item("PGR1").Total + ie.Item("PSGR").AcumuladoMensual + .Item("PSGR").Total)) / diasTotales * sueldoDiario), 0)
                     End If
                     ' A captured PGR1 replaces both the concept total and the tax base. It is
                     ' applied after the projection, so the projection never alters it.
