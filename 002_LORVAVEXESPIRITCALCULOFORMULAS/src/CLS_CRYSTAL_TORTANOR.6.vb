@@ -274,9 +274,9 @@ Partial Public Class CLS_CRYSTAL_TORTANOR
                     CONCEPTOS.Item("59").Total = 0
                 End If
             Else
-                ' InStr finds the type anywhere in the text, so any piece of it matches, such as
-                ' "CE" or "S, C". An empty type returns 1 and matches too.
-                If InStr("CAR, CES, CJM", T.TipoTrabajador.Trim) Then
+                ' Only a type equal to one of the listed types matches. An empty type or a piece
+                ' of a type does not match.
+                If InStr(",CAR,CES,CJM,", "," & T.TipoTrabajador.Trim & ",") Then
                     CONCEPTOS.Item("59").Total = CONCEPTOS.Item("40").Total + CONCEPTOS.Item("41").Total
                 End If
             End If
@@ -579,8 +579,8 @@ Partial Public Class CLS_CRYSTAL_TORTANOR
                     cIMPS79.CalculoReglamento113SinSubsEmp_(SueldoMensual)
                     ' This is the effective rate. For example, a 300 daily salary over 31 days is
                     ' 9300; a tax of 930 gives 10%, and a PGR3 of 2000 then gives 200. A zero
-                    ' SueldoDiario makes the divisor zero.
-                    Dim PorcentajeImpuesto As Double = cIMPS79.ISPT / SueldoMensual
+                    ' SueldoDiario gives a rate of 0.
+                    Dim PorcentajeImpuesto As Double = If(SueldoMensual <> 0, cIMPS79.ISPT / SueldoMensual, 0.0)
 
                     '   AGREGO EL CALCULO A LA PERCEPCION 51C DE ACUERDO AL TOTAL DE LA ROTACION DE PERSONAL.
                     Dim PercepcionBase As Double = mCONCEPTOS.Item("PGR3").Total
