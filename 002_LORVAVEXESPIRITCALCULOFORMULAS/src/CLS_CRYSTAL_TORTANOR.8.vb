@@ -372,10 +372,10 @@ Partial Public Class CLS_CRYSTAL_TORTANOR
             mcon = mCONCEPTOS
 
             For Each icon In mCONCEPTOS
-                concep = icon.Clave.Trim & ","
-                ' The key is matched with a trailing comma, so every key in the list,
-                ' including the last one, needs a comma after it.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, concep) > 0 And icon.TipoConcepto.Trim = "P" Then
+                concep = "," & icon.Clave.Trim & ","
+                ' The key and the list are both bounded by commas, so only a whole listed key
+                ' matches, the last one included.
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", concep) > 0 And icon.TipoConcepto.Trim = "P" Then
                     ' Adds onto the current total of 49 without clearing it, so 49 must start
                     ' at zero.
                     mcon("49").Total += icon.Total
