@@ -30,10 +30,9 @@ Partial Public Class CLS_CRYSTAL_TORTANOR : Implements I_FORMULARIO
             Dim iFACTOR_MES_31_CONF As Integer = 0
             If DiasMes = 31 And Mid(vPeriodo.Categoria, 1, 1) = "Q" And vPeriodo.IsMesFin And Mid(vTrabajador.TipoTrabajador.Trim(), 1, 1) = "C" And gPARAMS02.PagoConfianza Then iFACTOR_MES_31_CONF = 1
 
-            ' DateDiff by year counts calendar-year boundaries crossed, not completed years, and
-            ' then adds one. A hire in December with a period ending the next January gives 1 + 1
-            ' = 2, so the lookup uses the seniority row for the year being worked.
-            vDiasAntiguedad = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1)
+            ' Completed years plus one, so the lookup uses the seniority row for the year being
+            ' worked. A hire in December with a period ending the next January gives 0 + 1 = 1.
+            vDiasAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' Single quotes in the worker type are doubled so the DataTable.Select filter stays
             ' valid. The seniority is compared as a quoted literal.
             aFactor = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & vDiasAntiguedad & "'")
@@ -75,7 +74,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR : Implements I_FORMULARIO
             Dim iFACTOR_MES_31_CONF As Integer = 0
             If DiasMes = 31 And Mid(vPeriodo.Categoria, 1, 1) = "Q" And vPeriodo.IsMesFin And Mid(vTrabajador.TipoTrabajador.Trim(), 1, 1) = "C" And gPARAMS02.PagoConfianza Then iFACTOR_MES_31_CONF = 1
 
-            vDiasAntiguedad = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1)
+            vDiasAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             aFactor = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & vDiasAntiguedad & "'")
             If aFactor.Length > 0 Then
                 ' This reads the dias_vacaciones column, even though it is stored in
@@ -138,7 +137,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR : Implements I_FORMULARIO
             vConceptos = mCONCEPTOS
             FactorMes = IIf(Mid(mPERIODO.Categoria, 1, 1) = "S", 1, 0)
 
-            vAntiguedad = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1)
+            vAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             aFactor = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & vAntiguedad & "'")
             If aFactor.Length > 0 Then
                 vDiasAguinaldo = aFactor(0).Item("dias_vacaciones")
@@ -168,19 +167,19 @@ Partial Public Class CLS_CRYSTAL_TORTANOR : Implements I_FORMULARIO
             mCONCEPTOS("BIETU").Total = 0
 
             For Each vConcepto In mCONCEPTOS
-                ' The trailing comma stops a key from matching a longer key that starts with it.
-                ' Every entry in Conceptos2pSn, including the last, must end with a comma.
+                ' The key and the list are both bounded by commas, so only a whole listed key
+                ' matches, the last one included.
                 gConceptoCiclo = vConcepto.Clave.Trim & ","
                 ' InStr returns a position that is combined bitwise with the flags. Any nonzero
                 ' result counts as true because True is -1.
-                If ((InStr(gPARAMS02.Conceptos2pSn, gConceptoCiclo)) And (vConcepto.TipoConcepto.Trim = "P") And (vConcepto.Total <> 0) And (vConcepto.Totaliza)) Then
+                If ((InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & gConceptoCiclo)) And (vConcepto.TipoConcepto.Trim = "P") And (vConcepto.Total <> 0) And (vConcepto.Totaliza)) Then
                     mCONCEPTOS("2%SN").Total += (vConcepto.Total * gPARAMS02._2PorcientoSobreNomina)
                     mCONCEPTOS("B2%N").Total += vConcepto.Total
                 End If
 
-                ' There is no trailing comma here, so any key that appears anywhere inside
-                ' ConceptosIETU is added.
-                If InStr(gPARAMS02.ConceptosIETU, vConcepto.Clave.Trim) Then
+                ' Keys are matched whole between commas, so the last entry in ConceptosIETU
+                ' needs no trailing comma.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & vConcepto.Clave.Trim & ",") Then
                     mCONCEPTOS("BIETU").Total += vConcepto.Total
                 End If
             Next
@@ -385,14 +384,14 @@ Partial Public Class CLS_CRYSTAL_TORTANOR : Implements I_FORMULARIO
         Dim vDia As Integer = FechaIngreso.Day
 
         If vMes = 2 And vDia = 29 AndAlso DateTime.IsLeapYear(DateTime.Now.Year) = False Then
-            ' The string is built day first and parsed with the current culture. It only yields
-            ' the intended date where the culture reads day/month/year.
+            ' The string is built day first and parsed as day/month/year whatever the current
+            ' culture.
             vFecha = CStr(vDia - 1) & "/" & vMes & "/" & DateTime.Now.Year.ToString()
         Else
             vFecha = vDia & "/" & vMes & "/" & DateTime.Now.Year.ToString()
         End If
 
-        uAniversario = Convert.ToDateTime(vFecha)
+        uAniversario = Date.ParseExact(vFecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         iDias = CInt(DateDiff(DateInterval.Day, uAniversario, DateTime.Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1))
         'VALIDA AÑO BISIESTO
 
@@ -407,7 +406,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR : Implements I_FORMULARIO
                 vFecha = vDia & "/" & vMes & "/" & DateTime.Now.Year - 1
             End If
 
-            Return Convert.ToDateTime(vFecha)
+            Return Date.ParseExact(vFecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
     End Function
 
