@@ -337,7 +337,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523 : Implements I_FORMULARIO
                     End If
                 End If
             Else
-                If dEXENTO_SALARIO > xCONCEPTOS.Item("21").Total And xCONCEPTOS.Item("21").Total > 0 Then
+                If dEXENTO_SALARIO > xCONCEPTOS.Item("21").Total And xCONCEPTOS.Item("21").Total >= 0 Then
                     xCONCEPTOS.Item("EX21").Total = xCONCEPTOS.Item("21").Total
                     xCONCEPTOS.Item("PGR1").Total += xCONCEPTOS.Item("21").Total - dEXENTO_SALARIO
                     xCONCEPTOS.Item("21").Exento = xCONCEPTOS.Item("21").Total
@@ -391,9 +391,9 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523 : Implements I_FORMULARIO
                 xFECHA_INGRESO = xFECHA_INGRESO.AddDays(-1)
             End If
 
-            ' Built as day/month/year text. The date comparisons below convert it with the
-            ' current culture under Option Strict Off, so a day-first culture is assumed.
-            Dim xFECHAINGRESOaPERIODO As String = xFECHA_INGRESO.Day.ToString & "/" & xFECHA_INGRESO.Month.ToString & "/" & xPERIODO.Ejercicio.ToString.Trim
+            ' The anniversary and the month bounds below are built as dates from their parts,
+            ' so they do not depend on the culture's date order.
+            Dim xFECHAINGRESOaPERIODO As Date = New Date(xPERIODO.Ejercicio, xFECHA_INGRESO.Month, xFECHA_INGRESO.Day)
             Dim xFECHA_INICIAL As Date
             Dim xFECHA_FINAL As Date
             Dim xPAGA_PRIMA_PERIODO As Boolean = False
@@ -408,9 +408,9 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523 : Implements I_FORMULARIO
             End If
 
             If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
-                xFECHA_INICIAL = "1/" & xPERIODO.MesAcumula & "/" & xPERIODO.Ejercicio
+                xFECHA_INICIAL = New Date(xPERIODO.Ejercicio, xPERIODO.MesAcumula, 1)
                 ' Dias_Mes supplies the last day of the accumulation month.
-                xFECHA_FINAL = xPERIODO.Dias_Mes & "/" & xPERIODO.MesAcumula & "/" & xPERIODO.Ejercicio
+                xFECHA_FINAL = New Date(xPERIODO.Ejercicio, xPERIODO.MesAcumula, xPERIODO.Dias_Mes)
                 If xPERIODO.IsMesInicio = True And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then
                     xPAGA_PRIMA_PERIODO = True
                 End If
@@ -471,7 +471,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523 : Implements I_FORMULARIO
                         End If
                     End If
                 Else
-                    If dEXENTO_UMA > xCONCEPTOS.Item("21").Total And xCONCEPTOS.Item("21").Total > 0 Then
+                    If dEXENTO_UMA > xCONCEPTOS.Item("21").Total And xCONCEPTOS.Item("21").Total >= 0 Then
                         xCONCEPTOS.Item("EX21").Total = xCONCEPTOS.Item("21").Total
                         xCONCEPTOS.Item("PGR1").Total += xCONCEPTOS.Item("21").Total - dEXENTO_UMA
                         xCONCEPTOS.Item("21").Exento = xCONCEPTOS.Item("21").Total
@@ -542,7 +542,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523 : Implements I_FORMULARIO
                     End If
                 End If
             Else
-                If dEXENTO_SALARIO > xCONCEPTOS.Item("21").Total And xCONCEPTOS.Item("21").Total > 0 Then
+                If dEXENTO_SALARIO > xCONCEPTOS.Item("21").Total And xCONCEPTOS.Item("21").Total >= 0 Then
                     xCONCEPTOS.Item("EX21").Total = xCONCEPTOS.Item("21").Total
                     xCONCEPTOS.Item("21").Exento = xCONCEPTOS.Item("21").Total
                     xCONCEPTOS.Item("21").Gravado = xCONCEPTOS.Item("21").Total - xCONCEPTOS.Item("21").Exento
