@@ -138,10 +138,10 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
                     nDiasLaborados = mCONCEPTOS("DVIG").Total + mCONCEPTOS("SEPD").Total + mCONCEPTOS("DPEND").Total
                 End If
 
-                ' Only worker types found in this text get 10% of the daily minimum wage per
+                ' Only worker types in this list get 10% of the daily minimum wage per
                 ' day worked, e.g. 200 × 0.1 × 12 days = 240. For other types the Total keeps
                 ' its earlier value, still subject to the cap below.
-                If InStr("CAR, CES, CJM", DTRABAJADOR.TipoTrabajador.Trim) <> 0 Then _CONCEPTO.Total = gPARAMS02.SalarioMinimoDf * 0.1 * nDiasLaborados
+                If InStr(",CAR,CES,CJM,", "," & DTRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then _CONCEPTO.Total = gPARAMS02.SalarioMinimoDf * 0.1 * nDiasLaborados
                 If _CONCEPTO.Total >= nSueldoDiario Then _CONCEPTO.Total = nSueldoDiario
             End If
             ' The bonus is fully taxable and nothing goes to Exento.
@@ -210,7 +210,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
                     nDiasSemana = 7
                 End If
 
-                If InStr("CAR, CES, CJM", DTRABAJADOR.TipoTrabajador.Trim) <> 0 Then _CONCEPTO.Total = gPARAMS02.SalarioMinimoDf * 0.1 * nDiasLaborados
+                If InStr(",CAR,CES,CJM,", "," & DTRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then _CONCEPTO.Total = gPARAMS02.SalarioMinimoDf * 0.1 * nDiasLaborados
                 If _CONCEPTO.Total >= nSueldoDiario Then _CONCEPTO.Total = nSueldoDiario
             End If
             _CONCEPTO.Exento = 0
@@ -372,6 +372,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
             DCONCEPTOS("PSGR").Total += DCONCEPTOS("42").Total - DCONCEPTOS("EX42").Total
 
             If DPERIODO.TipoNomina = 6 Then
+                DCONCEPTOS("PSGR").Total -= DCONCEPTOS("42").Total - DCONCEPTOS("EX42").Total
                 DCONCEPTOS("42").Total = 0
                 DCONCEPTOS("EX42").Total = 0
                 DCONCEPTOS("42").Exento = 0
