@@ -248,10 +248,10 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
                             .Item("59").Total = 0
                         End If
                     Else
-                        ' Any non-zero position returned by InStr counts as a match. These
+                        ' Only an exact match on one of the listed codes counts. These
                         ' worker types are charged the sum of concepts 40 and 41, which must
                         ' already be calculated.
-                        If InStr("CAR, CES, CJM", mTRABAJADOR.TipoTrabajador.Trim) Then
+                        If InStr(",CAR,CES,CJM,", "," & mTRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then
                             .Item("59").Total = mCONCEPTOS.Item("40").Total + mCONCEPTOS.Item("41").Total
                         End If
                     End If
