@@ -325,8 +325,8 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
             For Each mCon As CLS_CONCEPTO In mCONCEPTOS
                 ' The trailing comma means every key in ConceptosPrevisionSocial must be followed
                 ' by a comma, the last one included, or it never matches.
-                Dim filtro As String = mCon.Clave.Trim & ","
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, filtro) > 0 And mCon.TipoConcepto.Trim() = "P" Then
+                Dim filtro As String = "," & mCon.Clave.Trim & ","
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", ""), filtro) > 0 And mCon.TipoConcepto.Trim() = "P" Then
                     ' This adds to whatever 49 already holds, so 49 must start at zero for one run
                     ' to give the plain sum.
                     oconceptos("49").Total += mCon.Total
