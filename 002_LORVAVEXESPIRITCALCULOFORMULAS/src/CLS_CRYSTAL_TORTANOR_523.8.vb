@@ -169,17 +169,17 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
 			mCONCEPTOS.Item("BIETU").Total = 0
 
 			For Each oCONCEPTO In mCONCEPTOS
-				' The trailing comma keeps a key from matching a longer key in the comma list. For
-				' example, "SUEL," is not found in "SUELDO,".
+				' The commas on both sides keep a key from matching a longer key in the comma list.
+				' For example, ",SUEL," is not found in ",SUELDO," and ",1," not in ",21,".
 				BUSCAR = oCONCEPTO.Clave.Trim + ","
 
-				If InStr(gPARAMS02.Conceptos2pSn, BUSCAR) And oCONCEPTO.TipoConcepto.Trim = "P" And oCONCEPTO.Total <> 0 And oCONCEPTO.Totaliza Then
+				If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & BUSCAR) And oCONCEPTO.TipoConcepto.Trim = "P" And oCONCEPTO.Total <> 0 And oCONCEPTO.Totaliza Then
 					mCONCEPTOS.Item("2%SN").Total += oCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
 					mCONCEPTOS.Item("B2%N").Total += oCONCEPTO.Total
 				End If
 
-				' No comma is appended here, so any substring match of the key adds it to BIETU.
-				If InStr(gPARAMS02.ConceptosIETU, oCONCEPTO.Clave.Trim) Then
+				' The key and the list are both bounded by commas, so only a whole key adds it to BIETU.
+				If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & oCONCEPTO.Clave.Trim & ",") Then
 					mCONCEPTOS.Item("BIETU").Total += oCONCEPTO.Total
 				End If
 
@@ -397,14 +397,14 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
 
 		' A Feb 29 hire date becomes Feb 28 in non-leap years, so the built date always exists.
 		If Mes = 2 And Dia = 29 AndAlso Not Date.IsLeapYear(Date.Now.Year) Then
-			' The string is day/month/year and is parsed with the current culture, so this relies
-			' on a day-first date format.
+			' The string is day/month/year and is parsed with that exact format, whatever the
+			' current culture.
 			sFecha = CStr(Dia - 1) & "/" & CStr(Mes) & "/" & Date.Now.Year.ToString
 		Else
 			sFecha = CStr(Dia) & "/" & CStr(Mes) & "/" & Date.Now.Year.ToString
 		End If
 
-		dFecha = Convert.ToDateTime(sFecha)
+		dFecha = DateTime.ParseExact(sFecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
 		Dias = DateDiff(DateInterval.Day, dFecha, Date.Now)
 
 		If Dias > 0 Then
@@ -415,7 +415,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
 			Else
 				sFecha = CStr(Dia) & "/" & CStr(Mes) & "/" & CStr(Date.Now.Year - 1)
 			End If
-			Return Convert.ToDateTime(sFecha)
+			Return DateTime.ParseExact(sFecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
 		End If
 
 	End Function
