@@ -360,8 +360,8 @@ ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02H
     End Function
 
     ''' <summary>
-    ''' Permit item "02I", with DIASC as the day counter. The captured branch works like
-    ''' p_02A_FaltaInjust, including the forced negative sign.
+    ''' Permit item "02I", with DIASC as the day counter. Captured days and DIASC days are both
+    ''' paid, positive, at SueldoDiario.
     ''' </summary>
     Public Function p_02I_PermisoCSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02I_PermisoCSueldo
         Try
@@ -369,14 +369,11 @@ ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) 'Implements I_FORMULARIO.p_02H
                 If .Capturado Then
                     If .Cap1 <> 0 Then
                         mCONCEPTOS.Item("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * (-1)
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2
                     Else
                         .Total = 0
-                    End If
-                    If .Total > 0 Then
-                        .Total = (.Total * (-1))
                     End If
                 Else
                     .Cap1 = mCONCEPTOS.Item("DIASC").Total
