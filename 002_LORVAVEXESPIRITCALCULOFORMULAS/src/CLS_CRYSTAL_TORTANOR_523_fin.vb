@@ -193,19 +193,19 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
                             .Item(mCONCEPTO).Gravado = .Item(mCONCEPTO).Total - .Item(mCONCEPTO).Exento
                         End If
                     ElseIf .Item(mCONCEPTO).Cap1 <> 0 Then
-                        ' InStr is a substring test. The worker's code is excluded if it appears
-                        ' anywhere in the parameter string, including inside a longer code.
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalTT, mTRABAJADOR.TipoTrabajador.Trim) <> 0 Then
+                        ' Only a whole entry of the configured list matches, and a blank key
+                        ' never does.
+                        If mTRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then
                             ' Leaving early skips the calculation, and Total and EX19 are left as
                             ' they were.
                             .Item(mCONCEPTO).Capturado = False
                             Exit Function
                         End If
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, mTRABAJADOR.ClaveDepartamento.Trim) <> 0 Then
+                        If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
                             .Item(mCONCEPTO).Capturado = False
                             Exit Function
                         End If
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, mTRABAJADOR.ClavePuesto.Trim) <> 0 Then
+                        If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                             .Item(mCONCEPTO).Capturado = False
                             Exit Function
                         End If
@@ -302,11 +302,10 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
                         mCONCEPTOS.Item("21").Cap1 = 0
                         mCONCEPTOS.Item("21").Capturado = False
                         Dim DiasTrabajados As Integer = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        ' The Double quotient is rounded to the nearest whole number (halves to
-                        ' even) when stored in the Integer. So 548 days give 2 years, 547 give 1,
-                        ' and Truncate has nothing left to cut. Under half a year gives 0, which
-                        ' is lifted to 1 below.
-                        DiasTrabajados = DiasTrabajados / 365
+                        ' Integer division drops the fraction, so 548 days give 1 year and 730
+                        ' give 2, and Truncate has nothing left to cut. Under a full year gives 0,
+                        ' which is lifted to 1 below.
+                        DiasTrabajados = DiasTrabajados \ 365
                         DiasTrabajados = DiasTrabajados
                         DiasTrabajados = Decimal.Truncate(DiasTrabajados)
                         DiasTrabajados = IIf(DiasTrabajados <= 0, 1, DiasTrabajados)
@@ -451,10 +450,8 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
                     End If
                 Else
                     If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
-                        ' The proportion counts from 1 January of the year on the system clock,
-                        ' not the year of FechaBaja. Day and month are both 01, so the string
-                        ' parses the same under either date order.
-                        wFechaIngreso = CDate("01/01/" & Date.Now.Year.ToString)
+                        ' The proportion counts from 1 January of the year of FechaBaja.
+                        wFechaIngreso = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                         ' For a worker hired this year, counting starts at the hire date.
                         If mFINIQUITO.FechaIngreso >= wFechaIngreso Then
                             wFechaIngreso = mFINIQUITO.FechaIngreso
@@ -489,7 +486,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
                         .Item("30").Total = mDiasXsalario
                     ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                         Dim DiasTrabajados As Integer = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        DiasTrabajados = DiasTrabajados / 365
+                        DiasTrabajados = DiasTrabajados \ 365
                         DiasTrabajados = DiasTrabajados
                         DiasTrabajados = Decimal.Truncate(DiasTrabajados)
                         DiasTrabajados = IIf(DiasTrabajados <= 0, 1, DiasTrabajados)
@@ -560,8 +557,8 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
                         mCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         mCONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        mCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        mCONCEPTO.Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                        mCONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        mCONCEPTO.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         mCONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                         mCONCEPTO.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -576,8 +573,8 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
                         mCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMonto / mCONCEPTO.Cap3
                         mCONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        mCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        mCONCEPTO.Total = (mFINIQUITO.AntiguedadMeses * 30) * mCONCEPTO.Cap3
+                        mCONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        mCONCEPTO.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mCONCEPTO.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         mCONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                         mCONCEPTO.Total = mFINIQUITO.IndeminizacionDias * mCONCEPTO.Cap3
@@ -985,7 +982,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
                 If mCONCEPTO.Capturado Then
                     mCONCEPTO.Total = mCONCEPTO.Cap1
                 Else
-                    If Not mSALDOS.Item("49Y") Is Nothing Then
+                    If Not mSALDOS.Item("64") Is Nothing Then
                         .Item("49Y").Total = mSALDOS.Item("64").Saldo
                     End If
                 End If
@@ -1349,8 +1346,8 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523_fin
                     año = año - 1
                 End If
 
-                mFechaInicio = "23/" & mes & "/" & año
-                mFechaFin = "22/" & mPERIODO.FechaCorteFinal.Month.ToString & "/" & mPERIODO.FechaCorteFinal.Year.ToString
+                mFechaInicio = New Date(año, mes, 23)
+                mFechaFin = New Date(mPERIODO.FechaCorteFinal.Year, mPERIODO.FechaCorteFinal.Month, 22)
 
 
                 wAusentismos = mTRABAJADOR.GetAusentismos
