@@ -36,10 +36,10 @@ Partial Public Class CLS_CRYSTAL_VTA
             For Each oconcepto As CLS_CONCEPTO In mCONCEPTOS
                 cKey = oconcepto.Clave.Trim() + ","
 
-                ' The key gets a trailing comma, so ConceptosPrevisionSocial must end every entry
-                ' with a comma, including the last. InStr returns 0 when the key is absent, so the
+                ' The key and the list, its spaces dropped, are wrapped in commas, so only a whole
+                ' entry matches. InStr returns 0 when the key is absent, so the
                 ' And is nonzero only when the key is listed and the type is "P".
-                bCont = InStr(gPARAMS02.ConceptosPrevisionSocial, cKey) _
+                bCont = InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & cKey) _
                        And oconcepto.TipoConcepto.Trim() = "P"
 
                 If bCont Then
@@ -48,8 +48,9 @@ Partial Public Class CLS_CRYSTAL_VTA
                     mCon("49").Total = mCon("49").Total + oconcepto.Total
                 End If
             Next
-            ' EX49 mirrors the final 49 total.
+            ' EX49 is the final 49 total, capped at the minimum wage times the days.
             mCon("EX49").Total = mCon("49").Total
+            If mCon("EX49").Total > mSalarioMultiplicado Then mCon("EX49").Total = mSalarioMultiplicado
         Catch ex As Exception
             MessageBox.Show("c_49_PREVISION_SOCIAL_ : " & ex.Message)
         End Try
@@ -473,9 +474,9 @@ Partial Public Class CLS_CRYSTAL_VTA
             Dim mC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
             Dim AgUi As Double
-            ' DateDiff by year counts calendar-year boundaries, not full years. A hire on Dec 31
-            ' gives 2 from the following Jan 1.
-            Dim Dias_Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Seniority is the number of completed years of service plus one. A hire on Dec 31
+            ' gives 1 until the following Dec 31.
+            Dim Dias_Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Dim r() As DataRow
             Dim dr As DataRow
@@ -520,7 +521,7 @@ Partial Public Class CLS_CRYSTAL_VTA
                  And gPARAMS02.PagoConfianza Then BanderaIncMensual = 1
             '*************************************
 
-            Dias_Antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dias_Antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Dim r() As DataRow
             Dim dr As DataRow
@@ -567,7 +568,7 @@ Partial Public Class CLS_CRYSTAL_VTA
              And gPARAMS02.PagoConfianza Then BanderaIncMensual = 1
             '*************************************
 
-            Dias_Antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dias_Antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             r = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & Dias_Antiguedad & "'")
             If r.Length > 0 Then
@@ -590,7 +591,7 @@ Partial Public Class CLS_CRYSTAL_VTA
         '******************************************
         Try
             Dim mC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim Dias_Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim Dias_Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim PROPV As Double
             Dim r() As DataRow
             Dim dr As DataRow
