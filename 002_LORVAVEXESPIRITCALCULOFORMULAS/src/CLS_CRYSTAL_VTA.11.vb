@@ -226,7 +226,7 @@ Partial Public Class CLS_CRYSTAL_VTA
                     mCONCEPTOS("B2%N").Total += vCONCEPTO.Total
                 End If
                 'AÑADIR BASE ISR ETU
-                If InStr(gPARAMS02.ConceptosIETU, vCONCEPTO.Clave.Trim) Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & vCONCEPTO.Clave.Trim & ",") Then
                     mCONCEPTOS("BIETU").Total += vCONCEPTO.Total
                 End If
             Next
@@ -287,10 +287,9 @@ Partial Public Class CLS_CRYSTAL_VTA
                 End If
 
                 If vCONCEPTOS("50").Cap1 <> 0 Then
-                    ' Cap1 is reduced by CHEQ in place and kept as a capture, so each run
-                    ' subtracts CHEQ again from the stored value.
-                    vCONCEPTOS("50").Cap1 = vCONCEPTOS("50").Cap1 - vCONCEPTOS("CHEQ").Total
-                    vCONCEPTOS("50").Total = vCONCEPTOS("50").Cap1
+                    ' Cap1 holds the amount before CHEQ is taken off and is kept as a capture, so
+                    ' a rerun gives the same total.
+                    vCONCEPTOS("50").Total = vCONCEPTOS("50").Cap1 - vCONCEPTOS("CHEQ").Total
                     vCONCEPTOS("50").Capturado = True
                     vCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                 ElseIf vCONCEPTOS("50").Cap2 <> 0 Then
@@ -298,10 +297,10 @@ Partial Public Class CLS_CRYSTAL_VTA
                 ElseIf vCONCEPTOS("50").Cap3 <> 0 Then
                     vCONCEPTOS("50").Total = vCONCEPTOS("50").Cap3
                 Else
-                    ' Example: 61 at 2500 and CHEQ at 1000 give 50 = 1500, saved as a capture like
-                    ' 61.
-                    vCONCEPTOS("50").Cap1 = vCONCEPTOS("61").Total - vCONCEPTOS("CHEQ").Total
-                    vCONCEPTOS("50").Total = vCONCEPTOS("50").Cap1
+                    ' Example: 61 at 2500 and CHEQ at 1000 give 50 = 1500, with Cap1 at 2500 saved
+                    ' as a capture like 61.
+                    vCONCEPTOS("50").Cap1 = vCONCEPTOS("61").Total
+                    vCONCEPTOS("50").Total = vCONCEPTOS("50").Cap1 - vCONCEPTOS("CHEQ").Total
                     vCONCEPTOS("50").Capturado = True
                     vCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                 End If
