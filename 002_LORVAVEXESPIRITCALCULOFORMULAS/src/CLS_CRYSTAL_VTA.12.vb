@@ -18,8 +18,8 @@ Partial Public Class CLS_CRYSTAL_VTA
         Dim MRESULTADO As Date
         Dim MSQL As String
 
-        ' The date is rebuilt as a "day/month/year" string and parsed with the current
-        ' culture, so the machine's culture must read the day first. A 29 February hire date
+        ' The date is rebuilt as a "day/month/year" string and parsed in that exact format,
+        ' whatever the machine's culture. A 29 February hire date
         ' falls on 28 February in a year that is not a leap year, because that date would not
         ' parse.
         If MES = 2 And DIA = 29 And Date.IsLeapYear(Date.Now.Year) = False Then
@@ -28,7 +28,7 @@ Partial Public Class CLS_CRYSTAL_VTA
             MSQL = DIA & "/" & MES & "/" & Date.Now.Year.ToString
         End If
 
-        MRESULTADO = Convert.ToDateTime(MSQL)
+        MRESULTADO = Date.ParseExact(MSQL, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         'Se valida que si ya se cumplio el aniversario del año pasado 
 
         Dim mdias As Integer
@@ -51,7 +51,7 @@ Partial Public Class CLS_CRYSTAL_VTA
                 MSQL = DIA & "/" & MES & "/" & Date.Now.Year - 1
             End If
 
-            Return Convert.ToDateTime(MSQL)
+            Return Date.ParseExact(MSQL, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
 
     End Function
