@@ -181,14 +181,14 @@ Partial Public Class CLS_CRYSTAL_VTA
                         End If
                     End If
                 Else
-                    If sANUAL > .Item("21").Total And .Item("21").Total > 0 Then
-                        .Item("EX21").Total = .Item("21").Total
+                    If .Item("21").Total > sANUAL And .Item("21").Total > 0 Then
+                        .Item("EX21").Total = sANUAL
                         .Item("PGR1").Total += .Item("21").Total - sANUAL
-                        .Item("21").Exento = .Item("21").Total
+                        .Item("21").Exento = sANUAL
                         .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                     Else
-                        .Item("EX21").Total = sANUAL
-                        .Item("21").Exento = sANUAL
+                        .Item("EX21").Total = .Item("21").Total
+                        .Item("21").Exento = .Item("21").Total
                         .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                     End If
                 End If
@@ -209,15 +209,15 @@ Partial Public Class CLS_CRYSTAL_VTA
                 Dim sANUAL As Double
                 sANUAL = MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR, mPERIODO) * 15
                 Dim FechaIngreso As Date = IIf(mTRABAJADOR.FechaIngreso = Date.MinValue, mTRABAJADOR.FechaAlta, mTRABAJADOR.FechaIngreso)
-                Dim viento As String
+                Dim viento As Date
                 ' In a non-leap exercise a 29 February hire date is moved to the 28th, so the
-                ' anniversary string still forms a real date.
+                ' anniversary still forms a real date.
                 If mPERIODO.IsBisiesto = False And FechaIngreso.Day.ToString = "29" And FechaIngreso.Month.ToString = "2" Then
                     FechaIngreso = FechaIngreso.AddDays(-1)
                 End If
-                ' This day/month/year string is compared against dates on the next lines
-                ' through implicit conversion, so the current culture must read the day first.
-                viento = FechaIngreso.Day.ToString & "/" & FechaIngreso.Month.ToString & "/" & mPERIODO.Ejercicio.ToString.Trim
+                ' The anniversary and the month bounds below are built as dates from their
+                ' parts, so they do not depend on the culture's date order.
+                viento = New Date(mPERIODO.Ejercicio, FechaIngreso.Month, FechaIngreso.Day)
 
                 Dim sACUMULADO As Boolean = False
                 Dim InicioAcumulado As Date
@@ -233,9 +233,9 @@ Partial Public Class CLS_CRYSTAL_VTA
 
                 If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
                     ' The window is the whole MesAcumula month. Dias_Mes must be that month's
-                    ' last day for CDate to accept it.
-                    InicioAcumulado = CDate("1/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio)
-                    FinAcumulado = CDate(mPERIODO.Dias_Mes & "/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio)
+                    ' last day for the date to be valid.
+                    InicioAcumulado = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, 1)
+                    FinAcumulado = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, mPERIODO.Dias_Mes)
 
                     If mPERIODO.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then
                         sACUMULADO = True
@@ -320,7 +320,7 @@ Partial Public Class CLS_CRYSTAL_VTA
                             End If
                         End If
                     Else
-                        If sANUAL > .Item("21").Total And .Item("21").Total > 0 Then
+                        If .Item("21").Total > sANUAL And .Item("21").Total > 0 Then
                             .Item("EX21").Total = sANUAL
                             .Item("PGR1").Total += .Item("21").Total - sANUAL
                             .Item("21").Exento = sANUAL
@@ -384,14 +384,14 @@ Partial Public Class CLS_CRYSTAL_VTA
                         .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                     End If
                 Else
-                    If sANUAL > .Item("21").Total And .Item("21").Total > 0 Then
-                        .Item("EX21").Total = .Item("21").Total
+                    If .Item("21").Total > sANUAL And .Item("21").Total > 0 Then
+                        .Item("EX21").Total = sANUAL
                         .Item("PGR1").Total += .Item("21").Total - sANUAL
-                        .Item("21").Exento = .Item("21").Total
+                        .Item("21").Exento = sANUAL
                         .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                     Else
-                        .Item("EX21").Total = sANUAL
-                        .Item("21").Exento = sANUAL
+                        .Item("EX21").Total = .Item("21").Total
+                        .Item("21").Exento = .Item("21").Total
                         .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                     End If
                 End If
