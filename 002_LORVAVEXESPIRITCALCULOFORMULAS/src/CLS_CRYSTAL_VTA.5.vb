@@ -37,8 +37,8 @@ Partial Public Class CLS_CRYSTAL_VTA
             Dim ValSubsidio As Double
             Dim ValIsptReg As Double
 
-            ' This is the divisor for every projection below. In Double arithmetic a zero gives
-            ' Infinity or NaN instead of raising.
+            ' This is the divisor for every projection below. When it is zero the projection is
+            ' taken as zero.
             ValSuel30 = ((mC("DNOM").Total) + (mC("DPEND").Total))
             ' For example, PGR1 of 3000 with DNOM+DPEND of 15 gives 3000 / 15 * 30.4166 = 6083.32.
             ValSueExent = mC("PGR1").Total / ValSuel30 * ValDiasProyecta
@@ -55,6 +55,7 @@ Partial Public Class CLS_CRYSTAL_VTA
                 mC("PGR1").Total = mC("PGR1").Cap3
                 ValSueExent = mC("PGR1").Total / ValSuel30 * ValDiasProyecta
             End If
+            If ValSuel30 = 0 Then ValSueExent = 0
 
             Dim mTABLA113 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(ValSueExent)
             Dim mTABLA114 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(ValSueExent)
@@ -314,8 +315,8 @@ Partial Public Class CLS_CRYSTAL_VTA
                 mAperTrab_30 = mTRABAJADOR.SueldoDiario * DiasCoti
                 mImpuesto_113.CalculoReglamento113_(mAperTrab_30)
 
-                ' A zero daily salary makes this divisor zero.
-                mPercep_30 = mImpuesto_113.ISPT / mAperTrab_30
+                ' A zero daily salary makes this divisor zero, so the rate stays at 0.
+                If mAperTrab_30 <> 0 Then mPercep_30 = mImpuesto_113.ISPT / mAperTrab_30
 
                 'SOLO PARA EL CASO REGLAMENTO 79
 
