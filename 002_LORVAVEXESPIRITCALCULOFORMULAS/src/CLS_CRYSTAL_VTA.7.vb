@@ -66,7 +66,7 @@ Partial Public Class CLS_CRYSTAL_VTA
 			' A captured entry overrides every company rule, and Cap1 is taken as the amount.
 			If oCONCEP.Item(A_CONCEPTO).Capturado Then
 				oCONCEP.Item(A_CONCEPTO).Total = oCONCEP.Item(A_CONCEPTO).Cap1
-			ElseIf oTRAB.CategoriaFactor.Trim = "S" And gPARAMS02.CuotaSindicalMonto <> 0 And (oTRAB.ClaveCompania.Trim <> "001" And oTRAB.ClaveCompania.Trim <> "002" And oTRAB.ClaveCompania.Trim <> "003" And oTRAB.ClaveCompania.Trim <> "004" And oTRAB.ClaveCompania.Trim <> "006" And oTRAB.ClaveCompania.Trim <> "012") Or oTRAB.ClaveCompania.Trim = "005" And oTRAB.ClaveSucursal.Trim <> "005" Then
+			ElseIf oTRAB.CategoriaFactor.Trim = "S" And gPARAMS02.CuotaSindicalMonto <> 0 And (oTRAB.ClaveCompania.Trim <> "001" And oTRAB.ClaveCompania.Trim <> "002" And oTRAB.ClaveCompania.Trim <> "003" And oTRAB.ClaveCompania.Trim <> "004" And oTRAB.ClaveCompania.Trim <> "006" And oTRAB.ClaveCompania.Trim <> "012" And oTRAB.ClaveCompania.Trim <> "005") Or oTRAB.ClaveCompania.Trim = "005" And oTRAB.ClaveSucursal.Trim <> "005" Then
 				oCONCEP.Item(A_CONCEPTO).Total = gPARAMS02.CuotaSindicalMonto
 				
 			ElseIf oTRAB.CategoriaFactor.Trim = "S" Then
