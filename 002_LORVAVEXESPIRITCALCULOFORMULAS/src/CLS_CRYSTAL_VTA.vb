@@ -467,9 +467,7 @@ Partial Public Class CLS_CRYSTAL_VTA
                     If (.Cap1 <> 0) Then
                         'x unidades a pagar 
                         mCONCEPTOS("DIASC").Total = .Cap1
-                        ' Captured days are negated like the other 02x concepts, but the computed
-                        ' path at 429 is positive.
-                        .Total = (.Cap1 * mTRABAJADOR.SueldoDiario) * -1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     Else
                         If (.Cap2 <> 0) Then
                             .Total = .Cap2
@@ -499,7 +497,7 @@ Partial Public Class CLS_CRYSTAL_VTA
                 If .Capturado Then
                     If (.Cap1 <> 0) Then
                         'x unidades a pagar 
-                        .Total = .Cap1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     Else
                         .Total = 0
                     End If
