@@ -585,7 +585,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
 
     ''' <summary>
     ''' Adds the totals of every P-type concept listed in ConceptosPrevisionSocial into 49, then
-    ''' copies the result to EX49 so the whole amount counts as exempt.
+    ''' copies the result to EX49, capped at the daily-wage limit, as the exempt part.
     ''' </summary>
     Public Function c_49_PREVISION_SOCIAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                                    ByVal mPERIODO As CLS_PERIODO,
@@ -617,11 +617,11 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
             MONTO_MENSUAL = Math.Truncate(CDec(MONTO_MENSUAL))
 
             For Each mConcepto In mCONCEPTOS
-                ' The list is searched for the key followed by a comma. Every entry in
-                ' ConceptosPrevisionSocial, the last one included, must therefore end with a
-                ' comma. Both key and type are trimmed before comparing.
-                xConcepto = mConcepto.Clave.Trim + ","
-                If ((InStr(gPARAMS02.ConceptosPrevisionSocial, xConcepto) > 0) And (mConcepto.TipoConcepto.Trim = "P")) Then
+                ' The list, its spaces removed, and the key are both wrapped in commas, so only a
+                ' whole entry of ConceptosPrevisionSocial matches, the last one included. Both key
+                ' and type are trimmed before comparing.
+                xConcepto = "," + mConcepto.Clave.Trim + ","
+                If ((InStr("," + Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") + ",", xConcepto) > 0) And (mConcepto.TipoConcepto.Trim = "P")) Then
                     ' This adds to 49's existing Total without resetting it first. Running the
                     ' method twice for the same worker counts the listed concepts twice.
                     mCONCEPTOS_.Item("49").Total += mConcepto.Total
@@ -630,6 +630,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
 
             ' EX49 must be set after the loop; set any earlier, it would miss the added totals.
             mCONCEPTOS_.Item("EX49").Total = mCONCEPTOS_.Item("49").Total
+            If mCONCEPTOS_.Item("EX49").Total > MONTO_MENSUAL Then mCONCEPTOS_.Item("EX49").Total = MONTO_MENSUAL
 
         Catch ex As Exception
             MessageBox.Show("c_49_PREVISION_SOCIAL_ : " + ex.Message)
