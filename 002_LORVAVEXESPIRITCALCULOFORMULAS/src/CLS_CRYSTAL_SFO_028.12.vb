@@ -383,10 +383,9 @@ Partial Public Class CLS_CRYSTAL_SFO_028
 
         Try
             oCONCEPTOS = mCONCEPTOS
-            ' DateDiff by year counts calendar-year boundaries between hire date and period end,
-            ' not completed years. The +1 makes the first year 1, and a worker hired in December
-            ' already reaches 2 in a period ending the next January.
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years between hire date and period end, plus 1, so the first year is 1.
+            ' A worker hired in December has 0 + 1 = 1 in a period ending the next January.
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' Needs a row for this worker type and seniority. With none, Sagui stays 0 and PROAG
             ' is written as 0.
             filadq = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
@@ -431,7 +430,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
             ' on. PINFP, PVAC and SAR use the same rule, while PROAG and PROPV never add it.
             If (iDiasMes = 31) And (Mid(oPERIODO.Categoria, 1, 1) = "Q") And (oPERIODO.IsMesFin = True) And (Mid(oTRABAJADOR.TipoTrabajador.Trim(), 1, 1) = "C") And (gPARAMS02.PagoConfianza = True) Then iDiasJust = 1
 
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             filadq = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
             If filadq.Length > 0 Then
                 diasagu = filadq(0).Item("dias_aguinaldo")
@@ -470,7 +469,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
             iDiasJust = 0
             If (iDiasMes = 31) And (Mid(oPERIODO.Categoria, 1, 1) = "Q") And (oPERIODO.IsMesFin = True) And (Mid(oTRABAJADOR.TipoTrabajador.Trim(), 1, 1) = "C") And (gPARAMS02.PagoConfianza = True) Then iDiasJust = 1
 
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             filadq = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
             If filadq.Length > 0 Then
                 diasvac = filadq(0).Item("dias_vacaciones")
@@ -494,7 +493,7 @@ Partial Public Class CLS_CRYSTAL_SFO_028
         Dim porcentaje As Double
         Try
             oCONCEPTOS = mCONCEPTOS
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             filadq = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
             If filadq.Length > 0 Then
                 diasvac = filadq(0).Item("dias_vacaciones")

@@ -358,10 +358,10 @@ Partial Public Class CLS_CRYSTAL_SFO_504
             Dim total As Double
             oCONCEPTOS = mCONCEPTOS
 
-            ' DateDiff by year counts calendar-year boundaries crossed, not full years served.
-            ' Hiring in December with a period ending the next January gives 1, so iantig is
-            ' 2. antiguedad is matched as text, and with no matching row the provision is 0.
-            iantig = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years at the period end, plus one. Hiring in December with a period
+            ' ending the next January gives 0, so iantig is 1. antiguedad is matched as text,
+            ' and with no matching row the provision is 0.
+            iantig = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim _
                 & "' AND antiguedad = '" & iantig & "'")
             If dr.Length > 0 Then
@@ -401,7 +401,7 @@ Partial Public Class CLS_CRYSTAL_SFO_504
             oTRABAJADOR = mTRABAJADOR
             oPERIODO = mPERIODO
 
-            iantig = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            iantig = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim _
                 & "' AND antiguedad = '" & iantig & "'")
 
@@ -443,7 +443,7 @@ Partial Public Class CLS_CRYSTAL_SFO_504
             oTRABAJADOR = mTRABAJADOR
             oPERIODO = mPERIODO
 
-            iantig = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            iantig = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim _
                & "' AND antiguedad = '" & iantig & "'")
             If dr.Length > 0 Then
@@ -473,7 +473,7 @@ Partial Public Class CLS_CRYSTAL_SFO_504
             Dim total As Double
 
             oCONCEPTOS = mCONCEPTOS
-            iantig = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            iantig = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             dr = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim _
                 & "' AND antiguedad = '" & iantig & "'")
 

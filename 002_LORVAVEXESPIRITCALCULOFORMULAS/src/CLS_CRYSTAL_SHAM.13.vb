@@ -182,14 +182,14 @@ Partial Public Class CLS_CRYSTAL_SHAM
             nPGR3 = 0
 
             For Each mCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
-                ' Reglamento values other than P, V or O are left out of every base. This formula
-                ' overwrites the three totals.
+                ' Reglamento holds a character code. Codes other than P, V or O are left out of
+                ' every base. This formula overwrites the three totals.
                 Select Case mCONCEPTO.Reglamento
-                    Case "P"
+                    Case Asc("P")
                         nPGR1 += mCONCEPTO.Gravado
-                    Case "V"
+                    Case Asc("V")
                         nPGR2 += mCONCEPTO.Gravado
-                    Case "O"
+                    Case Asc("O")
                         nPGR3 += mCONCEPTO.Gravado
                 End Select
             Next

@@ -324,10 +324,9 @@ Partial Public Class CLS_CRYSTAL_VTA_030
          Dim DRs() As DataRow
          Dim mmultip_agui As Double
 
-         ' DateDiff by year counts calendar-year boundaries crossed, not full anniversaries, and
-         ' one is added. Someone hired in December whose period ends the next January falls on
-         ' seniority row 2.
-         mantig = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, _
+         ' Completed years of service, and one is added. Someone hired in December whose period
+         ' ends the next January falls on seniority row 1.
+         mantig = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, _
                              mPERIODO.FechaFinal) + 1
 
          Dim cp As String = "CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & _
@@ -370,7 +369,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
             mdia_30 = 1
          End If
 
-         mantig = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, _
+         mantig = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, _
                              mPERIODO.FechaFinal) + 1
 
          Dim cp As String = "CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & _
@@ -411,7 +410,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
             mdia_30 = 1
          End If
 
-         mantig = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, _
+         mantig = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, _
                              mPERIODO.FechaFinal) + 1
 
          Dim cp As String = "CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & _
@@ -443,7 +442,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
 
          '*****************************************************************
          '*****************************************************************
-         mantig = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, _
+         mantig = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, _
                              mPERIODO.FechaFinal) + 1
 
          Dim cp As String = "CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & _

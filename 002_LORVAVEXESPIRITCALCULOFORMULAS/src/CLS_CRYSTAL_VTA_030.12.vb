@@ -167,9 +167,9 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
                     mCONCEPTOS("2%SN").Total += Obj.Total * gPARAMS02._2PorcientoSobreNomina
                     mCONCEPTOS("B2%N").Total += Obj.Total
                 End If
-                ' BIETU takes every concept whose key appears in ConceptosIETU, with no filter on
-                ' type, total or Totaliza.
-                If InStr(gPARAMS02.ConceptosIETU, Obj.Clave.Trim) Then
+                ' BIETU takes every concept whose key is a whole entry of ConceptosIETU, with no
+                ' filter on type, total or Totaliza.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & Obj.Clave.Trim & ",") Then
                     mCONCEPTOS("BIETU").Total += Obj.Total
                 End If
             Next
@@ -230,8 +230,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
                     End If
 
                     If mCONCEPTOS("50").Cap1 <> 0 Then
-                        mCONCEPTOS("50").Cap1 = mCONCEPTOS("50").Cap1 - mCONCEPTOS("CHEQ").Total
-                        mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap1
+                        mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap1 - mCONCEPTOS("CHEQ").Total
                         mCONCEPTOS("50").Capturado = True
                         mCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                     ElseIf mCONCEPTOS("50").Cap2 <> 0 Then
@@ -240,8 +239,8 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
                         mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap3
                     Else
                         ' Relies on CHEQ being computed before this runs.
-                        mCONCEPTOS("50").Cap1 = mCONCEPTOS("61").Total - mCONCEPTOS("CHEQ").Total
-                        mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap1
+                        mCONCEPTOS("50").Cap1 = mCONCEPTOS("61").Total
+                        mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap1 - mCONCEPTOS("CHEQ").Total
                         mCONCEPTOS("50").Capturado = True
                         mCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                     End If
@@ -365,9 +364,8 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
         Else
             strDate = CStr(_dtMes) & "/" & _dtDia & "/" & Date.Now.Year.ToString
         End If
-        ' Convert.ToDateTime reads the text with the current culture, so it yields the intended
-        ' date only where that culture puts the day first.
-        FechaIni = Convert.ToDateTime(strDate)
+        ' The text is parsed as day/month/year whatever the current culture.
+        FechaIni = Date.ParseExact(strDate, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         DIAS = DateDiff(DateInterval.Day, FechaIni, Date.Now)
         ' DateDiff by day gives 0 when the anniversary is today, so an anniversary falling today
         ' returns last year's date.
@@ -379,7 +377,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
             Else
                 strDate = CStr(_dtMes) & "/" & _dtDia & "/" & CStr(Date.Now.Year - 1)
             End If
-            Return Convert.ToDateTime(strDate)
+            Return Date.ParseExact(strDate, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
     End Function
 

@@ -57,10 +57,8 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                             nDias_auxMesSemestre = 1
                         End If
 
-                        ' DateDiff by year counts calendar-year boundaries, not full
-                        ' anniversaries. A hire in December and a period ending the next January
-                        ' gives 1, so niAños is 2.
-                        Dim niAños As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                        ' Completed years of service; the +1 makes the first year 1.
+                        Dim niAños As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                         Dim numdias As Integer = 0
                         Dim porcentajeprima As Double = 0
                         ' Seniority is matched as text. When no row matches, numdias and
@@ -261,15 +259,15 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                                 End If
                             Else
                                 'Comprar la cantidad exenta vs lo ya exentado en el año
-                                If numa > mCONCEPTOS.Item("21").Total And mCONCEPTOS.Item("21").Total > 0 Then
+                                If mCONCEPTOS.Item("21").Total > numa And mCONCEPTOS.Item("21").Total > 0 Then
                                     '-Exento todo-
-                                    mCONCEPTOS.Item("EX21").Total = mCONCEPTOS.Item("21").Total
+                                    mCONCEPTOS.Item("EX21").Total = numa
                                     mCONCEPTOS.Item("PGR1").Total += (mCONCEPTOS.Item("21").Total - numa)
-                                    mCONCEPTOS.Item("21").Exento = mCONCEPTOS.Item("21").Total
+                                    mCONCEPTOS.Item("21").Exento = numa
                                     mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
                                 Else
-                                    mCONCEPTOS.Item("EX21").Total = numa
-                                    mCONCEPTOS.Item("21").Exento = numa
+                                    mCONCEPTOS.Item("EX21").Total = mCONCEPTOS.Item("21").Total
+                                    mCONCEPTOS.Item("21").Exento = mCONCEPTOS.Item("21").Total
                                     mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
                                 End If
                             End If
@@ -301,7 +299,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                             Dim cnd_f_vaca As Integer
                             Dim cnd_dif_f_vaca As Integer
 
-                            Dim frpv As String
+                            Dim frpv As Date
 
                             Dim rwTIPO As DataRow()
                             numa = IIf(mCONCEPTOS.Item("21").Exento_UMA, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
@@ -312,9 +310,9 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                             If Not mPERIODO.IsBisiesto And fecha.Day.ToString = "29" And fecha.Month.ToString = "2" Then
                                 fecha = fecha.AddDays(-1)
                             End If
-                            ' CDate reads this text with the current culture's date order, which
-                            ' must be day first for the anniversary to come out as built.
-                            frpv = fecha.Day.ToString & "/" & fecha.Month.ToString & "/" & mPERIODO.Ejercicio.ToString().Trim()
+                            ' The anniversary and the month bounds below are built as dates from
+                            ' their parts, so they do not depend on the culture's date order.
+                            frpv = New Date(mPERIODO.Ejercicio, fecha.Month, fecha.Day)
 
                             Dim setAniversario As Boolean = False
 
@@ -330,8 +328,8 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                             ' anniversary is checked only on the month's first period (IM) or last
                             ' period (FM).
                             If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
-                                finicio = CDate("1/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio)
-                                ffin = CDate(mPERIODO.Dias_Mes & "/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio)
+                                finicio = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, 1)
+                                ffin = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, mPERIODO.Dias_Mes)
                                 If mPERIODO.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then
                                     setAniversario = True
                                 End If
@@ -347,7 +345,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                             ' The premium is paid only when hiring came before the window and this
                             ' year's anniversary falls inside it. Otherwise item 21 keeps its
                             ' earlier values.
-                            If setAniversario And fecha < finicio And finicio <= CDate(frpv) And ffin >= CDate(frpv) Then
+                            If setAniversario And fecha < finicio And finicio <= frpv And ffin >= frpv Then
                                 ' Days from hiring to two months before the period start, divided
                                 ' by 365, then truncated and increased by one. For example, 3.6
                                 ' becomes 4.
@@ -401,7 +399,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                                     End If
                                 Else
                                     'Comprar la cantidad exenta vs lo ya exentado en el año
-                                    If numa > mCONCEPTOS.Item("21").Total And mCONCEPTOS.Item("21").Total > 0 Then
+                                    If mCONCEPTOS.Item("21").Total > numa And mCONCEPTOS.Item("21").Total > 0 Then
                                         '-Exento todo
                                         mCONCEPTOS.Item("EX21").Total = numa
                                         mCONCEPTOS.Item("PGR1").Total += (mCONCEPTOS.Item("21").Total - numa)
@@ -479,15 +477,15 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                                 End If
                             Else
                                 'Comprar la cantidad exenta vs lo ya exentado en el año
-                                If numa > mCONCEPTOS.Item("21").Total And mCONCEPTOS.Item("21").Total > 0 Then
+                                If mCONCEPTOS.Item("21").Total > numa And mCONCEPTOS.Item("21").Total > 0 Then
                                     '-Exento todo
-                                    mCONCEPTOS.Item("EX21").Total = mCONCEPTOS.Item("21").Total
+                                    mCONCEPTOS.Item("EX21").Total = numa
                                     mCONCEPTOS.Item("PGR1").Total += (mCONCEPTOS.Item("21").Total - numa)
-                                    mCONCEPTOS.Item("21").Exento = mCONCEPTOS.Item("21").Total
+                                    mCONCEPTOS.Item("21").Exento = numa
                                     mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
                                 Else
-                                    mCONCEPTOS.Item("EX21").Total = numa
-                                    mCONCEPTOS.Item("21").Exento = numa
+                                    mCONCEPTOS.Item("EX21").Total = mCONCEPTOS.Item("21").Total
+                                    mCONCEPTOS.Item("21").Exento = mCONCEPTOS.Item("21").Total
                                     mCONCEPTOS.Item("21").Gravado = mCONCEPTOS.Item("21").Total - mCONCEPTOS.Item("21").Exento
                                 End If
                             End If

@@ -58,9 +58,9 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                     ' And binds tighter than Or, so this reads as (union member with a nonzero
                     ' flat amount in a company not listed here) Or (company 005 outside branch
                     ' 005). The second group charges the flat amount whatever the category and
-                    ' even when it is zero. Company 005 is not in the list, so its union members
-                    ' in branch 005 also land here whenever the flat amount is nonzero.
-                    If mTRABAJADOR.CategoriaFactor.Trim = "S" And gPARAMS02.CuotaSindicalMonto <> 0 And (mTRABAJADOR.ClaveCompania.Trim <> "001" And mTRABAJADOR.ClaveCompania.Trim <> "002" And mTRABAJADOR.ClaveCompania.Trim <> "003" And mTRABAJADOR.ClaveCompania.Trim <> "004" And mTRABAJADOR.ClaveCompania.Trim <> "006" And mTRABAJADOR.ClaveCompania.Trim <> "012") Or (mTRABAJADOR.ClaveCompania.Trim = "005" And mTRABAJADOR.ClaveSucursal.Trim <> "005") Then
+                    ' even when it is zero. Company 005 is in the list, so its union members in
+                    ' branch 005 go on to the month-end rule below.
+                    If mTRABAJADOR.CategoriaFactor.Trim = "S" And gPARAMS02.CuotaSindicalMonto <> 0 And (mTRABAJADOR.ClaveCompania.Trim <> "001" And mTRABAJADOR.ClaveCompania.Trim <> "002" And mTRABAJADOR.ClaveCompania.Trim <> "003" And mTRABAJADOR.ClaveCompania.Trim <> "004" And mTRABAJADOR.ClaveCompania.Trim <> "006" And mTRABAJADOR.ClaveCompania.Trim <> "012" And mTRABAJADOR.ClaveCompania.Trim <> "005") Or (mTRABAJADOR.ClaveCompania.Trim = "005" And mTRABAJADOR.ClaveSucursal.Trim <> "005") Then
                         'd_58_CUOTA_SINDICAL_(2.5 UMAS)
                         .Item("58").Total = gPARAMS02.CuotaSindicalMonto
                     Else
@@ -99,9 +99,8 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                                 .Item("58").Total = gPARAMS02.CuotaSindicalMonto
                             End If
 
-                            ' This is reached only when the flat amount is zero, because company
-                            ' 005 branch 005 members are otherwise caught by the first test. Total
-                            ' is then set to that zero amount.
+                            ' Company 005 branch 005 is charged only in the period that closes the
+                            ' month.
                             If mTRABAJADOR.ClaveCompania.Trim = "005" And mTRABAJADOR.ClaveSucursal.Trim = "005" And mPERIODO.IsMesFin Then
                                 .Item("58").Total = gPARAMS02.CuotaSindicalMonto
                             End If

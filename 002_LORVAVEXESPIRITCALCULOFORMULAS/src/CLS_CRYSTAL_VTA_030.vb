@@ -446,7 +446,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
                 If .Capturado = True Then
                     If .Cap1 <> 0 Then
                         mCONCEPTOS("DIASC").Total = .Cap1
-                        .Total = -(.Cap1 * mTRABAJADOR.SueldoDiario)
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2
                     ElseIf .Cap3 <> 0 Then
@@ -469,8 +469,8 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
     End Function
 
     ''' <summary>
-    ''' Here a captured Cap1 is an amount, not days, and Cap2 and Cap3 are ignored. Without capture,
-    ''' DPXP days are paid at the daily salary as a positive amount: 5 days at 300.00 gives 1500.00.
+    ''' A captured Cap1 is days paid at the daily salary, and Cap2 and Cap3 are ignored. Without
+    ''' capture, DPXP days are paid the same way as a positive amount: 5 days at 300.00 gives 1500.00.
     ''' </summary>
     Function p_02P_PermisoPaternidad(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION, mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
@@ -479,7 +479,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
                 If .Capturado = True Then
                     If .Cap1 <> 0 Then
 
-                        .Total = .Cap1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
 
                     Else
                         .Total = 0

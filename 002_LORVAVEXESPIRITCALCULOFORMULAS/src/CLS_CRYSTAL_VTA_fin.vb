@@ -387,10 +387,8 @@ Public Class CLS_CRYSTAL_VTA_fin
                     End If
                 Else
                     If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
-                        ' The year comes from the system clock, not from the period. A leave date
-                        ' earlier than this 1 January gives zero days (see the FechaBaja check
-                        ' below).
-                        FechaInicial = "01/01/" & Date.Now.Year.ToString
+                        ' The count starts on 1 January of the leaving year.
+                        FechaInicial = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
                         If mFINIQUITO.FechaIngreso >= FechaInicial Then
                             FechaInicial = mFINIQUITO.FechaIngreso

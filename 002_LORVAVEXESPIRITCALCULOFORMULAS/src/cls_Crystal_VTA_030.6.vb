@@ -42,6 +42,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
                 mCON("PGR1").Total = mCON("PGR1").Cap3
                 isptpor30dias = mCON("PGR1").Total / base_med * mDiasPeriodo
             End If
+            If base_med = 0 Then isptpor30dias = 0
             '******************************************************************************
             '*** inicio bloque isptpor30dias = gravado (col1) ISPT (col3 DECLARADO ART 113) ***
             Dim objImp As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(isptpor30dias)
@@ -310,9 +311,9 @@ Partial Public Class CLS_CRYSTAL_VTA_030 : Implements I_FORMULARIO
 
                     ' Effective rate on the monthly salary. Example: SueldoDiario 300 over 31 days
                     ' gives 9300, and a tax of 800 gives 0.0860; applied to a PGR3 of 5000 that is
-                    ' 430. A zero SueldoDiario makes this Double division NaN or Infinity rather
-                    ' than an exception.
-                    Dim mFAJI As Double = rImpuestos.ISPT / mSDI_MES
+                    ' 430. A zero SueldoDiario leaves the rate at 0.
+                    Dim mFAJI As Double = 0
+                    If mSDI_MES <> 0 Then mFAJI = rImpuestos.ISPT / mSDI_MES
 
                     '**************************************************************************************************
                     Dim mBASE_GRAVADA_REPARTO As Double = mCONCEPTOS("PGR3").Total

@@ -1696,8 +1696,8 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_fin
             End If
 
 
-            Dim fecha_ini As Date = CDate("23" & "/" & dia & "/" & year)
-            Dim fecha_fin As Date = CDate("22" & "/" & mPERIODO_.FechaCorteFinal.Month.ToString & "/" & mPERIODO_.FechaCorteFinal.Year.ToString)
+            Dim fecha_ini As Date = New Date(year, dia, 23)
+            Dim fecha_fin As Date = New Date(mPERIODO_.FechaCorteFinal.Year, mPERIODO_.FechaCorteFinal.Month, 22)
 
             Dim dtAusentismos As DataTable = mTRABAJADOR.GetAusentismos()
             Dim DIAS_NOMINA_AUSENTISMO As Integer

@@ -339,7 +339,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                             '********************************************************************************************************
                             'OBTIENE LA ANTIGUEDAD EN AÑOS
                             '********************************************************************************************************
-                            Dim mANTIGUEDADxAÑOS As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                            Dim mANTIGUEDADxAÑOS As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                             '********************************************************************************************************
                             'Si no tiene captura, se calcula automaticamente, de acuerdo a años de antiguedad
