@@ -1,10 +1,10 @@
 -- Una empresa por cada formulario de cliente que 002 restituye (CLAVE_FORMULARIO de dbPARAMS02 -> la clase de
 -- CLS_CALCULO .2-.7 / CLS_FINIQUITO): 851 LORVEZA, 852 PELDADOR, 853 SOLVER, 854 VALMEVEL, 855 WELMEDEX,
 -- 856 CALDENOR, 857 VELNOTRO, 858 BAHIA, 859 BRISAVAN, 860 REEF, 861 SELTERA, 862 RSA, 863 CRYSTAL_LANRANIA, 864 CRYSTAL_NAR,
--- 865 CRYSTAL_SELMERO. Cada una con su sucursal (dbENC7), su tipo de nómina 3 quincenal (tabla de ISR 55) y
--- su periodo abierto 2026NN (1 al 15 de diciembre de 2026, 15 días, parámetros del periodo 23 de dbENC45; NN = 85
--- + número de empresa - 851), y un trabajador (85N1) con sueldo diario, alta afiliatoria, dos faltas (3 y 4 de
--- diciembre, tipo F) y un préstamo (concepto 63: 5,000 en abonos de 500, saldo 3,000). Sueldo por día: sueldo_mensual
+-- 865 CRYSTAL_SELMERO, 866 CRYSTAL_SHAM, 867 CRYSTAL_VTA, 868 CRYSTAL_SYMERIO. Cada una con su sucursal (dbENC7), su
+-- tipo de nómina 3 quincenal (tabla de ISR 55) y su periodo abierto (1 al 15 de diciembre de 2026, 15 días, parámetros
+-- del periodo 23 de dbENC45; clave 202685 a 202702, 202684 + número de empresa - 850), y un trabajador (85N1) con sueldo
+-- diario, alta afiliatoria, dos faltas (3 y 4 de diciembre, tipo F) y un préstamo (concepto 63: 5,000 en abonos de 500, saldo 3,000). Sueldo por día: sueldo_mensual
 -- en 0 (CALDENOR y VELNOTRO pagan el sueldo mensual como honorarios, concepto 01A).
 -- Libros nuevos (book de GarreVel): dbENC97 / dbDET97 ausentismos del trabajador (CLS_AusentismoTrabajadorDAL: cve146
 -- trabajador; fha194 fecha, cve147 tipo, num106 días, fha326 fecha final, anticipadas, periodo) y dbENC197 saldos
@@ -90,7 +90,10 @@ INSERT INTO calc_clientes_t VALUES
     (12, '862', 'RSA',     'EMPRESA FORMULARIO RSA SA DE CV',      'EFR010101AC2', '8621', 'RAMOS',   'SALAZAR','ANDRES',  'RASA910303AC2', 400, 418.20),
     (13, '863', 'CRYSTAL_LANRANIA', 'EMPRESA FORMULARIO LANRANIA SA DE CV', 'EFL010101AC3', '8631', 'LANDA', 'RANGEL', 'IRMA', 'LARI920404AC3', 420, 439.11),
     (14, '864', 'CRYSTAL_NAR', 'EMPRESA FORMULARIO NAR SA DE CV', 'EFN010101AC4', '8641', 'NAVA', 'ARIAS', 'OMAR', 'NAAO930505AC4', 440, 460.02),
-    (15, '865', 'CRYSTAL_SELMERO', 'EMPRESA FORMULARIO SELMERO SA DE CV', 'EFS010101AC5', '8651', 'SELIS', 'MORENO', 'RUTH', 'SEMR940606AC5', 460, 480.93);
+    (15, '865', 'CRYSTAL_SELMERO', 'EMPRESA FORMULARIO SELMERO SA DE CV', 'EFS010101AC5', '8651', 'SELIS', 'MORENO', 'RUTH', 'SEMR940606AC5', 460, 480.93),
+    (16, '866', 'CRYSTAL_SHAM', 'EMPRESA FORMULARIO SHAM SA DE CV', 'EFS010101AC6', '8661', 'SHAW', 'MENDEZ', 'IVAN', 'SHMI950707AC6', 480, 501.84),
+    (17, '867', 'CRYSTAL_VTA', 'EMPRESA FORMULARIO VTA SA DE CV', 'EFV010101AC7', '8671', 'VITAL', 'ACOSTA', 'NORA', 'VIAN960808AC7', 520, 543.66),
+    (18, '868', 'CRYSTAL_SYMERIO', 'EMPRESA FORMULARIO SYMERIO SA DE CV', 'EFS010101AC8', '8681', 'SIMON', 'MERINO', 'ELSA', 'SIME970909AC8', 500, 522.75);
 
 INSERT INTO dbENC102 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve153, txt204, txt205)
 SELECT 8500 + n, 8500 + n, '2026-01-01', 'ADMIN', empresa, nombre, rfc FROM calc_clientes_t
@@ -133,9 +136,9 @@ SELECT 8500 + n, 8500 + n, '2025-02-01', 'ADMIN', '2025-02-01', paterno, materno
        1, 0, 'NO', NULL, '2025-02-01', 8500 + n, 'CONFIANZA'
   FROM calc_clientes_t
 ON CONFLICT DO NOTHING;
--- Los de 864 y 865 ingresan el 11 de diciembre de 2026: quedan fuera del reparto de propinas del 1 al 10 que prueba
+-- Los de 864 a 868 ingresan el 11 de diciembre de 2026: quedan fuera del reparto de propinas del 1 al 10 que prueba
 -- PROGRAMAS_A_Tests, cuyo redondeo por trabajador cambia con cada trabajador más.
-UPDATE dbENC77 SET fha90 = '2026-12-11', fha569 = '2026-12-11', Fecha_Antiguedad = '2026-12-11' WHERE cve107 IN ('8641', '8651');
+UPDATE dbENC77 SET fha90 = '2026-12-11', fha569 = '2026-12-11', Fecha_Antiguedad = '2026-12-11' WHERE cve107 IN ('8641', '8651', '8661', '8671', '8681');
 
 -- Su tipo de integración CONFIANZA en la empresa (el finiquito, NC620010_01, lee de él los días de aguinaldo,
 -- vacaciones y prima por años de antigüedad): las mismas prestaciones que el de la 001 (dbDET4 NUM_DOC 1, de 032).

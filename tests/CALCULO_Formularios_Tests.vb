@@ -129,17 +129,40 @@ Public Class CALCULO_Formularios_Tests
         Assert.Equal(2 * 420.0, Importe("8631", "202697", "02I"), 2)
     End Sub
 
-    ''' <summary>CRYSTAL_NAR y CRYSTAL_SELMERO: p_02I_PermisoCSueldo paga los días capturados de permiso con goce al
-    ''' sueldo diario, con el mismo signo que los que toma de DIASC.</summary>
+    ''' <summary>CRYSTAL_NAR, CRYSTAL_SELMERO y CRYSTAL_SHAM: p_02I_PermisoCSueldo paga los días capturados de permiso
+    ''' con goce al sueldo diario, con el mismo signo que los que toma de DIASC. CRYSTAL_SHAM calcula sin avisos (su
+    ''' c_PGR1_PERCEPCION_GRAVADA_ compara el reglamento como número).</summary>
     <Fact>
-    Public Sub CrystalNarSelmero_PermisoConGoceCapturadoSePaga()
+    Public Sub CrystalNarSelmeroSham_PermisoConGoceCapturadoSePaga()
         Captura("8641", "864", "202698", "02I", 2, 0)
         Captura("8651", "865", "202699", "02I", 2, 0)
+        Captura("8661", "866", "202700", "02I", 2, 0)
         Dim avisos As List(Of String) = Calcula("864", "202698")
         avisos.AddRange(Calcula("865", "202699"))
+        avisos.AddRange(Calcula("866", "202700"))
         Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
         Assert.Equal(2 * 440.0, Importe("8641", "202698", "02I"), 2)
         Assert.Equal(2 * 460.0, Importe("8651", "202699", "02I"), 2)
+        Assert.Equal(2 * 480.0, Importe("8661", "202700", "02I"), 2)
+    End Sub
+
+    ''' <summary>CRYSTAL_VTA: p_02P_PermisoPaternidad paga los días capturados de permiso de paternidad (Cap1) al sueldo
+    ''' diario, como los que toma de DPXP.</summary>
+    <Fact>
+    Public Sub CrystalVta_PermisoPaternidadCapturadoSePagaPorDias()
+        Captura("8671", "867", "202701", "02P", 3, 0)
+        Dim avisos As List(Of String) = Calcula("867", "202701")
+        Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
+        Assert.Equal(3 * 520.0, Importe("8671", "202701", "02P"), 2)
+    End Sub
+
+    ''' <summary>CRYSTAL_SYMERIO: c_PGR1_PERCEPCION_GRAVADA_ suma a PGR1 lo gravado de las percepciones de reglamento 80,
+    ''' el sueldo de los 5 días desde el ingreso (11 de diciembre).</summary>
+    <Fact>
+    Public Sub CrystalSymerio_PercepcionGravadaEnPgr1()
+        Dim avisos As List(Of String) = Calcula("868", "202702")
+        Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
+        Assert.Equal(5 * 500.0, Importe("8681", "202702", "PGR1"), 2)
     End Sub
 
     ''' <summary>VALMEVEL: d_51D_AjusteAnualIspt pasa el ajuste anual capturado a favor (-150) al concepto 890Z, que
