@@ -66,7 +66,7 @@ Partial Public Class CLS_CALDENOR_CV
 
     ''' <summary>
     ''' Proportional vacation pay for concept 20A, using the vacation days of the worker's antiquity
-    ''' row. It also primes concept 21 with the same daily rate.
+    ''' row. It also primes concept 21 with the vacation days accrued in the period.
     ''' </summary>
     Public Function p_20A_VacacionesProporcionNom(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
 
@@ -109,11 +109,11 @@ Partial Public Class CLS_CALDENOR_CV
                     inte = DiasVac / 365
                 End If
 
-                ' Marking 21 as captured with the vacation days accrued in the period makes a later call to
-                ' p_21_PRIMA_VACACIONAL_ take its captured branch (Cap1 × SueldoDiario × f_pvaca /
-                ' 100) instead of routing by company or TipoPrimaVacacional. This only takes
-                ' effect if this runs before concept 21. When inte is 0, that branch falls through
-                ' to Cap2.
+                ' Marking 21 as captured with the vacation days accrued in the period makes a later
+                ' call to p_21_PRIMA_VACACIONAL_ take its captured branch (Cap1 × SueldoDiario ×
+                ' f_pvaca / 100) instead of routing by company or TipoPrimaVacacional. This only
+                ' takes effect if this runs before concept 21. When inte is 0, that branch falls
+                ' through to Cap2.
                 .Item("21").Cap1 = inte * (.Item("DNOM").Total + .Item("DPEND").Total + bGQ)
                 .Item("21").Capturado = True
                 .Item("20A").Cap1 = inte

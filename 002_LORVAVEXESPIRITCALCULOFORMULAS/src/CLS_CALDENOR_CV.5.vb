@@ -448,9 +448,6 @@ Partial Public Class CLS_CALDENOR_CV
                                 mCONCEPTOS("42").Total = mFondoAhorro
                                 mCONCEPTOS("EX42").Total = mCONCEPTOS("42").Exento
 
-                                'GRAVABLE SUBSIDIO (Item("SUBSIDIO")).Total
-                                If mPERIODO.TipoNomina <> 6 Then mCONCEPTOS("PSGR").Total += mCONCEPTOS("42").Total - mCONCEPTOS("EX42").Total
-
                                 ' PSGR is not increased for payroll type 6, since the fund is
                                 ' zeroed below.
                                 If mPERIODO.TipoNomina = 6 Then
@@ -458,6 +455,9 @@ Partial Public Class CLS_CALDENOR_CV
                                     mCONCEPTOS("EX42").Total = 0
                                     mCONCEPTOS("42").Exento = 0
                                     mCONCEPTOS("42").Gravado = 0
+                                Else
+                                    'GRAVABLE SUBSIDIO (Item("SUBSIDIO")).Total
+                                    mCONCEPTOS("PSGR").Total += mCONCEPTOS("42").Total - mCONCEPTOS("EX42").Total
                                 End If
 
                                 ' la compañia 001 no da el fondo de ahorro, pero puede hacer un anticipo a su compensacion por desempeño

@@ -524,9 +524,10 @@ Partial Public Class CLS_CALDENOR_CV
 
                 If vPERIODO.IsMesFin Then
                     ' At month end the real month-to-date amounts are taxed. Otherwise the amount
-                    ' is averaged per day and projected to DiasProyecta days; e.g. 7000 over 14
-                    ' days with 30.4 projected gives 15200. A period with zero or fewer days gets
-                    ' a base of 0, which also avoids dividing by zero.
+                    ' is averaged per day over the month's days so far (this period's plus the
+                    ' month's earlier ones) and projected to DiasProyecta days; e.g. 7000 over 14
+                    ' days so far in the month with 30.4 projected gives 15200. A period with zero
+                    ' or fewer days gets a base of 0.
                     vBaseGravable = IIf(vDiasPeriodo > 0, vMANUALES("PGR1").AcumuladoMensual + vCONCEPTOs("PGR1").total + vMANUALES("PSGR").AcumuladoMensual + vCONCEPTOs("PSGR").total, 0)
                 Else
                     vBaseGravable = IIf(vDiasPeriodo > 0, ((vMANUALES("PGR1").AcumuladoMensual + vCONCEPTOs("PGR1").total + vMANUALES("PSGR").AcumuladoMensual + vCONCEPTOs("PSGR").total) / vDiasMesBaseTotal) * vDiasProyecta, 0)

@@ -389,13 +389,13 @@ Partial Public Class CLS_CRYSTAL_CIS_506
                         '------------------------------------
                         ' Payroll type 6 clears the concept below, so its taxable part is not
                         ' added to PSGR.
-                        If mPERIODO.TipoNomina <> 6 Then .Item("PSGR").Total += (.Item("42").Total - .Item("EX42").Total)
-
                         If mPERIODO.TipoNomina = 6 Then
                             .Item("42").Total = 0
                             .Item("EX42").Total = 0
                             .Item("42").Exento = 0
                             .Item("42").Gravado = 0
+                        Else
+                            .Item("PSGR").Total += (.Item("42").Total - .Item("EX42").Total)
                         End If
 
                         If mTRABAJADOR.ClaveCompania.Trim = "001" Then

@@ -383,13 +383,13 @@ Es_Capturado:
                         .Item("EX42").Total = .Item("42").Exento
                         ' An extraordinary payroll clears 42 and EX42 below, so the taxable part
                         ' is not added to PSGR.
-                        If mPERIODO.TipoNomina <> TIPO_NOMINA.EXTRAORDINARIA Then .Item("PSGR").Total += (.Item("42").Total - .Item("EX42").Total)
-
                         If mPERIODO.TipoNomina = TIPO_NOMINA.EXTRAORDINARIA Then
                             .Item("42").Total = 0
                             .Item("EX42").Total = 0
                             .Item("42").Exento = 0
                             .Item("42").Gravado = 0
+                        Else
+                            .Item("PSGR").Total += (.Item("42").Total - .Item("EX42").Total)
                         End If
 
                         If mTRABAJADOR.ClaveCompania.Trim = "001" Then

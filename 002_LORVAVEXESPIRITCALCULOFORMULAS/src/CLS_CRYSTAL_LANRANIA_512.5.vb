@@ -271,16 +271,16 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512 : Implements I_FORMULARIO
 
             mCONs("42").Total = DIAS_INABILITACION
             mCONs("EX42").Total = mCONs("42").Exento
-            ' PSGR receives the taxable part here, except in payroll type 6, whose reset below
-            ' clears the concept.
-            If mPER.TipoNomina <> 6 Then mCONs("PSGR").Total += mCONs("42").Total - mCONs("EX42").Total
-
+            ' PSGR receives the taxable part, except in payroll type 6, whose reset clears the
+            ' concept.
             '/*===========================================================================================
             If mPER.TipoNomina = 6 Then
                 mCONs("42").Total = 0
                 mCONs("EX42").Total = 0
                 mCONs("42").Exento = 0
                 mCONs("42").Gravado = 0
+            Else
+                mCONs("PSGR").Total += mCONs("42").Total - mCONs("EX42").Total
             End If
             '*/===========================================================================================
             If mTRAB.ClaveCompania.Trim = "001" Then

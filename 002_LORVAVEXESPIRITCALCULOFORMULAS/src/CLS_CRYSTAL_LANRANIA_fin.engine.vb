@@ -1141,7 +1141,6 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_fin
                 End If
 
                 mConcepto.Exento = mConcepto.Total
-                mCONCEPTOS.Item("EX44").Total += mConcepto.Exento
 
             Else
                 If Not mSALDOS.Item("54A") Is Nothing Then
@@ -1151,10 +1150,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_fin
 
                 mConcepto.Total += mCONCEPTOS.Item("42").Total
                 mConcepto.Exento += mCONCEPTOS.Item("42").Total
-
-                ' As in the entered branch above, this is added to p_44's amount.
-                mCONCEPTOS.Item("EX44").Total += mConcepto.Exento
             End If
+            mCONCEPTOS.Item("EX44").Total += mConcepto.Exento
 
         Catch ex As Exception
             MessageBox.Show("p_44A_LiquidacionFondoAhorroEmpresa : " & ex.Message)

@@ -358,16 +358,15 @@ Partial Public Class CLS_CRYSTAL_SFO_028
 
                 .Item("42").Total = mFA
                 .Item("EX42").Total = .Item("42").Exento
-                ' Only the taxable part (total minus exempt) is added to PSGR. For payroll type 6
-                ' nothing is added, since the fund is zeroed below.
-                If mPERIODO.TipoNomina <> 6 Then .Item("PSGR").Total += (.Item("42").Total - .Item("EX42").Total)
-
-                ' For payroll type 6 the fund is zeroed after the totals have already been posted.
+                ' Payroll type 6 zeroes the fund and posts nothing to PSGR. Other types add only the
+                ' taxable part (total minus exempt) to PSGR.
                 If mPERIODO.TipoNomina = 6 Then
                     .Item("42").Total = 0
                     .Item("EX42").Total = 0
                     .Item("42").Exento = 0
                     .Item("42").Gravado = 0
+                Else
+                    .Item("PSGR").Total += (.Item("42").Total - .Item("EX42").Total)
                 End If
 
                 If mTRABAJADOR.ClaveCompania.Trim = "001" Then

@@ -282,7 +282,8 @@ Partial Public Class CLS_CRYSTAL_SHAM
                         lo_CONCEPTOS("21").Cap3 = lo_CONCEPTOS("21").Total / 365
 
                         ' *** Calculo de los días para el pago proporcional de prima vacacional a partir del 16/01/2014 ***
-                        Dim lo_DIAS_PP As Integer = Min(365, DateDiff(DateInterval.Day, New Date(2014, 1, 16), New Date(lo_PERIODO.Ejercicio, lo_F_VAC.Month, lo_F_VAC.Day), FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1)) And lo_PERIODO.FechaFinal >= New Date(lo_PERIODO.Ejercicio, lo_F_VAC.Month, lo_F_VAC.Day)
+                        Dim lo_ANIV As Date = New Date(lo_PERIODO.Ejercicio, lo_F_VAC.Month, lo_F_VAC.Day)
+                        Dim lo_DIAS_PP As Integer = Min(365, DateDiff(DateInterval.Day, New Date(2014, 1, 16), lo_ANIV, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1)) And lo_PERIODO.FechaFinal >= lo_ANIV
                         lo_CONCEPTOS("21").Total = lo_CONCEPTOS("21").Cap3 * lo_DIAS_PP
                     End If
 

@@ -278,10 +278,11 @@ Partial Public Class CLS_CRYSTAL_SYMERIO : Implements I_FORMULARIO
                                 ' from it below.
                                 mCONCEPTOS("21").Cap3 = mCONCEPTOS("21").Total / 365
 
-                                Dim diffDays As Long = DateDiff(DateInterval.Day, New Date(2014, 1, 16), New Date(Now.Year, dtFechaProceso_.Month, dtFechaProceso_.Day))
+                                Dim dtAnivAnioActual As Date = New Date(Now.Year, dtFechaProceso_.Month, dtFechaProceso_.Day)
+                                Dim diffDays As Long = DateDiff(DateInterval.Day, New Date(2014, 1, 16), dtAnivAnioActual)
                                 Dim dtFechaFinal As Date = mPERIODO.FechaFinal
 
-                                intDias_ = diffDays And (dtFechaFinal >= New Date(Now.Year, dtFechaProceso_.Month, dtFechaProceso_.Day))
+                                intDias_ = diffDays And (dtFechaFinal >= dtAnivAnioActual)
 
                                 mCONCEPTOS("21").Total = mCONCEPTOS("21").Cap3 * intDias_
 

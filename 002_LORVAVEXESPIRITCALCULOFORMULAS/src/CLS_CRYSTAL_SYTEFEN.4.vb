@@ -238,12 +238,13 @@ Partial Public Class CLS_CRYSTAL_SYTEFEN
                 oCON.Item("42").Total = vFA
                 oCON.Item("EX42").Total = oCON.Item("42").Exento
                 ' PSGR is added to, not set, so this adds only the taxable remainder of 42.
-                If .TipoNomina <> 6 Then oCON.Item("PSGR").Total += (oCON.Item("42").Total - oCON.Item("EX42").Total)
                 If .TipoNomina = 6 Then
                     oCON.Item("42").Total = 0
                     oCON.Item("EX42").Total = 0
                     oCON.Item("42").Exento = 0
                     oCON.Item("42").Gravado = 0
+                Else
+                    oCON.Item("PSGR").Total += (oCON.Item("42").Total - oCON.Item("EX42").Total)
                 End If
                 If oTRAB.ClaveCompania.Trim = "001" Then
                     ' Apostrophes are doubled so a key containing one keeps the

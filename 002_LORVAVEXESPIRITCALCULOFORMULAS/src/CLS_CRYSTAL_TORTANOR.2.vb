@@ -33,15 +33,12 @@ Try
    Dim Acumulado As Double = 0
    Dim MontoRestante As Double
    Dim TEX_DOBLES As New CLS_TIEMPoEXTRA_COLLECTION
-   Dim nn As Integer = 0
 
     Dim LaSemanaTmp As Integer
     Dim GLOCONCEPTO As CLS_TIEMPoEXTRA
     ' Rows merge only when consecutive rows share Semana, so the input must be ordered by week. A
     ' week that reappears later starts a new item.
     For Each mCONCEPTO10 In mCONCEPTOSHrs
-        ' nn counts input rows, not grouped weeks.
-        nn += 1
         If mCONCEPTO10.Semana <> LaSemanaTmp Then
             GLOCONCEPTO = New CLS_TIEMPoEXTRA
             GLOCONCEPTO.ClaveConcepto = mCONCEPTO10.Semana.ToString

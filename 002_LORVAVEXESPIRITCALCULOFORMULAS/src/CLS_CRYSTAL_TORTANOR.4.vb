@@ -308,16 +308,15 @@ Partial Public Class CLS_CRYSTAL_TORTANOR
                             ' PSGR is added to, not assigned, so it must start the run already
                             ' holding any earlier taxable amounts, and this formula must run only
                             ' once per calculation or the taxable part is counted twice.
-                            mCONCEPTOS.Item("PSGR").Total += (mCONCEPTOS.Item("42").Total - mCONCEPTOS.Item("EX42").Total)
-
-                            ' For payroll type 6 the concept and its exempt mirror end at zero.
+                            ' For payroll type 6 the concept and its exempt mirror end at zero and
+                            ' PSGR is not increased.
                             If mPERIODO.TipoNomina = 6 Then
-                                mCONCEPTOS.Item("PSGR").Total -= (mCONCEPTOS.Item("42").Total - mCONCEPTOS.Item("EX42").Total)
                                 mCONCEPTOS.Item("42").Total = 0
                                 mCONCEPTOS.Item("EX42").Total = 0
                                 mCONCEPTOS.Item("42").Exento = 0
                                 mCONCEPTOS.Item("42").Gravado = 0
-
+                            Else
+                                mCONCEPTOS.Item("PSGR").Total += (mCONCEPTOS.Item("42").Total - mCONCEPTOS.Item("EX42").Total)
                             End If
 
                             If mTRABAJADOR.ClaveCompania.Trim = "001" Then

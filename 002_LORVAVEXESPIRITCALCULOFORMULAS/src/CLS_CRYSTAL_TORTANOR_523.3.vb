@@ -368,15 +368,14 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
             ' Total set above.
             DCONCEPTOS("42").Total = nTotal
             DCONCEPTOS("EX42").Total = DCONCEPTOS("42").Exento
-            ' PSGR accumulates with +=, so each call adds to it.
-            DCONCEPTOS("PSGR").Total += DCONCEPTOS("42").Total - DCONCEPTOS("EX42").Total
-
             If DPERIODO.TipoNomina = 6 Then
-                DCONCEPTOS("PSGR").Total -= DCONCEPTOS("42").Total - DCONCEPTOS("EX42").Total
                 DCONCEPTOS("42").Total = 0
                 DCONCEPTOS("EX42").Total = 0
                 DCONCEPTOS("42").Exento = 0
                 DCONCEPTOS("42").Gravado = 0
+            Else
+                ' PSGR accumulates with +=, so each call adds to it.
+                DCONCEPTOS("PSGR").Total += DCONCEPTOS("42").Total - DCONCEPTOS("EX42").Total
             End If
             If DTRABAJADOR.ClaveCompania.Trim = "001" Then
                 Dim rows() As DataRow

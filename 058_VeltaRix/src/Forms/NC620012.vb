@@ -147,22 +147,14 @@ Public Class NC620012
         lContinua = True
     End Sub
     Private Sub txtClave_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtClave.TextChanged
-        Dim strValue As String
-
+        ' Assigning RowFilter replaces the whole filter, including the one MostrarFiltro set from
+        ' the combos; that filter applies again when a combo changes or the key is cleared.
         If txtClave.Text.Trim = "" Then
-            strValue = ""
+            MostrarFiltro()
         Else
             ' Quotes are doubled so an apostrophe in the key stays inside the literal, and the
             ' trailing * makes a prefix match; "A'B" gives CLAVE_TRABAJADOR LIKE 'A''B*'.
-            strValue = "CLAVE_TRABAJADOR LIKE '" & txtClave.Text.Replace("'", "''") & "*'"
-        End If
-
-        ' Assigning RowFilter replaces the whole filter, including the one MostrarFiltro set from
-        ' the combos; that filter applies again when a combo changes or the key is cleared.
-        If strValue = "" Then
-            MostrarFiltro()
-        Else
-            dtAJUSTE.DefaultView.RowFilter = strValue
+            dtAJUSTE.DefaultView.RowFilter = "CLAVE_TRABAJADOR LIKE '" & txtClave.Text.Replace("'", "''") & "*'"
             ContaReg()
         End If
         If dtAJUSTE.DefaultView.Count > 0 Then dgDatos.Select(0)

@@ -240,9 +240,6 @@ Public Class xINC300011
                 ImportNomiva.CallBack = Me.CallBack
                 Dim ConfigNorberia = New CLS_NorberiaConfig_BAL().GetConfig()
 
-                EstatusBitacora = String.Empty
-                IdBitacora = -1
-
                 Dim EsMesActual As Boolean
                 ' MesActual, set by VerifyBitacora on the first current-month run, forces this to
                 ' False, and the Else branch below then clears it.

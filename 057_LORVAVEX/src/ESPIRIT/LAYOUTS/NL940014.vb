@@ -537,11 +537,11 @@ Public Class NL940014
             ' The grid is bound only when there are rows; an empty result clears it.
             If Not dtSIVALE Is Nothing AndAlso dtSIVALE.Rows.Count > 0 Then
                 dgDatos.DataSource = dtSIVALE
+                btnExcel.Enabled = True
             Else
                 dgDatos.DataSource = Nothing
+                btnExcel.Enabled = False
             End If
-
-            btnExcel.Enabled = Not dtSIVALE Is Nothing AndAlso dtSIVALE.Rows.Count > 0
 
             Label7.Text = "Registros : " & If(dtSIVALE Is Nothing, 0, dtSIVALE.Rows.Count)
         Catch ex As Exception

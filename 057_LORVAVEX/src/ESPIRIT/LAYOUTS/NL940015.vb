@@ -466,12 +466,13 @@ Public Class NL940015
                 ' one value.
                 subtotal = row("SUBTOTAL")
                 Label6.Text = "SubTotal: " & Format(subtotal, "#,##0.00")
+                btnExcel.Enabled = True
 
             Else
                 Label6.Text = "SubTotal: 0"
                 dgDatos.DataSource = Nothing
+                btnExcel.Enabled = False
             End If
-            btnExcel.Enabled = Not dtSIVALE Is Nothing AndAlso dtSIVALE.Rows.Count > 0
             Label7.Text = "Registros : " & If(dtSIVALE Is Nothing, 0, dtSIVALE.Rows.Count)
 
 

@@ -140,12 +140,12 @@ Public Class NLACCOR
             If (Not dtBANCOMER.Rows Is Nothing) Then
                 dr = dtBANCOMER.Select(filtro)
                 For Each row In dr
-                    valor = IIf(Not IsDBNull(row("NUMCLIENTE")), Convert.ToString(row("NUMCLIENTE")).Trim, "")
+                    valor = Convert.ToString(row("NUMCLIENTE")).Trim
                     ' Each text field is padded with 50 spaces and cut to 10, so longer values are
                     ' truncated and every line has fixed columns.
                     valor = valor + espacio_blanco
                     valor = Mid(valor, 1, 10)
-                    valor1 = IIf(Not IsDBNull(row("CLAVE_TRABAJADOR")), Convert.ToString(row("CLAVE_TRABAJADOR")).Trim, "")
+                    valor1 = Convert.ToString(row("CLAVE_TRABAJADOR")).Trim
                     valor1 = valor1 + espacio_blanco
                     valor1 = Mid(valor1, 1, 10)
 
@@ -153,7 +153,7 @@ Public Class NLACCOR
                     valordbl = IIf(Not IsDBNull(row("total")), row("total"), 0)
                     Dim TotalDep As String = CLS_LAYOUTS.InsertaCaracterEnNumero(valordbl, 12, 1, " ")
                     Dim DESCRIPCION As String
-                    DESCRIPCION = IIf(Not IsDBNull(row("DES_PRODUCTO")), Convert.ToString(row("DES_PRODUCTO")).Trim, "")
+                    DESCRIPCION = Convert.ToString(row("DES_PRODUCTO")).Trim
                     DESCRIPCION = DESCRIPCION + espacio_blanco
                     DESCRIPCION = Mid(DESCRIPCION, 1, 10)
                     sw.WriteLine(valor + valor1 + TotalDep + DESCRIPCION)

@@ -141,17 +141,17 @@ Public Class NL9G0010
             If Not dtBANCOMER.Rows Is Nothing Then
                 ' row is the class-level field, so it keeps the last written row after the loop.
                 For Each row In dtBANCOMER.Select(filtro)
-                    cte = IIf(Not IsDBNull(row("NUMCLIENTE")), row("NUMCLIENTE").ToString.Trim, "")
+                    cte = row("NUMCLIENTE").ToString.Trim
                     ' Appending the 50 spaces and cutting to 10 gives a fixed 10-character field.
                     ' For example, "1234" becomes "1234" plus six spaces. Longer values are cut at
                     ' 10.
                     cte &= renglonTXT : cte = Mid(cte, 1, 10)
-                    clav = IIf(Not IsDBNull(row("CLAVE_TRABAJADOR")), row("CLAVE_TRABAJADOR").ToString.Trim, "") 'clave = num emp OPAM
+                    clav = row("CLAVE_TRABAJADOR").ToString.Trim 'clave = num emp OPAM
                     clav &= renglonTXT : clav = Mid(clav, 1, 10)
                     ' A null total is written as 0.
                     i = IIf(Not IsDBNull(row("total")), row("total"), 0.0)
                     importe = CLS_LAYOUTS.InsertaCaracterEnNumero(i, 12, 1, " ")
-                    prod = IIf(Not IsDBNull(row("DES_PRODUCTO")), row("DES_PRODUCTO").ToString.Trim, "")
+                    prod = row("DES_PRODUCTO").ToString.Trim
                     prod &= renglonTXT : prod = Mid(prod, 1, 10)
                     ' Each line is cliente(10) + clave(10) + importe + producto(10), with no
                     ' separators, so field widths define the layout.

@@ -491,17 +491,13 @@ Public Class RC410010
 
     Private Sub LoadTrabajadoresActivos(ByVal ClaveTrabajador As String)
 
-        Try
-            Dim lstTrabajadores As List(Of CLS_TrabajadorInfo) = mRelojBAL.GetTrabajadoresVigentes(ClaveTrabajador.Trim)
+        Dim lstTrabajadores As List(Of CLS_TrabajadorInfo) = mRelojBAL.GetTrabajadoresVigentes(ClaveTrabajador.Trim)
 
-            If lstTrabajadores.Count > 0 Then
-                mTRABAJADORES = lstTrabajadores
-                mRelojBAL.Trabajadores = mTRABAJADORES
-            End If
+        If lstTrabajadores.Count > 0 Then
+            mTRABAJADORES = lstTrabajadores
+            mRelojBAL.Trabajadores = mTRABAJADORES
+        End If
 
-        Catch ex As Exception
-            Throw
-        End Try
     End Sub
 
     Private Sub btnBorrarReg_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBorrarReg.Click

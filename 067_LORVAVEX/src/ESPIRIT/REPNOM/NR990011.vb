@@ -1430,11 +1430,10 @@ Public Class NR990011
                 End If
             End If
 
-            Call Deshabilita_barra()
-
         Catch ex As Exception
                 System.Windows.Forms.MessageBox.Show("btnExportar_Click  : " & ex.Message)
-                Call Deshabilita_barra()
+        Finally
+            Call Deshabilita_barra()
         End Try
     End Sub
     ''' <summary>

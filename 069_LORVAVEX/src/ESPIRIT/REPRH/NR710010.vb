@@ -273,10 +273,11 @@ Public Class NR710010
         Try
 
             'recorremos todos y exportamos
+            Dim conEmpresa As Boolean = dt.Columns.Contains("clave_empresa")
             For Each dwCab In dt.Rows
 
                 With objCatalogo
-                    If Not dt.Columns.Contains("clave_empresa") Then
+                    If Not conEmpresa Then
                         ' Without a company the key is sent empty, and Omite_Empresa carries "SI"
                         ' so the catalogue can tell the two modes apart.
                         .CveEmpresa = ""
@@ -288,7 +289,7 @@ Public Class NR710010
                     .CveAusentismo = dwCab("ausentismo")
                     .fecha_inicio = dwCab("fecha")
                     .Operacion = "C"
-                    .Omite_Empresa = IIf(dt.Columns.Contains("clave_empresa"), "NO", "SI")
+                    .Omite_Empresa = IIf(conEmpresa, "NO", "SI")
                     .ImportaRegistroAusentismos()
 
                 End With

@@ -22,16 +22,14 @@ Public Class NC520010
                 Cursor.Current = Cursors.Default
                 MessageBox.Show("Los Registros de Movimientos Afiliatorios por " & cmbMovimiento.Text & " han sido Borrados ", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 dtpAplicacion.Focus()
-                ' This is reached only on success; after an exception the Catch block re-enables the button.
-                btnGrabar.Enabled = True
 
             End If
         Catch ex As Exception
             MessageBox.Show("btnGrabar_Click : " & ex.Message)
-            btnGrabar.Enabled = True
         Finally
-            ' Restores the cursor on the error path as well.
+            ' Restores the cursor and the button on the error path as well.
             Cursor.Current = Cursors.Default
+            btnGrabar.Enabled = True
         End Try
     End Sub
 
