@@ -293,12 +293,12 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                         WDExento = vFestivo(1)
                         ' And binds tighter than Or, so this reads as WDExento >= TopeTope Or
                         ' (TopeTope > 0 And concept 17 has a total And there are holiday hours).
-                        ' If any part of the weekly cap remains, the whole holiday exemption is
-                        ' credited and the cap is then closed.
+                        ' If any part of the weekly cap remains, the holiday exemption up to that
+                        ' remainder is credited and the cap is then closed.
                         If WDExento >= TopeTope Or TopeTope > 0 And xCONCEPTOS("17").Total <> 0 And MT.FestivoActual > 0 Then
                             If TopeTope > 0 Then
-                                xCONCEPTOS("EX17").Total += vFestivo(1)
-                                xCONCEPTOS("17").Exento += vFestivo(1)
+                                xCONCEPTOS("EX17").Total += Math.Min(vFestivo(1), TopeTope)
+                                xCONCEPTOS("17").Exento += Math.Min(vFestivo(1), TopeTope)
                                 xCONCEPTOS("17").Gravado = xCONCEPTOS("17").Total - xCONCEPTOS("17").Exento
                                 TopeTope = 0
                             Else
