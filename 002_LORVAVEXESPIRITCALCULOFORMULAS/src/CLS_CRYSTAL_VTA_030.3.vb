@@ -171,7 +171,10 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                         ' before this one.
                         Dim gSumaExentos As Double
                         gSumaExentos = MCON.Item("10").Exento + MCON.Item("17").Exento + MCON.Item("18").Exento
-                        If gSumaExentos > tExento Then MCON.Item("10C").Exento = tExento - gSumaExentos
+                        If gSumaExentos > tExento Then
+                            MCON.Item("10C").Exento = 0
+                            MCON.Item("10C").Gravado = MCON.Item("10C").Total
+                        End If
                     End If
 
                     ' These totals are added to, never reset here, so calling this more than
@@ -255,8 +258,8 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                     If gINT Then
                         ' Leaving here skips the Exento and Gravado assignments below, so
                         ' Total keeps its earlier value of 0.
-                        If InStr(gPARAMS02.NoPagaFondoDepto, mTRAB.ClaveDepartamento.Trim) Then Exit Function
-                        If InStr(gPARAMS02.NoPagaFondoPuesto, mTRAB.ClavePuesto.Trim) Then Exit Function
+                        If mTRAB.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & mTRAB.ClaveDepartamento.Trim & ",") Then Exit Function
+                        If mTRAB.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & mTRAB.ClavePuesto.Trim & ",") Then Exit Function
                         gDiasBimDur = MCON.Item("DVIG").Total + MCON.Item("DVAC").Total + MCON.Item("SEPD").Total
                         gDiasPrimaD = MCON.Item("DVAC").Total + MCON.Item("DIASC").Total + MCON.Item("DPEND").Total
                         gDiasFaltas = MCON.Item("DAUS").Total
