@@ -303,16 +303,16 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                 End If
                 mCONCEPTOS_.Item("42").Total = VAdescontados
                 mCONCEPTOS_.Item("EX42").Total = mCONCEPTOS_.Item("42").Exento
-                ' Only the taxable remainder (Total - EX42) goes into PSGR.
-                mCONCEPTOS_.Item("PSGR").Total += mCONCEPTOS_.Item("42").Total - mCONCEPTOS_.Item("EX42").Total
 
-                ' Payroll type 6 clears the concept after PSGR has already been increased
-                ' above, and that increase is not reversed here.
+                ' Payroll type 6 clears the concept and leaves PSGR as it was. Otherwise only
+                ' the taxable remainder (Total - EX42) goes into PSGR.
                 If mPERIODO_.TipoNomina = 6 Then
                     mCONCEPTOS_.Item("42").Total = 0
                     mCONCEPTOS_.Item("EX42").Total = 0
                     mCONCEPTOS_.Item("42").Exento = 0
                     mCONCEPTOS_.Item("42").Gravado = 0
+                Else
+                    mCONCEPTOS_.Item("PSGR").Total += mCONCEPTOS_.Item("42").Total - mCONCEPTOS_.Item("EX42").Total
                 End If
                 If mTRABAJADOR_.ClaveCompania.Trim = "001" Then
                     'halla los datos del trabajador
