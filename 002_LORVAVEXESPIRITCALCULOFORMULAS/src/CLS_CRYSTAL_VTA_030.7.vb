@@ -76,15 +76,15 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                 Dim DIAS, diasau, diasTrab As Integer
 
                 Dim DIASSSF, diasSemana, diasSSImss As Integer
-                ' Visual Basic names are case-insensitive, so DIASIMSS is the same variable as
-                ' DiasImss. From this line on, DiasImss holds the reduced count, and that reduced
-                ' value is what the following lines and the divisor at 103 read.
-                DIASIMSS = DiasImss - (.Item("DINCAP").Total + .Item("DIASM").Total + .Item("DIAST").Total)
                 diasSemana = DiasImss - (.Item("DINCAP").Total + .Item("DIASM").Total + .Item("DIAST").Total)
                 DIASSSF = DiasImss - (.Item("DINCAP").Total + .Item("DIASM").Total + .Item("DIAST").Total)
                 diasSSImss = DiasImss - diasAusentismo1 - (.Item("DINCAP").Total + .Item("DIASM").Total + .Item("DIAST").Total)
                 Dim tdiasTrab As Integer
                 tdiasTrab = DiasImss - diasAusentismo1 - (.Item("DINCAP").Total + .Item("DIASM").Total + .Item("DIAST").Total)
+                ' Visual Basic names are case-insensitive, so DIASIMSS is the same variable as
+                ' DiasImss. This line reduces DiasImss itself, so it comes after the counts above,
+                ' and the reduced value is what the promvar divisor below reads.
+                DIASIMSS = DiasImss - (.Item("DINCAP").Total + .Item("DIASM").Total + .Item("DIAST").Total)
 
                 ' Every day count is clamped at 0, so a long disability period yields no
                 ' contribution rather than a refund.
@@ -131,9 +131,8 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                     Dim drSem As DataRow()
                     Dim cme, cmp, rcme, imtsflsf, imtms As Double
                     Dim msflcsf, mscsf As Integer
-                    ' The rate row is the latest one dated no later than the machine clock, not
-                    ' the period dates. Now() is inserted as text in the current culture's format.
-                    drSem = dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+                    ' The rate row is the latest one dated no later than the period's start date.
+                    drSem = dbPORCIMSS.Select("FECHA<=#" & cPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     ' If no rate row matches, every rate stays 0 and all five contributions come
                     ' out as 0.
                     If drSem.Length > 0 Then
@@ -387,7 +386,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
             ' uses the real length of the starting month.
             diasMes = IIf(cTRABAJADOR.CategoriaFactor.Trim = "C", 30, Date.DaysInMonth(cPERIODO.FechaInicial.Year, cPERIODO.FechaInicial.Month))
             Dim AplicaPagoConfianza As Integer = 0
-            If diasMes = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And
+            If Date.DaysInMonth(cPERIODO.FechaInicial.Year, cPERIODO.FechaInicial.Month) = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And
                 mPERIODO.IsMesFin And mTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
                 AplicaPagoConfianza = 1
             End If
@@ -457,7 +456,7 @@ Partial Public Class CLS_CRYSTAL_VTA_030
                             ' Credits granted on or before 30/1/1998 look up their percentage by
                             ' the ratio of integrated salary to the daily base, matching ranges
                             ' with a lower bound exclusive and an upper bound inclusive.
-                            If mTRABAJADOR.FechaOtorgamiento <= CDate("30/1/1998") Then
+                            If mTRABAJADOR.FechaOtorgamiento <= New Date(1998, 1, 30) Then
                                 'Porcentajes de descuento infonavit 31/01/2006
                                 'BUSCAR EN TABLA dbo.Descuentos_infonavit31ENERO2006
                                 'Cuando sueldo menor a 1 vsmv el 15%
