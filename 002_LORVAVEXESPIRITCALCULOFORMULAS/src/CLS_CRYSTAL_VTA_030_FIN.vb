@@ -163,19 +163,18 @@ Public Class CLS_CRYSTAL_VTA_030_fin
                         CONCEPTOS("19").gravado = CONCEPTOS("19").total - CONCEPTOS("19").Exento
                     End If
                 ElseIf CONCEPTOS("19").Cap1 <> 0 Then
-                    ' InStr matches by substring, so a key also matches when it appears inside a
-                    ' longer entry of the list.
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalTT, TRABAJADOR.TipoTrabajador.Trim) <> 0 Then
+                    ' The key and the list are wrapped in commas, so only a whole entry matches.
+                    If TRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & TRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then
                         ' Exiting here leaves 19's Total, Exento and EX19 as they were before this
                         ' call.
                         CONCEPTOS("19").Capturado = False
                         Exit Function
                     End If
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, TRABAJADOR.ClaveDepartamento.Trim) <> 0 Then
+                    If TRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & TRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
                         CONCEPTOS("19").Capturado = False
                         Exit Function
                     End If
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, TRABAJADOR.ClavePuesto.Trim) <> 0 Then
+                    If TRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & TRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                         CONCEPTOS("19").Capturado = False
                         Exit Function
                     End If
@@ -260,9 +259,9 @@ Public Class CLS_CRYSTAL_VTA_030_fin
                     mCONCEPTOS("21").Cap1 = 0
                     mCONCEPTOS("21").Capturado = False
                     iAnios = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
-                    ' Assigning the quotient to an Integer rounds it to the nearest whole number,
-                    ' so 700 days gives 1.92, which becomes 2 years.
-                    iAnios = iAnios / 365
+                    ' Integer division drops the fraction, so 700 days gives 1.92, which becomes
+                    ' 1 year.
+                    iAnios = iAnios \ 365
                     iAnios = Decimal.Truncate(iAnios)
                     ' A result of 0 or less is treated as 1 year.
                     iAnios = IIf(iAnios <= 0, 1, iAnios)
@@ -376,10 +375,8 @@ Public Class CLS_CRYSTAL_VTA_030_fin
                 Dim FechaCalculo As Date
                 'pago proporcional    
                 If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
-                    ' The year is taken from the system clock, not from the period. Day and month
-                    ' are both 01, so the text parses the same under day-first and month-first
-                    ' cultures.
-                    FechaCalculo = "01/01/" & DateTime.Now.Year.ToString
+                    ' The count starts on 1 January of the leaving year.
+                    FechaCalculo = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                     ' Workers hired this year count from their hire date instead.
                     If mFINIQUITO.FechaIngreso >= FechaCalculo Then FechaCalculo = mFINIQUITO.FechaIngreso
                     Dim DiasTCalculo As Integer
@@ -414,7 +411,7 @@ Public Class CLS_CRYSTAL_VTA_030_fin
                     Dim iAnios As Integer
                     Dim AguinaldoProporcion As Integer
                     iAnios = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
-                    iAnios = iAnios / 365
+                    iAnios = iAnios \ 365
                     iAnios = Decimal.Truncate(iAnios)
                     iAnios = IIf(iAnios <= 0, 1, iAnios)
                     AguinaldoProporcion = 0
@@ -475,8 +472,8 @@ Public Class CLS_CRYSTAL_VTA_030_fin
                         CONCEPTO.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         CONCEPTO.total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        CONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        CONCEPTO.total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                        CONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        CONCEPTO.total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         CONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                         CONCEPTO.total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -489,8 +486,8 @@ Public Class CLS_CRYSTAL_VTA_030_fin
                         CONCEPTO.Cap1 = mFINIQUITO.AntiguedadMonto / CONCEPTO.Cap3
                         CONCEPTO.total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        CONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        CONCEPTO.total = mFINIQUITO.AntiguedadMeses * 30 * CONCEPTO.Cap3
+                        CONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        CONCEPTO.total = mFINIQUITO.IndemnizacionMeses * 30 * CONCEPTO.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         CONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                         CONCEPTO.total = mFINIQUITO.IndeminizacionDias * CONCEPTO.Cap3
@@ -877,7 +874,7 @@ Public Class CLS_CRYSTAL_VTA_030_fin
                     CONCEPTO.total = 0
                 End If
             Else
-                If Not mSALDOS("49Y") Is Nothing Then
+                If Not mSALDOS("64") Is Nothing Then
                     CONCEPTO.total = mSALDOS("64").Saldo
                 End If
             End If
@@ -955,7 +952,7 @@ Public Class CLS_CRYSTAL_VTA_030_fin
                 If Not mSALDOS("54") Is Nothing Then
                     ' Both balances plus twice this settlement's 42, minus what was already
                     ' returned. For example, 5000 + 5000 + 2 * 300 - 2000 gives 8600.
-                    CONCEPTO.total = mSALDOS("54").Saldo + mSALDOS("54A").Saldo + CONCEPTOS("42").Total * 2 - FondoAcumulado
+                    CONCEPTO.total = mSALDOS("54").Saldo + If(mSALDOS("54A") Is Nothing, 0.0, mSALDOS("54A").Saldo) + CONCEPTOS("42").Total * 2 - FondoAcumulado
                 End If
             End If
         Catch ex As Exception
