@@ -57,10 +57,10 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
                     .Item("58").Total = .Item("58").Cap1
                 Else
                     ' The flat union fee goes to category S workers when the fee parameter is
-                    ' nonzero, unless the company is 001, 002, 003, 004, 006 or 012. Company
-                    ' 005 outside branch 005 also gets the flat fee. Every other case falls
-                    ' through to the per-company rules below.
-                    If mTRABAJADOR.CategoriaFactor.Trim = "S" And gPARAMS02.CuotaSindicalMonto <> 0 And (Not (mTRABAJADOR.ClaveCompania.Trim = "001") And Not (mTRABAJADOR.ClaveCompania.Trim = "002") And Not (mTRABAJADOR.ClaveCompania.Trim = "003") And Not (mTRABAJADOR.ClaveCompania.Trim = "004") And Not (mTRABAJADOR.ClaveCompania.Trim = "006") And Not (mTRABAJADOR.ClaveCompania.Trim = "012")) Or (mTRABAJADOR.ClaveCompania.Trim = "005" And Not (mTRABAJADOR.ClaveSucursal.Trim = "005")) Then
+                    ' nonzero, unless the company is 001, 002, 003, 004, 005, 006 or 012.
+                    ' Company 005 outside branch 005 also gets the flat fee. Every other case
+                    ' falls through to the per-company rules below.
+                    If mTRABAJADOR.CategoriaFactor.Trim = "S" And gPARAMS02.CuotaSindicalMonto <> 0 And (Not (mTRABAJADOR.ClaveCompania.Trim = "001") And Not (mTRABAJADOR.ClaveCompania.Trim = "002") And Not (mTRABAJADOR.ClaveCompania.Trim = "003") And Not (mTRABAJADOR.ClaveCompania.Trim = "004") And Not (mTRABAJADOR.ClaveCompania.Trim = "006") And Not (mTRABAJADOR.ClaveCompania.Trim = "012") And Not (mTRABAJADOR.ClaveCompania.Trim = "005")) Or (mTRABAJADOR.ClaveCompania.Trim = "005" And Not (mTRABAJADOR.ClaveSucursal.Trim = "005")) Then
                         .Item("58").Total = (gPARAMS02.CuotaSindicalMonto)
                     Else
 
@@ -135,6 +135,8 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
                                 ' nothing has accumulated it is the full 69.
                                 If mPERIODO.IsMesFin And mANUALES.Item("58A").AcumuladoMensual < 69 Then
                                     mCONCEPTOS.Item("58A").Total = 69 - mANUALES.Item("58A").AcumuladoMensual
+                                ElseIf mPERIODO.IsMesFin Then
+                                    mCONCEPTOS.Item("58A").Total = 0
                                 Else
                                     mCONCEPTOS.Item("58A").Total = 34.5
                                 End If
