@@ -513,8 +513,8 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
     End Function
 
     ''' <summary>
-    ''' This adds the totals of the configured perception concepts into concept 49 and mirrors the
-    ''' result into EX49.
+    ''' This adds the totals of the configured perception concepts into concept 49 and puts the
+    ''' result, capped at the daily base amount times days, into EX49.
     ''' </summary>
     Public Function c_49_PREVISION_SOCIAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS) As Object
         Dim oTrabajador As CLS_TRABAJADORc
@@ -536,19 +536,19 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
 
             For Each oConceptoX In mCONCEPTOS
                 sConcepto = oConceptoX.Clave.Trim & ","
-                ' Each key is searched for with a trailing comma, so the configured list needs a
-                ' comma after every key, the last one included. The match is on substrings: "9,"
-                ' is also found inside "49,". A nonzero InStr position combined with the True of
+                ' The key and the list, its spaces dropped, are wrapped in commas, so only a whole
+                ' entry matches. A nonzero InStr position combined with the True of
                 ' the type test gives a nonzero value, which counts as a match. Only perception
                 ' concepts, type "P", are added.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, sConcepto) And oConceptoX.TipoConcepto.Trim = "P" Then
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & sConcepto) And oConceptoX.TipoConcepto.Trim = "P" Then
                     ' This adds onto whatever 49.Total already holds, because it is not reset in
                     ' this method.
                     oConceptos("49").Total += oConceptoX.Total
                 End If
             Next
-            ' The exempt amount is the whole total of concept 49.
-            oConceptos("EX49").Total = oConceptos("49").Total
+            ' The exempt amount is the total of concept 49, up to the limit of daily base amount
+            ' times days.
+            oConceptos("EX49").Total = IIf(oConceptos("49").Total > subTotal, subTotal, oConceptos("49").Total)
 
         Catch ex As Exception
             MessageBox.Show("c_49_PREVISION_SOCIAL_ : " & ex.Message)
