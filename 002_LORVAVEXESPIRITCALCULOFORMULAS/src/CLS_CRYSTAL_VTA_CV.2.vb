@@ -385,13 +385,13 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
 
                                 cEX10 = Horas10(1)
 
-                                ' With any limit left, the entire holiday exempt part is
-                                ' exempted, and then the limit is used up. With no limit left,
+                                ' With any limit left, the holiday exempt part is exempted up
+                                ' to that limit, and then the limit is used up. With no limit left,
                                 ' nothing is added to exempt.
                                 If cEX10 >= LimiteExt Or LimiteExt > 0 And .Item("17").Total <> 0 And TempHoras_Extras.FestivoActual > 0 Then
                                     If LimiteExt > 0 Then
-                                        .Item("EX17").Total += Horas10(1)
-                                        .Item("17").Exento += Horas10(1)
+                                        .Item("EX17").Total += Math.Min(Horas10(1), LimiteExt)
+                                        .Item("17").Exento += Math.Min(Horas10(1), LimiteExt)
                                         .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
                                         LimiteExt = 0
                                     Else
