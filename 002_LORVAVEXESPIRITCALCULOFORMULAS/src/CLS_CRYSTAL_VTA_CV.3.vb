@@ -171,7 +171,7 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
                                     ' same worker, or the check sees old or zero values.
                                     EXENTO17a19 = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
                                     If EXENTO17a19 > mUMA2 Then
-                                        .Item("10C").Exento = mUMA2 - EXENTO17a19
+                                        .Item("10C").Exento = 0 : .Item("10C").Gravado = .Item("10C").Total
                                     End If
                                 End If
                                 ' These totals accumulate, so they must start at zero for each
@@ -256,11 +256,10 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
                             ' False.
                             If DatosExtra.Length > 0 Then Compensa = IIf(IsDBNull(DatosExtra(0).Item("COMP_EJECUTIVA")) = False, DatosExtra(0).Item("COMP_EJECUTIVA"), False)
                             If Compensa = True Then
-                                ' Matched as a plain substring, without the comma delimiters used
-                                ' by the Sunday premium lists. Leaving here keeps Total at 0 and
-                                ' leaves Exento and Gravado unchanged.
-                                If InStr(gPARAMS02.NoPagaFondoDepto, .ClaveDepartamento.Trim) Then Exit Function
-                                If InStr(gPARAMS02.NoPagaFondoPuesto, .ClavePuesto.Trim) Then Exit Function
+                                ' Matched as a whole entry of the list. Leaving here keeps Total
+                                ' at 0 and leaves Exento and Gravado unchanged.
+                                If .ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & .ClaveDepartamento.Trim & ",") Then Exit Function
+                                If .ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & .ClavePuesto.Trim & ",") Then Exit Function
                                 Meses = mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("DVAC").Total + mCONCEPTOS.Item("SEPD").Total
                                 ' Day base is DVIG + DVAC + DIASC + DPEND - DAUS + DIASO. Absences
                                 ' reduce it, and a negative result is clamped to zero below.
