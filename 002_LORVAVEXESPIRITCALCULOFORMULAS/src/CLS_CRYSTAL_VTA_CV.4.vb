@@ -278,13 +278,13 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
                     End If
                 End If
             Else
-                If _SAL_LIMITE_3 > _CLS_CONCEPTOS.Item("21").Total And _CLS_CONCEPTOS.Item("21").Total > 0.0 Then
+                If _SAL_LIMITE_3 > _CLS_CONCEPTOS.Item("21").Total Then
                     _CLS_CONCEPTOS.Item("EX21").Total = _CLS_CONCEPTOS.Item("21").Total
-                    _CLS_CONCEPTOS("PGR1").Total += (_CLS_CONCEPTOS.Item("21").Total - _SAL_LIMITE_3)
                     _CLS_CONCEPTOS.Item("21").Exento = _CLS_CONCEPTOS.Item("21").Total
                     _CLS_CONCEPTOS.Item("21").Gravado = _CLS_CONCEPTOS.Item("21").Total - _CLS_CONCEPTOS.Item("21").Exento
                 Else
                     _CLS_CONCEPTOS.Item("EX21").Total = _SAL_LIMITE_3
+                    _CLS_CONCEPTOS("PGR1").Total += (_CLS_CONCEPTOS.Item("21").Total - _SAL_LIMITE_3)
                     _CLS_CONCEPTOS.Item("21").Exento = _SAL_LIMITE_3
                     _CLS_CONCEPTOS.Item("21").Gravado = _CLS_CONCEPTOS.Item("21").Total - _CLS_CONCEPTOS.Item("21").Exento
                 End If
@@ -313,7 +313,7 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
             Dim _CLS_TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
             Dim _CLS_PERIODO As CLS_PERIODO = mPERIODO
             Dim _CLS_CONCEPTOS_ANUALES As CLS_COLLECTION_CONCEPTOS = mCONCEPTOSANUALES
-            Dim str As String
+            Dim str As Date
             Dim dFechaInicio As Date
             Dim dFechaFin As Date
             Dim _SAL_LIMITE_3 As Double = IIf(_CLS_CONCEPTOS("21").Exento_UMA = True, gPARAMS02.UMA_Diario * 15, gPARAMS02.SalarioMinimoDf * 15)
@@ -325,21 +325,20 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
             ' arms.
             Dim dFechaIngresoTrabajador As Date = IIf(mTRABAJADOR.FechaIngreso = #12:00:00 AM#, mTRABAJADOR.FechaAlta, mTRABAJADOR.FechaIngreso)
             ' A 29 February hire date becomes 28 February in a non-leap period year, so that the
-            ' anniversary string below forms a valid date for CDate.
+            ' anniversary below forms a valid date.
             If mPERIODO.IsBisiesto = False And CStr(dFechaIngresoTrabajador.Day.ToString) = "29" And CStr(dFechaIngresoTrabajador.Month.ToString) = "2" Then dFechaIngresoTrabajador = dFechaIngresoTrabajador.AddDays(-1)
-            ' The anniversary is built as day/month/year text. CDate parses text by the current
-            ' culture, so this order is read correctly only where dates are day-first.
-            str = dFechaIngresoTrabajador.Day.ToString & "/" & dFechaIngresoTrabajador.Month.ToString & "/" + mPERIODO.Ejercicio.ToString.Trim
+            ' The anniversary and the month bounds below are built as dates from their parts, so
+            ' they do not depend on the culture's date order.
+            str = New Date(mPERIODO.Ejercicio, dFechaIngresoTrabajador.Month, dFechaIngresoTrabajador.Day)
             If gPARAMS02.Frecuencia_PrimaVac.Trim = "PA" Then
                 dFechaInicio = mPERIODO.FechaInicial
                 dFechaFin = mPERIODO.FechaFinal
                 OK = True
             End If
             If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
-                ' Whole-month window built from text by the current culture, like the anniversary
-                ' string above. "IM" pays in the month's first period and "FM" in its last.
-                dFechaInicio = CDate("1" & "/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio)
-                dFechaFin = CDate(mPERIODO.Dias_Mes & "/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio)
+                ' Whole-month window. "IM" pays in the month's first period and "FM" in its last.
+                dFechaInicio = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, 1)
+                dFechaFin = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, mPERIODO.Dias_Mes)
                 If mPERIODO.IsMesInicio = True And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then OK = True
                 If mPERIODO.IsMesFin = True And gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then OK = True
             End If
@@ -347,7 +346,7 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
             ' row for the computed seniority.
             Dia_vacas = mTRABAJADOR.f_vaca
             pvaca = mTRABAJADOR.f_pvaca
-            If OK = True And dFechaIngresoTrabajador < dFechaInicio And dFechaInicio <= CDate(str) And dFechaFin >= CDate(str) Then
+            If OK = True And dFechaIngresoTrabajador < dFechaInicio And dFechaInicio <= str And dFechaFin >= str Then
                 ' Seniority for the anniversary premium counts whole years from hire to two months
                 ' before the period start, then adds one. For example, 1,100 days / 365 = 3.01,
                 ' truncated to 3, plus 1 gives 4.
@@ -393,7 +392,7 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
                         _CLS_CONCEPTOS.Item("21").Gravado = _CLS_CONCEPTOS.Item("21").Total - _CLS_CONCEPTOS.Item("21").Exento
                     End If
                 Else
-                    If _SAL_LIMITE_3 > _CLS_CONCEPTOS.Item("21").Total And _CLS_CONCEPTOS.Item("21").Total > 0.0 Then
+                    If _CLS_CONCEPTOS.Item("21").Total > _SAL_LIMITE_3 And _CLS_CONCEPTOS.Item("21").Total > 0.0 Then
                         _CLS_CONCEPTOS.Item("EX21").Total = _SAL_LIMITE_3
                         _CLS_CONCEPTOS("PGR1").Total += (_CLS_CONCEPTOS.Item("21").Total - _SAL_LIMITE_3)
                         _CLS_CONCEPTOS.Item("21").Exento = _SAL_LIMITE_3
@@ -463,13 +462,13 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
                     End If
                 End If
             Else
-                If _SAL_LIMITE_3 > _CLS_CONCEPTOS.Item("21").Total And _CLS_CONCEPTOS.Item("21").Total > 0.0 Then
+                If _SAL_LIMITE_3 > _CLS_CONCEPTOS.Item("21").Total Then
                     _CLS_CONCEPTOS.Item("EX21").Total = _CLS_CONCEPTOS.Item("21").Total
-                    _CLS_CONCEPTOS("PGR1").Total += (_CLS_CONCEPTOS.Item("21").Total - _SAL_LIMITE_3)
                     _CLS_CONCEPTOS.Item("21").Exento = _CLS_CONCEPTOS.Item("21").Total
                     _CLS_CONCEPTOS.Item("21").Gravado = _CLS_CONCEPTOS.Item("21").Total - _CLS_CONCEPTOS.Item("21").Exento
                 Else
                     _CLS_CONCEPTOS.Item("EX21").Total = _SAL_LIMITE_3
+                    _CLS_CONCEPTOS("PGR1").Total += (_CLS_CONCEPTOS.Item("21").Total - _SAL_LIMITE_3)
                     _CLS_CONCEPTOS.Item("21").Exento = _SAL_LIMITE_3
                     _CLS_CONCEPTOS.Item("21").Gravado = _CLS_CONCEPTOS.Item("21").Total - _CLS_CONCEPTOS.Item("21").Exento
                 End If
