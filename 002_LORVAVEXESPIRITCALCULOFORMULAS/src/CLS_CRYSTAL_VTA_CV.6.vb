@@ -360,17 +360,15 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
                         .Item("EX42").Total = .Item("42").Exento
 
 
-                        ' PSGR receives the taxable part before the payroll-type-6 block. That
-                        ' block does not take it back out.
-                        .Item("PSGR").Total += .Item("42").Total - .Item("EX42").Total
-
-                        ' Payroll type 6 pays no fund contribution. The values are zeroed
-                        ' after PSGR was already updated.
+                        ' Payroll type 6 pays no fund contribution, so the values are zeroed
+                        ' and PSGR is not increased. Otherwise PSGR receives the taxable part.
                         If mPERIODO.TipoNomina = 6 Then
                             .Item("42").Total = 0
                             .Item("EX42").Total = 0
                             .Item("42").Exento = 0
                             .Item("42").Gravado = 0
+                        Else
+                            .Item("PSGR").Total += .Item("42").Total - .Item("EX42").Total
                         End If
 
                         If mTRABAJADOR.ClaveCompania.Trim = "001" Then
