@@ -33,8 +33,8 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
             iDiasProyecta = 30.4166
             Dim BASE_FISCAL_COMPLETA As Double = Conceptos("DNOM").Total + Conceptos("DPEND").Total
             ' Projects the period's taxable pay to a monthly base: 3000 taxable over 15 days gives
-            ' 3000 / 15 * 30.4166 = 6083.32. With zero days the Double division gives Infinity or
-            ' NaN rather than an exception, and that value goes into the table lookups.
+            ' 3000 / 15 * 30.4166 = 6083.32. With zero days the projected base is taken as zero,
+            ' so the prorated totals below come out as zero.
             Dim BASE_GRV_ISPT = Conceptos("PGR1").Total / BASE_FISCAL_COMPLETA * iDiasProyecta
             ' The first nonzero capture wins, in the order Cap1, Cap2, Cap3, and replaces PGR1's
             ' total before the base is projected again. A captured zero cannot override, and no
@@ -53,6 +53,7 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
                     End If
                 End If
             End If
+            If BASE_FISCAL_COMPLETA = 0 Then BASE_GRV_ISPT = 0
             '[	Funciones }	]
             Dim iTABLA_ISPT = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(BASE_GRV_ISPT)
             ' All three rows are chosen with the same projected monthly base.
