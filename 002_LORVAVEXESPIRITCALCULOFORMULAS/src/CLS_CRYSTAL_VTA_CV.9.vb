@@ -496,7 +496,7 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
 
             mDiasConfianza = 0
 
-            If DIASBIM = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And mTrabajador2.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
+            If DateTime.DaysInMonth(mPeriodo2.FechaInicial.Year, mPeriodo2.FechaInicial.Month) = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And mTrabajador2.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
                 mDiasConfianza = 1
             End If
             mConcepto = mCONCEPTOS("56")
