@@ -171,20 +171,19 @@ Public Class CLS_CRYSTAL_VTA_CV_fin
                         dbo.Item("19").Gravado = dbo.Item("19").Total - dbo.Item("19").Exento
                     End If
                 ElseIf dbo.Item("19").Cap1 <> 0.0 Then
-                    ' InStr matches substrings, so a key that appears anywhere inside the
-                    ' parameter string excludes the worker.
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalTT, cTRABAJADOR.TipoTrabajador.Trim) <> 0 Then
+                    ' A key that is a whole entry of the parameter list excludes the worker.
+                    If cTRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & cTRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then
                         dbo.Item("19").Capturado = False
                         ' Leaving here keeps whatever totals 19 already held. Only Capturado
                         ' is cleared.
                         Exit Function
                     End If
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, cTRABAJADOR.ClaveDepartamento.Trim) <> 0 Then
+                    If cTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & cTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
                         dbo.Item("19").Capturado = False
                         Exit Function
                     End If
 
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, cTRABAJADOR.ClavePuesto.Trim) <> 0 Then
+                    If cTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & cTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                         dbo.Item("19").Capturado = False
                         Exit Function
                     End If
@@ -281,7 +280,7 @@ Public Class CLS_CRYSTAL_VTA_CV_fin
                     mCONCEPTOS.Item("21").Capturado = False
 
                     Dim Dias As Integer = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    Dias /= 365
+                    Dias \= 365
                     Dias = Convert.ToInt32(Decimal.Truncate(Dias))
                     Dias = IIf(Dias <= 0, 1, Dias)
 
@@ -432,10 +431,8 @@ Public Class CLS_CRYSTAL_VTA_CV_fin
                 End If
             Else
                 If mFINIQUITO.ClaveFiniquito.Trim = "F09" = False Then
-                    ' The text "01/01/yyyy" parses as the first of January under both
-                    ' day-first and month-first cultures. The year comes from the system
-                    ' clock, not from FechaBaja.
-                    Dim FechaInicio As Date = "01/01/" & Date.Now.Year.ToString
+                    ' The count starts on 1 January of the leaving year.
+                    Dim FechaInicio As Date = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                     ' Workers hired this year accrue from their hire date instead of the first
                     ' of January.
                     If mFINIQUITO.FechaIngreso >= FechaInicio Then FechaInicio = mFINIQUITO.FechaIngreso
@@ -476,7 +473,7 @@ Public Class CLS_CRYSTAL_VTA_CV_fin
                     ' F09 takes bonus days from the same table as vacation, keyed by whole
                     ' years of service with a minimum of 1.
                     Dim Dias As Integer = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    Dias /= 365
+                    Dias \= 365
                     Dias = Convert.ToInt32(Decimal.Truncate(Dias))
                     Dias = IIf(Dias <= 0, 1, Dias)
 
@@ -509,7 +506,7 @@ Public Class CLS_CRYSTAL_VTA_CV_fin
                 dbo.Item("30").Gravado = dbo.Item("30").Total - dbo.Item("30").Exento
 
 
-            ElseIf dbo.Item("30").Total < UMA_EJE And UMA_EJE > 0 Then
+            ElseIf dbo.Item("30").Total <= UMA_EJE And UMA_EJE > 0 Then
                 dbo.Item("EX30").Total = dbo.Item("30").Total
                 dbo.Item("30").Exento = dbo.Item("30").Total
                 dbo.Item("30").Gravado = dbo.Item("30").Total - dbo.Item("30").Exento
@@ -557,8 +554,8 @@ Public Class CLS_CRYSTAL_VTA_CV_fin
                         dboCON.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         dboCON.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf Not mFINIQUITO.IndemnizacionMeses = 0 Then
-                        dboCON.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        dboCON.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                        dboCON.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        dboCON.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                     ElseIf Not mFINIQUITO.IndeminizacionDias = 0 Then
                         dboCON.Cap1 = mFINIQUITO.IndeminizacionDias
                         dboCON.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -572,8 +569,8 @@ Public Class CLS_CRYSTAL_VTA_CV_fin
                         dboCON.Cap1 = mFINIQUITO.AntiguedadMonto / dboCON.Cap3
                         dboCON.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf Not mFINIQUITO.IndemnizacionMeses = 0 Then
-                        dboCON.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        dboCON.Total = mFINIQUITO.AntiguedadMeses * 30 * dboCON.Cap3
+                        dboCON.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        dboCON.Total = mFINIQUITO.IndemnizacionMeses * 30 * dboCON.Cap3
                     ElseIf Not mFINIQUITO.IndeminizacionDias = 0 Then
                         dboCON.Cap1 = mFINIQUITO.IndeminizacionDias
                         dboCON.Total = mFINIQUITO.IndeminizacionDias * dboCON.Cap3
@@ -1011,7 +1008,7 @@ Public Class CLS_CRYSTAL_VTA_CV_fin
                     dbo.Total = 0
                 End If
             Else
-                If Not (mSALDOS.Item("49Y") Is Nothing) Then
+                If Not (mSALDOS.Item("64") Is Nothing) Then
                     dbo.Total = mSALDOS.Item("64").Saldo
                 End If
 
@@ -1096,7 +1093,7 @@ Public Class CLS_CRYSTAL_VTA_CV_fin
                 ' The refund is the balance of 54 plus the balance of 54A plus twice the
                 ' current 42 contribution, less what 54B has already paid this year. It is
                 ' computed only when balance 54 exists.
-                If Not (mSALDOS.Item("54") Is Nothing) Then dboCON.Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + (colCON.Item("42").Total * 2) - acumuladoAnual
+                If Not (mSALDOS.Item("54") Is Nothing) Then dboCON.Total = mSALDOS.Item("54").Saldo + If(mSALDOS.Item("54A") Is Nothing, 0.0, mSALDOS.Item("54A").Saldo) + (colCON.Item("42").Total * 2) - acumuladoAnual
             End If
         Catch ex As Exception
             MessageBox.Show("d_54B_DevFondoAhorroTrabajador : " & ex.Message)
