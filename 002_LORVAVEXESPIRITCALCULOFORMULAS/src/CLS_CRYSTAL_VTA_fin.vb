@@ -192,11 +192,11 @@ Public Class CLS_CRYSTAL_VTA_fin
                             End If
                         Else
                             If .Item("19").Cap1 <> 0 Then
-                                ' InStr matches substrings within the parameter lists. Exiting
+                                ' Only a whole entry of the parameter lists matches. Exiting
                                 ' here also skips adding EX19 to EXEN.
-                                If InStr(gPARAMS02.NoPagaPrimaDominicalTT, vTRABAJADOR.TipoTrabajador.Trim) <> 0 Then Exit Function
-                                If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, vTRABAJADOR.ClaveDepartamento.Trim) <> 0 Then Exit Function
-                                If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, vTRABAJADOR.ClavePuesto.Trim) <> 0 Then Exit Function
+                                If vTRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & vTRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then Exit Function
+                                If vTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & vTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                                If vTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & vTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then Exit Function
                                 ' Workers whose rest day is Sunday receive no premium on the Cap1
                                 ' path.
                                 If vTRABAJADOR.Descanso1.Trim = "DOMINGO" Or vTRABAJADOR.Descanso2.Trim = "DOMINGO" Then Exit Function
@@ -289,10 +289,9 @@ Public Class CLS_CRYSTAL_VTA_fin
                     Else
                         If mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                             Antiguedad = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                            ' CInt rounds to the nearest whole year, with ties to even, so the
-                            ' Truncate that follows changes nothing. Example: 1,643 days / 365 =
-                            ' 4.501, giving 5. The minimum is 1 year.
-                            Antiguedad = CInt(Antiguedad / 365)
+                            ' Integer division keeps whole years only. Example: 1,643 days / 365
+                            ' = 4.501, giving 4. The minimum is 1 year.
+                            Antiguedad \= 365
                             Antiguedad = System.Convert.ToInt32(Decimal.Truncate(Antiguedad))
                             Antiguedad = IIf(Antiguedad <= 0, 1, Antiguedad)
                             DiasVacaciones = 0
@@ -425,7 +424,7 @@ Public Class CLS_CRYSTAL_VTA_fin
                     Else
                         If mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                             Antiguedad = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                            Antiguedad = CInt(Antiguedad / 365)
+                            Antiguedad \= 365
                             Antiguedad = System.Convert.ToInt32(Decimal.Truncate(Antiguedad))
                             Antiguedad = IIf(Antiguedad <= 0, 1, Antiguedad)
                             DiasAguinaldoAcumulado = 0
@@ -495,8 +494,8 @@ Public Class CLS_CRYSTAL_VTA_fin
                             .Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -509,8 +508,8 @@ Public Class CLS_CRYSTAL_VTA_fin
                             .Cap1 = mFINIQUITO.AntiguedadMonto / .Cap3
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * .Cap3
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * .Cap3
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * .Cap3
@@ -910,8 +909,8 @@ Public Class CLS_CRYSTAL_VTA_fin
                     Dim monto As Double
                     ' The exemption uses Total, not the rounded value. With a cap of 1,500, 1,000
                     ' already this month and a Total of 600, the sum exceeds the cap, so the
-                    ' exempt amount is 1,500.
-                    monto = IIf(.Item("45").Total + mANUALES.Item("45").AcumuladoMensual <= ValeDespensa, .Item("45").Total, ValeDespensa)
+                    ' exempt amount is the 500 left under the cap.
+                    monto = IIf(.Item("45").Total + mANUALES.Item("45").AcumuladoMensual <= ValeDespensa, .Item("45").Total, Math.Max(ValeDespensa - mANUALES.Item("45").AcumuladoMensual, 0.0))
                     .Item("EX49").Total = monto
                     .Item("EXEN").Total += .Item("EX49").Total
 
@@ -1013,7 +1012,7 @@ Public Class CLS_CRYSTAL_VTA_fin
                         .Total = 0
                     End If
                 Else
-                    If mSALDOS.Item("49Y") IsNot Nothing Then
+                    If mSALDOS.Item("64") IsNot Nothing Then
                         .Total = mSALDOS.Item("64").Saldo
                     End If
 
@@ -1205,7 +1204,7 @@ Public Class CLS_CRYSTAL_VTA_fin
                     End If
                 Else
                     If mSALDOS.Item("54") IsNot Nothing Then
-                        .Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + (x.Item("42").Total * 2) - FondoAhorroNomina54ACumulado
+                        .Total = mSALDOS.Item("54").Saldo + If(mSALDOS.Item("54A") Is Nothing, 0.0, mSALDOS.Item("54A").Saldo) + (x.Item("42").Total * 2) - FondoAhorroNomina54ACumulado
                     End If
                 End If
             End With
