@@ -36,6 +36,8 @@ Partial Public Class CLS_CYVEVIK
                             mFactorDiario = 15
                         ElseIf Mid(mPERIODO.Categoria, 1, 1) = "S" Then
                             mFactorDiario = 7
+                        Else
+                            mFactorDiario = DateDiff(DateInterval.Day, mPERIODO.FechaInicial, mPERIODO.FechaFinal) + 1
                         End If
 
                         ' For category "C", the percent-of-minimum-wage rate wins over the fixed
@@ -482,21 +484,21 @@ Partial Public Class CLS_CYVEVIK
                         ' 0.20 + 800 = 1800.
                         Dim mLimiteExce As Double = mTablaImpuestos.Excedente / 100
                         Dim mImporte As Double = (mBase - mLimiteInf) * mLimiteExce + mCuotaFija
+                        ' The tax is prorated to the days counted so far this month, and the tax
+                        ' already withheld this month is then subtracted, so the month's withholding
+                        ' adds up to the tax on the projected base.
+                        mImporte = mImporte / DiasProyecta * Dvigen
                         mImporte = mImporte - mANUALES("IMP1").AcumuladoMensual
-                        ' Tax already withheld this month is subtracted first. Only the remainder
-                        ' is then prorated to this period's days, so the month's withholding adds
-                        ' up to the tax on the projected base.
-                        mImporte = mImporte / DiasProyecta * DvigenAmes
                         .Item("IMP1").Total = mImporte
                         If .Item("IMP1").Capturado Then
                             .Item("IMP1").Total = .Item("IMP1").Cap1
                         End If
                         .Item("SUBS").Total = 0
-                        ' The credit is the table's fixed amount only. It is reduced by the credit
-                        ' already applied this month and prorated like the tax.
+                        ' The credit is the table's fixed amount only. It is prorated like the tax
+                        ' and then reduced by the credit already applied this month.
                         Dim mCredito As Double = mTablaCreditos.CuotaFija
+                        mCredito = mCredito / DiasProyecta * Dvigen
                         mCredito = mCredito - mANUALES("CRED").AcumuladoMensual
-                        mCredito = mCredito / DiasProyecta * DvigenAmes
                         .Item("CRED").Total = mCredito
                         If .Item("CRED").Capturado Then
                             .Item("CRED").Total = .Item("CRED").Cap1
