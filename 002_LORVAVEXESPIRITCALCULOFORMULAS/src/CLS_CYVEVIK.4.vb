@@ -206,10 +206,10 @@ Public Overridable Function d_51_ISPT_ProyectaSUBSMen(ByVal mTRABAJADOR As CLS_T
             End If
 
             ' At month end a net subsidy is prorated by paid days over DiasDelMes. For example,
-            ' 51A of -300 with DiasDelMes 28 and 14 paid days becomes -150. The day count mixes
-            ' accumulated DVIG and SEPD with SueldoPeriodo, which also holds the current DVAC.
+            ' 51A of -300 with DiasDelMes 28 and 14 paid days becomes -150. The day count adds
+            ' accumulated DVIG, SEPD and DVAC to SueldoPeriodo, which holds the current ones.
             If mPERIODO_.IsMesFin And mCONCEPTOS_("51A").Total < 0 Then
-                mCONCEPTOS_("51A").Total = (mCONCEPTOS_("51A").Total / DiasDelMes) * (mANUALES_("DVIG").AcumuladoMensual + mANUALES_("SEPD").AcumuladoMensual + SueldoPeriodo)
+                mCONCEPTOS_("51A").Total = (mCONCEPTOS_("51A").Total / DiasDelMes) * (mANUALES_("DVIG").AcumuladoMensual + mANUALES_("SEPD").AcumuladoMensual + mANUALES_("DVAC").AcumuladoMensual + SueldoPeriodo)
             End If
 
             If mCONCEPTOS_("51").Capturado Then
@@ -600,9 +600,9 @@ Public Overridable Function d_51_ISPT_ProyectaSUBSMen(ByVal mTRABAJADOR As CLS_T
 
                     SUELDO_DIARIO = TRABAJADOR.SueldoIntegrado
 
-                    ' Uses the newest rate row dated up to the current clock time, not the period
-                    ' date. With no row, every rate stays zero and 52 computes to zero.
-                    PORCENTAJES = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    ' Uses the newest rate row dated up to the period's start date. With no row,
+                    ' every rate stays zero and 52 computes to zero.
+                    PORCENTAJES = dbPORCIMSS.Select("FECHA<=#" & Periodo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If PORCENTAJES.Length > 0 Then
                         PORC = PORCENTAJES(0)
                         CUOTA_FIJA_PATRONAL = IIf(Not IsDBNull(PORC.Item("cpt")), PORC.Item("cpt"), 0)
