@@ -255,11 +255,11 @@ Partial Public Class CLS_CYVEVIK
             Dim sConcepto As String
             Dim oFP As CLS_CONCEPTO
             For Each mConcepto In mCONCEPTOS
-                sConcepto = mConcepto.Clave.Trim() & ","
-                ' A concept counts when its key followed by a comma appears anywhere in
-                ' ConceptosPrevisionSocial, so the last key in that list needs a trailing comma
-                ' too. InStr returns a position, and any nonzero position passes the test.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, sConcepto) And _
+                sConcepto = "," & mConcepto.Clave.Trim() & ","
+                ' A concept counts when its key appears as a whole comma-delimited entry in
+                ' ConceptosPrevisionSocial. InStr returns a position, and any nonzero position
+                ' passes the test.
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", sConcepto) And _
                     mConcepto.TipoConcepto.Trim = "P" Then
                     oFP = oConceptos.Item("49")
                     ' This adds onto the current Total of 49 without resetting it, so 49 must
@@ -376,9 +376,9 @@ Partial Public Class CLS_CYVEVIK
             Dim nDiasMes As Integer = DateTime.DaysInMonth(Year(oPeriodo.FechaInicial), Month(oPeriodo.FechaInicial))
             Dim nDiasVacaciones As Integer = 0
 
-            ' This takes the newest rate row dated up to the current moment, not up to the period.
+            ' This takes the newest rate row dated up to the start of the period.
             ' With no row, every rate stays zero and so does every share.
-            rsPorcIMSS = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            rsPorcIMSS = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & oPeriodo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If rsPorcIMSS.Length > 0 Then
                 rPorcIMSS = rsPorcIMSS(0)
                 nPorcCuotaFija = rPorcIMSS("cfp")
@@ -496,9 +496,9 @@ Partial Public Class CLS_CYVEVIK
                 nConfianza = 1
             End If
 
-            ' DateDiff by year counts calendar-year boundaries crossed, and one is added. The
-            ' first calendar year of service therefore counts as 1, whatever the day of entry.
-            Dim nAños As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years of service up to the period end, plus one. The first year of
+            ' service therefore counts as 1 until the first anniversary.
+            Dim nAños As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             ' Obtener los días de aguinaldo 
             Dim rsTipoINtegra() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & nAños & "'")
