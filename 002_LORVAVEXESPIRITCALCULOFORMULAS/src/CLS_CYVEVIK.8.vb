@@ -48,9 +48,9 @@ Partial Public Class CLS_CYVEVIK
                 lDIAS_VACACIONES = 1
             End If
 
-            ' DateDiff by year counts calendar-year boundaries, not completed years. Hired in
-            ' December with a period ending the next January gives 1 + 1 = 2.
-            Antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years of service up to the period end, plus one. Hired in December
+            ' with a period ending the next January gives 0 + 1 = 1.
+            Antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             ' If no factor row matches this worker type and seniority, dComisionBase stays 0
             ' and PVAC is written as 0.
@@ -139,7 +139,7 @@ Partial Public Class CLS_CYVEVIK
 
             iBandera2 = IIf(Mid$(mPERIODO.Categoria, 1, 1) = "S", 1, 0)
 
-            Antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             oRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & Antiguedad & "'")
             If oRow.Length > 0 Then
@@ -173,12 +173,12 @@ Partial Public Class CLS_CYVEVIK
             mCONCEPTOS.Item("BIETU").Total = 0
 
             For Each mCONCEPTO In mCONCEPTOS
-                ' The trailing comma makes the search match a whole comma-terminated key in
-                ' Conceptos2pSn. A nonzero InStr position counts as a match.
+                ' The key wrapped in commas is searched for in Conceptos2pSn, also wrapped in
+                ' commas, so only a whole key matches. A nonzero InStr position counts as a match.
                 mSTR = mCONCEPTO.Clave.Trim & ","
 
                 '2 % s/n
-                If InStr(gPARAMS02.Conceptos2pSn, mSTR) And (mCONCEPTO.TipoConcepto.Trim = "P") And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & mSTR) And (mCONCEPTO.TipoConcepto.Trim = "P") And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
                     ' 2%SN accumulates the tax amount and B2%N its base, from the same
                     ' perception concepts.
                     mCONCEPTOS.Item("2%SN").Total = mCONCEPTOS.Item("2%SN").Total + (mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina)
@@ -186,7 +186,7 @@ Partial Public Class CLS_CYVEVIK
                 End If
 
                 'Percepciones y deducciones sujetas a reportar a la ietu
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim & ",") Then
                     mCONCEPTOS.Item("BIETU").Total = mCONCEPTOS.Item("BIETU").Total + mCONCEPTO.Total
                 End If
             Next
@@ -404,15 +404,14 @@ Partial Public Class CLS_CYVEVIK
         Dim strFecha As String
 
         If MES = 2 And DIA = 29 And Not System.DateTime.IsLeapYear(DateTime.Now.Year) Then
-            ' The date is built as day/month/year text, so Convert.ToDateTime relies on the
-            ' current culture reading that order. A 29 February hire date becomes the 28th in
-            ' a non-leap year.
+            ' The date is built as day/month/year text and parsed in that exact order. A 29
+            ' February hire date becomes the 28th in a non-leap year.
             strFecha = (DIA - 1) & "/" & MES & "/" & DateTime.Now.Year.ToString()
         Else
             strFecha = DIA & "/" & MES & "/" & DateTime.Now.Year.ToString()
         End If
 
-        FECHA_SE = Convert.ToDateTime(strFecha)
+        FECHA_SE = DateTime.ParseExact(strFecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
         ' FECHA_SE is midnight, so on the anniversary day itself SE is 0 and the previous
         ' year's anniversary is returned. The result depends on the clock, not on the payroll
@@ -428,7 +427,7 @@ Partial Public Class CLS_CYVEVIK
                 strFecha = DIA & "/" & MES & "/" & (DateTime.Now.Year - 1)
             End If
 
-            Return Convert.ToDateTime(strFecha)
+            Return DateTime.ParseExact(strFecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
 
 
