@@ -105,9 +105,10 @@ Partial Public Class CLS_CYVEVIK
     End Function
 
     ''' <summary>
-    ''' Deduction pattern shared by 02A to 02I. Captured Cap1 is a day count, which is written back
+    ''' Deduction pattern shared by 02A to 02H. Captured Cap1 is a day count, which is written back
     ''' to its day concept and multiplied by SueldoDiario as a negative amount. Captured Cap2 is a
-    ''' direct amount. Uncaptured lines take their days from the day concept.
+    ''' direct amount. Uncaptured lines take their days from the day concept. Paid leave 02I follows
+    ''' the same pattern with a positive amount.
     ''' </summary>
     Public Function p_02A_FaltaInjust(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object
         Try
@@ -331,13 +332,12 @@ Partial Public Class CLS_CYVEVIK
                 If .Capturado Then
                     If .Cap1 <> 0 Then
                         mCONCEPTOS.Item("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2
                     Else
                         .Total = 0
                     End If
-                    If .Total > 0 Then .Total *= -1
                 Else
                     ' Cap1 is refilled from DIASC so the line shows the days it was charged for.
                     .Cap1 = mCONCEPTOS.Item("DIASC").Total
