@@ -229,12 +229,11 @@ Public Class CLS_CYVEVIK_fin
 
                             ElseIf Not .Item("19").Cap1 = 0 Then
 
-                                ' These lists are searched by substring with InStr, so a code
-                                ' found anywhere in the parameter text excludes the worker.
+                                ' A code that is a whole entry of these lists excludes the worker.
                                 ' Leaving through Exit Function also skips the EXEN update below.
-                                If InStr(gPARAMS02.NoPagaPrimaDominicalTT, mTRABAJADOR.TipoTrabajador.Trim) Then Exit Function
-                                If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, mTRABAJADOR.ClaveDepartamento.Trim) Then Exit Function
-                                If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, mTRABAJADOR.ClavePuesto.Trim) Then Exit Function
+                                If mTRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTRABAJADOR.TipoTrabajador.Trim & ",") Then Exit Function
+                                If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") Then Exit Function
+                                If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") Then Exit Function
 
                                 ' Workers who rest on Sunday get no premium.
                                 If mTRABAJADOR.Descanso1.Trim = "DOMINGO" Or mTRABAJADOR.Descanso2.Trim = "DOMINGO" Then Exit Function
@@ -460,11 +459,8 @@ Public Class CLS_CYVEVIK_fin
                         Dim mAguiMonto As Double
                         Dim QtyTotal As Integer
 
-                        FechaNoVESA = Date.Now
-                        ' Start of the current calendar year, taken from the system clock at run
-                        ' time. Day and month are both 01, so the culture's date order makes no
-                        ' difference.
-                        FechaNoVESA = "01/01/" & FechaNoVESA.Year.ToString
+                        ' Start of the calendar year of the leaving date.
+                        FechaNoVESA = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                         AguinaldoTotal = 0.0R
 
                         ' Someone hired this year counts from the hiring date.
@@ -601,10 +597,10 @@ Public Class CLS_CYVEVIK_fin
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf Not mFINIQUITO.IndemnizacionMeses = 0 Then
                             '--PERIODO DE TIEMPO FINIQUITADO
-                            .Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                            ' Days are AntiguedadMeses * 30; 4 months at 300 a day give 120 days
+                            .Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                            ' Days are IndemnizacionMeses * 30; 4 months at 300 a day give 120 days
                             ' and 36000.
-                            .Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                            .Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                         ElseIf Not mFINIQUITO.IndeminizacionDias = 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -623,8 +619,8 @@ Public Class CLS_CYVEVIK_fin
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf Not mFINIQUITO.IndemnizacionMeses = 0 Then
                             '--PERIODO DE TIEMPO FINIQUITADO
-                            .Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                            .Total = (mFINIQUITO.AntiguedadMeses * 30) * .Cap3
+                            .Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                            .Total = (mFINIQUITO.IndemnizacionMeses * 30) * .Cap3
                         ElseIf Not mFINIQUITO.IndeminizacionDias = 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * .Cap3
@@ -1080,9 +1076,10 @@ Public Class CLS_CYVEVIK_fin
                             End If
 
                             ' The exempt part is the full 45 amount while 45 plus this month's
-                            ' accumulated 45 fits under the cap; otherwise it is the whole cap.
+                            ' accumulated 45 fits under the cap; otherwise it is what the accumulated
+                            ' 45 leaves of the cap, never below zero.
                             ' With a cap of 3000, 450 now and 2000 accumulated, 450 is exempt.
-                            mMONTO = IIf(.Item("45").Total + mANUALES.Item("45").AcumuladoMensual <= TopeMensual, .Item("45").Total, TopeMensual)
+                            mMONTO = IIf(.Item("45").Total + mANUALES.Item("45").AcumuladoMensual <= TopeMensual, .Item("45").Total, Math.Max(0, TopeMensual - mANUALES.Item("45").AcumuladoMensual))
 
                             .Item("EX49").Total = mMONTO
                             .Item("EXEN").Total += .Item("EX49").Total
@@ -1196,7 +1193,7 @@ Public Class CLS_CYVEVIK_fin
                     .Total = .Cap1
                 Else
 
-                    If Not mSALDOS.Item("49Y") Is Nothing Then
+                    If Not mSALDOS.Item("64") Is Nothing Then
                         .Total = mSALDOS.Item("64").Saldo
                     End If
 
