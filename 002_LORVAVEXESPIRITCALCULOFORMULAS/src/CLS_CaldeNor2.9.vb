@@ -697,8 +697,8 @@ Partial Public Class CLS_CALDENOR2
     End Function
 
     ''' <summary>
-    ''' Adds the totals of the listed perception concepts into concept 49 and copies the result into
-    ''' EX49 as the exempt amount.
+    ''' Adds the totals of the listed perception concepts into concept 49 and copies the result, up to
+    ''' the minimum wage or UMA times payable days, into EX49 as the exempt amount.
     ''' </summary>
     Public Function c_49_PREVISION_SOCIAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
@@ -717,21 +717,21 @@ Partial Public Class CLS_CALDENOR2
             prevision_social = Decimal.Truncate(prevision_social)
 
             For Each oCon As CLS_CONCEPTO In mCONCEPTOS
-                ' The trailing comma makes the match end at a key boundary, so key 4 searches for
-                ' "4," and does not hit "49,". The list needs a comma after every key, the last
-                ' one included.
-                Dim mstrConcepto As String = oCon.Clave.Trim & ","
+                ' The leading and trailing commas make the match start and end at a key boundary,
+                ' so key 4 searches for ",4," and hits neither "49," nor "14,". The list is also
+                ' wrapped in commas with its blanks removed, so its last key needs no comma.
+                Dim mstrConcepto As String = "," & oCon.Clave.Trim & ","
                 ' InStr returns 0 when the key is absent, which reads as False. Only concepts of
                 ' TipoConcepto "P" are added.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, mstrConcepto) And oCon.TipoConcepto.Trim = "P" Then
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", mstrConcepto) And oCon.TipoConcepto.Trim = "P" Then
                     ' Adds onto whatever Total concept 49 already holds, because it is not reset
                     ' here.
                     mxConceptos.Item("49").Total += oCon.Total
                 End If
             Next
 
-            ' EX49 receives the whole 49 amount.
-            mxConceptos.Item("EX49").Total = mxConceptos.Item("49").Total
+            ' EX49 receives the 49 amount, up to the limit in prevision_social.
+            mxConceptos.Item("EX49").Total = IIf(mxConceptos.Item("49").Total > prevision_social, prevision_social, mxConceptos.Item("49").Total)
 
         Catch ex As Exception
             MessageBox.Show("c_49_PREVISION_SOCIAL_ : " & ex.Message)
