@@ -114,8 +114,8 @@ Public Class CLS_DALVOBEX
         Try
             Dim mCONCEPTOSsueldo As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             ' Only the totals of 10, EX10 and 11 are cleared here. 17, 18, EX17, EX18, PGR1 and
-            ' EXEN are added to with +=, so they rely on starting the run at zero. Cap1 of 10, 11,
-            ' 17 and 18 also grows with +=.
+            ' EXEN are added to with +=, so they rely on starting the run at zero. Cap1 of 10, 17
+            ' and 18 also grows with +=.
             mCONCEPTOSsueldo.Item("10").Total = 0
             mCONCEPTOSsueldo.Item("EX10").Total = 0
             mCONCEPTOSsueldo.Item("11").Total = 0
@@ -155,7 +155,7 @@ Public Class CLS_DALVOBEX
             mHrs.Total = 0
             ' A normal week uses the Actuales fields and also fills Exento and Gravado of 10, 17
             ' and 18. The truncated-week branch uses the Anteriores fields and posts only the
-            ' totals and the EX rows.
+            ' totals and the EX rows, plus Exento and Gravado of 11.
             If Not mHrs.IsSemanaTrunca Then
                 ' Example: 210 current hours with tp 200 pay 200 hours double through 10 and 10
                 ' hours triple through 11.
@@ -178,7 +178,7 @@ Public Class CLS_DALVOBEX
                     If mCONCEPTOSsueldo.Item("11").Cap1 <> 0 Then t = mCONCEPTOSsueldo.Item("11").Cap1
                     AUX2 = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, mCONCEPTOS, t)
                     With mCONCEPTOSsueldo.Item("11")
-                        .Cap1 += t
+                        .Cap1 = t
                         .Total += AUX2(0)
                     End With
                     mCONCEPTOSsueldo.Item("PGR1").Total += AUX2(2)
@@ -203,7 +203,7 @@ Public Class CLS_DALVOBEX
                         t = mCONCEPTOSsueldo.Item("11").Cap1
                         AUX2 = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, mCONCEPTOS, t)
                         With mCONCEPTOSsueldo.Item("11")
-                            .Cap1 += t
+                            .Cap1 = t
                             .Total += AUX2(0)
                         End With
                         mCONCEPTOSsueldo.Item("PGR1").Total += AUX2(2)
@@ -257,6 +257,12 @@ Public Class CLS_DALVOBEX
                     d11 = AUX2(0)
                     d12 = AUX2(1)
                     d13 = AUX2(2)
+                    With mCONCEPTOSsueldo.Item("11")
+                        .Cap1 = t
+                        .Total += AUX2(0)
+                    End With
+                    mCONCEPTOSsueldo.Item("11").Exento = 0
+                    mCONCEPTOSsueldo.Item("11").Gravado = mCONCEPTOSsueldo.Item("11").Total - mCONCEPTOSsueldo.Item("11").Exento
                 Else
                     t = mHrs.HorasExtraAnteriores
                     h1 = SUB_HORAS_EXTRAS_DOBLES_P_(mTRABAJADOR, mPERIODO, mCONCEPTOS, t, 0, semanasComparar)
@@ -654,8 +660,12 @@ Public Class CLS_DALVOBEX
 
                 If mCONCEPTOS.Item("DIAS").Total > 0 Then
                     ' With no vacation days, Total is left unchanged.
-                    SUELDOPROMEDIOizq = (mCONCEPTOS.Item("01").Total + mCONCEPTOS.Item("40").Total + mCONCEPTOS.Item("41").Total + _
-                                         mCONCEPTOS.Item("23").Total + mCONCEPTOS.Item("24").Total) / mCONCEPTOS.Item("DVIG").Total
+                    If mCONCEPTOS.Item("DVIG").Total > 0 Then
+                        SUELDOPROMEDIOizq = (mCONCEPTOS.Item("01").Total + mCONCEPTOS.Item("40").Total + mCONCEPTOS.Item("41").Total + _
+                                             mCONCEPTOS.Item("23").Total + mCONCEPTOS.Item("24").Total) / mCONCEPTOS.Item("DVIG").Total
+                    Else
+                        SUELDOPROMEDIOizq = mTRABAJADOR.SueldoDiario
+                    End If
                     VACA.Total = mCONCEPTOS.Item("DIAS").Total * SUELDOPROMEDIOizq
                 End If
 
@@ -708,7 +718,7 @@ Public Class CLS_DALVOBEX
                     SOBRESUELDO = (mCONCEPTOS.Item("01").Total + mCONCEPTOS.Item("40").Total + mCONCEPTOS.Item("41").Total + _
                                    mCONCEPTOS.Item("23").Total + mCONCEPTOS.Item("24").Total) / mCONCEPTOS.Item("DVIG").Total
 
-                    PrimaVaca.Total = PrimaVaca.Cap1 * SOBRESUELDO * PORCENTAJE
+                    PrimaVaca.Total = mCONCEPTOS.Item("DIAS").Total * SOBRESUELDO * PORCENTAJE
                 Else
                     PrimaVaca.Total = 0
                 End If
@@ -756,11 +766,11 @@ Public Class CLS_DALVOBEX
                     End If
                 End If
             Else
-                If ExentoMaximo > PrimaVaca.Total And PrimaVaca.Total > 0 Then
-                    PrimaVaca.Exento = ExentoMaximo
+                If ExentoMaximo > PrimaVaca.Total Then
+                    PrimaVaca.Exento = PrimaVaca.Total
                     PrimaVaca.Gravado = PrimaVaca.Total - PrimaVaca.Exento
                 Else
-                    PrimaVaca.Exento = PrimaVaca.Total
+                    PrimaVaca.Exento = ExentoMaximo
                     PrimaVaca.Gravado = PrimaVaca.Total - PrimaVaca.Exento
                 End If
             End If
