@@ -119,7 +119,7 @@ Public Class CLS_DALVOBEX_fin
                         Dim mVeces As Double
                         mVeces = ConceptoAnual.Cap3
                         mFACTOR_DOMINICAL = (mCONCEPTOS("01").Total + mCONCEPTOS("40").Total + mCONCEPTOS("41").Total + mCONCEPTOS("23").Total + mCONCEPTOS("24").Total) / mCONCEPTOS("DVIG").Total
-                        ConceptoAnual.Total = ConceptoAnual.Cap1 * mFACTOR_DOMINICAL * mVeces
+                        ConceptoAnual.Total = mCONCEPTOS("20A").Cap1 * mFACTOR_DOMINICAL * mVeces
 
                     Else
                         ConceptoAnual.Total = 0
@@ -154,11 +154,11 @@ Public Class CLS_DALVOBEX_fin
                     End If
                 Else
 
-                    If mSalarioMinimo > ConceptoAnual.Total And ConceptoAnual.Total > 0 Then
-                        ConceptoAnual.Exento = mSalarioMinimo
+                    If mSalarioMinimo > ConceptoAnual.Total Then
+                        ConceptoAnual.Exento = ConceptoAnual.Total
                         ConceptoAnual.Gravado = ConceptoAnual.Total - ConceptoAnual.Exento
                     Else
-                        ConceptoAnual.Exento = ConceptoAnual.Total
+                        ConceptoAnual.Exento = mSalarioMinimo
                         ConceptoAnual.Gravado = ConceptoAnual.Total - ConceptoAnual.Exento
                     End If
 
@@ -177,7 +177,7 @@ Public Class CLS_DALVOBEX_fin
 
     ''' <summary>
     ''' Year-end bonus. Captured Cap1 and Cap2 are both taken as amounts here, not as days.
-    ''' Otherwise the bonus is prorated from January 1st of the current system year, or from the
+    ''' Otherwise the bonus is prorated from January 1st of the leaving year, or from the
     ''' hire date if that is later.
     ''' </summary>
     Function p_30_AguinaldoProporcion(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
@@ -202,7 +202,7 @@ Public Class CLS_DALVOBEX_fin
                 'AGUINALDO A PROPORCIONAL                         
                 '-----------------------------------                
 
-                Dim mFechaComparacion As Date = "01/01/" & Date.Now.Year.ToString
+                Dim mFechaComparacion As Date = New Date(lmTRABAJADOR.FechaBaja.Year, 1, 1)
                 'Comparar Fecha de Ingreso VS. Fecha de Baja
                 If lmTRABAJADOR.FechaIngreso >= mFechaComparacion Then mFechaComparacion = lmTRABAJADOR.FechaIngreso
                 ' When no absence table comes back, mDiasAusentismo stays 0.
@@ -309,8 +309,8 @@ Public Class CLS_DALVOBEX_fin
 
                         ' Each month counts as 30 days, so 3 months at 500 a day gives 90 days and
                         ' 45000.
-                        .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        .Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                        .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        .Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
 
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
 
