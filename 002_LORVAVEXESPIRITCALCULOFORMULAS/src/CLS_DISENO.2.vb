@@ -274,7 +274,7 @@ Partial Public Class CLS_DISENO
 
                     End With
                 Else
-                    If m_Salario_Minimo > m_Conceptos.Item("21").Total And m_Conceptos.Item("21").Total > 0 Then
+                    If m_Salario_Minimo > m_Conceptos.Item("21").Total And m_Conceptos.Item("21").Total >= 0 Then
                         m_Conceptos.Item("EX21").Total = m_Conceptos.Item("21").Total
                         m_Conceptos.Item("PGR1").Total += m_Conceptos.Item("21").Total - m_Salario_Minimo
                         m_Conceptos.Item("21").Exento = m_Conceptos.Item("21").Total
@@ -376,8 +376,9 @@ Partial Public Class CLS_DISENO
                     If mTRABAJADOR.ClaveCompania.Trim = "009" Then
 
                         m_Conceptos.Item("21").Cap3 = m_Conceptos.Item("21").Total / 365
-                        Dim anios_act As Long = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(m_fecha_aniversario.Day.ToString & "/" & m_fecha_aniversario.Month.ToString & "/" & CStr(Date.Now.Year)))
-                        dias_totales = anios_act And m_Periodo.FechaFinal >= CDate(m_fecha_aniversario.Day.ToString & "/" & m_fecha_aniversario.Month.ToString & "/" & CStr(Date.Now.Year))
+                        Dim anios_act As Long = DateDiff(DateInterval.Day, New Date(2014, 1, 16), New Date(m_Periodo.Ejercicio, m_fecha_aniversario.Month, m_fecha_aniversario.Day))
+                        dias_totales = anios_act And m_Periodo.FechaFinal >= New Date(m_Periodo.Ejercicio, m_fecha_aniversario.Month, m_fecha_aniversario.Day)
+                        If dias_totales > 365 Then dias_totales = 365
                         m_Conceptos.Item("21").Total = m_Conceptos.Item("21").Cap3 * dias_totales
 
                     End If
@@ -419,7 +420,7 @@ Partial Public Class CLS_DISENO
                     Else
 
 
-                        If m_Salario_Minimo > m_Conceptos.Item("21").Total And m_Conceptos.Item("21").Total > 0 Then
+                        If m_Salario_Minimo < m_Conceptos.Item("21").Total And m_Conceptos.Item("21").Total > 0 Then
                             m_Conceptos.Item("EX21").Total = m_Salario_Minimo
                             m_Conceptos.Item("PGR1").Total += m_Conceptos.Item("21").Total - m_Salario_Minimo
                             m_Conceptos.Item("21").Exento = m_Salario_Minimo
@@ -492,7 +493,7 @@ Partial Public Class CLS_DISENO
                 Else
 
 
-                    If m_Salario_Minimo > m_Conceptos.Item("21").Total And m_Conceptos.Item("21").Total > 0 Then
+                    If m_Salario_Minimo > m_Conceptos.Item("21").Total And m_Conceptos.Item("21").Total >= 0 Then
                         m_Conceptos.Item("EX21").Total = m_Conceptos.Item("21").Total
                         m_Conceptos.Item("21").Exento = m_Conceptos.Item("21").Total
                         m_Conceptos.Item("21").Gravado = m_Conceptos.Item("21").Total - m_Conceptos.Item("21").Exento
