@@ -86,6 +86,8 @@ Partial Public Class CLS_DISENO
                         nDivider = 15
                     ElseIf Mid(mPERIODO.Categoria, 1, 1) = "S" Then
                         nDivider = 7
+                    Else
+                        nDivider = mPERIODO.Dias
                     End If
                     Dim nBaseVale As Double
                     ' The base is daily wage × paid days plus concepts 21, 02G, 02R and 02Q. At
@@ -144,6 +146,8 @@ Partial Public Class CLS_DISENO
                         nDivider = 15
                     ElseIf Mid(mPERIODO.Categoria, 1, 1) = "S" Then
                         nDivider = 7
+                    Else
+                        nDivider = mPERIODO.Dias
                     End If
                     Dim nBaseVale As Double
                     nBaseVale = mTRABAJADOR.SueldoDiario * nDAP + mCONCEPTOS.Item("21").Total + mCONCEPTOS.Item("02G").Total + mCONCEPTOS.Item("02R").Total + mCONCEPTOS.Item("02Q").Total
@@ -213,6 +217,7 @@ Partial Public Class CLS_DISENO
                             .Total = nPSDRef
                             .Capturado = False
                         End If
+                        If nPSDRef > nTopeExento Then nPSDRef = nTopeExento
                         mCONCEPTOS("42").Exento = nPSDRef
                         mCONCEPTOS("42").Gravado = mCONCEPTOS("42").Total - mCONCEPTOS("42").Exento
                     Else
@@ -250,7 +255,7 @@ Partial Public Class CLS_DISENO
                         End If
                         If nPSDRef > nTopeExento Then nPSDRef = nTopeExento
                     End If
-                    mCONCEPTOS("42").Total = nPSDRef
+                    If Not .Capturado Then mCONCEPTOS("42").Total = nPSDRef
                     mCONCEPTOS("EX42").Total = nPSDRef
                     ' EXEN accumulates across concepts, so it grows on every call.
                     mCONCEPTOS("EXEN").Total += mCONCEPTOS("EX42").Total
