@@ -55,9 +55,9 @@ Partial Public Class CLS_DISENO
 
                 ' Turns month-to-date taxable income into a monthly amount through its daily
                 ' average. Example: 6000 accumulated plus 6000 now, over 30 days, with
-                ' cDiasProyecta 30.4, gives 12160. DiasIncExc must be nonzero, because dividing
-                ' Doubles by zero yields a non-finite value rather than an exception.
-                dSALDOS = (dSALDOS / DiasIncExc) * cDiasProyecta 'Conversión mensual
+                ' cDiasProyecta 30.4, gives 12160. It is skipped when DiasIncExc is zero, because
+                ' dividing Doubles by zero yields a non-finite value rather than an exception.
+                If DiasIncExc <> 0 Then dSALDOS = (dSALDOS / DiasIncExc) * cDiasProyecta 'Conversión mensual
 
                 ' A captured PGR1 replaces the projected monthly base outright; it is not
                 ' projected.
@@ -86,10 +86,11 @@ Partial Public Class CLS_DISENO
                 ' Tariff formula: the excess over the bracket's lower limit times its percentage,
                 ' plus the fixed fee. Example: (12000 - 10000) * 0.20 + 1000 = 1400.
                 dISPT = ((dSALDOS - dLiInferior) * dExcedente) + dCuotaFija
-                ' Leaves only the part of the monthly tax not yet withheld this month.
-                dISPT = dISPT - mANUALCLTE("IMP1").AcumuladoMensual
+                ' Prorates the monthly tax to the days accrued this month, then leaves only the
+                ' part not yet withheld this month.
+                dISPT = (dISPT / cDiasProyecta) * DiasIncExc
                 'Caso especial cuando se proyectan mas días que los laborados o mayores incidencias
-                dISRAPAGAR = (dISPT / cDiasProyecta) * DiasLV
+                dISRAPAGAR = dISPT - mANUALCLTE("IMP1").AcumuladoMensual
                 mCOLLECTION("IMP1").Total = dISRAPAGAR
                 If mCOLLECTION("IMP1").Capturado Then
                     mCOLLECTION("IMP1").Total = mCOLLECTION("IMP1").Cap1
@@ -100,11 +101,11 @@ Partial Public Class CLS_DISENO
                 mCOLLECTION("SUBS").Total = 0
 
                 dCREDITO = Tabla_Subsidio.CuotaFija
-                dCREDITO = dCREDITO - mANUALCLTE("CRED").AcumuladoMensual
+                dCREDITO = (dCREDITO / cDiasProyecta) * DiasIncExc
 
-                ' The monthly subsidy, net of what was already granted, is prorated the same way
-                ' as the tax.
-                dCREDITO = (dCREDITO / cDiasProyecta) * DiasLV
+                ' The monthly subsidy is prorated the same way as the tax, net of what was
+                ' already granted.
+                dCREDITO = dCREDITO - mANUALCLTE("CRED").AcumuladoMensual
 
 
                 mCOLLECTION("CRED").Total = dCREDITO
@@ -345,9 +346,9 @@ Partial Public Class CLS_DISENO
                             If (iDiasAcum + dProy22 = 0) Then
                                 mCOLLECTION("IMP1").Total = 0
                             Else
-                                ' In this branch the accumulated IMP1 is not subtracted before
-                                ' prorating.
-                                mCOLLECTION("IMP1").Total = dISPT / dDiasProy * dProy22
+                                ' As in the weekly branch, the accumulated IMP1 is subtracted
+                                ' before prorating.
+                                mCOLLECTION("IMP1").Total = ((dISPT) - mANUALCLTE("IMP1").AcumuladoMensual) / dDiasProy * dProy22
                             End If
                         End If
                     End If
@@ -387,7 +388,7 @@ Partial Public Class CLS_DISENO
                                 If (iDiasAcum + dProy22 = 0) Then
                                     mCOLLECTION("CRED").Total = 0
                                 Else
-                                    mCOLLECTION("CRED").Total = dCREDITO / dDiasProy * dProy22
+                                    mCOLLECTION("CRED").Total = ((dCREDITO) - mANUALCLTE("CRED").AcumuladoMensual) / dDiasProy * dProy22
                                 End If
                             End If
                         End If
