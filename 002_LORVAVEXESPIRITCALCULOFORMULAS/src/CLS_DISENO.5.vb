@@ -169,7 +169,7 @@ Partial Public Class CLS_DISENO : Implements I_FORMULARIO
                     '**************************************************************
                     '							IMSS
                     '--------------------------------------------------------------------
-                    rowIMSS = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    rowIMSS = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If rowIMSS.Length > 0 Then
                         Linea = rowIMSS(0)
                         PorcExcedente = IIf(Not IsDBNull(Linea("cpt")), Linea("cpt"), 0)
@@ -360,8 +360,8 @@ Partial Public Class CLS_DISENO : Implements I_FORMULARIO
             If Mid(PeriodoAplicacion.Categoria, 1, 1) = "S" Then
                 'Sindicalizada Semanal
                 DiasCredito = 7
-            ElseIf Mid(PeriodoAplicacion.Categoria, 1, 1) = "Q" Then
-                'Confianza Quincenal
+            ElseIf Mid(PeriodoAplicacion.Categoria, 1, 1) = "Q" Or Mid(PeriodoAplicacion.Categoria, 1, 1) = "M" Then
+                'Confianza Quincenal o Mensual
                 DiasCredito = PeriodoAplicacion.Dias
             End If
 
