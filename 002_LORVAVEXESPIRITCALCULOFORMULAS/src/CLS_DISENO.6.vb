@@ -175,7 +175,7 @@ Partial Public Class CLS_DISENO
                 ' This is the average rate, tax divided by salary, not a marginal one. For
                 ' example, SueldoDiario 400 in a 31-day month gives SD 12400. With ISPT 1240 the
                 ' rate is 0.10, so a PGR3 of 500 gives 50.
-                PromPorIsr = Impuesto.ISPT / SD
+                If SD <> 0 Then PromPorIsr = Impuesto.ISPT / SD
                 PromedioGrav = mCONCEPTOS.Item("PGR3").Total
                 PrimaDominical = PromedioGrav * PromPorIsr
                 Concepto.Total = PrimaDominical
