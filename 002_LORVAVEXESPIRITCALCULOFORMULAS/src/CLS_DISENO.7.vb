@@ -429,12 +429,12 @@ Partial Public Class CLS_DISENO
             Dim periodo As CLS_PERIODO = mPERIODO
 
             For Each mConcepto As CLS_CONCEPTO In mCONCEPTOS
-                Dim ConceptoFormula As String = mConcepto.Clave.Trim & ","
+                Dim ConceptoFormula As String = "," & mConcepto.Clave.Trim & ","
                 ' InStr returns the match position, and And is bitwise here. True converts to -1,
                 ' so the position survives only when the type is "P", while False turns it into 0.
-                ' A key matches only when the list holds it followed by a comma: key 10 is found
-                ' in "5,10,".
-                If CBool(InStr(gPARAMS02.ConceptosPrevisionSocial, ConceptoFormula) And mConcepto.TipoConcepto.Trim = "P") Then
+                ' The key and the list are wrapped in commas, so a key matches only as a whole
+                ' entry: key 10 is found in "5,10", key 0 is not.
+                If CBool(InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", ConceptoFormula) And mConcepto.TipoConcepto.Trim = "P") Then
                     ' 49 is not cleared before the loop, so the sum adds to whatever total it
                     ' already holds. Running this twice counts each concept twice.
                     conceptos("49").Total += mConcepto.Total
