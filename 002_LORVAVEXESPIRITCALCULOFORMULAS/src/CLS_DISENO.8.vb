@@ -52,9 +52,9 @@ Partial Public Class CLS_DISENO : Implements I_FORMULARIO
             Dim diasaus As Integer
 
 
-            ' Takes the newest rate row dated on or before now, not on or before the period
-            ' date. If no row exists, every rate stays 0 and all provisions come out 0.
-            DBROW = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' Takes the newest rate row dated on or before the period start date. If no row
+            ' exists, every rate stays 0 and all provisions come out 0.
+            DBROW = dbPORCIMSS.Select("FECHA<=#" & PERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If DBROW.Length > 0 Then
                 DBREG = DBROW(0)
                 cfp = DBREG.Item("cfp")
@@ -183,10 +183,8 @@ Partial Public Class CLS_DISENO : Implements I_FORMULARIO
 
 
             If DiasMes = 31 And Mid(PERIODO.Categoria, 1, 1) = "Q" And PERIODO.IsMesFin And Mid(TRABAJADOR.TipoTrabajador.Trim(), 1, 1) = "C" And gPARAMS02.PagoConfianza Then Mes30 = 1
-            ' DateDiff by year counts calendar-year boundaries crossed, not completed years. A
-            ' hire late in one year therefore reaches seniority 2 as soon as the period ends
-            ' in the next year.
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Seniority is the number of completed years of service at the period end, plus 1.
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' Needs an exact row for worker type and seniority. With none, the provision stays
             ' 0 and that 0 is still written.
             DBROW = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & antiguedad & "'")
@@ -220,7 +218,7 @@ Partial Public Class CLS_DISENO : Implements I_FORMULARIO
 
 
             If DiasMes = 31 And Mid(PERIODO.Categoria, 1, 1) = "Q" And PERIODO.IsMesFin And Mid(TRABAJADOR.TipoTrabajador.Trim(), 1, 1) = "C" And gPARAMS02.PagoConfianza Then Mes30 = 1
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             DBROW = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & antiguedad & "'")
             If DBROW.Length > 0 Then
                 diastabla = DBROW(0)("dias_vacaciones")
@@ -272,7 +270,7 @@ Partial Public Class CLS_DISENO : Implements I_FORMULARIO
             Dim provacac As Double
             Dim pprima As Double
 
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             DBROW = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & antiguedad & "'")
             If DBROW.Length > 0 Then
                 diastabla = DBROW(0)("dias_vacaciones")
