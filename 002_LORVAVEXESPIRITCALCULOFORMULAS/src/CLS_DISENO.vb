@@ -499,7 +499,7 @@ Partial Public Class CLS_DISENO
                     ' in that counter.
                     vDIAS = 0 : vHORAS = 0 : vMINUTOS = 0
                     If .Cap1 <> 0 Then
-                        vDIAS = .Cap1
+                        vDIAS = .Cap1 * mTRABAJADOR.SueldoDiario * -1
                     End If
                     If .Cap2 <> 0 Then
                         ' Hours are charged at one eighth of the daily salary and negated.
@@ -583,10 +583,9 @@ Partial Public Class CLS_DISENO
                 If .Capturado Then
                     ' ..........................................................................................
                     If .Cap1 <> 0 Then
-                        ' Captured days are stored in DIASC and valued at the daily salary, and
-                        ' the captured result is then forced negative below.
+                        ' Captured days are stored in DIASC and valued at the daily salary.
                         mCONCEPTOS("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                         ' ..........................................................................................
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2
@@ -594,9 +593,6 @@ Partial Public Class CLS_DISENO
                     Else
                         .Total = 0
                         ' ..........................................................................................
-                    End If
-                    If .Total > 0 Then
-                        .Total = .Total * -1
                     End If
                 Else
                     .Cap1 = mCONCEPTOS("DIASC").Total
