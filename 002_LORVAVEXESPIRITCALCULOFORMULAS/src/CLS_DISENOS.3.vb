@@ -298,13 +298,13 @@ Partial Public Class CLS_DISENOS
                         Else
 
                             ' Without yearly totals the cap is applied to this payment alone.
-                            If mSMG > .Item("21").Total And .Item("21").Total > 0 Then
+                            If mSMG > .Item("21").Total Then
                                 .Item("EX21").Total = .Item("21").Total
-                                .Item("PGR1").Total += (.Item("21").Total - mSMG)
                                 .Item("21").Exento = .Item("21").Total
                                 .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                             Else
                                 .Item("EX21").Total = mSMG
+                                .Item("PGR1").Total += (.Item("21").Total - mSMG)
                                 .Item("21").Exento = mSMG
                                 .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                             End If
@@ -398,8 +398,9 @@ Partial Public Class CLS_DISENOS
 
                                 If mTRABAJADOR.ClaveCompania.Trim = "009" Then
                                     .Item("21").Cap3 = .Item("21").Total / 365 ' diarias
-                                    Dim mANOS As Integer = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(mFECHA.Day.ToString & "/" & mFECHA.Month.ToString & "/" & System.DateTime.Now.Year)) And _
-                                                           mPERIODO.FechaFinal >= CDate(mFECHA.Day.ToString & "/" & mFECHA.Month.ToString & "/" & System.DateTime.Now.Year)
+                                    Dim mANOS As Integer = DateDiff(DateInterval.Day, New Date(2014, 1, 16), New Date(mPERIODO.Ejercicio, mFECHA.Month, mFECHA.Day)) And _
+                                                           mPERIODO.FechaFinal >= New Date(mPERIODO.Ejercicio, mFECHA.Month, mFECHA.Day)
+                                    If mANOS > 365 Then mANOS = 365
                                     .Item("21").Total = .Item("21").Cap3 * mANOS
                                 End If
 
@@ -436,14 +437,14 @@ Partial Public Class CLS_DISENOS
                                         End If
                                     End If
                                 Else
-                                    If mSMG > .Item("21").Total And .Item("21").Total > 0 Then
+                                    If mSMG > .Item("21").Total Then
+                                        .Item("EX21").Total = .Item("21").Total
+                                        .Item("21").Exento = .Item("21").Total
+                                        .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
+                                    Else
                                         .Item("EX21").Total = mSMG
                                         .Item("PGR1").Total += (.Item("21").Total - mSMG)
                                         .Item("21").Exento = mSMG
-                                        .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
-                                    Else
-                                        .Item("EX21").Total = .Item("21").Total
-                                        .Item("21").Exento = .Item("21").Total
                                         .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                                     End If
                                 End If
@@ -513,7 +514,7 @@ Partial Public Class CLS_DISENOS
                                 .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                             End If
                         Else
-                            If mSMG > .Item("21").Total And .Item("21").Total > 0 Then
+                            If mSMG > .Item("21").Total Then
                                 .Item("EX21").Total = .Item("21").Total
                                 .Item("21").Exento = .Item("21").Total
                                 .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
