@@ -107,6 +107,8 @@ Partial Public Class CLS_DISENOS
                                     xFAC = 15
                                 ElseIf Mid(mPERIODO.Categoria, 1, 1) = "S" Then
                                     xFAC = 7
+                                Else
+                                    xFAC = mPERIODO.Dias
                                 End If
                                 ' Base for the percentage variants: daily salary × paid days, plus
                                 ' the amounts already computed for concepts 21, 02G, 02Q and 02R.
@@ -198,6 +200,8 @@ Partial Public Class CLS_DISENOS
                                     xFAC = 15
                                 ElseIf Mid(mPERIODO.Categoria, 1, 1) = "S" Then
                                     xFAC = 7
+                                Else
+                                    xFAC = mPERIODO.Dias
                                 End If
                                 xCalculo = (mTRABAJADOR.SueldoDiario * xTOTAL) + mCONCEPTOS.Item("21").Total + mCONCEPTOS.Item("02G").Total + mCONCEPTOS.Item("02Q").Total + mCONCEPTOS.Item("02R").Total
                                 If mTRABAJADOR.CategoriaFactor.Trim = "C" Then
@@ -567,7 +571,7 @@ Partial Public Class CLS_DISENOS
                             ' and it is stored in concept 49.
                             xExento02 = IIf(.Item("45").Total <= xGravado02, .Item("45").Total, xGravado02)
                             .Item("49").Total = xExento02
-                            .Item("45").Gravado = .Item("45").Total - .Item("49").Exento
+                            .Item("45").Gravado = .Item("45").Total - .Item("49").Total
 
                         End With
                     End With
