@@ -67,9 +67,9 @@ Partial Public Class CLS_DISENOS
 
                 ' Projects the month's taxable pay by daily rate. For example, 3000 accumulated
                 ' plus 1500 now over 15 + 15 = 30 days, with DiasProyecta 30.4, gives 4500 / 30 *
-                ' 30.4 = 4560. mDiasTrabajados must be non-zero, because Double division by zero
-                ' yields Infinity or NaN instead of raising an error.
-                mTotalGravado = (mTotalGravado / mDiasTrabajados) * mDiasProyectar
+                ' 30.4 = 4560. The projection is skipped when mDiasTrabajados is zero, because Double
+                ' division by zero yields Infinity or NaN instead of raising an error.
+                If mDiasTrabajados <> 0 Then mTotalGravado = (mTotalGravado / mDiasTrabajados) * mDiasProyectar
 
 
                 'Ajuste 23-Enero-2020.
