@@ -90,10 +90,10 @@ Partial Public Class CLS_DISENOS
                     Dim pSUELDO_INTEGRADO As Double = mTRABAJADORNAL.SueldoIntegrado
 
                     Dim dtTABLA As DataRow()
-                    ' Rates come from the most recent row dated up to the current clock time, not
-                    ' the period date. With no matching row every rate is zero, so 52 ends up
+                    ' Rates come from the most recent row dated up to the period's start date.
+                    ' With no matching row every rate is zero, so 52 ends up
                     ' zero.
-                    dtTABLA = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    dtTABLA = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mPERIODONAL.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     Dim preCP As Double = 0
                     Dim preDT As Double = 0
                     Dim preCRP As Double = 0
@@ -265,7 +265,7 @@ Partial Public Class CLS_DISENOS
             Dim Divisor_Factor_Salario As Integer
             If Mid(mPERIODONAL.Categoria, 1, 1) = "S" Then
                 Divisor_Factor_Salario = 7
-            ElseIf Mid(mPERIODONAL.Categoria, 1, 1) = "Q" Then
+            ElseIf Mid(mPERIODONAL.Categoria, 1, 1) = "Q" Or Mid(mPERIODONAL.Categoria, 1, 1) = "M" Then
                 Divisor_Factor_Salario = mPERIODONAL.Dias
             End If
 
@@ -287,12 +287,12 @@ Partial Public Class CLS_DISENOS
                             ' day per absence row (F, O, P, R, S) and per incapacity row (I, M,
                             ' T). Only rows dated from the credit start through the period end
                             ' count, and the result is floored at zero.
-                            Dim strfiltro As String = "(cve146='" + mTRABAJADORNAL.Clave.Trim + "') and (fha194>='" & Format(mTRABAJADORNAL.FechaIniciaCredito, "dd/MM/yyyy") & "' and fha194<='" & Format(mPERIODONAL.FechaFinal, "dd/MM/yyyy") & "') and (tipo IN ('F','O','P','R','S'))"
+                            Dim strfiltro As String = "(cve146='" + mTRABAJADORNAL.Clave.Trim + "') and (fha194>=#" & Format(mTRABAJADORNAL.FechaIniciaCredito, "MM/dd/yyyy") & "# and fha194<=#" & Format(mPERIODONAL.FechaFinal, "MM/dd/yyyy") & "#) and (tipo IN ('F','O','P','R','S'))"
                             Dim dtDiasFaltas As DataRow() = MOD_TABLAS.gdtFALTAS.Select(strfiltro)
                             Dim nFaltas As Integer = dtDiasFaltas.Length
 
 
-                            strfiltro = "(CLAVE_TRABAJADOR='" + mTRABAJADORNAL.Clave.Trim + "') and (FECHA>='" & Format(mTRABAJADORNAL.FechaIniciaCredito, "dd/MM/yyyy") & "' and FECHA<='" & Format(mPERIODONAL.FechaFinal, "dd/MM/yyyy") & "') and (tipo in ('I','M','T'))"
+                            strfiltro = "(CLAVE_TRABAJADOR='" + mTRABAJADORNAL.Clave.Trim + "') and (FECHA>=#" & Format(mTRABAJADORNAL.FechaIniciaCredito, "MM/dd/yyyy") & "# and FECHA<=#" & Format(mPERIODONAL.FechaFinal, "MM/dd/yyyy") & "#) and (tipo in ('I','M','T'))"
                             dtDiasFaltas = MOD_TABLAS.gdtINCAPACIDADES.Select(strfiltro)
                             nFaltas += dtDiasFaltas.Length
                             cFalta = cFalta - nFaltas
@@ -341,7 +341,7 @@ Partial Public Class CLS_DISENOS
                         ElseIf mTRABAJADOR.TipoCredito = 2 Then
                             ' A fixed monthly amount is split across the month's sequences and
                             ' then per day. Example: 3000 / 2 / 15 * 15 days = 1500.
-                            ' Divisor_Factor_Salario is set only for S and Q periods.
+                            ' Divisor_Factor_Salario is set only for S, Q and M periods.
                             mCONCEPTOSNAL.Total = mTRABAJADOR.ValorCredito / mPERIODONAL.SecuenciasMes / Divisor_Factor_Salario * cFalta
                             DestNetoAux = mTRABAJADOR.ValorCredito
                             DestNetoAux = DestNetoAux / 30 * d_INF_DIAS
