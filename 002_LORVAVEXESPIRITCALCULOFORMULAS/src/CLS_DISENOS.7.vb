@@ -108,9 +108,9 @@ Partial Public Class CLS_DISENOS
                 'PART 31
                 If C("31").Reglamento = 86 Then
                     ' Only the part of concept 31 above EX31 is taxed here. If EX31 exceeds 31
-                    ' the base is negative, the rate step still runs, and the clamp after the
-                    ' sum catches any negative result.
+                    ' the base is taken as zero, so this part adds nothing.
                     tbase = C("31").Total - C("EX31").Total
+                    If tbase < 0 Then tbase = 0
                     ptuAnual = (tbase / 365) * 30.4
                     basePtu = (base113) + (ptuAnual)
                     Impuestos2.CalculoReglamento113_(basePtu)
@@ -240,9 +240,8 @@ Partial Public Class CLS_DISENOS
                             End If
 
                             ' Both ends are inclusive. The dates go into the filter as
-                            ' dd/MM/yyyy text, so how they compare depends on the column type
-                            ' in gdtFALTAS.
-                            Dim where = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and (fha194>='" & Format(F1, "dd/MM/yyyy") & "' and fha194<='" & Format(F, "dd/MM/yyyy") & "') and (tipo ='F')"
+                            ' #MM/dd/yyyy# date literals, whatever the current culture.
+                            Dim where = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and (fha194>=#" & Format(F1, "MM/dd/yyyy") & "# and fha194<=#" & Format(F, "MM/dd/yyyy") & "#) and (tipo ='F')"
                             Dim Faltas_Array() As DataRow = gdtFALTAS.Select(where)
                             ' One unit per matching row. Duplicate rows for the same date are
                             ' counted twice.
@@ -290,7 +289,7 @@ Partial Public Class CLS_DISENOS
                         If mTRABAJADOR.FechaUltimoMov >= F1 And mTRABAJADOR.FechaUltimoMov <= F Then
                             F1 = mTRABAJADOR.FechaUltimoMov
                         End If
-                        Dim where = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and (fha194>='" & Format(F1, "dd/MM/yyyy") & "' and fha194<='" & Format(F, "dd/MM/yyyy") & "') and (tipo ='PP')"
+                        Dim where = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and (fha194>=#" & Format(F1, "MM/dd/yyyy") & "# and fha194<=#" & Format(F, "MM/dd/yyyy") & "#) and (tipo ='PP')"
                         Dim Ausentismos_Array() As DataRow = gdtAUSENTISMOSc.Select(where)
 
                         val = Ausentismos_Array.Length
@@ -336,7 +335,7 @@ Partial Public Class CLS_DISENOS
                             End If
 
 
-                            Dim where = "(CLAVE_TRABAJADOR='" & mTRABAJADOR.Clave.Trim & "') and (FECHA>='" & Format(F1, "dd/MM/yyyy") & "' and FECHA<='" & Format(F, "dd/MM/yyyy") & "') and (tipo ='I') and (clasificacion = 'E')"
+                            Dim where = "(CLAVE_TRABAJADOR='" & mTRABAJADOR.Clave.Trim & "') and (FECHA>=#" & Format(F1, "MM/dd/yyyy") & "# and FECHA<=#" & Format(F, "MM/dd/yyyy") & "#) and (tipo ='I') and (clasificacion = 'E')"
                             Dim Incapacidades_Array() As DataRow = gdtINCAPACIDADES.Select(where)
 
 
@@ -381,7 +380,7 @@ Partial Public Class CLS_DISENOS
                             End If
 
 
-                            Dim where = "(CLAVE_TRABAJADOR='" & mTRABAJADOR.Clave.Trim & "') and (FECHA>='" & Format(F1, "dd/MM/yyyy") & "' and FECHA<='" & Format(F, "dd/MM/yyyy") & "') and (tipo ='I') and (clasificacion = 'M')"
+                            Dim where = "(CLAVE_TRABAJADOR='" & mTRABAJADOR.Clave.Trim & "') and (FECHA>=#" & Format(F1, "MM/dd/yyyy") & "# and FECHA<=#" & Format(F, "MM/dd/yyyy") & "#) and (tipo ='I') and (clasificacion = 'M')"
                             Dim Incapacidades_Array() As DataRow = gdtINCAPACIDADES.Select(where)
 
 
@@ -424,7 +423,7 @@ Partial Public Class CLS_DISENOS
                             End If
 
 
-                            Dim where = "(CLAVE_TRABAJADOR='" & mTRABAJADOR.Clave.Trim & "') and (FECHA>='" & Format(F1, "dd/MM/yyyy") & "' and FECHA<='" & Format(F, "dd/MM/yyyy") & "') and (tipo ='I') and (clasificacion = 'T')"
+                            Dim where = "(CLAVE_TRABAJADOR='" & mTRABAJADOR.Clave.Trim & "') and (FECHA>=#" & Format(F1, "MM/dd/yyyy") & "# and FECHA<=#" & Format(F, "MM/dd/yyyy") & "#) and (tipo ='I') and (clasificacion = 'T')"
                             Dim Incapacidades_Array() As DataRow = gdtINCAPACIDADES.Select(where)
 
 
@@ -469,7 +468,7 @@ Partial Public Class CLS_DISENOS
                             End If
 
 
-                            Dim where = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and (fha194>='" & Format(F1, "dd/MM/yyyy") & "' and fha194<='" & Format(F, "dd/MM/yyyy") & "') and (tipo ='O')"
+                            Dim where = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and (fha194>=#" & Format(F1, "MM/dd/yyyy") & "# and fha194<=#" & Format(F, "MM/dd/yyyy") & "#) and (tipo ='O')"
                             Dim Faltas_Array() As DataRow = gdtFALTAS.Select(where)
                             val = Faltas_Array.Length
                             If mTRABAJADOR.ClaveTipoNomina.Trim() = "1" And val > 6 Then val = 6
@@ -514,7 +513,7 @@ Partial Public Class CLS_DISENOS
                             End If
 
 
-                            Dim where = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and (fha194>='" & Format(F1, "dd/MM/yyyy") & "' and fha194<='" & Format(F, "dd/MM/yyyy") & "') and (tipo ='P')"
+                            Dim where = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and (fha194>=#" & Format(F1, "MM/dd/yyyy") & "# and fha194<=#" & Format(F, "MM/dd/yyyy") & "#) and (tipo ='P')"
                             Dim Faltas_Array() As DataRow = gdtFALTAS.Select(where)
                             val = Faltas_Array.Length
                             If mTRABAJADOR.ClaveTipoNomina.Trim() = "1" And val > 6 Then val = 6
@@ -559,7 +558,7 @@ Partial Public Class CLS_DISENOS
                             End If
 
 
-                            Dim where = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and (fha194>='" & Format(F1, "dd/MM/yyyy") & "' and fha194<='" & Format(F, "dd/MM/yyyy") & "') and (tipo ='R')"
+                            Dim where = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and (fha194>=#" & Format(F1, "MM/dd/yyyy") & "# and fha194<=#" & Format(F, "MM/dd/yyyy") & "#) and (tipo ='R')"
                             Dim Faltas_Array() As DataRow = gdtFALTAS.Select(where)
                             val = Faltas_Array.Length
 
@@ -605,7 +604,7 @@ Partial Public Class CLS_DISENOS
                             End If
 
 
-                            Dim where = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and (fha194>='" & Format(F1, "dd/MM/yyyy") & "' and fha194<='" & Format(F, "dd/MM/yyyy") & "') and (tipo ='S')"
+                            Dim where = "(cve146='" & mTRABAJADOR.Clave.Trim & "') and (fha194>=#" & Format(F1, "MM/dd/yyyy") & "# and fha194<=#" & Format(F, "MM/dd/yyyy") & "#) and (tipo ='S')"
                             Dim Faltas_Array() As DataRow = gdtFALTAS.Select(where)
                             val = Faltas_Array.Length
                             If mTRABAJADOR.ClaveTipoNomina.Trim() = "1" And val > 6 Then val = 6
