@@ -117,7 +117,7 @@ Partial Public Class CLS_DISENOS
                     End If
                     ' Quotes in the worker key are doubled so the filter literal cannot end
                     ' early. Each matching row counts as one day.
-                    vSQL = "(cve146='" & oTRABAJADOR.Clave.Trim.Replace("'", "''") & "') and (fha194>='" & Format(vFechaIni, "dd/MM/yyyy") & "' and fha194<='" & Format(vFechaFinal, "dd/MM/yyyy") & "') and (tipo ='C')"
+                    vSQL = "(cve146='" & oTRABAJADOR.Clave.Trim.Replace("'", "''") & "') and (fha194>=#" & Format(vFechaIni, "MM/dd/yyyy") & "# and fha194<=#" & Format(vFechaFinal, "MM/dd/yyyy") & "#) and (tipo ='C')"
 
                     vAUSENTISMOS = gdtAUSENTISMOSc.Select(vSQL)
                     cTotalRegs = vAUSENTISMOS.Length
@@ -160,7 +160,7 @@ Partial Public Class CLS_DISENOS
                     End If
                     ' The range rules match c_DIASC_DiasPermisoConSueldo; rows of type D count
                     ' here.
-                    vSQL = "(cve146='" & oTRABAJADOR.Clave.Trim.Replace("'", "''") & "') and (fha194>='" & Format(vFechaIni, "dd/MM/yyyy") & "' and fha194<='" & Format(vFechaFinal, "dd/MM/yyyy") & "') and (tipo ='D')"
+                    vSQL = "(cve146='" & oTRABAJADOR.Clave.Trim.Replace("'", "''") & "') and (fha194>=#" & Format(vFechaIni, "MM/dd/yyyy") & "# and fha194<=#" & Format(vFechaFinal, "MM/dd/yyyy") & "#) and (tipo ='D')"
 
                     vAUSENTISMOS = gdtAUSENTISMOSc.Select(vSQL)
                     cTotalRegs = vAUSENTISMOS.Length
@@ -202,7 +202,7 @@ Partial Public Class CLS_DISENOS
                     End If
                     ' The range rules match c_DIASC_DiasPermisoConSueldo; rows of type X count
                     ' here.
-                    vSQL = "(cve146='" & oTRABAJADOR.Clave.Trim.Replace("'", "''") & "') and (fha194>='" & Format(vFechaIni, "dd/MM/yyyy") & "' and fha194<='" & Format(vFechaFinal, "dd/MM/yyyy") & "') and (tipo ='X')"
+                    vSQL = "(cve146='" & oTRABAJADOR.Clave.Trim.Replace("'", "''") & "') and (fha194>=#" & Format(vFechaIni, "MM/dd/yyyy") & "# and fha194<=#" & Format(vFechaFinal, "MM/dd/yyyy") & "#) and (tipo ='X')"
 
                     vAUSENTISMOS = gdtAUSENTISMOSc.Select(vSQL)
                     cTotalRegs = vAUSENTISMOS.Length
@@ -245,7 +245,7 @@ Partial Public Class CLS_DISENOS
                     vFechaIni = oTRABAJADOR.FechaUltimoMov
                 End If
                 ' Each row in gdtVACACIONES with CLAVE_AUSENTISMO 'V' counts as one day.
-                vSQL = "(CLAVE_TRABAJADOR='" & oTRABAJADOR.Clave.Trim.Replace("'", "''") & "') and (FECHA>='" & Format(vFechaIni, "dd/MM/yyyy") & "' and FECHA<='" & Format(vFechaFinal, "dd/MM/yyyy") & "') and (CLAVE_AUSENTISMO ='V')"
+                vSQL = "(CLAVE_TRABAJADOR='" & oTRABAJADOR.Clave.Trim.Replace("'", "''") & "') and (FECHA>=#" & Format(vFechaIni, "MM/dd/yyyy") & "# and FECHA<=#" & Format(vFechaFinal, "MM/dd/yyyy") & "#) and (CLAVE_AUSENTISMO ='V')"
 
                 vAUSENTISMOS = gdtVACACIONES.Select(vSQL)
                 cTotalRegs = vAUSENTISMOS.Length
@@ -445,10 +445,9 @@ Partial Public Class CLS_DISENOS
             oCONCEPTOS = mCONCEPTOS
             For Each oCONCEPTO In mCONCEPTOS
                 vFIND = oCONCEPTO.Clave.Trim & ","
-                ' Each key in ConceptosPrevisionSocial must be followed by a comma, the last
-                ' one too, because the search is for the key plus ",". Only perceptions (type
-                ' P) are added.
-                If CBool(InStr(gPARAMS02.ConceptosPrevisionSocial, vFIND)) And ((oCONCEPTO.TipoConcepto.Trim = "P")) Then
+                ' The key and ConceptosPrevisionSocial, its blanks dropped, are wrapped in
+                ' commas, so only a whole entry matches. Only perceptions (type P) are added.
+                If CBool(InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & vFIND)) And ((oCONCEPTO.TipoConcepto.Trim = "P")) Then
                     oCONCEPTO_49 = oCONCEPTOS.Item("49")
                     ' This adds onto whatever 49 already holds, and 49 is not reset here.
                     ' Running this twice for the same worker counts each perception twice.
