@@ -26,6 +26,12 @@ Partial Public Class CLS_DISENOS
 			Dim mDIAS_MES_ As Integer = Date.DaysInMonth(Year(wPERIODO.FechaInicial), Month(wPERIODO.FechaInicial))
 
 			Dim mCOMP_PAGO_QUINCENAL As Integer = 0
+
+			'*** Revisar si se paga compensacion a quincenales
+			If mDIAS_MES_ = 31 And Mid(wPERIODO.Categoria, 1, 1) = "Q" And wPERIODO.IsMesFin And Mid(wTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
+				mCOMP_PAGO_QUINCENAL = 1
+			End If
+
 			Dim wAGUINALDO As Integer
 			Dim wANTIGUEDAD_AGUI As Integer
 			Dim wIMSS_PAT As Double
@@ -48,10 +54,9 @@ Partial Public Class CLS_DISENOS
 			Dim mCVOtros As Double
 			Dim mExcedente As Double
 			Dim dr() As DataRow
-			' Picks the newest rate row dated no later than the current clock, not the period
-			' dates, so recalculating an older period uses today's rates. If no row exists, every
-			' rate stays 0 and all the contributions come out 0.
-			dr = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+			' Picks the newest rate row dated no later than the period's start date. If no row
+			' exists, every rate stays 0 and all the contributions come out 0.
+			dr = dbPORCIMSS.Select("FECHA<=#" & wPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 			If dr.Length > 0 Then
 				dtrPORCIMSS = dr(0)
 				mcfp = dtrPORCIMSS("cfp")
@@ -267,17 +272,16 @@ Partial Public Class CLS_DISENOS
 			mCONCEPTOS("BIETU").Total = 0
 			For Each wCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
 				Dim mCLAVE As String = wCONCEPTO.Clave.Trim & ","
-				' The key gets a trailing comma so it matches only a whole entry in Conceptos2pSn,
-				' and that list must end each key with a comma. InStr returns a position, and
-				' under Option Strict Off the And still works because a true Boolean converts to
-				' -1.
-				If InStr(gPARAMS02.Conceptos2pSn, mCLAVE) And wCONCEPTO.TipoConcepto.Trim = "P" And wCONCEPTO.Total <> 0 And wCONCEPTO.Totaliza Then
+				' The key and Conceptos2pSn, its blanks dropped, are wrapped in commas, so only a
+				' whole entry matches. InStr returns a position, and under Option Strict Off the And
+				' still works because a true Boolean converts to -1.
+				If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & mCLAVE) And wCONCEPTO.TipoConcepto.Trim = "P" And wCONCEPTO.Total <> 0 And wCONCEPTO.Totaliza Then
 					mCONCEPTOS("2%SN").Total += wCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
 					mCONCEPTOS("B2%N").Total += wCONCEPTO.Total
 				End If
-				' This test has no trailing comma, so any key found anywhere in the ConceptosIETU
-				' text counts.
-				If InStr(gPARAMS02.ConceptosIETU, wCONCEPTO.Clave.Trim) Then
+				' The list, its blanks dropped, and the key are both wrapped in commas, so only a
+				' whole entry in ConceptosIETU counts.
+				If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & wCONCEPTO.Clave.Trim & ",") Then
 					mCONCEPTOS("BIETU").Total += wCONCEPTO.Total
 				End If
 			Next wCONCEPTO
@@ -291,6 +295,7 @@ Partial Public Class CLS_DISENOS
 		Try
 			mCONCEPTOS("PERC").Total = 0
 			mCONCEPTOS("NOGR").Total = 0
+			mCONCEPTOS("PSIN").Total = 0
 			For Each wCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
 				If wCONCEPTO.TipoConcepto.Trim = "P" And wCONCEPTO.Totaliza Then
 					mCONCEPTOS("PERC").Total += wCONCEPTO.Total
@@ -299,8 +304,7 @@ Partial Public Class CLS_DISENOS
 					mCONCEPTOS("NOGR").Total += wCONCEPTO.Total
 				End If
 				If wCONCEPTO.TipoConcepto.Trim = "P" And wCONCEPTO.PS_Fiscal.Trim = "SI" And mTRABAJADOR.Aplica_PsFiscal = "SI" Then
-					' PSIN is not reset before this loop, so it adds onto whatever Total it
-					' already holds.
+					' PSIN is reset before this loop, so it holds only this period's amounts.
 					mCONCEPTOS("PSIN").Total += wCONCEPTO.Total
 				End If
 			Next wCONCEPTO
