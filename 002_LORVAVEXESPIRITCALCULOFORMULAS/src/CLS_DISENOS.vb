@@ -337,7 +337,7 @@ Partial Public Class CLS_DISENOS
                 Dim tDias As Double = 0
                 Dim tHoras As Double = 0
                 Dim tMinutos As Double = 0
-                If mconcepto.Cap1 <> 0 Then tDias = mconcepto.Cap1
+                If mconcepto.Cap1 <> 0 Then tDias = (mconcepto.Cap1 * mTRABAJADOR.SueldoDiario) * (-1)
                 ' Assumes an 8-hour day. With SueldoDiario 400, an hour is 50 and a minute is
                 ' 0.8333. So 2 hours and 30 minutes give -100 - 25 = -125.
                 If mconcepto.Cap2 <> 0 Then tHoras = (mconcepto.Cap2 * (mTRABAJADOR.SueldoDiario / 8)) * (-1)
@@ -398,7 +398,7 @@ Partial Public Class CLS_DISENOS
 
 #Region "       Permiso Sin Sueldo"
     ''' <summary>
-    ''' Concept 02I uses DIASC as the day counter. The captured branch forces the total negative.
+    ''' Concept 02I uses DIASC as the day counter. The leave is paid, so the total stays positive.
     ''' </summary>
     Public Function p_02I_PermisoCSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Dim mconcepto As CLS_CONCEPTO
@@ -407,7 +407,7 @@ Partial Public Class CLS_DISENOS
             If mconcepto.Capturado Then
                 If mconcepto.Cap1 <> 0 Then
                     mCONCEPTOS.Item("DIASC").Total = mconcepto.Cap1
-                    mconcepto.Total = (mconcepto.Cap1 * mTRABAJADOR.SueldoDiario) * (-1)
+                    mconcepto.Total = (mconcepto.Cap1 * mTRABAJADOR.SueldoDiario)
                 Else
                     If mconcepto.Cap2 <> 0 Then
                         mconcepto.Total = mconcepto.Cap2
@@ -415,7 +415,6 @@ Partial Public Class CLS_DISENOS
                         mconcepto.Total = 0
                     End If
                 End If
-                If mconcepto.Total > 0 Then mconcepto.Total = (mconcepto.Total * (-1))
             Else
                 mconcepto.Cap1 = mCONCEPTOS.Item("DIASC").Total
                 mconcepto.Total = (mCONCEPTOS.Item("DIASC").Total * mTRABAJADOR.SueldoDiario)
