@@ -204,16 +204,15 @@ Public Class CLS_DISENOS_fin
                         End If
 
                     ElseIf .Item("19").Cap1 <> 0 Then
-                        ' InStr is a substring test: any nonzero position means the trimmed type
-                        ' appears somewhere in the exclusion list. Exit Function also skips the
-                        ' EXEN accumulation at the end.
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalTT, mTRABAJADOR.TipoTrabajador.Trim) Then
+                        ' Any nonzero position means the trimmed type is a whole entry of the
+                        ' exclusion list. Exit Function also skips the EXEN accumulation at the end.
+                        If mTRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTRABAJADOR.TipoTrabajador.Trim & ",") Then
                             Exit Function
                         End If
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, mTRABAJADOR.ClaveDepartamento.Trim) Then
+                        If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") Then
                             Exit Function
                         End If
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, mTRABAJADOR.ClavePuesto.Trim) Then
+                        If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") Then
                             Exit Function
                         End If
                         ' Workers whose rest day is Sunday get no Sunday premium from the Cap1
@@ -410,9 +409,8 @@ Public Class CLS_DISENOS_fin
 
                     If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
 
-                        ' Jan 1 of the clock's current year; the date is the same read as
-                        ' day/month or month/day.
-                        Dim fecha_inicio As Date = "01/01/" & Now.Year.ToString()
+                        ' Jan 1 of the termination year.
+                        Dim fecha_inicio As Date = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
                         ' Someone hired this year accrues from the hire date instead.
                         If mFINIQUITO.FechaIngreso >= fecha_inicio Then fecha_inicio = mFINIQUITO.FechaIngreso
@@ -539,8 +537,8 @@ Public Class CLS_DISENOS_fin
                         oc32.Total = mFINIQUITO.AntiguedadMonto
 
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        oc32.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        oc32.Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                        oc32.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        oc32.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
 
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         oc32.Cap1 = mFINIQUITO.IndeminizacionDias
@@ -561,8 +559,8 @@ Public Class CLS_DISENOS_fin
                         oc32.Total = mFINIQUITO.AntiguedadMonto
 
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        oc32.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        oc32.Total = (mFINIQUITO.AntiguedadMeses * 30) * oc32.Cap3
+                        oc32.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        oc32.Total = (mFINIQUITO.IndemnizacionMeses * 30) * oc32.Cap3
 
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         oc32.Cap1 = mFINIQUITO.IndeminizacionDias
@@ -936,8 +934,8 @@ Public Class CLS_DISENOS_fin
 
                     Dim ex49 As Double
                     ' If this period plus the month's accumulated amount exceeds limite, the
-                    ' exemption is the full limite, not limite minus the accumulated part.
-                    ex49 = CDbl(IIf(.Item("45").Total + mANUALES.Item("45").AcumuladoMensual <= limite, .Item("45").Total, limite))
+                    ' exemption is limite minus the accumulated part, never below 0.
+                    ex49 = CDbl(IIf(.Item("45").Total + mANUALES.Item("45").AcumuladoMensual <= limite, .Item("45").Total, Math.Max(0, limite - mANUALES.Item("45").AcumuladoMensual)))
 
                     .Item("EX49").Total = ex49
                     .Item("EXEN").Total += .Item("EX49").Total
@@ -1024,7 +1022,7 @@ Public Class CLS_DISENOS_fin
 
                 If oCONCEPTO.Capturado Then
                     oCONCEPTO.Total = oCONCEPTO.Cap1
-                ElseIf mSALDOS.Item("49Y") IsNot Nothing Then
+                ElseIf mSALDOS.Item("64") IsNot Nothing Then
                     oCONCEPTO.Total = mSALDOS.Item("64").Saldo
                 End If
 
@@ -1207,7 +1205,7 @@ Public Class CLS_DISENOS_fin
                     If mSALDOS.Item("54") IsNot Nothing Then
                         ' Returns both fund balances plus both shares of this period's
                         ' contribution, less what 54B already returned this year.
-                        oCONCEPTO.Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + (.Item("42").Total * 2) - acumulado
+                        oCONCEPTO.Total = mSALDOS.Item("54").Saldo + If(mSALDOS.Item("54A") IsNot Nothing, mSALDOS.Item("54A").Saldo, 0) + (.Item("42").Total * 2) - acumulado
                     End If
 
                 End If
