@@ -30,9 +30,9 @@ Partial Public Class CLS_DRATEREL
                 dia_adicional = 1
             End If
 
-            ' DateDiff by year counts calendar-year boundaries, not completed years. An entry on
-            ' Dec 31 and a period ending Jan 1 gives 1, so antiguedad is 2.
-            Dim antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Seniority counts full anniversaries reached by the period end, not calendar-year
+            ' boundaries. An entry on Dec 31 and a period ending Jan 1 gives 0, so antiguedad is 1.
+            Dim antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Dim dias_vacaciones As Integer
             Dim dias_disfrutables As Double = 0
@@ -531,14 +531,15 @@ Partial Public Class CLS_DRATEREL
             If (c.Item("01A").Cap1 <> 0) Or (c.Item("01A").Cap2 <> 0) Or (c.Item("01A").Cap3 <> 0) Then
 
                 ' Cap1 is converted with TipoCambio: 100 at 20 gives 2000, and semidolares is
-                ' 1000. If only Cap2 is set, 01A keeps its total and semidolares stays 0.
+                ' 1000. Cap2 or Cap3 is taken directly as the total.
                 If c.Item("01A").Cap1 <> 0 Then
                     c.Item("01A").Total = c.Item("01A").Cap1 * gPARAMS02.TipoCambio
-                    semidolares = c.Item("01A").Total / 2
+                ElseIf c.Item("01A").Cap2 <> 0 Then
+                    c.Item("01A").Total = c.Item("01A").Cap2
                 ElseIf c.Item("01A").Cap3 <> 0 Then
                     c.Item("01A").Total = c.Item("01A").Cap3
-                    semidolares = c.Item("01A").Total / 2
                 End If
+                semidolares = c.Item("01A").Total / 2
 
                 If c.Item("61").Cap1 <> 0 Then
                     c.Item("61").Total = c.Item("61").Cap1
@@ -557,10 +558,9 @@ Partial Public Class CLS_DRATEREL
                 End If
 
                 If c.Item("50").Cap1 <> 0 Then
-                    ' Cap1 is overwritten with itself minus CHEQ. Each further run lowers the
-                    ' stored value by CHEQ again.
-                    c.Item("50").Cap1 = c.Item("50").Cap1 - c.Item("CHEQ").Total
-                    c.Item("50").Total = c.Item("50").Cap1
+                    ' Cap1 keeps the amount before CHEQ, and each run subtracts CHEQ from it into
+                    ' Total.
+                    c.Item("50").Total = c.Item("50").Cap1 - c.Item("CHEQ").Total
                     c.Item("50").Capturado = True
                     c.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                 ElseIf c.Item("50").Cap2 <> 0 Then
@@ -568,10 +568,10 @@ Partial Public Class CLS_DRATEREL
                 ElseIf c.Item("50").Cap3 <> 0 Then
                     c.Item("50").Total = c.Item("50").Cap3
                 Else
-                    ' With 61 at 850 and CHEQ at 300, 50 becomes 550. It is then recorded as
-                    ' captured, so later runs take the branch above.
-                    c.Item("50").Cap1 = c.Item("61").Total - c.Item("CHEQ").Total
-                    c.Item("50").Total = c.Item("50").Cap1
+                    ' With 61 at 850 and CHEQ at 300, 50 becomes 550 and Cap1 keeps the 850. It is
+                    ' then recorded as captured, so later runs take the branch above.
+                    c.Item("50").Cap1 = c.Item("61").Total
+                    c.Item("50").Total = c.Item("50").Cap1 - c.Item("CHEQ").Total
                     c.Item("50").Capturado = True
                     c.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                 End If
