@@ -55,7 +55,8 @@ Partial Public Class CLS_DRATEREL
                             mCOL_CON("18").Exento
 
                             If dSUM_GRA > dST5 Then
-                                mCOL_CON("10C").Exento = dST5 - dSUM_GRA
+                                mCOL_CON("10C").Exento = 0
+                                mCOL_CON("10C").Gravado = mCOL_CON("10C").Total
                             End If
 
 
@@ -166,10 +167,11 @@ Partial Public Class CLS_DRATEREL
 
                         If mCOMP_EJECUTIVA Then
 
-                            ' InStr matches the key anywhere in the list. An exit leaves 13 Total
+                            ' Each list is searched for ",key,", so a key matches only exactly and an
+                            ' empty key never matches. An exit leaves 13 Total
                             ' at 0 and does not set Exento or Gravado.
-                            If InStr(gPARAMS02.NoPagaFondoDepto, mTRABAJADOR.ClaveDepartamento.Trim) Then Exit Function
-                            If InStr(gPARAMS02.NoPagaFondoPuesto, mTRABAJADOR.ClavePuesto.Trim) Then Exit Function
+                            If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") > 0 Then Exit Function
+                            If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") > 0 Then Exit Function
 
 
                             'Dias ajustados en vacaciones
@@ -649,9 +651,9 @@ Partial Public Class CLS_DRATEREL
                     mDiasAdic = 1
                 End If
 
-                ' DateDiff by year counts calendar-year boundaries, not completed anniversaries.
-                ' Someone hired in December whose period ends the next January counts 1 + 1 = 2.
-                mDiaActual = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+                ' The count is completed anniversaries plus one. Someone hired in December whose
+                ' period ends the next January counts 0 + 1 = 1.
+                mDiaActual = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 'Buscar el porcentaje de vacaciones que le corresponden
                 dtRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mDiaActual & "'")
