@@ -167,7 +167,7 @@ Partial Public Class CLS_DRATEREL
 
                 ' Without annual totals the full cap is applied in every period, with no
                 ' carry-over between periods.
-                If (IMPORTE_GRAVADO_PRIMA_VACACIONAL > CONCEPTOS("21").Total) And CONCEPTOS("21").Total > 0 Then
+                If IMPORTE_GRAVADO_PRIMA_VACACIONAL > CONCEPTOS("21").Total Then
                     CONCEPTOS("EX21").Total = CONCEPTOS("21").Total
                     CONCEPTOS("PGR1").Total += (CONCEPTOS("21").Total - IMPORTE_GRAVADO_PRIMA_VACACIONAL)
                     CONCEPTOS("21").Exento = CONCEPTOS("21").Total
@@ -282,7 +282,8 @@ Partial Public Class CLS_DRATEREL
                     ' Cap3 holds the premium per calendar day, for example 600 / 365 ≈ 1.64.
                     CONCEPTOS("21").Cap3 = CONCEPTOS("21").Total / 365
 
-                    IMPORTE_PRIMA_VACACIONAL_DIAS = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(FECHA_INGRESO.Day.ToString() & "/" & FECHA_INGRESO.Month.ToString() & "/" & Now.Year)) And (PERIODO.FechaFinal >= CDate(FECHA_INGRESO.Day.ToString() & "/" & FECHA_INGRESO.Month.ToString() & "/" & Now.Year))
+                    IMPORTE_PRIMA_VACACIONAL_DIAS = DateDiff(DateInterval.Day, New Date(2014, 1, 16), New Date(PERIODO.Ejercicio, FECHA_INGRESO.Month, FECHA_INGRESO.Day)) And (PERIODO.FechaFinal >= New Date(PERIODO.Ejercicio, FECHA_INGRESO.Month, FECHA_INGRESO.Day))
+                    If IMPORTE_PRIMA_VACACIONAL_DIAS > 365 Then IMPORTE_PRIMA_VACACIONAL_DIAS = 365
                     CONCEPTOS("21").Total = CONCEPTOS("21").Cap3 * IMPORTE_PRIMA_VACACIONAL_DIAS
 
                 End If
@@ -325,7 +326,7 @@ Partial Public Class CLS_DRATEREL
 
                 Else
 
-                    If (IMPORTE_GRAVADO_PRIMA_VACACIONAL > CONCEPTOS("21").Total) And CONCEPTOS("21").Total > 0 Then
+                    If CONCEPTOS("21").Total > IMPORTE_GRAVADO_PRIMA_VACACIONAL Then
                         CONCEPTOS("EX21").Total = IMPORTE_GRAVADO_PRIMA_VACACIONAL
                         D_21A = CONCEPTOS("PGR1")
                         D_21A.Total = D_21A.Total + (CONCEPTOS("21").Total - IMPORTE_GRAVADO_PRIMA_VACACIONAL)
@@ -411,7 +412,7 @@ Partial Public Class CLS_DRATEREL
                 End If
             Else
 
-                If (IMPORTE_GRAVADO_PRIMA_VACACIONAL > CONCEPTOS("21").Total) And CONCEPTOS("21").Total > 0 Then
+                If IMPORTE_GRAVADO_PRIMA_VACACIONAL > CONCEPTOS("21").Total Then
                     CONCEPTOS("EX21").Total = CONCEPTOS("21").Total
                     D_21A = CONCEPTOS("PGR1")
                     D_21A.Total = D_21A.Total + (CONCEPTOS("21").Total - IMPORTE_GRAVADO_PRIMA_VACACIONAL)
