@@ -770,7 +770,7 @@ Partial Public Class CLS_DRATEREL
                 Else
                     ' Example: 6,000 over 15 days projected to 30.4 gives a base of 12,160.
                     BaseGravablePGR1 = IIf(DiasDeTrabajoActual > 0, _
-                    ((Tr.PGR1_anterior + Cc("PGR1").Total) / DiasDeTrabajoActual) * Diasproyectados, 0)
+                    ((Tr.PGR1_anterior + Cc("PGR1").Total) / DiasTrabajaTotales) * Diasproyectados, 0)
                 End If
 
                 ' '----------- CALCULAMOS EL ISPT ACTUALIZADO_ ---------------
