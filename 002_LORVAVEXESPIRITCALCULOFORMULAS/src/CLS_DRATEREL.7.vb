@@ -293,8 +293,8 @@ Partial Public Class CLS_DRATEREL
                 DIAS_PROYECTA = 30.4166
                 DT_IMSS = .Item("DNOM").Total + .Item("DPEND").Total
                 ' The period's PGR1 per day is scaled to a month. For example, 3,000 over 15 days
-                ' gives 200 × 30.4166 ≈ 6,083.32. A zero DT_IMSS yields Infinity or NaN in Double
-                ' division, not an exception.
+                ' gives 200 × 30.4166 ≈ 6,083.32. A zero DT_IMSS gives no days to project, so
+                ' PROYECTADO is then taken as 0.
                 PROYECTADO = .Item("PGR1").Total / DT_IMSS * DIAS_PROYECTA
                 ' The Cap fields are read without checking Capturado. The first nonzero one
                 ' replaces the period's PGR1.
@@ -308,6 +308,7 @@ Partial Public Class CLS_DRATEREL
                     .Item("PGR1").Total = .Item("PGR1").Cap3
                     PROYECTADO = .Item("PGR1").Total / DT_IMSS * DIAS_PROYECTA
                 End If
+                If DT_IMSS = 0 Then PROYECTADO = 0.0
                 TABLA113 = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(PROYECTADO)
                 TABLA114 = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(PROYECTADO)
                 TABLA115 = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos115(PROYECTADO)
@@ -521,8 +522,8 @@ Partial Public Class CLS_DRATEREL
                 IMPUESTO.CalculoReglamento113_(GRAVADO)
                 ' Effective rate on a month of salary, using the calendar days of FechaInicial's
                 ' month. For example, tax 900 on 9,000 gives 0.10, and PGR3 of 2,000 gives 200. A
-                ' zero SueldoDiario gives 0/0 = NaN. The result is stored in concept 51C.
-                FACTOR = IMPUESTO.ISPT / GRAVADO
+                ' zero SueldoDiario leaves the rate at 0. The result is stored in concept 51C.
+                If Not GRAVADO = 0 Then FACTOR = IMPUESTO.ISPT / GRAVADO
                 RECIBIO = mCONCEPTOS.Item("PGR3").Total
                 AJUSTE_ISPT = RECIBIO * FACTOR
                 C79.Total = AJUSTE_ISPT
