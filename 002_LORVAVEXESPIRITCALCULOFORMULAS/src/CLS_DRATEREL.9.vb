@@ -239,6 +239,8 @@ Partial Public Class CLS_DRATEREL
                             ' 34.5 = 34.5.
                             If oPERIODO.IsMesFin And oANUALES.item("58A").AcumuladoMensual < 69 Then
                                 .item("58A").Total = 69 - oANUALES.item("58A").AcumuladoMensual
+                            ElseIf oPERIODO.IsMesFin Then
+                                .item("58A").Total = 0
                             Else
                                 .item("58A").Total = 69 / 2
                             End If
@@ -267,6 +269,8 @@ Partial Public Class CLS_DRATEREL
                             ' month-end period charges the remainder.
                             If oPERIODO.IsMesFin And oANUALES.item("58B").AcumuladoMensual < 5 Then
                                 .item("58B").Total = 5 - oANUALES.item("58B").AcumuladoMensual
+                            ElseIf oPERIODO.IsMesFin Then
+                                .item("58B").Total = 0
                             Else
                                 .item("58B").Total = 5 / 2
                             End If
