@@ -656,7 +656,7 @@ Partial Public Class CLS_DRATEREL
 
                     If .Cap1 <> 0 Then
                         mCONCEPTOS.Item("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
 
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2
