@@ -495,19 +495,19 @@ Partial Public Class CLS_DRATEREL_514
             mDiversos = Decimal.Truncate(mDiversos)
 
             For Each concepto As CLS_CONCEPTO In mCONCEPTOS
-                mBusqueda = concepto.Clave.Trim & ","
-                ' InStr returns a position, and any nonzero position passes the test. Each key in
-                ' ConceptosPrevisionSocial therefore has to end with a comma, the last one
-                ' included, or it is never matched. Only perception concepts ("P") are added.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, mBusqueda) And concepto.TipoConcepto.Trim = "P" Then
+                mBusqueda = "," & concepto.Clave.Trim & ","
+                ' The key wrapped in commas is searched for in ConceptosPrevisionSocial, also
+                ' wrapped in commas with its spaces removed, so only a whole key matches. Only
+                ' perception concepts ("P") are added.
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", mBusqueda) And concepto.TipoConcepto.Trim = "P" Then
                     ' The sum is added onto whatever 49.Total already holds; it is never reset to
                     ' zero here, so running this twice doubles the amount.
                     mCONCEPTOSC("49").Total += concepto.Total
                 End If
             Next
 
-            ' EX49 is given the same total as 49.
-            mCONCEPTOSC("EX49").Total = mCONCEPTOSC("49").Total
+            ' EX49 is given the total of 49, up to the mDiversos limit.
+            mCONCEPTOSC("EX49").Total = If(mCONCEPTOSC("49").Total > mDiversos, mDiversos, mCONCEPTOSC("49").Total)
 
 
         Catch ex As Exception
