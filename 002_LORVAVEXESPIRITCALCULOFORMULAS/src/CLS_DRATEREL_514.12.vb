@@ -116,19 +116,19 @@ Partial Public Class CLS_DRATEREL_514
             For Each MICONCEPTO In mCONCEPTOS
                 sCONCEPTO = MICONCEPTO.Clave.Trim & ","
 
-                ' InStr returns a position, so any non-zero result counts as found. The trailing
-                ' comma keeps key "1" from matching inside "10,20," as long as the list ends each
-                ' key with a comma.
-                If InStr(gPARAMS02.Conceptos2pSn, sCONCEPTO) And MICONCEPTO.TipoConcepto.Trim = "P" And MICONCEPTO.Total <> 0 And MICONCEPTO.Totaliza Then
+                ' InStr returns a position, so any non-zero result counts as found. The key wrapped
+                ' in commas is searched for in the list, also wrapped in commas with its spaces
+                ' removed, so only a whole key matches.
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & sCONCEPTO) And MICONCEPTO.TipoConcepto.Trim = "P" And MICONCEPTO.Total <> 0 And MICONCEPTO.Totaliza Then
                     ' 2%SN gets Total times the rate while B2%N keeps the bare base, so 2%SN
                     ' always equals B2%N times the rate.
                     mCONCEPTOS("2%SN").Total = mCONCEPTOS("2%SN").Total + MICONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
                     mCONCEPTOS("B2%N").Total = mCONCEPTOS("B2%N").Total + MICONCEPTO.Total
                 End If
 
-                ' This test has no trailing comma and ignores type and Totaliza. Every concept
-                ' whose key appears anywhere in the IETU list adds to BIETU, deductions included.
-                If InStr(gPARAMS02.ConceptosIETU, MICONCEPTO.Clave.Trim) Then
+                ' This test ignores type and Totaliza. Every concept whose key is one of the
+                ' entries of the IETU list adds to BIETU, deductions included.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & MICONCEPTO.Clave.Trim & ",") Then
                     mCONCEPTOS("BIETU").Total = mCONCEPTOS("BIETU").Total + MICONCEPTO.Total
                 End If
             Next
@@ -223,8 +223,7 @@ Partial Public Class CLS_DRATEREL_514
                 ' Cálculo del XX-A-CHEQUE considerando la Primera Captura que este diferente de cero ( 0)
                 If MICONJUNTO_DE_CONCEPTOS("50").Cap1 <> 0 Then
                     '   1 : Al valor capturado se le restan los cheques
-                    MICONJUNTO_DE_CONCEPTOS("50").Cap1 = MICONJUNTO_DE_CONCEPTOS("50").Cap1 - MICONJUNTO_DE_CONCEPTOS("CHEQ").Total
-                    MICONJUNTO_DE_CONCEPTOS("50").Total = MICONJUNTO_DE_CONCEPTOS("50").Cap1
+                    MICONJUNTO_DE_CONCEPTOS("50").Total = MICONJUNTO_DE_CONCEPTOS("50").Cap1 - MICONJUNTO_DE_CONCEPTOS("CHEQ").Total
                     MICONJUNTO_DE_CONCEPTOS("50").Capturado = True
                     MICONJUNTO_DE_CONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                 ElseIf MICONJUNTO_DE_CONCEPTOS("50").Cap2 <> 0 Then
@@ -235,10 +234,10 @@ Partial Public Class CLS_DRATEREL_514
                     MICONJUNTO_DE_CONCEPTOS("50").Total = MICONJUNTO_DE_CONCEPTOS("50").Cap3
                 Else
                     ' Cuarto caso: STD-DIV menos los cheques
-                    MICONJUNTO_DE_CONCEPTOS("50").Cap1 = MICONJUNTO_DE_CONCEPTOS("61").Total - MICONJUNTO_DE_CONCEPTOS("CHEQ").Total
+                    MICONJUNTO_DE_CONCEPTOS("50").Cap1 = MICONJUNTO_DE_CONCEPTOS("61").Total
                     ' This uses the 61.Total set by the block above, so the STD-DIV step must stay
-                    ' before this one. As with 61, the result is stored as a capture.
-                    MICONJUNTO_DE_CONCEPTOS("50").Total = MICONJUNTO_DE_CONCEPTOS("50").Cap1
+                    ' before this one. As with 61, the value before cheques is stored as a capture.
+                    MICONJUNTO_DE_CONCEPTOS("50").Total = MICONJUNTO_DE_CONCEPTOS("50").Cap1 - MICONJUNTO_DE_CONCEPTOS("CHEQ").Total
                     MICONJUNTO_DE_CONCEPTOS("50").Capturado = True
                     MICONJUNTO_DE_CONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                 End If
@@ -373,14 +372,13 @@ Partial Public Class CLS_DRATEREL_514
         ' A 29 February hire date falls back to 28 February in a non-leap year, because that date
         ' does not exist in such a year.
         If mes = 2 And dia = 29 AndAlso Not DateTime.IsLeapYear(DateTime.Now.Year) Then
-            ' The string is built as day/month/year, so Convert.ToDateTime reads it correctly only
-            ' under a culture that puts the day first.
+            ' The string is built as day/month/year and is parsed with that exact pattern.
             strfecha = dia - 1 & "/" & mes & "/" & DateTime.Now.Year.ToString
         Else
             strfecha = dia & "/" & mes & "/" & DateTime.Now.Year.ToString
         End If
 
-        fecaniv = Convert.ToDateTime(strfecha)
+        fecaniv = DateTime.ParseExact(strfecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
         ' fecaniv is at midnight, so dias is 0 on the anniversary day itself.
         dias = DateDiff(DateInterval.Day, fecaniv, Date.Now)
@@ -397,7 +395,7 @@ Partial Public Class CLS_DRATEREL_514
                 strfecha = dia & "/" & mes & "/" & DateTime.Now.Year - 1
             End If
 
-            Return Convert.ToDateTime(strfecha)
+            Return DateTime.ParseExact(strfecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
 
     End Function
