@@ -187,10 +187,13 @@ Partial Public Class CLS_DRATEREL_514
                         ' cap, so those formulas must run before this one in the same
                         ' calculation.
                         EXEN_OTROS = mCONCEP("10").Exento + mCONCEP("17").Exento + mCONCEP("18").Exento
-                        ' Only the 10C exemption is changed here, and only when the combined
+                        ' Only the 10C exempt and taxable parts are changed here, and only when the combined
                         ' 10, 17 and 18 exemptions exceed the 5× cap; the EX10 and EXEN totals
                         ' below take whatever value results.
-                        If EXEN_OTROS > EXEN Then mCONCEP("10C").Exento = EXEN - EXEN_OTROS
+                        If EXEN_OTROS > EXEN Then
+                            mCONCEP("10C").Exento = 0
+                            mCONCEP("10C").Gravado = mCONCEP("10C").Total
+                        End If
                     End If
 
                     ' EX10 and EXEN are added to, not assigned, so running this twice in one
@@ -284,11 +287,10 @@ Partial Public Class CLS_DRATEREL_514
                     If CollectionTB_DatoExtraTrab.Length > 0 Then PAGO_CE_ = IIf(Not IsDBNull(CollectionTB_DatoExtraTrab(0)("COMP_EJECUTIVA")), CollectionTB_DatoExtraTrab(0)("COMP_EJECUTIVA"), False)
                     If PAGO_CE_ = True Then
 
-                        ' InStr here matches any substring of the list, with no comma
-                        ' delimiters. Leaving here keeps Total at the 0 set above and leaves
-                        ' Exento and Gravado as they were.
-                        If InStr(gPARAMS02.NoPagaFondoDepto, mTRAB.ClaveDepartamento.Trim) <> 0 Then Exit Function
-                        If InStr(gPARAMS02.NoPagaFondoPuesto, mTRAB.ClavePuesto.Trim) <> 0 Then Exit Function
+                        ' Only a whole entry of the list matches. Leaving here keeps Total at
+                        ' the 0 set above and leaves Exento and Gravado as they were.
+                        If mTRAB.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & mTRAB.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                        If mTRAB.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & mTRAB.ClavePuesto.Trim & ",") <> 0 Then Exit Function
 
                         'calcula BONO
                         SDIAS = mCONCEP("DVIG").Total + mCONCEP("DVAC").Total + mCONCEP("SEPD").Total
