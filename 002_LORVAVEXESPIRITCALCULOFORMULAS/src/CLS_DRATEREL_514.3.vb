@@ -384,7 +384,8 @@ Partial Public Class CLS_DRATEREL_514
                         If mTRABAJADOR.ClaveCompania.Trim = "009" Then
                             ' Cap3 keeps the yearly prima spread over 365 days for company "009".
                             .Item("21").Cap3 = .Item("21").Total / 365
-                            cexpcalcpv = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(dFechaGeneracion.Day.ToString & "/" & dFechaGeneracion.Month.ToString & "/" & DateTime.Now.Year)) And mPERIODO.FechaFinal >= CDate(dFechaGeneracion.Day.ToString & "/" & dFechaGeneracion.Month.ToString & "/" & DateTime.Now.Year)
+                            cexpcalcpv = DateDiff(DateInterval.Day, New Date(2014, 1, 16), New Date(mPERIODO.Ejercicio, dFechaGeneracion.Month, dFechaGeneracion.Day)) And mPERIODO.FechaFinal >= New Date(mPERIODO.Ejercicio, dFechaGeneracion.Month, dFechaGeneracion.Day)
+                            If cexpcalcpv > 365 Then cexpcalcpv = 365
                             .Item("21").Total = .Item("21").Cap3 * cexpcalcpv
                         End If
 
@@ -421,7 +422,7 @@ Partial Public Class CLS_DRATEREL_514
                             End If
                         Else
                             '------------------------
-                            If idUMA > .Item("21").Total And .Item("21").Total > 0 Then
+                            If .Item("21").Total > idUMA Then
                                 .Item("EX21").Total = idUMA
                                 .Item("PGR1").Total += .Item("21").Total - idUMA
                                 .Item("21").Exento = idUMA
