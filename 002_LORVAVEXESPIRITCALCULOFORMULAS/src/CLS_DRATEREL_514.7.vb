@@ -146,12 +146,10 @@ Partial Public Class CLS_DRATEREL_514
 
 
             ' Captured values are tried in order Cap1, Cap2, Cap3. A numeric compared with Nothing
-            ' is compared with zero, so a captured zero counts as absent. Only the Cap1 path also
-            ' adds the amount into the DNOM total.
+            ' is compared with zero, so a captured zero counts as absent.
             If objC.Capturado Then
                 If objC.Cap1 <> Nothing Then
                     objC.Total = objC.Cap1
-                    mCONCEPTOS("DNOM").Total += objC.Cap1
                 Else
                     If objC.Cap2 <> Nothing Then
                         objC.Total = objC.Cap2
@@ -535,7 +533,7 @@ Partial Public Class CLS_DRATEREL_514
             Dim SigaEnenro As Integer
             SigaEnenro = 0
 
-            If dias = 31 And _
+            If DateTime.DaysInMonth(Periodo.FechaInicial.Year, Periodo.FechaInicial.Month) = 31 And _
                (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And _
                Trabajador.CategoriaFactor = "C" And _
                gPARAMS02.PagoConfianza Then
