@@ -206,19 +206,18 @@ Public Class CLS_DRATEREL_514_fin
                         C.Item("19").Gravado = C.Item("19").Total - C.Item("19").Exento
                     End If
                 ElseIf C.Item("19").Cap1 <> 0 Then
-                    ' InStr is a substring test. A key counts as listed if it appears anywhere
-                    ' inside the parameter string, not only as a whole entry.
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalTT, T.TipoTrabajador.Trim) Then
+                    ' A key counts as listed only as a whole entry of the parameter string.
+                    If T.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & T.TipoTrabajador.Trim & ",") Then
                         ' An excluded worker ends with Capturado = False, and Total keeps whatever
                         ' value it had before.
                         C.Item("19").Capturado = False
                         Exit Function
                     End If
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, T.ClaveDepartamento.Trim) Then
+                    If T.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & T.ClaveDepartamento.Trim & ",") Then
                         C.Item("19").Capturado = False
                         Exit Function
                     End If
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, T.ClavePuesto.Trim) Then
+                    If T.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & T.ClavePuesto.Trim & ",") Then
                         C.Item("19").Capturado = False
                         Exit Function
                     End If
@@ -582,8 +581,8 @@ Public Class CLS_DRATEREL_514_fin
                             .Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -597,8 +596,8 @@ Public Class CLS_DRATEREL_514_fin
                             .Cap1 = mFINIQUITO.AntiguedadMonto / .Cap3
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * .Cap3
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * .Cap3
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * .Cap3
@@ -1078,7 +1077,7 @@ Public Class CLS_DRATEREL_514_fin
 
                     End If
                 Else
-                    If mSALDOS.Item("49Y") IsNot Nothing Then
+                    If mSALDOS.Item("64") IsNot Nothing Then
                         .Total = mSALDOS.Item("64").Saldo
                     End If
                 End If
