@@ -211,11 +211,10 @@ Partial Public Class CLS_DRATEREL_fin : Inherits CLS_DRATEREL
                         Else
                             If Not .Item("19").Cap1 = 0 Then
                                 ' InStr returns the position of the code in each list, and any
-                                ' nonzero position counts as True. A code found as part of a
-                                ' longer entry therefore also matches.
-                                If InStr(gPARAMS02.NoPagaPrimaDominicalTT, mTRABAJADOR.TipoTrabajador.Trim) _
-                                          OrElse InStr(gPARAMS02.NoPagaPrimaDominicalDepto, mTRABAJADOR.ClaveDepartamento.Trim) _
-                                          OrElse InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, mTRABAJADOR.ClavePuesto.Trim) _
+                                ' nonzero position counts as True. Only a whole entry matches.
+                                If mTRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTRABAJADOR.TipoTrabajador.Trim & ",") _
+                                          OrElse mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") _
+                                          OrElse mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") _
                                           OrElse mTRABAJADOR.Descanso1.Trim = "DOMINGO" Or mTRABAJADOR.Descanso2.Trim = "DOMINGO" Then
                                     ' Leaves before the EXEN accumulation below, so an excluded
                                     ' worker adds no EX19 to EXEN.
@@ -394,9 +393,8 @@ Partial Public Class CLS_DRATEREL_fin : Inherits CLS_DRATEREL
                 Else
                     If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
 
-                        ' Counts from January 1 of the current system year, not the termination
-                        ' year. "01/01/" parses the same in day-first and month-first cultures.
-                        mFechaIn = "01/01/" & Date.Now.Year.ToString
+                        ' Counts from January 1 of the termination year.
+                        mFechaIn = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
                         ' A hire date inside the year moves the start to the hire date.
                         If mFINIQUITO.FechaIngreso >= mFechaIn Then
@@ -501,8 +499,8 @@ Partial Public Class CLS_DRATEREL_fin : Inherits CLS_DRATEREL
                         .Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         .Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        .Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                        .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        .Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         .Cap1 = mFINIQUITO.IndeminizacionDias
                         .Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -515,8 +513,8 @@ Partial Public Class CLS_DRATEREL_fin : Inherits CLS_DRATEREL
                         .Cap1 = mFINIQUITO.AntiguedadMonto / .Cap3
                         .Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        .Total = (mFINIQUITO.AntiguedadMeses * 30) * .Cap3
+                        .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        .Total = (mFINIQUITO.IndemnizacionMeses * 30) * .Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         .Cap1 = mFINIQUITO.IndeminizacionDias
                         .Total = mFINIQUITO.IndeminizacionDias * .Cap3
@@ -894,8 +892,8 @@ Partial Public Class CLS_DRATEREL_fin : Inherits CLS_DRATEREL
                     End If
 
                     ' Exempt is the whole 45 total while it fits the limit together with what was
-                    ' paid this month. Otherwise it is the limit.
-                    mImporte = IIf(.Item("45").Total + mANUALES.Item("45").AcumuladoMensual <= mTopeCrece, .Item("45").Total, mTopeCrece)
+                    ' paid this month. Otherwise it is what is left of the limit after that.
+                    mImporte = IIf(.Item("45").Total + mANUALES.Item("45").AcumuladoMensual <= mTopeCrece, .Item("45").Total, Math.Max(0, mTopeCrece - mANUALES.Item("45").AcumuladoMensual))
 
                     .Item("EX49").Total = mImporte
                     .Item("EXEN").Total = .Item("EXEN").Total + .Item("EX49").Total
@@ -980,7 +978,7 @@ Partial Public Class CLS_DRATEREL_fin : Inherits CLS_DRATEREL
                     mConcepto.Total = 0
                 End If
             Else
-                If Not mSALDOS.Item("49Y") Is Nothing Then
+                If Not mSALDOS.Item("64") Is Nothing Then
                     mConcepto.Total = mSALDOS.Item("64").Saldo
                 End If
             End If
@@ -1440,8 +1438,8 @@ Partial Public Class CLS_DRATEREL_fin : Inherits CLS_DRATEREL
                     mMesAnterior = 12 : mAnioAnterior = mAnioAnterior - 1
                 End If
 
-                mFechaInicial = CDate("23/" & mMesAnterior & "/" & mAnioAnterior)
-                mFechaFinal = CDate("22/" & mPERIODO.FechaCorteFinal.Month.ToString & "/" & mPERIODO.FechaCorteFinal.Year.ToString)
+                mFechaInicial = New Date(mAnioAnterior, mMesAnterior, 23)
+                mFechaFinal = New Date(mPERIODO.FechaCorteFinal.Year, mPERIODO.FechaCorteFinal.Month, 22)
 
                 Dim mDT As DataTable, mSql As String, mNumReg As Integer
                 mDT = mTRABAJADOR.GetAusentismos()
