@@ -121,9 +121,9 @@ Partial Public Class CLS_DRYCLEAN
                 If Mid(PeriodoCki.Categoria, 1, 1) = "S" Then
                     If gPARAMS02.PagoVigencia = "NO" Then mDVIG = .Item("DNOM").Total / 6 Else mDVIG = .Item("DVIG").Total / 6
                     .Item("SEPD").Cap1 = .Item("DNOM").Total / 6
-                    ' Total is one sixth of DVIG. For example, 6 days worked gives 1 and 3 days
-                    ' gives 0.5. Cap1 holds the same ratio for DNOM.
-                    .Item("SEPD").Total = .Item("DVIG").Total / 6
+                    ' Total is one sixth of DVIG, or of DNOM when PagoVigencia is "NO". For example,
+                    ' 6 days worked gives 1 and 3 days gives 0.5. Cap1 holds the same ratio for DNOM.
+                    .Item("SEPD").Total = mDVIG
 
                     ' The DAUS < 7 test reads the value from before this block rebuilds it. Moving
                     ' the rebuild above this test changes which workers get the deduction.
@@ -458,9 +458,9 @@ Partial Public Class CLS_DRYCLEAN
     End Function
     Function c_PROAG_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
-            ' DateDiff by year counts calendar-year boundaries, then 1 is added. A hire on 31 Dec
-            ' with a period ending 1 Jan gives 2.
-            Dim Antig As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years of service, then 1 is added. A hire on 31 Dec with a period ending
+            ' 1 Jan gives 1.
+            Dim Antig As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim Colection As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim dDIAS As Integer
             Dim dOM As Double
@@ -483,7 +483,7 @@ Partial Public Class CLS_DRYCLEAN
     Function c_AGUI_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim Conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim Antig As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim Antig As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim dDIAS As Integer
             Dim dOM As Double
             Dim mdtFactores() As DataRow
@@ -502,7 +502,7 @@ Partial Public Class CLS_DRYCLEAN
     End Function
     Function c_PVAC_PROVISION_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
-            Dim Antig As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim Antig As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim Conceptos As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim dVacasisAntig As Integer
             Dim dOM As Double
