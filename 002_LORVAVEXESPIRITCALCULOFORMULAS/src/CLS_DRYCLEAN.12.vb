@@ -29,9 +29,9 @@ Partial Public Class CLS_DRYCLEAN
             mCONs = mCONCEPTOS
 
 
-            ' DateDiff by year counts calendar year boundaries, not full years, so a December hire
-            ' with a period ending the next January gives 1, and the +1 makes it 2.
-            mANOS = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years of service up to the period end, plus 1, so a December hire with a
+            ' period ending the next January gives 1.
+            mANOS = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
 
             xFilas = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' " & _
@@ -364,16 +364,16 @@ Partial Public Class CLS_DRYCLEAN
             mCONCEPTOS("BIETU").Total = 0
 
             For Each cCONCEPTO In mCONCEPTOS
-                ' The appended comma makes "1" match only the list entry "1," and not "10,".
-                xCLAVE = cCONCEPTO.Clave.Trim & ","
+                ' The surrounding commas make "1" match only the list entry "1," and not "10," or "11,".
+                xCLAVE = "," & cCONCEPTO.Clave.Trim & ","
                 ' InStr returns a position that is combined bitwise with the Boolean tests (True
                 ' is -1), so any nonzero position passes when the other three tests hold.
-                If InStr(gPARAMS02.Conceptos2pSn, xCLAVE) And (cCONCEPTO.TipoConcepto.Trim = "P") And (cCONCEPTO.Total <> 0) And (cCONCEPTO.Totaliza = True) Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", xCLAVE) And (cCONCEPTO.TipoConcepto.Trim = "P") And (cCONCEPTO.Total <> 0) And (cCONCEPTO.Totaliza = True) Then
                     mCONCEPTOS("2%SN").Total += cCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
                     mCONCEPTOS("B2%N").Total += cCONCEPTO.Total
                 End If
                 'INSERTA EL IETU AQUI PARA QUE PUEDA SANCIONARSE ANTES DE CALCULAR
-                If InStr(gPARAMS02.ConceptosIETU, cCONCEPTO.Clave.Trim) Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & cCONCEPTO.Clave.Trim & ",") Then
                     mCONCEPTOS("BIETU").Total += cCONCEPTO.Total
                 End If
             Next
@@ -461,11 +461,9 @@ Partial Public Class CLS_DRYCLEAN
                 'PARA OBTENER EL SUELDO EN MONEDA EXTRANJERA
 
                 If mCons("50").Cap1 <> 0 Then
-                    ' Cap1 is replaced by Cap1 minus CHEQ and saved as an incidence, so each
-                    ' further call for the same period subtracts CHEQ again from the stored
-                    ' capture.
-                    mCons("50").Cap1 = mCons("50").Cap1 - mCons("CHEQ").Total
-                    mCons("50").Total = mCons("50").Cap1
+                    ' Cap1 is kept as captured and CHEQ is subtracted only from the total, so
+                    ' further calls for the same period give the same result.
+                    mCons("50").Total = mCons("50").Cap1 - mCons("CHEQ").Total
                     mCons("50").Capturado = True
                     mCons("50").InsertIncidencia(mTRABAJADOR.Clave)
                 ElseIf mCons("50").Cap2 <> 0 Then
@@ -473,8 +471,8 @@ Partial Public Class CLS_DRYCLEAN
                 ElseIf mCons("50").Cap3 <> 0 Then
                     mCons("50").Total = mCons("50").Cap3
                 Else
-                    mCons("50").Cap1 = mCons("61").Total - mCons("CHEQ").Total
-                    mCons("50").Total = mCons("50").Cap1
+                    mCons("50").Cap1 = mCons("61").Total
+                    mCons("50").Total = mCons("50").Cap1 - mCons("CHEQ").Total
                     mCons("50").Capturado = True
                     mCons("50").InsertIncidencia(mTRABAJADOR.Clave)
                 End If
@@ -580,8 +578,7 @@ Partial Public Class CLS_DRYCLEAN
         ' A 29 February hire date becomes the 28th in a year that is not a leap year.
         If (xMes = 2 And xDia = 29) AndAlso Not (Date.IsLeapYear(Date.Now.Year)) Then
 
-            ' The text is in day/month/year order and is parsed with the current culture, so it
-            ' needs a day-first date format.
+            ' The text is in day/month/year order and is parsed with that exact format.
             mFecha = xDia - 1 & "/" & xMes & "/" & Date.Now.Year.ToString
 
         Else
@@ -590,7 +587,7 @@ Partial Public Class CLS_DRYCLEAN
 
         End If
 
-        mUltimoAnvi = Convert.ToDateTime(mFecha)
+        mUltimoAnvi = DateTime.ParseExact(mFecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         ' Only a strictly positive difference counts as already passed. On the anniversary day
         ' itself the previous year's date is returned.
         xFechaDiff = DateDiff(DateInterval.Day, mUltimoAnvi, Date.Now)
@@ -613,6 +610,6 @@ Partial Public Class CLS_DRYCLEAN
 
         End If
 
-        Return Convert.ToDateTime(mFecha)
+        Return DateTime.ParseExact(mFecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
     End Function
 End Class
