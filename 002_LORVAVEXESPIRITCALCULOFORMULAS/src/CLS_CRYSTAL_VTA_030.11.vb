@@ -211,9 +211,9 @@ Partial Public Class CLS_CRYSTAL_VTA_030
          ' mdia_30 is always 0 in this method, so no extra day is ever added to the IMSS day
          ' counts.
          mdia_30 = 0
-         ' This takes the newest rate row dated no later than the current clock, not the period
-         ' dates. If no row matches, every rate stays 0 and every component below comes out 0.
-         DRs = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+         ' This takes the newest rate row dated no later than the period's start date. If no row
+         ' matches, every rate stays 0 and every component below comes out 0.
+         DRs = dbPORCIMSS.Select("FECHA<=#" & rPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
          If DRs.Length > 0 Then
             DR = DRs(0)
             mcfp = DR("cfp")

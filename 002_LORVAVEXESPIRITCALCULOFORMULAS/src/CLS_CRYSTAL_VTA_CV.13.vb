@@ -169,16 +169,15 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
             mCONCEPTOS.Item("BIETU").Total = 0
             For Each mCONCEP In mCONCEPTOS
                 mFORMLUA = mCONCEP.Clave.Trim & ","
-                ' Membership is a substring test against the key plus a comma, so Conceptos2pSn is
-                ' expected as comma-terminated keys. The rate is multiplied directly, so 0.02 on
-                ' 10000 adds 200.
-                If InStr(gPARAMS02.Conceptos2pSn, mFORMLUA) And mCONCEP.TipoConcepto.Trim = "P" And mCONCEP.Total <> 0 And mCONCEP.Totaliza Then
+                ' The key and the list, its spaces dropped, are wrapped in commas, so only a whole
+                ' key matches. The rate is multiplied directly, so 0.02 on 10000 adds 200.
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & mFORMLUA) And mCONCEP.TipoConcepto.Trim = "P" And mCONCEP.Total <> 0 And mCONCEP.Totaliza Then
                     mCONCEPTOS.Item("2%SN").Total = mCONCEPTOS.Item("2%SN").Total + ((mCONCEP.Total) * gPARAMS02._2PorcientoSobreNomina)
                     mCONCEPTOS.Item("B2%N").Total = mCONCEPTOS.Item("B2%N").Total + ((mCONCEP.Total))
                 End If
-                ' This test has no trailing comma and ignores type, Totaliza and zero totals, so
-                ' BIETU adds every concept whose key occurs anywhere in ConceptosIETU.
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEP.Clave.Trim) Then
+                ' This test ignores type, Totaliza and zero totals, so BIETU adds every concept
+                ' whose whole key is listed in ConceptosIETU.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mFORMLUA) Then
                     mCONCEPTOS.Item("BIETU").Total = mCONCEPTOS.Item("BIETU").Total + ((mCONCEP.Total))
                 End If
             Next
@@ -385,9 +384,8 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
             sFecha = CStr(mDIA) & "/" & CStr(mMES) & "/" & Date.Now.Year.ToString
 
         End If
-        ' Convert.ToDateTime reads the d/m/yyyy string with the current culture, so the
-        ' day-before-month order relies on that culture's date pattern.
-        UA = Convert.ToDateTime(sFecha)
+        ' The d/m/yyyy string is parsed in that exact format, whatever the machine's culture.
+        UA = Date.ParseExact(sFecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         Diff = DateDiff(DateInterval.Day, UA, Date.Now)
         ' A positive day count means this year's anniversary has passed. Otherwise the same day of
         ' the previous year is returned, with the same 28 February shift.
@@ -399,7 +397,7 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
             Else
                 sFecha = CStr(mDIA) & "/" & CStr(mMES) & "/" & (Date.Now.Year - 1).ToString
             End If
-            UA = Convert.ToDateTime(sFecha)
+            UA = Date.ParseExact(sFecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
             Return UA
         End If
     End Function

@@ -338,10 +338,9 @@ Terminar:
             ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
 
                 d = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
-                ' d is an Integer, so the quotient is rounded to the nearest whole year when it is
-                ' stored. For example, 548 days gives 2 years and 547 gives 1. Anything below one
-                ' year counts as 1.
-                d /= 365
+                ' Integer division keeps whole years only. For example, 548 days gives 1 year and
+                ' 730 gives 2. Anything below one year counts as 1.
+                d \= 365
                 d = System.Math.Truncate(d)
                 d = IIf(d <= 0, 1, d)
 
@@ -502,9 +501,9 @@ Terminar:
             ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
 
                 d = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
-                ' This is the same year count as for vacations: the quotient is rounded when
-                ' stored in the Integer, with a minimum of 1.
-                d /= 365
+                ' This is the same year count as for vacations: whole years by integer division,
+                ' with a minimum of 1.
+                d \= 365
                 d = System.Math.Truncate(d)
                 d = IIf(d <= 0, 1, d)
 
@@ -584,8 +583,8 @@ Terminar:
                     CONCEPTO.Cap1 = (mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario)
                     CONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                 ElseIf mFINIQUITO.IndemnizacionMeses Then
-                    CONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                    CONCEPTO.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                    CONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                    CONCEPTO.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                 ElseIf mFINIQUITO.IndeminizacionDias Then
                     CONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                     CONCEPTO.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -600,8 +599,8 @@ Terminar:
                     CONCEPTO.Cap1 = (mFINIQUITO.AntiguedadMonto / CONCEPTO.Cap3)
                     CONCEPTO.Total = mFINIQUITO.AntiguedadMonto
                 ElseIf mFINIQUITO.IndemnizacionMeses Then
-                    CONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                    CONCEPTO.Total = mFINIQUITO.AntiguedadMeses * 30 * CONCEPTO.Cap3
+                    CONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                    CONCEPTO.Total = mFINIQUITO.IndemnizacionMeses * 30 * CONCEPTO.Cap3
                 ElseIf mFINIQUITO.IndeminizacionDias Then
                     CONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
                     CONCEPTO.Total = mFINIQUITO.IndeminizacionDias * CONCEPTO.Cap3
@@ -993,7 +992,7 @@ Terminar:
 
             If CONCEPTOS.Item("45").Capturado Then
                 REGISTRO = CONCEPTOS.Item("45").Cap1
-                REGISTRO = CONCEPTOS.Item("45").Cap2
+                If CONCEPTOS.Item("45").Cap2 <> 0 Then REGISTRO = CONCEPTOS.Item("45").Cap2
             Else
 
                 ' Worker types starting with "S" use the ValesDespensaSp rate and all others use
@@ -1141,10 +1140,10 @@ Terminar:
 
                     'Validacion del limite de acumulado que se registro anteriormente
                     If COLLECTION.Item("45A").Total > 0 Then
-                        ' Whenever a prorated amount exists, it is replaced by what remains of
-                        ' Cap1 after this month's payments. Example: Cap1 900 with 300 paid gives
-                        ' 600. When the paid amount reaches Cap1, the prorated amount stays.
-                        If mANUALES.Item("45A").AcumuladoMensual < COLLECTION.Item("45A").Cap1 Then
+                        ' A prorated amount that would take this month's payments past Cap1 is
+                        ' cut to what remains of Cap1. Example: Cap1 900 with 300 paid gives at
+                        ' most 600. When the paid amount reaches Cap1, the prorated amount stays.
+                        If mANUALES.Item("45A").AcumuladoMensual < COLLECTION.Item("45A").Cap1 And COLLECTION.Item("45A").Total + mANUALES.Item("45A").AcumuladoMensual > COLLECTION.Item("45A").Cap1 Then
                             COLLECTION.Item("45A").Total = COLLECTION.Item("45A").Cap1 - mANUALES.Item("45A").AcumuladoMensual
                         End If
                     End If
@@ -1197,7 +1196,7 @@ Terminar:
                     CONCEPTO.Total = 0
                 End If
             Else
-                If mSALDOS.Item("49Y") IsNot Nothing Then
+                If mSALDOS.Item("64") IsNot Nothing Then
                     CONCEPTO.Total = mSALDOS.Item("64").Saldo
                 End If
             End If
@@ -1397,7 +1396,7 @@ Terminar:
                 If mSALDOS.Item("54") IsNot Nothing Then
                     ' The refund is both fund balances plus 42 counted twice, less what 54B
                     ' already returned this year. Example: 5000 + 5000 + 2 × 200 − 0 = 10400.
-                    CONCEPTO.Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + COLLECTION.Item("42").Total * 2 - Acumulado54B
+                    CONCEPTO.Total = mSALDOS.Item("54").Saldo + If(mSALDOS.Item("54A") Is Nothing, 0.0, mSALDOS.Item("54A").Saldo) + COLLECTION.Item("42").Total * 2 - Acumulado54B
                 End If
             End If
 
@@ -1636,8 +1635,8 @@ Terminar:
                 Ano -= 1
             End If
 
-            FInicio = "23/" & Mes & "/" & Ano
-            FLimite = "22/" & PERIODO.FechaCorteFinal.Month.ToString & "/" & PERIODO.FechaCorteFinal.Year.ToString
+            FInicio = New Date(Ano, Mes, 23)
+            FLimite = New Date(PERIODO.FechaCorteFinal.Year, PERIODO.FechaCorteFinal.Month, 22)
 
             Ausentismos = TRABAJADOR.GetAusentismos()
 

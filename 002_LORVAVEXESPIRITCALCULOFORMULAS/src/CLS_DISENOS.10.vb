@@ -94,9 +94,9 @@ Public Function fnUltimoAniversario(ByVal FechaIngreso As Date) As Date
     ' which is always this year's or last year's anniversary.
     Dim mes As Integer = FechaIngreso.Month
     Dim dia As Integer = FechaIngreso.Day
-    ' The date is built as text in day/month/year order and read by Convert.ToDateTime with
-    ' the current culture, so that culture must put the day first. A 29 February hire falls on
-    ' 28 February in a year without that day, because 29/2 would not parse.
+    ' The date is built as text in day/month/year order and read as such whatever the current
+    ' culture. A 29 February hire falls on 28 February in a year without that day, because
+    ' 29/2 would not parse.
     If mes = 2 And dia = 29 And DateTime.IsLeapYear(Date.Now.Year) = False Then
         stringDate = dia - 1 & "/" & mes & "/" & Date.Now.Year.ToString
     Else
@@ -104,7 +104,7 @@ Public Function fnUltimoAniversario(ByVal FechaIngreso As Date) As Date
     End If
 
     'Convertimos stringDate a tipo Date
-    FechaAniversario = Convert.ToDateTime(stringDate)
+    FechaAniversario = Date.ParseExact(stringDate, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
     'Obtenemos los días de diferencia entre el el Ultimo Aniversario y la Fecha Actual
     diferencia = DateDiff(Microsoft.VisualBasic.DateInterval.Day, FechaAniversario, Date.Now)
@@ -121,10 +121,10 @@ Public Function fnUltimoAniversario(ByVal FechaIngreso As Date) As Date
             ' as numbers before being joined. Example: hired 29/02/2016, today 15/01/2023.
             ' This year's 28/02/2023 is still ahead and 2022 has no 29 February, so 28/02/2022
             ' is returned.
-            Return Convert.ToDateTime(dia - 1 & "/" & mes & "/" & Date.Now.Year - 1)
+            Return Date.ParseExact(dia - 1 & "/" & mes & "/" & Date.Now.Year - 1, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         Else
 
-            Return Convert.ToDateTime(dia & "/" & mes & "/" & Date.Now.Year - 1)
+            Return Date.ParseExact(dia & "/" & mes & "/" & Date.Now.Year - 1, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
 
     End If

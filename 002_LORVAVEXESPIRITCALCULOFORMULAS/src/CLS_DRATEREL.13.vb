@@ -97,7 +97,7 @@ Partial Public Class CLS_DRATEREL
 #Region "OBTIENE ULTIMO ANIVERSARIO"
     Public Function fnUltimoAniversario(ByVal FechaIngreso As Date) As Date
         ' These names hold the month and day swapped, so the text below is day, then month, then
-        ' year, and parsing relies on the current culture reading that order.
+        ' year, and it is parsed in that exact order whatever the current culture.
         Dim dia As Integer = FechaIngreso.Month
         Dim Mes As Integer = FechaIngreso.Day
 
@@ -106,7 +106,7 @@ Partial Public Class CLS_DRATEREL
         Dim fecha As Date
 
         Dim fechaText As String = If(bisiesto = 1, Mes - 1 & "/" & dia & "/" & Date.Now.Year.ToString, Mes & "/" & dia & "/" & Date.Now.Year.ToString)
-        fecha = Convert.ToDateTime(fechaText)
+        fecha = Date.ParseExact(fechaText, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
         Dim diaFaltan As Integer = DateDiff(DateInterval.Day, fecha, Date.Now)
 
@@ -116,7 +116,7 @@ Partial Public Class CLS_DRATEREL
         Else
             Dim Bisesto2 As Integer = If(dia = 2 And Mes = 29 AndAlso Not DateTime.IsLeapYear(Now.Year - 1), 1, 0)
             Dim fechaText2 As String = If(Bisesto2 = 1, Mes - 1 & "/" & dia & "/" & Date.Now.Year - 1, Mes & "/" & dia & "/" & Date.Now.Year - 1)
-            Return Convert.ToDateTime(fechaText2)
+            Return Date.ParseExact(fechaText2, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
     End Function
 #End Region

@@ -354,15 +354,14 @@ Partial Public Class CLS_DRYCLEAN
 
                         If .Item("19").Cap1 <> 0 Then
                             ' InStr returns a position, and any nonzero value counts as True.
-                            ' A worker's code therefore matches when it appears anywhere
-                            ' inside the parameter list, including as part of a longer code.
-                            If InStr(gPARAMS02.NoPagaPrimaDominicalTT, mTRABAJADOR.TipoTrabajador.Trim) Then
+                            ' A worker's code matches only as a whole entry of the list.
+                            If mTRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTRABAJADOR.TipoTrabajador.Trim & ",") Then
                                 .Item("19").Cap1 = 0.0#
                             End If
-                            If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, mTRABAJADOR.ClaveDepartamento.Trim) Then
+                            If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") Then
                                 .Item("19").Cap1 = 0.0#
                             End If
-                            If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, mTRABAJADOR.ClavePuesto.Trim) Then
+                            If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") Then
                                 .Item("19").Cap1 = 0.0#
                             End If
                             ' Workers whose rest day is Sunday get no premium from Cap1.

@@ -160,10 +160,10 @@ Partial Public Class CLS_DRYCLEAN
 
             ' Pays only when the hire date falls before the period start and this year's
             ' anniversary lies between FechaInicial and FechaFinal. The year comes from Now.Year,
-            ' not from the period. The date is built as a day/month/year string, so CDate reads it
-            ' in the current culture's order. A 29 February hire date cannot be parsed in a
-            ' non-leap year, and control passes to the Catch.
-            If mFecha_ing < Fecha_Ingreso_2.FechaInicial And Fecha_Ingreso_2.FechaInicial <= CDate(mFecha_ing.Day.ToString & "/" & mFecha_ing.Month.ToString & "/" & Now.Year) And Fecha_Ingreso_2.FechaFinal >= CDate(mFecha_ing.Day.ToString & "/" & mFecha_ing.Month.ToString & "/" & Now.Year) Then
+            ' not from the period. The date is built from its parts, whatever the culture. A 29
+            ' February hire date is not a valid date in a non-leap year, and control passes to the
+            ' Catch.
+            If mFecha_ing < Fecha_Ingreso_2.FechaInicial And Fecha_Ingreso_2.FechaInicial <= New Date(Now.Year, mFecha_ing.Month, mFecha_ing.Day) And Fecha_Ingreso_2.FechaFinal >= New Date(Now.Year, mFecha_ing.Month, mFecha_ing.Day) Then
 
                 'complecta anio o no
                 mANIOS = DateDiff(DateInterval.Day, mFecha_ing, Fecha_Ingreso_2.FechaInicial.AddMonths(-2)) / 365

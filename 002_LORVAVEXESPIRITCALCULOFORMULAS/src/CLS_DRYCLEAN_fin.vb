@@ -1572,8 +1572,8 @@ Partial Public Class CLS_DRYCLEAN_fin
                     año = año - 1
                 End If
 
-                donde = CDate("23/" & mes & "/" & año)
-                AL = CDate("22/" & mPERIODOc.FechaCorteFinal.Month.ToString & "/" & mPERIODOc.FechaCorteFinal.Year.ToString)
+                donde = New Date(año, mes, 23)
+                AL = New Date(mPERIODOc.FechaCorteFinal.Year, mPERIODOc.FechaCorteFinal.Month, 22)
                 NewAsu = mTRABAJADORc.GetAusentismos()
 
 

@@ -270,15 +270,14 @@ Partial Public Class CLS_DISENO_fin
 
                 ElseIf mCOLECCION.Item("19").Cap1 <> 0.0# Then
 
-                    ' The exclusion lists apply only on the Cap1 path. InStr matches anywhere
-                    ' in the parameter string, so a code that appears inside the list counts
-                    ' as listed. Exit Function also skips the EXEN update at the end of the
-                    ' method.
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalTT, mTRABAJADORcListwais.TipoTrabajador.Trim) <> 0 Then
+                    ' The exclusion lists apply only on the Cap1 path. Only a whole listed key
+                    ' counts as listed, and a blank key never does. Exit Function also skips
+                    ' the EXEN update at the end of the method.
+                    If mTRABAJADORcListwais.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTRABAJADORcListwais.TipoTrabajador.Trim & ",") <> 0 Then
                         Exit Function
-                    ElseIf InStr(gPARAMS02.NoPagaPrimaDominicalDepto, mTRABAJADORcListwais.ClaveDepartamento.Trim) <> 0 Then
+                    ElseIf mTRABAJADORcListwais.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTRABAJADORcListwais.ClaveDepartamento.Trim & ",") <> 0 Then
                         Exit Function
-                    ElseIf InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, mTRABAJADORcListwais.ClavePuesto.Trim) <> 0 Then
+                    ElseIf mTRABAJADORcListwais.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTRABAJADORcListwais.ClavePuesto.Trim & ",") <> 0 Then
                         Exit Function
                     ElseIf mTRABAJADORcListwais.Descanso1.Trim = "DOMINGO" Or _
                            mTRABAJADORcListwais.Descanso2.Trim = "DOMINGO" Then
@@ -500,10 +499,8 @@ Partial Public Class CLS_DISENO_fin
             Else
 
                 If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
-                    ' The year comes from Date.Now, not from the period or the exit date. Day
-                    ' and month are both 1, so the string parses the same under either date
-                    ' order.
-                    StartDate_t1 = CDate("01/01/" & Date.Now.Year.ToString)
+                    ' The window starts on 1 January of the exit year.
+                    StartDate_t1 = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                     If mFINIQUITO.FechaIngreso >= StartDate_t1 Then StartDate_t1 = mFINIQUITO.FechaIngreso
                     tablausentismos_t1 = mTRAbajador_t1.GetAusentismos()
                     If Not tablausentismos_t1 Is Nothing Then
