@@ -217,7 +217,6 @@ Partial Public Class CLS_DISENO
                             .Total = nPSDRef
                             .Capturado = False
                         End If
-                        If nPSDRef > nTopeExento Then nPSDRef = nTopeExento
                         mCONCEPTOS("42").Exento = nPSDRef
                         mCONCEPTOS("42").Gravado = mCONCEPTOS("42").Total - mCONCEPTOS("42").Exento
                     Else
@@ -253,8 +252,8 @@ Partial Public Class CLS_DISENO
                             .Total = nPSDRef
                             .Capturado = False
                         End If
-                        If nPSDRef > nTopeExento Then nPSDRef = nTopeExento
                     End If
+                    If nPSDRef > nTopeExento Then nPSDRef = nTopeExento
                     If Not .Capturado Then mCONCEPTOS("42").Total = nPSDRef
                     mCONCEPTOS("EX42").Total = nPSDRef
                     ' EXEN accumulates across concepts, so it grows on every call.
