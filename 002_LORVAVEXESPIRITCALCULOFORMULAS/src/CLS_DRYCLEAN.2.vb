@@ -17,10 +17,9 @@ Partial Public Class CLS_DRYCLEAN
                             'obtener informacion del trabajador       'se agrego 23/01/09
                             Call .GetTrabajadorDatosInfonavit()
                             If .TipoContratacion.Trim = "EVENTUAL" Then
-                                ' InStr does a substring search over the comma-joined list and any
-                                ' nonzero position counts as True, so a key contained anywhere in
-                                ' the text matches, not only whole entries.
-                                If InStr("0627,0627A,0627B,0627C,0627D,0627E,0627F,0636,0636A,0636B,0636C,0636D,0636E,0636F,0636G,0617,0617A,0617B,0617C,0617D,0617E,0617F,0617G,0617H", .ClavePuesto.Trim) Then
+                                ' The key is matched against whole comma-separated entries of the
+                                ' list, so a fragment of an entry or an empty key does not match.
+                                If InStr("," & "0627,0627A,0627B,0627C,0627D,0627E,0627F,0636,0636A,0636B,0636C,0636D,0636E,0636F,0636G,0617,0617A,0617B,0617C,0617D,0617E,0617F,0617G,0617H" & ",", "," & .ClavePuesto.Trim & ",") > 0 Then
                                     ' Example: DVIG 10 plus SEPD 0 gives 98.63. When any condition
                                     ' above fails, Total keeps its prior value and is still added
                                     ' to PGR1.
@@ -339,10 +338,10 @@ Partial Public Class CLS_DRYCLEAN
                     ' 100 with nExentos 1 gives 500.
                     Exentos = SalarioMin * 5 * nExentos
 
-                    ArrReturn(0) = (.SueldoDiario / 8) * 1 * Horas
+                    ArrReturn(0) = (.SueldoDiario / 8) * 2 * Horas
                     ' At or below the minimum wage the whole amount is exempt. Otherwise half is
-                    ' exempt, up to the limit. Example: a wage of 400 for 10 hours gives 500, with
-                    ' 250 exempt and 250 taxable.
+                    ' exempt, up to the limit. Example: a wage of 400 for 10 hours gives 1000, with
+                    ' 500 exempt and 500 taxable.
                     If .SueldoDiario <= SalarioMin Then
                         ArrReturn(1) = ArrReturn(0)
                         ArrReturn(3) = ArrReturn(0)
