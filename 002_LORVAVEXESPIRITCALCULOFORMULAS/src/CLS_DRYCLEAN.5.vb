@@ -459,8 +459,8 @@ finalizar:
                     .ITEM("EXEN").Total += .ITEM("EX49").Total
                     .ITEM("PGR1").Total += (.ITEM("45").Total - .ITEM("EX49").Total)
 
-                    .ITEM("49").Exento = dPrima
-                    .ITEM("49").Gravado = .ITEM("49").Total - .ITEM("49").Exento
+                    .ITEM("45").Exento = dPrima
+                    .ITEM("45").Gravado = .ITEM("45").Total - .ITEM("45").Exento
 
                 Else
 
@@ -510,8 +510,8 @@ finalizar:
                     .ITEM("EXEN").Total += .ITEM("EX49").Total
                     .ITEM("PGR1").Total += (.ITEM("45").Total - .ITEM("EX49").Total)
 
-                    .ITEM("49").Exento = dPrima
-                    .ITEM("49").Gravado = .ITEM("49").Total - .ITEM("49").Exento
+                    .ITEM("45").Exento = dPrima
+                    .ITEM("45").Gravado = .ITEM("45").Total - .ITEM("45").Exento
 
                 End If
 
@@ -603,7 +603,7 @@ finalizar:
                         End If
 
                         '*****************************************
-                        If InStr("CB,CC,CD,CE,SA", t.TipoFactor.Trim) Then
+                        If InStr(",CB,CC,CD,CE,SA,", "," & t.TipoFactor.Trim & ",") > 0 Then
                             If sTipo.Trim = "EG" Then
                                 ' The 40% and 60% shares of SueldoDiario together cover the full
                                 ' daily wage for the days, split across 46A and 46B.
