@@ -557,6 +557,7 @@ Partial Public Class CLS_DRYCLEAN
 
                 Dim DiasProyecta, DiasBaseMes As Integer
                 DiasProyecta = IIf(PERIODO.IsMesFin, 0, SemanasMesProyecta * DiasPeriodo)
+                If DiasProyecta > 0 Then DiasProyecta = DiasProyecta - DiasPeriodo
                 DiasBaseMes = PERIODO.SecuenciasMes * DiasPeriodo
 
                 Dim BaseMES, BaseMATE As Double
