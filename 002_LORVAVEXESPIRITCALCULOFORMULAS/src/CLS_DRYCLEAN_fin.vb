@@ -230,9 +230,9 @@ Partial Public Class CLS_DRYCLEAN_fin
                 Dim mTRABAJADOR1 = mTRABAJADOR
                 Dim mPERIODO1 As CLS_PERIODO = mPERIODO
 
-                ' The absence window starts on 1 January of the year on the system clock, or
+                ' The absence window starts on 1 January of the year of FechaBaja, or
                 ' on the hire date if that is later. It ends at FechaBaja.
-                AnivBaseIng = CDate("01/01/" & Date.Now.Year.ToString)
+                AnivBaseIng = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                 If mFINIQUITO.FechaIngreso >= AnivBaseIng Then
                     AnivBaseIng = mFINIQUITO.FechaIngreso
                 End If
@@ -343,7 +343,7 @@ Partial Public Class CLS_DRYCLEAN_fin
                                 .ITEM("21").Total = .ITEM("21").Cap1 * mTRABAJADOR1.SueldoDiario * (mTRABAJADOR1.f_pvaca / 100)
                                 .ITEM("21").Cap2 = mTRABAJADOR1.f_pvaca
                             ElseIf .ITEM("21").Cap2 <> 0 Then
-                                .ITEM("21").Total = .ITEM("21").Cap1 * mTRABAJADOR1.SueldoDiario * (.ITEM("21").Cap2 / 100)
+                                .ITEM("21").Total = DiasVacaciones * mTRABAJADOR1.SueldoDiario * (.ITEM("21").Cap2 / 100)
                             ElseIf .ITEM("21").Cap3 <> 0 Then
                                 .ITEM("21").Total = .ITEM("21").Cap3
                             End If
@@ -507,9 +507,9 @@ Partial Public Class CLS_DRYCLEAN_fin
                         Dim DiasAguinaldo As Integer
 
 
-                        ' This uses the same window as vacations: 1 January of the current
-                        ' clock year, or the hire date if later, through FechaBaja inclusive.
-                        AnivBaseIng = CDate("01/01/" & Date.Now.Year.ToString)
+                        ' This uses the same window as vacations: 1 January of the year of
+                        ' FechaBaja, or the hire date if later, through FechaBaja inclusive.
+                        AnivBaseIng = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                         If mFINIQUITO.FechaIngreso >= AnivBaseIng Then
                             AnivBaseIng = mFINIQUITO.FechaIngreso
                         End If
@@ -955,9 +955,9 @@ Partial Public Class CLS_DRYCLEAN_fin
                 .ITEM("EX49").Total = TopeEXEN
                 .ITEM("EXEN").Total = .ITEM("EXEN").Total + .ITEM("EX49").Total
                 .ITEM("PGR1").Total = .ITEM("PGR1").Total + (.ITEM("45").Total - .ITEM("EX49").Total)
-                ' The exempt split is written to concept 49, while the amount itself is on 45.
-                .ITEM("49").Exento = TopeEXEN
-                .ITEM("49").Gravado = .ITEM("49").Total - .ITEM("49").Exento
+                ' The exempt split is written to concept 45, where the amount itself is.
+                .ITEM("45").Exento = TopeEXEN
+                .ITEM("45").Gravado = .ITEM("45").Total - .ITEM("45").Exento
 
             End With
         Catch ex As Exception
@@ -989,9 +989,9 @@ Partial Public Class CLS_DRYCLEAN_fin
                     End If
 
                 Else
-                    ' The existence check is on the 49Y balance, but the amount comes from the
-                    ' 64 balance.
-                    If mSALDOS.ITEM("49Y") IsNot Nothing Then
+                    ' The amount comes from the 64 balance, so that is the balance checked for
+                    ' existence.
+                    If mSALDOS.ITEM("64") IsNot Nothing Then
                         .Total = mSALDOS.ITEM("64").Saldo
                     End If
                 End If
@@ -1391,9 +1391,9 @@ Partial Public Class CLS_DRYCLEAN_fin
                     If mSALDOS.ITEM("54") IsNot Nothing Then
                         ' The refund is both fund balances plus this period's 42 counted twice
                         ' (once each in 44 and 44A), less the 54B already deducted this year:
-                        ' 5000 + 5000 + 500 − 500 = 10000. Only the 54 balance is checked for
-                        ' existence.
-                        .Total = ((mSALDOS.ITEM("54").Saldo + mSALDOS.ITEM("54A").Saldo) + mCONCEPTOc.ITEM("42").Total * 2) - TotalAporta
+                        ' 5000 + 5000 + 500 − 500 = 10000. A missing 54A balance counts
+                        ' as 0.
+                        .Total = ((mSALDOS.ITEM("54").Saldo + If(mSALDOS.ITEM("54A") Is Nothing, 0, mSALDOS.ITEM("54A").Saldo)) + mCONCEPTOc.ITEM("42").Total * 2) - TotalAporta
                     End If
                 End If
             End With
