@@ -209,14 +209,14 @@ Partial Public Class CLS_ELLAVO
                             If gPARAMS02.PagoVigencia = "NO" Then
 
 
-                                ' Absences are subtracted only below the full period. At 6 or more
-                                ' in a weekly period outside year end, or 15 or more in a
-                                ' fortnightly one, DVIG becomes that full count. For example, a
-                                ' week with 6 worked days and 2 absences gives 4.
+                                ' At 6 or more absences in a weekly period outside year end, or 15
+                                ' or more in a fortnightly one, DVIG becomes 0. Otherwise absences
+                                ' are subtracted; for example, a week with 6 worked days and 2
+                                ' absences gives 4.
                                 If Mid$(mPERIODO.Categoria, 1, 1) = "S" And mDiasAusentismo >= 6 And Not (mPERIODO.IsAnioFin) Then
-                                    .Item("DVIG").Total = 6
+                                    .Item("DVIG").Total = 0
                                 ElseIf Mid$(mPERIODO.Categoria, 1, 1) = "Q" And mDiasAusentismo >= 15 Then
-                                    .Item("DVIG").Total = 15
+                                    .Item("DVIG").Total = 0
                                 Else
                                     .Item("DVIG").Total -= mDiasAusentismo
                                 End If
@@ -287,10 +287,10 @@ Partial Public Class CLS_ELLAVO
                                                         + .Item("DIASR").Total + .Item("DIASS").Total)
 
 
-                        Else
-                            ' Any other case, including vigency pay on, sets DAUS to 7 and leaves
-                            ' the day counts unscaled. Provisions that read DAUS then subtract 7
-                            ' days.
+                        ElseIf gPARAMS02.PagoVigencia = "NO" Then
+                            ' With vigency pay off and 7 or more absence days, DAUS is capped at 7
+                            ' and the day counts are left unscaled. With vigency pay on, DAUS keeps
+                            ' its value.
                             .Item("DAUS").Total = 7
                         End If
 
@@ -432,10 +432,9 @@ Partial Public Class CLS_ELLAVO
                     mSue = (mSMDF * 25)
                     mLimiteSue = (mSMDF * 3)
 
-                    ' This takes the newest rate row dated up to the moment of the run, not the
-                    ' period date. With no row, every rate factor stays 0 and the rate-based parts
-                    ' are 0.
-                    dtFilas = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    ' This takes the newest rate row dated on or before the period start. With no
+                    ' row, every rate factor stays 0 and the rate-based parts are 0.
+                    dtFilas = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If dtFilas.Length > 0 Then
                         ' cfp through ivst are read without a null check. A DBNull there raises,
                         ' and the catch leaves the provisions unwritten.
@@ -553,9 +552,9 @@ Partial Public Class CLS_ELLAVO
             Dim dtFila As DataRow
             Dim dtFilas As DataRow()
 
-            ' DateDiff counts year boundaries crossed, not full years, and 1 is added. Hired in
-            ' December with the period ending in January gives 2.
-            mANIOS_LABORADOS = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years of service plus 1, so the first year is 1. Hired in December with
+            ' the period ending in January gives 1.
+            mANIOS_LABORADOS = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             With mTRABAJADOR
                 ' antiguedad is matched as text. With no row for this type and count, PROAG stays
