@@ -23,10 +23,10 @@ Partial Public Class CLS_ELLAVO
             Dim antiguedad, dias_agui As Integer
             Dim resultado As Double
 
-            ' DateDiff with DateInterval.Year counts calendar-year boundaries crossed, not
-            ' completed years. Adding 1 makes the first year of service 1. Being hired in December
-            ' with a period ending the next January gives 1 + 1 = 2.
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Seniority counts completed years of service up to the period end, plus 1, so the
+            ' first year of service is 1. Being hired in December with a period ending the next
+            ' January gives 1.
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' The seniority value is concatenated into the filter as a quoted string. It must
             ' match how the table's antiguedad column compares.
             source = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
@@ -59,7 +59,7 @@ Partial Public Class CLS_ELLAVO
             Dim antiguedad, dias_vaca As Integer
             Dim resultado As Double
 
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             source = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
 
             If source.Length > 0 Then
@@ -86,7 +86,7 @@ Partial Public Class CLS_ELLAVO
             Dim porc_prima As Double
             Dim resultado As Double
 
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             source = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antiguedad & "'")
 
             If source.Length > 0 Then
@@ -371,10 +371,10 @@ Partial Public Class CLS_ELLAVO
             Dim Concepto As CLS_CONCEPTO
             For Each Concepto In mCONCEPTOS
                 str = Concepto.Clave.Trim & ","
-                ' A comma is appended to the key, so every key in Conceptos2pSn, including the
-                ' last one, must be followed by a comma. InStr returns 0 when absent and a
-                ' position otherwise. And with True keeps that position non-zero.
-                If ((InStr(gPARAMS02.Conceptos2pSn, str)) And (Concepto.TipoConcepto.Trim = "P") And (Not Concepto.Total = 0) And Concepto.Totaliza) Then
+                ' The key and the list, its spaces dropped, are wrapped in commas, so only a
+                ' whole key matches. InStr returns 0 when absent and a position otherwise. And
+                ' with True keeps that position non-zero.
+                If ((InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & str)) And (Concepto.TipoConcepto.Trim = "P") And (Not Concepto.Total = 0) And Concepto.Totaliza) Then
                     With mCONCEPTOS("2%SN")
                         ' _2PorcientoSobreNomina is used directly as a multiplier, unlike
                         ' FactorSubcidio, which is divided by 100. With 0.02, a concept of 1000
@@ -385,9 +385,9 @@ Partial Public Class CLS_ELLAVO
                         .Total = .Total + Concepto.Total
                     End With
                 End If
-                ' No comma is appended, and there is no type, zero or Totaliza filter, so every
-                ' listed concept adds to BIETU.
-                If InStr(gPARAMS02.ConceptosIETU, Concepto.Clave.Trim) Then
+                ' Keys are matched whole between commas, and there is no type, zero or Totaliza
+                ' filter, so every listed concept adds to BIETU.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & Concepto.Clave.Trim & ",") > 0 Then
                     With mCONCEPTOS("BIETU")
                         .Total = .Total + Concepto.Total
                     End With
@@ -459,8 +459,7 @@ Partial Public Class CLS_ELLAVO
                             End If
 
                             If mCONCEPTOS("50").Cap1 <> 0 Then
-                                mCONCEPTOS("50").Cap1 = mCONCEPTOS("50").Cap1 - mCONCEPTOS("CHEQ").Total
-                                mCONCEPTOS("50").Total() = mCONCEPTOS("50").Cap1
+                                mCONCEPTOS("50").Total() = mCONCEPTOS("50").Cap1 - mCONCEPTOS("CHEQ").Total
                                 mCONCEPTOS("50").Capturado = True
                                 mCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                             ElseIf mCONCEPTOS("50").Cap2 <> 0 Then
@@ -469,9 +468,10 @@ Partial Public Class CLS_ELLAVO
                                 mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap3
                             Else
                                 ' CHEQ must already be computed for this period. 50 is the
-                                ' remainder of 61 after what is paid by card or cheque.
-                                mCONCEPTOS("50").Cap1 = mCONCEPTOS("61").Total - mCONCEPTOS("CHEQ").Total
-                                mCONCEPTOS("50").Total() = mCONCEPTOS("50").Cap1
+                                ' remainder of 61 after what is paid by card or cheque; Cap1
+                                ' keeps 61, so a later run does not take CHEQ off twice.
+                                mCONCEPTOS("50").Cap1 = mCONCEPTOS("61").Total
+                                mCONCEPTOS("50").Total() = mCONCEPTOS("50").Cap1 - mCONCEPTOS("CHEQ").Total
                                 mCONCEPTOS("50").Capturado = True
                                 mCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
