@@ -84,9 +84,9 @@ Partial Public Class CLS_ELLAVO
         Else
             Fecha = CStr(Dia) & "/" & CStr(Mes) & "/" & Now.Year.ToString
         End If
-        ' The text is built day first (for example "28/2/..."), so this parse depends on the
-        ' current culture reading day/month/year.
-        FechaAniversario = Convert.ToDateTime(Fecha)
+        ' The text is built day first (for example "28/2/..."), so it is parsed with an explicit
+        ' day/month/year pattern.
+        FechaAniversario = DateTime.ParseExact(Fecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         Dias = CInt(DateDiff(DateInterval.Day, FechaAniversario, Now(), FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1))
         ' The value must be strictly positive. On the anniversary day itself, the time since
         ' midnight is under one day, so the previous year's date is returned.
@@ -100,7 +100,7 @@ Partial Public Class CLS_ELLAVO
             Else
                 Fecha = CStr(Dia) & "/" & CStr(Mes) & "/" & CStr(Now.Year - 1)
             End If
-            Return Convert.ToDateTime(Fecha)
+            Return DateTime.ParseExact(Fecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
     End Function
 
