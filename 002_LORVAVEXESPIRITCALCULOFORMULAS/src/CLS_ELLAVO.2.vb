@@ -140,7 +140,7 @@ Partial Public Class CLS_ELLAVO
                         .Item("10").Total += VALORES(0)
                         ' EXN carries exempt amounts from one helper to the next within the same
                         ' week. It is cleared when the week changes.
-                        EXN += VALORES(3)
+                        EXN = Math.Max(EXN, VALORES(3))
                         'Determinar y Transferir Exento
                         Monto = VALORES(1)
                         ' The weekly exempt cap is shared in order by doubles, holidays and rest
@@ -176,7 +176,7 @@ Partial Public Class CLS_ELLAVO
                         'Acreditamos
                         .Item("17").Cap1 += J.FestivoActual
                         .Item("17").Total += VALORES5(0)
-                        EXN += VALORES5(3)
+                        EXN = Math.Max(EXN, VALORES5(3))
                         'Determinar y Transferir Exento
                         Monto = VALORES5(1)
                         If Monto >= TopeHrsDobles Then
@@ -198,7 +198,7 @@ Partial Public Class CLS_ELLAVO
                         'Acreditamos
                         .Item("18").Cap1 += J.DescansoActuales
                         .Item("18").Total += VALORES3(0)
-                        EXN += VALORES3(3)
+                        EXN = Math.Max(EXN, VALORES3(3))
                         'Determinar y Transferir Exento
                         Monto = VALORES3(1)
                         If Monto >= TopeHrsDobles Then
@@ -226,7 +226,7 @@ Partial Public Class CLS_ELLAVO
                         .Item("10C").Exento += VALORES4(1)
                         .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
 
-                        EXN += VALORES4(3)
+                        EXN = Math.Max(EXN, VALORES4(3))
                         lastSemana = J.Semana
                     End If
                 Next
