@@ -162,11 +162,11 @@ Partial Public Class CLS_ELLAVO
                     End If
 
                 ElseIf d.Item("19").Cap1 <> 0 Then
-                    ' InStr matches the code anywhere inside the configured list string, so a
-                    ' code that is a substring of a listed code is also excluded.
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalTT, mTRAB.TipoTrabajador.Trim) <> 0 Then Exit Function 'Si no paga
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, mTRAB.ClaveDepartamento.Trim) <> 0 Then Exit Function 'Si no paga
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, mTRAB.ClavePuesto.Trim) <> 0 Then Exit Function 'Si no paga
+                    ' A code is excluded only when it is a whole entry of the configured list;
+                    ' an empty code is never excluded.
+                    If mTRAB.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTRAB.TipoTrabajador.Trim & ",") <> 0 Then Exit Function 'Si no paga
+                    If mTRAB.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTRAB.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function 'Si no paga
+                    If mTRAB.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTRAB.ClavePuesto.Trim & ",") <> 0 Then Exit Function 'Si no paga
                     ' Every early exit here skips the EXEN update below and leaves the 19
                     ' values as they were.
                     If mTRAB.Descanso1.Trim = "DOMINGO" Or mTRAB.Descanso2.Trim = "DOMINGO" Then Exit Function 'Si no paga
@@ -426,7 +426,9 @@ Partial Public Class CLS_ELLAVO
             mMesesAniversario = mTRAB.f_pvaca
 
             'CalculaAniversarioActual
-            If mFECHA < mPERIODOX.FechaInicial And mPERIODOX.FechaInicial <= mFECHA.Day.ToString & "/" & mFECHA.Month.ToString & "/" & Date.Now.Year And mPERIODOX.FechaFinal >= mFECHA.Day.ToString & "/" & mFECHA.Month.ToString & "/" & Date.Now.Year Then
+            Dim mANIV As Date = mFECHA.AddYears(mPERIODOX.FechaInicial.Year - mFECHA.Year)
+            If mANIV < mPERIODOX.FechaInicial Then mANIV = mFECHA.AddYears(mPERIODOX.FechaFinal.Year - mFECHA.Year)
+            If mFECHA < mPERIODOX.FechaInicial And mPERIODOX.FechaInicial <= mANIV And mPERIODOX.FechaFinal >= mANIV Then
                 aa = DateDiff(DateInterval.Day, mFECHA, mPERIODOX.FechaInicial.AddMonths(-2)) / 365
                 aa = Decimal.Truncate(aa)
                 aa = aa + 1
