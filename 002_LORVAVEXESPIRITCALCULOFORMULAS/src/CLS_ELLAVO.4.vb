@@ -327,8 +327,8 @@ Partial Public Class CLS_ELLAVO
                         mCONCEPTOS.Item("42").Gravado = mCONCEPTOS.Item("42").Total - mCONCEPTOS.Item("42").Exento
                     Else
                         'no pagaran Fondo ahorro
-                        If InStr(gPARAMS02.NoPagaFondoDepto, .ClaveDepartamento.Trim) Then GoTo ____SALIR
-                        If InStr(gPARAMS02.NoPagaFondoPuesto, .ClavePuesto.Trim) Then GoTo ____SALIR
+                        If .ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & .ClaveDepartamento.Trim & ",") > 0 Then GoTo ____SALIR
+                        If .ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & .ClavePuesto.Trim & ",") > 0 Then GoTo ____SALIR
                         '************
                         '*******************************************************************************************
                         'Calculo del fondo de ahorro Dias Salario Nominal > 0 -Dias_Faltas -Dias Pendientes x Decision + Dias de Vacaciones
