@@ -143,8 +143,8 @@ Partial Public Class CLS_ELLAVO : Implements I_FORMULARIO
                 mCONCEPTOS.Item("PGR1").Total += (mCONCEPTOS.Item("45").Total - mCONCEPTOS.Item("EX49").Total)
 
 
-                .Item("49").Exento = VDEX
-                .Item("49").Gravado = (.Item("49").Total - .Item("49").Exento)
+                .Item("45").Exento = VDEX
+                .Item("45").Gravado = (.Item("45").Total - .Item("45").Exento)
             End With
 
         Catch EX As Exception
@@ -487,9 +487,9 @@ Partial Public Class CLS_ELLAVO : Implements I_FORMULARIO
                     ' 0 branch is returned.
                     dblTotalIsptDias = IIf(dblDiasDevengadosMes > 0, cANTERIOR.Item("PGR1").AcumuladoMensual + cCONCEPTOS.Item("PGR1").Total, 0)
                 Else
-                    ' Example: 5000 earlier plus 5000 now over 15 days, projected to 30 days,
-                    ' gives a monthly base of 20000.
-                    dblTotalIsptDias = IIf(dblDiasDevengadosMes > 0, (((mTR.PGR1_anterior) + cCONCEPTOS.Item("PGR1").Total) / dblDiasDevengadosMes) * dblDiasProyectar, 0)
+                    ' Example: 5000 earlier plus 5000 now over 15 earlier and 15 current days,
+                    ' projected to 30 days, gives a monthly base of 10000.
+                    dblTotalIsptDias = IIf(dblDiasDevengadosMes > 0, (((mTR.PGR1_anterior) + cCONCEPTOS.Item("PGR1").Total) / dblDiasProyectados) * dblDiasProyectar, 0)
 
                 End If
                 ' A nonzero capture replaces PGR1 and becomes the base directly, skipping
