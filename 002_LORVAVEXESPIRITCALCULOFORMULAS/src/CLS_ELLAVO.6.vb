@@ -386,8 +386,8 @@ Partial Public Class CLS_ELLAVO
 
 
             ' Scales the period's taxable income to a month. Example: 3000 over 15 days gives 3000
-            ' / 15 * 30.4166 = 6083.32. With zero days the Double division yields Infinity or NaN,
-            ' not an exception.
+            ' / 15 * 30.4166 = 6083.32. With zero days the monthly base is taken as 0 after the
+            ' captures below.
             mPercepcionGravada = mCONCEPTOS_.Item("PGR1").Total / mDiasBaseMensuales * mDiasPagoSubsidio
 
             'SI TIENE LA CANTIDAD CAPTURADA
@@ -403,6 +403,8 @@ Partial Public Class CLS_ELLAVO
                 mCONCEPTOS_.Item("PGR1").Total = mCONCEPTOS_.Item("PGR1").Cap3
                 mPercepcionGravada = mCONCEPTOS_.Item("PGR1").Total / mDiasBaseMensuales * mDiasPagoSubsidio
             End If
+
+            If mDiasBaseMensuales = 0 Then mPercepcionGravada = 0
 
 
             mTablaImpuestos113 = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(mPercepcionGravada)
