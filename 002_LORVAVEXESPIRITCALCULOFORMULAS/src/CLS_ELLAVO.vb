@@ -660,8 +660,8 @@ Partial Public Class CLS_ELLAVO : Implements I_FORMULARIO
                 If .Cap1 <> 0 Then
                     '1 caso
                     mCONCEPTOS("DIASC").Total = .Cap1
-                    ' Captured days give a negative amount and are copied to DIASC.
-                    .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                    ' Captured days are paid at the daily salary and copied to DIASC.
+                    .Total = .Cap1 * mTRABAJADOR.SueldoDiario
 
                 ElseIf .Cap2 <> 0 Then
                     '2 caso
@@ -680,8 +680,7 @@ Partial Public Class CLS_ELLAVO : Implements I_FORMULARIO
                 '5. Calculo Automatico (DIASC) -> SUELDO_DIARIO
                 '-----------------------------------------------------------------
                 .Cap1 = mCONCEPTOS("DIASC").Total
-                ' The automatic amount here is not negated, so DIASC days add pay in this branch.
-                ' Captured days in the branch above deduct it.
+                ' DIASC days are paid at the daily salary, as in the captured branch above.
                 .Total = mCONCEPTOS("DIASC").Total * mTRABAJADOR.SueldoDiario
             End If
 
