@@ -317,10 +317,9 @@ Public Class CLS_ELLAVO_fin
                         Dim trInc As Integer
                         Dim Qu_Where As String
 
-                        ' The start is 1 January of the system clock's year, not of the
-                        ' termination year. An employee hired after that date counts from the hire
-                        ' date instead.
-                        FechaPeriodo = "01/01/" & Now.Year.ToString()
+                        ' The start is 1 January of the termination year. An employee hired after
+                        ' that date counts from the hire date instead.
+                        FechaPeriodo = New Date(mTRABAJADOR.FechaBaja.Year, 1, 1)
                         If (mTRABAJADOR.FechaIngreso >= FechaPeriodo) Then
                             FechaPeriodo = mTRABAJADOR.FechaIngreso
                         End If
@@ -457,8 +456,8 @@ Public Class CLS_ELLAVO_fin
                     OLDCONCEPTO.Total = mFINIQUITO.AntiguedadMonto
 
                 ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                    OLDCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                    OLDCONCEPTO.Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                    OLDCONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                    OLDCONCEPTO.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
 
                 ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
 
@@ -479,8 +478,8 @@ Public Class CLS_ELLAVO_fin
                     OLDCONCEPTO.Total = mFINIQUITO.AntiguedadMonto
 
                 ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                    OLDCONCEPTO.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                    OLDCONCEPTO.Total = (mFINIQUITO.AntiguedadMeses * 30) * OLDCONCEPTO.Cap3
+                    OLDCONCEPTO.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                    OLDCONCEPTO.Total = (mFINIQUITO.IndemnizacionMeses * 30) * OLDCONCEPTO.Cap3
 
                 ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                     OLDCONCEPTO.Cap1 = mFINIQUITO.IndeminizacionDias
@@ -1042,7 +1041,7 @@ Public Class CLS_ELLAVO_fin
                     If Not mSALDOS.Item("54") Is Nothing Then
                         ' Example: balances of 5000 and 5000 and a 42 of 200 give 10000 + 400.
                         ' Less 300 in the annual 54B, that is 10100.
-                        OLDCONCEPTO.Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + (.Item("42").Total * 2) - DOS_POR_CIENTO_RAZON
+                        OLDCONCEPTO.Total = mSALDOS.Item("54").Saldo + If(mSALDOS.Item("54A") Is Nothing, 0.0, mSALDOS.Item("54A").Saldo) + (.Item("42").Total * 2) - DOS_POR_CIENTO_RAZON
                     End If
                 End If
 
