@@ -446,8 +446,8 @@ Partial Public Class CLS_FENDAZO : Implements I_FORMULARIO
                     cCONCEPTOS.Item("21").Exento = EXDISP
                     cCONCEPTOS.Item("21").Gravado = cCONCEPTOS.Item("21").Total - cCONCEPTOS.Item("21").Exento
                 Else        ' si no se tiene contemplado días exentos se hará el neteo de forma normal
-                    cCONCEPTOS.Item("EX21").Total = 0.01
-                    cCONCEPTOS.Item("21").Exento = 0.01
+                    cCONCEPTOS.Item("EX21").Total = 0
+                    cCONCEPTOS.Item("21").Exento = 0
                     cCONCEPTOS.Item("21").Gravado = cCONCEPTOS.Item("21").Total
                 End If
             Else
@@ -490,11 +490,12 @@ Partial Public Class CLS_FENDAZO : Implements I_FORMULARIO
             FECHAINICIOLABORAL = IIf(cTRABAJADOR.FechaIngreso = Nothing, cTRABAJADOR.FechaAlta, cTRABAJADOR.FechaIngreso)
 
             ' Runs only when the start date is before the period and its day and month, in the
-            ' calendar year taken from the system clock rather than from the period, falls
-            ' inside the period. The date text is built day first and CDate reads it by the
-            ' current culture. A 29 February start date makes CDate throw in a non-leap year,
-            ' and the message box below is then shown.
-            If FECHAINICIOLABORAL < cPERIODO.FechaInicial And cPERIODO.FechaInicial <= CDate(FECHAINICIOLABORAL.Day.ToString + "/" + FECHAINICIOLABORAL.Month.ToString + "/" & Date.Now.Year) And cPERIODO.FechaFinal >= CDate(FECHAINICIOLABORAL.Day.ToString + "/" + FECHAINICIOLABORAL.Month.ToString + "/" & Date.Now.Year) Then
+            ' year of the period start, or of the period end when the period crosses new year,
+            ' falls inside the period. A 29 February start date makes the date construction
+            ' throw in a non-leap year, and the message box below is then shown.
+            Dim ANIVPERIODO As Date = New Date(cPERIODO.FechaInicial.Year, FECHAINICIOLABORAL.Month, FECHAINICIOLABORAL.Day)
+            If ANIVPERIODO < cPERIODO.FechaInicial Then ANIVPERIODO = New Date(cPERIODO.FechaFinal.Year, FECHAINICIOLABORAL.Month, FECHAINICIOLABORAL.Day)
+            If FECHAINICIOLABORAL < cPERIODO.FechaInicial And cPERIODO.FechaInicial <= ANIVPERIODO And cPERIODO.FechaFinal >= ANIVPERIODO Then
                 ' Seniority is counted up to two months before the period start, truncated to
                 ' whole years, then increased by one. Example: 1,500 days / 365 = 4.1,
                 ' truncated to 4, so the table is read with 5.
