@@ -181,10 +181,9 @@ Partial Public Class CLS_FENDAZO
                                 mCONCEPTOS.Item("30").Total = 0
                             End If
                         Else
-                            ' The period starts on January 1 of the current system year, not the
-                            ' payroll period's year. It moves to the hire date when the worker
-                            ' joined this year.
-                            Dim MiDia As Date = ("01/01/" & Date.Now.Year.ToString)
+                            ' The period starts on January 1 of the termination year. It moves to
+                            ' the hire date when the worker joined that year.
+                            Dim MiDia As Date = New Date(.FechaBaja.Year, 1, 1)
                             If .FechaIngreso >= CDate(MiDia) Then
                                 MiDia = .FechaIngreso
                             End If
