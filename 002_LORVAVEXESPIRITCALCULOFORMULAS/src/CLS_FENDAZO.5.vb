@@ -14,7 +14,7 @@ Partial Public Class CLS_FENDAZO
         Try
             With mCONCEPTOS
                 'Calcula los años cumplidos
-                Dim ANTIG As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim ANTIG As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 'Lee la tabla TIPOS_INTEGRACION para obtener los DIAS VACACIONES y el PORCENTAJE PRIMA
                 Dim dc_VACACIONES_VIGENTES As Integer
                 Dim NN_PRIMA_R As Double
@@ -231,10 +231,10 @@ Partial Public Class CLS_FENDAZO
             Dim Concepto2pSn As String
             mCONCEPTOS.Item("2%SN").Total = 0
             For Each CONCEPTO As CLS_CONCEPTO In mCONCEPTOS
-                ' The parameter list is matched as text with a comma appended to the key. InStr
+                ' Only a whole key of the comma-separated parameter list matches. InStr
                 ' returns a position, and any nonzero position counts as True.
                 Concepto2pSn = CONCEPTO.Clave.Trim + ","
-                If InStr(gPARAMS02.Conceptos2pSn, Concepto2pSn) And
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & Concepto2pSn) And
                     CONCEPTO.TipoConcepto.Trim = "P" And
                     CONCEPTO.Total <> 0 And
                     CONCEPTO.Totaliza = True Then
@@ -283,14 +283,16 @@ Partial Public Class CLS_FENDAZO
                         ' b) Al NN_OP se le restan las percepciones 01A_2*1000
                         ' c) El total resultante será el Subsidio al salario 01A_2
                         Dim NN_OP As Double
-                        ' Nothing runs unless some 01A capture is nonzero. If only Cap2 is set,
-                        ' 01A.Total is left unchanged and NN_OP stays 0.
+                        ' Nothing runs unless some 01A capture is nonzero.
                         If .Item("01A").Cap1 <> 0 Or .Item("01A").Cap2 <> 0 Or .Item("01A").Cap3 <> 0 Then
                             If .Item("01A").Cap1 <> 0 Then
-                                ' Cap1 takes precedence and is converted by TipoCambio, while Cap3
-                                ' is used as is. Example: Cap1 100 at TipoCambio 20 gives 2000, so
-                                ' NN_OP is 1000.
+                                ' Cap1 takes precedence and is converted by TipoCambio, while Cap2
+                                ' and Cap3 are used as is. Example: Cap1 100 at TipoCambio 20 gives
+                                ' 2000, so NN_OP is 1000.
                                 .Item("01A").Total = .Item("01A").Cap1 * gPARAMS02.TipoCambio
+                                NN_OP = .Item("01A").Total / 2
+                            ElseIf .Item("01A").Cap2 <> 0 Then
+                                .Item("01A").Total = .Item("01A").Cap2
                                 NN_OP = .Item("01A").Total / 2
                             ElseIf .Item("01A").Cap3 <> 0 Then
                                 .Item("01A").Total = .Item("01A").Cap3
@@ -439,9 +441,9 @@ Partial Public Class CLS_FENDAZO
         Else
             Sfecha = Dia & "/" & Mes & "/" & Date.Now.Year.ToString
         End If
-        ' The string is built as day/month/year, so Convert.ToDateTime reads it as intended only
-        ' under a day-first current culture.
-        Fecha = Convert.ToDateTime(Sfecha)
+        ' The string is built as day/month/year and parsed with that exact pattern, whatever the
+        ' current culture.
+        Fecha = DateTime.ParseExact(Sfecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         ' Date.Now keeps its time of day, but DateDiff by day counts midnight boundaries. An
         ' anniversary falling today gives 0 and so falls through to last year's date. Example:
         ' hired 15 March, today in June returns 15 March of this year; today in January returns 15
@@ -461,7 +463,7 @@ Partial Public Class CLS_FENDAZO
             Else
                 Sfecha = Dia & "/" & Mes & "/" & Date.Now.Year - 1
             End If
-            Fecha = Convert.ToDateTime(Sfecha)
+            Fecha = DateTime.ParseExact(Sfecha, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
         Return Fecha
     End Function
