@@ -321,7 +321,7 @@ Partial Public Class CLS_FENDAZO : Implements I_FORMULARIO
         End If
         Try
             With mCONCEPTOS
-                ' Only these totals are reset. 17, 18, EX17, EX18, EXEN, PGR1 and every Cap1
+                ' Only these totals are reset. 17, 18, EX17, EX18, EXEN, PGR1 and most Cap1
                 ' are added to with +=, so calling this twice on the same collection doubles
                 ' them.
                 .Item("10").Total = 0
@@ -397,7 +397,7 @@ Partial Public Class CLS_FENDAZO : Implements I_FORMULARIO
                         'MONTO PARA TRIPLE.
                         HooraFarTriple = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, Monto)
 
-                        .Item("11").Cap1 += Monto
+                        .Item("11").Cap1 = Monto
                         .Item("11").Total += HooraFarTriple(0)
                         .Item("PGR1").Total += HooraFarTriple(2)
 
@@ -423,7 +423,7 @@ Partial Public Class CLS_FENDAZO : Implements I_FORMULARIO
                             Monto = .Item("11").Cap1
                             HooraFarTriple = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, Monto)
 
-                            .Item("11").Cap1 += Monto
+                            .Item("11").Cap1 = Monto
                             .Item("11").Total += HooraFarTriple(0)
                             .Item("PGR1").Total += HooraFarTriple(2)
 
