@@ -254,16 +254,18 @@ Public Class CLS_FENDAZO_fin
 
             mPGRAV_1 = mCONCEPTOS_PC("PGR1").Total + mANUALES_PC("PGR1").AcumuladoMensual
             ' A nonzero Cap on PGR1 replaces PGR1.Total and also replaces the base built from the
-            ' accumulated monthly amount.
+            ' accumulated monthly amount. It is projected to a month over the days worked, DVIG +
+            ' DVAC + DPEND, as the class's provisions count them.
+            Dim mDIAS As Double = mCONCEPTOS_PC("DVIG").Total + mCONCEPTOS_PC("DVAC").Total + mCONCEPTOS_PC("DPEND").Total
             If mCONCEPTOS_PC("PGR1").Cap1 <> 0 Then
                 mCONCEPTOS_PC("PGR1").Total = mCONCEPTOS_PC("PGR1").Cap1
-                mPGRAV_1 = ((mCONCEPTOS_PC("PGR1").Total / mSALARIO_INTEGRADO) * 30.4166)
+                mPGRAV_1 = ((mCONCEPTOS_PC("PGR1").Total / mDIAS) * 30.4166)
             ElseIf mCONCEPTOS_PC("PGR1").Cap2 <> 0 Then
                 mCONCEPTOS_PC("PGR1").Total = mCONCEPTOS_PC("PGR1").Cap2
-                mPGRAV_1 = ((mCONCEPTOS_PC("PGR1").Total / mSALARIO_INTEGRADO) * 30.4166)
+                mPGRAV_1 = ((mCONCEPTOS_PC("PGR1").Total / mDIAS) * 30.4166)
             ElseIf mCONCEPTOS_PC("PGR1").Cap3 <> 0 Then
                 mCONCEPTOS_PC("PGR1").Total = mCONCEPTOS_PC("PGR1").Cap3
-                mPGRAV_1 = ((mCONCEPTOS_PC("PGR1").Total / mSALARIO_INTEGRADO) * 30.4166)
+                mPGRAV_1 = ((mCONCEPTOS_PC("PGR1").Total / mDIAS) * 30.4166)
             End If
 
             'TABLA 113
