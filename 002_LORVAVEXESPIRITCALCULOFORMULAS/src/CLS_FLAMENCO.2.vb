@@ -425,7 +425,7 @@ Partial Public Class CLS_FLAMENCO
 
                     If mTRABAJADOR.TipoTrabajador.Trim = "SA" Or mTRABAJADOR.TipoTrabajador.Trim = "SB" Then
                         If fnGetFaltasPremioPuntualidadAsistencia(mTRABAJADOR.Clave, mPERIODO.FechaCorteInicial, mPERIODO.FechaCorteFinal) = 0 Then
-                            If InStr("0605,0626,0632,0647,0648", mTRABAJADOR.ClavePuesto.Trim) Then
+                            If InStr(",0605,0626,0632,0647,0648,", "," & mTRABAJADOR.ClavePuesto.Trim & ",") Then
                                 ' Workers of type SA/SB with no absences get a fixed rate per day
                                 ' over DVIG+DIAS+DPXP: 10 for the listed position codes and 7 for
                                 ' the rest. For 15 days that is 150 or 105.
@@ -465,14 +465,14 @@ Partial Public Class CLS_FLAMENCO
                     .Item("41").Gravado = .Item("41").Total - .Item("41").Exento
                 Else
                     If .Item("41").Cap2 <> 0 Then
-                        .Item("41").Total = .Item("41").Cap1
+                        .Item("41").Total = .Item("41").Cap2
                         .Item("PGR1").Total = .Item("PGR1").Total + .Item("41").Total
                         .Item("PERC").Total = .Item("PERC").Total + .Item("41").Total
                         .Item("41").Exento = 0
                         .Item("41").Gravado = .Item("41").Total - .Item("41").Exento
                     Else
                         If .Item("41").Cap3 <> 0 Then
-                            .Item("41").Total = .Item("41").Cap1
+                            .Item("41").Total = .Item("41").Cap3
                             .Item("PGR1").Total = .Item("PGR1").Total + .Item("41").Total
                             .Item("PERC").Total = .Item("PERC").Total + .Item("41").Total
                             .Item("41").Exento = 0
