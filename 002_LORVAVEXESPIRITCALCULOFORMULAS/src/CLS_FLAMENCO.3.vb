@@ -284,7 +284,7 @@ Partial Public Class CLS_FLAMENCO
                         .Total = 0
                     End If
                 Else
-                    .Total = mCONCEPTOS("54").AcumuladoAnual - mCONCEPTOS("71").Total / 2
+                    .Total = mCONCEPTOS("54A").AcumuladoAnual - mCONCEPTOS("71").Total / 2
                 End If
 
             End With
@@ -355,7 +355,7 @@ Partial Public Class CLS_FLAMENCO
             End If
 
             ' redondear a partir de 50 centavos
-            If mCONCEPTO - Decimal.Truncate(mCONCEPTO) > 0.5 Then
+            If mCONCEPTO - Decimal.Truncate(mCONCEPTO) >= 0.5 Then
                 mCONCEPTO = Decimal.Truncate(mCONCEPTO) + 1
             Else
                 mCONCEPTO = Decimal.Truncate(mCONCEPTO)
@@ -369,8 +369,8 @@ Partial Public Class CLS_FLAMENCO
             oCONCEPTOS("EXEN").Total += oCONCEPTOS("EX49").Total
             oCONCEPTOS("PGR1").Total += (oCONCEPTOS("45").Total - oCONCEPTOS("EX49").Total)
 
-            oCONCEPTOS("49").Exento = mMONTO_MAXIMO_EXENTO
-            oCONCEPTOS("49").Gravado = oCONCEPTOS("49").Total - oCONCEPTOS("49").Exento
+            oCONCEPTOS("45").Exento = mMONTO_MAXIMO_EXENTO
+            oCONCEPTOS("45").Gravado = oCONCEPTOS("45").Total - oCONCEPTOS("45").Exento
 
         Catch ex As Exception
             MessageBox.Show("p_45_VALES_DESPENSA_ (" & _mTRABAJADOR.Clave.Trim & "): " & ex.Message)
@@ -795,7 +795,7 @@ Partial Public Class CLS_FLAMENCO
                 oCONCEPTOS("CRED").Total = ((mCRED_115 / 30.4166) * (mDIAS_ORD + mDIAS_ORD_ANUAL)) - oANUALES("CRED").AcumuladoMensual
             End If
 
-            If oCONCEPTOS("IMP1").Capturado Then
+            If oCONCEPTOS("IMP1").Capturado AndAlso oCONCEPTOS("IMP1").Cap2 = 0 AndAlso oCONCEPTOS("IMP1").Cap3 = 0 Then
                 oCONCEPTOS("IMP1").Total = oCONCEPTOS("IMP1").Cap1
             End If
 
