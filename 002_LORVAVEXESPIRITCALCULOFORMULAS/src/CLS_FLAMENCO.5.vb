@@ -245,6 +245,7 @@ Partial Public Class CLS_FLAMENCO
                 ' Total is zeroed before summing, so a worker with no "63" balance rows, or a
                 ' Nothing mSALDOS, gets no deduction instead of a stale value.
                 Conc(LblConcepto).Total = 0
+                mCONCEPTOS("63").Saldo = 0
                 If mSALDOS IsNot Nothing Then
                     For Each Sal In mSALDOS
                         If Sal.ClaveConcepto = "63" Then
@@ -258,10 +259,9 @@ Partial Public Class CLS_FLAMENCO
                             ' Descuento in that case. Each matching balance row adds to Total,
                             ' so several "63" rows accumulate.
                             Conc("63").Total += IIf(Pago > 0, Sal.Descuento, Sal.Saldo)
-                            ' This value is overwritten for every matching row rather than
-                            ' summed. With several "63" rows, only the remainder of the last
-                            ' row visited is kept.
-                            mCONCEPTOS("63").Saldo = IIf(Pago > 0, Pago, 0)
+                            ' The remainder of each matching row is added, so several "63"
+                            ' rows accumulate their outstanding balances.
+                            mCONCEPTOS("63").Saldo += IIf(Pago > 0, Pago, 0)
                         End If
                     Next
                 End If
