@@ -473,9 +473,9 @@ Partial Public Class CLS_FLAMENCO
         Try
             Dim anios As Integer
             With mCONCEPTOS
-                ' DateDiff by year counts calendar-year changes, not anniversaries. Example:
-                ' hired in December with a period ending the next January gives 1 + 1 = 2.
-                anios = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Seniority counts completed anniversaries plus one. Example: hired in
+                ' December with a period ending the next January gives 0 + 1 = 1.
+                anios = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim dia_aguinaldo As Integer
                 Dim ImporteAguinaldo As Double
                 ' antiguedad is matched as text. When no row matches, the provision stays at
@@ -503,7 +503,7 @@ Partial Public Class CLS_FLAMENCO
             With mCONCEPTOS
                 Dim anios As Integer
                 ' This uses the same formula as PROAG, but the result is written to AGUI.
-                anios = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                anios = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim dia_aguinaldo As Integer
                 Dim ImporteAguinaldo As Double
                 Dim drS2 As DataRow() = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & Replace(mTRABAJADOR.TipoTrabajador.Trim, "'", "''") & "' AND antiguedad = '" & anios & "'")
@@ -526,7 +526,7 @@ Partial Public Class CLS_FLAMENCO
         Try
             Dim anios As Integer
             With mCONCEPTOS
-                anios = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                anios = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim dia_vacaciones As Integer
                 Dim ImporteVacaciones As Double
                 Dim drS2 As DataRow() = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & Replace(mTRABAJADOR.TipoTrabajador.Trim, "'", "''") & "' AND antiguedad = '" & anios & "'")
