@@ -22,11 +22,10 @@ Partial Public Class CLS_FLAMENCO
 
         Try
             Dim mCOL_CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            ' DateDiff with DateInterval.Year counts calendar-year boundaries crossed, not
-            ' completed years. A worker hired in December, with a period ending the next
-            ' January, gets 1 here, so vANTIG is 2 after about a month. The +1 makes the first
-            ' year count as 1.
-            vANTIG = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Seniority counts completed anniversaries by the period end. A worker hired in
+            ' December, with a period ending the next January, gets 0 here, so vANTIG is 1.
+            ' The +1 makes the first year count as 1.
+            vANTIG = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' antiguedad is compared as a quoted value. A worker type with no row for this
             ' seniority leaves vTotal at 0.
             row = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & vANTIG & "'")
@@ -193,6 +192,10 @@ Partial Public Class CLS_FLAMENCO
 
         Catch ex As Exception
             MessageBox.Show("c_CHEQ_NOMINA_ELECTRONICA_ : " & ex.Message)
+        Finally
+            If ADT IsNot Nothing Then ADT.Dispose()
+            If CMD IsNot Nothing Then CMD.Dispose()
+            If CONN IsNot Nothing Then CONN.Dispose()
         End Try
     End Function
 
@@ -355,13 +358,13 @@ Partial Public Class CLS_FLAMENCO
             ' Reset first because the loop only adds.
             mCONCEPTOS("2%SN").Total = 0.0#
             For Each mCONCEPTO In mCONCEPTOS
-                ' Every key in Conceptos2pSn must end with a comma, the last one included.
-                ' Matching is by substring, so key 5 also matches inside an entry 15,.
-                TMP_CVE_CONCEPTO = mCONCEPTO.Clave.Trim & ","
+                ' Matching is on whole keys bounded by commas, with spaces ignored, so the
+                ' last key in Conceptos2pSn needs no comma of its own.
+                TMP_CVE_CONCEPTO = "," & mCONCEPTO.Clave.Trim & ","
                 ' InStr returns the match position, or 0 when there is none. With Option
                 ' Strict Off, And is bitwise on that Integer, but True is -1, so a nonzero
                 ' position stays nonzero and the whole test works as a logical And.
-                If InStr(gPARAMS02.Conceptos2pSn, TMP_CVE_CONCEPTO) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", TMP_CVE_CONCEPTO) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
                     ' The parameter is a plain multiplier, so it must hold a fraction. For
                     ' example, 0.02 on a total of 10000 adds 200.
                     mCONCEPTOS("2%SN").Total += mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
@@ -438,11 +441,9 @@ Partial Public Class CLS_FLAMENCO
                 End If
 
                 If mCOL_CONCEPTOS("50").Cap1 <> 0 Then
-                    ' Cap1 is overwritten with the reduced amount and saved as an incidence,
-                    ' so each run subtracts CHEQ again from the stored capture. CHEQ must hold
-                    ' its final value before this runs.
-                    mCOL_CONCEPTOS("50").Cap1 = mCOL_CONCEPTOS("50").Cap1 - mCOL_CONCEPTOS("CHEQ").Total
-                    mCOL_CONCEPTOS("50").Total = mCOL_CONCEPTOS("50").Cap1
+                    ' Cap1 keeps the captured amount and is saved as an incidence, while the
+                    ' total is Cap1 less CHEQ. CHEQ must hold its final value before this runs.
+                    mCOL_CONCEPTOS("50").Total = mCOL_CONCEPTOS("50").Cap1 - mCOL_CONCEPTOS("CHEQ").Total
                     mCOL_CONCEPTOS("50").Capturado = True
                     mCOL_CONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                 ElseIf mCOL_CONCEPTOS("50").Cap2 <> 0 Then
@@ -450,8 +451,8 @@ Partial Public Class CLS_FLAMENCO
                 ElseIf mCOL_CONCEPTOS("50").Cap3 <> 0 Then
                     mCOL_CONCEPTOS("50").Total = mCOL_CONCEPTOS("50").Cap3
                 Else
-                    mCOL_CONCEPTOS("50").Cap1 = (mCOL_CONCEPTOS("61").Total) - mCOL_CONCEPTOS("CHEQ").Total
-                    mCOL_CONCEPTOS("50").Total = mCOL_CONCEPTOS("50").Cap1
+                    mCOL_CONCEPTOS("50").Cap1 = (mCOL_CONCEPTOS("61").Total)
+                    mCOL_CONCEPTOS("50").Total = mCOL_CONCEPTOS("50").Cap1 - mCOL_CONCEPTOS("CHEQ").Total
                     mCOL_CONCEPTOS("50").Capturado = True
                     mCOL_CONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                 End If
