@@ -191,7 +191,7 @@ Partial Public Class CLS_FLAMENCO : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS
         Try
 
 
-            Dim Cn_SIST As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
+            Using Cn_SIST As New SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
             Cn_SIST.Open()
 
 
@@ -211,6 +211,7 @@ Partial Public Class CLS_FLAMENCO : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS
             End If
 
             Return cap1
+            End Using
 
 
         Catch ex As Exception
@@ -487,11 +488,11 @@ Partial Public Class CLS_FLAMENCO : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                                     ' of zero.
                                     oConceptos("EX21").Total = 0.01
                                     oConceptos("21").Exento = 0.01
-                                    oConceptos("21").Gravado = oConceptos("21").Total
+                                    oConceptos("21").Gravado = oConceptos("21").Total - oConceptos("21").Exento
                                 End If
                             End If
                         Else
-                            If (SalarioMinimo > oConceptos("21").Total) And (oConceptos("21").Total > 0) Then
+                            If (oConceptos("21").Total > SalarioMinimo) And (oConceptos("21").Total > 0) Then
                                 oConceptos("EX21").Total = ((SalarioMinimo))
                                 oConceptos("21").Exento = ((SalarioMinimo))
                                 oConceptos("21").Gravado = oConceptos("21").Total - oConceptos("21").Exento
@@ -649,7 +650,7 @@ Partial Public Class CLS_FLAMENCO : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                                     End If
                                 End If
                             Else
-                                If (SalarioMinimo > oConceptos("21").Total) And (oConceptos("21").Total > 0) Then
+                                If (oConceptos("21").Total > SalarioMinimo) And (oConceptos("21").Total > 0) Then
                                     oConceptos("EX21").Total = ((SalarioMinimo))
                                     oConceptos("21").Exento = ((SalarioMinimo))
                                     oConceptos("21").Gravado = oConceptos("21").Total - oConceptos("21").Exento
