@@ -247,7 +247,7 @@ Partial Public Class CLS_FLAMENCO_CV
     ''' function has no declared type, so on an exception it shows a message and returns Nothing.
     ''' </summary>
     Public Function Get_No_Primas_(ByVal clave_trabajador As String)
-        Dim conn As SqlConnection
+        Dim conn As SqlConnection = Nothing
         Dim cmd As SqlCommand
         Dim DA As SqlDataAdapter
         Dim dt As New DataTable
@@ -277,6 +277,8 @@ Partial Public Class CLS_FLAMENCO_CV
             Return respuesta
         Catch ex As Exception
             MessageBox.Show("Get_No_Primas_: " & ex.Message)
+        Finally
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
 
@@ -549,7 +551,7 @@ Partial Public Class CLS_FLAMENCO_CV
                                         End If
                                     End If
                                 Else
-                                    If valor_limite_exento > .Item("21").Total And .Item("21").Total > 0 Then
+                                    If valor_limite_exento < .Item("21").Total And .Item("21").Total > 0 Then
                                         .Item("EX21").Total = valor_limite_exento
                                         .Item("21").Exento = valor_limite_exento
 
