@@ -178,7 +178,7 @@ Partial Public Class CLS_FLAMENCO_CV
                 Else
                     ' Without annual accumulations, nothing is subtracted for earlier periods of
                     ' the year.
-                    If (mTotalPercepcionesPrima > mCONCEPTOS_("21").Total And mCONCEPTOS_("21").Total > 0) Then
+                    If (mTotalPercepcionesPrima < mCONCEPTOS_("21").Total And mCONCEPTOS_("21").Total > 0) Then
                         mCONCEPTOS_("EX21").Total = mTotalPercepcionesPrima
                         mCONCEPTOS_("21").Exento = mTotalPercepcionesPrima
                         mCONCEPTOS_("21").Gravado = mCONCEPTOS_("21").Total - mCONCEPTOS_("21").Exento
