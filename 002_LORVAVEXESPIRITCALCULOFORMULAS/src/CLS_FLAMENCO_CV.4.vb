@@ -38,9 +38,8 @@ Partial Public Class CLS_FLAMENCO_CV
           ' SA and SB require zero absences. Their codes do not overlap the C lists, so only one
           ' branch can set Total.
           If fnGetFaltasPremioPuntualidadAsistencia(mTRABAJADOR.Clave, mPERIODO.FechaCorteInicial, mPERIODO.FechaCorteFinal) = 0 Then
-            ' InStr matches any substring of the list, so a partial code such as "605", or an
-            ' empty one, also takes this branch.
-            If InStr("0605,0626", mTRABAJADOR.ClavePuesto.Trim) <> 0 Then
+            ' Only the exact job codes 0605 and 0626 take this branch.
+            If InStr(",0605,0626,", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
               ' With 15 days the bonus is 11 * 15 = 165, while the other branch gives 8.33333 * 15
               ' = 124.99995.
               .Item("40").Total = (11 * (.Item("DVIG").Total + .Item("DIAS").Total + .Item("DPXP").Total))
@@ -74,7 +73,7 @@ Liquidado:
           GoTo Liquidado
         End If
         If .Item("41").Cap2 <> 0 Then
-          .Item("41").Total = .Item("41").Cap1
+          .Item("41").Total = .Item("41").Cap2
           .Item("PGR1").Total += .Item("41").Total
           .Item("PERC").Total += .Item("41").Total
           .Item("41").Exento = 0
@@ -82,7 +81,7 @@ Liquidado:
           GoTo Liquidado
         End If
         If .Item("41").Cap3 <> 0 Then
-          .Item("41").Total = .Item("41").Cap1
+          .Item("41").Total = .Item("41").Cap3
           .Item("PGR1").Total += .Item("41").Total
           .Item("PERC").Total += .Item("41").Total
           .Item("41").Exento = 0
