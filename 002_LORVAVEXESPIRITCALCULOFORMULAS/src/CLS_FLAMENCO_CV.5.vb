@@ -339,15 +339,15 @@ Partial Public Class CLS_FLAMENCO_CV : Implements I_FORMULARIO
 
                     If .Item("PGR1").Cap1 <> 0 Then
                         .Item("PGR1").Total = .Item("PGR1").Cap1
-                        SueldoNetoMen = (.Item("PGR1").Total / VigentesTotal) * 30.4166
+                        SueldoNetoMen = IIf(VigentesTotal > 0, (.Item("PGR1").Total / VigentesTotal) * 30.4166, 0)
 
                     ElseIf .Item("PGR1").Cap2 <> 0 Then
                         .Item("PGR1").Total = .Item("PGR1").Cap2
-                        SueldoNetoMen = (.Item("PGR1").Total / VigentesTotal) * 30.4166
+                        SueldoNetoMen = IIf(VigentesTotal > 0, (.Item("PGR1").Total / VigentesTotal) * 30.4166, 0)
 
                     ElseIf .Item("PGR1").Cap3 <> 0 Then
                         .Item("PGR1").Total = .Item("PGR1").Cap3
-                        SueldoNetoMen = (.Item("PGR1").Total / VigentesTotal) * 30.4166
+                        SueldoNetoMen = IIf(VigentesTotal > 0, (.Item("PGR1").Total / VigentesTotal) * 30.4166, 0)
 
                     End If
 
@@ -405,7 +405,7 @@ Partial Public Class CLS_FLAMENCO_CV : Implements I_FORMULARIO
                         .Item("CRED").Total = CALCULO_CREDITO - mCONCEPTOS_ANUALES.Item("CRED").AcumuladoMensual
                     End If
 
-                    If .Item("IMP1").Capturado Then
+                    If .Item("IMP1").Capturado And .Item("IMP1").Cap2 = 0 And .Item("IMP1").Cap3 = 0 Then
 
                         .Item("IMP1").Total = .Item("IMP1").Cap1
 
@@ -574,7 +574,7 @@ Partial Public Class CLS_FLAMENCO_CV : Implements I_FORMULARIO
                         .Item("51").Total = RESULTADO_1
                         .Item("51A").Total = 0
 
-                    ElseIf RESULTADO_1 < 0 Then
+                    Else
                         .Item("51").Total = 0
                         .Item("51A").Total = RESULTADO_1
                     End If
@@ -754,7 +754,7 @@ Partial Public Class CLS_FLAMENCO_CV : Implements I_FORMULARIO
                 If .Item("21").Reglamento = 86 Then
 
                     If Not .Item("51B").Cap1 = 0 Then
-                        .Item("5B").Total = .Item("5B").Cap1
+                        .Item("51B").Total = .Item("51B").Cap1
                     Else
 
                         mGravadoEX31 = (.Item("21").Total - .Item("EX21").Total)
@@ -788,7 +788,7 @@ Partial Public Class CLS_FLAMENCO_CV : Implements I_FORMULARIO
                 If .Item("03").Reglamento = 86 Then
 
                     If Not .Item("51B").Cap1 = 0 Then
-                        .Item("5B").Total = .Item("5B").Cap1
+                        .Item("51B").Total = .Item("51B").Cap1
                     Else
 
                         mGravadoEX31 = .Item("03").Total
