@@ -45,7 +45,7 @@ Partial Public Class CLS_FLAMENCO_CV
                 ' Whether the deduction applies depends on concept 62's own capture. A zero
                 ' there forces the total to 0.
                 If .Item("62").Cap1 <> 0 Then
-                    .Item("62").Total = .Item("63").Cap1
+                    .Item("62").Total = .Item("62").Cap1
                 Else
                     .Item("62").Total = 0
                 End If
