@@ -272,11 +272,14 @@ Partial Public Class CLS_FLAMENCO_CV
             oCONCEPTOS.Item("10").Cap1 = 0
             oCONCEPTOS.Item("10").Total = 0
             oCONCEPTOS.Item("EX10").Total = 0
+            Dim nCap11 As Double = 0
+            If oCONCEPTOS.Item("11").Capturado Then nCap11 = oCONCEPTOS.Item("11").Cap1
             oCONCEPTOS.Item("11").Cap1 = 0
             oCONCEPTOS.Item("11").Total = 0
             oCONCEPTOS.Item("BIMS").Total = 0
 
             Dim oTIEMPOEXTRA As New CLS_TIEMPoEXTRA
+            Dim nRegistros As Integer = 0
             ' All overtime records are folded into one object before any pay is computed.
             For Each oTiempoE As CLS_TIEMPoEXTRA In mCONCEPTOSHrs
                 With oTiempoE
@@ -291,10 +294,10 @@ Partial Public Class CLS_FLAMENCO_CV
                     oTIEMPOEXTRA.HorasExtraTotales += .HorasExtraTotales
                     oTIEMPOEXTRA.ClavePeriodo = .ClavePeriodo
                     ' Total is borrowed as a counter. It goes up each time Semana differs from the
-                    ' previous record's Semana, and the first record counts too if its Semana
-                    ' differs from the default.
-                    oTIEMPOEXTRA.Total += IIf(oTIEMPOEXTRA.Semana <> .Semana, 1, 0)
+                    ' previous record's Semana. The first record is not counted.
+                    oTIEMPOEXTRA.Total += IIf(nRegistros > 0 AndAlso oTIEMPOEXTRA.Semana <> .Semana, 1, 0)
                     oTIEMPOEXTRA.Semana = .Semana
+                    nRegistros += 1
                 End With
             Next
 
@@ -332,7 +335,7 @@ Partial Public Class CLS_FLAMENCO_CV
                         oCONCEPTOS.Item("10").Exento += Monto(1)
                         oCONCEPTOS.Item("10").Gravado = oCONCEPTOS.Item("10").Total - oCONCEPTOS.Item("10").Exento
                         Horas = .HorasExtraActuales - nHorasActs
-                        If oCONCEPTOS.Item("11").Cap1 <> 0 Then Horas = oCONCEPTOS.Item("11").Cap1
+                        If nCap11 <> 0 Then Horas = nCap11
                         Monto1 = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, Horas)
                         oCONCEPTOS.Item("11").Cap1 += Horas
                         oCONCEPTOS.Item("11").Total += Monto1(0)
@@ -349,8 +352,8 @@ Partial Public Class CLS_FLAMENCO_CV
                         oCONCEPTOS.Item("PGR1").Total += Monto(2)
                         oCONCEPTOS.Item("10").Exento += Monto(1)
                         oCONCEPTOS.Item("10").Gravado = oCONCEPTOS.Item("10").Total - oCONCEPTOS.Item("10").Exento
-                        If oCONCEPTOS.Item("11").Cap1 <> 0 Then
-                            Horas = oCONCEPTOS.Item("11").Cap1
+                        If nCap11 <> 0 Then
+                            Horas = nCap11
                             Monto1 = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, Horas)
                             oCONCEPTOS.Item("11").Cap1 += Horas
                             oCONCEPTOS.Item("11").Total += Monto1(0)
