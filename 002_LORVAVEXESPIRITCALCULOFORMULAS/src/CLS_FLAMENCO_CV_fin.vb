@@ -278,9 +278,9 @@ Public Class CLS_FLAMENCO_CV_fin
                         .Item("30").Total = 0
                     End If
                 Else
-                    ' The bonus period runs from January 1 of the current year, taken from the
-                    ' system clock, or from the hire date if that is later.
-                    Dim mFechaIng As Date = CDate("01/01/" & Date.Now.Year.ToString)
+                    ' The bonus period runs from January 1 of the year of the leaving date,
+                    ' or from the hire date if that is later.
+                    Dim mFechaIng As Date = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                     Dim mFecha As Date = mFINIQUITO.FechaIngreso
 
 
@@ -344,7 +344,7 @@ Public Class CLS_FLAMENCO_CV_fin
                     .Item("EX30").Total = mExeAgui
                     .Item("30").Exento = mExeAgui
                     .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
-                ElseIf .Item("30").Total < mExeAgui And mExeAgui > 0 Then
+                ElseIf .Item("30").Total <= mExeAgui And mExeAgui > 0 Then
                     .Item("EX30").Total = .Item("30").Total
                     .Item("30").Exento = .Item("30").Total
                     .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
@@ -484,9 +484,9 @@ Public Class CLS_FLAMENCO_CV_fin
             With mCONCEPTOS
                 If .Item("33").Capturado Then
                     If .Item("33").Cap1 <> 0 Then
-                        ' The cap test uses the plain daily wage, even under "F99" where the
-                        ' uncapped rate is the integrated salary.
-                        If mTRABAJADOR.SueldoDiario > mTopePrimaAntiguedad * 2 Then
+                        ' The cap test uses the uncapped day rate, which under "F99" is the
+                        ' integrated salary.
+                        If mDia > mTopePrimaAntiguedad * 2 Then
                             .Item("33").Total = .Item("33").Cap1 * (mTopePrimaAntiguedad * 2)
                         Else
                             .Item("33").Total = .Item("33").Cap1 * mDia
@@ -504,7 +504,7 @@ Public Class CLS_FLAMENCO_CV_fin
                     ' Total is the day rate times the premium days per year times the years of
                     ' seniority. For example, with a base of 100 and a wage of 300, the rate is
                     ' capped at 200, and 12 days over 5 years give 12000.
-                    If mTRABAJADOR.SueldoDiario > mTopePrimaAntiguedad * 2 Then
+                    If mDia > mTopePrimaAntiguedad * 2 Then
                         .Item("33").Cap1 = mFINIQUITO.PrimaAntiguedad
                         .Item("33").Total = mTopePrimaAntiguedad * 2 * mFINIQUITO.PrimaAntiguedad * mTRABAJADOR.Antiguedad
                     Else
@@ -597,14 +597,14 @@ Public Class CLS_FLAMENCO_CV_fin
                     .Item("41").Gravado = .Item("41").Total - .Item("41").Exento
 
                 ElseIf .Item("41").Cap2 <> 0 Then
-                    .Item("41").Total = .Item("41").Cap1
+                    .Item("41").Total = .Item("41").Cap2
                     .Item("PGR1").Total += .Item("41").Total
                     .Item("PERC").Total += .Item("41").Total
                     .Item("41").Exento = 0
                     .Item("41").Gravado = .Item("41").Total - .Item("41").Exento
 
                 ElseIf .Item("41").Cap3 <> 0 Then
-                    .Item("41").Total = .Item("41").Cap1
+                    .Item("41").Total = .Item("41").Cap3
                     .Item("PGR1").Total += .Item("41").Total
                     .Item("PERC").Total += .Item("41").Total
                     .Item("41").Exento = 0
@@ -784,8 +784,8 @@ Public Class CLS_FLAMENCO_CV_fin
                 .Item("45").Total = mTotal
                 Dim mAcum As Double = .Item("45").Total + mANUAL.Item("45").AcumuladoMensual
                 ' While the month's running total stays within the limit, this payment is fully
-                ' exempt. Once over it, the exempt part is set to the whole limit.
-                Dim mExen As Double = IIf(mAcum <= mTOPE, .Item("45").Total, mTOPE)
+                ' exempt. Once over it, the exempt part is what remains of the limit.
+                Dim mExen As Double = IIf(mAcum <= mTOPE, .Item("45").Total, Math.Max(0, mTOPE - mANUAL.Item("45").AcumuladoMensual))
                 .Item("EX49").Total = mExen
                 .Item("EXEN").Total = .Item("EX49").Total
                 .Item("PGR1").Total = .Item("45").Total - .Item("EX49").Total
@@ -1069,9 +1069,9 @@ Public Class CLS_FLAMENCO_CV_fin
             mFechaTxt = mDIA.ToString & "/" & mMES.ToString & "/" & Date.Now.Year.ToString
         End If
 
-        ' The text is day/month/year, so parsing depends on the current culture reading the day
-        ' first.
-        Dim mFechaAny As Date = Convert.ToDateTime(mFechaTxt)
+        ' The text is day/month/year, and it is parsed in that fixed order whatever the current
+        ' culture.
+        Dim mFechaAny As Date = Date.ParseExact(mFechaTxt, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
         mTotal = DateDiff(DateInterval.Day, mFechaAny, Date.Now)
 
@@ -1092,7 +1092,7 @@ Public Class CLS_FLAMENCO_CV_fin
             End If
 
 
-            Return Convert.ToDateTime(mFechaTxt)
+            Return Date.ParseExact(mFechaTxt, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
 
     End Function
