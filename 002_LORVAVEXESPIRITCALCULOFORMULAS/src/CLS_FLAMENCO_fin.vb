@@ -215,10 +215,8 @@ Partial Public Class CLS_FLAMENCO_fin
                     End If
                 End If
             Else
-                ' The period starts on 1 January of the year the calculation runs. Day and month
-                ' are both 01, so the implicit string-to-date conversion gives the same date in
-                ' any culture.
-                inicio = "01/01/" & Date.Now.Year.ToString
+                ' The period starts on 1 January of the termination year.
+                inicio = New Date(mTRABAJADOR.FechaBaja.Year, 1, 1)
                 If mTRABAJADOR.FechaIngreso >= inicio Then
                     inicio = mTRABAJADOR.FechaIngreso
                 End If
@@ -470,14 +468,14 @@ Partial Public Class CLS_FLAMENCO_fin
                     .Item("41").Exento = 0
                     .Item("41").Gravado = .Item("41").Total - .Item("41").Exento
                 ElseIf .Item("41").Cap2 <> 0 Then
-                    .Item("41").Total = .Item("41").Cap1
+                    .Item("41").Total = .Item("41").Cap2
                     .Item("PGR1").Total += .Item("41").Total
                     .Item("PERC").Total += .Item("41").Total
 
                     .Item("41").Exento = 0
                     .Item("41").Gravado = .Item("41").Total - .Item("41").Exento
                 ElseIf .Item("41").Cap3 <> 0 Then
-                    .Item("41").Total = .Item("41").Cap1
+                    .Item("41").Total = .Item("41").Cap3
                     .Item("PGR1").Total += .Item("41").Total
                     .Item("PERC").Total += .Item("41").Total
 
@@ -839,9 +837,9 @@ Partial Public Class CLS_FLAMENCO_fin
         Else
             FechaS = Dia & "/" & Mes & "/" & Date.Now.Year.ToString
         End If
-        ' The string is day/month/year and Convert.ToDateTime reads it with the current culture.
-        ' The machine culture must put the day first.
-        Fecha = Convert.ToDateTime(FechaS)
+        ' The string is day/month/year and is read with that fixed pattern.
+        ' The machine culture does not affect the result.
+        Fecha = DateTime.ParseExact(FechaS, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         ' DateDiff by day counts calendar-day boundaries, so it is 0 on the anniversary itself. On
         ' that day the previous year's date is returned.
         dias = DateDiff(DateInterval.Day, Fecha, Date.Now)
@@ -864,7 +862,7 @@ Partial Public Class CLS_FLAMENCO_fin
             Else
                 FechaS = Dia & "/" & Mes & "/" & Date.Now.Year - 1
             End If
-            Fecha = Convert.ToDateTime(FechaS)
+            Fecha = DateTime.ParseExact(FechaS, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
             Return Fecha
         End If
     End Function
