@@ -144,8 +144,8 @@ Partial Public Class CLS_GALMETOR
                     objCONCEPTOS.ITEM("DNOM").Total = dblDIAS - dblDVAC
                     If objCONCEPTOS.ITEM("DNOM").Total < 0 Then objCONCEPTOS.ITEM("DNOM").Total = 0
                     ' Each absence Total is copied into its Cap1, so later readers of Cap1 see
-                    ' the values used here. A nonzero copy also makes c_DAUS_DiasAusentismos
-                    ' and c_DINCAP_DiasIncapacidad take Cap1 over the employee's own counts.
+                    ' the values used here. c_DAUS_DiasAusentismos and c_DINCAP_DiasIncapacidad
+                    ' take Cap1 over the employee's own counts only when the concept is captured.
                     objCONCEPTOS.ITEM("DIASF").Cap1 = objCONCEPTOS.ITEM("DIASF").Total
                     objCONCEPTOS.ITEM("DINCAP").Cap1 = objCONCEPTOS.ITEM("DINCAP").Total
                     objCONCEPTOS.ITEM("DIASM").Cap1 = objCONCEPTOS.ITEM("DIASM").Total
@@ -194,10 +194,10 @@ Partial Public Class CLS_GALMETOR
             For Each concepto As CLS_CONCEPTO In mCONCEPTOS
                 conceptoAux = concepto.Clave.Trim + ","
                 ' InStr returns the match position, or 0 when there is none. And with the
-                ' Boolean (True = -1) keeps that position, so any match on a "P" concept
-                ' passes. Every key in ConceptosPrevisionSocial must be followed by a comma,
-                ' including the last one, because the search is for "key,".
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, conceptoAux) And (concepto.TipoConcepto.Trim = "P") Then
+                ' Boolean (True = -1) keeps that position, so a match on a "P" concept passes.
+                ' The list is wrapped in commas with spaces removed and searched for ",key,",
+                ' so only a whole key matches.
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & conceptoAux) And (concepto.TipoConcepto.Trim = "P") Then
                     ' This adds onto whatever "49" already holds, so the amount grows on every
                     ' call for the same period.
                     objCONCEPTOS.Item("49").Total += concepto.Total
@@ -346,11 +346,9 @@ Partial Public Class CLS_GALMETOR
 
             Dim objTRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR
             Dim objCONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            ' Cap1 <> Nothing is true for any nonzero Cap1, so a nonzero Cap1 wins even when
-            ' the concept is not marked captured. c_DNOM_DiasDeNomina writes DAUS.Cap1 in its
-            ' "NO" branch, so if that runs first this takes its sum instead of DiasAusentismo.
-            ' The Or evaluates both sides.
-            If objCONCEPTOS.ITEM("DAUS").Cap1 <> Nothing Or objCONCEPTOS.ITEM("DAUS").Capturado Then
+            ' Cap1 is used only when the concept is marked captured. c_DNOM_DiasDeNomina writes
+            ' DAUS.Cap1 in its "NO" branch, but that copy does not replace DiasAusentismo.
+            If objCONCEPTOS.ITEM("DAUS").Capturado Then
 
                 objCONCEPTOS.ITEM("DAUS").Total = objCONCEPTOS.ITEM("DAUS").Cap1
 
@@ -425,7 +423,7 @@ Partial Public Class CLS_GALMETOR
         Try
 
             Dim objCONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            If objCONCEPTOS.ITEM("DINCAP").Cap1 <> Nothing Or objCONCEPTOS.ITEM("DINCAP").Capturado Then
+            If objCONCEPTOS.ITEM("DINCAP").Capturado Then
 
                 objCONCEPTOS.ITEM("DINCAP").Total = objCONCEPTOS.ITEM("DINCAP").Cap1
             Else
@@ -620,9 +618,9 @@ Partial Public Class CLS_GALMETOR
 
             objCONCEPTOS = mCONCEPTOS
 
-            ' DateDiff by year counts calendar-year boundaries crossed, not full years. Hired
-            ' December 2019 with a period ending January 2020 gives 1 + 1 = 2.
-            Dim intANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years counted by anniversaries, plus one. Hired December 2019 with a
+            ' period ending January 2020 gives 0 + 1 = 1.
+            Dim intANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
 
             Dim query As String = "CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & intANTIGUEDAD & "'"
