@@ -21,9 +21,9 @@ Partial Public Class CLS_GALMETOR
             ' PagoConfianza is on. VB's And evaluates every operand, so a Nothing TipoTrabajador
             ' throws here and AGUI keeps its previous value.
             If (uDiasBisiesto = 31) And Mid(mP.Categoria, 1, 1) = "Q" And mP.IsMesFin And Mid(mT.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then uBisiesto = 1
-            ' DateDiff by year counts calendar-year boundaries, not anniversaries: hired in
-            ' December with a period ending the next January gives 1 + 1 = 2.
-            uAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years counted by anniversaries, plus one: hired in December with a
+            ' period ending the next January gives 0 + 1 = 1.
+            uAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' Quotes in the worker type are doubled so the DataTable filter stays valid. If no row
             ' matches, the result stays 0 and AGUI is still written as 0. Only the first matching
             ' row is used.
@@ -56,7 +56,7 @@ Partial Public Class CLS_GALMETOR
             uDiasBisiesto = System.DateTime.DaysInMonth(Year(mP.FechaInicial), Month(mP.FechaInicial))
             uBisiesto = 0
             If (uDiasBisiesto = 31) And Mid(mP.Categoria, 1, 1) = "Q" And mP.IsMesFin And Mid(mT.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then uBisiesto = 1
-            uAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            uAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             uTiposIntegracion = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & Replace(mTRABAJADOR.TipoTrabajador.Trim, "'", "''") & "' AND antiguedad = '" & uAntiguedad & "'")
             If uTiposIntegracion.Length > 0 Then
                 uDiasVacaciones = CInt(uTiposIntegracion(0)("dias_vacaciones"))
@@ -78,7 +78,7 @@ Partial Public Class CLS_GALMETOR
             Dim uPorcentajePrima As Double
             Dim uResultado As Double
             Dim uTiposIntegracion As DataRow()
-            uAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            uAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             uTiposIntegracion = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & Replace(mTRABAJADOR.TipoTrabajador.Trim, "'", "''") & "' AND antiguedad = '" & uAntiguedad & "'")
             If uTiposIntegracion.Length > 0 Then
@@ -351,23 +351,22 @@ Partial Public Class CLS_GALMETOR
             mCONCEPTOS("B2%N").Total = 0
             mCONCEPTOS("BIETU").Total = 0
             For Each oC As LORVAVEX.ESPIRIT.CLS_CONCEPTO In mCONCEPTOS
-                ' The trailing comma stops a key such as "1" from matching a longer key like "10,"
-                ' in the list. Every entry in Conceptos2pSn, including the last, must end with a
-                ' comma.
+                ' The list is wrapped in commas with spaces removed, and the key is searched as
+                ' ",key,", so a key such as "1" does not match a longer key like "21" or "10".
                 Dim uClave As String = oC.Clave.Trim & ","
 
                 ' InStr returns a position that is combined bitwise with the Booleans (True is
                 ' -1), so any non-zero position together with true conditions passes.
-                If (InStr(gPARAMS02.Conceptos2pSn, uClave) And oC.TipoConcepto.Trim = "P" And oC.Total <> 0 And oC.Totaliza) Then
+                If (InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & uClave) And oC.TipoConcepto.Trim = "P" And oC.Total <> 0 And oC.Totaliza) Then
                     ' 2%SN accumulates the tax amount and B2%N its base. Both were reset to 0
                     ' above.
                     mCONCEPTOS("2%SN").Total += oC.Total * gPARAMS02._2PorcientoSobreNomina
                     mCONCEPTOS("B2%N").Total += oC.Total
                 End If
 
-                ' No comma is appended here, so any occurrence of the key text within
+                ' The key and the list are wrapped in commas, so only a whole entry of
                 ' ConceptosIETU counts as a match.
-                If (InStr(gPARAMS02.ConceptosIETU, oC.Clave.Trim)) Then
+                If (InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & oC.Clave.Trim & ",")) Then
                     mCONCEPTOS("BIETU").Total += oC.Total
                 End If
             Next
