@@ -24,12 +24,15 @@ Partial Public Class CLS_GALMETOR
                     ' rate. Cap3 is taken as an amount already converted. Cap1 wins when both are
                     ' set.
                     varConcs("01A").Total = varConcs("01A").Cap1 * gPARAMS02.TipoCambio
-                    ' When only Cap2 is set, 01A is left as it is and varMonto1 stays 0, so a
-                    ' computed cheque would be just minus 65A.
+                    ' When only Cap2 is set, it is taken as the amount, as Cap3 is, and
+                    ' varMonto1 is half of it.
                     varMonto1 = varConcs("01A").Total / 2
 
                 ElseIf varConcs("01A").Cap3 <> 0 Then
                     varConcs("01A").Total = varConcs("01A").Cap3
+                    varMonto1 = varConcs("01A").Total / 2
+                ElseIf varConcs("01A").Cap2 <> 0 Then
+                    varConcs("01A").Total = varConcs("01A").Cap2
                     varMonto1 = varConcs("01A").Total / 2
                 End If
 
@@ -54,8 +57,7 @@ Partial Public Class CLS_GALMETOR
 
                 'Aplicamos el Nuevo Neto
                 If varConcs("50").Cap1 <> 0 Then
-                    varConcs("50").Cap1 = varConcs("50").Cap1 - varConcs("CHEQ").Total
-                    varConcs("50").Total = varConcs("50").Cap1
+                    varConcs("50").Total = varConcs("50").Cap1 - varConcs("CHEQ").Total
                     varConcs("50").Capturado = True
                     varConcs("50").InsertIncidencia(mTRABAJADOR.Clave)
                 ElseIf varConcs("50").Cap2 <> 0 Then
@@ -63,10 +65,10 @@ Partial Public Class CLS_GALMETOR
                 ElseIf varConcs("50").Cap3 <> 0 Then
                     varConcs("50").Total = varConcs("50").Cap3
                 Else
-                    ' The net becomes the cheque amount less CHEQ, and is recorded as captured
-                    ' like the cheque.
-                    varConcs("50").Cap1 = varConcs("61").Total - varConcs("CHEQ").Total
-                    varConcs("50").Total = varConcs("50").Cap1
+                    ' The cheque amount is recorded in Cap1 as captured, like the cheque, and
+                    ' the net is that amount less CHEQ.
+                    varConcs("50").Cap1 = varConcs("61").Total
+                    varConcs("50").Total = varConcs("50").Cap1 - varConcs("CHEQ").Total
                     varConcs("50").Capturado = True
                     varConcs("50").InsertIncidencia(mTRABAJADOR.Clave)
                 End If
