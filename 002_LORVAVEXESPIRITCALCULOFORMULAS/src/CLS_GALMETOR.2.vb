@@ -111,9 +111,9 @@ Partial Public Class CLS_GALMETOR : Implements I_FORMULARIO
                     SUELDOMINIMO = gPARAMS02.SalarioMinimoZona
                     'COMPLEMENTO.---------------------
                     SUELDO_MENSUAL = SUELDOMINIMO * 16
-                    ' This depends on concept 31 being calculated before this method. A zero 31
-                    ' leaves the complement at 0.
-                    If .Item("31").Total <> 0 Then
+                    ' This depends on concept 31 being calculated before this method. A zero 31,
+                    ' or one of sixteen minimum wages or more, leaves the complement at 0.
+                    If .Item("31").Total <> 0 And .Item("31").Total < SUELDO_MENSUAL Then
                         .Item("08A").Total = (SUELDO_MENSUAL - .Item("31").Total)
                     End If
                 End If
