@@ -48,7 +48,8 @@ Partial Public Class CLS_GALMETOR
                         Dim xExentoTopeMgFP As Double = Conceptos("10").Exento + Conceptos("17").Exento + Conceptos("18").Exento
 
                         If xExentoTopeMgFP > MgFP Then
-                            Conceptos("10C").Exento = MgFP - xExentoTopeMgFP
+                            Conceptos("10C").Exento = 0
+                            Conceptos("10C").Gravado = Conceptos("10C").Total
                         End If
                     End If
 
@@ -138,9 +139,9 @@ Partial Public Class CLS_GALMETOR
                     ' Gravado untouched.
                     If vCA Then
                         'Validar que el departamento paga Caja de Ahorro
-                        If InStr(gPARAMS02.NoPagaFondoDepto, Trabajador.ClaveDepartamento.Trim) <> 0 Then Exit Function
+                        If Trabajador.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & Trabajador.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
                         'Validar que el puesto paga Caja de Ahorro
-                        If InStr(gPARAMS02.NoPagaFondoPuesto, Trabajador.ClavePuesto.Trim) <> 0 Then Exit Function
+                        If Trabajador.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & Trabajador.ClavePuesto.Trim & ",") <> 0 Then Exit Function
 
                         Dim MesesdeVacaciones As Double = Conceptos("DVIG").Total + Conceptos("DVAC").Total + Conceptos("SEPD").Total
                         dVigDR = Conceptos("DVAC").Total + Conceptos("DIASC").Total + Conceptos("DPEND").Total
@@ -553,9 +554,9 @@ Partial Public Class CLS_GALMETOR
             ' starting with Q, a month-end period, a worker type starting with C, and
             ' PagoConfianza.
             If mDiasMesActual = 31 And (Mid(_Periodo.Categoria, 1, 1) = "Q" And _Periodo.IsMesFin And Mid(_Trabajador.TipoTrabajador.Trim, 1, 1) = "C") And gPARAMS02.PagoConfianza Then nDiasVacDescansados = 1
-            ' DateDiff by year counts calendar-year boundaries, not anniversaries. Hired in
-            ' December with the period ending the next January gives 1 + 1 = 2.
-            nDVIG = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            ' Completed years of service, counted by anniversaries, plus one. Hired in
+            ' December with the period ending the next January gives 0 + 1 = 1.
+            nDVIG = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
 
             Dim dtLUS() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & nDVIG & "'")
