@@ -263,16 +263,17 @@ Partial Public Class CLS_GALMETOR
                     CONCEPTOS("21").Cap1 = vac_pag
 
                     ' The total is spread as a daily share (Cap3 = Total / 365) and multiplied by
-                    ' DiasTrans. DiasTrans stays 0 until the period end reaches this year's
-                    ' anniversary, so the total is 0 before then. Example: Total 900 gives Cap3 of
-                    ' about 2.466 per day.
+                    ' DiasTrans. DiasTrans stays 0 until the period end reaches the period year's
+                    ' anniversary, so the total is 0 before then; the days from 16/01/2014 count up
+                    ' to 365. Example: Total 900 gives Cap3 of about 2.466 per day.
                     If TRABAJADOR.ClaveCompania.Trim = "009" Then
                         CONCEPTOS("21").Cap3 = CONCEPTOS("21").Total / 365
 
-                        Dim DiasPendientes As Integer = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate((FechaInicio.Day.ToString & "/" & FechaInicio.Month.ToString & "/" & Date.Now.Year)))
+                        Dim DiasPendientes As Integer = DateDiff(DateInterval.Day, New Date(2014, 1, 16), New Date(PERIODO.Ejercicio, FechaInicio.Month, FechaInicio.Day))
+                        If DiasPendientes > 365 Then DiasPendientes = 365
                         Dim DiasTrans As Integer
 
-                        If PERIODO.FechaFinal >= CDate(FechaInicio.Day.ToString & "/" & FechaInicio.Month.ToString & "/" & Date.Now.Year) Then DiasTrans = DiasPendientes
+                        If PERIODO.FechaFinal >= New Date(PERIODO.Ejercicio, FechaInicio.Month, FechaInicio.Day) Then DiasTrans = DiasPendientes
 
                         CONCEPTOS("21").Total = CONCEPTOS("21").Cap3 * DiasTrans
 
@@ -316,14 +317,14 @@ Partial Public Class CLS_GALMETOR
                         End If
                     Else
                         If SBCOTIZA_BASE > CONCEPTOS("21").Total And CONCEPTOS("21").Total > 0 = True Then
-                            CONCEPTOS("EX21").Total = SBCOTIZA_BASE
-                            CONCEPTO = CONCEPTOS("PGR1")
-                            CONCEPTO.Total += CONCEPTOS("21").Total - SBCOTIZA_BASE
-                            CONCEPTOS("21").Exento = SBCOTIZA_BASE
-                            CONCEPTOS("21").Gravado = CONCEPTOS("21").Total - CONCEPTOS("21").Exento
-                        Else
                             CONCEPTOS("EX21").Total = CONCEPTOS("21").Total
                             CONCEPTOS("21").Exento = CONCEPTOS("21").Total
+                            CONCEPTOS("21").Gravado = CONCEPTOS("21").Total - CONCEPTOS("21").Exento
+                        Else
+                            CONCEPTOS("EX21").Total = Math.Min(CONCEPTOS("21").Total, SBCOTIZA_BASE)
+                            CONCEPTO = CONCEPTOS("PGR1")
+                            CONCEPTO.Total += CONCEPTOS("21").Total - CONCEPTOS("EX21").Total
+                            CONCEPTOS("21").Exento = CONCEPTOS("EX21").Total
                             CONCEPTOS("21").Gravado = CONCEPTOS("21").Total - CONCEPTOS("21").Exento
                         End If
                     End If
