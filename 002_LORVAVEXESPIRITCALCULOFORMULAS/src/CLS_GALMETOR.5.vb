@@ -469,8 +469,8 @@ Partial Public Class CLS_GALMETOR
                         End If
                     End If
                 Else
-                    ' This uses the same formula as concept 43, also based on 54 and 71.
-                    .Total = mCONCEPTOS("54").AcumuladoAnual - mCONCEPTOS("71").Total / 2
+                    ' This uses the same formula as concept 43, based on 54A and 71.
+                    .Total = mCONCEPTOS("54A").AcumuladoAnual - mCONCEPTOS("71").Total / 2
                 End If
             End With
         Catch ex As Exception
