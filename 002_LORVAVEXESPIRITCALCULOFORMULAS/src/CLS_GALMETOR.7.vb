@@ -180,14 +180,13 @@ Partial Public Class CLS_GALMETOR
                 pCONCEPTOS("CRED").Total = 0
             End If
 
-            ' A positive net goes to 51 and a negative net to 51A. An exact zero assigns neither,
-            ' so both keep whatever Total they already held.
+            ' A positive net goes to 51 and a negative net to 51A. An exact zero zeroes both.
             Dim t51 As Double = pCONCEPTOS("IMP1").Total - pCONCEPTOS("CRED").Total
 
             If t51 > 0 Then
                 pCONCEPTOS("51").Total = t51
                 pCONCEPTOS("51A").Total = 0
-            ElseIf t51 < 0 Then
+            Else
                 pCONCEPTOS("51").Total = 0
                 pCONCEPTOS("51A").Total = t51
             End If
@@ -253,8 +252,7 @@ salespromotoria:
             ' ''*** invariable a partir de la información Nominal 2013-2014 ****
             Dias_mes_calculo = 30.4166
 
-            ' With zero paid days, the Double division yields Infinity or NaN rather than an
-            ' exception.
+            ' With zero paid days, the monthly base is taken as 0 after the overrides below.
             Dim tDiasPagados As Double = pCONCEPTOS("DNOM").Total + pCONCEPTOS("DPEND").Total
             ' Scales the period base to the month. Example: 2,100 / 7 * 30.4166 = 9,124.98.
             Dim t01 As Double = pCONCEPTOS("PGR1").Total / tDiasPagados * Dias_mes_calculo 'se manda a 30 dias
@@ -273,6 +271,7 @@ salespromotoria:
                 t01 = pCONCEPTOS("PGR1").Total / tDiasPagados * Dias_mes_calculo
 
             End If
+            If tDiasPagados = 0 Then t01 = 0
 
             Dim _ispt = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(t01)
             Dim _subs = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(t01)
