@@ -287,6 +287,8 @@ Partial Public Class CLS_GALMETOR
                             .Item("58A").Total = .Item("58A").Cap1
                         ElseIf PERIODO.IsMesFin And ANUALES.Item("58A").AcumuladoMensual < 69 Then
                             .Item("58A").Total = 69 - ANUALES.Item("58A").AcumuladoMensual
+                        ElseIf PERIODO.IsMesFin Then
+                            .Item("58A").Total = 0
                         Else
                             .Item("58A").Total = 34.5
                         End If
@@ -320,6 +322,8 @@ Partial Public Class CLS_GALMETOR
                             .Item("58B").Total = .Item("58B").Cap1
                         ElseIf PERIODO.IsMesFin And ANUALES.Item("58B").AcumuladoMensual < 5 Then
                             .Item("58B").Total = 5 - ANUALES.Item("58B").AcumuladoMensual
+                        ElseIf PERIODO.IsMesFin Then
+                            .Item("58B").Total = 0
                         Else
                             .Item("58B").Total = 2.5
                         End If
