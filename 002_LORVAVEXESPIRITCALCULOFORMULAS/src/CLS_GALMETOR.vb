@@ -529,7 +529,7 @@ Partial Public Class CLS_GALMETOR
             If mCONCEPTO.Capturado Then
                 If mCONCEPTO.Cap1 Then
                     mCONCEPTOS.Item("DIASC").Total = mCONCEPTO.Cap1
-                    mCONCEPTO.Total = mCONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario * -1 'MENOS PORQUE ES DEDUCCION
+                    mCONCEPTO.Total = mCONCEPTO.Cap1 * mTRABAJADOR.SueldoDiario
                 ElseIf mCONCEPTO.Cap2 Then
                     mCONCEPTO.Total = mCONCEPTO.Cap2
                 ElseIf mCONCEPTO.Cap3 Then
