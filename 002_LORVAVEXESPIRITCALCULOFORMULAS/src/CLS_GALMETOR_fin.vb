@@ -336,13 +336,11 @@ Public Class CLS_GALMETOR_fin
                 ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                     Dim dias As Integer
                     dias = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    ' These are whole years of service for the table lookup. Assigning the
-                    ' quotient to an Integer rounds it half to even, so the truncate after it has
-                    ' nothing left to drop: 547 days give 1.499 and become 1, while 548 days give
-                    ' 1.501 and become 2.
-                    dias = dias / 365
+                    ' These are whole years of service for the table lookup. Integer division
+                    ' drops the fraction: 547 days and 548 days both give 1.
+                    dias = dias \ 365
                     dias = Decimal.Truncate(dias)
-                    ' Less than half a year still looks up year 1.
+                    ' Less than a year still looks up year 1.
                     dias = IIf(dias <= 0, 1, dias)
                     Dim VACAFINIQUITO As Double = 0
                     Dim dtTempDIF As System.Data.DataTable = mFINIQUITO.FactoresDiferentes(mFINIQUITO.ClaveCompania, "SAE", "SA", dias)
@@ -480,7 +478,7 @@ Public Class CLS_GALMETOR_fin
                     ' Uses the same whole-year rounding and minimum of 1 as
                     ' p_20A_VacacionesProporcion.
                     dias = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    dias = dias / 365
+                    dias = dias \ 365
                     dias = Decimal.Truncate(dias)
                     dias = IIf(dias <= 0, 1, dias)
                     Dim PromedioDiasVacaciones As Integer = 0
@@ -558,8 +556,8 @@ Public Class CLS_GALMETOR_fin
                         Indemnizacion.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         Indemnizacion.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        Indemnizacion.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        Indemnizacion.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                        Indemnizacion.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        Indemnizacion.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         Indemnizacion.Cap1 = mFINIQUITO.IndeminizacionDias
                         Indemnizacion.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -574,8 +572,8 @@ Public Class CLS_GALMETOR_fin
                         Indemnizacion.Cap1 = mFINIQUITO.AntiguedadMonto / Indemnizacion.Cap3
                         Indemnizacion.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        Indemnizacion.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        Indemnizacion.Total = mFINIQUITO.AntiguedadMeses * 30 * Indemnizacion.Cap3
+                        Indemnizacion.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        Indemnizacion.Total = mFINIQUITO.IndemnizacionMeses * 30 * Indemnizacion.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         Indemnizacion.Cap1 = mFINIQUITO.IndeminizacionDias
                         Indemnizacion.Total = mFINIQUITO.IndeminizacionDias * Indemnizacion.Cap3
@@ -995,8 +993,8 @@ Public Class CLS_GALMETOR_fin
                 mCONCEPTOS("EX49").Total = VDespensaExento
                 mCONCEPTOS("EXEN").Total += mCONCEPTOS("EX49").Total
                 mCONCEPTOS("PGR1").Total += (mCONCEPTOS("45").Total - mCONCEPTOS("EX49").Total)
-                mCONCEPTOS("49").Exento = VDespensaExento
-                mCONCEPTOS("49").Gravado = mCONCEPTOS("49").Total - mCONCEPTOS("49").Exento
+                mCONCEPTOS("45").Exento = VDespensaExento
+                mCONCEPTOS("45").Gravado = mCONCEPTOS("45").Total - mCONCEPTOS("45").Exento
             End If
             '======================================================================================
         Catch ex As Exception
