@@ -203,14 +203,13 @@ Partial Public Class CLS_GARDARIO
 
                 'Actualizar la Prima Vacacional con los Dias efectivamente pagados
                 If .Item("DVAC").Total > 0 Then
-                    ' This adds DVAC/6 to Cap1 of 02. The next two lines then use the whole
-                    ' accumulated Cap1, not only this increment, so any earlier value of
-                    ' 02.Cap1 is included again. Example with Cap1 starting at 0: DVAC 12 and
-                    ' SueldoDiario 300 give Cap1 2, 02.Total +600 and SEPD +2. This must
+                    ' This adds DVAC/6 to Cap1 of 02, and the next two lines add only this
+                    ' increment to 02.Total and SEPD. Example: DVAC 12 and SueldoDiario 300
+                    ' give Cap1 +2, 02.Total +600 and SEPD +2. This must
                     ' follow the branch above, since Cap1 of 20 may have just set DVAC.
                     .Item("02").Cap1 += .Item("DVAC").Total / 6
-                    .Item("02").Total += mTRABAJADOR.SueldoDiario * .Item("02").Cap1
-                    .Item("SEPD").Total += .Item("02").Cap1
+                    .Item("02").Total += mTRABAJADOR.SueldoDiario * (.Item("DVAC").Total / 6)
+                    .Item("SEPD").Total += .Item("DVAC").Total / 6
                 End If
 
                 .Item("PGR1").Total += .Item("20").Total
@@ -353,7 +352,7 @@ Partial Public Class CLS_GARDARIO
                     End If
                 Else
                     '   NO EXCEDER LO QUE DICE EL LIMITE EXCENTO EXTRAORDINARIO DEL PERIODO DE ENERO
-                    If dQuincena > .Item("21").Total And .Item("21").Total > 0 Then
+                    If dQuincena < .Item("21").Total And .Item("21").Total > 0 Then
                         .Item("EX21").Total = dQuincena
                         .Item("PGR1").Total += .Item("21").Total - dQuincena
                         .Item("21").Exento = dQuincena
@@ -394,12 +393,13 @@ Partial Public Class CLS_GARDARIO
                 ' FechaAlta is used instead.
                 dFechaIngreso = IIf(oTrabajador.FechaIngreso = #12:00:00 AM#, oTrabajador.FechaAlta, oTrabajador.FechaIngreso)
 
-                ' The anniversary is built from day and month of ingreso with Date.Now.Year,
-                ' not the period's year, so it is found only when the period lies in the
-                ' current calendar year. CDate parses the string under the current culture. An
-                ' ingreso on 29 February makes CDate throw in non-leap years, and the Catch
+                ' The anniversary is built from day and month of ingreso in the year of the
+                ' period start, or of the period end when the period crosses new year. An
+                ' ingreso on 29 February makes New Date throw in non-leap years, and the Catch
                 ' shows the message.
-                If dFechaIngreso < oPeriodo.FechaInicial And oPeriodo.FechaInicial <= CDate(dFechaIngreso.Day & "/" & dFechaIngreso.Month & "/" & Date.Now.Year) And CDate(oPeriodo.FechaFinal) >= CDate(dFechaIngreso.Day & "/" & dFechaIngreso.Month & "/" & Date.Now.Year) Then    'Periodo de pago es igual a la fecha de ingreso o aniversario
+                Dim dAniversario As Date = New Date(oPeriodo.FechaInicial.Year, dFechaIngreso.Month, dFechaIngreso.Day)
+                If dAniversario < oPeriodo.FechaInicial Then dAniversario = New Date(oPeriodo.FechaFinal.Year, dFechaIngreso.Month, dFechaIngreso.Day)
+                If dFechaIngreso < oPeriodo.FechaInicial And oPeriodo.FechaInicial <= dAniversario And oPeriodo.FechaFinal >= dAniversario Then    'Periodo de pago es igual a la fecha de ingreso o aniversario
                     ' Years of service are counted up to two months before the period start,
                     ' truncated, then plus one, giving the anniversary being reached. Example:
                     ' 1800 days / 365 = 4.93, truncated to 4, plus 1 = 5. Dividing by 365
@@ -442,7 +442,7 @@ Partial Public Class CLS_GARDARIO
                             .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                         End If
                     Else
-                        If dUMA_Quincena > .Item("21").Total And .Item("21").Total > 0 Then
+                        If dUMA_Quincena < .Item("21").Total And .Item("21").Total > 0 Then
                             .Item("EX21").Total = dUMA_Quincena
                             .Item("PGR1").Total += .Item("21").Total - dUMA_Quincena
                             .Item("21").Exento = dUMA_Quincena
