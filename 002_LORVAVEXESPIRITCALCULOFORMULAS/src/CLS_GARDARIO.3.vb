@@ -172,10 +172,9 @@ Partial Public Class CLS_GARDARIO
                     Dim nDIAS_PROPORCION As Integer
                     Dim lBASE_CALCULO As Double
 
-                    ' The year comes from the system clock, not from mPERIODO, so a run for a past
-                    ' year still starts counting on January 1 of the current year. "01/01/" reads
-                    ' the same whether the culture puts day or month first.
-                    Dim lFECHA_INICIO As Date = "01/01/" + Date.Now.Year.ToString
+                    ' The year comes from the leaving date, so counting starts on January 1 of the
+                    ' year in which the worker left.
+                    Dim lFECHA_INICIO As Date = New Date(mTRA.FechaBaja.Year, 1, 1)
                     If mTRA.FechaIngreso >= lFECHA_INICIO Then lFECHA_INICIO = mTRA.FechaIngreso
 
                     Dim rsFA As DataTable = mTRA.GetAusentismos
