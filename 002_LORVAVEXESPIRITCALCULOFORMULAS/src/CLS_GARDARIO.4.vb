@@ -123,8 +123,8 @@ Partial Public Class CLS_GARDARIO
             ' happen before they run.
             mCONCEPTOS_LOC.Item("PGR1").Total += mCONCEPTOS_LOC.Item("45").Total - mCONCEPTOS_LOC.Item("EX49").Total
 
-            mCONCEPTOS_LOC.Item("49").Exento = mEXENTO
-            mCONCEPTOS_LOC.Item("49").Gravado = mCONCEPTOS_LOC.Item("49").Total - mCONCEPTOS_LOC.Item("49").Exento
+            mCONCEPTOS_LOC.Item("45").Exento = mEXENTO
+            mCONCEPTOS_LOC.Item("45").Gravado = mCONCEPTOS_LOC.Item("45").Total - mCONCEPTOS_LOC.Item("45").Exento
 
         Catch ex As Exception
             MessageBox.Show("p_45_VALES_DESPENSA_ (" & mTRABAJADOR.Clave.Trim & "): " & ex.Message)
