@@ -63,9 +63,9 @@ Partial Public Class CLS_GARDARIO
             sbc = pTRABAJDOR.SueldoIntegrado
 
             Dim rowsA As System.Data.DataRow()
-            ' Uses the newest rate row dated no later than now. If there is no row, every rate
-            ' stays 0, every part below comes out 0, and concept 52 is 0.
-            rowsA = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' Uses the newest rate row dated no later than the period's start. If there is no
+            ' row, every rate stays 0, every part below comes out 0, and concept 52 is 0.
+            rowsA = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If rowsA.Length > 0 Then
                 oRow = rowsA(0)
                 ' IIf evaluates both branches, so each column is read either way; a null
@@ -524,7 +524,7 @@ Partial Public Class CLS_GARDARIO
         Try
             ' With Cap1 at 0 the total is cleared.
             If mCONCEPTOS.Item("62").Cap1 <> 0 Then
-                mCONCEPTOS.Item("62").Total = mCONCEPTOS.Item("63").Cap1
+                mCONCEPTOS.Item("62").Total = mCONCEPTOS.Item("62").Cap1
             Else
                 mCONCEPTOS.Item("62").Total = 0
             End If
