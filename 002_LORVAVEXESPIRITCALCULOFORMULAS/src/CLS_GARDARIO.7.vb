@@ -124,7 +124,7 @@ Partial Public Class CLS_GARDARIO
             _TOPE4 = _SBASE * 25
             _SIETEMIN = _SBASE * 3
             'PORCENTAJES IMSS
-            arr = dbPORCIMSS.Select("FECHA<='" + CStr(Now) + "'", "FECHA DESC")
+            arr = dbPORCIMSS.Select("FECHA<=#" & mPER.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
             If arr.Length > 0 Then
                 ' Si encontró el dato
