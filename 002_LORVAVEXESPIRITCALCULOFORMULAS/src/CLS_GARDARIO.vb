@@ -246,7 +246,18 @@ Partial Public Class CLS_GARDARIO
                 .Item("EX10").Total = 0
                 .Item("11").Total = 0
                 .Item("BIMS").Total = 0
+                .Item("10").Cap1 = 0
+                .Item("10").Exento = 0
+                .Item("17").Total = 0
+                .Item("17").Cap1 = 0
+                .Item("17").Exento = 0
+                .Item("EX17").Total = 0
+                .Item("18").Total = 0
+                .Item("18").Cap1 = 0
+                .Item("18").Exento = 0
+                .Item("EX18").Total = 0
                 Dim CHorasExtrasAux As New CLS_TIEMPoEXTRA
+                Dim bPrimero As Boolean = True
                 For Each r As CLS_TIEMPoEXTRA In mCONCEPTOSHrs
 
                     With r
@@ -264,10 +275,11 @@ Partial Public Class CLS_GARDARIO
 
                         CHorasExtrasAux.ClavePeriodo = .ClavePeriodo
                         ' Total is borrowed as a counter of Semana changes from one record to the
-                        ' next, starting from the new object's Semana. ClavePeriodo and Semana end
+                        ' next, starting from the first record's Semana. ClavePeriodo and Semana end
                         ' up holding the last record's values.
-                        CHorasExtrasAux.Total = CHorasExtrasAux.Total + IIf(CHorasExtrasAux.Semana <> .Semana, 1, 0)
+                        CHorasExtrasAux.Total = CHorasExtrasAux.Total + IIf(Not bPrimero AndAlso CHorasExtrasAux.Semana <> .Semana, 1, 0)
                         CHorasExtrasAux.Semana = .Semana
+                        bPrimero = False
 
                     End With
                 Next
@@ -306,7 +318,7 @@ Partial Public Class CLS_GARDARIO
                         ' above 18.
                         If .Item("11").Cap1 <> 0 Then Horas = .Item("11").Cap1
                         SubTotalesTriples = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, Horas)
-                        .Item("11").Cap1 = .Item("11").Cap1 + Horas
+                        .Item("11").Cap1 = Horas
                         .Item("11").Total = .Item("11").Total + SubTotalesTriples(0)
                         .Item("PGR1").Total = .Item("PGR1").Total + SubTotalesTriples(2)
                         .Item("11").Exento = 0
@@ -327,7 +339,7 @@ Partial Public Class CLS_GARDARIO
                         If .Item("11").Cap1 <> 0 Then
                             Horas = .Item("11").Cap1
                             SubTotalesTriples = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, Horas)
-                            .Item("11").Cap1 = .Item("11").Cap1 + Horas
+                            .Item("11").Cap1 = Horas
                             .Item("11").Total = .Item("11").Total + SubTotalesTriples(0)
                             .Item("PGR1").Total = .Item("PGR1").Total + SubTotalesTriples(2)
                             .Item("11").Exento = 0
