@@ -25,9 +25,10 @@ Public Class CLS_GARDARIO_fin : Inherits CLS_GARDARIO
                 ' A month counts as 30 days: 3 months at a daily wage of 200 give Cap1 = 90 and
                 ' Total = 18000.
                 If mFINIQUITO.IndemnizacionMeses <> 0 Then c.Cap1 = mFINIQUITO.IndemnizacionMeses * 30 : c.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario : Return Nothing
-                ' When amount, months and days are all zero, no branch runs, so Cap1 and Total
-                ' keep whatever they held before.
+                ' When amount, months and days are all zero, no branch runs, so Cap1 keeps
+                ' whatever it held before and Total is set to 0.
                 If mFINIQUITO.IndeminizacionDias <> 0 Then c.Cap1 = mFINIQUITO.IndeminizacionDias : c.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario : Return Nothing
+                c.Total = 0
             End If
         Catch ex As Exception
             MessageBox.Show("p_32_GratificacionRetiro : " & ex.Message)
@@ -51,6 +52,7 @@ Public Class CLS_GARDARIO_fin : Inherits CLS_GARDARIO
                 If mFINIQUITO.AntiguedadMonto <> 0 Then c.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario : c.Total = mFINIQUITO.AntiguedadMonto : Return Nothing
                 If mFINIQUITO.AntiguedadMeses <> 0 Then c.Cap1 = mFINIQUITO.AntiguedadMeses * 30 : c.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario : Return Nothing
                 If mFINIQUITO.AntiguedadDias <> 0 Then c.Cap1 = mFINIQUITO.AntiguedadDias : c.Total = mFINIQUITO.AntiguedadDias * mTRABAJADOR.SueldoDiario : Return Nothing
+                c.Total = 0
             End If
         Catch ex As Exception
             MessageBox.Show("p_32A_Indemnizacion : " & ex.Message)
@@ -256,8 +258,8 @@ Public Class CLS_GARDARIO_fin : Inherits CLS_GARDARIO
                 mCNS("51").Total = mCNS("51").Cap1
             End If
 
-            ' 51A takes its Cap1 whenever 51 is captured. 51A's own Capturado flag is not checked.
-            If mCNS("51").Capturado Then
+            ' 51A takes its Cap1 whenever 51A is captured.
+            If mCNS("51A").Capturado Then
                 mCNS("51A").Total = mCNS("51A").Cap1
             End If
 
