@@ -215,7 +215,7 @@ Partial Public Class CLS_GARDAZO
                                 .Item("40").Total = (.Item("01").Total + .Item("05").Total + .Item("20").Total) * gPARAMS02.PremioPuntualidadCp
                             End If
                         End If
-                        If (gPARAMS02.PremioPuntualidadSc <> 0) Or (gPARAMS02.PremioPuntualidadCc <> 0) Then
+                        If (((mTRABAJADOR.TipoTrabajador.Trim = "SA") OrElse (mTRABAJADOR.TipoTrabajador.Trim = "SB")) AndAlso (gPARAMS02.PremioPuntualidadSc <> 0)) OrElse (Not ((mTRABAJADOR.TipoTrabajador.Trim = "SA") OrElse (mTRABAJADOR.TipoTrabajador.Trim = "SB")) AndAlso (Mid(mTRABAJADOR.ClavePuesto.Trim, 1, 2) <> "01") AndAlso (gPARAMS02.PremioPuntualidadCc <> 0)) Then
                             ' Fixed amounts are prorated by current plus vacation days over
                             ' the period days. A fixed 300 in a 15-day period with 12 days
                             ' gives 240.
@@ -295,7 +295,7 @@ Partial Public Class CLS_GARDAZO
                                 .Item("41").Total = (.Item("01").Total + .Item("05").Total + .Item("20").Total) * gPARAMS02.PremioAsistenciaCp
                             End If
                         End If
-                        If (gPARAMS02.PremioAsistenciaSc <> 0) Or (gPARAMS02.PremioAsistenciaCc <> 0) Then
+                        If (((mTRABAJADOR.TipoTrabajador.Trim = "SA") OrElse (mTRABAJADOR.TipoTrabajador.Trim = "SB")) AndAlso (gPARAMS02.PremioAsistenciaSc <> 0)) OrElse (Not ((mTRABAJADOR.TipoTrabajador.Trim = "SA") OrElse (mTRABAJADOR.TipoTrabajador.Trim = "SB")) AndAlso (Mid(mTRABAJADOR.ClavePuesto.Trim, 1, 2) <> "01") AndAlso (gPARAMS02.PremioAsistenciaCc <> 0)) Then
                             ' Fixed attendance amounts are prorated by current plus vacation
                             ' days over the period days, like the punctuality bonus.
                             .Item("41").Total = (.Item("41").Total / mPERIODO.Dias) * (.Item("DVIG").Total + .Item("DVAC").Total)
@@ -632,8 +632,8 @@ Partial Public Class CLS_GARDAZO
                 '------------------------------------------------------------------------------------------------
                 'OTRAS DEDUCCIONES
                 '------------------------------------------------------------------------------------------------
-                .Item("49").Exento = ImporteValesDespensa
-                .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                .Item("45").Exento = ImporteValesDespensa
+                .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
 
             End With
 
