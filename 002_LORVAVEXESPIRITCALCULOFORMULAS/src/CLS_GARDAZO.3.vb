@@ -150,9 +150,15 @@ Partial Public Class CLS_GARDAZO
           ElseIf lCONCEPTOS.Item("PGR1").Cap3 <> 0 Then
             lCONCEPTOS.Item("PGR1").Total = lCONCEPTOS.Item("PGR1").Cap3
           End If
-          ' A captured PGR1 replaces the base and is scaled by days to a 30-day month in any
-          ' month.
-          ImpisntoGravable = lCONCEPTOS.Item("PGR1").Total / Dias * 30
+          ' A captured PGR1 replaces the period's amount and follows the same base rules as
+          ' the computed one. With no days in the first month the base is zero.
+          If Not lPERIODO.IsMesInicio Then
+            ImpisntoGravable = lCONCEPTOS.Item("PGR1").Total + lANUALES.Item("PGR1").AcumuladoMensual
+          ElseIf Dias > 0 Then
+            ImpisntoGravable = lCONCEPTOS.Item("PGR1").Total / Dias * 30
+          Else
+            ImpisntoGravable = 0
+          End If
         End If
 
         Dim oTablaImpuestos As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(ImpisntoGravable)
@@ -469,7 +475,11 @@ Partial Public Class CLS_GARDAZO
 
       ' Effective rate on the monthly salary, applied to PGR3. With a 10,000 salary taxed 1,000, a
       ' PGR3 of 2,000 owes 200.
-      PorcentajeISR = ImpuestoSueldos / SeldoDiario
+      If SeldoDiario <> 0 Then
+        PorcentajeISR = ImpuestoSueldos / SeldoDiario
+      Else
+        PorcentajeISR = 0
+      End If
 
       Gravado = lCONCEPTOS.Item("PGR3").Total
       ImpuestoMensual = Gravado * PorcentajeISR
