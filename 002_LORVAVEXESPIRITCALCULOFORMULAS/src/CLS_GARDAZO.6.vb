@@ -545,7 +545,7 @@ Partial Public Class CLS_GARDAZO
             ' This reads DIAST, DINCAP, DIASM and DVIG, and may overwrite DAUS, DIPE and DICG. It
             ' must therefore run after all of those concepts are computed.
             m = mCONCEPTOS("DIAST").Total + mCONCEPTOS("DINCAP").Total + mCONCEPTOS("DIASM").Total
-            If m >= mCONCEPTOS("DVIG").Total Then
+            If (m * -1) >= mCONCEPTOS("DVIG").Total Then
                 ' When the combined sick-leave total reaches the worked days, absence,
                 ' unpaid-leave and paid-leave days are cleared.
                 mCONCEPTOS("DAUS").Total = 0
