@@ -30,10 +30,10 @@ Partial Public Class CLS_GARDAZO
             SimaxTresSMG = SalarioMinimo * 3
 
             Dim rOWs() As System.Data.DataRow
-            ' Rates come from the newest row dated on or before the current clock time, not the
-            ' period's dates. With no such row every rate stays 0, so every quota below comes out
+            ' Rates come from the newest row dated on or before the period's start date. With no
+            ' such row every rate stays 0, so every quota below comes out
             ' 0.
-            rOWs = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            rOWs = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             Dim rOW As System.Data.DataRow
             Dim CFP As Double 'Cuota fija patronal
             Dim CPP As Double 'Cuota excedente por encima de 3 SMG
@@ -247,9 +247,9 @@ Partial Public Class CLS_GARDAZO
             Else
                 Dim antiguedad As Integer
 
-                ' DateDiff with Year counts changes of the calendar year, not completed years. A
-                ' hire late in one year with a period ending early in the next already gives 2.
-                antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Seniority counts completed years plus 1. A hire late in one year with a period
+                ' ending early in the next gives 1.
+                antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 Dim diasCorrespondientes As Integer
                 Dim rows() As System.Data.DataRow
@@ -313,7 +313,7 @@ Partial Public Class CLS_GARDAZO
             Else
                 Dim antiguedad As Integer
 
-                antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 Dim diasCorrespondientes As Integer
                 Dim rows() As System.Data.DataRow
@@ -369,7 +369,7 @@ Partial Public Class CLS_GARDAZO
             Else
                 Dim antiguedad As Integer
 
-                antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 Dim diasCorrespondientes As Integer
                 Dim rows() As System.Data.DataRow
@@ -427,7 +427,7 @@ Partial Public Class CLS_GARDAZO
             Else
                 Dim antiguedad As Integer
 
-                antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 Dim diasCorrespondientes As Integer
                 Dim porcentajePrima As Double
@@ -598,14 +598,13 @@ Partial Public Class CLS_GARDAZO
                     ' Net pay here is PERC minus DEDU. Those two totals must already be computed
                     ' for this period before this runs.
                     If mPERIODO.IsPtu Then
-                        Dim oConexion As System.Data.SqlClient.SqlConnection
                         Dim oComando As SqlClient.SqlCommand
                         Dim oDataTable As New DataTable
                         Dim oDataAdapter As System.Data.SqlClient.SqlDataAdapter
                         Dim mSQL As String
                         mSQL = "SELECT RTRIM(T.cve343) FROM dbENC77 T WHERE(T.cve107 = @clave) and (T.cve343 = 'NO')"
                         'Conectamos con la base           
-                        oConexion = New System.Data.SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
+                        Using oConexion As New System.Data.SqlClient.SqlConnection(gCONFIG.CONN_STRING_SIST)
                         oConexion.Open()
                         oComando = New SqlClient.SqlCommand
                         oComando.Connection = oConexion
@@ -632,6 +631,7 @@ Partial Public Class CLS_GARDAZO
                         oDataTable.Dispose()
                         oDataAdapter.Dispose()
                         oConexion.Dispose()
+                        End Using
 
 
                     Else
