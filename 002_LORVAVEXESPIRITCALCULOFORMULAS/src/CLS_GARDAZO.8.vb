@@ -136,11 +136,11 @@ Partial Public Class CLS_GARDAZO
             ' run.
             mCONCEPTOS.Item("2%SN").Total = 0
             For Each Concepto As CLS_CONCEPTO In mCONCEPTOS
-                ' The trailing comma keeps a key from matching a longer key it starts, so "1," is
-                ' not found in "12,". Every key in the list, the last included, must end with a
-                ' comma.
+                ' The key wrapped in commas is searched for in Conceptos2pSn, also wrapped in
+                ' commas with its spaces removed, so only a whole key matches and the last entry
+                ' needs no comma of its own.
                 Clave = Concepto.Clave.Trim & ","
-                If InStr(gPARAMS02.Conceptos2pSn, Clave) And (Concepto.TipoConcepto.Trim = "P") And (Not Concepto.Total = 0) And Concepto.Totaliza Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & Clave) And (Concepto.TipoConcepto.Trim = "P") And (Not Concepto.Total = 0) And Concepto.Totaliza Then
                     With mCONCEPTOS.Item("2%SN")
                         ' The rate is multiplied as stored, so a rate held as 0.02 turns 5000 into
                         ' 100.
@@ -415,6 +415,8 @@ Partial Public Class CLS_GARDAZO
         Catch ex As Exception
             ' After an error the function returns Nothing.
             MessageBox.Show("Get_No_Primas_: " & ex.Message)
+        Finally
+            If cnn IsNot Nothing Then cnn.Dispose()
         End Try
     End Function
 End Class
