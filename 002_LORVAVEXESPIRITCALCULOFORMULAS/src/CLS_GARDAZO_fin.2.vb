@@ -133,13 +133,13 @@ Partial Public Class CLS_GARDAZO
                 Else
                     ' Without annual accumulations, nothing can be subtracted, so the full 15-day
                     ' cap is the reference.
-                    If c_sueldo_minimo > x_conc("21").Total And x_conc("21").Total > 0 Then
-                        x_conc("EX21").Total = c_sueldo_minimo
-                        x_conc("21").Exento = c_sueldo_minimo
-                        x_conc("21").Gravado = x_conc("21").Total - x_conc("21").Exento
-                    Else
+                    If c_sueldo_minimo > x_conc("21").Total Then
                         x_conc("EX21").Total = x_conc("21").Total
                         x_conc("21").Exento = x_conc("21").Total
+                        x_conc("21").Gravado = x_conc("21").Total - x_conc("21").Exento
+                    Else
+                        x_conc("EX21").Total = c_sueldo_minimo
+                        x_conc("21").Exento = c_sueldo_minimo
                         x_conc("21").Gravado = x_conc("21").Total - x_conc("21").Exento
                     End If
                 End If
@@ -431,9 +431,8 @@ ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
                 End If
             Else
 
-                ' Uses the current clock year, not the period's Ejercicio. "01/01" reads the same
-                ' under any culture.
-                f_ingreso = CDate("01/01/" & Now.Year.ToString)
+                ' The window starts on 1 January of the leaving year.
+                f_ingreso = New Date(trab.FechaBaja.Year, 1, 1)
 
 
                 If trab.FechaIngreso >= f_ingreso Then
