@@ -463,16 +463,23 @@ Public Class CLS_GARDAZO_fin
                 '*** INICIO CAMBIOS POR APLICACION DE AUMENTOS PRIORIDAD DESARROLLO 26/04/2012 ***
                 If mTRABAJADOR.MovimientoEnPeriodoActual(mTRABAJADOR, mPERIODO.FechaInicial, mPERIODO.FechaFinal) Then
                     If (gdtFESTIVOS IsNot Nothing) AndAlso (gdtFESTIVOS.Rows.Count > 0) Then
-                        ' Matches holidays from the start cut day to the end of its month, or from
+                        ' Within one month, matches holidays between the two cut days. Otherwise
+                        ' matches holidays from the start cut day to the end of its month, or from
                         ' the start of the end month up to the end cut day, so periods spanning
                         ' two months are covered.
-                        mWHERE = "(mes = " & mPERIODO.FechaCorteInicial.Month & " AND dia >= " & mPERIODO.FechaCorteInicial.Day & ") OR (mes = " & mPERIODO.FechaCorteFinal.Month & " AND dia <= " & mPERIODO.FechaCorteFinal.Day & ")"
+                        If mPERIODO.FechaCorteInicial.Month = mPERIODO.FechaCorteFinal.Month Then
+                            mWHERE = "mes = " & mPERIODO.FechaCorteInicial.Month & " AND dia >= " & mPERIODO.FechaCorteInicial.Day & " AND dia <= " & mPERIODO.FechaCorteFinal.Day
+                        Else
+                            mWHERE = "(mes = " & mPERIODO.FechaCorteInicial.Month & " AND dia >= " & mPERIODO.FechaCorteInicial.Day & ") OR (mes = " & mPERIODO.FechaCorteFinal.Month & " AND dia <= " & mPERIODO.FechaCorteFinal.Day & ")"
+                        End If
                         mDatos = gdtFESTIVOS.Select(mWHERE)
                         If (mDatos.Length > 0) Then
-                            ' The date is built as day/month/year text from the holiday row and
-                            ' the start cut year, so the implicit conversion to Date depends on a
-                            ' day-first current culture. Only the first matching row is checked.
-                            Dim mFecha As Date = mDatos(0).Item("dia").ToString & "/" & mDatos(0).Item("mes").ToString & "/" & mPERIODO.FechaCorteInicial.Year
+                            ' The date is built from the holiday row's day and month, with the
+                            ' year of the cut date in that month. Only the first matching row is
+                            ' checked.
+                            Dim mMes As Integer = CInt(mDatos(0).Item("mes"))
+                            Dim mAnio As Integer = IIf(mMes < mPERIODO.FechaCorteInicial.Month, mPERIODO.FechaCorteFinal.Year, mPERIODO.FechaCorteInicial.Year)
+                            Dim mFecha As Date = New Date(mAnio, mMes, CInt(mDatos(0).Item("dia")))
                             If mFecha <= mTRABAJADOR.FechaModificacion Then
                                 'El pago del festivo, en caso de haber cambiado el sueldo el cálculo es diferente.
                                 mSueldoDiario = mTRABAJADOR.SalarioAnterior
@@ -785,10 +792,16 @@ Public Class CLS_GARDAZO_fin
                                 End If
                             End If
                         End If
-                        ' A captured PGR1 always uses the 30-day projection, even mid-month, and
-                        ' has no zero-day check. With zero days the Double division gives Infinity
-                        ' or NaN, not an exception.
-                        mBaseGravable = (.ITEM("PGR1").Total / mPeriodoDIAS) * 30
+                        ' A captured PGR1 follows the same base rules as the computed one.
+                        If mPERIODO.IsMesInicio Then
+                            If mPeriodoDIAS > 0 Then
+                                mBaseGravable = (.ITEM("PGR1").Total / mPeriodoDIAS) * 30
+                            Else
+                                mBaseGravable = 0
+                            End If
+                        Else
+                            mBaseGravable = (.ITEM("PGR1").Total + mANUALES.ITEM("PGR1").AcumuladoMensual)
+                        End If
                     End If
 
                     Dim mGetTablaImpuestos113 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(mBaseGravable)
