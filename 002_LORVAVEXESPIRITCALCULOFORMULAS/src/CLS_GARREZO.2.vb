@@ -227,14 +227,18 @@ Partial Public Class CLS_GARREZO
                 mCP("17").Exento = 0
 
                 ' Fewer than 2 days caps the exemption at 5 daily bases, otherwise at 10. Exento
-                ' stays 0 unless half the total exceeds that cap.
+                ' is half the total, limited to that cap.
                 If mCP("17").Cap1 < 2 Then
                     If (mCP("17").Total / 2) > (mUMA * 5) Then
                         mCP("17").Exento = (mUMA * 5)
+                    Else
+                        mCP("17").Exento = (mCP("17").Total / 2)
                     End If
                 Else
                     If (mCP("17").Total / 2) > (mUMA * 10) Then
                         mCP("17").Exento = (mUMA * 10)
+                    Else
+                        mCP("17").Exento = (mCP("17").Total / 2)
                     End If
                 End If
 
