@@ -134,7 +134,7 @@ Partial Public Class CLS_GARREZO
                                     End If
                                 End If
                             Else
-                                If vSALARIO_UMA > mCONCEPTOS("21").Total And mCONCEPTOS("21").Total > 0 Then
+                                If mCONCEPTOS("21").Total > vSALARIO_UMA And mCONCEPTOS("21").Total > 0 Then
                                     mCONCEPTOS("EX21").Total = vSALARIO_UMA
                                     mCONCEPTOS("PGR1").Total += mCONCEPTOS("21").Total - vSALARIO_UMA
                                     mCONCEPTOS("21").Exento = vSALARIO_UMA
@@ -217,7 +217,7 @@ Partial Public Class CLS_GARREZO
                             mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
                         End If
                     Else
-                        If vSALARIO_UMA > mCONCEPTOS("21").Total And mCONCEPTOS("21").Total > 0 Then
+                        If mCONCEPTOS("21").Total > vSALARIO_UMA And mCONCEPTOS("21").Total > 0 Then
                             mCONCEPTOS("EX21").Total = vSALARIO_UMA
                             mCONCEPTOS("PGR1").Total += mCONCEPTOS("21").Total - vSALARIO_UMA
                             mCONCEPTOS("21").Exento = vSALARIO_UMA
