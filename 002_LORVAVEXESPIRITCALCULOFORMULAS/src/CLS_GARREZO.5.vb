@@ -102,8 +102,10 @@ Partial Public Class CLS_GARREZO
                 If mPERIODOc.IsMesFin Then
                     ISR_CreditoSalario = ISR_CreditoSalario - mANUALESc.Item("CRED").AcumuladoMensual
                 Else
-                    ' Outside month end the accumulated CRED is not subtracted, unlike IMP1.
+                    ' Outside month end the credit is scaled back to the days so far, then the
+                    ' accumulated CRED is subtracted, as for IMP1.
                     ISR_CreditoSalario = (ISR_CreditoSalario / DiasProyecta) * Acumuladoingravables_F_Mensual
+                    ISR_CreditoSalario = ISR_CreditoSalario - mANUALESc.Item("CRED").AcumuladoMensual
                 End If
                 mCONCEPTOSc.Item("CRED").Total = ISR_CreditoSalario
                 ' CRED overrides apply whether or not Capturado is set.
@@ -360,6 +362,7 @@ Partial Public Class CLS_GARREZO
                 mCONCEPTOSc.Item("PGR1").Total = mCONCEPTOSc.Item("PGR1").Cap3
                 IngresoGravable = (mCONCEPTOSc.Item("PGR1").Total / SueldosSpd) * DiasProyecta
             End If
+            If SueldosSpd = 0 Then IngresoGravable = 0
             Dim TABLACONCEPTO113 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(IngresoGravable) 'para leer en el error
             Dim TABLACONCEPTO114 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(IngresoGravable) 'para leer en el error
             Dim TABLACONCEPTO115 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos115(IngresoGravable) 'para leer en el error
@@ -470,7 +473,7 @@ Partial Public Class CLS_GARREZO
             'v2.2.4.19 no tomar en cuenta los ingresos exentos para calcular el cpmpnsatorio
             If mCONCEPTOSc.Item("30").Reglamento = 86 And mCONCEPTOSc.Item("30").Total <> 0 Then
                 ' A captured 51B replaces the computed part for each of 30, 21 and 24 that
-                ' applies, so its Cap1 is added once for every one of them at the total.
+                ' applies, and its Cap1 is counted only once at the total.
                 If mCONCEPTOSc.Item("51B").Capturado Then
                     ISR30 = mCONCEPTOSc.Item("51B").Cap1
                 Else
@@ -521,7 +524,7 @@ Partial Public Class CLS_GARREZO
             'v2.2.4.19 calcular el complemento compensando con 21 y feriados pagados
             If mCONCEPTOSc.Item("21").Reglamento = 86 And Not mCONCEPTOSc.Item("21").Total = 0 Then
                 If mCONCEPTOSc.Item("51B").Capturado Then
-                    ISR21 = mCONCEPTOSc.Item("51B").Cap1
+                    ISR21 = mCONCEPTOSc.Item("51B").Cap1 - ISR30
                 Else
                     ' EX21 is subtracted before prorating, as EX30 is for 30. Nothing is
                     ' subtracted for 24.
@@ -544,7 +547,7 @@ Partial Public Class CLS_GARREZO
             '-----------------------------------------------
             If mCONCEPTOSc.Item("24").Reglamento = 86 And mCONCEPTOSc.Item("24").Total <> 0 Then
                 If mCONCEPTOSc.Item("51B").Capturado Then
-                    ISR24 = mCONCEPTOSc.Item("51B").Cap1
+                    ISR24 = mCONCEPTOSc.Item("51B").Cap1 - ISR30 - ISR21
                 Else
                     APagar24 = mCONCEPTOSc.Item("24").Total
                     MiRAte24 = (APagar24 / 365) * DiasProyecta
