@@ -243,9 +243,9 @@ Partial Public Class CLS_GARREZO : Implements I_FORMULARIO
             ' percentages and are divided by 100.
             Dim PIMSS_uFO As Double = UMA * 25
             Dim PIMSS_uEM As Double = UMA * 3
-            ' The most recent rate row dated no later than the current clock is used, not the
-            ' period date. If there is no row, every rate stays 0.
-            Dim DRs() As DataRow = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' The most recent rate row dated no later than the period's start date is used. If
+            ' there is no row, every rate stays 0.
+            Dim DRs() As DataRow = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mPERI.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             Dim cfp As Double
             Dim cpp As Double
             Dim pdp As Double
@@ -341,9 +341,9 @@ Partial Public Class CLS_GARREZO : Implements I_FORMULARIO
         Try
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim DRs() As DataRow, antg As Integer, dias As Double
-            ' DateDiff by year counts calendar-year boundaries, not full anniversaries. Someone
-            ' hired in December gets antg 2 in the next January.
-            antg = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Seniority counts full anniversaries, not calendar-year boundaries. Someone hired in
+            ' December still gets antg 1 in the next January.
+            antg = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' The row is looked up by worker type and seniority year. With no row, the provision
             ' is written as 0.
             DRs = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antg & "'")
@@ -365,7 +365,7 @@ Partial Public Class CLS_GARREZO : Implements I_FORMULARIO
         Try
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim DRs() As DataRow, antg As Integer, dias As Double
-            antg = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antg = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             DRs = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antg & "'")
             Dim dia_aguinaldo As Integer
             If DRs.Length > 0 Then
@@ -385,7 +385,7 @@ Partial Public Class CLS_GARREZO : Implements I_FORMULARIO
         Try
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim DRs() As DataRow, antg As Integer, dias As Double
-            antg = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antg = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             DRs = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antg & "'")
             Dim dia_vacaciones As Integer
             If DRs.Length > 0 Then
@@ -405,7 +405,7 @@ Partial Public Class CLS_GARREZO : Implements I_FORMULARIO
         Try
             Dim mCONC As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
             Dim DRs() As DataRow, antg As Integer, dias As Double
-            antg = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            antg = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             DRs = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antg & "'")
             Dim dia_vacaciones As Integer
             If DRs.Length > 0 Then
