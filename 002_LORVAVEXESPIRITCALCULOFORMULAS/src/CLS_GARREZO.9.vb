@@ -175,9 +175,9 @@ Partial Public Class CLS_GARREZO
       Dim mCONCEPTO As CLS_CONCEPTO
       For Each mCONCEPTO In mCONCEPTOS
         Dim mClave As String = mCONCEPTO.Clave.Trim & ","
-        ' The key plus a comma is searched in Conceptos2pSn, so every key in that list must be
-        ' followed by a comma, the last one included.
-        If InStr(gPARAMS02.Conceptos2pSn, mClave) And mCONCEPTO.TipoConcepto.Trim = "P" And _
+        ' The key and Conceptos2pSn, its blanks dropped, are wrapped in commas, so only a whole
+        ' entry matches.
+        If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & mClave) And mCONCEPTO.TipoConcepto.Trim = "P" And _
            mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza = True Then
           ' The rate is applied as a plain multiplier, so 0.02 on 5000 adds 100 to 2%SN and 5000
           ' to the base B2%N.
@@ -243,8 +243,7 @@ Partial Public Class CLS_GARREZO
                 mConceptos("61").InsertIncidencia(mTRABAJADOR.Clave)
               End If
               If .Item("50").Cap1 <> 0 Then
-                mConceptos("50").Cap1 = mConceptos("50").Cap1 - mConceptos("CHEQ").Total
-                mConceptos("50").Total = mConceptos("50").Cap1
+                mConceptos("50").Total = mConceptos("50").Cap1 - mConceptos("CHEQ").Total
                 mConceptos("50").Capturado = True
                 mConceptos("50").InsertIncidencia(mTRABAJADOR.Clave)
               ElseIf .Item("50").Cap2 <> 0 Then
@@ -252,8 +251,8 @@ Partial Public Class CLS_GARREZO
               ElseIf .Item("50").Cap3 <> 0 Then
                 mConceptos("50").Total = mConceptos("50").Cap3
               Else
-                mConceptos("50").Cap1 = mConceptos("61").Total - mConceptos("CHEQ").Total
-                mConceptos("50").Total = mConceptos("50").Cap1
+                mConceptos("50").Cap1 = mConceptos("61").Total
+                mConceptos("50").Total = mConceptos("50").Cap1 - mConceptos("CHEQ").Total
                 mConceptos("50").Capturado = True
                 mConceptos("50").InsertIncidencia(mTRABAJADOR.Clave)
               End If
@@ -311,7 +310,7 @@ Partial Public Class CLS_GARREZO
           End If
           ' Exempt is cleared and only class NORMAL counts as taxable; other classes get 0.
           mCONCEPTO.Exento = 0
-          mCONCEPTO.Gravado = IIf(mCONCEPTO.ClaseCon = "NORMAL", mCONCEPTO.Total, 0)
+          mCONCEPTO.Gravado = IIf(mCONCEPTO.ClaseCon.Trim = "NORMAL", mCONCEPTO.Total, 0)
         End If
       Next
     Catch ex As Exception
@@ -395,9 +394,9 @@ Partial Public Class CLS_GARREZO
     ' format is assumed.
     Dim FechaIngrementada As Date = Convert.ToDateTime(Ingremento)
     ' Now carries the time of day while the built date is at midnight, so on the anniversary
-    ' itself this is 0 and the previous year's date is returned.
+    ' itself this is 0 and this year's date is returned.
     Dim DiasIngrementos As Integer = DateDiff(DateInterval.Day, FechaIngrementada, Date.Now)
-    If DiasIngrementos > 0 Then
+    If DiasIngrementos >= 0 Then
       Return FechaIngrementada
     Else
       If Mes = 2 And Dia = 29 Then
