@@ -115,7 +115,7 @@ Partial Public Class CLS_GARREZO
             With mCONCEPTOS.Item("02")
                 If .Capturado = True Then
                     If (.Cap1 <> Nothing) Then
-                        .Total = .Cap1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                         ' Only a day count in Cap1 is added to DVIG. An amount entered in Cap2 or
                         ' Cap3 leaves DVIG unchanged.
                         mCONCEPTOS.Item("DVIG").Total += .Cap1
