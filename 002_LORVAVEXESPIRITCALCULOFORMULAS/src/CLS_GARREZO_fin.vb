@@ -283,9 +283,9 @@ Partial Public Class CLS_GARREZO_fin
                     End If
                 Else
 
-                    ' The start is 1 January of the system clock's year, or the hire date if that
-                    ' is later. "01/01/" reads the same under day-first and month-first cultures.
-                    Dim mFechaIngreso As Date = "01/01/" + Now.Year.ToString
+                    ' The start is 1 January of the termination year, or the hire date if that
+                    ' is later.
+                    Dim mFechaIngreso As Date = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                     If mFINIQUITO.FechaIngreso > mFechaIngreso Then
                         mFechaIngreso = mFINIQUITO.FechaIngreso
                     End If
@@ -371,8 +371,8 @@ Partial Public Class CLS_GARREZO_fin
                         .Cap1 = mFINIQUITO.AntiguedadMonto / mSueldo
                         .Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        .Total = (mFINIQUITO.AntiguedadMeses * 30) * mSueldo
+                        .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        .Total = (mFINIQUITO.IndemnizacionMeses * 30) * mSueldo
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         .Cap1 = mFINIQUITO.IndeminizacionDias
                         .Total = (mFINIQUITO.IndeminizacionDias) * mSueldo
@@ -634,7 +634,7 @@ Partial Public Class CLS_GARREZO_fin
                         .Total = 0
                     End If
                 Else
-                    If Not mSALDOS("49Y") Is Nothing Then
+                    If Not mSALDOS("64") Is Nothing Then
                         .Total = mSALDOS("64").Saldo
                     End If
                 End If
@@ -1076,9 +1076,9 @@ Partial Public Class CLS_GARREZO_fin
             Dim cTresUMAS As Double = cUMA * 25
             Dim cUNAUMA As Double = cUMA * 3
 
-            ' Rates come from the newest row with FECHA on or before now. With no row, every rate
-            ' stays 0 and so does the provision.
-            Dim rs() As DataRow = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' Rates come from the newest row with FECHA on or before the period's start date. With
+            ' no row, every rate stays 0 and so does the provision.
+            Dim rs() As DataRow = dbPORCIMSS.Select("FECHA<=#" & mPERIODOe.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             Dim mPatCFP As Double = 0
             Dim mPatCPP As Double = 0
             Dim mPatPDP As Double = 0
@@ -1239,9 +1239,9 @@ Partial Public Class CLS_GARREZO_fin
         Try
             ' Vacation days come before DVIG, which subtracts DVAC.
             c_DIAS_DiasVacaciones(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS)
-            c_DAUS_DiasAusentismos_FIN(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS)
             c_DDESC_DiasDescanso(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS)
             c_DVIG_DiasTrabajados_FIN2(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS)
+            c_DAUS_DiasAusentismos_FIN(mTRABAJADOR, mPERIODO, mCONCEPTOS, mANUALES, mSALDOS, mHORAsEXTRAS)
             c_DINCAP_DiasIncapacidadEGFIN(mTRABAJADOR, mPERIODO, mCONCEPTOS)
 
 
