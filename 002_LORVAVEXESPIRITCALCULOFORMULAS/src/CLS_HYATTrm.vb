@@ -499,7 +499,7 @@ Public Class CLS_HYATTrm
                         If mTRABAJADOR.MovimientoEnPeriodoActual(mTRABAJADOR, mPERIODO.FechaInicial, mPERIODO.FechaFinal) = True Then
                             ' Only when the worker's salary changed during the period: a holiday
                             ' on or before the change date is paid at SalarioAnterior.
-                            If gdtFESTIVOS Is Nothing = False And gdtFESTIVOS.Rows.Count > 0 Then
+                            If gdtFESTIVOS Is Nothing = False AndAlso gdtFESTIVOS.Rows.Count > 0 Then
                                 Dim wStrFilter As String
                                 ' The filter takes days from the start cutoff day to the end of
                                 ' its month, plus days from the start of the end month up to the
@@ -845,7 +845,7 @@ Public Class CLS_HYATTrm
                                 End If
                             End With
                         Else
-                            If Exentos > mCONCEPTOS.Item("21").Total And mCONCEPTOS.Item("21").Total > 0 Then
+                            If Exentos < mCONCEPTOS.Item("21").Total And mCONCEPTOS.Item("21").Total > 0 Then
                                 mCONCEPTOS.Item("EX21").Total = Exentos
                                 mCONCEPTOS.Item("PGR1").Total = mCONCEPTOS.Item("PGR1").Total + (mCONCEPTOS.Item("21").Total - Exentos)
                                 mCONCEPTOS.Item("21").Exento = Exentos
@@ -927,7 +927,7 @@ Public Class CLS_HYATTrm
                                     End If
                                 End With
                             Else
-                                If Exentos > mCONCEPTOS.Item("21").Total And mCONCEPTOS.Item("21").Total > 0 Then
+                                If Exentos < mCONCEPTOS.Item("21").Total And mCONCEPTOS.Item("21").Total > 0 Then
                                     mCONCEPTOS.Item("EX21").Total = Exentos
                                     mCONCEPTOS.Item("PGR1").Total = mCONCEPTOS.Item("PGR1").Total + (mCONCEPTOS.Item("21").Total - Exentos)
                                     mCONCEPTOS.Item("21").Exento = Exentos
@@ -1132,7 +1132,6 @@ Public Class CLS_HYATTrm
                         End If
                     End If
                 End If
-                mCONCEPTOS.Item("41").Total = 0
                 .Exento = 0
                 .Gravado = .Total - .Exento
             End With
@@ -1344,10 +1343,10 @@ Public Class CLS_HYATTrm
                                     If mCONCEPTOS.Item("PGR1").Capturado Then
                                         If mCONCEPTOS.Item("PGR1").Cap1 <> 0 Then
                                             mCONCEPTOS.Item("PGR1").Total = mCONCEPTOS.Item("PGR1").Cap1
-                                            Salarios = mCONCEPTOS.Item("PGR1").Total / DIAS2 * 30
+                                            Salarios = IIf(DIAS2 > 0, mCONCEPTOS.Item("PGR1").Total / DIAS2 * 30, 0)
                                         Else
                                             mCONCEPTOS.Item("PGR1").Total = 0
-                                            Salarios = mCONCEPTOS.Item("PGR1").Total / DIAS2 * 30
+                                            Salarios = IIf(DIAS2 > 0, mCONCEPTOS.Item("PGR1").Total / DIAS2 * 30, 0)
                                         End If
                                     End If
 
@@ -3213,6 +3212,10 @@ Public Class CLS_HYATTrm
         Catch ex As Exception
             ' On error the message is shown and Nothing is returned.
             System.Windows.Forms.MessageBox.Show("Get_No_Primas_: " & ex.Message)
+        Finally
+            If daSql IsNot Nothing Then daSql.Dispose()
+            If cmdSql IsNot Nothing Then cmdSql.Dispose()
+            If cnnSql IsNot Nothing Then cnnSql.Dispose()
         End Try
     End Function
 
