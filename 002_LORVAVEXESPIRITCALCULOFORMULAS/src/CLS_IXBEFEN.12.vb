@@ -212,10 +212,10 @@ Partial Public Class CLS_IXBEFEN
 
             For Each mCn In mCONCEPTOS
                 mCncOp = mCn.Clave.Trim & ","
-                ' Each key is searched with a trailing comma, so entries in
-                ' ConceptosPrevisionSocial must each end in a comma. Boolean True converts to -1,
+                ' The key and ConceptosPrevisionSocial, its blanks dropped, are wrapped in
+                ' commas, so only a whole entry matches. Boolean True converts to -1,
                 ' so the bitwise And keeps the InStr position only when TipoConcepto is "P".
-                If (InStr(gPARAMS02.ConceptosPrevisionSocial, mCncOp) And (mCn.TipoConcepto.Trim() = "P")) <> 0 Then
+                If (InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & mCncOp) And (mCn.TipoConcepto.Trim() = "P")) <> 0 Then
                     ' Totals are added onto the existing "49" total without a reset, so it must
                     ' start at zero for each worker.
                     mCs("49").Total = mCs("49").Total + mCn.Total
@@ -465,7 +465,7 @@ Partial Public Class CLS_IXBEFEN
                             mCs("02I").Cap1 = TOTAL
                             mCs("02I").Total = TOTAL * mTRABAJADOR.SueldoDiario
                             mCs("02I").Exento = 0
-                            mCs("02I").Gravado = TOTAL * mTRABAJADOR.SueldoDiario * (-1)
+                            mCs("02I").Gravado = TOTAL * mTRABAJADOR.SueldoDiario
                             mCs("DIASC").Total = TOTAL
                         End If
 
