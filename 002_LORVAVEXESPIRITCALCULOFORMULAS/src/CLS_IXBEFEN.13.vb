@@ -90,9 +90,9 @@ Partial Public Class CLS_IXBEFEN : Implements I_FORMULARIO
                 ' 300.
                 mMAX = mSMDF * 25
                 mMAXFIN = mSMDF * 3
-                ' The newest rate row dated on or before the current clock time wins, whatever the
-                ' period dates are. With no row, every rate stays 0.
-                tIMSS = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                ' The newest rate row dated on or before the period start date wins. With no row,
+                ' every rate stays 0.
+                tIMSS = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                 If tIMSS.Length > 0 Then
                     mRESGOELAB = tIMSS(0)
                     mCFP = mRESGOELAB("cfp")
@@ -195,10 +195,9 @@ Partial Public Class CLS_IXBEFEN : Implements I_FORMULARIO
         Try
             With mCONCEPTOS
 
-                ' DateDiff by year counts calendar-year boundaries, not completed years. A hire in
-                ' the last month of one year and a period ending in the first month of the next
-                ' gives 1 + 1 = 2.
-                Dim mYEAR As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Seniority counts completed years. A hire in the last month of one year and a
+                ' period ending in the first month of the next gives 0 + 1 = 1.
+                Dim mYEAR As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim mFACTOR As DataRow()
                 Dim mDIASAGUINALDO As Integer
                 Dim mMONTO As Double
@@ -228,7 +227,7 @@ Partial Public Class CLS_IXBEFEN : Implements I_FORMULARIO
         Try
             With mCONCEPTOS
 
-                Dim mYEAR As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim mYEAR As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim mFACTOR As DataRow()
                 Dim mDIASAGUINALDO As Integer
                 Dim mMONTO As Double
@@ -255,7 +254,7 @@ Partial Public Class CLS_IXBEFEN : Implements I_FORMULARIO
         Try
             With mCONCEPTOS
 
-                Dim mYEAR As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim mYEAR As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim mFACTOR As DataRow()
                 Dim mDIASVACACIONES As Integer
                 Dim mMONTO As Double
@@ -280,7 +279,7 @@ Partial Public Class CLS_IXBEFEN : Implements I_FORMULARIO
         Try
             With mCONCEPTOS
 
-                Dim mYEAR As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim mYEAR As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim mFACTOR As DataRow()
                 Dim mDIASVACACIONES As Integer
                 Dim mPORCPRIMA As Double
