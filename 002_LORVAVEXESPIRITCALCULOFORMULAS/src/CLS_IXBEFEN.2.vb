@@ -20,11 +20,10 @@ Partial Public Class CLS_IXBEFEN
                         If Mid(mTRABAJADOR.CategoriaFactor, 1, 1) = "S" Then ' si es empleado
                             Call mTRABAJADOR.GetTrabajadorDatosInfonavit()
                             If mTRABAJADOR.TipoContratacion.Trim = "EVENTUAL" Then
-                                ' InStr checks whether the trimmed ClavePuesto occurs anywhere in
-                                ' this list. A key that is part of a listed one, such as 627A
-                                ' inside 0627A, also matches. An empty key counts as found, since
-                                ' InStr returns 1 for an empty search string.
-                                If InStr("0627,0627A,0627B,0627C,0627D,0627E,0627F,0636,0636A,0636B,0636C,0636D,0636E,0636F,0636G,0617,0617A,0617B,0617C,0617D,0617E,0617F,0617G,0617H", mTRABAJADOR.ClavePuesto.Trim) <> 0 Then
+                                ' InStr checks whether the trimmed ClavePuesto, wrapped in commas,
+                                ' occurs in this comma-wrapped list, so only a whole listed key
+                                ' matches. An empty key does not match.
+                                If InStr(",0627,0627A,0627B,0627C,0627D,0627E,0627F,0636,0636A,0636B,0636C,0636D,0636E,0636F,0636G,0617,0617A,0617B,0617C,0617D,0617E,0617F,0617G,0617H,", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                                     ' 9.863013698630137 per day of DVIG plus SEPD, so 15 days give
                                     ' about 147.95. With no capture and no match, Total is not set
                                     ' here and keeps its prior value.
@@ -257,7 +256,7 @@ Partial Public Class CLS_IXBEFEN
                             .Item("10").Exento += Resultado_Doble(1)
                             .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
 
-                            TotalAnterior += Resultado_Doble(3)
+                            TotalAnterior = Math.Max(TotalAnterior, Resultado_Doble(3))
                             '--- ---- concepto 11 horas triples
                             Resultado_Triple = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, Item.HorasExtraTriples)
                             .Item("11").Cap1 += Item.HorasExtraTriples
@@ -277,7 +276,7 @@ Partial Public Class CLS_IXBEFEN
                             .Item("17").Exento += Resultado_festivo(1)
                             .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
 
-                            TotalAnterior += Resultado_festivo(3)
+                            TotalAnterior = Math.Max(TotalAnterior, Resultado_festivo(3))
 
                             '--- ---- concepto 18 horas descansos
 
@@ -291,7 +290,7 @@ Partial Public Class CLS_IXBEFEN
                             .Item("18").Exento += Resultado_Doble(1)
                             .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
 
-                            TotalAnterior += Resultado_Doble(3)
+                            TotalAnterior = Math.Max(TotalAnterior, Resultado_Doble(3))
                         End If ' horas extras tipo DOBLE
 
 
