@@ -398,7 +398,7 @@ Partial Public Class CLS_IXBEFEN
                 If Not con("19A").Cap2 = 0 Then
                     sm = GetSalarioMinimo_(tr, pe)
                     ' The captured amount in Cap1 is exempt up to one minimum wage per Sunday in
-                    ' Cap2; with Cap2 at zero, nothing is exempt and Gravado stays zero.
+                    ' Cap2; with Cap2 at zero, nothing is exempt and the whole amount is taxable.
                     If con("19A").Total > (sm * con("19A").Cap2) Then
                         con("EX19").Total += sm * con("19A").Cap2
                         con("19A").Exento = sm * con("19A").Cap2
@@ -409,6 +409,7 @@ Partial Public Class CLS_IXBEFEN
                         con("19A").Gravado = con("19A").Total - con("19A").Exento
                     End If
                 End If
+                con("19A").Gravado = con("19A").Total - con("19A").Exento
             End If
             ' EX19 here holds the amount set by concept 19 plus what concept 19A added above.
             con("EXEN").Total += con("EX19").Total
@@ -509,10 +510,9 @@ Partial Public Class CLS_IXBEFEN
             ' Reset first so a worker whose factor type does not match ends with a zero total.
             con("20B").Total = 0
 
-            ' This is a substring test against "SA,SE", so any fragment such as "S", "A" or "A,S"
-            ' also matches, and an empty TipoFactor matches because InStr returns 1 for an empty
-            ' search string.
-            If InStr("SA,SE", tr.TipoFactor.Trim) <> 0 Then
+            ' The factor type is matched as a whole entry of the list "SA,SE", with commas on
+            ' both sides of the key.
+            If InStr(",SA,SE,", "," & tr.TipoFactor.Trim & ",") <> 0 Then
                 If con("20B").Capturado Then
                     con("20B").Total = con("20B").Cap1
                 Else
