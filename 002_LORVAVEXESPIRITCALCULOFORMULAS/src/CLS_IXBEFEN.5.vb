@@ -37,11 +37,11 @@ Partial Public Class CLS_IXBEFEN : Implements I_FORMULARIO
                 Else
                     wF1 -= mANUALES("EX30").AcumuladoAnual
                 End If
-                ' The remaining exempt cap never drops below 0.01, so once the annual cap is used
-                ' up, 0.01 of each later payment is still exempt. Example: SalarioMinimoZona 100
+                ' The remaining exempt cap never drops below 0, so once the annual cap is used
+                ' up, each later payment is fully taxable. Example: SalarioMinimoZona 100
                 ' gives a cap of 3000; with 1200 already in EX30, the remaining cap is 1800; a
                 ' Total of 2500 becomes 1800 exempt and 700 taxable.
-                wF1 = IIf(wF1 <= 0, 0.01, wF1)
+                wF1 = IIf(wF1 <= 0, 0, wF1)
                 If .Item("30").Total > wF1 Then
                     .Item("EX30").Total = wF1
                     ' PGR2 is accumulated with +=, so running this more than once in a calculation
