@@ -224,11 +224,11 @@ Partial Public Class CLS_IXBEFEN
                                 End If
                             End If
 
-                            ' InStr returns a position in the list, and any nonzero position
-                            ' counts as a match. For members, EG is paid on the daily wage split
+                            ' InStr looks for the whole code between commas, and any nonzero
+                            ' position counts as a match. For members, EG is paid on the daily wage split
                             ' 40/60, e.g. daily wage 250 for 7 days gives 700 and 1050. Others get
                             ' only the 60% share, on the integrated wage.
-                            If InStr("CB,CC,CD,CE,SA", mTRABAJADOR.TipoFactor.Trim) Then
+                            If InStr(",CB,CC,CD,CE,SA,", "," & mTRABAJADOR.TipoFactor.Trim & ",") Then
                                 If TIPO_INCAP.Trim = "EG" Then
                                     DINC_AL_40 = mTRABAJADOR.SueldoDiario * DIAS_INCAP * 0.4
                                     DINC_AL_60 = mTRABAJADOR.SueldoDiario * DIAS_INCAP * 0.6
