@@ -258,8 +258,8 @@ Partial Public Class CLS_IXBEFEN
             ' 30.4166 days is 365 / 12 truncated, the average month.
             DiasProyecto = 30.4166
 
-            ' Paid days this period. This must be non-zero, because every projection divides by
-            ' it.
+            ' Paid days this period. Every projection divides by it, so with zero days the
+            ' projected income is taken as zero.
             AcumuladoPeriodo = MtrabajadorConcepto!DNOM.Total + MtrabajadorConcepto!DPEND.Total
 
             '3.- Proyectamos a 30.4167
@@ -280,6 +280,10 @@ Partial Public Class CLS_IXBEFEN
                 MtrabajadorConcepto!PGR1.Total = MtrabajadorConcepto!PGR1.Cap3
                 ISPT = (MtrabajadorConcepto!PGR1.Total) / AcumuladoPeriodo * DiasProyecto
 
+            End If
+
+            If AcumuladoPeriodo = 0 Then
+                ISPT = 0
             End If
 
             Dim TablaImpuestos1 = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(ISPT)
