@@ -97,9 +97,9 @@ Partial Public Class CLS_IXBEFEN
 
                     Dim lINTEGRADO As Double = lTRABAJADOR.SueldoIntegrado
 
-                    ' The newest rate row dated on or before the current clock time is used, not
-                    ' the period dates. Recalculating an old period therefore takes today's rates.
-                    ldtPORCIMSS = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    ' The newest rate row dated on or before the period's start date is used.
+                    ' Recalculating an old period therefore takes the rates valid for it.
+                    ldtPORCIMSS = dbPORCIMSS.Select("FECHA<=#" & lPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     ' With no matching row every rate and both multiples stay 0, so each part
                     ' below is 0 and concept 52 ends at 0.
                     If ldtPORCIMSS.Length > 0 Then
