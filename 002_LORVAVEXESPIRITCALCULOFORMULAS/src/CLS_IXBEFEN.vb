@@ -124,9 +124,9 @@ Partial Public Class CLS_IXBEFEN
                     mTRABAJADOR.LoadKardexBasico()
                     If mTRABAJADOR.GetValidaSueldosVigenciaMovimiento(mTRABAJADOR.ClaveCompania.Trim, mPERIODO.TipoNomina.ToString.Trim) Then            ' valida que se realice calculo por periodo de movimientos
 
-                        ' 0.1666 is slightly under one sixth. For example, a concept 01 Total
-                        ' of 6000 gives 999.60 instead of 1000.
-                        C.Total = mCONCEPTOS("01").Total * 0.1666
+                        ' This is one sixth of the concept 01 Total. For example, a concept 01
+                        ' Total of 6000 gives 1000.
+                        C.Total = mCONCEPTOS("01").Total / 6
                         ' The jump skips the daily-salary formula, so only one of the two
                         ' formulas ever sets Total.
                         GoTo Calcula
