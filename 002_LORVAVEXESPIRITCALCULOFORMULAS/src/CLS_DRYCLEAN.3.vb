@@ -547,9 +547,8 @@ Partial Public Class CLS_DRYCLEAN
                 ' Total is reset first, so ineligible workers end with zero. Their Exento and
                 ' Gravado are left untouched.
                 .Item("20B").Total = 0
-                ' The match is by substring, so any trimmed TipoFactor contained in "SA,SE"
-                ' qualifies, not just the two codes.
-                If InStr("SA,SE", mTRABAJADOR.TipoFactor.Trim) Then
+                ' Only the whole codes SA and SE qualify; an empty or partial TipoFactor does not.
+                If InStr(",SA,SE,", "," & mTRABAJADOR.TipoFactor.Trim & ",") > 0 Then
 
                     If .Item("20B").Capturado Then
                         .Item("20B").Total = .Item("20B").Cap1

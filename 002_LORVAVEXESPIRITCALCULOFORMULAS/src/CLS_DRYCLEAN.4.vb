@@ -89,7 +89,7 @@ Partial Public Class CLS_DRYCLEAN
 
                 'si es la primera vez que se le paga prima vacacional al trabajdor se ejecuta esto
                 '----------------------------------------------------------------------------------------------------------
-                If mValorConstante_1 > mCONCEPTOS2("21").Total And mCONCEPTOS2("21").Total > 0 Then
+                If mCONCEPTOS2("21").Total > mValorConstante_1 And mCONCEPTOS2("21").Total > 0 Then
 
                     mCONCEPTOS2("EX21").Total = mValorConstante_1
                     mConceptoAnual = mCONCEPTOS2("PGR1")
@@ -158,12 +158,13 @@ Partial Public Class CLS_DRYCLEAN
             mDIAS = TRABAJADOR_2.f_vaca
             mPVACA = TRABAJADOR_2.f_pvaca
 
-            ' Pays only when the hire date falls before the period start and this year's
-            ' anniversary lies between FechaInicial and FechaFinal. The year comes from Now.Year,
-            ' not from the period. The date is built from its parts, whatever the culture. A 29
-            ' February hire date is not a valid date in a non-leap year, and control passes to the
-            ' Catch.
-            If mFecha_ing < Fecha_Ingreso_2.FechaInicial And Fecha_Ingreso_2.FechaInicial <= New Date(Now.Year, mFecha_ing.Month, mFecha_ing.Day) And Fecha_Ingreso_2.FechaFinal >= New Date(Now.Year, mFecha_ing.Month, mFecha_ing.Day) Then
+            ' Pays only when the hire date falls before the period start and the anniversary lies
+            ' between FechaInicial and FechaFinal. The anniversary is built with DateSerial in the
+            ' year of the period start, or of the period end when the period runs into a new year.
+            ' A 29 February hire date rolls to 1 March in a non-leap year.
+            Dim mAniversario As Date = DateSerial(Fecha_Ingreso_2.FechaInicial.Year, mFecha_ing.Month, mFecha_ing.Day)
+            If mAniversario < Fecha_Ingreso_2.FechaInicial Then mAniversario = DateSerial(Fecha_Ingreso_2.FechaFinal.Year, mFecha_ing.Month, mFecha_ing.Day)
+            If mFecha_ing < Fecha_Ingreso_2.FechaInicial And Fecha_Ingreso_2.FechaInicial <= mAniversario And Fecha_Ingreso_2.FechaFinal >= mAniversario Then
 
                 'complecta anio o no
                 mANIOS = DateDiff(DateInterval.Day, mFecha_ing, Fecha_Ingreso_2.FechaInicial.AddMonths(-2)) / 365
@@ -217,7 +218,7 @@ Partial Public Class CLS_DRYCLEAN
                     '----------------------------------------------------------------------------------------------------------
 
 
-                    If mValorConstante_1 > mCONCEPTOS2("21").Total And mCONCEPTOS2("21").Total > 0 Then
+                    If mCONCEPTOS2("21").Total > mValorConstante_1 And mCONCEPTOS2("21").Total > 0 Then
 
                         mCONCEPTOS2("EX21").Total = mValorConstante_1
                         mConceptoAnual = mCONCEPTOS2("PGR1")
@@ -316,7 +317,7 @@ Partial Public Class CLS_DRYCLEAN
 
                 'si es la primera vez que se le paga prima vacacional al trabajdor se ejecuta esto
                 '----------------------------------------------------------------------------------------------------------
-                If mValorConstante_1 > mCONCEPTOS2("21").Total And mCONCEPTOS2("21").Total > 0 Then
+                If mCONCEPTOS2("21").Total > mValorConstante_1 And mCONCEPTOS2("21").Total > 0 Then
 
                     mCONCEPTOS2("EX21").Total = mValorConstante_1
                     mConceptoAnual = mCONCEPTOS2("PGR1")

@@ -338,14 +338,14 @@ Partial Public Class CLS_ELLAVO
 
             Dim Concepto As CLS_CONCEPTO
             For Each Concepto In mCONCEPTOS
-                ' Reglamento is compared without Trim, so only the exact values "P", "V" and "O"
-                ' count. Concepts with any other value are ignored.
+                ' Reglamento holds a character code; only the codes of "P", "V" and "O" count.
+                ' Concepts with any other value are ignored.
                 Select Case Concepto.Reglamento
-                    Case "P"
+                    Case Asc("P")
                         tmp_pgr1 = tmp_pgr1 + Concepto.Gravado
-                    Case "V"
+                    Case Asc("V")
                         tmp_pgr2 = tmp_pgr2 + Concepto.Gravado
-                    Case "O"
+                    Case Asc("O")
                         tmp_pgr3 = tmp_pgr3 + Concepto.Gravado
                 End Select
             Next

@@ -108,10 +108,10 @@ Partial Public Class CLS_ELLAVO
 
                     salario_int_ = mTRABAJADOR.SueldoIntegrado
 
-                    ' Takes the rate rows whose FECHA is not later than now, newest first, and
+                    ' Takes the rate rows dated on or before the period start, newest first, and
                     ' uses only the first one. If no row matches, every rate stays 0 and the
                     ' calculated deduction is 0.
-                    Dim SELECT_PORCIMSS() As System.Data.DataRow = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    Dim SELECT_PORCIMSS() As System.Data.DataRow = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                     Dim R As System.Data.DataRow
                     Dim Porc_Enf_Mat_P As Double

@@ -244,9 +244,9 @@ Partial Public Class CLS_GALMETOR
                     End If
 
 
-                    ' DateDiff by year counts calendar-year boundaries crossed, not full years. A
-                    ' worker hired in December and paid the next January gets 2.
-                    Dim AXTIG As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    ' Completed years counted by anniversaries, plus one. A worker hired in
+                    ' December and paid the next January gets 1.
+                    Dim AXTIG As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
 
                     Dim DRSF() As Data.DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & AXTIG & "'")

@@ -126,10 +126,9 @@ Partial Public Class CLS_GARDAZO
                     SDI_ANTERIOR = pTRABAJADOR.SalarioIntegradoAnterior
 
                     'APLICAR EN TABLA COMPENSACIONES 
-                    ROW_PORCIMSS = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    ROW_PORCIMSS = dbPORCIMSS.Select("FECHA<=#" & pPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
-                    ' Takes the newest rate row dated on or before the current clock time, not
-                    ' the period dates, so recalculating an old period uses today's rates.
+                    ' Takes the newest rate row dated on or before the period's start date.
                     ' When no row matches, every rate and cap stays at zero for this part.
                     If ROW_PORCIMSS.Length > 0 Then
                         ROW_PorcentajeIMSS = ROW_PORCIMSS(0)
@@ -203,7 +202,7 @@ Partial Public Class CLS_GARDAZO
 
 
                     'APLICAR EN TABLA COMPENSACIONES 
-                    ROW_PORCIMSS = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    ROW_PORCIMSS = dbPORCIMSS.Select("FECHA<=#" & pPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                     If ROW_PORCIMSS.Length > 0 Then
                         ROW_PorcentajeIMSS = ROW_PORCIMSS(0)
@@ -274,7 +273,7 @@ Partial Public Class CLS_GARDAZO
 
 
                     'APLICAR EN TABLA COMPENSACIONES 
-                    ROW_PORCIMSS = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    ROW_PORCIMSS = dbPORCIMSS.Select("FECHA<=#" & pPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                     If ROW_PORCIMSS.Length > 0 Then
                         ROW_PorcentajeIMSS = ROW_PORCIMSS(0)

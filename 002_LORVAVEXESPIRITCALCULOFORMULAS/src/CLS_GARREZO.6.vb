@@ -15,7 +15,7 @@ Partial Public Class CLS_GARREZO
     ''' <summary>
     ''' Concept 52 total for the period. A captured amount wins: the first non-zero of Cap1, Cap2
     ''' and Cap3 is taken, or zero when all three are zero. Otherwise the total is built from the
-    ''' integrated salary and the newest rate row of dbPORCIMSS. Errors are shown in a message box.
+    ''' integrated salary and the period's rate row of dbPORCIMSS. Errors are shown in a message box.
     ''' </summary>
     Public Function d_52_Imss(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION) As Object 'Implements I_FORMULARIO.d_52_Imss
         Try
@@ -76,8 +76,8 @@ Partial Public Class CLS_GARREZO
                 sbc = mTRABAJADOR.SueldoIntegrado
 
                 ' Only the first row is used, which is the one with the latest FECHA not after the
-                ' current moment. The period dates play no part in choosing it.
-                Dim filas As DataRow() = CType(dbPORCIMSS, DataTable).Select("FECHA<='" & Now & "'", "FECHA DESC")
+                ' period's start date.
+                Dim filas As DataRow() = CType(dbPORCIMSS, DataTable).Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                 Dim Cuota_Patronal_Fija, PorcentajeCuotaPatronal2, PorcentajeCuotaPatronal3, PorcentajeCuotaObrero, CuotaPatronalTresSm As Double
 
