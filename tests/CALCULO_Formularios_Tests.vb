@@ -179,6 +179,19 @@ Public Class CALCULO_Formularios_Tests
         Next
     End Sub
 
+    ''' <summary>ELLAVO y GALMETOR: p_02I_PermisoCSueldo paga los días capturados de permiso con goce al sueldo diario,
+    ''' con el mismo signo que los que toma de DIASC.</summary>
+    <Fact>
+    Public Sub EllavoGalmetor_PermisoConGoceCapturadoSePaga()
+        Captura("8731", "873", "202707", "02I", 2, 0)
+        Captura("8741", "874", "202708", "02I", 2, 0)
+        Dim avisos As List(Of String) = Calcula("873", "202707")
+        avisos.AddRange(Calcula("874", "202708"))
+        Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
+        Assert.Equal(2 * 620.0, Importe("8731", "202707", "02I"), 2)
+        Assert.Equal(2 * 640.0, Importe("8741", "202708", "02I"), 2)
+    End Sub
+
     ''' <summary>VALMEVEL: d_51D_AjusteAnualIspt pasa el ajuste anual capturado a favor (-150) al concepto 890Z, que
     ''' suma a las percepciones, y deja 51D en cero.</summary>
     <Fact>
