@@ -19,7 +19,7 @@ Partial Public Class CLS_DRYCLEAN
                             If .TipoContratacion.Trim = "EVENTUAL" Then
                                 ' The key is matched against whole comma-separated entries of the
                                 ' list, so a fragment of an entry or an empty key does not match.
-                                If InStr("," & "0627,0627A,0627B,0627C,0627D,0627E,0627F,0636,0636A,0636B,0636C,0636D,0636E,0636F,0636G,0617,0617A,0617B,0617C,0617D,0617E,0617F,0617G,0617H" & ",", "," & .ClavePuesto.Trim & ",") > 0 Then
+                                If InStr(",0627,0627A,0627B,0627C,0627D,0627E,0627F,0636,0636A,0636B,0636C,0636D,0636E,0636F,0636G,0617,0617A,0617B,0617C,0617D,0617E,0617F,0617G,0617H,", "," & .ClavePuesto.Trim & ",") > 0 Then
                                     ' Example: DVIG 10 plus SEPD 0 gives 98.63. When any condition
                                     ' above fails, Total keeps its prior value and is still added
                                     ' to PGR1.

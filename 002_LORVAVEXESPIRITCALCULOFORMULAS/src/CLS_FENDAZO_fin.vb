@@ -229,7 +229,6 @@ Public Class CLS_FENDAZO_fin
         Dim mCREDITO_SALARIO As Double
         Dim mIMPUESTO_PAGAR As Double
         Dim mPGRAV_1 As Double
-        Dim mSALARIO_INTEGRADO As Double
         Dim mTABLAS_IMPUESTOS1, mTABLAS_IMPUESTOS2, mTABLAS_IMPUESTOS3 As CLS_TABLAS_IMPUESTOS
         Dim mPERIODOs As CLS_PERIODO
 
