@@ -388,7 +388,7 @@ Partial Public Class CLS_IXBEFEN_fin
 
                         Else
                             If aCONCEPTOS("21").Cap2 <> 0 Then
-                                aCONCEPTOS("21").Total = aCONCEPTOS("21").Cap1 * aTRbAJADOR.SueldoDiario * (aCONCEPTOS("21").Cap2 / 100)
+                                aCONCEPTOS("21").Total = pDiasVacaciones * aTRbAJADOR.SueldoDiario * (aCONCEPTOS("21").Cap2 / 100)
                             Else
                                 If aCONCEPTOS("21").Cap3 <> 0 Then
                                     aCONCEPTOS("21").Total = aCONCEPTOS("21").Cap3
@@ -675,8 +675,8 @@ Partial Public Class CLS_IXBEFEN_fin
                             .Total = mFINIQUITO.AntiguedadMonto
                         Else
                             If mFINIQUITO.IndemnizacionMeses <> 0 Then
-                                .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                                .Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                                .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                                .Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                             Else
                                 If mFINIQUITO.IndeminizacionDias <> 0 Then
                                     .Cap1 = mFINIQUITO.IndeminizacionDias
@@ -698,8 +698,8 @@ Partial Public Class CLS_IXBEFEN_fin
                             .Total = mFINIQUITO.AntiguedadMonto
                         Else
                             If mFINIQUITO.IndemnizacionMeses <> 0 Then
-                                .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                                .Total = mFINIQUITO.AntiguedadMeses * 30 * .Cap3
+                                .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                                .Total = mFINIQUITO.IndemnizacionMeses * 30 * .Cap3
                             Else
                                 If mFINIQUITO.IndeminizacionDias <> 0 Then
                                     .Cap1 = mFINIQUITO.IndeminizacionDias
@@ -1012,7 +1012,7 @@ Partial Public Class CLS_IXBEFEN_fin
                     .Total = 0
 20:
                 Else
-                    If Not mSALDOS("49Y") Is Nothing Then .Total = mSALDOS("64").Saldo
+                    If Not mSALDOS("64") Is Nothing Then .Total = mSALDOS("64").Saldo
                 End If
             End With
 
@@ -1114,18 +1114,18 @@ Partial Public Class CLS_IXBEFEN_fin
             ' projected base. It is projected with the same day count.
             If aCONCEPTOS("PGR1").Cap1 <> 0 Then
                 aCONCEPTOS("PGR1").Total = aCONCEPTOS("PGR1").Cap1
-                PercenGravadas = (aCONCEPTOS("PGR1").Total / DiasTrabajados) * DiasProyecta
+                PercenGravadas = If(DiasTrabajados > 0, (aCONCEPTOS("PGR1").Total / DiasTrabajados) * DiasProyecta, 0)
 
             Else
 
                 If aCONCEPTOS("PGR1").Cap2 <> 0 Then
                     aCONCEPTOS("PGR1").Total = aCONCEPTOS("PGR1").Cap2
-                    PercenGravadas = (aCONCEPTOS("PGR1").Total / DiasTrabajados) * DiasProyecta
+                    PercenGravadas = If(DiasTrabajados > 0, (aCONCEPTOS("PGR1").Total / DiasTrabajados) * DiasProyecta, 0)
 
                 Else
                     If aCONCEPTOS("PGR1").Cap3 <> 0 Then
                         aCONCEPTOS("PGR1").Total = aCONCEPTOS("PGR1").Cap3
-                        PercenGravadas = (aCONCEPTOS("PGR1").Total / DiasTrabajados) * DiasProyecta
+                        PercenGravadas = If(DiasTrabajados > 0, (aCONCEPTOS("PGR1").Total / DiasTrabajados) * DiasProyecta, 0)
 
                     End If
                 End If
@@ -1395,7 +1395,7 @@ Partial Public Class CLS_IXBEFEN_fin
 20:
                 Else
                     If Not mSALDOS("54") Is Nothing Then
-                        .Total = mSALDOS("54").Saldo + mSALDOS("54A").Saldo + (aCONCEPTOS("42").Total * 2) - ImporteAnualExentoPagado
+                        .Total = mSALDOS("54").Saldo + If(mSALDOS("54A") Is Nothing, 0, mSALDOS("54A").Saldo) + (aCONCEPTOS("42").Total * 2) - ImporteAnualExentoPagado
                     End If
                 End If
             End With
