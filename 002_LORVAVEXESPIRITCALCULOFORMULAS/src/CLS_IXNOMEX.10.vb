@@ -122,7 +122,7 @@ Partial Public Class CLS_IXNOMEX
                             ' Grants on or before this date take their rate from
                             ' gdtDESCUENTOsINFONAVIT. Later grants use ValorCredito directly
                             ' as a percentage.
-                            If TRABAJADOR.FechaOtorgamiento <= "30/1/1998" Then
+                            If TRABAJADOR.FechaOtorgamiento <= New DateTime(1998, 1, 30) Then
                                 SalarioMinimoZona = GetSalarioMinimo_(TRABAJADOR, PERIODO)
                                 ' The integrated salary is expressed in zone minimum wages.
                                 ' For example, 450 / 150 = 3 matches the row where
