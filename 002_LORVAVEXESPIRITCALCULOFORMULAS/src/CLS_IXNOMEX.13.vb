@@ -237,14 +237,14 @@ Partial Public Class CLS_IXNOMEX
             Dim Clave As String
             Dim mCP As CLS_CONCEPTO
             For Each mCP In mCONCEPTOS
-                ' The trailing comma makes a key match only where the list writes it followed by a
-                ' comma, so every key in ConceptosPrevisionSocial needs one.
-                Clave = mCP.Clave.Trim & ","
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, Clave) And mCP.TipoConcepto.Trim = "P" Then _
+                ' The surrounding commas make a key match only whole entries of
+                ' ConceptosPrevisionSocial, whether or not the list ends with a comma.
+                Clave = "," & mCP.Clave.Trim & ","
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", Clave) And mCP.TipoConcepto.Trim = "P" Then _
                     mCO("49").Total += mCP.Total
             Next
 
-            mCO("EX49").Total = mCO("49").Total
+            mCO("EX49").Total = Min(mCO("49").Total, dPrevision)
         Catch ex As Exception
             MessageBox.Show("c_49_PREVISION_SOCIAL_ : " & ex.Message)
         End Try
@@ -471,9 +471,9 @@ Partial Public Class CLS_IXNOMEX
             BaseMaxima = gPARAMS02.SalarioMinimoDf * 3
             BaseMaxima11 = gPARAMS02.SalarioMinimoDf * 25
 
-            dumFILTRO = "FECHA<='" & Now & "'"
-            ' The newest rate row dated on or before the run is used. If there is none, every rate
-            ' stays 0 and the provisions come out as 0.
+            dumFILTRO = "FECHA<=#" & mPE.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
+            ' The newest rate row dated on or before the period start is used. If there is none,
+            ' every rate stays 0 and the provisions come out as 0.
             mArray = dbPORCIMSS.Select(dumFILTRO, "FECHA DESC")
             If mArray.Length > 0 Then
                 dumDATOS = mArray(0)
