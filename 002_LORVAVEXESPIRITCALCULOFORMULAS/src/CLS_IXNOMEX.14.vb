@@ -50,10 +50,9 @@ Partial Public Class CLS_IXNOMEX
             Dim mAntiguedad As Integer
 
 
-            ' DateDiff with DateInterval.Year counts calendar-year boundaries crossed, not
-            ' completed years. Someone hired in December, in a period ending the next January,
-            ' gets 1 + 1 = 2 and reads the seniority-2 row.
-            mAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Seniority is the completed years plus one. Someone hired in December, in a
+            ' period ending the next January, gets 0 + 1 = 1 and reads the seniority-1 row.
+            mAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             TABLA = dbTIPOSINTEGRACION
             Dim FilaTempo() As DataRow = TABLA.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mAntiguedad & "'")
             ' When no row matches the worker type and seniority, valor stays 0. The concept is
@@ -91,7 +90,7 @@ Partial Public Class CLS_IXNOMEX
 
             If mDiasMes = 31 And Mid(lPERIODO.Categoria, 1, 1) = "Q" And lPERIODO.IsMesFin = True And Mid(lTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then mCumpleSab = 1
 
-            mAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            mAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             TABLA = dbTIPOSINTEGRACION
             Dim FilaTempo() As DataRow = TABLA.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mAntiguedad & "'")
             If FilaTempo.Length > 0 Then
@@ -123,7 +122,7 @@ Partial Public Class CLS_IXNOMEX
 
             If mDiasMes = 31 And Mid(lPERIODO.Categoria, 1, 1) = "Q" And lPERIODO.IsMesFin = True And Mid(lTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then mDiasAjuste = 1
 
-            mAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            mAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             TABLA = dbTIPOSINTEGRACION
             Dim FilaTempo() As DataRow = TABLA.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mAntiguedad & "'")
             If FilaTempo.Length > 0 Then
@@ -147,7 +146,7 @@ Partial Public Class CLS_IXNOMEX
             Dim valor As Double
             Dim mAntiguedad As Integer
 
-            mAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            mAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             TABLA = dbTIPOSINTEGRACION
             Dim FilaTempo() As DataRow = TABLA.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mAntiguedad & "'")
             If FilaTempo.Length > 0 Then
@@ -460,19 +459,19 @@ Partial Public Class CLS_IXNOMEX
                 Dim mClaveComa As String
                 mClaveComa = (mCONCEPTO.Clave.Trim & ",")
                 ' InStr returns a position. And-ing it with True (-1) keeps it non-zero, so
-                ' the test passes only when the key followed by a comma occurs in
-                ' Conceptos2pSn and the concept is a totalized perception with a non-zero
+                ' the test passes only when the key is a whole entry of Conceptos2pSn
+                ' and the concept is a totalized perception with a non-zero
                 ' total.
-                If (InStr(gPARAMS02.Conceptos2pSn, mClaveComa) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza) Then
+                If (InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & mClaveComa) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza) Then
                     ' _2PorcientoSobreNomina is applied directly as a factor. With 0.02, a
                     ' total of 1000 adds 20 to 2%SN and 1000 to the base B2%N.
                     mCONCEPTOS("2%SN").Total += mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
                     mCONCEPTOS("B2%N").Total += mCONCEPTO.Total
                 End If
 
-                ' This check matches the bare key anywhere in ConceptosIETU, without the
-                ' trailing comma used above. It ignores type, total and Totaliza.
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
+                ' This check matches the key as a whole entry of ConceptosIETU, whether or
+                ' not the list ends with a comma. It ignores type, total and Totaliza.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim & ",") Then
                     mCONCEPTOS("BIETU").Total += mCONCEPTO.Total
                 End If
 
