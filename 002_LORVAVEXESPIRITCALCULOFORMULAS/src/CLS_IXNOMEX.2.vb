@@ -338,7 +338,7 @@ Partial Public Class CLS_IXNOMEX
                         mConceptos_.Item("17").Cap1 += Horas.FestivoActual
                         mConceptos_.Item("17").Total += Festivo(0)
 
-                        AcumEx += Festivo(3)
+                        AcumEx += Festivo(1)
                         MontoExento = Festivo(1)
                         ' Holiday pay uses whatever limit the doubles above left over.
                         If MontoExento >= MontoMinimoConCategoria Then
@@ -383,7 +383,7 @@ Partial Public Class CLS_IXNOMEX
 
                         mConceptos_.Item("18").Cap1 += Horas.DescansoActuales
                         mConceptos_.Item("18").Total += Descanso(0)
-                        AcumEx += Descanso(3)
+                        AcumEx += Descanso(1)
                         MontoExento = Descanso(1)
                         ' Rest-day pay uses whatever limit the doubles and holidays left over.
                         If MontoExento >= MontoMinimoConCategoria Then
