@@ -53,7 +53,8 @@ Partial Public Class CLS_IXNOMEX
                             ' computed before this call.
                             mSumaExentos = mCP("10").Exento + mCP("17").Exento + mCP("18").Exento
                             If mSumaExentos > mSMGZ5 Then
-                                mCP("10C").Exento = mSMGZ5 - mSumaExentos
+                                mCP("10C").Exento = 0
+                                mCP("10C").Gravado = mCP("10C").Total
                             End If
                         End If
 
@@ -165,8 +166,8 @@ Partial Public Class CLS_IXNOMEX
 
                         ' Leaving here also skips the Exento/Gravado assignments below, so concept
                         ' 13 keeps Total 0 and its previous split.
-                        If InStr(gPARAMS02.NoPagaFondoDepto, mTRA.ClaveDepartamento.Trim) <> 0 Then Exit Function
-                        If InStr(gPARAMS02.NoPagaFondoPuesto, mTRA.ClavePuesto.Trim) <> 0 Then Exit Function
+                        If mTRA.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & mTRA.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                        If mTRA.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & mTRA.ClavePuesto.Trim & ",") <> 0 Then Exit Function
 
                         T_DURACION = mCP("DVIG").Total + mCP("DVAC").Total + mCP("SEPD").Total
                         Td1 = mCP("DVAC").Total + mCP("DIASC").Total + mCP("DPEND").Total
@@ -576,9 +577,9 @@ Partial Public Class CLS_IXNOMEX
             End If
 
 
-            ' DateDiff by year counts calendar year boundaries, not completed years. Hired in
-            ' December with the period ending the next January gives 1 + 1 = 2.
-            v_Ant = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years at the period end, plus 1. Hired in December with the period ending
+            ' the next January gives 0 + 1 = 1.
+            v_Ant = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             ' Seniority is compared as a quoted text value.
             Dim Rows() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & Replace(mTRABAJADOR.TipoTrabajador.Trim, "'", "''") & "' AND antiguedad = '" & v_Ant & "'")
