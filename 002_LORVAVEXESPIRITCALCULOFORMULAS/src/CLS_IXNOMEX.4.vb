@@ -149,7 +149,7 @@ Partial Public Class CLS_IXNOMEX
                     End If
                 End With
             Else
-                If (m_SALARIO_MINIMO_ > mCONCEPTOS_.Item("21").Total) And (mCONCEPTOS_.Item("21").Total > 0) Then
+                If (m_SALARIO_MINIMO_ > mCONCEPTOS_.Item("21").Total) And (mCONCEPTOS_.Item("21").Total >= 0) Then
                     mCONCEPTOS_.Item("EX21").Total = mCONCEPTOS_.Item("21").Total
                     mCONCEPTOS_.Item("PGR1").Total = mCONCEPTOS_.Item("PGR1").Total + (mCONCEPTOS_.Item("21").Total - m_SALARIO_MINIMO_)
                     mCONCEPTOS_.Item("21").Exento = mCONCEPTOS_.Item("21").Total
@@ -209,8 +209,8 @@ Partial Public Class CLS_IXNOMEX
                     mFECHA_ALTA_ = mFECHA_ALTA_.AddDays(-1)
                 End If
 
-                ' Builds the anniversary in the period's year as day/month/year text. CDate
-                ' parses it with the current culture, so day-first order is assumed.
+                ' Builds the anniversary in the period's year as day/month/year text, read back
+                ' with that fixed order whatever the culture.
                 mFECHA_HOY = mFECHA_ALTA_.Day.ToString & "/" & mFECHA_ALTA_.Month.ToString & "/" & mPERIODO_.Ejercicio.ToString.Trim
 
                 ' "PA" uses the payroll period itself as the window and is always eligible.
@@ -225,10 +225,9 @@ Partial Public Class CLS_IXNOMEX
                 ' only in the first period (IM) or the last period (FM) of that month. Any
                 ' other frequency leaves the flag False, so no bonus is computed.
                 If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
-                    mFECHA_VAL_INICIO = "1/" & mPERIODO_.MesAcumula & "/" & mPERIODO_.Ejercicio
-                    ' Dias_Mes supplies the last day of the month. The text is parsed through
-                    ' the current culture like the anniversary.
-                    mFECHA_VAL_FIN = mPERIODO_.Dias_Mes & "/" & mPERIODO_.MesAcumula & "/" & mPERIODO_.Ejercicio
+                    mFECHA_VAL_INICIO = New Date(mPERIODO_.Ejercicio, mPERIODO_.MesAcumula, 1)
+                    ' Dias_Mes supplies the last day of the month.
+                    mFECHA_VAL_FIN = New Date(mPERIODO_.Ejercicio, mPERIODO_.MesAcumula, mPERIODO_.Dias_Mes)
 
                     If mPERIODO_.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then
                         v_FECHA_Inicio_vacaciones_ = True
@@ -246,7 +245,7 @@ Partial Public Class CLS_IXNOMEX
                 ' Paid only when the hire date precedes the window and this year's anniversary
                 ' falls inside it. For example, a hire on 10/3/2015 and a window of
                 ' 1/3/2020–15/3/2020 qualifies. A hire inside the current window does not.
-                If v_FECHA_Inicio_vacaciones_ And (mFECHA_ALTA_ < mFECHA_VAL_INICIO) And (mFECHA_VAL_INICIO <= CDate(mFECHA_HOY)) And (mFECHA_VAL_FIN >= CDate(mFECHA_HOY)) Then
+                If v_FECHA_Inicio_vacaciones_ And (mFECHA_ALTA_ < mFECHA_VAL_INICIO) And (mFECHA_VAL_INICIO <= Date.ParseExact(mFECHA_HOY, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)) And (mFECHA_VAL_FIN >= Date.ParseExact(mFECHA_HOY, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)) Then
 
                     mDIAS_AHORA_ = (DateDiff(DateInterval.Day, mFECHA_ALTA_, mPERIODO_.FechaInicial.AddMonths(-2))) / 365
                     mDIAS_AHORA_ = System.Convert.ToDouble(Decimal.Truncate(mDIAS_AHORA_))
@@ -258,11 +257,11 @@ Partial Public Class CLS_IXNOMEX
                     If mTRABAJADOR_.ClaveCompania.Trim = "009" Then
                         ' Company "009" converts the bonus to a daily share of a 365-day year.
                         mCONCEPTOS_.Item("21").Cap3 = (mCONCEPTOS_.Item("21").Total) / 365
-                        Dim dfecha As Date = CDate("16/01/2014")
-                        ' This uses the current calendar year from the system clock, not the
-                        ' period's Ejercicio.
-                        Dim rdfecha As Long = DateDiff(DateInterval.Day, dfecha, CDate(mFECHA_ALTA_.Day.ToString & "/" & mFECHA_ALTA_.Month.ToString & "/" & System.DateTime.Now.Year))
-                        Dim v1 As Boolean = mPERIODO_.FechaFinal >= CDate(mFECHA_ALTA_.Day.ToString & "/" & mFECHA_ALTA_.Month.ToString & "/" & System.DateTime.Now.Year)
+                        Dim dfecha As Date = New Date(2014, 1, 16)
+                        ' Days from 16/01/2014 to this period year's anniversary, at most a full year.
+                        Dim dCumple As Date = New Date(mPERIODO_.Ejercicio, mFECHA_ALTA_.Month, mFECHA_ALTA_.Day)
+                        Dim rdfecha As Long = Math.Min(365, DateDiff(DateInterval.Day, dfecha, dCumple))
+                        Dim v1 As Boolean = mPERIODO_.FechaFinal >= dCumple
                         ' And with a Boolean converts True to -1 (all bits set). The result is
                         ' therefore rdfecha when the anniversary is on or before period end,
                         ' and 0 otherwise.
@@ -306,14 +305,14 @@ Partial Public Class CLS_IXNOMEX
                             mCONCEPTOS_.Item("21").Gravado = mCONCEPTOS_.Item("21").Total - mCONCEPTOS_.Item("21").Exento
                         End If
                     Else
-                        If (mSALARIO_MINIMO_ > mCONCEPTOS_.Item("21").Total) And (mCONCEPTOS_.Item("21").Total > 0) Then
+                        If (mSALARIO_MINIMO_ > mCONCEPTOS_.Item("21").Total) And (mCONCEPTOS_.Item("21").Total >= 0) Then
+                            mCONCEPTOS_.Item("EX21").Total = mCONCEPTOS_.Item("21").Total
+                            mCONCEPTOS_.Item("21").Exento = mCONCEPTOS_.Item("21").Total
+                            mCONCEPTOS_.Item("21").Gravado = mCONCEPTOS_.Item("21").Total - mCONCEPTOS_.Item("21").Exento
+                        Else
                             mCONCEPTOS_.Item("EX21").Total = mSALARIO_MINIMO_
                             mCONCEPTOS_.Item("PGR1").Total = mCONCEPTOS_.Item("PGR1").Total + (mCONCEPTOS_.Item("21").Total - mSALARIO_MINIMO_)
                             mCONCEPTOS_.Item("21").Exento = mSALARIO_MINIMO_
-                            mCONCEPTOS_.Item("21").Gravado = mCONCEPTOS_.Item("21").Total - mCONCEPTOS_.Item("21").Exento
-                        Else
-                            mCONCEPTOS_.Item("EX21").Total = mCONCEPTOS_.Item("21").Total
-                            mCONCEPTOS_.Item("21").Exento = mCONCEPTOS_.Item("21").Total
                             mCONCEPTOS_.Item("21").Gravado = mCONCEPTOS_.Item("21").Total - mCONCEPTOS_.Item("21").Exento
                         End If
                     End If
@@ -384,7 +383,7 @@ Partial Public Class CLS_IXNOMEX
                     mCONCEPTOS_.Item("21").Gravado = mCONCEPTOS_.Item("21").Total - mCONCEPTOS_.Item("21").Exento
                 End If
             Else
-                If (mSALARIO_MINIMO_ > mCONCEPTOS_.Item("21").Total) And (mCONCEPTOS_.Item("21").Total > 0) Then
+                If (mSALARIO_MINIMO_ > mCONCEPTOS_.Item("21").Total) And (mCONCEPTOS_.Item("21").Total >= 0) Then
                     mCONCEPTOS_.Item("EX21").Total = mCONCEPTOS_.Item("21").Total
                     mCONCEPTOS_.Item("PGR1").Total = mCONCEPTOS_.Item("PGR1").Total + (mCONCEPTOS_.Item("21").Total - mSALARIO_MINIMO_)
                     mCONCEPTOS_.Item("21").Exento = mCONCEPTOS_.Item("21").Total
