@@ -219,7 +219,8 @@ Partial Public Class CLS_IXNOMEX
                 ' Example: zone wage 100 gives a cap of 3000. A factor of 15/365 times 16 days
                 ' times a daily wage of 200 gives about 131.5, all exempt.
                 Dim tope As Double = gPARAMS02.SalarioMinimoZona
-                Dim top As Double = tope * 30
+                Dim top As Double = tope * 30 - mANUALES.Item("EX30").AcumuladoAnual
+                If top < 0 Then top = 0
 
                 ' The month length comes from the period start date, not the end date.
                 Dim dd As Integer = Date.DaysInMonth(DateAndTime.Year(mPERIODO.FechaInicial), DateAndTime.Month(mPERIODO.FechaInicial))
@@ -246,8 +247,8 @@ Partial Public Class CLS_IXNOMEX
                         .Item("30").Gravado = .Item("30").Total - top
                     End If
 
-                    ' Unlike p_30_AGUINALDO_, this cap does not subtract the annual EX30
-                    ' accumulation and adds nothing to PGR2.
+                    ' Like p_30_AGUINALDO_, this cap subtracts the annual EX30 accumulation,
+                    ' but it adds nothing to PGR2.
                     .Item("EX30").Total = .Item("30").Exento
                 Else
 
@@ -262,10 +263,10 @@ Partial Public Class CLS_IXNOMEX
                         aguinaldodia = 1
                     End If
 
-                    ' DateDiff by year counts calendar-year boundaries, not completed years. A
-                    ' hire late in one year with a period ending early the next gives 2. The +1
-                    ' makes the first calendar year seniority 1.
-                    Dim antc As Integer = DateAndTime.DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    ' Completed years at the period end, plus 1. A hire late in one year with a
+                    ' period ending early the next gives 0 + 1 = 1, so the first year of service
+                    ' is seniority 1.
+                    Dim antc As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                     Dim factor As Double
                     Dim dias As Integer
