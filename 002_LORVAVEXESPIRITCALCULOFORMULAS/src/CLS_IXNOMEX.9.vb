@@ -127,7 +127,7 @@ Partial Public Class CLS_IXNOMEX
 
     ''' <summary>
     ''' Works out the worker's IMSS deduction (concept 52) and its capped portion (52A) from the
-    ''' latest rate row in dbPORCIMSS.
+    ''' dbPORCIMSS rate row in force at the start of the period.
     ''' </summary>
     Public Function d_52_Imss(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Try
@@ -233,10 +233,6 @@ Partial Public Class CLS_IXNOMEX
                             If mConceptoDesc.Capturado Then
                                 If mConceptoDesc.Cap1 <> 0 Then
                                     mConceptoDesc.Total = mConceptoDesc.Cap1
-                                    ' Only a Cap1 capture is added to DNOM, and it is added on top
-                                    ' of the existing total. Running this method again adds it a
-                                    ' second time.
-                                    mCONCEPTOS.Item("DNOM").Total += mConceptoDesc.Cap1
                                 ElseIf mConceptoDesc.Cap2 <> 0 Then
                                     mConceptoDesc.Total = mConceptoDesc.Cap2
 
@@ -260,10 +256,10 @@ Partial Public Class CLS_IXNOMEX
                                     mSBC = mTRABAJADOR.SueldoIntegrado
 
                                     ' The rate row is the newest one with FECHA on or before the
-                                    ' current clock time, not the period's dates. If no row
+                                    ' period's start date. If no row
                                     ' matches, every rate stays 0 and every part of 52 comes out
                                     ' 0.
-                                    mTablaImss = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+                                    mTablaImss = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                                     If mTablaImss.Length > 0 Then
                                         mCnfImss = mTablaImss(0)
 
