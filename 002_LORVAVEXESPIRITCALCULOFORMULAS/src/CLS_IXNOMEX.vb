@@ -433,8 +433,8 @@ Partial Public Class CLS_IXNOMEX
     End Function
 
     ''' <summary>
-    ''' Paid permit, concept 02I. A captured Cap1 gives a negative amount, but the uncaptured path
-    ''' gives a positive DIASC times the daily wage.
+    ''' Paid permit, concept 02I. A captured Cap1 and the uncaptured path both give a positive
+    ''' day count times the daily wage.
     ''' </summary>
     Public Function p_02I_PermisoCSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
 
@@ -443,7 +443,7 @@ Partial Public Class CLS_IXNOMEX
                 If .Capturado Then
                     If .Cap1 <> 0 Then
                         mCONCEPTOS.Item("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2
                     ElseIf .Cap3 <> 0 Then
