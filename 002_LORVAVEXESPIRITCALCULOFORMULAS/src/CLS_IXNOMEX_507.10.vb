@@ -568,13 +568,13 @@ Partial Public Class CLS_IXNOMEX_507
             ' The loop walks every concept of this worker, including those not calculated in
             ' this pass, using whatever Total each holds at that moment.
             For Each oConcepto In mCONCEPTOS		'45085-21022024
-                ' A trailing comma is appended so that the key is looked up as a
-                ' comma-terminated entry in ConceptosPrevisionSocial.
+                ' The key, with commas on both sides, is looked up in ConceptosPrevisionSocial
+                ' with commas added at both ends, so only whole entries match.
                 mClave = oConcepto.Clave.Trim & ","		'45085-21022024
                 ' The InStr position is combined with the Boolean test, where True is -1 and
                 ' False is 0. The result is non-zero only when the key is found in the list
                 ' and TipoConcepto trims to "P".
-                If (InStr(gPARAMS02.ConceptosPrevisionSocial, mClave) And (oConcepto.TipoConcepto.Trim = "P")) <> 0 Then		'45085-21022024
+                If (InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & mClave) And (oConcepto.TipoConcepto.Trim = "P")) <> 0 Then		'45085-21022024
                     ' The 49 Total is not reset in this method, so amounts are added to
                     ' whatever it already held. Running the method twice on the same
                     ' collection adds them twice.
