@@ -3,6 +3,7 @@ Option Explicit On
 Imports LORVAVEX.ESPIRIT
 Imports LORVAVEX.ESPIRIT.CALCULO
 Imports System.Data.SqlClient
+Imports System.Globalization
 Imports System.Windows.Forms
 
 Partial Public Class CLS_IXNOMEX_507
@@ -174,16 +175,16 @@ Partial Public Class CLS_IXNOMEX_507
             mCONCEPTOS.Item("BIETU").Total = 0.0#
             For Each xCONCEPTO In mCONCEPTOS
 
-                mVALIDA = xCONCEPTO.Clave.Trim & ","
-                ' Each key is matched with a trailing comma appended, so every key in
-                ' Conceptos2pSn must be followed by a comma, the last one included.
-                If InStr(gPARAMS02.Conceptos2pSn, mVALIDA) And xCONCEPTO.TipoConcepto.Trim = "P" And Not xCONCEPTO.Total = 0.0# And xCONCEPTO.Totaliza Then
+                mVALIDA = "," & xCONCEPTO.Clave.Trim & ","
+                ' Each key is matched with a comma on both sides against the list with commas
+                ' added at both ends, so only whole entries of Conceptos2pSn match.
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", mVALIDA) And xCONCEPTO.TipoConcepto.Trim = "P" And Not xCONCEPTO.Total = 0.0# And xCONCEPTO.Totaliza Then
                     ' The rate is multiplied directly, not divided by 100 as FactorSubcidio is.
                     mCONCEPTOS.Item("2%SN").Total += (xCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina)
                     mCONCEPTOS.Item("B2%N").Total += xCONCEPTO.Total
                 End If
 
-                If InStr(gPARAMS02.ConceptosIETU, xCONCEPTO.Clave.Trim) Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & xCONCEPTO.Clave.Trim & ",") Then
                     mCONCEPTOS.Item("BIETU").Total += xCONCEPTO.Total
                 End If
 
@@ -252,10 +253,8 @@ Partial Public Class CLS_IXNOMEX_507
                             End If
 
                             If Not .Item("50").Cap1 = 0.0# Then
-                                ' Cap1 is overwritten with itself minus CHEQ's total as it stands
-                                ' when this runs, and saved again as an incidence.
-                                .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                ' Total is Cap1 less CHEQ; Cap1 itself is kept as stored.
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             ElseIf Not .Item("50").Cap2 = 0.0# Then
@@ -398,7 +397,7 @@ Partial Public Class CLS_IXNOMEX_507
 
         If Mes = 2 And Dia = 29 Then
             If Date.IsLeapYear(Date.Now.Year) = False Then
-                ' A 29 February hire gets 28 February in a non-leap year, so Convert.ToDateTime
+                ' A 29 February hire gets 28 February in a non-leap year, so the parse
                 ' never gets an invalid date.
                 FechaConv = (Dia - 1) & "/" & Mes & "/" & Date.Now.Year.ToString
             Else
@@ -409,9 +408,9 @@ Partial Public Class CLS_IXNOMEX_507
         End If
 
 
-        ' The string is built day/month/year and parsed with the current culture, so this expects
-        ' a day-first date format.
-        Fecha = Convert.ToDateTime(FechaConv)
+        ' The string is built day/month/year and parsed as day/month/year whatever the regional
+        ' date format.
+        Fecha = DateTime.ParseExact(FechaConv, "d/M/yyyy", CultureInfo.InvariantCulture)
         DiferenciaFechas = DateDiff(DateInterval.Day, Fecha, Date.Now)
         ' Only a strictly positive day count keeps this year's date. Otherwise the previous year's
         ' is returned. Hired 15/03/2010 and run on 10/01: last year's 15/03.
@@ -429,7 +428,7 @@ Partial Public Class CLS_IXNOMEX_507
             Else
                 FechaConv = Dia & "/" & Mes & "/" & Date.Now.Year - 1
             End If
-            Fecha = Convert.ToDateTime(FechaConv)
+            Fecha = DateTime.ParseExact(FechaConv, "d/M/yyyy", CultureInfo.InvariantCulture)
             Return Fecha
         End If
 
