@@ -207,7 +207,8 @@ Partial Public Class CLS_IXNOMEX_507 : Implements I_FORMULARIO
                             TotExe = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
 
                             If TotExe > MONTO_E Then
-                                .Item("10C").Exento = MONTO_E - TotExe
+                                .Item("10C").Exento = 0
+                                .Item("10C").Gravado = .Item("10C").Total
                             End If
 
 
