@@ -284,7 +284,7 @@ Partial Public Class CLS_IXNOMEX_507
                     If diasMes = 31 And Mid(mPERIODO.Categoria, 1, 1) = "Q" And mPERIODO.IsMesFin And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then Sum_dia = 1
 
                     ' Calcular días antigüedad
-                    diasAntiguedad = DateAndTime.DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    diasAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                     Dim resultado() As DataRow
 
