@@ -204,6 +204,8 @@ Partial Public Class CLS_IXNOMEX_507
                             Por7apoGravar = PorGravar / Dias * DiasProyecta
                         End If
 
+                        If Dias = 0 Then Por7apoGravar = 0
+
                         ' Calcula el I.S.P.T
                         Dim Tabla113 = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(Por7apoGravar)
                         Dim Tabla114 = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(Por7apoGravar)
