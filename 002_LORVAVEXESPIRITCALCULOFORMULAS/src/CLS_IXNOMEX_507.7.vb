@@ -83,11 +83,10 @@ Partial Public Class CLS_IXNOMEX_507 : Implements I_FORMULARIO
             DiasVigentes5 = IIf((DiasVigentes5 < 0), 0, DiasVigentes5)
 
             ' Captured values take priority: the first non-zero of Cap1, Cap2, Cap3 wins, and all
-            ' zero gives 0. Only Cap1 is also added to the DNOM total.
+            ' zero gives 0.
             If mCONCEPTO.Capturado Then
                 If mCONCEPTO.Cap1 <> 0 Then
                     mCONCEPTO.Total = mConcepto.Cap1
-                    mCONCEPTOS("DNOM").Total += mCONCEPTO.Cap1
                 ElseIf mCONCEPTO.Cap2 <> 0 Then
                     mConcepto.Total = mConcepto.Cap2
                 ElseIf mCONCEPTO.Cap3 <> 0 Then
@@ -367,7 +366,7 @@ Partial Public Class CLS_IXNOMEX_507 : Implements I_FORMULARIO
             Dim wCriterio As String
             Dim PagoConfianza As Integer = 0
             '''''''''''''''''''''''' 02/02/2021
-            If wDias_del_Mes = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin = True And mTRABAJADOR1.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then PagoConfianza = 1
+            If DateTime.DaysInMonth(mPERIODO1.FechaInicial.Year, mPERIODO1.FechaInicial.Month) = 31 And (Mid(mPERIODO.Categoria, 1, 1) = "Q" Or Mid(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin = True And mTRABAJADOR1.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then PagoConfianza = 1
 
             mCONCEPTO = mCONCEPTOS("56")
 
