@@ -163,7 +163,7 @@ Partial Public Class CLS_IXNOMEX_507
                             If mPERIODO.IsMesFin And mANUALES.Item("58A").AcumuladoMensual < 69.0 Then
                                 .Item("58A").Total = 69.0 - mANUALES.Item("58A").AcumuladoMensual
                             Else
-                                .Item("58A").Total = 34.5
+                                .Item("58A").Total = Math.Min(34.5, Math.Max(0.0, 69.0 - mANUALES.Item("58A").AcumuladoMensual))
                             End If
 
                         End If
@@ -194,7 +194,7 @@ Partial Public Class CLS_IXNOMEX_507
                             If mPERIODO.IsMesFin And mANUALES.Item("58B").AcumuladoMensual < 5.0 Then
                                 .Item("58B").Total = 5.0 - mANUALES.Item("58B").AcumuladoMensual
                             Else
-                                .Item("58B").Total = 2.5
+                                .Item("58B").Total = Math.Min(2.5, Math.Max(0.0, 5.0 - mANUALES.Item("58B").AcumuladoMensual))
                             End If
 
                         End If
