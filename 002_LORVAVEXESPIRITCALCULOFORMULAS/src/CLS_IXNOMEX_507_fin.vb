@@ -34,6 +34,7 @@ Public Class CLS_IXNOMEX_507_fin
             CONCEPTOS.item("10").Total = 0
             CONCEPTOS.item("11").Total = 0
             CONCEPTOS.item("EX10").Total = 0
+            CONCEPTOS.item("EX17").Total = 0
 
             ' F_EXT comes from item 10's Cap1 even though it also sizes the caps for items 17 and
             ' 18. Below 9 the cap is five base days; from 9 up it doubles. Example: a base of 100
@@ -300,7 +301,7 @@ Public Class CLS_IXNOMEX_507_fin
                     ' F09 takes days from a table keyed by company and whole years of service
                     ' instead of prorating. Service under one year is looked up as year 1.
                     DiasV = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    Anios2 = DiasV / 365
+                    Anios2 = DiasV \ 365
 
                     Anios2 = Decimal.Truncate(Anios2)
 
@@ -460,10 +461,8 @@ Public Class CLS_IXNOMEX_507_fin
                 If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
                     Dim fecha As Date
 
-                    ' Counting starts on 1 January of the current year by the system clock, not
-                    ' the year of FechaBaja. Day and month are both 1, so the string parses the
-                    ' same in day-first and month-first cultures.
-                    fecha = CDate("01/01/" & Date.Now.Year.ToString)
+                    ' Counting starts on 1 January of the year of FechaBaja.
+                    fecha = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
                     If mFINIQUITO.FechaIngreso >= fecha Then
                         fecha = mFINIQUITO.FechaIngreso
@@ -504,7 +503,7 @@ Public Class CLS_IXNOMEX_507_fin
                     ' Like item 20A, F09 looks days up by whole years of service, and under a year
                     ' counts as year 1. A null AGUINALDO_DIF gives 0.
                     DiasAgui = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    Anios = DiasAgui / 365
+                    Anios = DiasAgui \ 365
                     Anios = Decimal.Truncate(Anios)
                     Anios = IIf(Anios <= 0, 1, Anios)
                     DiasAgui = 0
@@ -577,10 +576,10 @@ Public Class CLS_IXNOMEX_507_fin
                         C32.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         C32.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        ' AntiguedadMeses is converted at 30 days per month. Example: 3 months
+                        ' IndemnizacionMeses is converted at 30 days per month. Example: 3 months
                         ' give 90 days, which at 400 is 36000.
-                        C32.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        C32.Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                        C32.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        C32.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         C32.Cap1 = mFINIQUITO.IndeminizacionDias
                         C32.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -595,8 +594,8 @@ Public Class CLS_IXNOMEX_507_fin
                         C32.Cap1 = mFINIQUITO.AntiguedadMonto / C32.Cap3
                         C32.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        C32.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        C32.Total = (mFINIQUITO.AntiguedadMeses * 30) * C32.Cap3
+                        C32.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        C32.Total = (mFINIQUITO.IndemnizacionMeses * 30) * C32.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         C32.Cap1 = mFINIQUITO.IndeminizacionDias
                         C32.Total = mFINIQUITO.IndeminizacionDias * C32.Cap3
@@ -1094,7 +1093,7 @@ Public Class CLS_IXNOMEX_507_fin
                     Concepto49Y.Total = 0
                 End If
             Else
-                If mSALDOS.Item("49Y") IsNot Nothing Then
+                If mSALDOS.Item("64") IsNot Nothing Then
                     Concepto49Y.Total = mSALDOS.Item("64").Saldo 'regresos prestamos al total
                 End If
             End If
