@@ -692,8 +692,8 @@ Partial Public Class CLS_IXNOMEX_CV
     End Function
     ''' <summary>
     ''' Builds the social-welfare total in concept 49. It adds the Total of every perception
-    ''' (TipoConcepto "P") listed in ConceptosPrevisionSocial and copies the result to EX49. The
-    ''' listed concepts must already be computed.
+    ''' (TipoConcepto "P") listed in ConceptosPrevisionSocial and copies the result, limited to the
+    ''' UMA amount for the paid days, to EX49. The listed concepts must already be computed.
     ''' </summary>
     Public Function c_49_PREVISION_SOCIAL_(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                            ByVal mPERIODO As CLS_PERIODO, _
@@ -724,10 +724,10 @@ Partial Public Class CLS_IXNOMEX_CV
             mTOTAL_UMA = Decimal.Truncate(mTOTAL_UMA)
 
             For Each mCONCEPTO In mCONCEPTOS
-                ' The key plus a trailing comma is searched in ConceptosPrevisionSocial. Each key
-                ' in that list must therefore be followed by a comma, including the last one.
-                mOPERACION = mCONCEPTO.Clave.Trim & ","
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, mOPERACION) > 0 And _
+                ' The key is searched as a whole entry of ConceptosPrevisionSocial, whether or not
+                ' the list ends with a comma.
+                mOPERACION = "," & mCONCEPTO.Clave.Trim & ","
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", mOPERACION) > 0 And _
                         mCONCEPTO.TipoConcepto.Trim = "P" Then
                     With oCONCEPTOS.Item("49")
                         ' This adds onto the current Total of 49 instead of resetting it, so any
@@ -737,8 +737,8 @@ Partial Public Class CLS_IXNOMEX_CV
                 End If
             Next
 
-            ' EX49 receives the whole accumulated total of 49.
-            oCONCEPTOS.Item("EX49").Total = oCONCEPTOS.Item("49").Total
+            ' EX49 receives the accumulated total of 49, limited to the UMA amount for the days.
+            oCONCEPTOS.Item("EX49").Total = IIf(oCONCEPTOS.Item("49").Total > mTOTAL_UMA, mTOTAL_UMA, oCONCEPTOS.Item("49").Total)
 
         Catch ex As Exception
             MessageBox.Show("c_49_PREVISION_SOCIAL_ : " & ex.Message)
