@@ -230,9 +230,9 @@ NEXT_TRABAJADOR:
             Dim flnd As String
             Dim rows() As DataRow
 
-            ' This takes the newest rate row dated on or before the current clock, not the period
-            ' date. With no row, every rate stays 0 and the provision is 0.
-            rows = dbPORCIMSS.Select("FECHA<='" & CStr(Now) & "'", "FECHA DESC")
+            ' This takes the newest rate row dated on or before the period's start date. With no
+            ' row, every rate stays 0 and the provision is 0.
+            rows = dbPORCIMSS.Select("FECHA<=#" & lPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If rows.Length > 0 Then
                 With rows(0)
                     lCFP = .Item("cfp")
@@ -358,9 +358,9 @@ NEXT_TRABAJADOR:
     Public Function c_PROAG_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim lCONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            ' DateDiff by year counts calendar-year boundaries, not full anniversaries. Someone
-            ' hired in December has seniority 2 in January, and the first calendar year is 1.
-            Dim lAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years of service plus one. Someone hired in December has seniority 1 in
+            ' January, and the first year of service is 1.
+            Dim lAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim ld_dias_aguinaldo As Integer
             Dim ls_sql As String
             Dim dt As DataTable
@@ -405,7 +405,7 @@ NEXT_TRABAJADOR:
                 lMESES_AGUINALDO = 1
             End If
 
-            Dim lAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim lAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim ld_dias_aguinaldo As Integer
             Dim rows() As DataRow
 
@@ -448,7 +448,7 @@ NEXT_TRABAJADOR:
                 lMESES_VACACIONES = 1
             End If
 
-            Dim lAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim lAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim ld_dias_vacaciones As Integer
             Dim rows() As DataRow
 
@@ -478,7 +478,7 @@ NEXT_TRABAJADOR:
         Try
             Dim lCONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
-            Dim lAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim lAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim ld_dias_vacaciones As Integer
             Dim ld_porcentaje_prima As Double
             Dim rows() As DataRow
