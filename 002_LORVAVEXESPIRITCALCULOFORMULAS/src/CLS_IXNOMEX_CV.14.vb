@@ -198,9 +198,9 @@ Partial Public Class CLS_IXNOMEX_CV
                 For Each _CONCEPTO In mCONCEPTOS
                     'Verificación de cuales percepciones afectan los 2% sobre nómina.
                     CLAVE = _CONCEPTO.Clave.Trim & ","
-                    ' The clave with a trailing comma is looked up in the comma-separated list.
+                    ' The clave is looked up as a whole entry of the comma-separated list.
                     ' InStr returns 0 when it is absent, which converts to False.
-                    If InStr(gPARAMS02.Conceptos2pSn, CLAVE) And
+                    If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & CLAVE) And
                        _CONCEPTO.TipoConcepto.Trim = "P" And
                        _CONCEPTO.Total <> 0 And
                        _CONCEPTO.Totaliza Then
@@ -211,7 +211,7 @@ Partial Public Class CLS_IXNOMEX_CV
                     End If
                     ' The IETU base takes any listed concept, with no check on type, total or
                     ' Totaliza.
-                    If InStr(gPARAMS02.ConceptosIETU, _CONCEPTO.Clave.Trim) Then
+                    If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & _CONCEPTO.Clave.Trim & ",") Then
                         .Item("BIETU").Total += _CONCEPTO.Total
                     End If
                 Next
@@ -291,10 +291,9 @@ Partial Public Class CLS_IXNOMEX_CV
                             End If
                             '50 TOTAL A PAGAR  ITEM: 50=61-CHEQ...
                             If Not mCONCEPTOS.Item("50").Cap1 = 0 Then
-                                ' Cap1 is reduced in place and kept, so each pass through this
-                                ' branch subtracts CHEQ again from the stored capture.
-                                mCONCEPTOS.Item("50").Cap1 -= mCONCEPTOS.Item("CHEQ").Total
-                                mCONCEPTOS.Item("50").Total = mCONCEPTOS.Item("50").Cap1
+                                ' Cap1 is kept as stored, and CHEQ is subtracted from it to give
+                                ' the total on each pass.
+                                mCONCEPTOS.Item("50").Total = mCONCEPTOS.Item("50").Cap1 - mCONCEPTOS.Item("CHEQ").Total
                                 mCONCEPTOS.Item("50").Capturado = True
                                 mCONCEPTOS.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             ElseIf Not mCONCEPTOS.Item("50").Cap2 = 0 Then
@@ -302,12 +301,12 @@ Partial Public Class CLS_IXNOMEX_CV
                             ElseIf Not mCONCEPTOS.Item("50").Cap3 = 0 Then
                                 mCONCEPTOS.Item("50").Total = mCONCEPTOS.Item("50").Cap3
                             Else
-                                ' The derived amount is stored as Cap1 and marked captured, so a
+                                ' The amount of 61 is stored as Cap1 and marked captured, so a
                                 ' later pass takes the Cap1 branch above. Example: 61 = 8000 and
                                 ' CHEQ = 3000 give 50 = 5000. CHEQ must already hold its value for
                                 ' this period.
-                                mCONCEPTOS.Item("50").Cap1 = mCONCEPTOS.Item("61").Total - mCONCEPTOS.Item("CHEQ").Total
-                                mCONCEPTOS.Item("50").Total = mCONCEPTOS.Item("50").Cap1
+                                mCONCEPTOS.Item("50").Cap1 = mCONCEPTOS.Item("61").Total
+                                mCONCEPTOS.Item("50").Total = mCONCEPTOS.Item("50").Cap1 - mCONCEPTOS.Item("CHEQ").Total
                                 mCONCEPTOS.Item("50").Capturado = True
                                 mCONCEPTOS.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
@@ -459,9 +458,9 @@ Partial Public Class CLS_IXNOMEX_CV
         Else
             FECHA = CStr(IngresoDia) + "/" + CStr(IngresoMes) + "/" + Date.Now.Year.ToString
         End If
-        ' The string is built day/month/year and parsed with the current culture, so it reads as
-        ' intended only where that culture puts the day first.
-        ULTIMO_ANIVERSARIO = Convert.ToDateTime(FECHA)
+        ' The string is built day/month/year and parsed with that exact pattern, whatever the
+        ' current culture.
+        ULTIMO_ANIVERSARIO = Date.ParseExact(FECHA, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         DIAS = DateDiff(DateInterval.Day, ULTIMO_ANIVERSARIO, Date.Now)
         ' DIAS is zero or less when this year's anniversary falls today or later, and then the
         ' previous year's date is returned. Example: hired 15/6/2010, today 10/3/2024, gives
@@ -479,7 +478,7 @@ Partial Public Class CLS_IXNOMEX_CV
                 FECHA = CStr(IngresoDia) + "/" + CStr(IngresoMes) + "/" + CStr(Date.Now.Year - 1)
             End If
 
-            Return Convert.ToDateTime(FECHA)
+            Return Date.ParseExact(FECHA, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
     End Function
 
