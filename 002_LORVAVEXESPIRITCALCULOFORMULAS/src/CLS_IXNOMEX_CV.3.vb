@@ -179,7 +179,10 @@ Partial Public Class CLS_IXNOMEX_CV
 							' Reads the exempt parts already set on 10, 17 and 18, so those
 							' concepts must be calculated before this one.
 							Dim SUMEX As Double = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
-							If SUMEX > TOPE_TOTAL Then .Item("10C").Exento = TOPE_TOTAL - SUMEX
+							If SUMEX > TOPE_TOTAL Then
+								.Item("10C").Exento = 0
+								.Item("10C").Gravado = .Item("10C").Total
+							End If
 						End If
 						' EX10 and EXEN are accumulated, so running this method twice for the
 						' same worker counts the exempt part twice.
