@@ -82,9 +82,9 @@ Partial Public Class CLS_IXNOMEX_CV : Implements I_FORMULARIO
 
             With mCONCEPTOS
 
-                ' DateDiff by year counts calendar-year boundaries crossed, not anniversaries.
-                ' Someone hired in December gets 1 + 1 = 2 in a period ending the next January.
-                mANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Completed years of service plus one. Someone hired in December gets 0 + 1 = 1 in
+                ' a period ending the next January.
+                mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 ' Single quotes are doubled so the worker type cannot break the DataTable.Select
                 ' filter. Seniority is matched as a quoted value.
                 dataDIAS = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & mANTIGUEDAD & "'")
@@ -151,6 +151,9 @@ Partial Public Class CLS_IXNOMEX_CV : Implements I_FORMULARIO
                     End If
 
 
+                    If Not mCONCEPTOSANUALES Is Nothing AndAlso Not mPERIODO.IsAnioInicio Then
+                        _PrimaVacExento = Math.Max(_PrimaVacExento - mCONCEPTOSANUALES.Item("EX21").AcumuladoAnual, 0)
+                    End If
                     .Item("EX21").Total = 0
                     If .Item("21").Total <> 0 Then
                         If _PrimaVacExento > .Item("21").Total Then
@@ -283,7 +286,7 @@ Partial Public Class CLS_IXNOMEX_CV : Implements I_FORMULARIO
 
                     ' Without annual totals, the full ceiling applies to this period alone, with
                     ' no yearly tracking.
-                    If (_PrimaVacExento > .Item("21").Total) And (.Item("21").Total > 0) Then
+                    If (_PrimaVacExento > .Item("21").Total) And (.Item("21").Total >= 0) Then
                         .Item("EX21").Total = .Item("21").Total
                         .Item("PGR1").Total += (.Item("21").Total - _PrimaVacExento)
                         .Item("21").Exento = .Item("21").Total
@@ -330,7 +333,7 @@ Partial Public Class CLS_IXNOMEX_CV : Implements I_FORMULARIO
             Dim _FECHA_FIN As Date
             'Agregado el 17/08/2011
             Dim _PrimaVacExento As Double
-            Dim _strFechaAC As String
+            Dim _strFechaAC As Date
 
             Dim lb_PrimaVacAniv As Boolean = False
 
@@ -357,9 +360,9 @@ Partial Public Class CLS_IXNOMEX_CV : Implements I_FORMULARIO
                         End If
                     End If
 
-                    ' Anniversary in this fiscal year, written as day/month/year text. The window
-                    ' checks below compare dates against this text.
-                    _strFechaAC = _Fecha_Ingreso.Day.ToString & "/" & _Fecha_Ingreso.Month.ToString & "/" & mPERIODO.Ejercicio.ToString.Trim
+                    ' Anniversary in this fiscal year. The window checks below compare dates
+                    ' against it.
+                    _strFechaAC = New Date(mPERIODO.Ejercicio, _Fecha_Ingreso.Month, _Fecha_Ingreso.Day)
 
                     ' PA uses the pay period as the window. IM and FM use the whole accumulation
                     ' month, and only the first (IM) or last (FM) period of that month pays. Any
@@ -370,8 +373,8 @@ Partial Public Class CLS_IXNOMEX_CV : Implements I_FORMULARIO
                         lb_PrimaVacAniv = True
                     End If
                     If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
-                        _FECHA_INI = CDate("1" & "/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio)
-                        _FECHA_FIN = CDate(mPERIODO.Dias_Mes & "/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio)
+                        _FECHA_INI = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, 1)
+                        _FECHA_FIN = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, mPERIODO.Dias_Mes)
                         If mPERIODO.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then
                             lb_PrimaVacAniv = True
                         End If
@@ -399,7 +402,7 @@ Partial Public Class CLS_IXNOMEX_CV : Implements I_FORMULARIO
                         'agregado 23/03/2012
                         If mTRABAJADOR.ClaveCompania.Trim = "009" Then
                             .Item("21").Cap3 = .Item("21").Total / 365
-                            Dim lDias As Integer = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(_Fecha_Ingreso.Day.ToString & "/" & _Fecha_Ingreso.Month.ToString & "/" & Date.Now.Year)) And (mPERIODO.FechaFinal >= CDate(_Fecha_Ingreso.Day.ToString & "/" & _Fecha_Ingreso.Month.ToString & "/" & Date.Now.Year))
+                            Dim lDias As Integer = Math.Min(365, DateDiff(DateInterval.Day, New Date(2014, 1, 16), _strFechaAC)) And (mPERIODO.FechaFinal >= _strFechaAC)
                             .Item("21").Total = .Item("21").Cap3 * lDias
                         End If
 
@@ -444,7 +447,7 @@ Partial Public Class CLS_IXNOMEX_CV : Implements I_FORMULARIO
 
                         Else
 
-                            If (_PrimaVacExento > .Item("21").Total) And (.Item("21").Total > 0) Then
+                            If (_PrimaVacExento > .Item("21").Total) And (.Item("21").Total >= 0) Then
                                 .Item("EX21").Total = .Item("21").Total
                                 .Item("PGR1").Total += (.Item("21").Total - _PrimaVacExento)
                                 .Item("21").Exento = .Item("21").Total
@@ -536,7 +539,7 @@ Partial Public Class CLS_IXNOMEX_CV : Implements I_FORMULARIO
 
                 Else
 
-                    If (_PrimaVacExento > .Item("21").Total) And (.Item("21").Total > 0) Then
+                    If (_PrimaVacExento > .Item("21").Total) And (.Item("21").Total >= 0) Then
                         .Item("EX21").Total = .Item("21").Total
                         .Item("PGR1").Total += (.Item("21").Total - _PrimaVacExento)
                         .Item("21").Exento = .Item("21").Total
