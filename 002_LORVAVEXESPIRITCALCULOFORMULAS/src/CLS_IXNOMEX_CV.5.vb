@@ -355,16 +355,15 @@ Partial Public Class CLS_IXNOMEX_CV
                     End If
 
                     'Años comleto laborados
-                    Dim Antig As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    Dim Antig As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                     'Dias de Aguinaldo por ley
                     Dim ROWS As Data.DataRow()
                     Dim sDias As Integer
                     Dim sPorcentaje As Double
 
-                    ' Antig is counted with DateDiff by year, which counts calendar-year
-                    ' boundaries rather than full years, plus 1. So a hire in December and a
-                    ' period ending the next January give 2. Quotes in the worker type are doubled
+                    ' Antig is the completed years of service plus 1. So a hire in December and a
+                    ' period ending the next January give 1. Quotes in the worker type are doubled
                     ' for the Select filter. If no row matches, sDias and sPorcentaje stay 0 and
                     ' the bonus is 0.
                     ROWS = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" + mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") + "' AND antiguedad = '" + CStr(Antig) + "'")
