@@ -267,15 +267,15 @@ Partial Public Class CLS_IXNOMEX_CV
                         .Item("42").Total = mBaseFondoAhorro '02-12-2020
                         'AGREGA EL GASTO EXCENTO AACUMULAR
                         .Item("EX42").Total = .Item("42").Exento
-                        'PSGR
-                        .Item("PSGR").Total += .Item("42").Total - .Item("EX42").Total
-
                         'Si es AGUINALDO
                         If mPERIODO.TipoNomina = 6 Then
                             .Item("42").Total = 0
                             .Item("EX42").Total = 0
                             .Item("42").Exento = 0
                             .Item("42").Gravado = 0
+                        Else
+                            'PSGR
+                            .Item("PSGR").Total += .Item("42").Total - .Item("EX42").Total
                         End If
 
                         'Fondo ahorro sin fondo ahorro
