@@ -423,9 +423,9 @@ Partial Public Class CLS_IXNOMEX_CV
                         ImpuestoBase = IIf(TotDifMen > 0, (oMANUALES.Item("PGR1").AcumuladoMensual + .Item("PGR1").Total + oMANUALES.Item("PSGR").AcumuladoMensual + .Item("PSGR").Total), 0)
                     Else
                         ' Other periods project to a month of TDias days: month-to-date taxable
-                        ' income divided by this period's days, times TDias. Example: 7000 over 7
+                        ' income divided by month-to-date days, times TDias. Example: 7000 over 7
                         ' days with TDias 30.4 gives 30400. With no days the base is 0.
-                        ImpuestoBase = IIf(TotDifMen > 0, ((oMANUALES.Item("PGR1").AcumuladoMensual + .Item("PGR1").Total + oMANUALES.Item("PSGR").AcumuladoMensual + .Item("PSGR").Total) / TotDifMen) * TDias, 0)
+                        ImpuestoBase = IIf(TotDifMen > 0, ((oMANUALES.Item("PGR1").AcumuladoMensual + .Item("PGR1").Total + oMANUALES.Item("PSGR").AcumuladoMensual + .Item("PSGR").Total) / DifMensuales) * TDias, 0)
                     End If
 
                     ' A captured PGR1 replaces the base after it was built, in both branches, and
