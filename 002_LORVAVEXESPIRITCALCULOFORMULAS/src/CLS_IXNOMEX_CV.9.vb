@@ -7,8 +7,8 @@ Partial Public Class CLS_IXNOMEX_CV
     Implements I_FORMULARIO
 
     ''' <summary>
-    ''' Computes the employee's IMSS deduction (concept 52) and its 52A share. It also adds to
-    ''' DNOM when a manual Cap1 is used. The function has no return type and never returns a
+    ''' Computes the employee's IMSS deduction (concept 52) and its 52A share.
+    ''' The function has no return type and never returns a
     ''' value, so callers must read the results from the concept collection.
     ''' </summary>
     Function d_52_Imss(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS,
@@ -113,12 +113,10 @@ Partial Public Class CLS_IXNOMEX_CV
             DiasCesantiaVejez = IIf(DiasCesantiaVejez < 0, 0, DiasCesantiaVejez)
 
             ' A captured concept overrides the calculation. The first non-zero value among
-            ' Cap1, Cap2 and Cap3 wins, and all zeros give 0. Only the Cap1 path also adds the
-            ' amount to DNOM.
+            ' Cap1, Cap2 and Cap3 wins, and all zeros give 0.
             If Concepto.Capturado Then
                 If Concepto.Cap1 <> 0 Then
                     Concepto.Total = Concepto.Cap1
-                    mCONCEPTOS.Item("DNOM").Total += Concepto.Cap1
                 ElseIf Concepto.Cap2 <> 0 Then
                     Concepto.Total = Concepto.Cap2
                 ElseIf Concepto.Cap3 <> 0 Then
@@ -139,10 +137,9 @@ Partial Public Class CLS_IXNOMEX_CV
 
                     SD = T.SueldoIntegrado
 
-                    ' Takes the newest rate row dated on or before the current clock time. The
-                    ' period dates are not used for this choice. If no row exists, every rate
-                    ' stays 0 and the whole deduction comes out as 0.
-                    dr = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    ' Takes the newest rate row dated on or before the period's start date. If no
+                    ' row exists, every rate stays 0 and the whole deduction comes out as 0.
+                    dr = dbPORCIMSS.Select("FECHA<=#" & P.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                     If dr.Length > 0 Then
 
@@ -487,7 +484,7 @@ Partial Public Class CLS_IXNOMEX_CV
 
             BonoConfianza = 0
 
-            If DiasMes = 31 And (Mid$(mPERIODO.Categoria, 1, 1) = "Q" Or Mid$(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And mTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
+            If DateTime.DaysInMonth(P.FechaInicial.Year, P.FechaInicial.Month) = 31 And (Mid$(mPERIODO.Categoria, 1, 1) = "Q" Or Mid$(mPERIODO.Categoria, 1, 1) = "M") And mPERIODO.IsMesFin And mTRABAJADOR.CategoriaFactor = "C" And gPARAMS02.PagoConfianza Then
                 BonoConfianza = 1
             End If
             Concepto = mCONCEPTOS.Item("56")
@@ -548,7 +545,7 @@ Partial Public Class CLS_IXNOMEX_CV
                             ' lower bound is exclusive and the upper bound inclusive. Example:
                             ' salary 450 and base 100 give 4.5, so the row with lower < 4.5 <=
                             ' upper is used.
-                            If mTRABAJADOR.FechaOtorgamiento <= CDate("30/1/1998") Then
+                            If mTRABAJADOR.FechaOtorgamiento <= New Date(1998, 1, 30) Then
                                 Uma = IIf(mCONCEPTOS.Item("56").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                                 _Val = mTRABAJADOR.SueldoIntegrado / Uma
                                 dr = gdtDESCUENTOsINFONAVIT.Select("Rango_inferior < " & CStr(_Val) & " AND Rango_superior >= " & CStr(_Val))
