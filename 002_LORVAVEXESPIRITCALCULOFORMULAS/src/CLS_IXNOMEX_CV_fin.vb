@@ -563,7 +563,7 @@ Partial Public Class CLS_IXNOMEX_CV_fin
                     .Item("EX30").Total = EXENTO_AGUINALDO
                     .Item("30").Exento = EXENTO_AGUINALDO
                     .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
-                ElseIf .Item("30").Total < EXENTO_AGUINALDO And EXENTO_AGUINALDO > 0 Then
+                ElseIf .Item("30").Total <= EXENTO_AGUINALDO And EXENTO_AGUINALDO > 0 Then
                     .Item("EX30").Total = .Item("30").Total
                     .Item("30").Exento = .Item("30").Total
                     .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
@@ -612,8 +612,8 @@ Partial Public Class CLS_IXNOMEX_CV_fin
                         RINDEMNIZACION.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
                         ' A month counts as 30 days, so 3 months give 90 days.
-                        RINDEMNIZACION.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        RINDEMNIZACION.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                        RINDEMNIZACION.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        RINDEMNIZACION.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         RINDEMNIZACION.Cap1 = mFINIQUITO.IndeminizacionDias
                         RINDEMNIZACION.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -628,8 +628,8 @@ Partial Public Class CLS_IXNOMEX_CV_fin
                         RINDEMNIZACION.Cap1 = mFINIQUITO.AntiguedadMonto / RINDEMNIZACION.Cap3
                         RINDEMNIZACION.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        RINDEMNIZACION.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        RINDEMNIZACION.Total = mFINIQUITO.AntiguedadMeses * 30 * RINDEMNIZACION.Cap3
+                        RINDEMNIZACION.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        RINDEMNIZACION.Total = mFINIQUITO.IndemnizacionMeses * 30 * RINDEMNIZACION.Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         RINDEMNIZACION.Cap1 = mFINIQUITO.IndeminizacionDias
                         RINDEMNIZACION.Total = mFINIQUITO.IndeminizacionDias * RINDEMNIZACION.Cap3
@@ -1646,8 +1646,8 @@ Partial Public Class CLS_IXNOMEX_CV_fin
                 MesCorteF = 12
                 AñoCorteF = AñoCorteF - 1
             End If
-            Dim InicioM As Date = CDate("23/" & MesCorteF & "/" & AñoCorteF)
-            Dim FinM As Date = CDate("22/" & mPERIODO2.FechaCorteFinal.Month.ToString() & "/" & mPERIODO2.FechaCorteFinal.Year.ToString())
+            Dim InicioM As Date = New Date(AñoCorteF, MesCorteF, 23)
+            Dim FinM As Date = New Date(mPERIODO2.FechaCorteFinal.Year, mPERIODO2.FechaCorteFinal.Month, 22)
 
             Dim TblAusentismos As DataTable = mTRABAJADOR2.GetAusentismos()
             If TblAusentismos IsNot Nothing Then
