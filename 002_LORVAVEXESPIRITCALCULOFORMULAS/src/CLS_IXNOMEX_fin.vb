@@ -209,12 +209,11 @@ Public Class CLS_IXNOMEX_fin
                         mCONCEPTO.Item("19").Gravado = mCONCEPTO.Item("19").Total - mCONCEPTO.Item("19").Exento
                     End If
                 ElseIf mCONCEPTO.Item("19").Cap1 <> 0 Then
-                    ' The exclusion lists are tested with InStr, as substrings. A code that is
-                    ' part of a longer listed code also matches, and an empty code matches any
-                    ' non-empty list.
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalTT, TRABAJADOR.TipoTrabajador.Trim) <> 0 Then GoTo saleCALCULO_DOMINGO
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, TRABAJADOR.ClaveDepartamento.Trim) <> 0 Then GoTo saleCALCULO_DOMINGO
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, TRABAJADOR.ClavePuesto.Trim) <> 0 Then GoTo saleCALCULO_DOMINGO
+                    ' The exclusion lists are matched on whole comma-separated codes, and an empty
+                    ' code matches none.
+                    If TRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & TRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then GoTo saleCALCULO_DOMINGO
+                    If TRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & TRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then GoTo saleCALCULO_DOMINGO
+                    If TRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & TRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then GoTo saleCALCULO_DOMINGO
                     ' Workers who rest on Sunday get no premium. GoTo jumps past the EXEN update,
                     ' so EX19 is not added for this worker.
                     If TRABAJADOR.Descanso1.Trim = "DOMINGO" Or TRABAJADOR.Descanso2.Trim = "DOMINGO" Then GoTo saleCALCULO_DOMINGO
@@ -288,10 +287,9 @@ saleCALCULO_DOMINGO:
                 '********************************************************************************************
                 If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
                     dblDiasFaltantes = 0
-                    ' The period runs from the last anniversary of hire. If the termination date
-                    ' falls before that anniversary, the previous year's anniversary is used.
-                    dtmFechaAniv = fnUltimoAniversario(mFINIQUITO.FechaIngreso)
-                    If mFINIQUITO.FechaBaja < dtmFechaAniv Then dtmFechaAniv = DateAdd(DateInterval.Year, -1, dtmFechaAniv)
+                    ' The period runs from the last anniversary of hire on or before the termination
+                    ' date, whatever the date of the run.
+                    dtmFechaAniv = DateAdd(DateInterval.Year, MOD_FUNCIONES.AniosCumplidos(mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja), mFINIQUITO.FechaIngreso)
 
                     ''Dias trabajados
                     intDiasTrabajados = DateDiff(DateInterval.Day, dtmFechaAniv, mFINIQUITO.FechaBaja, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
@@ -325,7 +323,7 @@ saleCALCULO_DOMINGO:
 
                 ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                     intDiasTrabajados = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
-                    intDiasTrabajados = intDiasTrabajados / 365
+                    intDiasTrabajados = intDiasTrabajados \ 365
                     ' The years of service select the row in FactoresDiferentes and are never less
                     ' than 1.
                     intEjerAnt = Convert.ToInt32(Decimal.Truncate(intDiasTrabajados))
@@ -432,10 +430,9 @@ saleCALCULO_DOMINGO:
                 End If
             Else
                 If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
-                    ' Counting starts on 1 January of the clock's current year, or on the hire
-                    ' date if later. The day and month are both 01, so the string parses the same
-                    ' under any culture.
-                    FechaInicio = CType("01/01/" & Now.Year.ToString, Date)
+                    ' Counting starts on 1 January of the termination year, or on the hire
+                    ' date if later.
+                    FechaInicio = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                     If mFINIQUITO.FechaIngreso >= FechaInicio Then
                         FechaInicio = mFINIQUITO.FechaIngreso
                     End If
@@ -472,7 +469,7 @@ saleCALCULO_DOMINGO:
                     CONCEPTOS.Item("30").Total = dblTotalAguinaldo
                 ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                     intDiasTrabajados = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
-                    intDiasTrabajados = intDiasTrabajados / 365
+                    intDiasTrabajados = intDiasTrabajados \ 365
                     intEjerAnt = Convert.ToInt32(Decimal.Truncate(intDiasTrabajados))
 
                     intEjerAnt = IIf(intEjerAnt <= 0, 1, intEjerAnt)
@@ -550,8 +547,8 @@ saleCALCULO_DOMINGO:
                         .Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
                         'MESES DE INDEMNIZACION
-                        .Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                        .Total = (mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario)
+                        .Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                        .Total = (mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario)
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         .Cap1 = mFINIQUITO.IndeminizacionDias
                         .Total = (mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario)
@@ -565,8 +562,8 @@ saleCALCULO_DOMINGO:
                         .Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
                         'MESES DE INDEMNIZACION
-                        .Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                        .Total = (mFINIQUITO.AntiguedadMeses * 30 * .Cap3)
+                        .Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                        .Total = (mFINIQUITO.IndemnizacionMeses * 30 * .Cap3)
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         .Cap1 = mFINIQUITO.IndeminizacionDias
                         .Total = (mFINIQUITO.IndeminizacionDias * .Cap3)
@@ -1010,9 +1007,10 @@ saleCALCULO_DOMINGO:
                 End If
 
                 ' The exempt amount is the whole 45 total if it fits under the cap together with
-                ' the month's accumulated 45. Otherwise it is the cap. For example, a cap of
-                ' 1,500, with 600 now and 1,000 already this month, gives 1,500 exempt.
-                dblMontoVales = IIf(CONCEPTOS.Item("45").Total + ANUALES.Item("45").AcumuladoMensual <= dblSalarioMinDiarioDF, CONCEPTOS.Item("45").Total, dblSalarioMinDiarioDF)
+                ' the month's accumulated 45. Otherwise it is what the cap leaves after the month's
+                ' accumulated 45, never below 0. For example, a cap of 1,500, with 600 now and
+                ' 1,000 already this month, gives 500 exempt.
+                dblMontoVales = IIf(CONCEPTOS.Item("45").Total + ANUALES.Item("45").AcumuladoMensual <= dblSalarioMinDiarioDF, CONCEPTOS.Item("45").Total, Math.Max(0, dblSalarioMinDiarioDF - ANUALES.Item("45").AcumuladoMensual))
                 ' The exempt and taxable split is stored on item 49 and EX49, while the amount
                 ' itself is on item 45.
                 CONCEPTOS.Item("EX49").Total = dblMontoVales
@@ -1116,7 +1114,7 @@ saleCALCULO_DOMINGO:
                     Concepto.Total = 0
                 End If
             Else
-                If Not mSALDOS.Item("49Y") Is Nothing Then Concepto.Total = mSALDOS.Item("64").Saldo
+                If Not mSALDOS.Item("64") Is Nothing Then Concepto.Total = mSALDOS.Item("64").Saldo
             End If
         Catch ex As Exception
             MessageBox.Show("d_49Y_LiquidacionCajaAhorro : " & ex.Message)
@@ -1303,7 +1301,8 @@ saleCALCULO_DOMINGO:
                     Concepto.Total = 0
                 End If
             Else
-                If Not mSALDOS.Item("54") Is Nothing Then Concepto.Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + (CONCEPTOS.Item("42").Total * 2) - dblFANuevo
+                If Not mSALDOS.Item("54") Is Nothing Then Concepto.Total = mSALDOS.Item("54").Saldo + (CONCEPTOS.Item("42").Total * 2) - dblFANuevo
+                If Not mSALDOS.Item("54") Is Nothing AndAlso Not mSALDOS.Item("54A") Is Nothing Then Concepto.Total += mSALDOS.Item("54A").Saldo
             End If
         Catch ex As Exception
             MessageBox.Show("d_54B_DevFondoAhorroTrabajador : " & ex.Message)
@@ -1656,8 +1655,8 @@ Function c_DAUS_DiasAusentismos_FIN(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal 
             mes = 12
             numInteger = numInteger - 1
         End If
-        FechaInicio = "23/" & mes & "/" & numInteger
-        FechaFinal = "22/" & PERIODO.FechaCorteFinal.Month.ToString & "/" & PERIODO.FechaCorteFinal.Year.ToString
+        FechaInicio = New Date(numInteger, mes, 23)
+        FechaFinal = New Date(PERIODO.FechaCorteFinal.Year, PERIODO.FechaCorteFinal.Month, 22)
         'FECHAS DE AUSENTISMOS
         dtAusentismos = TRABAJADOR.GetAusentismos
         If Not dtAusentismos Is Nothing Then
