@@ -26,10 +26,9 @@ Partial Public Class CLS_IXRALIO
         Try
 
             mListaConceptos = mCONCEPTOS
-            ' DateDiff by year counts calendar-year changes, not completed years. Hired in
-            ' December with a period ending the next January gives 1, then 2 after the +1, so the
-            ' first year of service is 1.
-            AntiguedadEnAños = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years of service plus one. Hired in December with a period ending the
+            ' next January gives 0 + 1 = 1, so the first year of service is 1.
+            AntiguedadEnAños = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Dim Importe As Double = 0.0
             Dim Vacaciones As Integer
@@ -329,25 +328,24 @@ Partial Public Class CLS_IXRALIO
             '-------------------------------------------------
             For Each mConcepto In mCONCEPTOS
                 With mConcepto
-                    ' The trailing comma lets only list entries that end at this key match. "5,"
-                    ' will not match "50,", but it still matches the tail of a longer key such as
-                    ' "05,". Every entry in Conceptos2pSn needs a comma after it, including the
-                    ' last one.
+                    ' The key gets a trailing comma and the list, its blanks dropped, is wrapped
+                    ' in commas, so only a whole entry matches: "5," matches neither "50," nor
+                    ' "05,".
                     Clave = .Clave.Trim & ","
 
                     ' InStr returns a position and the Boolean terms convert to -1 or 0. A bitwise
                     ' And with -1 keeps that position non-zero, so the test is true only when the
                     ' key is in the list and every other term is true.
-                    If (InStr(gPARAMS02.Conceptos2pSn, Clave) And (.TipoConcepto.Trim = "P") And (.Total <> 0) And (.Totaliza)) Then
+                    If (InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & Clave) And (.TipoConcepto.Trim = "P") And (.Total <> 0) And (.Totaliza)) Then
                         ' The rate is applied as stored, with no division by 100, unlike
                         ' FactorSubcidio.
                         mCONCEPTOS("2%SN").Total += .Total * gPARAMS02._2PorcientoSobreNomina
                         mCONCEPTOS("B2%N").Total += .Total
                     End If
 
-                    ' No comma is appended here, so any key that appears anywhere inside
-                    ' ConceptosIETU counts.
-                    If InStr(gPARAMS02.ConceptosIETU, .Clave.Trim) Then
+                    ' The list is wrapped in commas and the key is matched between commas, so
+                    ' only whole entries of ConceptosIETU count.
+                    If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & Clave) Then
                         mCONCEPTOS("BIETU").Total += .Total
                     End If
                 End With
@@ -420,10 +418,9 @@ Partial Public Class CLS_IXRALIO
                         End If
 
                         If mConcepto("50").Cap1 <> 0 Then
-                            ' Cap1 is reduced in place by CHEQ and saved. A later run starts from
-                            ' the reduced value.
-                            mConcepto("50").Cap1 -= mConcepto("CHEQ").Total
-                            mConcepto("50").Total = mConcepto("50").Cap1
+                            ' Cap1 keeps the amount before CHEQ, and each run subtracts CHEQ from
+                            ' it into Total.
+                            mConcepto("50").Total = mConcepto("50").Cap1 - mConcepto("CHEQ").Total
                             mConcepto("50").Capturado = True
                             mConcepto("50").InsertIncidencia(mTRABAJADOR.Clave)
                         ElseIf mConcepto("50").Cap2 <> 0 Then
@@ -433,8 +430,8 @@ Partial Public Class CLS_IXRALIO
                         Else
                             ' Uses the CHEQ total already in the list, so CHEQ must be computed
                             ' before this. 61 of 8500 and CHEQ of 3000 give 5500.
-                            mConcepto("50").Cap1 = (mConcepto("61").Total - mConcepto("CHEQ").Total)
-                            mConcepto("50").Total = mConcepto("50").Cap1
+                            mConcepto("50").Cap1 = mConcepto("61").Total
+                            mConcepto("50").Total = mConcepto("50").Cap1 - mConcepto("CHEQ").Total
                             mConcepto("50").Capturado = True
                             mConcepto("50").InsertIncidencia(mTRABAJADOR.Clave)
                         End If
