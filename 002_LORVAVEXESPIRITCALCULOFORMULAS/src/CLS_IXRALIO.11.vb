@@ -92,10 +92,9 @@ Partial Public Class CLS_IXRALIO
             sFECHA = CStr(Dia) & "/" & CStr(Mes) & "/" & Date.Now.Year.ToString
         End If
 
-        ' The string is built day/month/year and read with Convert.ToDateTime, which follows the
-        ' current culture. The day-first order therefore only holds under a culture that reads day
-        ' before month.
-        dFECHA = Convert.ToDateTime(sFECHA)
+        ' The string is built day/month/year and read with that same explicit pattern, so the
+        ' day-first order holds under any current culture.
+        dFECHA = DateTime.ParseExact(sFECHA, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         ' The result has no time part while Date.Now does, so on the anniversary day itself RESTA
         ' is 0. That day falls to the previous year's date.
         RESTA = DateDiff(Microsoft.VisualBasic.DateInterval.Day, dFECHA, Date.Now)
@@ -114,7 +113,7 @@ Partial Public Class CLS_IXRALIO
             Else
                 sFECHA = CStr(Dia) & "/" & CStr(Mes) & "/" & CStr(Date.Now.Year - 1)
             End If
-            dFECHA = Convert.ToDateTime(sFECHA)
+            dFECHA = DateTime.ParseExact(sFECHA, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
             Return dFECHA
         End If
 
