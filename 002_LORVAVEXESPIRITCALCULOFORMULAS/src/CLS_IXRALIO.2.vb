@@ -115,7 +115,7 @@ Partial Public Class CLS_IXRALIO
                         mHEXTRAS.Item("PGR1").Total += mArreglo(2)
                         mHEXTRAS.Item("10").Exento += mArreglo(1)
                         mHEXTRAS.Item("10").Gravado = mHEXTRAS.Item("10").Total - mHEXTRAS.Item("10").Exento
-                        ACUM_EXENTO += mArreglo(3)
+                        ACUM_EXENTO += mArreglo(1)
 
 
                         Dim mHXT() As Double = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, RowHrs.HorasExtraTriples)
@@ -136,7 +136,7 @@ Partial Public Class CLS_IXRALIO
                         mHEXTRAS.Item("PGR1").Total += mArreglo4(2)
                         mHEXTRAS.Item("17").Exento += mArreglo4(1)
                         mHEXTRAS.Item("17").Gravado = mHEXTRAS.Item("17").Total - mHEXTRAS.Item("17").Exento
-                        ACUM_EXENTO += mArreglo4(3)
+                        ACUM_EXENTO += mArreglo4(1)
 
                         'DESCANSO TRABAJADO
                         Dim mArreglo2() As Double = SUB_DESCANSO_(mTRABAJADOR, mPERIODO, RowHrs.DescansoActuales, 0, fDiaFestivo, ACUM_EXENTO)
@@ -146,7 +146,7 @@ Partial Public Class CLS_IXRALIO
                         mHEXTRAS.Item("PGR1").Total += mArreglo2(2)
                         mHEXTRAS.Item("18").Exento += mArreglo2(1)
                         mHEXTRAS.Item("18").Gravado = mHEXTRAS.Item("18").Total - mHEXTRAS.Item("18").Exento
-                        ACUM_EXENTO += mArreglo2(3)
+                        ACUM_EXENTO += mArreglo2(1)
 
 
                     End If
@@ -187,7 +187,7 @@ Partial Public Class CLS_IXRALIO
     ''' <summary>
     ''' Pays overtime at twice the hourly rate, taken as SueldoDiario / 8, and splits it into exempt
     ''' and taxable parts. Result slots are 0 for the full amount, 1 for the exempt part, 2 for the
-    ''' taxable part and 3 for the exempt amount the caller adds to its accumulator. Every slot
+    ''' taxable part and 3 for the exempt amount so far, AcumEx included. Every slot
     ''' stays 0 when Horas is 0 or less.
     ''' </summary>
     Private Function SUB_HORAS_EXTRAS_DOBLES_P_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal Horas As Double, ByVal MontoAnterior As Double, ByVal nExentos As Integer, ByVal AcumEx As Double) As Double()
