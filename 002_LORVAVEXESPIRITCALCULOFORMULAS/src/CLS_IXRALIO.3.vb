@@ -330,7 +330,7 @@ Partial Public Class CLS_IXRALIO : Implements I_FORMULARIO
 
                         End If
                     Else
-                        If Dbl_Salario > mConceptos_.Item("21").Total And mConceptos_.Item("21").Total > 0 Then
+                        If Dbl_Salario < mConceptos_.Item("21").Total And mConceptos_.Item("21").Total > 0 Then
                             mConceptos_.Item("EX21").Total = Dbl_Salario
                             mConceptos_.Item("21").Exento = Dbl_Salario
                             mConceptos_.Item("21").Gravado = mConceptos_.Item("21").Total - mConceptos_.Item("21").Exento
@@ -391,8 +391,8 @@ Partial Public Class CLS_IXRALIO : Implements I_FORMULARIO
                         Fecha_Ing = Fecha_Ing.AddDays(-1)
                     End If
                     ' When FechaIngreso holds the zero date, FechaAlta was used instead. The
-                    ' anniversary is built as day/month/year text and later read with CDate, which
-                    ' follows the current culture, so this assumes a day-first date format. A
+                    ' anniversary is built as day/month/year text and later read with that same
+                    ' explicit pattern, so it holds under any current culture. A
                     ' February 29 start in a non-leap exercise was moved back one day first, so
                     ' the text is always a real date.
                     Fecha_Ac = Fecha_Ing.Day.ToString & "/" & Fecha_Ing.Month.ToString & "/" & mPERIODO.Ejercicio.ToString.Trim
@@ -403,11 +403,11 @@ Partial Public Class CLS_IXRALIO : Implements I_FORMULARIO
                         Fecha_Final_Fin = mPERIODO.FechaFinal
                         Provision = True
                     ElseIf gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
-                        ' Same day-first assumption as the anniversary text. Dias_Mes must be a
-                        ' real last day for MesAcumula, otherwise CDate throws and the message box
+                        ' The month bounds are built from their parts. Dias_Mes must be a
+                        ' real last day for MesAcumula, otherwise New Date throws and the message box
                         ' below is shown.
-                        Fecha_Inicial_Fin = CDate("1/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio)
-                        Fecha_Final_Fin = CDate(mPERIODO.Dias_Mes & "/" & mPERIODO.MesAcumula & "/" & mPERIODO.Ejercicio)
+                        Fecha_Inicial_Fin = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, 1)
+                        Fecha_Final_Fin = New Date(mPERIODO.Ejercicio, mPERIODO.MesAcumula, mPERIODO.Dias_Mes)
                         If mPERIODO.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then Provision = True
                         If mPERIODO.IsMesFin And gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then Provision = True
                     End If
@@ -420,7 +420,7 @@ Partial Public Class CLS_IXRALIO : Implements I_FORMULARIO
                     ' date is before the window, and this exercise's anniversary falls inside the
                     ' window. Example: start 15/3/2018, exercise 2024, window 1/3/2024 to
                     ' 31/3/2024; 15/3/2024 lies inside, so it pays.
-                    If Provision And Fecha_Ing < Fecha_Inicial_Fin And Fecha_Inicial_Fin <= CDate(Fecha_Ac) And Fecha_Final_Fin >= CDate(Fecha_Ac) Then
+                    If Provision And Fecha_Ing < Fecha_Inicial_Fin And Fecha_Inicial_Fin <= Date.ParseExact(Fecha_Ac, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture) And Fecha_Final_Fin >= Date.ParseExact(Fecha_Ac, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture) Then
                         Dbl_FactorEje = System.Convert.ToDouble(Math.Truncate(CDec(DateDiff(DateInterval.Day, Fecha_Ing, .FechaInicial.AddMonths(-2)) / 365)))
                         Dbl_FactorEje = Dbl_FactorEje + 1
 
@@ -463,7 +463,7 @@ Partial Public Class CLS_IXRALIO : Implements I_FORMULARIO
                             End If
 
                         Else
-                            If Dbl_Salario > mConceptos_.Item("21").Total And mConceptos_.Item("21").Total > 0 Then
+                            If Dbl_Salario < mConceptos_.Item("21").Total And mConceptos_.Item("21").Total > 0 Then
                                 mConceptos_.Item("EX21").Total = Dbl_Salario
                                 mConceptos_.Item("21").Exento = Dbl_Salario
                                 mConceptos_.Item("21").Gravado = mConceptos_.Item("21").Total - mConceptos_.Item("21").Exento
@@ -548,7 +548,7 @@ Partial Public Class CLS_IXRALIO : Implements I_FORMULARIO
 
                         End If
                     Else
-                        If Dbl_Salario > mConceptos_.Item("21").Total And mConceptos_.Item("21").Total > 0 Then
+                        If Dbl_Salario < mConceptos_.Item("21").Total And mConceptos_.Item("21").Total > 0 Then
                             mConceptos_.Item("EX21").Total = Dbl_Salario
                             mConceptos_("PGR1").Total = mConceptos_("PGR1").Total + (mConceptos_("21").Total - Dbl_Salario)
                             mConceptos_.Item("21").Exento = Dbl_Salario
