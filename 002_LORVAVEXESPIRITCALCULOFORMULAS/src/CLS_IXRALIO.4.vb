@@ -742,7 +742,7 @@ Partial Public Class CLS_IXRALIO : Implements I_FORMULARIO
                      .Total = 0
                  End If
              Else
-                 .Total = mCONCEPTOS("54").AcumuladoAnual - (mCONCEPTOS("71").Total / 2)
+                 .Total = mCONCEPTOS("54A").AcumuladoAnual - (mCONCEPTOS("71").Total / 2)
              End If
 
          End With
