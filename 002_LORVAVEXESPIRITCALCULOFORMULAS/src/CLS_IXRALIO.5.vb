@@ -73,8 +73,8 @@ Partial Public Class CLS_IXRALIO
                         .Item("EXEN").Total += .Item("EX49").Total
                         'Gravado
                         .Item("PGR1").Total += (.Item("45").Total - .Item("EX49").Total)
-                        .Item("49").Exento = mImporte
-                        .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                        .Item("45").Exento = mImporte
+                        .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
                     End With
                 End With
             End With
