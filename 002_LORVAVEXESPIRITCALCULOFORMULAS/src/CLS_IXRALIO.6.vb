@@ -171,10 +171,10 @@ Partial Public Class CLS_IXRALIO
                 Dim nDiasHabiles As Double
 
 
-                ' Picks the newest rate row dated on or before the current clock time, not the
-                ' period dates, so recalculating a past period uses today's rates. With no
+                ' Picks the newest rate row dated on or before the period's start date, so
+                ' recalculating a past period uses the rates valid for that period. With no
                 ' matching row every rate stays 0 and every contribution below comes out 0.
-                vpdt = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                vpdt = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                 If vpdt.Length > 0 Then
                     dbRow = vpdt(0)
