@@ -213,8 +213,8 @@ Partial Public Class CLS_IXRALIO
                                           CONCEPTOS("DIASR").Total + CONCEPTOS("DIASS").Total
 
                 ' Dejar 7 días de ausentismos cuando se complete la semana.
-            Else
-                ' Reached when PagoVigencia is not "NO" or absences already reach 7. DAUS is
+            ElseIf CONCEPTOS("DAUS").Total >= 7 Then
+                ' Reached when absences already reach 7. DAUS is
                 ' then set to exactly 7, so 9 also becomes 7, and no day total is scaled.
                 CONCEPTOS("DAUS").Total = 7
             End If
@@ -272,7 +272,6 @@ Partial Public Class CLS_IXRALIO
             Dim CUERPO As String
             Dim rAusentismos() As DataRow
 
-            MessageBox.Show("FechaInicial : " & PERIODO.FechaInicial & "   FechaFinal : " & PERIODO.FechaFinal)
             dtperiodoausentismos = TRABAJADOR.GetAusentismos
 
 
@@ -283,8 +282,6 @@ Partial Public Class CLS_IXRALIO
                 rAusentismos = dtperiodoausentismos.Select(CUERPO)
                 total_ausentismos_permiso_especial = rAusentismos.Length
             End If
-
-            MessageBox.Show("FechaInicial : " & PERIODO.FechaInicial & "   FechaFinal : " & PERIODO.FechaFinal & "  total: " & total_ausentismos_permiso_especial)
 
             CONCEPTOS("DPE").Total = total_ausentismos_permiso_especial
         Catch ex As Exception
@@ -333,7 +330,7 @@ Partial Public Class CLS_IXRALIO
     End Function
 
     ''' <summary>
-    ''' Rates come from the newest factor row dated no later than now. They are percentages,
+    ''' Rates come from the newest factor row dated no later than the period start, as percentages,
     ''' hence the division by 100, and with no such row every rate is 0. A null retiro, cvp or
     ''' APINF reads as 0, but a null in the other columns throws and nothing is stored.
     ''' </summary>
@@ -375,7 +372,7 @@ Partial Public Class CLS_IXRALIO
             tope_rt = salario_minimo * 25
             salario_minimo3 = salario_minimo * 3
 
-            rFactores = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            rFactores = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If rFactores.Length > 0 Then
                 With rFactores(0)
                     cfp = .Item("cfp")
@@ -508,9 +505,9 @@ Partial Public Class CLS_IXRALIO
         Dim antiguedad As Integer
         Try
             Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            ' DateDiff by year counts calendar-year boundaries crossed. Hiring on 31 December
-            ' with a period ending 1 January of the next year gives a seniority of 2.
-            antiguedad = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            ' Completed years of service plus one. Hiring on 31 December with a period ending
+            ' 1 January of the next year gives a seniority of 1.
+            antiguedad = CInt(MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
             Dim mdias_aguinaldo As Integer
             Dim mcalcagui As Double
             Dim rIntegracion() As DataRow
@@ -542,7 +539,7 @@ Partial Public Class CLS_IXRALIO
 
             Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
-            mantiguedad = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            mantiguedad = CInt(MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
             Dim mdias_aguinaldo As Integer
             Dim mcalcagui As Double
             Dim rIntegracion() As DataRow
@@ -568,7 +565,7 @@ Partial Public Class CLS_IXRALIO
 
 
             Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            mantiguedad = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            mantiguedad = CInt(MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
             Dim mdias_vacaciones As Integer
             Dim mcalcvaca As Double
             Dim rIntegracion() As DataRow
