@@ -559,11 +559,11 @@ Partial Public Class CLS_IXRALIO
             With mCONCEPTOS.Item("02I")
                 If .Capturado Then
 
-                    ' A captured day count is stored in DIASC and deducted as a negative amount,
-                    ' the same way as the other absence concepts.
+                    ' A captured day count is stored in DIASC and paid at the daily salary, the
+                    ' same way as the uncaptured branch below.
                     If .Cap1 <> 0 Then
                         mCONCEPTOS("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * (-1)
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
 
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2
