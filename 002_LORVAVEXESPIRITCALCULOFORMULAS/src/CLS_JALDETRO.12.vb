@@ -263,12 +263,11 @@ Partial Public Class CLS_JALDETRO : Implements I_FORMULARIO
             ' the previous result.
             xCONCEPTOS("49").TOTAL = 0
             For Each xCONCEPTO In mCONCEPTOS
-                xcriterio1 = xCONCEPTO.Clave.Trim & ","
+                xcriterio1 = "," & xCONCEPTO.Clave.Trim & ","
                 ' InStr returns a position, and "And" with a Boolean works bitwise, giving
-                ' non-zero only when the key is found and the type is "P". Each key is searched
-                ' with a trailing comma, so every entry in the parameter list needs one, the last
-                ' included, e.g. "01,05,".
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, xcriterio1) And xCONCEPTO.TIPOCONCEPTO.Trim = "P" Then
+                ' non-zero only when the key is found and the type is "P". Key and list are
+                ' wrapped in commas, so only a whole listed key matches.
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", xcriterio1) And xCONCEPTO.TIPOCONCEPTO.Trim = "P" Then
                     xCONCEPTOS("49").TOTAL += xCONCEPTO.TOTAL
                 End If
             Next
@@ -390,9 +389,11 @@ Partial Public Class CLS_JALDETRO : Implements I_FORMULARIO
 
                 diasvac = vacaciones.Length
 
-                ' Vacation rows dated in the window are subtracted after the absence rules, so
-                ' even the fixed 15 of a "Q" category is reduced by them.
-                xCONCEPTOS("DVIG").TOTAL -= diasvac
+                ' With a captured DVAC, vacation rows dated in the window are subtracted after the
+                ' absence rules, so even the fixed 15 of a "Q" category is reduced by them.
+                If xCONCEPTOS("DVAC").CAPTURADO Then
+                    xCONCEPTOS("DVIG").TOTAL -= diasvac
+                End If
 
                 ' Keeps DVIG at zero or above; c_DNOM_DiasDeNomina compares it with 6.
                 If xCONCEPTOS("DVIG").TOTAL < 0 Then
@@ -638,7 +639,7 @@ Partial Public Class CLS_JALDETRO : Implements I_FORMULARIO
             Dim aux() As System.Data.DataRow
 
 
-            MessageBox.Show("FechaInicial : " & CStr(xPERIODO.FechaInicial) & "   FechaFinal : " & xPERIODO.FechaFinal)
+            System.Diagnostics.Debug.WriteLine("FechaInicial : " & CStr(xPERIODO.FechaInicial) & "   FechaFinal : " & xPERIODO.FechaFinal)
 
             xdtausentismo = xTRABAJADOR.GetAusentismos
 
@@ -654,7 +655,7 @@ Partial Public Class CLS_JALDETRO : Implements I_FORMULARIO
 
             End If
 
-            MessageBox.Show("FechaInicial : " & CStr(xPERIODO.FechaInicial) & "   FechaFinal : " & xPERIODO.FechaFinal & "  total: " & total_dias)
+            System.Diagnostics.Debug.WriteLine("FechaInicial : " & CStr(xPERIODO.FechaInicial) & "   FechaFinal : " & xPERIODO.FechaFinal & "  total: " & total_dias)
 
             xCONCEPTOS("DPE").TOTAL = total_dias
 
