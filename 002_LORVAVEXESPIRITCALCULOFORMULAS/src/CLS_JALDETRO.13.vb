@@ -84,10 +84,10 @@ Partial Public Class CLS_JALDETRO : Implements I_FORMULARIO
             Dim viCUOTA_FIJA_PATRON_TRABAJADOR As Double
 
             ''RUTINA PIMSP_PROVISION_IMSS_.RPT 
-            sr = "FECHA<='" & Now & "'"
-            ' Rows dated up to now are sorted newest first, so drs(0) is the rate set currently in
-            ' force. With no such row every percentage stays 0, and only the R_T-based part can be
-            ' nonzero.
+            sr = "FECHA<=#" & lPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
+            ' Rows dated up to the period's start date are sorted newest first, so drs(0) is the
+            ' rate set in force for the period. With no such row every percentage stays 0, and only
+            ' the R_T-based part can be nonzero.
             drs = dbPORCIMSS.Select(sr, "FECHA DESC")
             If drs.Length > 0 Then
                 dr = drs(0)
@@ -254,10 +254,9 @@ Partial Public Class CLS_JALDETRO : Implements I_FORMULARIO
 
             lCONCEPTOS = mCONCEPTOS
 
-            ' DateDiff by year counts calendar-year boundaries crossed, not anniversaries, so
-            ' crossing one boundary even by a day gives a range of 2. The + 1 makes the first year
-            ' range 1.
-            vRangoAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Years are counted by completed anniversaries of FechaIngreso. The + 1 makes the first
+            ' year range 1.
+            vRangoAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Dim vImporte As Double
 
@@ -302,7 +301,7 @@ Partial Public Class CLS_JALDETRO : Implements I_FORMULARIO
 
             ' Seniority and lookup follow the same rules as the PROAG provision. Without a
             ' matching factor row AGUI is set to 0.
-            vRangoAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            vRangoAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             sr = "CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & vRangoAntiguedad & "'"
             drs = dbTIPOSINTEGRACION.Select(sr)
             If drs.Length > 0 Then
@@ -339,7 +338,7 @@ Partial Public Class CLS_JALDETRO : Implements I_FORMULARIO
             ''rutina 078_PVAC_PROVISION_VACACIONES.RPT
             ''---------------------------------------------------------------------------------------------------------------
 
-            vRangoAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            vRangoAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             ' Without a matching factor row PVAC is set to 0.
             sr = "CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & vRangoAntiguedad & "'"
@@ -376,7 +375,7 @@ Partial Public Class CLS_JALDETRO : Implements I_FORMULARIO
             ''---------------------------------------------------------------------------------------------------------------
             ''rutina 078_PROPV_PROVISION_PRIMA_VACACIONES PART ABN2003_TET.RPT
             ''---------------------------------------------------------------------------------------------------------------
-            vRangoAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            vRangoAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             sr = "CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & vRangoAntiguedad & "'"
             drs = dbTIPOSINTEGRACION.Select(sr)
