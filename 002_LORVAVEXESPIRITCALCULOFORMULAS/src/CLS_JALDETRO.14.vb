@@ -20,14 +20,14 @@ Partial Public Class CLS_JALDETRO
             Dim ArmaConcepto As Boolean
 
             For Each C In mCONCEPTOS
-                ' The trailing comma means a key matches only where a comma follows it in the
-                ' parameter list, so key "1" does not match the entry "10,".
-                Concepto = C.Clave.Trim & ","
+                ' Key and list are wrapped in commas, so only a whole listed key matches: key
+                ' "1" matches neither "10" nor "11".
+                Concepto = "," & C.Clave.Trim & ","
 
                 ' InStr returns a position, or 0 when absent. With the Boolean terms the And works
                 ' bitwise on -1/0 values, so the result is nonzero only when the key is listed and
                 ' all three conditions hold. All terms are evaluated, with no short-circuit.
-                ArmaConcepto = InStr(gPARAMS02.Conceptos2pSn, Concepto) _
+                ArmaConcepto = InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", Concepto) _
                                 And (C.TipoConcepto.Trim = "P") _
                                 And (C.Total <> 0) _
                                 And (C.Totaliza)
@@ -39,10 +39,10 @@ Partial Public Class CLS_JALDETRO
                     mCONCEPTOS("B2%N").Total += C.Total
                 End If
 
-                ' Here the key is searched without the trailing comma and with no type or
-                ' zero-total filter, so deductions and any key contained in a listed key also add
-                ' to BIETU.
-                ArmaConcepto = (InStr(gPARAMS02.ConceptosIETU, C.Clave.Trim) <> 0)
+                ' Here the key is searched the same way and only perceptions count, with no
+                ' zero-total filter.
+                ArmaConcepto = (InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", Concepto) <> 0) _
+                                And (C.TipoConcepto.Trim = "P")
 
                 If ArmaConcepto Then
                     mCONCEPTOS("BIETU").Total += C.Total
@@ -89,7 +89,7 @@ Partial Public Class CLS_JALDETRO
                 Resultado = mConcepto("50").Total
 
                 ' Nothing changes unless some capture on 01A is nonzero. A capture only in Cap2
-                ' enters the block but sets no 01A total, leaving ImporteDiario at 0.
+                ' is taken as is.
                 If (mConcepto("01A").Cap1 <> 0) Or (mConcepto("01A").Cap2 <> 0) Or (mConcepto("01A").Cap3 <> 0) Then
 
                     If mConcepto("01A").Cap1 <> 0 Then
@@ -97,6 +97,9 @@ Partial Public Class CLS_JALDETRO
                         ' while Cap3 is taken as is. For example, 100 × 20 gives 2000 and
                         ' ImporteDiario 1000, half the converted total.
                         mConcepto("01A").Total = mConcepto("01A").Cap1 * (gPARAMS02.TipoCambio)
+                        ImporteDiario = mConcepto("01A").Total / 2
+                    ElseIf (mConcepto("01A").Cap2 <> 0) Then
+                        mConcepto("01A").Total = mConcepto("01A").Cap2
                         ImporteDiario = mConcepto("01A").Total / 2
                     ElseIf (mConcepto("01A").Cap3 <> 0) Then
                         mConcepto("01A").Total = mConcepto("01A").Cap3
@@ -121,10 +124,8 @@ Partial Public Class CLS_JALDETRO
                     End If
 
                     If (mConcepto("50").Cap1 <> 0) Then
-                        ' Cap1 is overwritten with the value after CHEQ is subtracted, so each run
-                        ' subtracts CHEQ from what the previous run stored.
-                        mConcepto("50").Cap1 = mConcepto("50").Cap1 - mConcepto("CHEQ").Total
-                        mConcepto("50").Total = mConcepto("50").Cap1
+                        ' Cap1 keeps the captured amount and CHEQ is subtracted only in the total.
+                        mConcepto("50").Total = mConcepto("50").Cap1 - mConcepto("CHEQ").Total
                         mConcepto("50").Capturado = True
                         mConcepto("50").InsertIncidencia(mTRABAJADOR.Clave)
 
@@ -137,8 +138,8 @@ Partial Public Class CLS_JALDETRO
 
                         ' This depends on 61 having been set just above. For example, 700 - 200 =
                         ' 500.
-                        mConcepto("50").Cap1 = mConcepto("61").Total - mConcepto("CHEQ").Total
-                        mConcepto("50").Total = mConcepto("50").Cap1
+                        mConcepto("50").Cap1 = mConcepto("61").Total
+                        mConcepto("50").Total = mConcepto("50").Cap1 - mConcepto("CHEQ").Total
                         mConcepto("50").Capturado = True
                         mConcepto("50").InsertIncidencia(mTRABAJADOR.Clave)
                     End If
@@ -285,14 +286,14 @@ Partial Public Class CLS_JALDETRO
         'PRIMER CASO
 
         If inDayCot Then
-            ' The string is day/month/year and Convert.ToDateTime parses it with the current
-            ' culture, so a day-first culture is required.
+            ' The string is day/month/year and is parsed with that exact format, independent
+            ' of the current culture.
             vCadena = CStr(IA - 1) & "/" & CStr(IM) & "/" & Now.Year.ToString
         Else
             vCadena = CStr(IA) & "/" & CStr(IM) & "/" & Now.Year.ToString
         End If
 
-        DateCot = Convert.ToDateTime(vCadena)
+        DateCot = DateTime.ParseExact(vCadena, "d/M/yyyy", Globalization.CultureInfo.InvariantCulture)
         X = DateDiff(DateInterval.Day, DateCot, Now)
 
         ' DateCot is at midnight, so an anniversary falling today gives 0 and the previous year's
@@ -312,7 +313,7 @@ Partial Public Class CLS_JALDETRO
                 vCadena = CStr(IA) & "/" & CStr(IM) & "/" & CStr(Now.Year - 1)
             End If
 
-            Return Convert.ToDateTime(vCadena)
+            Return DateTime.ParseExact(vCadena, "d/M/yyyy", Globalization.CultureInfo.InvariantCulture)
         End If
 
     End Function
