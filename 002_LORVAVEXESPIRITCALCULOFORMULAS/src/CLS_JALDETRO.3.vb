@@ -217,7 +217,8 @@ Partial Public Class CLS_JALDETRO
                                     ' this check.
                                     SumExentoAcumulado = (.Item("10").Exento + .Item("17").Exento + .Item("18").Exento)
                                     If SumExentoAcumulado > Exento Then
-                                        .Item("10C").Exento = Exento - SumExentoAcumulado
+                                        .Item("10C").Exento = 0
+                                        .Item("10C").Gravado = .Item("10C").Total
                                     End If
                                 End If
 
