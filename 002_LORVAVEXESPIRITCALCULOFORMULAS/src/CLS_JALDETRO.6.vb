@@ -362,9 +362,9 @@ Partial Public Class CLS_JALDETRO
                         End If
                     End If
 
-                    ' InStr returns the match position, so any TipoFactor found as a substring
-                    ' of the list counts, including a single letter or empty text.
-                    If InStr("CB,CC,CD,CE,SA", mTRA.TipoFactor.Trim) Then
+                    ' Only a TipoFactor equal to one of the listed codes counts as in the
+                    ' group.
+                    If InStr(",CB,CC,CD,CE,SA,", "," & mTRA.TipoFactor.Trim & ",") Then
                         If mTIPO.Trim = "EG" Then
                             ' In this group "EG" splits daily wage into 40% and 60% parts,
                             ' e.g. 300 * 5 * 0.4 = 600 and 300 * 5 * 0.6 = 900. Outside the
