@@ -534,7 +534,7 @@ Partial Public Class CLS_JALDETRO
                             Else
                                 'Integradores
 
-                                mCONCEPTOS.Item("51A").Total = (mRESULTADO_MENSUAL / mSUMA_DIAS_TRABAJADOS) * (mSUMA_DIAS_TRABAJADOS - mCONCEPTOS.Item("DAUS").Total)
+                                mCONCEPTOS.Item("51A").Total = If(mSUMA_DIAS_TRABAJADOS > 0, (mRESULTADO_MENSUAL / mSUMA_DIAS_TRABAJADOS) * (mSUMA_DIAS_TRABAJADOS - mCONCEPTOS.Item("DAUS").Total), 0)
 
 
                             End If
