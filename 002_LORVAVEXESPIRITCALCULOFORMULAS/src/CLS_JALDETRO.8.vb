@@ -195,9 +195,10 @@ Partial Public Class CLS_JALDETRO
 
             If SecuenciasRestantes <= 0 Then SecuenciasRestantes = 1
             DiasQuincenales = IIf(LQ_PERIODO.Categoria = "SEMANAL", 7, 15)
-            ' Remaining days are projected at 7 per weekly sequence and 15 otherwise, e.g. 2
-            ' remaining fortnights give 30 days. At month end nothing is projected.
-            DiasMesProyectados = IIf(LQ_PERIODO.IsMesFin = True, 0, SecuenciasRestantes * DiasQuincenales)
+            ' Remaining days after this sequence are projected at 7 per weekly sequence and 15
+            ' otherwise, e.g. 2 remaining fortnights, this one included, give 15 days. At month
+            ' end nothing is projected.
+            DiasMesProyectados = IIf(LQ_PERIODO.IsMesFin = True, 0, (SecuenciasRestantes - 1) * DiasQuincenales)
 
             ''Dias Definidos globalmente
             DiasMesLaborados = LQ_PERIODO.SecuenciasMes * DiasQuincenales
