@@ -235,9 +235,8 @@ Partial Public Class CLS_JALDETRO_fin
             mCON = mCONCEPTOS
             mPER = mPERIODO
             mAnu = mANUALES
-            ' Year start comes from the machine clock, not from the period. "01/01" reads the
-            ' same under either day/month order.
-            fecha_ini_antig = CDate("01/01/" & Date.Now.Year.ToString)
+            ' Year start is 1 January of the leave year.
+            fecha_ini_antig = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
             'Validar si la antiguedad inicia este año
             If mFINIQUITO.FechaIngreso >= fecha_ini_antig Then
@@ -441,7 +440,7 @@ Partial Public Class CLS_JALDETRO_fin
 
                     mCON("21").Cap2 = mTRAB.f_pvaca
                 ElseIf mCON("21").Cap2 <> 0 Then
-                    mCON("21").Total = mCON("21").Cap1 * mTRAB.SueldoDiario * (mCON("21").Cap2 / 100)
+                    mCON("21").Total = mCON("DVAC").Total * mTRAB.SueldoDiario * (mCON("21").Cap2 / 100)
 
                 End If
 
@@ -514,7 +513,7 @@ Partial Public Class CLS_JALDETRO_fin
             Else
                 If Not mFINIQUITO.ClaveFiniquito.Trim = "EXTRA" Then
 
-                    fecha_ini_antig = CDate("01/01/" & Date.Now.Year.ToString)
+                    fecha_ini_antig = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                     'Validar si la antiguedad inicia este año
                     If mFINIQUITO.FechaIngreso >= fecha_ini_antig Then
                         fecha_ini_antig = mFINIQUITO.FechaIngreso
@@ -610,8 +609,8 @@ Partial Public Class CLS_JALDETRO_fin
                     CONC.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                     CONC.Total = mFINIQUITO.AntiguedadMonto
                 ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                    CONC.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                    CONC.Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                    CONC.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                    CONC.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                 ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                     CONC.Cap1 = mFINIQUITO.IndeminizacionDias
                     CONC.Total = (mFINIQUITO.IndeminizacionDias) * mTRABAJADOR.SueldoDiario
@@ -625,8 +624,8 @@ Partial Public Class CLS_JALDETRO_fin
                     CONC.Cap1 = mFINIQUITO.AntiguedadMonto / CONC.Cap3
                     CONC.Total = mFINIQUITO.AntiguedadMonto
                 ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                    CONC.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                    CONC.Total = (mFINIQUITO.AntiguedadMeses * 30) * CONC.Cap3
+                    CONC.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                    CONC.Total = (mFINIQUITO.IndemnizacionMeses * 30) * CONC.Cap3
                 ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                     CONC.Cap1 = mFINIQUITO.IndeminizacionDias
                     CONC.Total = (mFINIQUITO.IndeminizacionDias) * CONC.Cap3
@@ -1034,9 +1033,9 @@ Partial Public Class CLS_JALDETRO_fin
                 End If
             Else
 
-                ' Not captured: the amount comes from saldo 64, taken only when a saldo 49Y
+                ' Not captured: the amount comes from saldo 64, taken only when a saldo 64
                 ' entry exists.
-                If Not mSALDOS("49Y") Is Nothing Then
+                If Not mSALDOS("64") Is Nothing Then
                     conc49Y.Total = mSALDOS("64").Saldo
                 End If
             End If
@@ -1123,13 +1122,13 @@ Partial Public Class CLS_JALDETRO_fin
 
             If mCON("PGR1").Cap1 <> 0 Then
                 mCON("PGR1").Total = mCON("PGR1").Cap1
-                PgrMensual = (mCON("PGR1").Total / DiasAcumMensual) * diasProyecta
+                PgrMensual = IIf(DiasAcumMensual > 0, (mCON("PGR1").Total / DiasAcumMensual) * diasProyecta, 0)
             ElseIf mCON("PGR1").Cap2 <> 0 Then
                 mCON("PGR1").Total = mCON("PGR1").Cap2
-                PgrMensual = (mCON("PGR1").Total / DiasAcumMensual) * diasProyecta
+                PgrMensual = IIf(DiasAcumMensual > 0, (mCON("PGR1").Total / DiasAcumMensual) * diasProyecta, 0)
             ElseIf mCON("PGR1").Cap3 <> 0 Then
                 mCON("PGR1").Total = mCON("PGR1").Cap3
-                PgrMensual = (mCON("PGR1").Total / DiasAcumMensual) * diasProyecta
+                PgrMensual = IIf(DiasAcumMensual > 0, (mCON("PGR1").Total / DiasAcumMensual) * diasProyecta, 0)
 
             End If
 
@@ -1420,7 +1419,7 @@ Partial Public Class CLS_JALDETRO_fin
 
                     Dim dr_tablas As DataRow()
                     'Tomar los datos del periodo ya que estos pueden cambiar anualmente
-                    dr_tablas = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    dr_tablas = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mPER.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If dr_tablas.Length > 0 Then
                         Dim Row As DataRow
 
@@ -1623,7 +1622,7 @@ Partial Public Class CLS_JALDETRO_fin
 
                             ' Credits granted on or before this date use a percentage from the
                             ' discount table instead of ValorCredito.
-                            If mTRAB.FechaOtorgamiento <= CDate("30/1/1998") Then
+                            If mTRAB.FechaOtorgamiento <= New Date(1998, 1, 30) Then
 
                                 Dim SM_Gdf_Fecha, Integrado As Double
 
