@@ -251,10 +251,9 @@ Continuar:
                         .Item("30").Total = 0
                     End If
                 Else
-                    ' The string becomes a Date through the current culture; day and month are
-                    ' both 01, so either day/month order gives January 1. The year comes from the
-                    ' system clock, not from the period.
-                    mFECHA = "01/01/" & DateTime.Now.Year.ToString 'Inicio de Año
+                    ' January 1 is built directly as a Date. The year comes from the termination
+                    ' date, not from the system clock.
+                    mFECHA = New Date(mTRA.FechaBaja.Year, 1, 1) 'Inicio de Año
                     ' The count starts at the later of January 1 and the hire date.
                     If mTRA.FechaIngreso >= mFECHA Then mFECHA = mTRA.FechaIngreso
 
