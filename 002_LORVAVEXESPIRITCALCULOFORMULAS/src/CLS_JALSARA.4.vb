@@ -161,10 +161,10 @@ Partial Public Class CLS_JALSARA
             ' ISPT routines.
             vCONCEPTOS.Item("PGR1").Total += vCONCEPTOS.Item("45").Total - vCONCEPTOS.Item("EX49").Total
 
-            ' The exempt share computed from 45 is stored on 49, while 49's taxable part is
-            ' derived from 49's own total.
-            vCONCEPTOS.Item("49").Exento = xExcento
-            vCONCEPTOS.Item("49").Gravado = vCONCEPTOS.Item("49").Total - vCONCEPTOS.Item("49").Exento
+            ' The exempt share computed from 45 is stored on 45, and 45's taxable part is
+            ' derived from 45's own total.
+            vCONCEPTOS.Item("45").Exento = xExcento
+            vCONCEPTOS.Item("45").Gravado = vCONCEPTOS.Item("45").Total - vCONCEPTOS.Item("45").Exento
 
         Catch ex As Exception
             MessageBox.Show("p_45_VALES_DESPENSA_ (" & mTRABAJADOR.Clave.Trim & "): " & ex.Message)
@@ -331,13 +331,13 @@ Partial Public Class CLS_JALSARA
             'NUEVO 2014.09
             If vCONCEPTO.Item("PGR1").Cap1 <> 0 Then
                 vCONCEPTO.Item("PGR1").Total = vCONCEPTO.Item("PGR1").Cap1
-                vCalculoImpuesto = vCONCEPTO.Item("PGR1").Total / vDiasCalculo * 30.4166
+                If vDiasCalculo > 0 Then vCalculoImpuesto = vCONCEPTO.Item("PGR1").Total / vDiasCalculo * 30.4166 Else vCalculoImpuesto = 0
             ElseIf vCONCEPTO.Item("PGR1").Cap2 <> 0 Then
                 vCONCEPTO.Item("PGR1").Total = vCONCEPTO.Item("PGR1").Cap2
-                vCalculoImpuesto = vCONCEPTO.Item("PGR1").Total / vDiasCalculo * 30.4166
+                If vDiasCalculo > 0 Then vCalculoImpuesto = vCONCEPTO.Item("PGR1").Total / vDiasCalculo * 30.4166 Else vCalculoImpuesto = 0
             ElseIf vCONCEPTO.Item("PGR1").Cap3 <> 0 Then
                 vCONCEPTO.Item("PGR1").Total = vCONCEPTO.Item("PGR1").Cap3
-                vCalculoImpuesto = vCONCEPTO.Item("PGR1").Total / vDiasCalculo * 30.4166
+                If vDiasCalculo > 0 Then vCalculoImpuesto = vCONCEPTO.Item("PGR1").Total / vDiasCalculo * 30.4166 Else vCalculoImpuesto = 0
             End If
 
             vTablaImpuesto = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(vCalculoImpuesto)
