@@ -422,10 +422,10 @@ Partial Public Class CLS_JALSARA
     Function c_PROAG_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim oCONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            ' DateDiff by year counts calendar-year changes, not anniversaries. A December
-            ' hire with a period ending the next January already gets 2. The value is matched
-            ' as text against the antiguedad column.
-            Dim ANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Seniority counts completed anniversaries. A December hire with a period ending
+            ' the next January still gets 1. The value is matched as text against the
+            ' antiguedad column.
+            Dim ANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Dim DIAS_AGUINALDO_ As Integer
             Dim PROVISION_DE_AGUINALDO As Double
@@ -449,7 +449,7 @@ Partial Public Class CLS_JALSARA
     Function c_AGUI_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim oCONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim ANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim ANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim DIAS_AGUINALDO_ As Integer
             Dim PROVISION_DE_AGUINALDO As Double
             Dim rows() As DataRow
@@ -470,7 +470,7 @@ Partial Public Class CLS_JALSARA
     Function c_PVAC_PROVISION_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim oCONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim ANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim ANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim DIAS_VACACIONES As Integer
             Dim PROVISION_DE_VACACIONES As Double
             Dim rows() As DataRow
