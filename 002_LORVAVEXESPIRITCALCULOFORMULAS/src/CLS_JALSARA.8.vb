@@ -18,10 +18,9 @@ Partial Public Class CLS_JALSARA
                 Dim ImporteProvision As Double
                 Dim Foo() As DataRow
 
-                ' DateDiff by year counts calendar-year boundaries crossed, not full years worked.
-                ' A hire late in one year and a period ending early the next already gives 1, and
-                ' the +1 makes the first year of service 1.
-                Antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Seniority counts completed anniversaries by the period end, and the +1 makes the
+                ' first year of service 1.
+                Antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 ' The seniority value is quoted in the filter, so it is matched against the
                 ' antiguedad column of the integration table. When no row matches, the provision
@@ -200,13 +199,12 @@ Partial Public Class CLS_JALSARA
             mCONCEPTOS.Item("B2%N").Total = 0
             mCONCEPTOS.Item("BIETU").Total = 0
             For Each CONCEPT In mCONCEPTOS
-                ' The trailing comma stops a key from matching a longer key that starts with it
-                ' ("2," is not found in "25,"). The parameter list therefore needs a comma after
-                ' every entry, the last one included.
+                ' The key is searched between commas, so it matches only a whole entry of the list
+                ' ("2," is not found in ",25," nor in ",12,").
                 AcmCptos = CONCEPT.Clave.Trim + ","
                 ' InStr returns a position. Because True is -1, the bitwise And keeps that
                 ' position nonzero only when every other condition also holds.
-                If InStr(gPARAMS02.Conceptos2pSn, AcmCptos) And CONCEPT.TipoConcepto.Trim = "P" And (CONCEPT.Total <> 0 And CONCEPT.Totaliza = True) Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & AcmCptos) And CONCEPT.TipoConcepto.Trim = "P" And (CONCEPT.Total <> 0 And CONCEPT.Totaliza = True) Then
                     'CALCULO PARA EL 2 % SOBRE NOMINA.
                     With mCONCEPTOS.Item("2%SN")
                         ' The rate is used as a direct multiplier, so it must be a fraction. For
@@ -220,7 +218,7 @@ Partial Public Class CLS_JALSARA
                 End If
                 ' Any concept whose key appears in the IETU list adds to BIETU, whatever its type,
                 ' its Totaliza flag or whether it is zero.
-                If InStr(gPARAMS02.ConceptosIETU, CONCEPT.Clave.Trim) Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & CONCEPT.Clave.Trim & ",") > 0 Then
                     With mCONCEPTOS.Item("BIETU")
                         .Total = .Total + CONCEPT.Total
                     End With
@@ -304,8 +302,7 @@ Partial Public Class CLS_JALSARA
                             'EL IMPORTE EN EFECTIVO PARA EL TRABAJADOR SE CALCULA POR DIFERENCIA 
                             If (.Item("50").Cap1 <> 0) Then
                                 '        'EL IMPORTE EN EFECTIVO PARA EL TRABAJADOR SE CALCULA POR DIFERENCIA 
-                                .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             ElseIf (.Item("50").Cap2 <> 0) Then
@@ -314,8 +311,8 @@ Partial Public Class CLS_JALSARA
                                 .Item("50").Total = .Item("50").Cap3
                             Else
                                 'EL IMPORTE EN EFECTIVO PARA EL TRABAJADOR SE CALCULA POR DIFERENCIA 
-                                .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                .Item("50").Cap1 = .Item("61").Total
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
@@ -440,7 +437,7 @@ Partial Public Class CLS_JALSARA
         End If
 
         'PASO A SACAR EL ANIVERSARIO INMEDIATO INFERIOR.
-        Dim dtFechaAniver As Date = Convert.ToDateTime(FechaAniver)
+        Dim dtFechaAniver As Date = Date.ParseExact(FechaAniver, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         Dias = DateDiff(DateInterval.Day, dtFechaAniver, Date.Now)
 
         ' Only a positive day difference keeps this year's date. Otherwise the previous year's
@@ -464,7 +461,7 @@ Partial Public Class CLS_JALSARA
             Else
                 FechaAniver = CStr(FechaIngreso.Day) & "/" & CStr(FechaIngreso.Month) & "/" & (Date.Now.Year - 1).ToString
             End If
-            fnUltimoAniversario = Convert.ToDateTime(FechaAniver)
+            fnUltimoAniversario = Date.ParseExact(FechaAniver, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
     End Function
 
