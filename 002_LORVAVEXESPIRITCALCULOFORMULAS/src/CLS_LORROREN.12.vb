@@ -229,11 +229,10 @@ Partial Public Class CLS_LORROREN : Implements I_FORMULARIO
             SBC = Decimal.Truncate(SBC)
             For Each mCONCEPTO In mCONCEPTOS
                 CLAVE_CONCEPTO = (mCONCEPTO.Clave.Trim) & ","
-                ' The list is searched for the key followed by a comma, so every key in
-                ' ConceptosPrevisionSocial needs a trailing comma, the last one included. InStr
-                ' returns a nonzero position on a match, which And combines with the perception
-                ' check.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, CLAVE_CONCEPTO) And (mCONCEPTO.TipoConcepto.Trim = "P") Then
+                ' The list is wrapped in commas and searched for the key between commas, so only
+                ' a whole key in ConceptosPrevisionSocial matches. InStr returns a nonzero position
+                ' on a match, which And combines with the perception check.
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & CLAVE_CONCEPTO) And (mCONCEPTO.TipoConcepto.Trim = "P") Then
                     With oCONCEPTOS.Item("49")
                         ' This adds onto whatever 49 already holds. Running this formula twice in
                         ' one calculation adds the perceptions twice.
