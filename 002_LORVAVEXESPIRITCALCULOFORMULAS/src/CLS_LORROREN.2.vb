@@ -232,10 +232,10 @@ Partial Public Class CLS_LORROREN
                     ' old_mTotExe carries the exempt amount already granted in the current week
                     ' and starts over when the week changes.
                     If Not Concepto.Semana = mSemana Then old_mTotExe = 0
-                    ' The raw row count goes to the helpers as nExentos. Only SUB_DESCANSO_ uses
-                    ' it, as a multiplier of its limit. SUB_FESTIVO_ replaces it with the day
-                    ' count.
-                    Dim mPGR1 As Double = nCont
+                    ' The week's rest days, rounded up to whole days, go to the helpers as
+                    ' nExentos. Only SUB_DESCANSO_ uses it, as a multiplier of its limit.
+                    ' SUB_FESTIVO_ replaces it with the day count.
+                    Dim mPGR1 As Double = Math.Ceiling(Concepto.DescansoActuales)
                     ' Up to 9 hours a week are paid double (18 for "Q" categories), and the rest
                     ' triple. For example, 12 hours with a cap of 9 gives 9 double and 3 triple
                     ' hours.
