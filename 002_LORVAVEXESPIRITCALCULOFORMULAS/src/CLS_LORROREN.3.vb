@@ -53,7 +53,8 @@ Partial Public Class CLS_LORROREN : Implements I_FORMULARIO
                             ' This cap reads the exempt amounts of concepts 10, 17 and 18, so
                             ' those must already be calculated for this worker before this runs.
                             mSumaEx10 = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
-                            If mSumaEx10 > mSueldoMinimo5 Then .Item("10C").Exento = mSueldoMinimo5 - mSumaEx10
+                            If mSumaEx10 > mSueldoMinimo5 Then .Item("10C").Exento = 0
+                            .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
                         End If
                         ' These totals are accumulated with +=, so they must start each worker at
                         ' zero, and running this twice counts the exempt part twice.
@@ -176,15 +177,14 @@ Partial Public Class CLS_LORROREN : Implements I_FORMULARIO
                     End If
 
                     If mEjecutiva Then
-                        ' InStr returns the match position, and any nonzero position counts as
-                        ' True; this is a plain substring search, so a key matches anywhere inside
-                        ' the list text.
-                        If InStr(gPARAMS02.NoPagaFondoDepto, mTRABAJADOR.ClaveDepartamento.Trim) Then
+                        ' The list and the key are wrapped in commas, so only a whole listed key
+                        ' matches; an empty key never matches.
+                        If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then
                             ' Leaving here skips the Exento and Gravado lines at the end, so Total
                             ' stays 0 while the previous Exento and Gravado of "13" are kept.
                             Exit Function
                         End If
-                        If InStr(gPARAMS02.NoPagaFondoPuesto, mTRABAJADOR.ClavePuesto.Trim) Then
+                        If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                             Exit Function
                         End If
 
@@ -691,9 +691,9 @@ Partial Public Class CLS_LORROREN : Implements I_FORMULARIO
             If mDiasFebrero = 31 And Mid(mPer.Categoria, 1, 1) = "Q" And mPer.IsMesFin And Mid(Cls01.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                 mPagoMQ = 1
             End If
-            ' DateDiff by year counts calendar-year boundaries crossed, not full anniversaries, so
-            ' a hire in December and a period ending the next January gives 1 + 1 = 2.
-            mA = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years of service plus one, so a hire in December and a period ending the
+            ' next January gives 0 + 1 = 1.
+            mA = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Dim dtVacaProp As DataRow()
             ' The row is chosen by worker type and seniority mA, and only the first match is used;
