@@ -171,8 +171,8 @@ Partial Public Class CLS_LORROREN
             mCONCEPTOS("21").Exento = mCONCEPTOS("21").Total
             mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
           Else
-            mCONCEPTOS("EX21").Total = _15UMAS
-            mCONCEPTOS("21").Exento = _15UMAS
+            mCONCEPTOS("EX21").Total = Math.Min(_15UMAS, mCONCEPTOS("21").Total)
+            mCONCEPTOS("21").Exento = mCONCEPTOS("EX21").Total
             mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
           End If
         End If
@@ -311,14 +311,14 @@ Partial Public Class CLS_LORROREN
           Else
 
             If _15UMAS > mCONCEPTOS("21").Total And mCONCEPTOS("21").Total > 0 Then
-              mCONCEPTOS("EX21").Total = _15UMAS
+              mCONCEPTOS("EX21").Total = mCONCEPTOS("21").Total
               'EXCEDENTE INDEBIDO
               mCONCEPTOS("PGR1").Total += (mCONCEPTOS("21").Total - _15UMAS)
-              mCONCEPTOS("21").Exento = _15UMAS
+              mCONCEPTOS("21").Exento = mCONCEPTOS("21").Total
               mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
             Else
-              mCONCEPTOS("EX21").Total = mCONCEPTOS("21").Total
-              mCONCEPTOS("21").Exento = mCONCEPTOS("21").Total
+              mCONCEPTOS("EX21").Total = Math.Min(_15UMAS, mCONCEPTOS("21").Total)
+              mCONCEPTOS("21").Exento = mCONCEPTOS("EX21").Total
               mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
             End If
 
@@ -401,8 +401,8 @@ Partial Public Class CLS_LORROREN
             mCONCEPTOS("21").Exento = mCONCEPTOS("21").Total
             mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
           Else
-            mCONCEPTOS("EX21").Total = _15UMAS
-            mCONCEPTOS("21").Exento = _15UMAS
+            mCONCEPTOS("EX21").Total = Math.Min(_15UMAS, mCONCEPTOS("21").Total)
+            mCONCEPTOS("21").Exento = mCONCEPTOS("EX21").Total
             mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
           End If
         End If
