@@ -169,7 +169,8 @@ Partial Public Class CLS_LORROREN
 
             With mCONCEPTOS
                 Dim SalarioMinimo As Double = gPARAMS02.SalarioMinimoZona
-                Dim LimiteExento_ As Double = SalarioMinimo * 30
+                Dim LimiteExento_ As Double = SalarioMinimo * 30 - mANUALES("EX30").AcumuladoAnual
+                If LimiteExento_ < 0 Then LimiteExento_ = 0
                 ' The day count is taken from the month of the period's start date.
                 Dim DiasMes As Integer = DateTime.DaysInMonth(Year(mPERIODO.FechaInicial), Month(mPERIODO.FechaInicial))
 
@@ -179,8 +180,8 @@ Partial Public Class CLS_LORROREN
                 If .Item("30").Capturado = True Then
                     .Item("30").Total = .Item("30").Cap1
                     ' When the Total equals the limit, the Else branch runs, which also gives
-                    ' Gravado 0. Unlike p_30_AGUINALDO_, this cap of 30 minimum wages ignores the
-                    ' annual EX30 accumulated amount and adds nothing to PGR2.
+                    ' Gravado 0. Like p_30_AGUINALDO_, this cap of 30 minimum wages is reduced by the
+                    ' annual EX30 accumulated amount, but it adds nothing to PGR2.
                     If LimiteExento_ > .Item("30").Total Then
                         .Item("30").Exento = .Item("30").Total
                         .Item("30").Gravado = 0
@@ -202,10 +203,9 @@ Partial Public Class CLS_LORROREN
                         days_bono = 1
                     End If
 
-                    ' DateDiff by year counts calendar-year boundaries, not full years worked. A
-                    ' hire in one December and a period ending the next January gives 1, so
-                    ' antiguedad is 2.
-                    Dim antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    ' Completed years of service plus one. A hire in one December and a period
+                    ' ending the next January gives 0, so antiguedad is 1.
+                    Dim antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                     ' Doubling apostrophes keeps a worker type that contains a quote from breaking
                     ' the filter expression. antiguedad is compared as a quoted value. With no
@@ -375,7 +375,7 @@ Partial Public Class CLS_LORROREN
 
                     'PREMIO DE FORMADORES    "CEN,CJH"
                     'PREMIO DE AUXILIARES    "CAM"
-                    If InStr("CEN,CJH,CAM", mTRABAJADOR.TipoTrabajador.Trim) Then
+                    If InStr(",CEN,CJH,CAM,", "," & mTRABAJADOR.TipoTrabajador.Trim & ",") Then
                         If gPARAMS02.PremioPuntualidadCp > 0 Then
                             ' PremioPuntualidadCp takes priority over PremioPuntualidadCc.
                             ' Example: SM 100, Cp 0.1, DVIG 15, DAUS 2 gives 100 × 0.1 × 13 = 130.
@@ -458,7 +458,7 @@ Partial Public Class CLS_LORROREN
 
                     'PREMIO DE FORMADORES    "CEN,CJH"
                     'PREMIO DE AUXILIARES    "CAM"
-                    If InStr("CEN,CJH,CAM", mTRABAJADOR.TipoTrabajador.Trim) Then
+                    If InStr(",CEN,CJH,CAM,", "," & mTRABAJADOR.TipoTrabajador.Trim & ",") Then
                         If gPARAMS02.PremioAsistenciaCp > 0 Then
 
                             .Total = SM * gPARAMS02.PremioAsistenciaCp * (mCONCEPTOS("DVIG").Total - mCONCEPTOS("DAUS").Total)
