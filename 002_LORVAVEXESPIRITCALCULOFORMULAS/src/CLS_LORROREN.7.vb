@@ -136,9 +136,9 @@ Partial Public Class CLS_LORROREN
                     ' harmless, because Double division gives Infinity or NaN rather than raising.
                     PBGRAV1 = IIf(DIAS_VIGENTES > 0, oANUALES.ITEM("PGR1").AcumuladoMensual + oCONCEPTOS.ITEM("PGR1").Total, 0)
                 Else
-                    ' Outside month end, the pay is projected to a month by days. For example
-                    ' (5,000 + 5,000) / 15 * 30 = 20,000.
-                    PBGRAV1 = IIf(DIAS_VIGENTES > 0, ((oTRABAJADOR.PGR1_anterior + oCONCEPTOS.ITEM("PGR1").Total) / DIAS_VIGENTES) * DIAS_PROYECTA, 0)
+                    ' Outside month end, the pay is projected to a month by the accumulated days.
+                    ' For example (5,000 + 5,000) / 30 * 30 = 10,000.
+                    PBGRAV1 = IIf(DIAS_VIGENTES > 0, ((oTRABAJADOR.PGR1_anterior + oCONCEPTOS.ITEM("PGR1").Total) / I8) * DIAS_PROYECTA, 0)
                 End If
 
 
