@@ -57,10 +57,10 @@ Partial Public Class CLS_LORROREN
                 If .Item("51E").Cap1 <> 0 Then
                     .Item("51E").Total = .Item("51E").Cap1
                 Else
-                    If .Item("56C").Cap2 <> 0 Then
+                    If .Item("51E").Cap2 <> 0 Then
                         .Item("51E").Total = .Item("51E").Cap2
                     Else
-                        If .Item("56C").Cap3 <> 0 Then
+                        If .Item("51E").Cap3 <> 0 Then
                             .Item("51E").Total = .Item("51E").Cap3
                         End If
                     End If
