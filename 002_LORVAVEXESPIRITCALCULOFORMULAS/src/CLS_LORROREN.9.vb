@@ -317,10 +317,8 @@ ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTI
                         If mCONCEPTOS.Item("58A").Capturado Then
                             mCONCEPTOS.Item("58A").Total = mCONCEPTOS.Item("58A").Cap1
                         Else
-                            ' InStr returns the position of the trimmed type inside "SAK", and any
-                            ' non-zero position counts as true. This is a containment test, not an
-                            ' equality test.
-                            If InStr("SAK", .TipoTrabajador.Trim) Then
+                            ' Only workers whose trimmed type is exactly "SAK" get the charge.
+                            If .TipoTrabajador.Trim = "SAK" Then
                                 mCONCEPTOS.Item("58A").Total = 34.5
                             End If
                         End If
@@ -387,9 +385,9 @@ ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTI
                                 End If
                             End If
                         Else
-                            ' Containment test against the comma-separated list. Canteen charge
+                            ' Exact match against the listed types. Canteen charge
                             ' equals concepts 40 plus 41, which must already be calculated.
-                            If InStr("CEN,CJH,CAM", mTRABAJADOR.TipoTrabajador.Trim) Then
+                            If InStr(",CEN,CJH,CAM,", "," & mTRABAJADOR.TipoTrabajador.Trim & ",") Then
                                 mCONCEPTOS.Item("59").Total = mCONCEPTOS.Item("40").Total + mCONCEPTOS.Item("41").Total
                             End If
                         End If
