@@ -211,12 +211,12 @@ Partial Public Class CLS_LORROREN_fin
                         mCPT("19").Gravado = mCPT("19").Total - mCPT("19").Exento
                     End If
                 ElseIf mCPT("19").Cap1 <> 0 Then
-                    ' InStr is a substring test on each parameter list, so a key contained in a
-                    ' longer listed key also matches. Each exclusion leaves through Exit Function
-                    ' before EX19 is added to EXEN.
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalTT, mTRABAJADOR19.TipoTrabajador.Trim) Then Exit Function
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, mTRABAJADOR19.ClaveDepartamento.Trim) Then Exit Function
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, mTRABAJADOR19.ClavePuesto.Trim) Then Exit Function
+                    ' Each parameter list and key are wrapped in commas, so only a whole listed key
+                    ' matches and an empty key never does. Each exclusion leaves through Exit
+                    ' Function before EX19 is added to EXEN.
+                    If mTRABAJADOR19.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTRABAJADOR19.TipoTrabajador.Trim & ",") <> 0 Then Exit Function
+                    If mTRABAJADOR19.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTRABAJADOR19.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                    If mTRABAJADOR19.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTRABAJADOR19.ClavePuesto.Trim & ",") <> 0 Then Exit Function
                     ' An employee whose rest day is Sunday gets no premium.
                     If mTRABAJADOR19.Descanso1.Trim = "DOMINGO" Or mTRABAJADOR19.Descanso2.Trim = "DOMINGO" Then Exit Function
                     '
@@ -317,7 +317,7 @@ Partial Public Class CLS_LORROREN_fin
                 ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                     ' Whole years of service select the factor row, with a minimum of 1 year.
                     lDias_30 = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    lDias_30 = lDias_30 / 365
+                    lDias_30 = lDias_30 \ 365
                     lDias_30 = Decimal.Truncate(lDias_30)
                     lDias_30 = IIf(lDias_30 <= 0, 1, lDias_30)
                     mDIAS_PROP = 0
@@ -428,7 +428,7 @@ Partial Public Class CLS_LORROREN_fin
                     Dim mFECHA30 As Date
                     Dim mDIAS_IMSS30 As String
                     '
-                    mFECHA30 = "01/01/" & Date.Now.Year
+                    mFECHA30 = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                     ' Someone hired this year earns the bonus only from the hire date.
                     If mFINIQUITO.FechaIngreso >= mFECHA30 Then
                         'ADQUIRIO LOS DERECHOS LABORALES EN EL AÑO EN QUE LABORO
@@ -466,7 +466,7 @@ Partial Public Class CLS_LORROREN_fin
                     mCPT("30").Total = ImporteAguinaldo
                 ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
                     lDIAS_AGUI = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    lDIAS_AGUI = lDIAS_AGUI / 365
+                    lDIAS_AGUI = lDIAS_AGUI \ 365
                     lDIAS_AGUI = Decimal.Truncate(lDIAS_AGUI)
                     lDIAS_AGUI = IIf(lDIAS_AGUI <= 0, 1, lDIAS_AGUI)
                     DiasSueldo = 0
@@ -546,8 +546,8 @@ Partial Public Class CLS_LORROREN_fin
                         mCPT("32").Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR32.SueldoDiario
                         mCPT("32").Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        mCPT("32").Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        mCPT("32").Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR32.SueldoDiario
+                        mCPT("32").Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        mCPT("32").Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR32.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         mCPT("32").Cap1 = mFINIQUITO.IndeminizacionDias
                         mCPT("32").Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR32.SueldoDiario
@@ -565,8 +565,8 @@ Partial Public Class CLS_LORROREN_fin
                         mCPT("32").Cap1 = mFINIQUITO.AntiguedadMonto / mCPT("32").Cap3
                         mCPT("32").Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        mCPT("32").Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                        mCPT("32").Total = mFINIQUITO.AntiguedadMeses * 30 * mCPT("32").Cap3
+                        mCPT("32").Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                        mCPT("32").Total = mFINIQUITO.IndemnizacionMeses * 30 * mCPT("32").Cap3
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         mCPT("32").Cap1 = mFINIQUITO.IndeminizacionDias
                         mCPT("32").Total = mFINIQUITO.IndeminizacionDias * mCPT("32").Cap3
@@ -1129,7 +1129,7 @@ Partial Public Class CLS_LORROREN_fin
                     constancia49Y.Total = 0
                 End If
             Else
-                If Not (mSALDOS("49Y") Is Nothing) Then
+                If Not (mSALDOS("64") Is Nothing) Then
                     constancia49Y.Total = mSALDOS("64").Saldo
                 End If
             End If
@@ -1324,9 +1324,12 @@ Partial Public Class CLS_LORROREN_fin
             Else
                 If Not (mSALDOS("54") Is Nothing) Then
                     ' Both fund balances are summed, plus the current concept 42 amount counted
-                    ' twice, less what 54B has already returned this year. Only the presence of
-                    ' balance "54" is checked before reading "54A".
-                    constancia54B.Total = mSALDOS("54").Saldo + mSALDOS("54A").Saldo + mCPT("42").Total * 2 - mACUMULADO_FONDO
+                    ' twice, less what 54B has already returned this year. Balance "54A" is added
+                    ' only when present.
+                    constancia54B.Total = mSALDOS("54").Saldo + mCPT("42").Total * 2 - mACUMULADO_FONDO
+                    If Not (mSALDOS("54A") Is Nothing) Then
+                        constancia54B.Total += mSALDOS("54A").Saldo
+                    End If
                 End If
             End If
         Catch ex As Exception
