@@ -366,7 +366,7 @@ Partial Public Class CLS_LORVADEX
                 End If
 
             Else
-                If Max_Ex > mCOL.Item("21").Total And mCOL.Item("21").Total > 0 Then
+                If Max_Ex < mCOL.Item("21").Total And mCOL.Item("21").Total > 0 Then
                     mCOL.Item("EX21").Total = Max_Ex
                     mCOL.Item("21").Exento = Max_Ex
                     mCOL.Item("21").Gravado = mCOL.Item("21").Total - mCOL.Item("21").Exento
@@ -496,7 +496,7 @@ Partial Public Class CLS_LORVADEX
                         mCOL.Item("21").Gravado = mCOL.Item("21").Total - mCOL.Item("21").Exento
                     End If
                 Else
-                    If Max_Ex > mCOL.Item("21").Total And mCOL.Item("21").Total > 0 Then
+                    If Max_Ex < mCOL.Item("21").Total And mCOL.Item("21").Total > 0 Then
                         mCOL.Item("EX21").Total = Max_Ex
                         mCOL.Item("21").Exento = Max_Ex
                         mCOL.Item("21").Gravado = mCOL.Item("21").Total - mCOL.Item("21").Exento
@@ -571,7 +571,7 @@ Partial Public Class CLS_LORVADEX
                     End If
 
                 Else
-                    If Max_Ex > mCOL.Item("21").Total And mCOL.Item("21").Total > 0 Then
+                    If Max_Ex < mCOL.Item("21").Total And mCOL.Item("21").Total > 0 Then
                         mCOL.Item("EX21").Total = Max_Ex
                         mCOL.Item("21").Exento = Max_Ex
                         mCOL.Item("21").Gravado = mCOL.Item("21").Total - mCOL.Item("21").Exento
