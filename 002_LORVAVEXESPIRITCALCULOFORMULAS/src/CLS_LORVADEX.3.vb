@@ -450,7 +450,7 @@ Partial Public Class CLS_LORVADEX
                         End If
                     End If
                     '==============================================================================================
-                    If mTRA.SueldoDiario < mSueldoMinimoMensual Then
+                    If mTRA.SueldoDiario < mSueldoMinimoMensual OrElse mDiasFaltas > 0 Then
                         .Item("40").Total = 0
                     End If
                 End If
