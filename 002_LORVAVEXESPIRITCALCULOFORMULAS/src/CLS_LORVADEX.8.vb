@@ -26,10 +26,9 @@ Partial Public Class CLS_LORVADEX
     Public Function c_PROAG_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                ' DateDiff by year counts calendar-year boundaries crossed, not full years worked.
-                ' A worker hired in the last days of one year, with a period ending early the
-                ' next, gets 1 here and so looks up seniority row 2.
-                Dim mANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Seniority counts full years worked up to the period end, plus one, so a worker
+                ' in the first year of service looks up seniority row 1.
+                Dim mANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim mDAGUI As Integer
                 Dim mPROAG As Double
                 ' Takes the first row matching the worker type and seniority year. Seniority is
@@ -56,7 +55,7 @@ Partial Public Class CLS_LORVADEX
     Public Function c_AGUI_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                Dim mANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim mANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim mDAGUI As Integer
                 Dim mPROAG As Double
                 Dim DataRows() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")
@@ -95,7 +94,7 @@ Partial Public Class CLS_LORVADEX
                     End If
                 Else
 
-                    Dim mANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    Dim mANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                     Dim mDVACA As Integer
                     Dim mPROV As Double
                     Dim DataRows() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")
@@ -115,7 +114,7 @@ Partial Public Class CLS_LORVADEX
     Public Function c_PROPV_PROVISION_PRIMA_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                Dim mANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim mANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 Dim mDVAC As Integer
                 Dim mPORCENT As Double
                 Dim mPROPV As Double
@@ -451,9 +450,9 @@ Partial Public Class CLS_LORVADEX
             Dim mCLAVE As String
             For Each mCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
                 mCLAVE = mCONCEPTO.Clave.Trim & ","
-                ' InStr returns a position, and a nonzero position acts as true. Every key in the
-                ' list must be followed by a comma, including the last one.
-                If InStr(gPARAMS02.Conceptos2pSn, mCLAVE) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza = True Then
+                ' InStr returns a position, and a nonzero position acts as true. The list is wrapped
+                ' in commas and the key searched as ",key,", so only a whole key matches.
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & mCLAVE) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza = True Then
                     ' The rate is a plain multiplier: with 0.02, a total of 5000 adds 100.
                     mCONCEPTOS("2%SN").Total += (mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina)
                 End If
