@@ -132,7 +132,7 @@ Partial Public Class CLS_LORVADEX
         Dim no_primas As Double
         Dim dt_result As New DataTable
         Dim dr_result As DataRow
-        Dim x_conn As SqlClient.SqlConnection
+        Dim x_conn As SqlClient.SqlConnection = Nothing
         Dim x_comm As SqlClient.SqlCommand
         Dim x_adap As SqlClient.SqlDataAdapter
 
@@ -161,6 +161,8 @@ Partial Public Class CLS_LORVADEX
         Catch ex As Exception
             MessageBox.Show("Get_No_Primas_: " & ex.Message)
             Exit Function
+        Finally
+            If x_conn IsNot Nothing Then x_conn.Dispose()
         End Try
 
     End Function
