@@ -203,6 +203,7 @@ Partial Public Class CLS_LORVADEX
                 .Item("10").Cap1 = 0
                 .Item("10").Total = 0
                 .Item("EX10").Total = 0
+                Dim wkCaptura11 As Double = .Item("11").Cap1
                 .Item("11").Cap1 = 0
                 .Item("11").Total = 0
                 .Item("BIMS").Total = 0
@@ -269,7 +270,7 @@ Partial Public Class CLS_LORVADEX
                         ' *** FIN EXENTAS
                         ' HORAS EXTRAS TRIPLES ****************
                         wkPercepciones = wkTIEMPoEXTRA.HorasExtraActuales - CInt(wkNoS20)
-                        If Not .Item("11").Cap1 = 0 Then wkPercepciones = .Item("11").Cap1 ' CAPTURA MANUAL
+                        If Not wkCaptura11 = 0 Then wkPercepciones = wkCaptura11 ' CAPTURA MANUAL
                         wkResult3 = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, wkPercepciones)
                         .Item("11").Cap1 += wkPercepciones
                         .Item("11").Total += wkResult3(0)
@@ -288,8 +289,8 @@ Partial Public Class CLS_LORVADEX
                         .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
                         ' *** FIN EXENTAS
                         ' *** GRAVADAS **************************
-                        If Not .Item("11").Cap1 = 0 Then '		'CAPTURA MANUAL
-                            wkPercepciones = .Item("11").Cap1
+                        If Not wkCaptura11 = 0 Then '		'CAPTURA MANUAL
+                            wkPercepciones = wkCaptura11
                             wkResult3 = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, wkPercepciones)
                             .Item("11").Cap1 += wkPercepciones
                             .Item("11").Total += wkResult3(0)
