@@ -287,7 +287,7 @@ Partial Public Class CLS_LORVADEX_fin
     ''' <remarks></remarks>
     Public Overrides Function p_30_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)
         ' Year-end bonus. A capture sets the amount directly. Otherwise it is prorated from
-        ' January 1 of the current year by the system clock, not the termination year, or from the
+        ' January 1 of the termination year, or from the
         ' hire date if later. The exemption below applies either way.
         Try
 
@@ -309,7 +309,7 @@ Partial Public Class CLS_LORVADEX_fin
                 End If
             Else
 
-                FechaInicio = "01/01/" & Date.Now.Year.ToString
+                FechaInicio = New Date(Trabajador.FechaBaja.Year, 1, 1)
                 If Trabajador.FechaIngreso >= FechaInicio Then
                     FechaInicio = mTRABAJADOR.FechaIngreso
                 End If
@@ -439,11 +439,11 @@ Partial Public Class CLS_LORVADEX_fin
             If mFINIQUITO.AntiguedadMonto <> 0 Then
                 mCONCEPTOS.Item("32A").Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                 mCONCEPTOS.Item("32A").Total = mFINIQUITO.AntiguedadMonto
-            ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
+            ElseIf mFINIQUITO.AntiguedadMeses <> 0 Then
                 mCONCEPTOS.Item("32A").Cap1 = mFINIQUITO.AntiguedadMeses * 30
                 mCONCEPTOS.Item("32A").Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
 
-            ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
+            ElseIf mFINIQUITO.AntiguedadDias <> 0 Then
 
                 mCONCEPTOS.Item("32A").Cap1 = mFINIQUITO.AntiguedadDias
                 mCONCEPTOS.Item("32A").Total = mFINIQUITO.AntiguedadDias * mTRABAJADOR.SueldoDiario
@@ -1004,8 +1004,8 @@ Partial Public Class CLS_LORVADEX_fin
     End Function
 #End Region
     Public Function d_71_DEVOLUCION_FONDO_AHORRO_(ByVal mTRABAJADOR As CLS_TRABAJADOR, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mACUMULADOS As CLS_COLLECTION_CONCEPTOS)
-        ' Savings fund return. Cap1 is used whenever it is non-zero or 71 is captured. Cap2 and
-        ' Cap3 are reached only when neither holds.
+        ' Savings fund return. Cap1 is used whenever it is non-zero, or when 71 is captured with
+        ' no Cap2 or Cap3. Cap2 and Cap3 are reached otherwise.
         Try
 
         Dim vEx54 As CLS_CONCEPTO
@@ -1014,7 +1014,7 @@ Partial Public Class CLS_LORVADEX_fin
         Dim MESES As CLS_COLLECTION_CONCEPTOS = mACUMULADOS
         '************************************************************************************
         With CONCEPTOS
-            If .Item("71").Cap1 <> 0 Or .Item("71").Capturado Then
+            If .Item("71").Cap1 <> 0 Or (.Item("71").Capturado And .Item("71").Cap2 = 0 And .Item("71").Cap3 = 0) Then
                 .Item("71").Total = .Item("71").Cap1
             Else
                 If .Item("71").Cap2 <> 0 Then
@@ -1081,7 +1081,7 @@ Partial Public Class CLS_LORVADEX_fin
         Dim Periodo As CLS_PERIODO = mPERIODO
         Dim Trabajador As CLS_TRABAJADORc = mTRABAJADOR, CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
         With CONCEPTOS
-            If .Item("DVIG").Capturado Or .Item("DVIG").Cap1 <> 0 Or .Item("DVIG").Cap1 = 0 Then
+            If .Item("DVIG").Capturado Or .Item("DVIG").Cap1 <> 0 Then
                 If .Item("DVIG").Cap1 <> 0 Then
                     .Item("DVIG").Total = .Item("DVIG").Cap1
                 Else
@@ -1119,7 +1119,7 @@ Partial Public Class CLS_LORVADEX_fin
         Dim DiasVacANT As Integer = 0
         Dim Trabajador As CLS_TRABAJADORc = mTRABAJADOR, CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
         With CONCEPTOS
-            If .Item("DAUS").Capturado Or .Item("DAUS").Cap1 <> 0 Or .Item("DAUS").Cap1 = 0 Then
+            If .Item("DAUS").Capturado Or .Item("DAUS").Cap1 <> 0 Then
                 If .Item("DAUS").Cap1 <> 0 Then
                     .Item("DAUS").Total = .Item("DAUS").Cap1
                 Else
