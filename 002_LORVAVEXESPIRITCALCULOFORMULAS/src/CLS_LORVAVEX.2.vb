@@ -312,7 +312,7 @@ Partial Public Class CLS_LORVAVEX
                                 .Item("21").Gravado = .Item("21").Total
                             End If
                         Else
-                            If SalarioMinimo > .Item("21").Total And .Item("21").Total > 0 Then
+                            If SalarioMinimo > .Item("21").Total And .Item("21").Total >= 0 Then
                                 .Item("EX21").Total = .Item("21").Total
 
                                 .Item("PGR1").Total += .Item("21").Total - SalarioMinimo
@@ -438,10 +438,10 @@ Partial Public Class CLS_LORVAVEX
 
                                 .Item("21").Cap3 = .Item("21").Total / 365
 
-                                Dim aniversarioSubsidio As Date = CDate("16" + "/" + "01" + "/2014")
-                                Dim dias As Long = DateDiff(DateInterval.Day, aniversarioSubsidio, CDate(FechaAniversario.Day.ToString() & "/" & FechaAniversario.Month.ToString() & "/" & DateTime.Now.Year))
+                                Dim aniversarioSubsidio As Date = New Date(2014, 1, 16)
+                                Dim dias As Long = Math.Min(DateDiff(DateInterval.Day, aniversarioSubsidio, New Date(mPERIODO.Ejercicio, FechaAniversario.Month, FechaAniversario.Day)), 365)
                                 Dim mPERIODOFinal As DateTime = mPERIODO.FechaFinal()
-                                Dim fechaAniversarioPeriodo As Date = CDate(FechaAniversario.Day.ToString() & "/" & FechaAniversario.Month.ToString() & "/" & DateTime.Now.Year)
+                                Dim fechaAniversarioPeriodo As Date = New Date(mPERIODO.Ejercicio, FechaAniversario.Month, FechaAniversario.Day)
                                 Dim dia_ As Integer = dias And (mPERIODOFinal >= fechaAniversarioPeriodo)
                                 .Item("21").Total = .Item("21").Cap3 * dia_
                             End If
@@ -481,7 +481,7 @@ Partial Public Class CLS_LORVAVEX
                                 End If
 
                             Else
-                                If SalarioMinimo > .Item("21").Total And .Item("21").Total > 0 Then
+                                If SalarioMinimo < .Item("21").Total And .Item("21").Total > 0 Then
                                     .Item("EX21").Total = SalarioMinimo
 
                                     .Item("PGR1").Total += .Item("21").Total - SalarioMinimo
@@ -566,7 +566,7 @@ Partial Public Class CLS_LORVAVEX
                             End If
 
                         Else
-                            If SalarioMinimo > .Item("21").Total And .Item("21").Total > 0 Then
+                            If SalarioMinimo > .Item("21").Total And .Item("21").Total >= 0 Then
                                 .Item("EX21").Total = .Item("21").Total
 
                                 .Item("PGR1").Total += .Item("21").Total - SalarioMinimo
