@@ -623,10 +623,10 @@ Partial Public Class CLS_LORVAVEX
 
 
             For Each pCONCEPTO In mCONCEPTOS
-                ' Keys are matched with a trailing comma, so every key in ConceptosPrevisionSocial
-                ' must be followed by a comma, the last one included (for example "A1,B2,").
+                ' The list is wrapped in commas and the key searched as ",key,", so only a whole
+                ' key in ConceptosPrevisionSocial matches, the last one included.
                 vClaveConcepto = pCONCEPTO.Clave.Trim & ","
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, vClaveConcepto) And pCONCEPTO.TipoConcepto.Trim = "P" Then
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & vClaveConcepto) > 0 And pCONCEPTO.TipoConcepto.Trim = "P" Then
                     ' The sum adds onto 49's current total and nothing resets it here, so running
                     ' this twice counts the concepts twice.
                     pCONCEPTOS("49").Total += pCONCEPTO.Total
