@@ -260,9 +260,9 @@ Partial Public Class CLS_LORVAVEX
                             pgci = 1
                         End If
 
-                        ' DateDiff by year counts calendar-year boundaries crossed, not full years
-                        ' served. The +1 makes the first year look up antiguedad 1.
-                        antig = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                        ' Full years served up to the period end. The +1 makes the first year look
+                        ' up antiguedad 1.
+                        antig = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                         'PROPORCIONANDO LA PROVISION SOLO PERIODOS DE NOMINA.
                         Dim drs() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antig & "'")
                         If drs.Length > 0 Then
@@ -306,7 +306,7 @@ Partial Public Class CLS_LORVAVEX
                             pgci = 1
                         End If
 
-                        antig = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                        antig = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                         'PROPORCIONANDO LA PROVISION SOLO PERIODOS DE NOMINA.
                         Dim drs() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antig & "'")
                         If drs.Length > 0 Then
@@ -367,7 +367,7 @@ Partial Public Class CLS_LORVAVEX
 
             With mCONCEPTOS
                 GCI = IIf(Mid$(mPERIODO.Categoria, 1, 1) = "S", 1, 0)
-                antig = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                antig = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 Dim drs() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & antig & "'")
                 If drs.Length > 0 Then
@@ -397,10 +397,9 @@ Partial Public Class CLS_LORVAVEX
                 Con = exist.Clave.Trim & ","
                 ' InStr returns a position, not a Boolean. Combined by bitwise And with the three
                 ' Boolean tests (True is -1), the result is nonzero only when the key is found and
-                ' all three tests hold. The comma added to the key keeps it from matching the
-                ' start of a longer key, so every key in Conceptos2pSn must end with a comma, the
-                ' last one included.
-                If (InStr(gPARAMS02.Conceptos2pSn, Con) And _
+                ' all three tests hold. The list is wrapped in commas and the key searched as
+                ' ",key,", so only a whole key in Conceptos2pSn matches, the last one included.
+                If (InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & Con) And _
                     (exist.TipoConcepto.Trim = "P") And _
                     (exist.Total <> 0) And _
                     exist.Totaliza = True) Then
@@ -410,7 +409,7 @@ Partial Public Class CLS_LORVAVEX
                     mCONCEPTOS.Item("B2%N").Total = mCONCEPTOS.Item("B2%N").Total + exist.Total
                 End If
                 ' 28/05/2020 A?ADIMOS LOS CONCEPTOS EXENTOS PARA EL IETU
-                If InStr(gPARAMS02.ConceptosIETU, exist.Clave.Trim) Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & exist.Clave.Trim & ",") > 0 Then
                     mCONCEPTOS.Item("BIETU").Total = mCONCEPTOS.Item("BIETU").Total + exist.Total
                 End If
 
@@ -488,6 +487,7 @@ Partial Public Class CLS_LORVAVEX
                 .Item("DAUS").Total = mTRABAJADOR.DiasAusentismo
                 If UCase(mTRABAJADOR.TipoPago.Trim) = "TARJETA" Or UCase(mTRABAJADOR.TipoPago.Trim) = "CHEQUE" Then
                     .Item("CHEQ").Total = 0
+                    .Item("TARJ").Total = 0
                 Else
                     .Item("TOTA").Total = 0
                 End If
