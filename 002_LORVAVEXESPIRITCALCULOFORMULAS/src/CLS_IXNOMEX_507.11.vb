@@ -357,10 +357,9 @@ Partial Public Class CLS_IXNOMEX_507
     Public Function c_PROAG_PROVISION_AGUINALDO_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            ' DateDiff by year counts calendar-year boundaries crossed, not completed years. A
-            ' hire in December therefore reaches antiguedad 2 in the following January. The +1
-            ' makes the first year 1.
-            Dim antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years plus one, so the first year is 1. A hire in December is still in
+            ' year 1 in the following January.
+            Dim antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim ROWS() As DataRow
 
             Dim diasaguinaldo As Integer
@@ -403,7 +402,7 @@ Partial Public Class CLS_IXNOMEX_507
                 mesFin = 1
             End If
 
-            Dim antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim ROWS() As DataRow
 
             Dim diasaguinaldo As Integer
@@ -445,7 +444,7 @@ Partial Public Class CLS_IXNOMEX_507
 
             Dim precio_vacaciones_anual As Double
 
-            Dim antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim ROWS() As DataRow
 
             Dim diasvacaciones As Integer
@@ -473,7 +472,7 @@ Partial Public Class CLS_IXNOMEX_507
     Public Function c_PROPV_PROVISION_PRIMA_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             Dim CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
-            Dim antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim ROWS() As DataRow
 
             Dim diasvacaciones As Integer

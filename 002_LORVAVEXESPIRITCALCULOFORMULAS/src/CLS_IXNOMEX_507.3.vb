@@ -55,9 +55,9 @@ Partial Public Class CLS_IXNOMEX_507
                 propocion = 1
             End If
 
-            ' DateDiff by year counts calendar-year boundaries, not completed years. A
-            ' December hire with a period ending the next January gives 1 + 1 = 2.
-            antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years plus one. A December hire with a period ending the next January
+            ' gives 0 + 1 = 1.
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' Single quotes in the worker type are doubled so the DataTable filter stays
             ' valid. If no row matches, the factor stays 0 and concepts 20A and 21 get 0.
             Dim rowsTIPOSINTEGRACION() As DataRow = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & antiguedad & "'")
@@ -281,8 +281,8 @@ Partial Public Class CLS_IXNOMEX_507
                     fecha_ing = fecha_ing.AddDays(-1)
                 End If
             End If
-            ' CDate parses this text with the current culture, so the culture must read day
-            ' before month.
+            ' The text is day/month/year and is parsed as such whatever the regional date
+            ' format.
             fperiodo = fecha_ing.Day.ToString & "/" & fecha_ing.Month.ToString & "/" & periodo.Ejercicio.ToString.Trim
 
             ' PA pays in every period, with the period itself as the window.
@@ -309,8 +309,8 @@ Partial Public Class CLS_IXNOMEX_507
             ' year's anniversary falls inside the window. Someone hired inside the window gets
             ' nothing this year.
             If prima_vacacional_pagada = True And fecha_ing < f_perIni _
-            And f_perIni <= CDate(fperiodo) _
-            And f_perFin >= CDate(fperiodo) Then
+            And f_perIni <= Date.ParseExact(fperiodo, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture) _
+            And f_perFin >= Date.ParseExact(fperiodo, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture) Then
                 vaca = DateDiff(DateInterval.Day, fecha_ing, periodo.FechaInicial.AddMonths(-2)) / 365
                 vaca = Decimal.Truncate(vaca)
                 vaca += 1

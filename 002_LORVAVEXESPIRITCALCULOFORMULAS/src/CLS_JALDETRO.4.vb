@@ -228,7 +228,7 @@ Partial Public Class CLS_JALDETRO : Implements I_FORMULARIO
                     oConceptos.Item("21").Total = (oConceptos.Item("21").Cap1 * oTRABAJADOR.SueldoDiario * (oTRABAJADOR.f_pvaca / 100))
                 ElseIf oConceptos.Item("21").Cap2 <> 0 Then
                     '... Días
-                    oConceptos.Item("21").Total = (oConceptos.Item("21").Cap1 * oTRABAJADOR.SueldoDiario * (oConceptos.Item("21").Cap2 / 100))
+                    oConceptos.Item("21").Total = (oConceptos.Item("DVAC").Total * oTRABAJADOR.SueldoDiario * (oConceptos.Item("21").Cap2 / 100))
                 Else
                     '... Capturada
                     oConceptos.Item("21").Total = oConceptos.Item("21").Cap3
@@ -380,9 +380,8 @@ Partial Public Class CLS_JALDETRO : Implements I_FORMULARIO
             If Not (oPeriodo.IsBisiesto) And FechaAplicar.Day.ToString = "29" And FechaAplicar.Month.ToString = "2" Then
                 FechaAplicar = FechaAplicar.AddDays(-1)
             End If
-            ' The anniversary is rebuilt as a day/month/year string and parsed with CDate, so
-            ' it reads correctly only under a day-first date culture. The same applies to the
-            ' month window built from strings below.
+            ' The anniversary is rebuilt as a day/month/year string and parsed with that exact
+            ' format, independent of the current culture.
             dbAnual = FechaAplicar.Day.ToString & "/" & FechaAplicar.Month.ToString & "/" & oPeriodo.Ejercicio.ToString.Trim
             ' PA uses the current period's own dates as the window and always allows payment.
             If gPARAMS02.Frecuencia_PrimaVac.Trim = "PA" Then
@@ -394,8 +393,8 @@ Partial Public Class CLS_JALDETRO : Implements I_FORMULARIO
             ' only in that month's first period (IM) or last period (FM), so the premium can
             ' fall due once per month window.
             If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
-                FechaInicio = "1/" & oPeriodo.MesAcumula & "/" & oPeriodo.Ejercicio
-                FechaFinal = oPeriodo.Dias_Mes & "/" & oPeriodo.MesAcumula & "/" & oPeriodo.Ejercicio
+                FechaInicio = New Date(oPeriodo.Ejercicio, oPeriodo.MesAcumula, 1)
+                FechaFinal = New Date(oPeriodo.Ejercicio, oPeriodo.MesAcumula, oPeriodo.Dias_Mes)
                 If oPeriodo.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then
                     Aplicar = True
                 End If
@@ -411,7 +410,7 @@ Partial Public Class CLS_JALDETRO : Implements I_FORMULARIO
             ' Pays only when the hire date is before the window and the anniversary in the
             ' period year falls inside the window, both ends included. Otherwise 21 is left
             ' unchanged.
-            If Aplicar And FechaAplicar < FechaInicio And FechaInicio <= CDate(dbAnual) And FechaFinal >= CDate(dbAnual) Then
+            If Aplicar And FechaAplicar < FechaInicio And FechaInicio <= Date.ParseExact(dbAnual, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture) And FechaFinal >= Date.ParseExact(dbAnual, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture) Then
                 NumAniv = DateDiff(DateInterval.Day, FechaAplicar, oPeriodo.FechaInicial.AddMonths(-2)) / 365
                 NumAniv = Decimal.Truncate(NumAniv)
                 NumAniv = NumAniv + 1

@@ -81,9 +81,9 @@ Partial Public Class CLS_JALDETRO
                         Dim dtSele_Porc As DataRow()
                         Dim dr_Porc As DataRow
                         ' Rates come from the newest dbPORCIMSS row dated no later than the
-                        ' machine clock, not the period dates. If no row qualifies, every rate
-                        ' stays 0 and concept 52 ends at 0.
-                        dtSele_Porc = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                        ' period's start date. If no row qualifies, every rate stays 0 and
+                        ' concept 52 ends at 0.
+                        dtSele_Porc = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                         If dtSele_Porc.Length > 0 Then
                             dr_Porc = dtSele_Porc(0)
                             mCuotaPatAdicional = IIf(Not IsDBNull(dr_Porc("cpt")), dr_Porc("cpt"), 0)
@@ -371,7 +371,7 @@ Partial Public Class CLS_JALDETRO
                                 ' Credits granted on or before the cutoff use the discount
                                 ' table. Later ones take ValorCredito directly as a
                                 ' percentage.
-                                If DateTime.Compare(mTRABAJADOR_.FechaOtorgamiento, CDate("30/1/1998")) <= 0 Then
+                                If DateTime.Compare(mTRABAJADOR_.FechaOtorgamiento, New Date(1998, 1, 30)) <= 0 Then
 
                                     Dim mSalarioMinimo_ As Double = gPARAMS02.UMA_Diario
                                     Dim mVSM As Double

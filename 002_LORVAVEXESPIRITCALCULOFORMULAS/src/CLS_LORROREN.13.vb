@@ -57,10 +57,9 @@ Partial Public Class CLS_LORROREN
         Dim dtrRows() As DataRow
         Try
             With mCONCEPTOS
-                ' DateDiff by year counts calendar-year boundaries, not completed years, and +1
-                ' gives the service year in progress. Hired in December with the period ending the
-                ' next January gives 1 + 1 = 2.
-                lng_antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1 'fecha fin de periodo
+                ' Completed years plus one gives the service year in progress. Hired in December
+                ' with the period ending the next January gives 0 + 1 = 1.
+                lng_antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1 'fecha fin de periodo
                 ' Doubling apostrophes keeps a quote in the worker type from ending the filter
                 ' string. When no row matches, the amount stays 0 and PROAG is still overwritten
                 ' with 0.
@@ -101,7 +100,7 @@ Partial Public Class CLS_LORROREN
 
                 End With
 
-                lng_antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1 'fecha fin de periodo
+                lng_antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1 'fecha fin de periodo
                 dtrRows = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & Replace(mTRABAJADOR.TipoTrabajador.Trim, "'", "''") & "' AND antiguedad = '" & lng_antiguedad & "'")
                 If dtrRows.Length > 0 Then
                     lng_dias_vaca = dtrRows(0)("dias_aguinaldo")
@@ -138,7 +137,7 @@ Partial Public Class CLS_LORROREN
 
                 End With
 
-                lng_antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1 'fecha fin de periodo
+                lng_antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1 'fecha fin de periodo
                 dtrRows = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & Replace(mTRABAJADOR.TipoTrabajador.Trim, "'", "''") & "' AND antiguedad = '" & lng_antiguedad & "'")
                 If dtrRows.Length > 0 Then
                     ' This uses dias_vacaciones and the extra 31st day, with no premium factor;
@@ -162,7 +161,7 @@ Partial Public Class CLS_LORROREN
         Dim dtrRows() As DataRow
         Try
             With mCONCEPTOS
-                lng_antiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1 'fecha fin de periodo
+                lng_antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1 'fecha fin de periodo
                 dtrRows = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & Replace(mTRABAJADOR.TipoTrabajador.Trim, "'", "''") & "' AND antiguedad = '" & lng_antiguedad & "'")
                 If dtrRows.Length > 0 Then
                     lng_dias_vaca = dtrRows(0)("dias_vacaciones")
@@ -482,9 +481,9 @@ Partial Public Class CLS_LORROREN
                 For Each mCONCEPTO In mCONCEPTOS
                     strCONC2P = mCONCEPTO.Clave.Trim & ","
                     ' InStr returns a position, and a bitwise And with True (-1) keeps it nonzero,
-                    ' so any match counts as found. Keys are searched with a trailing comma, so
-                    ' every key in Conceptos2pSn, the last one too, needs a comma after it.
-                    If InStr(gPARAMS02.Conceptos2pSn, strCONC2P) And mCONCEPTO.TipoConcepto.Trim = "P" _
+                    ' so any match counts as found. The list is wrapped in commas and the key is
+                    ' searched between commas, so only a whole key in Conceptos2pSn matches.
+                    If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & strCONC2P) And mCONCEPTO.TipoConcepto.Trim = "P" _
                     And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
                         With .Item("2%SN")
                             ' The rate is multiplied as stored, unlike FactorSubcidio and
@@ -496,9 +495,9 @@ Partial Public Class CLS_LORROREN
                             .Total = .Total + CDbl(mCONCEPTO.Total)
                         End With
                     End If
-                    ' Here the key is searched without a comma, and a concept counts toward BIETU
+                    ' Here too only a whole key matches, and a concept counts toward BIETU
                     ' whatever its type, total or Totaliza flag.
-                    If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) <> 0 Then
+                    If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim & ",") <> 0 Then
                         With .Item("BIETU")
                             .Total = .Total + CDbl(mCONCEPTO.Total)
                         End With

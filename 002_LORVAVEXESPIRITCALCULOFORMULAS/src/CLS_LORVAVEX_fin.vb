@@ -453,11 +453,8 @@ Public Class CLS_LORVAVEX_fin
 
                 Else
                     If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
-                        ' The string is converted in the current culture. Day and month are
-                        ' both 01, so day-first and month-first cultures give the same date.
-                        ' The year comes from the system clock, not from the period or the
-                        ' termination date.
-                        dFechaPidioCalculo = "01/01/" & System.DateTime.Now.Year.ToString
+                        ' The window starts on January 1 of the termination year.
+                        dFechaPidioCalculo = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                         dFechaPidioCalculo = IIf(mFINIQUITO.FechaIngreso >= dFechaPidioCalculo, mFINIQUITO.FechaIngreso, dFechaPidioCalculo)
 
                         'Recupera los ausentismos de faltas y los resta de los dias a pagar
@@ -581,8 +578,8 @@ Public Class CLS_LORVAVEX_fin
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
                             ' Months are counted as 30 days each: 3 months give 90 days times
                             ' the daily wage.
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
 
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
@@ -600,8 +597,8 @@ Public Class CLS_LORVAVEX_fin
                             .Total = mFINIQUITO.AntiguedadMonto
 
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * .Cap3
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * .Cap3
 
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
