@@ -2,9 +2,9 @@
 -- CLS_CALCULO .2-.7 / CLS_FINIQUITO): 851 LORVEZA, 852 PELDADOR, 853 SOLVER, 854 VALMEVEL, 855 WELMEDEX,
 -- 856 CALDENOR, 857 VELNOTRO, 858 BAHIA, 859 BRISAVAN, 860 REEF, 861 SELTERA, 862 RSA, 863 CRYSTAL_LANRANIA, 864 CRYSTAL_NAR,
 -- 865 CRYSTAL_SELMERO, 866 CRYSTAL_SHAM, 867 CRYSTAL_VTA, 868 CRYSTAL_SYMERIO, 869 DISENO, 870 DISENOS, 871 DRATEREL,
--- 872 CYVEVIK, 873 ELLAVO, 874 GALMETOR. Cada una con su sucursal (dbENC7), su
+-- 872 CYVEVIK, 873 ELLAVO, 874 GALMETOR, 875 IXNOMEX. Cada una con su sucursal (dbENC7), su
 -- tipo de nómina 3 quincenal (tabla de ISR 55) y su periodo abierto (1 al 15 de diciembre de 2026, 15 días, parámetros
--- del periodo 23 de dbENC45; clave 202685 a 202708, 202684 + número de empresa - 850), y un trabajador (85N1) con sueldo
+-- del periodo 23 de dbENC45; clave 202685 a 202709, 202684 + número de empresa - 850), y un trabajador (85N1) con sueldo
 -- diario, alta afiliatoria, dos faltas (3 y 4 de diciembre, tipo F) y un préstamo (concepto 63: 5,000 en abonos de 500, saldo 3,000). Sueldo por día: sueldo_mensual
 -- en 0 (CALDENOR y VELNOTRO pagan el sueldo mensual como honorarios, concepto 01A).
 -- Libros nuevos (book de GarreVel): dbENC97 / dbDET97 ausentismos del trabajador (CLS_AusentismoTrabajadorDAL: cve146
@@ -100,7 +100,8 @@ INSERT INTO calc_clientes_t VALUES
     (21, '871', 'DRATEREL', 'EMPRESA FORMULARIO DRATEREL SA DE CV', 'EFD010101AD1', '8711', 'DURAN', 'TELLO', 'EVA', 'DUTE000303AD1', 580, 606.39),
     (22, '872', 'CYVEVIK', 'EMPRESA FORMULARIO CYVEVIK SA DE CV', 'EFC010101AD2', '8721', 'CUEVAS', 'VIKEZ', 'ABEL', 'CUVA010404AD2', 600, 627.30),
     (23, '873', 'ELLAVO', 'EMPRESA FORMULARIO ELLAVO SA DE CV', 'EFE010101AD3', '8731', 'ELIAS', 'LAVIN', 'ROSA', 'ELLR020505AD3', 620, 648.21),
-    (24, '874', 'GALMETOR', 'EMPRESA FORMULARIO GALMETOR SA DE CV', 'EFG010101AD4', '8741', 'GALVAN', 'METOR', 'JUAN', 'GAMJ030606AD4', 640, 669.12);
+    (24, '874', 'GALMETOR', 'EMPRESA FORMULARIO GALMETOR SA DE CV', 'EFG010101AD4', '8741', 'GALVAN', 'METOR', 'JUAN', 'GAMJ030606AD4', 640, 669.12),
+    (25, '875', 'IXNOMEX', 'EMPRESA FORMULARIO IXNOMEX SA DE CV', 'EFI010101AD5', '8751', 'IXTA', 'NOLASCO', 'MARTA', 'IXNM040707AD5', 500, 522.75);
 
 INSERT INTO dbENC102 (CVE_ENC, NUM_DOC, FHA_ALTA, USUARIO, cve153, txt204, txt205)
 SELECT 8500 + n, 8500 + n, '2026-01-01', 'ADMIN', empresa, nombre, rfc FROM calc_clientes_t
@@ -143,9 +144,9 @@ SELECT 8500 + n, 8500 + n, '2025-02-01', 'ADMIN', '2025-02-01', paterno, materno
        1, 0, 'NO', NULL, '2025-02-01', 8500 + n, 'CONFIANZA'
   FROM calc_clientes_t
 ON CONFLICT DO NOTHING;
--- Los de 864 a 874 ingresan el 11 de diciembre de 2026: quedan fuera del reparto de propinas del 1 al 10 que prueba
+-- Los de 864 a 875 ingresan el 11 de diciembre de 2026: quedan fuera del reparto de propinas del 1 al 10 que prueba
 -- PROGRAMAS_A_Tests, cuyo redondeo por trabajador cambia con cada trabajador más.
-UPDATE dbENC77 SET fha90 = '2026-12-11', fha569 = '2026-12-11', Fecha_Antiguedad = '2026-12-11' WHERE cve107 IN ('8641', '8651', '8661', '8671', '8681', '8691', '8701', '8711', '8721', '8731', '8741');
+UPDATE dbENC77 SET fha90 = '2026-12-11', fha569 = '2026-12-11', Fecha_Antiguedad = '2026-12-11' WHERE cve107 IN ('8641', '8651', '8661', '8671', '8681', '8691', '8701', '8711', '8721', '8731', '8741', '8751');
 
 -- Su tipo de integración CONFIANZA en la empresa (el finiquito, NC620010_01, lee de él los días de aguinaldo,
 -- vacaciones y prima por años de antigüedad): las mismas prestaciones que el de la 001 (dbDET4 NUM_DOC 1, de 032).

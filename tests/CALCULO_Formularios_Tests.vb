@@ -456,4 +456,35 @@ Public Class CALCULO_Formularios_Tests
         Assert.Equal(15 / 365 * 318 * 520, AguinaldoDeFiniquitoDeUnAnioAnterior("8561", "CALDERA NORIEGA ELENA", "CANE850606AB6", "856", 520, 543.66), 2)
     End Sub
 
+    ''' <summary>Finiquito de IXNOMEX (CLS_IXNOMEX_fin) con un tipo de finiquito del catálogo (dbENC199) que indemniza
+    ''' 3 meses fijos: la indemnización (32) son 90 días al sueldo de 500, aunque el tipo no tenga meses variables.</summary>
+    <Fact>
+    Public Sub Ixnomex_FiniquitoConMesesDeIndemnizacion_PagaLosNoventaDias()
+        Dim cultura As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
+        Dim f As New CLS_FINIQUITO
+        Try
+            System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("es-MX")
+            FINIQUITOS_Anuales_Tests.Ejecuta("INSERT INTO dbENC199 (NUM_DOC, cve331, descripcion, meses_fijos) VALUES (76, 'F76', 'INDEMNIZACION TRES MESES', 3)")
+            With f
+                .ClaveTrabajador = "8751" : .Nombre = "IXTA NOLASCO MARTA" : .RFC = "IXNM040707AD5"
+                .ClaveCompania = "875" : .ClaveSucursal = "CLI" : .ClaveDepartamento = "ADM" : .ClavePuesto = "AUX"
+                .TipoFactor = "CONFIANZA" : .FactorIntegracion = 1.0455 : .SalarioDiario = 500 : .SalarioIntegrado = 522.75
+                .FechaIngreso = New Date(2026, 12, 11) : .FechaBaja = New Date(2026, 12, 15)
+                .ClaveFiniquito = "F76" : .ClaveCausa = "DI" : .ConsideraNomina = False
+                .FechaAplicacion = New Date(2026, 12, 15) : .Fecha_Pago = .FechaAplicacion : .LiquidaSaldos = "NO" : .Historial_Vig = "NO"
+                .Cheque = 0 : .operacion = "N" : .modo = "MANUAL" : .Categoria = "NORMAL"
+                .DiasAguinaldo = 15 : .DiasVacaciones = 14 : .PorcentajePrima = 25
+            End With
+            Dim textos As List(Of String) = Avisos(Sub()
+                                                       f.Insert()
+                                                       f.CalculoFiniquito(True, "875")
+                                                   End Sub)
+            Assert.True(textos.Count = 0, String.Join(" | ", textos))
+            Assert.Equal(90 * 500.0, FINIQUITOS_Anuales_Tests.Concepto(f.Id, "32"), 2)
+        Finally
+            System.Threading.Thread.CurrentThread.CurrentCulture = cultura
+            FINIQUITOS_Anuales_Tests.Ejecuta("DELETE FROM dbFINIQUITOS_DET WHERE ID_FINIQUITO = @P0; DELETE FROM dbFINIQUITOS WHERE ID = @P0; DELETE FROM dbENC199 WHERE cve331 = 'F76'", f.Id)
+        End Try
+    End Sub
+
 End Class
