@@ -998,10 +998,7 @@ Public Class CLS_CRYSTAL_INS_fin
                         ' The payout is both saved balances plus 42 counted twice, less what 54B
                         ' has already paid this year. Example: 5000 + 5000 + 2 × 200 - 1000 =
                         ' 9400.
-                        mConceptoFactor.Total = mSALDOS.Item("54").Saldo + (.Item("42").Total * 2) - AcumuladoAnualFaTrabajador
-                        If Not mSALDOS.Item("54A") Is Nothing Then
-                            mConceptoFactor.Total += mSALDOS.Item("54A").Saldo
-                        End If
+                        mConceptoFactor.Total = mSALDOS.Item("54").Saldo + If(mSALDOS.Item("54A") Is Nothing, 0, mSALDOS.Item("54A").Saldo) + (.Item("42").Total * 2) - AcumuladoAnualFaTrabajador
                     End If
                 End If
             End With

@@ -1492,11 +1492,7 @@ Public Class CLS_CRYSTAL_SFN_505_fin
                 End If
             Else
                 If Not mSALDOS("54") Is Nothing Then
-                    Dim mSaldo54A As Double = 0
-                    If Not mSALDOS("54A") Is Nothing Then
-                        mSaldo54A = mSALDOS("54A").Saldo
-                    End If
-                    mCONCEPTO.Total = mSALDOS("54").Saldo + mSaldo54A + mCONCEPTOSGLOBAL("42").Total * 2 - FondoAnual
+                    mCONCEPTO.Total = mSALDOS("54").Saldo + If(mSALDOS("54A") Is Nothing, 0, mSALDOS("54A").Saldo) + mCONCEPTOSGLOBAL("42").Total * 2 - FondoAnual
                 End If
             End If
 

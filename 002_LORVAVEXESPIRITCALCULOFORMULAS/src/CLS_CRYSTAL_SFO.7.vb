@@ -156,14 +156,10 @@ Partial Public Class CLS_CRYSTAL_SFO
                     ' A captured amount always overrides the computed union life insurance.
                     If .Item("58A").Capturado Then
                         .Item("58A").Total = .Item("58A").Cap1
-                    ElseIf mPERIODO.IsMesFin _
-                       And mANUALES.Item("58A").AcumuladoMensual < 69 Then
-                        ' At month end, top the monthly accumulation up to 69. For example, 20
-                        ' already taken gives 49.
-                        .Item("58A").Total = 69 - mANUALES.Item("58A").AcumuladoMensual
                     ElseIf mPERIODO.IsMesFin Then
-                        ' At 69 or more already taken, month end charges 0.
-                        .Item("58A").Total = 0
+                        ' At month end, top the monthly accumulation up to 69. For example, 20
+                        ' already taken gives 49; at 69 or more already taken it charges 0.
+                        .Item("58A").Total = Math.Max(0, 69 - mANUALES.Item("58A").AcumuladoMensual)
                     Else
                         ' Fixed per-period share. Two periods of 34.5 make the monthly 69.
                         .Item("58A").Total = 34.5
@@ -184,14 +180,10 @@ Partial Public Class CLS_CRYSTAL_SFO
                 If mTRABAJADOR.CategoriaFactor.Trim = "S" Then
                     If .Item("58B").Capturado Then
                         .Item("58B").Total = .Item("58B").Cap1
-                    ElseIf mPERIODO.IsMesFin _
-                       And mANUALES.Item("58B").AcumuladoMensual < 5 Then
-                        ' At month end, top the monthly accumulation up to 5. For example, 2.5
-                        ' already taken gives 2.5.
-                        .Item("58B").Total = 5 - mANUALES.Item("58B").AcumuladoMensual
                     ElseIf mPERIODO.IsMesFin Then
-                        ' At 5 or more already taken, month end charges 0.
-                        .Item("58B").Total = 0
+                        ' At month end, top the monthly accumulation up to 5. For example, 2.5
+                        ' already taken gives 2.5; at 5 or more already taken it charges 0.
+                        .Item("58B").Total = Math.Max(0, 5 - mANUALES.Item("58B").AcumuladoMensual)
                     Else
                         ' Fixed per-period share. Two periods of 2.5 make the monthly 5.
                         .Item("58B").Total = 2.5

@@ -173,29 +173,9 @@ Partial Public Class CLS_CRYSTAL_SHAM
     End Function
     Public Function c_PGR1_PERCEPCION_GRAVADA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
-            Dim nPGR1 As Double
-            Dim nPGR2 As Double
-            Dim nPGR3 As Double
-
-            nPGR1 = 0
-            nPGR2 = 0
-            nPGR3 = 0
-
-            For Each mCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
-                ' Reglamento holds a character code. Codes other than P, V or O are left out of
-                ' every base. This formula overwrites the three totals.
-                Select Case mCONCEPTO.Reglamento
-                    Case Asc("P")
-                        nPGR1 += mCONCEPTO.Gravado
-                    Case Asc("V")
-                        nPGR2 += mCONCEPTO.Gravado
-                    Case Asc("O")
-                        nPGR3 += mCONCEPTO.Gravado
-                End Select
-            Next
-            mCONCEPTOS("PGR1").Total = nPGR1
-            mCONCEPTOS("PGR2").Total = nPGR2
-            mCONCEPTOS("PGR3").Total = nPGR3
+            ' Reglamento holds a character code; codes other than P, V or O are left out of every
+            ' base, and the three totals are overwritten.
+            GENERA_PERCEPCION_GRAVADA_(mTRABAJADOR, mPERIODO, mCONCEPTOS)
         Catch EX As Exception
             MessageBox.Show("c_PGR1_PERCEPCION_GRAVADA_ : " & EX.Message)
         End Try

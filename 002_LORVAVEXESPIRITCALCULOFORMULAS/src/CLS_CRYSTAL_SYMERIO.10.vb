@@ -420,9 +420,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
         Next
 
         ' EX49 receives 49 up to the limit PS.
-        ps_exento = gConceptos.Item("49").Total
-        If ps_exento > PS Then ps_exento = PS
-        gConceptos.Item("EX49").Total = ps_exento
+        gConceptos.Item("EX49").Total = Math.Min(gConceptos.Item("49").Total, PS)
 
       Catch ex As Exception
         MessageBox.Show("c_49_PREVISION_SOCIAL_ : " & ex.Message)

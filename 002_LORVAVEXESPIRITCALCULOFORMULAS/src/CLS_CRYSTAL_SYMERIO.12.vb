@@ -64,27 +64,10 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
                                         ByVal mPERIODO As CLS_PERIODO, _
                                         ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
-            Dim Itera As CLS_CONCEPTO
-            Dim Alta As Double = 0
-            Dim Baja As Double = 0
-            Dim Sinclas As Double = 0
-            For Each Itera In mCONCEPTOS
-                ' Reglamento is the rule number: 80, 86 and 79 are the codes of "P", "V" and
-                ' "O".
-                Select Case Itera.Reglamento
-                    Case Asc("P")
-                        Alta = Alta + Itera.Gravado 'A.total - A.exento
-                    Case Asc("V")
-                        Baja = Baja + Itera.Gravado 'A.total - A.exento
-                    Case Asc("O")
-                        Sinclas = Sinclas + Itera.Gravado 'A.total - A.exento
-                End Select
-            Next
-            ' PGR1 to PGR3 are overwritten here, not added to, while fnREGLAMENTO_IMPUESTOS
-            ' accumulates into them per concept.
-            mCONCEPTOS("PGR1").Total = Alta
-            mCONCEPTOS("PGR2").Total = Baja
-            mCONCEPTOS("PGR3").Total = Sinclas
+            ' Reglamento is the rule number: 80, 86 and 79 (the codes of "P", "V" and "O") feed
+            ' PGR1 to PGR3, which are overwritten here, not added to, while
+            ' fnREGLAMENTO_IMPUESTOS accumulates into them per concept.
+            GENERA_PERCEPCION_GRAVADA_(mTRABAJADOR, mPERIODO, mCONCEPTOS)
         Catch ex As Exception
             MessageBox.Show("c_PGR1_PERCEPCION_GRAVADA_ : " & ex.Message)
         End Try

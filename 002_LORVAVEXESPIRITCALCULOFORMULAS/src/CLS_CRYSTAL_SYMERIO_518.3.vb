@@ -173,8 +173,10 @@ ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
                         ' this runs. Their exempt amounts are weighed against the same
                         ' five-Topo limit.
                         AcumEx = jC.Item("10").Exento + jC.Item("17").Exento + jC.Item("18").Exento
-                        If AcumEx > Exentas Then jC.Item("10C").Exento = 0
-                        jC.Item("10C").Gravado = jC.Item("10C").Total - jC.Item("10C").Exento
+                        If AcumEx > Exentas Then
+                            jC.Item("10C").Exento = 0
+                            jC.Item("10C").Gravado = jC.Item("10C").Total
+                        End If
                     End If
                     ' EX10 and EXEN are accumulated with +=. Concept 10C itself is never added
                     ' to PGR1.

@@ -133,10 +133,8 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
                                 ' half, 34.5. At month end only the shortfall is charged. For
                                 ' example, if 34.5 has accumulated the charge is 34.5, and if
                                 ' nothing has accumulated it is the full 69.
-                                If mPERIODO.IsMesFin And mANUALES.Item("58A").AcumuladoMensual < 69 Then
-                                    mCONCEPTOS.Item("58A").Total = 69 - mANUALES.Item("58A").AcumuladoMensual
-                                ElseIf mPERIODO.IsMesFin Then
-                                    mCONCEPTOS.Item("58A").Total = 0
+                                If mPERIODO.IsMesFin Then
+                                    mCONCEPTOS.Item("58A").Total = Math.Max(0, 69 - mANUALES.Item("58A").AcumuladoMensual)
                                 Else
                                     mCONCEPTOS.Item("58A").Total = 34.5
                                 End If

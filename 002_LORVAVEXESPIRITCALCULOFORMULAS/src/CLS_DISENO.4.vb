@@ -314,7 +314,7 @@ Partial Public Class CLS_DISENO
                     dISPT = ((dSALDOS - dLiInferior) * dExcedente) + dCuotaFija
                     ' Only SEMANAL and QUINCENAL assign IMP1. Any other category leaves IMP1 at
                     ' its previous Total.
-                    If mPer.Categoria = "SEMANAL" Then
+                    If mPer.Categoria = "SEMANAL" OrElse mPer.Categoria = "QUINCENAL" Then
                         If mPer.IsMesFin Then
                             ' With no days this period and none accumulated in the month, no tax
                             ' is withheld.
@@ -335,23 +335,6 @@ Partial Public Class CLS_DISENO
                             End If
                         End If
                     End If
-                    If mPer.Categoria = "QUINCENAL" Then
-                        If mPer.IsMesFin Then
-                            If (iDiasAcum + dProy22 = 0) Then
-                                mCOLLECTION("IMP1").Total = 0
-                            Else
-                                mCOLLECTION("IMP1").Total = dISPT - mANUALCLTE("IMP1").AcumuladoMensual
-                            End If
-                        Else
-                            If (iDiasAcum + dProy22 = 0) Then
-                                mCOLLECTION("IMP1").Total = 0
-                            Else
-                                ' As in the weekly branch, the accumulated IMP1 is subtracted
-                                ' before prorating.
-                                mCOLLECTION("IMP1").Total = ((dISPT) - mANUALCLTE("IMP1").AcumuladoMensual) / dDiasProy * dProy22
-                            End If
-                        End If
-                    End If
 
                 End If
 
@@ -361,23 +344,8 @@ Partial Public Class CLS_DISENO
                 Else
                     dCREDITO = Tabla_Subsidio.CuotaFija
                     If dCREDITO > 0 Then
-                        If mPer.Categoria = "SEMANAL" Then
+                        If mPer.Categoria = "SEMANAL" OrElse mPer.Categoria = "QUINCENAL" Then
 
-                            If mPer.IsMesFin Then
-                                If (iDiasAcum + dProy22 = 0) Then
-                                    mCOLLECTION("CRED").Total = 0
-                                Else
-                                    mCOLLECTION("CRED").Total = dCREDITO - mANUALCLTE("CRED").AcumuladoMensual
-                                End If
-                            Else
-                                If (iDiasAcum + dProy22 = 0) Then
-                                    mCOLLECTION("CRED").Total = 0
-                                Else
-                                    mCOLLECTION("CRED").Total = ((dCREDITO) - mANUALCLTE("CRED").AcumuladoMensual) / dDiasProy * dProy22
-                                End If
-                            End If
-                        End If
-                        If mPer.Categoria = "QUINCENAL" Then
                             If mPer.IsMesFin Then
                                 If (iDiasAcum + dProy22 = 0) Then
                                     mCOLLECTION("CRED").Total = 0

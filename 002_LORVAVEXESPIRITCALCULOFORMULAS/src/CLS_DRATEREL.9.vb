@@ -237,10 +237,8 @@ Partial Public Class CLS_DRATEREL
                             ' The monthly target is 69. Ordinary periods charge half of it, and
                             ' the month-end period charges only what is missing. For example, 69 -
                             ' 34.5 = 34.5.
-                            If oPERIODO.IsMesFin And oANUALES.item("58A").AcumuladoMensual < 69 Then
-                                .item("58A").Total = 69 - oANUALES.item("58A").AcumuladoMensual
-                            ElseIf oPERIODO.IsMesFin Then
-                                .item("58A").Total = 0
+                            If oPERIODO.IsMesFin Then
+                                .item("58A").Total = Math.Max(0, 69 - oANUALES.item("58A").AcumuladoMensual)
                             Else
                                 .item("58A").Total = 69 / 2
                             End If
@@ -267,10 +265,8 @@ Partial Public Class CLS_DRATEREL
                         Else
                             ' The monthly target is 5. Ordinary periods charge 2.5, and the
                             ' month-end period charges the remainder.
-                            If oPERIODO.IsMesFin And oANUALES.item("58B").AcumuladoMensual < 5 Then
-                                .item("58B").Total = 5 - oANUALES.item("58B").AcumuladoMensual
-                            ElseIf oPERIODO.IsMesFin Then
-                                .item("58B").Total = 0
+                            If oPERIODO.IsMesFin Then
+                                .item("58B").Total = Math.Max(0, 5 - oANUALES.item("58B").AcumuladoMensual)
                             Else
                                 .item("58B").Total = 5 / 2
                             End If

@@ -290,14 +290,12 @@ Partial Public Class CLS_FENDAZO
                                 ' and Cap3 are used as is. Example: Cap1 100 at TipoCambio 20 gives
                                 ' 2000, so NN_OP is 1000.
                                 .Item("01A").Total = .Item("01A").Cap1 * gPARAMS02.TipoCambio
-                                NN_OP = .Item("01A").Total / 2
                             ElseIf .Item("01A").Cap2 <> 0 Then
                                 .Item("01A").Total = .Item("01A").Cap2
-                                NN_OP = .Item("01A").Total / 2
                             ElseIf .Item("01A").Cap3 <> 0 Then
                                 .Item("01A").Total = .Item("01A").Cap3
-                                NN_OP = .Item("01A").Total / 2
                             End If
+                            NN_OP = .Item("01A").Total / 2
                             'El subsidio se cree que ya se obtuvo mediante la expresion anterior
                             If .Item("61").Cap1 <> 0 Then
                                 .Item("61").Total = .Item("61").Cap1                        'Se captura

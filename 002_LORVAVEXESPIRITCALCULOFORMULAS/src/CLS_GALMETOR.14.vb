@@ -24,17 +24,14 @@ Partial Public Class CLS_GALMETOR
                     ' rate. Cap3 is taken as an amount already converted. Cap1 wins when both are
                     ' set.
                     varConcs("01A").Total = varConcs("01A").Cap1 * gPARAMS02.TipoCambio
-                    ' When only Cap2 is set, it is taken as the amount, as Cap3 is, and
-                    ' varMonto1 is half of it.
-                    varMonto1 = varConcs("01A").Total / 2
 
                 ElseIf varConcs("01A").Cap3 <> 0 Then
                     varConcs("01A").Total = varConcs("01A").Cap3
-                    varMonto1 = varConcs("01A").Total / 2
                 ElseIf varConcs("01A").Cap2 <> 0 Then
+                    ' When only Cap2 is set, it is taken as the amount, as Cap3 is.
                     varConcs("01A").Total = varConcs("01A").Cap2
-                    varMonto1 = varConcs("01A").Total / 2
                 End If
+                varMonto1 = varConcs("01A").Total / 2
 
                 'modificamos el valor de cheque 
                 If varConcs("61").Cap1 <> 0 Then

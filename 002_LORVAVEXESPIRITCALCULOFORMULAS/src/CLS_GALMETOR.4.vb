@@ -269,11 +269,11 @@ Partial Public Class CLS_GALMETOR
                     If TRABAJADOR.ClaveCompania.Trim = "009" Then
                         CONCEPTOS("21").Cap3 = CONCEPTOS("21").Total / 365
 
-                        Dim DiasPendientes As Integer = DateDiff(DateInterval.Day, New Date(2014, 1, 16), New Date(PERIODO.Ejercicio, FechaInicio.Month, FechaInicio.Day))
-                        If DiasPendientes > 365 Then DiasPendientes = 365
+                        Dim dAniversario As Date = New Date(PERIODO.Ejercicio, FechaInicio.Month, FechaInicio.Day)
+                        Dim DiasPendientes As Integer = Math.Min(365, DateDiff(DateInterval.Day, New Date(2014, 1, 16), dAniversario))
                         Dim DiasTrans As Integer
 
-                        If PERIODO.FechaFinal >= New Date(PERIODO.Ejercicio, FechaInicio.Month, FechaInicio.Day) Then DiasTrans = DiasPendientes
+                        If PERIODO.FechaFinal >= dAniversario Then DiasTrans = DiasPendientes
 
                         CONCEPTOS("21").Total = CONCEPTOS("21").Cap3 * DiasTrans
 
@@ -316,17 +316,11 @@ Partial Public Class CLS_GALMETOR
                             End If
                         End If
                     Else
-                        If SBCOTIZA_BASE > CONCEPTOS("21").Total And CONCEPTOS("21").Total > 0 = True Then
-                            CONCEPTOS("EX21").Total = CONCEPTOS("21").Total
-                            CONCEPTOS("21").Exento = CONCEPTOS("21").Total
-                            CONCEPTOS("21").Gravado = CONCEPTOS("21").Total - CONCEPTOS("21").Exento
-                        Else
-                            CONCEPTOS("EX21").Total = Math.Min(CONCEPTOS("21").Total, SBCOTIZA_BASE)
-                            CONCEPTO = CONCEPTOS("PGR1")
-                            CONCEPTO.Total += CONCEPTOS("21").Total - CONCEPTOS("EX21").Total
-                            CONCEPTOS("21").Exento = CONCEPTOS("EX21").Total
-                            CONCEPTOS("21").Gravado = CONCEPTOS("21").Total - CONCEPTOS("21").Exento
-                        End If
+                        CONCEPTOS("EX21").Total = Math.Min(CONCEPTOS("21").Total, SBCOTIZA_BASE)
+                        CONCEPTO = CONCEPTOS("PGR1")
+                        CONCEPTO.Total += CONCEPTOS("21").Total - CONCEPTOS("EX21").Total
+                        CONCEPTOS("21").Exento = CONCEPTOS("EX21").Total
+                        CONCEPTOS("21").Gravado = CONCEPTOS("21").Total - CONCEPTOS("21").Exento
                     End If
                 End If
                 ' This runs even when no payment was made at 205, so EXEN receives whatever EX21

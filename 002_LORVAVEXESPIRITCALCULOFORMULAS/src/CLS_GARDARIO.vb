@@ -339,7 +339,6 @@ Partial Public Class CLS_GARDARIO
                         If .Item("11").Cap1 <> 0 Then
                             Horas = .Item("11").Cap1
                             SubTotalesTriples = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, Horas)
-                            .Item("11").Cap1 = Horas
                             .Item("11").Total = .Item("11").Total + SubTotalesTriples(0)
                             .Item("PGR1").Total = .Item("PGR1").Total + SubTotalesTriples(2)
                             .Item("11").Exento = 0

@@ -393,7 +393,7 @@ Partial Public Class CLS_IXBEFEN
             If con("19A").Capturado Then
                 con("19A").Total = con("19A").Cap1
                 con("19A").Exento = 0
-                con("19A").Gravado = 0
+                con("19A").Gravado = con("19A").Total
 
                 If Not con("19A").Cap2 = 0 Then
                     sm = GetSalarioMinimo_(tr, pe)
@@ -409,7 +409,6 @@ Partial Public Class CLS_IXBEFEN
                         con("19A").Gravado = con("19A").Total - con("19A").Exento
                     End If
                 End If
-                con("19A").Gravado = con("19A").Total - con("19A").Exento
             End If
             ' EX19 here holds the amount set by concept 19 plus what concept 19A added above.
             con("EXEN").Total += con("EX19").Total

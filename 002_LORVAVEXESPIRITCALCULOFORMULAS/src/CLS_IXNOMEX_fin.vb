@@ -1301,8 +1301,7 @@ saleCALCULO_DOMINGO:
                     Concepto.Total = 0
                 End If
             Else
-                If Not mSALDOS.Item("54") Is Nothing Then Concepto.Total = mSALDOS.Item("54").Saldo + (CONCEPTOS.Item("42").Total * 2) - dblFANuevo
-                If Not mSALDOS.Item("54") Is Nothing AndAlso Not mSALDOS.Item("54A") Is Nothing Then Concepto.Total += mSALDOS.Item("54A").Saldo
+                If Not mSALDOS.Item("54") Is Nothing Then Concepto.Total = mSALDOS.Item("54").Saldo + If(mSALDOS.Item("54A") Is Nothing, 0, mSALDOS.Item("54A").Saldo) + (CONCEPTOS.Item("42").Total * 2) - dblFANuevo
             End If
         Catch ex As Exception
             MessageBox.Show("d_54B_DevFondoAhorroTrabajador : " & ex.Message)

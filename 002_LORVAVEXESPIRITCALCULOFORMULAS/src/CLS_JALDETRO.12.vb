@@ -639,7 +639,6 @@ Partial Public Class CLS_JALDETRO : Implements I_FORMULARIO
             Dim aux() As System.Data.DataRow
 
 
-            System.Diagnostics.Debug.WriteLine("FechaInicial : " & CStr(xPERIODO.FechaInicial) & "   FechaFinal : " & xPERIODO.FechaFinal)
 
             xdtausentismo = xTRABAJADOR.GetAusentismos
 
@@ -655,7 +654,6 @@ Partial Public Class CLS_JALDETRO : Implements I_FORMULARIO
 
             End If
 
-            System.Diagnostics.Debug.WriteLine("FechaInicial : " & CStr(xPERIODO.FechaInicial) & "   FechaFinal : " & xPERIODO.FechaFinal & "  total: " & total_dias)
 
             xCONCEPTOS("DPE").TOTAL = total_dias
 

@@ -97,14 +97,12 @@ Partial Public Class CLS_JALDETRO
                         ' while Cap3 is taken as is. For example, 100 × 20 gives 2000 and
                         ' ImporteDiario 1000, half the converted total.
                         mConcepto("01A").Total = mConcepto("01A").Cap1 * (gPARAMS02.TipoCambio)
-                        ImporteDiario = mConcepto("01A").Total / 2
                     ElseIf (mConcepto("01A").Cap2 <> 0) Then
                         mConcepto("01A").Total = mConcepto("01A").Cap2
-                        ImporteDiario = mConcepto("01A").Total / 2
                     ElseIf (mConcepto("01A").Cap3 <> 0) Then
                         mConcepto("01A").Total = mConcepto("01A").Cap3
-                        ImporteDiario = mConcepto("01A").Total / 2
                     End If
+                    ImporteDiario = mConcepto("01A").Total / 2
 
                     'Complemento
                     If (mConcepto("61").Cap1 <> 0) Then

@@ -362,7 +362,6 @@ Partial Public Class CLS_JALSARA
 
                             Dim HORAS_ As Double = mCONCEPTOS.Item("11").Cap1
                             Dim ArrHrsExtraTripl() As Double = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, HORAS_)
-                            mCONCEPTOS.Item("11").Cap1 = HORAS_
                             mCONCEPTOS.Item("11").Total += ArrHrsExtraTripl(0)
                             mCONCEPTOS.Item("PGR1").Total += ArrHrsExtraTripl(2)
                             mCONCEPTOS.Item("11").Exento = 0

@@ -187,11 +187,9 @@ Partial Public Class CLS_LORROREN
 
                 'Concentrando las horas por semana
                 Dim mHoras_Col As New CLS_TIEMPoEXTRA_COLLECTION
-                Dim nCont As Integer = 0
                 ' Rows are merged only when they follow a row of the same week, so the input must
-                ' be sorted by week. nCont counts the raw rows, not the weeks.
+                ' be sorted by week.
                 For Each Concepto As CLS_TIEMPoEXTRA In mCONCEPTOSHrs
-                    nCont += 1
                     If Not Concepto.Semana = mSemana Then
                         mNextConcepto = New CLS_TIEMPoEXTRA
                         mNextConcepto.ClaveConcepto = Concepto.Semana.ToString

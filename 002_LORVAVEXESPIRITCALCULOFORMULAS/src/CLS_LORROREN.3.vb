@@ -53,8 +53,10 @@ Partial Public Class CLS_LORROREN : Implements I_FORMULARIO
                             ' This cap reads the exempt amounts of concepts 10, 17 and 18, so
                             ' those must already be calculated for this worker before this runs.
                             mSumaEx10 = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
-                            If mSumaEx10 > mSueldoMinimo5 Then .Item("10C").Exento = 0
-                            .Item("10C").Gravado = .Item("10C").Total - .Item("10C").Exento
+                            If mSumaEx10 > mSueldoMinimo5 Then
+                                .Item("10C").Exento = 0
+                                .Item("10C").Gravado = .Item("10C").Total
+                            End If
                         End If
                         ' These totals are accumulated with +=, so they must start each worker at
                         ' zero, and running this twice counts the exempt part twice.

@@ -165,16 +165,12 @@ Partial Public Class CLS_LORROREN
 
           ' Without annual data, the full 15 UMAs is the limit for this payment alone.
           If _15UMAS > mCONCEPTOS("21").Total And mCONCEPTOS("21").Total > 0 Then
-            mCONCEPTOS("EX21").Total = mCONCEPTOS("21").Total
             'EXCEDENTE INDEBIDO
             mCONCEPTOS("PGR1").Total += (mCONCEPTOS("21").Total - _15UMAS)
-            mCONCEPTOS("21").Exento = mCONCEPTOS("21").Total
-            mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
-          Else
-            mCONCEPTOS("EX21").Total = Math.Min(_15UMAS, mCONCEPTOS("21").Total)
-            mCONCEPTOS("21").Exento = mCONCEPTOS("EX21").Total
-            mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
           End If
+          mCONCEPTOS("EX21").Total = Math.Min(_15UMAS, mCONCEPTOS("21").Total)
+          mCONCEPTOS("21").Exento = mCONCEPTOS("EX21").Total
+          mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
         End If
 
         ' EXEN is accumulated, so running this more than once in the same calculation counts the
@@ -311,16 +307,12 @@ Partial Public Class CLS_LORROREN
           Else
 
             If _15UMAS > mCONCEPTOS("21").Total And mCONCEPTOS("21").Total > 0 Then
-              mCONCEPTOS("EX21").Total = mCONCEPTOS("21").Total
               'EXCEDENTE INDEBIDO
               mCONCEPTOS("PGR1").Total += (mCONCEPTOS("21").Total - _15UMAS)
-              mCONCEPTOS("21").Exento = mCONCEPTOS("21").Total
-              mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
-            Else
-              mCONCEPTOS("EX21").Total = Math.Min(_15UMAS, mCONCEPTOS("21").Total)
-              mCONCEPTOS("21").Exento = mCONCEPTOS("EX21").Total
-              mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
             End If
+            mCONCEPTOS("EX21").Total = Math.Min(_15UMAS, mCONCEPTOS("21").Total)
+            mCONCEPTOS("21").Exento = mCONCEPTOS("EX21").Total
+            mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
 
           End If
 
@@ -395,16 +387,12 @@ Partial Public Class CLS_LORROREN
         Else
 
           If _15UMAS > mCONCEPTOS("21").Total And mCONCEPTOS("21").Total > 0 Then
-            mCONCEPTOS("EX21").Total = mCONCEPTOS("21").Total
             'EXCEDENTE INDEBIDO
             mCONCEPTOS("PGR1").Total += (mCONCEPTOS("21").Total - _15UMAS)
-            mCONCEPTOS("21").Exento = mCONCEPTOS("21").Total
-            mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
-          Else
-            mCONCEPTOS("EX21").Total = Math.Min(_15UMAS, mCONCEPTOS("21").Total)
-            mCONCEPTOS("21").Exento = mCONCEPTOS("EX21").Total
-            mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
           End If
+          mCONCEPTOS("EX21").Total = Math.Min(_15UMAS, mCONCEPTOS("21").Total)
+          mCONCEPTOS("21").Exento = mCONCEPTOS("EX21").Total
+          mCONCEPTOS("21").Gravado = mCONCEPTOS("21").Total - mCONCEPTOS("21").Exento
         End If
 
         mCONCEPTOS("EXEN").Total += mCONCEPTOS("EX21").Total

@@ -1326,10 +1326,7 @@ Partial Public Class CLS_LORROREN_fin
                     ' Both fund balances are summed, plus the current concept 42 amount counted
                     ' twice, less what 54B has already returned this year. Balance "54A" is added
                     ' only when present.
-                    constancia54B.Total = mSALDOS("54").Saldo + mCPT("42").Total * 2 - mACUMULADO_FONDO
-                    If Not (mSALDOS("54A") Is Nothing) Then
-                        constancia54B.Total += mSALDOS("54A").Saldo
-                    End If
+                    constancia54B.Total = mSALDOS("54").Saldo + If(mSALDOS("54A") Is Nothing, 0, mSALDOS("54A").Saldo) + mCPT("42").Total * 2 - mACUMULADO_FONDO
                 End If
             End If
         Catch ex As Exception

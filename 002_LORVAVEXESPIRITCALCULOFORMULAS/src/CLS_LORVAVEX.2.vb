@@ -439,9 +439,9 @@ Partial Public Class CLS_LORVAVEX
                                 .Item("21").Cap3 = .Item("21").Total / 365
 
                                 Dim aniversarioSubsidio As Date = New Date(2014, 1, 16)
-                                Dim dias As Long = Math.Min(DateDiff(DateInterval.Day, aniversarioSubsidio, New Date(mPERIODO.Ejercicio, FechaAniversario.Month, FechaAniversario.Day)), 365)
-                                Dim mPERIODOFinal As DateTime = mPERIODO.FechaFinal()
                                 Dim fechaAniversarioPeriodo As Date = New Date(mPERIODO.Ejercicio, FechaAniversario.Month, FechaAniversario.Day)
+                                Dim dias As Long = Math.Min(DateDiff(DateInterval.Day, aniversarioSubsidio, fechaAniversarioPeriodo), 365)
+                                Dim mPERIODOFinal As DateTime = mPERIODO.FechaFinal()
                                 Dim dia_ As Integer = dias And (mPERIODOFinal >= fechaAniversarioPeriodo)
                                 .Item("21").Total = .Item("21").Cap3 * dia_
                             End If
