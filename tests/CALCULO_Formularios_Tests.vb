@@ -368,9 +368,16 @@ Public Class CALCULO_Formularios_Tests
     End Sub
 
     ''' <summary>Registra y calcula (CLS_FINIQUITO.CalculoFiniquito, cultura es-MX) el finiquito F01 del trabajador con
-    ''' ingreso el 1/2/2025, baja el 15/12/2025 y aplicación el 15/12/2026; revisa que no haya avisos y regresa el
-    ''' aguinaldo (30). Borra el finiquito al terminar.</summary>
+    ''' ingreso el 1/2/2025, baja el 15/12/2025 y aplicación el 15/12/2026, y regresa el aguinaldo (30).</summary>
     Private Shared Function AguinaldoDeFiniquitoDeUnAnioAnterior(ByVal trabajador As String, ByVal nombre As String, ByVal rfc As String, ByVal empresa As String, ByVal sueldo As Double, ByVal integrado As Double) As Double
+        Return ConceptoDeFiniquito(trabajador, nombre, rfc, empresa, sueldo, integrado, New Date(2025, 2, 1), New Date(2025, 12, 15), "F01", "RV", "30")
+    End Function
+
+    ''' <summary>Registra y calcula (CLS_FINIQUITO.CalculoFiniquito, cultura es-MX) el finiquito del tipo y la causa dados,
+    ''' con aplicación el 15/12/2026; revisa que no haya avisos y regresa el total del concepto. Borra el finiquito al
+    ''' terminar.</summary>
+    Private Shared Function ConceptoDeFiniquito(ByVal trabajador As String, ByVal nombre As String, ByVal rfc As String, ByVal empresa As String, ByVal sueldo As Double, ByVal integrado As Double,
+                                                ByVal ingreso As Date, ByVal baja As Date, ByVal tipo As String, ByVal causa As String, ByVal concepto As String) As Double
         Dim cultura As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
         Dim f As New CLS_FINIQUITO
         Try
@@ -379,8 +386,8 @@ Public Class CALCULO_Formularios_Tests
                 .ClaveTrabajador = trabajador : .Nombre = nombre : .RFC = rfc
                 .ClaveCompania = empresa : .ClaveSucursal = "CLI" : .ClaveDepartamento = "ADM" : .ClavePuesto = "AUX"
                 .TipoFactor = "CONFIANZA" : .FactorIntegracion = 1.0455 : .SalarioDiario = sueldo : .SalarioIntegrado = integrado
-                .FechaIngreso = New Date(2025, 2, 1) : .FechaBaja = New Date(2025, 12, 15)
-                .ClaveFiniquito = "F01" : .ClaveCausa = "RV" : .ConsideraNomina = False
+                .FechaIngreso = ingreso : .FechaBaja = baja
+                .ClaveFiniquito = tipo : .ClaveCausa = causa : .ConsideraNomina = False
                 .FechaAplicacion = New Date(2026, 12, 15) : .Fecha_Pago = .FechaAplicacion : .LiquidaSaldos = "NO" : .Historial_Vig = "NO"
                 .Cheque = 0 : .operacion = "N" : .modo = "MANUAL" : .Categoria = "NORMAL"
                 .DiasAguinaldo = 15 : .DiasVacaciones = 14 : .PorcentajePrima = 25
@@ -390,7 +397,7 @@ Public Class CALCULO_Formularios_Tests
                                                        f.CalculoFiniquito(True, empresa)
                                                    End Sub)
             Assert.True(textos.Count = 0, String.Join(" | ", textos))
-            Return FINIQUITOS_Anuales_Tests.Concepto(f.Id, "30")
+            Return FINIQUITOS_Anuales_Tests.Concepto(f.Id, concepto)
         Finally
             System.Threading.Thread.CurrentThread.CurrentCulture = cultura
             FINIQUITOS_Anuales_Tests.Ejecuta("DELETE FROM dbFINIQUITOS_DET WHERE ID_FINIQUITO = @P0; DELETE FROM dbFINIQUITOS WHERE ID = @P0", f.Id)
@@ -460,30 +467,12 @@ Public Class CALCULO_Formularios_Tests
     ''' 3 meses fijos: la indemnización (32) son 90 días al sueldo de 500, aunque el tipo no tenga meses variables.</summary>
     <Fact>
     Public Sub Ixnomex_FiniquitoConMesesDeIndemnizacion_PagaLosNoventaDias()
-        Dim cultura As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
-        Dim f As New CLS_FINIQUITO
+        FINIQUITOS_Anuales_Tests.Ejecuta("INSERT INTO dbENC199 (NUM_DOC, cve331, descripcion, meses_fijos) VALUES (76, 'F76', 'INDEMNIZACION TRES MESES', 3)")
         Try
-            System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("es-MX")
-            FINIQUITOS_Anuales_Tests.Ejecuta("INSERT INTO dbENC199 (NUM_DOC, cve331, descripcion, meses_fijos) VALUES (76, 'F76', 'INDEMNIZACION TRES MESES', 3)")
-            With f
-                .ClaveTrabajador = "8751" : .Nombre = "IXTA NOLASCO MARTA" : .RFC = "IXNM040707AD5"
-                .ClaveCompania = "875" : .ClaveSucursal = "CLI" : .ClaveDepartamento = "ADM" : .ClavePuesto = "AUX"
-                .TipoFactor = "CONFIANZA" : .FactorIntegracion = 1.0455 : .SalarioDiario = 500 : .SalarioIntegrado = 522.75
-                .FechaIngreso = New Date(2026, 12, 11) : .FechaBaja = New Date(2026, 12, 15)
-                .ClaveFiniquito = "F76" : .ClaveCausa = "DI" : .ConsideraNomina = False
-                .FechaAplicacion = New Date(2026, 12, 15) : .Fecha_Pago = .FechaAplicacion : .LiquidaSaldos = "NO" : .Historial_Vig = "NO"
-                .Cheque = 0 : .operacion = "N" : .modo = "MANUAL" : .Categoria = "NORMAL"
-                .DiasAguinaldo = 15 : .DiasVacaciones = 14 : .PorcentajePrima = 25
-            End With
-            Dim textos As List(Of String) = Avisos(Sub()
-                                                       f.Insert()
-                                                       f.CalculoFiniquito(True, "875")
-                                                   End Sub)
-            Assert.True(textos.Count = 0, String.Join(" | ", textos))
-            Assert.Equal(90 * 500.0, FINIQUITOS_Anuales_Tests.Concepto(f.Id, "32"), 2)
+            Assert.Equal(90 * 500.0, ConceptoDeFiniquito("8751", "IXTA NOLASCO MARTA", "IXNM040707AD5", "875", 500, 522.75,
+                                                         New Date(2026, 12, 11), New Date(2026, 12, 15), "F76", "DI", "32"), 2)
         Finally
-            System.Threading.Thread.CurrentThread.CurrentCulture = cultura
-            FINIQUITOS_Anuales_Tests.Ejecuta("DELETE FROM dbFINIQUITOS_DET WHERE ID_FINIQUITO = @P0; DELETE FROM dbFINIQUITOS WHERE ID = @P0; DELETE FROM dbENC199 WHERE cve331 = 'F76'", f.Id)
+            FINIQUITOS_Anuales_Tests.Ejecuta("DELETE FROM dbENC199 WHERE cve331 = 'F76'")
         End Try
     End Sub
 
