@@ -157,18 +157,17 @@ Partial Public Class CLS_LORVEZA
 
                 ElseIf (c_CONCEPTOS("19").Cap1 <> 0) Then
 
-                    ' InStr matches substrings, so a code that appears inside a longer listed code
-                    ' also counts as listed. Any exit here leaves concept 19 as it was and skips
-                    ' the EXEN addition at the end.
-                    If (InStr(gPARAMS02.NoPagaPrimaDominicalTT, TRB.TipoTrabajador.Trim)) Then
+                    ' Only a whole listed code counts, and a blank code never does. Any exit here
+                    ' leaves concept 19 as it was and skips the EXEN addition at the end.
+                    If (TRB.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & TRB.TipoTrabajador.Trim & ",") <> 0) Then
                         Exit Function
                     End If
 
-                    If (InStr(gPARAMS02.NoPagaPrimaDominicalDepto, TRB.ClaveDepartamento.Trim)) Then
+                    If (TRB.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & TRB.ClaveDepartamento.Trim & ",") <> 0) Then
                         Exit Function
                     End If
 
-                    If (InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, TRB.ClavePuesto.Trim)) Then
+                    If (TRB.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & TRB.ClavePuesto.Trim & ",") <> 0) Then
                         Exit Function
                     End If
 
@@ -189,7 +188,7 @@ Partial Public Class CLS_LORVEZA
                             c_CONCEPTOS("PGR1").Total += c_CONCEPTOS("19").Total - ((salario_minimo * c_CONCEPTOS("19").Cap1))
 
                             c_CONCEPTOS("19").Exento = c_CONCEPTOS("19").Total
-                            c_CONCEPTOS("19").Gravado = c_CONCEPTOS("19").Total + c_CONCEPTOS("19").Exento
+                            c_CONCEPTOS("19").Gravado = c_CONCEPTOS("19").Total - c_CONCEPTOS("19").Exento
                         Else
                             c_CONCEPTOS("EX19").Total = salario_minimo * c_CONCEPTOS("19").Cap1
                             c_CONCEPTOS("PGR1").Total += c_CONCEPTOS("19").Total - ((salario_minimo * c_CONCEPTOS("19").Cap1))
@@ -474,9 +473,9 @@ Partial Public Class CLS_LORVEZA
                     c_CONCEPTOS("21").Gravado = c_CONCEPTOS("21").Total - c_CONCEPTOS("21").Exento
                 End If
 
-                'Valida que el importe de la prima vacacional sea manor que la exención y mayor que 0
+                'Valida que el importe de la prima vacacional sea mayor que la exención y mayor que 0
             Else
-                If salario_minimo > c_CONCEPTOS("21").Total And c_CONCEPTOS("21").Total > 0 Then
+                If c_CONCEPTOS("21").Total > salario_minimo And c_CONCEPTOS("21").Total > 0 Then
                     c_CONCEPTOS("EX21").Total = salario_minimo
                     c_CONCEPTOS("PGR1").Total += c_CONCEPTOS("21").Total - (salario_minimo)
                     c_CONCEPTOS("21").Exento = salario_minimo
@@ -527,8 +526,8 @@ Partial Public Class CLS_LORVEZA
             FechaAna = IIf(TRB.FechaIngreso = Nothing, TRB.FechaAlta, TRB.FechaIngreso)
 
 
-            'Valida que la fecha del trabajador sea menor al primer día del periodo y que su aniversario del año actual caiga dentro del periodo
-            If FechaAna < PERIODO.FechaInicial And PERIODO.FechaInicial <= CStr(FechaAna.Day.ToString & "/" & FechaAna.Month.ToString & "/" & Date.Now.Year) And PERIODO.FechaFinal >= CStr(FechaAna.Day.ToString & "/" & FechaAna.Month.ToString & "/" & Date.Now.Year) Then
+            'Valida que la fecha del trabajador sea menor al primer día del periodo y que su aniversario del año del periodo caiga dentro del periodo
+            If FechaAna < PERIODO.FechaInicial And PERIODO.FechaInicial <= New Date(PERIODO.FechaInicial.Year, FechaAna.Month, FechaAna.Day) And PERIODO.FechaFinal >= New Date(PERIODO.FechaInicial.Year, FechaAna.Month, FechaAna.Day) Then
 
                 'Calcula los años de servicio que se dividen en 365 para obtener los días según la TABLA DE DIAS DE VACACIONES POR ANTIGUEDAD
                 anios = DateDiff(DateInterval.Day, FechaAna, PERIODO.FechaInicial.AddMonths(-2)) / 365
@@ -588,7 +587,7 @@ Partial Public Class CLS_LORVEZA
                     End If
 
                 Else
-                    If salario_minimo > c_CONCEPTOS("21").Total And c_CONCEPTOS("21").Total > 0 Then
+                    If c_CONCEPTOS("21").Total > salario_minimo And c_CONCEPTOS("21").Total > 0 Then
                         c_CONCEPTOS("EX21").Total = salario_minimo
                         c_CONCEPTOS("PGR1").Total += c_CONCEPTOS("21").Total - (salario_minimo)
                         c_CONCEPTOS("21").Exento = salario_minimo
