@@ -293,7 +293,7 @@ Partial Public Class CLS_LORVEZA
                     ' A fixed amount is prorated by counted days over period days. For
                     ' example, 300 / 15 * 14 = 280. This must run after the fixed amount is
                     ' assigned above.
-                    If gPARAMS02.PremioPuntualidadSc <> 0 Or gPARAMS02.PremioPuntualidadCc <> 0 Then
+                    If (Mid(cTrabajador.TipoTrabajador.Trim, 1, 1) = "S" And gPARAMS02.PremioPuntualidadSc <> 0) Or (Mid(cTrabajador.TipoTrabajador.Trim, 1, 1) <> "S" And gPARAMS02.PremioPuntualidadCc <> 0) Then
                         cPuntualidad.Item("40").Total = (cPuntualidad.Item("40").Total / cPeriodo.Dias) * (cPuntualidad.Item("DVIG").Total + cPuntualidad.Item("DVAC").Total + cPuntualidad.Item("DPEND").Total + cPuntualidad.Item("05A").Cap1)
                     End If
                 End If
@@ -345,9 +345,9 @@ Partial Public Class CLS_LORVEZA
                             cAsistencia.Item("41").Total = sd * gPARAMS02.PremioAsistenciaCp * (cAsistencia.Item("DVIG").Total + cAsistencia.Item("DVAC").Total + cAsistencia.Item("DPEND").Total + cAsistencia.Item("05A").Cap1)
                         End If
                     End If
-                    ' Proration by counted days over period days applies when either fixed
-                    ' attendance amount is nonzero.
-                    If gPARAMS02.PremioAsistenciaSc <> 0 Or gPARAMS02.PremioAsistenciaCc <> 0 Then
+                    ' Proration by counted days over period days applies when the fixed
+                    ' attendance amount for the worker's type is nonzero.
+                    If (Mid(cTrabajador.TipoTrabajador.Trim, 1, 1) = "S" And gPARAMS02.PremioAsistenciaSc <> 0) Or (Mid(cTrabajador.TipoTrabajador.Trim, 1, 1) <> "S" And gPARAMS02.PremioAsistenciaCc <> 0) Then
                         cAsistencia.Item("41").Total = (cAsistencia.Item("41").Total / cPeriodo.Dias) * (cAsistencia.Item("DVIG").Total + cAsistencia.Item("DVAC").Total + cAsistencia.Item("DPEND").Total + cAsistencia.Item("05A").Cap1)
                     End If
                 End If
