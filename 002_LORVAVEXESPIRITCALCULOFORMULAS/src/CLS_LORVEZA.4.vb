@@ -194,8 +194,8 @@ Partial Public Class CLS_LORVEZA
             PASO("EX49").Total = MONTO_EXCENTO
             PASO("EXEN").Total += PASO("EX49").Total
             PASO("PGR1").Total += PASO("45").Total - PASO("EX49").Total
-            PASO("49").Exento = MONTO_EXCENTO
-            PASO("49").Gravado = PASO("49").Total - PASO("49").Exento
+            PASO("45").Exento = MONTO_EXCENTO
+            PASO("45").Gravado = PASO("45").Total - PASO("45").Exento
 
         Catch ex As Exception
             MessageBox.Show("p_45_VALES_DESPENSA_ (" & Trabajador.Clave.Trim & "): " & ex.Message)
@@ -439,6 +439,15 @@ Partial Public Class CLS_LORVEZA
             DIAS_PERIODO_ = PASO("DVIG").Total + PASO("DVAC").Total + PASO("DPEND").Total + PASO("05A").Cap1
             DIAS_ANTERIORES_ = MANUAL("DVIG").AcumuladoMensual + MANUAL("DPEND").AcumuladoMensual + MANUAL("DVAC").AcumuladoMensual
 
+            'VERIFICACIÓN SI TIENE IMPORTE CAPTURADO SOBREESCRIBIR A MANO
+            If PASO("PGR1").Cap1 <> 0 Then
+                PASO("PGR1").Total = PASO("PGR1").Cap1
+            ElseIf Not PASO("PGR1").Cap2 = 0 Then
+                PASO("PGR1").Total = PASO("PGR1").Cap2
+            ElseIf Not PASO("PGR1").Cap3 = 0 Then
+                PASO("PGR1").Total = PASO("PGR1").Cap3
+            End If
+
             'OBTENERMOS EL MONTO DE PERCEPCIONES PARA CALCULO DE ISR
             If PERIODO.IsMesInicio Then
                 'PERCEPCIÓN PROMEDIO MENSUAL
@@ -459,18 +468,6 @@ Partial Public Class CLS_LORVEZA
                 Else
                     mPERCEPCION = 0
                 End If
-            End If
-
-            'VERIFICACIÓN SI TIENE IMPORTE CAPTURADO SOBREESCRIBIR A MANO
-            If PASO("PGR1").Cap1 <> 0 Then
-                PASO("PGR1").Total = PASO("PGR1").Cap1
-                mPERCEPCION = PASO("PGR1").Total / DIAS_PERIODO_ * 30.4166
-            ElseIf Not PASO("PGR1").Cap2 = 0 Then
-                PASO("PGR1").Total = PASO("PGR1").Cap2
-                mPERCEPCION = PASO("PGR1").Total / DIAS_PERIODO_ * 30.4166
-            ElseIf Not PASO("PGR1").Cap3 = 0 Then
-                PASO("PGR1").Total = PASO("PGR1").Cap3
-                mPERCEPCION = PASO("PGR1").Total / DIAS_PERIODO_ * 30.4166
             End If
 
             'OBTENER FACTOR DE CALCULO EN TABLAS DE ISR
