@@ -78,10 +78,9 @@ Partial Public Class CLS_LORVEZA
                     prima_vac_dias = ((tConceptoTrabajador.Item("DVAC").Total * tConceptoTrabajador.Item("21").Total) + tConceptoTrabajador.Item("30").Total) / 365
                     d_trab_tot = (tConceptoTrabajador.Item("10").Total + tConceptoTrabajador.Item("19").Total + tConceptoTrabajador.Item("18").Total + tConceptoTrabajador.Item("17").Total + tConceptoTrabajador.Item("45").Total) / trabajador.DiasTrabajados
                     Dim salario_imss_ant As Double = trabajador.SalarioIntegradoAnterior
-                    ' The rate row is the latest one whose FECHA is not after the current
-                    ' clock time, not the period dates. Recalculating an old period therefore
-                    ' uses the rates in force today.
-                    rCpt = dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+                    ' The rate row is the latest one whose FECHA is not after the period
+                    ' start, so an old period uses the rates in force then.
+                    rCpt = dbPORCIMSS.Select("FECHA<=#" & mPeriodoCalculo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                     ' When no row qualifies, the rates keep their Double and Integer default
                     ' of zero, so every part comes out as 0.
@@ -150,7 +149,7 @@ Partial Public Class CLS_LORVEZA
                     d_trab_tot = (tConceptoTrabajador.Item("10").Total + tConceptoTrabajador.Item("19").Total + tConceptoTrabajador.Item("18").Total + tConceptoTrabajador.Item("17").Total + tConceptoTrabajador.Item("45").Total) / trabajador.DiasTrabajados
                     Dim salario_imss_act As Double = trabajador.SueldoIntegrado
 
-                    rCpt = dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+                    rCpt = dbPORCIMSS.Select("FECHA<=#" & mPeriodoCalculo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If rCpt.Length > 0 Then
                         rPorc = rCpt(0)
                         cpt = IIf(IsDBNull(rPorc.Item("cpt")) = False, rPorc.Item("cpt"), 0)
@@ -163,9 +162,10 @@ Partial Public Class CLS_LORVEZA
                     End If
 
                     ' The second segment runs from the movement onward, for DiasMovimiento
-                    ' days, at the current salary.
+                    ' days, at the current salary. Absences are already counted in the first
+                    ' segment.
                     dias_calc = d_cal_ant
-                    dias_aus = tConceptoTrabajador.Item("DAUS").Total
+                    dias_aus = 0
                     dias_inc = tConceptoTrabajador.Item("DINC").Total
 
                     dh2 = (salario_imss_act - (salario_min * 3)) * (cpt / 100) * (dias_calc + dias_aus)
@@ -215,7 +215,7 @@ Partial Public Class CLS_LORVEZA
                             d_trab_tot = (tConceptoTrabajador.Item("10").Total + tConceptoTrabajador.Item("19").Total + tConceptoTrabajador.Item("18").Total + tConceptoTrabajador.Item("17").Total + tConceptoTrabajador.Item("45").Total) / trabajador.DiasTrabajados
                             Dim salario_imss_act As Double = trabajador.SueldoIntegrado
 
-                            rCpt = dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+                            rCpt = dbPORCIMSS.Select("FECHA<=#" & mPeriodoCalculo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                             If rCpt.Length > 0 Then
                                 rPorc = rCpt(0)
                                 cpt = IIf(IsDBNull(rPorc.Item("cpt")) = False, rPorc.Item("cpt"), 0)
@@ -275,7 +275,7 @@ Partial Public Class CLS_LORVEZA
                             d_trab_tot = (tConceptoTrabajador.Item("10").Total + tConceptoTrabajador.Item("19").Total + tConceptoTrabajador.Item("18").Total + tConceptoTrabajador.Item("17").Total + tConceptoTrabajador.Item("45").Total) / trabajador.DiasTrabajados
                             Dim salario_imss_act As Double = trabajador.SueldoIntegrado
 
-                            rCpt = dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+                            rCpt = dbPORCIMSS.Select("FECHA<=#" & mPeriodoCalculo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                             If rCpt.Length > 0 Then
                                 rPorc = rCpt(0)
                                 cpt = IIf(IsDBNull(rPorc.Item("cpt")) = False, rPorc.Item("cpt"), 0)
@@ -337,7 +337,7 @@ Partial Public Class CLS_LORVEZA
                             d_trab_tot = (tConceptoTrabajador.Item("10").Total + tConceptoTrabajador.Item("19").Total + tConceptoTrabajador.Item("18").Total + tConceptoTrabajador.Item("17").Total + tConceptoTrabajador.Item("45").Total) / trabajador.DiasTrabajados
                             Dim salario_imss_act As Double = trabajador.SueldoIntegrado
 
-                            rCpt = dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+                            rCpt = dbPORCIMSS.Select("FECHA<=#" & mPeriodoCalculo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                             If rCpt.Length > 0 Then
                                 rPorc = rCpt(0)
                                 cpt = IIf(IsDBNull(rPorc.Item("cpt")) = False, rPorc.Item("cpt"), 0)
@@ -390,7 +390,7 @@ Partial Public Class CLS_LORVEZA
                             d_trab_tot = (tConceptoTrabajador.Item("10").Total + tConceptoTrabajador.Item("19").Total + tConceptoTrabajador.Item("18").Total + tConceptoTrabajador.Item("17").Total + tConceptoTrabajador.Item("45").Total) / trabajador.DiasTrabajados
                             Dim salario_imss_act As Double = trabajador.SueldoIntegrado
 
-                            rCpt = dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+                            rCpt = dbPORCIMSS.Select("FECHA<=#" & mPeriodoCalculo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                             If rCpt.Length > 0 Then
                                 rPorc = rCpt(0)
                                 cpt = IIf(IsDBNull(rPorc.Item("cpt")) = False, rPorc.Item("cpt"), 0)
@@ -449,7 +449,7 @@ Partial Public Class CLS_LORVEZA
                         d_trab_tot = (tConceptoTrabajador.Item("10").Total + tConceptoTrabajador.Item("19").Total + tConceptoTrabajador.Item("18").Total + tConceptoTrabajador.Item("17").Total + tConceptoTrabajador.Item("45").Total) / trabajador.DiasTrabajados
                         Dim salario_imss_act As Double = trabajador.SueldoIntegrado
 
-                        rCpt = dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+                        rCpt = dbPORCIMSS.Select("FECHA<=#" & mPeriodoCalculo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                         If rCpt.Length > 0 Then
                             rPorc = rCpt(0)
                             cpt = IIf(IsDBNull(rPorc.Item("cpt")) = False, rPorc.Item("cpt"), 0)
