@@ -264,7 +264,7 @@ Partial Public Class CLS_LORVEZA
 
             With mCONCEPTOS
 
-                ' Only these totals are reset. The Cap1 and Exento of 10, 11, 17 and 18, and the
+                ' Only these totals are reset. The Cap1 and Exento of 10, 17 and 18, and the
                 ' totals of 17, 18, EX17 and EX18, are added to with += below.
                 .Item("10").Total = 0
                 .Item("EX10").Total = 0
@@ -336,7 +336,7 @@ Partial Public Class CLS_LORVEZA
                         End If
                         ' Triple hours have no exempt part.
                         Dim tmpHoras0() As Double = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, HcAct)
-                        .Item("11").Cap1 += HcAct
+                        .Item("11").Cap1 = HcAct
                         .Item("11").Total += tmpHoras0(0)
                         .Item("PGR1").Total += tmpHoras0(2)
                         .Item("11").Exento = 0
@@ -356,7 +356,7 @@ Partial Public Class CLS_LORVEZA
                         If .Item("11").Cap1 <> 0 Then
                             HcAct = .Item("11").Cap1
                             Dim tmpHoras0() As Double = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, HcAct)
-                            .Item("11").Cap1 += HcAct
+                            .Item("11").Cap1 = HcAct
                             .Item("11").Total += tmpHoras0(0)
                             .Item("PGR1").Total += tmpHoras0(2)
                             .Item("11").Exento = 0
