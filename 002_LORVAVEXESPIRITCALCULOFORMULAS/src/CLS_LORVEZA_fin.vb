@@ -332,10 +332,8 @@ Public Class CLS_LORVEZA_fin
                 Else
                     With mTRABAJADOR
 
-                        ' The year comes from today's date, not from the period or FechaBaja.
-                        ' Day and month are both 1, so the text parses the same under any date
-                        ' order.
-                        Fecha_Ini = CDate("01/01/" & Now.Year.ToString)
+                        ' The window starts on January 1 of the FechaBaja year.
+                        Fecha_Ini = New Date(.FechaBaja.Year, 1, 1)
                         If .FechaIngreso >= Fecha_Ini Then
                             Fecha_Ini = .FechaIngreso  'Fecha de Ingreso
                         End If
@@ -642,8 +640,8 @@ Public Class CLS_LORVEZA_fin
                     .Item("EXEN").Total += .Item("EX49").Total
                     .Item("PGR1").Total += .Item("45").Total - .Item("EX49").Total
 
-                    .Item("49").Exento = Exento
-                    .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                    .Item("45").Exento = Exento
+                    .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
 
                 End With
             End With
@@ -688,6 +686,20 @@ Public Class CLS_LORVEZA_fin
                         ' the base and the tax cover the whole month so far.
                         diasAcumulados = mANUALES("DVIG").AcumuladoMensual + mANUALES("DPEND").AcumuladoMensual + mANUALES("DVAC").AcumuladoMensual
 
+                        ' The first nonzero of Cap1, Cap2 and Cap3 replaces the PGR1 total
+                        ' before the base is built, so it follows the same day rules.
+                        If .Item("PGR1").Cap1 <> 0 Then
+                            .Item("PGR1").Total = .Item("PGR1").Cap1
+                        Else
+                            If .Item("PGR1").Cap2 <> 0 Then
+                                .Item("PGR1").Total = .Item("PGR1").Cap2
+                            Else
+                                If .Item("PGR1").Cap3 <> 0 Then
+                                    .Item("PGR1").Total = .Item("PGR1").Cap3
+                                End If
+                            End If
+                        End If
+
                         If _periodo.IsMesInicio Then
                             If diasTrabajados > 0 Then
                                 ' With PGR1 of 3000 over 15 days the monthly base is 3000 / 15
@@ -711,26 +723,6 @@ Public Class CLS_LORVEZA_fin
                         TblImpuestos = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(_SeisimestresPeriodos)
                         TblImpuestos_CS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(_SeisimestresPeriodos)
                         TblImpuestos_SC = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos115(_SeisimestresPeriodos)
-
-                        ' The first nonzero of Cap1, Cap2 and Cap3 replaces the PGR1 total.
-                        ' The base is then rebuilt from current days only, without the
-                        ' accumulated ones, and the table row is fetched again for it.
-                        If .Item("PGR1").Cap1 <> 0 Then
-                            .Item("PGR1").Total = .Item("PGR1").Cap1
-                            _SeisimestresPeriodos = .Item("PGR1").Total / diasTrabajados * 30.4166
-                        Else
-                            If .Item("PGR1").Cap2 <> 0 Then
-                                .Item("PGR1").Total = .Item("PGR1").Cap2
-                                _SeisimestresPeriodos = .Item("PGR1").Total / diasTrabajados * 30.4166
-                            Else
-                                If .Item("PGR1").Cap3 <> 0 Then
-                                    .Item("PGR1").Total = .Item("PGR1").Cap3
-                                    _SeisimestresPeriodos = .Item("PGR1").Total / diasTrabajados * 30.4166
-                                End If
-                            End If
-                        End If
-
-                        TblImpuestos = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(_SeisimestresPeriodos)
 
                         '--------------------------------------------------------------------------------------------
                         LimiteInferior = TblImpuestos.LimiteInferior
@@ -894,11 +886,11 @@ Public Class CLS_LORVEZA_fin
                                 '----------------------------------------------------------------------------------------------------
                                 Ingre = mTRABAJADOR.SalarioIntegradoAnterior
 
-                                ' The rate row is the newest one with FECHA not after today's
-                                ' date, not the period date. With no matching row the rates
+                                ' The rate row is the newest one with FECHA not after the
+                                ' period start. With no matching row the rates
                                 ' keep their earlier values, which are zero on first use, and
                                 ' every contribution becomes zero.
-                                Dim dt_porc_imss1 = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                                Dim dt_porc_imss1 = dbPORCIMSS.Select("FECHA<=#" & _periodo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                                 If dt_porc_imss1.Length > 0 Then
                                     With dt_porc_imss1(0)
@@ -965,7 +957,7 @@ Public Class CLS_LORVEZA_fin
                                 '----------------------------------------------------------------------------------------------------
                                 Ingre = mTRABAJADOR.SueldoIntegrado
 
-                                Dim dt_porc_imss = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                                Dim dt_porc_imss = dbPORCIMSS.Select("FECHA<=#" & _periodo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                                 If dt_porc_imss.Length > 0 Then
                                     With dt_porc_imss(0)
@@ -984,15 +976,15 @@ Public Class CLS_LORVEZA_fin
                                 DiasAus = .Item("DAUS").Total
                                 DiasIncap = .Item("DINC").Total
 
-                                CuotaPatronal = (Ingre - (SalMinimoDF * 3)) * (CPT / 100) * (diasf + DiasAus)
+                                CuotaPatronal = (Ingre - (SalMinimoDF * 3)) * (CPT / 100) * diasf
                                 If CuotaPatronal < 0 Then
                                     CuotaPatronal = 0
                                 End If
 
                                 '-----------------------------------------------
 
-                                CuotaPatronal_Esp = Ingre * (PDT / 100) * (diasf + DiasAus)   ' Enfermedad y Maternidad
-                                CuotaPatronal_Riesgo = Ingre * (CRPT / 100) * (diasf + DiasAus) ' Riesgo Trabajo
+                                CuotaPatronal_Esp = Ingre * (PDT / 100) * diasf   ' Enfermedad y Maternidad
+                                CuotaPatronal_Riesgo = Ingre * (CRPT / 100) * diasf ' Riesgo Trabajo
 
                                 If mTRABAJADOR.SueldoIntegrado >= (IVST * SalMinimoDF) Then
                                     CuotaPatronal_Vida = (SalMinimoDF * IVST) * (IVT / 100) * diasf
@@ -1038,7 +1030,7 @@ Public Class CLS_LORVEZA_fin
 
                                         Ingre = mTRABAJADOR.SueldoIntegrado 'Ingreso_IMSS
 
-                                        Dim dt_porc_imss = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                                        Dim dt_porc_imss = dbPORCIMSS.Select("FECHA<=#" & _periodo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                                         If dt_porc_imss.Length > 0 Then
                                             With dt_porc_imss(0)
@@ -1108,7 +1100,7 @@ Public Class CLS_LORVEZA_fin
 
                                         Ingre = mTRABAJADOR.SueldoIntegrado 'Ingreso_IMSS
 
-                                        Dim dt_porc_imss = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                                        Dim dt_porc_imss = dbPORCIMSS.Select("FECHA<=#" & _periodo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                                         If dt_porc_imss.Length > 0 Then
                                             With dt_porc_imss(0)
@@ -1181,7 +1173,7 @@ Public Class CLS_LORVEZA_fin
 
                                             Ingre = mTRABAJADOR.SueldoIntegrado 'Ingreso_IMSS
 
-                                            Dim dt_porc_imss = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                                            Dim dt_porc_imss = dbPORCIMSS.Select("FECHA<=#" & _periodo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                                             If dt_porc_imss.Length > 0 Then
                                                 With dt_porc_imss(0)
@@ -1239,7 +1231,7 @@ Public Class CLS_LORVEZA_fin
 
                                             Ingre = mTRABAJADOR.SueldoIntegrado 'Ingreso_IMSS
 
-                                            Dim dt_porc_imss = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                                            Dim dt_porc_imss = dbPORCIMSS.Select("FECHA<=#" & _periodo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                                             If dt_porc_imss.Length > 0 Then
                                                 With dt_porc_imss(0)
@@ -1300,7 +1292,7 @@ Public Class CLS_LORVEZA_fin
 
                                         Ingre = mTRABAJADOR.SueldoIntegrado 'Ingreso_IMSS
 
-                                        Dim dt_porc_imss = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                                        Dim dt_porc_imss = dbPORCIMSS.Select("FECHA<=#" & _periodo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                                         If dt_porc_imss.Length > 0 Then
                                             With dt_porc_imss(0)
