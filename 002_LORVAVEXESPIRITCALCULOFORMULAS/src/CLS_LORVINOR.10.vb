@@ -49,10 +49,10 @@ Partial Public Class CLS_LORVINOR
             Dim cIVINFONAVIT As Double
             Dim cRIESGOTRABAJO As Double
 
-            ' Sorting by FECHA DESC makes row 0 the newest rate row dated on or before the current
-            ' clock time, not the period date. If no row qualifies, every rate stays 0 and all
+            ' Sorting by FECHA DESC makes row 0 the newest rate row dated on or before the period
+            ' start date. If no row qualifies, every rate stays 0 and all
             ' IMSS amounts come out 0.
-            dFACTORES = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            dFACTORES = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If dFACTORES.Length > 0 Then
                 dCUOTA = dFACTORES(0)
                 cCUOTAFIJAPATRONAL = dCUOTA("cfp")
@@ -168,10 +168,8 @@ Partial Public Class CLS_LORVINOR
         Dim dTIPOSINTEGRACION() As DataRow
         Try
             oCONCEPTOS = mCONCEPTOS
-            ' DateDiff by year counts calendar-year boundaries crossed, not completed years. The
-            ' +1 makes the first year 1. A hire late in one year with a period ending early the
-            ' next year already gives 2.
-            mANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years are counted, and the +1 makes the first year 1.
+            mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' Seniority must match a table row exactly. If there is no row, the total stays 0 and
             ' the concept is set to 0.
             dTIPOSINTEGRACION = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & mANTIGUEDAD & "'")
@@ -205,7 +203,7 @@ Partial Public Class CLS_LORVINOR
         Dim dTIPOSINTEGRACION() As DataRow
         Try
             oCONCEPTOS = mCONCEPTOS
-            mANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             dTIPOSINTEGRACION = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & mANTIGUEDAD & "'")
             If dTIPOSINTEGRACION.Length > 0 Then
                 mDIAS_AGUINALDO = dTIPOSINTEGRACION(0)("dias_aguinaldo")
@@ -231,7 +229,7 @@ Partial Public Class CLS_LORVINOR
         Dim dTIPOSINTEGRACION() As DataRow
         Try
             oCONCEPTOS = mCONCEPTOS
-            mANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             dTIPOSINTEGRACION = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & mANTIGUEDAD & "'")
             If dTIPOSINTEGRACION.Length > 0 Then
                 mDIAS_VACACIONES = dTIPOSINTEGRACION(0)("dias_vacaciones")
@@ -256,7 +254,7 @@ Partial Public Class CLS_LORVINOR
         Dim dTIPOSINTEGRACION() As DataRow
         Try
             oCONCEPTOS = mCONCEPTOS
-            mANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             dTIPOSINTEGRACION = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & mANTIGUEDAD & "'")
             If dTIPOSINTEGRACION.Length > 0 Then
                 mDIAS_VACACIONES = dTIPOSINTEGRACION(0)("dias_vacaciones")
@@ -497,20 +495,19 @@ Partial Public Class CLS_LORVINOR
             '500,504,505,510,512,513,515,519,520,521,523,526,547,548,555,559,566,567,570,572,574,575,581 / Diciembre 2011 (2_P_Porcentaje_Sobre_Nomina)
 
             For Each mCONCEPTO In mCONCEPTOS
-                ' The trailing comma marks the end of the key, so key 50 does not match "500,".
-                ' The last key in Conceptos2pSn only matches if it is also followed by a comma.
+                ' Commas on both sides of the key, so only a whole entry of Conceptos2pSn matches,
+                ' the last one included: key 50 does not match "550,".
                 oCon = mCONCEPTO.Clave.Trim + ","
-                If InStr(gPARAMS02.Conceptos2pSn, oCon) And (mCONCEPTO.TipoConcepto.Trim = "P") And (mCONCEPTO.Total <> 0) And mCONCEPTO.Totaliza Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & oCon) And (mCONCEPTO.TipoConcepto.Trim = "P") And (mCONCEPTO.Total <> 0) And mCONCEPTO.Totaliza Then
                     ' 2%SN accumulates the amount times the rate, and B2%N the base amount itself.
                     mCONCEPTOS("2%SN").Total += mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
                     mCONCEPTOS("B2%N").Total += mCONCEPTO.Total
                 End If
                 '---------ietu contiene gravados y neto fiscal/DICIEMBRE 2011
                 '516,521,522,528,529,530,532, 537,541,544,549,551,552,5553,556,558,560,571, 582, 584, 587,588,596
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
-                    ' This match has no delimiter, so any key found anywhere inside ConceptosIETU
-                    ' counts, including inside a longer key. Type, Totaliza and zero totals are
-                    ' not checked.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim & ",") Then
+                    ' Only a whole comma-separated entry of ConceptosIETU matches. Type, Totaliza
+                    ' and zero totals are not checked.
                     mCONCEPTOS("BIETU").Total += mCONCEPTO.Total
                 End If
             Next
