@@ -110,7 +110,7 @@ Partial Public Class CLS_LORVINOR
                             .Item("PGR1").Total += alis(2)
                             .Item("10").Exento += alis(1)
                             .Item("10").Gravado = .Item("10").Total - .Item("10").Exento
-                            nAcumDescansoDoble += alis(3)
+                            If T.HorasExtraDobles > 0 Then nAcumDescansoDoble = alis(3)
                             Dim _II() As Double = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, T.HorasExtraTriples)
                             .Item("11").Cap1 += T.HorasExtraTriples
                             .Item("11").Total += _II(0)
@@ -127,7 +127,7 @@ Partial Public Class CLS_LORVINOR
                             .Item("PGR1").Total += _I(2)
                             .Item("17").Exento += _I(1)
                             .Item("17").Gravado = .Item("17").Total - .Item("17").Exento
-                            nAcumDescansoDoble += _I(3)
+                            If T.FestivoActual > 0 Then nAcumDescansoDoble = _I(3)
 
 
                             Dim nLocal() As Double = SUB_DESCANSO_(mTRABAJADOR, mPERIODO, T.DescansoActuales, 0, nExentos, nAcumDescansoDoble)
@@ -137,7 +137,7 @@ Partial Public Class CLS_LORVINOR
                             .Item("PGR1").Total += nLocal(2)
                             .Item("18").Exento += nLocal(1)
                             .Item("18").Gravado = .Item("18").Total - .Item("18").Exento
-                            nAcumDescansoDoble += nLocal(3)
+                            If T.DescansoActuales > 0 Then nAcumDescansoDoble = nLocal(3)
                         End If
                     Next
 
