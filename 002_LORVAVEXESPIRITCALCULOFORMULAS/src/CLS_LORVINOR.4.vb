@@ -407,6 +407,7 @@ Partial Public Class CLS_LORVINOR
                     ' this method, because that method always assigns its total again. Losing
                     ' attendance therefore also cancels punctuality.
                     mCONCEPTOS.Item("40").Total = 0
+                    mCONCEPTOS.Item("40").Gravado = mCONCEPTOS.Item("40").Total - mCONCEPTOS.Item("40").Exento
                 End If
 
                 y.Exento = 0
@@ -784,8 +785,8 @@ Partial Public Class CLS_LORVINOR
                         .Total = 0
                     End If
                 Else
-                    ' Example: 5000 accumulated in 54 this year with 800 in 71 gives 4600.
-                    .Total = mCONCEPTOS.Item("54").AcumuladoAnual - (mCONCEPTOS.Item("71").Total / 2)
+                    ' Example: 5000 accumulated in 54A this year with 800 in 71 gives 4600.
+                    .Total = mCONCEPTOS.Item("54A").AcumuladoAnual - (mCONCEPTOS.Item("71").Total / 2)
 
                 End If
             End With
