@@ -61,8 +61,8 @@ Partial Public Class CLS_LORVINOR
                         ' this only once.
                         .Item("EXEN").Total += .Item("EX49").Total
                         .Item("PGR1").Total += (.Item("45").Total - .Item("EX49").Total)
-                        .Item("49").Exento = EX49
-                        .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                        .Item("45").Exento = EX49
+                        .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
                     End With
                 End With
             End With
