@@ -616,10 +616,9 @@ Partial Public Class CLS_LORVINOR
 
 #Region "-- Seleccionar Imss Versionnnn"
 
-                    ' The rate row is picked by the machine's current date, not the period's
-                    ' dates, so recalculating a past period uses the newest row up to today.
+                    ' The rate row is the newest one dated on or before the period start.
                     ' If no row matches, every rate stays 0 and 52 comes out 0.
-                    Dim drPorcjsIMSS() As DataRow = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    Dim drPorcjsIMSS() As DataRow = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                     If drPorcjsIMSS.Length > 0 Then
                         dtPorcjsIMSS = drPorcjsIMSS(0)
