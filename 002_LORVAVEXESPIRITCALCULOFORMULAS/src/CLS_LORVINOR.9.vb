@@ -421,7 +421,7 @@ Partial Public Class CLS_LORVINOR
                     Dim mDatos() As DataRow
                     Dim mFiltro As String
 
-                    MessageBox.Show("FechaInicial : " & mPERIODO1.FechaInicial & "   FechaFinal : " & mPERIODO1.FechaFinal)
+                    System.Diagnostics.Debug.WriteLine("FechaInicial : " & mPERIODO1.FechaInicial & "   FechaFinal : " & mPERIODO1.FechaFinal)
                     mTmp = mTRABAJADOR.GetAusentismos
 
                     ' With no absence table, mCuantos keeps its default 0 and DPE is set to 0.
@@ -432,7 +432,7 @@ Partial Public Class CLS_LORVINOR
                         mCuantos = mDatos.Length
                     End If
 
-                    MessageBox.Show("FechaInicial : " & mPERIODO1.FechaInicial & "   FechaFinal : " & mPERIODO1.FechaFinal & "  total: " & mCuantos)
+                    System.Diagnostics.Debug.WriteLine("FechaInicial : " & mPERIODO1.FechaInicial & "   FechaFinal : " & mPERIODO1.FechaFinal & "  total: " & mCuantos)
 
                     .Item("DPE").Total = mCuantos
                 End With
