@@ -383,7 +383,7 @@ Partial Public Class CLS_LORVINOR : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS
     End Function
 
     ''' <summary>
-    ''' Uses the day counter DIASC. The non-captured branch multiplies without the -1 factor.
+    ''' Paid leave with the day counter DIASC; both branches pay the days positive.
     ''' </summary>
     Public Function p_02I_PermisoCSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS, ByVal mSALDOS As CLS_SALDOS_COLLECTION, ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
         Try
@@ -391,7 +391,7 @@ Partial Public Class CLS_LORVINOR : Implements LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                 If .Capturado Then
                     If .Cap1 <> 0 Then
                         mCONCEPTOS.Item("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2
                     ElseIf .Cap3 <> 0 Then
