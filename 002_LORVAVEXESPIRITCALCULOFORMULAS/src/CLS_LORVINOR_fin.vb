@@ -282,9 +282,9 @@ Partial Public Class CLS_LORVINOR_fin
                 Else : Conceptos("30").Total = 0
                 End If
             Else
-                ' The year runs from 1 January of the current calendar year, taken from the system
-                ' clock rather than the period, or from the hire date if that is later.
-                fecha = "01/01/" & Date.Now.Year.ToString
+                ' The year runs from 1 January of the FechaBaja year, or from the hire date if
+                ' that is later.
+                fecha = New Date(Trabajador.FechaBaja.Year, 1, 1)
                 If Trabajador.FechaIngreso >= fecha Then
                     fecha = Trabajador.FechaIngreso
                 End If
@@ -387,8 +387,8 @@ Partial Public Class CLS_LORVINOR_fin
                     ConceptoActual.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                     ConceptoActual.Total = mFINIQUITO.AntiguedadMonto
                 ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                    ConceptoActual.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                    ConceptoActual.Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                    ConceptoActual.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                    ConceptoActual.Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                 ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                     ConceptoActual.Cap1 = mFINIQUITO.IndeminizacionDias
                     ConceptoActual.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -403,8 +403,8 @@ Partial Public Class CLS_LORVINOR_fin
                     ConceptoActual.Cap1 = mFINIQUITO.AntiguedadMonto / ConceptoActual.Cap3
                     ConceptoActual.Total = mFINIQUITO.AntiguedadMonto
                 ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                    ConceptoActual.Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                    ConceptoActual.Total = mFINIQUITO.AntiguedadMeses * 30 * ConceptoActual.Cap3
+                    ConceptoActual.Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                    ConceptoActual.Total = mFINIQUITO.IndemnizacionMeses * 30 * ConceptoActual.Cap3
                 ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                     ConceptoActual.Cap1 = mFINIQUITO.IndeminizacionDias
                     ConceptoActual.Total = mFINIQUITO.IndeminizacionDias * ConceptoActual.Cap3
@@ -737,7 +737,7 @@ Partial Public Class CLS_LORVINOR_fin
                     ConceptoActual.Total = 0
                 End If
             Else
-                If mSALDOS("49Y") IsNot Nothing Then
+                If mSALDOS("64") IsNot Nothing Then
                     ConceptoActual.Total = mSALDOS("64").Saldo
                 End If
             End If
