@@ -223,10 +223,9 @@ Partial Public Class CLS_MELRIVAN
                     v.Item("30").Total = 0
                 End If
             Else
-                ' The year comes from the system clock, not from the payroll period. Day and month
-                ' are both 01, so the string parses the same under day-first and month-first
-                ' cultures. A hire date on or after this date replaces it.
-                mFechaInicio = CDate("01/01/" + Now.Year.ToString())
+                ' The window starts on 1 January of the leaving year. A hire date on or after this
+                ' date replaces it.
+                mFechaInicio = New Date(t.FechaBaja.Year, 1, 1)
                 If t.FechaIngreso >= mFechaInicio Then
                     mFechaInicio = t.FechaIngreso
                 End If
