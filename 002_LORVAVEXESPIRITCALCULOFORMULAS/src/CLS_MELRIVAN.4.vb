@@ -498,7 +498,7 @@ Partial Public Class CLS_MELRIVAN
             If ImportePagoProv > 0 Then
                 CONCEPTOS("51").Total = ImportePagoProv
                 CONCEPTOS("51A").Total = 0
-            ElseIf ImportePagoProv < 0 Then
+            Else
                 CONCEPTOS("51").Total = 0
                 CONCEPTOS("51A").Total = ImportePagoProv
             End If
@@ -570,6 +570,7 @@ Partial Public Class CLS_MELRIVAN
                     End If
                 End If
             End If
+            If DiasP = 0 Then SPG1mensual = 0
 
             Dim TabH As CLS_TABLAS_IMPUESTOS
             Dim TabH2 As CLS_TABLAS_IMPUESTOS
