@@ -185,10 +185,9 @@ Partial Public Class CLS_MELRIVAN
             xLIMITE_INFERIOR_SUELDO_INTEGRADO = xSALARIO_MINIMO_DF * 25
             xCOMPLEMENTO_SUELDO = xSALARIO_MINIMO_DF * 3
 
-            ' Takes the newest rate row dated on or before the run time, not the period date,
-            ' so recalculating an older period uses today's rates. With no row, every rate
-            ' stays 0 and those parts add nothing.
-            xDSPORCIMSS = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' Takes the newest rate row dated on or before the period start. With no row, every
+            ' rate stays 0 and those parts add nothing.
+            xDSPORCIMSS = dbPORCIMSS.Select("FECHA<=#" & xPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If xDSPORCIMSS.Length > 0 Then
                 xDRPORCIMSS = xDSPORCIMSS(0)
                 xCUOTA_FIJA = xDRPORCIMSS.Item("cfp")                          '% CUOTA FIJA PATRONAL
@@ -301,10 +300,9 @@ Partial Public Class CLS_MELRIVAN
             Dim xDSTIPOS_INTEGRACION As DataRow()
 
             xCONCEPTOS = mCONCEPTOS
-            ' DateDiff by year counts calendar-year boundaries crossed, not completed
-            ' anniversaries. Hired in December with a period ending the next January gives 1 +
-            ' 1 = 2.
-            xANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Seniority counts completed anniversaries up to the period end, plus one. Hired in
+            ' December with a period ending the next January gives 0 + 1 = 1.
+            xANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             ' Lookup by worker type and seniority year. With no matching row the amount stays
             ' 0, and the concept is still overwritten with 0.
@@ -330,7 +328,7 @@ Partial Public Class CLS_MELRIVAN
             Dim xMONTO As Double
             Dim xDSTIPOS_INTEGRACION As DataRow()
             xCONCEPTOS = mCONCEPTOS
-            xANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            xANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             xDSTIPOS_INTEGRACION = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & xANTIGUEDAD & "'")
             If xDSTIPOS_INTEGRACION.Length > 0 Then
                 xDIAS_AGUINALDO = xDSTIPOS_INTEGRACION(0).Item("dias_aguinaldo")
@@ -351,7 +349,7 @@ Partial Public Class CLS_MELRIVAN
             Dim xMONTO As Double
             Dim xDSTIPOS_INTEGRACION As DataRow()
             xCONCEPTOS = mCONCEPTOS
-            xANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            xANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             xDSTIPOS_INTEGRACION = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & xANTIGUEDAD & "'")
             If xDSTIPOS_INTEGRACION.Length > 0 Then
                 ' Assigning to an Integer rounds any fractional day count from the table.
@@ -373,7 +371,7 @@ Partial Public Class CLS_MELRIVAN
             Dim xMONTO As Double
             Dim xDSTIPOS_INTEGRACION As DataRow()
             xCONCEPTOS = mCONCEPTOS
-            xANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            xANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             xDSTIPOS_INTEGRACION = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & xANTIGUEDAD & "'")
             If xDSTIPOS_INTEGRACION.Length > 0 Then
                 xDIAS_VACACIONES = xDSTIPOS_INTEGRACION(0).Item("dias_vacaciones")
