@@ -1,6 +1,7 @@
 Imports LORVAVEX.ESPIRIT.FUNCIONES
 Imports LORVAVEX.ESPIRIT.CALCULO.FUNCIONES
 Imports LORVAVEX.ESPIRIT.DB_UTILERIAS
+Imports System.Globalization
 
 Partial Public Class CLS_MELRIVAN
     Implements I_FORMULARIO
@@ -157,10 +158,10 @@ Partial Public Class CLS_MELRIVAN
             mCONCEPTOS.Item("2%SN").Total = 0
 
             For Each mCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
-                ' A trailing comma is appended because Conceptos2pSn is searched as a
+                ' Commas are placed on both sides because Conceptos2pSn is searched as a
                 ' comma-separated list.
-                xClv = mCONCEPTO.Clave.Trim & ","
-                If InStr(gPARAMS02.Conceptos2pSn, xClv) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza = True Then
+                xClv = "," & mCONCEPTO.Clave.Trim & ","
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", xClv) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza = True Then
                     With mCONCEPTOS.Item("2%SN")
                         ' _2PorcientoSobreNomina is applied as a direct multiplier, unlike
                         ' FactorSubcidio, which is divided by 100.
@@ -386,16 +387,15 @@ Partial Public Class CLS_MELRIVAN
             xFecha = (Dia) & "/" & Mes & "/" & Now.Year.ToString
         End If
 
-        ' Convert.ToDateTime reads this string with the current culture's date order, and the
-        ' string is built day first, then month, then year.
-        xFech = Convert.ToDateTime(xFecha)
+        ' The string is built day first, then month, then year, and is read in that order.
+        xFech = Date.ParseExact(xFecha, "d/M/yyyy", CultureInfo.InvariantCulture)
 
         xAña = DateDiff(DateInterval.Day, xFech, Date.Now())
 
         ' Only a strictly positive day count since this year's date takes that date. Otherwise the
         ' same day of the previous year is returned.
         If xAña > 0 Then
-            fnUltimoAniversario = Convert.ToDateTime(xFecha)
+            fnUltimoAniversario = Date.ParseExact(xFecha, "d/M/yyyy", CultureInfo.InvariantCulture)
         Else
             'Contemplate leap year
             'Ultimo aniversario debe ser el año pasado
@@ -416,7 +416,7 @@ Partial Public Class CLS_MELRIVAN
                 xFecha = (Dia) & "/" & Mes & "/" & (Now.Year - 1)
             End If
 
-            fnUltimoAniversario = Convert.ToDateTime(xFecha)
+            fnUltimoAniversario = Date.ParseExact(xFecha, "d/M/yyyy", CultureInfo.InvariantCulture)
         End If
     End Function
 
