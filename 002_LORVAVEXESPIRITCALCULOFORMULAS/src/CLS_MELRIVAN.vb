@@ -73,7 +73,7 @@ Partial Public Class CLS_MELRIVAN
 
                 If .Capturado Then
                     If (.Cap1 <> 0) Then
-                        .Total = .Cap1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                         mCONCEPTOS.Item("DVIG").Total += .Cap1
                     ElseIf (.Cap2 <> 0) Then
                         .Total = .Cap2
@@ -263,7 +263,7 @@ Partial Public Class CLS_MELRIVAN
                 Dim mPQTS As CLS_TIEMPoEXTRA
                 Dim mDoble() As Double
                 Dim mTriples() As Double
-                Dim mFEST() As Double
+                Dim mFEST(3) As Double
                 Dim mDESC() As Double
 
 
@@ -273,6 +273,7 @@ Partial Public Class CLS_MELRIVAN
                     .Item("10").Total = .Item("10").Cap1
                 Else
                     mPQTS = New CLS_TIEMPoEXTRA
+                    Dim bPrimero As Boolean = True
                     For Each mHX In mCONCEPTOSHrs
                         With mPQTS
                             .DescansoActuales += mHX.DescansoActuales
@@ -288,8 +289,9 @@ Partial Public Class CLS_MELRIVAN
                             ' Total is borrowed as a counter of week changes between consecutive
                             ' records. It is cleared again once nQuincenas has been derived from
                             ' it.
-                            .Total += IIf(.Semana <> mHX.Semana, 1, 0)
+                            .Total += IIf((Not bPrimero) AndAlso .Semana <> mHX.Semana, 1, 0)
                             .Semana = mHX.Semana
+                            bPrimero = False
                         End With
                     Next mHX
                     Dim mEXE As Double = 0
