@@ -36,27 +36,27 @@ Public Class CLS_MELRIVAN_fin
                     .Item("10").Total = .Item("10").Cap1
                 Else
                     Dim oTiempos As New CLS_TIEMPoEXTRA
+                    Dim bPrimero As Boolean = True
 
                     For Each oTemp As CLS_TIEMPoEXTRA In mCONCEPTOSHrs
                         With oTiempos
                             .DescansoActuales += oTemp.DescansoActuales
                             .DescansoAnteriores += oTemp.DescansoAnteriores
                             .DescansoTotal += oTemp.DescansoTotal
-                            ' Holiday counts are set to 0 on every pass. FestivoActual and
-                            ' FestivoAnteriores are therefore always 0 here, so SUB_FESTIVO_FIN_
-                            ' gets 0 days and returns all zeros.
-                            .FestivoActual = 0
-                            .FestivoAnteriores = 0
-                            .FestivoTotal = 0
+                            ' Holiday counts are summed over all time records, like the rest-day
+                            ' and overtime counts.
+                            .FestivoActual += oTemp.FestivoActual
+                            .FestivoAnteriores += oTemp.FestivoAnteriores
+                            .FestivoTotal += oTemp.FestivoTotal
                             .HorasExtraActuales += oTemp.HorasExtraActuales
                             .HorasExtraAnteriores += oTemp.HorasExtraAnteriores
                             .HorasExtraTotales += oTemp.HorasExtraTotales
                             .ClavePeriodo = oTemp.ClavePeriodo
                             ' Total is used as a counter here, not an amount. It counts week
-                            ' changes between consecutive items. The first item counts when its
-                            ' Semana differs from that of a new CLS_TIEMPoEXTRA.
-                            .Total += IIf(oTiempos.Semana <> oTemp.Semana, 1, 0)
+                            ' changes between consecutive items; the first item does not count.
+                            .Total += IIf((Not bPrimero) AndAlso oTiempos.Semana <> oTemp.Semana, 1, 0)
                             .Semana = oTemp.Semana
+                            bPrimero = False
                         End With
                     Next
 
@@ -115,7 +115,7 @@ Public Class CLS_MELRIVAN_fin
 
                             dblResultT = SUB_HORAS_EXTRAS_TRIPLES_01_FIN_(mTRABAJADOR, limit)
 
-                            .Item("11").Cap1 += limit
+                            .Item("11").Cap1 = limit
 
                             .Item("11").Total += (dblResultT(0))
                             .Item("PGR1").Total += (dblResultT(2))
@@ -141,7 +141,7 @@ Public Class CLS_MELRIVAN_fin
                                 limit = .Item("11").Cap1
                                 dblResultT = SUB_HORAS_EXTRAS_TRIPLES_01_FIN_(mTRABAJADOR, limit)
 
-                                .Item("11").Cap1 += limit
+                                .Item("11").Cap1 = limit
 
                                 .Item("11").Total += (dblResultT(0))
                                 .Item("PGR1").Total += (dblResultT(2))
