@@ -301,7 +301,7 @@ Partial Public Class CLS_MELVIZO
                                 .Item("21").Gravado = .Item("21").Total
                             End If
                         Else
-                            If SALB > .Item("21").Total And .Item("21").Total > 0 Then
+                            If .Item("21").Total > SALB Then
                                 .Item("EX21").Total = SALB
                                 .Item("21").Exento = SALB
                                 .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
@@ -411,7 +411,7 @@ Partial Public Class CLS_MELVIZO
                                     .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                                 End If
                             Else
-                                If SALB > .Item("21").Total And .Item("21").Total > 0 Then
+                                If .Item("21").Total > SALB Then
                                     .Item("EX21").Total = SALB
                                     .Item("21").Exento = SALB
                                     .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
