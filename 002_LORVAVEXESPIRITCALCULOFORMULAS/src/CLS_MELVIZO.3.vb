@@ -318,11 +318,11 @@ Partial Public Class CLS_MELVIZO
                   End If
                 End If
 
-                ' Proration applies whenever either fixed parameter is set, whichever branch chose
-                ' the amount. Example: fixed 300, a 15-day period and 12 counted days give 240.
+                ' Proration applies only when a fixed parameter chose the amount. Example: fixed
+                ' 300, a 15-day period and 12 counted days give 240.
                 ' Dias must be non-zero.
-                If gPARAMS02.PremioPuntualidadSc <> 0 _
-                Or gPARAMS02.PremioPuntualidadCc <> 0 Then
+                If ((mTRABAJADOR.TipoTrabajador.Trim = "SA" Or mTRABAJADOR.TipoTrabajador.Trim = "SB") And gPARAMS02.PremioPuntualidadSc <> 0) _
+                Or (Not (mTRABAJADOR.TipoTrabajador.Trim = "SA" Or mTRABAJADOR.TipoTrabajador.Trim = "SB") And Mid(mTRABAJADOR.ClavePuesto.Trim, 1, 2) <> "01" And gPARAMS02.PremioPuntualidadCc <> 0) Then
                   mCONCEPTOS.Item("40").Total = (mCONCEPTOS.Item("40").Total / .Dias) * (mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("DVAC").Total + mCONCEPTOS.Item("DPXP").Total)
                 End If
               End If
@@ -421,8 +421,8 @@ Partial Public Class CLS_MELVIZO
             wTOPE = wTOPE / 2
 
             Dim wDIAS As Integer = mPERIODO.Dias
-            ' This is stored in an Integer, so fractional day totals are rounded to whole days.
-            Dim wDVT As Integer = .Item("DVIG").Total + .Item("DVAC").Total + .Item("DPXP").Total
+            ' This is stored in a Double, so fractional day totals are kept.
+            Dim wDVT As Double = .Item("DVIG").Total + .Item("DVAC").Total + .Item("DPXP").Total
             Dim wIMPORTE As Double
             Dim wP2, wP3 As Double
             Dim wPER As Double
