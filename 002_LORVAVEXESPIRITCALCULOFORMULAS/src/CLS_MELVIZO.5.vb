@@ -70,11 +70,11 @@ Partial Public Class CLS_MELVIZO
                     Dim vTERM_IVT As Double
                     Dim vPA_CVT As Integer
                     Dim vPA_IVT As Integer
-                    ' Rates come from the newest row dated no later than the current system
-                    ' clock, not the period dates. With no such row every rate stays 0 and the
+                    ' Rates come from the newest row dated no later than the period's start
+                    ' date. With no such row every rate stays 0 and the
                     ' computed contribution is 0. PDT holds the cpt column and vTERM_PDT the
                     ' pdt column.
-                    dPorcIMSS = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    dPorcIMSS = dbPORCIMSS.Select("FECHA<=#" & vPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If dPorcIMSS.Length > 0 Then
                         dRowPorcIMSS = dPorcIMSS(0)
                         PDT = IIf(Not IsDBNull(dRowPorcIMSS("cpt")), dRowPorcIMSS("cpt"), 0)
@@ -122,7 +122,7 @@ Partial Public Class CLS_MELVIZO
                     ' The second part repeats the first with the current salary and DiasCoti
                     ' days, reading the same rate row again.
                     Dim vSueldoIntegrado2 As Double = vTRABAJADOR.SueldoIntegrado
-                    dPorcIMSS = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    dPorcIMSS = dbPORCIMSS.Select("FECHA<=#" & vPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If dPorcIMSS.Length > 0 Then
                         dRowPorcIMSS = dPorcIMSS(0)
                         PDT = IIf(Not IsDBNull(dRowPorcIMSS("cpt")), dRowPorcIMSS("cpt"), 0)
@@ -134,7 +134,7 @@ Partial Public Class CLS_MELVIZO
                         vPA_IVT = IIf(Not IsDBNull(dRowPorcIMSS("ivst")), dRowPorcIMSS("ivst"), 0)
                     End If
                     pDias = CInt(DiasCoti)
-                    nDiasNOmina = CInt(vCONCEPTOS("DAUS").Total)
+                    nDiasNOmina = 0
                     nDiasIncap = CInt(vCONCEPTOS("DINCAP").Total)
                     nPDT = (vSueldoIntegrado2 - (vUMA_Diario * 3)) * (PDT / 100) * (pDias + nDiasNOmina)
                     If nPDT < 0 Then nPDT = 0
@@ -179,7 +179,7 @@ Partial Public Class CLS_MELVIZO
                     Dim vTERM_IVT As Double
                     Dim vPA_CVT As Integer
                     Dim vPA_IVT As Integer
-                    dPorcIMSS = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    dPorcIMSS = dbPORCIMSS.Select("FECHA<=#" & vPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If dPorcIMSS.Length > 0 Then
                         dRowPorcIMSS = dPorcIMSS(0)
                         PDT = IIf(Not IsDBNull(dRowPorcIMSS("cpt")), dRowPorcIMSS("cpt"), 0)
