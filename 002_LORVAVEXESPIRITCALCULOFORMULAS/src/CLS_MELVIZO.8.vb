@@ -21,10 +21,9 @@ Partial Public Class CLS_MELVIZO
         Dim mTOTAL As Double
         Dim mROWS As DataRow()
         Try
-            ' DateDiff with DateInterval.Year counts calendar-year boundaries crossed, not
-            ' completed years, and the +1 makes the first year 1. A hire in December with a period
-            ' ending the next January gives 1 + 1 = 2.
-            mANTIGUEDAD = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            ' Seniority counts completed years up to the period end, and the +1 makes the first
+            ' year 1. A hire in December with a period ending the next January gives 0 + 1 = 1.
+            mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' The seniority is compared as quoted text, so the table's antiguedad values must
             ' match CStr of the integer exactly. When no row matches, mTOTAL stays 0 and PROAG is
             ' still overwritten with 0.
@@ -51,7 +50,7 @@ Partial Public Class CLS_MELVIZO
         Dim mTOTAL As Double
         Dim mROWS As DataRow()
         Try
-            mANTIGUEDAD = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             mROWS = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & CStr(mANTIGUEDAD) & "'")
             If mROWS.Length > 0 Then
                 mDIAS = CInt(mROWS(0)("dias_aguinaldo"))
@@ -69,7 +68,7 @@ Partial Public Class CLS_MELVIZO
         Dim mTOTAL As Double
         Dim mROWS As DataRow()
         Try
-            mANTIGUEDAD = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             mROWS = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & CStr(mANTIGUEDAD) & "'")
             If mROWS.Length > 0 Then
                 mDIAS = CInt(mROWS(0)("dias_vacaciones"))
@@ -88,7 +87,7 @@ Partial Public Class CLS_MELVIZO
         Dim mTOTAL As Double
         Dim mROWS As DataRow()
         Try
-            mANTIGUEDAD = CInt(DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1)
+            mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             mROWS = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & CStr(mANTIGUEDAD) & "'")
             If mROWS.Length > 0 Then
                 mDIAS = CInt(mROWS(0)("dias_vacaciones"))
@@ -369,9 +368,9 @@ Partial Public Class CLS_MELVIZO
             For Each mCONCEPTO In mCONCEPTOS
                 mCLAVE = mCONCEPTO.Clave.Trim() & ","
                 ' Here And is bitwise between InStr's Integer and the Booleans, and True is -1, so
-                ' any nonzero position passes. The comma is appended to the key, so every key in
-                ' Conceptos2pSn, including the last, must be followed by a comma to match.
-                If InStr(gPARAMS02.Conceptos2pSn, mCLAVE) And mCONCEPTO.TipoConcepto.Trim() = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
+                ' any nonzero position passes. The list is wrapped in commas and the key is
+                ' searched as ",key,", so only whole keys match.
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & mCLAVE) And mCONCEPTO.TipoConcepto.Trim() = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
                     ' The parameter is used as a plain multiplier, so 0.02 on a concept of 1000
                     ' adds 20.
                     mCONCEPTOS("2%SN").Total += mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
