@@ -301,8 +301,8 @@ Partial Public Class CLS_MELVIZO
                 Dim TiempoTotal As CLS_TIEMPoEXTRA = New CLS_TIEMPoEXTRA
                 ' Sums every record's rest-day, holiday and overtime counts. TiempoTotal.Total
                 ' counts each record whose Semana differs from the one before it; the first record
-                ' is compared with a fresh CLS_TIEMPoEXTRA. ClavePeriodo and Semana end up as the
-                ' last record's.
+                ' is not counted. ClavePeriodo and Semana end up as the last record's.
+                Dim PrimerRegistro As Boolean = True
                 For Each tx As CLS_TIEMPoEXTRA In mCONCEPTOSHrs
                     With tx
                         TiempoTotal.DescansoActuales = TiempoTotal.DescansoActuales + .DescansoActuales
@@ -315,7 +315,8 @@ Partial Public Class CLS_MELVIZO
                         TiempoTotal.HorasExtraAnteriores = TiempoTotal.HorasExtraAnteriores + .HorasExtraAnteriores
                         TiempoTotal.HorasExtraTotales = TiempoTotal.HorasExtraTotales + .HorasExtraTotales
                         TiempoTotal.ClavePeriodo = .ClavePeriodo
-                        TiempoTotal.Total += IIf(TiempoTotal.Semana <> .Semana, 1, 0)
+                        TiempoTotal.Total += IIf(Not PrimerRegistro AndAlso TiempoTotal.Semana <> .Semana, 1, 0)
+                        PrimerRegistro = False
                         TiempoTotal.Semana = .Semana
                     End With
                 Next
