@@ -261,9 +261,8 @@ Public Class CLS_MELVIZO_fin
                 Else
 
 
-                    ' The year start is built from the clock's current year, not from FechaBaja,
-                    ' and is parsed from text.
-                    dFechaInicio = ("01/01/" & Date.Now.Year.ToString)
+                    ' The window starts on 1 January of the FechaBaja year.
+                    dFechaInicio = New Date(mTRABAJADOR.FechaBaja.Year, 1, 1)
                     If mTRABAJADOR.FechaIngreso >= dFechaInicio Then
                         dFechaInicio = mTRABAJADOR.FechaIngreso()
                     End If
@@ -535,8 +534,8 @@ Public Class CLS_MELVIZO_fin
 
                 .Item("PGR1").Total += (.Item("45").Total - .Item("EX49").Total)
 
-                .Item("49").Exento = Exento49_
-                .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                .Item("45").Exento = Exento49_
+                .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
 
             End With
 
