@@ -437,7 +437,7 @@ Partial Public Class CLS_NASAF
 
                         Else
 
-                            If lUMA > .Item("21").Total And .Item("21").Total > 0 Then
+                            If lUMA > .Item("21").Total Then
                                 .Item("EX21").Total = .Item("21").Total
 
                                 .Item("PGR1").Total += .Item("21").Total - lUMA
@@ -567,7 +567,8 @@ Partial Public Class CLS_NASAF
                             If mTRABAJADOR.ClaveCompania.Trim = "009" Then
                                 .Item("21").Cap3 = .Item("21").Total / 365
 
-                                Dim lDias As Integer = DateDiff(DateInterval.Day, CDate("16/01/2014"), CDate(lFechaAltaTrabajador.Day.ToString & "/" & lFechaAltaTrabajador.Month.ToString & "/" & Date.Now.Year)) And (mPERIODO.FechaFinal >= CDate(lFechaAltaTrabajador.Day.ToString & "/" & lFechaAltaTrabajador.Month.ToString & "/" & Date.Now.Year))
+                                Dim lAniversario As Date = New Date(mPERIODO.Ejercicio, lFechaAltaTrabajador.Month, lFechaAltaTrabajador.Day)
+                                Dim lDias As Integer = Math.Min(DateDiff(DateInterval.Day, New Date(2014, 1, 16), lAniversario), 365) And (mPERIODO.FechaFinal >= lAniversario)
                                 .Item("21").Total = .Item("21").Cap3 * lDias
 
                             End If
@@ -619,17 +620,17 @@ Partial Public Class CLS_NASAF
 
                             Else
 
-                                If lUMA > .Item("21").Total And .Item("21").Total > 0 Then
+                                If lUMA > .Item("21").Total Then
+                                    .Item("EX21").Total = .Item("21").Total
+
+                                    .Item("21").Exento = .Item("21").Total
+                                    .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
+                                Else
                                     .Item("EX21").Total = lUMA
 
                                     .Item("PGR1").Total += .Item("21").Total - lUMA
 
                                     .Item("21").Exento = lUMA
-                                    .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
-                                Else
-                                    .Item("EX21").Total = .Item("21").Total
-
-                                    .Item("21").Exento = .Item("21").Total
                                     .Item("21").Gravado = .Item("21").Total - .Item("21").Exento
                                 End If
                             End If
@@ -719,7 +720,7 @@ Partial Public Class CLS_NASAF
 
                         Else
 
-                            If lUMA > .Item("21").Total And .Item("21").Total > 0 Then
+                            If lUMA > .Item("21").Total Then
                                 .Item("EX21").Total = .Item("21").Total
 
                                 .Item("PGR1").Total += .Item("21").Total - lUMA
