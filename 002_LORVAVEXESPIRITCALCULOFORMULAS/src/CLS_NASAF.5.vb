@@ -70,7 +70,6 @@ Partial Public Class CLS_NASAF
             If cl.Capturado Then
                 If cl.Cap1 <> 0 Then
                     cl.Total = cl.Cap1
-                    mCONCEPTOS("DNOM").Total += cl.Cap1
                 Else
                     If cl.Cap2 <> 0 Then
                         cl.Total = cl.Cap2
@@ -96,9 +95,9 @@ Partial Public Class CLS_NASAF
                     sdcIMSS = tra.SueldoIntegrado
                     Dim rcP As DataRow()
                     ' Rows are sorted newest first, so rcP(0) is the latest rate row dated no
-                    ' later than now. With no row, every rate and cap stays 0 and the total
-                    ' comes out 0.
-                    rcP = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    ' later than the period's start date. With no row, every rate and cap stays 0
+                    ' and the total comes out 0.
+                    rcP = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     Dim DR As DataRow
                     Dim Cuota As Double
                     Dim PrestacionesEspeciales As Double
