@@ -582,12 +582,11 @@ Partial Public Class CLS_NASAF
             mPREVISON = Decimal.Truncate(mPREVISON)
 
             For Each mWHERE In mCONCEPTOS
-                Dim comp As String = mWHERE.Clave.Trim & ","
+                Dim comp As String = "," & mWHERE.Clave.Trim & ","
                 ' InStr returns a position and the Boolean becomes -1, so the bitwise And is
                 ' non-zero only when the key is found and the type is "P". The key is searched
-                ' with a trailing comma, so the list must end every entry with one: "10,12,"
-                ' matches "12".
-                If (InStr(gPARAMS02.ConceptosPrevisionSocial, comp) And mWHERE.TipoConcepto.Trim = "P") Then CONCEPTOS("49").Total += mWHERE.Total
+                ' between commas, so only a whole key matches: "10,12" matches "12" but not "2".
+                If (InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", comp) And mWHERE.TipoConcepto.Trim = "P") Then CONCEPTOS("49").Total += mWHERE.Total
             Next
 
             ' This must follow the loop so EX49 gets the accumulated total.
