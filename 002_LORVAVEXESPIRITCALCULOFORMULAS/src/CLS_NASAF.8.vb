@@ -42,9 +42,9 @@ Partial Public Class CLS_NASAF : Implements I_FORMULARIO
       Dim mQuincena As Integer = IIf(Mid(mPeriodo_.Categoria, 1, 1) = "S", 1, 0)
       Dim mAFIER As Integer = DateTime.DaysInMonth(Year(mPeriodo_.FechaInicial), Month(mPeriodo_.FechaInicial))
       Dim vSiPer As Integer = 0
-      ' The DESC sort makes row 0 the latest rate row dated no later than now. With no row, every
-      ' rate stays 0 and all IMSS amounts come out 0.
-      mDTRAB = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+      ' The DESC sort makes row 0 the latest rate row dated no later than the period's start date.
+      ' With no row, every rate stays 0 and all IMSS amounts come out 0.
+      mDTRAB = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mPeriodo_.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
       If mDTRAB.Length > 0 Then
         mDTRBJ = mDTRAB(0)
         mCP = mDTRBJ("cfp")
@@ -162,9 +162,8 @@ Partial Public Class CLS_NASAF : Implements I_FORMULARIO
          And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then
         mPAGO_CONFIANZA = 1
       End If
-      ' DateDiff by year counts calendar-year changes, not full anniversaries, and the + 1 makes
-      ' the first year 1.
-      mANTIGUEDAD_ANIOS = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+      ' Completed years of service, and the + 1 makes the first year 1.
+      mANTIGUEDAD_ANIOS = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
       mDTRAB = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND " &
                                                     "antiguedad = '" & mANTIGUEDAD_ANIOS & "'")
@@ -202,7 +201,7 @@ Partial Public Class CLS_NASAF : Implements I_FORMULARIO
          And Mid(mTRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza = True Then
         mPAGO_CONFIANZA = 1
       End If
-      mANTIGUEDAD_ANIOS = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+      mANTIGUEDAD_ANIOS = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
 
       mDTRAB = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND " &
@@ -255,7 +254,7 @@ Partial Public Class CLS_NASAF : Implements I_FORMULARIO
       Dim mQUINCENA As Integer = IIf(Mid(mPERIODO.Categoria, 1, 1) = "S", 1, 0)
 
 
-      mANTIGUEDAD_ANIOS = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+      mANTIGUEDAD_ANIOS = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
       mDTRAB = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND " &
                                                     "antiguedad = '" & mANTIGUEDAD_ANIOS & "'")
       If mDTRAB.Length > 0 Then
@@ -283,14 +282,14 @@ Partial Public Class CLS_NASAF : Implements I_FORMULARIO
       mCONCEPTOS("BIETU").Total = 0
       For Each mCONCEPTO In mCONCEPTOS
         mClaveConcepto = mCONCEPTO.Clave.Trim & ","
-        ' The trailing comma keeps a key from matching a longer key that starts with it, so every
-        ' key in Conceptos2pSn must end with a comma. InStr is true for any nonzero position.
-        If InStr(gPARAMS02.Conceptos2pSn, mClaveConcepto) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
+        ' The key is searched between commas, so only a whole key of Conceptos2pSn matches.
+        ' InStr is true for any nonzero position.
+        If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & mClaveConcepto) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
           mCONCEPTOS("2%SN").Total += mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
           mCONCEPTOS("B2%N").Total += mCONCEPTO.Total
         End If
 
-        If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
+        If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim & ",") Then
           mCONCEPTOS("BIETU").Total += mCONCEPTO.Total
         End If
       Next
@@ -362,9 +361,10 @@ Partial Public Class CLS_NASAF : Implements I_FORMULARIO
     Try
       mCONCEPTOS("DINCAP").Total = mTRABAJADOR.DiasIncapacidad
       mCONCEPTOS("DAUS").Total = mTRABAJADOR.DiasAusentismo
-      ' TARJ is not reset here.
+      ' TARJ is reset together with CHEQ.
       If UCase(mTRABAJADOR.TipoPago.Trim) = "TARJETA" Or UCase(mTRABAJADOR.TipoPago.Trim) = "CHEQUE" Then
         mCONCEPTOS("CHEQ").Total = 0
+        mCONCEPTOS("TARJ").Total = 0
       Else
         mCONCEPTOS("TOTA").Total = 0
       End If
