@@ -619,7 +619,8 @@ Partial Public Class CLS_NASAF : Implements I_FORMULARIO
                         ' must run after that method in the same period.
                         mControlExcentos = mXCONCEPTOS("10").Exento + mXCONCEPTOS("17").Exento + mXCONCEPTOS("18").Exento
                         If mControlExcentos > miOQ Then
-                            mXCONCEPTOS("10C").Exento = miOQ - mControlExcentos
+                            mXCONCEPTOS("10C").Exento = 0
+                            mXCONCEPTOS("10C").Gravado = mXCONCEPTOS("10C").Total
                         End If
 
                     End If
