@@ -259,18 +259,18 @@ Public Class CLS_NASAF_fin
                 ElseIf conceptos("19").Cap1 <> 0 Then
 
                     '-- Validaciones prima Dominical
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalTT, trabajador.TipoTrabajador.Trim) <> 0 Then
+                    If trabajador.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & trabajador.TipoTrabajador.Trim & ",") <> 0 Then
                         conceptos("19").Capturado = False
                         ' Skipping leaves Total at its earlier value and clears Capturado.
                         GoTo SigProc
                     End If
 
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, trabajador.ClaveDepartamento.Trim) <> 0 Then
+                    If trabajador.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & trabajador.ClaveDepartamento.Trim & ",") <> 0 Then
                         conceptos("19").Capturado = False
                         GoTo SigProc
                     End If
 
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, trabajador.ClavePuesto.Trim) <> 0 Then
+                    If trabajador.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & trabajador.ClavePuesto.Trim & ",") <> 0 Then
                         conceptos("19").Capturado = False
                         GoTo SigProc
                     End If
@@ -372,11 +372,10 @@ SigProc:
 
                     Dim AnosDeLaborAcumulados As Integer = 0
 
-                    ' The variable is Integer, so storing the division rounds to the nearest
-                    ' whole year. For example, 548 days / 365 = 1.50 is stored as 2, and 547
-                    ' days is stored as 1.
+                    ' Integer division keeps only whole years. For example, 548 days gives 1,
+                    ' and 730 days gives 2.
                     AnosDeLaborAcumulados = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    AnosDeLaborAcumulados = AnosDeLaborAcumulados / 365
+                    AnosDeLaborAcumulados = AnosDeLaborAcumulados \ 365
 
                     'aqui quitamos los decimales
                     AnosDeLaborAcumulados = Decimal.Truncate(AnosDeLaborAcumulados)
@@ -574,10 +573,8 @@ SigProc:
                 '-- Debe determinar el numero de dias laborados en el año
                 If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
 
-                    ' Day and month are both "01", so the string gives January 1 under either
-                    ' date order. The year is the current clock year, not the termination
-                    ' year.
-                    FechaInicial = "01/01/" & Now.Year.ToString
+                    ' The year starts on January 1 of the termination year.
+                    FechaInicial = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                     ' Workers hired this year count from their hire date instead of January 1.
                     If mFINIQUITO.FechaIngreso >= FechaInicial Then
                         FechaInicial = mFINIQUITO.FechaIngreso
@@ -606,7 +603,7 @@ SigProc:
                     End If
 
                     '-- Calculamos el periodo
-                    DiasTrabajados = DateDiff(DateInterval.Day, FechaInicial, mFINIQUITO.FechaBaja) + 1
+                    DiasTrabajados = DateDiff(DateInterval.Day, FechaInicial, mFINIQUITO.FechaBaja)
                     '-- Descontamos los dias con permiso sin Sueldo
                     DiasTrabajados = DiasTrabajados - diasAus
                     ' A termination date before the start date gives 0 days rather than a
@@ -633,7 +630,7 @@ SigProc:
                     Dim AnosDeLaborAcumulados As Integer = 0
 
                     AnosDeLaborAcumulados = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                    AnosDeLaborAcumulados = AnosDeLaborAcumulados / 365
+                    AnosDeLaborAcumulados = AnosDeLaborAcumulados \ 365
 
                     'aqui quitamos los decimales
                     AnosDeLaborAcumulados = Decimal.Truncate(AnosDeLaborAcumulados)
@@ -675,7 +672,7 @@ SigProc:
                 conceptos("EX30").Total = Percepcion90
                 conceptos("30").Exento = Percepcion90
                 conceptos("30").Gravado = conceptos("30").Total - conceptos("30").Exento
-            ElseIf conceptos("30").Total < Percepcion90 And Percepcion90 > 0 Then
+            ElseIf conceptos("30").Total <= Percepcion90 And Percepcion90 > 0 Then
                 conceptos("EX30").Total = conceptos("30").Total
                 conceptos("30").Exento = conceptos("30").Total
                 conceptos("30").Gravado = conceptos("30").Total - conceptos("30").Exento
@@ -734,8 +731,8 @@ SigProc:
                         concepto.Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         concepto.Total = mFINIQUITO.AntiguedadMonto
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                        concepto.Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                        concepto.Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
+                        concepto.Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                        concepto.Total = (mFINIQUITO.IndemnizacionMeses * 30) * mTRABAJADOR.SueldoDiario
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                         concepto.Cap1 = mFINIQUITO.IndeminizacionDias
                         concepto.Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -754,8 +751,8 @@ SigProc:
 
                     ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
 
-                        concepto.Cap1 = (mFINIQUITO.AntiguedadMeses * 30)
-                        concepto.Total = (mFINIQUITO.AntiguedadMeses * 30) * concepto.Cap3
+                        concepto.Cap1 = (mFINIQUITO.IndemnizacionMeses * 30)
+                        concepto.Total = (mFINIQUITO.IndemnizacionMeses * 30) * concepto.Cap3
 
                     ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
 
@@ -1259,7 +1256,7 @@ SigProc:
                 Else
                     Percepcion45 = Decimal.Truncate(Percepcion45)
                 End If
-                Dim ExentoTem As Double = IIf(conceptos("45").Total + Anuales("45").AcumuladoMensual <= Exento, conceptos("45").Total, Exento)
+                Dim ExentoTem As Double = IIf(conceptos("45").Total + Anuales("45").AcumuladoMensual <= Exento, conceptos("45").Total, Math.Max(0, Exento - Anuales("45").AcumuladoMensual))
                 ' The exempt part is booked on EX49, on concept 49 and added to EXEN. Only the
                 ' part of 45 above it goes to PGR1.
                 conceptos("EX49").Total = ExentoTem
@@ -1374,7 +1371,7 @@ SigProc:
                     Conceptos.Total = 0
                 End If
             Else
-                If mSALDOS("49Y") IsNot Nothing Then Conceptos.Total = mSALDOS("64").Saldo
+                If mSALDOS("64") IsNot Nothing Then Conceptos.Total = mSALDOS("64").Saldo
             End If
 
 
@@ -1513,7 +1510,7 @@ SigProc:
                     ' For example, balances of 5,000 and 5,000 plus twice a current
                     ' contribution of 200, less 1,000 already returned this year, give 9,400.
                     ' This runs only when balance 54 exists.
-                    Conceptos.Total = mSALDOS("54").Saldo + mSALDOS("54A").Saldo + ConceptosTemp("42").Total * 2 - Anuales
+                    Conceptos.Total = mSALDOS("54").Saldo + If(mSALDOS("54A") Is Nothing, 0, mSALDOS("54A").Saldo) + ConceptosTemp("42").Total * 2 - Anuales
                 End If
             End If
 
