@@ -167,7 +167,7 @@ Partial Public Class CLS_NOMINA_BASE
                     End If
                 End With
             Else
-                If mSalarioMinimoDepurado > oConceptos("21").Total And oConceptos("21").Total > 0 Then
+                If mSalarioMinimoDepurado > oConceptos("21").Total And oConceptos("21").Total >= 0 Then
                     oConceptos("EX21").Total = oConceptos("21").Total
                     With oConceptos("PGR1") : .Total += (oConceptos("21").Total - mSalarioMinimoDepurado) : End With
                     oConceptos("21").Exento = oConceptos("21").Total
@@ -267,7 +267,7 @@ Partial Public Class CLS_NOMINA_BASE
                         End If
                     End With
                 Else
-                    If mSalarioMinimoDepurado > oConceptos("21").Total And oConceptos("21").Total > 0 Then
+                    If mSalarioMinimoDepurado <= oConceptos("21").Total Then
                         oConceptos("EX21").Total = mSalarioMinimoDepurado
                         With oConceptos("PGR1") : .Total += (oConceptos("21").Total - mSalarioMinimoDepurado) : End With
                         oConceptos("21").Exento = mSalarioMinimoDepurado
@@ -328,7 +328,7 @@ Partial Public Class CLS_NOMINA_BASE
                     End If
                 End With
             Else
-                If mSalarioMinimoDepurado > oConceptos("21").Total And oConceptos("21").Total > 0 Then
+                If mSalarioMinimoDepurado > oConceptos("21").Total And oConceptos("21").Total >= 0 Then
                     oConceptos("EX21").Total = oConceptos("21").Total
                     oConceptos("21").Exento = oConceptos("21").Total
                     oConceptos("21").Gravado = oConceptos("21").Total - oConceptos("21").Exento
@@ -498,13 +498,13 @@ Partial Public Class CLS_NOMINA_BASE
                     Else
                         mDias = mCONCEPTOS("DVIG").Total + mCONCEPTOS("SEPD").Total + mCONCEPTOS("DPEND").Total
                     End If
-                    ' Categories not starting with Q or S leave mNODias at 0. The fixed-amount
-                    ' branches then divide by zero in Double, giving Infinity, or NaN when
-                    ' mDias is 0, with no exception.
+                    ' Categories not starting with Q or S use the period's days.
                     If Mid(mPERIODO.Categoria, 1, 1) = "Q" Then
                         mNODias = 15
                     ElseIf Mid(mPERIODO.Categoria, 1, 1) = "S" Then
                         mNODias = 7
+                    Else
+                        mNODias = mPERIODO.Dias
                     End If
                     ' For each factor, the multiplier (Cp or Sp) takes priority over the fixed
                     ' amount (Cc or Sc). Example: 0.1 x 400 x 15 days = 600. A fixed amount is
