@@ -38,11 +38,13 @@ Partial Public Class CLS_NOMINA_BASE
             Else
                 mDIASTRABAJADOS = mCONCEPTOS("DVIG").Total + mCONCEPTOS("SEPD").Total + mCONCEPTOS("DPEND").Total
             End If
-            ' Only categories starting with Q or S set the divisor.
+            ' Categories starting with Q or S use a fixed divisor; others use the period's days.
             If Mid(mPERIODO.Categoria, 1, 1) = "Q" Then
                 mQ = 15
             ElseIf Mid(mPERIODO.Categoria, 1, 1) = "S" Then
                 mQ = 7
+            Else
+                mQ = mPERIODO.Dias
             End If
             '---------------------------------------------------------------------
             '20/06/2016
@@ -317,8 +319,9 @@ LBL_FINAL:
             If mVALE_DESPENSA > mPRECONCEPTO Then mVALE_DESPENSA = mPRECONCEPTO
             _CONCEPTOS("45").Total = mVALE_DESPENSA
             IMPORTE = IIf(_CONCEPTOS("45").Total <= mPRECONCEPTO, _CONCEPTOS("45").Total, mPRECONCEPTO)
-            ' The exempt part is written to the Total of concept 49.
+            ' The exempt part is written to the Total and Exento of concept 49.
             _CONCEPTOS("49").Total = IMPORTE 'Exento
+            _CONCEPTOS("49").Exento = IMPORTE
             _CONCEPTOS("45").Gravado = _CONCEPTOS("45").Total - _CONCEPTOS("49").Exento
         Catch ex As Exception
             MessageBox.Show("p_45_VALES_DESPENSA_ (" & _TRABAJADOR.Clave.Trim() & "): " & ex.Message)
@@ -424,7 +427,7 @@ LBL_FINAL:
                 ' / 20 * 30 = 15000.
                 mBASE = _ANUALES("PGR1").AcumuladoMensual + _CONCEPTOS("PGR1").Total
                 'MODELO 60
-                mBASE = mBASE / mTOTALDIAS * MES_SECUENCIAS
+                If mTOTALDIAS > 0 Then mBASE = mBASE / mTOTALDIAS * MES_SECUENCIAS
                 'MODELO NA
                 If _CONCEPTOS("PGR1").Capturado Then
                     ' A captured PGR1 replaces the projected base and is used as it is.
