@@ -172,10 +172,10 @@ Partial Public Class CLS_NOMINA_BASE
             Dim TRABAJADOR As CLS_TRABAJADORc = mTRABAJADOR, mPER As CLS_PERIODO = mPERIODO, mCAD As String, CONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS,
                     mCONCEPTO As CLS_CONCEPTO
             For Each mCONCEPTO In mCONCEPTOS
-                ' ConceptosPrevisionSocial is searched as a comma-terminated list of keys. Any
-                ' non-zero InStr position counts as a match.
+                ' ConceptosPrevisionSocial is a comma-separated list of keys, and only a whole key
+                ' counts as a match.
                 mCAD = mCONCEPTO.Clave.Trim & ","
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, mCAD) And mCONCEPTO.TipoConcepto.Trim = "P" Then
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & mCAD) And mCONCEPTO.TipoConcepto.Trim = "P" Then
                     With CONCEPTOS("49")
                         .Total += mCONCEPTO.Total
                     End With
@@ -266,9 +266,9 @@ Partial Public Class CLS_NOMINA_BASE
             mFactor = IIf(Mid(c_periodo.Categoria, 1, 1) = "S", 1, 0)
             mDiasDelMes = Date.DaysInMonth(Year(c_periodo.FechaInicial), Month(c_periodo.FechaInicial))
             mComplemento = 0
-            ' Takes the newest rate row dated on or before now. If there is none, every rate stays
-            ' zero and the provisions come out as zero.
-            mRows = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' Takes the newest rate row dated on or before the period's start. If there is none, every
+            ' rate stays zero and the provisions come out as zero.
+            mRows = dbPORCIMSS.Select("FECHA<=#" & c_periodo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If mRows.Length > 0 Then
                 mRow = mRows(0)
                 mFACT_IMSS = mRow("cfp")
@@ -378,9 +378,9 @@ Partial Public Class CLS_NOMINA_BASE
             If mDiasDelMes = 31 And Mid(c_periodo.Categoria, 1, 1) = "Q" And c_periodo.IsMesFin And Mid(TRABAJADOR.TipoTrabajador.Trim, 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                 mAUS = 1
             End If
-            ' DateDiff by year counts calendar-year boundaries crossed. A worker hired in December
-            ' gets a seniority of 2 in a period ending the following January.
-            mANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Seniority is the completed years of service plus one. A worker hired in December
+            ' gets a seniority of 1 in a period ending the following January.
+            mANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             mRows = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & mANTIGUEDAD & "'")
             ' With no table row for this type and seniority, mVAL_AGUI stays zero and AGUI is set
             ' to zero.
