@@ -28,10 +28,9 @@ Partial Public Class CLS_NOMINA_BASE
             If Conditional1 = True Then mDAda = 1
 
 
-            ' DateDiff by year counts calendar-year boundaries, not completed years, and the +1
-            ' makes seniority start at 1. A December hire with a period ending the next January
-            ' gives 2.
-            mAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Seniority is the completed years of service plus one. A December hire with a period
+            ' ending the next January gives 1.
+            mAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             ' Single quotes are doubled to escape the DataTable filter literal. If no row matches,
             ' mTotal stays 0 and PVAC is set to 0.
@@ -89,7 +88,7 @@ Partial Public Class CLS_NOMINA_BASE
             Dim mTotal As Double
             Dim drsVacaciones() As DataRow
 
-            mAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            mAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             drsVacaciones = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & mAntiguedad & "'")
             If drsVacaciones.Length > 0 Then
@@ -120,19 +119,19 @@ Partial Public Class CLS_NOMINA_BASE
             Dim mClave As String
 
             For Each mCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
-                ' The trailing comma means every key in Conceptos2pSn must be followed by a comma,
-                ' including the last one.
+                ' Conceptos2pSn and ConceptosIETU are comma-separated lists of keys, and only a
+                ' whole key counts as a match.
                 mClave = mCONCEPTO.Clave.Trim & ","
 
                 ' A nonzero InStr position combined with And on the Boolean terms counts as true.
-                Dim Conditional1 As Boolean = ((InStr(gPARAMS02.Conceptos2pSn, mClave)) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza)
+                Dim Conditional1 As Boolean = ((InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & mClave)) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza)
                 If Conditional1 Then
                     mCONCEPTOS("2%SN").Total = mCONCEPTOS("2%SN").Total + (mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina)
                     mCONCEPTOS("B2%N").Total = mCONCEPTOS("B2%N").Total + mCONCEPTO.Total
                 End If
                 ' BIETU adds any concept whose key appears in ConceptosIETU, of any type, whether
                 ' it totals or not.
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mClave) Then
                     mCONCEPTOS("BIETU").Total = mCONCEPTOS("BIETU").Total + mCONCEPTO.Total
                 End If
             Next
