@@ -606,8 +606,8 @@ Partial Public Class CLS_NOMINA_BASE
 #Region "DIAS DE CAPITULO DE CONVENIO "
 
     ''' <summary>
-    ''' A captured day count is stored in DIASC and priced negative. A captured positive amount is
-    ''' flipped negative below.
+    ''' A captured day count is stored in DIASC and priced at the daily wage, as on the uncaptured
+    ''' path.
     ''' </summary>
     Public Function p_02I_PermisoCSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                ByVal mPERIODO As CLS_PERIODO,
@@ -621,14 +621,12 @@ Partial Public Class CLS_NOMINA_BASE
                 If .Capturado Then
                     If .Cap1 <> 0 Then
                         mCONCEPTOS.Item("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2
                     Else
                         .Total = 0
                     End If
-
-                    If .Total > 0 Then .Total = .Total * -1
 
                 Else
                     .Cap1 = mCONCEPTOS.Item("DIASC").Total '_01_DNOM 29-AGO-2017
