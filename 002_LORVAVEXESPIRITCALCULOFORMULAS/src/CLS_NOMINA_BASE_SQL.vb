@@ -268,9 +268,9 @@ Public Class CLS_NOMINA_BASE_SQL
             Next
 
         Catch ex As Exception
-            ' Shows only the procedure name, not the exception text, and the caller is not
-            ' told of the failure.
-            MessageBox.Show(String.Format("Favor de revisar el calculo del StoreProcedure : {0} ", nameProcedure))
+            ' Shows the procedure name and the exception text. The caller is not told of the
+            ' failure.
+            MessageBox.Show(String.Format("Favor de revisar el calculo del StoreProcedure : {0} ", nameProcedure) & ex.Message)
         End Try
 
     End Sub
