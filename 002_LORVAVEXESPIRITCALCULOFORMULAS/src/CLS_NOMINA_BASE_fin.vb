@@ -208,12 +208,11 @@ Public Class CLS_NOMINA_BASE_fin : Inherits CLS_NOMINA_BASE
                         End If
                     ElseIf .Item("19").Cap1 <> 0 Then
 
-                        ' Each InStr check matches the worker's key anywhere inside the parameter
-                        ' list, so a key counts if it appears as part of a longer entry. Exiting
-                        ' here also skips adding EX19 to EXEN below.
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalTT, mTRABAJADOR.TipoTrabajador.Trim) <> 0 Then Exit Function
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, mTRABAJADOR.ClaveDepartamento.Trim) <> 0 Then Exit Function
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, mTRABAJADOR.ClavePuesto.Trim) <> 0 Then Exit Function
+                        ' Only a whole listed key excludes the worker, and a blank key never does.
+                        ' Exiting here also skips adding EX19 to EXEN below.
+                        If mTRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then Exit Function
+                        If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                        If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then Exit Function
                         ' Workers whose rest day is Sunday get no premium on the day-count path.
                         ' The amount and count paths above do not check this.
                         If mTRABAJADOR.Descanso1.Trim = "DOMINGO" Or mTRABAJADOR.Descanso2.Trim = "DOMINGO" Then Exit Function
@@ -305,11 +304,11 @@ Public Class CLS_NOMINA_BASE_fin : Inherits CLS_NOMINA_BASE
                         Dim dVacacionesDif As Double = 0
                         Dim dtAntiguedad As DataTable
                         Dim drAntiguedad As DataRow
-                        ' iDias is an Integer, so the quotient on the next line is rounded to the
-                        ' nearest whole number when assigned, before the truncate. Example: 800
-                        ' days gives 2.19, stored as 2; 600 days gives 1.64, stored as 2.
+                        ' The integer division on the next line drops the fraction of a year.
+                        ' Example: 800 days gives 2.19, stored as 2; 600 days gives 1.64, stored
+                        ' as 1.
                         iDias = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        iDias = iDias / 365
+                        iDias = iDias \ 365
                         iDias = Convert.ToInt32(Math.Truncate(CDec(iDias)))
                         ' At least one year is always looked up, so a settlement within the first
                         ' year still gets a factor row.
@@ -400,10 +399,9 @@ Public Class CLS_NOMINA_BASE_fin : Inherits CLS_NOMINA_BASE
                     If mFINIQUITO.ClaveFiniquito.Trim <> "F09" Then
                         Dim iDias As Integer
                         Dim dAniversario As Date
-                        ' Counting starts on 1 January of the year on the machine clock, or at
-                        ' FechaIngreso when hired later that year. Day and month are both 01, so
-                        ' the string parses the same in either date order.
-                        dAniversario = CDate("01/01/" & Date.Now.Year.ToString)
+                        ' Counting starts on 1 January of the year of FechaBaja, or at
+                        ' FechaIngreso when hired later that year.
+                        dAniversario = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                         If mFINIQUITO.FechaIngreso >= dAniversario Then
                             dAniversario = mFINIQUITO.FechaIngreso
                         End If
@@ -453,7 +451,7 @@ Public Class CLS_NOMINA_BASE_fin : Inherits CLS_NOMINA_BASE
                             Dim dtAntiguedad As DataTable
                             Dim drAntiguedad As DataRow
                             iDias = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                            iDias = iDias / 365
+                            iDias = iDias \ 365
                             iDias = Convert.ToInt32(Math.Truncate(CDec(iDias)))
                             iDias = IIf(iDias <= 0, 1, iDias)
                             dAguinaldoDif = 0
@@ -531,8 +529,8 @@ Public Class CLS_NOMINA_BASE_fin : Inherits CLS_NOMINA_BASE
                             .Total = mFINIQUITO.AntiguedadMonto
                         Else
                             If mFINIQUITO.IndemnizacionMeses <> 0 Then
-                                .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                                .Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                                .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                                .Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                             Else
                                 If mFINIQUITO.IndeminizacionDias <> 0 Then
                                     .Cap1 = mFINIQUITO.IndeminizacionDias
@@ -551,8 +549,8 @@ Public Class CLS_NOMINA_BASE_fin : Inherits CLS_NOMINA_BASE
                             .Total = mFINIQUITO.AntiguedadMonto
                         Else
                             If mFINIQUITO.IndemnizacionMeses <> 0 Then
-                                .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                                .Total = mFINIQUITO.AntiguedadMeses * 30 * .Cap3
+                                .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                                .Total = mFINIQUITO.IndemnizacionMeses * 30 * .Cap3
                             Else
                                 If mFINIQUITO.IndeminizacionDias <> 0 Then
                                     .Cap1 = mFINIQUITO.IndeminizacionDias
@@ -911,9 +909,10 @@ Public Class CLS_NOMINA_BASE_fin : Inherits CLS_NOMINA_BASE
                     mMontoExtraFiniquito = Math.Truncate(CDec(mMontoExtraFiniquito))
                 End If
                 ' The exempt part is the whole 45 total while it plus this month's accumulated 45
-                ' stays within the day-based limit. Otherwise it is the limit itself. Example:
+                ' stays within the day-based limit. Otherwise it is what the accumulated 45 left of
+                ' the limit, never below zero. Example:
                 ' total 600, accumulated 500, limit 1500, so 600 is exempt.
-                dVDespensa = IIf((mCONCEPTOS.Item("45").Total + mANUALES.Item("45").AcumuladoMensual) <= mMontoMaximoExento, mCONCEPTOS.Item("45").Total, mMontoMaximoExento)
+                dVDespensa = IIf((mCONCEPTOS.Item("45").Total + mANUALES.Item("45").AcumuladoMensual) <= mMontoMaximoExento, mCONCEPTOS.Item("45").Total, Math.Max(0, mMontoMaximoExento - mANUALES.Item("45").AcumuladoMensual))
                 mCONCEPTOS.Item("EX49").Total = dVDespensa
                 mCONCEPTOS.Item("EXEN").Total += mCONCEPTOS.Item("EX49").Total
                 mCONCEPTOS.Item("PGR1").Total += (mCONCEPTOS.Item("45").Total - mCONCEPTOS.Item("EX49").Total)
@@ -997,7 +996,7 @@ Public Class CLS_NOMINA_BASE_fin : Inherits CLS_NOMINA_BASE
                 If .Capturado Then
                     .Total = .Cap1
                 Else
-                    If Not mSALDOS.Item("49Y") Is Nothing Then
+                    If Not mSALDOS.Item("64") Is Nothing Then
                         .Total = mSALDOS.Item("64").Saldo
                     End If
 
@@ -1152,7 +1151,7 @@ Public Class CLS_NOMINA_BASE_fin : Inherits CLS_NOMINA_BASE
                     If Not mSALDOS.Item("54") Is Nothing Then
                         ' Both fund balances plus 42 counted twice, less what was already
                         ' returned. Example: 5000 + 5000 + 2 × 200 − 1000 = 9400.
-                        .Total = mSALDOS.Item("54").Saldo + mSALDOS.Item("54A").Saldo + (mCONCEPTOS.Item("42").Total * 2) - dDescuentos
+                        .Total = mSALDOS.Item("54").Saldo + If(mSALDOS.Item("54A") Is Nothing, 0, mSALDOS.Item("54A").Saldo) + (mCONCEPTOS.Item("42").Total * 2) - dDescuentos
                     End If
                 End If
             End With
