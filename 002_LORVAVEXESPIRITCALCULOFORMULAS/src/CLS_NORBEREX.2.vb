@@ -36,7 +36,7 @@ Partial Public Class CLS_NORBEREX
                ' The window runs from the cut start day in its month through the cut end day in
                ' its month.
                Dim strFiltro As String = "(mes = " & mPERIODO.FechaCorteInicial.Month & " AND dia >= " & mPERIODO.FechaCorteInicial.Day & _
-                                       ") OR (mes = " & mPERIODO.FechaCorteFinal.Month & " AND dia <= " & mPERIODO.FechaCorteFinal.Day & ")"
+                                       ") " & IIf(mPERIODO.FechaCorteInicial.Month = mPERIODO.FechaCorteFinal.Month, "AND", "OR") & " (mes = " & mPERIODO.FechaCorteFinal.Month & " AND dia <= " & mPERIODO.FechaCorteFinal.Day & ")"
 
                Dim dRows() As DataRow
                dRows = gdtFESTIVOS.Select(strFiltro)
@@ -445,7 +445,7 @@ Partial Public Class CLS_NORBEREX
                oCONCEPTOS.Item("21").Gravado = oCONCEPTOS.Item("21").Total
             End If
          Else
-            If Zona > oCONCEPTOS.Item("21").Total And oCONCEPTOS.Item("21").Total > 0 Then
+            If Zona < oCONCEPTOS.Item("21").Total And oCONCEPTOS.Item("21").Total > 0 Then
                oCONCEPTOS.Item("EX21").Total = Zona
                eEXENCION = oCONCEPTOS.Item("PGR1")
                eEXENCION.Total += (oCONCEPTOS.Item("21").Total - Zona)
@@ -590,7 +590,7 @@ Partial Public Class CLS_NORBEREX
                End If
 
             Else ' empresas que no trabajan con acumulados anuales
-               If nPrima_MaximaExenta > oCONCEPTOS.Item("21").Total And oCONCEPTOS.Item("21").Total > 0 Then
+               If nPrima_MaximaExenta < oCONCEPTOS.Item("21").Total And oCONCEPTOS.Item("21").Total > 0 Then
                   oCONCEPTOS.Item("EX21").Total = nPrima_MaximaExenta
                   eEXENCION = oCONCEPTOS.Item("PGR1")
                   eEXENCION.Total += (oCONCEPTOS.Item("21").Total - nPrima_MaximaExenta)
