@@ -100,10 +100,11 @@ Partial Public Class CLS_NORBEREX
                     ' rounding, so 2.5 becomes 2.
                     Dim mDiasTrabajados = CInt(mvig + mvac + mpend + micg + maus + mincap + masm + mtst)
                     ' When the credit starts inside the period, days are counted from the
-                    ' credit start to the period end, not inclusive of the start. For example,
-                    ' starting on the 10th with the period ending on the 15th gives 5.
+                    ' credit start to the period end, inclusive of the start. For example,
+                    ' starting on the 10th with the period ending on the 15th gives 6.
+                    ' A start after the period end gives 0.
                     If mTRABAJADOR.FechaIniciaCredito > mPERIODO.FechaInicial Then
-                        mDiasTrabajados = DateDiff(DateInterval.Day, mTRABAJADOR.FechaIniciaCredito, mPERIODO.FechaFinal)
+                        mDiasTrabajados = Math.Max(0, CInt(DateDiff(DateInterval.Day, mTRABAJADOR.FechaIniciaCredito, mPERIODO.FechaFinal)) + 1)
                     End If
                     If .Item("56").Capturado Then
                         ' Only Cap1 counts for a captured 56. Cap2 and Cap3 are ignored.
