@@ -374,9 +374,9 @@ Partial Public Class CLS_NORBEREX
                     End If
 
 
-                    ' This rescales the cap from net days to net plus accumulated days. For
-                    ' example, 1451.61 / 15 * 30 = 2903.23.
-                    mLimiteGravado /= mDiasNetos
+                    ' This recomputes the cap over net plus accumulated days. For
+                    ' example, 100 * 30 / 31 * 30 = 2903.23.
+                    mLimiteGravado = mSalarioMinimo * 30 / DateTime.DaysInMonth(mPERIODO.FechaInicial.Year, mPERIODO.FechaInicial.Month)
                     mLimiteGravado *= (mDiasNetos + mAcumulado)
 
                     If mValesDespensa > mLimiteGravado Then
@@ -440,12 +440,12 @@ Partial Public Class CLS_NORBEREX
 
                 '1) SUMAR AL CONCEPTO DE PREVISON SOCIAL los que le pongan
                 For Each mCPTO As CLS_CONCEPTO In mCONCEPTOS
-                    ' The trailing comma means a key matches only when a comma follows it in
-                    ' ConceptosPrevisionSocial. This stops 4 from matching the start of 45,
-                    ' and it means the last key in the list needs its own comma.
-                    mBuscar = mCPTO.Clave.Trim & ","
+                    ' The surrounding commas mean a key matches only as a whole entry of
+                    ' ConceptosPrevisionSocial (spaces ignored). This stops 4 from matching
+                    ' the start of 45 and 5 from matching its end.
+                    mBuscar = "," & mCPTO.Clave.Trim & ","
                     '2) con estos conceptos como si fuera prevision social               
-                    If InStr(gPARAMS02.ConceptosPrevisionSocial, mBuscar) And _
+                    If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", mBuscar) And _
                        mCPTO.TipoConcepto.Trim = "P" And _
                        mCPTO.Total <> 0 Then
                         ' Only perceptions (type P) with a nonzero total are added. The
