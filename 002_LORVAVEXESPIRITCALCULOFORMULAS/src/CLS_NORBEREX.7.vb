@@ -370,7 +370,7 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
             dias_60sm15 = salario_minimot * 3
 
             'Buscamos el porcentaje de IMSS .
-            Dim DATOW As DataRow() = dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+            Dim DATOW As DataRow() = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
 
             With mCONCEPTOS.Item("PIMSP")
@@ -382,9 +382,9 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
                 End If
 
 
-                ' The rate row is the newest one dated up to now. If there is none, every IMSS
-                ' rate stays 0. Only the work-risk part can still be nonzero, because its rate
-                ' comes from gdtREgPATRONALES.
+                ' The rate row is the newest one dated up to the period start. If there is none,
+                ' every IMSS rate stays 0. Only the work-risk part can still be nonzero, because its
+                ' rate comes from gdtREgPATRONALES.
                 If DATOW.Length > 0 Then
                     Dim R As DataRow = DATOW(0)
                     PORCENTAJE_CFP = R.Item("cfp")
@@ -433,11 +433,10 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
                 'CALCULO DE LOS DIAS APLICABLES AL PERIODO.
                 If mConceptosA.Item("50").Capturado = True Then
                     ' When concept 50 is captured, worked days are the worker's DiasTrabajados
-                    ' minus vacations. Otherwise they are DVIG + DICG minus the worker's
-                    ' DiasIncapacidad.
+                    ' minus vacations. Otherwise they are DVIG + DICG.
                     DIAS_TRABAJADOSACT = ((mTrabajadorA.DiasTrabajados) - mConceptosA.Item("DVAC").Total)
                 Else
-                    DIAS_TRABAJADOSACT = (mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("DICG").Total) - mTRABAJADOR.DiasIncapacidad
+                    DIAS_TRABAJADOSACT = (mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("DICG").Total)
                 End If
 
 
@@ -523,8 +522,8 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
 
                     mCONCEPTOS("PIMSP").Total += cuota_fija + excedente_3sm + gastos_medicos_pe + prestaciones_ep + riesgos_tra + invalidez_vida + guar_y_prest_sociales_ta
                     mCONCEPTOS("PIPRCV").Total += pres_econ_inca_cust_emp
-                    mCONCEPTOS("PROIV").Total = invalidez_vida
-                    mCONCEPTOS("PROCV").Total = pres_econ_inca_cust_emp
+                    mCONCEPTOS("PROIV").Total += invalidez_vida
+                    mCONCEPTOS("PROCV").Total += pres_econ_inca_cust_emp
 
                 Else
                     ' Without a movement, the whole period uses SueldoIntegrado with DVIG +
@@ -671,10 +670,9 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
                     .Total = 0D : Exit Function
                 End If
 
-                ' DateDiff by year counts calendar-year boundaries crossed, not full years,
-                ' and 1 is added. A December hire with a period ending the following January
-                ' therefore gives 2.
-                Dim Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Seniority is the number of full years of service plus 1. A December hire
+                ' with a period ending the following January therefore gives 1.
+                Dim Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 ' The bonus days depend on worker type and that seniority count. With no
                 ' matching row the provision stays 0.
                 Dim ROWSDias As DataRow() = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & Antiguedad & "'")
@@ -717,9 +715,9 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
                     Exit Function
                 End If
 
-                Dim Antiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
-                ' Seniority is counted as in the year-end bonus (boundaries crossed plus 1),
-                ' so 3 is reached in the third calendar year. Example: a daily wage of 300 and
+                Dim Antiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Seniority is counted as in the year-end bonus, completed years plus 1,
+                ' so 3 is reached after the second anniversary. Example: a daily wage of 300 and
                 ' 15 days give 15/365 × 15 × 300 ≈ 184.93. Below 3 the total is 0.
                 If Antiguedad >= 3 Then
                     PBAPS = (15.0 / 365.0) * (DIAS_BAJAS + DIAS_VACACIONESACT + DIAS_PENDIENTESACT) * mTRABAJADOR.SueldoDiario
