@@ -45,10 +45,10 @@ Partial Public Class CLS_NORBEREX
                 End If
             Else
 
-                ' DateDiff by year counts calendar-year boundaries crossed, not full years worked,
-                ' and the + 1 makes the year in progress count. Someone hired in December whose
-                ' period ends the next January gets 1 + 1 = 2.
-                lANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Seniority counts full years worked up to the period end, and the + 1 makes the
+                ' year in progress count. Someone hired in December whose period ends the next
+                ' January gets 0 + 1 = 1.
+                lANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 ' If no row matches this worker type and seniority, the amount stays 0 and the
                 ' Total below is overwritten with 0.
@@ -114,7 +114,7 @@ Partial Public Class CLS_NORBEREX
                 End If
             Else
 
-                lANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                lANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 lrowTIPOINTEG = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & lANTIGUEDAD & "'")
 
@@ -175,7 +175,7 @@ Partial Public Class CLS_NORBEREX
                 End If
             Else
 
-                lANTIGUEDAD = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                lANTIGUEDAD = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                 lrowTIPOINTEG = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & lANTIGUEDAD & "'")
 
@@ -264,10 +264,10 @@ Partial Public Class CLS_NORBEREX
 
                     ' The period is split at the salary change: days before it use the previous
                     ' integrated salary, days after it use the current one, and DAUS + DIPE, DVAC
-                    ' and DPEND are counted in both parts. Example: previous 300, current 350, 15
-                    ' adjusted days, 5 days since the change, others 0: 300 * 10 * 0.02 + 350 * 5
-                    ' * 0.02 = 60 + 35 = 95.
-                    lConSAR.Total = lSAR_Ac * (lDIAS_MOV_AC + lDIAS_ACUM + lDIAS_PEND + lDIAS_IN_MO_AU) * 0.02
+                    ' and DPEND are counted once, with the current salary. Example: previous 300,
+                    ' current 350, 15 adjusted days, 5 days since the change, others 0: 300 * 10 *
+                    ' 0.02 + 350 * 5 * 0.02 = 60 + 35 = 95.
+                    lConSAR.Total = lSAR_Ac * lDIAS_MOV_AC * 0.02
                     lSAR_SDI = mTRABAJADOR.SueldoIntegrado
 
                     lConSAR.Total = lConSAR.Total + (lSAR_SDI * (lDIAS_MOV_NU + lDIAS_ACUM + lDIAS_PEND + lDIAS_IN_MO_AU) * 0.02)
@@ -563,11 +563,10 @@ Partial Public Class CLS_NORBEREX
 
             mCONCEPTOS("2%SN").Total = 0
             For Each mCONCEPTO In mCONCEPTOS
-                ' The key is matched with a trailing comma, so every key in Conceptos2pSn must end
-                ' with a comma to be found.
+                ' The key is matched between commas, so only a whole key in Conceptos2pSn counts.
                 lConceptos = mCONCEPTO.Clave.Trim & ","
 
-                If InStr(gPARAMS02.Conceptos2pSn, lConceptos) And (mCONCEPTO.TipoConcepto.Trim = "P") And (mCONCEPTO.Total <> 0) And mCONCEPTO.Totaliza Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & lConceptos) And (mCONCEPTO.TipoConcepto.Trim = "P") And (mCONCEPTO.Total <> 0) And mCONCEPTO.Totaliza Then
                     ' The rate is multiplied directly, so _2PorcientoSobreNomina holds a fraction:
                     ' 1000 * 0.02 = 20.
                     mCONCEPTOS("2%SN").Total = mCONCEPTOS("2%SN").Total + (mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina)
