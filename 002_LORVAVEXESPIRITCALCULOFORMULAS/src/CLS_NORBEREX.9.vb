@@ -221,9 +221,9 @@ Partial Public Class CLS_NORBEREX
             FecAnivAnt = vDIA & "/" & vMES & "/" & Date.Now.Year.ToString
         End If
 
-        ' The text is built as day/month/year and parsed with the current culture, so a day-first
-        ' culture is required for it to read as intended.
-        mFecAniv = System.Convert.ToDateTime(FecAnivAnt)
+        ' The text is built as day/month/year and parsed with that exact pattern, whatever the
+        ' current culture.
+        mFecAniv = DateTime.ParseExact(FecAnivAnt, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         DiasAniv = DateDiff(DateInterval.Day, mFecAniv, Date.Now)
 
         If DiasAniv > 0 Then
@@ -240,7 +240,7 @@ Partial Public Class CLS_NORBEREX
                 FecAniv = vDIA & "/" & vMES & "/" & CStr(Date.Now.Year - 1)
             End If
 
-            Return Convert.ToDateTime(FecAniv)
+            Return DateTime.ParseExact(FecAniv, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         End If
     End Function
     ''' <summary>
