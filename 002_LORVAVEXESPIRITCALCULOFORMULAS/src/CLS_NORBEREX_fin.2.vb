@@ -306,12 +306,13 @@ Partial Public Class CLS_NORBEREX
                             mCONCEPTOS.Item("30").Total = 0
                         End If
                     Else
-                        ' The count starts on January 1 of the current system year, not the
-                        ' period's year, or on the hire date if that is later.
-                        mFECHAINICIO = "01/01/" & Date.Now.Year.ToString
+                        ' The count starts on January 1 of the FechaBaja year, or on the hire
+                        ' date if that is later.
+                        mFECHAINICIO = New Date(.FechaBaja.Year, 1, 1)
                         If .FechaIngreso >= mFECHAINICIO Then
                             mFECHAINICIO = .FechaIngreso
                         End If
+                        mDiasLaborals = 0
                         tabquery = .GetAusentismos
                         If Not tabquery Is Nothing Then
                             mWHERE = "(fecha_ausentismo>=#" & Format(mFECHAINICIO, "MM/dd/yyyy") & "#) AND " & _
@@ -320,7 +321,6 @@ Partial Public Class CLS_NORBEREX
                             mFILTRO = tabquery.Select(mWHERE)
                             mDiasLaborals = mFILTRO.Length
                         End If
-                        mDiasLaborals = 0
                         ' Days from the start date to FechaBaja, counted inclusively by the +1
                         ' below. A leave date before the start gives zero days.
                         mDiasLaborado = DateDiff(DateInterval.Day, mFECHAINICIO, .FechaBaja)
@@ -512,10 +512,10 @@ Partial Public Class CLS_NORBEREX
                     If mFINIQUITO.AntiguedadMonto <> 0 Then
                         .Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                         .Total = mFINIQUITO.AntiguedadMonto
-                    ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
+                    ElseIf mFINIQUITO.AntiguedadMeses <> 0 Then
                         .Cap1 = mFINIQUITO.AntiguedadMeses * 30
                         .Total = (mFINIQUITO.AntiguedadMeses * 30) * mTRABAJADOR.SueldoDiario
-                    ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
+                    ElseIf mFINIQUITO.AntiguedadDias <> 0 Then
                         .Cap1 = mFINIQUITO.AntiguedadDias
                         .Total = mFINIQUITO.AntiguedadDias * mTRABAJADOR.SueldoDiario * Antiguedad
                     End If
