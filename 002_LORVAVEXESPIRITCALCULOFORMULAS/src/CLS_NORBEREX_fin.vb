@@ -175,7 +175,7 @@ Public Class CLS_NORBEREX_fin
                 '
                 mCONCEPTO.Total += mCONCEPTOS("42").Total
                 mCONCEPTO.Exento += mCONCEPTOS("42").Total
-                mCONCEPTOS("EX44").Total = mCONCEPTO.Exento
+                mCONCEPTOS("EX44").Total += mCONCEPTO.Exento
                 '
             End If
             '
@@ -273,7 +273,7 @@ Public Class CLS_NORBEREX_fin
                 End If
                 '
                 If mBASE_CALCULO > (DiasDelMes * (mDiasTrabajados + mMEDIO_MES)) Then
-                    mBASE_CALCULO = DiasDelMes
+                    mBASE_CALCULO = DiasDelMes * (mDiasTrabajados + mMEDIO_MES)
                 End If
                 '
             End If
@@ -349,9 +349,8 @@ Public Class CLS_NORBEREX_fin
                     ElseIf mCONCEPTOSC("PGR1").Cap3 <> 0 Then
                         mCONCEPTOSC("PGR1").Total = mCONCEPTOSC("PGR1").Cap3
                     End If
-                    ' For example, 3000 / 10 days * 30 = 9000. With zero worked days the Double
-                    ' division gives Infinity or NaN instead of raising an error.
-                    mSUELDO = mCONCEPTOSC("PGR1").Total / mDIAS_TRABAJADOS * 30
+                    ' For example, 3000 / 10 days * 30 = 9000. With zero worked days the base is 0.
+                    mSUELDO = If(mDIAS_TRABAJADOS > 0, mCONCEPTOSC("PGR1").Total / mDIAS_TRABAJADOS * 30, 0)
                 End If
                 '
                 'ENCONTRAMOS LA TABLA DE IMPUESTOS
