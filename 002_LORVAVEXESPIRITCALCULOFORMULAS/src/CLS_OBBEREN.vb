@@ -773,6 +773,8 @@ Public Class CLS_OBBEREN
                 c("29").Total = c("29").Cap3
             End If
             c("PGR1").Total += c("29").Total
+            c("29").Exento = 0
+            c("29").Gravado = c("29").Total - c("29").Exento
         Catch ex As Exception
             MessageBox.Show("p_29_OTRAS_PERCEPCIONES_() : " & ex.Message)
         End Try
@@ -925,10 +927,10 @@ Public Class CLS_OBBEREN
                     montoPctFA = 0
                 End If
             Else
-                ' InStr is a substring test: a key that appears anywhere in the parameter string
-                ' excludes the worker, and the method returns without writing any concept.
-                If InStr(gPARAMS02.NoPagaFondoDepto, t.ClaveDepartamento.Trim) <> 0 Then Exit Function
-                If InStr(gPARAMS02.NoPagaFondoPuesto, t.ClavePuesto.Trim) <> 0 Then Exit Function
+                ' Only a whole listed key excludes the worker, and a blank key never does; the
+                ' method then returns without writing any concept.
+                If t.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & t.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                If t.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & t.ClavePuesto.Trim & ",") <> 0 Then Exit Function
 
                 '-----  nuevo calculo de fa
                 Dim salarioMinimo As Double
@@ -954,7 +956,7 @@ Public Class CLS_OBBEREN
                 End If
 
                 ' These departments get a 0% rate, so the concepts are still written, with zeros.
-                If t.ClaveDepartamento.Trim = "2001" Or t.ClaveDepartamento = "2002" Then
+                If t.ClaveDepartamento.Trim = "2001" Or t.ClaveDepartamento.Trim = "2002" Then
                     porcjeFa = 0
                 End If
 
@@ -1560,9 +1562,9 @@ Public Class CLS_OBBEREN
                     actual_tablaPorcentajesIMSS = "select * from dbporcimss where datepart(yyyy,FECHA)=datepart(yyyy,GETDATE()) AND FECHA<=GETDATE()"
                     Dim gvites As Integer
                     Dim ivsalariominimo As Integer
-                    ' Takes the most recent rate row whose FECHA is not after now. With no rows,
-                    ' every rate stays 0 and the result is 0.
-                    Dim drs() As DataRow = dbPORCIMSS.Select("FECHA<='" & (Now) & "'", "FECHA DESC")
+                    ' Takes the most recent rate row whose FECHA is not after the period start.
+                    ' With no rows, every rate stays 0 and the result is 0.
+                    Dim drs() As DataRow = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If drs.Length > 0 Then
                         Dim dr As DataRow = drs(0)
 
@@ -1797,9 +1799,9 @@ Public Class CLS_OBBEREN
             Dim t As CLS_TRABAJADORc : t = mTRABAJADOR
             Dim c As CLS_COLLECTION_CONCEPTOS : c = mCONCEPTOS
 
-            ' Same substring exclusion as the savings fund. Excluded departments leave 61
+            ' Same whole-key exclusion as the savings fund. Excluded departments leave 61
             ' untouched.
-            If InStr(gPARAMS02.NoPagaFondoDepto, t.ClaveDepartamento.Trim) <> 0 Then Exit Function
+            If t.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & t.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
             If c("61").Cap1 <> 0 Then
                 c("61").Total = c("61").Cap1
             ElseIf c("61").Cap2 <> 0 Then
@@ -2278,7 +2280,7 @@ Public Class CLS_OBBEREN
             Dim smdf As Double = salarioMinimo * 25
             Dim smdfpnd As Double = salarioMinimo * 3
             c = mCONCEPTOS
-            Dim drs() As DataRow = dbPORCIMSS.Select("FECHA<='" & (Now) & "'", "FECHA DESC")
+            Dim drs() As DataRow = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If drs.Length > 0 Then
                 Dim dr As DataRow = drs(0)
 
@@ -2359,7 +2361,7 @@ Public Class CLS_OBBEREN
             Dim smdfpnd As Double = salarioMinimo * 3
             c = mCONCEPTOS
 
-            Dim drs() As DataRow = dbPORCIMSS.Select("FECHA<='" & (Now) & "'", "FECHA DESC")
+            Dim drs() As DataRow = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If drs.Length > 0 Then
 
                 Dim dr As DataRow = drs(0)
@@ -2400,9 +2402,9 @@ Public Class CLS_OBBEREN
             Dim antiguedad As Integer
             c = mCONCEPTOS
 
-            ' DateDiff in years counts calendar-year changes, not anniversaries. Hired in a
-            ' December and paid the next January gives 1 + 1 = 2.
-            antiguedad = (DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)) + 1
+            ' Completed years plus one. Hired in a December and paid the next January gives
+            ' 0 + 1 = 1.
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Dim dias_aguinaldo As Integer
             Dim ndias1 As Double
@@ -2444,7 +2446,7 @@ Public Class CLS_OBBEREN
 
             c = mCONCEPTOS
 
-            antiguedad = (DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal)) + 1
+            antiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
             Dim dias_vacaciones As Integer
             Dim ndias2 As Double
@@ -2573,10 +2575,9 @@ Public Class CLS_OBBEREN
             Dim s As String
             mCONCEPTOS("2%SN").Total = 0
             For Each c As CLS_CONCEPTO In mCONCEPTOS
-                ' The key plus a comma is searched as a substring of Conceptos2pSn, so "1," also
-                ' matches inside "01,".
+                ' Only a whole key listed in Conceptos2pSn matches.
                 s = c.Clave.Trim & ","
-                If InStr(gPARAMS02.Conceptos2pSn, s) And c.TipoConcepto.Trim = "P" And c.Total <> 0 And c.Totaliza = True Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & s) And c.TipoConcepto.Trim = "P" And c.Total <> 0 And c.Totaliza = True Then
                     mCONCEPTOS("2%SN").Total += c.Total * gPARAMS02._2PorcientoSobreNomina
                 End If
             Next
