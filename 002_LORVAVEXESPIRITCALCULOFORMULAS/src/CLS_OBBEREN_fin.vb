@@ -267,9 +267,8 @@ Public Class CLS_OBBEREN_fin
                 End If
             Else
 
-            ' "01/01/" reads the same in day-first and month-first cultures, so this is 1 January
-            ' of the current year.
-            FECHA = "01/01/" & Date.Now.Year.ToString
+            ' 1 January of the termination year.
+            FECHA = New Date(mTRABAJADOR.FechaBaja.Year, 1, 1)
             ' Someone hired this year accrues from the hire date instead.
             If mTRABAJADOR.FechaIngreso >= FECHA Then
                 FECHA = mTRABAJADOR.FechaIngreso
