@@ -129,11 +129,9 @@ Partial Public Class CLS_OBMEVAN
                         uVeces = 1
                     End If
 
-                    ' DateDiff by year counts calendar-year boundaries crossed, not completed
-                    ' years. Hiring in late December with a period ending in mid-January of the
-                    ' next year gives 1, so uAntiguedad is 2. The +1 makes the first year count as
-                    ' 1.
-                    uAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                    ' Completed years plus one, so the first year counts as 1. Hiring in late
+                    ' December with a period ending in mid-January of the next year gives 1.
+                    uAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 
                     Dim registros() As DataRow
                     ' Apostrophes are doubled so the clave stays a single literal inside the
@@ -295,7 +293,7 @@ Partial Public Class CLS_OBMEVAN
                         uDiasPagados = IIf(uDiasPagados < 0.0#, 0, uDiasPagados)
                         Dim uTopeExentoIMSS As Double = uValorUMA * uDiasPagados
                         Dim uPagoDiario As Double
-                        uPagoDiario = IIf(Mid(mPERIODO.Categoria, 1, 1) = "S", 7, 7)
+                        uPagoDiario = IIf(Mid(mPERIODO.Categoria, 1, 1) = "S", 7, 15)
                         With mCONCEPTOS.Item("40")
                             If .Capturado = True Then
                                 .Total = .Cap1
@@ -307,7 +305,7 @@ Partial Public Class CLS_OBMEVAN
                                     If gPARAMS02.PremioPuntualidadSc <> 0 Then
                                         ' Per-day rate times paid days. PremioPuntualidadSc 350
                                         ' over 7 days is 50 per day, so 6 days give 300.
-                                        ' uPagoDiario is 7 for either category result.
+                                        ' uPagoDiario is 7 for weekly and 15 otherwise.
                                         .Total = (gPARAMS02.PremioPuntualidadSc / uPagoDiario) * uDiasPagados
                                     ElseIf gPARAMS02.PremioPuntualidadSp <> 0 Then
                                         ' Percentage form: the sum of concepts 01, 05, 20 and 20F
