@@ -275,10 +275,10 @@ Partial Public Class CLS_OBMEVAN
 
                             ' Only the taxable part, total minus exempt, goes into PSGR. Gravado
                             ' of 42 is not set on this path.
-                            .Item("PSGR").Total += .Item("42").Total - .Item("EX42").Total
+                            If mPERIODO.TipoNomina <> 6 Then .Item("PSGR").Total += .Item("42").Total - .Item("EX42").Total
 
-                            ' This runs after PSGR was updated, so PSGR keeps the amount added
-                            ' above even though payroll type 6 zeroes the concept.
+                            ' Payroll type 6 zeroes the concept, and PSGR receives nothing from it
+                            ' above.
                             If mPERIODO.TipoNomina = 6 Then
                                 .Item("42").Total = 0
                                 .Item("EX42").Total = 0
@@ -558,14 +558,14 @@ L0:
                                     ' the month, and only when a fixed amount is configured.
                                     If mPERIODO.IsMesFin Then
                                         If mVdsFijo > 0 Then
-                                            mVALESANNOPORCENT = mVdsFijo
+                                            If mVdsFijo < mVALESANNOPORCENT Then mVALESANNOPORCENT = mVdsFijo
                                             ' Prorated by days: a fixed amount of 1400 over a
                                             ' 28-day divisor with 26 days paid gives 1300.
                                             mPagaDespensa = mVdsFijo / mDiasEnElMes * mDiasCalculoDespensa
                                             If mPagaDespensa > mVDS Then mPagaDespensa = mVDS
 
-                                            ' In this branch the exempt ceiling is the fixed
-                                            ' amount itself, not the remaining monthly room
+                                            ' In this branch the exempt ceiling is the smaller of
+                                            ' the fixed amount and the remaining monthly room
                                             ' computed above.
                                             If mPagaDespensa > mVALESANNOPORCENT Then mVDS = mVALESANNOPORCENT Else mVDS = mPagaDespensa
                                         End If
