@@ -234,7 +234,7 @@ Partial Public Class CLS_OBMEVAN
                             "(fha194>='" & Format(mFHI, "dd/MM/yyyy") & "' and fha194<='" & Format(mFHF, "dd/MM/yyyy") & "') and " &
                             "(tipo ='R')"
                     mROWS = gdtFALTAS.Select(mFILTRO)
-                    x = 0
+                    x = mROWS.Length
                     If mTRA.ClaveTipoNomina.Trim = "1" And "2" And "3" And "4" And x > 6 Then x = 6
                     mMES("DIASR").Cap1 = x
                     mMES("DIASR").Total = x
