@@ -225,9 +225,9 @@ Partial Public Class CLS_OBMEVAN
 
             For Each mConcepto In mCONCEPTOS
                 mClaveMasComa = mConcepto.Clave.Trim & ","
-                ' Every key in ConceptosPrevisionSocial must be followed by a comma, the last one
-                ' too, or it never matches. Only concepts of type "P" are summed.
-                If InStr(gPARAMS02.ConceptosPrevisionSocial, mClaveMasComa) And (mConcepto.TipoConcepto.Trim = "P") Then
+                ' Only a whole key listed in ConceptosPrevisionSocial matches. Only concepts of
+                ' type "P" are summed.
+                If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & mClaveMasComa) And (mConcepto.TipoConcepto.Trim = "P") Then
                     ' This adds onto whatever 49 already holds. Nothing resets it here, so a
                     ' second run for the same worker doubles it.
                     mCONCEPTOS0.Item("49").Total += mConcepto.Total
