@@ -51,10 +51,9 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
             intDiasMes = Date.DaysInMonth(Year(cPeriodo.FechaInicial), Month(cPeriodo.FechaInicial))
             ' Stays 0 in this method, so the vacation-day terms below add nothing here.
             intDiasVacaciones = 0
-            ' Rates are chosen by today's date, not by the period's dates, so recalculating an old
-            ' period uses the rate row now in force. If no row matches, every rate stays 0 and
-            ' every provision below comes out 0.
-            rows = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' Rates are chosen by the period start date. If no row matches, every rate stays 0
+            ' and every provision below comes out 0.
+            rows = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & cPeriodo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If rows.Length > 0 Then
                 drPorcIMSS = rows(0)
                 dblCuotaFija = drPorcIMSS("cfp")
@@ -160,10 +159,9 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
         Dim dblValorAguinaldo As Double
         Try
             cColConceptos = mCONCEPTOS
-            ' DateDiff by year counts calendar-year boundaries crossed, not completed years.
-            ' Hiring in December with a period ending the next January gives 1 + 1 = 2.
-            lAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, _
-            mPERIODO.FechaFinal) + 1
+            ' Completed years plus one. Hiring in December with a period ending the next
+            ' January gives 0 + 1 = 1.
+            lAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             ' antiguedad is compared as quoted text. When no row matches, the value stays 0 and
             ' PROAG is still overwritten with 0.
             rows = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & _
@@ -200,8 +198,7 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
             If intDiasMes = 31 And Mid(cPeriodo.Categoria, 1, 1) = "Q" And cPeriodo.IsMesFin = True And Mid(cTrabajador.TipoTrabajador.Trim(), 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                 intDiasVacaciones = 1
             End If
-            lAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, _
-            mPERIODO.FechaFinal) + 1
+            lAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             rows = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & _
                                                         mTRABAJADOR.TipoTrabajador.Trim & _
                                                         "' AND antiguedad = '" & _
@@ -235,8 +232,7 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
             If intDiasMes = 31 And Mid(cPeriodo.Categoria, 1, 1) = "Q" And cPeriodo.IsMesFin = True And Mid(cTrabajador.TipoTrabajador.Trim(), 1, 1) = "C" And gPARAMS02.PagoConfianza Then
                 intDiasVacaciones = 1
             End If
-            lAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, _
-            mPERIODO.FechaFinal) + 1
+            lAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             rows = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & _
                                                         mTRABAJADOR.TipoTrabajador.Trim & _
                                                         "' AND antiguedad = '" & _
@@ -263,8 +259,7 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
         Try
             cColConceptos = mCONCEPTOS
             Dim intValido As Integer = IIf(Mid(mPERIODO.Categoria, 1, 1) = "S", 1, 0)
-            lAntiguedad = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, _
-                            mPERIODO.FechaFinal) + 1
+            lAntiguedad = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             rows = MOD_TABLAS.dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & _
                                                         mTRABAJADOR.TipoTrabajador.Trim & _
                                                         "' AND antiguedad = '" & _
