@@ -128,12 +128,11 @@ Partial Public Class CLS_OBMEVAN
 
 
             For Each mCONCEPTo In mCONCEPTOS
-                ' The key is searched with a comma after it, so every entry in Conceptos2pSn,
-                ' including the last, needs a trailing comma to match.
+                ' Only a whole key listed in Conceptos2pSn matches.
                 ConceptoANALIZAR = mCONCEPTo.Clave.Trim & ","
                 ' A concept counts only when its key is in the list, it is of type P, its
                 ' total is nonzero and Totaliza is set.
-                If InStr(gPARAMS02.Conceptos2pSn, ConceptoANALIZAR) And _
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & ConceptoANALIZAR) And _
                 (mCONCEPTo.TipoConcepto.Trim = "P") And _
                 (mCONCEPTo.Total <> 0) And _
                 (mCONCEPTo.Totaliza) Then
@@ -145,7 +144,7 @@ Partial Public Class CLS_OBMEVAN
                 End If
                 ' The BIETU base takes any concept whose key appears in ConceptosIETU, with no
                 ' filter on type, total or Totaliza.
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTo.Clave.Trim) Then
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTo.Clave.Trim & ",") > 0 Then
                     mCONCEPTOS.Item("BIETU").Total += mCONCEPTo.Total
                 End If
             Next
@@ -227,8 +226,7 @@ Partial Public Class CLS_OBMEVAN
 
 
                 If mConc("50").Cap1 <> 0 Then
-                    mConc("50").Cap1 = mConc("50").Cap1 - mConc("CHEQ").Total
-                    mConc("50").Total = mConc("50").Cap1
+                    mConc("50").Total = mConc("50").Cap1 - mConc("CHEQ").Total
                     mConc("50").Capturado = True
                     mConc("50").InsertIncidencia(mTRABAJADOR.Clave)
                 ElseIf mConc("50").Cap2 <> 0 Then
@@ -239,8 +237,8 @@ Partial Public Class CLS_OBMEVAN
                     ' When 50 has no capture, it is derived from 61 and then stored as a
                     ' captured value with an incidence, so 61 must already be settled above.
                     ' Example: 61 at 850 and CHEQ at 300 give 550.
-                    mConc("50").Cap1 = mConc("61").Total - mConc("CHEQ").Total
-                    mConc("50").Total = mConc("50").Cap1
+                    mConc("50").Cap1 = mConc("61").Total
+                    mConc("50").Total = mConc("50").Cap1 - mConc("CHEQ").Total
                     mConc("50").Capturado = True
                     mConc("50").InsertIncidencia(mTRABAJADOR.Clave)
                 End If
@@ -456,13 +454,13 @@ Partial Public Class CLS_OBMEVAN
 
         Dim FechaUltimoAniv As Date
         Dim Diferencia As Integer
-        FechaUltimoAniv = Convert.ToDateTime(ultAniv)
+        FechaUltimoAniv = DateTime.ParseExact(ultAniv, "d/M/yyyy", Globalization.CultureInfo.InvariantCulture)
         Diferencia = DateDiff(DateInterval.Day, FechaUltimoAniv, Date.Now)
 
-        'Si la Diferencia es positiva Ultimo FechaUltimoAniv = FechaUltimoAniv
+        'Si la Diferencia es positiva o cero Ultimo FechaUltimoAniv = FechaUltimoAniv
         'Si la Diferencia es NEGATIVA ,  Retornamos Un Año Menos
 
-        If Diferencia > 0 Then
+        If Diferencia >= 0 Then
             Return FechaUltimoAniv
         Else
             If mes = 2 And dia = 29 Then
@@ -474,7 +472,7 @@ Partial Public Class CLS_OBMEVAN
             Else
                 ultAniv = dia & "/" & mes & "/" & CStr(Date.Now.Year - 1)
             End If
-            Return Convert.ToDateTime(ultAniv)
+            Return DateTime.ParseExact(ultAniv, "d/M/yyyy", Globalization.CultureInfo.InvariantCulture)
         End If
     End Function
 
