@@ -489,10 +489,10 @@ Saliendo:
                             DIASINT = 1
                         End If
 
-                        ' DateDiff by year counts calendar-year boundaries crossed, not completed
-                        ' years, and 1 is added. A hire in December with a period ending the next
-                        ' January gives cANTIG 2. This value selects the seniority row.
-                        Dim cANTIG As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                        ' Completed years of service at FechaFinal, plus 1. A hire in December with
+                        ' a period ending the next January gives cANTIG 1. This value selects the
+                        ' seniority row.
+                        Dim cANTIG As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                         ' Single quotes in the worker type are doubled so the DataTable filter
                         ' string stays valid. antiguedad is compared as quoted text.
                         drTIPOINTEGRACIONx = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim.Replace("'", "''") & "' AND antiguedad = '" & cANTIG & "'")
@@ -509,10 +509,10 @@ Saliendo:
                             dias = vaca / 365
                         End If
 
-                        ' This marks concept 21 as captured, with Cap1 set to the daily vacation
-                        ' fraction. A later call to p_21_PRIMA_VACACIONAL_ then takes its captured
-                        ' branch with this fraction as the day count.
-                        mCONCEPTOS.Item("21").Cap1 = dias
+                        ' This marks concept 21 as captured, with Cap1 set to the vacation days
+                        ' accrued over the days worked. A later call to p_21_PRIMA_VACACIONAL_ then
+                        ' takes its captured branch with these days as the day count.
+                        mCONCEPTOS.Item("21").Cap1 = dias * (mCONCEPTOS.Item("DNOM").Total + mCONCEPTOS.Item("DPEND").Total + DIASINT)
                         mCONCEPTOS.Item("21").Capturado = True
 
                         mCONCEPTOS.Item("20A").Cap1 = dias
