@@ -612,10 +612,10 @@ Partial Public Class CLS_OBMEVAN : Implements I_FORMULARIO
 
             If concepto.Capturado Then
                 If concepto.Cap1 <> 0 Then
-                    ' This is the same pattern with DIASC as the day counter, and Cap2 or Cap3
-                    ' amounts keep their entered sign.
+                    ' DIASC is the day counter here. The days are paid positive, as on the
+                    ' uncaptured path, and Cap2 or Cap3 amounts keep their entered sign.
                     mCONCEPTOS("DIASC").Total = concepto.Cap1
-                    concepto.Total = concepto.Cap1 * mTRABAJADOR.SueldoDiario * -1
+                    concepto.Total = concepto.Cap1 * mTRABAJADOR.SueldoDiario
                 Else
                     If concepto.Cap2 <> 0 Then
                         concepto.Total = concepto.Cap2
