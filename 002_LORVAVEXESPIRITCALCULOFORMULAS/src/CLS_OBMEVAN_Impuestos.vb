@@ -258,7 +258,7 @@ Partial Public Class CLS_OBMEVAN
                         ' than an exception, and the 0 branch is what gets returned. Otherwise the
                         ' month-to-date amount is scaled to a full month: 6000 over 15 days with
                         ' DiasProyecta 30.4 gives 6000 / 15 * 30.4 = 12160.
-                        Proyectado = IIf(DiasActualesSinVac > 0, ((mACMS.Item("PGR1").AcumuladoMensual + mCS.Item("PGR1").Total + mACMS.Item("PSGR").AcumuladoMensual + mCS.Item("PSGR").Total) / DiasActualesSinVac * vDiasProyecta), 0)
+                        Proyectado = IIf(DiasActualesSinVac > 0, ((mACMS.Item("PGR1").AcumuladoMensual + mCS.Item("PGR1").Total + mACMS.Item("PSGR").AcumuladoMensual + mCS.Item("PSGR").Total) / Dias * vDiasProyecta), 0)
                     End If
 
                     ' A captured PGR1 replaces both the period total and the projected base, so
