@@ -288,22 +288,21 @@ Public Class CLS_OBMEVAN_fin
                     Else
                         If .Item("19").Cap1 <> 0 Then
 
-                            ' InStr is a substring test on the parameter string, so a key also
-                            ' matches when it is part of a longer listed key. For example, "S" is
-                            ' found in "SA,SB".
-                            If InStr(gPARAMS02.NoPagaPrimaDominicalTT, mTrab.TipoTrabajador.Trim) <> 0 Then
+                            ' Only a whole listed key matches, and a blank key never does. For
+                            ' example, "S" is not found in "SA,SB".
+                            If mTrab.TipoTrabajador.Trim <> "" AndAlso InStr("," & Microsoft.VisualBasic.Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTrab.TipoTrabajador.Trim & ",") <> 0 Then
                                 ' An excluded worker leaves the function with the concept
                                 ' un-captured; Total and EX19 are not touched.
                                 .Item("19").Capturado = False
                                 Exit Function
                             End If
 
-                            If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, mTrab.ClaveDepartamento.Trim) <> 0 Then
+                            If mTrab.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Microsoft.VisualBasic.Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTrab.ClaveDepartamento.Trim & ",") <> 0 Then
                                 .Item("19").Capturado = False
                                 Exit Function
                             End If
 
-                            If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, mTrab.ClavePuesto.Trim) <> 0 Then
+                            If mTrab.ClavePuesto.Trim <> "" AndAlso InStr("," & Microsoft.VisualBasic.Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTrab.ClavePuesto.Trim & ",") <> 0 Then
                                 .Item("19").Capturado = False
                                 Exit Function
                             End If
@@ -408,10 +407,9 @@ Public Class CLS_OBMEVAN_fin
                     Dim DiasAPagar As Integer = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
                     Dim DA As Integer = DiasAPagar
 
-                    ' The Double quotient is rounded (ties to even) when assigned to an Integer,
-                    ' so the truncate below does not undo it. 547 days gives 1 year and 548 gives
-                    ' 2. Less than half a year rounds to 0 and is raised to 1 below.
-                    DA = (DiasAPagar / 365)
+                    ' Integer division keeps whole years only, so 547 and 548 days both give 1
+                    ' year. Less than a full year gives 0 and is raised to 1 below.
+                    DA = (DiasAPagar \ 365)
                     DA = Decimal.Truncate(DA)
 
                     DA = IIf(DA <= 0, 1, DA)
@@ -422,9 +420,8 @@ Public Class CLS_OBMEVAN_fin
 
                     Dim dtGanancia As DataTable = mFINIQUITO.FactoresDiferentes(mFINIQUITO.ClaveCompania, "SAE", "SA", DA)
                     Dim Rs As DataRow
-                    If Not IsNothing(dtGanancia) Then
-                        ' An empty result table raises on Rows(0). The catch reports it and 20A
-                        ' keeps its earlier values. A null column gives 0 days.
+                    If Not IsNothing(dtGanancia) AndAlso dtGanancia.Rows.Count > 0 Then
+                        ' An empty result table gives 0 days, as does a null column.
                         Rs = dtGanancia.Rows(0)
                         DVA = IIf(Not IsDBNull(Rs("VACACIONES_DIF")), Rs("VACACIONES_DIF"), 0)
                     End If
@@ -562,7 +559,7 @@ Public Class CLS_OBMEVAN_fin
                         '    - Si ya tiene mas de 1 año de antiguedad a la fecha de baja,  se proporcionaliza desde el 1ro de Enero
                         '    - Si es último año de contratación, pero tiene menos de 1 año de antiguedad a la fecha de baja,  se proporcionaliza desde su Fecha de ingreso
 
-                        FechaI = CDate("01/01/" & Date.Now.Year.ToString)
+                        FechaI = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
 
                         If mFINIQUITO.FechaIngreso >= FechaI Then
                             FechaI = mFINIQUITO.FechaIngreso
@@ -581,14 +578,14 @@ Public Class CLS_OBMEVAN_fin
                             TotFaltas = Dtt.Select(Ausents).Length
                         End If
 
-                        Dim DiasAPagar As Integer = DateDiff(DateInterval.Day, FechaI, mFINIQUITO.FechaBaja) + 1
+                        Dim DiasAPagar As Integer = DateDiff(DateInterval.Day, FechaI, mFINIQUITO.FechaBaja)
 
                         Dim DA As Integer = DiasAPagar
 
                         DA = DA - TotFaltas
 
-                        ' One more day is added on top of the inclusive count. A leaving date
-                        ' before the start gives 0.
+                        ' One day is added so both ends are counted. A leaving date before the
+                        ' start gives 0.
                         If mFINIQUITO.FechaBaja >= FechaI Then
                             DA = DA + 1
                         Else
@@ -599,9 +596,9 @@ Public Class CLS_OBMEVAN_fin
                         Dim DV As Integer = DA
                         Dim AGUI As Double
 
-                        ' With FechaI on 1 Jan, leaving on 31 Jan and no absences: 31 + 1 = 32
-                        ' days. With PrestacionAguinaldo 15 that is 15/365 × 32 ≈ 1.315 days, and
-                        ' SueldoDiario 400 gives about 526.03.
+                        ' With FechaI on 1 Jan, leaving on 31 Jan and no absences: 30 + 1 = 31
+                        ' days. With PrestacionAguinaldo 15 that is 15/365 × 31 ≈ 1.274 days, and
+                        ' SueldoDiario 400 gives about 509.59.
                         AGUI = vv * DV * mTrab.SueldoDiario
 
                         .Item("30").Cap1 = vv * DV
@@ -612,7 +609,7 @@ Public Class CLS_OBMEVAN_fin
                         Dim DiasAPagar As Integer = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
                         Dim DA As Integer = DiasAPagar
 
-                        DA = (DiasAPagar / 365)
+                        DA = (DiasAPagar \ 365)
                         DA = Decimal.Truncate(DA)
 
                         DA = IIf(DA <= 0, 1, DA)
@@ -622,7 +619,7 @@ Public Class CLS_OBMEVAN_fin
 
                         Dim dtGanancia As DataTable = mFINIQUITO.FactoresDiferentes(mFINIQUITO.ClaveCompania, "SAE", "SA", DA)
                         Dim Rs As DataRow
-                        If Not IsNothing(dtGanancia) Then
+                        If Not IsNothing(dtGanancia) AndAlso dtGanancia.Rows.Count > 0 Then
                             Rs = dtGanancia.Rows(0)
                             ' DV is an Integer, so a fractional table factor is rounded to whole
                             ' days. In 20A the factor stays fractional.
@@ -644,13 +641,12 @@ Public Class CLS_OBMEVAN_fin
                 vUmadiaria = vUmadiaria - (mANUALES.Item("EX30").AcumuladoAnual)
                 vUmadiaria = IIf(vUmadiaria < 0, 0, vUmadiaria)
 
-                ' A Total exactly equal to the remaining ceiling matches none of the branches, so
-                ' EX30 and the split keep whatever they held before.
+                ' A Total exactly equal to the remaining ceiling is fully exempt.
                 If .Item("30").Total > vUmadiaria And vUmadiaria > 0 Then
                     .Item("EX30").Total = vUmadiaria
                     .Item("30").Exento = vUmadiaria
                     .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
-                ElseIf .Item("30").Total < vUmadiaria And vUmadiaria > 0 Then
+                ElseIf .Item("30").Total <= vUmadiaria And vUmadiaria > 0 Then
                     .Item("EX30").Total = .Item("30").Total
                     .Item("30").Exento = .Item("30").Total
                     .Item("30").Gravado = .Item("30").Total - .Item("30").Exento
@@ -694,8 +690,8 @@ Public Class CLS_OBMEVAN_fin
                             .Cap1 = mFINIQUITO.AntiguedadMonto / mTRABAJADOR.SueldoDiario
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * mTRABAJADOR.SueldoDiario
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * mTRABAJADOR.SueldoDiario
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * mTRABAJADOR.SueldoDiario
@@ -710,8 +706,8 @@ Public Class CLS_OBMEVAN_fin
                             .Cap1 = mFINIQUITO.AntiguedadMonto / .Cap3
                             .Total = mFINIQUITO.AntiguedadMonto
                         ElseIf mFINIQUITO.IndemnizacionMeses <> 0 Then
-                            .Cap1 = mFINIQUITO.AntiguedadMeses * 30
-                            .Total = mFINIQUITO.AntiguedadMeses * 30 * .Cap3
+                            .Cap1 = mFINIQUITO.IndemnizacionMeses * 30
+                            .Total = mFINIQUITO.IndemnizacionMeses * 30 * .Cap3
                         ElseIf mFINIQUITO.IndeminizacionDias <> 0 Then
                             .Cap1 = mFINIQUITO.IndeminizacionDias
                             .Total = mFINIQUITO.IndeminizacionDias * .Cap3
@@ -1103,7 +1099,7 @@ Public Class CLS_OBMEVAN_fin
                 .Item("45").Total = CalcSaldoAFavor
                 If .Item("45").Capturado = True Then
                     CalcSaldoAFavor = .Item("45").Cap1
-                    CalcSaldoAFavor = .Item("45").Cap2
+                    If .Item("45").Cap2 <> 0 Then CalcSaldoAFavor = .Item("45").Cap2
                 Else
                     Dim PrctValeDesp As Double
 
@@ -1138,9 +1134,9 @@ Public Class CLS_OBMEVAN_fin
                     Dim CalcExentoDevengado As Double
 
                     ' If the amount plus this month's accumulated amount fits under the limit, all
-                    ' of 45's Total is exempt. Otherwise the full limit is exempt, not the limit
-                    ' less the accumulated amount.
-                    CalcExentoDevengado = IIf(((.Item("45").Total + mANUALES("45").AcumuladoMensual) <= ExentoDevengado), .Item("45").Total, ExentoDevengado)
+                    ' of 45's Total is exempt. Otherwise the limit less the accumulated amount is
+                    ' exempt, floored at 0.
+                    CalcExentoDevengado = IIf(((.Item("45").Total + mANUALES("45").AcumuladoMensual) <= ExentoDevengado), .Item("45").Total, Math.Max(0, ExentoDevengado - mANUALES("45").AcumuladoMensual))
 
                     ' The exempt part goes to EX49 and concept 49, and the taxable rest goes to
                     ' PGR1.
@@ -1241,7 +1237,7 @@ Public Class CLS_OBMEVAN_fin
                     End If
 
                 Else
-                    If mSALDOS("49Y") IsNot Nothing Then
+                    If mSALDOS("64") IsNot Nothing Then
                         .Total = mSALDOS("64").Saldo
                     End If
 
@@ -1342,7 +1338,7 @@ Public Class CLS_OBMEVAN_fin
                     End If
                 Else
                     If mSALDOS("54") IsNot Nothing Then
-                        .Total = (mSALDOS("54").Saldo) + (mSALDOS("54A").Saldo) + (mCONCEPTOS.Item("42").Total * 2) - AcFondoAho
+                        .Total = (mSALDOS("54").Saldo) + If(mSALDOS("54A") Is Nothing, 0, mSALDOS("54A").Saldo) + (mCONCEPTOS.Item("42").Total * 2) - AcFondoAho
                     End If
                 End If
             End With
@@ -1986,7 +1982,7 @@ Public Class CLS_OBMEVAN_fin
                             FechaIni = mTrab.FechaUltimoMov
                         End If
 
-                        Ausents = "(cve146='" & mTrab.Clave & "') and (fha194>='" & Format$(mPer.FechaInicial, "dd/MM/yyyy") & "' and fha194<='" & Format$(mPer.FechaFinal, "dd/MM/yyyy") & "') and (tipo='F')"
+                        Ausents = "(cve146='" & mTrab.Clave & "') and (fha194>='" & Format$(FechaIni, "dd/MM/yyyy") & "' and fha194<='" & Format$(FechaFin, "dd/MM/yyyy") & "') and (tipo='F')"
                         DtRows = gdtFALTAS.Select(Ausents)
                         TotFaltas = DtRows.Length
 
