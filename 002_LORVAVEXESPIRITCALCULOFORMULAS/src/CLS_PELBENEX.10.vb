@@ -285,7 +285,7 @@ Partial Public Class CLS_PELBENEX
                            And mTRABAJADOR.FechaIniciaCredito <= mPERIODO.FechaFinal Then
 
                                 dblDINFON = DateDiff(DateInterval.Day, mTRABAJADOR.FechaIniciaCredito, mPERIODO.FechaFinal)
-                                dblFINFON = dblFINFON * 2 / mPERIODO.Dias_Bim * dblDINFON
+                                dblDIAS = dblDINFON
                             End If
 
                             ' ValorCredito × 2 / Dias_Bim gives a daily amount, which is then
