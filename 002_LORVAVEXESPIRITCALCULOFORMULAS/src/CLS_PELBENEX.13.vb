@@ -46,9 +46,9 @@ Partial Public Class CLS_PELBENEX
 				Dim conc = item.Clave.Trim & ","
 				' InStr returns a position, and VB's And here works bitwise with the Boolean
 				' test (True is -1, False is 0). The condition is therefore nonzero only when
-				' the key is in the list and the concept type is "P". Every key in
-				' ConceptosPrevisionSocial must end with a comma to match.
-				If InStr(gPARAMS02.ConceptosPrevisionSocial, conc) And item.TipoConcepto.Trim = "P" Then
+				' the key is in the list and the concept type is "P". Only a whole key in
+				' ConceptosPrevisionSocial matches.
+				If InStr("," & Replace(gPARAMS02.ConceptosPrevisionSocial, " ", "") & ",", "," & conc) And item.TipoConcepto.Trim = "P" Then
 					' This adds onto whatever total 49 already holds instead of replacing it,
 					' so the result depends on the value of 49 on entry.
 					oCONCEPTOS.Item("49").Total += item.Total
@@ -474,9 +474,9 @@ Partial Public Class CLS_PELBENEX
 
 			'Obtener todos los porcentajes de cuotas del IMSS segun la fecha del mes en curso.
 			Dim fPorcentajeIMSS() As DataRow
-			' Rates come from the newest row dated no later than the current clock time, not
-			' the period dates. If there is no such row, every percentage stays 0.
-			fPorcentajeIMSS = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+			' Rates come from the newest row dated no later than the period start. If there is
+			' no such row, every percentage stays 0.
+			fPorcentajeIMSS = dbPORCIMSS.Select("FECHA<=#" & oPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 			If fPorcentajeIMSS.Length > 0 Then
 				Dim row As DataRow = fPorcentajeIMSS(0)
 				' CDbl throws on DBNull, so these seven columns must be filled. Only retiro,
@@ -587,9 +587,8 @@ Partial Public Class CLS_PELBENEX
 
 		Try
 			oCONCEPTOS = mCONCEPTOS
-			' DateDiff by year counts calendar year boundaries crossed, not completed years. A
-			' worker hired in December has a seniority of 2 by the following January.
-			mAntiguedadActual = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+			' Completed years of service plus one, so the first year is 1.
+			mAntiguedadActual = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 			' The seniority is compared as text against the antiguedad column.
 			oRegistros = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & mAntiguedadActual & "'")
 			' If the worker type has no row for this seniority, the provision stays 0.
@@ -618,7 +617,7 @@ Partial Public Class CLS_PELBENEX
 
 		Try
 			oCONCEPTOS = mCONCEPTOS
-			mAntiguedadActual = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+			mAntiguedadActual = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
 			oRegistros = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & mAntiguedadActual & "'")
 			If oRegistros.Length > 0 Then
 				DiasAguinaldo = oRegistros(0)("dias_aguinaldo")
