@@ -250,8 +250,8 @@ Partial Public Class CLS_PELBENEX : Implements I_FORMULARIO
                 Else
                     If mTRABAJADOR.TipoFactor.Trim = "SA" Then
                         ' A nonzero InStr position means the trimmed ClavePuesto text occurs
-                        ' somewhere in this list string.
-                        If InStr("00203, 00204, 00205, 00402, 00403, 00404, 01306, 01307, 01308, 02812, 02813, 02814, 03101, 03102, 03103, 04510, 04511, 04512, 06002, 06003, 06004, 06301, 06302, 06303, 06602, 06614, 06905, 06906, 06907, 07607, 07608, 07609, 07706, 07707, 07708, 14201, 14202, 14203, 14801, 14802, 14803, 01865, 01864, 01863,01866,01867,01868,01869,018610,018611,06641,2010,2011,2012,20203,20206,20207,01306,01307,01308,01401,01402,01403", mTRABAJADOR.ClavePuesto.Trim) <> 0 Then
+                        ' as a whole entry in this list string.
+                        If InStr(",00203,00204,00205,00402,00403,00404,01306,01307,01308,02812,02813,02814,03101,03102,03103,04510,04511,04512,06002,06003,06004,06301,06302,06303,06602,06614,06905,06906,06907,07607,07608,07609,07706,07707,07708,14201,14202,14203,14801,14802,14803,01865,01864,01863,01866,01867,01868,01869,018610,018611,06641,2010,2011,2012,20203,20206,20207,01306,01307,01308,01401,01402,01403,", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                             mTOTAL = (mTRABAJADOR.SueldoDiario) * mDIAS
                             ' The incentive is 10% of wages for the counted days. For example,
                             ' 300 × 15 days = 4500 gives 450.
@@ -295,7 +295,7 @@ Partial Public Class CLS_PELBENEX : Implements I_FORMULARIO
                     If mTRABAJADOR.TipoFactor.Trim = "SA" Then
                         ' This list is not the same as the one in rule 06, so a position can
                         ' qualify for one bonus and not the other.
-                        If InStr("00203,00204,00205,00402,00403,00404,00602,01306,01307,01308,02812,02813,02814,03101,03102,03103,04509,04510,04511,04512,06002,06003,06004,06301,06302,06303,06602,06614,06905,06906,06907,07607,07608,07609,07706,07707,07708,14201,14202,14203,14801,14802,14803,01865,01864,01863,01866,01867,01868,01869,018610,018611,06641,2010,2011,2012,20203,20206,20207,01306,01307,01308,01401,01402,01403", mTRABAJADOR.ClavePuesto.Trim) <> 0 Then
+                        If InStr(",00203,00204,00205,00402,00403,00404,00602,01306,01307,01308,02812,02813,02814,03101,03102,03103,04509,04510,04511,04512,06002,06003,06004,06301,06302,06303,06602,06614,06905,06906,06907,07607,07608,07609,07706,07707,07708,14201,14202,14203,14801,14802,14803,01865,01864,01863,01866,01867,01868,01869,018610,018611,06641,2010,2011,2012,20203,20206,20207,01306,01307,01308,01401,01402,01403,", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then
                             ' 133 is prorated by the days actually counted against the period
                             ' length. For example, with a 15-day period, 15 days give 133 and
                             ' 10 days give 88.67.
@@ -353,7 +353,7 @@ Partial Public Class CLS_PELBENEX : Implements I_FORMULARIO
                     If mTRABAJADOR.ClaveDepartamento.Trim = "045" Then
                         ' InStr is used directly as the condition. Any nonzero position counts
                         ' as True.
-                        If InStr("04509,04521", mTRABAJADOR.ClavePuesto.Trim) Then
+                        If InStr(",04509,04521,", "," & mTRABAJADOR.ClavePuesto.Trim & ",") Then
                             mTOTAL = (133 / mPERIODO.Dias) * mCONTADOR
                             .Item("07B").Total = mTOTAL
                         End If
