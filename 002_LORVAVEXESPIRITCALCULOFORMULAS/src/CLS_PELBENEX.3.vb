@@ -212,11 +212,11 @@ Partial Public Class CLS_PELBENEX
                                                 dblMontoEx10 -= ARRD(1)
                                                 dblMontoEx10 = IIf(dblMontoEx10 <= 0, 0, dblMontoEx10)
                                             Else
-                                                ' Unlike the holiday branch, this one also accepts
-                                                ' an exempt part of 0 and then drops the rest of the
-                                                ' budget. When that happens, fixed overtime below
+                                                ' Like the holiday branch, this one only acts on a
+                                                ' positive exempt part. The budget is already used
+                                                ' up when it is reached, so fixed overtime below
                                                 ' gets no exemption for this week.
-                                                If mCONCEPTOS.ITEM("18").Total <> 0 And isEx >= 0 Then
+                                                If mCONCEPTOS.ITEM("18").Total <> 0 And isEx > 0 Then
                                                     mCONCEPTOS.ITEM("EX18").Total += 0
                                                     mCONCEPTOS.ITEM("18").Exento += 0
                                                     mCONCEPTOS.ITEM("18").Gravado = mCONCEPTOS.ITEM("18").Total - mCONCEPTOS.ITEM("18").Exento
