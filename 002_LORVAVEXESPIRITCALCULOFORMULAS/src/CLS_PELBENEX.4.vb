@@ -97,7 +97,7 @@ Partial Public Class CLS_PELBENEX
                             ' paid days. Every other position gets zero unless the amount was
                             ' captured.
                             If mTRAB.TipoFactor.Trim = "SA" Then
-                                If InStr("00203,00204,00205,00402,00403,00404,00405," & _
+                                If InStr(",00203,00204,00205,00402,00403,00404,00405," & _
                                          "00406,00410,01306,01307,01308,02812,02813,02814," & _
                                          "03101,03102,03103,04510,04511,04512,06002,06003," & _
                                          "06004,06301,06302,06303,06614,06905,06906,06907," & _
@@ -105,7 +105,7 @@ Partial Public Class CLS_PELBENEX
                                          "14203,14204,14801,14802,14803,01865,01864,01863," & _
                                          "01866,01867,01868,01869,018610,018611,06641,2010," & _
                                          "2011,2012,20203,20206,20207,01306,01307,01308,01401," & _
-                                         "01402,01403", mTRAB.ClavePuesto.Trim) <> 0 Then
+                                         "01402,01403,", "," & mTRAB.ClavePuesto.Trim & ",") <> 0 Then
                                     mImporte = 148.5 / mPERIO.Dias
                                     mImporte = mImporte * mDias
                                 End If
@@ -229,14 +229,13 @@ Partial Public Class CLS_PELBENEX
                     mDiasTrabajados = mDiasTrabajados + mCONCEPTOS.Item("DPEND").Total
                     mDiasTrabajados = IIf(mDiasTrabajados < 0, 0, mDiasTrabajados)
 
-                    ' The trailing comma makes a key match only where it ends at a comma in a
-                    ' list. The start of the key is not bounded, so "2010," is also found inside
-                    ' "02010,".
-                    cadena = mTRAB.ClavePuesto.Trim & ","
+                    ' The surrounding commas make a key match only a whole entry in a list, as
+                    ' each list also begins and ends with a comma.
+                    cadena = "," & mTRAB.ClavePuesto.Trim & ","
 
                     ' Intensidad de Trabajo de 250 % de 07 DIAS
 
-                    If InStr("00205,20207,00602,04509,00207,01308,01403,", cadena.Trim) Then
+                    If InStr(",00205,20207,00602,04509,00207,01308,01403,", cadena.Trim) Then
 
                         ' The lists are checked in turn and a later match overwrites an earlier
                         ' one, so a key found in several lists gets the last one that matches: 750
@@ -249,7 +248,7 @@ Partial Public Class CLS_PELBENEX
 
                     ' Intensidad de Trabajo de 250 % de 07 DIAS
 
-                    If InStr("01308,02814,06907,07609,07708,00205,00404,03103," & _
+                    If InStr(",01308,02814,06907,07609,07708,00205,00404,03103," & _
                         "04512,06004,06303,14203,14208,14803,01866,018611,2012,", cadena.Trim) Then
 
                         mTotalTrabajado = (250 / mPERIO.Dias)
@@ -259,7 +258,7 @@ Partial Public Class CLS_PELBENEX
 
                     ' Intensidad de Trabajo de 500 % de 07 DIAS
 
-                    If InStr("00204,20206,00604,02211,10101,01307,01402,", cadena.Trim) Then
+                    If InStr(",00204,20206,00604,02211,10101,01307,01402,", cadena.Trim) Then
 
                         mTotalTrabajado = (500 / mPERIO.Dias)
                         mTotalTrabajado = mTotalTrabajado * mDiasTrabajados
@@ -268,7 +267,7 @@ Partial Public Class CLS_PELBENEX
 
                     ' Intensidad de Trabajo de 500 % de 07 DIAS
 
-                    If InStr("01307,02813,02212,06906,07608,07707,00204,00403," & _
+                    If InStr(",01307,02813,02212,06906,07608,07707,00204,00403," & _
                         "03102,04511,06003,06302,14202,14207,14802,01867,018610,10105,", cadena.Trim) Then
 
                         mTotalTrabajado = (500 / mPERIO.Dias)
@@ -278,7 +277,7 @@ Partial Public Class CLS_PELBENEX
 
                     ' Intensidad de Trabajo de 750 % de 07 DIAS
 
-                    If InStr("20203,00206,00203,14314,01306,02812,06905,07607,07706,00203,00402," & _
+                    If InStr(",20203,00206,00203,14314,01306,02812,06905,07607,07706,00203,00402," & _
                         "00406,00411,03101,04510,06002,06301,14201,14801,14204,01868,01869," & _
                         "06641,2010,01501,01502,01503,04701,19803,06701,06702,018614,018615," & _
                         "018616,018617,01501,01502,01503,01505,01506,01306,01401,", cadena.Trim) Then
