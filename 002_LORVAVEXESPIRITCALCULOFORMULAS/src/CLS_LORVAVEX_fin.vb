@@ -351,11 +351,11 @@ Public Class CLS_LORVAVEX_fin
                     ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
 
                         ndiasVac = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        ' CInt rounds to the nearest whole, with halves to even. 547 days
-                        ' counts as 1 year and 548 as 2. The Truncate below then receives a
+                        ' Integer division keeps only whole years, so 547 and 548 days both
+                        ' count as 1 year. The Truncate below then receives a
                         ' whole number. A result of zero is raised to 1 so the factor lookup
                         ' always asks for at least one year.
-                        ndiasVac = CInt(ndiasVac / 365)
+                        ndiasVac = ndiasVac \ 365
                         ndiasVac = System.Convert.ToInt32(System.Decimal.Truncate(ndiasVac))
 
                         ndiasVac = IIf(ndiasVac <= 0, 1, ndiasVac)
@@ -491,7 +491,7 @@ Public Class CLS_LORVAVEX_fin
                     ElseIf mFINIQUITO.ClaveFiniquito.Trim = "F09" Then
 
                         ndiasAguinaldo = DateDiff(DateInterval.Day, mFINIQUITO.FechaIngreso, mFINIQUITO.FechaBaja) + 1
-                        ndiasAguinaldo = CInt(ndiasAguinaldo / 365)
+                        ndiasAguinaldo = ndiasAguinaldo \ 365
                         ndiasAguinaldo = System.Convert.ToInt32(System.Decimal.Truncate(ndiasAguinaldo))
                         ndiasAguinaldo = IIf(ndiasAguinaldo <= 0, 1, ndiasAguinaldo)
                         nVeces = 0
@@ -1072,7 +1072,7 @@ Public Class CLS_LORVAVEX_fin
                         End If
 
                         'Determina el vale exento para la proyección del ISPT
-                        dFTE_diasproy = IIf(.Item("45").Total + mANUALES("45").AcumuladoMensual <= nperctopado, .Item("45").Total, nperctopado)
+                        dFTE_diasproy = IIf(.Item("45").Total + mANUALES("45").AcumuladoMensual <= nperctopado, .Item("45").Total, Math.Max(0.0, nperctopado - mANUALES("45").AcumuladoMensual))
                         ' The whole 45 amount is exempt while it plus the month's accumulation
                         ' stays within the cap. Example: total 600, accumulated 500, cap 1500
                         ' gives 1100, so 600 is exempt and nothing goes to PGR1.
@@ -1193,7 +1193,7 @@ Public Class CLS_LORVAVEX_fin
                         .Total = 0
                     End If
 
-                ElseIf (mSALDOS("49Y") IsNot Nothing) Then
+                ElseIf (mSALDOS("64") IsNot Nothing) Then
                     .Total = mSALDOS("64").Saldo
                 End If
             Catch ex As Exception
@@ -1365,7 +1365,7 @@ Public Class CLS_LORVAVEX_fin
                     ' The return equals both fund balances plus twice this period's 42
                     ' contribution, less what 54B has already returned this year. Example:
                     ' 5000 + 5000 + 2 x 200 - 0 = 10400.
-                    .Total = mSALDOS("54").Saldo + mSALDOS("54A").Saldo + mCONCEPTOS.Item("42").Total * 2 - dAcumulado
+                    .Total = mSALDOS("54").Saldo + If(mSALDOS("54A") Is Nothing, 0, mSALDOS("54A").Saldo) + mCONCEPTOS.Item("42").Total * 2 - dAcumulado
                 End If
             End With
         Catch ex As Exception
