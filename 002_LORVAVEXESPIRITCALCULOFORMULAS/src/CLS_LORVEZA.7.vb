@@ -262,10 +262,10 @@ Partial Public Class CLS_LORVEZA
                     SMDF = gPARAMS02.SalarioMinimoDf
                     SMDF25 = SMDF * 25
                     SMDF3 = SMDF * 3
-                    ' Takes the newest rate row dated no later than the current clock, not the
-                    ' period. With no row every rate stays 0, but the work-risk part still uses
-                    ' the worker's own percentage.
-                    dr = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    ' Takes the newest rate row dated no later than the period start. With no
+                    ' row every rate stays 0, but the work-risk part still uses the worker's
+                    ' own percentage.
+                    dr = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If dr.Length > 0 Then
                         With dr(0)
                             mPorcCuotaFija = .Item("cfp")
@@ -386,10 +386,9 @@ Partial Public Class CLS_LORVEZA
         Dim mTotalAguinaldo As Double
         Try
             With mCONCEPTOS
-                ' DateDiff by year counts calendar-year boundaries crossed, not completed
-                ' anniversaries. Hiring in December with a period ending the following January
-                ' gives 1 + 1 = 2.
-                mAntiguedadReal = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Completed years plus one. Hiring in December with a period ending the
+                ' following January gives 0 + 1 = 1.
+                mAntiguedadReal = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 ' With no row for this worker type and seniority, the provision is set to 0.
                 rs = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & mAntiguedadReal & "'")
                 If rs.Length > 0 Then
@@ -419,7 +418,7 @@ Partial Public Class CLS_LORVEZA
         Dim mTotalAguinaldo As Double
         Try
             With mCONCEPTOS
-                mAntiguedadReal = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                mAntiguedadReal = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 rs = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & mAntiguedadReal & "'")
                 If rs.Length > 0 Then
                     mDiasAguinaldo = rs(0).Item("dias_aguinaldo")
@@ -443,7 +442,7 @@ Partial Public Class CLS_LORVEZA
         Dim mTotalVacaciones As Double
         Try
             With mCONCEPTOS
-                mAntiguedadReal = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                mAntiguedadReal = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 rs = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & mAntiguedadReal & "'")
                 If rs.Length > 0 Then
                     mDiasVacaciones = rs(0).Item("dias_vacaciones")
@@ -471,7 +470,7 @@ Partial Public Class CLS_LORVEZA
         Dim mPorcentajeVacaciones As Double
         Try
             With mCONCEPTOS
-                mAntiguedadReal = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                mAntiguedadReal = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 rs = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim() & "' AND antiguedad = '" & mAntiguedadReal & "'")
                 If rs.Length > 0 Then
                     mDiasVacaciones = rs(0).Item("dias_vacaciones")

@@ -110,7 +110,7 @@ Partial Public Class CLS_LORVEZA
                             ' unchanged.
                             If .TipoCredito = 1 Or .TipoCredito = 4 Then
                                 'INFONAVIT PORCENTAJE
-                                If CDate(.FechaOtorgamiento) <= CDate("30/1/1998") Then  'INFONAVIT PORCENTAJE VIEJO
+                                If CDate(.FechaOtorgamiento) <= New Date(1998, 1, 30) Then  'INFONAVIT PORCENTAJE VIEJO
                                     Dim cSalMin As Double, cSalInfonavit As Double
                                     ' AplicaUma must equal "SI" exactly, case included; any
                                     ' other value selects the minimum wage.

@@ -40,11 +40,11 @@ Partial Public Class CLS_LORVINOR
 								End If
 							Else
 								If .Item("19").Cap1 <> 0 Then
-									' InStr returns the match position, so any occurrence of the
-									' key inside the parameter text excludes the worker.
-									If InStr(gPARAMS02.NoPagaPrimaDominicalTT, mTRABAJADOR.TipoTrabajador.Trim) Then Exit Function
-									If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, mTRABAJADOR.ClaveDepartamento.Trim) Then Exit Function
-									If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, mTRABAJADOR.ClavePuesto.Trim) Then Exit Function
+									' Only a whole listed key excludes the worker, and a blank key
+									' never does.
+									If mTRABAJADOR.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTRABAJADOR.TipoTrabajador.Trim & ",") <> 0 Then Exit Function
+									If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+									If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then Exit Function
 									' Workers whose rest day is Sunday get no premium through
 									' Cap1.
 									If mTRABAJADOR.Descanso1.Trim = "DOMINGO" Or mTRABAJADOR.Descanso2.Trim = "DOMINGO" Then Exit Function
@@ -278,12 +278,11 @@ Partial Public Class CLS_LORVINOR
 						' is applied.
 						mPrimaVacacional = CInt(mTRABAJADOR.f_pvaca)
 						' The anniversary premium is paid only when the hire date is before the
-						' period start and this year's anniversary falls inside the period. The
-						' anniversary is built from the system clock's year, not the period's
-						' year.
+						' period start and the anniversary in the year of the period start falls
+						' inside the period.
 						If mFECHA < CDate(mPERIODO.FechaInicial) And _
-							CDate(mPERIODO.FechaInicial) <= CDate(mFECHA.Day.ToString & "/" & mFECHA.Month.ToString & "/" & Now.Year) And _
-							CDate(mPERIODO.FechaFinal) >= CDate(mFECHA.Day.ToString & "/" & mFECHA.Month.ToString & "/" & Now.Year) Then
+							CDate(mPERIODO.FechaInicial) <= New Date(mPERIODO.FechaInicial.Year, mFECHA.Month, mFECHA.Day) And _
+							CDate(mPERIODO.FechaFinal) >= New Date(mPERIODO.FechaInicial.Year, mFECHA.Month, mFECHA.Day) Then
 							mANIOS = DateDiff(DateInterval.Day, mFECHA, CDate(mPERIODO.FechaInicial).AddMonths(-2)) / 365
 							mANIOS = Decimal.Truncate(mANIOS)
 							mANIOS += 1

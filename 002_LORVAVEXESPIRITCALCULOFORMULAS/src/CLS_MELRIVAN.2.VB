@@ -182,7 +182,7 @@ Partial Public Class CLS_MELRIVAN
                         CONCEPTOS("19").Gravado = CONCEPTOS("19").Total - CONCEPTOS("19").Exento
                     End If
                 ElseIf CONCEPTOS("19").Cap1 <> 0 Then
-                    If (InStr(gPARAMS02.NoPagaPrimaDominicalTT, "," + mTRABAJADORX.TipoTrabajador.Trim + ",") <> 0 OrElse (InStr(gPARAMS02.NoPagaPrimaDominicalDepto, "," + mTRABAJADORX.ClaveDepartamento.Trim + ",") <> 0 OrElse (InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, "," + mTRABAJADORX.ClavePuesto.Trim + ",") <> 0))) Then
+                    If (mTRABAJADORX.TipoTrabajador.Trim <> "" AndAlso InStr("," + Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") + ",", "," + mTRABAJADORX.TipoTrabajador.Trim + ",") <> 0) OrElse (mTRABAJADORX.ClaveDepartamento.Trim <> "" AndAlso InStr("," + Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") + ",", "," + mTRABAJADORX.ClaveDepartamento.Trim + ",") <> 0) OrElse (mTRABAJADORX.ClavePuesto.Trim <> "" AndAlso InStr("," + Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") + ",", "," + mTRABAJADORX.ClavePuesto.Trim + ",") <> 0) Then
                         Exit Function
                     Else
                         CONCEPTOS("19").Total = CONCEPTOS("19").Cap1 * mTRABAJADORX.SueldoDiario * gPARAMS02.PrimaDominical

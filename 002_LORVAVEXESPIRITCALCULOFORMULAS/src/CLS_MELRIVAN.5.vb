@@ -170,9 +170,9 @@ Partial Public Class CLS_MELRIVAN
             COSTO_DIARIO = (rCONCEPTOS("10").Total + rCONCEPTOS("19").Total + rCONCEPTOS("18").Total + rCONCEPTOS("17").Total + rCONCEPTOS("45").Total) / mTRABAJADOR.DiasTrabajados
             SDI_FIJO = mTRABAJADOR.SueldoIntegrado
 
-            ' Rows are sorted newest first, so row 0 is the latest rate set not after the current
-            ' time. With no rows, every rate stays zero and the contribution computes to zero.
-            rPORCIMSS = dbPORCIMSS.Select("FECHA<='" & Now() & "'", "FECHA DESC")
+            ' Rows are sorted newest first, so row 0 is the latest rate set not after the period
+            ' start. With no rows, every rate stays zero and the contribution computes to zero.
+            rPORCIMSS = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
             If rPORCIMSS.Length > 0 Then
                 rROW = rPORCIMSS(0)
 

@@ -447,9 +447,9 @@ Partial Public Class CLS_MELVIZO : Implements I_FORMULARIO
                     DblLIMITE25 = DblSMG * 25
                     DblLIMITE3 = DblSMG * 3
 
-                    ' Only the newest rate row dated on or before the current time is used. If
+                    ' Only the newest rate row dated on or before the period start is used. If
                     ' there is none, every rate stays 0 and all provisions come out 0.
-                    dtRp = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    dtRp = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                     If dtRp.Length > 0 Then
                         drw = dtRp(0)

@@ -574,9 +574,9 @@ Partial Public Class CLS_NOMINA_BASE
                     Salario_Integrado = cTRABAJADOR.SueldoIntegrado
 
 
-                    ' The rates come from the newest dbPORCIMSS row. With no row every rate stays
-                    ' 0, and the contribution totals 0.
-                    rows = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    ' The rates come from the newest dbPORCIMSS row dated on or before the period's
+                    ' start. With no row every rate stays 0, and the contribution totals 0.
+                    rows = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If rows.Length > 0 Then
                         row = rows(0)
 

@@ -608,9 +608,8 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
 
                     End If
                 End If
-                ' The cap is rescaled from the current period's days to current plus accumulated
-                ' days.
-                mSueldoFinal = mSueldoFinal / mDAYS45A
+                ' The cap is recomputed over current plus accumulated days.
+                mSueldoFinal = mSueldoMinimo * 30 / Date.DaysInMonth(mPERIODO.FechaInicial.Year, mPERIODO.FechaInicial.Month)
                 mSueldoFinal = mSueldoFinal * (mDAYS45A + mSueldoAcumulado)
 
                 If mDespensa > mSueldoFinal Then

@@ -157,7 +157,7 @@ Partial Public Class CLS_NORBEREX
                 ' A captured PGR1 replaces the base in both modes. The accumulated month is not
                 ' added, and the captured amount is scaled to 30 days, not 30.42: 6000 over 15
                 ' days gives a base of 12000.
-                lPGR1 = gCONCEPTOS("PGR1").Total / lDias * 30
+                lPGR1 = If(lDias > 0, gCONCEPTOS("PGR1").Total / lDias * 30, 0)
             End If
 
             lTablaISRMensual11 = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(lPGR1)
@@ -744,10 +744,9 @@ Partial Public Class CLS_NORBEREX
             lINTEGRADO = gTARABAJADOR.SueldoIntegrado
 
 
-            ' Rates come from the newest row dated on or before the current clock, not the period
-            ' dates, so recalculating an old period uses today's rates. With no such row every
-            ' rate stays 0 and all contributions come out 0.
-            lPORCIENTOIMSS = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' Rates come from the newest row dated on or before the period start. With no such
+            ' row every rate stays 0 and all contributions come out 0.
+            lPORCIENTOIMSS = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & gPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
 
             If lPORCIENTOIMSS.Length > 0 Then

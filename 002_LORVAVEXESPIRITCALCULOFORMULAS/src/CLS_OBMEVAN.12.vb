@@ -568,10 +568,11 @@ Partial Public Class CLS_OBMEVAN
             Aux_mavpdf = (((base * vCONCEPTOS.Item("21").Total) + (vCONCEPTOS.Item("30").Total)) / 365)
             pvab = ((vCONCEPTOS.Item("10").Total + vCONCEPTOS.Item("19").Total + vCONCEPTOS.Item("18").Total + vCONCEPTOS.Item("17").Total + vCONCEPTOS.Item("45").Total) / DiasVigentes)
             ss = vtrabajador.SueldoIntegrado
-            ' Picks the latest rate row whose FECHA is not after now. If no row matches, every
-            ' rate stays 0 and all computed contributions come out 0. Null columns are read as
-            ' 0. Rates are stored as percentages, hence the division by 100 below.
-            vTablaTasas = MOD_TABLAS.dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+            ' Picks the latest rate row whose FECHA is not after the period start. If no row
+            ' matches, every rate stays 0 and all computed contributions come out 0. Null
+            ' columns are read as 0. Rates are stored as percentages, hence the division by 100
+            ' below.
+            vTablaTasas = MOD_TABLAS.dbPORCIMSS.Select("FECHA<=#" & vPERIOdo.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
             If vTablaTasas.Length > 0 Then
                 vTablaT = vTablaTasas(0)

@@ -6,10 +6,9 @@ Partial Public Class CLS_PELBENEX
     Public Function c_PVAC_PROVISION_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                ' DateDiff with DateInterval.Year counts calendar-year boundaries crossed, not
-                ' completed years. Hired in December with a period ending the next January gives
-                ' 1, plus 1 = 2, which is the antiguedad row looked up.
-                Dim ffANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                ' Completed years plus one. Hired in December with a period ending the next
+                ' January gives 0, plus 1 = 1, which is the antiguedad row looked up.
+                Dim ffANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 '
                 Dim dv() As DataRow
                 ' If no row matches this worker type and seniority, PVAC stays 0 and the concept
@@ -36,7 +35,7 @@ Partial Public Class CLS_PELBENEX
     Public Function c_PROPV_PROVISION_PRIMA_VACACIONES_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
         Try
             With mCONCEPTOS
-                Dim ffANTIGUEDAD As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+                Dim ffANTIGUEDAD As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
                 '
                 Dim dv() As DataRow
                 dv = dbTIPOSINTEGRACION.Select("CLAVE_FACTOR = '" & mTRABAJADOR.TipoTrabajador.Trim & "' AND antiguedad = '" & ffANTIGUEDAD & "'")
@@ -273,16 +272,16 @@ Partial Public Class CLS_PELBENEX
 
                 ' InStr returns a position, not a Boolean. Bitwise And with True (-1) keeps a
                 ' nonzero position nonzero, so the test holds only while the other operands are
-                ' real Booleans. The key gets a trailing comma, so list entries are expected
-                ' comma-terminated.
-                If InStr(gPARAMS02.Conceptos2pSn, Cve) And oCONCEPTO.TipoConcepto.Trim = "P" And oCONCEPTO.Total <> 0 And oCONCEPTO.Totaliza Then
+                ' real Booleans. The key is searched between commas, so only a whole entry of the
+                ' list matches.
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & Cve) And oCONCEPTO.TipoConcepto.Trim = "P" And oCONCEPTO.Total <> 0 And oCONCEPTO.Totaliza Then
                     mCONCEPTOS.Item("2%SN").Total += oCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
                     mCONCEPTOS.Item("B2%N").Total += oCONCEPTO.Total
                 End If
 
-                ' The IETU list is searched for the bare key with no type, total or Totaliza
-                ' filter, so any concept whose key occurs in the list text adds to BIETU.
-                If InStr(gPARAMS02.ConceptosIETU, oCONCEPTO.Clave.Trim) Then
+                ' The IETU list is searched for the whole key with no type, total or Totaliza
+                ' filter, so any concept whose key is in the list adds to BIETU.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & Cve) Then
                     mCONCEPTOS.Item("BIETU").Total += oCONCEPTO.Total
                 End If
 
@@ -301,11 +300,11 @@ Partial Public Class CLS_PELBENEX
             mCONCEPTOS.Item("DVAC").Total = mTRABAJADOR.DiasVacaciones
             mCONCEPTOS.Item("DAUS").Total = mTRABAJADOR.DiasAusentismo
 
-            ' Only the concept for the worker's payment type is cleared. Any TipoPago other than
-            ' card or cheque clears TOTA.
+            ' Card and cheque payment clear both CHEQ and TARJ. Any TipoPago other than card or
+            ' cheque clears TOTA.
             If UCase(mTRABAJADOR.TipoPago.Trim) = "TARJETA" Or UCase(mTRABAJADOR.TipoPago.Trim) = "CHEQUE" Then
                 mCONCEPTOS.Item("CHEQ").Total = 0
-
+                mCONCEPTOS.Item("TARJ").Total = 0
             Else
                 mCONCEPTOS.Item("TOTA").Total = 0
             End If

@@ -761,7 +761,7 @@ Partial Public Class CLS_PELBENEX
             Else
 
                 SueldoDiarioIntegrado = mT.SueldoIntegrado
-                Filas = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                Filas = dbPORCIMSS.Select("FECHA<=#" & mP.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                 If Filas.Length > 0 Then
                     Fila = Filas(0)
                     CotCpt = IIf(IsDBNull(Fila("cpt")) = False, Fila("cpt"), 0)

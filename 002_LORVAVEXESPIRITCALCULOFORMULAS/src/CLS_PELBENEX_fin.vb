@@ -835,7 +835,7 @@ Public Class CLS_PELBENEX_fin
                     mCONCEPTOS("EX30").Total = dblExentoToAgui
                     mCONCEPTOS("30").Exento = dblExentoToAgui
                     mCONCEPTOS("30").Gravado = mCONCEPTOS("30").Total - mCONCEPTOS("30").Exento
-                ElseIf mCONCEPTOS("30").Total < dblExentoToAgui And dblExentoToAgui > 0 Then
+                ElseIf mCONCEPTOS("30").Total <= dblExentoToAgui And dblExentoToAgui > 0 Then
                     mCONCEPTOS("EX30").Total = mCONCEPTOS("30").Total
                     mCONCEPTOS("30").Exento = mCONCEPTOS("30").Total
                     mCONCEPTOS("30").Gravado = mCONCEPTOS("30").Total - mCONCEPTOS("30").Exento
@@ -1800,9 +1800,9 @@ Public Class CLS_PELBENEX_fin
 
                     dblSBC = mTRABAJADOR.SueldoIntegrado
 
-                    ' Uses the most recent rate row dated on or before now. With no row, every
-                    ' rate stays 0 and so does every quota.
-                    dr = dbPORCIMSS.Select("FECHA<='" & Now & "'", "FECHA DESC")
+                    ' Uses the most recent rate row dated on or before the period start. With no
+                    ' row, every rate stays 0 and so does every quota.
+                    dr = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
                     If dr.Length > 0 Then
                         rcon = dr(0)
                         cpt = IIf(Not IsDBNull(rcon("cpt")), rcon("cpt"), 0)
@@ -1886,7 +1886,7 @@ Public Class CLS_PELBENEX_fin
     End Function
     ''' <summary>
     ''' Savings fund refund (54B) is both balances plus twice this period's 42, less the year's 54B.
-    ''' When balance 54 exists, 54A must also exist.
+    ''' A missing 54A balance counts as 0.
     ''' </summary>
     Public Function d_54B_DevFondoAhorroTrabajador(ByVal mTRABAJADOR As CLS_TRABAJADORc,
                                                    ByVal mPERIODO As CLS_PERIODO,
@@ -1911,7 +1911,7 @@ Public Class CLS_PELBENEX_fin
 
                 Else
                     If Not mSALDOS("54") Is Nothing Then
-                        .Total = mSALDOS("54").Saldo + mSALDOS("54A").Saldo + (mCONCEPTOS("42").Total * 2) - dblAportAcumAnual
+                        .Total = mSALDOS("54").Saldo + If(mSALDOS("54A") Is Nothing, 0, mSALDOS("54A").Saldo) + (mCONCEPTOS("42").Total * 2) - dblAportAcumAnual
                     End If
                 End If
 

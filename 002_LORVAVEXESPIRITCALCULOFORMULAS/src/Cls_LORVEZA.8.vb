@@ -145,11 +145,10 @@ Partial Public Class CLS_LORVEZA
                 mCONCEPTOS.Item("2%SN").Total = 0
                 For Each mCONCEPTO In mCONCEPTOS
                     Dim Concep As String = mCONCEPTO.Clave.Trim & ","
-                    ' The trailing comma stops a key from matching a longer key that starts with
-                    ' it ("5," is not found in "51,"). Every key in Conceptos2pSn must therefore
-                    ' be followed by a comma, the last one included. Only perceptions ("P") with a
+                    ' The key is searched between commas, so only a whole key of Conceptos2pSn
+                    ' matches ("5," is not found in ",51,"). Only perceptions ("P") with a
                     ' nonzero total and Totaliza set add to the tax.
-                    If InStr(gPARAMS02.Conceptos2pSn, Concep) And (mCONCEPTO.TipoConcepto.Trim = "P") And (mCONCEPTO.Total <> 0) And (mCONCEPTO.Totaliza) Then
+                    If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & Concep) And (mCONCEPTO.TipoConcepto.Trim = "P") And (mCONCEPTO.Total <> 0) And (mCONCEPTO.Totaliza) Then
                         ' Worked example: with a rate of 0.02, a matching perception of 5,000 adds
                         ' 100. The total was reset to zero above because this line accumulates, so
                         ' a rerun does not double it.
