@@ -414,6 +414,13 @@ Public Class CALCULO_Formularios_Tests
         Assert.Equal(15 / 365 * 318 * 480, AguinaldoDeFiniquitoDeUnAnioAnterior("8581", "BAEZ HIDALGO ANA", "BAHA870808AB8", "858", 480, 501.84), 2)
     End Sub
 
+    ''' <summary>El mismo finiquito de un año anterior en LORVEZA (CLS_LORVEZA_fin): 318 días de los 15 de aguinaldo al
+    ''' sueldo de 500.</summary>
+    <Fact>
+    Public Sub Lorveza_FiniquitoDeUnAnioAnterior_PagaElAguinaldoDeEseAnio()
+        Assert.Equal(15 / 365 * 318 * 500, AguinaldoDeFiniquitoDeUnAnioAnterior("8511", "LOPEZ RUIZ MARIO", "LORM800101AB1", "851", 500, 522.75), 2)
+    End Sub
+
     ''' <summary>El mismo finiquito de un año anterior en PELDADOR (CLS_PELDADOR_fin): 318 días de los 15 de aguinaldo
     ''' al sueldo de 450.</summary>
     <Fact>

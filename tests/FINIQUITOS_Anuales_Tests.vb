@@ -65,8 +65,8 @@ Public Class FINIQUITOS_Anuales_Tests
     End Sub
 
     ''' <summary>Un finiquito nuevo de 0001 como lo graba NC620010_01 (grabar_finiquito): tipo, causa y fechas capturados,
-    ''' prestaciones del tipo de integración.</summary>
-    Private Shared Function NuevoFiniquito(ByVal tipo As String, ByVal baja As Date, Optional ByVal modo As String = "MANUAL") As CLS_FINIQUITO
+    ''' prestaciones del tipo de integración; se aplica en la baja si no se da otra fecha.</summary>
+    Private Shared Function NuevoFiniquito(ByVal tipo As String, ByVal baja As Date, Optional ByVal modo As String = "MANUAL", Optional ByVal aplicacion As Date = Nothing) As CLS_FINIQUITO
         Dim f As New CLS_FINIQUITO
         With f
             .ClaveTrabajador = "0001" : .Nombre = "PEREZ LOPEZ JUAN" : .RFC = "PELJ800101AB1"
@@ -74,7 +74,7 @@ Public Class FINIQUITOS_Anuales_Tests
             .TipoFactor = "CONFIANZA" : .FactorIntegracion = 1.0455 : .SalarioDiario = 500 : .SalarioIntegrado = 522.74
             .FechaIngreso = New Date(2024, 1, 15) : .FechaBaja = baja
             .ClaveFiniquito = tipo : .ClaveCausa = "DI" : .ConsideraNomina = False
-            .FechaAplicacion = baja : .Fecha_Pago = baja : .LiquidaSaldos = "SI" : .Historial_Vig = "NO"
+            .FechaAplicacion = If(aplicacion = Nothing, baja, aplicacion) : .Fecha_Pago = .FechaAplicacion : .LiquidaSaldos = "SI" : .Historial_Vig = "NO"
             .Cheque = 0 : .operacion = "N" : .modo = modo : .Categoria = "NORMAL"
             .DiasAguinaldo = 15 : .DiasVacaciones = 16 : .PorcentajePrima = 25
         End With
@@ -128,6 +128,24 @@ Public Class FINIQUITOS_Anuales_Tests
             Assert.Equal(antes, Numero(AnualFin), 2)
             Assert.Equal("SI", CStr(Ejecuta("SELECT cve343 FROM dbENC77 WHERE cve107 = '0001'")))
             Assert.Equal("NO", CStr(CLS_FINIQUITO.ValidaCierreFiniquito(f.Id).Rows(0)("CERRADO")))
+        Finally
+            If f IsNot Nothing Then Ejecuta("DELETE FROM dbFINIQUITOS_DET WHERE ID_FINIQUITO = @P0", f.Id) : Ejecuta("DELETE FROM dbFINIQUITOS WHERE ID = @P0", f.Id)
+        End Try
+    End Sub
+
+    ''' <summary>Renuncia (F01) de 0001 con baja el 31/12/2025, aplicada el 20/12/2026: el aguinaldo proporcional (30)
+    ''' cuenta desde el 1 de enero del año de la baja, 15 / 365 x 365 días al sueldo de 450 que tenía entonces.</summary>
+    <Fact>
+    Public Sub Finiquito_BajaDeUnAnioAnterior_PagaElAguinaldoDeEseAnio()
+        Dim f As CLS_FINIQUITO = Nothing
+        Try
+            Dim textos As List(Of String) = Avisos(
+                Sub()
+                    f = NuevoFiniquito("F01", New Date(2025, 12, 31), aplicacion:=New Date(2026, 12, 20))
+                    f.CalculoFiniquito(True, "001")
+                End Sub)
+            Assert.True(textos.Count = 0, String.Join(" | ", textos))
+            Assert.Equal(15 / 365 * 365 * 450, Concepto(f.Id, "30"), 1)
         Finally
             If f IsNot Nothing Then Ejecuta("DELETE FROM dbFINIQUITOS_DET WHERE ID_FINIQUITO = @P0", f.Id) : Ejecuta("DELETE FROM dbFINIQUITOS WHERE ID = @P0", f.Id)
         End Try
