@@ -690,14 +690,10 @@ Public Class CLS_LORVEZA_fin
                         ' before the base is built, so it follows the same day rules.
                         If .Item("PGR1").Cap1 <> 0 Then
                             .Item("PGR1").Total = .Item("PGR1").Cap1
-                        Else
-                            If .Item("PGR1").Cap2 <> 0 Then
-                                .Item("PGR1").Total = .Item("PGR1").Cap2
-                            Else
-                                If .Item("PGR1").Cap3 <> 0 Then
-                                    .Item("PGR1").Total = .Item("PGR1").Cap3
-                                End If
-                            End If
+                        ElseIf .Item("PGR1").Cap2 <> 0 Then
+                            .Item("PGR1").Total = .Item("PGR1").Cap2
+                        ElseIf .Item("PGR1").Cap3 <> 0 Then
+                            .Item("PGR1").Total = .Item("PGR1").Cap3
                         End If
 
                         If _periodo.IsMesInicio Then
