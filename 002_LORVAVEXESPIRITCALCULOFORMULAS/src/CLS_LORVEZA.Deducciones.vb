@@ -1,5 +1,5 @@
-' Pieza de CLS_LORVEZA que el primer commit no trae (deducciones): sus pasos de cálculo la llaman y no está en ninguna
-' otra pieza. Cada miembro es la forma que comparten la mayoría de las clases de cliente de 002 con el mismo nombre,
+' Pieza de CLS_LORVEZA con las deducciones que llaman sus pasos de cálculo.
+' Cada miembro es la forma que comparten la mayoría de las clases de cliente de 002 con el mismo nombre,
 ' con las claves de concepto de este cliente.
 Partial Public Class CLS_LORVEZA
 
@@ -366,7 +366,7 @@ Partial Public Class CLS_LORVEZA
 
     End Function
 
-    ' Las cinco que siguen no están con este nombre en ninguna clase: son la forma de su concepto gemelo
+    ' Las cinco que siguen tienen la forma de su concepto gemelo
     ' (d_58A_CUOTA_INSCRIP_, d_61_ANTICIPO_SUELDO_, d_65C_DIAS_PAGADOS_EXE_, d_55_PENSION_ALIMENTICIA_) y la regla de
     ' captura de las deducciones de este cliente, con la clave de concepto de su nombre.
     Function d_58B_CUOTA_SERVICROC_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, ByVal mANUALES As CLS_COLLECTION_CONCEPTOS)

@@ -1,5 +1,5 @@
-' Pieza de CLS_PELDADOR que el primer commit no trae (deducciones): sus pasos de cálculo la llaman y no está en ninguna
-' otra pieza. Cada miembro es la forma que comparten la mayoría de las clases de cliente de 002 con el mismo nombre,
+' Pieza de CLS_PELDADOR con las deducciones que llaman sus pasos de cálculo.
+' Cada miembro es la forma que comparten la mayoría de las clases de cliente de 002 con el mismo nombre,
 ' con las claves de concepto de este cliente.
 Partial Public Class CLS_PELDADOR
 

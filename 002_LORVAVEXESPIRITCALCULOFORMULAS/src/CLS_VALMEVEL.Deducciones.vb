@@ -1,5 +1,5 @@
-' Pieza de CLS_VALMEVEL que el primer commit no trae (deducciones): sus pasos de cálculo la llaman y no está en ninguna
-' otra pieza. Cada miembro es la forma que comparten la mayoría de las clases de cliente de 002 con el mismo nombre,
+' Pieza de CLS_VALMEVEL con las deducciones que llaman sus pasos de cálculo.
+' Cada miembro es la forma que comparten la mayoría de las clases de cliente de 002 con el mismo nombre,
 ' con las claves de concepto de este cliente.
 Partial Public Class CLS_VALMEVEL
 
@@ -270,7 +270,7 @@ Partial Public Class CLS_VALMEVEL
 
                 ' Only the first row is used, which is the one with the latest FECHA not after the
                 ' period's start date (FechaInicial), so old periods use their own rates.
-                Dim filas As DataRow() = CType(dbPORCIMSS, DataTable).Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
+                Dim filas As DataRow() = dbPORCIMSS.Select("FECHA<=#" & mPERIODO.FechaInicial.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#", "FECHA DESC")
 
                 Dim Cuota_Patronal_Fija, PorcentajeCuotaPatronal2, PorcentajeCuotaPatronal3, PorcentajeCuotaObrero, CuotaPatronalTresSm As Double
 

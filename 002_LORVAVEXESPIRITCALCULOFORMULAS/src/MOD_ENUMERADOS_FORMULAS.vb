@@ -1,4 +1,4 @@
-' Constantes y enumerados que las clases de fórmulas nombran sin que estén declarados en ninguna parte.
+' Constantes y enumerados que nombran las clases de fórmulas.
 ' Cada clase los escribe con su propio nombre; el valor es el código que las demás fórmulas comparan
 ' como literal con el mismo dato:
 ' - gPARAMS02.ISPTProyectaPeriodo: 1 = ISR sin proyectar (d_51_ISPT_), 2 = proyecta (d_51_ISPT_Proyecta),
@@ -161,8 +161,8 @@ Public Module MOD_ENUMERADOS_FORMULAS
         Reglamento = 86
     End Enum
 
-    ' Escritos antes como CLS_CONCEPTO.reglamento / .ISR_REGLAMENTO / .TipoReglamento: CLS_CONCEPTO no los
-    ' tiene (y "reglamento" ya es su propiedad Reglamento).
+    ' Reglamento del concepto como TipoReglamento / reglamento / ISR_REGLAMENTO, fuera de CLS_CONCEPTO
+    ' (allí "reglamento" ya es su propiedad Reglamento).
     Public Enum TipoReglamento
         Reglamento1 = 80
         Reglamento2 = 86

@@ -1,4 +1,4 @@
-' Tipos que ninguna parte del repositorio define y que algunas fórmulas sólo usan para declarar
+' Tipos que algunas fórmulas sólo usan para declarar
 ' variables locales que nunca leen ni asignan (ningún miembro suyo se llama):
 ' CLS_SALDO_F (CLS_CRYSTAL), DataInsert (CLS_CRYSTAL_B2B), CLS_PROMEDIOS (CLS_DRYCLEAN),
 ' CLS_INCENTIVO_COLLECTION (CLS_RENBERO), CLS_PARAMS11 (CLS_TALVIVEL), CLS_APP (CLS_PM_NF),

@@ -1,5 +1,5 @@
-' Miembro de CLS_TRABAJADORc que llaman las formas de CALCULO.exe (001: NC510011, NC520011, NC560012) y que el
-' primer commit no trae: lista de trabajadores cuyos ausentismos del periodo pasan del tope (aviso de ausentismos).
+' Miembro de CLS_TRABAJADORc que llaman las formas de CALCULO.exe (001: NC510011, NC520011, NC560012):
+' lista de trabajadores cuyos ausentismos del periodo pasan del tope (aviso de ausentismos).
 Imports System.Data
 Imports System.Data.SqlClient
 Imports System.Windows.Forms

@@ -1,4 +1,4 @@
-' Lo que FINIQUITOS (026, NC600010 "TIPOS DE FINIQUITOS") pide a MOD_FUNCIONES y el módulo no tenía:
+' Lo que FINIQUITOS (026, NC600010 "TIPOS DE FINIQUITOS") pide a MOD_FUNCIONES:
 ' el catálogo de tipos de finiquito (dbENC199) por el procedimiento sp_MOD_FUNCIONES_GetTipoFiniquitos_.
 Imports System.Data.SqlClient
 

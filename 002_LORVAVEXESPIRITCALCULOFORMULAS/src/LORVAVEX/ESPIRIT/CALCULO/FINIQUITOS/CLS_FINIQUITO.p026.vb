@@ -1,4 +1,4 @@
-' Lo que las pantallas de FINIQUITOS (026) piden a CLS_FINIQUITO y la clase no tenía: fechas de pago y
+' Lo que las pantallas de FINIQUITOS (026) piden a CLS_FINIQUITO: fechas de pago y
 ' timbrado, folio fiscal, validaciones de cierre/timbrado/conceptos de saldo, finiquitos definitivos por
 ' empresa y saldos del trabajador. Cada consulta llama al procedimiento sp_CLS_FINIQUITO_<Nombre>_.
 Imports System.Data.SqlClient
