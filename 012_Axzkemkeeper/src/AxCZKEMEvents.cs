@@ -1,4 +1,4 @@
-// The rest of the AxImp output for zkemkeeper that the first commit's AxInterop.zkemkeeper.cs names but does not
+// The rest of the AxImp output for zkemkeeper that AxInterop.zkemkeeper.cs names but does not
 // hold: the event-handler delegates and event-data classes of the wrapper's events, and the sink object that
 // AxCZKEM.CreateSink connects to the control's _IZKEMEvents source. Under Mono no ActiveX control is hosted and
 // the stand-in zkemkeeper.CZKEM (stubs/zkemkeeper) raises no events, so the event-data classes carry no fields

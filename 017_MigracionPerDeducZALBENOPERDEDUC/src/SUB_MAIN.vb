@@ -1,4 +1,4 @@
-' Arranque de MigracionPerDeduc.exe (falta en el primer commit), como el de sus hermanos (008 TELVIZO,
+' Arranque de MigracionPerDeduc.exe, como el de sus hermanos (008 TELVIZO,
 ' 068 REPORTES): configuración -> prueba de conexión -> usuario -> pantalla por clave.
 ' El menú de 014 lo llama "MigracionPerDeduc.exe &USR &PASS 01" (Carga Percep/Deduc).
 Imports System.Data.SqlClient

@@ -1,4 +1,4 @@
-' ExDataGrid: la rejilla de captura de CAPTURAS que el primer commit nombra y no trae
+' ExDataGrid: la rejilla de captura de CAPTURAS
 ' (CTRL_AFILIATORIOS aquí; CTRL_DEPTOS y CTRL_SUCURSALES de 007 la piden como LORVAVEX.ESPIRIT.CAPTURAS.ExDataGrid).
 ' Un DataGrid que además lleva la barra de desplazamiento a un renglón.
 Namespace Global.LORVAVEX.ESPIRIT.CAPTURAS

@@ -1,5 +1,5 @@
 Namespace ESPIRIT
-' Catálogo completo de conceptos, que REP_LORVADEX (034, NR150010) pide a CLS_CATALOGOS y que esta clase no tenía;
+' Catálogo completo de conceptos, que REP_LORVADEX (034, NR150010) pide a CLS_CATALOGOS;
 ' el mismo procedimiento que las copias de CLS_CATALOGOS de 068 y 069.
 Partial Public Class CLS_CATALOGOS
 

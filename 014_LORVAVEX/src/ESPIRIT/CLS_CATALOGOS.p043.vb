@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 
 Namespace ESPIRIT
 ' Trabajadores con aviso de vencimiento de contrato y contratos de un trabajador, que JALTETIX (043, NR8M0010) pide a
-' CLS_CATALOGOS y que esta clase no tenía; los mismos procedimientos que las copias de CLS_CATALOGOS de 068 y 069.
+' CLS_CATALOGOS; los mismos procedimientos que las copias de CLS_CATALOGOS de 068 y 069.
 Partial Public Class CLS_CATALOGOS
 
     Public Shared Function GetCatalogoTrabajadoresConAvisoVencimiento(ByVal CLAVE_COMPANIA As String, ByVal CLAVES_SUCURSALES As String,

@@ -1,8 +1,8 @@
 Imports System.Data.SqlClient
 
 Namespace ESPIRIT
-' Trabajadores dados de alta entre dos fechas, que REP_ALLETIX (052, NR980010 etiquetas) pide a CLS_CATALOGOS y que
-' esta clase no tenía; el mismo procedimiento que las copias de CLS_CATALOGOS de 068 y 069.
+' Trabajadores dados de alta entre dos fechas, que REP_ALLETIX (052, NR980010 etiquetas) pide a CLS_CATALOGOS;
+' el mismo procedimiento que las copias de CLS_CATALOGOS de 068 y 069.
 Partial Public Class CLS_CATALOGOS
 
     Public Shared Function GetCatalogoTrabajadoresConAltasEntreFechas(ByVal CLAVE_COMPANIA As String, ByVal CLAVES_SUCURSALES As String,

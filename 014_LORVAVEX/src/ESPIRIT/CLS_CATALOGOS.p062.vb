@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 
 Namespace ESPIRIT
 ' Catálogos que los reportes (062 REP_BRISAVAN y sus controles de prefiltro, que usan 068, 069, 067 y los demás
-' reportes) piden a CLS_CATALOGOS y que esta clase no tenía; mismos procedimientos que la copia de 068
+' reportes) piden a CLS_CATALOGOS; mismos procedimientos que la copia de 068
 ' (LORVAVEX.ZALBENO.REPORTES.CLS_CATALOGOS), que 062 no puede referir sin ciclo.
 Partial Public Class CLS_CATALOGOS
 

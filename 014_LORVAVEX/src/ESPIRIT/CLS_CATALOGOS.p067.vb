@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 
 Namespace ESPIRIT
-' Catálogos que REPNOM (067) pide a esta clase por su nombre completo (LORVAVEX.ESPIRIT.CLS_CATALOGOS) y que no tenía.
+' Catálogos que REPNOM (067) pide a esta clase por su nombre completo (LORVAVEX.ESPIRIT.CLS_CATALOGOS).
 Partial Public Class CLS_CATALOGOS
 
     ''' <summary>

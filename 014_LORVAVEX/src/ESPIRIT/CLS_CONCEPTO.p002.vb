@@ -1,5 +1,5 @@
 Namespace ESPIRIT
-' Lo que las fórmulas de 002 piden a CLS_CONCEPTO y que esta clase no tenía.
+' Lo que las fórmulas de 002 piden a CLS_CONCEPTO.
 Partial Public Class CLS_CONCEPTO
 
     ''' <summary>

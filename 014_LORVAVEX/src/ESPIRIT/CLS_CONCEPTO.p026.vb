@@ -1,5 +1,5 @@
 Namespace ESPIRIT
-' Lo que FINIQUITOS (026, NC620010_01) pide a CLS_CONCEPTO y que esta clase no tenía: el texto de la captura del
+' Lo que FINIQUITOS (026, NC620010_01) pide a CLS_CONCEPTO: el texto de la captura del
 ' concepto, que la forma lleva y trae entre la tabla de conceptos del finiquito y el concepto.
 Partial Public Class CLS_CONCEPTO
 

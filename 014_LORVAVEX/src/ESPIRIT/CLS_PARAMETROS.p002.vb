@@ -1,5 +1,5 @@
 Namespace ESPIRIT
-' Lo que las fórmulas de 002 piden a CLS_PARAMETROS y que esta clase no tenía.
+' Lo que las fórmulas de 002 piden a CLS_PARAMETROS.
 Partial Public Class CLS_PARAMETROS
 
     ''' <summary>

@@ -2,7 +2,7 @@ Imports System.Data
 Imports LORVAVEX.PROCNASA.DataAccess
 
 Namespace ESPIRIT
-' Catálogo de periodos del libro que REP_NORBEREX (048) pide a esta clase (LORVAVEX.ESPIRIT.CLS_PERIODO) y que no tenía;
+' Catálogo de periodos del libro que REP_NORBEREX (048) pide a esta clase (LORVAVEX.ESPIRIT.CLS_PERIODO);
 ' el mismo que tienen las copias de CLS_PERIODO de 050, 062 y 067.
 Partial Public Class CLS_PERIODO
 

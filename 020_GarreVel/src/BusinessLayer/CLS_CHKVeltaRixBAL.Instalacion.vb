@@ -3,7 +3,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 
 Namespace BusinessLayer
 ''' <summary>
-''' Pasos de ExecuteAssemblyBookStructure que las piezas de CLS_CHKVeltaRixBAL nombran sin declarar. Cada uno junta
+''' Pasos de ExecuteAssemblyBookStructure que nombran las piezas de CLS_CHKVeltaRixBAL. Cada uno junta
 ''' lo que GarreVel ya tiene para ese paso y que nada más llama: el cambio de columnas de las reglas de conceptos
 ''' (AlterColumnsReglasDet), los permisos del sistema (VerifyEspiritPermissions; Espirit y Zalbeno son el mismo
 ''' nombre), los procedimientos y consultas default (los Create*/Store*/GetOrCreate* de los BAL de importación, visor

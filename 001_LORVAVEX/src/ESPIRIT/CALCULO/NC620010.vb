@@ -199,7 +199,7 @@ Public Class NC620010
         nID = dgDatos.Item(dgDatos.CurrentRowIndex, 0)
         clave = dgDatos.Item(dgDatos.CurrentRowIndex, 1)
         nombre = dgDatos.Item(dgDatos.CurrentRowIndex, 2)
-        ' "ajuste" is column style 41 (28 is cred_periodo, which made every row read as "NO").
+        ' "ajuste" is column style 41 (28 is cred_periodo).
         ajuste = dgDatos.Item(dgDatos.CurrentRowIndex, 41)
 
         ' btnActualizar_Click relies on this IDTrabajador to know which employee to update.

@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 
 Namespace ESPIRIT.CAPTURAS
 ''' <summary>
-''' Documentos varios de CAPTURAS (no viene en el primer commit; escrita desde NC550010, clave 55, que la nombra así):
+''' Documentos varios de CAPTURAS (la usa NC550010, clave 55):
 ''' el archivo y la impresora de un tipo de documento del catálogo (CLS_GENERAL.GetPropiedadesDocumento) y los
 ''' trabajadores que se imprimen, que el reporte lee de dbTRABAJADORES_CONTRATO por usuario, con los datos de horario,
 ''' días y fecha de baja que captura la pantalla. Los contratos por trabajador son la CLS_CONTRATOS de 005/015.

@@ -1,5 +1,5 @@
-' MaskedTextBox: el campo con máscara de fecha que los diseñadores de NC100010 crean con New MaskedTextBox(Me.components)
-' y que el primer commit no trae. Es el de Windows Forms, que además se da de alta en el contenedor de componentes del formulario.
+' MaskedTextBox: el campo con máscara de fecha que los diseñadores de NC100010 crean con New MaskedTextBox(Me.components).
+' Es el de Windows Forms, que además se da de alta en el contenedor de componentes del formulario.
 Namespace ESPIRIT.CAPTURAS
 
     Public Class MaskedTextBox

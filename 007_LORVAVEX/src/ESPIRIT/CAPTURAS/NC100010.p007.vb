@@ -1,4 +1,4 @@
-' NC100010 (ABC de trabajadores): los miembros que las demás piezas del formulario llaman y el primer commit no trae.
+' NC100010 (ABC de trabajadores): los miembros que las demás piezas del formulario llaman.
 Imports LORVAVEX.PROCNASA
 
 Namespace ESPIRIT.CAPTURAS
@@ -75,7 +75,7 @@ Partial Public Class NC100010
     End Sub
 
     ''' <summary>
-    ''' Carga de la pantalla, que el primer commit no trae: las clases de datos, las empresas del usuario en cmbEmpresa
+    ''' Carga de la pantalla: las clases de datos, las empresas del usuario en cmbEmpresa
     ''' y, con la primera empresa, sus reglas de captura y la clave que se propone para el alta.
     ''' </summary>
     Private Sub NC100010_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load

@@ -1,5 +1,5 @@
-' NC100011: historial del trabajador que abre el botón Historial del ABC de trabajadores (NC100010). La pantalla no
-' está en el primer commit; aloja sus controles de historial de sucursales y de departamentos (CTRL_SUCURSALES,
+' NC100011: historial del trabajador que abre el botón Historial del ABC de trabajadores (NC100010). La pantalla
+' aloja sus controles de historial de sucursales y de departamentos (CTRL_SUCURSALES,
 ' CTRL_DEPTOS), que nada más abre.
 Namespace ESPIRIT.CAPTURAS
 Public Class NC100011

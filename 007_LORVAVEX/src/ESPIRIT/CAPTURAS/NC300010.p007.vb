@@ -1,4 +1,4 @@
-' NC300010 (Consulta de acumulados): los miembros que las demás piezas del formulario llaman y el primer commit no trae.
+' NC300010 (Consulta de acumulados): los miembros que las demás piezas del formulario llaman.
 Imports LORVAVEX.PROCNASA
 
 Namespace ESPIRIT.CAPTURAS
@@ -64,7 +64,7 @@ Partial Public Class NC300010
     End Sub
 
 #Region "Eventos de los controles del Acumulado Anual y Bimestral"
-    ' Los botones de las pestañas Anual y Bimestral no tenían quien atendiera su clic: se atienden como los de la
+    ' Los botones de las pestañas Anual y Bimestral se atienden como los de la
     ' pestaña Mensual (NC300010.4.vb), con CLS_GENERAL.{Insert,Update,Delete}Acumulado{Anual,Bimestral}Trabajador.
 
     Private Sub btnEditarAnual_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEditarAnual.Click

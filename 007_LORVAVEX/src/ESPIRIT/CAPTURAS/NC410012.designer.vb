@@ -18,7 +18,7 @@ Partial Class NC410012
     End Sub
 
     ''' <summary>
-    ''' El diseño de la pantalla no viene en el primer commit (sólo sus campos): crea los controles que usa el código y
+    ''' El diseño de la pantalla: crea los controles que usa el código y
     ''' los acomoda en el encabezado (empresa, sucursal, tipo de parámetro y ejercicio), cuatro pestañas (nómina,
     ''' conceptos, otros y proyección) y los botones. Los combos sin catálogo llevan las opciones que leen y escriben
     ''' sus índices en NC410012.3/.4 (0 = NO y 1 = SI donde el código guarda un Boolean o "SI"/"NO"); los importes que

@@ -2,7 +2,7 @@ Imports System.IO
 
 Namespace ESPIRIT.CAPTURAS
 ''' <summary>
-''' Logo de una empresa o de una sucursal (no viene en el primer commit; lo abren el botón Logo de NC560011, empresas,
+''' Logo de una empresa o de una sucursal (lo abren el botón Logo de NC560011, empresas,
 ''' con Operacion "E" y sucursal vacía, y el de NC580011, sucursales, con Operacion "S"). Muestra el logo guardado
 ''' (CLS_GENERAL.GetLogo), deja escoger una imagen y la guarda con CLS_GENERAL.InsertLogo, que borra el archivo que
 ''' sube: se le pasa una copia.

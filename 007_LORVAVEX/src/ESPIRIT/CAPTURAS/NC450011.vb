@@ -1,6 +1,6 @@
 Namespace ESPIRIT.CAPTURAS
 ''' <summary>
-''' Genera el calendario de periodos de una frecuencia de pago (no viene en el primer commit; lo abre el botón Generar
+''' Genera el calendario de periodos de una frecuencia de pago (lo abre el botón Generar
 ''' Calendario de NC520011 con la nómina, su categoría y sus banderas). Propone los periodos entre dos fechas
 ''' (CLS_CALENDARIOS.GenerarCalendariosNomina), los muestra y, con Aplicar, los graba en la nómina de la empresa
 ''' (CLS_CALENDARIOS.InsertCalendariosNomina).

@@ -1,6 +1,6 @@
 Namespace ESPIRIT.CAPTURAS
 ''' <summary>
-''' Recibos de una frecuencia de pago (no viene en el primer commit; la abre el botón Configurar Recibos de NC520011
+''' Recibos de una frecuencia de pago (la abre el botón Configurar Recibos de NC520011
 ''' con la empresa, la nómina y sus nombres en Label7 y Label8). Escoge del catálogo de recibos
 ''' (CLS_CATALOGOS.GetCatalogoRecibos) el reporte del recibo original, la copia y los de pensión alimenticia, y los
 ''' guarda con CLS_PERIODO.ActualizaRecibosByTipoNomina; al abrir muestra los guardados (GetRecibosByTipoNomina).

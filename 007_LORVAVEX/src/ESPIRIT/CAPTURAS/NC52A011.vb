@@ -1,7 +1,7 @@
 Namespace ESPIRIT.CAPTURAS
 ''' <summary>
 ''' Confirmación para cambiar el periodo actual de una frecuencia de pago cuando el periodo que deja tiene cálculo
-''' (no viene en el primer commit; la abre NC520011 al escoger otro periodo, con la nómina y los dos periodos, y lee
+''' (la abre NC520011 al escoger otro periodo, con la nómina y los dos periodos, y lee
 ''' lo que quedó en txtConfirmar). Escribir SI y Aceptar borra el cálculo del periodo actual
 ''' (CLS_CALENDARIOS.BorraCalculoPeriodo); Cancelar deja la confirmación vacía.
 ''' </summary>

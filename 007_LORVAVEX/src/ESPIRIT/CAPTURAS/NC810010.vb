@@ -4,7 +4,7 @@ Imports LORVAVEX.ESPIRIT.Layers.Entity
 
 Namespace ESPIRIT.CAPTURAS
 ''' <summary>
-''' Captura de una requisición de personal (no viene en el primer commit; la abren Agregar, sin requisición, y Editar,
+''' Captura de una requisición de personal (la abren Agregar, sin requisición, y Editar,
 ''' con RequisicionInfo, de NC820010). Un campo por propiedad de CLS_RequisicionTrabajadorInfo; Aceptar la graba con
 ''' CLS_RequisicionTrabajadorBAL.Save (alta si su ID es 0).
 ''' </summary>

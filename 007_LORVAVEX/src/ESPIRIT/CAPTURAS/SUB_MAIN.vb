@@ -51,7 +51,7 @@ Module SUB_MAIN
                 Case "59" : LRF = New NC410012 With {.Operacion = If(Arg(4) = "", "A", "E"), .CveSucursal = Arg(4), .usuario = gUSUARIO.Login,
                                                      .CveEmpresa = EmpresaDelUsuario(Arg(3))("CLAVE_COMPANIA")}
                     ' Las demás claves de CAPTURAS del menú (08, 13, 22, 25, 26, 31, 32, 34, 38 a 40, 42, 49, 53, 60 a 76, 78,
-                    ' 83, 84, 87 a 91, FOTOS, P21) son de pantallas que no están en el primer commit.
+                    ' 83, 84, 87 a 91, FOTOS, P21) son de pantallas que no están en el repositorio.
             End Select
             If LRF IsNot Nothing Then LRF.ShowDialog()
         Catch ex As Exception

@@ -1,4 +1,4 @@
-' Arranque de PROPINAS.exe, que el primer commit no trae: el más corto como el de sus hermanos (006, 062):
+' Arranque de PROPINAS.exe, el más corto como el de sus hermanos (006, 062):
 ' configuración -> prueba de conexión -> login -> NP100010 (reparto de propinas), la pantalla de la que salen las demás.
 Imports System.Data.SqlClient
 Imports LORVAVEX.PROCNASA.Classes

@@ -2,9 +2,9 @@ Imports System.Windows.Forms
 
 Namespace ESPIRIT.CAPACITACION
 ''' <summary>
-''' Lo que NC130010 llama y el primer commit no trae: los estilos de las rejillas de trabajadores, vigentes,
+''' Lo que NC130010 llama: los estilos de las rejillas de trabajadores, vigentes,
 ''' recursos y sesiones, la carga de recursos y sesiones del programa, y los eventos de la empresa, de las
-''' pestañas Recursos y Sesiones, de las horas de la sesión y de los costos, que ningún código manejaba.
+''' pestañas Recursos y Sesiones, de las horas de la sesión y de los costos.
 ''' </summary>
 Partial Public Class NC130010
     Inherits System.Windows.Forms.Form

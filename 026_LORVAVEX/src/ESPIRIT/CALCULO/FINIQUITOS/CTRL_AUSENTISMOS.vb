@@ -1,5 +1,5 @@
-' CTRL_AUSENTISMOS: la pestaña de ausentismos del trabajador en NC620010_01 (la clase no está en el repositorio;
-' se escribe con lo que el formulario llama: New(Trabajador) y EnableControles). Solo consulta.
+' CTRL_AUSENTISMOS: la pestaña de ausentismos del trabajador en NC620010_01, que la crea con
+' New(Trabajador) y llama a EnableControles. Solo consulta.
 Namespace ESPIRIT.CALCULO.FINIQUITOS
 Public Class CTRL_AUSENTISMOS
     Inherits System.Windows.Forms.UserControl

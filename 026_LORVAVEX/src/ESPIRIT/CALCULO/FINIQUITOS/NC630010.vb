@@ -241,7 +241,7 @@ Public Class NC630010
             Dim dtCia As DataTable = CLS_FINIQUITO.GetFiniquitosCerrados()
             For i As Integer = dt.Rows.Count - 1 To 0 Step -1
                 Dim drsCia() As DataRow = dtCia.Select("ID = " & CInt(dt.Rows(i)("ID")))
-                If drsCia.Length = 0 OrElse String.Compare(Convert.ToString(drsCia(0)("CLAVE_COMPANIA")).Trim, Convert.ToString(_FiltroEmpresa).Trim, True) <> 0 Then
+                If drsCia.Length = 0 OrElse String.Compare(Convert.ToString(drsCia(0)("CLAVE_COMPANIA")).Trim, _FiltroEmpresa.Trim, True) <> 0 Then
                     dt.Rows.RemoveAt(i)
                 End If
             Next
