@@ -1,5 +1,5 @@
 ' The clock layer's own base of its data objects (CLS_RelojDataObject, CLS_TrabajadorDataObject,
-' CLS_ReporteDataObject, CLS_PeriodoDataObject), which the first commit lacks. Plain SQL runs with named
+' CLS_ReporteDataObject, CLS_PeriodoDataObject). Plain SQL runs with named
 ' parameters, names and values paired by position. 014's LORVAVEX.ESPIRIT.Layers.DAL.CLS_BaseDataLayer is
 ' another class.
 Imports System.Data.SqlClient

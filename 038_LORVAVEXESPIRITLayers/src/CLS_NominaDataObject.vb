@@ -1,5 +1,5 @@
 ''' <summary>
-''' The current payroll (the first commit lacks this class; CLS_NominaBusinessObject calls it): the captures of
+''' The current payroll (CLS_NominaBusinessObject calls it): the captures of
 ''' dbTRABNOMI_ACT with the worker's name, as CLS_ReporteDataObject.GetNominaActual reads them, for every period
 ''' still in the table.
 ''' </summary>

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The clock's business object (the first commit lacks it; its callers are 060's screens, 030 and
+''' The clock's business object (its callers are 060's screens, 030 and
 ''' HandPunchBusinessObject). Reads go straight to CLS_RelojDataObject. A punch becomes a check-in (Tipo 1) or a
 ''' check-out (Tipo 2) of the worker's last open check-in:
 ''' - the last punch recorded for the worker in his company (dbTBCHECA) is a check-in, and the new punch comes
@@ -150,7 +150,7 @@ Public Class CLS_RelojBusinessObject
 
     ''' <summary>
     ''' Next punch of the worker at Fecha. ModeloLector, Origen, FechaCaptura and Autoriza are taken as the callers send
-    ''' them; only Autoriza is recorded (the callers give no rule for the others).
+    ''' them; only Autoriza is recorded.
     ''' </summary>
     Public Function GetNextCheckInCheckOut(ByVal TrabajadorInfo As CLS_TrabajadorInfo, ByVal HorasCorte As Integer, ByVal Fecha As DateTime, ByVal ModeloLector As Integer, ByVal Origen As Integer, ByVal FechaCaptura As DateTime, ByVal Autoriza As String) As CLS_ChecadaInfo
         Dim ultima As CLS_ChecadaInfo = m_RelojDAO.GetLastCheckInCkeckOutByTrabajador(TrabajadorInfo)

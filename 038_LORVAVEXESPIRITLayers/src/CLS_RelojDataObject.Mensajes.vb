@@ -1,7 +1,6 @@
 ''' <summary>
 ''' The workers' personal messages (dbTRAMENSA) that RELOJ's screen 13 (RC130000) writes and lists; the punch
-''' screen reads the one in force with GetPersonalMessageByTrabajador. The first commit's data object has only
-''' that read.
+''' screen reads the one in force with GetPersonalMessageByTrabajador.
 ''' </summary>
 Partial Public Class CLS_RelojDataObject
 

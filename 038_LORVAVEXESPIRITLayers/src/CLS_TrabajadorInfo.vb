@@ -1,5 +1,5 @@
 ''' <summary>
-''' A worker as the clock sees him (the first commit lacks this class): filled by CLS_RelojDataObject.GetTrabajadoresActivos
+''' A worker as the clock sees him: filled by CLS_RelojDataObject.GetTrabajadoresActivos
 ''' and CLS_TrabajadorDataObject.GetTrabajador, or by the punch loaders (030, HandPunchBusinessObject) with Clave,
 ''' ClaveCompania and ClaveTurno only. 014's LORVAVEX.ESPIRIT.Layers.Interfases.CLS_TrabajadorInfo is another, empty class.
 ''' </summary>

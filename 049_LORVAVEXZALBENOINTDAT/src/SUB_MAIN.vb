@@ -1,4 +1,4 @@
-' Arranque de INTDAT.exe, que el primer commit no trae: el más corto como el de sus hermanos (006, 062):
+' Arranque de INTDAT.exe: el más corto como el de sus hermanos (006, 062):
 ' configuración -> prueba de conexión -> login -> la única pantalla, INTDAT.
 Imports System.Data.SqlClient
 Imports LORVAVEX.PROCNASA.Classes

@@ -18,7 +18,7 @@ Public Class ConceptoNewForm
 
         Dim oBL3 As New CLS_ConceptosCalculoBAL
         ' With no type chosen yet the order keeps its default; EditValueChanged sets it once a type is picked.
-        If IsNumeric(TipoCalculoLookUpEdit.Text) Then Me.OrdenSpinEdit.Value = oBL3.GetMaxOrden(TipoCalculoLookUpEdit.Text.ToString()) + 1
+        If IsNumeric(TipoCalculoLookUpEdit.Text) Then Me.OrdenSpinEdit.Value = oBL3.GetMaxOrden(TipoCalculoLookUpEdit.Text) + 1
     End Sub
     Private Sub BarButtonItemGuardar_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItemGuardar.ItemClick
         ' The flag blocks a second click while a save is running, and the Finally block always

@@ -1,5 +1,5 @@
-' Reporte tipado que el código de ReciboNETCore crea (el CreateReport de CachedeFactNomina_CFDI_V1_2) y que el primer
-' commit no trae: la clase que el diseñador de Crystal Reports genera sobre eFactNomina_CFDI_V1_2.rpt, reducida a lo
+' Reporte tipado que el código de ReciboNETCore crea (el CreateReport de CachedeFactNomina_CFDI_V1_2):
+' la clase que el diseñador de Crystal Reports genera sobre eFactNomina_CFDI_V1_2.rpt, reducida a lo
 ' que el código usa (ResourceName y FullResourceName). El sustituto de Crystal Reports (stubs/CrystalDecisions) no lee
 ' el diseño, así que no se incrusta ningún .rpt; exportar escribe el nombre, los parámetros, la fórmula y las filas.
 

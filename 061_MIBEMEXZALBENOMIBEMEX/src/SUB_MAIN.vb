@@ -1,4 +1,4 @@
-' Arranque de MIBEMEX.exe (falta en el primer commit), como el de sus hermanos (008 TELVIZO, 068 REPORTES):
+' Arranque de MIBEMEX.exe, como el de sus hermanos (008 TELVIZO, 068 REPORTES):
 ' configuración -> prueba de conexión -> usuario -> pantalla. Tiene una sola pantalla (ETIQUETASBASICAS) y
 ' ningún renglón de menú le da clave: "MIBEMEX.exe <usuario> <contraseña>".
 Imports System.Data.SqlClient

@@ -1,5 +1,5 @@
-' Reportes tipados que el código de esta parte crea (New X, o el CreateReport de un Cached*) y que el primer
-' commit no trae: cada uno es la clase que el diseñador de Crystal Reports genera sobre su X.rpt, reducida a lo que el
+' Reportes tipados que el código de esta parte crea (New X, o el CreateReport de un Cached*):
+' cada uno es la clase que el diseñador de Crystal Reports genera sobre su X.rpt, reducida a lo que el
 ' código usa (ResourceName y FullResourceName). El sustituto de Crystal Reports (stubs/CrystalDecisions) no lee el
 ' diseño, así que no se incrusta ningún .rpt; exportar escribe el nombre, los parámetros, la fórmula y las filas.
 

@@ -10,7 +10,7 @@ Imports LORVAVEX.PROCNASA.Classes
 
 ''' <summary>
 ''' ReciboNETEjemplo.exe usuario password layout.txt [CANCELA]: ejemplo de la parte del que llama a ReciboNETCore
-''' (016/018/059), en el lugar de ReciboNET.exe y sus pantallas de configuración, que el primer commit no trae. Lee la
+''' (016/018/059), en el lugar de ReciboNET.exe y sus pantallas de configuración. Lee la
 ''' configuración de bin/ y valida al usuario como los programas del suite; instala ReciboNET (RECIBONET_CHK); captura lo
 ''' que darían esas pantallas (la empresa EPR010101AB1, su sucursal, el certificado de prueba de tests/data/recibonet,
 ''' la serie R, CFDI 4.0 con el PAC Solución Factible en pruebas y 100 folios); inicia el PAC de stubs/PAC; importa el

@@ -1,5 +1,5 @@
 ' Contrato de datos CompositeType del servicio AprendizService (la parte que el proxy generado
-' de Reference.vb nombra y que no viene en el primer commit). Nadie llama a
+' de Reference.vb nombra). Nadie llama a
 ' GetDataUsingDataContract; basta el tipo para que el proxy compile.
 Namespace AprendizWebService
     <System.Runtime.Serialization.DataContractAttribute(Name:="CompositeType", [Namespace]:="http://schemas.datacontract.org/2004/07/AprendizService")> _

@@ -4,7 +4,7 @@ Imports LORVAVEX.ESPIRIT.Layers.Data
 Namespace Business
 
     ''' <summary>
-    ''' The HandPunch companies (the first commit lacks this class; HandPunchBusinessObject reads the list to pick
+    ''' The HandPunch companies (HandPunchBusinessObject reads the list to pick
     ''' each punch's company and database).
     ''' </summary>
     Public Class HandCompanyBusinessObject

@@ -5,11 +5,10 @@ Imports LORVAVEX.PROCNASA.DataAccess
 
 Namespace Data
     ''' <summary>
-    ''' The concept lines of a termination requisition (CLS_RequisicionResFiniquitoInfo), which the first commit
-    ''' lacks; CLS_RequisicionFiniquitoDAL loads them by header ID and inserts/updates them after its header.
-    ''' Columns as CLS_RequisicionResFiniquitoInfo.DataBaseFieldName names them. The table's name is nowhere in the
-    ''' first commit: dbREQRESFINIQUITO follows the suite's pair dbFINIQUITOS / dbRESFINIQUITO (010 CS200010) for
-    ''' the header dbREQFINIQUITOS.
+    ''' The concept lines of a termination requisition (CLS_RequisicionResFiniquitoInfo);
+    ''' CLS_RequisicionFiniquitoDAL loads them by header ID and inserts/updates them after its header.
+    ''' Columns as CLS_RequisicionResFiniquitoInfo.DataBaseFieldName names them. dbREQRESFINIQUITO is to the header
+    ''' dbREQFINIQUITOS what dbRESFINIQUITO is to dbFINIQUITOS (010 CS200010).
     ''' </summary>
     Public Class CLS_RequisicionResFiniquitoDAL
         Public Const BookName As String = "dbREQRESFINIQUITO"

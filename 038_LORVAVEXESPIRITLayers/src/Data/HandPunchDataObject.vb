@@ -3,7 +3,7 @@ Imports LORVAVEX.ESPIRIT.Layers.Entities
 Namespace Data
 
     ''' <summary>
-    ''' HandPunch's data object (the first commit lacks it; HandPunchBusinessObject declares it and
+    ''' HandPunch's data object (HandPunchBusinessObject declares it and
     ''' HandCompanyBusinessObject reads through it): the companies whose badge numbers the HandPunch terminals
     ''' send (dbHANDCOMPANY), each with the database its punches go to and the first digit / length of its keys.
     ''' </summary>

@@ -3,7 +3,7 @@ Imports LORVAVEX.ESPIRIT.Layers.Entities
 Namespace Data
 
     ''' <summary>
-    ''' Stored settings of the clock service (the first commit lacks this class; RelojServiceConfiguracionBusinessObject
+    ''' Stored settings of the clock service (RelojServiceConfiguracionBusinessObject
     ''' calls it): one row in dbRELOJSERVICIO. With no row stored, Load gives the entity's own defaults.
     ''' </summary>
     Public Class RelojServiceConfiguracionDataObject

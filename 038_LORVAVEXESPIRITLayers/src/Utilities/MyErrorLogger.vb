@@ -1,5 +1,5 @@
 ''' <summary>
-''' Writes the clock layer's messages to the system event log (the first commit lacks this class; callers:
+''' Writes the clock layer's messages to the system event log (callers:
 ''' HandPunchBusinessObject and 030). Where the event log cannot be written (no registered source, no rights,
 ''' Mono, whose event log keeps nothing) the message goes to standard error instead, so logging never stops a job.
 ''' </summary>

@@ -3,7 +3,7 @@ Imports GarreVel.BusinessLayer
 Namespace Forms
 
     ''' <summary>
-    ''' "Confronta XML vs Acumulados" (opción AAG del menú): el primer commit llama a esta forma pero no la trae.
+    ''' "Confronta XML vs Acumulados" (opción AAG del menú).
     ''' Compara, para la empresa, el año, el mes y el tipo (percepciones, deducciones u otros pagos) elegidos, lo
     ''' acumulado de los XML importados contra los acumulados de nómina (CLS_AcumuladosMensualBAL.ConfrontaInvertvsNomina,
     ''' por concepto o por clave SAT) en todos los conceptos del catálogo de ese tipo, y deja exportar el resultado a Excel.

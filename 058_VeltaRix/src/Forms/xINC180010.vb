@@ -3,7 +3,7 @@ Imports GarreVel.BusinessLayer
 Namespace Forms
 
     ''' <summary>
-    ''' "Carga Excel Visor SAT" (opción AAJ del menú): el primer commit llama a esta forma pero no la trae.
+    ''' "Carga Excel Visor SAT" (opción AAJ del menú).
     ''' Pide el archivo Excel que se descarga del visor de nómina del SAT y lo carga en los libros del visor
     ''' (CLS_VISORSATNOMINA_BAL.GetDataExcel).
     ''' </summary>

@@ -3,7 +3,7 @@ Imports GarreVel.BusinessLayer
 Namespace Forms
 
     ''' <summary>
-    ''' "Conceptos Visor" (opción AEA del menú): el primer commit llama a esta forma pero no la trae.
+    ''' "Conceptos Visor" (opción AEA del menú).
     ''' Lista las reglas de conceptos del visor (ReglasConceptosVisor_BAL.All); doble clic en una abre su
     ''' editor xINC330010 (045) con su clave y, al cerrarlo, la lista se vuelve a leer.
     ''' </summary>

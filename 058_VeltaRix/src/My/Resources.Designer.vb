@@ -1,4 +1,4 @@
-' My.Resources de VeltaRix (el primer commit no trae Resources.resx ni su Designer): sólo los tres recursos
+' My.Resources de VeltaRix: sólo los tres recursos
 ' que lee el código. ParametrosVeltaRix es el texto XML que CLS_MenuOption.CreateFileMenu escribe en
 ' ParametrosVeltaRix.xml; Symbol_Check y Symbol_Delete_12x12 son íconos de apariencia (no están en
 ' Resources.resx: GetObject devuelve Nothing y el control queda con su imagen por omisión).

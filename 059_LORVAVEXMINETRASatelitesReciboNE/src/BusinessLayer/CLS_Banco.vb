@@ -1,5 +1,5 @@
-' Clase de ReciboNETCore que falta en el primer commit: la validación de la CLABE con la que los importadores de
-' layouts 1.2 revisan las cuentas bancarias, escrita a partir de lo que éstos llaman.
+' Clase de ReciboNETCore: la validación de la CLABE con la que los importadores de
+' layouts 1.2 revisan las cuentas bancarias.
 
 Namespace BusinessLayer
     ''' <summary>Cuentas bancarias.</summary>

@@ -1,5 +1,5 @@
-' Clase de ReciboNETCore que falta en el primer commit: la bitácora de importación de recibos (una fila por archivo
-' importado a eRecibos), escrita a partir de lo que llaman los importadores de layouts (Interfaces).
+' Clase de ReciboNETCore: la bitácora de importación de recibos (una fila por archivo
+' importado a eRecibos) que llaman los importadores de layouts (Interfaces).
 Imports LORVAVEX.MINETRA.Satelites.ReciboNETCore.DataLayer
 Imports LORVAVEX.MINETRA.Satelites.ReciboNETCore.EntityLayer
 

@@ -1,6 +1,6 @@
-' Clases de ReciboNETCore que faltan en el primer commit: los catálogos del SAT con los que los importadores de layouts
+' Clases de ReciboNETCore: los catálogos del SAT con los que los importadores de layouts
 ' (Interfaces) validan cada valor (ExisteEnCatalogo), su libro y la carga de sus datos (GetData, que CLS_CatalogosSAT_BAL
-' guarda), escritas a partir de lo que éstos llaman.
+' guarda).
 Imports LORVAVEX.MINETRA.Satelites.ReciboNETCore.DataLayer.Catalog
 
 Namespace BusinessLayer

@@ -1,5 +1,5 @@
-' Clase de ReciboNETCore que falta en el primer commit: los catálogos de la nómina 1.1 con los que validan los
-' importadores de layouts 1.0/1.1 (CLS_InterfaceExcel, _1, CLS_InterfaceTxt, _1), escrita a partir de lo que éstos llaman.
+' Clase de ReciboNETCore: los catálogos de la nómina 1.1 con los que validan los
+' importadores de layouts 1.0/1.1 (CLS_InterfaceExcel, _1, CLS_InterfaceTxt, _1).
 Imports LORVAVEX.MINETRA.Satelites.ReciboNETCore.DataLayer.Catalog
 
 Namespace CatalogosNomina

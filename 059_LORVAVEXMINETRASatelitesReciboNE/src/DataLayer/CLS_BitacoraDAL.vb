@@ -1,5 +1,5 @@
-' Clase de ReciboNETCore que falta en el primer commit: acceso a datos del libro "Bitacora" (una fila por archivo
-' importado a eRecibos), escrita a partir de lo que llaman CLS_ReciboDAL.DepurateTable y CLS_BitacoraBAL.
+' Clase de ReciboNETCore: acceso a datos del libro "Bitacora" (una fila por archivo
+' importado a eRecibos) que usan CLS_ReciboDAL.DepurateTable y CLS_BitacoraBAL.
 Imports System.Data.SqlClient
 Imports LORVAVEX.MINETRA.Satelites.ReciboNETCore.EntityLayer
 Imports Campo = LORVAVEX.MINETRA.Satelites.ReciboNETCore.EntityLayer.CLS_BitacoraInfo.DataBaseFieldName

@@ -1,5 +1,5 @@
-' Clase de ReciboNETCore que falta en el primer commit: lectura de los XML de los comprobantes para
-' CLS_Import2GuardataBAL, escrita a partir de lo que éste llama.
+' Clase de ReciboNETCore: lectura de los XML de los comprobantes para
+' CLS_Import2GuardataBAL.
 Imports System.Data.SqlClient
 
 Namespace DataLayer

@@ -1,4 +1,4 @@
-' Los recursos de ReciboNETCore (My.Resources) que el primer commit no trae: cada uno es un recurso incrustado
+' Los recursos de ReciboNETCore (My.Resources): cada uno es un recurso incrustado
 ' (carpeta Resources) con el nombre que pide el código. Sólo los que lee el código que se compila.
 Imports System.IO
 Imports System.Reflection

@@ -1,6 +1,6 @@
-' CLS_IMSS: clase de negocio de IMSS (variabilidad bimestral, SDI, aumento masivo, movimientos, acreditados) que no
-' está en ninguna parte del repositorio. Escrita desde sus llamadores de 070 (NC400010 ... NC550011): solo los miembros
-' que ellos llaman. Cada método de datos llama al procedimiento sp_CLS_IMSS_<Método>_ (convención de 014
+' CLS_IMSS: clase de negocio de IMSS (variabilidad bimestral, SDI, aumento masivo, movimientos, acreditados).
+' La llaman las formas de 070 (NC400010 ... NC550011); trae solo los miembros
+' que ellas llaman. Cada método de datos llama al procedimiento sp_CLS_IMSS_<Método>_ (convención de 014
 ' sp_CLS_CATALOGOS_<Método>_); los catálogos de registros patronales son los de 014 (CLS_CATALOGOS).
 Option Explicit On
 Imports System.Data.SqlClient
@@ -292,8 +292,7 @@ Public Class CLS_IMSS
     End Function
 
     ''' <summary>
-    ''' Reporte de variables aplicadas. Los llamadores no muestran qué reporte abre ni con qué datos, así que aquí
-    ''' solo se avisa.
+    ''' Reporte de variables aplicadas: solo avisa que no está disponible.
     ''' </summary>
     Public Sub ReporteVariablesAplicadas()
         MessageBox.Show("El reporte de variables aplicadas no está disponible.", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)

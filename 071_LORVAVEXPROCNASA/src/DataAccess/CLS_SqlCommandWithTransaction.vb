@@ -1,5 +1,4 @@
-' Clase de LORVAVEX.PROCNASA (DataAccess) que el primer commit no trae y que sólo ReciboNETCore usa. Por su espacio
-' de nombres va con LORVAVEX.PROCNASA (071); está aquí hasta que 071 la tome.
+' Clase de LORVAVEX.PROCNASA (DataAccess) que usan ReciboNET (016, 018) y Facturak (072).
 Imports System.Data.SqlClient
 
 Namespace Global.LORVAVEX.PROCNASA.DataAccess

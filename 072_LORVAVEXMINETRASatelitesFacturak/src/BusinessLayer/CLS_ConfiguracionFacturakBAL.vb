@@ -159,7 +159,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.AssemblyStruc
     ''' <summary>La instalación del módulo de facturación electrónica.</summary>
     Public Class CLS_eFacturacion
         ''' <summary>
-        ''' El sellado ya no usa el OpenSSL de Windows (CFDLib firma con las clases de criptografía de .NET): no hay nada que
+        ''' El sellado no usa el OpenSSL de Windows (CFDLib firma con las clases de criptografía de .NET): no hay nada que
         ''' instalar.
         ''' </summary>
         Public Shared Sub InstallOpenSSLLibrary()

@@ -1,4 +1,4 @@
-' Stand-in del satélite Facturak (LORVAVEX.MINETRA.Satelites.Facturak), que el primer commit no trae: sólo lo que
+' Stand-in del satélite Facturak (LORVAVEX.MINETRA.Satelites.Facturak): sólo lo que
 ' ReciboNETCore llama de él.
 Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
     ''' <summary>

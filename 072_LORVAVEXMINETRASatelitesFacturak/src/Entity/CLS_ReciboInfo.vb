@@ -1,5 +1,5 @@
-' Stand-in: Facturak's CLS_ReciboInfo (LORVAVEX.MINETRA.Satelites.Facturak.Entity), which the first commit does not
-' bring. Only the fields 014's CLS_ImportarXMLEspiritDAL reads; names and types as in ReciboNETCore's own
+' Stand-in: Facturak's CLS_ReciboInfo (LORVAVEX.MINETRA.Satelites.Facturak.Entity).
+' Only the fields 014's CLS_ImportarXMLEspiritDAL reads; names and types as in ReciboNETCore's own
 ' CLS_ReciboInfo (018_.../EntityLayer/CLS_ReciboInfo.vb), plus DeduccionImporte.
 Namespace Entity
     ''' <summary>

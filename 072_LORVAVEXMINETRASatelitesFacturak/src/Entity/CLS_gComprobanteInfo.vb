@@ -1,5 +1,5 @@
-' Stand-in: Facturak's CLS_gComprobanteInfo (LORVAVEX.MINETRA.Satelites.Facturak.Entity), which the first commit
-' does not bring. Only the fields 014's CLS_ImportarXMLEspiritDAL reads: the CFDI's emisor, receptor and timbre.
+' Stand-in: Facturak's CLS_gComprobanteInfo (LORVAVEX.MINETRA.Satelites.Facturak.Entity).
+' Only the fields 014's CLS_ImportarXMLEspiritDAL reads: the CFDI's emisor, receptor and timbre.
 Namespace Entity
     ''' <summary>
     ''' Datos generales de un CFDI (comprobante timbrado): emisor con su domicilio, receptor, serie/folio,

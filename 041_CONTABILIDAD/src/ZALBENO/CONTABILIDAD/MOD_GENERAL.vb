@@ -1,5 +1,5 @@
-' Módulo que los archivos de CONTABILIDAD importan (CONTABILIDAD.ZALBENO.CONTABILIDAD.MOD_GENERAL) y que el primer
-' commit no trae: solo el tipo de póliza que NI900010 elige (Nómina, Finiquito, Sindicalizados) y que los generadores
+' Módulo que los archivos de CONTABILIDAD importan (CONTABILIDAD.ZALBENO.CONTABILIDAD.MOD_GENERAL):
+' solo el tipo de póliza que NI900010 elige (Nómina, Finiquito, Sindicalizados) y que los generadores
 ' de CLS_CONTABILIDADb reciben y mandan a los procedimientos como @TIPOPOLIZA.
 Namespace ZALBENO.CONTABILIDAD
 Public Module MOD_GENERAL

@@ -1,4 +1,4 @@
-' Libro por omisión del eBook (LORVAVEX.MINETRA.CoreFoundation.eBook ...DefaultBooks) que el primer commit no trae:
+' Libro por omisión del eBook (LORVAVEX.MINETRA.CoreFoundation.eBook ...DefaultBooks):
 ' la compañía emisora y las monedas.
 Namespace Global.LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
     ''' <summary>Datos de la compañía emisora de los comprobantes.</summary>

@@ -1,4 +1,4 @@
-' Configuración de un respaldo (botón Configurar de NR100040), que el primer commit no trae: lee y guarda las
+' Configuración de un respaldo (botón Configurar de NR100040): lee y guarda las
 ' propiedades del respaldo con ZALBENO.RESPALDO.CLS_CATALOGOS (GetPropiedadesRespaldo / ActualizaPropiedadesRespaldo);
 ' las columnas que lee llevan el nombre de los parámetros con que se guardan.
 Namespace ESPIRIT.RESPALDO

@@ -1,4 +1,4 @@
-' Arranque de RESPALDO.exe, que el primer commit no trae: el más corto como el de sus hermanos (006, 062):
+' Arranque de RESPALDO.exe, como el de sus hermanos (006, 062):
 ' configuración -> prueba de conexión -> login -> pantalla por clave (renglones del menú de 014 y 058 CLS_MenuOption:
 ' 30 Respaldo -> NR100030, 20 Bitacora -> NR100020).
 Imports System.Data.SqlClient

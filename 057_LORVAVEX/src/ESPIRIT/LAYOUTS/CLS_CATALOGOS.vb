@@ -1,6 +1,6 @@
-' Catálogos propios de LAYOUTS que el primer commit llama y no trae: la interfaz de registros del reloj "Puntual"
+' Catálogos propios de LAYOUTS: la interfaz de registros del reloj "Puntual"
 ' (NL730010, NL800010), la carga de trabajadores de IDSE (NL9J0010/11/12) y la nómina de Innsist (NL710010).
-' Hereda los catálogos compartidos de ESPIRIT (014), que las formas siguen llamando como CLS_CATALOGOS.X; cada
+' Hereda los catálogos compartidos de ESPIRIT (014), que las formas llaman como CLS_CATALOGOS.X; cada
 ' miembro nuevo llama al procedimiento que su nombre dice (sp_LAY_<miembro>_), como los de CLS_LAYOUTS.
 Imports System.Data.SqlClient
 

@@ -1,4 +1,4 @@
-' Prefiltro por empresa y tipo de nómina de BANCOMER Depósitos (NL9E0010), que el primer commit no trae: es el
+' Prefiltro por empresa y tipo de nómina de BANCOMER Depósitos (NL9E0010): es el
 ' CTRL_PREFILTRO2EMP_TN de REPNOM (067); la clave del tipo de nómina elegido, que allá se llama campoNominaActual,
 ' se lee aquí como campoCveTipoNomina.
 Namespace ESPIRIT.LAYOUTS

@@ -1,5 +1,5 @@
-' Interfase IDSE (LAYOUTS clave 811, menú "Interfase IDSE" de 014 CLS_CHKEspiritBAL.3), que el primer commit no trae;
-' escrita desde lo que la llama y lo que dejó para ella: CLS_LAYOUTS.GetDataLevicom_ (los movimientos afiliatorios del
+' Interfase IDSE (LAYOUTS clave 811, menú "Interfase IDSE" de 014 CLS_CHKEspiritBAL.3);
+' usa CLS_LAYOUTS.GetDataLevicom_ (los movimientos afiliatorios del
 ' registro patronal, con el renglón del lote), CLS_LAYOUTS.AfectaGeneraIDSE (marca lo enviado) y el reporte NL810010_R
 ' con sus seis parámetros (CLAVE_COMPANIA, registro_patronal, tipo_movimiento, fecha_i, fecha_f, incGEN).
 Imports System.IO

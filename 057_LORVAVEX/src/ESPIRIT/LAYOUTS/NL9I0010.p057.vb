@@ -1,4 +1,4 @@
-' Miembros de Bancos Integral (NL9I0010) que el primer commit llama y no trae: los catálogos de formas de pago y de
+' Miembros de Bancos Integral (NL9I0010): los catálogos de formas de pago y de
 ' bancos de la empresa (sp_LAY_GetCatFormaPagos_, sp_LAY_GetCatBancosEmpresa_), la limpieza de caracteres especiales
 ' de los nombres que van a los archivos del banco, las columnas de la hoja de Banregio y el constructor.
 Imports System.Data.SqlClient

@@ -1,4 +1,4 @@
-' Arranque de LAYOUTS.exe, que el primer commit no trae: como el de sus hermanos (REPORTES, FINIQUITOS) lee la
+' Arranque de LAYOUTS.exe: como el de sus hermanos (REPORTES, FINIQUITOS) lee la
 ' configuración, prueba las dos bases, valida el usuario y abre la pantalla de la clave que el menú de ESPIRIT pasa
 ' ("&USR &PASS <clave>", 014 CLS_CHKEspiritBAL.3).
 Imports System.Data.SqlClient

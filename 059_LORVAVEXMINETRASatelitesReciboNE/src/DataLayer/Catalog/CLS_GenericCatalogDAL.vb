@@ -1,5 +1,4 @@
-' Clase de ReciboNETCore que falta en el primer commit: lectura de un catálogo del SAT para CLS_GenericCatalogBAL,
-' escrita a partir de lo que éste llama.
+' Clase de ReciboNETCore: lectura de un catálogo del SAT para CLS_GenericCatalogBAL.
 
 Namespace DataLayer.Catalog
     ''' <summary>

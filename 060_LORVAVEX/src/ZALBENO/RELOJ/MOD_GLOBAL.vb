@@ -1,7 +1,7 @@
 Namespace ZALBENO.RELOJ
 
     ''' <summary>
-    ''' RELOJ's own globals (the first commit lacks this module): the screen code of the command line
+    ''' RELOJ's own globals: the screen code of the command line
     ''' (RELOJ.exe &lt;login&gt; &lt;password&gt; &lt;code&gt;), which My.MyApplication stores and chkAppParams reads.
     ''' </summary>
     Public Module MOD_GLOBAL

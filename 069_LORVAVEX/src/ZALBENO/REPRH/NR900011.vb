@@ -1,8 +1,7 @@
 Namespace ZALBENO.REPRH
 ''' <summary>
 ''' Captura de un segmento de costos de hotel, abierta por NR900010 para alta (Operacion "A") o cambio ("E") del
-''' segmento cveCosto de la empresa y sucursal. Guarda con CLS_CATALOGOS.ActualizaCostosHotel (014); no la trae el
-''' primer commit: se escribió desde la llamada de NR900010 y las columnas de su rejilla.
+''' segmento cveCosto de la empresa y sucursal. Guarda con CLS_CATALOGOS.ActualizaCostosHotel (014).
 ''' </summary>
 Public Class NR900011
     Public Operacion As String = "A"

@@ -1,4 +1,4 @@
-' CTRL_PREFILTROAS: prefiltro del aumento masivo de sueldos (NC500010), que no está en ninguna parte del repositorio.
+' CTRL_PREFILTROAS: prefiltro del aumento masivo de sueldos (NC500010).
 ' Es el CTRL_PREFILTRO de 062 (compañía, sucursales, departamentos) más lo que NC500010 lee: porcentaje, monto,
 ' salario mínimo, fecha de aplicación, la empresa elegida, el filtro de sucursales y los campos de puesto y tipo de
 ' trabajador.

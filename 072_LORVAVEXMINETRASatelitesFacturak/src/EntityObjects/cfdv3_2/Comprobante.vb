@@ -1,4 +1,4 @@
-' Stand-in del satélite Facturak (LORVAVEX.MINETRA.Satelites.Facturak), que el primer commit no trae: su clase del
+' Stand-in del satélite Facturak (LORVAVEX.MINETRA.Satelites.Facturak): su clase del
 ' CFDI 3.2 (esquema del SAT cfdv32.xsd, espacio http://www.sat.gob.mx/cfd/3), reducida a lo que ReciboNETCore lee.
 Imports System.IO
 Imports System.Xml.Serialization

@@ -1,4 +1,4 @@
-' Comprobante fiscal digital CFDI 3.3 del SAT (espacio de nombres http://www.sat.gob.mx/cfd/3), escrito de la
+' Comprobante fiscal digital CFDI 3.3 del SAT (espacio de nombres http://www.sat.gob.mx/cfd/3), según la
 ' especificación pública del SAT: sólo los atributos y nodos que leen los llamadores del suite (GarreVel
 ' CLS_ImportNomiva_BAL y CLS_ReciboBAL.CreateNomina12Object3_3_List); XmlSerializer salta los demás.
 Namespace EntityObjects.cfdv3_3
