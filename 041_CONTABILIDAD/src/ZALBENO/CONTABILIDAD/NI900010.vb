@@ -678,7 +678,7 @@ Public Class NI900010
             Dim rpt_estandar As RPT_INTERFASE_SINFESTANDAR
             Dim rpt_sinfprissman As RPT_INTERFASE_SINFGVELRARIASA
             Dim nombrePoliza As String
-            Dim fecha_actual As String = CStr(IIf(cmbPoliza.SelectedIndex = 2, Ejercicio2, Ejercicio))
+            Dim anio_ejercicio As String = CStr(IIf(cmbPoliza.SelectedIndex = 2, Ejercicio2, Ejercicio))
             nombrePoliza = cmbPoliza.Text.Trim
 
             If cmbPoliza.SelectedIndex = 0 Then
@@ -802,10 +802,10 @@ Public Class NI900010
             Else
 
                 ' The month dates are taken as btnArchivo_Click takes them: cmbMes for Finiquito,
-                ' cmbMes2 for Sindicalizados, in the fiscal year held in fecha_actual.
+                ' cmbMes2 for Sindicalizados, in the fiscal year held in anio_ejercicio.
                 Dim mesR As Integer = CInt(IIf(cmbPoliza.SelectedIndex = 2, cmbMes2.SelectedIndex, cmbMes.SelectedIndex)) + 1
-                m_fechaI = New Date(CInt(fecha_actual), mesR, 1)
-                m_fechaF = New Date(CInt(fecha_actual), mesR, Date.DaysInMonth(CInt(fecha_actual), mesR))
+                m_fechaI = New Date(CInt(anio_ejercicio), mesR, 1)
+                m_fechaF = New Date(CInt(anio_ejercicio), mesR, Date.DaysInMonth(CInt(anio_ejercicio), mesR))
 
                 Select Case gPARAMS02.ClaveFormulario.Trim
 

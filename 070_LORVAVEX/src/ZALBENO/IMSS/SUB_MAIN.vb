@@ -10,7 +10,7 @@ Module SUB_MAIN
     <STAThread>
     Public Sub Main(aArrgs As String())
 
-        Dim x As Form = Nothing
+        Dim forma As Form = Nothing
         Dim clave As String = String.Empty
 
         Try
@@ -32,23 +32,23 @@ Module SUB_MAIN
             End If
 
             Select Case clave.ToUpper.Trim
-                Case "40" : x = New NC400010
-                Case "41" : x = New NC410011
-                Case "44" : x = New NC440010
-                Case "50" : x = New NC500010
-                Case "52" : x = New NC520010
-                Case "53" : x = New NC530010
-                Case "55" : x = New NC550010
+                Case "40" : forma = New NC400010
+                Case "41" : forma = New NC410011
+                Case "44" : forma = New NC440010
+                Case "50" : forma = New NC500010
+                Case "52" : forma = New NC520010
+                Case "53" : forma = New NC530010
+                Case "55" : forma = New NC550010
                 Case Else
                     MessageBox.Show("Error en definicion de parametros", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Select
 
-            If x IsNot Nothing Then x.ShowDialog()
+            If forma IsNot Nothing Then forma.ShowDialog()
 
         Catch ex As Exception
             MessageBox.Show("Main : " & ex.Message)
         Finally
-            If x IsNot Nothing Then x.Dispose()
+            If forma IsNot Nothing Then forma.Dispose()
         End Try
 
     End Sub
