@@ -9,7 +9,7 @@
 --   sp_CLS_DECLARACION_ValidaNegativosMelretix2011_(@CVEEMPRESA)         errores 'S' si un trabajador seleccionado tiene
 --                                                                         un acumulado anual negativo, si no 'N'
 --   sp_CLS_CATALOGOS_GetCatalogoEstados_()                               entidades federativas (014 CLS_CATALOGOS)
--- Los acumulados son los de dbTrabAcum_A (db/007_capturas.sql). Las entidades llevan la clave del catálogo de
+-- Los acumulados son los de dbTrabAcum_A (db/031_capturas.sql). Las entidades llevan la clave del catálogo de
 -- entidades federativas del INEGI (ND950010 la escribe con dos dígitos).
 SET search_path = espirit, compat, public;
 SET check_function_bodies = off;

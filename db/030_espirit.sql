@@ -27,7 +27,7 @@
 -- Claves de tabla de ISR que usa 001 (NC600011, por la primera letra de la categoría del periodo):
 --   22 semanal, 33 decenal, 44 catorcenal, 55 quincenal, 66 mensual.
 --
--- Procedimientos (los escribe lo que mandan y leen 014 CLS_PERIODO / CLS_TRABAJADOR / CLS_IMPUESTOS):
+-- Procedimientos (los llaman 014 CLS_PERIODO / CLS_TRABAJADOR / CLS_IMPUESTOS):
 --   sp_CLS_PERIODO_GetPeriodoActual_(@CLAVE_NOMINA)
 --   sp_CLS_PERIODO_GetPeriodoActualEmpresa_(@CLAVE_NOMINA, @CVEEMPRESA)
 --   sp_CLS_PERIODO_GetPeriodoActualEmpresaByEspeciales_(@CLAVE_NOMINA, @CVEEMPRESA)

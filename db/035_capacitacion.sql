@@ -1,7 +1,7 @@
 -- Lo que pide a la base del sistema (esquema espirit) CAPACITACION (027): catálogos de conocimientos, idiomas,
 -- instructores y cursos (con sus conocimientos, departamentos, puestos y recursos), la programación de cursos con sus
--- sesiones, recursos y trabajadores inscritos, la evaluación y el kárdex de cursos; escritos desde
--- 027 CLS_CAPACITACION (parámetros que manda, columnas que leen sus Load* y las rejillas de las formas) y los
+-- sesiones, recursos y trabajadores inscritos, la evaluación y el kárdex de cursos, como los usa
+-- 027 CLS_CAPACITACION (parámetros que manda, columnas que leen sus Load* y las rejillas de las formas), y los
 -- catálogos de 014 que sólo llaman sus formas (CLS_CATALOGOS: escolaridad, áreas temáticas y ocupaciones STPS,
 -- puestos de los departamentos de un curso, sucursales, registros patronales; CLS_CAPACITACION.GetCatCentroCosto).
 -- Tablas de 030/068/080 que se leen tal cual: dbENC102 empresas, dbENC77 trabajadores, dbENC2 departamentos,

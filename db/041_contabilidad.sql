@@ -4,7 +4,7 @@
 --                                                           dbPOLIZA_Path; un renglón, path_archivo)
 --   sp_CLS_CONTABILIDAD_GetPathArchivo_(@path)             ActualizaRuta: guarda la carpeta elegida
 --   sp_rpt_GetPeriodosByTipoNominaEmpresa_(@TIPO_NOMINA, @CVEEMPRESA)  claves de periodo del tipo de nómina
--- y, de 014 (LORVAVEX.ESPIRIT), los que esas pantallas llaman y que db/ aún no tenía:
+-- y, de 014 (LORVAVEX.ESPIRIT), los que esas pantallas llaman:
 --   sp_CLS_CATALOGOS_GetCatalogoTiposNomina_Pfl_(@USUARIO, @CVEEMPRESA)          CLS_CATALOGOS.GetCatalogoTiposNominaPfl
 --   sp_CLS_CATALOGOS_GetCatalogoSucursalesUUID_(@USUARIO, @CVEEMPRESA)           CLS_CATALOGOS.GetCatalogoSucursalesUUID
 --   sp_CLS_CATALOGOS_GetFrecuenciasPagoPeriodosCerradosTimbrado_(@CLAVE_EMPRESA, @TIPONOMINA)

@@ -6,7 +6,7 @@
 --                                                         parámetros con que se guardan
 --   sp_ActualizaPropiedadesRespaldo_(@RUTALOCAL, ..., @CLAVE, @APLICACIONWINRAR, @CARPETA_APLICACIONES)  alta o cambio
 --   sp_GetBitacoraRespaldo_()                             bitácora de respaldos, el más reciente primero
--- y lo que CLS_CATALOGOS da para quien corre los respaldos (el primer commit no trae quien los corra):
+-- y lo que CLS_CATALOGOS da para quien corre los respaldos (ningún programa de la suite los corre):
 --   sp_GetRespaldosActivos_()                             respaldos activados con sus propiedades
 --   sp_ActualizaBitacoraRespaldo_(@FECHA, @HORA, @BASE, @RUTA_LOCAL, @RUTA_EXT1, @RUTA_EXT2, @USUARIO, @ESTATUS, @MODO)
 --                                                         registra un respaldo hecho en la bitácora

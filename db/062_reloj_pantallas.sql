@@ -1,4 +1,4 @@
--- Lo que leen y escriben las pantallas de RELOJ (060) que no vienen en el primer commit, los procedimientos de la
+-- Lo que leen y escriben las pantallas de RELOJ (060), los procedimientos de la
 -- capa 038 (LORVAVEX.ESPIRIT.Layers) y REPSUPERVISOR (031), en la base del sistema (esquema espirit). Las tablas
 -- del reloj que ya carga db/060_reloj.sql (dbRECONFIG, dbTBCHECA, dbTBCHECADAS, dtRELOJSEL) se usan tal cual.
 --   dbTRAMENSA        mensajes personales por trabajador (RC130000 los escribe; la pantalla de checadas RM500010

@@ -164,7 +164,7 @@ SELECT h.CLAVE_TRABAJADOR, h.clave_empresa, 2026, h.CLAVE_CONCEPTO, sum(h.TOTAL)
 -- ---------------------------------------------------------------------------------------------------------
 -- Catálogos de los prefiltros y de las pantallas
 -- ---------------------------------------------------------------------------------------------------------
--- 014 ZALBENO.REPORTES.CLS_CATALOGOS (antes 068) / 069: GetCatalogoSucursales, GetCatalogoDepartamentos,
+-- 014 ZALBENO.REPORTES.CLS_CATALOGOS / 069: GetCatalogoSucursales, GetCatalogoDepartamentos,
 -- GetCatalogoPuestos, GetCatalogoCentrosCosto, GetCatalogoTiposNomina (todas las empresas).
 CREATE OR REPLACE FUNCTION sp_GRL_CatalogoSucursales_()
 RETURNS TABLE (clave_sucursal citext, nombre_sucursal citext, clave_compania citext, clave_nombre citext)

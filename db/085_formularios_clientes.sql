@@ -1,4 +1,4 @@
--- Una empresa por cada formulario de cliente que 002 restituye (CLAVE_FORMULARIO de dbPARAMS02 -> la clase de
+-- Una empresa por cada formulario de cliente de 002 (CLAVE_FORMULARIO de dbPARAMS02 -> la clase de
 -- CLS_CALCULO .2-.7 / CLS_FINIQUITO): 851 LORVEZA, 852 PELDADOR, 853 SOLVER, 854 VALMEVEL, 855 WELMEDEX,
 -- 856 CALDENOR, 857 VELNOTRO, 858 BAHIA, 859 BRISAVAN, 860 REEF, 861 SELTERA, 862 RSA, 863 CRYSTAL_LANRANIA, 864 CRYSTAL_NAR,
 -- 865 CRYSTAL_SELMERO, 866 CRYSTAL_SHAM, 867 CRYSTAL_VTA, 868 CRYSTAL_SYMERIO, 869 DISENO, 870 DISENOS, 871 DRATEREL,
@@ -335,7 +335,7 @@ SELECT v.id, v.id, '2026-01-01', 'ADMIN', v.clave, v.descripcion, v.tipo
 ON CONFLICT DO NOTHING;
 
 -- ---------------------------------------------------------------------------------------------------------
--- Capturas del periodo que usan las deducciones restituidas: LORVEZA anticipo de sueldo de 1 día (61), SOLVER 1 día
+-- Capturas del periodo que usan deducciones de esas clases: LORVEZA anticipo de sueldo de 1 día (61), SOLVER 1 día
 -- pagado de más (65C), VALMEVEL ajuste anual a favor de 150 (51D), WELMEDEX vales de 400 (53), VELNOTRO 10 comidas
 -- del comedor (59, Cap2).
 -- ---------------------------------------------------------------------------------------------------------

@@ -1,6 +1,6 @@
 -- Los procedimientos que llama la biblioteca de fórmulas (002: CLS_CALCULO, MOD_TABLAS, MOD_FUNCIONES,
--- CLS_TRABAJADORc, CLS_FINIQUITO y las clases de cliente) y su parte de 014 (CLS_CONCEPTO) que no estaban en db/,
--- escritos desde quien los llama: los cargadores por trabajador del cálculo individual y del finiquito
+-- CLS_TRABAJADORc, CLS_FINIQUITO y las clases de cliente) y su parte de 014 (CLS_CONCEPTO):
+-- los cargadores por trabajador del cálculo individual y del finiquito
 -- (MOD_TABLAS.Set*Individual / *ByTrabajador), los de PTU, acumulados, salarios mínimos, sobregiro, primas
 -- dominicales, remanente, fondo de ahorro especial, días del periodo anterior, concepto de otro periodo, vigencia
 -- afiliatoria, restauración de acumulados y la bandera de proceso en cierre. Los procedimientos de finiquitos

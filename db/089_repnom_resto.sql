@@ -1,4 +1,4 @@
--- Lo que piden a la base del sistema (esquema espirit) las claves de REPNOM (067) que aún no tenían sus procedimientos:
+-- Lo que piden a la base del sistema (esquema espirit) estas claves de REPNOM (067):
 -- 73 el manifiesto por grupo (NR730011), 92 el costo de la nómina (NR920010 -> NR920011), 922 la proyección de
 -- sueldos (NR920012 -> NR920013) y 99 los recibos fiscales (NR990010 -> NR990011 / NR99A011).
 -- Tablas de otros archivos que se usan tal cual: dbENC102 empresas, dbENC46/dbDET46 tipos de nómina y periodos,

@@ -1,4 +1,4 @@
--- Lo que FINIQUITOS (026) pide a la base del sistema (esquema espirit) y no estaba en db/:
+-- Lo que FINIQUITOS (026) pide a la base del sistema (esquema espirit):
 --   dbFINIQUITOS   encabezado del finiquito (columnas que lee CLS_FINIQUITO.LoadFiniquito y las que GarreVel
 --                  agrega: FECHA_PAGO, UUID, TOTAL_PAGO, ESTADO_CALCULO, ...); ACTIVO 0 = cerrado (así lo consulta
 --                  NC630010: F.ACTIVO = 0), FECHA_TIMBRADO el timbrado del recibo.

@@ -1,5 +1,5 @@
 -- Lo que pide a la base del sistema (esquema espirit) INDICADORES (028): CLS_INDICADORES.Get_INDI_DatosRecursosHumanos_
--- (ningún programa del primer commit la llama; ver README).
+-- (ningún programa de la suite la llama; ver README).
 --
 --   sp_INDI_GetDatosRecursosHumanos_(@CVEEMPRESA, @FILTROSUCURSAL, @FILTROTIPOTRAB, @FILTROAGRUPA, @FILTRONOMINA,
 --       @FILTROACTIVO, @FECHA_I, @FECHA_F): indicadores de personal de la empresa en el rango, un renglón por grupo.
