@@ -1,4 +1,4 @@
-' Stand-in for CFDlibSerializer (outside CFDI 4.0 serializer): the classes of a CFDI 4.0 voucher, written from SAT's
+' Stand-in for CFDlibSerializer (outside CFDI 4.0 serializer): the classes of a CFDI 4.0 voucher, as in SAT's
 ' public CFDI 4.0 specification (namespace http://www.sat.gob.mx/cfd/4). Only the attributes and nodes the suite's
 ' callers read (054 CLS_ImportNomiva_BAL); XmlSerializer skips the others.
 Namespace Entities.Cfd40

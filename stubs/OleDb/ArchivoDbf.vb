@@ -215,8 +215,7 @@ Namespace Global.System.Data.OleDb
                         Case Else : Return DBNull.Value
                     End Select
                 Case Else
-                    Dim t As String = texto.TrimEnd(" "c, ChrW(0))
-                    Return t
+                    Return texto.TrimEnd(" "c, ChrW(0))
             End Select
         End Function
 

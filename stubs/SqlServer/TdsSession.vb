@@ -240,7 +240,7 @@ Public Class TdsSession
 
     Private Sub SendError(ex As Exception)
         Dim pe = TryCast(ex, PostgresException)
-        Dim text = If(pe IsNot Nothing, pe.MessageText & If(pe.Position > 0 AndAlso pe.InternalQuery Is Nothing, "", ""), ex.Message)
+        Dim text = If(pe IsNot Nothing, pe.MessageText, ex.Message)
         Program.Log("error: " & text)
         If pe Is Nothing AndAlso Not TypeOf ex Is ApplicationException Then Console.Error.WriteLine(ex.ToString())
         resp.Error(text, If(pe IsNot Nothing AndAlso pe.SqlState = "42P01", 208, 50000))
@@ -377,7 +377,7 @@ Public Class TdsSession
                 End If
                 Dim params As New List(Of Object)
                 Dim tr = Translator(s, params)
-                rowCount = RunPg(tr.Translate(s), params, Not fmtOnly OrElse True, tr.Names)
+                rowCount = RunPg(tr.Translate(s), params, True, tr.Names)
         End Select
     End Sub
 
