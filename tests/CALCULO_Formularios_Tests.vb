@@ -7,10 +7,10 @@ Imports LORVAVEX.ZALBENO.MOD_GLOBAL
 
 ''' <summary>
 ''' Cálculo general de nómina de CALCULO.exe (001 NC510011 -> 002 CLS_CALCULO.CalculoGeneral) con los formularios de
-''' cliente que 002 restituye: db/085_formularios_clientes.sql tiene una empresa por formulario (851 LORVEZA ... 857
+''' cliente de 002: db/085_formularios_clientes.sql tiene una empresa por formulario (851 LORVEZA ... 857
 ''' VELNOTRO), nómina 3 quincenal, periodo 2026NN del 1 al 15 de diciembre (15 días, tabla de ISR 55), y un trabajador
 ''' 85N1 con dos faltas (3 y 4 de diciembre) y un préstamo del concepto 63 (abonos de 500, saldo 3,000). Cada prueba
-''' calcula su empresa y revisa la parte de la clase que el primer commit no traía.
+''' calcula su empresa y revisa lo que calcula su formulario.
 ''' </summary>
 Public Class CALCULO_Formularios_Tests
 

@@ -295,7 +295,7 @@ Public Class PROGRAMAS_A_Tests
 
     ''' <summary>
     ''' El layout OPAM (NL9F0010) corta el nombre completo a un largo: si con el primer nombre aún sobra, el apellido
-    ''' materno (o, sin él, el paterno) pierde sólo lo que sobra (antes se quedaba con ese número de letras).
+    ''' materno (o, sin él, el paterno) pierde sólo lo que sobra.
     ''' </summary>
     <Fact>
     Public Sub Layouts_OPAM_CortaElApellidoPorLoQueSobra()

@@ -72,11 +72,6 @@ Public Class RECIBONET_Tests
         Assert.Equal(3, Consulta("SELECT name FROM sys.procedures WHERE name IN ('USP_RPT_GetDeducciones', 'RPT_USP_GetPercepciones', 'usp_RPT_GetRecibosTimbrados')").Rows.Count)
     End Sub
 
-    ''' <summary>
-    ''' El periodo del 1 al 15 de diciembre de 2026: el layout se importa a eRecibos, NominaBLL genera un CFDI por
-    ''' trabajador, CFDLib lo sella con el certificado de la empresa, el PAC stand-in lo timbra y Facturak lo guarda en
-    ''' su libro de comprobantes: folios R1 y R2, UUID del PAC, XML con el complemento de nómina y el sello verificable.
-    ''' </summary>
     ''' <summary>Importa el layout del periodo (otro archivo si se da) y genera y timbra sus recibos (lo timbrado antes para
     ''' esos trabajadores se cancela, como en Recibos Cancelados); regresa los renglones de eRecibos de la importación.</summary>
     Private Shared Function Timbra(Optional ByVal Archivo As String = Nothing) As DataTable
@@ -89,6 +84,11 @@ Public Class RECIBONET_Tests
         Return Ejemplo.Timbrados(Recibos)
     End Function
 
+    ''' <summary>
+    ''' El periodo del 1 al 15 de diciembre de 2026: el layout se importa a eRecibos, NominaBLL genera un CFDI por
+    ''' trabajador, CFDLib lo sella con el certificado de la empresa, el PAC stand-in lo timbra y Facturak lo guarda en
+    ''' su libro de comprobantes: folios R1 y R2, UUID del PAC, XML con el complemento de nómina y el sello verificable.
+    ''' </summary>
     <Fact>
     Public Sub GeneraRecibos_SellaTimbraYGuardaElXmlDeCadaTrabajador()
         Dim Filas As DataTable = Timbra()

@@ -218,8 +218,7 @@ Public Class RELOJ_Tests
     ''' <summary>
     ''' Configuración del servicio (clave 10.20, RelojServiceConfiguracionBusinessObject): lo que se graba queda en el
     ''' único renglón de dbRELOJSERVICIO, que reemplaza al anterior. (La entidad toma sus carpetas de inicio de
-    ''' Assembly.GetEntryAssembly, que en el dominio de las pruebas es Nothing: aquí se crea sin sus valores de inicio y
-    ''' la pantalla se probó en RELOJ.exe.)
+    ''' Assembly.GetEntryAssembly, que en el dominio de las pruebas es Nothing: aquí se crea sin sus valores de inicio.)
     ''' </summary>
     <Fact>
     Public Sub ConfiguracionServicio_GrabaUnSoloRenglon()
