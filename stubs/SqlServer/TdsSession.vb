@@ -377,7 +377,7 @@ Public Class TdsSession
                 End If
                 Dim params As New List(Of Object)
                 Dim tr = Translator(s, params)
-                rowCount = RunPg(tr.Translate(s), params, True, tr.Names)
+                rowCount = RunPg(tr.Translate(s), params, tr.Names)
         End Select
     End Sub
 
@@ -480,7 +480,7 @@ Public Class TdsSession
         Select Case name.ToLowerInvariant()
             Case "sp_databases"
                 RunPg("SELECT nspname::text AS ""DATABASE_NAME"", 0 AS ""DATABASE_SIZE"", NULL::text AS ""REMARKS"" FROM pg_namespace " &
-                      "WHERE nspname NOT LIKE 'pg\_%' AND nspname NOT IN ('information_schema', 'compat', 'public') ORDER BY 1", New List(Of Object), True, Nothing)
+                      "WHERE nspname NOT LIKE 'pg\_%' AND nspname NOT IN ('information_schema', 'compat', 'public') ORDER BY 1", New List(Of Object), Nothing)
                 Return
             Case "sp_rename"
                 Dim objName = CStr(args(0).Item2), newName = CStr(args(1).Item2)
@@ -511,7 +511,7 @@ Public Class TdsSession
         If own Then PgExec("BEGIN")
         Try
             If insertInto IsNot Nothing Then
-                rowCount = RunPg(insertInto & " SELECT * FROM " & target, params, True, Nothing)
+                rowCount = RunPg(insertInto & " SELECT * FROM " & target, params, Nothing)
             ElseIf f.Returns = "void" Then
                 Using cmd = Command("SELECT " & target, params) : cmd.ExecuteNonQuery() : End Using
             ElseIf outValues IsNot Nothing AndAlso f.HasOut Then
@@ -521,7 +521,7 @@ Public Class TdsSession
                     End If
                 End Using
             Else
-                RunPg("SELECT * FROM " & target, params, True, Nothing)
+                RunPg("SELECT * FROM " & target, params, Nothing)
             End If
             If own Then PgExec("COMMIT")
         Catch
@@ -624,11 +624,11 @@ Public Class TdsSession
 
     ''' <summary>The batch SqlBulkCopy sends first: @@trancount, the table's columns, and their collations.</summary>
     Private Sub BulkMetadata(table As String)
-        RunPg("SELECT 0", New List(Of Object), True, Nothing)
-        RunPg("SELECT * FROM " & table & " LIMIT 0", New List(Of Object), True, Nothing, True)
+        RunPg("SELECT 0", New List(Of Object), Nothing)
+        RunPg("SELECT * FROM " & table & " LIMIT 0", New List(Of Object), Nothing, True)
         RunPg("SELECT a.attnum::int AS colid, a.attname::text AS name, NULL::bytea AS tds_collation, NULL::text AS collation " &
               "FROM pg_attribute a WHERE a.attrelid = '" & table.Replace("'", "''") & "'::regclass AND a.attnum > 0 AND NOT a.attisdropped ORDER BY a.attnum",
-              New List(Of Object), True, Nothing)
+              New List(Of Object), Nothing)
     End Sub
 
     Private Sub BulkLoad(msg As Byte())
@@ -692,7 +692,7 @@ Public Class TdsSession
     End Function
 
     ''' <summary>Runs one statement; result sets go to the client (refcursors are fetched). Returns the row count.</summary>
-    Private Function RunPg(sql As String, params As IList(Of Object), send As Boolean, names As Dictionary(Of String, String),
+    Private Function RunPg(sql As String, params As IList(Of Object), names As Dictionary(Of String, String),
                            Optional keyInfo As Boolean = False) As Long
         Program.Log("  pg: " & sql)
         Dim cursors As New List(Of String)
@@ -702,7 +702,7 @@ Public Class TdsSession
                 If rd.FieldCount = 1 AndAlso rd.GetDataTypeName(0) = "refcursor" Then
                     While rd.Read() : cursors.Add(rd.GetString(0)) : End While
                 ElseIf rd.FieldCount > 0 Then
-                    count = SendRows(rd, names, send)
+                    count = SendRows(rd, names)
                 End If
             Loop While rd.NextResult()
             If rd.FieldCount = 0 OrElse count < 0 Then
@@ -716,12 +716,12 @@ Public Class TdsSession
             End If
         End Using
         For Each c In cursors
-            RunPg("FETCH ALL FROM """ & c.Replace("""", """""") & """", New List(Of Object), send, names)
+            RunPg("FETCH ALL FROM """ & c.Replace("""", """""") & """", New List(Of Object), names)
         Next
         Return count
     End Function
 
-    Private Function SendRows(rd As NpgsqlDataReader, names As Dictionary(Of String, String), send As Boolean) As Long
+    Private Function SendRows(rd As NpgsqlDataReader, names As Dictionary(Of String, String)) As Long
         Dim n = rd.FieldCount
         Dim rows As New List(Of Object())
         While rd.Read()
@@ -793,7 +793,6 @@ Public Class TdsSession
             If schemaCols IsNot Nothing AndAlso (schemaCols(k).IsIdentity = True OrElse schemaCols(k).IsAutoIncrement = True) Then c.Flags = c.Flags Or &H10US
             cols.Add(c)
         Next
-        If Not send Then Return rows.Count
         resp.ColMetadata(cols)
         If browse AndAlso schemaCols IsNot Nothing Then
             Dim tables As New List(Of String)
