@@ -165,31 +165,19 @@ Public Class CALCULO_Formularios_Tests
         Assert.Equal(5 * 500.0, Importe("8681", "202702", "PGR1"), 2)
     End Sub
 
-    ''' <summary>DISENO, DISENOS, DRATEREL y CYVEVIK: p_02I_PermisoCSueldo paga los días capturados de permiso con goce
-    ''' al sueldo diario, con el mismo signo que los que toma de DIASC.</summary>
+    ''' <summary>DISENO, DISENOS, DRATEREL, CYVEVIK, ELLAVO y GALMETOR: p_02I_PermisoCSueldo paga los días capturados
+    ''' de permiso con goce al sueldo diario, con el mismo signo que los que toma de DIASC.</summary>
     <Fact>
-    Public Sub DisenoDisenosDraterelCyvevik_PermisoConGoceCapturadoSePaga()
+    Public Sub DisenoDisenosDraterelCyvevikEllavoGalmetor_PermisoConGoceCapturadoSePaga()
         Dim casos()() As Object = {New Object() {"869", "202703", 540.0}, New Object() {"870", "202704", 560.0},
-                                   New Object() {"871", "202705", 580.0}, New Object() {"872", "202706", 600.0}}
+                                   New Object() {"871", "202705", 580.0}, New Object() {"872", "202706", 600.0},
+                                   New Object() {"873", "202707", 620.0}, New Object() {"874", "202708", 640.0}}
         For Each c As Object() In casos
             Captura(c(0) & "1", c(0), c(1), "02I", 2, 0)
             Dim avisos As List(Of String) = Calcula(c(0), c(1))
             Assert.True(avisos.Count = 0, c(0) & ": " & String.Join(" | ", avisos))
             Assert.Equal(2 * CDbl(c(2)), Importe(c(0) & "1", c(1), "02I"), 2)
         Next
-    End Sub
-
-    ''' <summary>ELLAVO y GALMETOR: p_02I_PermisoCSueldo paga los días capturados de permiso con goce al sueldo diario,
-    ''' con el mismo signo que los que toma de DIASC.</summary>
-    <Fact>
-    Public Sub EllavoGalmetor_PermisoConGoceCapturadoSePaga()
-        Captura("8731", "873", "202707", "02I", 2, 0)
-        Captura("8741", "874", "202708", "02I", 2, 0)
-        Dim avisos As List(Of String) = Calcula("873", "202707")
-        avisos.AddRange(Calcula("874", "202708"))
-        Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
-        Assert.Equal(2 * 620.0, Importe("8731", "202707", "02I"), 2)
-        Assert.Equal(2 * 640.0, Importe("8741", "202708", "02I"), 2)
     End Sub
 
     ''' <summary>VALMEVEL: d_51D_AjusteAnualIspt pasa el ajuste anual capturado a favor (-150) al concepto 890Z, que
