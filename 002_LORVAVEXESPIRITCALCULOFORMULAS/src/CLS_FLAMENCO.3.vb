@@ -780,6 +780,8 @@ Partial Public Class CLS_FLAMENCO
                     oCONCEPTOS("IMP1").Total = oCONCEPTOS("IMP1").Cap2
                 ElseIf oCONCEPTOS("IMP1").Cap3 <> 0 Then
                     oCONCEPTOS("IMP1").Total = oCONCEPTOS("IMP1").Cap3
+                Else
+                    oCONCEPTOS("IMP1").Total = oCONCEPTOS("IMP1").Cap1
                 End If
             End If
 
@@ -793,10 +795,6 @@ Partial Public Class CLS_FLAMENCO
             Else
                 ' Same month-to-date proration for the credit from table 115.
                 oCONCEPTOS("CRED").Total = ((mCRED_115 / 30.4166) * (mDIAS_ORD + mDIAS_ORD_ANUAL)) - oANUALES("CRED").AcumuladoMensual
-            End If
-
-            If oCONCEPTOS("IMP1").Capturado AndAlso oCONCEPTOS("IMP1").Cap2 = 0 AndAlso oCONCEPTOS("IMP1").Cap3 = 0 Then
-                oCONCEPTOS("IMP1").Total = oCONCEPTOS("IMP1").Cap1
             End If
 
             If oCONCEPTOS("CRED").Capturado Then

@@ -384,6 +384,8 @@ Partial Public Class CLS_FLAMENCO_CV : Implements I_FORMULARIO
                         ElseIf .Item("IMP1").Cap3 <> 0 Then
 
                             .Item("IMP1").Total = .Item("IMP1").Cap3
+                        Else
+                            .Item("IMP1").Total = .Item("IMP1").Cap1
                         End If
                     End If
 
@@ -403,12 +405,6 @@ Partial Public Class CLS_FLAMENCO_CV : Implements I_FORMULARIO
                         .Item("CRED").Total = (CALCULO_CREDITO / 30.4166) * VigentesTotal
                     Else
                         .Item("CRED").Total = CALCULO_CREDITO - mCONCEPTOS_ANUALES.Item("CRED").AcumuladoMensual
-                    End If
-
-                    If .Item("IMP1").Capturado And .Item("IMP1").Cap2 = 0 And .Item("IMP1").Cap3 = 0 Then
-
-                        .Item("IMP1").Total = .Item("IMP1").Cap1
-
                     End If
 
                     If .Item("CRED").Capturado Then

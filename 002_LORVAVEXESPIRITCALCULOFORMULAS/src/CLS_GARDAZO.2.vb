@@ -200,6 +200,10 @@ Partial Public Class CLS_GARDAZO
                         If (mTRABAJADOR.TipoTrabajador.Trim = "SA") Or (mTRABAJADOR.TipoTrabajador.Trim = "SB") Then
                             If gPARAMS02.PremioPuntualidadSc <> 0 Then
                                 .Item("40").Total = gPARAMS02.PremioPuntualidadSc
+                                ' Fixed amounts are prorated by current plus vacation days over
+                                ' the period days. A fixed 300 in a 15-day period with 12 days
+                                ' gives 240.
+                                .Item("40").Total = (.Item("40").Total / mPERIODO.Dias) * (.Item("DVIG").Total + .Item("DVAC").Total)
                             ElseIf gPARAMS02.PremioPuntualidadSp <> 0 Then
                                 .Item("40").Total = (.Item("01").Total + .Item("05").Total + .Item("20").Total) * gPARAMS02.PremioPuntualidadSp
                             End If
@@ -211,15 +215,10 @@ Partial Public Class CLS_GARDAZO
                                 .Item("40").Total = (.Item("01").Total + .Item("05").Total + .Item("20").Total) * 0.08
                             ElseIf gPARAMS02.PremioPuntualidadCc <> 0 Then
                                 .Item("40").Total = gPARAMS02.PremioPuntualidadCc
+                                .Item("40").Total = (.Item("40").Total / mPERIODO.Dias) * (.Item("DVIG").Total + .Item("DVAC").Total)
                             ElseIf gPARAMS02.PremioPuntualidadCp <> 0 Then
                                 .Item("40").Total = (.Item("01").Total + .Item("05").Total + .Item("20").Total) * gPARAMS02.PremioPuntualidadCp
                             End If
-                        End If
-                        If (((mTRABAJADOR.TipoTrabajador.Trim = "SA") OrElse (mTRABAJADOR.TipoTrabajador.Trim = "SB")) AndAlso (gPARAMS02.PremioPuntualidadSc <> 0)) OrElse (Not ((mTRABAJADOR.TipoTrabajador.Trim = "SA") OrElse (mTRABAJADOR.TipoTrabajador.Trim = "SB")) AndAlso (Mid(mTRABAJADOR.ClavePuesto.Trim, 1, 2) <> "01") AndAlso (gPARAMS02.PremioPuntualidadCc <> 0)) Then
-                            ' Fixed amounts are prorated by current plus vacation days over
-                            ' the period days. A fixed 300 in a 15-day period with 12 days
-                            ' gives 240.
-                            .Item("40").Total = (.Item("40").Total / mPERIODO.Dias) * (.Item("DVIG").Total + .Item("DVAC").Total)
                         End If
                     End If
 
@@ -280,6 +279,9 @@ Partial Public Class CLS_GARDAZO
                         If (mTRABAJADOR.TipoTrabajador.Trim = "SA") Or (mTRABAJADOR.TipoTrabajador.Trim = "SB") Then
                             If gPARAMS02.PremioAsistenciaSc <> 0 Then
                                 .Item("41").Total = gPARAMS02.PremioAsistenciaSc
+                                ' Fixed attendance amounts are prorated by current plus vacation
+                                ' days over the period days, like the punctuality bonus.
+                                .Item("41").Total = (.Item("41").Total / mPERIODO.Dias) * (.Item("DVIG").Total + .Item("DVAC").Total)
                             ElseIf gPARAMS02.PremioAsistenciaSp <> 0 Then
                                 .Item("41").Total = (.Item("01").Total + .Item("05").Total + .Item("20").Total) * gPARAMS02.PremioAsistenciaSp
                             End If
@@ -291,14 +293,10 @@ Partial Public Class CLS_GARDAZO
                                 .Item("41").Total = (.Item("01").Total + .Item("05").Total + .Item("20").Total) * 0.08
                             ElseIf gPARAMS02.PremioAsistenciaCc <> 0 Then
                                 .Item("41").Total = gPARAMS02.PremioAsistenciaCc
+                                .Item("41").Total = (.Item("41").Total / mPERIODO.Dias) * (.Item("DVIG").Total + .Item("DVAC").Total)
                             ElseIf gPARAMS02.PremioAsistenciaCp <> 0 Then
                                 .Item("41").Total = (.Item("01").Total + .Item("05").Total + .Item("20").Total) * gPARAMS02.PremioAsistenciaCp
                             End If
-                        End If
-                        If (((mTRABAJADOR.TipoTrabajador.Trim = "SA") OrElse (mTRABAJADOR.TipoTrabajador.Trim = "SB")) AndAlso (gPARAMS02.PremioAsistenciaSc <> 0)) OrElse (Not ((mTRABAJADOR.TipoTrabajador.Trim = "SA") OrElse (mTRABAJADOR.TipoTrabajador.Trim = "SB")) AndAlso (Mid(mTRABAJADOR.ClavePuesto.Trim, 1, 2) <> "01") AndAlso (gPARAMS02.PremioAsistenciaCc <> 0)) Then
-                            ' Fixed attendance amounts are prorated by current plus vacation
-                            ' days over the period days, like the punctuality bonus.
-                            .Item("41").Total = (.Item("41").Total / mPERIODO.Dias) * (.Item("DVIG").Total + .Item("DVAC").Total)
                         End If
                     End If
                 End If

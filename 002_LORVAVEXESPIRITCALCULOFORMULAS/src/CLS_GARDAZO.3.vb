@@ -127,6 +127,18 @@ Partial Public Class CLS_GARDAZO
                                        lANUALES.Item("DVAC").AcumuladoMensual + _
                                        lANUALES.Item("DICG").AcumuladoMensual
 
+        ' A captured PGR1 replaces the period's amount; the base rules below apply to it as to the
+        ' computed one.
+        If lCONCEPTOS.Item("PGR1").Capturado = True Then
+          If lCONCEPTOS.Item("PGR1").Cap1 <> 0 Then
+            lCONCEPTOS.Item("PGR1").Total = lCONCEPTOS.Item("PGR1").Cap1
+          ElseIf lCONCEPTOS.Item("PGR1").Cap2 <> 0 Then
+            lCONCEPTOS.Item("PGR1").Total = lCONCEPTOS.Item("PGR1").Cap2
+          ElseIf lCONCEPTOS.Item("PGR1").Cap3 <> 0 Then
+            lCONCEPTOS.Item("PGR1").Total = lCONCEPTOS.Item("PGR1").Cap3
+          End If
+        End If
+
         If lPERIODO.IsMesInicio Then
           If Dias > 0 Then
             ' In the first month the period's taxable pay is scaled to a 30-day month so the
@@ -140,25 +152,6 @@ Partial Public Class CLS_GARDAZO
           ' Outside the first month the base is this period's pay plus what was accumulated
           ' earlier in the month.
           ImpisntoGravable = lCONCEPTOS.Item("PGR1").Total + lANUALES.Item("PGR1").AcumuladoMensual
-        End If
-
-        If lCONCEPTOS.Item("PGR1").Capturado = True Then
-          If lCONCEPTOS.Item("PGR1").Cap1 <> 0 Then
-            lCONCEPTOS.Item("PGR1").Total = lCONCEPTOS.Item("PGR1").Cap1
-          ElseIf lCONCEPTOS.Item("PGR1").Cap2 <> 0 Then
-            lCONCEPTOS.Item("PGR1").Total = lCONCEPTOS.Item("PGR1").Cap2
-          ElseIf lCONCEPTOS.Item("PGR1").Cap3 <> 0 Then
-            lCONCEPTOS.Item("PGR1").Total = lCONCEPTOS.Item("PGR1").Cap3
-          End If
-          ' A captured PGR1 replaces the period's amount and follows the same base rules as
-          ' the computed one. With no days in the first month the base is zero.
-          If Not lPERIODO.IsMesInicio Then
-            ImpisntoGravable = lCONCEPTOS.Item("PGR1").Total + lANUALES.Item("PGR1").AcumuladoMensual
-          ElseIf Dias > 0 Then
-            ImpisntoGravable = lCONCEPTOS.Item("PGR1").Total / Dias * 30
-          Else
-            ImpisntoGravable = 0
-          End If
         End If
 
         Dim oTablaImpuestos As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(ImpisntoGravable)

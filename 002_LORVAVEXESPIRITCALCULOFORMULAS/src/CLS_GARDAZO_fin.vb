@@ -763,6 +763,22 @@ Public Class CLS_GARDAZO_fin
                     Dim mPeriodoDIAS = (.ITEM("DVIG").Total + .ITEM("DVAC").Total + .ITEM("DPEND").Total + .ITEM("DICG").Total)
                     Dim mPeriodoAcumulado = (mANUALES.ITEM("DVIG").AcumuladoMensual + mANUALES.ITEM("DPEND").AcumuladoMensual + mANUALES.ITEM("DVAC").AcumuladoMensual + mANUALES.ITEM("DICG").AcumuladoMensual)
 
+                    'Si el se modifica el calculo de la base gravable...
+                    ' A captured PGR1 follows the same base rules as the computed one, below.
+                    If .ITEM("PGR1").Capturado Then
+                        If .ITEM("PGR1").Cap1 <> 0 Then
+                            .ITEM("PGR1").Total = .ITEM("PGR1").Cap1
+                        Else
+                            If .ITEM("PGR1").Cap2 <> 0 Then
+                                .ITEM("PGR1").Total = .ITEM("PGR1").Cap2
+                            Else
+                                If .ITEM("PGR1").Cap3 <> 0 Then
+                                    .ITEM("PGR1").Total = .ITEM("PGR1").Cap3
+                                End If
+                            End If
+                        End If
+                    End If
+
                     If mPERIODO.IsMesInicio Then
                         If mPeriodoDIAS > 0 Then
                             ' At month start, the period's taxable income is projected to 30 days.
@@ -777,31 +793,6 @@ Public Class CLS_GARDAZO_fin
                         ' taxable income, and tax is the monthly amount less what was already
                         ' withheld.
                         mBaseGravable = (.ITEM("PGR1").Total + mANUALES.ITEM("PGR1").AcumuladoMensual)
-                    End If
-
-                    'Si el se modifica el calculo de la base gravable...
-                    If .ITEM("PGR1").Capturado Then
-                        If .ITEM("PGR1").Cap1 <> 0 Then
-                            .ITEM("PGR1").Total = .ITEM("PGR1").Cap1
-                        Else
-                            If .ITEM("PGR1").Cap2 <> 0 Then
-                                .ITEM("PGR1").Total = .ITEM("PGR1").Cap2
-                            Else
-                                If .ITEM("PGR1").Cap3 <> 0 Then
-                                    .ITEM("PGR1").Total = .ITEM("PGR1").Cap3
-                                End If
-                            End If
-                        End If
-                        ' A captured PGR1 follows the same base rules as the computed one.
-                        If mPERIODO.IsMesInicio Then
-                            If mPeriodoDIAS > 0 Then
-                                mBaseGravable = (.ITEM("PGR1").Total / mPeriodoDIAS) * 30
-                            Else
-                                mBaseGravable = 0
-                            End If
-                        Else
-                            mBaseGravable = (.ITEM("PGR1").Total + mANUALES.ITEM("PGR1").AcumuladoMensual)
-                        End If
                     End If
 
                     Dim mGetTablaImpuestos113 As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(mBaseGravable)

@@ -245,7 +245,8 @@ Partial Public Class CLS_IXNOMEX
                 ' Paid only when the hire date precedes the window and this year's anniversary
                 ' falls inside it. For example, a hire on 10/3/2015 and a window of
                 ' 1/3/2020–15/3/2020 qualifies. A hire inside the current window does not.
-                If v_FECHA_Inicio_vacaciones_ And (mFECHA_ALTA_ < mFECHA_VAL_INICIO) And (mFECHA_VAL_INICIO <= Date.ParseExact(mFECHA_HOY, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)) And (mFECHA_VAL_FIN >= Date.ParseExact(mFECHA_HOY, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)) Then
+                Dim dAniversario As Date = Date.ParseExact(mFECHA_HOY, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
+                If v_FECHA_Inicio_vacaciones_ And (mFECHA_ALTA_ < mFECHA_VAL_INICIO) And (mFECHA_VAL_INICIO <= dAniversario) And (mFECHA_VAL_FIN >= dAniversario) Then
 
                     mDIAS_AHORA_ = (DateDiff(DateInterval.Day, mFECHA_ALTA_, mPERIODO_.FechaInicial.AddMonths(-2))) / 365
                     mDIAS_AHORA_ = System.Convert.ToDouble(Decimal.Truncate(mDIAS_AHORA_))
@@ -259,9 +260,8 @@ Partial Public Class CLS_IXNOMEX
                         mCONCEPTOS_.Item("21").Cap3 = (mCONCEPTOS_.Item("21").Total) / 365
                         Dim dfecha As Date = New Date(2014, 1, 16)
                         ' Days from 16/01/2014 to this period year's anniversary, at most a full year.
-                        Dim dCumple As Date = New Date(mPERIODO_.Ejercicio, mFECHA_ALTA_.Month, mFECHA_ALTA_.Day)
-                        Dim rdfecha As Long = Math.Min(365, DateDiff(DateInterval.Day, dfecha, dCumple))
-                        Dim v1 As Boolean = mPERIODO_.FechaFinal >= dCumple
+                        Dim rdfecha As Long = Math.Min(365, DateDiff(DateInterval.Day, dfecha, dAniversario))
+                        Dim v1 As Boolean = mPERIODO_.FechaFinal >= dAniversario
                         ' And with a Boolean converts True to -1 (all bits set). The result is
                         ' therefore rdfecha when the anniversary is on or before period end,
                         ' and 0 otherwise.

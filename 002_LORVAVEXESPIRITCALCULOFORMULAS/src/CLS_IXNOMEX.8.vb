@@ -466,22 +466,19 @@ Partial Public Class CLS_IXNOMEX
                 ' divided by DIAS and multiplied by DD.
                 DD = CONCEPTOS("DNOM").Total + CONCEPTOS("DPEND").Total
 
-                ' Example: total 1500 over 15 days is 100 per day, times 30.4166 gives
-                ' 3041.66.
-                PGR1 = If(DD > 0, CONCEPTOS("PGR1").Total / DD, 0) * DIAS
-
                 ' No Capturado check here. The first nonzero Cap replaces the period total,
                 ' and that total is still converted to the monthly base the same way.
                 If CONCEPTOS("PGR1").Cap1 <> 0 Then
                     CONCEPTOS("PGR1").Total = CONCEPTOS("PGR1").Cap1
-                    PGR1 = If(DD > 0, CONCEPTOS("PGR1").Total / DD, 0) * DIAS
                 ElseIf CONCEPTOS("PGR1").Cap2 <> 0 Then
                     CONCEPTOS("PGR1").Total = CONCEPTOS("PGR1").Cap2
-                    PGR1 = If(DD > 0, CONCEPTOS("PGR1").Total / DD, 0) * DIAS
                 ElseIf CONCEPTOS("PGR1").Cap3 <> 0 Then
                     CONCEPTOS("PGR1").Total = CONCEPTOS("PGR1").Cap3
-                    PGR1 = If(DD > 0, CONCEPTOS("PGR1").Total / DD, 0) * DIAS
                 End If
+
+                ' Example: total 1500 over 15 days is 100 per day, times 30.4166 gives
+                ' 3041.66.
+                PGR1 = If(DD > 0, CONCEPTOS("PGR1").Total / DD, 0) * DIAS
 
                 TablaISPT = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(PGR1)
                 TablaSUBS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos114(PGR1)

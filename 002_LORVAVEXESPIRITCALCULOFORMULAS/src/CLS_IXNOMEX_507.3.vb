@@ -308,9 +308,10 @@ Partial Public Class CLS_IXNOMEX_507
             ' The premium is paid only if the hire date is before the window start and this
             ' year's anniversary falls inside the window. Someone hired inside the window gets
             ' nothing this year.
+            Dim dAniversario As Date = Date.ParseExact(fperiodo, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
             If prima_vacacional_pagada = True And fecha_ing < f_perIni _
-            And f_perIni <= Date.ParseExact(fperiodo, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture) _
-            And f_perFin >= Date.ParseExact(fperiodo, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture) Then
+            And f_perIni <= dAniversario _
+            And f_perFin >= dAniversario Then
                 vaca = DateDiff(DateInterval.Day, fecha_ing, periodo.FechaInicial.AddMonths(-2)) / 365
                 vaca = Decimal.Truncate(vaca)
                 vaca += 1

@@ -32,23 +32,20 @@ Partial Public Class CLS_IXNOMEX_CV
 
             mBruto = mCOL("DNOM").Total + mCOL("DPEND").Total
 
-            ' Projects the period's taxable amount to a monthly equivalent. For example, 5000
-            ' earned over 15 days gives 5000 / 15 * 30.4166 = 10138.87. With zero days the
-            ' projection is 0, so the computed amounts are 0.
-            mPerceptivo = If(mBruto > 0, mCOL("PGR1").Total / mBruto * mDIASPROYECTA, 0)
-
             ' A captured amount replaces PGR1's Total in the collection itself, so later formulas
             ' see it too. Cap1 wins over Cap2, and Cap2 over Cap3; zero means not captured.
             If mCOL("PGR1").Cap1 <> 0 Then
                 mCOL("PGR1").Total = mCOL("PGR1").Cap1
-                mPerceptivo = If(mBruto > 0, mCOL("PGR1").Total / mBruto * mDIASPROYECTA, 0)
             ElseIf mCOL("PGR1").Cap2 <> 0 Then
                 mCOL("PGR1").Total = mCOL("PGR1").Cap2
-                mPerceptivo = If(mBruto > 0, mCOL("PGR1").Total / mBruto * mDIASPROYECTA, 0)
             ElseIf mCOL("PGR1").Cap3 <> 0 Then
                 mCOL("PGR1").Total = mCOL("PGR1").Cap3
-                mPerceptivo = If(mBruto > 0, mCOL("PGR1").Total / mBruto * mDIASPROYECTA, 0)
             End If
+
+            ' Projects the period's taxable amount to a monthly equivalent. For example, 5000
+            ' earned over 15 days gives 5000 / 15 * 30.4166 = 10138.87. With zero days the
+            ' projection is 0, so the computed amounts are 0.
+            mPerceptivo = If(mBruto > 0, mCOL("PGR1").Total / mBruto * mDIASPROYECTA, 0)
 
 
             Dim objTablaImpuestos As CLS_TABLAS_IMPUESTOS = CLS_TABLAS_IMPUESTOS.GetTablaImpuestos113(mPerceptivo)

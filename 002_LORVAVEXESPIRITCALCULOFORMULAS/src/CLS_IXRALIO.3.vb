@@ -420,7 +420,8 @@ Partial Public Class CLS_IXRALIO : Implements I_FORMULARIO
                     ' date is before the window, and this exercise's anniversary falls inside the
                     ' window. Example: start 15/3/2018, exercise 2024, window 1/3/2024 to
                     ' 31/3/2024; 15/3/2024 lies inside, so it pays.
-                    If Provision And Fecha_Ing < Fecha_Inicial_Fin And Fecha_Inicial_Fin <= Date.ParseExact(Fecha_Ac, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture) And Fecha_Final_Fin >= Date.ParseExact(Fecha_Ac, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture) Then
+                    Dim dAniversario As Date = Date.ParseExact(Fecha_Ac, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
+                    If Provision And Fecha_Ing < Fecha_Inicial_Fin And Fecha_Inicial_Fin <= dAniversario And Fecha_Final_Fin >= dAniversario Then
                         Dbl_FactorEje = System.Convert.ToDouble(Math.Truncate(CDec(DateDiff(DateInterval.Day, Fecha_Ing, .FechaInicial.AddMonths(-2)) / 365)))
                         Dbl_FactorEje = Dbl_FactorEje + 1
 

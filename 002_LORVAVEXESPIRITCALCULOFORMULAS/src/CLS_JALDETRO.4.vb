@@ -410,7 +410,8 @@ Partial Public Class CLS_JALDETRO : Implements I_FORMULARIO
             ' Pays only when the hire date is before the window and the anniversary in the
             ' period year falls inside the window, both ends included. Otherwise 21 is left
             ' unchanged.
-            If Aplicar And FechaAplicar < FechaInicio And FechaInicio <= Date.ParseExact(dbAnual, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture) And FechaFinal >= Date.ParseExact(dbAnual, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture) Then
+            Dim dAniversario As Date = Date.ParseExact(dbAnual, "d/M/yyyy", System.Globalization.CultureInfo.InvariantCulture)
+            If Aplicar And FechaAplicar < FechaInicio And FechaInicio <= dAniversario And FechaFinal >= dAniversario Then
                 NumAniv = DateDiff(DateInterval.Day, FechaAplicar, oPeriodo.FechaInicial.AddMonths(-2)) / 365
                 NumAniv = Decimal.Truncate(NumAniv)
                 NumAniv = NumAniv + 1

@@ -463,7 +463,8 @@ Partial Public Class CLS_JALSARA
                 ' year the period ends, falls within the period and hire is before the period
                 ' start. Otherwise concept 21 and EX21 keep their earlier values, but EX21 is
                 ' still added to EXEN below.
-                If datFECHA_INGRESO < lmPERIODO.FechaInicial And lmPERIODO.FechaInicial <= New Date(lmPERIODO.FechaFinal.Year, datFECHA_INGRESO.Month, datFECHA_INGRESO.Day) And lmPERIODO.FechaFinal >= New Date(lmPERIODO.FechaFinal.Year, datFECHA_INGRESO.Month, datFECHA_INGRESO.Day) Then
+                Dim datANIVERSARIO As Date = New Date(lmPERIODO.FechaFinal.Year, datFECHA_INGRESO.Month, datFECHA_INGRESO.Day)
+                If datFECHA_INGRESO < lmPERIODO.FechaInicial And lmPERIODO.FechaInicial <= datANIVERSARIO And lmPERIODO.FechaFinal >= datANIVERSARIO Then
                     ' Seniority is measured to two months before the period start, truncated
                     ' and then raised by one, giving the service year now being completed.
                     ' Example: 1830 days / 365 = 5.01, truncated to 5, plus 1 gives 6.

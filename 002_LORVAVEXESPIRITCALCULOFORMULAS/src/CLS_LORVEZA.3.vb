@@ -276,6 +276,9 @@ Partial Public Class CLS_LORVEZA
                     If Mid(cTrabajador.TipoTrabajador.Trim, 1, 1) = "S" Then
                         If gPARAMS02.PremioPuntualidadSc <> 0 Then
                             cPuntualidad.Item("40").Total = gPARAMS02.PremioPuntualidadSc
+                            ' A fixed amount is prorated by counted days over period days. For
+                            ' example, 300 / 15 * 14 = 280.
+                            cPuntualidad.Item("40").Total = (cPuntualidad.Item("40").Total / cPeriodo.Dias) * (cPuntualidad.Item("DVIG").Total + cPuntualidad.Item("DVAC").Total + cPuntualidad.Item("DPEND").Total + cPuntualidad.Item("05A").Cap1)
                         ElseIf gPARAMS02.PremioPuntualidadSp <> 0 Then
                             ' The percentage form is the GetSalarioMinimo_ value times the
                             ' rate times the counted days: DVIG, DVAC and DPEND totals plus
@@ -285,16 +288,10 @@ Partial Public Class CLS_LORVEZA
                     Else
                         If gPARAMS02.PremioPuntualidadCc <> 0 Then
                             cPuntualidad.Item("40").Total = gPARAMS02.PremioPuntualidadCc
+                            cPuntualidad.Item("40").Total = (cPuntualidad.Item("40").Total / cPeriodo.Dias) * (cPuntualidad.Item("DVIG").Total + cPuntualidad.Item("DVAC").Total + cPuntualidad.Item("DPEND").Total + cPuntualidad.Item("05A").Cap1)
                         ElseIf gPARAMS02.PremioPuntualidadCp <> 0 Then
                             cPuntualidad.Item("40").Total = sd * gPARAMS02.PremioPuntualidadCp * (cPuntualidad.Item("DVIG").Total + cPuntualidad.Item("DVAC").Total + cPuntualidad.Item("DPEND").Total + cPuntualidad.Item("05A").Cap1)
                         End If
-                    End If
-
-                    ' A fixed amount is prorated by counted days over period days. For
-                    ' example, 300 / 15 * 14 = 280. This must run after the fixed amount is
-                    ' assigned above.
-                    If (Mid(cTrabajador.TipoTrabajador.Trim, 1, 1) = "S" And gPARAMS02.PremioPuntualidadSc <> 0) Or (Mid(cTrabajador.TipoTrabajador.Trim, 1, 1) <> "S" And gPARAMS02.PremioPuntualidadCc <> 0) Then
-                        cPuntualidad.Item("40").Total = (cPuntualidad.Item("40").Total / cPeriodo.Dias) * (cPuntualidad.Item("DVIG").Total + cPuntualidad.Item("DVAC").Total + cPuntualidad.Item("DPEND").Total + cPuntualidad.Item("05A").Cap1)
                     End If
                 End If
             End If
@@ -335,20 +332,18 @@ Partial Public Class CLS_LORVEZA
                     If Mid(cTrabajador.TipoTrabajador.Trim, 1, 1) = "S" Then
                         If gPARAMS02.PremioAsistenciaSc <> 0 Then
                             cAsistencia.Item("41").Total = gPARAMS02.PremioAsistenciaSc
+                            ' A fixed attendance amount is prorated by counted days over period days.
+                            cAsistencia.Item("41").Total = (cAsistencia.Item("41").Total / cPeriodo.Dias) * (cAsistencia.Item("DVIG").Total + cAsistencia.Item("DVAC").Total + cAsistencia.Item("DPEND").Total + cAsistencia.Item("05A").Cap1)
                         ElseIf gPARAMS02.PremioAsistenciaSp <> 0 Then
                             cAsistencia.Item("41").Total = sd * gPARAMS02.PremioAsistenciaSp * (cAsistencia.Item("DVIG").Total + cAsistencia.Item("DVAC").Total + cAsistencia.Item("DPEND").Total + cAsistencia.Item("05A").Cap1)
                         End If
                     Else
                         If gPARAMS02.PremioAsistenciaCc <> 0 Then
                             cAsistencia.Item("41").Total = gPARAMS02.PremioAsistenciaCc
+                            cAsistencia.Item("41").Total = (cAsistencia.Item("41").Total / cPeriodo.Dias) * (cAsistencia.Item("DVIG").Total + cAsistencia.Item("DVAC").Total + cAsistencia.Item("DPEND").Total + cAsistencia.Item("05A").Cap1)
                         ElseIf gPARAMS02.PremioAsistenciaCp <> 0 Then
                             cAsistencia.Item("41").Total = sd * gPARAMS02.PremioAsistenciaCp * (cAsistencia.Item("DVIG").Total + cAsistencia.Item("DVAC").Total + cAsistencia.Item("DPEND").Total + cAsistencia.Item("05A").Cap1)
                         End If
-                    End If
-                    ' Proration by counted days over period days applies when the fixed
-                    ' attendance amount for the worker's type is nonzero.
-                    If (Mid(cTrabajador.TipoTrabajador.Trim, 1, 1) = "S" And gPARAMS02.PremioAsistenciaSc <> 0) Or (Mid(cTrabajador.TipoTrabajador.Trim, 1, 1) <> "S" And gPARAMS02.PremioAsistenciaCc <> 0) Then
-                        cAsistencia.Item("41").Total = (cAsistencia.Item("41").Total / cPeriodo.Dias) * (cAsistencia.Item("DVIG").Total + cAsistencia.Item("DVAC").Total + cAsistencia.Item("DPEND").Total + cAsistencia.Item("05A").Cap1)
                     End If
                 End If
             End If

@@ -395,7 +395,7 @@ Partial Public Class CLS_MELRIVAN
         ' Only a strictly positive day count since this year's date takes that date. Otherwise the
         ' same day of the previous year is returned.
         If xAña > 0 Then
-            fnUltimoAniversario = Date.ParseExact(xFecha, "d/M/yyyy", CultureInfo.InvariantCulture)
+            fnUltimoAniversario = xFech
         Else
             'Contemplate leap year
             'Ultimo aniversario debe ser el año pasado

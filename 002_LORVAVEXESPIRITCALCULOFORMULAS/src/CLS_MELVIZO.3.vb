@@ -303,6 +303,10 @@ Partial Public Class CLS_MELVIZO
                 If mTRABAJADOR.TipoTrabajador.Trim = "SA" Or mTRABAJADOR.TipoTrabajador.Trim = "SB" Then
                   If gPARAMS02.PremioPuntualidadSc <> 0 Then
                     mCONCEPTOS.Item("40").Total = gPARAMS02.PremioPuntualidadSc
+                    ' A fixed parameter's amount is prorated by counted days over Dias, which
+                    ' must be non-zero. Example: fixed 300, a 15-day period and 12 counted days
+                    ' give 240.
+                    mCONCEPTOS.Item("40").Total = (mCONCEPTOS.Item("40").Total / .Dias) * (mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("DVAC").Total + mCONCEPTOS.Item("DPXP").Total)
                   ElseIf gPARAMS02.PremioPuntualidadSp <> 0 Then
                     mCONCEPTOS.Item("40").Total = (mCONCEPTOS.Item("01").Total + mCONCEPTOS.Item("02P").Total + mCONCEPTOS.Item("05").Total + mCONCEPTOS.Item("20").Total) * gPARAMS02.PremioPuntualidadSp
                   End If
@@ -313,17 +317,10 @@ Partial Public Class CLS_MELVIZO
                     mCONCEPTOS.Item("40").Total = (mCONCEPTOS.Item("01").Total + mCONCEPTOS.Item("02P").Total + mCONCEPTOS.Item("05").Total + mCONCEPTOS.Item("20").Total) * 0.08
                   ElseIf gPARAMS02.PremioPuntualidadCc <> 0 Then
                     mCONCEPTOS.Item("40").Total = gPARAMS02.PremioPuntualidadCc
+                    mCONCEPTOS.Item("40").Total = (mCONCEPTOS.Item("40").Total / .Dias) * (mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("DVAC").Total + mCONCEPTOS.Item("DPXP").Total)
                   ElseIf gPARAMS02.PremioPuntualidadCp <> 0 Then
                     mCONCEPTOS.Item("40").Total = (mCONCEPTOS.Item("01").Total + mCONCEPTOS.Item("02P").Total + mCONCEPTOS.Item("05").Total + mCONCEPTOS.Item("20").Total) * gPARAMS02.PremioPuntualidadCp
                   End If
-                End If
-
-                ' Proration applies only when a fixed parameter chose the amount. Example: fixed
-                ' 300, a 15-day period and 12 counted days give 240.
-                ' Dias must be non-zero.
-                If ((mTRABAJADOR.TipoTrabajador.Trim = "SA" Or mTRABAJADOR.TipoTrabajador.Trim = "SB") And gPARAMS02.PremioPuntualidadSc <> 0) _
-                Or (Not (mTRABAJADOR.TipoTrabajador.Trim = "SA" Or mTRABAJADOR.TipoTrabajador.Trim = "SB") And Mid(mTRABAJADOR.ClavePuesto.Trim, 1, 2) <> "01" And gPARAMS02.PremioPuntualidadCc <> 0) Then
-                  mCONCEPTOS.Item("40").Total = (mCONCEPTOS.Item("40").Total / .Dias) * (mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("DVAC").Total + mCONCEPTOS.Item("DPXP").Total)
                 End If
               End If
             End If
