@@ -388,7 +388,6 @@ Partial Public Class CLS_CRYSTAL_SYMERIO
       Dim ss As String
       Dim PS As Double
       Dim SM As Double
-      Dim ps_exento As Double
       Dim pResult
 
       Try

@@ -423,7 +423,6 @@ Partial Public Class CLS_FENDAZO : Implements I_FORMULARIO
                             Monto = .Item("11").Cap1
                             HooraFarTriple = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, Monto)
 
-                            .Item("11").Cap1 = Monto
                             .Item("11").Total += HooraFarTriple(0)
                             .Item("PGR1").Total += HooraFarTriple(2)
 

@@ -178,11 +178,7 @@ Partial Public Class CLS_FLAMENCO
                         Else
                             mCOL_CONCEPTOS("CHEQ").Total = mCOL_CONCEPTOS("PERC").Total - mCOL_CONCEPTOS("DEDU").Total
                         End If
-                        CONN.Close()
-                        CMD.Dispose()
                         DTA.Dispose()
-                        ADT.Dispose()
-                        CONN.Dispose()
                     Else
                         mCOL_CONCEPTOS("CHEQ").Total = mCOL_CONCEPTOS("PERC").Total - mCOL_CONCEPTOS("DEDU").Total
                     End If

@@ -626,11 +626,9 @@ Partial Public Class CLS_GARDAZO
 
                             mCOL("CHEQ").Total = mCOL("PERC").Total - mCOL("DEDU").Total
                         End If
-                        oConexion.Close()
                         oComando.Dispose()
                         oDataTable.Dispose()
                         oDataAdapter.Dispose()
-                        oConexion.Dispose()
                         End Using
 
 

@@ -1139,12 +1139,7 @@ Partial Public Class CLS_LORVADEX_fin
                     End If
                 End If
             Else
-                If .Item("DAUS").Cap1 <> 0 Or .Item("DAUS").Capturado Then
-                    .Item("DAUS").Total = .Item("DAUS").Cap1 + Trabajador.DiasAusentismo
-                    .Item("DVIG").Total -= .Item("DAUS").Cap1
-                Else
-                    .Item("DAUS").Total = Trabajador.DiasAusentismo
-                End If
+                .Item("DAUS").Total = Trabajador.DiasAusentismo
             End If
         End With
         Catch ex As Exception

@@ -165,14 +165,13 @@ Partial Public Class CLS_LORVEZA
                     ' days, at the current salary. Absences are already counted in the first
                     ' segment.
                     dias_calc = d_cal_ant
-                    dias_aus = 0
                     dias_inc = tConceptoTrabajador.Item("DINC").Total
 
-                    dh2 = (salario_imss_act - (salario_min * 3)) * (cpt / 100) * (dias_calc + dias_aus)
+                    dh2 = (salario_imss_act - (salario_min * 3)) * (cpt / 100) * dias_calc
                     If dh2 < 0 Then dh2 = 0
 
-                    di2 = salario_imss_act * (pdt / 100) * (dias_calc + dias_aus)
-                    dj2 = salario_imss_act * (crpt / 100) * (dias_calc + dias_aus)
+                    di2 = salario_imss_act * (pdt / 100) * dias_calc
+                    dj2 = salario_imss_act * (crpt / 100) * dias_calc
 
                     If trabajador.SueldoIntegrado >= (agv * salario_min) Then
                         dk2 = (salario_min * agv) * (ivt / 100) * dias_calc

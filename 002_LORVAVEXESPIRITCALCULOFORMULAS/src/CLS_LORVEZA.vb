@@ -356,7 +356,6 @@ Partial Public Class CLS_LORVEZA
                         If .Item("11").Cap1 <> 0 Then
                             HcAct = .Item("11").Cap1
                             Dim tmpHoras0() As Double = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, HcAct)
-                            .Item("11").Cap1 = HcAct
                             .Item("11").Total += tmpHoras0(0)
                             .Item("PGR1").Total += tmpHoras0(2)
                             .Item("11").Exento = 0

@@ -969,7 +969,6 @@ Public Class CLS_LORVEZA_fin
 
                                 diasf = DiasMovimiento ' dias trabajados con el salario actual.
 
-                                DiasAus = .Item("DAUS").Total
                                 DiasIncap = .Item("DINC").Total
 
                                 CuotaPatronal = (Ingre - (SalMinimoDF * 3)) * (CPT / 100) * diasf

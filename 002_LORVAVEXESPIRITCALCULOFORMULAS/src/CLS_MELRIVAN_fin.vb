@@ -141,8 +141,6 @@ Public Class CLS_MELRIVAN_fin
                                 limit = .Item("11").Cap1
                                 dblResultT = SUB_HORAS_EXTRAS_TRIPLES_01_FIN_(mTRABAJADOR, limit)
 
-                                .Item("11").Cap1 = limit
-
                                 .Item("11").Total += (dblResultT(0))
                                 .Item("PGR1").Total += (dblResultT(2))
 

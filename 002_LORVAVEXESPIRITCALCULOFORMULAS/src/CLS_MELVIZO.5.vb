@@ -134,12 +134,11 @@ Partial Public Class CLS_MELVIZO
                         vPA_IVT = IIf(Not IsDBNull(dRowPorcIMSS("ivst")), dRowPorcIMSS("ivst"), 0)
                     End If
                     pDias = CInt(DiasCoti)
-                    nDiasNOmina = 0
                     nDiasIncap = CInt(vCONCEPTOS("DINCAP").Total)
-                    nPDT = (vSueldoIntegrado2 - (vUMA_Diario * 3)) * (PDT / 100) * (pDias + nDiasNOmina)
+                    nPDT = (vSueldoIntegrado2 - (vUMA_Diario * 3)) * (PDT / 100) * pDias
                     If nPDT < 0 Then nPDT = 0
-                    nTERM_PDT = (vSueldoIntegrado2 * (vTERM_PDT / 100)) * (pDias + nDiasNOmina)
-                    nTERM_CRPT = (vSueldoIntegrado2 * (vTERM_CRPT / 100)) * (pDias + nDiasNOmina)
+                    nTERM_PDT = (vSueldoIntegrado2 * (vTERM_PDT / 100)) * pDias
+                    nTERM_CRPT = (vSueldoIntegrado2 * (vTERM_CRPT / 100)) * pDias
                     If vTRABAJADOR.SueldoIntegrado >= vPA_IVT * vUMA_Diario Then
                         nTERM_IVT = (vUMA_Diario * vPA_IVT * (vTERM_IVT / 100)) * pDias
                     Else

@@ -560,15 +560,6 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
             ' SalarioMinimoDf.
             mSueldoMinimo = IIf(mTrabajador2.Aplica_Uma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
-            ' The cap is a 30-day month of the reference amount spread over the calendar days of
-            ' the period's starting month. Example: a reference of 100 in a 31-day month with 15
-            ' days gives 3000 / 31 * 15 ≈ 1451.61.
-            mSueldoFinal = mSueldoMinimo * 30
-
-            mSueldoFinal = mSueldoFinal / Date.DaysInMonth(mPERIODO.FechaInicial.Year, mPERIODO.FechaInicial.Month)
-
-            mSueldoFinal = mSueldoFinal * mDAYS45A
-
             mSueldoDespensa = IIf(mTrabajador2.Aplica_Uma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
 
             If mCONCEPTOS.Item("45A").Capturado = True Then
@@ -608,7 +599,9 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
 
                     End If
                 End If
-                ' The cap is recomputed over current plus accumulated days.
+                ' The cap is a 30-day month of the reference amount spread over the calendar
+                ' days of the period's starting month, times current plus accumulated days.
+                ' Example: a reference of 100 in a 31-day month with 30 days gives 3000 / 31 * 30.
                 mSueldoFinal = mSueldoMinimo * 30 / Date.DaysInMonth(mPERIODO.FechaInicial.Year, mPERIODO.FechaInicial.Month)
                 mSueldoFinal = mSueldoFinal * (mDAYS45A + mSueldoAcumulado)
 

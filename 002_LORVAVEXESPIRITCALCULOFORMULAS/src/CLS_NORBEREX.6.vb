@@ -328,12 +328,6 @@ Partial Public Class CLS_NORBEREX
                 Dim mMontoIcg As Double
 
                 mSalarioMinimo = GetSalarioMinimo_(mTRABAJADOR, mPERIODO)
-                ' The monthly cap is 30 minimum-wage days, spread over the real length of the
-                ' month and multiplied by net days. For example, minimum 100, a 31-day month
-                ' and 15 net days give 100 * 30 / 31 * 15 = 1451.61.
-                mLimiteGravado = mSalarioMinimo * 30
-                mLimiteGravado /= DateTime.DaysInMonth(mPERIODO.FechaInicial.Year, mPERIODO.FechaInicial.Month)
-                mLimiteGravado *= mDiasNetos
                 mLimite = gPARAMS02.SalarioMinimoDf
 
                 ' A captured amount takes the first nonzero of Cap1..Cap3 and skips both the
@@ -374,8 +368,9 @@ Partial Public Class CLS_NORBEREX
                     End If
 
 
-                    ' This recomputes the cap over net plus accumulated days. For
-                    ' example, 100 * 30 / 31 * 30 = 2903.23.
+                    ' The cap is 30 minimum-wage days, spread over the real length of the
+                    ' month and multiplied by net plus accumulated days. For example, minimum
+                    ' 100, a 31-day month and 30 days give 100 * 30 / 31 * 30 = 2903.23.
                     mLimiteGravado = mSalarioMinimo * 30 / DateTime.DaysInMonth(mPERIODO.FechaInicial.Year, mPERIODO.FechaInicial.Month)
                     mLimiteGravado *= (mDiasNetos + mAcumulado)
 

@@ -273,17 +273,16 @@ Partial Public Class CLS_OBMEVAN
 
                             .Item("EX42").Total = .Item("42").Exento
 
-                            ' Only the taxable part, total minus exempt, goes into PSGR. Gravado
-                            ' of 42 is not set on this path.
-                            If mPERIODO.TipoNomina <> 6 Then .Item("PSGR").Total += .Item("42").Total - .Item("EX42").Total
-
-                            ' Payroll type 6 zeroes the concept, and PSGR receives nothing from it
-                            ' above.
+                            ' Payroll type 6 zeroes the concept, and PSGR receives nothing from it.
+                            ' Otherwise only the taxable part, total minus exempt, goes into PSGR;
+                            ' Gravado of 42 is not set on this path.
                             If mPERIODO.TipoNomina = 6 Then
                                 .Item("42").Total = 0
                                 .Item("EX42").Total = 0
                                 .Item("42").Exento = 0
                                 .Item("42").Gravado = 0
+                            Else
+                                .Item("PSGR").Total += .Item("42").Total - .Item("EX42").Total
                             End If
 
                         End With

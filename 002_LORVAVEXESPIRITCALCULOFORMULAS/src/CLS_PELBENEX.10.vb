@@ -277,15 +277,13 @@ Partial Public Class CLS_PELBENEX
 
                         ElseIf mTRABAJADOR.TipoCredito = 2 Then
                             Dim dblFINFON As Double
-                            Dim dblDINFON As Double
 
 
                             dblFINFON = mTRABAJADOR.ValorCredito
                             If mTRABAJADOR.FechaIniciaCredito >= mPERIODO.FechaInicial _
                            And mTRABAJADOR.FechaIniciaCredito <= mPERIODO.FechaFinal Then
 
-                                dblDINFON = DateDiff(DateInterval.Day, mTRABAJADOR.FechaIniciaCredito, mPERIODO.FechaFinal)
-                                dblDIAS = dblDINFON
+                                dblDIAS = DateDiff(DateInterval.Day, mTRABAJADOR.FechaIniciaCredito, mPERIODO.FechaFinal)
                             End If
 
                             ' ValorCredito × 2 / Dias_Bim gives a daily amount, which is then
