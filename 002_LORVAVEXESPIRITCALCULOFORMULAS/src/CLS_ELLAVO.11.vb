@@ -327,32 +327,10 @@ Partial Public Class CLS_ELLAVO
 
 
     Function c_PGR1_PERCEPCION_GRAVADA_(ByVal mTRABAJADOR As CLS_TRABAJADORc, ByVal mPERIODO As CLS_PERIODO, ByVal mCONCEPTOS As CLS_COLLECTION_CONCEPTOS)
-        Dim tmp_pgr1 As Double
-        Dim tmp_pgr2 As Double
-        Dim tmp_pgr3 As Double
         Try
-            tmp_pgr1 = 0
-            tmp_pgr2 = 0
-            tmp_pgr3 = 0
-
-
-            Dim Concepto As CLS_CONCEPTO
-            For Each Concepto In mCONCEPTOS
-                ' Reglamento holds a character code; only the codes of "P", "V" and "O" count.
-                ' Concepts with any other value are ignored.
-                Select Case Concepto.Reglamento
-                    Case Asc("P")
-                        tmp_pgr1 = tmp_pgr1 + Concepto.Gravado
-                    Case Asc("V")
-                        tmp_pgr2 = tmp_pgr2 + Concepto.Gravado
-                    Case Asc("O")
-                        tmp_pgr3 = tmp_pgr3 + Concepto.Gravado
-                End Select
-            Next
-            mCONCEPTOS("PGR1").Total = tmp_pgr1
-            mCONCEPTOS("PGR2").Total = tmp_pgr2
-            mCONCEPTOS("PGR3").Total = tmp_pgr3
-
+            ' Reglamento holds a character code; codes other than P, V or O are left out of every
+            ' base, and the three totals are overwritten.
+            GENERA_PERCEPCION_GRAVADA_(mTRABAJADOR, mPERIODO, mCONCEPTOS)
         Catch ex As Exception
             MessageBox.Show("c_PGR1_PERCEPCION_GRAVADA_ : " & ex.Message)
         End Try
