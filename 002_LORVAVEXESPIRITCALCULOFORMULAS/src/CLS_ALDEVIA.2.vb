@@ -146,15 +146,15 @@ Partial Public Class CLS_ALDEVIA
                             .Item("19").Gravado = .Item("19").Total - .Item("19").Exento
                         End If
                     ElseIf .Item("19").Cap1 <> 0 Then
-                        ' Each exclusion matches the trimmed code anywhere inside the parameter
-                        ' string. Leaving here also skips adding EX19 to EXEN.
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalTT, mTRABAJADOR.TipoTrabajador.Trim()) Then
+                        ' Each exclusion matches the trimmed code only as a whole entry of the
+                        ' parameter list. Leaving here also skips adding EX19 to EXEN.
+                        If mTRABAJADOR.TipoTrabajador.Trim() <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTRABAJADOR.TipoTrabajador.Trim() & ",") <> 0 Then
                             Exit Function
                         End If
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, mTRABAJADOR.ClaveDepartamento.Trim()) Then
+                        If mTRABAJADOR.ClaveDepartamento.Trim() <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim() & ",") <> 0 Then
                             Exit Function
                         End If
-                        If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, mTRABAJADOR.ClavePuesto.Trim()) Then
+                        If mTRABAJADOR.ClavePuesto.Trim() <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim() & ",") <> 0 Then
                             Exit Function
                         End If
 
@@ -196,11 +196,10 @@ Partial Public Class CLS_ALDEVIA
                     .Item("20").Total = mTRABAJADOR.SueldoDiario * .Item("DVAC").Total
                 End If
                 ' Every 6 vacation days add one day to concept 02 and to SEPD; for example, 12
-                ' days add 2. Concept 02's Total is then priced on the updated 02.Cap1, including
-                ' any days it already held.
+                ' days add 2. Only these added days are priced into concept 02's Total.
                 If .Item("DVAC").Total > 0 Then
                     .Item("02").Cap1 = .Item("02").Cap1 + (.Item("DVAC").Total / 6)
-                    .Item("02").Total = .Item("02").Total + (mTRABAJADOR.SueldoDiario * .Item("02").Cap1)
+                    .Item("02").Total = .Item("02").Total + (mTRABAJADOR.SueldoDiario * (.Item("DVAC").Total / 6))
                     .Item("SEPD").Total = .Item("SEPD").Total + (.Item("DVAC").Total / 6)
                 End If
                 .Item("PGR1").Total = .Item("PGR1").Total + .Item("20").Total
