@@ -384,20 +384,19 @@ Partial Public Class CLS_ALMEVEL
 
                 sConceptoAux = conc.Clave.Trim & ","
 
-                ' A comma is appended to the key, so the key only matches in Conceptos2pSn where
-                ' it is followed by a comma, and every key in that list, the last included, needs
-                ' a trailing comma. InStr returns 0 when the key is absent, so any position counts
-                ' as found.
-                If InStr(gPARAMS02.Conceptos2pSn, sConceptoAux) And conc.TipoConcepto.Trim = "P" And conc.Total <> 0 And conc.Totaliza Then
+                ' The list is wrapped in commas and searched for ",key,", so a key matches only a
+                ' whole entry of Conceptos2pSn, the last one included. InStr returns 0 when the key
+                ' is absent, so any position counts as found.
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & sConceptoAux) And conc.TipoConcepto.Trim = "P" And conc.Total <> 0 And conc.Totaliza Then
                     ' The rate is applied as a fraction: a total of 5000 with a rate of 0.03 adds
                     ' 150 to 2%SN and 5000 to B2%N.
                     mCONCEPTOS("2%SN").Total += conc.Total * gPARAMS02._2PorcientoSobreNomina
                     mCONCEPTOS("B2%N").Total += conc.Total
                 End If
 
-                ' No comma is appended here, and BIETU adds the concept whatever its type or
-                ' Totaliza flag.
-                If InStr(gPARAMS02.ConceptosIETU, conc.Clave.Trim) Then
+                ' ConceptosIETU is also matched on whole entries, and BIETU adds the concept
+                ' whatever its type or Totaliza flag.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & conc.Clave.Trim & ",") <> 0 Then
                     mCONCEPTOS("BIETU").Total += conc.Total
                 End If
             Next
@@ -479,11 +478,9 @@ Partial Public Class CLS_ALMEVEL
                 End If
 
                 If g_CONCEPTOS("50").Cap1 <> 0 Then
-                    ' CHEQ must already hold this run's value. A Cap1 that is already set is
-                    ' reduced by CHEQ and written back, so each call lowers the stored Cap1 by
-                    ' CHEQ again.
-                    g_CONCEPTOS("50").Cap1 = g_CONCEPTOS("50").Cap1 - g_CONCEPTOS("CHEQ").Total
-                    g_CONCEPTOS("50").Total = g_CONCEPTOS("50").Cap1
+                    ' CHEQ must already hold this run's value. Cap1 keeps the amount before
+                    ' CHEQ, and each run subtracts CHEQ from it into Total.
+                    g_CONCEPTOS("50").Total = g_CONCEPTOS("50").Cap1 - g_CONCEPTOS("CHEQ").Total
                     g_CONCEPTOS("50").Capturado = True
                     g_CONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                 ElseIf g_CONCEPTOS("50").Cap2 <> 0 Then
@@ -493,8 +490,8 @@ Partial Public Class CLS_ALMEVEL
                 Else
                     ' 50 is derived from 61 less CHEQ, so 61 has to be settled first, as it is
                     ' just above.
-                    g_CONCEPTOS("50").Cap1 = g_CONCEPTOS("61").Total - g_CONCEPTOS("CHEQ").Total
-                    g_CONCEPTOS("50").Total = g_CONCEPTOS("50").Cap1
+                    g_CONCEPTOS("50").Cap1 = g_CONCEPTOS("61").Total
+                    g_CONCEPTOS("50").Total = g_CONCEPTOS("50").Cap1 - g_CONCEPTOS("CHEQ").Total
                     g_CONCEPTOS("50").Capturado = True
                     g_CONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                 End If
