@@ -526,12 +526,11 @@ Partial Public Class CLS_ALMEVEL
 
                 Else
 
-                    ' InStr matches substrings, so a key is excluded whenever its text appears
-                    ' anywhere in the configured list, even inside a longer key. Leaving here
-                    ' skips every later step: 42 keeps its previous values and nothing is added to
-                    ' EX42 or EXEN.
-                    If InStr(gPARAMS02.NoPagaFondoDepto, mTRABAJADOR.ClaveDepartamento.Trim) Then Exit Function
-                    If InStr(gPARAMS02.NoPagaFondoPuesto, mTRABAJADOR.ClavePuesto.Trim) Then Exit Function
+                    ' A key is excluded only when it is a whole entry of the configured list, and a
+                    ' blank key never is. Leaving here skips every later step: 42 keeps its
+                    ' previous values and nothing is added to EX42 or EXEN.
+                    If mTRABAJADOR.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & mTRABAJADOR.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
+                    If mTRABAJADOR.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & mTRABAJADOR.ClavePuesto.Trim & ",") <> 0 Then Exit Function
 
                     mBase = (mCONCEPTOS("DVIG").Total + mCONCEPTOS("DVAC").Total + mCONCEPTOS("SEPD").Total)
                     mBase2 = mCONCEPTOS("DVAC").Total + mCONCEPTOS("DIASC").Total + mCONCEPTOS("DPEND").Total + mCONCEPTOS("DDESC").Total + mCONCEPTOS("SEPD").Total
