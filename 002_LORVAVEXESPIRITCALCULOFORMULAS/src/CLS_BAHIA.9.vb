@@ -12,10 +12,9 @@ Partial Public Class CLS_BAHIA
         Try
             Dim lcCONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
-            ' DateDiff with DateInterval.Year counts calendar-year boundaries crossed, not
-            ' completed years. Adding 1 makes the first year of service 1. Hired 31 Dec and period
-            ' ending 2 Jan gives 2.
-            Dim lAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            ' Completed years of service plus 1, so the first year of service is 1. Hired 31 Dec
+            ' and period ending 2 Jan gives 1.
+            Dim lAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim lDiasAguinaldo As Integer
             Dim lImporteAguinaldo As Double
             Dim lRow() As System.Data.DataRow
@@ -53,7 +52,7 @@ Partial Public Class CLS_BAHIA
         Try
             Dim lcCONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
-            Dim lAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim lAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim lDiasAguinaldo As Integer
             Dim lImporteAguinaldo As Double
             Dim lRow() As System.Data.DataRow
@@ -83,7 +82,7 @@ Partial Public Class CLS_BAHIA
         Try
             Dim lcCONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
-            Dim lAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim lAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim lDiasVacaciones As Integer
             Dim lImporteVaciones As Double
             Dim lRow() As System.Data.DataRow
@@ -113,7 +112,7 @@ Partial Public Class CLS_BAHIA
         Try
             Dim lcCONCEPTOS As CLS_COLLECTION_CONCEPTOS = mCONCEPTOS
 
-            Dim lAntiguedad As Integer = DateDiff(DateInterval.Year, mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
+            Dim lAntiguedad As Integer = MOD_FUNCIONES.AniosCumplidos(mTRABAJADOR.FechaIngreso, mPERIODO.FechaFinal) + 1
             Dim lDiasVacaciones As Integer
             Dim lPorcentajePrima As Double
             Dim lImportePrimaVacaciones As Double
@@ -401,12 +400,12 @@ Partial Public Class CLS_BAHIA
             Dim mConceptos2pSn As String
             mCONCEPTOS("2%SN").Total = 0
             For Each lcCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
-                ' The comma is appended so the key is matched against the comma-separated list in
-                ' Conceptos2pSn. The list needs a comma after every key, the last one included.
+                ' The comma is appended and the list is wrapped in commas, so the key matches only
+                ' a whole entry of Conceptos2pSn, the last one included.
                 mConceptos2pSn = lcCONCEPTO.Clave.Trim & ","
                 ' InStr returns a position, and any nonzero position counts as True. "And"
                 ' evaluates all four conditions every time.
-                If InStr(gPARAMS02.Conceptos2pSn, mConceptos2pSn) And _
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & mConceptos2pSn) And _
                     lcCONCEPTO.TipoConcepto.Trim = "P" And _
                     lcCONCEPTO.Total <> 0 And _
                     lcCONCEPTO.Totaliza = True Then
@@ -488,12 +487,10 @@ Partial Public Class CLS_BAHIA
                     lcCONCEPTOS("61").InsertIncidencia(mTRABAJADOR.Clave)
                 End If
                 If lcCONCEPTOS("50").Cap1 <> 0 Then
-                    lcCONCEPTOS("50").Cap1 = lcCONCEPTOS("50").Cap1 - lcCONCEPTOS("CHEQ").Total
-                    lcCONCEPTOS("50").Total = lcCONCEPTOS("50").Cap1
+                    lcCONCEPTOS("50").Total = lcCONCEPTOS("50").Cap1 - lcCONCEPTOS("CHEQ").Total
                     lcCONCEPTOS("50").Capturado = True
-                    ' Each pass through this branch lowers the stored 50 capture by the current
-                    ' CHEQ and saves it back as an incidence. A later run then starts from the
-                    ' already reduced Cap1.
+                    ' Cap1 keeps the amount before CHEQ and is saved back as an incidence; each
+                    ' run subtracts the current CHEQ from it into Total.
                     lcCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                 ElseIf lcCONCEPTOS("50").Cap2 <> 0 Then
                     lcCONCEPTOS("50").Total = lcCONCEPTOS("50").Cap2
@@ -502,8 +499,8 @@ Partial Public Class CLS_BAHIA
                 Else
                     ' This is derived from 61 net of CHEQ, so 61 and CHEQ must already hold this
                     ' run's values. For example, 61 = 1000 and CHEQ = 300 give 50 = 700.
-                    lcCONCEPTOS("50").Cap1 = lcCONCEPTOS("61").Total - lcCONCEPTOS("CHEQ").Total
-                    lcCONCEPTOS("50").Total = lcCONCEPTOS("50").Cap1
+                    lcCONCEPTOS("50").Cap1 = lcCONCEPTOS("61").Total
+                    lcCONCEPTOS("50").Total = lcCONCEPTOS("50").Cap1 - lcCONCEPTOS("CHEQ").Total
                     lcCONCEPTOS("50").Capturado = True
                     lcCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                 End If
