@@ -401,11 +401,9 @@ Partial Public Class CLS_BELRETRO
                             End If
 
                             If .Item("50").Cap1 <> 0 Then
-                                ' Cap1 is overwritten with itself less CHEQ and saved as an
-                                ' incidence, so every run reaching this branch subtracts CHEQ
-                                ' again.
-                                .Item("50").Cap1 = (.Item("50").Cap1 - .Item("CHEQ").Total)
-                                .Item("50").Total = (.Item("50").Cap1)
+                                ' Cap1 keeps the amount before CHEQ, and each run subtracts CHEQ
+                                ' from it into Total.
+                                .Item("50").Total = (.Item("50").Cap1 - .Item("CHEQ").Total)
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             Else
@@ -417,8 +415,8 @@ Partial Public Class CLS_BELRETRO
                                     Else
                                         ' CHEQ must already hold this run's value when concept 50
                                         ' is derived.
-                                        .Item("50").Cap1 = (.Item("61").Total - .Item("CHEQ").Total)
-                                        .Item("50").Total = (.Item("50").Cap1)
+                                        .Item("50").Cap1 = (.Item("61").Total)
+                                        .Item("50").Total = (.Item("50").Cap1 - .Item("CHEQ").Total)
                                         .Item("50").Capturado = True
                                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                                     End If
