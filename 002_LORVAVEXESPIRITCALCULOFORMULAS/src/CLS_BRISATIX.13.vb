@@ -328,10 +328,9 @@ Partial Public Class CLS_BRISATIX
                     End If
 
                     If rCONCEPTOS.Item("50").Cap1 <> 0 Then
-                        ' Cap1 persists between runs, so each run subtracts CHEQ from the stored
-                        ' value again.
-                        rCONCEPTOS.Item("50").Cap1 = rCONCEPTOS.Item("50").Cap1 - rCONCEPTOS.Item("CHEQ").Total
-                        rCONCEPTOS.Item("50").Total = rCONCEPTOS.Item("50").Cap1
+                        ' Cap1 persists between runs and keeps the amount before CHEQ; each run
+                        ' subtracts CHEQ from it into Total.
+                        rCONCEPTOS.Item("50").Total = rCONCEPTOS.Item("50").Cap1 - rCONCEPTOS.Item("CHEQ").Total
                         rCONCEPTOS.Item("50").Capturado = True
                         rCONCEPTOS.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                     ElseIf rCONCEPTOS.Item("50").Cap2 <> 0 Then
@@ -339,10 +338,10 @@ Partial Public Class CLS_BRISATIX
                     ElseIf rCONCEPTOS.Item("50").Cap3 <> 0 Then
                         rCONCEPTOS.Item("50").Total = rCONCEPTOS.Item("50").Cap3
                     Else
-                        ' The derived amount is saved as a capture, so the next run takes the Cap1
-                        ' branch and subtracts CHEQ once more.
-                        rCONCEPTOS.Item("50").Cap1 = rCONCEPTOS.Item("61").Total - rCONCEPTOS.Item("CHEQ").Total
-                        rCONCEPTOS.Item("50").Total = rCONCEPTOS.Item("50").Cap1
+                        ' 61 is saved as the capture, so the next run takes the Cap1 branch and
+                        ' gets the same amount.
+                        rCONCEPTOS.Item("50").Cap1 = rCONCEPTOS.Item("61").Total
+                        rCONCEPTOS.Item("50").Total = rCONCEPTOS.Item("50").Cap1 - rCONCEPTOS.Item("CHEQ").Total
                         rCONCEPTOS.Item("50").Capturado = True
                         rCONCEPTOS.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                     End If
