@@ -466,9 +466,9 @@ Partial Public Class CLS_CRYSTAL_BELVOTRA : Implements I_FORMULARIO
                         .Total = 0
                     End If
                 Else
-                    ' This is the same formula as the worker settlement. For example, 5000 -
-                    ' 800/2 = 4600.
-                    .Total = (mCONCEPTOS.Item("54").AcumuladoAnual - (mCONCEPTOS.Item("71").Total / 2))
+                    ' This is the same formula as the worker settlement, based on concept 54A.
+                    ' For example, 5000 - 800/2 = 4600.
+                    .Total = (mCONCEPTOS.Item("54A").AcumuladoAnual - (mCONCEPTOS.Item("71").Total / 2))
                 End If
             End With
         Catch ex As Exception
