@@ -475,10 +475,9 @@ Partial Public Class CLS_CRYSTAL_CIS
             With mCONCEPTOS.Item("02I")
                 If .Capturado Then
                     If (.Cap1) Then 'El dato se obtiene de la captura del concepto como un día
-                        ' Captured days go to DIASC. Unlike the uncaptured case, this branch
-                        ' deducts them.
+                        ' Captured days go to DIASC and are paid, as in the uncaptured case.
                         mCONCEPTOS.Item("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1 'Obtengo el valor total a pagar
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario 'Obtengo el valor total a pagar
                     ElseIf (.Cap2) Then 'El dato se obtiene de la captura del concepto como Importe
                         .Total = .Cap2
                     ElseIf (.Cap3) Then
