@@ -639,8 +639,8 @@ Es_Capturado:
                         End If
                     End If
                 Else
-                    ' The same formula as the worker's payout, based on concept 54.
-                    .Total = mCONCEPTOS.Item("54").AcumuladoAnual - (mCONCEPTOS.Item("71").Total / 2)
+                    ' The same formula as the worker's payout, based on concept 54A.
+                    .Total = mCONCEPTOS.Item("54A").AcumuladoAnual - (mCONCEPTOS.Item("71").Total / 2)
                 End If
             End With
         Catch ex As Exception
