@@ -83,10 +83,9 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
                             ' Concept 61 is settled before 50 because the fallback for 50 is
                             ' taken from 61's total.
                             If .Item("50").Cap1 <> 0 Then
-                                ' Cap1 is overwritten, so each pass subtracts CHEQ from the
-                                ' value the previous pass left.
-                                .Item("50").Cap1 = .Item("50").Cap1 - mCONCEPTOS.Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                ' Cap1 keeps the amount before CHEQ, and each pass subtracts
+                                ' CHEQ from it into Total.
+                                .Item("50").Total = .Item("50").Cap1 - mCONCEPTOS.Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             Else
@@ -96,8 +95,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA
                                     If .Item("50").Cap3 <> 0 Then
                                         .Item("50").Total = .Item("50").Cap3
                                     Else
-                                        .Item("50").Cap1 = .Item("61").Total - mCONCEPTOS.Item("CHEQ").Total
-                                        .Item("50").Total = .Item("50").Cap1
+                                        .Item("50").Cap1 = .Item("61").Total
+                                        .Item("50").Total = .Item("50").Cap1 - mCONCEPTOS.Item("CHEQ").Total
                                         .Item("50").Capturado = True
                                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                                     End If
