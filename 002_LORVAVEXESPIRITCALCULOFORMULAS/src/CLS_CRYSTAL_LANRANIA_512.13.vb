@@ -527,11 +527,9 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                 End If
 
                 If wCONCEPTOS("50").Cap1 <> 0 Then
-                    ' Cap1 is overwritten with Cap1 minus CHEQ. A second run on the same data
-                    ' subtracts CHEQ again from the already reduced value, so CHEQ must be
-                    ' final before this runs.
-                    wCONCEPTOS("50").Cap1 = wCONCEPTOS("50").Cap1 - wCONCEPTOS("CHEQ").Total
-                    wCONCEPTOS("50").Total = wCONCEPTOS("50").Cap1
+                    ' Cap1 keeps the amount before CHEQ, and each run subtracts CHEQ from it
+                    ' into Total, so CHEQ must be final before this runs.
+                    wCONCEPTOS("50").Total = wCONCEPTOS("50").Cap1 - wCONCEPTOS("CHEQ").Total
                     wCONCEPTOS("50").Capturado = True
                     wCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                 ElseIf wCONCEPTOS("50").Cap2 <> 0 Then
@@ -539,8 +537,8 @@ Partial Public Class CLS_CRYSTAL_LANRANIA_512
                 ElseIf wCONCEPTOS("50").Cap3 <> 0 Then
                     wCONCEPTOS("50").Total = wCONCEPTOS("50").Cap3
                 Else
-                    wCONCEPTOS("50").Cap1 = wCONCEPTOS("61").Total - wCONCEPTOS("CHEQ").Total
-                    wCONCEPTOS("50").Total = wCONCEPTOS("50").Cap1
+                    wCONCEPTOS("50").Cap1 = wCONCEPTOS("61").Total
+                    wCONCEPTOS("50").Total = wCONCEPTOS("50").Cap1 - wCONCEPTOS("CHEQ").Total
                     wCONCEPTOS("50").Capturado = True
                     wCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                 End If
