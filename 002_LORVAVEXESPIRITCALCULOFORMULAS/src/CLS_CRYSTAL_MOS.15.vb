@@ -418,9 +418,9 @@ Partial Public Class CLS_CRYSTAL_MOS : Implements I_FORMULARIO
 					mC = mCONCEPTOS.Item("B2%N")
 					mC.Total += mCON.Total
 				End If
-				' The IETU list is matched without a trailing comma, and the concept's type, its
-				' total and its Totaliza flag are all ignored.
-				If InStr(gPARAMS02.ConceptosIETU, mCON.Clave.Trim) Then
+				' The IETU list is matched on whole entries, and the concept's type, its total
+				' and its Totaliza flag are all ignored.
+				If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCON.Clave.Trim & ",") <> 0 Then
 					Dim mC As CLS_CONCEPTO
 					mC = mCONCEPTOS.Item("BIETU")
 					mC.Total += mCON.Total
