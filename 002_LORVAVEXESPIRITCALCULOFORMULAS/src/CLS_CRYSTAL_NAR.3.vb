@@ -38,11 +38,11 @@ Partial Public Class CLS_CRYSTAL_NAR
 
                         Dim Limite As Double = lCONCEPTOS("10").Exento + lCONCEPTOS("17").Exento + lCONCEPTOS("18").Exento
                         If Limite > mTopeHorasExtras Then
-                            ' When the exempt parts of 10, 17 and 18 already exceed the cap, this
-                            ' replaces the exempt amount of 10C with the cap minus that sum. Those
-                            ' concepts must therefore be calculated before this one, so that their
-                            ' Exento values are current.
-                            lCONCEPTOS("10C").Exento = mTopeHorasExtras - Limite
+                            ' When the exempt parts of 10, 17 and 18 already exceed the cap, 10C
+                            ' is wholly taxable. Those concepts must therefore be calculated before
+                            ' this one, so that their Exento values are current.
+                            lCONCEPTOS("10C").Exento = 0
+                            lCONCEPTOS("10C").Gravado = lCONCEPTOS("10C").Total
                         End If
 
                     End If
