@@ -329,11 +329,9 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                 End If
 
                 If oConceptos.Item("50").Cap1 <> 0 Then   'Cheque divisas extranjeras
-                    ' Cap1 is overwritten with Cap1 minus CHEQ and stored as an incidence, so CHEQ
-                    ' must be final before this runs. The captured value is reduced in place
-                    ' rather than kept.
-                    oConceptos.Item("50").Cap1 = oConceptos.Item("50").Cap1 - oConceptos.Item("CHEQ").Total
-                    oConceptos.Item("50").Total = oConceptos.Item("50").Cap1
+                    ' Cap1 keeps the amount before CHEQ, and each run subtracts CHEQ from it into
+                    ' Total, so CHEQ must be final before this runs.
+                    oConceptos.Item("50").Total = oConceptos.Item("50").Cap1 - oConceptos.Item("CHEQ").Total
                     oConceptos.Item("50").Capturado = True
                     oConceptos.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                 ElseIf oConceptos.Item("50").Cap2 <> 0 Then   'Cheque divisas extranjeras
@@ -344,8 +342,8 @@ Partial Public Class CLS_CRYSTAL_NAR_033
                 Else 'Si no hay Dato Capturado 
                     ' The default cheque amount is the final 61 minus CHEQ, so 61 must be settled
                     ' above first.
-                    oConceptos.Item("50").Cap1 = oConceptos.Item("61").Total - oConceptos.Item("CHEQ").Total
-                    oConceptos.Item("50").Total = oConceptos.Item("50").Cap1
+                    oConceptos.Item("50").Cap1 = oConceptos.Item("61").Total
+                    oConceptos.Item("50").Total = oConceptos.Item("50").Cap1 - oConceptos.Item("CHEQ").Total
                     oConceptos.Item("50").Capturado = True
                     oConceptos.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                 End If
