@@ -267,10 +267,10 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                             End If
 
                             If .Item("50").Cap1 <> 0 Then
-                                ' Concept 50 is reduced by CHEQ, so CHEQ must already be computed
-                                ' when this runs.
-                                .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                ' Cap1 keeps the amount before CHEQ, and each run subtracts CHEQ
+                                ' from it into Total, so CHEQ must already be computed when
+                                ' this runs.
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             ElseIf .Item("50").Cap2 <> 0 Then
@@ -278,8 +278,8 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                             ElseIf .Item("50").Cap3 <> 0 Then
                                 .Item("50").Total = .Item("50").Cap3
                             Else
-                                .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                .Item("50").Cap1 = .Item("61").Total
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
