@@ -176,7 +176,10 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032
                                 .Item("10C").Gravado = .Item("10C").Total - Primer5Horas
                             End If
                             ExentoOtras = .Item("10").Exento + .Item("17").Exento + .Item("18").Exento
-                            If ExentoOtras > Primer5Horas Then .Item("10C").Exento = Primer5Horas - ExentoOtras
+                            If ExentoOtras > Primer5Horas Then
+                                .Item("10C").Exento = 0
+                                .Item("10C").Gravado = .Item("10C").Total
+                            End If
                         End If
                         ' EX10 and EXEN are increased rather than assigned, so they must be reset
                         ' before the period is calculated, and this rule must run once per period.
