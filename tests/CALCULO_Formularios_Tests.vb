@@ -146,6 +146,17 @@ Public Class CALCULO_Formularios_Tests
         Assert.Equal(2 * 480.0, Importe("8661", "202700", "02I"), 2)
     End Sub
 
+    ''' <summary>CRYSTAL_NAR: el IMSS capturado (52, Cap1 = 100) es un importe: d_52_Imss lo cobra tal cual y los días
+    ''' pagados (DNOM) siguen siendo los 5 del ingreso (11 de diciembre) al fin del periodo.</summary>
+    <Fact>
+    Public Sub CrystalNar_ImssCapturadoNoSumaDiasPagados()
+        Captura("8641", "864", "202698", "52", 100, 0)
+        Dim avisos As List(Of String) = Calcula("864", "202698")
+        Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
+        Assert.Equal(100.0, Importe("8641", "202698", "52"), 2)
+        Assert.Equal(5.0, Importe("8641", "202698", "DNOM"), 2)
+    End Sub
+
     ''' <summary>CRYSTAL_VTA: p_02P_PermisoPaternidad paga los días capturados de permiso de paternidad (Cap1) al sueldo
     ''' diario, como los que toma de DPXP.</summary>
     <Fact>

@@ -178,11 +178,10 @@ Partial Public Class CLS_CRYSTAL_NAR
                         DiasFaltasMedicas = IIf(DiasFaltasMedicas < 0, 0, DiasFaltasMedicas)
 
                         ' For a captured value, the first non-zero of Cap1, Cap2 and Cap3 wins,
-                        ' and all zero gives 0. Only a Cap1 value is also added to DNOM.
+                        ' and all zero gives 0.
                         If IMSS.Capturado Then
                             If Not IMSS.Cap1 = 0 Then
                                 IMSS.Total = IMSS.Cap1
-                                mCONCEPTOS.Item("DNOM").Total += IMSS.Cap1
                             ElseIf Not IMSS.Cap2 = 0 Then
                                 IMSS.Total = IMSS.Cap2
                             ElseIf Not IMSS.Cap3 = 0 Then
