@@ -345,9 +345,9 @@ Partial Public Class CLS_ALDEVIA
             For Each lconcepto As CLS_CONCEPTO In mCONCEPTOS
                 lcadena = lconcepto.Clave.Trim & ","
                 ' InStr returns a position, and True converts to -1, so "position And True" stays
-                ' non-zero and this works as a logical test. Each key in Conceptos2pSn must be
-                ' followed by a comma to match.
-                If InStr(gPARAMS02.Conceptos2pSn, lcadena) And (lconcepto.TipoConcepto.Trim = "P") Then
+                ' non-zero and this works as a logical test. The list is wrapped in commas, so
+                ' only a whole entry of Conceptos2pSn matches.
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & lcadena) And (lconcepto.TipoConcepto.Trim = "P") Then
                     ' This adds to the existing 2%SN total and never resets it, so the total must
                     ' start at zero before each run. The rate multiplies directly with no /100: if
                     ' it holds 0.02, a 5000 earning adds 100.

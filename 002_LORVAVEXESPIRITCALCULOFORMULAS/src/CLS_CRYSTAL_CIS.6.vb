@@ -465,7 +465,7 @@ Partial Public Class CLS_CRYSTAL_CIS
                         End If
                     End If
                 Else
-                    .Total = (mCONCEPTOS.Item("54").AcumuladoAnual) - (mCONCEPTOS.Item("71").Total / 2)
+                    .Total = (mCONCEPTOS.Item("54A").AcumuladoAnual) - (mCONCEPTOS.Item("71").Total / 2)
                 End If
             End With
         Catch ex As Exception

@@ -82,10 +82,9 @@ Partial Public Class CLS_CRYSTAL_MOS
                                 End If
 
                                 If mCONCEPTOS("50").Cap1 Then
-                                    ' Cap1 is overwritten with the amount net of CHEQ, so the
-                                    ' captured figure before the subtraction is not kept.
-                                    mCONCEPTOS.Item("50").Cap1 = mCONCEPTOS.Item("50").Cap1 - mCONCEPTOS.Item("CHEQ").Total
-                                    mCONCEPTOS.Item("50").Total = mCONCEPTOS.Item("50").Cap1
+                                    ' Cap1 keeps the captured amount before CHEQ, and each run
+                                    ' subtracts CHEQ from it into Total.
+                                    mCONCEPTOS.Item("50").Total = mCONCEPTOS.Item("50").Cap1 - mCONCEPTOS.Item("CHEQ").Total
                                     mCONCEPTOS.Item("50").Capturado = True
                                     mCONCEPTOS.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                                 Else
@@ -97,9 +96,9 @@ Partial Public Class CLS_CRYSTAL_MOS
                                         Else
                                             ' Reads the 61 total set above, so 61 must be worked
                                             ' out before 50. With 850 and a CHEQ of 300, Cap1
-                                            ' becomes 550.
-                                            mCONCEPTOS.Item("50").Cap1 = mCONCEPTOS.Item("61").Total - mCONCEPTOS.Item("CHEQ").Total
-                                            mCONCEPTOS.Item("50").Total = mCONCEPTOS.Item("50").Cap1
+                                            ' keeps 850 and Total becomes 550.
+                                            mCONCEPTOS.Item("50").Cap1 = mCONCEPTOS.Item("61").Total
+                                            mCONCEPTOS.Item("50").Total = mCONCEPTOS.Item("50").Cap1 - mCONCEPTOS.Item("CHEQ").Total
                                             mCONCEPTOS.Item("50").Capturado = True
                                             mCONCEPTOS.Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                                         End If

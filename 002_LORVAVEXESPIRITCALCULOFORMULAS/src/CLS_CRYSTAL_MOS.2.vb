@@ -167,9 +167,9 @@ Partial Public Class CLS_CRYSTAL_MOS
                         ' InStr returns a position, so any nonzero match exits. Leaving here skips
                         ' setting Exento and Gravado, so they keep earlier values while Total is
                         ' 0.
-                        If InStr(gPARAMS02.NoPagaFondoDepto, mTrab.ClaveDepartamento.Trim) Then Exit Function
+                        If mTrab.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & mTrab.ClaveDepartamento.Trim & ",") <> 0 Then Exit Function
 
-                        If InStr(gPARAMS02.NoPagaFondoPuesto, mTrab.ClavePuesto.Trim) Then Exit Function
+                        If mTrab.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & mTrab.ClavePuesto.Trim & ",") <> 0 Then Exit Function
 
                         dpHorasPlena = oConceptos("DVIG").Total + oConceptos("DVAC").Total + oConceptos("SEPD").Total 'd_plena_tre
 

@@ -116,12 +116,10 @@ Partial Public Class CLS_CRYSTAL_NORVALIX_032 : Implements I_FORMULARIO
             d_12_DaysCV = IIf(d_12_DaysCV < 0, 0, d_12_DaysCV)
 
             ' Among the captured values, the first non-zero of Cap1, Cap2, Cap3 wins, and all
-            ' zero gives 0. Only the Cap1 path also adds the amount to DNOM. 52A is not
-            ' touched on the captured path.
+            ' zero gives 0. 52A is not touched on the captured path.
             If c.Capturado Then
                 If c.Cap1 <> 0 Then
                     c.Total = c.Cap1
-                    lCONCEPTOS("DNOM").Total += c.Cap1
                 ElseIf c.Cap2 <> 0 Then
                     c.Total = c.Cap2
                 ElseIf c.Cap3 <> 0 Then
