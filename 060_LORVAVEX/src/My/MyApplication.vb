@@ -45,8 +45,9 @@ Namespace My
                         LORVAVEX.PROCNASA.[GLOBAL].gUsuario = LORVAVEX.PROCNASA.Classes.CLS_USUARIO.GetUsuaurioByLogin_(e.CommandLine(0))
                     Else
                         MessageBox.Show("No existe el [Usuario] especificado.", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                        End
                     End If
-                    ' The screen code is handled even when sign-in failed.
+                    ' Only a signed-in user gets here: a failed sign-in ends the program.
                     If e.CommandLine.Count > 2 Then
                         MOD_GLOBAL.AppParams = e.CommandLine(2)
                         chkAppParams()
