@@ -279,12 +279,11 @@ Partial Public Class CLS_CRYSTAL_SFN
                             End If
 
                             ' CHEQ is read as earlier formulas left it, so it must already hold
-                            ' this period's amount. Cap1 is overwritten with the reduced value
-                            ' before it is stored.
+                            ' this period's amount. Cap1 keeps the amount before CHEQ, and each
+                            ' run subtracts CHEQ from it into Total.
                             If .Item("50").Cap1 <> 0 Then
 
-                                .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
 
@@ -294,9 +293,9 @@ Partial Public Class CLS_CRYSTAL_SFN
                                 .Item("50").Total = .Item("50").Cap3
                             Else
 
-                                .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
+                                .Item("50").Cap1 = .Item("61").Total
 
-                                .Item("50").Total = .Item("50").Cap1
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
