@@ -189,17 +189,16 @@ Partial Public Class CLS_CRYSTAL_SHAM
             For Each mCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
                 nCLAVE_CONCEPTO = mCONCEPTO.Clave.Trim & ","
 
-                ' Each key is matched with a trailing comma against Conceptos2pSn. A non-zero
+                ' Each key is matched as a whole entry of Conceptos2pSn. A non-zero
                 ' InStr position counts as True. The rate is applied per concept. For example, a
                 ' rate of 0.02 on 10000 adds 200 to 2%SN and 10000 to B2%N.
-                If InStr(gPARAMS02.Conceptos2pSn, nCLAVE_CONCEPTO) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & nCLAVE_CONCEPTO) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
                     mCONCEPTOS("2%SN").Total += (mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina)
                     mCONCEPTOS("B2%N").Total += (mCONCEPTO.Total)
                 End If
 
-                ' Unlike the 2%SN check, this match has no trailing comma. Any key found as a
-                ' substring of ConceptosIETU adds to BIETU.
-                If InStr(gPARAMS02.ConceptosIETU, mCONCEPTO.Clave.Trim) Then
+                ' ConceptosIETU is also matched on whole entries. Any listed key adds to BIETU.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & mCONCEPTO.Clave.Trim & ",") <> 0 Then
                     mCONCEPTOS("BIETU").Total += (mCONCEPTO.Total)
                 End If
 
@@ -274,8 +273,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
                 ' Concept 50 reads CHEQ as it stands at this point, so CHEQ must already hold its
                 ' value before this formula runs. In the derived case, 50 is 61 minus CHEQ.
                 If oCONCEPTOS("50").Cap1 <> 0 Then
-                    oCONCEPTOS("50").Cap1 = oCONCEPTOS("50").Cap1 - oCONCEPTOS("CHEQ").Total
-                    oCONCEPTOS("50").Total = oCONCEPTOS("50").Cap1
+                    oCONCEPTOS("50").Total = oCONCEPTOS("50").Cap1 - oCONCEPTOS("CHEQ").Total
                     oCONCEPTOS("50").Capturado = True
                     oCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                 ElseIf oCONCEPTOS("50").Cap2 <> 0 Then
@@ -283,8 +281,8 @@ Partial Public Class CLS_CRYSTAL_SHAM
                 ElseIf oCONCEPTOS("50").Cap3 <> 0 Then
                     oCONCEPTOS("50").Total = oCONCEPTOS("50").Cap3
                 Else
-                    oCONCEPTOS("50").Cap1 = oCONCEPTOS("61").Total - oCONCEPTOS("CHEQ").Total
-                    oCONCEPTOS("50").Total = oCONCEPTOS("50").Cap1
+                    oCONCEPTOS("50").Cap1 = oCONCEPTOS("61").Total
+                    oCONCEPTOS("50").Total = oCONCEPTOS("50").Cap1 - oCONCEPTOS("CHEQ").Total
                     oCONCEPTOS("50").Capturado = True
                     oCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                 End If
