@@ -431,9 +431,9 @@ Partial Public Class CLS_CRYSTAL_SYMERIO_518
                         .Item("2%SN").Total += vCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina
                         .Item("B2%N").Total += vCONCEPTO.Total
                     End If
-                    ' This is a plain substring test with no delimiter and no type or Totaliza
-                    ' filter, so any concept whose key appears inside ConceptosIETU is added.
-                    If InStr(gPARAMS02.ConceptosIETU, vCONCEPTO.Clave.Trim) Then
+                    ' ConceptosIETU is also matched on whole entries, with no type or Totaliza
+                    ' filter, so every listed concept is added.
+                    If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & vCONCEPTO.Clave.Trim & ",") <> 0 Then
                         .Item("BIETU").Total += vCONCEPTO.Total
                     End If
                 Next
