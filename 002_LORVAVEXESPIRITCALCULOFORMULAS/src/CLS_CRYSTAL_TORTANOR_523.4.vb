@@ -130,14 +130,13 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
 
                             Dim wImp1Cred As Double
                             ' A positive net (tax minus subsidy) goes to 51 and a negative one
-                            ' to 51A as a negative amount. When it is exactly zero neither
-                            ' branch runs, and 51 and 51A keep their previous totals.
+                            ' to 51A as a negative amount. When it is exactly zero both are 0.
                             wImp1Cred = mCONCEPTOS.Item("IMP1").Total - mCONCEPTOS.Item("CRED").Total
                             If wImp1Cred > 0 Then
                                 mCONCEPTOS.Item("51").Total = wImp1Cred
                                 mCONCEPTOS.Item("51A").Total = 0
 
-                            ElseIf wImp1Cred < 0 Then
+                            Else
 
                                 mCONCEPTOS.Item("51").Total = 0
                                 mCONCEPTOS.Item("51A").Total = wImp1Cred
@@ -291,7 +290,7 @@ Partial Public Class CLS_CRYSTAL_TORTANOR_523
                                 mCONCEPTOS.Item("51").Total = wImp1Cred
                                 mCONCEPTOS.Item("51A").Total = 0
 
-                            ElseIf wImp1Cred < 0 Then
+                            Else
 
                                 mCONCEPTOS.Item("51").Total = 0
                                 mCONCEPTOS.Item("51A").Total = wImp1Cred
