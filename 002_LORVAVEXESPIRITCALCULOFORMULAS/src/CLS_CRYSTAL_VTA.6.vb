@@ -157,11 +157,10 @@ Partial Public Class CLS_CRYSTAL_VTA
             Dias_ces_pat = IIf(Dias_ces_pat < 0, 0, Dias_ces_pat)
 
             If SSET.Capturado Then
-                ' Cap1 wins over Cap2, which wins over Cap3. Only Cap1 is also added to the DNOM
-                ' total, and all three at zero force the total to zero.
+                ' Cap1 wins over Cap2, which wins over Cap3, and all three at zero force the total
+                ' to zero.
                 If SSET.Cap1 <> 0 Then
                     SSET.Total = SSET.Cap1
-                    mCONCEPTOS("DNOM").Total += SSET.Cap1
                 ElseIf SSET.Cap2 <> 0 Then
                     SSET.Total = SSET.Cap2
                 ElseIf SSET.Cap3 <> 0 Then
@@ -596,7 +595,7 @@ Partial Public Class CLS_CRYSTAL_VTA
                             ' Credits granted on or before this date use a table percentage chosen
                             ' by how many minimum wages the integrated wage equals. Later credits
                             ' take ValorCredito directly as the percentage.
-                            If mTRABAJADOR1.FechaOtorgamiento <= CDate("30/1/1998") Then
+                            If mTRABAJADOR1.FechaOtorgamiento <= New Date(1998, 1, 30) Then
                                 SMZona = MOD_FUNCIONES.GetSalarioMinimo_(mTRABAJADOR1, Periodo)
 
                                 porcentaje = mTRABAJADOR1.SueldoIntegrado / SMZona
