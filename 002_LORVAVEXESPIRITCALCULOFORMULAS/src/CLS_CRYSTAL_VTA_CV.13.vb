@@ -247,10 +247,9 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
 
 
                             If .Item("50").Cap1 <> 0 Then
-                                ' Cap1 is overwritten with itself minus CHEQ and saved as an
-                                ' incidence, so CHEQ must already hold this period's amount.
-                                .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                ' Cap1 keeps the amount before CHEQ, and each run subtracts CHEQ
+                                ' from it into Total, so CHEQ must already hold this period's amount.
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             ElseIf .Item("50").Cap2 <> 0 Then
@@ -258,10 +257,10 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
                             ElseIf .Item("50").Cap3 <> 0 Then
                                 .Item("50").Total = .Item("50").Cap3
                             Else
-                                ' With nothing captured, 50 is 61 minus CHEQ and is stored as
-                                ' Cap1, so the next pass takes the Cap1 branch.
-                                .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                ' With nothing captured, 61 is stored as Cap1 and 50 is 61
+                                ' minus CHEQ, so the next pass takes the Cap1 branch.
+                                .Item("50").Cap1 = .Item("61").Total
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
