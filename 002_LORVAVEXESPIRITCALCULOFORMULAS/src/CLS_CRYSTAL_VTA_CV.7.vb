@@ -558,7 +558,7 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
                                     (mManuales.Item("PGR1").AcumuladoMensual + _
                                     oCalculos.Item("PGR1").Total + _
                                     mManuales.Item("PSGR").AcumuladoMensual + _
-                                    oCalculos.Item("PSGR").Total) / mDiasTotales * _
+                                    oCalculos.Item("PSGR").Total) / mTotalDiasCalculo * _
                                         mDiasProyecta _
                                , 0)
 
