@@ -215,10 +215,9 @@ Partial Public Class CLS_FLAMENCO_CV
                     End If
 
                     If .Item("50").Cap1 <> 0 Then
-                        ' Cap1 is overwritten with the reduced amount, so CHEQ is taken off
-                        ' whatever Cap1 holds at each call.
-                        .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                        .Item("50").Total = .Item("50").Cap1
+                        ' Cap1 keeps the amount before CHEQ, and each call subtracts CHEQ from
+                        ' it into Total.
+                        .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                         .Item("50").Capturado = True
                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                     ElseIf .Item("50").Cap2 <> 0 Then
@@ -228,8 +227,8 @@ Partial Public Class CLS_FLAMENCO_CV
                     Else
                         ' For example, 61 at 4,700 and CHEQ at 1,200 give 3,500. This reads CHEQ,
                         ' so CHEQ must already hold this period's amount.
-                        .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                        .Item("50").Total = .Item("50").Cap1
+                        .Item("50").Cap1 = .Item("61").Total
+                        .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                         .Item("50").Capturado = True
                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                     End If
