@@ -43,10 +43,7 @@ Partial Public Class CLS_GARREZO
 
             If mCONCEPTO.Capturado Then
                 If mCONCEPTO.Cap1 <> 0 Then
-                    ' A captured Cap1 also overwrites the DVIG total. Any concept that reads DVIG
-                    ' days after this point, such as 56 or 59 here, uses that amount.
                     mCONCEPTO.Total = mCONCEPTO.Cap1
-                    mCONCEPTOS.Item("DVIG").Total = mCONCEPTO.Cap1
                 ElseIf mCONCEPTO.Cap2 <> 0 Then
                     mCONCEPTO.Total = mCONCEPTO.Cap2
                 ElseIf mCONCEPTO.Cap3 <> 0 Then
