@@ -23,13 +23,11 @@ Partial Public Class CLS_GARREZO : Implements I_FORMULARIO
             Dim cx As String
             Dim ito As Double
             cx = gPARAMS02.ConceptosPrevisionSocial
-            ' A String is enumerated one Char at a time, so each character of
-            ' ConceptosPrevisionSocial is used as one concept key. Only single-character keys can
-            ' be listed here.
-            For Each cc In cx
+            ' Each comma-separated entry of ConceptosPrevisionSocial is used whole as one concept key.
+            For Each cc In cx.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
                 ' This adds onto whatever "49" already holds, so calling the method twice in one
                 ' run counts the listed concepts twice.
-                mCONC("49").Total += mCONC.Item(cc).Total
+                mCONC("49").Total += mCONC.Item(CStr(cc).Trim).Total
             Next
             ' The exempt part is the smaller of the benefit total and the cap. For example, with a
             ' total of 2000 and a cap of 1628, 1628 is exempt and 372 is taxable.
