@@ -112,9 +112,11 @@ Partial Public Class CLS_IXBEFEN
                             If mCONCEPTOS("01A").Cap1 <> 0 Then  'SALDO NETO
                                 ' Cap1 is in foreign currency. For example, Cap1 = 100 with
                                 ' TipoCambio = 20 gives 2000, and mSalarioSemanal is half of
-                                ' that, 1000. When only Cap2 is set, 01A.Total is left
-                                ' unchanged and mSalarioSemanal stays 0.
+                                ' that, 1000. Cap2 or Cap3 is taken as the total as is.
                                 mCONCEPTOS("01A").Total = (mCONCEPTOS("01A").Cap1 * gPARAMS02.TipoCambio)
+                                mSalarioSemanal = (mCONCEPTOS("01A").Total / 2)
+                            ElseIf mCONCEPTOS("01A").Cap2 <> 0 Then
+                                mCONCEPTOS("01A").Total = mCONCEPTOS("01A").Cap2
                                 mSalarioSemanal = (mCONCEPTOS("01A").Total / 2)
                             ElseIf mCONCEPTOS("01A").Cap3 <> 0 Then
                                 mCONCEPTOS("01A").Total = mCONCEPTOS("01A").Cap3
@@ -137,12 +139,10 @@ Partial Public Class CLS_IXBEFEN
                                 mCONCEPTOS("61").Capturado = True
                                 mCONCEPTOS("61").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
-                            ' When Cap1 is already set, CHEQ is subtracted from Cap1 itself
-                            ' and the reduced amount is stored back as the captured value, so
-                            ' every pass through this branch subtracts CHEQ again.
+                            ' When Cap1 is already set, it keeps the amount before CHEQ, and
+                            ' each run subtracts CHEQ from it into Total.
                             If mCONCEPTOS("50").Cap1 <> 0 Then
-                                mCONCEPTOS("50").Cap1 = mCONCEPTOS("50").Cap1 - mCONCEPTOS("CHEQ").Total
-                                mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap1
+                                mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap1 - mCONCEPTOS("CHEQ").Total
                                 mCONCEPTOS("50").Capturado = True
                                 mCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                             ElseIf mCONCEPTOS("50").Cap2 <> 0 Then
@@ -153,9 +153,9 @@ Partial Public Class CLS_IXBEFEN
                             Else
                                 ' This reads 61.Total, so 61 has to be settled above before
                                 ' 50. For example, 61 = 1000 and CHEQ = 200 give 50 = 800,
-                                ' which is also kept as the captured Cap1.
-                                mCONCEPTOS("50").Cap1 = mCONCEPTOS("61").Total - mCONCEPTOS("CHEQ").Total
-                                mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap1
+                                ' and 1000 is kept as the captured Cap1.
+                                mCONCEPTOS("50").Cap1 = mCONCEPTOS("61").Total
+                                mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap1 - mCONCEPTOS("CHEQ").Total
                                 mCONCEPTOS("50").Capturado = True
                                 mCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
