@@ -39,13 +39,16 @@ Partial Public Class CLS_IXNOMEX
             Dim DiasMes As Integer = DateTime.DaysInMonth(Year(mPERIODO_.FechaInicial), Month(mPERIODO_.FechaInicial))
             Dim Dolares As Double
             Concepto50 = mCONCEPTOS_("50").Total
-            ' If only Cap2 is nonzero, 01A's Total is not set here and Dolares stays 0.
+            ' A nonzero Cap2 or Cap3 is taken as the 01A total as is.
             If mCONCEPTOS_("01A").Cap1 <> 0 Or mCONCEPTOS_("01A").Cap2 <> 0 Or mCONCEPTOS_("01A").Cap3 <> 0 Then
                 If mCONCEPTOS_("01A").Cap1 <> 0 Then
                     ' Cap1 is converted at the exchange rate, and half of the result becomes the
                     ' default for concept 61. Example: Cap1 100 at rate 20 gives Total 2000 and
                     ' Dolares 1000.
                     mCONCEPTOS_("01A").Total = mCONCEPTOS_("01A").Cap1 * gPARAMS02.TipoCambio
+                    Dolares = (mCONCEPTOS_("01A").Total) / 2
+                ElseIf mCONCEPTOS_("01A").Cap2 <> 0 Then
+                    mCONCEPTOS_("01A").Total = mCONCEPTOS_("01A").Cap2
                     Dolares = (mCONCEPTOS_("01A").Total) / 2
                 ElseIf mCONCEPTOS_("01A").Cap3 <> 0 Then
                     mCONCEPTOS_("01A").Total = mCONCEPTOS_("01A").Cap3
@@ -71,10 +74,9 @@ Partial Public Class CLS_IXNOMEX
                 End If
 
                 If mCONCEPTOS_("50").Cap1 <> 0 Then
-                    ' Cap1 is overwritten with the amount net of CHEQ, so the stored capture keeps
-                    ' the net value.
-                    mCONCEPTOS_("50").Cap1 = mCONCEPTOS_("50").Cap1 - mCONCEPTOS_("CHEQ").Total
-                    mCONCEPTOS_("50").Total = mCONCEPTOS_("50").Cap1
+                    ' Cap1 keeps the amount before CHEQ, and each run subtracts CHEQ from it into
+                    ' Total.
+                    mCONCEPTOS_("50").Total = mCONCEPTOS_("50").Cap1 - mCONCEPTOS_("CHEQ").Total
                     '09/2018 modificaciones*****************************************************************
                     mCONCEPTOS_("50").Capturado = True
                     mCONCEPTOS_("50").InsertIncidencia(mTRABAJADOR.Clave)
@@ -89,9 +91,9 @@ Partial Public Class CLS_IXNOMEX
 
 
                     ' Concept 50 falls back to 61 minus CHEQ, so 61 must be set before this step.
-                    mCONCEPTOS_("50").Cap1 = (mCONCEPTOS_("61").Total - mCONCEPTOS_("CHEQ").Total)
+                    mCONCEPTOS_("50").Cap1 = mCONCEPTOS_("61").Total
 
-                    mCONCEPTOS_("50").Total = mCONCEPTOS_("50").Cap1
+                    mCONCEPTOS_("50").Total = mCONCEPTOS_("50").Cap1 - mCONCEPTOS_("CHEQ").Total
                     mCONCEPTOS_("50").Capturado = True
 
                     mCONCEPTOS_("50").InsertIncidencia(mTRABAJADOR.Clave)
