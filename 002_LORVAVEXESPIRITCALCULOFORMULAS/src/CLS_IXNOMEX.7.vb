@@ -496,9 +496,10 @@ Partial Public Class CLS_IXNOMEX
                     Else
                         ' IIf evaluates both branches, so the division runs even when Dias is 0.
                         ' With Double this gives Infinity or NaN instead of an exception, and the
-                        ' 0 branch is the one taken. Example: previous 0, current 5000, Dias 15,
-                        ' DiasProyecta 30.4 gives 10133.33.
-                        KpgrpV = IIf(Dias > 0, (mTRABAJADOR.PGR1_anterior + .Item("PGR1").Total) / Dias * DiasProyecta, 0)
+                        ' 0 branch is the one taken. The divisor is the month's accumulated days
+                        ' Cdias. Example: previous 0, current 5000, Cdias 15, DiasProyecta 30.4
+                        ' gives 10133.33.
+                        KpgrpV = IIf(Dias > 0, (mTRABAJADOR.PGR1_anterior + .Item("PGR1").Total) / Cdias * DiasProyecta, 0)
 
                     End If
                     ' A captured PGR1 replaces both the period total and the projection base, so
