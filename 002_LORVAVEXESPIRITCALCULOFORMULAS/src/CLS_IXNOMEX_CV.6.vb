@@ -428,8 +428,7 @@ Partial Public Class CLS_IXNOMEX_CV
     End Function
     Public Function p_43A_LiquidacionFondoAhorroEmpresa(mTRABAJADOR As CLS_TRABAJADORc, mPERIODO As CLS_PERIODO, mCONCEPTOS As CLS_COLLECTION_CONCEPTOS, mANUALES As CLS_COLLECTION_CONCEPTOS, mSALDOS As CLS_SALDOS_COLLECTION, mTIEMPoEXTRA As CLS_TIEMPOEXTRA_COLLECTION)
         Try
-            ' Uses the same concept 54 formula as the worker side, so without a capture 43 and 43A
-            ' come out equal.
+            ' Uses the worker-side formula on the company's accumulation 54A.
             With mCONCEPTOS.Item("43A")
                 If .Capturado Then
                     If Not .Cap1 = 0 Then
@@ -442,8 +441,8 @@ Partial Public Class CLS_IXNOMEX_CV
                         .Total = 0
                     End If
                 Else
-                    '(AcumuladoANUal(54)-S71)
-                    .Total = mCONCEPTOS.Item("54").AcumuladoAnual - (mCONCEPTOS.Item("71").Total / 2)
+                    '(AcumuladoANUal(54A)-S71)
+                    .Total = mCONCEPTOS.Item("54A").AcumuladoAnual - (mCONCEPTOS.Item("71").Total / 2)
                 End If
             End With
         Catch ex As Exception
