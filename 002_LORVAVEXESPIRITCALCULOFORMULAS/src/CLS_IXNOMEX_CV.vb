@@ -457,9 +457,9 @@ Partial Public Class CLS_IXNOMEX_CV
 
                     'validamos si se capturo en CAP1
                     If .Cap1 <> 0 Then
-                        ' Captured days overwrite DIASC.
+                        ' Captured days overwrite DIASC and are paid, as in the uncaptured case.
                         mCONCEPTOS.Item("DIASC").Total = .Cap1
-                        .Total = (.Cap1 * mTRABAJADOR.SueldoDiario) * -1
+                        .Total = (.Cap1 * mTRABAJADOR.SueldoDiario)
                         'validamos si se capturo en CAP2
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2
@@ -472,7 +472,6 @@ Partial Public Class CLS_IXNOMEX_CV
 
                 Else
                     .Cap1 = mCONCEPTOS.Item("DIASC").Total
-                    ' The amount computed from DIASC is not multiplied by -1.
                     .Total = (mCONCEPTOS.Item("DIASC").Total * mTRABAJADOR.SueldoDiario)
                 End If
 
