@@ -30,10 +30,6 @@ Partial Public Class CLS_JALSARA
             If mCONCEPTO.Capturado Then
                 If mCONCEPTO.Cap1 <> 0 Then
                     mCONCEPTO.Total = mCONCEPTO.Cap1
-                    ' A Cap1 amount is also added to the DVIG total, so anything that reads DVIG
-                    ' after this function sees the extra amount. Cap2 and Cap3 leave DVIG
-                    ' untouched.
-                    mCONCEPTOS("DVIG").Total += mCONCEPTO.Cap1
                 ElseIf mCONCEPTO.Cap2 <> 0 Then
                     mCONCEPTO.Total = mCONCEPTO.Cap2
                 ElseIf mCONCEPTO.Cap3 <> 0 Then
