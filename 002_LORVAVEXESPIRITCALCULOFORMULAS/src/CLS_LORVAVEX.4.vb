@@ -117,13 +117,11 @@ Partial Public Class CLS_LORVAVEX
             DiasSub_CF_EMP = IIf(DiasSub_CF_EMP < 0, 0, DiasSub_CF_EMP)
 
             ' With manual capture, the first nonzero of Cap1, Cap2, Cap3 wins, and all zero
-            ' gives 0. Only Cap1 is also added to the DNOM total. Concept 52A is not touched
-            ' in this branch.
+            ' gives 0. Concept 52A is not touched in this branch.
             If mC_52.Capturado = True Then
 
                 If mC_52.Cap1 <> 0 Then
                     mC_52.Total = mC_52.Cap1
-                    mCONCEPTOS("DNOM").Total += mC_52.Cap1
 
                 ElseIf mC_52.Cap2 <> 0 Then
                     mC_52.Total = mC_52.Cap2
