@@ -88,11 +88,9 @@ Partial Public Class CLS_LORVINOR
                             ' palante
                             If mCONCEPTOS("50").Cap1 <> 0 Then
 
-                                ' Cap1 is overwritten with the amount net of CHEQ.Total and then
-                                ' recorded as the capture. Each call subtracts the CHEQ total read
-                                ' at that moment from whatever Cap1 holds.
-                                mCONCEPTOS("50").Cap1 = mCONCEPTOS("50").Cap1 - mCONCEPTOS("CHEQ").Total
-                                mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap1
+                                ' Cap1 keeps the amount before CHEQ, and each run subtracts the
+                                ' CHEQ total read at that moment from it into Total.
+                                mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap1 - mCONCEPTOS("CHEQ").Total
                                 mCONCEPTOS("50").Capturado = True
                                 mCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
 
@@ -106,10 +104,10 @@ Partial Public Class CLS_LORVINOR
 
                             Else
                                 ' With no capture, 50 is 61 minus CHEQ, for example 8500 - 3000 =
-                                ' 5500. It is stored in Cap1 and recorded as an incidence, like 61
-                                ' above.
-                                mCONCEPTOS("50").Cap1 = mCONCEPTOS("61").Total - mCONCEPTOS("CHEQ").Total
-                                mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap1
+                                ' 5500. 61 is stored in Cap1 and 50 is recorded as an incidence,
+                                ' like 61 above.
+                                mCONCEPTOS("50").Cap1 = mCONCEPTOS("61").Total
+                                mCONCEPTOS("50").Total = mCONCEPTOS("50").Cap1 - mCONCEPTOS("CHEQ").Total
                                 mCONCEPTOS("50").Capturado = True
                                 mCONCEPTOS("50").InsertIncidencia(mTRABAJADOR.Clave)
 
