@@ -239,8 +239,7 @@ Partial Public Class CLS_MELRIVAN
                             ' This needs 61 and CHEQ to be final already, because 50 is derived
                             ' from them.
                             If .Item("50").Cap1 <> 0 Then
-                                .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             ElseIf .Item("50").Cap2 <> 0 Then
@@ -248,8 +247,8 @@ Partial Public Class CLS_MELRIVAN
                             ElseIf .Item("50").Cap3 <> 0 Then
                                 .Item("50").Total = .Item("50").Cap3
                             Else
-                                .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                .Item("50").Cap1 = .Item("61").Total
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
