@@ -572,12 +572,12 @@ Partial Public Class CLS_CRYSTAL_SFN : Implements I_FORMULARIO
             Isr = Conceptos("IMP1").Total - Conceptos("CRED").Total
 
             ' A positive result goes to 51 as tax, and a negative one to 51A as a negative credit.
-            ' A result of exactly zero leaves both as they were.
+            ' A result of exactly zero sets both to zero.
             If Isr > 0 Then
                 Conceptos("51").Total = Isr
                 Conceptos("51A").Total = 0.0
                 GoTo OMITE_ISRA
-            ElseIf Isr < 0 Then
+            Else
                 Conceptos("51").Total = 0.0
                 Conceptos("51A").Total = Isr
                 GoTo OMITE_ISRA

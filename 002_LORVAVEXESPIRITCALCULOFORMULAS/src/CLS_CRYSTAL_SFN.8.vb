@@ -104,8 +104,7 @@ Partial Public Class CLS_CRYSTAL_SFN
                 CONCEPTOS("SUBS").Total = 0
             End If
 
-            ' If the net is exactly zero neither branch runs, and 51 and 51A keep the totals
-            ' they already had.
+            ' If the net is exactly zero, 51 and 51A are both 0.
             ImpuestoNeto = CONCEPTOS("IMP1").Total - CONCEPTOS("CRED").Total
 
             '********************************************************************
@@ -114,7 +113,7 @@ Partial Public Class CLS_CRYSTAL_SFN
             If ImpuestoNeto > 0 Then
                 CONCEPTOS("51").Total = ImpuestoNeto
                 CONCEPTOS("51A").Total = 0
-            ElseIf ImpuestoNeto < 0 Then
+            Else
                 CONCEPTOS("51").Total = 0
                 CONCEPTOS("51A").Total = ImpuestoNeto
             End If

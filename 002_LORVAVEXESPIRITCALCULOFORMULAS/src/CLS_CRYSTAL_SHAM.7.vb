@@ -250,11 +250,11 @@ Partial Public Class CLS_CRYSTAL_SHAM
             NET = CCOL.Item("IMP1").Total - CCOL.Item("CRED").Total
 
             ' A positive net is withheld as 51. A negative net is stored as a negative 51A. A net
-            ' of exactly 0 leaves both as they were.
+            ' of exactly 0 sets both to 0.
             If NET > 0 Then
                 CCOL.Item("51").Total = NET
                 CCOL.Item("51A").Total = 0
-            ElseIf NET < 0 Then
+            Else
                 CCOL.Item("51").Total = 0
                 CCOL.Item("51A").Total = NET
             End If
@@ -388,7 +388,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
                 If NET > 0 Then
                     .Item("51").Total = NET
                     .Item("51A").Total = 0
-                ElseIf NET < 0 Then
+                Else
                     .Item("51").Total = 0
                     .Item("51A").Total = NET
                 End If
@@ -483,7 +483,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
                 If NET > 0 Then
                     .Item("51").Total = NET
                     .Item("51A").Total = 0
-                ElseIf NET < 0 Then
+                Else
                     .Item("51").Total = 0
                     .Item("51A").Total = NET
                 End If
@@ -681,7 +681,7 @@ Partial Public Class CLS_CRYSTAL_SHAM
                 If NET > 0 Then
                     .Item("51").Total = NET
                     .Item("51A").Total = 0
-                ElseIf NET < 0 Then
+                Else
                     .Item("51").Total = 0
                     .Item("51A").Total = NET
 

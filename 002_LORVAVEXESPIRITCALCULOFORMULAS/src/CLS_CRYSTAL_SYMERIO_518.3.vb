@@ -264,12 +264,12 @@ ByVal mTIEMPoEXTRA As CLS_TIEMPoEXTRA_COLLECTION)
                     If dtRow.Length > 0 Then COMP_EJECUTIVA = IIf(Not IsDBNull(dtRow(0)("COMP_EJECUTIVA")), dtRow(0)("COMP_EJECUTIVA"), False)
 
                     If COMP_EJECUTIVA = True Then
-                        ' InStr matches any substring of the parameter list, with no
-                        ' delimiters. Exiting here also skips setting Exento and Gravado.
-                        If InStr(gPARAMS02.NoPagaFondoDepto, mTRABAJADORc.ClaveDepartamento.Trim) <> 0 Then
+                        ' Only a whole entry of the list matches, and a blank key none.
+                        ' Exiting here also skips setting Exento and Gravado.
+                        If mTRABAJADORc.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Microsoft.VisualBasic.Replace(gPARAMS02.NoPagaFondoDepto, " ", "") & ",", "," & mTRABAJADORc.ClaveDepartamento.Trim & ",") <> 0 Then
                             Exit Function
                         End If
-                        If InStr(gPARAMS02.NoPagaFondoPuesto, mTRABAJADORc.ClavePuesto.Trim) <> 0 Then
+                        If mTRABAJADORc.ClavePuesto.Trim <> "" AndAlso InStr("," & Microsoft.VisualBasic.Replace(gPARAMS02.NoPagaFondoPuesto, " ", "") & ",", "," & mTRABAJADORc.ClavePuesto.Trim & ",") <> 0 Then
                             Exit Function
                         End If
                         DVIG = mCONCEPTOS.Item("DVIG").Total + mCONCEPTOS.Item("DVAC").Total + mCONCEPTOS.Item("SEPD").Total

@@ -437,14 +437,13 @@ Partial Public Class CLS_CRYSTAL_SYMERIO_518
             End If
 
             ' A positive net goes to 51 as withholding. A negative net goes to 51A as a
-            ' negative amount. At exactly 0 neither is written, and both keep their earlier
-            ' values.
+            ' negative amount. At exactly 0 both are 0.
             ISPT = CONC("IMP1").Total - CONC("CRED").Total
 
             If ISPT > 0 Then
                 CONC("51").Total = ISPT
                 CONC("51A").Total = 0
-            ElseIf ISPT < 0 Then
+            Else
                 CONC("51").Total = 0
                 CONC("51A").Total = ISPT
             End If
@@ -587,7 +586,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO_518
             If ISPT > 0 Then
                 CONC("51").Total = ISPT
                 CONC("51A").Total = 0
-            ElseIf ISPT < 0 Then
+            Else
                 CONC("51").Total = 0
                 CONC("51A").Total = ISPT
             End If
@@ -722,7 +721,7 @@ Partial Public Class CLS_CRYSTAL_SYMERIO_518
             ' Both the subsidy and the credit are subtracted from the tax here.
             ISR = CONC("IMP1").Total - (CONC("SUBS").Total + CONC("CRED").Total)
 
-            ' Unlike the other ISR routines, a net of exactly 0 falls into the Else branch and
+            ' As in the other ISR routines, a net of exactly 0 falls into the Else branch and
             ' writes 0 to both 51 and 51A.
             If ISR > 0 Then
                 CONC("51").Total = ISR

@@ -230,20 +230,20 @@ Public Class CLS_CRYSTAL_SYMERIO_518_fin
                     End If
                 ElseIf mCONCEPTOS_("19").Cap1 <> 0 Then 'aqui se determino que se capturo en dias
                     'validar que el tipo de trabajador tenga derecho
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalTT, mTRABAJADOR_.TipoTrabajador.Trim) Then
+                    If mTRABAJADOR_.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mTRABAJADOR_.TipoTrabajador.Trim & ",") <> 0 Then
                         ' An ineligible worker type only clears the captured flag and returns.
                         ' Totals already held by 19 and EX19 are not zeroed.
                         mCONCEPTOS_("19").Capturado = False
                         Exit Function
                     End If
 
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalDepto, mTRABAJADOR_.ClaveDepartamento.Trim) Then
+                    If mTRABAJADOR_.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mTRABAJADOR_.ClaveDepartamento.Trim & ",") <> 0 Then
                         'el departamento no tiene derecho a la prima dominical.
                         mCONCEPTOS_("19").Capturado = False
                         Exit Function
                     End If
                     'el puesto no tiene derecho a la prima dominical.
-                    If InStr(gPARAMS02.NoPagaPrimaDominicalPuesto, mTRABAJADOR_.ClavePuesto.Trim) Then
+                    If mTRABAJADOR_.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mTRABAJADOR_.ClavePuesto.Trim & ",") <> 0 Then
                         mCONCEPTOS_("19").Capturado = False
                         Exit Function
                     End If

@@ -119,13 +119,11 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
             CACIMSS_DOCUSAL = IIf(CACIMSS_DOCUSAL < 0, 0, CACIMSS_DOCUSAL)
             CACIMSS_INCAPA = IIf(CACIMSS_INCAPA < 0, 0, CACIMSS_INCAPA)
 
-            ' A captured amount takes the first non-zero of Cap1, Cap2, Cap3, else 0. Only Cap1 is
-            ' also added to DNOM. Exit Function skips the calculation, so 52A keeps its prior
-            ' value.
+            ' A captured amount takes the first non-zero of Cap1, Cap2, Cap3, else 0. Exit
+            ' Function skips the calculation, so 52A keeps its prior value.
             If mConcepto2.Capturado = True Then
                 If mConcepto2.Cap1 <> 0 Then
                     mConcepto2.Total = mConcepto2.Cap1
-                    mCollector("DNOM").Total += mConcepto2.Cap1
                 Else
                     If mConcepto2.Cap2 <> 0 Then
                         mConcepto2.Total = mConcepto2.Cap2
@@ -560,7 +558,7 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
 
                     If mTrabajador2.TipoCredito = 1 Or mTrabajador2.TipoCredito = 4 Then
                         '----------------------------------------------------------------------------------
-                        If mTrabajador2.FechaOtorgamiento <= "30/1/1998" Then
+                        If mTrabajador2.FechaOtorgamiento <= New Date(1998, 1, 30) Then
                             D_Minimopatron = IIf(mCONCEPTOS("56").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                             Dim miv9 As Double
                             ' The integrated salary is expressed in multiples of UMA or minimum

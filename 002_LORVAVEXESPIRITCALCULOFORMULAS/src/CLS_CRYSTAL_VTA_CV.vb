@@ -596,8 +596,8 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
     End Function
 
     ''' <summary>
-    ''' Same pattern as 02A, with the days kept in DIASC, except that the uncaptured total below is
-    ''' positive.
+    ''' Same pattern as 02A, with the days kept in DIASC, except that the days are paid positive,
+    ''' captured or not.
     ''' </summary>
     Public Function p_02I_PermisoCSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
                             ByVal mPERIODO As CLS_PERIODO, _
@@ -616,7 +616,7 @@ Partial Public Class CLS_CRYSTAL_VTA_CV
 
                     If .Cap1 <> 0 Then
                         mCONCEPTOS.Item("DIASC").Total = .Cap1
-                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario * -1
+                        .Total = .Cap1 * mTRABAJADOR.SueldoDiario
                     ElseIf .Cap2 <> 0 Then
                         .Total = .Cap2
                     ElseIf .Cap3 <> 0 Then

@@ -1432,8 +1432,8 @@ Public Class CLS_CRYSTAL_VTA_CV_fin
             Dim AñoEvaluado As Integer = cPERIODO.FechaCorteFinal.Year.ToString
             If MesAnterior <= 0 Then MesAnterior = 12 : AñoEvaluado -= 1
 
-            FechaInicial = "23/" & MesAnterior & "/" & AñoEvaluado
-            FechaFinal = "22/" & cPERIODO.FechaCorteFinal.Month.ToString & "/" & cPERIODO.FechaCorteFinal.Year.ToString
+            FechaInicial = New Date(AñoEvaluado, MesAnterior, 23)
+            FechaFinal = New Date(cPERIODO.FechaCorteFinal.Year, cPERIODO.FechaCorteFinal.Month, 22)
 
             Dim drAUS() As DataRow
             Dim dtAUS As DataTable

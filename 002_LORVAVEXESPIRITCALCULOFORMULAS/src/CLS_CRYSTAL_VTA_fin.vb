@@ -1529,8 +1529,8 @@ Public Class CLS_CRYSTAL_VTA_fin
                     Mes44 = 12
                     Ano1 -= 1
                 End If
-                FechaBuscar = CDate("23/" & Mes44 & "/" & Ano1)
-                FechaBuscar1 = CDate("22/" & vPERIODO.FechaCorteFinal.Month.ToString & "/" & vPERIODO.FechaCorteFinal.Year.ToString)
+                FechaBuscar = New Date(Ano1, Mes44, 23)
+                FechaBuscar1 = New Date(vPERIODO.FechaCorteFinal.Year, vPERIODO.FechaCorteFinal.Month, 22)
                 dtAusentismos = vTRABAJADOR.GetAusentismos
                 Dim sWhere As String
                 Dim Rows() As DataRow

@@ -203,7 +203,7 @@ Partial Public Class CLS_DRATEREL
             Dim CONCEPTOSANUALES As CLS_COLLECTION_CONCEPTOS = mCONCEPTOSANUALES
 
             Dim bandera As Boolean
-            Dim FechaAniversario As String
+            Dim FechaAniversario As Date
             Dim FECHA_INGRESO As Date
             Dim FECHA_INICIAL As Date
             Dim FECHA_FIN As Date
@@ -234,9 +234,9 @@ Partial Public Class CLS_DRATEREL
                 FECHA_INGRESO = FECHA_INGRESO.AddDays(-1)
             End If
 
-            ' CDate parses this text with the current culture, so the day/month order here assumes
-            ' a day-first date format. The same applies to the month window built below.
-            FechaAniversario = FECHA_INGRESO.Day.ToString() + "/" + FECHA_INGRESO.Month.ToString() + "/" + PERIODO.Ejercicio.ToString().Trim()
+            ' The anniversary and the month window below are built from their parts, whatever the
+            ' culture.
+            FechaAniversario = New Date(PERIODO.Ejercicio, FECHA_INGRESO.Month, FECHA_INGRESO.Day)
 
             ' PA pays in any period. IM and FM use the whole accumulation month as the window but
             ' pay only in its first or last period; any other setting leaves bandera False and
@@ -248,8 +248,8 @@ Partial Public Class CLS_DRATEREL
             End If
 
             If (gPARAMS02.Frecuencia_PrimaVac.Trim() = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim() = "FM") Then
-                FECHA_INICIAL = "1/" & PERIODO.MesAcumula & "/" & PERIODO.Ejercicio
-                FECHA_FIN = PERIODO.Dias_Mes & "/" & PERIODO.MesAcumula & "/" & PERIODO.Ejercicio
+                FECHA_INICIAL = New Date(PERIODO.Ejercicio, PERIODO.MesAcumula, 1)
+                FECHA_FIN = New Date(PERIODO.Ejercicio, PERIODO.MesAcumula, PERIODO.Dias_Mes)
 
                 If PERIODO.IsMesInicio And gPARAMS02.Frecuencia_PrimaVac.Trim() = "IM" Then
                     bandera = True

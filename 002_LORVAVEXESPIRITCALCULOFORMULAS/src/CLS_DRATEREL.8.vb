@@ -230,12 +230,10 @@ Partial Public Class CLS_DRATEREL
                 vIcp3 = IIf(vIcp3 < 0, 0, vIcp3)
 
                 ' A captured 52 uses the first non-zero of Cap1, Cap2 and Cap3, or 0 if all
-                ' are zero. Only a Cap1 amount is also added to DNOM. On this path 52A is not
-                ' written.
+                ' are zero. On this path 52A is not written.
                 If vRamo.Capturado Then
                     If vRamo.Cap1 <> 0 Then
                         vRamo.Total = vRamo.Cap1
-                        mCONCEPTOS.Item("DNOM").Total += vRamo.Cap1
                     ElseIf vRamo.Cap2 <> 0 Then
                         vRamo.Total = vRamo.Cap2
                     ElseIf vRamo.Cap3 <> 0 Then

@@ -76,7 +76,7 @@ Partial Public Class CLS_DRATEREL
                                         DiasIntegrado = DiasIntegrado + C3
                                     End If
                                     If mTRABAJADOR.TipoCredito = 1 Or mTRABAJADOR.TipoCredito = 4 Then
-                                        If oTRABAJADOR.FechaOtorgamiento <= CDate("30/1/1998") Then
+                                        If oTRABAJADOR.FechaOtorgamiento <= New Date(1998, 1, 30) Then
                                             salariominimozona = CDbl(GetSalarioMinimo_(oTRABAJADOR, mPERIODO))
                                             ' The ratio of integrated wage to zone minimum wage
                                             ' selects the table band. The lower bound is exclusive

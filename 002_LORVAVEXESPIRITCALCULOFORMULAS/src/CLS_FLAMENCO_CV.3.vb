@@ -47,16 +47,15 @@ Partial Public Class CLS_FLAMENCO_CV
             Dim Fecha_Ingreso As Date = IIf(mTRABAJADOR_.FechaIngreso = Date.MinValue, mTRABAJADOR_.FechaAlta, mTRABAJADOR_.FechaIngreso)
 
             ' A 29 February hire date is moved to the 28th in a non-leap year so that the
-            ' anniversary string is a valid date. The moved date is also used for the seniority
+            ' anniversary is a valid date. The moved date is also used for the seniority
             ' count.
             If mPERIODO_.IsBisiesto = False And Fecha_Ingreso.Day.ToString = "29" And Fecha_Ingreso.Month.ToString = "2" Then
                 Fecha_Ingreso = Fecha_Ingreso.AddDays(-1)
             End If
 
 
-            ' The anniversary is kept as a "d/m/yyyy" string and turned back into a Date by the
-            ' comparisons below, so it depends on a day-first date format.
-            Dim Fecha_Aniversario As String = Fecha_Ingreso.Day.ToString & "/" & Fecha_Ingreso.Month.ToString & "/" & mPERIODO_.Ejercicio.ToString.Trim
+            ' The anniversary is built from its parts, whatever the culture.
+            Dim Fecha_Aniversario As Date = New Date(mPERIODO_.Ejercicio, Fecha_Ingreso.Month, Fecha_Ingreso.Day)
 
             Dim mFECHA_INICIO As Date
             Dim mFECHA_FIN As Date
@@ -78,8 +77,8 @@ Partial Public Class CLS_FLAMENCO_CV
             ' "IM" and "FM" check the whole accumulation month but pay only in its first or its
             ' last period.
             If gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Or gPARAMS02.Frecuencia_PrimaVac.Trim = "FM" Then
-                mFECHA_INICIO = "1" & "/" & mPERIODO_.MesAcumula & "/" & mPERIODO_.Ejercicio
-                mFECHA_FIN = mPERIODO_.Dias_Mes & "/" & mPERIODO_.MesAcumula & "/" & mPERIODO_.Ejercicio
+                mFECHA_INICIO = New Date(mPERIODO_.Ejercicio, mPERIODO_.MesAcumula, 1)
+                mFECHA_FIN = New Date(mPERIODO_.Ejercicio, mPERIODO_.MesAcumula, mPERIODO_.Dias_Mes)
 
                 If mPERIODO_.IsMesInicio = True And gPARAMS02.Frecuencia_PrimaVac.Trim = "IM" Then
                     mFREC_PRIMA = True

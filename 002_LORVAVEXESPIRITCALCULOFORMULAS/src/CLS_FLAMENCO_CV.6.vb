@@ -274,7 +274,7 @@ Partial Public Class CLS_FLAMENCO_CV
                     ' TipoCredito 1 or 4 charges a percentage of SueldoIntegrado over the day
                     ' base. A TipoCredito not handled below leaves Total unchanged.
                     If THIS_TRABAJADOR.TipoCredito = 1 Or THIS_TRABAJADOR.TipoCredito = 4 Then
-                        If THIS_TRABAJADOR.FechaOtorgamiento <= CDate("30/1/1998") Then
+                        If THIS_TRABAJADOR.FechaOtorgamiento <= New Date(1998, 1, 30) Then
                             VALOR_UMA = IIf(THIS_CONCEPTOS("56").AplicaUma = "SI", gPARAMS02.UMA_Diario, gPARAMS02.SalarioMinimoDf)
                             ' BimUMA is the wage in multiples of VALOR_UMA. The matching table row
                             ' has Rango_inferior < BimUMA <= Rango_superior. For example,

@@ -217,12 +217,15 @@ Partial Public Class CLS_GARREZO
             Dim mDiasMes As Integer = Date.DaysInMonth(DateAndTime.Year(mPERIODO.FechaInicial), DateAndTime.Month(mPERIODO.FechaInicial))
             Dim mParcial As Double
             Dim mTarjeta As Double = mCONCEPTOS.Item("50").Total
-            ' Runs only when 01A was captured. Cap1 is converted with TipoCambio and Cap3 is taken
-            ' as is. With only Cap2 set, mParcial stays 0. Example: Cap1 100 × TipoCambio 20 =
+            ' Runs only when 01A was captured. Cap1 is converted with TipoCambio and Cap2 or Cap3 is
+            ' taken as is. Example: Cap1 100 × TipoCambio 20 =
             ' 2000, half 1000, 65A 200 gives 61 = 800; with CHEQ 300, 50 = 500.
             If .Item("01A").Cap1 <> 0 Or .Item("01A").Cap2 <> 0 Or .Item("01A").Cap3 <> 0 Then
               If .Item("01A").Cap1 <> 0 Then
                 mConceptos("01A").Total = mConceptos("01A").Cap1 * gPARAMS02.TipoCambio
+                mParcial = mConceptos("01A").Total / 2
+              ElseIf .Item("01A").Cap2 <> 0 Then
+                mConceptos("01A").Total = mConceptos("01A").Cap2
                 mParcial = mConceptos("01A").Total / 2
               ElseIf .Item("01A").Cap3 <> 0 Then
                 mConceptos("01A").Total = mConceptos("01A").Cap3

@@ -85,8 +85,8 @@ Partial Public Class CLS_JALSARA
                     vCONCEPTO.Total = 0
                 End If
             Else
-                ' Same formula as concept 43.
-                vCONCEPTO.Total = mCONCEPTOS.Item("54").AcumuladoAnual - (mCONCEPTOS.Item("71").Total / 2)
+                ' Same formula as concept 43, on the company's accumulation 54A.
+                vCONCEPTO.Total = mCONCEPTOS.Item("54A").AcumuladoAnual - (mCONCEPTOS.Item("71").Total / 2)
             End If
         Catch ex As Exception
             MessageBox.Show("p_43A_LiquidacionFondoAhorroEmpresa : " & ex.Message)

@@ -586,12 +586,6 @@ Partial Public Class CLS_LORVINOR
                 If c52.Cap1 <> 0 Then
                     c52.Total = c52.Cap1
 
-                    ' Only a Cap1 override is added to DNOM. DNOM is Base_Calculo in
-                    ' d_51_ISPT_SA_, so the order of the two functions changes the ISR result.
-                    With mCONCEPTOS("DNOM")
-                        .Total += c52.Cap1
-                    End With
-
                 ElseIf c52.Cap2 <> 0 Then
                     c52.Total = c52.Cap2
                 ElseIf c52.Cap3 <> 0 Then

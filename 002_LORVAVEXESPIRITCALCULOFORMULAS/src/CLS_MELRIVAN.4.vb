@@ -112,8 +112,8 @@ Partial Public Class CLS_MELRIVAN
                     End If
                     .Total = 0
                 Else
-                    ' The uncaptured amount uses the same formula as concept 43.
-                    .Total = mCONCEPTOS("54").AcumuladoAnual - mCONCEPTOS("71").Total / 2
+                    ' The uncaptured amount uses the same formula as concept 43, on 54A.
+                    .Total = mCONCEPTOS("54A").AcumuladoAnual - mCONCEPTOS("71").Total / 2
                 End If
             End With
         Catch ex As Exception

@@ -233,18 +233,17 @@ Public Class CLS_CRYSTAL_SFN_fin
                 End If
 
             ElseIf COLCON.Item("19").Cap1 <> 0 Then
-                ' InStr checks whether the code appears anywhere in the parameter string. A short
-                ' code therefore matches inside a longer listed code. An excluded worker gets
-                ' Capturado = False, and Total is not cleared here.
-                If (InStr(LORVAVEX.ZALBENO.MOD_GLOBAL.gPARAMS02.NoPagaPrimaDominicalTT, mtrab.TipoTrabajador.Trim) <> 0) Then
+                ' Only a whole entry of the parameter list matches, and a blank code none. An
+                ' excluded worker gets Capturado = False, and Total is not cleared here.
+                If (mtrab.TipoTrabajador.Trim <> "" AndAlso InStr("," & Replace(LORVAVEX.ZALBENO.MOD_GLOBAL.gPARAMS02.NoPagaPrimaDominicalTT, " ", "") & ",", "," & mtrab.TipoTrabajador.Trim & ",") <> 0) Then
                     COLCON.Item("19").Capturado = False
                     GoTo p_19_FIN
                 End If
-                If (InStr(LORVAVEX.ZALBENO.MOD_GLOBAL.gPARAMS02.NoPagaPrimaDominicalDepto, mtrab.ClaveDepartamento.Trim) <> 0) Then
+                If (mtrab.ClaveDepartamento.Trim <> "" AndAlso InStr("," & Replace(LORVAVEX.ZALBENO.MOD_GLOBAL.gPARAMS02.NoPagaPrimaDominicalDepto, " ", "") & ",", "," & mtrab.ClaveDepartamento.Trim & ",") <> 0) Then
                     COLCON.Item("19").Capturado = False
                     GoTo p_19_FIN
                 End If
-                If (InStr(LORVAVEX.ZALBENO.MOD_GLOBAL.gPARAMS02.NoPagaPrimaDominicalPuesto, mtrab.ClavePuesto.Trim) <> 0) Then
+                If (mtrab.ClavePuesto.Trim <> "" AndAlso InStr("," & Replace(LORVAVEX.ZALBENO.MOD_GLOBAL.gPARAMS02.NoPagaPrimaDominicalPuesto, " ", "") & ",", "," & mtrab.ClavePuesto.Trim & ",") <> 0) Then
                     COLCON.Item("19").Capturado = False
                     GoTo p_19_FIN
                 End If
