@@ -146,15 +146,37 @@ Public Class CALCULO_Formularios_Tests
         Assert.Equal(2 * 480.0, Importe("8661", "202700", "02I"), 2)
     End Sub
 
-    ''' <summary>CRYSTAL_NAR: el IMSS capturado (52, Cap1 = 100) es un importe: d_52_Imss lo cobra tal cual y los días
-    ''' pagados (DNOM) siguen siendo los 5 del ingreso (11 de diciembre) al fin del periodo.</summary>
+    ''' <summary>CRYSTAL_NAR, CRYSTAL_VTA y DRATEREL: el IMSS capturado (52, Cap1 = 100) es un importe: d_52_Imss lo
+    ''' cobra tal cual y los días pagados (DNOM) siguen siendo los 5 del ingreso (11 de diciembre) al fin del periodo.</summary>
     <Fact>
-    Public Sub CrystalNar_ImssCapturadoNoSumaDiasPagados()
-        Captura("8641", "864", "202698", "52", 100, 0)
-        Dim avisos As List(Of String) = Calcula("864", "202698")
-        Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
-        Assert.Equal(100.0, Importe("8641", "202698", "52"), 2)
-        Assert.Equal(5.0, Importe("8641", "202698", "DNOM"), 2)
+    Public Sub CrystalNarVtaDraterel_ImssCapturadoNoSumaDiasPagados()
+        For Each c As String() In {New String() {"864", "202698"}, New String() {"867", "202701"}, New String() {"871", "202705"}}
+            Captura(c(0) & "1", c(0), c(1), "52", 100, 0)
+            Dim avisos As List(Of String) = Calcula(c(0), c(1))
+            Assert.True(avisos.Count = 0, c(0) & ": " & String.Join(" | ", avisos))
+            Assert.Equal(100.0, Importe(c(0) & "1", c(1), "52"), 2)
+            Assert.Equal(5.0, Importe(c(0) & "1", c(1), "DNOM"), 2)
+        Next
+    End Sub
+
+    ''' <summary>CRYSTAL_SHAM: con 01A marcado en IETU (captura de conceptos), c_DOS_POR_CIENTO_SN_ suma a BIETU solo
+    ''' los conceptos de la lista: el sueldo (01) no entra aunque su clave esté dentro de "01A".</summary>
+    <Fact>
+    Public Sub CrystalSham_BaseIetuSoloDeLosConceptosMarcados()
+        Using cn As New SqlConnection(Conexion), cmd As New SqlCommand("UPDATE dbENC49 SET APLICA_IETU = @A WHERE cve93 = '01A'", cn)
+            cn.Open()
+            cmd.Parameters.AddWithValue("@A", "SI")
+            cmd.ExecuteNonQuery()
+            Try
+                Dim avisos As List(Of String) = Calcula("866", "202700")
+                Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
+                Assert.True(Importe("8661", "202700", "01") > 0)
+                Assert.Equal(0.0, Importe("8661", "202700", "BIETU"), 2)
+            Finally
+                cmd.Parameters("@A").Value = "NO"
+                cmd.ExecuteNonQuery()
+            End Try
+        End Using
     End Sub
 
     ''' <summary>CRYSTAL_VTA: p_02P_PermisoPaternidad paga los días capturados de permiso de paternidad (Cap1) al sueldo
