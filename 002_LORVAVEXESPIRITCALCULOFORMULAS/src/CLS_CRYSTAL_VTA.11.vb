@@ -217,9 +217,9 @@ Partial Public Class CLS_CRYSTAL_VTA
             Dim vPrueba As String
             For Each vCONCEPTO As CLS_CONCEPTO In mCONCEPTOS
                 vPrueba = vCONCEPTO.Clave.Trim + ","
-                ' The key is searched with a trailing comma, so Conceptos2pSn is read as a list of
-                ' comma-terminated keys. A nonzero InStr position counts as a match.
-                If InStr(gPARAMS02.Conceptos2pSn, vPrueba) And vCONCEPTO.TipoConcepto.Trim = "P" And vCONCEPTO.Total <> 0 And vCONCEPTO.Totaliza Then
+                ' The list is wrapped in commas and searched for ",key,", so only a whole entry of
+                ' Conceptos2pSn matches. A nonzero InStr position counts as a match.
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & vPrueba) And vCONCEPTO.TipoConcepto.Trim = "P" And vCONCEPTO.Total <> 0 And vCONCEPTO.Totaliza Then
                     ' _2PorcientoSobreNomina is applied as a plain multiplier. With 0.02, a 5000
                     ' perception adds 100 to 2%SN and 5000 to B2%N.
                     mCONCEPTOS("2%SN").Total += vCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina

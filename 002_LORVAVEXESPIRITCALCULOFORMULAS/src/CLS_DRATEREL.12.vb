@@ -462,20 +462,20 @@ Partial Public Class CLS_DRATEREL
             mCONCEPTOS.Item("BIETU").Total = 0
             For Each cc In mCONCEPTOS
 
-                ' The trailing comma means the key must be followed by a comma in Conceptos2pSn,
-                ' so the list is read as comma-terminated keys such as "01,02,".
+                ' The list is wrapped in commas and searched for ",key,", so only a whole entry of
+                ' Conceptos2pSn such as "01,02" matches, the last one included.
                 clave = (cc.Clave.Trim() + ",")
                 ' InStr returns a position, or 0 when the key is absent. Combined with And against
                 ' True (-1), a non-zero position keeps the test true, so this reads as "found".
-                If InStr(gPARAMS02.Conceptos2pSn, clave) And (cc.TipoConcepto.Trim() = "P") And (cc.Total <> 0) And (cc.Totaliza) Then
+                If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & clave) And (cc.TipoConcepto.Trim() = "P") And (cc.Total <> 0) And (cc.Totaliza) Then
                     ' If _2PorcientoSobreNomina() returns 0.02, an earning of 10000 adds 200 to
                     ' 2%SN and 10000 to B2%N.
                     mCONCEPTOS.Item("2%SN").Total += cc.Total * gPARAMS02._2PorcientoSobreNomina()
                     mCONCEPTOS.Item("B2%N").Total += cc.Total
                 End If
-                ' BIETU takes any concept whose key appears in ConceptosIETU, regardless of its
-                ' type, Totaliza or a zero total.
-                If InStr(gPARAMS02.ConceptosIETU(), cc.Clave.Trim()) Then
+                ' BIETU takes any concept listed whole in ConceptosIETU, regardless of its type,
+                ' Totaliza or a zero total.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU(), " ", "") & ",", "," & cc.Clave.Trim() & ",") <> 0 Then
                     mCONCEPTOS.Item("BIETU").Total += cc.Total
                 End If
             Next

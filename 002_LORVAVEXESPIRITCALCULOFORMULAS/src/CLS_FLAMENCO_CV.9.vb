@@ -137,10 +137,10 @@ Partial Public Class CLS_FLAMENCO_CV
                 ' The total is reset because the loop below only adds to it.
                 .Item("2%SN").Total = 0
                 For Each mCONCEPTO In mCONCEPTOS
-                    ' The trailing comma means every key in Conceptos2pSn must be followed by a
-                    ' comma, including the last one.
+                    ' The list is wrapped in commas and searched for ",key,", so only a whole
+                    ' entry of Conceptos2pSn matches, the last one included.
                     mClaveConcepto = mCONCEPTO.Clave.Trim & ","
-                    If InStr(gPARAMS02.Conceptos2pSn, mClaveConcepto) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
+                    If InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & mClaveConcepto) And mCONCEPTO.TipoConcepto.Trim = "P" And mCONCEPTO.Total <> 0 And mCONCEPTO.Totaliza Then
                         ' The rate is applied as stored, without the division by 100 that
                         ' FactorSubcidio gets. For example, 0.02 on 5,000 adds 100.
                         .Item("2%SN").Total += mCONCEPTO.Total * gPARAMS02._2PorcientoSobreNomina

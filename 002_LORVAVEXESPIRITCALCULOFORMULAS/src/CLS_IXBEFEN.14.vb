@@ -48,10 +48,10 @@ Partial Public Class CLS_IXBEFEN
             For Each csConcepto In mCONCEPTOS
                 SN = csConcepto.Clave.Trim & ","
 
-                ' The key gets a trailing comma so only whole list entries match. Every entry
-                ' in Conceptos2pSn, including the last, must therefore end with a comma. Only
-                ' nonzero perceptions with Totaliza set count.
-                If (InStr(gPARAMS02.Conceptos2pSn, SN) And csConcepto.TipoConcepto.Trim = "P" And csConcepto.Total <> 0) And csConcepto.Totaliza Then
+                ' The list is wrapped in commas and searched for ",key,", so only whole list
+                ' entries match, the last one included. Only nonzero perceptions with Totaliza
+                ' set count.
+                If (InStr("," & Replace(gPARAMS02.Conceptos2pSn, " ", "") & ",", "," & SN) And csConcepto.TipoConcepto.Trim = "P" And csConcepto.Total <> 0) And csConcepto.Totaliza Then
                     ' For example, a Total of 1000 with a rate of 0.02 adds 20 to 2%SN and
                     ' 1000 to the base B2%N.
                     mCONCEPTOS("2%SN").Total += (csConcepto.Total * gPARAMS02._2PorcientoSobreNomina)
@@ -59,9 +59,8 @@ Partial Public Class CLS_IXBEFEN
                 End If
 
 
-                ' This has no comma delimiter, so the trimmed key counts if it appears
-                ' anywhere inside ConceptosIETU.
-                If InStr(gPARAMS02.ConceptosIETU, csConcepto.Clave.Trim) Then
+                ' ConceptosIETU is also matched on whole entries.
+                If InStr("," & Replace(gPARAMS02.ConceptosIETU, " ", "") & ",", "," & csConcepto.Clave.Trim & ",") <> 0 Then
                     mCONCEPTOS("BIETU").Total += csConcepto.Total
                 End If
 
