@@ -159,19 +159,21 @@ Public Class CALCULO_Formularios_Tests
         Next
     End Sub
 
-    ''' <summary>CRYSTAL_SHAM: con 01A marcado en IETU (captura de conceptos), c_DOS_POR_CIENTO_SN_ suma a BIETU solo
-    ''' los conceptos de la lista: el sueldo (01) no entra aunque su clave esté dentro de "01A".</summary>
+    ''' <summary>CRYSTAL_SHAM y DRATEREL: con 01A marcado en IETU (captura de conceptos), c_DOS_POR_CIENTO_SN_ suma a
+    ''' BIETU solo los conceptos de la lista: el sueldo (01) no entra aunque su clave esté dentro de "01A".</summary>
     <Fact>
-    Public Sub CrystalSham_BaseIetuSoloDeLosConceptosMarcados()
+    Public Sub CrystalShamDraterel_BaseIetuSoloDeLosConceptosMarcados()
         Using cn As New SqlConnection(Conexion), cmd As New SqlCommand("UPDATE dbENC49 SET APLICA_IETU = @A WHERE cve93 = '01A'", cn)
             cn.Open()
             cmd.Parameters.AddWithValue("@A", "SI")
             cmd.ExecuteNonQuery()
             Try
-                Dim avisos As List(Of String) = Calcula("866", "202700")
-                Assert.True(avisos.Count = 0, String.Join(" | ", avisos))
-                Assert.True(Importe("8661", "202700", "01") > 0)
-                Assert.Equal(0.0, Importe("8661", "202700", "BIETU"), 2)
+                For Each c As String() In {New String() {"866", "202700"}, New String() {"871", "202705"}}
+                    Dim avisos As List(Of String) = Calcula(c(0), c(1))
+                    Assert.True(avisos.Count = 0, c(0) & ": " & String.Join(" | ", avisos))
+                    Assert.True(Importe(c(0) & "1", c(1), "01") > 0)
+                    Assert.Equal(0.0, Importe(c(0) & "1", c(1), "BIETU"), 2)
+                Next
             Finally
                 cmd.Parameters("@A").Value = "NO"
                 cmd.ExecuteNonQuery()
