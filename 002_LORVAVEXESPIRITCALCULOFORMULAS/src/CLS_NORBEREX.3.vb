@@ -454,7 +454,7 @@ Partial Public Class CLS_NORBEREX : Implements I_FORMULARIO
             mCONCEPTOS.Item("54F").Total = mCONCEPTOS.Item("42B").Total
 
             mCONCEPTOS.Item("EX42").Total += mCONCEPTOS.Item("42B").Total
-            mCONCEPTOS.Item("EXEN").Total += mCONCEPTOS.Item("EX42").Total
+            mCONCEPTOS.Item("EXEN").Total += mCONCEPTOS.Item("42B").Total
 
             mCONCEPTOS.Item("42B").Exento = mCONCEPTOS.Item("42B").Total
             mCONCEPTOS.Item("42B").Gravado = mCONCEPTOS.Item("42B").Total - mCONCEPTOS.Item("42B").Exento
