@@ -47,7 +47,7 @@ Partial Public Class CLS_NORBEREX
             If lTotal > 0 Then
                 gCONCEPTOS("51").Total = lTotal
                 gCONCEPTOS("51A").Total = 0
-            ElseIf lTotal < 0 Then
+            Else
                 gCONCEPTOS("51").Total = 0
                 gCONCEPTOS("51A").Total = lTotal
             End If
