@@ -328,10 +328,12 @@ Partial Public Class CLS_PELBENEX
                         If .Item("01A").Cap1 <> 0 Or .Item("01A").Cap2 <> 0 Or .Item("01A").Cap3 <> 0 Then
 
                             If .Item("01A").Cap1 <> 0 Then
-                                ' Cap1 is converted with TipoCambio, while Cap3 is taken as
-                                ' already converted. Example: 100 * 20 = 2000, so TOT = 1000. With
-                                ' only Cap2 set, 01A is untouched and TOT stays 0.
+                                ' Cap1 is converted with TipoCambio, while Cap2 or Cap3 is taken
+                                ' as already converted. Example: 100 * 20 = 2000, so TOT = 1000.
                                 .Item("01A").Total = CDbl(.Item("01A").Cap1 * gPARAMS02.TipoCambio)
+                                TOT = CDbl(.Item("01A").Total / 2)
+                            ElseIf .Item("01A").Cap2 <> 0 Then
+                                .Item("01A").Total = .Item("01A").Cap2
                                 TOT = CDbl(.Item("01A").Total / 2)
                             ElseIf .Item("01A").Cap3 <> 0 Then
                                 .Item("01A").Total = .Item("01A").Cap3
@@ -359,8 +361,7 @@ Partial Public Class CLS_PELBENEX
 
 
                             If .Item("50").Cap1 <> 0 Then
-                                .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
 
@@ -373,8 +374,8 @@ Partial Public Class CLS_PELBENEX
                             Else
                                 ' Net 50 is 61 minus CHEQ, so CHEQ must already hold its value for
                                 ' this period. Example: 800 - 300 = 500.
-                                .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                                .Item("50").Total = .Item("50").Cap1
+                                .Item("50").Cap1 = .Item("61").Total
+                                .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                                 .Item("50").Capturado = True
                                 .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                             End If
