@@ -139,8 +139,8 @@ Partial Public Class CLS_PELBENEX
         End Try
     End Function
     ''' <summary>
-    ''' 43A uses the same source concepts, 54 and 71, as 43, so when neither is captured both get
-    ''' the same total.
+    ''' 43A uses the same formula as 43 on the company's accumulation 54A instead of the worker's
+    ''' 54.
     ''' </summary>
     Public Function p_43A_LiquidacionFondoAhorroEmpresa(mTRABAJADOR As CLS_TRABAJADORc,
                                            mPERIODO As CLS_PERIODO,
@@ -162,8 +162,8 @@ Partial Public Class CLS_PELBENEX
                     End If
                 Else
                     ' This uses the same precedence as concept 43: only the 71 total is halved
-                    ' before it is subtracted from the yearly accumulation of 54.
-                    .Total = mCONCEPTOS.Item("54").AcumuladoAnual - mCONCEPTOS.Item("71").Total / 2
+                    ' before it is subtracted from the yearly accumulation of 54A.
+                    .Total = mCONCEPTOS.Item("54A").AcumuladoAnual - mCONCEPTOS.Item("71").Total / 2
                 End If
             End With
         Catch ex As Exception
