@@ -356,11 +356,10 @@ Partial Public Class CLS_RALMEDOR
                 ' Only one of them is nonzero.
                 mCONCEPTO("51A").Total = 0
 
-            ElseIf mN < 0 Then
+            Else
                 '' IMPUESTO A FAVOR 
                 mCONCEPTO("51").Total = 0
-                ' When tax exactly equals subsidy, neither branch runs, and 51 and 51A keep
-                ' whatever Total they already held.
+                ' When tax exactly equals subsidy, both 51 and 51A are 0.
                 mCONCEPTO("51A").Total = mN
             End If
 
@@ -993,8 +992,6 @@ Partial Public Class CLS_RALMEDOR
                 If mIMSS.Cap1 <> 0 Then
                     ''LLENANDO EL TOTAL MANUAL
                     mIMSS.Total = mIMSS.Cap1
-                    ''LLENAR LA CAPTURA DE CONCEPTO 01 
-                    mCONCEPTOS("DVIG").Total += mIMSS.Cap1
                 ElseIf mIMSS.Cap2 <> 0 Then
                     mIMSS.Total = mIMSS.Cap2
                 ElseIf mIMSS.Cap3 <> 0 Then
