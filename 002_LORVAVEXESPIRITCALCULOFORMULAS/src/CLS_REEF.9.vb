@@ -216,10 +216,9 @@ Partial Public Class CLS_REEF
                         .Item("61").InsertIncidencia(mTRABAJADOR.Clave)
                     End If
                     If .Item("50").Cap1 <> 0 Then
-                        ' Cap1 is overwritten with the reduced amount, so each run deducts the
-                        ' current CHEQ from the previously stored value.
-                        .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                        .Item("50").Total = .Item("50").Cap1
+                        ' Cap1 keeps the amount before CHEQ, and each run subtracts the current
+                        ' CHEQ from it into Total.
+                        .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                         .Item("50").Capturado = True
                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                     ElseIf .Item("50").Cap2 <> 0 Then
@@ -227,10 +226,10 @@ Partial Public Class CLS_REEF
                     ElseIf .Item("50").Cap3 <> 0 Then
                         .Item("50").Total = .Item("50").Cap3
                     Else
-                        ' Without a capture, 50 is 61 less CHEQ, and it is recorded as a captured
-                        ' incidence like 61.
-                        .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                        .Item("50").Total = .Item("50").Cap1
+                        ' Without a capture, 50 is 61 less CHEQ; 61 is stored as its Cap1, a
+                        ' captured incidence like 61.
+                        .Item("50").Cap1 = .Item("61").Total
+                        .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                         .Item("50").Capturado = True
                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                     End If
