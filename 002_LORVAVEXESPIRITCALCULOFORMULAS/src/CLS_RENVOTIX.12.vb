@@ -489,8 +489,7 @@ Partial Public Class CLS_RENVOTIX
 
                 If mCONC("50").Cap1 <> 0 Then
                     '                Trabajador con sueldo de divisas esc general
-                    mCONC("50").Cap1 = mCONC("50").Cap1 - mCONC("CHEQ").Total
-                    mCONC("50").Total = mCONC("50").Cap1
+                    mCONC("50").Total = mCONC("50").Cap1 - mCONC("CHEQ").Total
                     mCONC("50").Capturado = True
                     mCONC("50").InsertIncidencia(mTRABAJADOR.Clave)
                 ElseIf mCONC("50").Cap2 <> 0 Then
@@ -498,10 +497,10 @@ Partial Public Class CLS_RENVOTIX
                 ElseIf mCONC("50").Cap3 <> 0 Then
                     mCONC("50").Total = mCONC("50").Cap3
                 Else
-                    ' With 61 at 10000 and CHEQ at 3000, concept 50 becomes 7000 and is saved as a
-                    ' capture.
-                    mCONC("50").Cap1 = mCONC("61").Total - mCONC("CHEQ").Total
-                    mCONC("50").Total = mCONC("50").Cap1
+                    ' With 61 at 10000 and CHEQ at 3000, concept 50 becomes 7000, and 61's 10000
+                    ' is saved as its capture.
+                    mCONC("50").Cap1 = mCONC("61").Total
+                    mCONC("50").Total = mCONC("50").Cap1 - mCONC("CHEQ").Total
                     mCONC("50").Capturado = True
                     mCONC("50").InsertIncidencia(mTRABAJADOR.Clave)
                 End If
