@@ -292,9 +292,9 @@ Partial Public Class CLS_RENVOTIX
                         .Item("42").Total = IMPORTE_APORTE
                         .Item("EX42").Total = .Item("42").Exento
 
-                        .Item("PSGR").Total = .Item("PSGR").Total + (.Item("42").Total - .Item("EX42").Total)
-                        ' For TipoNomina 6 nothing is reported for 42, but PSGR already includes
-                        ' its taxable part, because that sum runs first.
+                        If mPERIODO.TipoNomina <> 6 Then .Item("PSGR").Total = .Item("PSGR").Total + (.Item("42").Total - .Item("EX42").Total)
+                        ' For TipoNomina 6 nothing is reported for 42, and PSGR receives nothing
+                        ' from it above.
                         If mPERIODO.TipoNomina = 6 Then
                             .Item("42").Total = 0
                             .Item("EX42").Total = 0
