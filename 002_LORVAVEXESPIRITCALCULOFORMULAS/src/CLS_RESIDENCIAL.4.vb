@@ -681,9 +681,9 @@ Partial Public Class CLS_RESIDENCIAL
                     mCONCEPTO.Total = 0.0#
                 End If
             Else
-                ' This uses the same formula as the worker side, based on item 54 rather than on
-                ' an employer-side item.
-                mCONCEPTO.Total = mCONCEPTOS.Item("54").AcumuladoAnual - (mCONCEPTOS.Item("71").Total / 2)
+                ' This uses the same formula as the worker side, based on the employer-side
+                ' item 54A.
+                mCONCEPTO.Total = mCONCEPTOS.Item("54A").AcumuladoAnual - (mCONCEPTOS.Item("71").Total / 2)
             End If
 
         Catch ex As Exception
