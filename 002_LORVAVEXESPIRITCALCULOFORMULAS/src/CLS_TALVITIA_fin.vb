@@ -407,10 +407,8 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
                 End If
 
             Else
-                ' The year start comes from the system clock, not from the period or the
-                ' termination date. With day and month both 01, the text parses the same under any
-                ' date order.
-                fnAniversario = CDate("01/01/" & Date.Now.Year.ToString)
+                ' The year start is 1 January of the termination year.
+                fnAniversario = New Date(mFINIQUITO.FechaBaja.Year, 1, 1)
                 ' Employees hired this year count from their hire date.
                 If mFINIQUITO.FechaIngreso >= fnAniversario Then fnAniversario = mFINIQUITO.FechaIngreso
                 Dim oQuery As String
@@ -1400,8 +1398,8 @@ ByVal mFINIQUITO As FINIQUITOS.CLS_FINIQUITO)
                 AnioFechaInicial -= 1
             End If
 
-            fIni = CDate("23/" & MesFechaInicial & "/" & AnioFechaInicial)
-            fFin = CDate("22/" & oPeriodos.FechaCorteFinal.Month.ToString & "/" & oPeriodos.FechaCorteFinal.Year.ToString)
+            fIni = New Date(AnioFechaInicial, MesFechaInicial, 23)
+            fFin = New Date(oPeriodos.FechaCorteFinal.Year, oPeriodos.FechaCorteFinal.Month, 22)
             Dim DiasAusente As Integer = 0
             dtAusentismos = oTrabajador.GetAusentismos()
             If Not dtAusentismos Is Nothing Then
