@@ -79,8 +79,8 @@ Partial Public Class CLS_TALVIVEL
                 ' adds again.
                 .Item("PGR1").Total += .Item("45").Total - .Item("EX49").Total
 
-                .Item("49").Exento = ISPT
-                .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                .Item("45").Exento = ISPT
+                .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
 
             End With
         Catch ex As Exception
@@ -290,8 +290,7 @@ Partial Public Class CLS_TALVIVEL
             mCX("IMP1").Total = iISPT
             mCX("CRED").Total = iSDM
 
-            ' A positive net goes to 51 and a negative one to 51A. At exactly zero both keep their
-            ' values on entry.
+            ' A positive net goes to 51 and a negative one to 51A. At exactly zero both are 0.
             iCDM = mCX("IMP1").Total - mCX("CRED").Total
 
             'Esto es un ajuste empirico los calculos que aparecen en el sace y
@@ -300,7 +299,7 @@ Partial Public Class CLS_TALVIVEL
             If iCDM > 0 Then
                 mCX("51").Total = iCDM
                 mCX("51A").Total = 0
-            ElseIf iCDM < 0 Then
+            Else
                 mCX("51").Total = 0
                 mCX("51A").Total = iCDM
             End If
@@ -459,8 +458,7 @@ Partial Public Class CLS_TALVIVEL
                 mCX("CRED").Total = 0
             End If
 
-            ' A positive net goes to 51 and a negative one to 51A. At exactly zero neither branch
-            ' runs, and both keep the values they had on entry.
+            ' A positive net goes to 51 and a negative one to 51A. At exactly zero both are 0.
             DETOX = (mCX("IMP1").Total - (mCX("SUBS").Total + mCX("CRED").Total))
 
             'Esto es un ajuste empirico los calculos que aparecen en el sace y
@@ -469,7 +467,7 @@ Partial Public Class CLS_TALVIVEL
             If DETOX > 0 Then
                 mCX("51").Total = DETOX
                 mCX("51A").Total = 0
-            ElseIf DETOX < 0 Then
+            Else
                 mCX("51").Total = 0
                 mCX("51A").Total = DETOX
             End If
@@ -607,7 +605,7 @@ Partial Public Class CLS_TALVIVEL
                 mCX("51").Total = DETOX
                 mCX("51A").Total = 0
 
-            ElseIf DETOX < 0 Then
+            Else
                 mCX("51").Total = 0
                 mCX("51A").Total = DETOX
             End If
@@ -825,7 +823,7 @@ Partial Public Class CLS_TALVIVEL
             If iDPGR1 > 0 Then
                 mCX("51").Total = iDPGR1
                 mCX("51A").Total = 0
-            ElseIf iDPGR1 < 0 Then
+            Else
                 mCX("51").Total = 0
                 mCX("51A").Total = iDPGR1
             End If
