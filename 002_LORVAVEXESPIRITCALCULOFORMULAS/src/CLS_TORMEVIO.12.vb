@@ -146,10 +146,9 @@ Partial Public Class CLS_TORMEVIO
                 End If
                 'PARA PODER CAPTURAR
                 If mCONCEPTOS01("50").Cap1 <> 0 Then
-                    ' CHEQ must already be computed here, because it is subtracted from the
-                    ' captured amount.
-                    mCONCEPTOS01("50").Cap1 = mCONCEPTOS01("50").Cap1 - mCONCEPTOS01("CHEQ").Total
-                    mCONCEPTOS01("50").Total = mCONCEPTOS01("50").Cap1
+                    ' CHEQ must already be computed here. Cap1 keeps the captured amount, and
+                    ' each run subtracts CHEQ from it into Total.
+                    mCONCEPTOS01("50").Total = mCONCEPTOS01("50").Cap1 - mCONCEPTOS01("CHEQ").Total
                     mCONCEPTOS01("50").Capturado = True
                     mCONCEPTOS01("50").InsertIncidencia(mTRABAJADOR.Clave)
                 ElseIf mCONCEPTOS01("50").Cap2 <> 0 Then
@@ -159,8 +158,8 @@ Partial Public Class CLS_TORMEVIO
                 Else
                     ' This uses 61 from the block above, so 61 must be settled first. Example: 61
                     ' of 8,000 and CHEQ of 1,000 give 50 = 7,000.
-                    mCONCEPTOS01("50").Cap1 = mCONCEPTOS01("61").Total - mCONCEPTOS01("CHEQ").Total
-                    mCONCEPTOS01("50").Total = mCONCEPTOS01("50").Cap1
+                    mCONCEPTOS01("50").Cap1 = mCONCEPTOS01("61").Total
+                    mCONCEPTOS01("50").Total = mCONCEPTOS01("50").Cap1 - mCONCEPTOS01("CHEQ").Total
                     mCONCEPTOS01("50").Capturado = True
                     mCONCEPTOS01("50").InsertIncidencia(mTRABAJADOR.Clave)
                 End If
