@@ -95,9 +95,6 @@ Partial Public Class CLS_TORMEVIO
             If oC.Capturado Then
                 If oC.Cap1 <> 0 Then
                     oC.Total = oC.Cap1
-                    ' Only a Cap1 value is added to the DNOM total. Cap2 and Cap3 set this
-                    ' concept's total alone.
-                    MCONCEPTOS("DNOM").Total += oC.Cap1
                 Else
                     If oC.Cap2 <> 0 Then
                         oC.Total = oC.Cap2
