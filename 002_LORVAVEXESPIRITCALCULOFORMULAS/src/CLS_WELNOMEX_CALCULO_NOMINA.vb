@@ -226,13 +226,15 @@ Partial Public Class CLS_WELNOMEX
             With mCONCEPTOS
                 Dim SUELDO_EXTRANJERO As Double = 0
 
-                ' If Cap2 is the only capture, this check passes but neither 01A nor
-                ' SUELDO_EXTRANJERO is set. SUELDO_EXTRANJERO then stays 0 for the derived 61.
+                ' A nonzero Cap2 or Cap3 is taken as the 01A total as is.
                 If .Item("01A").Cap1 <> 0 Or .Item("01A").Cap2 <> 0 Or .Item("01A").Cap3 <> 0 Then
                     If .Item("01A").Cap1 <> 0 Then
-                        ' Cap1 is multiplied by TipoCambio. Cap3 below is taken without
+                        ' Cap1 is multiplied by TipoCambio. Cap2 and Cap3 below are taken without
                         ' conversion.
                         .Item("01A").Total = .Item("01A").Cap1 * gPARAMS02.TipoCambio
+                        SUELDO_EXTRANJERO = .Item("01A").Total / 2
+                    ElseIf .Item("01A").Cap2 <> 0 Then
+                        .Item("01A").Total = .Item("01A").Cap2
                         SUELDO_EXTRANJERO = .Item("01A").Total / 2
                     ElseIf .Item("01A").Cap3 <> 0 Then
                         .Item("01A").Total = .Item("01A").Cap3
@@ -256,11 +258,10 @@ Partial Public Class CLS_WELNOMEX
                     End If
 
 
-                    ' A captured Cap1 has CHEQ subtracted and is written back, so the stored
-                    ' capture already excludes CHEQ.
+                    ' A captured Cap1 keeps the amount before CHEQ, and each run subtracts CHEQ
+                    ' from it into Total.
                     If .Item("50").Cap1 <> 0 Then
-                        .Item("50").Cap1 = .Item("50").Cap1 - .Item("CHEQ").Total
-                        .Item("50").Total = .Item("50").Cap1
+                        .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                         .Item("50").Capturado = True
                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                     ElseIf .Item("50").Cap2 <> 0 Then
@@ -268,10 +269,10 @@ Partial Public Class CLS_WELNOMEX
                     ElseIf .Item("50").Cap3 <> 0 Then
                         .Item("50").Total = .Item("50").Cap3
                     Else
-                        ' With nothing captured, 50 is 61 less CHEQ, e.g. 8500 - 2000 = 6500. It
-                        ' is also stored as a captured incidence.
-                        .Item("50").Cap1 = .Item("61").Total - .Item("CHEQ").Total
-                        .Item("50").Total = .Item("50").Cap1
+                        ' With nothing captured, 50 is 61 less CHEQ, e.g. 8500 - 2000 = 6500. 61
+                        ' is stored as 50's captured incidence.
+                        .Item("50").Cap1 = .Item("61").Total
+                        .Item("50").Total = .Item("50").Cap1 - .Item("CHEQ").Total
                         .Item("50").Capturado = True
                         .Item("50").InsertIncidencia(mTRABAJADOR.Clave)
                     End If
