@@ -207,6 +207,8 @@ Partial Public Class CLS_WELREVO : Implements I_FORMULARIO
                 .Item("10").Cap1 = 0
                 .Item("10").Total = 0
                 .Item("EX10").Total = 0
+                Dim nCap11 As Double = 0
+                If .Item("11").Capturado Then nCap11 = .Item("11").Cap1
                 .Item("11").Cap1 = 0
                 .Item("11").Total = 0
                 .Item("BIMS").Total = 0
@@ -277,8 +279,8 @@ Partial Public Class CLS_WELREVO : Implements I_FORMULARIO
                             ' The hours beyond 18 go to concept 11. A nonzero captured "11".Cap1
                             ' takes their place.
                             lHrs = .HorasExtraActuales - mLimite
-                            If Not mCONCEPTOS.Item("11").Cap1 = 0 Then
-                                lHrs = mCONCEPTOS.Item("11").Cap1
+                            If Not nCap11 = 0 Then
+                                lHrs = nCap11
                             End If
                             ' The triple-time result adds nothing to EX10 or EXEN, because its
                             ' exempt slot is always 0.
@@ -303,8 +305,8 @@ Partial Public Class CLS_WELREVO : Implements I_FORMULARIO
                             End With
                             ' At or below 18 hours, triple time is paid only from a nonzero
                             ' captured "11".Cap1.
-                            If Not mCONCEPTOS.Item("11").Cap1 = 0 Then
-                                lHrs = mCONCEPTOS.Item("11").Cap1
+                            If Not nCap11 = 0 Then
+                                lHrs = nCap11
                                 Dim mGRAV11() As Double = SUB_HORAS_EXTRAS_TRIPLES_01_(mTRABAJADOR, lHrs)
                                 With mCONCEPTOS
                                     .Item("11").Cap1 += lHrs
