@@ -116,9 +116,6 @@ Partial Public Class CLS_CRYSTAL_B2B : Implements I_FORMULARIO
             If cCONCEPTOS52.Capturado Then
                 If cCONCEPTOS52.Cap1 <> 0 Then
                     cCONCEPTOS52.Total = cCONCEPTOS52.Cap1
-                    ' Only the Cap1 path adds the captured amount to the DNOM total. Cap2 and Cap3
-                    ' leave DNOM as it is.
-                    mCONCEPTOS("DNOM").Total += cCONCEPTOS52.Cap1
                 ElseIf cCONCEPTOS52.Cap2 <> 0 Then
                     cCONCEPTOS52.Total = cCONCEPTOS52.Cap2
                 ElseIf cCONCEPTOS52.Cap3 <> 0 Then
