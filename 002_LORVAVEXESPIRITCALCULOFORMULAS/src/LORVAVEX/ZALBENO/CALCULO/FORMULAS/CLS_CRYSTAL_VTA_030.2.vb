@@ -549,14 +549,14 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                 End If
 
                 ' A positive net goes to 51. A negative net goes to 51A, keeping its negative
-                ' sign. At exactly zero, neither is written, and both keep their earlier values.
+                ' sign. At exactly zero, both are 0.
                 TotalISR = mCONCEPTOS_A_CALCULAR("IMP1").Total - mCONCEPTOS_A_CALCULAR("CRED").Total
 
 
                 If TotalISR > 0 Then
                     mCONCEPTOS_A_CALCULAR("51").Total = TotalISR
                     mCONCEPTOS_A_CALCULAR("51A").Total = 0
-                ElseIf TotalISR < 0 Then
+                Else
                     mCONCEPTOS_A_CALCULAR("51").Total = 0
                     mCONCEPTOS_A_CALCULAR("51A").Total = TotalISR
                 End If
@@ -700,7 +700,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                 If TotalISR > 0 Then
                     mCONCEPTOS_A_CALCULAR("51").Total = TotalISR
                     mCONCEPTOS_A_CALCULAR("51A").Total = 0
-                ElseIf TotalISR < 0 Then
+                Else
                     mCONCEPTOS_A_CALCULAR("51").Total = 0
                     mCONCEPTOS_A_CALCULAR("51A").Total = TotalISR
                 End If
