@@ -301,12 +301,10 @@ Partial Public Class CLS_DRATEREL
                             .Item("SEPD").Total = 0
                         End If
 
-                        ' This overwrites DAUS, so any DAUS set earlier is lost. With any value
-                        ' other than "NO", DAUS becomes 7 whatever the absences are.
+                        ' With "NO" this overwrites DAUS, so any DAUS set earlier is lost. With any
+                        ' other value DAUS is left as stored.
                         If gPARAMS02.PagoVigencia = "NO" Then
                             .Item("DAUS").Total = .Item("DIASF").Total + .Item("DINCAP").Total + .Item("DIASM").Total + .Item("DIAST").Total + .Item("DIASO").Total + .Item("DIASP").Total + .Item("DIASR").Total + .Item("DIASS").Total
-                        Else
-                            .Item("DAUS").Total = 7
                         End If
 
                     End With
