@@ -512,7 +512,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
 
 #Region "PERMISO CON SUELDO"
         ''' <summary>
-        ''' Concept 02I with day counter DIASC. Captured Cap1 days are negated and copied to DIASC;
+        ''' Concept 02I with day counter DIASC. Captured Cap1 days are paid and copied to DIASC;
         ''' Cap2 and Cap3 are used as entered.
         ''' </summary>
         Public Overloads Function p_02I_PermisoCSueldo(ByVal mTRABAJADOR As CLS_TRABAJADORc, _
@@ -526,7 +526,7 @@ Namespace Global.LORVAVEX.ESPIRIT.CALCULO.FORMULAS
                     If .Capturado Then
                         If .Cap1 <> 0 Then
                             mCONCEPTOS.Item("DIASC").Total = .Cap1
-                            .Total = (.Cap1 * mTRABAJADOR.SueldoDiario) * -1
+                            .Total = (.Cap1 * mTRABAJADOR.SueldoDiario)
                         ElseIf .Cap2 <> 0 Then
                             .Total = .Cap2
                         ElseIf .Cap3 <> 0 Then
