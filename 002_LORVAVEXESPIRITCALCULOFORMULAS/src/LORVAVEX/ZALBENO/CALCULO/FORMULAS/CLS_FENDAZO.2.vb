@@ -29,11 +29,10 @@ Partial Public Class CLS_FENDAZO
             Dim concepto52 As CLS_CONCEPTO
             concepto52 = mCONCEPTOS.Item("52")
             ' Manual values win in the order Cap1, Cap2, Cap3; all zero gives 0. Only a Cap1 value
-            ' is also added to the DVIG total and skips the rest of the method.
+            ' skips the rest of the method.
             If concepto52.Capturado Then
                 If Not concepto52.Cap1 = 0 Then
                     concepto52.Total = concepto52.Cap1
-                    mCONCEPTOS.Item("DVIG").Total += concepto52.Cap1
                     GoTo TERMINAR
                 Else
                     If Not concepto52.Cap2 = 0 Then
