@@ -705,9 +705,8 @@ Public Class CLS_TALVIVEL_fin
                     .Item("EX49").Total = Despensa
                     .Item("EXEN").Total += .Item("EX49").Total
                     .Item("PGR1").Total += .Item("45").Total - .Item("EX49").Total
-                    ' Exento and Gravado are written on clave 49, not 45.
-                    .Item("49").Exento = Despensa
-                    .Item("49").Gravado = .Item("49").Total - .Item("49").Exento
+                    .Item("45").Exento = Despensa
+                    .Item("45").Gravado = .Item("45").Total - .Item("45").Exento
                 End If
 
             End With
