@@ -24,104 +24,104 @@ Partial Public Class NC560011
         Dim drEmpresas() As DataRow = dtEMPRESAS.Select("cve153 = '" & _cveempresa.ToUpper.Trim & "'")
         Dim dr As DataRow = drEmpresas(0)
         With dr
-            txtCveEmpresa.Text = IIf(Not IsDBNull(.Item("cve153")), Trim(.Item("cve153")), "") 'Numero Empresa
-            txtDescripcion.Text = IIf(Not IsDBNull(.Item("txt204")), Trim(.Item("txt204")), "")
-            txtRfc.Text = IIf(Not IsDBNull(.Item("txt205")), Trim(.Item("txt205")), "")
-            txtCalle.Text = IIf(Not IsDBNull(.Item("txt206")), Trim(.Item("txt206")), "")
-            txtColonia.Text = IIf(Not IsDBNull(.Item("txt207")), Trim(.Item("txt207")), "")
-            txtPoblacion.Text = IIf(Not IsDBNull(.Item("txt208")), Trim(.Item("txt208")), "")
-            txtMunicipio.Text = IIf(Not IsDBNull(.Item("txt209")), Trim(.Item("txt209")), "")
-            txtEstado.Text = IIf(Not IsDBNull(.Item("txt210")), Trim(.Item("txt210")), "")
-            txtCp.Text = IIf(Not IsDBNull(.Item("txt211")), Trim(.Item("txt211")), "")
-            txtTelefono1.Text = IIf(Not IsDBNull(.Item("txt212")), Trim(.Item("txt212")), "")
-            txtTelefono2.Text = IIf(Not IsDBNull(.Item("txt213")), Trim(.Item("txt213")), "")
-            txtTelefono3.Text = IIf(Not IsDBNull(.Item("txt214")), Trim(.Item("txt214")), "")
-            txtRepresentante.Text = IIf(Not IsDBNull(.Item("REPRESENTANTE")), Trim(.Item("REPRESENTANTE")), "")
-            txtOcupacion.Text = IIf(Not IsDBNull(.Item("OCUPACION")), Trim(.Item("OCUPACION")), "")
-            txtRegFonacot.Text = IIf(Not IsDBNull(.Item("txt215")), Trim(.Item("txt215")), "")
-            txtRegInfonavit.Text = IIf(Not IsDBNull(.Item("txt216")), Trim(.Item("txt216")), "")
-            txtRegSiem.Text = IIf(Not IsDBNull(.Item("txt217")), Trim(.Item("txt217")), "")
-            txtRegEstatal.Text = IIf(Not IsDBNull(.Item("txt218")), Trim(.Item("txt218")), "")
+            txtCveEmpresa.Text = If(Not IsDBNull(.Item("cve153")), Trim(.Item("cve153")), "") 'Numero Empresa
+            txtDescripcion.Text = If(Not IsDBNull(.Item("txt204")), Trim(.Item("txt204")), "")
+            txtRfc.Text = If(Not IsDBNull(.Item("txt205")), Trim(.Item("txt205")), "")
+            txtCalle.Text = If(Not IsDBNull(.Item("txt206")), Trim(.Item("txt206")), "")
+            txtColonia.Text = If(Not IsDBNull(.Item("txt207")), Trim(.Item("txt207")), "")
+            txtPoblacion.Text = If(Not IsDBNull(.Item("txt208")), Trim(.Item("txt208")), "")
+            txtMunicipio.Text = If(Not IsDBNull(.Item("txt209")), Trim(.Item("txt209")), "")
+            txtEstado.Text = If(Not IsDBNull(.Item("txt210")), Trim(.Item("txt210")), "")
+            txtCp.Text = If(Not IsDBNull(.Item("txt211")), Trim(.Item("txt211")), "")
+            txtTelefono1.Text = If(Not IsDBNull(.Item("txt212")), Trim(.Item("txt212")), "")
+            txtTelefono2.Text = If(Not IsDBNull(.Item("txt213")), Trim(.Item("txt213")), "")
+            txtTelefono3.Text = If(Not IsDBNull(.Item("txt214")), Trim(.Item("txt214")), "")
+            txtRepresentante.Text = If(Not IsDBNull(.Item("REPRESENTANTE")), Trim(.Item("REPRESENTANTE")), "")
+            txtOcupacion.Text = If(Not IsDBNull(.Item("OCUPACION")), Trim(.Item("OCUPACION")), "")
+            txtRegFonacot.Text = If(Not IsDBNull(.Item("txt215")), Trim(.Item("txt215")), "")
+            txtRegInfonavit.Text = If(Not IsDBNull(.Item("txt216")), Trim(.Item("txt216")), "")
+            txtRegSiem.Text = If(Not IsDBNull(.Item("txt217")), Trim(.Item("txt217")), "")
+            txtRegEstatal.Text = If(Not IsDBNull(.Item("txt218")), Trim(.Item("txt218")), "")
 
             ' A null column selects value 0, which leaves the combo empty unless its list has an
             ' item with that value.
-            cmbPerfiles.SelectedValue = IIf(Not IsDBNull(.Item("clave_perfil")), Trim(.Item("clave_perfil")), 0)
-            cmbBanco.SelectedValue = IIf(Not IsDBNull(.Item("banco")), Trim(.Item("banco")), 0)
-            cmbGrupos.SelectedValue = IIf(Not IsDBNull(.Item("clave_grupo")), Trim(.Item("clave_grupo")), 0)
+            cmbPerfiles.SelectedValue = If(Not IsDBNull(.Item("clave_perfil")), Trim(.Item("clave_perfil")), 0)
+            cmbBanco.SelectedValue = If(Not IsDBNull(.Item("banco")), Trim(.Item("banco")), 0)
+            cmbGrupos.SelectedValue = If(Not IsDBNull(.Item("clave_grupo")), Trim(.Item("clave_grupo")), 0)
 
-            txtClaveBanco.Text = IIf(Not IsDBNull(.Item("clave_banco")), Trim(.Item("clave_banco")), "")
-            txtClaveSucursal.Text = IIf(Not IsDBNull(.Item("clave_sucursal")), Trim(.Item("clave_sucursal")), "")
-            txtOficinaGestora.Text = IIf(Not IsDBNull(.Item("clave_gestora")), Trim(.Item("clave_gestora")), "")
-            txtProdVales.Text = IIf(Not IsDBNull(.Item("clave_prod_vales")), Trim(.Item("clave_prod_vales")), "")
-            txtSucursalKit.Text = IIf(Not IsDBNull(.Item("sucursal_kit")), Trim(.Item("sucursal_kit")), "")
-            txtNumContrato.Text = IIf(Not IsDBNull(.Item("numero_contrato")), Trim(.Item("numero_contrato")), "")
-            txtNumCliente.Text = IIf(Not IsDBNull(.Item("numero_cliente")), Trim(.Item("numero_cliente")), "")
-            txtCuentaCargo.Text = IIf(Not IsDBNull(.Item("cuenta_cargo")), Trim(.Item("cuenta_cargo")), "")
-            txtProdNomina.Text = IIf(Not IsDBNull(.Item("clave_prod_nomina")), Trim(.Item("clave_prod_nomina")), "")
-            chkPreferencia.Checked = IIf(Trim(.Item("preferencia")) = "SI", True, False)
+            txtClaveBanco.Text = If(Not IsDBNull(.Item("clave_banco")), Trim(.Item("clave_banco")), "")
+            txtClaveSucursal.Text = If(Not IsDBNull(.Item("clave_sucursal")), Trim(.Item("clave_sucursal")), "")
+            txtOficinaGestora.Text = If(Not IsDBNull(.Item("clave_gestora")), Trim(.Item("clave_gestora")), "")
+            txtProdVales.Text = If(Not IsDBNull(.Item("clave_prod_vales")), Trim(.Item("clave_prod_vales")), "")
+            txtSucursalKit.Text = If(Not IsDBNull(.Item("sucursal_kit")), Trim(.Item("sucursal_kit")), "")
+            txtNumContrato.Text = If(Not IsDBNull(.Item("numero_contrato")), Trim(.Item("numero_contrato")), "")
+            txtNumCliente.Text = If(Not IsDBNull(.Item("numero_cliente")), Trim(.Item("numero_cliente")), "")
+            txtCuentaCargo.Text = If(Not IsDBNull(.Item("cuenta_cargo")), Trim(.Item("cuenta_cargo")), "")
+            txtProdNomina.Text = If(Not IsDBNull(.Item("clave_prod_nomina")), Trim(.Item("clave_prod_nomina")), "")
+            chkPreferencia.Checked = IIf(Trim(.Item("preferencia").ToString) = "SI", True, False)
 
-            txtCtaConcentradora.Text = IIf(Not IsDBNull(.Item("CUENTA_CONCENTRADORA")), Trim(.Item("CUENTA_CONCENTRADORA")), "")
-            txtCtaIva.Text = IIf(Not IsDBNull(.Item("CUENTA_IVA")), Trim(.Item("CUENTA_IVA")), "")
+            txtCtaConcentradora.Text = If(Not IsDBNull(.Item("CUENTA_CONCENTRADORA")), Trim(.Item("CUENTA_CONCENTRADORA")), "")
+            txtCtaIva.Text = If(Not IsDBNull(.Item("CUENTA_IVA")), Trim(.Item("CUENTA_IVA")), "")
 
             ' A null IVA shows "0" rather than an empty box.
-            txtiva.Text = IIf(Not IsDBNull(.Item("IVA")), Trim(.Item("IVA")), "0") 'IVA
+            txtiva.Text = If(Not IsDBNull(.Item("IVA")), Trim(.Item("IVA")), "0") 'IVA
 
-            cmbBancoFA.SelectedValue = IIf(Not IsDBNull(.Item("banco_fa")), Trim(.Item("banco_fa")), 0)
+            cmbBancoFA.SelectedValue = If(Not IsDBNull(.Item("banco_fa")), Trim(.Item("banco_fa")), 0)
 
-            txtContratoFA.Text = IIf(Not IsDBNull(.Item("contrato_fa")), Trim(.Item("contrato_fa")), "")
-            txtsubcontratoFA.Text = IIf(Not IsDBNull(.Item("subcontrato_fa")), Trim(.Item("subcontrato_fa")), "")
+            txtContratoFA.Text = If(Not IsDBNull(.Item("contrato_fa")), Trim(.Item("contrato_fa")), "")
+            txtsubcontratoFA.Text = If(Not IsDBNull(.Item("subcontrato_fa")), Trim(.Item("subcontrato_fa")), "")
 
-            txtNombreCorto.Text = IIf(Not IsDBNull(.Item("NOMBRE_CORTO")), Trim(.Item("NOMBRE_CORTO")), "")
-            txtPrefijo.Text = IIf(Not IsDBNull(.Item("PREFIJO")), Trim(.Item("PREFIJO")), "")
+            txtNombreCorto.Text = If(Not IsDBNull(.Item("NOMBRE_CORTO")), Trim(.Item("NOMBRE_CORTO")), "")
+            txtPrefijo.Text = If(Not IsDBNull(.Item("PREFIJO")), Trim(.Item("PREFIJO")), "")
             ' FindStringExact returns -1 when the stored text matches no item, which leaves the
             ' combo with no selection.
-            cmbReplica.SelectedIndex = cmbReplica.FindStringExact(.Item("REPLICA_CAT"))
+            cmbReplica.SelectedIndex = cmbReplica.FindStringExact(.Item("REPLICA_CAT").ToString)
 
             ' A null origin defaults to "IP" and a null tax regime to "000"; both must exist in
             ' the combo lists to be shown.
-            cmbOrigenRecursos.SelectedValue = IIf(Not IsDBNull(.Item("ORIGEN_RECURSO")), Trim(.Item("ORIGEN_RECURSO")), "IP") 'Origen del recurso
-            cmbRegimenFiscal.SelectedValue = IIf(Not IsDBNull(.Item("REGIMEN_SAT")), Trim(.Item("REGIMEN_SAT")), "000") 'Regimen Fiscal
+            cmbOrigenRecursos.SelectedValue = If(Not IsDBNull(.Item("ORIGEN_RECURSO")), Trim(.Item("ORIGEN_RECURSO")), "IP") 'Origen del recurso
+            cmbRegimenFiscal.SelectedValue = If(Not IsDBNull(.Item("REGIMEN_SAT")), Trim(.Item("REGIMEN_SAT")), "000") 'Regimen Fiscal
 
             ' Checked gets the trimmed text through late-bound conversion, so these columns must
             ' hold numeric text such as "1" or "0", or True/False, and null means unchecked.
-            chkAplicarCC.Checked = IIf(Not IsDBNull(.Item("CC_APLICA")), Trim(.Item("CC_APLICA")), 0)
-            chkAplicaDiaSig.Checked = IIf(Not IsDBNull(.Item("CC_APLICADIASIG")), Trim(.Item("CC_APLICADIASIG")), 0)
-            chkAplicaFinSem.Checked = IIf(Not IsDBNull(.Item("CC_APLICAFINSEM")), Trim(.Item("CC_APLICAFINSEM")), 0)
-            chkLunCC.Checked = IIf(Not IsDBNull(.Item("CC_LUN")), Trim(.Item("CC_LUN")), 0)
-            chkMarCC.Checked = IIf(Not IsDBNull(.Item("CC_MAR")), Trim(.Item("CC_MAR")), 0)
-            chkMieCC.Checked = IIf(Not IsDBNull(.Item("CC_MIE")), Trim(.Item("CC_MIE")), 0)
-            chkJueCC.Checked = IIf(Not IsDBNull(.Item("CC_JUE")), Trim(.Item("CC_JUE")), 0)
-            chkVieCC.Checked = IIf(Not IsDBNull(.Item("CC_VIE")), Trim(.Item("CC_VIE")), 0)
-            chkSabCC.Checked = IIf(Not IsDBNull(.Item("CC_SAB")), Trim(.Item("CC_SAB")), 0)
-            chkDomCC.Checked = IIf(Not IsDBNull(.Item("CC_DOM")), Trim(.Item("CC_DOM")), 0)
+            chkAplicarCC.Checked = If(Not IsDBNull(.Item("CC_APLICA")), Trim(.Item("CC_APLICA")), 0)
+            chkAplicaDiaSig.Checked = If(Not IsDBNull(.Item("CC_APLICADIASIG")), Trim(.Item("CC_APLICADIASIG")), 0)
+            chkAplicaFinSem.Checked = If(Not IsDBNull(.Item("CC_APLICAFINSEM")), Trim(.Item("CC_APLICAFINSEM")), 0)
+            chkLunCC.Checked = If(Not IsDBNull(.Item("CC_LUN")), Trim(.Item("CC_LUN")), 0)
+            chkMarCC.Checked = If(Not IsDBNull(.Item("CC_MAR")), Trim(.Item("CC_MAR")), 0)
+            chkMieCC.Checked = If(Not IsDBNull(.Item("CC_MIE")), Trim(.Item("CC_MIE")), 0)
+            chkJueCC.Checked = If(Not IsDBNull(.Item("CC_JUE")), Trim(.Item("CC_JUE")), 0)
+            chkVieCC.Checked = If(Not IsDBNull(.Item("CC_VIE")), Trim(.Item("CC_VIE")), 0)
+            chkSabCC.Checked = If(Not IsDBNull(.Item("CC_SAB")), Trim(.Item("CC_SAB")), 0)
+            chkDomCC.Checked = If(Not IsDBNull(.Item("CC_DOM")), Trim(.Item("CC_DOM")), 0)
 
             ' The stored text is converted to a Date, and a null value shows the current time, so
             ' an empty schedule is logged with the moment of loading.
-            dtpHoraInicio.Value = IIf(Not IsDBNull(.Item("CC_HORAINI")), Trim(.Item("CC_HORAINI")), Now)
-            dtpHoraFinal.Value = IIf(Not IsDBNull(.Item("CC_HORAFIN")), Trim(.Item("CC_HORAFIN")), Now)
+            dtpHoraInicio.Value = If(Not IsDBNull(.Item("CC_HORAINI")), Trim(.Item("CC_HORAINI")), Now)
+            dtpHoraFinal.Value = If(Not IsDBNull(.Item("CC_HORAFIN")), Trim(.Item("CC_HORAFIN")), Now)
 
-            chkClaveAuto.Checked = IIf(Not IsDBNull(.Item("CLAVE_AUTOMATICA")), Trim(.Item("CLAVE_AUTOMATICA")), 0)
+            chkClaveAuto.Checked = If(Not IsDBNull(.Item("CLAVE_AUTOMATICA")), Trim(.Item("CLAVE_AUTOMATICA")), 0)
 
-            txtActividad.Text = IIf(Not IsDBNull(.Item("ACTIVIDAD")), Trim(.Item("ACTIVIDAD")), "")
+            txtActividad.Text = If(Not IsDBNull(.Item("ACTIVIDAD")), Trim(.Item("ACTIVIDAD")), "")
 
             ' Only the exact text "SI" checks these boxes; any other value, including lowercase or
             ' padded text, leaves them unchecked.
-            chkAplicaCRP.Checked = IIf(.Item("APLICA_CRP") = "SI", True, False)
-            chkPrevisionFiscal.Checked = IIf(.Item("PS_FISCAL") = "SI", True, False)
-            chkAplicaUma.Checked = IIf(.Item("APLICA_UMA") = "SI", True, False)
-            chkSegmento.Checked = IIf(.Item("APLICA_SEGMENTO") = "SI", True, False)
-            chkAplicaEmpleados.Checked = IIf(.Item("APLICA_EMPLEADOS") = "SI", True, False)
-            chkAplicaDevISR.Checked = IIf(.Item("APLICA_DEV_ISR") = "SI", True, False)
-            chkAplicaCobroSUBS.Checked = IIf(.Item("APLICA_COBRO_SUBS") = "SI", True, False)
-            chkRespetarCve.Checked = IIf(.Item("RESPETA_CVETRAB") = "SI", True, False)
-            chkRellenar.Checked = IIf(.Item("CEROS_CVETRAB") = "SI", True, False)
+            chkAplicaCRP.Checked = IIf(.Item("APLICA_CRP").ToString = "SI", True, False)
+            chkPrevisionFiscal.Checked = IIf(.Item("PS_FISCAL").ToString = "SI", True, False)
+            chkAplicaUma.Checked = IIf(.Item("APLICA_UMA").ToString = "SI", True, False)
+            chkSegmento.Checked = IIf(.Item("APLICA_SEGMENTO").ToString = "SI", True, False)
+            chkAplicaEmpleados.Checked = IIf(.Item("APLICA_EMPLEADOS").ToString = "SI", True, False)
+            chkAplicaDevISR.Checked = IIf(.Item("APLICA_DEV_ISR").ToString = "SI", True, False)
+            chkAplicaCobroSUBS.Checked = IIf(.Item("APLICA_COBRO_SUBS").ToString = "SI", True, False)
+            chkRespetarCve.Checked = IIf(.Item("RESPETA_CVETRAB").ToString = "SI", True, False)
+            chkRellenar.Checked = IIf(.Item("CEROS_CVETRAB").ToString = "SI", True, False)
             ' NumericUpDown throws ArgumentOutOfRangeException when the stored digit count falls
             ' outside NumDigitos' Minimum and Maximum; a null column falls back to 6 digits.
-            NumDigitos.Value = IIf(Not IsDBNull(.Item("DIGITOS_CVETRAB")), Trim(.Item("DIGITOS_CVETRAB")), 6)
+            NumDigitos.Value = If(Not IsDBNull(.Item("DIGITOS_CVETRAB")), Trim(.Item("DIGITOS_CVETRAB")), 6)
             ' As with REPLICA_CAT, a value not in the list leaves nothing selected.
-            cmbBloqBaja.SelectedIndex = cmbBloqBaja.FindStringExact(.Item("BLQBAJA"))
+            cmbBloqBaja.SelectedIndex = cmbBloqBaja.FindStringExact(.Item("BLQBAJA").ToString)
 
-            txtComMan.Text = IIf(Not IsDBNull(.Item("COMMAN")), Trim(.Item("COMMAN")), "0") 'Comision Manejo de Cuenta
+            txtComMan.Text = If(Not IsDBNull(.Item("COMMAN")), Trim(.Item("COMMAN")), "0") 'Comision Manejo de Cuenta
         End With
 
         ' Zero-padding and keeping an assigned key are editable only while automatic employee keys
@@ -138,9 +138,9 @@ Partial Public Class NC560011
         _descripcionBITA &= ", Respetar Asignada: " & IIf(chkRespetarCve.Checked, "SI", "NO")
         _descripcionBITA &= ", Ceros Izquierda: " & IIf(chkRellenar.Checked, "SI", "NO")
         _descripcionBITA &= ", Representante : " & txtRepresentante.Text.Trim & ", Ocupacion : " & txtOcupacion.Text.Trim
-        _descripcionBITA &= ", Perfil : " & cmbPerfiles.SelectedValue.Trim & "-" & cmbPerfiles.Text.Trim
-        _descripcionBITA &= ", Banco : " & cmbBanco.SelectedValue.Trim & "-" & cmbBanco.Text.Trim
-        _descripcionBITA &= ", Grupo Empresa : " & cmbGrupos.SelectedValue.Trim & "-" & cmbGrupos.Text.Trim
+        _descripcionBITA &= ", Perfil : " & Convert.ToString(cmbPerfiles.SelectedValue).Trim & "-" & cmbPerfiles.Text.Trim
+        _descripcionBITA &= ", Banco : " & Convert.ToString(cmbBanco.SelectedValue).Trim & "-" & cmbBanco.Text.Trim
+        _descripcionBITA &= ", Grupo Empresa : " & Convert.ToString(cmbGrupos.SelectedValue).Trim & "-" & cmbGrupos.Text.Trim
         _descripcionBITA &= ", Clave Banco : " & txtClaveBanco.Text.Trim & ", Clave Sucursal : " & txtClaveSucursal.Text.Trim
         _descripcionBITA &= ", Oficina Gestora : " & txtOficinaGestora.Text.Trim & ", Prod. Vales : " & txtProdVales.Text.Trim
         _descripcionBITA &= ", Sucursal Kit : " & txtSucursalKit.Text.Trim & ", Num. Contrato : " & txtNumContrato.Text.Trim
@@ -149,7 +149,7 @@ Partial Public Class NC560011
         _descripcionBITA &= ", CtaConcentradora: " & txtCtaConcentradora.Text.Trim
         _descripcionBITA &= ", CtaIva: " & txtCtaIva.Text.Trim
         _descripcionBITA &= ",   Iva: " & txtiva.Text.Trim
-        _descripcionBITA &= ", Banco FA : " & cmbBancoFA.SelectedValue.Trim & "-" & cmbBancoFA.Text.Trim
+        _descripcionBITA &= ", Banco FA : " & Convert.ToString(cmbBancoFA.SelectedValue).Trim & "-" & cmbBancoFA.Text.Trim
         _descripcionBITA &= ", Contrato FA : " & txtContratoFA.Text.Trim
         _descripcionBITA &= ", Sub-Contrato FA : " & txtsubcontratoFA.Text.Trim
         _descripcionBITA &= ", Nombre Corto : " & txtNombreCorto.Text.Trim
