@@ -264,10 +264,10 @@ Partial Public Class NC510011
     End Function
     Private Sub StatusCombos()
         ' A type other than the first forces "no ISPT" (Reglamento 0) and locks the combo.
-        ' ValidaReglamento runs after this default, so a stored Reglamento of 80, 86, 79 or 0
-        ' re-selects its own entry.
+        ' Only for the first type does ValidaReglamento run after this default, so a stored
+        ' Reglamento of 80, 86, 79 or 0 re-selects its own entry.
         Me.cmbCalculoISPT.SelectedIndex = IIf(Me.cmbTipo.SelectedIndex <> 0, 3, 0)
-        ValidaReglamento()
+        If Me.cmbTipo.SelectedIndex = 0 Then ValidaReglamento()
         Me.cmbCalculoISPT.Enabled = IIf(Me.cmbTipo.SelectedIndex <> 0, False, True)
     End Sub
     Private Sub ValidaReglamento()
