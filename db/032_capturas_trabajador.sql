@@ -193,7 +193,7 @@ LANGUAGE sql STABLE AS $f$
      ORDER BY t.NUM_DOC LIMIT 1
 $f$;
 
--- APLICA_SUBS lo compara el código sin revisar nulos: 'SI' (el subsidio se aplica).
+-- APLICA_SUBS: 'SI' (el subsidio se aplica).
 CREATE OR REPLACE FUNCTION sp_GRL_GetTrabajadorDatosNomina_(clave_trabajador citext)
 RETURNS TABLE (rfc citext, clave_nomina citext, descnomina citext, clave_turno citext, cuenta citext, ptu citext,
                cuota_sindical boolean, control_interno citext, descanso1 citext, descanso2 citext, comisiones citext,

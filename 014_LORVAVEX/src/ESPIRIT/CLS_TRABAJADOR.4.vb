@@ -182,9 +182,8 @@ Namespace ESPIRIT
                         Me.CLABE = IIf(Not IsDBNull(Row("CLABE")), Row("CLABE"), "")
                         Me.Regimen = IIf(Not IsDBNull(Row("REGIMEN")), Row("REGIMEN"), 2)
                         Me.TurnoActual = IIf(Not IsDBNull(Row("TURNO_ACTUAL")), Row("TURNO_ACTUAL"), "")
-                        ' Only an exact "SI" gives True; any other text gives False. This column
-                        ' has no DBNull check, unlike the others.
-                        Me.AplicaPagoSubs = IIf(Row("APLICA_SUBS") = "SI", True, False)
+                        ' Only an exact "SI" gives True; any other text, or a null, gives False.
+                        Me.AplicaPagoSubs = IIf(Not IsDBNull(Row("APLICA_SUBS")) AndAlso Row("APLICA_SUBS") = "SI", True, False)
 
                     End If
                 End If
