@@ -149,7 +149,7 @@ Namespace ESPIRIT.DataLayer
                             LstFields.Add(New CLS_FieldValues("cve328", .ConceptoRelacionado, ModEnums.FieldType.Smallint))
                         End With
 
-                        Return Functions.InsertinBook(BookName, LstFields, Nothing, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+                        Return Functions.UpdateinBook(BookName, LstFields, Nothing, .Id, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                     End With
                 Else
                     Throw New Exception("No recibí el parámetro de AltaConseptosSaldo.")
