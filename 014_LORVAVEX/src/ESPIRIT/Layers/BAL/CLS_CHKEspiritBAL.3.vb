@@ -111,9 +111,9 @@ Partial Public Class CLS_CHKEspiritBAL
                 ' "Seguro Social" section. The two BOOK options that follow attach to it.
                 Dim iMenuFactorcuotas As Integer = oBAL.CreateMenuItem(iMenuSegSoc, "Factores Cuotas IMSS", "Factores Cuotas IMSS", "Espirit")
                 Dim iMenuPorcentajePagos As Integer = oBAL.CreateMenuOption(iMenuFactorcuotas, "Porcentajes de Pagos", "Porcentajes de Pagos", "BOOK", oBook.GetId("cuotas imss"), PROCNASA.BusinessLayer.CLS_Image.ConvertImageToByteArray(My.Resources.Porcentaje_Pagos, ImageFormat.Jpeg), " ", "Espirit", "")
-                ' The book is looked up under the name "Incapacidades". GetId receives that string
+                ' The book is looked up under the name "INPC y Recargos". GetId receives that string
                 ' exactly as written here.
-                Dim iMenuINPCyRecargos As Integer = oBAL.CreateMenuOption(iMenuFactorcuotas, "INPC y Recargos", "INPC y Recargos", "BOOK", oBook.GetId("Incapacidades"), PROCNASA.BusinessLayer.CLS_Image.ConvertImageToByteArray(My.Resources.INPC_Recargos, ImageFormat.Jpeg), " ", "Espirit", "")
+                Dim iMenuINPCyRecargos As Integer = oBAL.CreateMenuOption(iMenuFactorcuotas, "INPC y Recargos", "INPC y Recargos", "BOOK", oBook.GetId("INPC y Recargos"), PROCNASA.BusinessLayer.CLS_Image.ConvertImageToByteArray(My.Resources.INPC_Recargos, ImageFormat.Jpeg), " ", "Espirit", "")
 
                 Dim iMenuUMA As Integer = oBAL.CreateMenuItem(iMenuSegSoc, "UMA", "UMA", "Espirit")
                 Dim iMenuRegistroUMA As Integer = oBAL.CreateMenuOption(iMenuUMA, "Registro del UMA", "Registro del UMA", "EXE", "CAPTURAS.exe", "&USR &PASS 84", PROCNASA.BusinessLayer.CLS_Image.ConvertImageToByteArray(My.Resources.UMA, ImageFormat.Jpeg), " ", "Espirit", "")
