@@ -198,13 +198,6 @@ Namespace BusinessLayer
                                                "0", "E"))
 
             TemplateDefinition.Add(String.Format("{0},{1},{2},{3},{4},{5}", _
-                                                 "clave_empresa", _
-                                                 "clave_empresa", _
-                                                 "Texto", _
-                                                 "100", _
-                                                 "0", "E"))
-
-            TemplateDefinition.Add(String.Format("{0},{1},{2},{3},{4},{5}", _
                                                  "DESCRIPCION", _
                                                  "DESCRIPCION", _
                                                  "Texto", _
@@ -255,7 +248,7 @@ Namespace BusinessLayer
                 ' Definitions is indexed.
                 Dim Definitions() As String = FieldName.Split(",")
                 ' The first field lands at 25 with tab index 5, the second at 45 with 10, and the
-                ' third at 65 with 15. The 22 entries here end at 445 and tab index 110.
+                ' third at 65 with 15. The 21 entries here end at 425 and tab index 105.
                 Coord_X += Coord_Y
                 TabIndex += Increase_TabIndex
                 Field.Coord_X = 5
