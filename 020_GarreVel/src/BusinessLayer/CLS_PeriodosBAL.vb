@@ -31,7 +31,7 @@ Namespace BusinessLayer
             l_Fields.Add(String.Format("{0},{1},{2},{3},{4},{5}", "cve174", "Periodo", "Clave", 50, 0, "E")) ''CVE174 A 50 0 Detail
             l_Fields.Add(String.Format("{0},{1},{2},{3},{4},{5}", "cve170", "Tipo Nomina", "Clave", 50, 0, "E")) '' CVE170 A 50 0 Detail
             l_Fields.Add(String.Format("{0},{1},{2},{3},{4},{5}", "txt270", "Descripcion", "Texto", 50, 0, "E")) '' TXT270 A 50 0 Detail
-            l_Fields.Add(String.Format("{0},{1},{2},{3},{4},{5}", "txt270", "Status", "Texto", 50, 0, "E")) '' TXT270 A 50 0 Detail
+            l_Fields.Add(String.Format("{0},{1},{2},{3},{4},{5}", "txt271", "Status", "Texto", 50, 0, "E")) '' TXT271 A 50 0 Detail
             l_Fields.Add(String.Format("{0},{1},{2},{3},{4},{5}", "fha272", "Fecha Inicio", "Fecha", 0, 0, "E")) '' FHA272 D 0 0 Detail
             l_Fields.Add(String.Format("{0},{1},{2},{3},{4},{5}", "fha273", "Fecha Final", "Fecha", 0, 0, "E")) '' FHA273 D 0 0 Detail
             l_Fields.Add(String.Format("{0},{1},{2},{3},{4},{5}", "num130", "Dias", "Numero", 0, 0, "E")) '' NUM130 N 0 0 Detail
