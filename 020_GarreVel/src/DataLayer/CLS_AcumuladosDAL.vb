@@ -157,7 +157,7 @@ Public Class CLS_AcumuladosDAL
                         ListFieldValues.Add(New CLS_FieldValues("num179", .Bimestre6, ModEnums.FieldType.NUMERIC))
                         ListFieldValues.Add(New CLS_FieldValues("num180", .Anual, ModEnums.FieldType.NUMERIC))
                     End With
-                    Return Functions.InsertinBook(BookName, ListFieldValues, Nothing, [GLOBAL].CONFIG.SystemConnectionString)
+                    Return Functions.UpdateinBook(BookName, ListFieldValues, Nothing, .Id, [GLOBAL].CONFIG.SystemConnectionString)
                 End With
             End If
             Throw New Exception("No recibí el parámetro de Acumulados.")
