@@ -122,7 +122,7 @@ Namespace DataLayer
                             FieldValuesList.Add(New CONSOFT.CoreFoundation.Common.DataLayer.CLS_FieldValues("Contrato_Sat", .Contrato_Sat, CONSOFT.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.ftString))
                         End With
 
-                        Return CONSOFT.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(BookName, FieldValuesList, Nothing, [GLOBAL].CONFIG.SystemConnectionString)
+                        Return CONSOFT.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(BookName, FieldValuesList, Nothing, .Id, [GLOBAL].CONFIG.SystemConnectionString)
                     End With
                 Else
                     Throw New Exception("No recibí el parámetro de CatalogoContratos.")
