@@ -184,10 +184,11 @@ Namespace DataLayer
 
                         End With
 
-                        Return eBOOK.DataLayer.Functions.InsertinBook(
+                        Return eBOOK.DataLayer.Functions.UpdateinBook(
                             BookName,
                             oValuesList,
                             Nothing,
+                            .Id,
                             PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
 
                     End With
