@@ -107,8 +107,8 @@ Namespace DataLayer
 
 #Region "Actualización"
         ''' <summary>
-        ''' Builds the same field list as Insert and passes it to InsertinBook, so every call adds a
-        ''' record to the book.
+        ''' Builds the same field list as Insert and passes it to UpdateinBook, which changes the
+        ''' record whose Num_Doc is the entity's Id.
         ''' </summary>
         Public Function Update(EntityObject As CLS_ContratosControladosInfo) As Integer
             Try
@@ -132,7 +132,7 @@ Namespace DataLayer
                             Fl.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("fha577", .FinContrato, FieldType.tFecha))
                         End With
                         ' Nothing is passed as the third argument, as in Insert.
-                        Return eBOOK.DataLayer.Functions.InsertinBook(BookName, Fl, Nothing, CONFIG.SystemConnectionString)
+                        Return eBOOK.DataLayer.Functions.UpdateinBook(BookName, Fl, Nothing, .Id, CONFIG.SystemConnectionString)
                     End With
                 Else
                     Throw New Exception("No recibí el parámetro de Contratos Controlados.")
