@@ -144,7 +144,7 @@ Namespace DataLayer
         End Function
 
         ''' <summary>
-        ''' Builds the same field list as Insert and sends it through InsertinBook in the same way.
+        ''' Builds the same field list as Insert and sends it through UpdateinBook for the record Id.
         ''' </summary>
         Public Function Update(ByVal EntityObject As EO.CLS_DatosExtrasInfo) As Integer
             Try
@@ -184,7 +184,7 @@ Namespace DataLayer
 
 
                         ' As in Insert, only the header fields are sent, with no detail list.
-                        Dim i As Integer = BookFunctions.InsertinBook(BookName, lstHeader, Nothing, Config.SystemConnectionString)
+                        Dim i As Integer = BookFunctions.UpdateinBook(BookName, lstHeader, Nothing, .Id, Config.SystemConnectionString)
 
                         Return i
                     End With
