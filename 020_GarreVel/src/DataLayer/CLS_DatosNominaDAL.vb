@@ -189,7 +189,7 @@ Namespace DataLayer
 
                     End With
 
-                    Return eBook.DataLayer.Functions.InsertinBook(CLS_DatosNominaDAL.BookName, lstFieldValues, Nothing, Config.SystemConnectionString)
+                    Return eBook.DataLayer.Functions.UpdateinBook(CLS_DatosNominaDAL.BookName, lstFieldValues, Nothing, EntityObject.Id, Config.SystemConnectionString)
 
                 Else
                     Throw New System.Exception("No recibí el parámetro de DatosNomina.")
