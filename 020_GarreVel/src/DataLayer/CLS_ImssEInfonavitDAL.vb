@@ -166,9 +166,8 @@ Public Class CLS_ImssEInfonavitDAL
                         ValueList.Add(New CLS_FieldValues("JORNADA", .Jornada, ModEnums.FieldType.String))
                     End With
 
-                    ' This sends the same field list and the same call as Insert, and no record
-                    ' number is added to the list.
-                    Return InsertinBook(BookName, ValueList, Nothing, CONFIG.SystemConnectionString)
+                    ' This sends the same field list as Insert, for the record whose Num_Doc is Id.
+                    Return UpdateinBook(BookName, ValueList, Nothing, .Id, CONFIG.SystemConnectionString)
                 End With
             Else
                 ' As in Insert, the Catch below rewraps this message with the method-name prefix.
