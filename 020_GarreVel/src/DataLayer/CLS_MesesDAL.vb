@@ -107,7 +107,7 @@ Namespace DataLayer
                             fields.Add(New CLS_FieldValues("BIM_MES1", .BIM_MES1, eBOOK.DataLayer.ModEnums.FieldType.FT_STRING))
                             fields.Add(New CLS_FieldValues("BIM_MES2", .BIM_MES2, eBOOK.DataLayer.ModEnums.FieldType.FT_STRING))
                         End With
-                        Return Functions.InsertinBook(BookName, fields, Nothing, [GLOBAL].CONFIG.SystemConnectionString)
+                        Return Functions.UpdateinBook(BookName, fields, Nothing, .Id, [GLOBAL].CONFIG.SystemConnectionString)
                     End With
                 Else
                     Throw New Exception("No recibí el parámetro de Meses.")
