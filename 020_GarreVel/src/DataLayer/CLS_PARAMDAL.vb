@@ -237,7 +237,7 @@ Namespace DataLayer
                             myList.Add(New CLS_FieldValues("cve308", .PagoReingresoPer, ModEnums.FieldType.Caracter))
 
                         End With
-                        Return Functions.InsertinBook(BookName, myList, Nothing, CONFIG.SystemConnectionString)
+                        Return Functions.UpdateinBook(BookName, myList, Nothing, .Id, CONFIG.SystemConnectionString)
                     End With
                 Else
                     Throw New Exception("No recibí el parámetro de PARAM.")
