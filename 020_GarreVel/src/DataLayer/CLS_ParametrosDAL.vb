@@ -108,8 +108,8 @@ Public Class CLS_ParametrosDAL
     End Function
 
     ''' <summary>
-    ''' This builds the same field list as Insert and calls InsertinBook, so it also adds a new
-    ''' record. Id is not used.
+    ''' This builds the same field list as Insert and calls UpdateinBook, which changes the record
+    ''' whose Num_Doc is Id.
     ''' </summary>
     Public Function Update(ByVal EntityObject As CLS_ParametrosInfo) As Integer
         Try
@@ -131,8 +131,8 @@ Public Class CLS_ParametrosDAL
                         HeaderData.Add(New CLS_FieldValues("Incluye_Bajas", .Incluye_Bajas, ModEnums.FieldType.eFT_TextMemo))
                         HeaderData.Add(New CLS_FieldValues("Incluye_Ingresos", .Incluye_Ingresos, ModEnums.FieldType.eFT_TextMemo))
                     End With
-                    'Insertar el movimiento
-                    Return eBOOK.DataLayer.Functions.InsertinBook(BookName, HeaderData, Nothing, [GLOBAL].CONFIG.SystemConnectionString)
+                    'Actualizar el movimiento
+                    Return eBOOK.DataLayer.Functions.UpdateinBook(BookName, HeaderData, Nothing, .Id, [GLOBAL].CONFIG.SystemConnectionString)
                 End With
             Else
                 Throw New Exception("No recibí el parámetro de Parametros.")
