@@ -130,7 +130,7 @@ Namespace DataLayer
         ''' Modifica en la BBDD el  entityObject Pasado como parámetro
         ''' </summary>
         ''' <param name="EntityObject">Objeto que se desea Modificar en la BBDD.</param>
-        ''' <returns>Retorna el Id del nuevo registro.</returns>
+        ''' <returns>Retorna el número de registros modificados.</returns>
         Public Function Update(ByVal EntityObject As GarreVel.EntityObjects.CLS_PeriodosInfo) As Integer
             Try
                 If EntityObject Is Nothing Then
@@ -159,7 +159,7 @@ Namespace DataLayer
                             ListOfFields.Add(New CLS_FieldValues("txt284", .Descanso2, FieldType.CampoTexto))
 
                         End With
-                        Return Functions.InsertinBook(BookName, ListOfFields, Nothing, CONFIG.SystemConnectionString)
+                        Return Functions.UpdateinBook(BookName, ListOfFields, Nothing, .Id, CONFIG.SystemConnectionString)
                     End With
                 End If
             Catch ex As Exception
