@@ -112,8 +112,8 @@ Public Class CLS_PrestamoMaterialesDAL
     End Function
 
     ''' <summary>
-    ''' Sends the same fifteen fields as Insert through Functions.InsertinBook. EntityObject.Id is
-    ''' not in the list.
+    ''' Sends the same fifteen fields as Insert through Functions.UpdateinBook, for the record
+    ''' whose Num_Doc is EntityObject.Id.
     ''' </summary>
     Public Function Update(ByVal EntityObject As CLS_PrestamoMaterialesInfo) As Integer
         Try
@@ -142,7 +142,7 @@ Public Class CLS_PrestamoMaterialesDAL
 
                     End With
 
-                    Return Functions.InsertinBook(BookName, MyfieldList, Nothing, CONFIG.SystemConnectionString)
+                    Return Functions.UpdateinBook(BookName, MyfieldList, Nothing, .Id, CONFIG.SystemConnectionString)
                 End With
             Else
                 Throw New Exception("No recibí el parámetro de PrestamoMateriales.")
