@@ -166,7 +166,7 @@ Public Class CLS_ProgramacionCursosDAL
     End Function
 
     ''' <summary>
-    '''Actualiza un nuevo registro con la información contenida en la instancia del objeto.
+    '''Actualiza el registro con la información contenida en la instancia del objeto.
     ''' </summary>
     ''' <param name="EntityObject">Instancia del objeto a actualizar.</param>
     ''' <returns>El resultado del almacén.</returns>
@@ -203,10 +203,9 @@ Public Class CLS_ProgramacionCursosDAL
 
                     End With
 
-                    ' Sends the same field list through the same InsertinBook call as Insert. The
-                    ' entity's Id is not among the fields, so nothing here picks out an existing
-                    ' record.
-                    Return InsertinBook(BookName, Fields, Nothing, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+                    ' Sends the same field list as Insert through UpdateinBook, for the record
+                    ' whose Num_Doc is the entity's Id.
+                    Return UpdateinBook(BookName, Fields, Nothing, .Id, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                 End With
 
             Else
