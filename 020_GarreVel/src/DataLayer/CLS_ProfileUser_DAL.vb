@@ -49,22 +49,22 @@ Public Class CLS_ProfileUser_DAL
     ''' Obtener las las sucursal asociadas al usuario(PERFILES)
     ''' </summary>
     Public Function GetBRANCHOFFICE(ByVal Login As String, Optional ByVal Business As String = "") As DataTable
-        ' Same shape as GetBusiness but with TipoDato 'S'. The Business filter is added only when
-        ' Business has non-blank text.
+        ' Same shape as GetBusiness but with TipoDato 'S', matched on the branch table dbENC7.cve16.
+        ' The Business filter is added only when Business has non-blank text.
         Try
             Dim str_Sql As New StringBuilder
             str_Sql.AppendLine("SELECT ")
-            str_Sql.AppendFormat("{0}.{1},", "dbENC102", "cve153")
-            str_Sql.AppendFormat("{0}.{1} ", "dbENC102", "txt204")
+            str_Sql.AppendFormat("{0}.{1},", "dbENC7", "cve16")
+            str_Sql.AppendFormat("{0}.{1} ", "dbENC7", "txt12")
             str_Sql.AppendFormat("FROM {0} ", HeaderTableName)
             str_Sql.AppendFormat("INNER JOIN {0} ON {0}.{1} = {2}.{3} ", "dbPERFILES_DET", "Clave_Perfil", HeaderTableName, "Clave_Perfil")
-            str_Sql.AppendFormat("INNER JOIN {0} ON {0}.{1} = {2}.{3} ", "dbENC102", "cve153", "dbPERFILES_DET", "Clave_Dato")
+            str_Sql.AppendFormat("INNER JOIN {0} ON {0}.{1} = {2}.{3} ", "dbENC7", "cve16", "dbPERFILES_DET", "Clave_Dato")
             str_Sql.AppendLine("WHERE ")
             str_Sql.AppendFormat("{0}.{1} = 'S'", "dbPERFILES_DET", "TipoDato")
             str_Sql.AppendFormat("AND {0}.{1} = 1 ", "dbPERFILES_DET", "permiso")
             str_Sql.AppendFormat("AND {0}.{1} = '{2}'", HeaderTableName, "Clave_usuario", Replace(Login, "'", "''"))
             If Not String.IsNullOrWhiteSpace(Business) Then
-                str_Sql.AppendFormat("AND {0}.{1}= '{2}'", "dbENC7", "cve349", Replace(Business, "'", "''"))
+                str_Sql.AppendFormat("AND {0}.{1}= '{2}'", "dbENC7", "clave_empresa", Replace(Business, "'", "''"))
             End If
             Return SqlHelper.ExecuteDatatable(str_Sql.ToString, CONFIG.SystemConnectionString)
         Catch ex As Exception
