@@ -71,7 +71,6 @@ Namespace BusinessLayer
             oStrArray.Add(String.Format("{0},{1},{2},{3},{4},{5}", "Noviembre", "Noviembre", "Numero", "0", "0", "E"))
             oStrArray.Add(String.Format("{0},{1},{2},{3},{4},{5}", "Diciembre", "Diciembre", "Numero", "0", "0", "E"))
 
-            oStrArray.Add(String.Format("{0},{1},{2},{3},{4},{5}", "clave_empresa", "clave_empresa", "Texto", "100", "0", "E"))
             oStrArray.Add(String.Format("{0},{1},{2},{3},{4},{5}", "DESCRIPCION", "DESCRIPCION", "Texto", "250", "0", "E"))
             oStrArray.Add(String.Format("{0},{1},{2},{3},{4},{5}", "TIPO", "TIPO", "Texto", "0", "0", "E"))
 
@@ -83,8 +82,8 @@ Namespace BusinessLayer
 
             Dim oTemplateFieldCollection As New CLS_Template_Field_Collection
 
-            ' Fields step 20 units down and 5 tab stops each. With the 22 entries above, the first
-            ' field sits at Y 25 with tab 5 and the last at Y 445 with tab 110.
+            ' Fields step 20 units down and 5 tab stops each. With the 21 entries above, the first
+            ' field sits at Y 25 with tab 5 and the last at Y 425 with tab 105.
             Dim topStart As Double = 5
             Const CRAZY_SUMA As Double = 20
             Dim tabStart As Double = 0

@@ -48,7 +48,7 @@ Namespace BusinessLayer
                     String.Format("{0},{1},{2},{3},{4},{5}", "cve174", "Periodo", "Clave", "50", "0", "E"),
                     String.Format("{0},{1},{2},{3},{4},{5}", "cve170", "Tipo Nomina", "Clave", "50", "0", "E"),
                     String.Format("{0},{1},{2},{3},{4},{5}", "txt270", "Descripcion", "Texto", "50", "0", "E"),
-                    String.Format("{0},{1},{2},{3},{4},{5}", "txt270", "Status", "Texto", "50", "0", "E"),
+                    String.Format("{0},{1},{2},{3},{4},{5}", "txt271", "Status", "Texto", "50", "0", "E"),
                     String.Format("{0},{1},{2},{3},{4},{5}", "fha272", "Fecha Inicio", "Fecha", "0", "0", "E"),
                     String.Format("{0},{1},{2},{3},{4},{5}", "fha273", "Fecha Final", "Fecha", "0", "0", "E"),
                     String.Format("{0},{1},{2},{3},{4},{5}", "num130", "Dias", "Numero", "0", "0", "E"),

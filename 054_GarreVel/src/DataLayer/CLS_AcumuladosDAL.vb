@@ -167,7 +167,7 @@ Public Class CLS_AcumuladosDAL
                     _Fields.Add(New CLS_FieldValues("num180", .Anual, ModEnums.FieldType.Numerico))
                 End With
 
-                Return Functions.InsertinBook(BookName, _Fields, Nothing, CONFIG.SystemConnectionString)
+                Return Functions.UpdateinBook(BookName, _Fields, Nothing, EntityObject.Id, CONFIG.SystemConnectionString)
             Else
                 ' As in Insert, this message reaches the caller prefixed by the catch block, here
                 ' with "CLS_AcumuladosDAL.Update: ".

@@ -153,7 +153,7 @@ Public Class CLS_CatalogoContratosDAL
 
                 End With
 
-                Dim _Id As Integer = CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(BookName, _Fields, Nothing, CONFIG.SystemConnectionString)
+                Dim _Id As Integer = CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(BookName, _Fields, Nothing, EntityObject.Id, CONFIG.SystemConnectionString)
 
                 Return _Id
 

@@ -130,8 +130,8 @@ Public Class CLS_ConfCalISPTDAL
         End Try
     End Function
     ''' <summary>
-    ''' Builds the same field list as Insert and passes it to InsertinBook. A Nothing argument
-    ''' raises an exception.
+    ''' Builds the same field list as Insert and passes it to UpdateinBook for the record Id. A
+    ''' Nothing argument raises an exception.
     ''' </summary>
     Public Function Update(ByVal EntityObject As CLS_ConfCalISPTInfo) As Integer
         Try
@@ -162,7 +162,7 @@ Public Class CLS_ConfCalISPTDAL
                     LobjFieldValueList.Add(New CLS_FieldValues("txt178", .CasAnual, ModEnums.FieldType.texto))
                 End With
 
-                Return Functions.InsertinBook(BookName, LobjFieldValueList, Nothing, CONFIG.SystemConnectionString)
+                Return Functions.UpdateinBook(BookName, LobjFieldValueList, Nothing, EntityObject.Id, CONFIG.SystemConnectionString)
             Else
                 Throw New Exception("No recibí un parámetro valido para actualizar ConfCalISPT.")
             End If

@@ -128,7 +128,7 @@ Namespace DataLayer
                         HeaderFields.Add(New CONSOFT.CoreFoundation.Common.DataLayer.CLS_FieldValues("txt416", .FechadeVigencia, eBOOK.DataLayer.ModEnums.FieldType.Char))
                         HeaderFields.Add(New CONSOFT.CoreFoundation.Common.DataLayer.CLS_FieldValues("fha577", .FinContrato, eBOOK.DataLayer.ModEnums.FieldType.DateTime))
                     End With
-                    Return eBOOK.DataLayer.Functions.InsertinBook(BookName, HeaderFields, Nothing, CONFIG.SystemConnectionString)
+                    Return eBOOK.DataLayer.Functions.UpdateinBook(BookName, HeaderFields, Nothing, EntityObject.Id, CONFIG.SystemConnectionString)
                 Else
                     Throw New Exception("No recibí el parámetro de Contratos Controlados.")
                 End If

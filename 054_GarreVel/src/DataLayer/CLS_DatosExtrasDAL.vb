@@ -145,8 +145,8 @@ Public Class CLS_DatosExtrasDAL
     End Function
 
     ''' <summary>
-    ''' Builds the same field list as Insert and hands it to InsertinBook as well. Id is not part of
-    ''' the list. Any column added or removed must change both methods and GetEntityObject.
+    ''' Builds the same field list as Insert and hands it to UpdateinBook for the record Id. Any
+    ''' column added or removed must change both methods and GetEntityObject.
     ''' </summary>
     Public Function Update(ByVal EntityObject As EntityObjects.CLS_DatosExtrasInfo) As Integer
         Try
@@ -177,7 +177,7 @@ Public Class CLS_DatosExtrasDAL
                     FieldList.Add(New CLS_FieldValues("vig_tarjeta", .VigTarjeta, ModEnums.FieldType.Double))
                     FieldList.Add(New CLS_FieldValues("correo_electronico", .CorreoElectronico, ModEnums.FieldType.String))
                 End With
-                Return Functions.InsertinBook(CLS_DatosExtrasDAL.BookName, FieldList, Nothing, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+                Return Functions.UpdateinBook(CLS_DatosExtrasDAL.BookName, FieldList, Nothing, EntityObject.Id, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
             Else
                 Throw New Exception("No recibí el parámetro de DatosExtras.")
             End If

@@ -147,7 +147,7 @@ Namespace DataLayer
                         fields.Add(New CLS_FieldValues("REGIMEN_CONT", .RegimenCont, FieldType.List))
                         fields.Add(New CLS_FieldValues("TURNO_ACTUAL", .TurnoActual, FieldType.Text))
                     End With
-                    Return Functions.InsertinBook(BookName, fields, Nothing, CONFIG.SystemConnectionString)
+                    Return Functions.UpdateinBook(BookName, fields, Nothing, EntityObject.Id, CONFIG.SystemConnectionString)
                 Else
                     Throw New Exception("No recibí el parámetro de DatosNomina.")
                 End If

@@ -142,7 +142,7 @@ Public Class CLS_ImssEInfonavitDAL
                 End With
                 Dim Id As Integer
 
-                Id = Functions.InsertinBook(BookName, listaValores, Nothing, CONFIG.SystemConnectionString)
+                Id = Functions.UpdateinBook(BookName, listaValores, Nothing, EntityObject.Id, CONFIG.SystemConnectionString)
 
                 Return Id
             Else

@@ -138,7 +138,7 @@ Namespace DataLayer
 
                 End With
 
-                Num_Doc = Functions.InsertinBook(BookName, FieldValueList, Nothing, CONFIG.SystemConnectionString)
+                Num_Doc = Functions.UpdateinBook(BookName, FieldValueList, Nothing, EntityObject.Id, CONFIG.SystemConnectionString)
 
                 Return Num_Doc
             Catch ex As Exception

@@ -172,8 +172,8 @@ Namespace DataLayer
         End Function
 
         ''' <summary>
-        ''' Takes the same input as Insert and produces the same write. It rejects Nothing with the
-        ''' same message, and its errors carry the "CLS_PARAMDAL.Insert" prefix as well.
+        ''' Takes the same input as Insert and writes it into the record that Id names. It rejects
+        ''' Nothing with the same message, and its errors carry the "CLS_PARAMDAL.Insert" prefix as well.
         ''' </summary>
         Public Function Update(ByVal EntityObject As EntityObjects.CLS_PARAMInfo) As Integer
             Try
@@ -225,11 +225,10 @@ Namespace DataLayer
                     Fields.Add(New Common.DataLayer.CLS_FieldValues("cve308", .PagoReingresoPer, CONSOFT.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FLD_DICTIONARY))
                 End With
 
-                ' Update passes InsertinBook exactly what Insert passes, and the Id of
-                ' EntityObject never goes into Fields. So this call writes the settings as another
-                ' record in the PARAM book, not into the record that Id names. The value returned
-                ' is whatever InsertinBook reports for that write.
-                Dim NewIdTable = CONSOFT.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(BookName, Fields, Nothing, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+                ' Update passes UpdateinBook what Insert passes, for the record that the Id of
+                ' EntityObject names. The value returned is whatever UpdateinBook reports for
+                ' that write.
+                Dim NewIdTable = CONSOFT.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(BookName, Fields, Nothing, EntityObject.Id, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                 Return NewIdTable
             Catch ex As Exception
                 Dim msg As String = String.Format("CLS_PARAMDAL.Insert: {0}", ex.Message)

@@ -130,7 +130,7 @@ Public Class CLS_ParametrosDAL
                     FieldValuesList.Add(New CLS_FieldValues("Incluye_Ingresos", .Incluye_Ingresos))
                 End With
                 '--
-                Return Functions.InsertinBook(BookName, FieldValuesList, Nothing, CONFIG.SystemConnectionString)
+                Return Functions.UpdateinBook(BookName, FieldValuesList, Nothing, EntityObject.Id, CONFIG.SystemConnectionString)
                 '--
             Else : Throw New Exception("No recibí el parámetro de Parametros.")
             End If

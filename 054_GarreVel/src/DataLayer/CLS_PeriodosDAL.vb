@@ -116,10 +116,10 @@ Public Class CLS_PeriodosDAL
 
 
     ''' <summary>
-    ''' Inserta un nuevo detalle de documento
+    ''' Modifica el documento
     ''' </summary>
     ''' <param name="EntityObject">Clase documento</param>
-    ''' <returns>Id del documento</returns>
+    ''' <returns>Número de documentos modificados</returns>
     Public Function Update(ByVal EntityObject As CLS_PeriodosInfo) As Integer
         Try
             If Not EntityObject Is Nothing Then
@@ -144,7 +144,7 @@ Public Class CLS_PeriodosDAL
                     Fields.Add(New CLS_FieldValues("txt283", .Descanso1, ModEnums.FieldType.eText))
                     Fields.Add(New CLS_FieldValues("txt284", .Descanso2, ModEnums.FieldType.eText))
                 End With
-                Return Functions.InsertinBook(BookName, Fields, Nothing, CONFIG.SystemConnectionString)
+                Return Functions.UpdateinBook(BookName, Fields, Nothing, EntityObject.Id, CONFIG.SystemConnectionString)
             Else
                 Throw New Exception("No recibí el parámetro de Periodos.")
             End If

@@ -128,7 +128,7 @@ Namespace DataLayer
 			Return retValue
 		End Function
 		''' <summary>
-		''' Sends the same fifteen fields through the same InsertinBook call as Insert. Keep both
+		''' Sends the same fifteen fields as Insert through UpdateinBook for the record Id. Keep both
 		''' lists in step when adding or renaming a column.
 		''' </summary>
 		Public Function Update(EntityObject As EntityObjects.CLS_PrestamoMaterialesInfo) As Integer
@@ -171,7 +171,7 @@ Namespace DataLayer
 
 					End With
 
-					retValue = Functions.InsertinBook(BookName, oCamposValores, Nothing, CONFIG.SystemConnectionString)
+					retValue = Functions.UpdateinBook(BookName, oCamposValores, Nothing, EntityObject.Id, CONFIG.SystemConnectionString)
 				Else
 					Throw New Exception("No recibí el parámetro de PrestamoMateriales.")
 				End If

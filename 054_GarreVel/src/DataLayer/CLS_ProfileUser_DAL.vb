@@ -46,17 +46,17 @@ Public Class CLS_ProfileUser_DAL
         End Try
     End Function
     ''' <summary>
-    ''' Same join chain as GetBusiness, but it keeps type 'S' entries.
+    ''' Same join chain as GetBusiness, but against the branch catalog with type 'S' entries.
     ''' </summary>
     Public Function GetBRANCHOFFICE(Login As String, Optional Business As String = "") As DataTable
         Try
             Dim Query As New System.Text.StringBuilder
             Query.AppendLine("SELECT ")
-            Query.AppendFormat("{0}.{1},", TableName.dbENC102.ToString, tblddictionary102.cve153.ToString)
-            Query.AppendFormat("{0}.{1} ", TableName.dbENC102.ToString, tblddictionary102.txt204.ToString)
+            Query.AppendFormat("{0}.{1},", TableName.dbENC7.ToString, tblEmpresaSucursales.cve16.ToString)
+            Query.AppendFormat("{0}.{1} ", TableName.dbENC7.ToString, tblEmpresaSucursales.txt12.ToString)
             Query.AppendFormat("FROM {0} ", HeaderTableName)
             Query.AppendFormat("INNER JOIN {0} ON {0}.{1} = {2}.{3} ", TableName.dbPERFILES_DET.ToString, tblPerfiles.Clave_Perfil.ToString, HeaderTableName, tblPerfiles.Clave_Perfil.ToString)
-            Query.AppendFormat("INNER JOIN {0} ON {0}.{1} = {2}.{3} ", TableName.dbENC102.ToString, tblddictionary102.cve153.ToString, TableName.dbPERFILES_DET.ToString, tblPerfiles.Clave_Dato.ToString)
+            Query.AppendFormat("INNER JOIN {0} ON {0}.{1} = {2}.{3} ", TableName.dbENC7.ToString, tblEmpresaSucursales.cve16.ToString, TableName.dbPERFILES_DET.ToString, tblPerfiles.Clave_Dato.ToString)
             Query.AppendLine("WHERE ")
             Query.AppendFormat("{0}.{1} = 'S'", TableName.dbPERFILES_DET.ToString, tblPerfiles.TipoDato.ToString)
             Query.AppendFormat("AND {0}.{1} = 1 ", TableName.dbPERFILES_DET.ToString, tblPerfiles.permiso.ToString)
@@ -64,7 +64,7 @@ Public Class CLS_ProfileUser_DAL
             ' A blank or whitespace Business skips the company filter instead of matching an empty
             ' key.
             If Not String.IsNullOrWhiteSpace(Business) Then
-                Query.AppendFormat("AND {0}.{1}= '{2}'", TableName.dbENC7.ToString, tblEmpresaSucursales.cve349.ToString, SqlText(Business))
+                Query.AppendFormat("AND {0}.{1}= '{2}'", TableName.dbENC7.ToString, tblEmpresaSucursales.clave_empresa.ToString, SqlText(Business))
             End If
 
             Return SqlHelper.ExecuteDatatable(Query.ToString, CONFIG.SystemConnectionString)

@@ -133,7 +133,7 @@ Namespace DataLayer
                         mCollFields.Add(New CLS_FieldValues("num271", .Evaluaciones, FieldType.Number))
                     End With
 
-                    Return Functions.InsertinBook(BookName, mCollFields, Nothing, CONFIG.SystemConnectionString)
+                    Return Functions.UpdateinBook(BookName, mCollFields, Nothing, EntityObject.Id, CONFIG.SystemConnectionString)
                 Else
                     Throw New Exception("No recibí el parámetro de Programacion de Cursos.")
                 End If
