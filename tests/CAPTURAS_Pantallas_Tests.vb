@@ -131,6 +131,22 @@ Public Class CAPTURAS_Pantallas_Tests
         Valor("DELETE FROM dbCOMPANIA_LOGO WHERE CLAVE_COMPANIA = @C", "@C", "T56")
     End Sub
 
+    ''' <summary>Empresas (clave 56): la empresa 001 sembrada, con sólo clave, nombre y RFC, se abre para editar: las
+    ''' columnas nulas toman sus valores por omisión y la pantalla carga sin error.</summary>
+    <Fact>
+    Public Sub Empresa_EdicionConColumnasNulas()
+        Dim avisos1 As List(Of String) = Avisos(
+            Sub()
+                Using frm As New NC560011 With {.Operacion = "E", .usuario = "ADMIN", .CveEmpresa = "001"}
+                    frm.Show()
+                    Assert.Equal("EPR010101AB1", Ctl(Of TextBox)(frm, "txtRfc").Text)
+                    Assert.Equal("", Ctl(Of TextBox)(frm, "txtCalle").Text)
+                    Assert.False(Ctl(Of CheckBox)(frm, "chkAplicaCRP").Checked)
+                End Using
+            End Sub)
+        Assert.Empty(avisos1)
+    End Sub
+
     ''' <summary>Sucursales (clave 58) de la empresa 001: alta con su registro patronal, clave repetida y edición.</summary>
     <Fact>
     Public Sub Sucursal_AltaRepetidoYCambio()
@@ -201,6 +217,34 @@ Public Class CAPTURAS_Pantallas_Tests
             End Sub)
         Assert.Equal({"Registro Actualizado"}, avisos2.Distinct().ToArray())
         Assert.Equal("B", Valor("SELECT cve95 FROM dbENC49 WHERE cve93 = @C", "@C", "T51"))
+    End Sub
+
+    ''' <summary>Catálogo de conceptos (clave 51): una percepción con ISPT Art. 80 que pasa a deducción queda sin ISPT
+    ''' (Reglamento 0).</summary>
+    <Fact>
+    Public Sub Concepto_CambioDeTipoQuitaISPT()
+        Valor("DELETE FROM dbENC49 WHERE cve93 = @C", "@C", "T5R")
+        Dim avisos1 As List(Of String) = Avisos(
+            Sub()
+                Using frm As New NC510011 With {.Operacion = "A"}
+                    frm.Show()
+                    Ctl(Of TextBox)(frm, "txtClave").Text = "T5R"
+                    Ctl(Of TextBox)(frm, "txtDescripcion").Text = "PERCEPCION CON ISPT"
+                    Ctl(Of TextBox)(frm, "txtOrden").Text = "52"
+                    Ctl(Of ComboBox)(frm, "cmbCalculoISPT").SelectedIndex = 0
+                    Ctl(Of Button)(frm, "btnAceptar").PerformClick()
+                End Using
+                Using frm As New NC510011 With {.Operacion = "E", .cve_concepto = "T5R"}
+                    frm.Show()
+                    Assert.Equal(0, Ctl(Of ComboBox)(frm, "cmbCalculoISPT").SelectedIndex)
+                    Ctl(Of ComboBox)(frm, "cmbTipo").SelectedIndex = 1
+                    Assert.Equal(3, Ctl(Of ComboBox)(frm, "cmbCalculoISPT").SelectedIndex)
+                    Ctl(Of Button)(frm, "btnAceptar").PerformClick()
+                End Using
+            End Sub)
+        Assert.Contains("Registro Actualizado", avisos1)
+        Assert.Equal("D|0", Valor("SELECT cve94 || '|' || cve99 FROM dbENC49 WHERE cve93 = @C", "@C", "T5R"))
+        Valor("DELETE FROM dbENC49 WHERE cve93 = @C", "@C", "T5R")
     End Sub
 
     ''' <summary>Frecuencias de pago (clave 52) de la empresa 001: alta de una nómina quincenal, su calendario 2027

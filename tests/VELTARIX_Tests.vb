@@ -481,4 +481,15 @@ Public Class VELTARIX_Tests
         Assert.Equal(0, CDbl(Sueldos("Diciembre_DIF")), 2)
     End Sub
 
+    ''' <summary>Los books que instala CHK_NORBERIA nombran cada columna una vez: en Períodos, txt270 es la Descripcion y
+    ''' txt271 el Status; clave_empresa de Acumulados Mensual_TMP no se repite.</summary>
+    <Fact>
+    Public Sub Instalacion_CadaCampoDeLosBooksEnSuPropiaColumna()
+        Dim Campos As DataTable = Consulta("SELECT d.desc_doc, g.nom_col, g.dato_gen FROM dbCONF_DOC d JOIN dbDOC_GRL g ON g.cve_doc = d.cve_doc " &
+                                           "WHERE d.desc_doc IN (@P0, @P1) ORDER BY g.nom_col", "Períodos", "Acumulados Mensual_TMP")
+        Dim Periodos = Campos.Select("desc_doc = 'Períodos' AND nom_col IN ('txt270', 'txt271')").Select(Function(r) r("nom_col") & " " & r("dato_gen"))
+        Assert.Equal({"txt270 Descripcion", "txt271 Status"}, Periodos.ToArray())
+        Assert.Single(Campos.Select("desc_doc = 'Acumulados Mensual_TMP' AND nom_col = 'clave_empresa'"))
+    End Sub
+
 End Class
